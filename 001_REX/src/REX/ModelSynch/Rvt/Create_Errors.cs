@@ -1,0 +1,13 @@
+namespace REX.ModelSynch.Rvt
+{
+    #region Create
+    /// <summary>
+    /// Result of a create command; Ok means success.
+    /// </summary>
+    public enum Create_Errors
+    {
+        Ok,
+        eNOT_CREATED
+    }
+    #endregion
+}

@@ -1,0 +1,12 @@
+namespace REX.ModelSynch.Rvt
+{
+    /// <summary>
+    /// Result of an update command; Ok means success.
+    /// </summary>
+    public enum Update_Errors
+    {
+        Ok,
+        eNOT_UPDATED,
+        eNOT_UPDATED_SECTION
+    }
+}

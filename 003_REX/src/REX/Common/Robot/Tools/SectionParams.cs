@@ -1,0 +1,37 @@
+using REX.Common.Geometry;
+
+namespace REX.Common.Robot.Tools
+{
+	// Section parameters
+
+	public class SectionParams
+	{
+	    /// <summary>
+	    /// Dimens is created here so the readers can assign its fields without a null check.
+	    /// </summary>
+	    public SectionParams()
+        {
+            Dimens = new REXSectionDimens();
+	    }
+	    
+	    public void Copy(SectionParams par)
+	    {
+	        type = par.type;
+	        shapeType = par.shapeType;
+	        name = par.name;
+	        materialName = par.materialName;
+	        familyName = par.familyName;
+	        // Dimens is shared by reference, not duplicated, so later edits to one section's
+	        // dimensions show in the other.
+	        Dimens = par.Dimens;
+	    }
+	    
+		public int type;
+		public int shapeType;
+		public string name = "";
+		public string materialName = "";
+		public string familyName = "";
+		
+		public REXSectionDimens Dimens;
+	}
+}

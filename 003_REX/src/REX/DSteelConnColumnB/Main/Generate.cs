@@ -1,0 +1,26 @@
+using Autodesk.Revit.DB;
+using Autodesk.Revit.UI;
+
+using REX.Common;
+using REX.Geometry;
+
+namespace REX.DSteelConnColumnB.Main
+{
+   /// <summary>
+   /// Class Generate
+   /// </summary>
+   public class Generate : REX.Common.REXExtensionObject
+   {
+      #region Constructors/Destructor
+
+      /// <summary>
+      /// Creates a new instance of this class.
+      /// </summary>
+      /// <param name="Ext">parent Extension.</param>
+      public Generate(REX.Common.REXExtension Ext) : base(Ext)
+      {
+      }
+
+      #endregion
+   }
+}

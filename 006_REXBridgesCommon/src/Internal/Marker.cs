@@ -1,0 +1,9 @@
+namespace Internal
+{
+    /// <summary>
+    /// Empty class with no members.
+    /// </summary>
+    internal class Marker
+    {
+    }
+}

@@ -1,0 +1,13 @@
+namespace App.Lookups
+{
+    /// <summary>
+    /// The member names match configuration keys while the values are positions.
+    /// </summary>
+    enum LookupKind
+    {
+        Families = 0,
+        Familly = 1,
+        Units = 2,
+        Language = 3
+    }
+}

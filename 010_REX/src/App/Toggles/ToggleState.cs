@@ -1,0 +1,15 @@
+using Autodesk.Revit.UI;
+using Autodesk.Revit.DB;
+using Autodesk.Revit.DB.Structure;
+
+namespace App.Toggles
+{
+    /// <summary>
+    /// Off is zero, so the default value of this enum is Off.
+    /// </summary>
+    enum ToggleState
+    {
+        Off  = 0,
+        On  = 1
+    }
+}

@@ -1,0 +1,12 @@
+namespace Errors
+{
+  /// <summary>
+  /// The message passed in is not stored.
+  /// </summary>
+  internal class ModelError
+  {
+    public ModelError(string Message)
+    {
+    }
+  }
+}

@@ -1,0 +1,18 @@
+using REX.Common;
+using Autodesk.REX.Common;
+
+namespace ExtensionWidgets
+{
+    /// <summary>
+    /// Placeholder класс для модели REX
+    /// </summary>
+    internal class ExtensionComboWidget : BaseControls.ColumnReinforcementExtension, YxMnRFDBY30fQ1Yo6mR.IExtensionHost
+    {
+        /// <summary>
+        /// All behaviour comes from the base class; this type only joins it to the host interface.
+        /// </summary>
+        public ExtensionComboWidget(REXExtension Extension) : base(Extension)
+        {}
+    }
+
+}

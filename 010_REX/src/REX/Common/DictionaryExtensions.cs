@@ -1,0 +1,10 @@
+namespace REX.Common
+{
+    /// <summary>
+    /// Declares no members.
+    /// </summary>
+    public static class DictionaryExtensions
+    {
+
+    }
+}

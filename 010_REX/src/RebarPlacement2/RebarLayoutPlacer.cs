@@ -1,0 +1,672 @@
+using System;
+using System.Collections.Generic;
+
+namespace RebarPlacement2
+{
+    internal class RebarLayoutPlacer : ColumnDrawing.ColumnDrawer3d
+    {
+        private ReinforcedColumn.ColumnReinforcementData data;
+        private int[] mainBarIndices;
+        private int[] extraBarIndices;
+        private RebarBars.RebarBar[] mainBars;
+        private RebarBars.RebarBar[] extraBars;
+
+        public RebarLayoutPlacer(Rcad.Common.RCADSystem _sys, System.Collections.SortedList _param, Rcad.Common.EUnit _unit, Rcad.Common.EUnit _massunit, REX.Common.REXExtensionObject ext, bool _debugMode) : base(_sys, _param, _unit, _massunit, ext, _debugMode)
+        {
+        }
+
+        public RebarLayoutPlacer(Rcad.Common.RCADSystem _sys, System.Collections.SortedList _param, Rcad.Common.EUnit _unit, Rcad.Common.EUnit _massunit, REX.Common.REXExtensionObject ext) : this(_sys, _param, _unit, _massunit, ext, false)
+        {
+        }
+
+        public override void OnRefresh()
+        {
+            base.OnRefresh();
+        }
+
+        protected override void CreateReinforcement()
+        {
+            data = ((ColumnReinforcement4.ColumnReinforcementExtension)this.HostExtension.ThisExtension).GetExtensionData();
+            // Main, extra and added bars are built only when the added-bar set reports true and no
+            // extra data is present; the secondary set below is handled on its own check.
+            if (data.AddedBars.e3Jek7rpT() && !data.HasExtraData)
+            {
+                bool hasExtraBars = false;
+                // ClassifyBars fills the main and extra index arrays that SelectBars then uses to
+                // pick bars out of the added-bar list; each index must be valid for that list.
+                ReinforcementColumnDrawing.ColumnSectionDrawer.ClassifyBars(ColumnParams, LleyolL9U.VNZHsSfrl, out MainBars, out act, out mainBarIndices, out extraBarIndices, out hasExtraBars);
+                SelectBars(data.AddedBars.rFgtJ4mV2(), extraBarIndices, mainBarIndices, hasExtraBars, out extraBars, out mainBars);
+                if (mainBars != null)
+                {
+                    // A bar with a non-empty Label is placed through the shape library; an empty
+                    // Label falls back to free geometry built from the point patterns.
+                    if (mainBars[0].Label != "")
+                    {
+                        PlaceBarSet(mainBars);
+                    }
+                    else
+                    {
+                        CreateFreeBar(MainBars);
+                    }
+                }
+
+                if (hasExtraBars && extraBars != null)
+                {
+                    if (extraBars[0].Label != "")
+                    {
+                        PlaceBarSet(extraBars);
+                    }
+                    else
+                    {
+                        CreateFreeBar(act);
+                    }
+                }
+
+                if (data.AddedBars.hy().Count > 0)
+                {
+                    if (data.AddedBars.hy()[0].Label != "")
+                    {
+                        PlaceBarSet(data.AddedBars.hy().ToArray());
+                    }
+                    else
+                    {
+                        CreateFreeBar(LleyolL9U.pU9c7rqOh);
+                    }
+                }
+
+                // Stirrups are placed only when each stirrup has a matching zone layout, because
+                // PlaceStirrups pairs the two arrays by index.
+                if (data.AddedBars.VNZHsSfrl().Count > 0 && data.AddedBars.pU9c7rqOh().Count == data.AddedBars.VNZHsSfrl().Count)
+                {
+                    // An empty Mark or "RoundStirrup" has no library shape, so these stirrups are
+                    // drawn as grouped geometry instead.
+                    if (data.AddedBars.VNZHsSfrl()[0].Mark != "" && data.AddedBars.VNZHsSfrl()[0].Mark != "RoundStirrup")
+                    {
+                        PlaceStirrups(data.AddedBars.VNZHsSfrl().ToArray(), data.AddedBars.pU9c7rqOh().ToArray());
+                    }
+                    else
+                    {
+                        CreateBarGroups(LleyolL9U.aql, LleyolL9U.XHLj07iZ2);
+                    }
+                }
+            }
+
+            if (data.SecondaryReinf.e3Jek7rpT())
+            {
+                for (int i = 0; i < data.SecondaryReinf.VNZHsSfrl().Count; i++)
+                {
+                    Stirrups.StirrupShape stirrup = data.SecondaryReinf.VNZHsSfrl()[i];
+                    // A stirrup whose zone layout is absent or has no zones is placed as a single
+                    // stirrup over a nominal 1 mm zone.
+                    if (data.SecondaryReinf.pU9c7rqOh().Count > i && data.SecondaryReinf.pU9c7rqOh()[i].GetZoneCount() > 0)
+                    {
+                        if (stirrup.Mark != "" && stirrup.Mark != "RoundStirrup")
+                        {
+                            PlaceZonedStirrup(stirrup, data.SecondaryReinf.pU9c7rqOh()[i]);
+                        }
+                        else
+                        {
+                            CreateGroupBars(stirrup.dIwqQqY5P(), data.SecondaryReinf.pU9c7rqOh()[i].GetZones());
+                        }
+                    }
+                    else if (stirrup.Mark != "" && stirrup.Mark != "RoundStirrup")
+                    {
+                        PlaceSingleStirrup(stirrup);
+                    }
+                    else
+                    {
+                        CreateDefaultGroupBars(stirrup.dIwqQqY5P());
+                    }
+                }
+
+                if (data.SecondaryReinf.rFgtJ4mV2().Count > 0)
+                {
+                    List<List<RebarBars.RebarBar>> list;
+                    List<int> order;
+                    if (GroupCongruentBars(out list, out order))
+                    {
+                        if (list.Count > 0)
+                        {
+                            int groupIndex = 0;
+                            foreach (List<RebarBars.RebarBar> group in list)
+                            {
+                                // Group 0 holds the zoned bars; order[barIndex] recovers the bar's
+                                // original index so it is paired with its own zone layout.
+                                if (groupIndex == 0)
+                                {
+                                    int barIndex = 0;
+                                    foreach (RebarBars.RebarBar bar in group)
+                                    {
+                                        if (bar.Label != "")
+                                        {
+                                            PlaceZonedBar(bar, data.SecondaryReinf.ik()[order[barIndex]]);
+                                        }
+                                        else
+                                        {
+                                            CreateSpacedBars(bar.GetShapeData(), data.SecondaryReinf.ik()[order[barIndex]].GetZones());
+                                        }
+
+                                        barIndex++;
+                                    }
+                                }
+                                else if (groupIndex == 1)
+                                {
+                                    foreach (RebarBars.RebarBar bar in group)
+                                    {
+                                        if (bar.Label != "")
+                                        {
+                                            PlaceSingleBar(bar);
+                                        }
+                                        else
+                                        {
+                                            CreateSingleBar(bar.GetShapeData());
+                                        }
+                                    }
+                                }
+                                else if (group[0].Label != "")
+                                {
+                                    PlaceBarSet(group.ToArray());
+                                }
+                                else
+                                {
+                                    RebarGeometry.PointPattern[] patterns = new RebarGeometry.PointPattern[group.Count];
+                                    for (int k = 0; k < group.Count; k++)
+                                    {
+                                        patterns[k] = group[k].GetShapeData();
+                                    }
+
+                                    CreateFreeBar(patterns);
+                                }
+
+                                groupIndex++;
+                            }
+                        }
+                    }
+                    else
+                    {
+                        for (int j = 0; j < data.SecondaryReinf.rFgtJ4mV2().Count; j++)
+                        {
+                            RebarBars.RebarBar bar = data.SecondaryReinf.rFgtJ4mV2()[j];
+                            if (data.SecondaryReinf.ik().Count > j && data.SecondaryReinf.ik()[j].GetZoneCount() > 0)
+                            {
+                                if (bar.Label != "")
+                                {
+                                    PlaceZonedBar(bar, data.SecondaryReinf.ik()[j]);
+                                }
+                                else
+                                {
+                                    CreateSpacedBars(bar.GetShapeData(), data.SecondaryReinf.ik()[j].GetZones());
+                                }
+                            }
+                            else if (bar.Label != "")
+                            {
+                                PlaceSingleBar(bar);
+                            }
+                            else
+                            {
+                                CreateSingleBar(bar.GetShapeData());
+                            }
+                        }
+                    }
+                }
+            }
+        }
+
+        /// <summary>
+        /// Splits the secondary bars into groups: element 0 holds bars whose slot in the zone list
+        /// is absent (group id 0), element 1 holds bars with an empty zone layout (id -1) that
+        /// found no congruent partner, and each later element holds one set of mutually congruent
+        /// bars that share the z axis.
+        /// </summary>
+        private bool GroupCongruentBars(out List<List<RebarBars.RebarBar>> groups, out List<int> order)
+        {
+            groups = new List<List<RebarBars.RebarBar>>();
+            order = new List<int>();
+            if (data.SecondaryReinf.rFgtJ4mV2().Count > 0)
+            {
+                // Ids start at 0, so a bar is "zoned" only when the zone list is shorter than the
+                // bar list; a bar whose layout has zones but sits within the list keeps id 0 as
+                // well.
+                int[] groupIds = new int[data.SecondaryReinf.rFgtJ4mV2().Count];
+                int unzonedCount = 0;
+                for (int i = 0; i < data.SecondaryReinf.rFgtJ4mV2().Count; i++)
+                {
+                    if (data.SecondaryReinf.ik().Count > i && data.SecondaryReinf.ik()[i].GetZoneCount() == 0)
+                    {
+                        groupIds[i] = -1;
+                        unzonedCount++;
+                    }
+                }
+
+                if (unzonedCount > 0)
+                {
+                    bool changed = true;
+                    int nextGroupId = 1;
+                    // Each pass links at most one unassigned bar and then restarts the scan, so
+                    // the loop ends once a full pass finds no pair; the cost grows with the cube
+                    // of the bar count.
+                    while (changed)
+                    {
+                        changed = false;
+                        int firstIndex = -1;
+                        foreach (RebarBars.RebarBar first in data.SecondaryReinf.rFgtJ4mV2())
+                        {
+                            firstIndex++;
+                            int secondIndex = -1;
+                            foreach (RebarBars.RebarBar second in data.SecondaryReinf.rFgtJ4mV2())
+                            {
+                                secondIndex++;
+                                // Only bars still at -1 can be absorbed as the second of a pair,
+                                // so a bar joins at most one group; the first bar may be any bar,
+                                // including one at id 0.
+                                if (!object.ReferenceEquals(first, second) && groupIds[secondIndex] == -1 && first.IsCongruentTo(second) && first.MatchesAxis(second, "z"))
+                                {
+                                    // When the first bar is itself unassigned, both bars open a
+                                    // new group; otherwise the second bar joins the first bar's
+                                    // existing group.
+                                    if (groupIds[firstIndex] == -1)
+                                    {
+                                        groupIds[firstIndex] = nextGroupId;
+                                        groupIds[secondIndex] = nextGroupId;
+                                        nextGroupId++;
+                                    }
+                                    else
+                                    {
+                                        groupIds[secondIndex] = groupIds[firstIndex];
+                                    }
+
+                                    changed = true;
+                                    break;
+                                }
+                            }
+
+                            if (changed)
+                            {
+                                break;
+                            }
+                        }
+                    }
+
+                    List<RebarBars.RebarBar> zonedBars = new List<RebarBars.RebarBar>();
+                    for (int j = 0; j < data.SecondaryReinf.rFgtJ4mV2().Count; j++)
+                    {
+                        if (groupIds[j] == 0)
+                        {
+                            zonedBars.Add(data.SecondaryReinf.rFgtJ4mV2()[j]);
+                            order.Add(j);
+                        }
+                    }
+
+                    groups.Add(zonedBars);
+                    List<RebarBars.RebarBar> singleBars = new List<RebarBars.RebarBar>();
+                    for (int k = 0; k < data.SecondaryReinf.rFgtJ4mV2().Count; k++)
+                    {
+                        if (groupIds[k] == -1)
+                        {
+                            singleBars.Add(data.SecondaryReinf.rFgtJ4mV2()[k]);
+                        }
+                    }
+
+                    groups.Add(singleBars);
+                    // Ids 1 to nextGroupId-1 each hold at least two bars, because a new id is
+                    // always handed to a pair.
+                    for (int l = 1; l < nextGroupId; l++)
+                    {
+                        List<RebarBars.RebarBar> group = new List<RebarBars.RebarBar>();
+                        for (int m = 0; m < data.SecondaryReinf.rFgtJ4mV2().Count; m++)
+                        {
+                            if (groupIds[m] == l)
+                            {
+                                group.Add(data.SecondaryReinf.rFgtJ4mV2()[m]);
+                            }
+                        }
+
+                        groups.Add(group);
+                    }
+
+                    return true;
+                }
+
+                return false;
+            }
+
+            return false;
+        }
+
+        /// <summary>
+        /// main is always set, and extra is set only when withExtra is true, so extra stays null
+        /// otherwise.
+        /// </summary>
+        private void SelectBars(List<RebarBars.RebarBar> bars, int[] extraIndices, int[] mainIndices, bool withExtra, out RebarBars.RebarBar[] extra, out RebarBars.RebarBar[] main)
+        {
+            extra = null;
+            main = null;
+            List<RebarBars.RebarBar> list = new List<RebarBars.RebarBar>();
+            List<RebarBars.RebarBar> list2 = new List<RebarBars.RebarBar>();
+            if (withExtra)
+            {
+                for (int i = 0; i < extraIndices.Length; i++)
+                {
+                    list.Add(bars[extraIndices[i]]);
+                }
+
+                extra = list.ToArray();
+            }
+
+            for (int j = 0; j < mainIndices.Length; j++)
+            {
+                list2.Add(bars[mainIndices[j]]);
+            }
+
+            main = list2.ToArray();
+        }
+
+        /// <summary>
+        /// The first bar supplies the shape and the reference frame; the distribution offsets of
+        /// the other bars are measured from it.
+        /// </summary>
+        private void PlaceBarSet(RebarBars.RebarBar[] _Bar)
+        {
+            if (_Bar != null)
+            {
+                RebarBars.RebarBar bar = _Bar[0];
+                int shapeIndex = CreateBarShape(bar);
+                int distributionIndex = CreateBarDistribution(bar, _Bar);
+                // An index of 0 means the shape could not be created (CreateBarShape returns 0 on
+                // any exception), so no item is added.
+                if (shapeIndex > 0)
+                {
+                    RO3dDataLib.IRO3dReItem item = this.DrawingElement.Reinforcement.Items.Append();
+                    item.ShapeIdx = shapeIndex;
+                    Rcad.Common.RCADPoint origin = base.RcadSystem.Pref.Convert(BarShapes.BarShapeBuilder.PlacementOrigin(bar), this.UserUnit, this.InternalUnit);
+                    Rcad.Common.RCADVector[] axes = BarShapes.BarShapeBuilder.PlacementAxes(bar);
+                    base.ReinforcementModel.dIwqQqY5P().agl(item, origin, axes);
+                    // A distribution index of 0 is stored as -1 on the item.
+                    item.DistributionIdx = ((distributionIndex != 0) ? distributionIndex : (-1));
+                    base.ApplyBarPosition(item, default(RO3dDataLib.EROReBarPositionType), new int[] { 1 });
+                }
+            }
+        }
+
+        private int CreateBarShape(RebarBars.RebarBar x)
+        {
+            try
+            {
+                int result = 0;
+                RebarGeometry.PointPattern shape = x.GetShapeData();
+                // Dimensions arrive in user units and are converted in place to internal units
+                // before the shape is built.
+                x.GetDimensionValues(out System.Collections.Generic.SortedList<string, double> SortedDim);
+                int index;
+                for (index = 0; index < SortedDim.Values.Count; index++)
+                {
+                    SortedDim[SortedDim.Keys[index]] = RcadSystem.Pref.Convert(SortedDim.Values[index], UserUnit, InternalUnit);
+                }
+
+                // The shape is defined in a local identity frame; the item's real placement is
+                // applied afterwards through agl.
+                Rcad.Common.RCADPoint origin = new Rcad.Common.RCADPoint(0.0, 0.0, 0.0);
+                Rcad.Common.RCADVector[] axes = new Rcad.Common.RCADVector[3]
+                {
+                    new Rcad.Common.RCADVector(1.0, 0.0, 0.0),
+                    new Rcad.Common.RCADVector(0.0, 1.0, 0.0),
+                    new Rcad.Common.RCADVector(0.0, 0.0, 1.0)
+                };
+
+                ReinforcementModel.age().JjK00mZ6F(this.DrawingElement, x.Label, shape.Label, RcadSystem.Pref.Convert(shape.Radius, this.UserUnit, this.InternalUnit), SortedDim, origin, axes, shape.StartIndex, shape.EndIndex, RcadSystem.Pref.Convert(shape.StartAngle, this.UserUnit, this.InternalUnit), RcadSystem.Pref.Convert(shape.EndAngle, this.UserUnit, this.InternalUnit), true, out result);
+                return result;
+            }
+            catch
+            {
+                return 0;
+            }
+        }
+
+        private int CreateStirrupShape(Stirrups.StirrupShape x, RO3dDataLib.EROStirrupType Ebin)
+        {
+            try
+            {
+                int result = 0;
+                GeometryModel.GeometryState geometry = x.dIwqQqY5P();
+                x.GetDimensions(out System.Collections.Generic.SortedList<string, double> SortedDim);
+                int index;
+                for (index = 0; index < SortedDim.Values.Count; index++)
+                {
+                    SortedDim[SortedDim.Keys[index]] = RcadSystem.Pref.Convert(SortedDim.Values[index], UserUnit, InternalUnit);
+                }
+
+                Rcad.Common.RCADPoint origin = new Rcad.Common.RCADPoint(0.0, 0.0, 0.0);
+                Rcad.Common.RCADVector[] axes = new Rcad.Common.RCADVector[3]
+                {
+                    new Rcad.Common.RCADVector(1.0, 0.0, 0.0),
+                    new Rcad.Common.RCADVector(0.0, 1.0, 0.0),
+                    new Rcad.Common.RCADVector(0.0, 0.0, 1.0)
+                };
+
+                RO3dDataLib.IRO3dReBar value;
+                ReinforcementModel.age().Z45e6j1fu(this.DrawingElement, x.Mark, geometry.Label, RcadSystem.Pref.Convert(geometry.OriginX, this.UserUnit, this.InternalUnit), SortedDim, origin, axes, geometry.StartIndex, geometry.EndIndex, RcadSystem.Pref.Convert(geometry.MinParameter, this.UserUnit, this.InternalUnit), RcadSystem.Pref.Convert(geometry.MaxParameter, this.UserUnit, this.InternalUnit), false, out result, out value);
+                // If the call above throws before value is set, the catch returns 0 and the
+                // stirrup type is not applied.
+                value.StirrupType = Ebin;
+                return result;
+            }
+            catch
+            {
+                return 0;
+            }
+        }
+
+        private int CreateBarDistribution(RebarBars.RebarBar x, RebarBars.RebarBar[] Bari_o)
+        {
+            try
+            {
+                Rcad.Common.RCADPoint org = new Rcad.Common.RCADPoint(RcadSystem.Pref.Convert(x.Placement.Origin, this.UserUnit, this.InternalUnit));
+                Rcad.Common.RCADVector zz = new Rcad.Common.RCADVector(x.GetShapeData().AxisVector);
+                // For each bar: the offset from the reference origin, and the angle between its
+                // axis and the reference axis. The reference bar itself gives a zero offset and a
+                // zero angle.
+                Rcad.Common.RCADVector[] offsets = new Rcad.Common.RCADVector[Bari_o.Length];
+                double[] angles = new double[Bari_o.Length];
+                for (int i = 0; i < Bari_o.Length; i++)
+                {
+                    Rcad.Common.RCADPoint org2 = new Rcad.Common.RCADPoint(RcadSystem.Pref.Convert(Bari_o[i].Placement.Origin, this.UserUnit, this.InternalUnit));
+                    offsets[i] = new Rcad.Common.RCADVector(org, org2);
+                    Rcad.Common.RCADVector axis = new Rcad.Common.RCADVector(Bari_o[i].GetShapeData().AxisVector);
+                    angles[i] = Rcad.Common.RCADVector.Angle(zz, axis);
+                }
+
+                ReinforcementModel.age().agp(this.DrawingElement, offsets, angles, org, new Rcad.Common.RCADVector(0.0, 0.0, 1.0), out int nDist);
+                return nDist;
+            }
+            catch
+            {
+                return 0;
+            }
+        }
+
+        private int CreateColumnDistribution(App.Zoning.ZoneLayout B)
+        {
+            try
+            {
+                Rcad.Common.Reinforcement.RCADDistrZone[] zones = BarZoning.BarZoneHelper.ToDistributionZones(B.GetZones(), base.RcadSystem, 0.0, this.UserUnit, this.InternalUnit);
+                // The distribution runs from the first section point straight up over ColumnHeight
+                // minus TopDepth; for example a height of 3.0 and a depth of 0.5 give a run of
+                // 2.5.
+                double Length = ColumnHeight - TopDepth;
+                ReinforcementModel.age().w5fH6q1TN(this.DrawingElement, SectionPoints[0], SectionPoints[0] + new Rcad.Common.RCADVector(0.0, 0.0, Length), 0.0, zones, out int DistributionIndex);
+                return DistributionIndex;
+            }
+            catch
+            {
+                return 0;
+            }
+        }
+
+        private void PlaceStirrups(Stirrups.StirrupShape[] stirrups, App.Zoning.ZoneLayout[] ERB)
+        {
+            if (stirrups != null)
+            {
+                for (int i = 0; i < stirrups.Length; i++)
+                {
+                    int shapeIndex = CreateStirrupShape(stirrups[i], base.StirrupType);
+                    // ERB must have at least as many entries as stirrups.
+                    int distributionIndex = CreateColumnDistribution(ERB[i]);
+                    if (shapeIndex > 0)
+                    {
+                        RO3dDataLib.IRO3dReItem item = this.DrawingElement.Reinforcement.Items.Append();
+                        item.ShapeIdx = shapeIndex;
+                        Rcad.Common.RCADPoint origin = base.RcadSystem.Pref.Convert(BarShapes.BarShapeBuilder.FrameOrigin(stirrups[i]), this.UserUnit, this.InternalUnit);
+                        Rcad.Common.RCADVector[] axes = BarShapes.BarShapeBuilder.FrameAxes(stirrups[i]);
+                        base.ReinforcementModel.dIwqQqY5P().agl(item, origin, axes);
+                        item.DistributionIdx = ((distributionIndex != 0) ? distributionIndex : (-1));
+                        base.ApplyBarPosition(item, default(RO3dDataLib.EROReBarPositionType), new int[] { 1 });
+                    }
+                }
+            }
+        }
+
+        private bool PlaceZonedStirrup(Stirrups.StirrupShape stirrup, App.Zoning.ZoneLayout ERB)
+        {
+            try
+            {
+                if (stirrup == null)
+                {
+                    return false;
+                }
+
+                int shapeIndex = CreateStirrupShape(stirrup, RO3dDataLib.EROStirrupType.roStirrupOpen);
+                Primitives.ProfilePoint[] slices = ERB.GetZones();
+                Rcad.Common.Reinforcement.RCADDistrZone[] zones = BarZoning.BarZoneHelper.ToDistributionZones(slices, base.RcadSystem, 0.0, this.UserUnit, this.InternalUnit);
+                double[] xYZ = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(stirrup.dIwqQqY5P().PrimaryCurve, 0);
+                double[] p = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(stirrup.dIwqQqY5P().ControlPolygon);
+                // Run length is the first slice's X plus the sum of every slice's Y; for example X
+                // = 0.05 with Y values 0.3 and 0.4 gives 0.75.
+                double length = slices[0].X;
+                int index;
+                for (index = 0; index < slices.Length; index++)
+                {
+                    length += slices[index].Y;
+                }
+
+                double[] xYZ2 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(xYZ, REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(p, length));
+                ReinforcementModel.age().w5fH6q1TN(this.DrawingElement, new Rcad.Common.RCADPoint(xYZ), new Rcad.Common.RCADPoint(xYZ2), 0.0, zones, out int DistributionIndex);
+                if (shapeIndex > 0)
+                {
+                    RO3dDataLib.IRO3dReItem item = this.DrawingElement.Reinforcement.Items.Append();
+                    item.ShapeIdx = shapeIndex;
+                    Rcad.Common.RCADPoint origin = base.RcadSystem.Pref.Convert(BarShapes.BarShapeBuilder.FrameOrigin(stirrup), this.UserUnit, this.InternalUnit);
+                    Rcad.Common.RCADVector[] axes = BarShapes.BarShapeBuilder.FrameAxes(stirrup);
+                    base.ReinforcementModel.dIwqQqY5P().agl(item, origin, axes);
+                    item.DistributionIdx = ((DistributionIndex != 0) ? DistributionIndex : (-1));
+                    base.ApplyBarPosition(item, default(RO3dDataLib.EROReBarPositionType), new int[] { 1 });
+                    return true;
+                }
+
+                return false;
+            }
+            catch (Exception)
+            {
+                return false;
+            }
+        }
+
+        private bool PlaceZonedBar(RebarBars.RebarBar J, App.Zoning.ZoneLayout ERB)
+        {
+            try
+            {
+                if (J == null)
+                {
+                    return false;
+                }
+
+                int shapeIndex = CreateBarShape(J);
+                Primitives.ProfilePoint[] slices = ERB.GetZones();
+                Rcad.Common.Reinforcement.RCADDistrZone[] zones = BarZoning.BarZoneHelper.ToDistributionZones(slices, base.RcadSystem, 0.0, this.UserUnit, this.InternalUnit);
+                RebarGeometry.PointPattern shape = J.GetShapeData();
+                double[] xYZ = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(shape.Points, 0);
+                double[] direction = null;
+                // The bar is distributed along its normal when it has one, otherwise along its
+                // axis.
+                direction = ((shape.NormalVector == null) ? REX.Common.Geometry.REXGeomUtilityBase.UnitVector(shape.AxisVector) : REX.Common.Geometry.REXGeomUtilityBase.UnitVector(shape.NormalVector));
+                // The small 0.001 added to the summed zone lengths makes the end point fall just
+                // past the last zone.
+                double length = 0.001;
+                int index;
+                for (index = 0; index < slices.Length; index++)
+                {
+                    length += slices[index].Y;
+                }
+
+                double[] xYZ2 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(xYZ, REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(direction, length));
+                // The start point moves back by the first slice's X, so the distribution begins
+                // ahead of the bar's first point.
+                xYZ = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(xYZ, REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(direction, 0.0 - slices[0].X));
+                ReinforcementModel.age().w5fH6q1TN(this.DrawingElement, new Rcad.Common.RCADPoint(xYZ), new Rcad.Common.RCADPoint(xYZ2), 0.0, zones, out int DistributionIndex);
+                if (shapeIndex > 0)
+                {
+                    RO3dDataLib.IRO3dReItem item = this.DrawingElement.Reinforcement.Items.Append();
+                    item.ShapeIdx = shapeIndex;
+                    Rcad.Common.RCADPoint origin = base.RcadSystem.Pref.Convert(BarShapes.BarShapeBuilder.PlacementOrigin(J), this.UserUnit, this.InternalUnit);
+                    Rcad.Common.RCADVector[] axes = BarShapes.BarShapeBuilder.PlacementAxes(J);
+                    base.ReinforcementModel.dIwqQqY5P().agl(item, origin, axes);
+                    item.DistributionIdx = ((DistributionIndex != 0) ? DistributionIndex : (-1));
+                    base.ApplyBarPosition(item, default(RO3dDataLib.EROReBarPositionType), new int[] { 1 });
+                    return true;
+                }
+
+                return false;
+            }
+            catch (Exception)
+            {
+                return false;
+            }
+        }
+
+        private bool PlaceSingleBar(RebarBars.RebarBar J)
+        {
+            if (J == null)
+            {
+                return false;
+            }
+
+            int shapeIndex = CreateBarShape(J);
+            if (shapeIndex > 0)
+            {
+                RO3dDataLib.IRO3dReItem item = this.DrawingElement.Reinforcement.Items.Append();
+                item.ShapeIdx = shapeIndex;
+                Rcad.Common.RCADPoint origin = base.RcadSystem.Pref.Convert(BarShapes.BarShapeBuilder.PlacementOrigin(J), this.UserUnit, this.InternalUnit);
+                Rcad.Common.RCADVector[] axes = BarShapes.BarShapeBuilder.PlacementAxes(J);
+                base.ReinforcementModel.dIwqQqY5P().agl(item, origin, axes);
+                // Unlike PlaceBarSet, this builds the distribution only after the shape succeeds,
+                // and passes the bar alone, giving a zero offset and angle.
+                int distributionIndex = CreateBarDistribution(J, new RebarBars.RebarBar[1]
+                {
+                J
+                });
+                item.DistributionIdx = ((distributionIndex != 0) ? distributionIndex : (-1));
+                base.ApplyBarPosition(item, default(RO3dDataLib.EROReBarPositionType), new int[] { 1 });
+                return true;
+            }
+
+            return false;
+        }
+
+        private bool PlaceSingleStirrup(Stirrups.StirrupShape stirrup)
+        {
+            if (stirrup == null)
+            {
+                return false;
+            }
+
+            // One zone, 1 mm long with a 1 mm spacing expressed in user units, so
+            // PlaceZonedStirrup produces a single stirrup.
+            Primitives.ProfilePoint[] points = new Primitives.ProfilePoint[1];
+            points[0].Y = base.RcadSystem.Pref.Convert(1.0, Rcad.Common.EUnit.MM, this.UserUnit);
+            points[0].Z = base.RcadSystem.Pref.Convert(1.0, Rcad.Common.EUnit.MM, this.UserUnit);
+            points[0].X = 0.0;
+            points[0].Kind = 1;
+            App.Zoning.ZoneLayout b = new App.Zoning.ZoneLayout(points);
+            return PlaceZonedStirrup(stirrup, b);
+        }
+    }
+}

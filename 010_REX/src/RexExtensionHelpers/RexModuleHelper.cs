@@ -1,0 +1,391 @@
+using System;
+using System.IO;
+using System.Windows.Forms;
+using System.Drawing;
+using System.Reflection;
+using System.Resources;
+using System.Diagnostics;
+using System.Collections.Generic;
+using System.Drawing.Imaging;
+using Autodesk.REX.Common;
+
+namespace RexExtensionHelpers
+{
+	internal static class RexModuleHelper
+	{
+		// Methods
+		public static string GetResourceString (string moduleName, string resourceName, string key) {
+			string text = ReadResourceString(moduleName, resourceName, key, true);
+			if (string.IsNullOrEmpty(text))
+			{
+				text = ReadResourceString(moduleName, resourceName, key, false);
+			}
+			return text;
+		}
+		
+		/// <summary>
+		/// Returns "" when the assembly cannot be loaded or the lookup throws. The localized
+		/// resource base name ends with the current culture, for example "REX.M.Res.en-US".
+		/// </summary>
+		public static string ReadResourceString (string moduleName, string resourceName, string key, bool localized) {
+			REXEnvironment item = new REXEnvironment(RexConfiguration.RexConstants.GetServiceName());
+			string str = "";
+			if (localized)
+			{
+				str = item.GetModulePath(REXEnvironment.PathType.PATH_EXT_REX, moduleName) + "\\" + moduleName + ".Resources.dll";
+			}
+			else
+			{
+				str = item.GetModulePath(REXEnvironment.PathType.PATH_EXT_APPDATA, moduleName) + "\\" + moduleName + ".dll";
+			}
+			string text = "";
+			Assembly assembly = null;
+			try
+			{
+				assembly = Assembly.LoadFile(str);
+			}
+			catch
+			{
+			}
+			if (assembly != null)
+			{
+				ResourceManager resourceManager;
+				if (localized)
+				{
+					resourceManager = new ResourceManager("REX." + moduleName + "." + resourceName + "." + item.GetCultureInfo(), assembly);
+				}
+				else
+				{
+					resourceManager = new ResourceManager("REX." + moduleName + "." + resourceName, assembly);
+				}
+				try
+				{
+					text = resourceManager.GetString(key);
+				}
+				catch
+				{
+				}
+				resourceManager.ReleaseAllResources();
+			}
+			return text;
+		}
+		
+		public static string GetModuleDescription (string moduleName) {
+			return GetResourceString(moduleName, "Resources.Strings.Texts", "REX_ModuleDescription");
+		}
+		
+		/// <summary>
+		/// True only when both paths are known and the module's path does not contain the extension
+		/// path, compared without case.
+		/// </summary>
+		public static bool IsOutsideInstallPath (string moduleName) {
+			REXEnvironment environment = new REXEnvironment(RexConfiguration.RexConstants.GetServiceName());
+			string path = environment.GetPath(REXEnvironment.PathType.PATH_EXT);
+			string strB = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_APPDATA, moduleName);
+			if (!string.IsNullOrEmpty(path) && !string.IsNullOrEmpty(strB) && strB.ToLower().IndexOf(path.ToLower()) < 0)
+			{
+				return true;
+			}
+			return false;
+		}
+		
+		public static Icon LoadIcon (string moduleName) {
+			return LoadIconFile(moduleName, "", true);
+		}
+		
+		public static Icon LoadIconForVariant (string moduleName, string variant) {
+			return LoadIconFile(moduleName, variant, true);
+		}
+		
+		/// <summary>
+		/// An .ico file is loaded directly. A .bmp has its grey background colour made transparent,
+		/// while a .png keeps its own alpha. The small argument only selects which file names are
+		/// searched.
+		/// </summary>
+		public static Icon LoadIconFile (string moduleName, string variant, bool small) {
+			string text = FindIconPath(moduleName, variant, small, true);
+			if (!string.IsNullOrEmpty(text))
+			{
+				string extension = Path.GetExtension(text).ToLower();
+				if (extension == ".ico")
+				{
+					return new Icon(text);
+				}
+				Bitmap bitmap = new Bitmap(text);
+				if (bitmap != null)
+				{
+					if (extension != ".png")
+					{
+						bitmap.MakeTransparent(Color.FromArgb(212, 208, 200));
+					}
+					// The icon wraps a GDI handle created from the bitmap.
+					IntPtr hicon = bitmap.GetHicon();
+					return Icon.FromHandle(hicon);
+				}
+			}
+			return null;
+		}
+		
+		/// <summary>
+		/// An Extension.ico, when allowed, wins over everything else. With variant "V" and small
+		/// set, the suffixes are tried in this order: _V_small.png, _V_small.bmp, _small.png,
+		/// _small.bmp, _V.png, _V.bmp, .png, .bmp.
+		/// </summary>
+		public static string FindIconPath (string moduleName, string variant, bool small, bool allowIco) {
+			REXEnvironment environment = new REXEnvironment(RexConfiguration.RexConstants.GetServiceName());
+			string text = "";
+			if (allowIco)
+			{
+				text = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_REX_APPDATA, moduleName) + "\\Extension.ico";
+				if (File.Exists(text))
+				{
+					return text;
+				}
+				// The APPDATA module path is joined without a separator here and elsewhere, the
+				// same way the assembly paths are built.
+				text = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_APPDATA, moduleName) + "Extension.ico";
+				if (File.Exists(text))
+				{
+					return text;
+				}
+			}
+			string[] extensions = new string[2] {
+				".png",
+				".bmp"
+			};
+			List<string> list = new List<string>();
+			if (small)
+			{
+				if (!string.IsNullOrEmpty(variant))
+				{
+					foreach (string ext in extensions)
+					{
+						list.Add("_" + variant + "_small" + ext);
+					}
+				}
+				foreach (string ext in extensions)
+				{
+					list.Add("_small" + ext);
+				}
+			}
+			if (!string.IsNullOrEmpty(variant))
+			{
+				foreach (string ext in extensions)
+				{
+					list.Add("_" + variant + ext);
+				}
+			}
+			foreach (string item in extensions)
+			{
+				list.Add(item);
+			}
+			foreach (string item2 in list)
+			{
+				text = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_REX_APPDATA, moduleName) + "\\REX" + item2;
+				if (!File.Exists(text))
+				{
+					text = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_APPDATA, moduleName) + "REX" + item2;
+				}
+				if (!File.Exists(text))
+				{
+					text = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_REX_APPDATA, moduleName) + "\\" + moduleName + item2;
+				}
+				if (!File.Exists(text))
+				{
+					text = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_APPDATA, moduleName) + moduleName + item2;
+				}
+				if (File.Exists(text))
+				{
+					string result = text;
+					return result;
+				}
+			}
+			return null;
+		}
+		
+		/// <summary>
+		/// Returns null when the module dll is absent. ProductVersion must parse as a Version, or
+		/// the constructor throws.
+		/// </summary>
+		public static Version GetModuleVersion (string moduleName) {
+			REXEnvironment item = new REXEnvironment(RexConfiguration.RexConstants.GetServiceName());
+			string path = item.GetModulePath(REXEnvironment.PathType.PATH_EXT_APPDATA, moduleName) + moduleName + ".dll";
+			Version result = null;
+			if (File.Exists(path))
+			{
+				FileVersionInfo versionInfo = FileVersionInfo.GetVersionInfo(path);
+				result = new Version(versionInfo.ProductVersion);
+			}
+			return result;
+		}
+		
+		public static string GetModuleAssemblyPath (REXEnvironment obj, string moduleName) {
+			return obj.GetModulePath(REXEnvironment.PathType.PATH_EXT_APPDATA, moduleName) + moduleName + ".dll";
+		}
+		
+		public static REXApplicationInstance LoadApplication (string moduleName) {
+			return LoadApplicationExtension(moduleName, moduleName);
+		}
+		
+		/// <summary>
+		/// The entry type is looked up as "REX.&lt;applicationName&gt;.Application". The module
+		/// folder is registered once with the assembly resolver, so its dependencies can be found.
+		/// </summary>
+		public static REXApplicationInstance LoadApplicationExtension (string moduleName, string applicationName) {
+			REXEnvironment item = new REXEnvironment(RexConfiguration.RexConstants.GetServiceName());
+			REXEnvironment.PathType pathType = REXEnvironment.PathType.PATH_EXT_APPDATA;
+			string modulePath = item.GetModulePath(pathType, moduleName);
+			string assemblyPath = modulePath + moduleName + ".dll";
+			if (File.Exists(assemblyPath))
+			{
+				if (!App.Resolving.AssemblyResolver.extraSearchPaths.Contains(modulePath))
+				{
+					App.Resolving.AssemblyResolver.extraSearchPaths.Add(modulePath);
+				}
+				REXApplicationInstance rEXApplicationInstance = new REXApplicationInstance();
+				if (rEXApplicationInstance.LoadExtension(assemblyPath, "REX." + applicationName + ".Application"))
+				{
+					return rEXApplicationInstance;
+				}
+				return null;
+			}
+			
+			return null;
+		}
+		
+		/// <summary>
+		/// Each REX common, controls or math reference must be at least the version the application
+		/// reports. Checking stops at the first such failure, but the host system and preferences
+		/// assemblies are always checked against the product version. With no references at all,
+		/// the result is true.
+		/// </summary>
+		public static bool CheckVersionCompatibility (REX.Common.REXApplication application, REXContext context, ref List<string> failedAssemblies, bool showMessage) {
+			AssemblyName[] referencedAssemblies = application.GetType().Assembly.GetReferencedAssemblies();
+			if (referencedAssemblies != null && referencedAssemblies.Length > 0)
+			{
+				Version version = new Version(application.GetVersion(REXVersionType.VER_BASEMODULE_INTERNAL));
+				Version version2 = new Version(application.GetVersion(REXVersionType.VER_CONTROLMODULE));
+				Version version3 = new Version(application.GetVersion(REXVersionType.VER_MATHMODULE));
+				Version version4 = new Version(application.GetVersion(REXVersionType.VER_PRODUCT_INTERNAL));
+				bool flag = true;
+				foreach (AssemblyName item in referencedAssemblies)
+				{
+					string text = item.Name.ToLower();
+					if (text.Contains("autodesk.rex.common") && item.Version < version)
+					{
+						if (failedAssemblies != null)
+						{
+							failedAssemblies.Add(item.FullName);
+						}
+						flag = false;
+						break;
+					}
+					if (text.Contains("autodesk.rex.controls") && item.Version < version2)
+					{
+						if (failedAssemblies != null)
+						{
+							failedAssemblies.Add(item.FullName);
+						}
+						flag = false;
+						break;
+					}
+					if (text.Contains("autodesk.rex.math") && item.Version < version3)
+					{
+						if (failedAssemblies != null)
+						{
+							failedAssemblies.Add(item.FullName);
+						}
+						flag = false;
+						break;
+					}
+				}
+				if (context.Engine.System.GetType().Assembly.GetName().Version < version4)
+				{
+					if (failedAssemblies != null)
+					{
+						failedAssemblies.Add(context.Engine.System.GetType().Assembly.GetName().FullName);
+					}
+					flag = false;
+				}
+				if (context.Engine.Preferences.GetType().Assembly.GetName().Version < version4)
+				{
+					if (failedAssemblies != null)
+					{
+						failedAssemblies.Add(context.Engine.Preferences.GetType().Assembly.GetName().FullName);
+					}
+					flag = false;
+				}
+				if (showMessage && !flag)
+				{
+					string text2 = application.GetText("REX_VersionInfo");
+					if (text2 != null)
+					{
+						text2 = text2.Replace("%vern", application.GetVersion(REXVersionType.VER_PRODUCT));
+						text2 = text2.Replace("%verc", s2xPJh7IqbJYqhkZc9A.VersionFormatter.apc(application.GetType().Assembly.GetName().Version, true));
+						// Stored texts carry a literal backslash-n sequence, which is turned into
+						// real line breaks here.
+						text2 = text2.Replace("\\n", "\n");
+						MessageBox.Show(context.Control.Parent, text2, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+					}
+				}
+				return flag;
+			}
+			return true;
+		}
+		
+		/// <summary>
+		/// A context missing from the settings counts as supported. An empty MinVersion sets no
+		/// lower bound. flag2 marks a too-old host, which gets a different message from an
+		/// unsupported one.
+		/// </summary>
+		public static bool CheckContextSupported (REX.Common.REXApplication application, REXContext context, bool showMessage) {
+			bool flag = true;
+			bool flag2 = false;
+			REX.Common.REXExtensionSettingsContext rEXExtensionSettingsContext = application.GetExtension().GetSettings().FindContext(context.Product.Type.ToString());
+			if (rEXExtensionSettingsContext != null)
+			{
+				if (!rEXExtensionSettingsContext.Supported)
+				{
+					flag = false;
+				}
+				else if (rEXExtensionSettingsContext.MinVersion != "" && context.Product.Version != null)
+				{
+					Version version = new Version(rEXExtensionSettingsContext.MinVersion);
+					if (version > context.Product.Version)
+					{
+						flag = false;
+						flag2 = true;
+					}
+				}
+			}
+			else
+			{
+				flag = true;
+			}
+			if (showMessage && !flag)
+			{
+				if (flag2)
+				{
+					string text = RexResources.ResourceKeys.GetText(application.GetExtension().System.SystemBase, "REXMainContextBadVersion");
+					if (text != null)
+					{
+						text = text.Replace("%verp", rEXExtensionSettingsContext.MinVersion);
+						text = text.Replace("%vere", s2xPJh7IqbJYqhkZc9A.VersionFormatter.apc(context.Product.Version, true));
+						text = text.Replace("\\n", "\n");
+						MessageBox.Show(context.Control.Parent, text, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+					}
+				}
+				else
+				{
+					string text2 = RexResources.ResourceKeys.GetText(application.GetExtension().System.SystemBase, "REXMainContextNotSupported");
+					if (text2 != null)
+					{
+						text2 = text2.Replace("\\n", "\n");
+						MessageBox.Show(context.Control.Parent, text2, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+					}
+				}
+			}
+			return flag;
+		}
+	}
+}

@@ -1,0 +1,404 @@
+using Autodesk.REX.Common;
+using f;
+using kU3yt5rTOStoAK7JShV;
+using N7gI4ArLLlnmmSCW3vn;
+using REX.Common;
+using System;
+using System.Collections.Generic;
+using System.Diagnostics;
+using System.Drawing;
+using System.IO;
+using System.Reflection;
+using System.Windows.Forms;
+
+namespace ExtensionLoading
+{
+	internal static class ExtensionLoader
+	{
+		public static string GetLocalizedString(string moduleName, string resourceName, string key)
+		{
+			// The localized resource assembly is tried first; the main module assembly is the
+			// fallback when that gives null or an empty string.
+			string text = ExtensionLoader.LoadResourceString(moduleName, resourceName, key, true);
+			if (string.IsNullOrEmpty(text))
+			{
+				text = ExtensionLoader.LoadResourceString(moduleName, resourceName, key, false);
+			}
+			return text;
+		}
+
+		public static string LoadResourceString(string moduleName, string resourceName, string key, bool fromResources)
+		{
+			REXEnvironment rexenvironment = new REXEnvironment(EngineLocator.Rb9NchyW7());
+			string text;
+			if (fromResources)
+			{
+				text = rexenvironment.GetModulePath(REXEnvironment.PathType.SCRIPT, moduleName) + "\\" + moduleName + ".Resources.dll";
+			}
+			else
+			{
+				text = rexenvironment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName) + "\\" + moduleName + ".dll";
+			}
+			string result = "";
+			Assembly assembly = null;
+			// Load failures are swallowed, so a missing file gives an empty string rather than an
+			// exception.
+			try
+			{
+				assembly = Assembly.LoadFile(text);
+			}
+			catch
+			{
+			}
+			if (assembly != null)
+			{
+				string name;
+				if (fromResources)
+				{
+					// Example: module "M", resource "R" and culture "en" give "REX.M.R.en".
+					name = string.Concat(new string[]
+					{
+						"REX.",
+						moduleName,
+						".",
+						resourceName,
+						".",
+						rexenvironment.GetCultureInfo()
+					});
+				}
+				else
+				{
+					name = "REX." + moduleName + "." + resourceName;
+				}
+				System.Resources.ResourceManager resourceManager = new System.Resources.ResourceManager(name, assembly);
+				try
+				{
+					result = resourceManager.GetString(key);
+				}
+				catch
+				{
+				}
+				// The resources are released right after the single lookup; the assembly stays
+				// loaded.
+				resourceManager.ReleaseAllResources();
+			}
+			return result;
+		}
+
+		public static string GetModuleDescription(string moduleName)
+		{
+			return ExtensionLoader.GetLocalizedString(moduleName, "Resources.Strings.Texts", "REX_ModuleDescription");
+		}
+
+		public static bool IsExternalModule(string moduleName)
+		{
+			REXEnvironment rexenvironment = new REXEnvironment(EngineLocator.Rb9NchyW7());
+			string path = rexenvironment.GetPath(REXEnvironment.PathType.MAINEXTENSIONS);
+			string modulePath = rexenvironment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName);
+			// A module counts as external only when both paths are known and its path does not
+			// contain the main extensions path. The comparison ignores case.
+			return !string.IsNullOrEmpty(path) && !string.IsNullOrEmpty(modulePath) && modulePath.ToLower().IndexOf(path.ToLower()) < 0;
+		}
+
+		public static Icon GetExtensionIcon(string moduleName)
+		{
+			return ExtensionLoader.LoadIcon(moduleName, "", true);
+		}
+
+		public static Icon GetExtensionIconForName(string moduleName, string iconName)
+		{
+			return ExtensionLoader.LoadIcon(moduleName, iconName, true);
+		}
+
+		public static Icon LoadIcon(string moduleName, string iconName, bool small)
+		{
+			string text = ExtensionLoader.FindIconPath(moduleName, iconName, small, true);
+			if (!string.IsNullOrEmpty(text))
+			{
+				string extension = Path.GetExtension(text).ToLower();
+				if (extension == ".ico")
+				{
+					return new Icon(text);
+				}
+				// Non-.ico files become bitmaps. Non-PNG images have the colour RGB(212,208,200)
+				// made transparent before conversion to an icon handle.
+				Bitmap bitmap = new Bitmap(text);
+				if (bitmap != null)
+				{
+					if (extension != ".png")
+					{
+						bitmap.MakeTransparent(Color.FromArgb(212, 208, 200));
+					}
+					IntPtr hicon = bitmap.GetHicon();
+					return Icon.FromHandle(hicon);
+				}
+			}
+			return null;
+		}
+
+		public static string FindIconPath(string moduleName, string iconName, bool small, bool checkExtensionIcon)
+		{
+			REXEnvironment rexenvironment = new REXEnvironment(EngineLocator.Rb9NchyW7());
+			string text;
+			if (checkExtensionIcon)
+			{
+				text = rexenvironment.GetModulePath(REXEnvironment.PathType.DATA, moduleName) + "\\Extension.ico";
+				if (File.Exists(text))
+				{
+					return text;
+				}
+				// The extension path is concatenated with no separator, so it is expected to end
+				// with a backslash.
+				text = rexenvironment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName) + "Extension.ico";
+				if (File.Exists(text))
+				{
+					return text;
+				}
+			}
+			string[] collection = new string[]
+			{
+				".png",
+				".bmp"
+			};
+			List<string> list = new List<string>();
+			// Search order: named small, plain small, named, then plain; .png is tried before .bmp
+			// in each group. Example: name "x", small gives "_x_small.png" first.
+			if (small)
+			{
+				if (!string.IsNullOrEmpty(iconName))
+				{
+					foreach (string text2 in collection)
+					{
+						list.Add(string.Concat(new string[]
+						{
+							"_",
+							iconName,
+							"_small",
+							text2
+						}));
+					}
+				}
+				foreach (string text3 in collection)
+				{
+					list.Add("_small" + text3);
+				}
+			}
+			if (!string.IsNullOrEmpty(iconName))
+			{
+				foreach (string text4 in collection)
+				{
+					list.Add("_" + iconName + text4);
+				}
+			}
+			foreach (string text5 in collection)
+			{
+				list.Add(text5);
+			}
+			foreach (string text6 in list)
+			{
+				// For each suffix, "REX" names are tried before module names, and the data folder
+				// before the extension folder.
+				text = rexenvironment.GetModulePath(REXEnvironment.PathType.DATA, moduleName) + "\\REX" + text6;
+				if (!File.Exists(text))
+				{
+					text = rexenvironment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName) + "REX" + text6;
+				}
+				if (!File.Exists(text))
+				{
+					text = rexenvironment.GetModulePath(REXEnvironment.PathType.DATA, moduleName) + "\\" + moduleName + text6;
+				}
+				if (!File.Exists(text))
+				{
+					text = rexenvironment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName) + moduleName + text6;
+				}
+				if (File.Exists(text))
+				{
+					return text;
+				}
+			}
+			return null;
+		}
+
+		public static Version GetModuleVersion(string moduleName)
+		{
+			REXEnvironment rexenvironment = new REXEnvironment(EngineLocator.Rb9NchyW7());
+			string text = rexenvironment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName) + moduleName + ".dll";
+			Version result = null;
+			if (File.Exists(text))
+			{
+				FileVersionInfo versionInfo = FileVersionInfo.GetVersionInfo(text);
+				// This throws if ProductVersion is not a valid version string.
+				result = new Version(versionInfo.ProductVersion);
+			}
+			return result;
+		}
+
+		public static string GetAssemblyPath(REXEnvironment environment, string moduleName)
+		{
+			string modulePath = environment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName);
+			return modulePath + moduleName + ".dll";
+		}
+
+		public static REXApplicationInstance LoadApplication(string moduleName)
+		{
+			return ExtensionLoader.LoadApplicationInstance(moduleName, moduleName);
+		}
+
+		public static REXApplicationInstance LoadApplicationInstance(string moduleName, string applicationName)
+		{
+			REXEnvironment rexenvironment = new REXEnvironment(EngineLocator.Rb9NchyW7());
+			string modulePath = rexenvironment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName);
+			string text = modulePath + moduleName + ".dll";
+			if (File.Exists(text))
+			{
+				// The module folder is added once to a shared path list before the extension is
+				// loaded.
+				if (!wGd3GYrhflAGPhWALKT.Wa5NWkrn4FjG7Lri7qw.e1pEVKB1O.Contains(modulePath))
+				{
+					wGd3GYrhflAGPhWALKT.Wa5NWkrn4FjG7Lri7qw.e1pEVKB1O.Add(modulePath);
+				}
+				REXApplicationInstance rexapplicationInstance = new REXApplicationInstance();
+				if (rexapplicationInstance.LoadExtension(text, "REX." + applicationName + ".Application"))
+				{
+					return rexapplicationInstance;
+				}
+				return null;
+			}
+			else
+			{
+				return null;
+			}
+		}
+
+		public static bool CheckReferencedVersions(REXApplication application, REXContext context, ref List<string> outdated, bool showMessage)
+		{
+			AssemblyName[] referencedAssemblies = application.GetType().Assembly.GetReferencedAssemblies();
+			if (referencedAssemblies != null && referencedAssemblies.Length > 0)
+			{
+				Version version = new Version(application.GetVersion(REXVersionType.COMMON));
+				Version version2 = new Version(application.GetVersion(REXVersionType.CONTROLS));
+				Version version3 = new Version(application.GetVersion(REXVersionType.MATH));
+				Version version4 = new Version(application.GetVersion(REXVersionType.RUNTIME));
+				bool flag = true;
+				// The first outdated REX library stops the loop, so at most one of these is
+				// reported.
+				foreach (AssemblyName assemblyName in referencedAssemblies)
+				{
+					string text = assemblyName.Name.ToLower();
+					if (text.Contains("autodesk.rex.common") && assemblyName.Version < version)
+					{
+						if (outdated != null)
+						{
+							outdated.Add(assemblyName.FullName);
+						}
+						flag = false;
+						break;
+					}
+					if (text.Contains("autodesk.rex.controls") && assemblyName.Version < version2)
+					{
+						if (outdated != null)
+						{
+							outdated.Add(assemblyName.FullName);
+						}
+						flag = false;
+						break;
+					}
+					if (text.Contains("autodesk.rex.math") && assemblyName.Version < version3)
+					{
+						if (outdated != null)
+						{
+							outdated.Add(assemblyName.FullName);
+						}
+						flag = false;
+						break;
+					}
+				}
+				// The engine system and preferences assemblies are both checked against the
+				// runtime version even after an earlier failure.
+				if (context.Engine.System.GetType().Assembly.GetName().Version < version4)
+				{
+					if (outdated != null)
+					{
+						outdated.Add(context.Engine.System.GetType().Assembly.GetName().FullName);
+					}
+					flag = false;
+				}
+				if (context.Engine.Preferences.GetType().Assembly.GetName().Version < version4)
+				{
+					if (outdated != null)
+					{
+						outdated.Add(context.Engine.Preferences.GetType().Assembly.GetName().FullName);
+					}
+					flag = false;
+				}
+				if (showMessage && !flag)
+				{
+					string text2 = application.GetText("REX_VersionInfo");
+					if (text2 != null)
+					{
+						// %vern becomes the module version and %verc the assembly version, and the
+						// escaped "\n" becomes a real newline.
+						text2 = text2.Replace("%vern", application.GetVersion(REXVersionType.MODULE));
+						text2 = text2.Replace("%verc", sRmuDRrbqs1C3ejublo.e1pEVKB1O(application.GetType().Assembly.GetName().Version, true));
+						text2 = text2.Replace("\\n", "\n");
+						MessageBox.Show(context.Control.Parent, text2, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+					}
+				}
+				return flag;
+			}
+			return true;
+		}
+
+		public static bool CheckContextSupport(REXApplication application, REXContext context, bool showMessage)
+		{
+			bool flag = true;
+			bool flag2 = false;
+			REXExtensionSettingsContext rexextensionSettingsContext = application.GetExtension().GetSettings().FindContext(context.Product.Type.ToString());
+			// A product with no settings entry is treated as supported.
+			if (rexextensionSettingsContext != null)
+			{
+				if (!rexextensionSettingsContext.Supported)
+				{
+					flag = false;
+				}
+				else if (rexextensionSettingsContext.MinVersion != "" && context.Product.Version != null)
+				{
+					Version version = new Version(rexextensionSettingsContext.MinVersion);
+					if (version > context.Product.Version)
+					{
+						flag = false;
+						flag2 = true;
+					}
+				}
+			}
+			else
+			{
+				flag = true;
+			}
+			if (showMessage && !flag)
+			{
+				if (flag2)
+				{
+					string text = nYpFy0rPdNhsBEODLE2.S7uroSh2e(application.GetExtension().System.SystemBase, "REXMainContextBadVersion");
+					if (text != null)
+					{
+						text = text.Replace("%verp", rexextensionSettingsContext.MinVersion);
+						text = text.Replace("%vere", sRmuDRrbqs1C3ejublo.e1pEVKB1O(context.Product.Version, true));
+						text = text.Replace("\\n", "\n");
+						MessageBox.Show(context.Control.Parent, text, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+					}
+				}
+				else
+				{
+					string text2 = nYpFy0rPdNhsBEODLE2.S7uroSh2e(application.GetExtension().System.SystemBase, "REXMainContextNotSupported");
+					if (text2 != null)
+					{
+						text2 = text2.Replace("\\n", "\n");
+						MessageBox.Show(context.Control.Parent, text2, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+					}
+				}
+			}
+			return flag;
+		}
+	}
+}

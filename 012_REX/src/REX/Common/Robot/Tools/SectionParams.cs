@@ -1,0 +1,34 @@
+namespace REX.Common.Robot.Tools
+{
+    using REX.Common.Geometry;
+
+    /// <summary>
+    /// Plain holder for a section's identity, material and dimensions in REX base units.
+    /// </summary>
+    public class SectionParams
+    {
+        public int type;
+        public int shapeType;
+        public REXSectionDimens Dimens;
+        public string name = "";
+        public string materialName = "";
+        public string familyName = "";
+
+        public SectionParams()
+        {
+            this.Dimens = new REXSectionDimens();
+        }
+
+        public void Copy(SectionParams par)
+        {
+            this.type = par.type;
+            this.shapeType = par.shapeType;
+            this.name = par.name;
+            this.materialName = par.materialName;
+            this.familyName = par.familyName;
+            // Dimens is assigned by reference, so both objects share one dimensions instance after
+            // Copy.
+            this.Dimens = par.Dimens;
+        }
+    }
+}

@@ -1,0 +1,226 @@
+Option Compare Text
+
+Imports Autodesk.Revit
+Imports Autodesk.Revit.ApplicationServices
+Imports Autodesk.Revit.Attributes
+Imports Autodesk.Revit.DB
+Imports REX.DRevit2Robot.REX
+Imports REX.Foundation
+Imports REX.Foundation.Extension
+Imports REX.DRevit2Robot.Sections
+Imports REX.DRevit2Robot.REX.Common
+Imports RevitRobotBridge2
+Imports ProgressState
+Imports RevitSections
+Imports Localization
+
+Namespace REX.DRevit2Robot
+
+  Public Class SendToRobot
+
+    Public Function Execute(ByVal commandData As Autodesk.Revit.UI.ExternalCommandData, ByRef message As System.String, ByVal Elements As Autodesk.Revit.DB.ElementSet) As Autodesk.Revit.UI.Result
+      ' Revit application
+      Dim app As Autodesk.Revit.ApplicationServices.Application = commandData.Application.Application
+
+      ' The result stays Failed unless the send finishes without an exception and the bridge then
+      ' reports its own result.
+      Execute = Autodesk.Revit.UI.Result.Failed
+      Dim CreatedUI As Boolean = True
+      Dim RexApplicationClosed As Boolean = True
+      Try
+        RevitRobotBridge3.CaptureSelection()
+        If CreatedUI Then
+          ProgressContext.Open()
+          SectionLoader.ResetModalDialogs()
+          ProgressContext.SetTitle(LocalizedStrings.Send())
+          RevitRobotBridge3.RevitParameters.PAR_Debug = False
+          ProgressContext.SetText(LocalizedStrings.SendStructure())
+          ' An empty file name sends the model straight to the analysis program; SendToRobotFile
+          ' passes a path here instead.
+          RevitRobotBridge3.SendModelToRobot("")
+          ' This is reached only if SendModelToRobot returns normally, so any exception leaves the
+          ' flag True and the generic GP message is shown.
+          RexApplicationClosed = False
+        End If
+      Catch ex As Exception
+        message = LocalizedStrings.GP()
+        RevitRobotBridge3.Logger.Log(REXLogger.Level.lvERROR, message, ex)
+      End Try
+      If CreatedUI Then
+        ' Progress is closed on every path, including after an exception, before the result is
+        ' read or any dialog is shown.
+        ProgressContext.Close()
+        If RexApplicationClosed Then
+          message = LocalizedStrings.GP()
+        Else
+          message = RevitRobotBridge3.GetProjectName()
+          Execute = RevitRobotBridge3.GetExecutionResult()
+        End If
+        ' Modal dialog state is reset both before and after the send.
+        SectionLoader.ResetModalDialogs()
+        If Execute = Autodesk.Revit.UI.Result.Succeeded Then
+          ' The message box appears only when the journal reports user interaction.
+          If RevitRobotBridge3.Journal.UserInteraction() Then SectionLoader.ShowErrorDialog(LocalizedStrings.SendFinished())
+          ' RexFinish is called only after a successful send.
+          RevitRobotBridge3.RexFinish()
+        End If
+      Else
+        MsgBox(LocalizedStrings.StructureNotSent(), MsgBoxStyle.Exclamation, LocalizedStrings.Title())
+      End If
+
+    End Function
+  End Class
+
+  Public Class SendToRobotFile
+    Public Function Execute(ByVal commandData As Autodesk.Revit.UI.ExternalCommandData, ByRef message As System.String, ByVal Elements As Autodesk.Revit.DB.ElementSet) As Autodesk.Revit.UI.Result
+      ' Revit application
+      Dim app As Autodesk.Revit.ApplicationServices.Application
+
+      Execute = Autodesk.Revit.UI.Result.Failed
+      app = commandData.Application.Application
+
+      Dim FileName As String
+      ' A preset name from ReportLog skips the save prompt.
+      FileName = RevitRobotBridge3.ReportLog
+
+      ' Trim makes a name of only spaces count as blank. Text compare mode makes the "" comparison
+      ' case-insensitive, which has no effect on an empty string.
+      If Trim(FileName) = "" Then ' indien nie in die config gestaan het nie
+        SectionLoader.PromptSaveFile(FileName)
+      End If
+
+      ' If the name is still blank after the prompt, nothing is sent and only FileNotSaved is
+      ' shown.
+      If Not Trim(FileName) = "" Then
+        Dim CreatedUI As Boolean = True
+        Dim RexApplicationClosed As Boolean = True
+        Try
+          RevitRobotBridge3.CaptureSelection()
+          If CreatedUI Then
+            ProgressContext.Open()
+            SectionLoader.ResetModalDialogs()
+            ProgressContext.SetTitle(LocalizedStrings.Send())
+            RevitRobotBridge3.RevitParameters.PAR_Debug = False
+            ProgressContext.SetTitle(LocalizedStrings.Send())
+            ProgressContext.SetText(LocalizedStrings.ExportFile())
+            RevitRobotBridge3.SendModelToRobot(FileName)
+
+            RexApplicationClosed = False
+          End If
+        Catch ex As Exception
+          message = LocalizedStrings.GP()
+          RevitRobotBridge3.Logger.Log(REXLogger.Level.lvERROR, message, ex)
+        End Try
+        If CreatedUI Then
+          ProgressContext.Close()
+          If RexApplicationClosed Then
+            message = LocalizedStrings.GP()
+          Else
+            message = RevitRobotBridge3.GetProjectName()
+            Execute = RevitRobotBridge3.GetExecutionResult()
+            If Execute = Autodesk.Revit.UI.Result.Succeeded AndAlso RevitRobotBridge3.Journal.UserInteraction() Then
+              SectionLoader.ShowErrorDialog(LocalizedStrings.SendFinished())
+            End If
+          End If
+        Else
+          If RevitRobotBridge3.Journal.UserInteraction() Then
+            MsgBox(LocalizedStrings.FileNotSaved(), MsgBoxStyle.Exclamation, LocalizedStrings.Title())
+          End If
+        End If
+      Else
+        If RevitRobotBridge3.Journal.UserInteraction() Then
+          MsgBox(LocalizedStrings.FileNotSaved(), MsgBoxStyle.Exclamation, LocalizedStrings.Title())
+        End If
+      End If
+
+    End Function
+  End Class
+
+  Partial Public Class UpdateFromRobot
+
+    Public Function Execute(ByVal commandData As Autodesk.Revit.UI.ExternalCommandData, ByRef message As System.String, ByVal Elements As Autodesk.Revit.DB.ElementSet) As Autodesk.Revit.UI.Result
+      ' Revit application
+      Dim app As Autodesk.Revit.ApplicationServices.Application = commandData.Application.Application
+
+      ' The active document is passed on, so Execute1 can also be called with an explicit
+      ' application and document.
+      Execute = Execute1(app, commandData.Application.ActiveUIDocument.Document, message, Elements)
+    End Function
+
+    Public Function Execute1(ByVal application As Autodesk.Revit.ApplicationServices.Application, ByVal document As Autodesk.Revit.DB.Document, ByRef message As System.String, ByVal Elements As Autodesk.Revit.DB.ElementSet) As Autodesk.Revit.UI.Result
+      Execute1 = Autodesk.Revit.UI.Result.Failed
+      Dim CreatedUI As Boolean = True
+      Try
+        RevitRobotBridge3.CaptureSelection()
+        ' Section data is initialised only for the update commands, before progress opens.
+        SectionsCommon.SectionsInit()
+        ProgressContext.Open()
+        SectionLoader.ResetModalDialogs()
+        ProgressContext.SetTitle(LocalizedStrings.Update())
+        RevitRobotBridge3.RevitParameters.PAR_Debug = False
+        ProgressContext.SetText(LocalizedStrings.Update1())
+        RevitRobotBridge3.SendToRobotUpdatePoc("")
+        ' CreatedUI stays True if the update threw. Epilog receives it along with message and the
+        ' current Failed result.
+        CreatedUI = False
+      Catch ex As Exception
+        message = LocalizedStrings.GP()
+        RevitRobotBridge3.Logger.Log(REXLogger.Level.lvERROR, message, ex)
+      End Try
+      Execute1 = Epilog(CreatedUI, message, Execute1)
+    End Function
+
+  End Class
+
+  Partial Public Class UpdateFromRobotFile
+
+    Public Function Execute(ByVal commandData As Autodesk.Revit.UI.ExternalCommandData, ByRef message As System.String, ByVal Elements As Autodesk.Revit.DB.ElementSet) As Autodesk.Revit.UI.Result
+      ' Revit application
+      Dim app As Autodesk.Revit.ApplicationServices.Application
+
+      Execute = Autodesk.Revit.UI.Result.Failed
+      app = commandData.Application.Application
+
+      Dim FileName As String
+      FileName = RevitRobotBridge3.ReportLog
+
+      ' Only whitespace-free text counts as a name. Otherwise the open prompt is shown.
+      If Trim(FileName) = "" Then ' indien nie in die config gestaan het nie
+        SectionLoader.PromptOpenFile(FileName)
+      End If
+
+      If Not Trim(FileName) = "" Then
+        ' Existence is checked only here, because updating reads the file while sending writes it.
+        If FileChecks.FilePathHelper.FileExists(FileName) Then
+          Dim CreatedUI As Boolean = True
+          Try
+            RevitRobotBridge3.CaptureSelection()
+            SectionsCommon.SectionsInit()
+            ProgressContext.Open()
+            SectionLoader.ResetModalDialogs()
+            ProgressContext.SetTitle(LocalizedStrings.Update())
+            RevitRobotBridge3.RevitParameters.PAR_Debug = False
+            ProgressContext.SetText(LocalizedStrings.UpdateFile())
+            RevitRobotBridge3.SendToRobotUpdatePoc(FileName)
+            CreatedUI = False
+          Catch ex As Exception
+            message = LocalizedStrings.GP()
+            RevitRobotBridge3.Logger.Log(REXLogger.Level.lvERROR, message, ex)
+          End Try
+          Execute = Epilog(CreatedUI, message, Execute)
+        Else
+          If RevitRobotBridge3.Journal.UserInteraction() Then
+            MsgBox(LocalizedStrings.FileNotExist(), MsgBoxStyle.Exclamation, LocalizedStrings.Title())
+          End If
+        End If
+      Else
+        If RevitRobotBridge3.Journal.UserInteraction() Then
+          MsgBox(LocalizedStrings.FileNotSelected(), MsgBoxStyle.Exclamation, LocalizedStrings.Title())
+        End If
+      End If
+      ' This runs on every path, including a missing or unselected file.
+      SectionLoader.ResetModalDialogs()
+    End Function
+  End Class
+
+End Namespace

@@ -1,0 +1,185 @@
+Option Compare Text
+
+Imports Autodesk.Revit.DB
+Imports RobotOM
+Imports REX.API
+
+Namespace REX.DRevit2Robot
+Public Class clChangesCollector
+
+#Region "Properties, Members, ..."
+
+    Private Shared rndGenerator As Random = New Random()
+
+    ''' <summary>
+    ''' Keyed by change ID, so enumeration runs in ascending ID order.
+    ''' </summary>
+    Public dChanges As SortedDictionary(Of Integer, clChangeItem)
+
+#End Region
+
+#Region "Methods"
+
+    Public Sub New()
+
+        MyBase.New()
+
+        dChanges = New SortedDictionary(Of Integer, clChangeItem)
+
+    End Sub
+
+    Public Sub CompareElementsAndRegisterBarChanges(FamilyInstance As FamilyInstance, _
+                                                    RSABarNumber As Integer, RSAStorey As String, RSAStartPoint() As Double, RSAEndPoint() As Double)
+
+    End Sub
+
+    Public Sub CompareElementsAndRegisterPanelChanges(Element As Element, RSAObject As RobotObjObject, RSAStorey As String)
+
+    End Sub
+
+    ''' <summary>
+    ''' Returns False for an empty collection and stops at the first physical or analytical change.
+    ''' Other action kinds never count.
+    ''' </summary>
+    Public Function AnyModelChanges() As Boolean
+        Dim Res As Boolean
+
+        Dim Change As clChangeItem
+
+        Dim Enum2Changes As Generic.SortedDictionary(Of Integer, clChangeItem).Enumerator
+        Enum2Changes = dChanges.GetEnumerator
+
+        While Enum2Changes.MoveNext
+            Change = Enum2Changes.Current.Value
+
+            If Change.CMPAction = clChangeItem.CMPActions.CMPPhysicalModelChange _
+                Or Change.CMPAction = clChangeItem.CMPActions.CMPAnalyticalModelChange Then
+
+                Res = True
+                Exit While
+
+            End If
+        End While
+
+        Return Res
+
+    End Function
+
+    Public Sub ApplyModelChanges()
+
+    End Sub
+
+    Private Sub RevitDelete(ChangeID As Integer, Change As clChangeItem)
+
+        Dim mFamInst As Element = Nothing
+
+        If Change.CMPAction = clChangeItem.CMPActions.CMPPhysicalModelChange Then
+            ' mFamInst is passed ByRef so UpdateSelection receives the found element. For
+            ' analytical changes it stays Nothing.
+            RevitDelete1(ChangeID, mFamInst, Change)
+        ElseIf Change.CMPAction = clChangeItem.CMPActions.CMPAnalyticalModelChange Then
+        End If
+
+        'Update Selection in the user App
+        UpdateSelection(mFamInst, Change)
+
+    End Sub
+
+    Private Sub RevitNew(ChangeID As Integer, Change As clChangeItem)
+
+        Dim mFamInst As Element = Nothing
+
+        If Change.CMPAction = clChangeItem.CMPActions.CMPPhysicalModelChange Then
+            RevitNew1(ChangeID, mFamInst, Change)
+        ElseIf Change.CMPAction = clChangeItem.CMPActions.CMPAnalyticalModelChange Then
+        End If
+
+        'Update Selection in the user App
+        UpdateSelection(mFamInst, Change)
+
+    End Sub
+
+#Region "Revit 'Creators'"
+
+    ''' <summary>
+    ''' Moves the column of the change to the RSA end points and sets its column style
+    ''' </summary>
+    ''' <param name="ChangeId">ID of the change in regards to full changes</param>
+    ''' <param name="FamInstWrapper">Element which is being changed</param>
+    ''' <param name="Change">Change which is being applied in Revit</param>
+    ''' <remarks></remarks>
+    Private Sub RevitDelete1(ChangeId As Integer, ByRef FamInstWrapper As Element, Change As clChangeItem)
+
+        ' Looked up only when the caller passed none. If the lookup fails, the whole change is
+        ' skipped.
+        If FamInstWrapper Is Nothing Then FamInstWrapper = RevitFamilyTools.RevitFamilyUtils.GetElementByChangeId(ChangeId)
+
+        If Not FamInstWrapper Is Nothing Then
+
+            ' The slanted style is set before the move and the vertical style only after it. Keep
+            ' this order so the column never gets sloped end points while still marked vertical.
+            If Change.CMPType = clChangeItem.CMPTypes.CMPColumn2Slanted Then
+                Dim mColumn As FamilyInstance = FamInstWrapper
+                Dim mParam0 As Parameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(FamInstWrapper, "Column Style")
+                ' The style changes only if the parameter exists and stores an integer. Otherwise
+                ' the move still happens with the old style.
+                If Not mParam0 Is Nothing Then
+                    If mParam0.StorageType = StorageType.Integer Then
+                        Dim mVal0 As Integer = mParam0.AsInteger
+                        mParam0.Set(1)
+                    End If
+                End If
+            End If
+
+            ' VB bounds are inclusive, so each array holds 4 entries, of which only indexes 0 to 2
+            ' are filled.
+            Dim P0(3) As Double, P1(3) As Double
+
+            ' RSAPoint1 and RSAPoint2 are turned into Revit coordinates before the geometry is
+            ' applied.
+            clTransform.Instance.PointRSA2RST(Change.RSAPoint1(0), Change.RSAPoint1(1), Change.RSAPoint1(2), P0(0), P0(1), P0(2))
+            clTransform.Instance.PointRSA2RST(Change.RSAPoint2(0), Change.RSAPoint2(1), Change.RSAPoint2(2), P1(0), P1(1), P1(2))
+
+            ' Implicit cast with Option Strict off: an element that is not a FamilyInstance throws
+            ' InvalidCastException here.
+            Dim mFamilyInstance As FamilyInstance = FamInstWrapper
+            RevitFamilyTools.RevitFamilyUtils.ApplyInstanceGeometry(mFamilyInstance, P0, P1)
+
+            If Change.CMPType = clChangeItem.CMPTypes.CMPSlantedColumn2Vertical Then
+                Dim mColumn1 As FamilyInstance = FamInstWrapper
+                Dim mParam As Parameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(FamInstWrapper, "Column Style")
+                If Not mParam Is Nothing Then
+                    If mParam.StorageType = StorageType.Integer Then
+                        Dim mVal1 As Integer = mParam.AsInteger
+                        mParam.Set(0)
+                    End If
+                End If
+            End If
+
+        End If
+
+    End Sub
+
+    ''' <summary>
+    ''' Looks up the element for the change if it is not given yet
+    ''' </summary>
+    ''' <param name="ChangeID">ID of the change in regards to full changes</param>
+    ''' <param name="FamInstWrapper">Element of the change</param>
+    ''' <param name="Change">Change which is being applied in Revit</param>
+    ''' <remarks></remarks>
+    Private Sub RevitNew1(ChangeID As Integer, ByRef FamInstWrapper As Element, Change As clChangeItem)
+
+        If FamInstWrapper Is Nothing Then FamInstWrapper = RevitFamilyTools.RevitFamilyUtils.GetElementByChangeId(ChangeID)
+
+    End Sub
+
+#End Region
+
+    Private Sub UpdateSelection(FamInstWrapper As Element, Change As clChangeItem)
+
+    End Sub
+
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,1997 @@
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Windows.Forms;
+using Autodesk.REX.Common;
+using BarLayout;
+using BeamDesign;
+using GeometryModels;
+using ImportSessions;
+using REX.Common.Geometry;
+using REX.ContentGenerator.Converters;
+using REX.ContentGenerator.Families;
+using REX.DReinfBeam;
+using REX.DReinfBeam.Resources.Strings;
+using ROBarNormDbLib;
+using RobotOM;
+
+namespace App.Host
+{
+    internal class BeamReinforcementExtension : REX.Common.REXExtensionObject, ExtensionCommands.IRebarExtension
+    {
+        public bool hasHostData;
+
+        public bool isDataLoaded;
+
+        private REX.Common.Robot.RobotReinfSettings reinfSettings;
+
+        /// <summary>
+        /// Create a new REX Object
+        /// </summary>
+        public BeamReinforcementExtension(REX.Common.REXExtension Extension) : base(Extension)
+        { }
+
+        /// <summary>
+        /// Maps a host support type onto the design connection type. Any support type not listed
+        /// here, and a null support (a cantilever end), gives NULL.
+        /// </summary>
+        private REX.DReinfBeam.TypeSupportConnect GetSupportConnection(IRConcrBeamSupport support)
+        {
+            REX.DReinfBeam.TypeSupportConnect connection = REX.DReinfBeam.TypeSupportConnect.NULL;
+            if (support != null)
+            {
+                switch (support.Type)
+                {
+                    case IRConcrBeamSupportType.I_BCS_JOINT:
+                        {
+                            connection = REX.DReinfBeam.TypeSupportConnect.CENTER_JOINT;
+                            break;
+                        }
+                    case IRConcrBeamSupportType.I_BCS_JOINT_LEFT:
+                        {
+                            connection = REX.DReinfBeam.TypeSupportConnect.DOWN_JOINT;
+                            break;
+                        }
+                }
+            }
+
+            return connection;
+        }
+
+        void ExtensionCommands.IRebarExtension.OnCreate()
+        {
+            // Get the owner Extension object
+            var extension = (BeamReinforcement.BeamReinforcementExtension)ThisExtension;
+            var session = new ImportSession();
+            // The host must be at least this build. Otherwise creation fails and the message shows
+            // the required version next to the installed one.
+            string requiredVersion = "23.3.0.3434";
+            if (false == session.K1pCESaa9(requiredVersion))
+            {
+                string format = Texts.RobotVersionInfo();
+                string message = string.Format(format, requiredVersion, session.hs());
+                extension.SetCreateFail(message);
+                return;
+            }
+
+            IRConcrBeam beam = (IRConcrBeam)session.hn();
+
+            // Data saved as SolradexAB is treated as RSA from here on.
+            if (extension.GetBeamData().SourceProgram == REX.DReinfBeam.eSourceProgram.SolradexAB)
+            {
+                extension.GetBeamData().SourceProgram = REX.DReinfBeam.eSourceProgram.RSA;
+            }
+
+            hasHostData = extension.Robot.Parameters.LoadFromHost(beam.UniqueId, REX.Common.REXSystem.DataOperationType.Data);
+            DataGeometry geometry = ReadGeometry(beam);
+            // When the stored geometry differs from the host beam, the beam wins. If saved data
+            // existed, the user is warned that the parameters could not be restored.
+            if (extension.GetBeamData().SpanGeometry != geometry)
+            {
+                if (hasHostData)
+                {
+                    MessageBox.Show(extension.GetWindowForParent(), Texts.MsgRobotCouldNotRetrieveParams(), Texts.RexModuleDescription(), MessageBoxButtons.OK, MessageBoxIcon.Exclamation);
+                }
+
+                extension.GetBeamData().SpanGeometry = geometry;
+            }
+
+            BeamDesignData.DesignResults results = extension.GetBeamData().Results;
+            // The bar and hook tables must be filled before the reinforcement settings are
+            // prepared.
+            FillBarDatabase(beam, ref results);
+            SetupReinfSettings(extension, hasHostData);
+        }
+
+        private void FillBarDatabase(IRConcrBeam beam, ref BeamDesignData.DesignResults results)
+        {
+            var database = new aa.BarDatabaseAccess();
+            database.pddVWRpbL(beam.Steel.BarsDatabasePath);
+            var access = (IBarNormDbAccess)database.goAfWmCyG;
+            // Names are gathered first, without duplicates, so that each bar size appears once
+            // even when several steel grades list it. The second pass then attaches every grade
+            // that carries the name to that one bar item.
+            List<string> barNames = new List<string>();
+            bool isMetric = access.IsMetric() == 0 ? false : true;
+            int steelCount = access.SteelSize();
+            for (int steel = 0; steel < steelCount; ++steel)
+            {
+                int diameterCount = access.Steel_DiamSize(steel);
+                for (int diameter = 0; diameter < diameterCount; ++diameter)
+                {
+                    string name = access.GetSteelDiam_Name(steel, diameter);
+                    if (false == barNames.Contains(name))
+                    {
+                        barNames.Add(name);
+                    }
+                }
+            }
+
+            foreach (string barName in barNames)
+            {
+                var bar = new Llf2nPiAyIfAQWc1DUh.BarItem(barName, 0d);
+                for (int steel = 0; steel < steelCount; ++steel)
+                {
+                    int diameterCount = access.Steel_DiamSize(steel);
+                    for (int diameter = 0; diameter < diameterCount; ++diameter)
+                    {
+                        string name = access.GetSteelDiam_Name(steel, diameter);
+                        if (name == barName)
+                        {
+                            // Diameters from the bar database are converted to metres: millimetres
+                            // are scaled by 0.001 and inches by 0.0254. For example, a 12 mm bar
+                            // becomes 0.012 and a 0.5 in bar becomes 0.0127. This runs for every
+                            // steel grade that lists the name, so the diameter of the last
+                            // matching grade is the one kept.
+                            bar.B94nSDER1(access.GetSteelDiam(steel, diameter) * (isMetric ? 0.001 : 0.0254));
+                            var barType = new hFrar5iuB8XYIepM8N5.BarTypeEntry();
+                            barType.cRIhevV2s(access.GetSteel(steel));
+                            var material = new j.MaterialItem(0d, 0d, 0d, barType);
+                            bar.sz(material);
+                        }
+                    }
+                }
+
+                // A bar name that never matched gets no section entry. With the current loops
+                // every collected name matches at least once, so this only filters bars whose
+                // diameter stays at zero or below.
+                if (bar.ta() > 0)
+                {
+                    results.AddSection(bar);
+                }
+            }
+
+            // The empty "none" hook entry is added before the database angles, so it always sits
+            // first in the connection list.
+            results.AddConnection(new Hr6qgUisT4ZU0cDkE3X.HookItem(Texts.ComboNull(), 0, 0d));
+            int angleCount = access.HookAngleSize();
+            for (int angleIndex = 0; angleIndex < angleCount; ++angleIndex)
+            {
+                int angle = (int)access.GetHookAngle(angleIndex);
+                // Angles of zero or less are skipped, because the "none" entry already covers a
+                // bar without a hook.
+                if (angle > 0)
+                {
+                    var text = ThisExtension.Units.DisplayTextFromBase(G44v9PA8bDZSgeeWhDx.AngleConverter.LYKVC0rCp(angle), REX.Common.REXUnits.EnumUnits.Dimensions_Angle, true);
+                    results.AddConnection(new Hr6qgUisT4ZU0cDkE3X.HookItem(text, G44v9PA8bDZSgeeWhDx.AngleConverter.LYKVC0rCp(angle), 0d));
+                }
+            }
+        }
+
+        /// <summary>
+        /// Builds the design geometry from the host beam. The cross-section is read only from the
+        /// first segment of span 1, so it is taken to apply to every span.
+        /// </summary>
+        private DataGeometry ReadGeometry(IRConcrBeam beam)
+        {
+            DataGeometry geometry = new DataGeometry();
+            IRConcrBeamSegment segment = beam.Geometry.get_Span(1).get_segment(1);
+            double leftFlange = 0;
+            double rightFlange = 0;
+            double flangeHeight = 0;
+            double width = segment.get_Dim(IRConcrBeamSectionDimType.I_BSDT_WIDTH);
+            double height = segment.get_Dim(IRConcrBeamSectionDimType.I_BSDT_HEIGHT);
+            switch (segment.SectionType)
+            {
+                case IRConcrBeamSectionType.I_BST_RECTANGLE:
+                    {
+                        geometry.Section = REX.DReinfBeam.eBeamSection.Rectangular;
+                        leftFlange = 0;
+                        rightFlange = 0;
+                        flangeHeight = 0;
+                        break;
+                    }
+                case IRConcrBeamSectionType.I_BST_BEAM_T:
+                    {
+                        geometry.Section = REX.DReinfBeam.eBeamSection.Tshape;
+                        leftFlange = segment.get_Dim(IRConcrBeamSectionDimType.I_BSDT_BEAM_T_LEFT_WIDTH);
+                        rightFlange = segment.get_Dim(IRConcrBeamSectionDimType.I_BSDT_BEAM_T_WIDTH);
+                        flangeHeight = segment.get_Dim(IRConcrBeamSectionDimType.I_BSDT_BEAM_T_HEIGHT);
+                        break;
+                    }
+                case IRConcrBeamSectionType.I_BST_LEFT_CORNER:
+                    {
+                        geometry.Section = REX.DReinfBeam.eBeamSection.LshapeLeft;
+                        leftFlange = segment.get_Dim(IRConcrBeamSectionDimType.I_BSDT_BEAM_T_LEFT_WIDTH);
+                        rightFlange = 0;
+                        flangeHeight = segment.get_Dim(IRConcrBeamSectionDimType.I_BSDT_BEAM_T_HEIGHT);
+                        break;
+                    }
+                case IRConcrBeamSectionType.I_BST_RIGHT_CORNER:
+                    {
+                        geometry.Section = REX.DReinfBeam.eBeamSection.LshapeRight;
+                        leftFlange = 0;
+                        rightFlange = segment.get_Dim(IRConcrBeamSectionDimType.I_BSDT_BEAM_T_WIDTH);
+                        flangeHeight = segment.get_Dim(IRConcrBeamSectionDimType.I_BSDT_BEAM_RIGHT_RECT_EXTENT_HEIGHT);
+                        break;
+                    }
+            }
+
+            geometry.GeomBBeam = width;
+            geometry.GeomHBeam = height;
+            geometry.GeomL1 = leftFlange;
+            geometry.GeomL2 = rightFlange;
+            geometry.GeomH1 = flangeHeight;
+
+            // The outline is four points (x, y, z) going clockwise from the top-right corner of
+            // the web: (w/2, 0), (w/2, -h), (-w/2, -h), (-w/2, 0). Flanges are not included. For w
+            // = 0.3 and h = 0.5 the corners are ±0.15 across and 0 or -0.5 down.
+            geometry.OutlineContur = new double[] {
+                0.5 * width,
+                0,
+                0,
+                0.5 * width,
+                -height,
+                0,
+                -0.5 * width,
+                -height,
+                0,
+                -0.5 * width,
+                0,
+                0
+            };
+
+            short spanCount = geometry.GeomNumberSpan = beam.Geometry.SpanNumber;
+            geometry.GeomSpan = new double[geometry.GeomNumberSpan];
+            geometry.GeomSpanSupp = new double[geometry.GeomNumberSpan];
+            bool leftCantilever = beam.Geometry.LeftCantilever;
+            bool rightCantilever = beam.Geometry.RightCantilever;
+            // There is always one more support than there are spans. A cantilever end still takes
+            // a support slot, with zero width and a NULL connection.
+            short supportCount = geometry.GeomNumberSupp = (short)(spanCount + 1);
+            geometry.GeomSupp = new double[supportCount];
+            geometry.GeomSuppConnect = new TypeSupportConnect[supportCount];
+            geometry.GeomLength = 0;
+            double leftWidth, rightWidth;
+
+            for (short span = 1; span <= spanCount; ++span)
+            {
+                IRConcrBeamSpan beamSpan = beam.Geometry.get_Span(span);
+                // On a cantilever end the support is treated as absent, so its width is 0 and its
+                // connection is NULL.
+                IRConcrBeamSupport leftSupport = span == 1 && leftCantilever == true ? null : beamSpan.LeftSupport;
+                IRConcrBeamSupport rightSupport = span == spanCount && rightCantilever == true ? null : beamSpan.RightSupport;
+                leftWidth = (leftSupport == null) ? 0 : leftSupport.Width;
+                rightWidth = (rightSupport == null) ? 0 : rightSupport.Width;
+                // Only the first span writes the leftmost support. After that, each span writes
+                // the support to its right, so every support is written exactly once.
+                if (span == 1)
+                {
+                    geometry.GeomSupp[span - 1] = leftWidth;
+                    geometry.GeomSuppConnect[span - 1] = TypeSupportConnect.NULL;
+                    geometry.GeomSuppConnect[span - 1] = GetSupportConnection(leftSupport);
+                    geometry.GeomLength += leftWidth;
+                }
+
+                geometry.GeomSupp[span] = rightWidth;
+                geometry.GeomSuppConnect[span] = TypeSupportConnect.NULL;
+                geometry.GeomSuppConnect[span] = GetSupportConnection(rightSupport);
+                geometry.GeomSpanSupp[span - 1] = beamSpan.Length;
+                // The span between support axes is the clear length plus half of each adjoining
+                // support width. For example, a clear length of 5.0 with supports 0.4 and 0.3 wide
+                // gives 5.0 + 0.35 = 5.35.
+                geometry.GeomSpan[span - 1] = geometry.GeomSpanSupp[span - 1] + 0.5 * (leftWidth + rightWidth);
+                // The total length adds the first support width once, then the clear length plus
+                // the right support width for each span, so no support is counted twice.
+                geometry.GeomLength += geometry.GeomSpanSupp[span - 1] + rightWidth;
+            }
+
+            return geometry;
+        }
+
+        /// <summary>
+        /// Rebuilds the support layout in the host from the stored design geometry. It runs after
+        /// the user has agreed to overwrite a geometry mismatch.
+        /// </summary>
+        private void UpdateSupports(ref ImportSession session)
+        {
+            var extension = (BeamReinforcement.BeamReinforcementExtension)ThisExtension;
+            BeamDesignData data = extension.GetBeamData();
+            DataGeometry geometry = data.SpanGeometry;
+            bbm.RCBeam beam = null;
+            beam = session.hn();
+            GeometryParams geometryParams = BuildGeometryParams(extension);
+            List<double> startPositions = new List<double>();
+            List<double> endPositions = new List<double>();
+            double endValue = 0;
+            double startValue = 0;
+            double[] origin = { 0, 0, 0 };
+            var calculator = new q.BeamGeometryCalculator(session.ShW2tLvdw(), origin, 0d, 0d);
+            double[] positions = new double[geometry.GeomNumberSupp];
+            List<ImportSession.eaNgUPflUt8KPyQHAGU> supportKinds = new List<ImportSession.eaNgUPflUt8KPyQHAGU>();
+            int support;
+            double supportWidth;
+            double sumSupp = 0;
+            for (support = 0; support < geometry.GeomNumberSupp; support++)
+            {
+                supportWidth = data.GetSupportPosition(support);
+                // On an end support with a DOWN_SEPERATE connection, half its width is held back.
+                // That half is subtracted when the next axis position is computed.
+                if (support == 0 && (geometry.GeomSuppConnect[support] & REX.DReinfBeam.TypeSupportConnect.DOWN_SEPERATE) != 0)
+                {
+                    sumSupp += supportWidth / 2;
+                }
+                else if ((support == geometry.GeomNumberSupp - 1)
+                          && (geometry.GeomSuppConnect[support] & REX.DReinfBeam.TypeSupportConnect.DOWN_SEPERATE) != 0)
+                {
+                    sumSupp += supportWidth / 2;
+                }
+
+                if (support == 0)
+                {
+                    // The first support axis sits at half the width of the first support.
+                    positions[support] = supportWidth / 2.0;
+                }
+                else
+                {
+                    // Each axis position is the previous one plus the axis span length, minus any
+                    // end-support correction carried over. The correction is cleared once it has
+                    // been used on an inner support.
+                    positions[support] = positions[support - 1] + geometry.GeomSpan[support - 1] - sumSupp;
+                }
+
+                if (support != 0)
+                {
+                    sumSupp = 0;
+                }
+
+                supportKinds.Add(ImportSession.eaNgUPflUt8KPyQHAGU.S7NC73ipaN);
+            }
+
+            pUI2n0iXoZugHTpu4C3.ProgressTracker progress = null;
+            calculator.QPev8T8AY(geometry.GeomNumberSpan, geometryParams.iMPAwmTou, positions, geometry.GeomSupp, geometryParams.rTk3LnWeu, geometryParams.bObOudlt4, out startValue, out endValue, out startPositions, out endPositions);
+            session.IggtJgir7(ref beam, startPositions, endPositions, supportKinds, startValue, endValue, progress);
+        }
+
+        private REX.API.Reinforcement.Rebar CreateRebar(Llf2nPiAyIfAQWc1DUh.BarItem bar, j.MaterialItem material)
+        {
+            return new REX.API.Reinforcement.Rebar();
+        }
+
+        private REX.API.Reinforcement.Hook CreateHook(Hr6qgUisT4ZU0cDkE3X.HookItem hook)
+        {
+            return new REX.API.Reinforcement.Hook();
+        }
+
+        private REX.API.Reinforcement.Cover CreateCover(Zl15KTiitN7BUh2CYwq.CoverTypeInfo cover)
+        {
+            return new REX.API.Reinforcement.Cover();
+        }
+
+        bool ExtensionCommands.IRebarExtension.OnDataLoaded(bool loaded)
+        {
+            var extension = (BeamReinforcement.BeamReinforcementExtension)ThisExtension;
+            if (loaded == true)
+            {
+                isDataLoaded = true;
+                ImportSession session = new ImportSession();
+                BeamDesignData data = extension.GetBeamData();
+                IRConcrBeam beam = (IRConcrBeam)session.hn();
+                string barDbName = session.Fy76ItjTK();
+                // A file designed with a different bar database can only be reopened when its
+                // source is RST. Otherwise loading stops with an error naming the database it was
+                // saved with.
+                if (eSourceProgram.RST != data.SourceProgram && barDbName != data.DesignNote)
+                {
+                    extension.x0hHpooSn(string.Format(Texts.I2RULE65I(), data.DesignNote), REXErrorLevel.I_ERR);
+                    return false;
+                }
+
+                // RST data does not carry this host's bar tables, so they are rebuilt from the
+                // beam's database and any overrides are cleared.
+                if (eSourceProgram.RST == data.SourceProgram)
+                {
+                    data.Results.InitializeCollections();
+                    FillBarDatabase(beam, ref data.Results);
+                    data.HasOverrides = false;
+                }
+
+                DataGeometry geometry = ReadGeometry(beam);
+                if (data.SpanGeometry != geometry)
+                {
+                    // On a geometry mismatch, Yes rewrites the host supports from the file and
+                    // keeps the load. No abandons it, and the false result is returned.
+                    DialogResult answer = MessageBox.Show(extension.GetWindowForParent(), Texts.MsgRobotCouldNotReadRexFile(), Texts.RexModuleDescription(), MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation);
+                    if (answer == DialogResult.Yes)
+                    {
+                        UpdateSupports(ref session);
+                        loaded = true;
+                    }
+                    else
+                    {
+                        loaded = false;
+                    }
+                }
+
+                // Models are reset only after a successful load, so that their dependent values
+                // are recomputed from the loaded data.
+                if (loaded)
+                {
+                    BuildBarTable(Texts.StandardBar(), Texts.StirrupTie());
+                    extension.SetArbitraryEnabled(data.Calculations.Entries.Count > 0);
+                    extension.ToggleArbitraryLayout(extension.IsArbitraryEnabled());
+                    var models = new BeamDesignData.IBeamModel[] {
+                        data.Geometry,
+                        data.Vjps5psyp,
+                        data.Shear,
+                        data.MrpBuHOAT,
+                        data.SpanData,
+                        data.AuxSpanData
+                    };
+
+                    foreach (BeamDesignData.IBeamModel model in models)
+                    {
+                        model.Reset();
+                    }
+                }
+            }
+            else
+            {
+                extension.x0hHpooSn(Texts.ErrorLoadFilesData(), REXErrorLevel.I_ERR);
+            }
+
+            return loaded;
+        }
+
+        void ExtensionCommands.IRebarExtension.OnSetDialogs()
+        {
+            var extension = (BeamReinforcement.BeamReinforcementExtension)ThisExtension;
+            BeamDesignData data = extension.GetBeamData();
+            ImportSession session = new ImportSession();
+            IRConcrBeam beam = (IRConcrBeam)session.hn();
+            DataGeometry geometry = ReadGeometry(beam);
+            // Existing host bars are read in again each time the dialogs are set up. The anchorage
+            // lists and the bar-table entries are cleared first so that entries do not accumulate.
+            data.Anchorage.InitializeLists();
+            data.Calculations.Entries.Clear();
+            ApplyReinforcement(extension, session, geometry, ref data.Anchorage);
+            BuildBarTable(Texts.StandardBar(), Texts.StirrupTie());
+            extension.SetArbitraryEnabled(data.Calculations.Entries.Count > 0);
+            extension.ToggleArbitraryLayout(extension.IsArbitraryEnabled());
+            if (beam != null)
+            {
+                int spanCount = beam.Geometry.SpanNumber;
+                // When defaults have not yet been applied, the span data is trimmed to the host's
+                // span count.
+                if (false == data.DefaultsApplied)
+                {
+                    data.DeleteSpan(spanCount);
+                }
+
+                var snapshot = new BeamDesignData.SectionSnapshot();
+                snapshot.CopyFrom(data.Results);
+                snapshot.Material = beam.Name;
+                IRConcrBeamSpan firstSpan = beam.Geometry.get_Span(1);
+                IRConcrBeamSegment firstSegment = firstSpan.get_segment(1);
+                snapshot.Quantity = ((object)firstSegment).ToString();
+                snapshot.Number = spanCount;
+                // With no saved data, both defaults are set to half the bottom cover. For example,
+                // a cover of 0.04 gives 0.02.
+                if (false == hasHostData)
+                {
+                    double cover = beam.CalculationOptions.CoverBottom;
+                    data.DefaultUnitFactor = cover / 2;
+                    data.Vjps5psyp.MiddleSpacing = cover / 2;
+                }
+
+                data.Results = snapshot;
+            }
+
+            // The per-span collections are resized only when the span count has changed, so
+            // matching data is kept as it is.
+            if (geometry.GeomNumberSpan != data.MrpBuHOAT.SpanCount())
+            {
+                data.MrpBuHOAT.Setup(beam.Geometry.SpanNumber);
+                data.Shear.Setup(beam.Geometry.SpanNumber);
+                data.SpanData.Setup(beam.Geometry.SpanNumber);
+                data.AuxSpanData.Setup(beam.Geometry.SpanNumber);
+            }
+
+            data.Geometry.Reset();
+
+            data.Vjps5psyp.ApplyInterface(REXInterfaceType.REX, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_TRANSVERSAL), beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_TRANSVERSAL));
+            data.MrpBuHOAT.Reset();
+            data.Shear.UpdateUnits(REXInterfaceType.REX, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_LONGITUDINAL));
+            data.SpanData.ApplyInterface(REXInterfaceType.REX, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_LONGITUDINAL));
+            data.AuxSpanData.ApplyInterface(REXInterfaceType.REX, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_LONGITUDINAL));
+            data.SetLocked(true);
+            data.DesignNote = session.Fy76ItjTK();
+        }
+
+        void ExtensionCommands.IRebarExtension.OnRun()
+        {
+            using (new REX.Common.WaitCursor())
+            {
+                var extension = (BeamReinforcement.BeamReinforcementExtension)ThisExtension;
+                // The settings are filled before the session is created, because the session is
+                // built from them.
+                reinfSettings.ReinfCode = extension.GetBeamData().Remarks;
+                reinfSettings.BarDbName = extension.GetBeamData().DesignNote;
+                reinfSettings.ShapeDbName = extension.GetBeamData().SourceName;
+                ImportSession session = new ImportSession((RobotApplication)ThisExtension.Robot.RobotApplication, reinfSettings);
+                IRConcrBeam beam = (IRConcrBeam)session.hn();
+                var diameters = new SortedList<int, cb1kAZVmIBuvCRGjFfB.BarNormResult>();
+                GeometryParams geometryParams = BuildGeometryParams(extension);
+                var database = new aa.BarDatabaseAccess();
+                database.pddVWRpbL(beam.Steel.BarsDatabasePath);
+                reinfSettings.IsFreezed = beam.Reinforcement.IsFrozen;
+                // A shared running index keys every diameter entry. The fill calls must keep this
+                // order so each parameter block gets the indices it expects.
+                int index = 0;
+
+                var stirrupParams = default(QEAnKuHbdfbsxDhXJaY.StirrupParameters);
+                FillStirrupParameters(ref stirrupParams, ref diameters, extension, ref database, ref index);
+
+                var shrinkageParams = default(o.ShrinkageParams);
+                FillShrinkageParameters(ref shrinkageParams, ref diameters, extension, ref database, ref index);
+
+                var barParams = default(WfqnBBH83Urc9Stowot.BarParameters);
+                FillTopBarParameters(ref barParams, ref diameters, geometryParams, extension, ref database, ref index);
+                FillSideBarParameters(ref barParams, ref diameters, geometryParams, extension, ref database, ref index);
+                // The side-bar slot takes the second shrinkage index.
+                barParams.D7E1l1TmC = shrinkageParams.xJZV3yy27;
+
+                var steelParams = default(BarLists.SteelParameters);
+                // The diameter list is copied out by position. Because the sorted keys are 0..n-1
+                // in sequence, position equals key.
+                steelParams.iMPAwmTou = diameters.Count;
+                steelParams.xJZV3yy27 = new cb1kAZVmIBuvCRGjFfB.BarNormResult[steelParams.iMPAwmTou];
+                for (int diameter = 0; diameter < steelParams.iMPAwmTou; diameter++)
+                {
+                    steelParams.xJZV3yy27[diameter] = diameters[diameter];
+                }
+
+                var calculator = new BeamSectionDesign.BeamReinforcementCalculator();
+                ExportModels.ReinforcementObject reinforcement = calculator.Calculate(geometryParams, stirrupParams, barParams, shrinkageParams, steelParams);
+                extension.GetBeamData().LoadCases.SetEnabled(ImportSession.HUPoXTpuB(beam.Reinforcement));
+
+                // In the RCad context the results go to the drawing export, and nothing is written
+                // to the model.
+                if (TryExportToRcad(geometryParams, stirrupParams, barParams, shrinkageParams, reinforcement, reinfSettings, extension) == true)
+                {
+                    extension.System.SystemBase.Tools.Prograss.Hide();
+                    return;
+                }
+
+                extension.GetBeamData().LoadCases.imKNheV8TW();
+                CreateFamilies(reinforcement, steelParams, GetDirectory(beam.Steel.BarsDatabasePath), session.Fy76ItjTK(), session.NeM4VCYE0());
+
+                // The longitudinal groups are repeated per span only in per-span mode. Otherwise
+                // there is a single group.
+                int spanGroups = barParams.sVxyBULnK ? geometryParams.sVxyBULnK : 1;
+
+                var store = ((BeamReinforcement.BeamReinforcementExtension)ThisExtension).GetBeamData().LoadCases;
+                var longitudinalBars = new List<j6sgmnfbjbr1B7rdhEs.RebarGroup>();
+                var transverseBars = new List<j6sgmnfbjbr1B7rdhEs.RebarGroup>();
+                double[] origin = { 0, 0, 0 };
+                var coordinates = new CoordinateArrays.CoordinateArrayHelper();
+                int pointCount = 0;
+                // One point is added when the flag is set. With the default of 3 this gives 4.
+                if (geometryParams.xJZV3yy27)
+                {
+                    pointCount = geometryParams.bObOudlt4 + 1;
+                }
+                else
+                {
+                    pointCount = geometryParams.bObOudlt4;
+                }
+
+                coordinates.CopyPoint(origin, 1, geometryParams.iMPAwmTou, pointCount);
+                // This frame maps local axes onto the beam: local X goes to global Z (along the
+                // beam), local Y goes to global X, and local Z goes to global Y.
+                TransformDbl transform = new TransformDbl();
+                transform.BasisX = new double[] { 0, 0, 1 };
+                transform.BasisY = new double[] { 1, 0, 0 };
+                transform.BasisZ = new double[] { 0, 1, 0 };
+                transform.Origin = origin;
+                var barCalculator = new q.BeamGeometryCalculator(session.ShW2tLvdw(), transform);
+
+                // long bars
+                if (reinforcement.tUPIyd25v > 0)
+                {
+                    for (int group = 0; group < spanGroups; group++)
+                    {
+                        for (int item = 0; item < reinforcement.tUPIyd25v; item++)
+                        {
+                            var bar = barCalculator.mIQqAVAaW(store.GetSecondaryGroups()[group][item]);
+                            bar.ek(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
+                            bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_FROM_TO);
+                            bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, store.GetSecondaryGroups()[group][item]));
+                            longitudinalBars.Add(bar);
+                        }
+                    }
+                }
+
+                // long bars over supports
+                if (reinforcement.oyfi0f9Ml > 0)
+                {
+                    for (int group = 0; group < spanGroups; group++)
+                    {
+                        for (int item = 0; item < reinforcement.oyfi0f9Ml; item++)
+                        {
+                            var bar = barCalculator.mIQqAVAaW(store.GetGroups()[group][item]);
+                            bar.ek(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
+                            bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_OVER_SUPPORT);
+                            bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, store.GetGroups()[group][item]));
+                            longitudinalBars.Add(bar);
+                        }
+                    }
+                }
+
+                for (int column = 0; column < reinforcement.rTk3LnWeu.GetLength(0); column++)
+                {
+                    if (reinforcement.rTk3LnWeu[column] > 0)
+                    {
+                        for (int item = 0; item < reinforcement.rTk3LnWeu[column]; item++)
+                        {
+                            var bar = barCalculator.mIQqAVAaW(store.GetColumns()[column][item]);
+                            bar.ek(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
+                            bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_FROM_TO);
+                            bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, store.GetColumns()[column][item]));
+                            longitudinalBars.Add(bar);
+                        }
+                    }
+                }
+
+                for (int row = 0; row < reinforcement.ln.GetLength(0); row++)
+                {
+                    if (reinforcement.ln[row] > 0)
+                    {
+                        for (int item = 0; item < reinforcement.ln[row]; item++)
+                        {
+                            var bar = barCalculator.mIQqAVAaW(store.GetRows()[row][item]);
+                            bar.ek(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
+                            bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_OVER_SUPPORT);
+                            bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, store.GetRows()[row][item]));
+                            longitudinalBars.Add(bar);
+                        }
+                    }
+                }
+
+                if (reinforcement.D7E1l1TmC != null && reinforcement.D7E1l1TmC.GetLength(0) > 0)
+                {
+                    for (int item = 0; item < reinforcement.D7E1l1TmC.GetLength(0); item++)
+                    {
+                        var bar = barCalculator.mIQqAVAaW(store.GetSingles()[item]);
+                        bar.ek(butl.IRCBarType.I_BT_L_USER);
+                        bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_DEFAULT);
+                        bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, store.GetSingles()[item]));
+                        longitudinalBars.Add(bar);
+                    }
+                }
+
+                // transverse bars
+                if (reinforcement.xJZV3yy27.GetLength(0) > 0)
+                {
+                    for (int item = 0; item < reinforcement.xJZV3yy27.GetLength(0); item++)
+                    {
+                        var bar = barCalculator.pddVWRpbL(store.GetRecords()[item]);
+                        bar.ek(butl.IRCBarType.I_BT_TRANSVERSAL);
+                        bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_DEFAULT);
+                        barCalculator.egFNv0XmE(bar, reinforcement.WhM8KlHE1[item], false);
+                        transverseBars.Add(bar);
+                    }
+                }
+
+                // stirrups
+                if (reinforcement.QsCcUMqw8 != null && reinforcement.QsCcUMqw8.GetLength(0) > 0)
+                {
+                    for (int item = 0; item < reinforcement.QsCcUMqw8.GetLength(0); item++)
+                    {
+                        var bar = barCalculator.pddVWRpbL(store.FFptoGeBO()[item]);
+                        bar.iYdFrlLoU(1);
+                        bar.ek(butl.IRCBarType.I_BT_STIRRUP);
+                        bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_DEFAULT);
+                        barCalculator.egFNv0XmE(bar, reinforcement.P3DD2xq4W[item], false);
+                        transverseBars.Add(bar);
+                    }
+                }
+
+                // The progress step count is one step per bar point, plus 5 fixed steps for the
+                // stages below.
+                int steps = 0;
+                for (int item = 0; item < longitudinalBars.Count; item++)
+                {
+                    steps += longitudinalBars[item].Z5Rsc501o().Count;
+                }
+
+                for (int item = 0; item < transverseBars.Count; item++)
+                {
+                    steps += transverseBars[item].Z5Rsc501o().Count;
+                }
+
+                steps += 5;
+                extension.System.SystemBase.Tools.Prograss.Steps = steps;
+                extension.System.SystemBase.Tools.Prograss.Step();
+                var beamReinforcement = (butl.RCReinforcement)beam.Reinforcement;
+                var beamSteel = (butl.RCSteel)beam.Steel;
+                extension.System.SystemBase.Tools.Prograss.Step();
+
+                foreach (j6sgmnfbjbr1B7rdhEs.RebarGroup bar in transverseBars)
+                {
+                    List<short> spans = GetSpanIndices(geometryParams, bar, transform);
+                    bar.minRiNdBx = spans;
+                }
+
+                extension.System.SystemBase.Tools.Prograss.Step();
+                // Bars the user read in earlier are removed and written back before the generated
+                // bars, but only when data was loaded from a file.
+                if (isDataLoaded)
+                {
+                    ((butl.IRCReinforcement)beamReinforcement).RemoveAll();
+
+                    var userLongitudinal = new List<j6sgmnfbjbr1B7rdhEs.RebarGroup>();
+                    var userTransverse = new List<j6sgmnfbjbr1B7rdhEs.RebarGroup>();
+                    BeamDesignData.AnchorageData anchorage = ((BeamReinforcement.BeamReinforcementExtension)ThisExtension).GetBeamData().Anchorage;
+                    if (anchorage.FFptoGeBO().Count > 0)
+                    {
+                        for (int item = 0; item < anchorage.FFptoGeBO().Count; item++)
+                        {
+                            var bar = barCalculator.mIQqAVAaW(anchorage.FFptoGeBO()[item]);
+                            bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, anchorage.FFptoGeBO()[item]));
+                            userLongitudinal.Add(bar);
+                        }
+                    }
+
+                    if (anchorage.GetNodes().Count > 0)
+                    {
+                        int item = 0;
+                        foreach (cflgANASj3RaLD0PGIJ.DetailInfo detail in anchorage.GetNodes())
+                        {
+                            var bar = barCalculator.pddVWRpbL(detail);
+                            barCalculator.BIjLjQ2fZ(detail.SkZqs7Jkb(), bar, anchorage.GetElements()[item].RjVu2Cc5d());
+                            userTransverse.Add(bar);
+                            item++;
+                        }
+
+                        foreach (j6sgmnfbjbr1B7rdhEs.RebarGroup bar in userTransverse)
+                        {
+                            List<short> spans = GetSpanIndices(geometryParams, bar, transform);
+                            bar.minRiNdBx = spans;
+                        }
+                    }
+
+                    session.minRiNdBx(ref beamReinforcement, ref beamSteel, ref userLongitudinal, ref userTransverse, extension.System.SystemBase.Tools.Prograss, ImportSession.bc.pddVWRpbL);
+                }
+
+                // Generated bars replace the parametric reinforcement unless the host
+                // reinforcement is present and frozen.
+                if (false == ImportSession.HUPoXTpuB(beam.Reinforcement) || false == beam.Reinforcement.IsFrozen)
+                {
+                    beam.Reinforcement.RemoveParametric();
+                    session.minRiNdBx(ref beamReinforcement, ref beamSteel, ref longitudinalBars, ref transverseBars, extension.System.SystemBase.Tools.Prograss, default(ImportSession.bc));
+                }
+
+                extension.GetBeamData().Results.InitializeCollections();
+                extension.GetBeamData().SourceProgram = REX.DReinfBeam.eSourceProgram.RSA;
+                // The active RC code is stored so a later run can compare against it.
+                extension.GetBeamData().Remarks = session.egFNv0XmE(((RobotApplication)ThisExtension.Robot.RobotApplication).Project.Preferences.GetActiveCodeNumber(IRobotCodeType.I_CT_RC_THEORETICAL_REINF));
+                extension.System.SystemBase.Tools.Prograss.Step();
+                extension.Robot.Parameters.SaveToHost(beam.UniqueId, REX.Common.REXSystem.DataOperationType.Data);
+            }
+        }
+
+        /// <summary>
+        /// Builds the rebar family types for each bar group and stores the resulting shapes in the
+        /// load-case store. Always returns true.
+        /// </summary>
+        private bool CreateFamilies(ExportModels.ReinforcementObject reinforcement, BarLists.SteelParameters steelParams, string directory, string barDbName, string libraryName)
+        {
+            var extension = (BeamReinforcement.BeamReinforcementExtension)ThisExtension;
+            BeamDesignData data = extension.GetBeamData();
+            var converter = new REXFamilyConverter();
+            converter.Settings.DatabaseAccess = EDBAccess.live;
+            var description = new REXRebarBarTypeDescription(barDbName);
+            ((REXDBDescription)description).Directory = directory;
+            var familyBuilder = new VT58JUVsLhiW5Fqc27u.RebarFamilyBuilder(libraryName, directory);
+            REXFamilyType_RebarBarType barType = null;
+            REXFamilyType_RebarHook startHook = null;
+            REXFamilyType_RebarHook endHook = null;
+            Llf2nPiAyIfAQWc1DUh.BarItem barItem = null;
+            j.MaterialItem material = null;
+            Hr6qgUisT4ZU0cDkE3X.HookItem hook = null;
+            ReinforcementStage stage;
+
+            for (stage = ReinforcementStage.TopLongitudinal; stage <= ReinforcementStage.SideBars; stage++)
+            {
+                // The SideBars stage uses a new list, and it is copied into the singles after the
+                // loop.
+                List<List<g.CurvedRebarShape>> groups = null;
+                lphrHRVuSGxF25rmu2c.BarHookData[][] sources = null;
+                switch (stage)
+                {
+                    case ReinforcementStage.TopLongitudinal:
+                        {
+                            groups = data.LoadCases.GetSecondaryGroups();
+                            sources = reinforcement.U2ANcLx51;
+                            break;
+                        }
+                    case ReinforcementStage.BottomLongitudinal:
+                        {
+                            groups = data.LoadCases.GetGroups();
+                            sources = reinforcement.NHFBIr390;
+                            break;
+                        }
+                    case ReinforcementStage.TopSupport:
+                        {
+                            groups = data.LoadCases.GetColumns();
+                            sources = reinforcement.bObOudlt4;
+                            break;
+                        }
+                    case ReinforcementStage.BottomSupport:
+                        {
+                            groups = data.LoadCases.GetRows();
+                            sources = reinforcement.xqS5aOyWg;
+                            break;
+                        }
+                    case ReinforcementStage.SideBars:
+                        {
+                            groups = new List<List<g.CurvedRebarShape>>();
+                            sources = new lphrHRVuSGxF25rmu2c.BarHookData[1][];
+                            sources[0] = reinforcement.D7E1l1TmC;
+                            break;
+                        }
+                }
+
+                // The store's list is emptied and filled again, so repeated runs do not duplicate
+                // shapes.
+                groups.Clear();
+                if (sources != null)
+                {
+                    for (int row = 0; row < sources.Length; row++)
+                    {
+                        groups.Add(new List<g.CurvedRebarShape>());
+                        if (sources[row] != null)
+                        {
+                            string previousName = "";
+                            for (int column = 0; column < sources[row].Length; column++)
+                            {
+                                var shape = new g.CurvedRebarShape(sources[row][column]);
+                                lphrHRVuSGxF25rmu2c.BarHookData hookData = shape.xdQAH0pTv();
+                                // The bar type and hooks are resolved once, from the first row,
+                                // and then reused for all later rows of the same stage.
+                                if (row == 0)
+                                {
+                                    switch (stage)
+                                    {
+                                        case ReinforcementStage.TopLongitudinal:
+                                            {
+                                                material = data.Shear.TopBarInfo;
+                                                break;
+                                            }
+                                        case ReinforcementStage.BottomLongitudinal:
+                                            {
+                                                material = data.Shear.BottomBarInfo;
+                                                break;
+                                            }
+                                        case ReinforcementStage.TopSupport:
+                                            {
+                                                data.SpanData.Vjps5psyp(row, false, out barItem, out material, out hook);
+                                                break;
+                                            }
+                                        case ReinforcementStage.BottomSupport:
+                                            {
+                                                data.AuxSpanData.Vjps5psyp(row, true, out barItem, out material, out hook);
+                                                break;
+                                            }
+                                        case ReinforcementStage.SideBars:
+                                            {
+                                                material = data.Vjps5psyp.MiddleStirrups;
+                                                break;
+                                            }
+                                    }
+
+                                    barItem = steelParams.xJZV3yy27[hookData.FsuY0qLRk].rNLmb31dE as Llf2nPiAyIfAQWc1DUh.BarItem;
+                                    hook = steelParams.xJZV3yy27[hookData.FsuY0qLRk].Cl6MNZXno as Hr6qgUisT4ZU0cDkE3X.HookItem;
+                                    description.Steel = material.er().nm();
+                                    description.BarSize = barItem.pddVWRpbL();
+                                    REXFamilyType family = converter.GetFamily(description, EElementType.I_ET_RebarBarType, EMaterial.I_MAT_REINFORCING_STEEL, ECategoryType.I_CT_REBAR);
+                                    barType = family as REXFamilyType_RebarBarType;
+                                    startHook = new REXFamilyType_RebarHook();
+                                    endHook = new REXFamilyType_RebarHook();
+                                }
+
+                                familyBuilder.EjqDPSdW5(shape, startHook, endHook);
+                                familyBuilder.Cl6MNZXno(shape, barType, startHook, endHook, previousName);
+                                groups[row].Add(shape);
+                                // Each shape is named with reference to the previous shape, so the
+                                // creation order within a row matters.
+                                previousName = shape.Cl6MNZXno;
+                            }
+                        }
+                    }
+                }
+
+                if (stage == ReinforcementStage.SideBars && groups.Count != 0)
+                {
+                    data.LoadCases.GetSingles().AddRange(groups[0]);
+                }
+            }
+
+            // bars with transverse (stirrup) rebars
+            for (stage = ReinforcementStage.Stirrups; stage <= ReinforcementStage.Ties; stage++)
+            {
+                crnrCWVW9xnF9iSe12N.RebarPlacement[] placements = null;
+                List<cflgANASj3RaLD0PGIJ.DetailInfo> details = null;
+
+                switch (stage)
+                {
+                    case ReinforcementStage.Stirrups:
+                        {
+                            placements = reinforcement.xJZV3yy27;
+                            details = data.LoadCases.GetRecords();
+                            break;
+                        }
+                    case ReinforcementStage.Ties:
+                        {
+                            placements = reinforcement.QsCcUMqw8;
+                            details = data.LoadCases.FFptoGeBO();
+                            break;
+                        }
+                }
+
+                if (placements != null)
+                {
+                    string previousName = "";
+                    details.Clear();
+
+                    for (int item = 0; item < placements.Length; item++)
+                    {
+                        var detail = new cflgANASj3RaLD0PGIJ.DetailInfo(placements[item]);
+                        crnrCWVW9xnF9iSe12N.RebarPlacement placement = detail.SkZqs7Jkb();
+                        if (item == 0)
+                        {
+                            switch (stage)
+                            {
+                                case ReinforcementStage.Stirrups:
+                                    {
+                                        material = data.Vjps5psyp.SpanStirrups;
+                                        break;
+                                    }
+                                case ReinforcementStage.Ties:
+                                    {
+                                        material = data.Vjps5psyp.EndStirrups;
+                                        break;
+                                    }
+                            }
+
+                            barItem = steelParams.xJZV3yy27[placement.mjGxX9gfX].rNLmb31dE as Llf2nPiAyIfAQWc1DUh.BarItem;
+                            hook = steelParams.xJZV3yy27[placement.mjGxX9gfX].Cl6MNZXno as Hr6qgUisT4ZU0cDkE3X.HookItem;
+                            description.Steel = material.er().nm();
+                            description.BarSize = barItem.pddVWRpbL();
+                            REXFamilyType family = converter.GetFamily(description, EElementType.I_ET_RebarBarType, EMaterial.I_MAT_REINFORCING_STEEL, ECategoryType.I_CT_REBAR);
+                            barType = family as REXFamilyType_RebarBarType;
+                            startHook = new REXFamilyType_RebarHook();
+                            endHook = new REXFamilyType_RebarHook();
+                        }
+
+                        familyBuilder.QDMWQDanu(detail, startHook, endHook);
+                        familyBuilder.oieiDr9xW(detail, barType, startHook, endHook, previousName, extension.GetBeamData().Vjps5psyp.LayoutKind != ar.DesignMode.Default2 && stage == ReinforcementStage.Stirrups);
+                        details.Add(detail);
+                        previousName = detail.Cl6MNZXno;
+                    }
+                }
+            }
+
+            if (reinforcement.WhM8KlHE1 != null)
+            {
+                for (int row = 0; row < reinforcement.WhM8KlHE1.Length; row++)
+                {
+                    if (reinforcement.WhM8KlHE1[row] != null)
+                    {
+                        var segments = new List<ExportItems.ContourSegments>();
+                        for (int column = 0; column < reinforcement.WhM8KlHE1[row].Length; column++)
+                        {
+                            ExportItems.ContourSegments segment = null;
+                            if (reinforcement.WhM8KlHE1[row][column] != null)
+                            {
+                                segment = new ExportItems.ContourSegments(reinforcement.WhM8KlHE1[row][column]);
+                            }
+
+                            segments.Add(segment);
+                        }
+
+                        data.LoadCases.GetGrids().Add(segments);
+                    }
+                }
+            }
+
+            if (reinforcement.P3DD2xq4W != null)
+            {
+                for (int row = 0; row < reinforcement.P3DD2xq4W.Length; row++)
+                {
+                    if (reinforcement.P3DD2xq4W[row] != null)
+                    {
+                        var segments = new List<ExportItems.ContourSegments>();
+                        for (int column = 0; column < reinforcement.P3DD2xq4W[row].Length; column++)
+                        {
+                            ExportItems.ContourSegments segment = null;
+                            if (reinforcement.P3DD2xq4W[row][column] != null)
+                            {
+                                segment = new ExportItems.ContourSegments(reinforcement.P3DD2xq4W[row][column]);
+                            }
+
+                            segments.Add(segment);
+                        }
+
+                        data.LoadCases.GetExtraGrids().Add(segments);
+                    }
+                }
+            }
+
+            converter.Close();
+            return true;
+        }
+
+        /// <summary>
+        /// Returns the folder part of a path that uses '\\' separators. A path with no separator,
+        /// or one only at index 0, comes back unchanged, and an empty path gives an empty string.
+        /// </summary>
+        private string GetDirectory(string path)
+        {
+            if (path.Length > 0)
+            {
+                int separator = path.LastIndexOf("\\");
+                if (separator > 0)
+                {
+                    path = path.Substring(0, separator);
+                }
+
+                return path;
+            }
+            else
+            {
+                return "";
+            }
+        }
+
+        /// <summary>
+        /// Collects the section, support and stirrup-layout inputs for the calculator from the
+        /// stored beam data.
+        /// </summary>
+        private static GeometryParams BuildGeometryParams(BeamReinforcement.BeamReinforcementExtension extension)
+        {
+            GeometryParams geometryParams = default(GeometryParams);
+            double tolerance = 0.00001;
+            geometryParams.AF1qHs1K3 = extension.GetBeamData().SpanGeometry.Section;
+            geometryParams.WhM8KlHE1 = extension.GetBeamData().SpanGeometry.GeomBBeam;
+            geometryParams.oyfi0f9Ml = extension.GetBeamData().SpanGeometry.GeomHBeam;
+            if (geometryParams.AF1qHs1K3 != REX.DReinfBeam.eBeamSection.Rectangular)
+            {
+                geometryParams.NHFBIr390 = extension.GetBeamData().SpanGeometry.GeomH1;
+                geometryParams.tUPIyd25v = extension.GetBeamData().SpanGeometry.GeomL1;
+                // A flange width below 1e-5 is treated as missing. A missing left flange marks the
+                // section LshapeLeft, and a missing right flange marks it LshapeRight. If both are
+                // missing, the right-flange check runs last, so its value is the one kept.
+                if (geometryParams.tUPIyd25v < tolerance)
+                {
+                    geometryParams.AF1qHs1K3 = REX.DReinfBeam.eBeamSection.LshapeLeft;
+                }
+
+                geometryParams.U2ANcLx51 = extension.GetBeamData().SpanGeometry.GeomL2;
+                if (geometryParams.U2ANcLx51 < tolerance)
+                {
+                    geometryParams.AF1qHs1K3 = REX.DReinfBeam.eBeamSection.LshapeRight;
+                }
+            }
+
+            // Here the outline runs counter to the one in ReadGeometry: top-left, top-right,
+            // bottom-right, bottom-left.
+            geometryParams.iMPAwmTou = new double[] {
+                -0.5 * geometryParams.WhM8KlHE1,
+                0,
+                0,
+                0.5 * geometryParams.WhM8KlHE1,
+                0,
+                0,
+                0.5 * geometryParams.WhM8KlHE1,
+                -geometryParams.oyfi0f9Ml,
+                0,
+                -0.5 * geometryParams.WhM8KlHE1,
+                -geometryParams.oyfi0f9Ml,
+                0
+            };
+            geometryParams.xJZV3yy27 = true;
+            geometryParams.rTk3LnWeu = 1;
+            geometryParams.bObOudlt4 = 3;
+            // Any layout mode not listed leaves this array unset.
+            if (extension.GetBeamData().Vjps5psyp.LayoutKind == ar.DesignMode.LYKVC0rCp)
+            {
+                geometryParams.xqS5aOyWg = new int[] { 1, 3 };
+            }
+            else if (extension.GetBeamData().Vjps5psyp.LayoutKind == ar.DesignMode.UoYhPEtV5)
+            {
+                geometryParams.xqS5aOyWg = new int[] { 1 };
+            }
+            else if (extension.GetBeamData().Vjps5psyp.LayoutKind == ar.DesignMode.Default2)
+            {
+                geometryParams.xqS5aOyWg = new int[] { 2, 4 };
+            }
+
+            geometryParams.sVxyBULnK = extension.GetBeamData().SpanGeometry.GeomSpan.Length;
+            geometryParams.x0hHpooSn = new double[extension.GetBeamData().SpanGeometry.GeomSupp.Length];
+            geometryParams.ajs = new double[extension.GetBeamData().SpanGeometry.GeomSupp.Length];
+            geometryParams.QsCcUMqw8 = REX.DReinfBeam.SolradexBeamSupport.GetSupportTypeFromConnectionType(extension.GetBeamData().SpanGeometry.GeomSuppConnect);
+            geometryParams.bqnklV84m = extension.GetBeamData().SpanGeometry.GeomSuppConnect;
+            double position;
+            // Support axes are positioned along the beam. The first axis is at half the first
+            // support width. Each following axis adds half the previous width, the clear span, and
+            // half the next width. For example, widths 0.4, 0.3 and a span of 5.0 give axes at 0.2
+            // and 0.2 + 0.2 + 5.0 + 0.15 = 5.55.
+            position = 0.5 * extension.GetBeamData().SpanGeometry.GeomSupp[0];
+            for (int support = 0; support < geometryParams.x0hHpooSn.Length; support++)
+            {
+                geometryParams.x0hHpooSn[support] = position;
+                geometryParams.ajs[support] = extension.GetBeamData().SpanGeometry.GeomSupp[support];
+                position = position + 0.5 * extension.GetBeamData().SpanGeometry.GeomSupp[support];
+                if (support < extension.GetBeamData().SpanGeometry.GeomSpanSupp.Length)
+                {
+                    position = position + extension.GetBeamData().SpanGeometry.GeomSpanSupp[support];
+                    position = position + 0.5 * extension.GetBeamData().SpanGeometry.GeomSupp[support + 1];
+                }
+            }
+
+            geometryParams.aSWrUhpUh = new bool[extension.GetBeamData().CrossSection.AF1qHs1K3.Length];
+            extension.GetBeamData().CrossSection.AF1qHs1K3.CopyTo(geometryParams.aSWrUhpUh, 0);
+            geometryParams.D7E1l1TmC = (extension.ExtensionContext.Control.RunContext == "SOLRADEXFormwork");
+            return geometryParams;
+        }
+
+        /// <summary>
+        /// Returns the index of the grade named steelName. If no grade matches, it returns the
+        /// grade count, which is one past the last index.
+        /// </summary>
+        private int FindSteelIndex(string steelName, ref aa.BarDatabaseAccess database)
+        {
+            int index = 0;
+            for (int count = ((IBarNormDbAccess)database.goAfWmCyG).SteelSize(); index < count; index++)
+            {
+                if (true == steelName.Equals(((IBarNormDbAccess)database.goAfWmCyG).GetSteel(index)))
+                {
+                    break;
+                }
+            }
+
+            return index;
+        }
+
+        private void FillStirrupParameters(ref QEAnKuHbdfbsxDhXJaY.StirrupParameters stirrupParams, ref SortedList<int, cb1kAZVmIBuvCRGjFfB.BarNormResult> diameters, BeamReinforcement.BeamReinforcementExtension extension, ref aa.BarDatabaseAccess database, ref int index)
+        {
+            BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Vjps5psyp;
+            stirrupParams.iMPAwmTou = material.LayoutKind;
+            stirrupParams.AF1qHs1K3 = material.MiddleSpacing;
+            stirrupParams.WhM8KlHE1 = material.bTeLon8sj;
+            stirrupParams.xJZV3yy27 = index++;
+            BeamDesignData data = extension.GetBeamData();
+            cb1kAZVmIBuvCRGjFfB.BarNormResult diameter;
+            if (material.LayoutKind == ar.DesignMode.Default2)
+            {
+                diameter = CreateBarNormResult(data.Vjps5psyp.SpanStirrups.er().nm(), data.Vjps5psyp.LGxhedd2S, data.Vjps5psyp.BottomGroup, data.Vjps5psyp.BottomSideGroup, ref database);
+            }
+            else
+            {
+                diameter = CreateBarNormResult(data.Vjps5psyp.SpanStirrups.er().nm(), data.Vjps5psyp.LGxhedd2S, data.Vjps5psyp.TopGroup, data.Vjps5psyp.SideGroup, ref database);
+            }
+
+            diameters.Add(stirrupParams.xJZV3yy27, diameter);
+
+            BeamDesignData.BeamResultSet results = extension.GetBeamData().MrpBuHOAT;
+
+            stirrupParams.oyfi0f9Ml = new double[results.SpanCount()];
+            stirrupParams.NHFBIr390 = new double[results.SpanCount()];
+            stirrupParams.U2ANcLx51 = new double[results.SpanCount()][];
+            stirrupParams.tUPIyd25v = new double[results.SpanCount()][];
+            stirrupParams.rTk3LnWeu = new bool[results.SpanCount()];
+            if (results.IsContinuous == true)
+            {
+                stirrupParams.sVxyBULnK = results.StartDepth;
+                stirrupParams.vz = results.MidDepth;
+            }
+
+            if (results.IsCantilever == true)
+            {
+                stirrupParams.x0hHpooSn = results.EndDepth;
+                stirrupParams.xqS5aOyWg = results.CoverAdjust;
+            }
+
+            for (int span = 0; span < results.SpanCount(); span++)
+            {
+                stirrupParams.oyfi0f9Ml[span] = results.GetOffset(span);
+                stirrupParams.NHFBIr390[span] = results.GetLength(span);
+
+                List<int> counts;
+                List<double> values;
+                int count = GetDistributionCount(results, span, out counts, out values);
+                stirrupParams.U2ANcLx51[span] = new double[count];
+                stirrupParams.tUPIyd25v[span] = new double[count];
+                double startDiameter = material.LGxhedd2S.TwHO7XO0H();
+                double endDiameter = material.EndBarSet.TwHO7XO0H();
+                // Spans parsed from a bar-name expression use the parsed terms. Every other span
+                // uses up to three fixed result values.
+                stirrupParams.rTk3LnWeu[span] = results.Kinds[span] == BarKind.UoYhPEtV5;
+                for (int item = 0; item < count; item++)
+                {
+                    if (results.Kinds[span] != BarKind.UoYhPEtV5)
+                    {
+                        stirrupParams.U2ANcLx51[span][item] = GetDistributionValue(results, span, item);
+                        stirrupParams.tUPIyd25v[span][item] = GetDistributionPosition(results, span, item);
+                    }
+                    else
+                    {
+                        stirrupParams.U2ANcLx51[span][item] = values[item];
+                        // The position is count times spacing, moved by the start diameter in the
+                        // two layout modes shown. When locked without a second layer, it is also
+                        // moved by the average of the two diameters.
+                        stirrupParams.tUPIyd25v[span][item] = counts[item] * values[item];
+
+                        if (material.LayoutKind == ar.DesignMode.LYKVC0rCp || material.LayoutKind == ar.DesignMode.Default2)
+                        {
+                            stirrupParams.tUPIyd25v[span][item] = stirrupParams.tUPIyd25v[span][item] + startDiameter;
+                        }
+
+                        if (material.IsLocked == true && material.HasSecondLayer == false)
+                        {
+                            stirrupParams.tUPIyd25v[span][item] = stirrupParams.tUPIyd25v[span][item] + 0.5 * (endDiameter + startDiameter);
+                        }
+                    }
+                }
+            }
+        }
+
+        /// <summary>
+        /// Returns the 1-based span whose axis interval contains the z-midpoint of the shape's
+        /// bounding box. A point outside every interval gives 0.
+        /// </summary>
+        private int GetSpanIndex(GeometryParams geometryParams, g.CurvedRebarShape shape)
+        {
+            double[] box = REXGeomUtilityBase.GetBoundaryBox(shape.xdQAH0pTv().SkZqs7Jkb);
+            double center = 0.5 * (box[2] + box[5]);
+            for (int span = 0; span < geometryParams.sVxyBULnK; span++)
+            {
+                // The intervals are half-open, so a point exactly on an axis belongs to the span
+                // on its right. Index span+1 is valid because there is one more support than
+                // spans.
+                if (center >= geometryParams.x0hHpooSn[span] && center < geometryParams.x0hHpooSn[span + 1])
+                {
+                    return span + 1;
+                }
+            }
+
+            return 0;
+        }
+
+        /// <summary>
+        /// Gives one span number per bar point, in global coordinates. Points that fall outside
+        /// every span are skipped, so the result can be shorter than the point list.
+        /// </summary>
+        private List<short> GetSpanIndices(GeometryParams geometryParams, j6sgmnfbjbr1B7rdhEs.RebarGroup bar, TransformDbl transform)
+        {
+            List<short> spans = new List<short>();
+            for (int item = 0; item < bar.Z5Rsc501o().Count; item++)
+            {
+                double[] point = bar.Z5Rsc501o()[item].uc();
+                point = REXGeomUtilityBase.TransformSinglePt2Global(point, transform);
+                for (int span = 0; span < geometryParams.sVxyBULnK; span++)
+                {
+                    if (point[2] >= geometryParams.x0hHpooSn[span] && point[2] < geometryParams.x0hHpooSn[span + 1])
+                    {
+                        spans.Add((short)(span + 1));
+                        break;
+                    }
+                }
+            }
+
+            return spans;
+        }
+
+        private void FillShrinkageParameters(ref o.ShrinkageParams shrinkageParams, ref SortedList<int, cb1kAZVmIBuvCRGjFfB.BarNormResult> diameters, BeamReinforcement.BeamReinforcementExtension extension, ref aa.BarDatabaseAccess database, ref int index)
+        {
+            BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Vjps5psyp;
+            shrinkageParams.iMPAwmTou = material.IsLocked;
+            shrinkageParams.WhM8KlHE1 = !material.HasSecondLayer;
+            shrinkageParams.oyfi0f9Ml = material.LinkSpacing;
+            cb1kAZVmIBuvCRGjFfB.BarNormResult diameter;
+            shrinkageParams.AF1qHs1K3 = index++;
+            diameter = CreateBarNormResult(material.EndStirrups.er().nm(), material.EndBarSet, material.TopBarGroup, material.TopBarGroup, ref database);
+            diameters.Add(shrinkageParams.AF1qHs1K3, diameter);
+            shrinkageParams.xJZV3yy27 = index++;
+            diameter = CreateBarNormResult(material.EndStirrups.er().nm(), material.EndBarSet, null, null, ref database);
+            diameters.Add(shrinkageParams.xJZV3yy27, diameter);
+        }
+
+        private double GetDistributionValue(BeamDesignData.BeamResultSet results, int span, int item)
+        {
+            switch (item)
+            {
+                case 0:
+                    return results.GetPrimaryArea(span);
+                case 1:
+                    return results.GetSpecialArea(span);
+                case 2:
+                    return results.GetExtraArea(span);
+                default:
+                    return 0;
+            }
+        }
+
+        private double GetDistributionPosition(BeamDesignData.BeamResultSet results, int span, int item)
+        {
+            switch (item)
+            {
+                case 0:
+                    return results.GetClearDepth(span);
+                case 1:
+                    return results.x0hHpooSn(span);
+                case 2:
+                    return results.GetAdjustedPitch(span);
+                default:
+                    return 0;
+            }
+        }
+
+        /// <summary>
+        /// Fixed kinds give 1, 2 or 3 distributions. A parsed expression gives one distribution per
+        /// term, or 0 if parsing fails. The out lists are empty except in the parsed case.
+        /// </summary>
+        private int GetDistributionCount(BeamDesignData.BeamResultSet results, int span, out List<int> counts, out List<double> values)
+        {
+            counts = new List<int>();
+            values = new List<double>();
+            switch (results.Kinds[span])
+            {
+                case BarKind.xdQAH0pTv:
+                    return 1;
+                case BarKind.LYKVC0rCp:
+                    return 2;
+                case BarKind.SkZqs7Jkb:
+                    return 3;
+                case BarKind.UoYhPEtV5:
+                    if (results.TryParseTerms(results.BarNames[span], out counts, out values))
+                    {
+                        return counts.Count;
+                    }
+                    else
+                    {
+                        return 0;
+                    }
+
+                default:
+                    return 1;
+            }
+        }
+
+        private void FillTopBarParameters(ref WfqnBBH83Urc9Stowot.BarParameters barParams, ref SortedList<int, cb1kAZVmIBuvCRGjFfB.BarNormResult> diameters, GeometryParams geometryParams, BeamReinforcement.BeamReinforcementExtension extension, ref aa.BarDatabaseAccess database, ref int index)
+        {
+            BeamDesignData.SectionData section = extension.GetBeamData().Shear;
+            BeamDesignData data = extension.GetBeamData();
+            // The bars are laid out per span only when stirrups exist and there is more than one
+            // span. Otherwise there is one entry covering the whole beam.
+            barParams.sVxyBULnK = section.HasStirrups && extension.GetBeamData().SpanGeometry.GeomNumberSpan > 1;
+            barParams.iMPAwmTou = section.Order;
+
+            cb1kAZVmIBuvCRGjFfB.BarNormResult diameter;
+            if (barParams.sVxyBULnK)
+            {
+                barParams.WhM8KlHE1 = new int[geometryParams.sVxyBULnK];
+                barParams.tUPIyd25v = new double[geometryParams.sVxyBULnK];
+                barParams.U2ANcLx51 = new double[geometryParams.sVxyBULnK];
+                // All spans share one diameter index, so only element [0] needs to be registered.
+                int first = index++;
+                for (int span = 0; span < geometryParams.sVxyBULnK; span++)
+                {
+                    barParams.WhM8KlHE1[span] = first;
+                    if (span == 0)
+                    {
+                        barParams.tUPIyd25v[span] = section.BottomStartOffset;
+                    }
+                    else
+                    {
+                        barParams.tUPIyd25v[span] = section.SpacingOffset;
+                    }
+
+                    if (span == geometryParams.sVxyBULnK - 1)
+                    {
+                        barParams.U2ANcLx51[span] = section.BottomEndOffset;
+                    }
+                    else
+                    {
+                        barParams.U2ANcLx51[span] = section.SpacingOffset;
+                    }
+                }
+            }
+            else
+            {
+                barParams.WhM8KlHE1 = new int[] { index++ };
+                barParams.tUPIyd25v = new double[] { section.BottomStartOffset };
+                barParams.U2ANcLx51 = new double[] { section.BottomEndOffset };
+            }
+
+            diameter = CreateBarNormResult(data.Shear.TopBarInfo.er().nm(), data.Shear.TopBarItem, data.Shear.TopSection, data.Shear.TopSection, ref database);
+            diameters.Add(barParams.WhM8KlHE1[0], diameter);
+            barParams.xJZV3yy27 = section.Index;
+            if (barParams.sVxyBULnK)
+            {
+                barParams.AF1qHs1K3 = new int[geometryParams.sVxyBULnK];
+                barParams.oyfi0f9Ml = new double[geometryParams.sVxyBULnK];
+                barParams.NHFBIr390 = new double[geometryParams.sVxyBULnK];
+                int first = index++;
+                for (int span = 0; span < geometryParams.sVxyBULnK; span++)
+                {
+                    barParams.AF1qHs1K3[span] = first;
+                    if (span == 0)
+                    {
+                        barParams.oyfi0f9Ml[span] = section.TopStartOffset;
+                    }
+                    else
+                    {
+                        barParams.oyfi0f9Ml[span] = section.SpacingOffset;
+                    }
+
+                    if (span == geometryParams.sVxyBULnK - 1)
+                    {
+                        barParams.NHFBIr390[span] = section.Depth;
+                    }
+                    else
+                    {
+                        barParams.NHFBIr390[span] = section.SpacingOffset;
+                    }
+                }
+            }
+            else
+            {
+                barParams.AF1qHs1K3 = new int[] { index++ };
+                barParams.oyfi0f9Ml = new double[] { section.TopStartOffset };
+                barParams.NHFBIr390 = new double[] { section.Depth };
+            }
+
+            diameter = CreateBarNormResult(data.Shear.BottomBarInfo.er().nm(), data.Shear.BottomBarItem, data.Shear.StirrupSection, data.Shear.StirrupSection, ref database);
+            diameters.Add(barParams.AF1qHs1K3[0], diameter);
+        }
+
+        private void FillSideBarParameters(ref WfqnBBH83Urc9Stowot.BarParameters barParams, ref SortedList<int, cb1kAZVmIBuvCRGjFfB.BarNormResult> diameters, GeometryParams geometryParams, BeamReinforcement.BeamReinforcementExtension extension, ref aa.BarDatabaseAccess database, ref int index)
+        {
+            BeamDesignData.SpanArrays auxSpans = extension.GetBeamData().AuxSpanData;
+            BeamDesignData.SpanArrays spans = extension.GetBeamData().SpanData;
+            BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Vjps5psyp;
+
+            int spanCount = geometryParams.sVxyBULnK;
+            // There is one slot per support (spanCount + 1). The second family also has spanCount
+            // side slots appended after them.
+            barParams.xqS5aOyWg = new double[spanCount + 1];
+            barParams.bObOudlt4 = new double[spanCount + 1];
+            barParams.x0hHpooSn = new int[spanCount + 1];
+            barParams.QsCcUMqw8 = new int[spanCount + 1];
+            barParams.rTk3LnWeu = new double[spanCount + 1 + spanCount];
+            barParams.bqnklV84m = new double[spanCount + 1 + spanCount];
+            barParams.aix = new int[spanCount + 1 + spanCount];
+            barParams.aSWrUhpUh = new int[spanCount + 1 + spanCount];
+            for (int item = 0; item < spanCount + 1; item++)
+            {
+                if (item == 0)
+                {
+                    barParams.xqS5aOyWg[item] = auxSpans.ahj(item);
+                    barParams.bObOudlt4[item] = auxSpans.USE5L96Gt(item) - material.MiddleSpacing;
+                    // At the end supports, a negative extent is clamped to zero.
+                    if (barParams.xqS5aOyWg[item] < 0)
+                    {
+                        barParams.xqS5aOyWg[item] = 0;
+                    }
+                }
+                else if (item == spanCount)
+                {
+                    barParams.xqS5aOyWg[item] = auxSpans.FFptoGeBO(item) - material.MiddleSpacing;
+                    barParams.bObOudlt4[item] = auxSpans.ykcPgC1KY(item);
+                    if (barParams.bObOudlt4[item] < 0)
+                    {
+                        barParams.bObOudlt4[item] = 0;
+                    }
+                }
+                else
+                {
+                    barParams.xqS5aOyWg[item] = auxSpans.FFptoGeBO(item);
+                    barParams.bObOudlt4[item] = auxSpans.USE5L96Gt(item);
+                }
+
+                barParams.x0hHpooSn[item] = index++;
+                if (item < spanCount)
+                {
+                    // under span
+                    cb1kAZVmIBuvCRGjFfB.BarNormResult diameter = CreateBarNormResult(auxSpans.SpanStirrupSets[item].er().nm(), auxSpans.SpanBarSets[item], auxSpans.SpanBarGroups[item], auxSpans.SpanBarGroups[item], ref database);
+                    diameters.Add(barParams.x0hHpooSn[item], diameter);
+                    // Bar counts are divided by the bar count per layer minus one, using integer
+                    // division. A layer count of 1 would divide by zero.
+                    barParams.QsCcUMqw8[item] = auxSpans.SpanHasBars[item] ? auxSpans.SpanBarCounts[item] / (barParams.iMPAwmTou - 1) : 0;
+                }
+                else
+                {
+                    // over support
+                    cb1kAZVmIBuvCRGjFfB.BarNormResult diameter = CreateBarNormResult(auxSpans.BottomStirrupSets[item - 1].er().nm(), auxSpans.BottomBarSets[item - 1], auxSpans.BottomBarGroups[item - 1], auxSpans.BottomBarGroups[item - 1], ref database);
+                    diameters.Add(barParams.x0hHpooSn[item], diameter);
+                    barParams.QsCcUMqw8[item] = auxSpans.BottomHasBars[item - 1] ? auxSpans.BottomBarCounts[item - 1] / (barParams.iMPAwmTou - 1) : 0;
+                }
+
+                if (item == 0)
+                {
+                    barParams.rTk3LnWeu[item] = spans.ahj(item);
+                    barParams.bqnklV84m[item] = spans.USE5L96Gt(item) - material.MiddleSpacing;
+                    if (barParams.rTk3LnWeu[item] < 0)
+                    {
+                        barParams.rTk3LnWeu[item] = 0;
+                    }
+                }
+                else if (item == spanCount)
+                {
+                    barParams.rTk3LnWeu[item] = spans.FFptoGeBO(item) - material.MiddleSpacing;
+                    barParams.bqnklV84m[item] = spans.ykcPgC1KY(item);
+                    if (barParams.bqnklV84m[item] < 0)
+                    {
+                        barParams.bqnklV84m[item] = 0;
+                    }
+                }
+                else
+                {
+                    barParams.rTk3LnWeu[item] = spans.FFptoGeBO(item);
+                    barParams.bqnklV84m[item] = spans.USE5L96Gt(item);
+                }
+
+                barParams.aix[item] = index++;
+                if (item < spanCount)
+                {
+                    // under span
+                    cb1kAZVmIBuvCRGjFfB.BarNormResult diameter = CreateBarNormResult(spans.SpanStirrupSets[item].er().nm(), spans.SpanBarSets[item], spans.SpanBarGroups[item], spans.SpanBarGroups[item], ref database);
+                    diameters.Add(barParams.aix[item], diameter);
+                    barParams.aSWrUhpUh[item] = spans.SpanHasBars[item] ? spans.SpanBarCounts[item] / (barParams.xJZV3yy27 - 1) : 0;
+                }
+                else
+                {
+                    // over support
+                    cb1kAZVmIBuvCRGjFfB.BarNormResult diameter = CreateBarNormResult(spans.BottomStirrupSets[item - 1].er().nm(), spans.BottomBarSets[item - 1], spans.BottomBarGroups[item - 1], spans.BottomBarGroups[item - 1], ref database);
+                    diameters.Add(barParams.aix[item], diameter);
+                    barParams.aSWrUhpUh[item] = spans.BottomHasBars[item - 1] ? spans.BottomBarCounts[item - 1] / (barParams.xJZV3yy27 - 1) : 0;
+                }
+            }
+
+            int sideStart = spanCount + 1;
+            for (int item = 0; item < spanCount; item++)
+            {
+                barParams.rTk3LnWeu[sideStart + item] = spans.F8n8FwTg5(item);
+                barParams.bqnklV84m[sideStart + item] = spans.ahk(item);
+                barParams.aix[sideStart + item] = index++;
+                cb1kAZVmIBuvCRGjFfB.BarNormResult diameter = CreateBarNormResult(spans.BottomStirrupSets[item].er().nm(), spans.BottomBarSets[item], spans.BottomBarGroups[item], spans.BottomBarGroups[item], ref database);
+                diameters.Add(barParams.aix[sideStart + item], diameter);
+                barParams.aSWrUhpUh[sideStart + item] = spans.SideHasBars[item] ? spans.SideBarCounts[item] / (barParams.xJZV3yy27 - 1) : 0;
+            }
+        }
+
+        /// <summary>
+        /// Builds a diameter entry from a bar and optional hooks. A null hook keeps its default
+        /// angle. The steel lookup relies on the grade being found, so an unknown name reaches past
+        /// the last index.
+        /// </summary>
+        private cb1kAZVmIBuvCRGjFfB.BarNormResult CreateBarNormResult(string steelName, Llf2nPiAyIfAQWc1DUh.BarItem bar, Hr6qgUisT4ZU0cDkE3X.HookItem startHook, Hr6qgUisT4ZU0cDkE3X.HookItem endHook, ref aa.BarDatabaseAccess database)
+        {
+            cb1kAZVmIBuvCRGjFfB.BarNormResult result = default(cb1kAZVmIBuvCRGjFfB.BarNormResult);
+            result.LYKVC0rCp = bar.TwHO7XO0H();
+            if (null != startHook)
+            {
+                result.oieiDr9xW = G44v9PA8bDZSgeeWhDx.AngleConverter.xdQAH0pTv(startHook.nt());
+            }
+
+            if (null != endHook)
+            {
+                result.lo = G44v9PA8bDZSgeeWhDx.AngleConverter.xdQAH0pTv(endHook.nt());
+            }
+
+            result.xdQAH0pTv = steelName;
+            result.rNLmb31dE = bar;
+            result.Cl6MNZXno = startHook;
+            result.RjVu2Cc5d = endHook;
+            int steelIndex = FindSteelIndex(result.xdQAH0pTv, ref database);
+            // The surface type is read from the first diameter of the grade, so every size of that
+            // grade is assumed to share it.
+            bool isRibbed = 0 == ((IBarNormDbAccess)database.goAfWmCyG).GetSteelDiam_IsPlain(steelIndex, 0);
+            result.UoYhPEtV5 = database.yyRHqb27t(result.xdQAH0pTv, isRibbed, result.LYKVC0rCp, result.oieiDr9xW);
+            result.SkZqs7Jkb = database.yyRHqb27t(result.xdQAH0pTv, isRibbed, result.LYKVC0rCp, result.oieiDr9xW);
+            result.mxwHl4KSY = database.gd(result.xdQAH0pTv, isRibbed, result.LYKVC0rCp, result.oieiDr9xW);
+            result.C0ZNNIVp3 = database.gd(result.xdQAH0pTv, isRibbed, result.LYKVC0rCp, result.lo);
+            return result;
+        }
+
+        private static bool ReadExistingBars(BeamReinforcement.BeamReinforcementExtension extension, GeometryParams geometryParams, DataGeometry geometry, out List<lphrHRVuSGxF25rmu2c.BarHookData> hooks, out List<crnrCWVW9xnF9iSe12N.RebarPlacement> placements, out List<List<ypse8tVX02erRgFrCIm.BarGroup>> groups, out List<HkOaqPim8jmT3caNK9r.NamedItem> materials, out List<g.CurvedRebarShape> shapes, out List<cflgANASj3RaLD0PGIJ.DetailInfo> details)
+        {
+            TransformDbl transform = new TransformDbl();
+            transform.BasisX = new double[] {
+                0,
+                1,
+                0
+            };
+            transform.BasisY = new double[] {
+                0,
+                0,
+                1
+            };
+            transform.BasisZ = new double[] {
+                1,
+                0,
+                0
+            };
+            // Unless the first support has the flagged connection, the frame origin is moved back
+            // by the outline's third coordinate.
+            if (((tPKDE1qHLXUdk503G92.SupportConnectFlags[])geometryParams.bqnklV84m)[0] != tPKDE1qHLXUdk503G92.SupportConnectFlags.SkZqs7Jkb)
+            {
+                transform.Origin = new double[] {
+                    -geometry.OutlineContur[2],
+                    0.5 * geometryParams.WhM8KlHE1,
+                    geometryParams.oyfi0f9Ml
+                };
+            }
+            else
+            {
+                transform.Origin = new double[] {
+                    0,
+                    0.5 * geometryParams.WhM8KlHE1,
+                    geometryParams.oyfi0f9Ml
+                };
+            }
+
+            return ReadExistingBarsWithTransform(extension, geometryParams, geometry, transform, out hooks, out placements, out groups, out materials, out shapes, out details);
+        }
+
+        private static bool ReadExistingBarsWithTransform(BeamReinforcement.BeamReinforcementExtension extension, GeometryParams geometryParams, DataGeometry geometry, TransformDbl transform, out List<lphrHRVuSGxF25rmu2c.BarHookData> hooks, out List<crnrCWVW9xnF9iSe12N.RebarPlacement> placements, out List<List<ypse8tVX02erRgFrCIm.BarGroup>> groups, out List<HkOaqPim8jmT3caNK9r.NamedItem> materials, out List<g.CurvedRebarShape> shapes, out List<cflgANASj3RaLD0PGIJ.DetailInfo> details)
+        {
+            ImportSession session = new ImportSession();
+            IRConcrBeam beam = (IRConcrBeam)session.hn();
+            IRConcrSteel steel = beam.Steel;
+            REX.Common.Robot.RobotReinfSettings settings = new REX.Common.Robot.RobotReinfSettings();
+            settings.LongSteelName = steel.get_SelectedName(IRConcrSteelType.I_CST_LONGITUDINAL);
+            settings.TranSteelName = steel.get_SelectedName(IRConcrSteelType.I_CST_TRANSVERSAL);
+            session = new ImportSession((RobotApplication)extension.Robot.RobotApplication, settings);
+            butl.RCReinforcement beamReinforcement = (butl.RCReinforcement)beam.Reinforcement;
+            butl.RCReinforcingBars bars = beamReinforcement.Bars;
+            hooks = new List<lphrHRVuSGxF25rmu2c.BarHookData>();
+            placements = new List<crnrCWVW9xnF9iSe12N.RebarPlacement>();
+            groups = new List<List<ypse8tVX02erRgFrCIm.BarGroup>>();
+            materials = new List<HkOaqPim8jmT3caNK9r.NamedItem>();
+            shapes = new List<g.CurvedRebarShape>();
+            details = new List<cflgANASj3RaLD0PGIJ.DetailInfo>();
+            if (bars.Count > 0)
+            {
+                extension.System.SystemBase.Tools.Prograss.Steps = bars.Count + 8;
+                var steelItem = new HkOaqPim8jmT3caNK9r.NamedItem();
+                steelItem.mIQqAVAaW = settings.TranSteelStrength;
+                steelItem.cRIhevV2s(settings.TranSteelName);
+                materials.Add(steelItem);
+                steelItem = new HkOaqPim8jmT3caNK9r.NamedItem();
+                steelItem.mIQqAVAaW = settings.LongSteelStrength;
+                steelItem.cRIhevV2s(settings.LongSteelName);
+                materials.Add(steelItem);
+                extension.System.SystemBase.Tools.Prograss.Step();
+                var groupBuilder = new RebarGrouping.RebarGroupBuilder();
+                List<j6sgmnfbjbr1B7rdhEs.RebarGroup> rebarGroups = groupBuilder.GroupBars(beamReinforcement, (IRConcrReinforcingBars)bars);
+                REX.Common.Robot.Reinforcement.eRobotRnfShapeCode shapeCode = session.ShW2tLvdw();
+                var reader = new JH6gXwfFRKgL4h45QlT.l7R9HyfNxUQQKjBRIK2(shapeCode, settings, transform);
+
+                reader.MjXE6UGtY(ref rebarGroups, out hooks, out placements, out groups, out shapes, out details);
+
+                extension.System.SystemBase.Tools.Prograss.Step();
+            }
+
+            // The result comes from the host bar count, whether or not the grouping ran.
+            return beam.Reinforcement.Bars.Count > 0;
+        }
+
+        public static bool ApplyReinforcement(BeamReinforcement.BeamReinforcementExtension extension, ImportSession session, DataGeometry geometry, ref BeamDesignData.AnchorageData anchorage)
+        {
+            GeometryParams geometryParams = BuildGeometryParams(extension);
+            List<lphrHRVuSGxF25rmu2c.BarHookData> hooks;
+            List<crnrCWVW9xnF9iSe12N.RebarPlacement> placements;
+            List<List<ypse8tVX02erRgFrCIm.BarGroup>> groups;
+            List<g.CurvedRebarShape> shapes;
+            List<cflgANASj3RaLD0PGIJ.DetailInfo> details;
+            List<HkOaqPim8jmT3caNK9r.NamedItem> materials;
+            anchorage.SetEnabled(ReadExistingBars(extension, geometryParams, geometry, out hooks, out placements, out groups, out materials, out shapes, out details));
+
+            if (anchorage.IsEnabled() == true)
+            {
+                anchorage.SetEnabled(true);
+                foreach (g.CurvedRebarShape shape in shapes)
+                {
+                    anchorage.FFptoGeBO().Add(shape);
+                    anchorage.GetSupports().Add(new ExportItems.ContourSegments());
+                }
+
+                foreach (cflgANASj3RaLD0PGIJ.DetailInfo detail in details)
+                {
+                    anchorage.GetNodes().Add(detail);
+                }
+
+                foreach (List<ypse8tVX02erRgFrCIm.BarGroup> group in groups)
+                {
+                    var segments = new ExportItems.ContourSegments(group.ToArray());
+                    anchorage.GetElements().Add(segments);
+                }
+
+                // copy rebar coordinates
+                if (anchorage.FFptoGeBO().Count == hooks.Count)
+                {
+                    for (int item = 0; item < hooks.Count; item++)
+                    {
+                        lphrHRVuSGxF25rmu2c.BarHookData hook = hooks[item];
+                        anchorage.FFptoGeBO()[item].LYKVC0rCp(hook);
+                    }
+                }
+
+                if (anchorage.GetNodes().Count == placements.Count)
+                {
+                    for (int item = 0; item < placements.Count; item++)
+                    {
+                        crnrCWVW9xnF9iSe12N.RebarPlacement placement = placements[item];
+                        double[] direction = new double[]
+                        {
+                            0,
+                            0,
+                            1
+                        };
+                        // Every placement's direction is set to global Z.
+                        placement.RjVu2Cc5d = direction;
+                        anchorage.GetNodes()[item].UoYhPEtV5(placement);
+                    }
+                }
+            }
+
+            return anchorage.IsEnabled();
+        }
+
+        /// <summary>
+        /// Fills the table from the bars that were read in. It returns false, leaving the table
+        /// empty, when there is no anchorage data.
+        /// </summary>
+        public bool BuildBarTable(string barLabel, string stirrupLabel)
+        {
+            var extension = (BeamReinforcement.BeamReinforcementExtension)ThisExtension;
+            BeamDesignData data = extension.GetBeamData();
+            if (null != data.Calculations)
+            {
+                data.Calculations.Entries.Clear();
+            }
+            else
+            {
+                data.Calculations = new BeamDesignData.CalculationCache();
+            }
+
+            if (null != data.Anchorage && true == data.Anchorage.IsEnabled())
+            {
+                // longitudinal bars
+                if (data.Anchorage.FFptoGeBO().Count > 0)
+                {
+                    for (int item = 0; item < data.Anchorage.FFptoGeBO().Count; item++)
+                    {
+                        g.CurvedRebarShape shape = data.Anchorage.FFptoGeBO()[item];
+                        var entry = new BeamDesignData.Descriptor();
+                        entry.Value = shape.Cl6MNZXno;
+                        entry.Label = barLabel;
+                        // The category first shows the diameter in millimetres (0.012 becomes
+                        // "12"). It is replaced by the table name when a bar within 0.001 m has a
+                        // grade of the same name.
+                        double diameter = shape.xdQAH0pTv().C0ZNNIVp3 * 1000;
+                        entry.Category = diameter.ToString();
+                        string steelName = shape.xdQAH0pTv().mxwHl4KSY;
+                        diameter = shape.xdQAH0pTv().C0ZNNIVp3;
+                        foreach (Llf2nPiAyIfAQWc1DUh.BarItem bar in data.Results.GetSections())
+                        {
+                            if (Math.Abs(bar.TwHO7XO0H() - diameter) < 0.001)
+                            {
+                                foreach (j.MaterialItem material in bar.tb())
+                                {
+                                    if (material.er().nm() == steelName)
+                                    {
+                                        entry.Category = bar.pddVWRpbL();
+                                        break;
+                                    }
+                                }
+                            }
+                        }
+
+                        entry.Key = steelName;
+                        if (item < data.Anchorage.GetSupports().Count && null != data.Anchorage.GetSupports()[item] && data.Anchorage.GetSupports()[item].jbspHMLw5() > 0)
+                        {
+                            ypse8tVX02erRgFrCIm.BarGroup[] barGroups = data.Anchorage.GetSupports()[item].RjVu2Cc5d();
+                            for (int group = 0; group < data.Anchorage.GetSupports()[item].jbspHMLw5(); group++)
+                            {
+                                entry.Priority += barGroups[group].oieiDr9xW;
+                            }
+
+                            entry.Weight = barGroups[0].UoYhPEtV5;
+                        }
+                        else
+                        {
+                            entry.Priority = 1;
+                            entry.Weight = 0;
+                        }
+
+                        data.Calculations.Entries.Add(entry);
+                    }
+                }
+
+                // transverse stirrups
+                if (data.Anchorage.GetNodes().Count > 0)
+                {
+                    for (int item = 0; item < data.Anchorage.GetNodes().Count; item++)
+                    {
+                        cflgANASj3RaLD0PGIJ.DetailInfo detail = data.Anchorage.GetNodes()[item];
+                        var entry = new BeamDesignData.Descriptor();
+                        entry.Value = detail.Cl6MNZXno;
+                        entry.Label = stirrupLabel;
+                        double diameter = detail.SkZqs7Jkb().xEx8nlQ3u * 1000;
+                        entry.Category = diameter.ToString();
+                        string steelName = detail.SkZqs7Jkb().gsUE9OLJM;
+                        diameter = detail.SkZqs7Jkb().xEx8nlQ3u;
+                        foreach (Llf2nPiAyIfAQWc1DUh.BarItem bar in data.Results.GetSections())
+                        {
+                            if (Math.Abs(bar.TwHO7XO0H() - diameter) < 0.001)
+                            {
+                                foreach (j.MaterialItem material in bar.tb())
+                                {
+                                    if (material.er().nm() == steelName)
+                                    {
+                                        entry.Category = bar.pddVWRpbL();
+                                        break;
+                                    }
+                                }
+                            }
+                        }
+
+                        entry.Key = steelName;
+                        if (data.Anchorage.GetElements()[item] != null && data.Anchorage.GetElements()[item].jbspHMLw5() > 0)
+                        {
+                            ypse8tVX02erRgFrCIm.BarGroup[] barGroups = data.Anchorage.GetElements()[item].RjVu2Cc5d();
+                            for (int group = 0; group < data.Anchorage.GetElements()[item].jbspHMLw5(); group++)
+                            {
+                                entry.Priority += barGroups[group].oieiDr9xW;
+                            }
+
+                            int middle;
+                            // Picks a group near the middle. For example, 5 groups gives
+                            // round(2.44) = 2 and 1 group gives 0. The range check keeps an empty
+                            // array at 0.
+                            middle = (int)Math.Round(barGroups.Length / 2.05);
+                            if (middle < 0 || middle > barGroups.Length - 1)
+                            {
+                                middle = 0;
+                            }
+
+                            entry.Weight = barGroups[middle].UoYhPEtV5;
+                        }
+                        else
+                        {
+                            entry.Priority = 1;
+                            entry.Weight = 0;
+                        }
+
+                        data.Calculations.Entries.Add(entry);
+                    }
+                }
+
+                return true;
+            }
+            else
+            {
+                return false;
+            }
+        }
+
+        private bool SetupReinfSettings(BeamReinforcement.BeamReinforcementExtension extension, bool hasData)
+        {
+            reinfSettings = new REX.Common.Robot.RobotReinfSettings();
+            if (extension.ExtensionContext.Control.RunContext == "RCad")
+            {
+                REXContext context = ThisExtension.ThisApplication.Context2;
+                reinfSettings.Read(ref context);
+                reinfSettings.BarDbName = extension.GetBeamData().DesignNote;
+                reinfSettings.ShapeDbName = extension.GetBeamData().SourceName;
+                reinfSettings.ReinfCode = extension.GetBeamData().Remarks;
+                reinfSettings.CultureInfoName = "";
+
+                // The object is marked as reinforcement only when saved data exists and some bar
+                // set is enabled.
+                if (true == hasData && (true == extension.GetBeamData().LoadCases.GetEnabled() || true == extension.GetBeamData().Anchorage.IsEnabled()))
+                {
+                    reinfSettings.IsReinfObject = true;
+                }
+                else
+                {
+                    reinfSettings.IsReinfObject = false;
+                }
+
+                reinfSettings.Write(ref context);
+                if (false == hasData)
+                {
+                    extension.GetBeamData().LoadCases.SetEnabled(false);
+                }
+
+                return true;
+            }
+
+            return false;
+        }
+
+        private bool TryExportToRcad(GeometryParams geometryParams, QEAnKuHbdfbsxDhXJaY.StirrupParameters stirrupParams, WfqnBBH83Urc9Stowot.BarParameters barParams, o.ShrinkageParams shrinkageParams, ExportModels.ReinforcementObject reinforcement, REX.Common.Robot.RobotReinfSettings settings, BeamReinforcement.BeamReinforcementExtension extension)
+        {
+            if (extension.ExtensionContext.Control.RunContext == "RCad")
+            {
+                extension.System.SystemBase.Tools.Prograss.Show(0);
+                extension.System.SystemBase.Tools.Prograss.Header = Texts.ProgressHeader();
+                extension.System.SystemBase.Tools.Prograss.Text = Texts.ProgressGenerated();
+                REXContext context = ThisExtension.ThisApplication.Context2;
+                settings.Read(ref context);
+                var parameters = new SortedList();
+                geometryParams.D7E1l1TmC = settings.FormworkOnly;
+                parameters.Add("GEOMPARAM", geometryParams);
+                parameters.Add("STIRPARAM", stirrupParams);
+                parameters.Add("BARPARAM", barParams);
+                parameters.Add("SHRINKPARAM", shrinkageParams);
+                parameters.Add("REINFOBJ", reinforcement);
+
+                var export = new RcadDrawingExport.DrawingExportExtension(extension);
+                export.ExportToRcad(parameters);
+                return true;
+            }
+            else
+            {
+                return false;
+            }
+        }
+
+        bool ExtensionCommands.IRebarExtension.OnClear()
+        {
+            return true;
+        }
+
+        void ExtensionCommands.IRebarExtension.OnDataBack()
+        {
+            var extension = (BeamReinforcement.BeamReinforcementExtension)ThisExtension;
+            extension.GetBeamData().Geometry.Reset();
+            extension.GetBeamData().Vjps5psyp.Reset();
+            extension.GetBeamData().MrpBuHOAT.Reset();
+            extension.GetBeamData().Shear.Reset();
+            extension.GetBeamData().SpanData.Reset();
+            extension.GetBeamData().AuxSpanData.Reset();
+            extension.GetBeamData().ExtraSpans.Reset();
+        }
+
+        /// <summary>
+        /// The loops in CreateFamilies step through these values with ++, so they must stay
+        /// consecutive: 0 to 4 for longitudinal bars and 5 to 6 for transverse bars.
+        /// </summary>
+        private enum ReinforcementStage
+        {
+            TopLongitudinal = 0,
+            BottomLongitudinal = 1,
+            TopSupport = 2,
+            BottomSupport = 3,
+            SideBars = 4,
+            Stirrups = 5,
+            Ties = 6,
+        }
+    }
+}

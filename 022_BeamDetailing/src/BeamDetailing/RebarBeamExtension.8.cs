@@ -1,0 +1,597 @@
+namespace BeamDetailing
+{
+    using ar;
+    using BarLists;
+    using BeamDesign;
+    using BeamReinforcement;
+    using cflgANASj3RaLD0PGIJ;
+    using crnrCWVW9xnF9iSe12N;
+    using ExportItems;
+    using ExportModels;
+    using ExtensionCommands;
+    using g;
+    using Hr6qgUisT4ZU0cDkE3X;
+    using j;
+    using Llf2nPiAyIfAQWc1DUh;
+    using lphrHRVuSGxF25rmu2c;
+    using ProgramSources;
+    using REX.Common;
+    using REX.ContentGenerator.Converters;
+    using REX.ContentGenerator.Families;
+    using System;
+    using System.Collections.Generic;
+    using VT58JUVsLhiW5Fqc27u;
+
+    internal partial class RebarBeamExtension : REXExtensionObject, IExtensionCommand
+    {
+        /// <summary>
+        /// Converts the bars of the given reinforcement object to REX rebar families.
+        /// </summary>
+        /// <param name="Elev">Reinforcement object with bars</param>
+        /// <param name="REXReinfBeamLayout">Steel parameters</param>
+        /// <param name="GUID">GUID of the reinforcement</param>
+        private Boolean ExportRebarSchedule(
+            ReinforcementObject Elev,
+            SteelParameters REXReinfBeamLayout,
+            string GUID)
+        {
+            // Both export methods follow the same pattern: one builder per call, many bars created
+            // through it, then a single tsk.xdQAH0pTv() at the end. Any early return between
+            // creating the builder and that final call would skip it.
+            BeamReinforcementExtension rexExtension = (BeamReinforcementExtension)ThisExtension;
+
+            BeamDesignData REXDocumentData = rexExtension.GetBeamData();
+
+            // utility class for reinforcement editing
+            RebarFamilyBuilder tsk = new RebarFamilyBuilder(GUID, ((global::SourceAdapters.IOperationGuard)BarLookup).LZwvkyNhs());
+
+            // REX family converter
+            REXFamilyConverter converter = new REXFamilyConverter();
+            converter.Settings.DatabaseAccess = EDBAccess.Full;
+            REXRebarBarTypeDescription desc = new REXRebarBarTypeDescription(((ProgramSource)BarLookup).nwnIcXHny());
+            desc.Directory = ((global::SourceAdapters.IOperationGuard)BarLookup).LZwvkyNhs();
+            REXFamilyType_RebarBarType family = null;
+            REXFamilyType_RebarHook hookStart = null;
+            REXFamilyType_RebarHook hookEnd = null;
+
+            BarItem barType = null;
+            MaterialItem standard = null;
+            HookItem barShape = null;
+
+            // Each bar group looks up its family only on its first bar (index 0) and reuses that
+            // family and hook pair for every later bar in the group. This assumes all bars of one
+            // group share bar size and steel. A bar of a different size later in the same group
+            // still gets the first bar's family.
+            if (Elev.xJZV3yy27 != null)
+            {
+                // FSUP holds the Cl6MNZXno value of the previous bar and is passed to the builder
+                // with the next one. The first bar gets an empty string. The chain restarts at
+                // every group, so bars are only ever linked to a predecessor in the same array.
+                string FSUP = "";
+
+                // The loop runs to Elev.iMPAwmTou, not to the array length. A count larger than
+                // xJZV3yy27 throws IndexOutOfRangeException, and a smaller one silently skips the
+                // trailing bars.
+                for (int i = 0; i < Elev.iMPAwmTou; i++)
+                {
+                    DetailInfo MyBarIn = new DetailInfo(Elev.xJZV3yy27[i]);
+                    RebarPlacement DMI = MyBarIn.SkZqs7Jkb();
+
+                    if (i == 0)
+                    {
+                        // barType and barShape are indexed by the bar's own mjGxX9gfX, so that
+                        // index must be valid for REXReinfBeamLayout.xJZV3yy27. barShape is
+                        // assigned in every group but never read afterwards in this method.
+                        barType = REXReinfBeamLayout.xJZV3yy27[DMI.mjGxX9gfX].rNLmb31dE as BarItem;
+                        standard = REXDocumentData.Vjps5psyp.agv;
+                        barShape = REXReinfBeamLayout.xJZV3yy27[DMI.mjGxX9gfX].Cl6MNZXno as HookItem;
+
+                        // search for the REX family / type with the given bar properties
+                        desc.Steel = standard.er().nm();
+                        desc.BarSize = barType.pddVWRpbL();
+
+                        // GetFamily can return a type other than REXFamilyType_RebarBarType, in
+                        // which case the as-cast leaves family null. That null is passed on to the
+                        // builder unchecked.
+                        REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
+                        family = tmp as REXFamilyType_RebarBarType;
+                        // Fresh, empty hook objects are created per group and filled by the
+                        // builder (QDMWQDanu / EjqDPSdW5) before each bar is created. Because they
+                        // are shared, the hooks set for one bar are the starting state for the
+                        // next bar in the same group.
+                        hookStart = new REXFamilyType_RebarHook();
+                        hookEnd = new REXFamilyType_RebarHook();
+                    }
+
+                    tsk.QDMWQDanu(MyBarIn, hookStart, hookEnd);
+
+                    // Only this group passes a flag, which is true whenever the design mode is
+                    // anything other than DesignMode.Default2. The second group uses UoYhPEtV5
+                    // with no such flag.
+                    tsk.oieiDr9xW(MyBarIn, family, hookStart, hookEnd, FSUP, (rexExtension.GetBeamData().Vjps5psyp.rcUMBF9tL != DesignMode.Default2));
+                    // Bars are recorded in the design data only after the builder has processed
+                    // them. The recorded object therefore carries the identifier (Cl6MNZXno) that
+                    // the builder assigned.
+                    REXDocumentData.LoadCases.di3IaWYCS().Add(MyBarIn);
+                    FSUP = MyBarIn.Cl6MNZXno;
+                }
+            }
+
+            if (Elev.QsCcUMqw8 != null)
+            {
+                string FSUN = "";
+
+                for (int i = 0; i < Elev.bqnklV84m; i++)
+                {
+                    DetailInfo MyBarIn = new DetailInfo(Elev.QsCcUMqw8[i]);
+                    RebarPlacement DMI = MyBarIn.SkZqs7Jkb();
+
+                    if (i == 0)
+                    {
+                        // The second group reads its bar type from REXReinfBeamLayout.xJZV3yy27,
+                        // the same array used for the first group, but takes its steel from
+                        // Z9dFAH1pp instead of agv.
+                        barType = REXReinfBeamLayout.xJZV3yy27[DMI.mjGxX9gfX].rNLmb31dE as BarItem;
+                        standard = REXDocumentData.Vjps5psyp.Z9dFAH1pp;
+                        barShape = REXReinfBeamLayout.xJZV3yy27[DMI.mjGxX9gfX].Cl6MNZXno as HookItem;
+
+                        // search for the REX family / type with the given bar properties
+                        desc.Steel = standard.er().nm();
+                        desc.BarSize = barType.pddVWRpbL();
+
+                        REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
+                        family = tmp as REXFamilyType_RebarBarType;
+                        hookStart = new REXFamilyType_RebarHook();
+                        hookEnd = new REXFamilyType_RebarHook();
+                    }
+
+                    tsk.QDMWQDanu(MyBarIn, hookStart, hookEnd);
+
+                    tsk.UoYhPEtV5(MyBarIn, family, hookStart, hookEnd, FSUN);
+                    REXDocumentData.LoadCases.FFptoGeBO().Add(MyBarIn);
+                    FSUN = MyBarIn.Cl6MNZXno;
+                }
+            }
+
+            if (Elev.NHFBIr390 != null)
+            {
+                // For jagged groups, the outer count comes from the array itself, but the inner
+                // count is one shared field (oyfi0f9Ml here, tUPIyd25v below). Every row must hold
+                // at least that many bars.
+                for (int vi = Elev.NHFBIr390.GetLength(0), i = 0; i < vi; i++)
+                {
+                    // Each row becomes one list, and the ID chain resets per row, so links between
+                    // bars never cross rows.
+                    List<CurvedRebarShape> barLayer = new List<CurvedRebarShape>();
+
+                    string ID = "";
+
+                    for (int j = 0; j < Elev.oyfi0f9Ml; j++)
+                    {
+                        CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.NHFBIr390[i][j]);
+                        BarHookData DMI = MyBarIn.xdQAH0pTv();
+
+                        if (j == 0)
+                        {
+                            barType = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].rNLmb31dE as BarItem;
+                            standard = REXDocumentData.Shear.afp;
+                            barShape = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].Cl6MNZXno as HookItem;
+
+                            // search for the REX family / type with the given bar properties
+                            desc.Steel = standard.er().nm();
+                            desc.BarSize = barType.pddVWRpbL();
+
+                            REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
+                            family = tmp as REXFamilyType_RebarBarType;
+                            hookStart = new REXFamilyType_RebarHook();
+                            hookEnd = new REXFamilyType_RebarHook();
+                        }
+
+                        tsk.EjqDPSdW5(MyBarIn, hookStart, hookEnd);
+
+                        tsk.Cl6MNZXno(MyBarIn, family, hookStart, hookEnd, ID);
+                        barLayer.Add(MyBarIn);
+                        ID = MyBarIn.Cl6MNZXno;
+                    }
+
+                    // Rows are added even when the inner count is zero, which records an empty
+                    // list for that row.
+                    REXDocumentData.LoadCases.F8n8FwTg5().Add(barLayer);
+                }
+            }
+
+            if (Elev.U2ANcLx51 != null)
+            {
+                for (int vi = Elev.U2ANcLx51.GetLength(0), i = 0; i < vi; i++)
+                {
+                    List<CurvedRebarShape> barLayer = new List<CurvedRebarShape>();
+
+                    string ID = "";
+
+                    for (int j = 0; j < Elev.tUPIyd25v; j++)
+                    {
+                        CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.U2ANcLx51[i][j]);
+                        BarHookData DMI = MyBarIn.xdQAH0pTv();
+
+                        if (j == 0)
+                        {
+                            barType = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].rNLmb31dE as BarItem;
+                            standard = REXDocumentData.Shear.afq;
+                            barShape = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].Cl6MNZXno as HookItem;
+
+                            // search for the REX family / type with the given bar properties
+                            desc.Steel = standard.er().nm();
+                            desc.BarSize = barType.pddVWRpbL();
+
+                            REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
+                            family = tmp as REXFamilyType_RebarBarType;
+                            hookStart = new REXFamilyType_RebarHook();
+                            hookEnd = new REXFamilyType_RebarHook();
+                        }
+
+                        tsk.EjqDPSdW5(MyBarIn, hookStart, hookEnd);
+
+                        tsk.Cl6MNZXno(MyBarIn, family, hookStart, hookEnd, ID);
+                        barLayer.Add(MyBarIn);
+                        ID = MyBarIn.Cl6MNZXno;
+                    }
+
+                    REXDocumentData.LoadCases.UjWyWwCQJ().Add(barLayer);
+                }
+            }
+
+            if (Elev.xqS5aOyWg != null)
+            {
+                // Row count and per-row bar counts come from Elev.ln, not from xqS5aOyWg. Both
+                // must agree in length, and ln[i] must not exceed the row's length.
+                for (int i = 0; i < Elev.ln.Length; i++)
+                {
+                    List<CurvedRebarShape> barLayer = new List<CurvedRebarShape>();
+
+                    string ID = "";
+
+                    for (int j = 0; j < Elev.ln[i]; j++)
+                    {
+                        CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.xqS5aOyWg[i][j]);
+                        BarHookData DMI = MyBarIn.xdQAH0pTv();
+
+                        if (j == 0)
+                        {
+                            // The span lookup fills all three out values, but barType and barShape
+                            // are overwritten on the next lines. Only standard is kept from it.
+                            // The boolean is true here and false for the SpanData rows below.
+                            REXDocumentData.AuxSpanData.Vjps5psyp(i, true, out barType, out standard, out barShape);
+
+                            barType = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].rNLmb31dE as BarItem;
+                            barShape = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].Cl6MNZXno as HookItem;
+
+                            // search for the REX family / type with the given bar properties
+                            desc.Steel = standard.er().nm();
+                            desc.BarSize = barType.pddVWRpbL();
+
+                            REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
+                            family = tmp as REXFamilyType_RebarBarType;
+                            hookStart = new REXFamilyType_RebarHook();
+                            hookEnd = new REXFamilyType_RebarHook();
+                        }
+
+                        tsk.EjqDPSdW5(MyBarIn, hookStart, hookEnd);
+
+                        tsk.Cl6MNZXno(MyBarIn, family, hookStart, hookEnd, ID);
+                        barLayer.Add(MyBarIn);
+                        ID = MyBarIn.Cl6MNZXno;
+                    }
+
+                    REXDocumentData.LoadCases.HnnH5kMdH().Add(barLayer);
+                }
+            }
+
+            if (Elev.bObOudlt4 != null)
+            {
+                for (int i = 0; i < Elev.rTk3LnWeu.Length; i++)
+                {
+                    List<CurvedRebarShape> barLayer = new List<CurvedRebarShape>();
+
+                    string ID = "";
+
+                    for (int j = 0; j < Elev.rTk3LnWeu[i]; j++)
+                    {
+                        CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.bObOudlt4[i][j]);
+                        BarHookData DMI = MyBarIn.xdQAH0pTv();
+
+                        if (j == 0)
+                        {
+                            REXDocumentData.SpanData.Vjps5psyp(i, false, out barType, out standard, out barShape);
+
+                            barType = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].rNLmb31dE as BarItem;
+                            barShape = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].Cl6MNZXno as HookItem;
+
+                            // search for the REX family / type with the given bar properties
+                            desc.Steel = standard.er().nm();
+                            desc.BarSize = barType.pddVWRpbL();
+
+                            REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
+                            family = tmp as REXFamilyType_RebarBarType;
+                            hookStart = new REXFamilyType_RebarHook();
+                            hookEnd = new REXFamilyType_RebarHook();
+                        }
+
+                        tsk.EjqDPSdW5(MyBarIn, hookStart, hookEnd);
+
+                        tsk.Cl6MNZXno(MyBarIn, family, hookStart, hookEnd, ID);
+                        barLayer.Add(MyBarIn);
+                        ID = MyBarIn.Cl6MNZXno;
+                    }
+
+                    REXDocumentData.LoadCases.oHWYW8Iuo().Add(barLayer);
+                }
+            }
+
+            if (Elev.D7E1l1TmC != null)
+            {
+                string ID = "";
+
+                for (int j = 0; j < Elev.aSWrUhpUh; j++)
+                {
+                    // This group is a flat array, so its bars form a single ID chain and are
+                    // recorded one by one rather than as lists.
+                    CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.D7E1l1TmC[j]);
+                    BarHookData DMI = MyBarIn.xdQAH0pTv();
+
+                    if (j == 0)
+                    {
+                        barType = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].rNLmb31dE as BarItem;
+                        standard = REXDocumentData.Vjps5psyp.qpf6Y12Tg;
+                        barShape = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].Cl6MNZXno as HookItem;
+
+                        // search for the REX family / type with the given bar properties
+                        desc.Steel = standard.er().nm();
+                        desc.BarSize = barType.pddVWRpbL();
+
+                        REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
+                        family = tmp as REXFamilyType_RebarBarType;
+                        hookStart = new REXFamilyType_RebarHook();
+                        hookEnd = new REXFamilyType_RebarHook();
+                    }
+
+                    tsk.EjqDPSdW5(MyBarIn, hookStart, hookEnd);
+
+                    tsk.Cl6MNZXno(MyBarIn, family, hookStart, hookEnd, ID);
+                    REXDocumentData.LoadCases.gcWuvp7yU().Add(MyBarIn);
+                    ID = MyBarIn.Cl6MNZXno;
+                }
+            }
+
+            // Contour groups are copied into the design data without passing through the builder.
+            // Null rows are skipped entirely, while null entries inside a row are kept as null
+            // placeholders, so positions within a row are preserved.
+            if (Elev.WhM8KlHE1 != null)
+            {
+                for (int i = 0; i < Elev.WhM8KlHE1.Length; i++)
+                {
+                    if (Elev.WhM8KlHE1[i] != null)
+                    {
+                        List<ContourSegments> rebarLayer = new List<ContourSegments>();
+
+                        for (int j = 0; j < Elev.WhM8KlHE1[i].Length; j++)
+                        {
+                            ContourSegments Rebar = null;
+
+                            if (Elev.WhM8KlHE1[i][j] != null)
+                            {
+                                Rebar = new ContourSegments(Elev.WhM8KlHE1[i][j]);
+                            }
+
+                            rebarLayer.Add(Rebar);
+                        }
+
+                        REXDocumentData.LoadCases.pCCx9cPiE().Add(rebarLayer);
+                    }
+                }
+            }
+
+            if (Elev.P3DD2xq4W != null)
+            {
+                for (int i = 0; i < Elev.P3DD2xq4W.Length; i++)
+                {
+                    if (Elev.P3DD2xq4W[i] != null)
+                    {
+                        List<ContourSegments> rebarLayer = new List<ContourSegments>();
+
+                        for (int j = 0; j < Elev.P3DD2xq4W[i].Length; j++)
+                        {
+                            ContourSegments Rebar = null;
+
+                            if (Elev.P3DD2xq4W[i][j] != null)
+                            {
+                                Rebar = new ContourSegments(Elev.P3DD2xq4W[i][j]);
+                            }
+
+                            rebarLayer.Add(Rebar);
+                        }
+
+                        REXDocumentData.LoadCases.ykcPgC1KY().Add(rebarLayer);
+                    }
+                }
+            }
+
+            // This final builder call runs once after all groups, including when every group array
+            // is null. The method returns true whatever the family lookups produced.
+            tsk.xdQAH0pTv();
+            return true;
+        }
+
+        /// <summary>
+        /// Converts the anchorage bars to REX rebar families.
+        /// </summary>
+        /// <param name="REXReinfBeamLayout">Steel parameters</param>
+        private Boolean ExportRebarFamilies(SteelParameters REXReinfBeamLayout)
+        {
+            // This overload uses the GUID supplied by BarLookup.wi().
+            return ExportRebarFamiliesTo(REXReinfBeamLayout, BarLookup.wi());
+        }
+        
+        /// <summary>
+        /// Converts the anchorage bars to REX rebar families.
+        /// </summary>
+        /// <param name="REXReinfBeamLayout">Steel parameters</param>
+        /// <param name="GUID">GUID of the reinforcement</param>
+        private Boolean ExportRebarFamiliesTo(
+            SteelParameters REXReinfBeamLayout,
+            string GUID)
+        {
+            BeamReinforcementExtension rexExtension = (BeamReinforcementExtension)ThisExtension;
+
+            BeamDesignData REXDocumentData = rexExtension.GetBeamData();
+
+            // utility class for reinforcement editing
+            RebarFamilyBuilder tsk = new RebarFamilyBuilder(GUID, ((global::SourceAdapters.IOperationGuard)BarLookup).LZwvkyNhs());
+
+            // REX family converter
+            REXFamilyConverter converter = new REXFamilyConverter();
+            converter.Settings.DatabaseAccess = EDBAccess.Full;
+            REXRebarBarTypeDescription desc = new REXRebarBarTypeDescription(((ProgramSource)BarLookup).nwnIcXHny());
+            desc.Directory = ((global::SourceAdapters.IOperationGuard)BarLookup).LZwvkyNhs();
+            REXFamilyType_RebarBarType family = null;
+            REXFamilyType_RebarHook hookStart = null;
+            REXFamilyType_RebarHook hookEnd = null;
+
+            // revit types
+            Autodesk.Revit.DB.Structure.RebarBarType barType = null;
+            Autodesk.Revit.DB.Structure.RebarHookType barShapeStart = null;
+            Autodesk.Revit.DB.Structure.RebarHookType barShapeEnd = null;
+
+            BarItem barType1 = null;
+            MaterialItem standard = null;
+            // Bars here already live in the design data's anchorage lists and are read from there,
+            // not from a ReinforcementObject. Nothing is added back to those lists.
+            BeamDesignData.AnchorageData sstirrup = REXDocumentData.Anchorage;
+            if (sstirrup != null)
+            {
+                // Unlike the first method, the family is resolved for every bar, not once per
+                // group, because each bar can map to a different preset type.
+                if ((sstirrup.FFptoGeBO() != null) && (sstirrup.FFptoGeBO().Count > 0))
+                {
+                    for (int i = 0; i < sstirrup.FFptoGeBO().Count; i++)
+                    {
+                        CurvedRebarShape barIn = sstirrup.FFptoGeBO()[i];
+                        BarHookData MyBarIn = barIn.xdQAH0pTv();
+
+                        // get portfolio type
+                        barType1 = null;
+                        // Preset (portfolio) types are tried only when the design data is locked.
+                        // When l3PAIeCTJj finds nothing, barType1 stays null and the model types
+                        // are used below.
+                        if (REXDocumentData.GetLocked())
+                        {
+                            barType1 = l3PAIeCTJj(
+                                DkpABa7aHP(MyBarIn.C0ZNNIVp3, MyBarIn.mxwHl4KSY),
+                                MyBarIn.mxwHl4KSY,
+                                out standard);
+
+                            // search for the REX family / type with the given bar properties
+                            if (barType1 != null)
+                            {
+                                // standard is an out value of l3PAIeCTJj and is read only when
+                                // barType1 is non-null.
+                                desc.Steel = standard.er().nm();
+                                desc.BarSize = barType1.pddVWRpbL();
+
+                                REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
+                                family = tmp as REXFamilyType_RebarBarType;
+                                hookStart = new REXFamilyType_RebarHook();
+                                hookEnd = new REXFamilyType_RebarHook();
+                            }
+                        }
+
+                        // get original type
+                        if (barType1 == null)
+                        {
+                            barType = REXReinfBeamLayout.xJZV3yy27[MyBarIn.FsuY0qLRk].rNLmb31dE as Autodesk.Revit.DB.Structure.RebarBarType;
+                            barShapeStart = REXReinfBeamLayout.xJZV3yy27[MyBarIn.FsuY0qLRk].Cl6MNZXno as Autodesk.Revit.DB.Structure.RebarHookType;
+                            barShapeEnd = REXReinfBeamLayout.xJZV3yy27[MyBarIn.FsuY0qLRk].RjVu2Cc5d as Autodesk.Revit.DB.Structure.RebarHookType;
+                            
+                            // get REX families
+                            BarLookup.aer(
+                                barType,
+                                barShapeStart,
+                                barShapeEnd,
+                                out family,
+                                out hookStart,
+                                out hookEnd);
+                        }
+
+                        // When the locked path is taken, the hooks are new objects for this bar.
+                        // When the fallback is taken, they are whatever aer returned. In both
+                        // cases the builder sets them before creating the bar.
+                        tsk.EjqDPSdW5(barIn, hookStart, hookEnd);
+
+                        tsk.rNLmb31dE(barIn, family, hookStart, hookEnd);
+                    }
+                }
+
+                if ((sstirrup.GetNodes() != null) && (sstirrup.GetNodes().Count > 0))
+                {
+                    for (int i = 0; i < sstirrup.GetNodes().Count; i++)
+                    {
+                        DetailInfo barIn = sstirrup.GetNodes()[i];
+                        RebarPlacement MyBarIn = barIn.SkZqs7Jkb();
+
+                        // get portfolio type
+                        barType1 = null;
+                        if (REXDocumentData.GetLocked())
+                        {
+                            barType1 = l3PAIeCTJj(
+                                DkpABa7aHP(MyBarIn.xEx8nlQ3u, MyBarIn.gsUE9OLJM),
+                                MyBarIn.gsUE9OLJM,
+                                out standard);
+
+                            // search for the REX family / type with the given bar properties
+                            if (barType1 != null)
+                            {
+                                desc.Steel = standard.er().nm();
+                                desc.BarSize = barType1.pddVWRpbL();
+
+                                REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
+                                family = tmp as REXFamilyType_RebarBarType;
+                                hookStart = new REXFamilyType_RebarHook();
+                                hookEnd = new REXFamilyType_RebarHook();
+                            }
+                        }
+
+                        // get original type
+                        if (barType1 == null)
+                        {
+                            // Placement bars use mjGxX9gfX as their index into xJZV3yy27, while
+                            // the curved shapes above use FsuY0qLRk.
+                            barType = REXReinfBeamLayout.xJZV3yy27[MyBarIn.mjGxX9gfX].rNLmb31dE as Autodesk.Revit.DB.Structure.RebarBarType;
+                            barShapeStart = REXReinfBeamLayout.xJZV3yy27[MyBarIn.mjGxX9gfX].Cl6MNZXno as Autodesk.Revit.DB.Structure.RebarHookType;
+                            barShapeEnd = REXReinfBeamLayout.xJZV3yy27[MyBarIn.mjGxX9gfX].RjVu2Cc5d as Autodesk.Revit.DB.Structure.RebarHookType;
+
+                            // get REX families
+                            BarLookup.aer(
+                                barType, 
+                                barShapeStart, 
+                                barShapeEnd,
+                                out family, 
+                                out hookStart, 
+                                out hookEnd);
+                        }
+
+                        // Placement bars go through QDMWQDanu and SkZqs7Jkb, the same hook step
+                        // used for the first two groups of ExportRebarSchedule. Curved shapes use
+                        // EjqDPSdW5 and rNLmb31dE instead.
+                        tsk.QDMWQDanu(barIn, hookStart, hookEnd);
+
+                        tsk.SkZqs7Jkb(barIn, family, hookStart, hookEnd);
+                    }
+                }
+            }
+
+            // This final call runs even when the anchorage data is null and no bar was created.
+            tsk.xdQAH0pTv();
+
+            return true;
+        }
+    }
+}

@@ -1,0 +1,2067 @@
+using System;
+using System.Collections.Generic;
+using REX.Common.Geometry;
+using REX.Reinforcement.ReinfAreas.CalculationPoints;
+using CoordinateArrays;
+
+namespace BeamSectionDesign
+{
+    internal class BeamReinforcementCalculator
+    {
+        private GeometryParams geometry;
+        private StirrupParameters stirrupParams;
+        private BarParameters barParams;
+        private ShrinkageParams shrinkageParams;
+        private SteelParameters steel;
+        private ReinforcementObject result;
+        private static CoordinateArrayHelper coords;
+        private static VectorArithmetic vectors;
+        private static ReinforcementSolver solver;
+        private SectionPolygon sectionPolygon;
+        private ContourSegments contourSegments;
+        private RebarSegmentBuilder segmentBuilder;
+
+        static BeamReinforcementCalculator()
+        {
+            coords = new CoordinateArrayHelper();
+            vectors = new VectorArithmetic();
+            solver = new ReinforcementSolver();
+        }
+
+        public ReinforcementObject Calculate(GeometryParams geometry, StirrupParameters stirrupParams, BarParameters barParams, ShrinkageParams shrinkageParams, SteelParameters steel)
+        {
+            this.geometry = geometry;
+            this.stirrupParams = stirrupParams;
+            this.barParams = barParams;
+            this.shrinkageParams = shrinkageParams;
+            this.steel = steel;
+
+            this.result = new ReinforcementObject();
+            // The design mode is copied to the result before building, so later code that reads
+            // the result sees which contour layout was used.
+            this.result.AF1qHs1K3 = this.stirrupParams.iMPAwmTou;
+
+            BuildReinforcement();
+
+            return result;
+        }
+
+        public ReinforcementObject SetBarLayout(List<BarHookData> bars, List<RebarPlacement> placements, List<List<BarGroup>> groups)
+        {
+            this.result = new ReinforcementObject();
+
+            // Only the bars are split here. Stirrup groups come from the given placements and
+            // groups and are not rebuilt, so the geometry parameters are not needed.
+            SplitBars(bars);
+            SetStirrups(placements, groups);
+
+            return result;
+        }
+
+        public List<ReinfArea> CalculateReinfAreas(ReinforcementObject reinforcement, GeometryParams geometryParams, List<ReinfArea> areas, double offset, double width)
+        {
+            var newAreas = new List<ReinfArea>();
+
+            // When areas is null, this returns an empty list and skips the face contours entirely.
+            if (areas != null)
+            {
+                // Side 2 and side 4 select two opposite edges of the bounding rectangle in
+                // GetFaceContour. Each gives a band of the given width used as the "top" and
+                // "bottom" zone.
+                double[] top = GetFaceContour(geometryParams, width, 2);
+                double[] bottom = GetFaceContour(geometryParams, width, 4);
+
+                for (int index = 0; index < areas.Count; index++)
+                {
+                    var dr = (areas[index] as ReinfAreaBeam);
+                    var newDr = new ReinfAreaBeam(dr.Position);
+
+                    // The test segment always runs from a bar's point at firstIndex/secondIndex to
+                    // the next point. A bar with a hook point first is tested on its straight
+                    // part.
+                    int nStep = 1;
+
+                    int secondIndex = 1;
+                    int firstIndex = 1;
+
+                    for (int group = 0; group < reinforcement.NHFBIr390.Length; group++)
+                    {
+                        // Only the first group of this kind can start with a hook point, so its
+                        // straight part begins at point 2 instead of point 1.
+                        if (group == 0 && !REXGeomUtilityBase.IsZero(barParams.oyfi0f9Ml[group]))
+                            firstIndex = 2;
+                        else
+                            firstIndex = 1;
+
+                        for (int bar = 0; bar < reinforcement.NHFBIr390[group].Length; bar++)
+                        {
+                            var prevPoint = coords.GetPoint(reinforcement.NHFBIr390[group][bar].SkZqs7Jkb, firstIndex);
+                            var nextPoint = coords.GetPoint(reinforcement.NHFBIr390[group][bar].SkZqs7Jkb, firstIndex + nStep);
+
+                            // The probe point keeps the bar's XY and moves Z to the area position
+                            // plus offset. The bar counts only if its straight segment passes
+                            // through that Z.
+                            double[] reinfLinePoint = new double[] { prevPoint[0], prevPoint[1], newDr.Position + offset };
+
+                            if (REXGeomUtilityBase.PointOnLine(prevPoint, nextPoint, reinfLinePoint))
+                            {
+                                if (REXGeomUtilityBase.InsideObjectXY(top, reinfLinePoint))
+                                {
+                                    // Adds the circular bar area π·(d/2)². A 20 mm bar adds about
+                                    // 314.16 mm². One bar can count toward both faces if it lies
+                                    // in both bands.
+                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.NHFBIr390[group][bar].C0ZNNIVp3 / 2, 2);
+                                }
+                                if (REXGeomUtilityBase.InsideObjectXY(bottom, reinfLinePoint))
+                                {
+                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.NHFBIr390[group][bar].C0ZNNIVp3 / 2, 2);
+                                }
+                            }
+                        }
+                    }
+
+                    for (int group = 0; group < reinforcement.U2ANcLx51.Length; group++)
+                    {
+                        // This test uses barParams.U2ANcLx51.Length while the loop runs over
+                        // reinforcement.U2ANcLx51. With the single group from SplitBars, the last
+                        // group is group 0.
+                        if (group == barParams.U2ANcLx51.Length - 1 && !REXGeomUtilityBase.IsZero(barParams.U2ANcLx51[group]))
+                            secondIndex = 2;
+                        else
+                            secondIndex = 1;
+
+                        for (int bar = 0; bar < reinforcement.U2ANcLx51[group].Length; bar++)
+                        {
+                            var prevPoint = coords.GetPoint(reinforcement.U2ANcLx51[group][bar].SkZqs7Jkb, secondIndex);
+                            var nextPoint = coords.GetPoint(reinforcement.U2ANcLx51[group][bar].SkZqs7Jkb, secondIndex + nStep);
+
+                            double[] reinfLinePoint = new double[] { prevPoint[0], prevPoint[1], newDr.Position + offset };
+
+                            if (REXGeomUtilityBase.PointOnLine(prevPoint, nextPoint, reinfLinePoint))
+                            {
+                                if (REXGeomUtilityBase.InsideObjectXY(top, reinfLinePoint))
+                                {
+                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.U2ANcLx51[group][bar].C0ZNNIVp3 / 2, 2);
+                                }
+                                if (REXGeomUtilityBase.InsideObjectXY(bottom, reinfLinePoint))
+                                {
+                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.U2ANcLx51[group][bar].C0ZNNIVp3 / 2, 2);
+                                }
+                            }
+                        }
+                    }
+
+                    for (int group = 0; group < reinforcement.ln.Length; group++)
+                    {
+                        if (group == 0 && !REXGeomUtilityBase.IsZero(barParams.xqS5aOyWg[group]))
+                            firstIndex = 2;
+                        else
+                            firstIndex = 1;
+
+                        // ln holds bar counts per group, not arrays. The loop bound comes from ln
+                        // while the bars come from xqS5aOyWg.
+                        for (int bar = 0; bar < reinforcement.ln[group]; bar++)
+                        {
+                            var prevPoint = coords.GetPoint(reinforcement.xqS5aOyWg[group][bar].SkZqs7Jkb, firstIndex);
+                            var nextPoint = coords.GetPoint(reinforcement.xqS5aOyWg[group][bar].SkZqs7Jkb, firstIndex + nStep);
+
+                            double[] reinfLinePoint = new double[] { prevPoint[0], prevPoint[1], newDr.Position + offset };
+
+                            if (REXGeomUtilityBase.PointOnLine(prevPoint, nextPoint, reinfLinePoint))
+                            {
+                                if (REXGeomUtilityBase.InsideObjectXY(top, reinfLinePoint))
+                                {
+                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.xqS5aOyWg[group][bar].C0ZNNIVp3 / 2, 2);
+                                }
+                                if (REXGeomUtilityBase.InsideObjectXY(bottom, reinfLinePoint))
+                                {
+                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.xqS5aOyWg[group][bar].C0ZNNIVp3 / 2, 2);
+                                }
+                            }
+                        }
+                    }
+
+                    for (int group = 0; group < reinforcement.rTk3LnWeu.Length; group++)
+                    {
+                        // Only the group at index Length/2 gets a possible hook point first. For 2
+                        // spans the array has 5 groups, so this is group 2.
+                        if (group == reinforcement.rTk3LnWeu.Length / 2 && !REXGeomUtilityBase.IsZero(barParams.bqnklV84m[group]))
+                            secondIndex = 2;
+                        else
+                            secondIndex = 1;
+
+                        // The counts come from rTk3LnWeu and the bars from bObOudlt4. The two
+                        // arrays must stay sized together, as BuildBars creates them.
+                        for (int bar = 0; bar < reinforcement.rTk3LnWeu[group]; bar++)
+                        {
+                            var prevPoint = coords.GetPoint(reinforcement.bObOudlt4[group][bar].SkZqs7Jkb, secondIndex);
+                            var nextPoint = coords.GetPoint(reinforcement.bObOudlt4[group][bar].SkZqs7Jkb, secondIndex + nStep);
+
+                            double[] reinfLinePoint = new double[] { prevPoint[0], prevPoint[1], newDr.Position + offset };
+
+                            if (REXGeomUtilityBase.PointOnLine(prevPoint, nextPoint, reinfLinePoint))
+                            {
+                                if (REXGeomUtilityBase.InsideObjectXY(top, reinfLinePoint))
+                                {
+                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.bObOudlt4[group][bar].C0ZNNIVp3 / 2, 2);
+                                }
+                                if (REXGeomUtilityBase.InsideObjectXY(bottom, reinfLinePoint))
+                                {
+                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.bObOudlt4[group][bar].C0ZNNIVp3 / 2, 2);
+                                }
+                            }
+                        }
+                    }
+                    newAreas.Add(newDr);
+                }
+            }
+            return newAreas;
+        }
+
+        /// <summary>
+        /// Builds a 4-point band inside the section's bounding rectangle along the edge chosen by
+        /// side, reaching width inward. Returns null when the section has no bounding box.
+        /// </summary>
+        double[] GetFaceContour(GeometryParams geometryParams, double width, int side)
+        {
+            double[] faceVertex = null;
+            double[] box = REXGeomUtilityBase.GetBoundaryBox(geometryParams.iMPAwmTou);
+            if (box != null)
+            {
+                faceVertex = new double[12];
+
+                double[] profileContour = new double[12];
+
+                // The rectangle corners go in order (x1,y1), (x1,y2), (x2,y2), (x2,y1), so
+                // consecutive indexes walk around the box.
+                coords.SetPoint(profileContour, 1, coords.GetPointX(box, 1), coords.GetPointY(box, 1), coords.GetPointZ(box, 1));
+                coords.SetPoint(profileContour, 2, coords.GetPointX(box, 1), coords.GetPointY(box, 2), coords.GetPointZ(box, 1));
+                coords.SetPoint(profileContour, 3, coords.GetPointX(box, 2), coords.GetPointY(box, 2), coords.GetPointZ(box, 2));
+                coords.SetPoint(profileContour, 4, coords.GetPointX(box, 2), coords.GetPointY(box, 1), coords.GetPointZ(box, 2));
+
+                int num = profileContour.Length / 3;
+                // side % num + 1 wraps the 0-based side into the 1-based corner index. With num =
+                // 4, side 2 gives corners 3→4 and side 4 gives corners 1→2.
+                double[] v1 = coords.GetPoint(profileContour, side % num + 1);
+                double[] v2 = coords.GetPoint(profileContour, (side + 1) % num + 1);
+                double[] direction = vectors.UoYhPEtV5(v1, v2);
+                double[] orth = vectors.oieiDr9xW(direction);
+
+                coords.CopyPoint(faceVertex, 1, v1, 1);
+                // The second vertex is offset from the first by width along the normal of the
+                // edge, scaled by the result of vectors.kg for that edge.
+                coords.CopyPoint(faceVertex, 2, vectors.C0ZNNIVp3(v1, vectors.rNLmb31dE(orth, vectors.kg(direction) * width)), 1);
+
+                v1 = coords.GetPoint(profileContour, (side + 1) % num + 1);
+                v2 = coords.GetPoint(profileContour, (side + 2) % num + 1);
+
+                direction = vectors.UoYhPEtV5(v1, v2);
+                orth = vectors.oieiDr9xW(direction);
+
+                // The last two vertices follow the next edge, so the band closes as a
+                // quadrilateral on the edge's side.
+                coords.CopyPoint(faceVertex, 3, vectors.C0ZNNIVp3(coords.GetPoint(faceVertex, 2), vectors.rNLmb31dE(orth, vectors.kg(direction))), 1);
+                coords.CopyPoint(faceVertex, 4, vectors.C0ZNNIVp3(coords.GetPoint(faceVertex, 1), vectors.rNLmb31dE(orth, vectors.kg(direction))), 1);
+            }
+            return faceVertex;
+        }
+
+        /// <summary>
+        /// The sign of the second component of each bar's EjqDPSdW5 decides the side: positive goes
+        /// to the U2ANcLx51 list and negative to the NHFBIr390 list. Bars where it is exactly zero
+        /// are dropped.
+        /// </summary>
+        void SplitBars(List<BarHookData> bars)
+        {
+            List<BarHookData> upperBars = new List<BarHookData>();
+            List<BarHookData> lowerBars = new List<BarHookData>();
+
+            // With no bars, the result keeps its default counts and null bar arrays.
+            if (bars.Count != 0)
+            {
+                for (int i = 0; i < bars.Count; i++)
+                {
+                    if (bars[i].EjqDPSdW5[1] > 0)
+                    {
+                        upperBars.Add(bars[i]);
+                    }
+                    else if (bars[i].EjqDPSdW5[1] < 0)
+                    {
+                        lowerBars.Add(bars[i]);
+                    }
+                }
+
+                result.oyfi0f9Ml = lowerBars.Count;
+                result.tUPIyd25v = upperBars.Count;
+
+                // Each side gets a single group. It stays null when that side has no bars, and
+                // CalculateReinfAreas would then fail on .Length.
+                result.U2ANcLx51 = new BarHookData[1][];
+                result.NHFBIr390 = new BarHookData[1][];
+
+                if (upperBars.Count != 0)
+                {
+                    result.U2ANcLx51[0] = new BarHookData[upperBars.Count];
+
+                    for (int j = 0; j < upperBars.Count; j++)
+                    {
+                        result.U2ANcLx51[0][j] = upperBars[j];
+                    }
+                }
+                if (lowerBars.Count != 0)
+                {
+                    result.NHFBIr390[0] = new BarHookData[lowerBars.Count];
+                    for (int j = 0; j < lowerBars.Count; j++)
+                    {
+                        result.NHFBIr390[0][j] = lowerBars[j];
+                    }
+                }
+            }
+        }
+
+        void SetStirrups(List<RebarPlacement> placements, List<List<BarGroup>> groups)
+        {
+            // Stirrups are taken only when there is one group list per placement. Otherwise the
+            // result gets no stirrups at all.
+            if (placements.Count != 0 && placements.Count == groups.Count)
+            {
+                result.iMPAwmTou = placements.Count;
+                result.xJZV3yy27 = new RebarPlacement[placements.Count];
+                result.WhM8KlHE1 = new BarGroup[groups.Count][][];
+
+                for (int i = 0; i < placements.Count; i++)
+                {
+                    result.xJZV3yy27[i] = placements[i];
+                }
+
+                for (int i = 0; i < groups.Count; i++)
+                {
+                    var groupList = groups[i];
+                    // An empty group list leaves the entry for that placement null rather than an
+                    // empty array.
+                    if (groupList.Count != 0)
+                    {
+                        result.WhM8KlHE1[i] = new BarGroup[groupList.Count][];
+                        for (int j = 0; j < groupList.Count; j++)
+                        {
+                            // Each group is wrapped in a one-element array to match the shape that
+                            // CreateStirrupGroups produces.
+                            result.WhM8KlHE1[i][j] = new BarGroup[1];
+                            result.WhM8KlHE1[i][j][0] = groupList[j];
+                        }
+                    }
+                }
+            }
+        }
+
+        void BuildReinforcement()
+        {
+            // The contour is reversed before any stirrup contour is built, because every builder
+            // below reads point order and stored indexes from geometry.iMPAwmTou.
+            if (!geometry.xJZV3yy27)
+            {
+                ReverseContour();
+            }
+
+            if (stirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv) // use only bottom reinforcement
+            {
+                CreateBottomContour();
+            }
+            else if (stirrupParams.iMPAwmTou == DesignMode.UoYhPEtV5) // use only top reinforcement
+            {
+                CreateTopContour();
+            }
+            else // use both reinforcements
+            {
+                CreateBothContours();
+            }
+            // The temporary-support section must exist before CreateStirrupGroups runs. That
+            // method sizes its loops from result.iMPAwmTou, and this call can overwrite the last
+            // placement in result.xJZV3yy27.
+            if (shrinkageParams.iMPAwmTou)
+            {
+                CreateTemporarySupportSection();
+            }
+
+            // Stirrup groups are built before the bars because BuildBars reads the stirrup
+            // contours in result.xJZV3yy27 for the bar limits. CreateStirrupGroups also trims the
+            // extra placement that the end section added.
+            CreateStirrupGroups();
+            // Separate end-section links are placed only when the end section does not replace the
+            // last placement. When it does replace it, CreateStirrupGroups already fills P3DD2xq4W
+            // from the last placement.
+            if (shrinkageParams.iMPAwmTou && !shrinkageParams.WhM8KlHE1)
+                PlaceEndSectionLinks(); // links check if using end section
+            CreateBars();
+        }
+
+        /// <summary>
+        /// Lays out the end-section links along the beam with a single spacing, in the same parts
+        /// as the stirrup groups: first support, each span, then last support.
+        /// </summary>
+        void PlaceEndSectionLinks()
+        {
+            double[] positions = new double[2];
+            double[] spacings;
+
+            double diameter = this.steel.xJZV3yy27[shrinkageParams.xJZV3yy27].LYKVC0rCp;
+
+            spacings = new double[1];
+            spacings[0] = shrinkageParams.oyfi0f9Ml;
+
+            double cover = stirrupParams.AF1qHs1K3;
+            int placementCount = this.result.iMPAwmTou;
+
+            result.P3DD2xq4W = new BarGroup[1][][];
+            // Sized to spans + 2: index 0 is the first support, indexes 1..spans are the spans,
+            // and the last index is the last support.
+            result.P3DD2xq4W[0] = new BarGroup[geometry.sVxyBULnK + 2][]; // first part + last part
+
+            double position = 0;
+
+            // The starting position is offset by the end-section diameter plus one stirrup
+            // diameter per placement, so these links sit behind the stirrup contours.
+            position += diameter;
+
+            for (int i = 0; i < placementCount; i++)
+                position += steel.xJZV3yy27[stirrupParams.xJZV3yy27].LYKVC0rCp;
+
+            if (geometry.ajs[0] > 0 && stirrupParams.vz > 0)
+            {
+                // The start is held at least cover plus half a diameter from the first support
+                // face. The entered distance applies only when it is larger.
+                positions[0] = position + coords.Max(cover + diameter / 2, stirrupParams.sVxyBULnK);
+                positions[1] = position + geometry.ajs[0] - coords.Max(cover + diameter / 2, stirrupParams.vz);
+
+                contourSegments = new ContourSegments(positions, spacings);
+
+                result.P3DD2xq4W[0][0] = contourSegments.RjVu2Cc5d();
+            }
+            for (int i = 0; i < geometry.sVxyBULnK; i++)
+            {
+                position += geometry.ajs[i];
+
+                positions[0] = position + stirrupParams.oyfi0f9Ml[i];
+                // The position jumps to the face of the next support, which is its axis minus half
+                // its width, before the span's end distance is taken off.
+                position = geometry.x0hHpooSn[i + 1] - geometry.ajs[i + 1] / 2;
+                positions[1] = position - stirrupParams.NHFBIr390[i];
+
+                contourSegments = new ContourSegments(positions, spacings);
+
+                result.P3DD2xq4W[0][i + 1] = contourSegments.RjVu2Cc5d();
+            }
+
+            if (geometry.ajs[geometry.sVxyBULnK] > 0 && stirrupParams.xqS5aOyWg > 0)
+            {
+                positions[0] = position + coords.Max(cover + diameter / 2, stirrupParams.xqS5aOyWg);
+                positions[1] = position + geometry.ajs[geometry.sVxyBULnK] - coords.Max(cover + diameter / 2, stirrupParams.x0hHpooSn);
+
+                contourSegments = new ContourSegments(positions, spacings);
+
+                result.P3DD2xq4W[0][geometry.sVxyBULnK + 1] = contourSegments.RjVu2Cc5d();
+            }
+        }
+
+        #region check distance from contour
+        /// <summary>
+        /// Builds one set of stirrup groups for each stirrup placement. Each set is shifted along
+        /// the beam so neighbouring contours do not overlap.
+        /// </summary>
+        void CreateStirrupGroups()
+        {
+            double[] positions;
+            double[] spacingLengths;
+            double[] spacings;
+
+            double position = 0;
+            double nextPosition = 0;
+
+            double overlap;
+
+            double cover = stirrupParams.AF1qHs1K3;
+
+            int placementCount = result.iMPAwmTou;
+
+            double[] diameters;
+
+            int k;
+
+            // Every placement starts with the main stirrup diameter. When the end section replaces
+            // the last placement, that one takes the end-section diameter instead.
+            diameters = new double[placementCount];
+            for (k = 0; k < placementCount; k++)
+            {
+                diameters[k] = steel.xJZV3yy27[stirrupParams.xJZV3yy27].LYKVC0rCp;
+            }
+            if (shrinkageParams.iMPAwmTou & shrinkageParams.WhM8KlHE1)
+                diameters[diameters.Length - 1] = this.steel.xJZV3yy27[shrinkageParams.AF1qHs1K3].LYKVC0rCp;
+
+            result.WhM8KlHE1 = new BarGroup[placementCount][][];
+            if (shrinkageParams.iMPAwmTou)
+            {
+                result.P3DD2xq4W = new BarGroup[1][][];
+                result.P3DD2xq4W[0] = new BarGroup[geometry.sVxyBULnK + 2][]; // first part + last part
+            }
+
+            // ниже определяем смещения осей и внутреннего контура с разных сторон для отрезания части хомутов за торец!!
+            double startInset = 0;
+
+            // The start and end insets grow to the larger of the bottom and top hook settings.
+            // Stirrups are then cut back so they stay clear of the bar hooks at the beam ends.
+            if (barParams.oyfi0f9Ml[0] > 0.001)
+            {
+                startInset = steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp + steel.xJZV3yy27[barParams.AF1qHs1K3[0]].SkZqs7Jkb / 2;
+            }
+            double topInset;
+            if (barParams.tUPIyd25v[0] > 0.001)
+            {
+                topInset = steel.xJZV3yy27[barParams.WhM8KlHE1[0]].LYKVC0rCp + steel.xJZV3yy27[barParams.WhM8KlHE1[0]].SkZqs7Jkb / 2;
+                if (startInset < topInset)
+                    startInset = topInset;
+            }
+            double endInset = 0;
+            if (barParams.NHFBIr390[0] > 0.001)
+            {
+                endInset = steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp + steel.xJZV3yy27[barParams.AF1qHs1K3[0]].SkZqs7Jkb / 2;
+            }
+            if (barParams.U2ANcLx51[0] > 0.001)
+            {
+                double topEndInset = steel.xJZV3yy27[barParams.WhM8KlHE1[0]].LYKVC0rCp + steel.xJZV3yy27[barParams.WhM8KlHE1[0]].SkZqs7Jkb / 2;
+                if (endInset < topEndInset)
+                    endInset = topEndInset;
+            }
+
+            for (int jj = 0; jj < placementCount; jj++)
+            {
+                position = 0;
+                nextPosition = 0;
+
+                double dProfPos = 0;
+
+                // Placement jj is shifted by the sum of the half-diameters between consecutive
+                // placements. With diameters 8, 8 and 10, placement 2 is shifted 0.5·(8+8) +
+                // 0.5·(8+10) = 17.
+                for (int p = 0; p < jj; p++)
+                {
+                    dProfPos += 0.5 * (diameters[p] + diameters[p + 1]);
+                }
+
+                result.WhM8KlHE1[jj] = new BarGroup[geometry.sVxyBULnK + 2][];
+
+                if (geometry.ajs[0] > 0 && stirrupParams.vz > 0)
+                {
+                    positions = new double[2];
+
+                    // The first stirrup sits at cover plus the hook inset, or half a stirrup
+                    // diameter when there are no hooks. The entered start distance wins when it is
+                    // larger.
+                    positions[0] = position + coords.Max(cover + (startInset > 0 ? startInset : 0.5 * diameters[0]), stirrupParams.sVxyBULnK) + dProfPos;
+                    positions[1] = position + geometry.ajs[0] - (cover + diameters[0] / 2) + dProfPos;
+
+                    double[] spacing = new double[1];
+                    spacing[0] = stirrupParams.vz;
+
+                    contourSegments = new ContourSegments(positions, spacing, false, ContourSegments.ElementKind.LYKVC0rCp);
+
+                    result.WhM8KlHE1[jj][0] = contourSegments.RjVu2Cc5d();
+
+                    if (jj == placementCount - 1 && shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1)
+                    {
+                        result.P3DD2xq4W[0][0] = contourSegments.RjVu2Cc5d();
+                    }
+                }
+
+                for (int span = 0; span < geometry.sVxyBULnK; span++)
+                {
+                    overlap = 0;
+
+                    spacings = new double[stirrupParams.U2ANcLx51[span].Length];
+                    stirrupParams.U2ANcLx51[span].CopyTo(spacings, 0);
+                    // With no spacing lengths given, one zero-length zone is used, which still
+                    // gives two positions.
+                    spacingLengths = new double[stirrupParams.tUPIyd25v[span].Length > 0 ? stirrupParams.tUPIyd25v[span].Length : 1];
+                    stirrupParams.tUPIyd25v[span].CopyTo(spacingLengths, 0);
+                    positions = new double[stirrupParams.tUPIyd25v[span].Length > 0 ? stirrupParams.tUPIyd25v[span].Length + 1 : 2];
+
+                    // The clear span runs from the face of the left support to the face of the
+                    // right one. For axes 0 and 6000 and support widths 300 and 400, the span is
+                    // 6000 - 200 - 0 - 150 = 5650.
+                    double spanLength = geometry.x0hHpooSn[span + 1] - geometry.ajs[span + 1] / 2 - geometry.x0hHpooSn[span] - geometry.ajs[span] / 2;
+                    position += geometry.ajs[span];
+                    nextPosition = position + spanLength;
+
+                    if (span == 0)
+                    {
+                        // On the first span, the part of the hook inset and cover that reaches
+                        // past the support width and start distance is taken off the first zone,
+                        // so the stirrups start outside the hook.
+                        overlap = startInset + cover - geometry.ajs[span] - stirrupParams.oyfi0f9Ml[span];
+                    }
+                    // Overlaps below the 0.001 tolerance count as zero, so tiny rounding
+                    // differences never shorten a zone.
+                    if (overlap < 0.001)
+                        overlap = 0;
+
+                    if (overlap > 0.001)
+                        spacingLengths[0] -= overlap;
+
+                    position += stirrupParams.oyfi0f9Ml[span] + overlap;
+
+                    // The end overlap is computed only for the last span. Other spans reuse the
+                    // start overlap value, which is zero after the first span.
+                    if (span == geometry.sVxyBULnK - 1)
+                    {
+                        overlap = endInset + cover - geometry.ajs[span + 1] - stirrupParams.NHFBIr390[span];
+                    }
+                    if (overlap < 0.001)
+                        overlap = 0;
+
+                    if (overlap > 0.001)
+                        spacingLengths[spacingLengths.Length - 1] -= overlap;
+
+                    for (int s = 0; s < spacingLengths.Length; s++)
+                    {
+                        positions[s] = position + dProfPos;
+
+                        position += spacingLengths[s];
+                    }
+
+                    positions[positions.Length - 1] = position + dProfPos;
+
+                    // Continues from the computed span end, so the next support starts at the face
+                    // of the right support whatever rounding came from the zones.
+                    position = nextPosition;
+
+                    contourSegments = new ContourSegments(positions, spacings, false,
+                        stirrupParams.rTk3LnWeu[span] ? ContourSegments.ElementKind.LYKVC0rCp : ContourSegments.ElementKind.SkZqs7Jkb);
+
+                    result.WhM8KlHE1[jj][span + 1] = contourSegments.RjVu2Cc5d();
+
+                    if (jj == placementCount - 1 && shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1)
+                    {
+                        result.P3DD2xq4W[0][span + 1] = contourSegments.RjVu2Cc5d();
+                    }
+                }
+                if (geometry.ajs[geometry.sVxyBULnK] > 0 && stirrupParams.xqS5aOyWg > 0)
+                {
+                    positions = new double[2];
+                    positions[0] = position + cover + diameters[0] / 2 + dProfPos;
+                    positions[1] = position + geometry.ajs[geometry.sVxyBULnK] - coords.Max(cover + (endInset > 0 ? endInset : 0.5 * diameters[0]), stirrupParams.x0hHpooSn) + dProfPos;
+
+                    double[] endSpacing = new double[1];
+                    endSpacing[0] = stirrupParams.xqS5aOyWg;
+
+                    contourSegments = new ContourSegments(positions, endSpacing, false,
+                        ContourSegments.ElementKind.SkZqs7Jkb);
+
+                    result.WhM8KlHE1[jj][geometry.sVxyBULnK + 1] = contourSegments.RjVu2Cc5d();
+
+                    if (jj == placementCount - 1 && shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1)
+                    {
+                        result.P3DD2xq4W[0][geometry.sVxyBULnK + 1] = contourSegments.RjVu2Cc5d();
+                    }
+                }
+            }
+
+            // The extra end-section placement added by the contour builders is removed after its
+            // stirrups were copied to P3DD2xq4W.
+            if (shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1) // remove last support
+            {
+                this.result.iMPAwmTou--;
+                this.result.xJZV3yy27 = RemoveLastPlacement(result.xJZV3yy27);
+                this.result.WhM8KlHE1 = RemoveLastGroup(result.WhM8KlHE1);
+            }
+        }
+        /// <summary>
+        /// Returns a copy without the last element. It fails on an empty array.
+        /// </summary>
+        RebarPlacement[] RemoveLastPlacement(RebarPlacement[] placements)
+        {
+            var trimmed = new RebarPlacement[placements.Length - 1];
+
+            for (int i = 0; i < trimmed.Length; i++)
+            {
+                trimmed[i] = placements[i];
+            }
+
+            return trimmed;
+        }
+        /// <summary>
+        /// Copies the groups of every placement except the last. Null parts stay null, and the
+        /// inner BarGroup arrays are copied shallowly.
+        /// </summary>
+        BarGroup[][][] RemoveLastGroup(BarGroup[][][] groups)
+        {
+            BarGroup[][][] trimmed = new BarGroup[groups.Length - 1][][];
+
+            for (int i = 0; i < trimmed.Length; i++)
+            {
+                trimmed[i] = new BarGroup[groups[i].Length][];
+
+                for (int j = 0; j < trimmed[i].Length; j++)
+                {
+                    if (groups[i][j] != null)
+                    {
+                        trimmed[i][j] = new BarGroup[groups[i][j].Length];
+                        groups[i][j].CopyTo(trimmed[i][j], 0);
+                    }
+                }
+            }
+            return trimmed;
+        }
+        #endregion
+
+        #region use group of stirrups near temporary support
+
+        /// <summary>
+        /// Builds a two-point open contour across the section at the temporary-support vertex. The
+        /// contour is offset inward by the cover, the diameter difference and half the end-section
+        /// bar.
+        /// </summary>
+        void CreateTemporarySupportSection()
+        {
+            double[] profileContour = new double[6 * 2 / 2];
+
+            double TempSectX = stirrupParams.AF1qHs1K3 + this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].LYKVC0rCp - this.steel.xJZV3yy27[shrinkageParams.AF1qHs1K3].LYKVC0rCp;
+            double offset = 0.5 * (steel.xJZV3yy27[shrinkageParams.AF1qHs1K3].SkZqs7Jkb + steel.xJZV3yy27[shrinkageParams.AF1qHs1K3].LYKVC0rCp) + TempSectX;
+
+            var vertex = geometry.rTk3LnWeu;
+
+            // The previous vertex wraps to the last contour point when the stored vertex is point
+            // 1.
+            int num = vertex - 1 == 0 ? geometry.iMPAwmTou.Length / 3 : vertex - 1;
+            double[] shift = vectors.UoYhPEtV5(coords.GetPoint(geometry.iMPAwmTou, vertex), coords.GetPoint(geometry.iMPAwmTou, num));
+
+            // The offset point is the middle of the edge moved along the edge normal. The sign
+            // sets the side it goes to.
+            shift = vectors.C0ZNNIVp3(vectors.rNLmb31dE(shift, 0.5), vectors.rNLmb31dE(vectors.oieiDr9xW(shift), -offset));
+
+            coords.CopyPoint(profileContour, 1, vectors.C0ZNNIVp3(coords.GetPoint(geometry.iMPAwmTou, vertex), shift), 1);
+
+            // The following vertex and the one after it both wrap back to point 1 past the end of
+            // the contour.
+            vertex = geometry.rTk3LnWeu + 1 > geometry.iMPAwmTou.Length / 3 ? 1 : geometry.rTk3LnWeu + 1;
+            num = vertex + 1 > geometry.iMPAwmTou.Length / 3 ? 1 : vertex + 1;
+
+            shift = vectors.UoYhPEtV5(coords.GetPoint(geometry.iMPAwmTou, vertex), coords.GetPoint(geometry.iMPAwmTou, num));
+
+            shift = vectors.C0ZNNIVp3(vectors.rNLmb31dE(shift, 0.5), vectors.rNLmb31dE(vectors.oieiDr9xW(shift), -offset));
+
+            coords.CopyPoint(profileContour, 2, vectors.C0ZNNIVp3(coords.GetPoint(geometry.iMPAwmTou, vertex), shift), 1);
+
+            sectionPolygon = new SectionPolygon(profileContour, 2, false,
+                 steel.xJZV3yy27[shrinkageParams.AF1qHs1K3].LYKVC0rCp, steel.xJZV3yy27[shrinkageParams.AF1qHs1K3].xdQAH0pTv,
+                 TempSectX, steel.xJZV3yy27[shrinkageParams.AF1qHs1K3].SkZqs7Jkb, steel.xJZV3yy27[shrinkageParams.AF1qHs1K3].UoYhPEtV5, steel.xJZV3yy27[shrinkageParams.AF1qHs1K3].oieiDr9xW, steel.xJZV3yy27[shrinkageParams.AF1qHs1K3].lo,
+                 shrinkageParams.AF1qHs1K3,
+                 steel.xJZV3yy27[shrinkageParams.AF1qHs1K3].mxwHl4KSY,
+                 steel.xJZV3yy27[shrinkageParams.AF1qHs1K3].C0ZNNIVp3);
+
+            // The end section takes the slot of the last placement, which the contour builders
+            // reserved by adding one to the count.
+            if (shrinkageParams.WhM8KlHE1) // replace the last placement with the end section
+                this.result.xJZV3yy27[result.iMPAwmTou - 1] = sectionPolygon.SkZqs7Jkb();
+
+            result.bqnklV84m = 1;
+            result.QsCcUMqw8 = new RebarPlacement[1] { sectionPolygon.SkZqs7Jkb() };
+        }
+
+        #endregion
+
+        #region Створення арматури(контурних стержнів)
+        //============Тільки верхня арматура
+        void CreateTopContour()
+        {
+            // The open top contour repeats points around the grouping index, so it holds two more
+            // points than the section outline.
+            double[] profileContour = new double[geometry.iMPAwmTou.Length + 6];
+
+            this.result.iMPAwmTou = 1;
+            if (shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1)
+                this.result.iMPAwmTou++;
+
+            this.result.xJZV3yy27 = new RebarPlacement[this.result.iMPAwmTou];
+
+            int pointIndex = 1;
+
+            // Starts the walk at the point before xqS5aOyWg[0], runs to the end of the outline,
+            // then wraps from point 1 to xqS5aOyWg[0]+1. This gives an open path of n+2 points.
+            for (int i = geometry.xqS5aOyWg[0] - 1; i < geometry.iMPAwmTou.Length / 3; i++)
+            {
+                coords.SetPoint(profileContour, pointIndex++, coords.GetPointX(geometry.iMPAwmTou, i + 1), coords.GetPointY(geometry.iMPAwmTou, i + 1), coords.GetPointZ(geometry.iMPAwmTou, i + 1));
+            }
+
+            for (int i = 0; i < geometry.xqS5aOyWg[0] + 1; i++)
+            {
+                coords.SetPoint(profileContour, pointIndex++, coords.GetPointX(geometry.iMPAwmTou, i + 1), coords.GetPointY(geometry.iMPAwmTou, i + 1), coords.GetPointZ(geometry.iMPAwmTou, i + 1));
+            }
+
+            sectionPolygon = new SectionPolygon(profileContour, geometry.iMPAwmTou.Length / 3 + 2, false,
+                this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].LYKVC0rCp, this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].xdQAH0pTv,
+                stirrupParams.AF1qHs1K3,
+                this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].SkZqs7Jkb, this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].UoYhPEtV5, this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].oieiDr9xW, this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].lo,
+                stirrupParams.xJZV3yy27,
+                this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].mxwHl4KSY,
+                this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].C0ZNNIVp3);
+
+            this.result.xJZV3yy27[0] = sectionPolygon.SkZqs7Jkb();
+        }
+        //=============Тільки нижня арматура
+        void CreateBottomContour()
+        {
+            // The bottom contour is the closed outline itself, which is the true flag passed
+            // below.
+            double[] profileContour = new double[geometry.iMPAwmTou.Length];
+
+            this.result.iMPAwmTou = 1;
+            if (shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1)
+                this.result.iMPAwmTou++;
+
+            this.result.xJZV3yy27 = new RebarPlacement[this.result.iMPAwmTou];
+
+            for (int i = 0; i < geometry.iMPAwmTou.Length / 3; i++)
+            {
+                coords.CopyPoint(profileContour, i + 1, geometry.iMPAwmTou, i + 1);
+            }
+            sectionPolygon = new SectionPolygon(profileContour, geometry.iMPAwmTou.Length / 3, true,
+                this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].LYKVC0rCp, this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].xdQAH0pTv,
+                stirrupParams.AF1qHs1K3,
+                this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].SkZqs7Jkb, this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].UoYhPEtV5, this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].oieiDr9xW, this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].lo,
+                stirrupParams.xJZV3yy27,
+                this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].mxwHl4KSY,
+                this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].C0ZNNIVp3);
+
+            this.result.xJZV3yy27[0] = sectionPolygon.SkZqs7Jkb();
+        }
+        #endregion
+
+        #region Use: both top and bottom reinforcements
+        void CreateBothContours()
+        {
+            double[][] startPoint = new double[2][];
+            double[][] direction = new double[2][];
+            double[][] cornerPoint = new double[2][];
+
+            double[] profileContour = null;
+            double[] shiftedPoint;
+
+            double iShift;
+            double angle;
+            double contourZ;
+
+            int num1;
+
+            int numS = geometry.iMPAwmTou.Length / 3;
+
+            int[][] groupNums = new int[2][];
+            int[][] groupIndex = new int[2][];
+
+            this.result.iMPAwmTou = 2;
+            if (shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1)
+                this.result.iMPAwmTou++;
+
+            this.result.xJZV3yy27 = new RebarPlacement[this.result.iMPAwmTou];
+
+            // Both-face mode needs exactly two grouping indexes, at least 2 apart. Otherwise it
+            // returns early and leaves the placements null.
+            if (geometry.xqS5aOyWg.Length != 2) // wrong settings of bars grouping
+                return;
+
+            if (Math.Abs(geometry.xqS5aOyWg[0] - geometry.xqS5aOyWg[1]) < 2) // too small number of bars in a group
+                return;
+
+            // Reorders the two indexes so the first is the smaller, as PrepareContourGroups
+            // expects.
+            if (geometry.xqS5aOyWg[1] < geometry.xqS5aOyWg[0])
+                coords.ReverseArray(ref geometry.xqS5aOyWg);
+
+            PrepareContourGroups(ref startPoint, ref direction, ref cornerPoint, ref groupNums, ref groupIndex, numS);
+
+            // The shift puts the contour line half the given value plus half a stirrup diameter
+            // plus cover away from the dividing edge.
+            iShift = 0.5 * stirrupParams.WhM8KlHE1 + 0.5 * steel.xJZV3yy27[stirrupParams.xJZV3yy27].LYKVC0rCp
+                     + stirrupParams.AF1qHs1K3;
+
+            for (int n = 0; n < 2; n++)
+            {
+                contourZ = coords.GetPointZ(geometry.iMPAwmTou, 1);
+
+                profileContour = new double[groupNums[n].Length * 3];
+
+                for (num1 = 0; num1 < groupNums[n].Length; num1++)
+                {
+                    coords.CopyPoint(profileContour, num1 + 1, geometry.iMPAwmTou, groupNums[n][num1]);
+                }
+                for (num1 = 0; num1 < 2; num1++)
+                {
+                    angle = vectors.LYKVC0rCp(cornerPoint[n], direction[num1]);
+
+                    // Near-perpendicular angles, with |cos| ≤ 0.01, skip the shift, because
+                    // dividing by the cosine would send the point far off.
+                    if (Math.Abs(Math.Cos(angle)) > 0.01)
+                    {
+                        shiftedPoint = vectors.C0ZNNIVp3(startPoint[num1],
+                            vectors.rNLmb31dE(vectors.oieiDr9xW(direction[num1]), iShift / Math.Cos(angle)));
+                        coords.SetPoint(profileContour, groupIndex[n][num1],
+                            coords.GetPointX(shiftedPoint, 1), coords.GetPointY(shiftedPoint, 1), contourZ);
+                    }
+                }
+                sectionPolygon = new SectionPolygon(profileContour, profileContour.Length / 3,
+                    stirrupParams.iMPAwmTou == DesignMode.LYKVC0rCp,
+                    this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].LYKVC0rCp, this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].xdQAH0pTv,
+                    stirrupParams.AF1qHs1K3,
+                    this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].SkZqs7Jkb, this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].UoYhPEtV5, this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].oieiDr9xW, this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].lo,
+                    stirrupParams.xJZV3yy27,
+                    this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].mxwHl4KSY,
+                    this.steel.xJZV3yy27[stirrupParams.xJZV3yy27].C0ZNNIVp3);
+
+                this.result.xJZV3yy27[n] = sectionPolygon.SkZqs7Jkb();
+            }
+        }
+        void PrepareContourGroups(ref double[][] startPoint, ref double[][] direction,
+            ref double[][] cornerPoint, ref int[][] groupNums, ref int[][] groupIndex, int numS)
+        {
+            int[] numOfSteelPerSide = new int[2];
+            // The two groups split the n outline points at the grouping indexes, and each gets 2
+            // shared end points. With n = 8 and indexes {2,5}, the counts are 8-5+2+2 = 7 and
+            // 5-2+2 = 5.
+            numOfSteelPerSide[0] = numS - geometry.xqS5aOyWg[1] + geometry.xqS5aOyWg[0] + 2;
+            numOfSteelPerSide[1] = geometry.xqS5aOyWg[1] - geometry.xqS5aOyWg[0] + 2;
+
+            int num, num1, num2, num3;
+
+            for (num1 = 0; num1 < 2; num1++)
+            {
+                 direction[num1] = vectors.UoYhPEtV5(coords.GetPoint(geometry.iMPAwmTou, geometry.xqS5aOyWg[num1]),
+                      coords.GetPoint(geometry.iMPAwmTou, (geometry.xqS5aOyWg[num1] + 1) > numS ? 1 : geometry.xqS5aOyWg[num1] + 1));
+
+                 startPoint[num1] = vectors.C0ZNNIVp3(coords.GetPoint(geometry.iMPAwmTou, geometry.xqS5aOyWg[num1]),
+                       vectors.rNLmb31dE(direction[num1], 0.5));
+
+                 groupNums[num1] = new int[numOfSteelPerSide[num1]];
+
+                 num = stirrupParams.iMPAwmTou == DesignMode.LYKVC0rCp ?
+                     geometry.xqS5aOyWg[0] : geometry.xqS5aOyWg[1 - num1];
+
+                 for (num2 = 0; num2 < numOfSteelPerSide[num1]; num2++)
+                 {
+                     groupNums[num1][num2] = num;
+
+                     // After reaching the point past its own index, the walk jumps to the other
+                     // index and wraps back to 1 past n.
+                     if (num == geometry.xqS5aOyWg[num1] + 1)
+                     {
+                         num = geometry.xqS5aOyWg[1 - num1] - 1;
+                     }
+
+                     num++;
+
+                     if (num > numS)
+                     {
+                         num = 1;
+                     }
+                 }
+            }
+            for (num3 = 0; num3 < 2; num3++)
+            {
+                cornerPoint[num3] = vectors.mxwHl4KSY(vectors.UoYhPEtV5(startPoint[1 - num3], startPoint[num3]));
+            }
+            // These are the 1-based slots in each group that the shifted split points overwrite.
+            // They depend on the design mode.
+            groupIndex[0] = new int[2] { (stirrupParams.iMPAwmTou != DesignMode.LYKVC0rCp)
+                                          ? groupNums[0].Length : 2, (stirrupParams.iMPAwmTou != DesignMode.LYKVC0rCp) ? 1 : 3 };
+            groupIndex[1] = new int[2] { 1, groupNums[1].Length };
+        }
+        #endregion
+
+        #region Вспомогательные Функции
+        /// <summary>
+        /// Reverses the order of the contour points (keeping the first one) and
+        /// remaps the point indexes that refer to the contour.
+        /// </summary>
+        void ReverseContour()
+        {
+            double[] temp = new double[3];
+            int num = geometry.iMPAwmTou.Length / 3;
+
+            // Point 1 stays in place and points 2..num swap in mirror pairs. With num = 5 the loop
+            // runs for i = 2 and 3 and swaps 2↔5 and 3↔4, giving the order 1,5,4,3,2. The rounding
+            // of num/2 includes the middle pair when num is odd.
+            for (int i = 2; i <= (int)(num / 2d + 0.5); i++)
+            {
+                coords.CopyPoint(temp, 1, geometry.iMPAwmTou, i);
+                coords.CopyPoint(geometry.iMPAwmTou, i, geometry.iMPAwmTou, num - i + 2);
+                coords.CopyPoint(geometry.iMPAwmTou, num - i + 2, temp, 1);
+            }
+
+            if (geometry.xqS5aOyWg.Length > 1)
+            {
+                // The two grouping indexes are mirrored and also swap places, so xqS5aOyWg[0]
+                // stays the smaller one. With num = 6 and {2,4}, the new values are {6-4+1, 6-2+1}
+                // = {3,5}.
+                int first = geometry.xqS5aOyWg[0];
+                geometry.xqS5aOyWg[0] = num - geometry.xqS5aOyWg[1] + 1;
+                geometry.xqS5aOyWg[1] = num - first + 1;
+            }
+
+            // The remap uses num - i + 1, which differs from the mirror used in the swap above
+            // (num - i + 2). Any change to the reversal must keep these stored indexes consistent
+            // with it.
+            geometry.rTk3LnWeu = num - geometry.rTk3LnWeu + 1;
+            geometry.bObOudlt4 = num - geometry.bObOudlt4 + 1;
+        }
+
+        void CreateBars()
+        {
+            double[][] startPoint = null;
+            double[][] direction = null;
+            double[][] normalVector = null;
+            double[][] leftVector = null;
+            double[][] firstPoints = null;
+            double[][] firstDirections = null;
+            double[][] secondPoints = null;
+            double[][] secondDirections = null;
+            double[][] middlePoints = null;
+            double[][] middleDirections = null;
+            double[] endPoints = null;
+            double[] endDirections = null;
+            // There is one count per outline side. The two stored sides take the entered bar
+            // counts and every other side takes 2.
+            int[] barCounts = new int[geometry.iMPAwmTou.Length / 3];
+            int[][] groupNums = null;
+
+            groupNums = new int[barCounts.Length][];
+
+            int num = 0;
+
+            int travE = geometry.rTk3LnWeu - 1;
+            int travZ = geometry.bObOudlt4 - 1;
+            for (int i = 0; i < barCounts.Length; i++)
+            {
+                if (i == travE)
+                {
+                    barCounts[i] = barParams.iMPAwmTou;
+                }
+                else if (i == travZ)
+                {
+                    barCounts[i] = barParams.xJZV3yy27;
+                }
+                else
+                {
+                    barCounts[i] = 2;
+                }
+            }
+
+            switch (stirrupParams.iMPAwmTou)
+            {
+                case DesignMode.xdQAH0pTv:
+                    num = solver.jbspHMLw5(ref startPoint, ref direction, ref normalVector,
+                        ref leftVector, result.xJZV3yy27[0], barCounts,
+                      steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp);
+                    break;
+
+                case DesignMode.UoYhPEtV5:
+                    num = solver.EjqDPSdW5(ref startPoint, ref direction, ref normalVector,
+                        ref leftVector, result.xJZV3yy27[0], barCounts,
+                        steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp, true);
+                    break;
+
+                default:
+                    num = solver.QDMWQDanu(ref startPoint, ref direction, ref normalVector, ref leftVector,
+                        ref groupNums, result.xJZV3yy27, stirrupParams.iMPAwmTou, barCounts, geometry.xqS5aOyWg, steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp);
+                    break;
+            }
+
+            // Bar directions are snapped to ±Y. Components below -0.00001 count as negative, so
+            // near-zero values become +Y.
+            for (int i = 0; i < direction.GetLength(0); i++)
+            {
+                bool hasDirections = direction[i] != null;
+
+                if (hasDirections)
+                {
+                    // (Length + 1) / 3 equals Length / 3 for arrays whose length is a multiple of
+                    // 3.
+                    int num2 = (direction[i].GetLength(0) + 1) / 3;
+
+                    for (int j = 0; j < num2; j++)
+                    {
+                        double[] v3 = coords.GetPoint(direction[i], j + 1);
+
+                        if (v3[1] < -0.00001)
+                        {
+                            v3 = new double[3] { 0, -1, 0 };
+                        }
+                        else
+                        {
+                            v3 = new double[3] { 0, 1, 0 };
+                        }
+
+                        coords.SetPoint(direction[i], j + 1, v3[0], v3[1], v3[2]);
+                    }
+                }
+            }
+
+            solver.GSYekgkro(ref firstPoints, ref firstDirections, normalVector[travE], leftVector[travE],
+              barParams.QsCcUMqw8, startPoint[travE], groupNums[travE]);
+
+            solver.GSYekgkro(ref secondPoints, ref secondDirections, normalVector[travZ], leftVector[travZ],
+              barParams.aSWrUhpUh, startPoint[travZ], groupNums[travZ]);
+
+            solver.GSYekgkro(ref middlePoints, ref middleDirections, normalVector[travZ], leftVector[travZ],
+              barParams.aSWrUhpUh, startPoint[travZ], groupNums[travZ]);
+
+            if (shrinkageParams.iMPAwmTou)
+            {
+                CreateEndSectionBars(ref endPoints, ref endDirections);
+            }
+
+            BuildBars(startPoint, direction, firstPoints, firstDirections, secondPoints, secondDirections,
+              middlePoints, middleDirections, endPoints, endDirections, num);
+        }
+
+        void CreateEndSectionBars(ref double[] points, ref double[] directions)
+        {
+            int[] barCounts = new int[] { 2 };
+
+            solver.oieiDr9xW(ref points, ref directions, this.result.QsCcUMqw8[0],
+              barCounts, steel.xJZV3yy27[shrinkageParams.xJZV3yy27].LYKVC0rCp);
+        }
+
+        void BuildBars(double[][] startPoints, double[][] directions, double[][] firstPoints, double[][] firstDirections,
+          double[][] secondPoints, double[][] secondDirections, double[][] middlePoints, double[][] middleDirections,
+          double[] endPoints, double[] endDirections, int pointCount)
+        {
+            double start = coords.GetPointZ(geometry.iMPAwmTou, 1) + stirrupParams.AF1qHs1K3;
+            double end = coords.GetPointZ(geometry.iMPAwmTou, 1) + geometry.x0hHpooSn[geometry.sVxyBULnK] + geometry.ajs[geometry.sVxyBULnK] / 2 - stirrupParams.AF1qHs1K3;
+            double[] segment = new double[6];
+            double[] point;
+            double[] otherPoints = new double[3 * pointCount];
+            double[] otherDirections = new double[3 * pointCount];
+            int otherCount = 0;
+            int shift;
+            bool hasStart;
+            bool hasEnd;
+            bool hasHook;
+            double[] startDirection = new double[3];
+            double[] endDirection = new double[3];
+            double[] direction;
+            double[] sideDirection;
+            double hookLength;
+            double startOffset;
+            double endOffset;
+            double xPosition;
+            int intermediateStart;
+            int travE = geometry.rTk3LnWeu - 1;
+            int travZ = geometry.bObOudlt4 - 1;
+            // Bars are split per span only when the span option is set. Otherwise a single run
+            // covers the whole beam.
+            int spanCount = barParams.sVxyBULnK ? geometry.sVxyBULnK : 1;
+
+            result.oyfi0f9Ml = startPoints[travE].Length / 3;
+            result.NHFBIr390 = new BarHookData[spanCount][];
+            result.tUPIyd25v = startPoints[travZ].Length / 3;
+            result.U2ANcLx51 = new BarHookData[spanCount][];
+
+            point = vectors.C0ZNNIVp3(coords.GetPoint(startPoints[travZ], startPoints[travZ].Length / 3),
+              vectors.rNLmb31dE(coords.GetPoint(directions[travZ], startPoints[travZ].Length / 3),
+              0.5 * (steel.xJZV3yy27[barParams.WhM8KlHE1[0]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+            double topLastX = point[0];
+
+            point = vectors.C0ZNNIVp3(coords.GetPoint(startPoints[travZ], 1),
+              vectors.rNLmb31dE(coords.GetPoint(directions[travZ], 1),
+              0.5 * (steel.xJZV3yy27[barParams.WhM8KlHE1[0]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+            double topFirstX = point[0];
+
+            ReinforcementPattern pattern = null;
+
+            if (stirrupParams.iMPAwmTou == DesignMode.LYKVC0rCp)
+            {
+                double bendSize = this.steel.xJZV3yy27[barParams.WhM8KlHE1[0]].SkZqs7Jkb;
+                double diameter = this.steel.xJZV3yy27[barParams.WhM8KlHE1[0]].LYKVC0rCp;
+                // The inset is 0.9 times the top diameter plus the bend size, minus the bend size
+                // less the bottom diameter times cos 45°.
+                double inset = 0.9 * (diameter + bendSize - (bendSize - this.steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp) * Math.Cos(Math.PI / 4));
+
+                double[] leftLimits = new double[] { coords.MinX(result.xJZV3yy27[0].ls) + inset,
+                                                     coords.MinX(result.xJZV3yy27[1].ls) + inset };
+
+                double[] rightLimits = new double[] { coords.MaxX(result.xJZV3yy27[0].ls) - inset,
+                                                      coords.MaxX(result.xJZV3yy27[1].ls) - inset };
+
+                int firstBottom = 0;
+                int lastBottom = 0;
+                int firstTop = 0;
+                int lastTop = 0;
+
+                firstBottom = FindNearestByX(startPoints[travE], leftLimits[1]);
+                // The nearest-bar indexes are kept off the outermost bars, so the inner limits
+                // always leave a corner bar outside them.
+                if (firstBottom == 0) firstBottom = 1;
+                lastBottom = FindNearestByX(startPoints[travE], rightLimits[0]);
+                if (lastBottom == result.oyfi0f9Ml - 1) lastBottom = result.oyfi0f9Ml - 2;
+
+                firstTop = FindNearestByX(startPoints[travZ], leftLimits[1]);
+                if (firstTop == result.tUPIyd25v - 1) firstTop = result.tUPIyd25v - 2;
+                lastTop = FindNearestByX(startPoints[travZ], rightLimits[0]);
+                if (lastTop == 0) lastTop = 1;
+
+                int[] counts = new int[6];
+                // Inner bars are split in proportion to the three gaps only when a face has more
+                // than 4 bars. Otherwise all counts stay zero.
+                if (result.oyfi0f9Ml > 4 || result.tUPIyd25v > 4)
+                {
+                    double[] gaps = new double[3];
+                    gaps[0] = Math.Abs(leftLimits[0] - leftLimits[1]);
+                    gaps[1] = Math.Abs(rightLimits[0] - leftLimits[1]);
+                    gaps[2] = Math.Abs(rightLimits[1] - rightLimits[0]);
+
+                    double sum = gaps[0] + gaps[1] + gaps[2];
+
+                    double[] ratios = new double[6];
+                    if (sum > 0)
+                    {
+                        ratios[0] = gaps[0] / sum;
+                        ratios[1] = gaps[1] / sum;
+                        ratios[2] = gaps[2] / sum;
+                    }
+
+                    // Odd counts force an odd middle share so the layout stays symmetric. With 9
+                    // bars and a middle ratio of 0.5, the middle gets round(3.5) = 4, then 5 after
+                    // bumping to odd, and each side gets 0.
+                    if ((result.oyfi0f9Ml % 2) == 1)
+                    {
+                        counts[1] = (int)Math.Round(ratios[1] * result.oyfi0f9Ml - 1);
+                        if (counts[1] > (result.oyfi0f9Ml - 4)) counts[1] = result.oyfi0f9Ml - 4;
+                        if (counts[1] % 2 == 0) counts[1]++;
+                        if (counts[1] < 0) counts[1] = 1;
+
+                        counts[0] = (int)(0.5 * Math.Round(result.oyfi0f9Ml - 4d - counts[1]));
+                        if (counts[0] < 0) counts[0] = 0;
+                        counts[2] = (int)(0.5 * Math.Round(result.oyfi0f9Ml - 4d - counts[1]));
+                        if (counts[2] < 0) counts[2] = 0;
+
+                        if (result.oyfi0f9Ml - 4 - counts[1] - counts[0] - counts[2] != 0)
+                        {
+                            counts[0]++;
+                            counts[2]++;
+                        }
+                    }
+                    else
+                    {
+                        // Even counts take the side shares from the ratios and give the middle the
+                        // rest. When the middle comes out negative, both sides drop by one.
+                        counts[0] = (int)Math.Round(ratios[0] * result.oyfi0f9Ml - 1);
+                        if (counts[0] < 0) counts[0] = 0;
+                        counts[2] = (int)Math.Round(ratios[2] * result.oyfi0f9Ml - 1);
+                        if (counts[2] < 0) counts[2] = 0;
+                        counts[1] = result.oyfi0f9Ml - 4 - counts[0] - counts[2];
+                        if (counts[1] < 0)
+                        {
+                            counts[0]--;
+                            counts[2]--;
+                            counts[1] = result.oyfi0f9Ml - 4 - counts[0] - counts[2];
+                        }
+                    }
+
+                    if ((result.tUPIyd25v % 2) == 1)
+                    {
+                        counts[4] = (int)Math.Round(ratios[1] * result.tUPIyd25v - 1);
+                        if (counts[4] > (result.tUPIyd25v - 4)) counts[4] = result.tUPIyd25v - 4;
+                        if (counts[4] % 2 == 0) counts[4]++;
+                        if (counts[4] < 0) counts[4] = 1;
+                        counts[3] = (int)Math.Round(0.5 * (result.tUPIyd25v - 4 - counts[4]));
+                        if (counts[3] < 0) counts[3] = 0;
+                        counts[5] = (int)Math.Round(0.5 * (result.tUPIyd25v - 4 - counts[4]));
+                        if (counts[5] < 0) counts[5] = 0;
+                        if (result.tUPIyd25v - 4 - counts[4] - counts[3] - counts[5] != 0)
+                        {
+                            counts[3]++;
+                            counts[5]++;
+                        }
+                    }
+                    else
+                    {
+                        counts[3] = (int)Math.Round(ratios[2] * result.tUPIyd25v - 1);
+                        if (counts[3] < 0) counts[3] = 0;
+                        counts[5] = (int)Math.Round(ratios[0] * result.tUPIyd25v - 1);
+                        if (counts[5] < 0) counts[5] = 0;
+                        counts[4] = result.tUPIyd25v - 4 - counts[3] - counts[5];
+                        if (counts[4] < 0)
+                        {
+                            counts[3]--;
+                            counts[5]--;
+                            counts[4] = result.tUPIyd25v - 4 - counts[3] - counts[5];
+                        }
+                    }
+                }
+                else
+                {
+                    counts[0] = 0;
+                    counts[1] = 0;
+                    counts[2] = 0;
+                    counts[3] = 0;
+                    counts[4] = 0;
+                    counts[5] = 0;
+                }
+
+                point = vectors.C0ZNNIVp3(coords.GetPoint(startPoints[travZ], firstTop + 1),
+                  vectors.rNLmb31dE(coords.GetPoint(directions[travZ], firstTop + 1),
+                  0.5 * (steel.xJZV3yy27[barParams.WhM8KlHE1[0]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                double topInnerFirstX = point[0];
+
+                point = vectors.C0ZNNIVp3(coords.GetPoint(startPoints[travZ], lastTop + 1),
+                  vectors.rNLmb31dE(coords.GetPoint(directions[travZ], lastTop + 1),
+                  0.5 * (steel.xJZV3yy27[barParams.WhM8KlHE1[0]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                double topInnerLastX = point[0];
+
+                pattern = new ReinforcementPattern(
+                    coords.GetPoint(startPoints[travE], 1)[0],
+                    coords.GetPoint(startPoints[travE], startPoints[travE].Length / 3)[0],
+                    topLastX,
+                    topFirstX,
+                    coords.GetPoint(startPoints[travE], firstBottom + 1)[0],
+                    coords.GetPoint(startPoints[travE], lastBottom + 1)[0],
+                    topInnerFirstX,
+                    topInnerLastX,
+                    counts);
+            }
+            else
+            {
+                pattern = new ReinforcementPattern(
+                  coords.GetPoint(startPoints[travE], 1)[0],
+                  coords.GetPoint(startPoints[travE], startPoints[travE].Length / 3)[0],
+                  topLastX,
+                  topFirstX);
+            }
+
+            pattern.pg9g1kRRT(0);
+            pattern.CP0nMIwyE(geometry.WhM8KlHE1);
+            pattern.PC7d8ge3k(geometry.oyfi0f9Ml);
+
+            pattern.Z9dFAH1pp = result.oyfi0f9Ml;
+            pattern.imKueV8TW = result.tUPIyd25v;
+
+            pattern.d7Kpq8C2T(stirrupParams.AF1qHs1K3);
+            pattern.rc(steel.xJZV3yy27[stirrupParams.xJZV3yy27].LYKVC0rCp);
+            pattern.BslSVTXOC(steel.xJZV3yy27[stirrupParams.xJZV3yy27].SkZqs7Jkb);
+
+            // longitudinal bars of every span
+            for (int span = 0; span < spanCount; span++)
+            {
+                if (span > 0)
+                {
+                    start = coords.GetPointZ(geometry.iMPAwmTou, 1)
+                               + geometry.x0hHpooSn[span] + geometry.ajs[span] / 2;
+                }
+                if (span < spanCount - 1)
+                {
+                    end = coords.GetPointZ(geometry.iMPAwmTou, 1)
+                               + geometry.x0hHpooSn[span + 1] - geometry.ajs[span + 1] / 2;
+                }
+                if (span == spanCount - 1)
+                {
+                    end = coords.GetPointZ(geometry.iMPAwmTou, 1)
+                               + geometry.x0hHpooSn[geometry.sVxyBULnK] + geometry.ajs[geometry.sVxyBULnK] / 2 - stirrupParams.AF1qHs1K3;
+                }
+                startOffset = 0;
+                endOffset = 0;
+                // A nonzero hook length on a first span pulls the bar in by half its diameter. On
+                // inner spans the negative length extends the bar past the support.
+                if (Math.Abs(barParams.oyfi0f9Ml[span]) > 0)
+                {
+                    if (span == 0)
+                    {
+                        startOffset = 0.5 * steel.xJZV3yy27[barParams.AF1qHs1K3[span]].LYKVC0rCp;
+                    }
+                    else
+                    {
+                        startOffset = -barParams.oyfi0f9Ml[span];
+                    }
+                }
+                if (Math.Abs(barParams.NHFBIr390[span]) > 0)
+                {
+                    if (span == spanCount - 1)
+                    {
+                        endOffset = 0.5 * steel.xJZV3yy27[barParams.AF1qHs1K3[span]].LYKVC0rCp;
+                    }
+                    else
+                    {
+                        endOffset = -barParams.NHFBIr390[span];
+                    }
+                }
+
+                double barDiameter = steel.xJZV3yy27[barParams.AF1qHs1K3[span]].LYKVC0rCp;
+
+                pattern.xJZV3yy27(barDiameter, start + startOffset, end - endOffset);
+                // The top run is set one bar diameter shorter at both ends than the bottom run.
+                pattern.AF1qHs1K3(steel.xJZV3yy27[barParams.WhM8KlHE1[span]].LYKVC0rCp, start + startOffset + barDiameter, end - endOffset - barDiameter);
+            }
+
+            // bars of the stirrup groups at the supports
+            for (int group = 0; group < geometry.sVxyBULnK + 1; group++)
+            {
+                if (barParams.QsCcUMqw8[group] > 0)
+                {
+                    startOffset = 0;
+                    endOffset = 0;
+                    if (group == 0)
+                    {
+                        start = geometry.x0hHpooSn[group] - geometry.ajs[group] / 2 + stirrupParams.AF1qHs1K3;
+                        // The first support group starts inside the cover from the support edge
+                        // and reaches the entered length into the span.
+                        end = start + barParams.bObOudlt4[group];
+                    }
+                    else if (group == geometry.sVxyBULnK)
+                    {
+                        start = geometry.x0hHpooSn[group] + geometry.ajs[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.xqS5aOyWg[group];
+                        end = start + barParams.xqS5aOyWg[group];
+                    }
+                    else
+                    {
+                        start = geometry.x0hHpooSn[group] - barParams.xqS5aOyWg[group];
+                        end = start + barParams.xqS5aOyWg[group] + barParams.bObOudlt4[group];
+                    }
+                    int count = firstPoints[group].Length / 3;
+
+                    if (group == 0 && barParams.xqS5aOyWg[group] > 0)
+                    {
+                        startOffset = 0.5 * steel.xJZV3yy27[barParams.x0hHpooSn[group]].LYKVC0rCp;
+                    }
+                    if (group == geometry.sVxyBULnK && barParams.bObOudlt4[group] > 0)
+                    {
+                        // At the last support this offset is a full diameter, while the second
+                        // group below uses half.
+                        endOffset = steel.xJZV3yy27[barParams.x0hHpooSn[group]].LYKVC0rCp;
+                    }
+                    for (int bar = 0; bar < count; bar++)
+                    {
+                        direction = coords.GetPoint(firstDirections[group], bar + 1);
+                        point = vectors.C0ZNNIVp3(coords.GetPoint(firstPoints[group], bar + 1),
+                          vectors.rNLmb31dE(direction, 0.5 * (steel.xJZV3yy27[barParams.x0hHpooSn[group]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                        pattern.oyfi0f9Ml(RebarType.x0hHpooSn, steel.xJZV3yy27[barParams.x0hHpooSn[group]].LYKVC0rCp,
+                          start + startOffset, end - endOffset, coords.GetPointX(point, 1), coords.GetPointY(point, 1));
+                    }
+                }
+                if (barParams.aSWrUhpUh[group] > 0)
+                {
+                    startOffset = 0;
+                    endOffset = 0;
+                    if (group == 0)
+                    {
+                        start = geometry.x0hHpooSn[group] - geometry.ajs[group] / 2 + stirrupParams.AF1qHs1K3;
+                        end = start + barParams.bqnklV84m[group];
+                    }
+                    else if (group == geometry.sVxyBULnK)
+                    {
+                        start = geometry.x0hHpooSn[group] + geometry.ajs[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.rTk3LnWeu[group];
+                        end = start + barParams.rTk3LnWeu[group];
+                    }
+                    else
+                    {
+                        start = geometry.x0hHpooSn[group] - barParams.rTk3LnWeu[group];
+                        end = start + barParams.rTk3LnWeu[group] + barParams.bqnklV84m[group];
+                    }
+                    int count = secondPoints[group].Length / 3;
+
+                    if (group == 0 && barParams.rTk3LnWeu[group] > 0)
+                    {
+                        startOffset = 0.5 * steel.xJZV3yy27[barParams.aix[group]].LYKVC0rCp;
+                    }
+                    if (group == geometry.sVxyBULnK && barParams.bqnklV84m[group] > 0)
+                    {
+                        endOffset = 0.5 * steel.xJZV3yy27[barParams.aix[group]].LYKVC0rCp;
+                    }
+                    for (int bar = 0; bar < count; bar++)
+                    {
+                        direction = coords.GetPoint(secondDirections[group], bar + 1);
+                        point = vectors.C0ZNNIVp3(coords.GetPoint(secondPoints[group], bar + 1),
+                          vectors.rNLmb31dE(direction, 0.5 * (steel.xJZV3yy27[barParams.aix[group]].LYKVC0rCp - steel.xJZV3yy27[barParams.WhM8KlHE1[0]].LYKVC0rCp)));
+                        pattern.WhM8KlHE1(RebarType.tUPIyd25v, steel.xJZV3yy27[barParams.aix[group]].LYKVC0rCp,
+                          start + startOffset, end - endOffset, coords.GetPointX(point, 1), coords.GetPointY(point, 1));
+                    }
+                }
+            }
+
+            // bars of the intermediate stirrup groups
+            intermediateStart = geometry.sVxyBULnK + 1;
+            for (int span = 0; span < geometry.sVxyBULnK; span++)
+            {
+                if (barParams.aSWrUhpUh[intermediateStart + span] > 0)
+                {
+                    // Intermediate groups are centred on the clear span's midpoint minus the
+                    // entered left length.
+                    start = 0.5 * (geometry.x0hHpooSn[span] + geometry.ajs[span] / 2 + geometry.x0hHpooSn[span + 1] - geometry.ajs[span + 1] / 2)
+                        - barParams.rTk3LnWeu[intermediateStart + span];
+                    end = start + barParams.rTk3LnWeu[intermediateStart + span] + barParams.bqnklV84m[intermediateStart + span];
+                    int count = middlePoints[intermediateStart + span].Length / 3;
+                    for (int bar = 0; bar < count; bar++)
+                    {
+                        direction = coords.GetPoint(middleDirections[intermediateStart + span], bar + 1);
+                        point = vectors.C0ZNNIVp3(coords.GetPoint(middlePoints[intermediateStart + span], bar + 1),
+                          vectors.rNLmb31dE(direction, 0.5 * (steel.xJZV3yy27[barParams.aix[intermediateStart + span]].LYKVC0rCp
+                          - steel.xJZV3yy27[barParams.aix[0]].LYKVC0rCp)));
+                        pattern.WhM8KlHE1(RebarType.NHFBIr390, steel.xJZV3yy27[barParams.aix[intermediateStart + span]].LYKVC0rCp,
+                          start, end, coords.GetPointX(point, 1), coords.GetPointY(point, 1));
+                    }
+                }
+            }
+            pattern.NHFBIr390();
+
+            start = coords.GetPointZ(geometry.iMPAwmTou, 1) + stirrupParams.AF1qHs1K3;
+            end = coords.GetPointZ(geometry.iMPAwmTou, 1) + geometry.x0hHpooSn[geometry.sVxyBULnK] + geometry.ajs[geometry.sVxyBULnK] / 2 - stirrupParams.AF1qHs1K3;
+
+            // Bar positions are re-offset by each span's diameter difference on every pass. The
+            // shifts build up in place from span to span.
+            for (int span = 0; span < spanCount; span++)
+            {
+                for (int k = 0; k < startPoints[travE].Length / 3; k++)
+                {
+                    point = vectors.C0ZNNIVp3(coords.GetPoint(startPoints[travE], k + 1),
+                      vectors.rNLmb31dE(coords.GetPoint(directions[travE], k + 1),
+                      0.5 * (steel.xJZV3yy27[barParams.AF1qHs1K3[span]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                    coords.CopyPoint(startPoints[travE], k + 1, point, 1);
+                }
+                for (int k = 0; k < startPoints[travZ].Length / 3; k++)
+                {
+                    point = vectors.C0ZNNIVp3(coords.GetPoint(startPoints[travZ], k + 1),
+                      vectors.rNLmb31dE(coords.GetPoint(directions[travZ], k + 1),
+                      0.5 * (steel.xJZV3yy27[barParams.WhM8KlHE1[span]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                    coords.CopyPoint(startPoints[travZ], k + 1, point, 1);
+                }
+                if (span > 0)
+                {
+                    start = coords.GetPointZ(geometry.iMPAwmTou, 1) + geometry.x0hHpooSn[span] + geometry.ajs[span] / 2;
+                }
+                if (span < spanCount - 1)
+                {
+                    end = coords.GetPointZ(geometry.iMPAwmTou, 1) + geometry.x0hHpooSn[span + 1] - geometry.ajs[span + 1] / 2;
+                }
+                if (span == spanCount - 1)
+                {
+                    end = coords.GetPointZ(geometry.iMPAwmTou, 1) + geometry.x0hHpooSn[geometry.sVxyBULnK] + geometry.ajs[geometry.sVxyBULnK] / 2 - stirrupParams.AF1qHs1K3;
+                }
+
+                // bottom bars
+                segment = new double[6];
+                hasStart = false;
+                hasEnd = false;
+                shift = 0;
+                result.NHFBIr390[span] = new BarHookData[result.oyfi0f9Ml];
+                startOffset = 0;
+                endOffset = 0;
+                if (Math.Abs(barParams.oyfi0f9Ml[span]) > 0)
+                {
+                    if (span == 0)
+                    {
+                        // A start hook needs an extra leading point. The segment grows to 9
+                        // values, or 12 with both hooks, and shift moves the straight part to
+                        // points 2 and 3.
+                        shift = 1;
+                        hasStart = true;
+                        segment = new double[9];
+                        startOffset = 0.5 * steel.xJZV3yy27[barParams.AF1qHs1K3[span]].LYKVC0rCp;
+                    }
+                    else
+                    {
+                        startOffset = -barParams.oyfi0f9Ml[span];
+                    }
+                }
+                if (Math.Abs(barParams.NHFBIr390[span]) > 0)
+                {
+                    if (span == spanCount - 1)
+                    {
+                        hasEnd = true;
+                        segment = new double[9];
+                        endOffset = 0.5 * steel.xJZV3yy27[barParams.AF1qHs1K3[span]].LYKVC0rCp;
+                    }
+                    else
+                    {
+                        endOffset = -barParams.NHFBIr390[span];
+                    }
+                }
+                if (hasStart && hasEnd)
+                {
+                    segment = new double[12];
+                }
+                // The hook leg follows the normal of the sum of the first and last bar directions,
+                // which is the direction across the face.
+                sideDirection = vectors.oieiDr9xW(vectors.C0ZNNIVp3(coords.GetPoint(directions[travE], 1), coords.GetPoint(directions[travE], result.oyfi0f9Ml)));
+                for (int bar = 0; bar < result.oyfi0f9Ml; bar++)
+                {
+                    direction = coords.GetPoint(directions[travE], bar + 1);
+                    direction.CopyTo(startDirection, 0);
+                    direction.CopyTo(endDirection, 0);
+                    coords.SetPoint(segment, 1 + shift, coords.GetPointX(startPoints[travE], bar + 1), coords.GetPointY(startPoints[travE], bar + 1), start + startOffset);
+                    coords.SetPoint(segment, 2 + shift, coords.GetPointX(startPoints[travE], bar + 1), coords.GetPointY(startPoints[travE], bar + 1), end - endOffset);
+                    if (hasStart)
+                    {
+                        point = vectors.C0ZNNIVp3(coords.GetPoint(segment, 2), vectors.rNLmb31dE(sideDirection, barParams.oyfi0f9Ml[span]));
+                        coords.CopyPoint(segment, 1, point, 1);
+                        coords.SetPoint(startDirection, 1, 0, 0, 1);
+                        if (!hasEnd)
+                        {
+                            sideDirection.CopyTo(endDirection, 0);
+                        }
+                    }
+                    if (hasEnd)
+                    {
+                        point = vectors.C0ZNNIVp3(coords.GetPoint(segment, 2 + shift), vectors.rNLmb31dE(sideDirection, barParams.NHFBIr390[span]));
+                        coords.CopyPoint(segment, 3 + shift, point, 1);
+                        coords.SetPoint(endDirection, 1, 0, 0, -1);
+                        if (!hasStart)
+                        {
+                            sideDirection.CopyTo(startDirection, 0);
+                        }
+                    }
+                    // X comes from the pattern's laid-out bottom positions, indexed per span as
+                    // bar + span·count. This overrides the contour X on every point.
+                    xPosition = pattern.bObOudlt4()[bar + span * result.oyfi0f9Ml].aea;
+                    for (int k = 0; k < segment.GetLength(0) / 3; k++)
+                    {
+                        segment[k * 3] = xPosition;
+                    }
+                    segmentBuilder = new RebarSegmentBuilder(
+                      segment, direction, startDirection, endDirection, 2 + (hasStart ? 1 : 0) + (hasEnd ? 1 : 0),
+                      steel.xJZV3yy27[barParams.AF1qHs1K3[span]].oieiDr9xW, steel.xJZV3yy27[barParams.AF1qHs1K3[span]].lo,
+                      steel.xJZV3yy27[barParams.AF1qHs1K3[span]].LYKVC0rCp, steel.xJZV3yy27[barParams.AF1qHs1K3[span]].xdQAH0pTv,
+                      steel.xJZV3yy27[barParams.AF1qHs1K3[span]].SkZqs7Jkb, steel.xJZV3yy27[barParams.AF1qHs1K3[span]].UoYhPEtV5, barParams.AF1qHs1K3[span],
+                      steel.xJZV3yy27[barParams.AF1qHs1K3[span]].mxwHl4KSY,
+                      steel.xJZV3yy27[barParams.AF1qHs1K3[span]].C0ZNNIVp3);
+                    result.NHFBIr390[span][bar] = segmentBuilder.xdQAH0pTv();
+                }
+
+                // top bars
+                segment = new double[6];
+                hasStart = false;
+                hasEnd = false;
+                shift = 0;
+                result.U2ANcLx51[span] = new BarHookData[result.tUPIyd25v];
+                startOffset = 0;
+                endOffset = 0;
+                if (Math.Abs(barParams.U2ANcLx51[span]) > 0)
+                {
+                    if (span == spanCount - 1)
+                    {
+                        shift = 1;
+                        hasEnd = true;
+                        segment = new double[9];
+                        endOffset = 0.5 * steel.xJZV3yy27[barParams.WhM8KlHE1[span]].LYKVC0rCp;
+                    }
+                    else
+                    {
+                        endOffset = -barParams.U2ANcLx51[span];
+                    }
+                }
+                if (Math.Abs(barParams.tUPIyd25v[span]) > 0)
+                {
+                    if (span == 0)
+                    {
+                        hasStart = true;
+                        segment = new double[9];
+                        startOffset = 0.5 * steel.xJZV3yy27[barParams.WhM8KlHE1[span]].LYKVC0rCp;
+                    }
+                    else
+                    {
+                        startOffset = -barParams.tUPIyd25v[span];
+                    }
+                }
+                if (hasStart && hasEnd)
+                {
+                    segment = new double[12];
+                }
+                sideDirection = vectors.oieiDr9xW(vectors.C0ZNNIVp3(coords.GetPoint(directions[travZ], 1), coords.GetPoint(directions[travZ], result.tUPIyd25v)));
+                // Top bars are moved in along the beam by the first bottom bar's value, so both
+                // ends clear the bottom bars.
+                double barOffset = result.NHFBIr390[0][0].C0ZNNIVp3;
+                for (int bar = 0; bar < result.tUPIyd25v; bar++)
+                {
+                    direction = coords.GetPoint(directions[travZ], bar + 1);
+                    direction.CopyTo(startDirection, 0);
+                    direction.CopyTo(endDirection, 0);
+                    // Top bars run from end to start, the reverse of the bottom bars. The end hook
+                    // comes first and uses shift.
+                    coords.SetPoint(segment, 1 + shift, coords.GetPointX(startPoints[travZ], bar + 1), coords.GetPointY(startPoints[travZ], bar + 1), end - endOffset - barOffset);
+                    coords.SetPoint(segment, 2 + shift, coords.GetPointX(startPoints[travZ], bar + 1), coords.GetPointY(startPoints[travZ], bar + 1), start + startOffset + barOffset);
+                    if (hasEnd)
+                    {
+                        point = vectors.C0ZNNIVp3(coords.GetPoint(segment, 2), vectors.rNLmb31dE(sideDirection, barParams.U2ANcLx51[span]));
+                        coords.CopyPoint(segment, 1, point, 1);
+                        coords.SetPoint(startDirection, 1, 0, 0, -1);
+                        if (!hasStart)
+                        {
+                            sideDirection.CopyTo(endDirection, 0);
+                        }
+                    }
+                    if (hasStart)
+                    {
+                        point = vectors.C0ZNNIVp3(coords.GetPoint(segment, 2 + shift), vectors.rNLmb31dE(sideDirection, barParams.tUPIyd25v[span]));
+                        coords.CopyPoint(segment, 3 + shift, point, 1);
+                        coords.SetPoint(endDirection, 1, 0, 0, 1);
+                        if (!hasEnd)
+                        {
+                            sideDirection.CopyTo(startDirection, 0);
+                        }
+                    }
+                    // Top X positions are taken in reverse bar order to match the reversed run
+                    // direction.
+                    xPosition = pattern.QsCcUMqw8()[result.tUPIyd25v - bar - 1 + span * result.tUPIyd25v].aea;
+                    for (int k = 0; k < segment.GetLength(0) / 3; k++)
+                    {
+                        segment[k * 3] = xPosition;
+                    }
+                    segmentBuilder = new RebarSegmentBuilder(
+                      segment, direction, startDirection, endDirection, 2 + (hasStart ? 1 : 0) + (hasEnd ? 1 : 0),
+                      steel.xJZV3yy27[barParams.WhM8KlHE1[span]].oieiDr9xW, steel.xJZV3yy27[barParams.WhM8KlHE1[span]].lo,
+                      steel.xJZV3yy27[barParams.WhM8KlHE1[span]].LYKVC0rCp, steel.xJZV3yy27[barParams.WhM8KlHE1[span]].xdQAH0pTv,
+                      steel.xJZV3yy27[barParams.WhM8KlHE1[span]].SkZqs7Jkb, steel.xJZV3yy27[barParams.WhM8KlHE1[span]].UoYhPEtV5, barParams.WhM8KlHE1[span],
+                      steel.xJZV3yy27[barParams.WhM8KlHE1[span]].mxwHl4KSY,
+                      steel.xJZV3yy27[barParams.WhM8KlHE1[span]].C0ZNNIVp3);
+                    result.U2ANcLx51[span][bar] = segmentBuilder.xdQAH0pTv();
+                }
+            }
+
+            // side bars
+            start = coords.GetPointZ(geometry.iMPAwmTou, 1) + stirrupParams.AF1qHs1K3;
+            end = coords.GetPointZ(geometry.iMPAwmTou, 1) + geometry.x0hHpooSn[geometry.sVxyBULnK] + geometry.ajs[geometry.sVxyBULnK] / 2 - stirrupParams.AF1qHs1K3;
+            for (int side = 0; side < startPoints.Length; side++)
+            {
+                if (side != travE && side != travZ)
+                {
+                    // Side faces skip their first point and the last one, which belong to the
+                    // corner bars already placed.
+                    for (int k = 2; k < startPoints[side].Length / 3; k++)
+                    {
+                        otherCount++;
+                        coords.CopyPoint(otherDirections, otherCount, directions[side], k);
+                        point = vectors.C0ZNNIVp3(coords.GetPoint(startPoints[side], k),
+                          vectors.rNLmb31dE(coords.GetPoint(directions[side], k),
+                          0.5 * (steel.xJZV3yy27[barParams.D7E1l1TmC].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                        coords.CopyPoint(otherPoints, otherCount, point, 1);
+                    }
+                }
+            }
+            segment = new double[6];
+            if (otherCount > 0)
+            {
+                result.sVxyBULnK = otherCount;
+                result.x0hHpooSn = new BarHookData[result.sVxyBULnK];
+                for (int bar = 0; bar < result.sVxyBULnK; bar++)
+                {
+                    coords.SetPoint(segment, 1, coords.GetPointX(otherPoints, bar + 1), coords.GetPointY(otherPoints, bar + 1), start);
+                    coords.SetPoint(segment, 2, coords.GetPointX(otherPoints, bar + 1), coords.GetPointY(otherPoints, bar + 1), end);
+                    direction = coords.GetPoint(otherDirections, bar + 1);
+                    segmentBuilder = new RebarSegmentBuilder(
+                      segment, direction, direction, direction, 2,
+                      steel.xJZV3yy27[barParams.D7E1l1TmC].oieiDr9xW, steel.xJZV3yy27[barParams.D7E1l1TmC].lo,
+                      steel.xJZV3yy27[barParams.D7E1l1TmC].LYKVC0rCp, steel.xJZV3yy27[barParams.D7E1l1TmC].xdQAH0pTv,
+                      steel.xJZV3yy27[barParams.D7E1l1TmC].SkZqs7Jkb, steel.xJZV3yy27[barParams.D7E1l1TmC].UoYhPEtV5, barParams.D7E1l1TmC,
+                      steel.xJZV3yy27[barParams.D7E1l1TmC].mxwHl4KSY,
+                      steel.xJZV3yy27[barParams.D7E1l1TmC].C0ZNNIVp3);
+                    result.x0hHpooSn[bar] = segmentBuilder.xdQAH0pTv();
+                }
+            }
+
+            // end section bars
+            if (shrinkageParams.iMPAwmTou)
+            {
+                // End-section bars exist only when the end section is on. endPoints then comes
+                // from CreateEndSectionBars.
+                result.aSWrUhpUh = endPoints.Length / 3;
+                result.D7E1l1TmC = new BarHookData[result.aSWrUhpUh];
+                for (int bar = 0; bar < result.aSWrUhpUh; bar++)
+                {
+                    coords.SetPoint(segment, 1, coords.GetPointX(endPoints, bar + 1), coords.GetPointY(endPoints, bar + 1), start);
+                    coords.SetPoint(segment, 2, coords.GetPointX(endPoints, bar + 1), coords.GetPointY(endPoints, bar + 1), end);
+                    direction = coords.GetPoint(endDirections, bar + 1);
+                    segmentBuilder = new RebarSegmentBuilder(
+                      segment, direction, direction, direction, 2,
+                      steel.xJZV3yy27[shrinkageParams.xJZV3yy27].oieiDr9xW, steel.xJZV3yy27[shrinkageParams.xJZV3yy27].lo,
+                      steel.xJZV3yy27[shrinkageParams.xJZV3yy27].LYKVC0rCp, steel.xJZV3yy27[shrinkageParams.xJZV3yy27].xdQAH0pTv,
+                      steel.xJZV3yy27[shrinkageParams.xJZV3yy27].SkZqs7Jkb, steel.xJZV3yy27[shrinkageParams.xJZV3yy27].UoYhPEtV5, shrinkageParams.xJZV3yy27,
+                      steel.xJZV3yy27[shrinkageParams.xJZV3yy27].mxwHl4KSY,
+                      steel.xJZV3yy27[shrinkageParams.xJZV3yy27].C0ZNNIVp3);
+                    result.D7E1l1TmC[bar] = segmentBuilder.xdQAH0pTv();
+                }
+            }
+
+            // bars of the stirrup groups
+            double baseZ = coords.GetPointZ(geometry.iMPAwmTou, 1);
+            int firstCounter = 0;
+            int secondCounter = 0;
+            result.ln = new int[geometry.sVxyBULnK + 1];
+            result.xqS5aOyWg = new BarHookData[geometry.sVxyBULnK + 1][];
+            result.rTk3LnWeu = new int[geometry.sVxyBULnK + 1 + geometry.sVxyBULnK];
+            result.bObOudlt4 = new BarHookData[geometry.sVxyBULnK + 1 + geometry.sVxyBULnK][];
+            for (int group = 0; group < geometry.sVxyBULnK + 1; group++)
+            {
+                if (barParams.QsCcUMqw8[group] > 0)
+                {
+                    startOffset = 0;
+                    endOffset = 0;
+                    segment = new double[6];
+                    shift = 0;
+                    hasHook = false;
+                    hookLength = 0;
+                    if (group == 0)
+                    {
+                        start = geometry.x0hHpooSn[group] - geometry.ajs[group] / 2 + stirrupParams.AF1qHs1K3;
+                        end = start + barParams.bObOudlt4[group];
+                    }
+                    else if (group == geometry.sVxyBULnK)
+                    {
+                        start = geometry.x0hHpooSn[group] + geometry.ajs[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.xqS5aOyWg[group];
+                        end = start + barParams.xqS5aOyWg[group];
+                    }
+                    else
+                    {
+                        start = geometry.x0hHpooSn[group] - barParams.xqS5aOyWg[group];
+                        end = start + barParams.xqS5aOyWg[group] + barParams.bObOudlt4[group];
+                    }
+                    result.ln[group] = firstPoints[group].Length / 3;
+                    result.xqS5aOyWg[group] = new BarHookData[result.ln[group]];
+
+                    if (group == 0 && barParams.xqS5aOyWg[group] > 0)
+                    {
+                        shift = 1;
+                        hasHook = true;
+                        hookLength = barParams.xqS5aOyWg[group];
+                        startOffset = 0.5 * steel.xJZV3yy27[barParams.x0hHpooSn[group]].LYKVC0rCp;
+                    }
+                    if (group == geometry.sVxyBULnK && barParams.bObOudlt4[group] > 0)
+                    {
+                        hasHook = true;
+                        hookLength = barParams.bObOudlt4[group];
+                        endOffset = 0.5 * steel.xJZV3yy27[barParams.x0hHpooSn[group]].LYKVC0rCp;
+                    }
+
+                    if (hasHook)
+                    {
+                        segment = new double[9];
+                    }
+                    for (int bar = 0; bar < result.ln[group]; bar++)
+                    {
+                        direction = coords.GetPoint(firstDirections[group], bar + 1);
+                        direction.CopyTo(startDirection, 0);
+                        direction.CopyTo(endDirection, 0);
+
+                        point = vectors.C0ZNNIVp3(coords.GetPoint(firstPoints[group], bar + 1),
+                          vectors.rNLmb31dE(direction, 0.5 * (steel.xJZV3yy27[barParams.x0hHpooSn[group]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                        coords.SetPoint(segment, 1 + shift, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
+                                 baseZ + start + startOffset);
+                        coords.SetPoint(segment, 2 + shift, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
+                                 baseZ + end - endOffset);
+                        if (hasHook)
+                        {
+                            point = vectors.C0ZNNIVp3(coords.GetPoint(segment, 2), vectors.rNLmb31dE(startDirection, hookLength));
+                            // -2·shift + 3 writes the hook point at slot 1 for a start hook, where
+                            // shift is 1, and at slot 3 for an end hook.
+                            coords.CopyPoint(segment, -2 * shift + 3, point, 1);
+                            if (group == 0)
+                            {
+                                coords.SetPoint(startDirection, 1, 0, 0, 1);
+                                direction.CopyTo(endDirection, 0);
+                            }
+                            else
+                            {
+                                coords.SetPoint(endDirection, 1, 0, 0, -1);
+                                direction.CopyTo(startDirection, 0);
+                            }
+                        }
+
+                        // The counters run across all groups in the same order the pattern
+                        // received them above. The two loops must stay in step.
+                        xPosition = pattern.MAlRN5782()[firstCounter++].aea;
+                        for (int k = 0; k < segment.GetLength(0) / 3; k++)
+                        {
+                            segment[k * 3] = xPosition;
+                        }
+
+                        segmentBuilder = new RebarSegmentBuilder(
+                          segment, direction, startDirection, endDirection, 2 + (hasHook ? 1 : 0),
+                          steel.xJZV3yy27[barParams.x0hHpooSn[group]].oieiDr9xW, steel.xJZV3yy27[barParams.x0hHpooSn[group]].lo,
+                          steel.xJZV3yy27[barParams.x0hHpooSn[group]].LYKVC0rCp, steel.xJZV3yy27[barParams.x0hHpooSn[group]].xdQAH0pTv,
+                          steel.xJZV3yy27[barParams.x0hHpooSn[group]].SkZqs7Jkb, steel.xJZV3yy27[barParams.x0hHpooSn[group]].UoYhPEtV5, barParams.x0hHpooSn[group],
+                          steel.xJZV3yy27[barParams.x0hHpooSn[group]].mxwHl4KSY,
+                          steel.xJZV3yy27[barParams.x0hHpooSn[group]].C0ZNNIVp3);
+
+                        result.xqS5aOyWg[group][bar] = segmentBuilder.xdQAH0pTv();
+                    }
+                }
+                if (barParams.aSWrUhpUh[group] > 0)
+                {
+                    segment = new double[6];
+                    hasHook = false;
+                    shift = 0;
+                    startOffset = 0;
+                    endOffset = 0;
+                    hookLength = 0;
+                    if (group == 0)
+                    {
+                        start = geometry.x0hHpooSn[group] - geometry.ajs[group] / 2 + stirrupParams.AF1qHs1K3;
+                        end = start + barParams.bqnklV84m[group];
+                    }
+                    else if (group == geometry.sVxyBULnK)
+                    {
+                        start = geometry.x0hHpooSn[group] + geometry.ajs[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.rTk3LnWeu[group];
+                        end = start + barParams.rTk3LnWeu[group];
+                    }
+                    else
+                    {
+                        start = geometry.x0hHpooSn[group] - barParams.rTk3LnWeu[group];
+                        end = start + barParams.rTk3LnWeu[group] + barParams.bqnklV84m[group];
+                    }
+                    result.rTk3LnWeu[group] = secondPoints[group].Length / 3;
+                    result.bObOudlt4[group] = new BarHookData[result.rTk3LnWeu[group]];
+
+                    if (group == 0 && barParams.rTk3LnWeu[group] > 0)
+                    {
+                        shift = 1;
+                        hasHook = true;
+                        hookLength = barParams.rTk3LnWeu[group];
+                        startOffset = 0.5 * steel.xJZV3yy27[barParams.aix[group]].LYKVC0rCp;
+                    }
+                    if (group == geometry.sVxyBULnK && barParams.bqnklV84m[group] > 0)
+                    {
+                        hasHook = true;
+                        hookLength = barParams.bqnklV84m[group];
+                        endOffset = 0.5 * steel.xJZV3yy27[barParams.aix[group]].LYKVC0rCp;
+                    }
+
+                    if (hasHook)
+                    {
+                        segment = new double[9];
+                    }
+                    for (int bar = 0; bar < result.rTk3LnWeu[group]; bar++)
+                    {
+                        direction = coords.GetPoint(secondDirections[group], bar + 1);
+                        direction.CopyTo(startDirection, 0);
+                        direction.CopyTo(endDirection, 0);
+
+                        point = vectors.C0ZNNIVp3(coords.GetPoint(secondPoints[group], bar + 1),
+                          vectors.rNLmb31dE(direction, 0.5 * (steel.xJZV3yy27[barParams.aix[group]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                        coords.SetPoint(segment, 1 + shift, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
+                                 baseZ + start + startOffset);
+                        coords.SetPoint(segment, 2 + shift, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
+                                 baseZ + end - endOffset);
+                        if (hasHook)
+                        {
+                            point = vectors.C0ZNNIVp3(coords.GetPoint(segment, 2), vectors.rNLmb31dE(startDirection, hookLength));
+                            coords.CopyPoint(segment, -2 * shift + 3, point, 1);
+                            if (group == 0)
+                            {
+                                coords.SetPoint(startDirection, 1, 0, 0, 1);
+                                coords.SetPoint(endDirection, 1, 0, 1, 0);
+                            }
+                            else
+                            {
+                                coords.SetPoint(endDirection, 1, 0, 0, -1);
+                                coords.SetPoint(startDirection, 1, 0, 1, 0);
+                            }
+                        }
+
+                        xPosition = pattern.D7E1l1TmC()[secondCounter++].aea;
+                        for (int k = 0; k < segment.GetLength(0) / 3; k++)
+                        {
+                            segment[k * 3] = xPosition;
+                        }
+                        // Second-group bars are stored reversed, so their start and end directions
+                        // and two steel values are passed in swapped order.
+                        coords.ReversePoints(ref segment);
+
+                        segmentBuilder = new RebarSegmentBuilder(
+                          segment, direction, endDirection, startDirection, 2 + (hasHook ? 1 : 0),
+                          steel.xJZV3yy27[barParams.aix[group]].lo, steel.xJZV3yy27[barParams.aix[group]].oieiDr9xW,
+                          steel.xJZV3yy27[barParams.aix[group]].LYKVC0rCp, steel.xJZV3yy27[barParams.aix[group]].xdQAH0pTv,
+                          steel.xJZV3yy27[barParams.aix[group]].SkZqs7Jkb, steel.xJZV3yy27[barParams.aix[group]].UoYhPEtV5, barParams.aix[group],
+                          steel.xJZV3yy27[barParams.aix[group]].C0ZNNIVp3, steel.xJZV3yy27[barParams.aix[group]].mxwHl4KSY);
+
+                        result.bObOudlt4[group][bar] = segmentBuilder.xdQAH0pTv();
+                    }
+                }
+            }
+
+            // bars of the intermediate stirrup groups
+            segment = new double[6];
+            intermediateStart = geometry.sVxyBULnK + 1;
+            for (int span = 0; span < geometry.sVxyBULnK; span++)
+            {
+                if (barParams.aSWrUhpUh[intermediateStart + span] > 0)
+                {
+                    start = 0.5 * (geometry.x0hHpooSn[span] + geometry.ajs[span] / 2 + geometry.x0hHpooSn[span + 1] - geometry.ajs[span + 1] / 2)
+                        - barParams.rTk3LnWeu[intermediateStart + span];
+                    end = start + barParams.rTk3LnWeu[intermediateStart + span] + barParams.bqnklV84m[intermediateStart + span];
+                    result.rTk3LnWeu[intermediateStart + span] = middlePoints[intermediateStart + span].Length / 3;
+                    result.bObOudlt4[intermediateStart + span] = new BarHookData[result.rTk3LnWeu[intermediateStart + span]];
+                    for (int bar = 0; bar < result.rTk3LnWeu[intermediateStart + span]; bar++)
+                    {
+                        direction = coords.GetPoint(middleDirections[intermediateStart + span], bar + 1);
+                        point = vectors.C0ZNNIVp3(coords.GetPoint(middlePoints[intermediateStart + span], bar + 1),
+                          vectors.rNLmb31dE(direction, 0.5 * (steel.xJZV3yy27[barParams.aix[intermediateStart + span]].LYKVC0rCp
+                          - steel.xJZV3yy27[barParams.aix[0]].LYKVC0rCp)));
+                        coords.SetPoint(segment, 1, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
+                                 baseZ + start);
+                        coords.SetPoint(segment, 2, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
+                                 baseZ + end);
+
+                        xPosition = pattern.D7E1l1TmC()[secondCounter++].aea;
+                        for (int k = 0; k < segment.GetLength(0) / 3; k++)
+                        {
+                            segment[k * 3] = xPosition;
+                        }
+                        coords.ReversePoints(ref segment);
+
+                        segmentBuilder = new RebarSegmentBuilder(
+                          segment, direction, direction, direction, 2,
+                          steel.xJZV3yy27[barParams.aix[intermediateStart + span]].lo, steel.xJZV3yy27[barParams.aix[intermediateStart + span]].oieiDr9xW,
+                          steel.xJZV3yy27[barParams.aix[intermediateStart + span]].LYKVC0rCp, steel.xJZV3yy27[barParams.aix[intermediateStart + span]].xdQAH0pTv,
+                          steel.xJZV3yy27[barParams.aix[intermediateStart + span]].SkZqs7Jkb, steel.xJZV3yy27[barParams.aix[intermediateStart + span]].UoYhPEtV5, barParams.aix[intermediateStart + span],
+                          steel.xJZV3yy27[barParams.aix[intermediateStart + span]].C0ZNNIVp3,
+                          steel.xJZV3yy27[barParams.aix[intermediateStart + span]].mxwHl4KSY);
+
+                        result.bObOudlt4[intermediateStart + span][bar] = segmentBuilder.xdQAH0pTv();
+                    }
+                }
+            }
+        }
+
+        /// <summary>
+        /// Returns the 0-based index of the point in a flat XYZ array whose X is nearest to a.
+        /// Callers add 1 when they pass this index back to the 1-based coordinate helpers.
+        /// </summary>
+        int FindNearestByX(double[] points, double a)
+        {
+            // Returns -1 for an empty array, and callers must handle that. The loop sets index 0
+            // first, so any array with a point returns a 0-based index that is never -1.
+            int result = -1;
+            if (points.GetLength(0) > 0)
+            {
+                int nP = points.GetLength(0) / 3;
+                double distance = 0;
+                double minDistance = 0;
+
+                for (int i = 0; i < nP; i++)
+                {
+                    // Compares only the X coordinate, so points that differ only in Y or Z count
+                    // as equally near.
+                    distance = Math.Abs(coords.GetPoint(points, i + 1)[0] - a);
+
+                    if (i == 0)
+                    {
+                        minDistance = distance;
+                        result = 0;
+                    }
+                    else if (distance < minDistance)
+                    {
+                        minDistance = distance;
+                        // Keeps the first of equally near points, because only a strictly smaller
+                        // distance replaces the current best.
+                        result = i;
+                    }
+                }
+            }
+            return result;
+        }
+        #endregion
+    }
+}

@@ -1,0 +1,27 @@
+using System.Drawing;
+namespace DrawControl
+{
+	/// <summary>
+	/// Integer point whose coordinates are multiplied by Coeff and rounded when used in polygon
+	/// methods.
+	/// </summary>
+	public class PointDraw
+	{
+		public int X;
+		public int Y;
+		public PointDraw ()
+		{
+			X=0;
+			Y=0;
+		}
+		public PointDraw(int x, int y)
+		{
+			X=x;
+			Y=y;
+		}
+		public static PointDraw ConvertPoint (Point ap)
+		{
+			return new PointDraw (ap.X, ap.Y);
+		}
+	}
+}

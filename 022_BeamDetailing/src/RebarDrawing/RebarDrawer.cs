@@ -1,0 +1,913 @@
+using System;
+using System.Collections.Generic;
+using System.Text;
+using System.Windows.Forms;
+using Rcad.Common;
+using Rcad.Common.Reinforcement;
+
+namespace RebarDrawing
+{
+	/// <summary>
+	/// Builds beam reinforcement items from the designed bar data; only the bar-adding step is
+	/// overridden, and the rest of the build runs in the base builder.
+	/// </summary>
+	internal class RebarDrawer : BeamReinforcement3.BeamReinforcementBuilder
+	{
+		private BeamDesign.BeamDesignData beamData;
+		public RebarDrawer(Rcad.Common.RCADSystem _sys, System.Collections.SortedList _param
+			, Rcad.Common.EUnit _unit, Rcad.Common.EUnit _massunit, REX.Common.REXExtensionObject ext)
+			: base(_sys, _param, _unit, _massunit, ext)
+		{ }
+		public override void Execute()
+		{
+			base.Execute();
+		}
+		/// <summary>
+		/// Runs only the designed-bar sections when load cases are enabled and the beam has no
+		/// overrides; the anchorage section below runs on its own switch, whatever the outcome of
+		/// the first block.
+		/// </summary>
+		protected override void AddBarsFromReinfObject()
+		{
+			beamData = ((BeamReinforcement.BeamReinforcementExtension)AppHost.ThisExtension).GetBeamData();
+			BeamDesign.BeamDesignData.DataStore _SL = beamData.LoadCases;
+			// When this flag is set, each span gets its own top and bottom item, tagged with that
+			// span's index alone; otherwise one item is made and tagged with every span.
+			bool _typemulti = BarParams.sVxyBULnK;
+			RO3dDataLib.IRO3dReItem _item = null;
+			RO3dDataLib.IRO3dReItem[] _stitem = null;
+			if (_SL.GetEnabled() && !beamData.HasOverrides)
+			{
+				// Span indexes are one-based: with 3 spans this holds {1, 2, 3}.
+				int[] indexUDL = new int[GeometryParams.sVxyBULnK];
+				for (int j = 0; j < indexUDL.Length; j++)
+				{
+					indexUDL[j] = j + 1;
+				}
+				// The loops index the group lists by span, so in multi mode each list must hold at
+				// least one entry per span, or the indexer throws.
+				int _count = _typemulti ? GeometryParams.sVxyBULnK : 1;
+				if (_SL.GetSecondaryGroups().Count > 0)
+				{
+					for (int i = 0; i < _count; i++)
+					{
+						// A group whose first shape has an empty value here is taken as having no
+						// usable shape, so the matching bar element from the reinforcement object
+						// is added instead; the whole group is judged by its first entry.
+						if (_SL.GetSecondaryGroups()[i][0].Cl6MNZXno != "")
+							AddBarGroup(_SL.GetSecondaryGroups()[i].ToArray(), out _item);
+						else
+							AddBarElement(ReinfObject.U2ANcLx51[i], out _item);
+						// If the item could not be created, _item may be null here, or still hold
+						// the item from the previous call, since AddShapeGroup reports success
+						// even when no shape was made.
+						__n18fb9190f158beed021b4f73(_item,
+							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_TOP, _typemulti ? new int[] { i + 1 } : indexUDL);
+					}
+				}
+				if (_SL.GetGroups().Count > 0)
+				{
+					for (int i = 0; i < _count; i++)
+					{
+						if (_SL.GetGroups()[i][0].Cl6MNZXno != "")
+							AddBarGroup(_SL.GetGroups()[i].ToArray(), out _item);
+						else
+							AddBarElement(ReinfObject.NHFBIr390[i], out _item);
+						__n18fb9190f158beed021b4f73(_item,
+							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_BOTTOM, _typemulti ? new int[] { i + 1 } : indexUDL);
+					}
+				}
+				if (_SL.GetColumns().Count > 0)
+				{
+
+					// Column entries beyond the span count wrap back onto span indexes. With 3
+					// spans, i = 3 maps to 1, and i = 4 and 5 map to 1 and 2; i = 4 gives 1 as
+					// well, so two entries share span 1.
+					for (int i = 0; i < _SL.GetColumns().Count; i++)
+					{
+						if (_SL.GetColumns()[i].Count > 0)
+						{
+							if (_SL.GetColumns()[i][0].Cl6MNZXno != "") AddBarGroup(_SL.GetColumns()[i].ToArray(), out _item);
+							else AddBarElement(ReinfObject.bObOudlt4[i], out _item);
+							// Every column entry is tagged as top, whichever branch sets its span
+							// index.
+							if (i < GeometryParams.sVxyBULnK)
+								__n18fb9190f158beed021b4f73(_item,
+									RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_TOP, new int[] { i + 1 });
+							else
+								__n18fb9190f158beed021b4f73(_item, RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_TOP,
+									new int[] { i == GeometryParams.sVxyBULnK ? 1 : i - GeometryParams.sVxyBULnK });
+						}
+
+					}
+				}
+				if (_SL.GetRows().Count > 0)
+				{
+
+					// Row 0 goes to the left face and every later row to the right face. Row 0 and
+					// row 1 both get span index 1, because i = 0 is bumped to 1 while i > 0 keeps
+					// i.
+					for (int i = 0; i < _SL.GetRows().Count; i++)
+					{
+						if (_SL.GetRows()[i].Count > 0)
+						{
+							if (_SL.GetRows()[i][0].Cl6MNZXno != "")
+								AddBarGroup(_SL.GetRows()[i].ToArray(), out _item);
+							else AddBarElement(ReinfObject.xqS5aOyWg[i], out _item);
+							__n18fb9190f158beed021b4f73(_item,
+								i == 0 ? RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_LEFT : RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_RIGHT,
+								new int[] { i > 0 ? i : i + 1 });
+						}
+
+					}
+				}
+				if (_SL.GetSingles().Count > 0)
+				{
+					if (_SL.GetSingles()[0].Cl6MNZXno != "") AddBarGroup(_SL.GetSingles().ToArray(), out _item);
+					else
+					{
+						AddBarElement(ReinfObject.D7E1l1TmC, out _item);
+					}
+					// Single bars form one item and are tagged with all span indexes, in both the
+					// single-span and multi-span modes.
+					__n18fb9190f158beed021b4f73(_item, RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_TOP, indexUDL);
+				}
+
+				// The stirrup item array is reset before each record loop so that a null result is
+				// not confused with an earlier batch. Within the loop it is not reset, so a record
+				// that adds nothing re-tags the previous record's items.
+				_stitem = null;
+				for (int i = 0; i < _SL.GetRecords().Count; i++)
+				{
+					if (_SL.GetRecords()[i].Cl6MNZXno != "")
+					{
+						// A grid is required for each stirrup record; records without a matching
+						// grid entry are skipped rather than failing.
+						if (_SL.GetGrids() != null && _SL.GetGrids().Count > i)
+						{
+							if (_SL.GetGrids()[i] != null)
+								AddStirrupItems(_SL.GetRecords()[i], _SL.GetGrids()[i].ToArray(), StirrupType, out _stitem);
+						}
+					}
+					else
+					{
+						if (ReinfObject.xJZV3yy27 != null && ReinfObject.WhM8KlHE1 != null)
+						{
+							// Index i into this array assumes it is at least as long as the record
+							// list.
+							crnrCWVW9xnF9iSe12N.RebarPlacement[] stl = new crnrCWVW9xnF9iSe12N.RebarPlacement[] { ReinfObject.xJZV3yy27[i] };
+							AddStirrupsWithDistribution(stl, ReinfObject.WhM8KlHE1, StirrupType, out _stitem);
+						}
+					}
+					if (_stitem != null)
+					{
+						for (int j = 0; j < _stitem.Length; j++)
+						{
+							// Stirrups carry no section position and are always tagged with span
+							// 1.
+							__n18fb9190f158beed021b4f73(_stitem[j], RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, new int[] { 1 });
+						}
+					}
+				}
+				_stitem = null;
+				// Same pass as above for the second stirrup set, which always uses the beam
+				// stirrup type instead of the configured one.
+				for (int i = 0; i < _SL.FFptoGeBO().Count; i++)
+				{
+					if (_SL.FFptoGeBO()[i].Cl6MNZXno != "")
+					{
+						if (_SL.GetExtraGrids() != null && _SL.GetExtraGrids().Count > i)
+						{
+							if (_SL.GetExtraGrids()[i] != null)
+								AddStirrupItems(_SL.FFptoGeBO()[i], _SL.GetExtraGrids()[i].ToArray(), RO3dDataLib.EROStirrupType.RO3D_STIRRUP_BEAM, out _stitem);
+						}
+					}
+					else
+					{
+						if (ReinfObject.QsCcUMqw8 != null && ReinfObject.P3DD2xq4W != null)
+						{
+							crnrCWVW9xnF9iSe12N.RebarPlacement[] stl = new crnrCWVW9xnF9iSe12N.RebarPlacement[] { ReinfObject.QsCcUMqw8[i] };
+							AddStirrupsWithDistribution(stl, ReinfObject.P3DD2xq4W, RO3dDataLib.EROStirrupType.RO3D_STIRRUP_BEAM, out _stitem);
+						}
+					}
+					if (_stitem != null)
+					{
+						for (int j = 0; j < _stitem.Length; j++)
+						{
+							__n18fb9190f158beed021b4f73(_stitem[j], RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, new int[] { 1 });
+						}
+					}
+				}
+			}
+			int[] indextemp = null;
+			// The anchorage section runs even when the designed-bar section above was skipped, and
+			// _item may still hold an item created there.
+			if (beamData.Anchorage.GetEnabled())
+			{
+
+				for (int i = 0; i < beamData.Anchorage.GetRecords().Count; i++)
+				{
+					cflgANASj3RaLD0PGIJ.DetailInfo st = beamData.Anchorage.GetRecords()[i];
+					// A grid with a positive count gets a distributed stirrup; otherwise a single
+					// stirrup is placed. If the shaped variant is not taken or fails, the code
+					// falls back to the bar-data variant.
+					if (beamData.Anchorage.GetGrids().Count > i && beamData.Anchorage.GetGrids()[i].jbspHMLw5() > 0)
+					{
+						if (st.Cl6MNZXno != "" && AddDistributedStirrup(st, beamData.Anchorage.GetGrids()[i], out _item, out indextemp))
+							__n18fb9190f158beed021b4f73(_item,
+							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, indextemp);
+						else
+							if (AddSingleBar(st.SkZqs7Jkb(), beamData.Anchorage.GetGrids()[i].RjVu2Cc5d(), out _item, out indextemp))
+							__n18fb9190f158beed021b4f73(_item,
+							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, indextemp);
+					}
+					else
+					{
+						if (st.Cl6MNZXno != "" && AddSingleDistributedStirrup(st, out _item, out indextemp))
+							__n18fb9190f158beed021b4f73(_item,
+							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, indextemp);
+						else
+							if (AddSingleStirrup(st.SkZqs7Jkb(), out _item, out indextemp))
+							__n18fb9190f158beed021b4f73(_item,
+							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, indextemp);
+					}
+				}
+				if (beamData.Anchorage.FFptoGeBO().Count > 0)
+				{
+					List<List<g.CurvedRebarShape>> _lstlb = new List<List<g.CurvedRebarShape>>();
+					List<int> _lstlbindex = new List<int>();
+
+					// The grouping result comes in a fixed order. Slot 0 holds bars with grid
+					// counts other than zero, and those use their extra grid through the saved
+					// original index. Slot 1 holds zero-count bars that matched no other bar. Each
+					// later slot is one matched group, placed as a single distributed item.
+					if (GroupLongitudinalBars(out _lstlb, out _lstlbindex))
+					{
+						if (_lstlb.Count > 0)
+						{
+							int k = 0;
+							foreach (List<g.CurvedRebarShape> _lb in _lstlb)
+							{
+								if (k == 0)
+								{
+									int m = 0;
+									foreach (g.CurvedRebarShape _templ in _lb)
+									{
+										RO3dDataLib.EROReBarPositionType _erobp;
+										if (_templ.Cl6MNZXno != "" && AddDistributedBar(_templ, beamData.Anchorage.GetExtraGrids()[_lstlbindex[m]], out _item, out indextemp, out _erobp))
+											__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+										else
+											if (AddBarAtPosition(_templ.xdQAH0pTv(), beamData.Anchorage.GetExtraGrids()[_lstlbindex[m]].RjVu2Cc5d(), out _item, out indextemp, out _erobp))
+											__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+										// m walks in step with _lstlbindex, which lists original
+										// indexes only for slot 0.
+										m++;
+									}
+								}
+								else if (k == 1)
+								{
+									foreach (g.CurvedRebarShape _templ in _lb)
+									{
+										RO3dDataLib.EROReBarPositionType _erobp;
+										if (_templ.Cl6MNZXno != "" && AddShapeBar(_templ, out _item, out indextemp, out _erobp))
+											__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+										else
+											if (AddBarWithPosition(_templ.xdQAH0pTv(), out _item, out indextemp, out _erobp))
+											__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+									}
+								}
+								else
+								{
+									// The whole group is judged by its first shape, as in the span
+									// loops above.
+									if (_lb[0].Cl6MNZXno != "")
+									{
+										RO3dDataLib.EROReBarPositionType _erobp;
+										if (AddShapeGroup(_lb.ToArray(), out _item, out indextemp, out _erobp))
+											__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+									}
+									else
+									{
+										lphrHRVuSGxF25rmu2c.BarHookData[] _lbs = new lphrHRVuSGxF25rmu2c.BarHookData[_lb.Count];
+										for (int j = 0; j < _lb.Count; j++)
+										{
+											_lbs[j] = _lb[j].xdQAH0pTv();
+										}
+										RO3dDataLib.EROReBarPositionType _erobp;
+										{if (AddBarsWithDistribution(_lbs, out _item, out indextemp, out _erobp))
+											__n18fb9190f158beed021b4f73(_item, _erobp, indextemp); }
+									}
+								}
+								k++;
+
+							}
+						}
+					}
+					else
+					{
+						// No zero-count bars means no grouping, so each bar is handled on its own
+						// by its grid count.
+						for (int i = 0; i < beamData.Anchorage.FFptoGeBO().Count; i++)
+						{
+							g.CurvedRebarShape _templ = beamData.Anchorage.FFptoGeBO()[i];
+
+							if (beamData.Anchorage.GetExtraGrids().Count > i && beamData.Anchorage.GetExtraGrids()[i].jbspHMLw5() > 0)
+							{
+								RO3dDataLib.EROReBarPositionType _erobp;
+								if (_templ.Cl6MNZXno != "" && AddDistributedBar(_templ, beamData.Anchorage.GetExtraGrids()[i], out _item, out indextemp, out _erobp))
+									__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+								else
+									if (AddBarAtPosition(_templ.xdQAH0pTv(), beamData.Anchorage.GetExtraGrids()[i].RjVu2Cc5d(), out _item, out indextemp, out _erobp))
+									__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+							}
+							else
+							{
+								RO3dDataLib.EROReBarPositionType _erobp;
+								if (_templ.Cl6MNZXno != "" && AddShapeBar(_templ, out _item, out indextemp, out _erobp))
+									__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+								else
+									if (AddBarWithPosition(_templ.xdQAH0pTv(), out _item, out indextemp, out _erobp))
+									__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+							}
+						}
+					}
+
+				}
+			}
+		}
+		/// <summary>
+		/// Adds one stirrup item per station, all sharing a single shape taken from station
+		/// _statidx. It adds nothing unless every station matches that one on this value and the
+		/// station and zone arrays are the same length.
+		/// </summary>
+		void AddSymmetricStirrups(cflgANASj3RaLD0PGIJ.DetailInfo[] _station, List<ExportItems.ContourSegments>[] _REBprestation, int _statidx, RO3dDataLib.EROStirrupType _stype, out RO3dDataLib.IRO3dReItem[] stitem)
+		{
+			stitem = null;
+			if (_station == null)
+				return;
+
+			for (int i = 0; i < _station.Length; i++)
+			{
+				if (_station[_statidx].Cl6MNZXno != _station[i].Cl6MNZXno)
+				{
+					return;
+				}
+			}
+			if (_station.Length != _REBprestation.Length)
+				return;
+			// A failed shape creation gives index 0, yet the items are still appended here with
+			// that index.
+			int _shapeIndex = CreateStirrupShape(_station[_statidx], _stype);
+
+			stitem = new RO3dDataLib.IRO3dReItem[_station.Length];
+
+			for (int i = 0; i < _REBprestation.Length; i++)
+			{
+				stitem[i] = Element.Reinforcement.Items.Append();
+				stitem[i].ShapeIdx = _shapeIndex;
+
+				int _distrIndex = CreateZoneDistribution(_REBprestation[i].ToArray());
+				cflgANASj3RaLD0PGIJ.DetailInfo _sti = new cflgANASj3RaLD0PGIJ.DetailInfo(_station[i]);
+				_sti.__n4d35023547cab0761c3b2192(LocalTransform);
+				RCADPoint _pos = RcadSystem.Pref.Convert(J3NXb4VHIC79gG9V4rG.bo.C0ZNNIVp3(_sti), Unit, MassUnit);
+
+				Rcad.Common.RCADVector[] _vec = J3NXb4VHIC79gG9V4rG.bo.Cl6MNZXno(_sti);
+
+				Reinforcement.SkZqs7Jkb().oieiDr9xW(stitem[i], _pos, _vec);
+				// Distribution index 0 means none was created, and the item takes -1 for no
+				// distribution.
+				stitem[i].DistributionIdx = _distrIndex == 0 ? -1 : _distrIndex;
+			}
+		}
+		/// <summary>
+		/// Labels each anchorage bar: 0 means it has a grid count other than zero, or sits beyond
+		/// the grid list; -1 means a zero-count bar not yet matched; 1 and up is a group number. It
+		/// returns false when there are no zero-count bars, and callers then place each bar on its
+		/// own.
+		/// </summary>
+		bool GroupLongitudinalBars(out List<List<g.CurvedRebarShape>> _newol, out List<int> _lstbm)
+		{
+			_newol = new List<List<g.CurvedRebarShape>>();
+			_lstbm = new List<int>();
+			if (beamData.Anchorage.FFptoGeBO().Count > 0)
+			{
+				int[] _lcount = new int[beamData.Anchorage.FFptoGeBO().Count];
+				int _num = 0;
+				for (int i = 0; i < beamData.Anchorage.FFptoGeBO().Count; i++)
+				{
+					if (beamData.Anchorage.GetExtraGrids().Count > i && beamData.Anchorage.GetExtraGrids()[i].jbspHMLw5() == 0)
+					{
+						_lcount[i] = -1;
+						_num++;
+					}
+				}
+				if (_num > 0)
+				{
+					int _lindex = 1;
+					bool _islb = true;
+
+					// Each pass joins exactly one still-unmatched bar (-1) to a bar that both
+					// checks accept, then rescans from the start. The loop ends when a full scan
+					// finds no pair, so the work grows roughly with the cube of the bar count.
+					while (_islb)
+					{
+						_islb = false;
+						int _p = -1;
+						foreach (g.CurvedRebarShape _dl in beamData.Anchorage.FFptoGeBO())
+						{
+							_p++;
+							int _p1 = -1;
+							foreach (g.CurvedRebarShape _dl1 in beamData.Anchorage.FFptoGeBO())
+							{
+								_p1++;
+								if (!Object.ReferenceEquals(_dl, _dl1) && _lcount[_p1] == -1)
+								{
+									// Pairing needs both the shape check and the check along "z"
+									// to pass.
+									if (_dl.LYKVC0rCp(_dl1) && _dl.SkZqs7Jkb(_dl1, "z"))
+									{
+										if (_lcount[_p] == -1)
+										{
+											_lcount[_p] = _lindex;
+											_lcount[_p1] = _lindex;
+											_lindex++;
+										}
+										else _lcount[_p1] = _lcount[_p];
+										_islb = true;
+										break;
+									}
+								}
+							}
+							if (_islb) break;
+						}
+					}
+					List<g.CurvedRebarShape> _newb = new List<g.CurvedRebarShape>();
+					for (int i = 0; i < beamData.Anchorage.FFptoGeBO().Count; i++)
+					{
+						if (_lcount[i] == 0)
+						{
+							_newb.Add(beamData.Anchorage.FFptoGeBO()[i]);
+							_lstbm.Add(i);
+						}
+					}
+					_newol.Add(_newb);
+					List<g.CurvedRebarShape> _newl = new List<g.CurvedRebarShape>();
+					for (int i = 0; i < beamData.Anchorage.FFptoGeBO().Count; i++)
+					{
+						if (_lcount[i] == -1)
+						{
+							_newl.Add(beamData.Anchorage.FFptoGeBO()[i]);
+						}
+					}
+					_newol.Add(_newl);
+
+					for (int k = 1; k < _lindex; k++)
+					{
+						List<g.CurvedRebarShape> _lk = new List<g.CurvedRebarShape>();
+						for (int i = 0; i < beamData.Anchorage.FFptoGeBO().Count; i++)
+						{
+							if (_lcount[i] == k)
+							{
+								_lk.Add(beamData.Anchorage.FFptoGeBO()[i]);
+							}
+						}
+						_newol.Add(_lk);
+					}
+					// The result always has at least two slots, 0 and 1, even when either is
+					// empty.
+					return true;
+				}
+				return false;
+			}
+			return false;
+		}
+		bool TryAddBarGroup(g.CurvedRebarShape[] _l)
+		{
+			RO3dDataLib.IRO3dReItem _item;
+			int[] indextemp;
+			RO3dDataLib.EROReBarPositionType _erobptemp;
+			return AddShapeGroup(_l, out _item, out indextemp, out _erobptemp);
+		}
+		bool AddBarGroup(g.CurvedRebarShape[] _l, out RO3dDataLib.IRO3dReItem _item)
+		{
+			int[] indextemp;
+			RO3dDataLib.EROReBarPositionType _erobptemp;
+			return AddShapeGroup(_l, out _item, out indextemp, out _erobptemp);
+		}
+		/// <summary>
+		/// Returns true even when the shape could not be created and _item stays null, so callers
+		/// cannot tell whether anything was added. It throws on an empty array because _l[0] is
+		/// read unchecked.
+		/// </summary>
+		bool AddShapeGroup(g.CurvedRebarShape[] _l, out RO3dDataLib.IRO3dReItem _item, out int[] indexs, out RO3dDataLib.EROReBarPositionType _erobp)
+		{
+			_item = null;
+			indexs = null;
+			_erobp = RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE;
+			if (_l == null)
+				return false;
+			g.CurvedRebarShape _templ = _l[0];
+			// The first shape in the group supplies the shape for the whole group; the others feed
+			// only the distribution offsets.
+			int shapeIndex = CreateBarShape(_templ);
+			int _distrIndex = CreateBarDistribution(_templ, _l);
+			if (shapeIndex > 0)
+			{
+				_item = Element.Reinforcement.Items.Append();
+				_item.ShapeIdx = shapeIndex;
+				g.CurvedRebarShape _templtemp = new g.CurvedRebarShape(_templ);
+				_templtemp.__n4d35023547cab0761c3b2192(LocalTransform);
+				// If the bar's position cannot be classified, it falls back to span 1, with the
+				// position type set by the classifier's out value.
+				if (!ClassifyBarPosition(new RCADPointArray(_templtemp.xdQAH0pTv().SkZqs7Jkb), out indexs, out _erobp))
+					indexs = new int[] { 1 };
+				RCADPoint _pos = RcadSystem.Pref.Convert(J3NXb4VHIC79gG9V4rG.bo.mxwHl4KSY(_templtemp),
+					Unit, MassUnit);
+				RCADVector[] _vec = J3NXb4VHIC79gG9V4rG.bo.rNLmb31dE(_templtemp);
+
+				Reinforcement.SkZqs7Jkb().oieiDr9xW(_item, _pos, _vec);
+				_item.DistributionIdx = _distrIndex == 0 ? -1 : _distrIndex;
+			}
+			return true;
+		}
+		/// <summary>
+		/// Returns the new shape index, or 0 on null input or on any exception. Callers treat 0 as
+		/// failure.
+		/// </summary>
+		int CreateBarShape(g.CurvedRebarShape _this)
+		{
+			try
+			{
+				if (_this == null)
+					return 0;
+				g.CurvedRebarShape _templ = new g.CurvedRebarShape(_this);
+				// The shape is moved into local coordinates on a copy, so the caller's object is
+				// left unchanged.
+				_templ.__n4d35023547cab0761c3b2192(LocalTransform);
+				int _shapeIndex = 0;
+
+				lphrHRVuSGxF25rmu2c.BarHookData _g = _templ.xdQAH0pTv();
+
+				SortedList<string, double> _asl;
+				_templ.mxwHl4KSY(out _asl);
+				for (int i = 0; i < _asl.Values.Count; i++)
+				{
+					// Every dimension in the parameter list is converted into the output units
+					// before the shape is defined.
+					_asl[_asl.Keys[i]] = RcadSystem.Pref.Convert(_asl.Values[i], Unit, MassUnit);
+				}
+				// The shape is defined at the origin with identity axes; its real placement is set
+				// per item afterwards.
+				Rcad.Common.RCADPoint from = new Rcad.Common.RCADPoint(0.0, 0.0, 0.0);
+				Rcad.Common.RCADVector[] vec = new Rcad.Common.RCADVector[3];
+				vec[0] = new Rcad.Common.RCADVector(1, 0, 0);
+				vec[1] = new Rcad.Common.RCADVector(0, 1, 0);
+				vec[2] = new Rcad.Common.RCADVector(0, 0, 1);
+
+				Reinforcement.oieiDr9xW().C0ZNNIVp3(Element, _templ.Cl6MNZXno
+				   , _g.mxwHl4KSY, RcadSystem.Pref.Convert(_g.C0ZNNIVp3, Unit, MassUnit), _asl, from, vec,
+			 _g.rNLmb31dE, _g.Cl6MNZXno, RcadSystem.Pref.Convert(_g.RjVu2Cc5d, Unit,
+					MassUnit), RcadSystem.Pref.Convert(_g.gsUE9OLJM, Unit, MassUnit), true, out _shapeIndex);
+				return _shapeIndex;
+			}
+			catch
+			{
+				return 0;
+			}
+		}
+        private int CreateStirrupShape(cflgANASj3RaLD0PGIJ.DetailInfo _this, RO3dDataLib.EROStirrupType _stype)
+        {
+            try
+            {
+                if (_this == null)
+                    return 0;
+                cflgANASj3RaLD0PGIJ.DetailInfo _sti = new cflgANASj3RaLD0PGIJ.DetailInfo(_this);
+                _sti.__n4d35023547cab0761c3b2192(LocalTransform);
+                int _shapeIndex = 0;
+
+                crnrCWVW9xnF9iSe12N.RebarPlacement _g = _sti.SkZqs7Jkb();
+
+                SortedList<string, double> _asl;
+                _sti.mxwHl4KSY(out _asl);
+                for (int i = 0; i < _asl.Values.Count; i++)
+                {
+                    _asl[_asl.Keys[i]] = RcadSystem.Pref.Convert(_asl.Values[i], Unit, MassUnit);
+                }
+                Rcad.Common.RCADPoint from = new Rcad.Common.RCADPoint(0.0, 0.0, 0.0);
+                Rcad.Common.RCADVector[] vec = new Rcad.Common.RCADVector[3];
+                vec[0] = new Rcad.Common.RCADVector(1, 0, 0);
+                vec[1] = new Rcad.Common.RCADVector(0, 1, 0);
+                vec[2] = new Rcad.Common.RCADVector(0, 0, 1);
+                RO3dDataLib.IRO3dReBar strebar;
+                Reinforcement.oieiDr9xW().rNLmb31dE(Element, _sti.Cl6MNZXno, _g.gsUE9OLJM,
+                    RcadSystem.Pref.Convert(_g.xEx8nlQ3u, Unit, MassUnit), _asl, from, vec,
+                    _g.jbspHMLw5, _g.EjqDPSdW5, RcadSystem.Pref.Convert(_g.QDMWQDanu, Unit,
+                    MassUnit), RcadSystem.Pref.Convert(_g.GSYekgkro, Unit, MassUnit), false, out _shapeIndex, out strebar);
+                // If creation returned no bar object, this throws, and the catch turns that into
+                // 0.
+                strebar.StirrupType = _stype;
+                return _shapeIndex;
+            }
+            catch
+            {
+                return 0;
+            }
+        }
+        private int CreateStirrupDistribution(cflgANASj3RaLD0PGIJ.DetailInfo _this, cflgANASj3RaLD0PGIJ.DetailInfo[] vec)
+        {
+            try
+            {
+                cflgANASj3RaLD0PGIJ.DetailInfo _thiscollect = new cflgANASj3RaLD0PGIJ.DetailInfo(_this);
+                _thiscollect.__n4d35023547cab0761c3b2192(LocalTransform);
+
+                RCADPoint pThis = new RCADPoint(RcadSystem.Pref.Convert(_thiscollect.xEx8nlQ3u.Origin, Unit, MassUnit));
+
+                RCADVector[] vecs = new RCADVector[vec.Length];
+                double[] _pangle = new double[vec.Length];
+                for (int i = 0; i < vec.Length; i++)
+                {
+                    cflgANASj3RaLD0PGIJ.DetailInfo _tempcolleacc = new cflgANASj3RaLD0PGIJ.DetailInfo(vec[i]);
+                    _tempcolleacc.__n4d35023547cab0761c3b2192(LocalTransform);
+                    RCADPoint pColl = new RCADPoint(RcadSystem.Pref.Convert(_tempcolleacc.xEx8nlQ3u.Origin, Unit, MassUnit));
+                    // Each stirrup copy is placed by its offset from the reference origin.
+                    // Stirrups get no rotation, so every angle is zero.
+                    vecs[i] = new RCADVector(pThis, pColl);
+                    _pangle[i] = 0;
+                }
+                int _indexangle = 0;
+                Reinforcement.oieiDr9xW().oieiDr9xW(Element, vecs, _pangle, pThis, new RCADVector(1, 0, 0), out _indexangle);
+                return _indexangle;
+            }
+            catch
+            {
+                return 0;
+            }
+        }
+        private int CreateBarDistribution(g.CurvedRebarShape _this, g.CurvedRebarShape[] vec)
+        {
+            try
+            {
+                g.CurvedRebarShape _thiscollect = new g.CurvedRebarShape(_this);
+                _thiscollect.__n4d35023547cab0761c3b2192(LocalTransform);
+
+                RCADPoint pThis = new RCADPoint(RcadSystem.Pref.Convert(_thiscollect.xEx8nlQ3u.Origin, Unit, MassUnit));
+                RCADVector vThis = new RCADVector(_thiscollect.xdQAH0pTv().QDMWQDanu);
+                RCADVector[] vecs = new RCADVector[vec.Length];
+                double[] _pangle = new double[vec.Length];
+                for (int i = 0; i < vec.Length; i++)
+                {
+                    g.CurvedRebarShape _tempcolleacc = new g.CurvedRebarShape(vec[i]);
+                    _tempcolleacc.__n4d35023547cab0761c3b2192(LocalTransform);
+                    RCADPoint pColl = new RCADPoint(RcadSystem.Pref.Convert(_tempcolleacc.xEx8nlQ3u.Origin, Unit, MassUnit));
+                    vecs[i] = new RCADVector(pThis, pColl);
+                    RCADVector vColl = new RCADVector(_tempcolleacc.xdQAH0pTv().QDMWQDanu);
+                    // Bars also record the angle between their direction and the reference bar's
+                    // direction.
+                    _pangle[i] = RCADVector.Angle(vThis, vColl);
+                }
+                int _indexangle = 0;
+                Reinforcement.oieiDr9xW().oieiDr9xW(Element, vecs, _pangle, pThis, new RCADVector(1, 0, 0), out _indexangle);
+                return _indexangle;
+            }
+            catch
+            {
+                return 0;
+            }
+        }
+        private int CreateZoneDistribution(ExportItems.ContourSegments[] _rebs)
+        {
+            try
+            {
+                // Null zone entries are passed on as null, keeping the array aligned with span
+                // order.
+                ypse8tVX02erRgFrCIm.BarGroup[][] _ce = new ypse8tVX02erRgFrCIm.BarGroup[_rebs.GetLength(0)][];
+                for (int i = 0; i < _rebs.GetLength(0); i++)
+                {
+                    if (_rebs[i] != null)
+                        _ce[i] = _rebs[i].RjVu2Cc5d();
+                    else
+                        _ce[i] = null;
+                }
+                RCADDistrZone[] _zne = reXfN1ZrPSuvUJe1Jx.nstelVUErfndPN5VyQ.BuildDistrZonesFromGroups(_ce, RcadSystem, 0.0, Unit, MassUnit);
+                int _DistrIndex = 0;
+                // The zones run along the beam axis from the first reference point to a point
+                // BeamLength further along x.
+                Reinforcement.oieiDr9xW().mxwHl4KSY(Element, bTeLon8sj[0],
+                    bTeLon8sj[0] + new Rcad.Common.RCADVector(BeamLength, 0, 0), 0.0, _zne, out _DistrIndex);
+                return _DistrIndex;
+            }
+            catch
+            {
+                return 0;
+            }
+        }
+        void AddStirrup(cflgANASj3RaLD0PGIJ.DetailInfo _collst, ExportItems.ContourSegments[] _rebs, RO3dDataLib.EROStirrupType _stype)
+        {
+            RO3dDataLib.IRO3dReItem[] _stlst = null;
+            AddStirrupItems(_collst, _rebs, _stype, out _stlst);
+        }
+        void AddStirrupItems(cflgANASj3RaLD0PGIJ.DetailInfo _collst, ExportItems.ContourSegments[] _rebs, RO3dDataLib.EROStirrupType _stype, out RO3dDataLib.IRO3dReItem[] _stlst)
+        {
+            _stlst = null;
+            if (null == _collst)
+            {
+                return;
+            }
+
+            _stlst = new RO3dDataLib.IRO3dReItem[1];
+            int _shapeIndex = CreateStirrupShape(_collst, _stype);
+            int _distrIndex = CreateZoneDistribution(_rebs);
+            if (_shapeIndex > 0)
+            {
+                _stlst[0] = Element.Reinforcement.Items.Append();
+                _stlst[0].ShapeIdx = _shapeIndex;
+
+                cflgANASj3RaLD0PGIJ.DetailInfo _sti = new cflgANASj3RaLD0PGIJ.DetailInfo(_collst);
+                _sti.__n4d35023547cab0761c3b2192(LocalTransform);
+                RCADPoint _pos = RcadSystem.Pref.Convert(J3NXb4VHIC79gG9V4rG.bo.C0ZNNIVp3(_sti), Unit, MassUnit);
+
+                RCADVector[] _vec = J3NXb4VHIC79gG9V4rG.bo.Cl6MNZXno(_sti);
+
+                Reinforcement.SkZqs7Jkb().oieiDr9xW(_stlst[0], _pos, _vec);
+                _stlst[0].DistributionIdx = _distrIndex == 0 ? -1 : _distrIndex;
+            }
+        }
+        bool AddDistributedStirrup(cflgANASj3RaLD0PGIJ.DetailInfo _collst, ExportItems.ContourSegments _rebs, out RO3dDataLib.IRO3dReItem _stlst, out int[] indexs)
+        {
+            _stlst = null;
+            indexs = null;
+            try
+            {
+                if (null == _collst)
+                {
+                    return false;
+                }
+                int _shapeIndex = CreateStirrupShape(_collst, RO3dDataLib.EROStirrupType.RO3D_STIRRUP_WALLPIECE);
+                ypse8tVX02erRgFrCIm.BarGroup[] _ce = _rebs.RjVu2Cc5d();
+                RCADDistrZone[] _zne = reXfN1ZrPSuvUJe1Jx.nstelVUErfndPN5VyQ.BuildDistrZones(_ce, RcadSystem, 0.0, Unit, MassUnit);
+                // The first zone's starting offset is cleared so the distribution begins right at
+                // the stirrup base point. The call throws on an empty zone array, and the catch
+                // turns that into false.
+                _zne[0].dOffsetBeg = 0.0;
+                int _DistrIndex = 0;
+                cflgANASj3RaLD0PGIJ.DetailInfo _sti = new cflgANASj3RaLD0PGIJ.DetailInfo(_collst);
+                _sti.__n4d35023547cab0761c3b2192(LocalTransform);
+                crnrCWVW9xnF9iSe12N.RebarPlacement _stiplanptc = _sti.SkZqs7Jkb();
+                // The distribution runs from the stirrup base point along its first direction, or
+                // along the fallback direction when the first is null.
+                double[] revbssoffset = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(_stiplanptc.SkZqs7Jkb, 0);
+                double[] stervdirx = null;
+                if (_stiplanptc.RjVu2Cc5d != null)
+                    stervdirx = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(_stiplanptc.RjVu2Cc5d);
+                else
+                    stervdirx = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(_stiplanptc.Cl6MNZXno);
+                // The total length is the first group's offset plus every group's length. Example:
+                // an offset of 50 with lengths 200 and 300 gives 550.
+                double _distrint = _ce[0].LYKVC0rCp;
+                for (int i = 0; i < _ce.Length; i++)
+                {
+                    _distrint += _ce[i].SkZqs7Jkb;
+                }
+                double[] distrPt2 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(revbssoffset,
+                    REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(stervdirx, _distrint));
+                Reinforcement.oieiDr9xW().mxwHl4KSY(Element, new Rcad.Common.RCADPoint(revbssoffset), new RCADPoint(distrPt2), 0.0, _zne, out _DistrIndex);
+                RCADVector _lenvec = new RCADVector(stervdirx).Unitary;
+                // The span lookup uses the stretch that actually holds stirrups, with the leading
+                // offset and the last zone's end offset removed.
+                RCADPoint _ps = new RCADPoint(revbssoffset) + _ce[0].LYKVC0rCp * _lenvec;
+                RCADPoint _pe = new RCADPoint(distrPt2) - _zne[_zne.Length - 1].dOffsetEnd * _lenvec;
+                int[] _indexs;
+                if (!FindSpanIndexes(_ps, _pe, out _indexs))
+                    _indexs = new int[] { 1 };
+                indexs = _indexs;
+                if (_shapeIndex > 0)
+                {
+                    _stlst = Element.Reinforcement.Items.Append();
+                    _stlst.ShapeIdx = _shapeIndex;
+                    RCADPoint _pos = RcadSystem.Pref.Convert(J3NXb4VHIC79gG9V4rG.bo.C0ZNNIVp3(_sti), Unit, MassUnit);
+
+                    RCADVector[] _vec = J3NXb4VHIC79gG9V4rG.bo.Cl6MNZXno(_sti);
+
+                    Reinforcement.SkZqs7Jkb().oieiDr9xW(_stlst, _pos, _vec);
+                    _stlst.DistributionIdx = _DistrIndex == 0 ? -1 : _DistrIndex;
+                    return true;
+                }
+                return false;
+            }
+            catch (System.Exception)
+            {
+                return false;
+            }
+        }
+        bool AddDistributedBar(g.CurvedRebarShape _templ, ExportItems.ContourSegments _rebs, out RO3dDataLib.IRO3dReItem _item, out int[] indexs, out RO3dDataLib.EROReBarPositionType _erobp)
+        {
+            _item = null;
+            indexs = null;
+            _erobp = RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE;
+            try
+            {
+                if (null == _templ)
+                {
+                    return false;
+                }
+                int shapeIndex = CreateBarShape(_templ);
+                ypse8tVX02erRgFrCIm.BarGroup[] _ce = _rebs.RjVu2Cc5d();
+                if (_ce.Length > 0)
+                {
+                    // The first group's offset is cleared on the shared group array, which also
+                    // changes the caller's data.
+                    _ce[0].LYKVC0rCp = 0;
+                }
+                RCADDistrZone[] _zne = reXfN1ZrPSuvUJe1Jx.nstelVUErfndPN5VyQ.BuildDistrZones(_ce, RcadSystem, 0.0, Unit, MassUnit);
+                int _DistrIndex = 0;
+                g.CurvedRebarShape _templtemp = new g.CurvedRebarShape(_templ);
+                _templtemp.__n4d35023547cab0761c3b2192(LocalTransform);
+                lphrHRVuSGxF25rmu2c.BarHookData _g = _templtemp.xdQAH0pTv();
+                double[] revbssoffset = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(_g.SkZqs7Jkb, 0);
+                double[] stervdirx = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(_g.EjqDPSdW5);
+                // The small start value keeps the end point clear of the start when the lengths
+                // add up to zero. Example: lengths of 0.2 and 0.3 give 0.501.
+                double _distrint = 0.001;
+                for (int i = 0; i < _ce.Length; i++)
+                {
+                    _distrint += _ce[i].SkZqs7Jkb;
+                }
+                double[] distrPt2 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(revbssoffset,
+                    REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(stervdirx, _distrint));
+                Reinforcement.oieiDr9xW().mxwHl4KSY(Element, new Rcad.Common.RCADPoint(revbssoffset), new RCADPoint(distrPt2), 0.0, _zne, out _DistrIndex);
+                int[] _indexs;
+                if (!ClassifyBarPosition(new RCADPointArray(_g.SkZqs7Jkb), out _indexs, out _erobp))
+                    _indexs = new int[] { 1 };
+                indexs = _indexs;
+                if (shapeIndex > 0)
+                {
+                    _item = Element.Reinforcement.Items.Append();
+                    _item.ShapeIdx = shapeIndex;
+                    RCADPoint _pos = RcadSystem.Pref.Convert(J3NXb4VHIC79gG9V4rG.bo.mxwHl4KSY(_templtemp),
+                     Unit, MassUnit);
+                    RCADVector[] _vec = J3NXb4VHIC79gG9V4rG.bo.rNLmb31dE(_templtemp);
+
+                    Reinforcement.SkZqs7Jkb().oieiDr9xW(_item, _pos, _vec);
+                    _item.DistributionIdx = _DistrIndex == 0 ? -1 : _DistrIndex;
+                    return true;
+                }
+                return false;
+            }
+            catch (System.Exception)
+            {
+                return false;
+            }
+        }
+        bool AddShapeBar(g.CurvedRebarShape _templ, out RO3dDataLib.IRO3dReItem _item, out int[] _indexe, out RO3dDataLib.EROReBarPositionType _erobp)
+        {
+            _indexe = null;
+            _item = null;
+            _erobp = RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE;
+            if (null == _templ)
+            {
+                return false;
+            }
+            int shapeIndex = CreateBarShape(_templ);
+            if (shapeIndex > 0)
+            {
+                _item = Element.Reinforcement.Items.Append();
+                _item.ShapeIdx = shapeIndex;
+                g.CurvedRebarShape _templtemp = new g.CurvedRebarShape(_templ);
+                _templtemp.__n4d35023547cab0761c3b2192(LocalTransform);
+                RCADPoint _pos = RcadSystem.Pref.Convert(J3NXb4VHIC79gG9V4rG.bo.mxwHl4KSY(_templtemp),
+                 Unit, MassUnit);
+                RCADVector[] _vec = J3NXb4VHIC79gG9V4rG.bo.rNLmb31dE(_templtemp);
+                Reinforcement.SkZqs7Jkb().oieiDr9xW(_item, _pos, _vec);
+                int[] _indexs;
+                if (!ClassifyBarPosition(new RCADPointArray(_templtemp.xdQAH0pTv().SkZqs7Jkb), out _indexs, out _erobp))
+                    _indexs = new int[] { 1 };
+                _indexe = _indexs;
+                // A single bar still gets a one-element distribution made from itself, so its
+                // offset is zero.
+                int _DistrIndex = CreateBarDistribution(_templ, new g.CurvedRebarShape[] { _templ });
+                _item.DistributionIdx = _DistrIndex == 0 ? -1 : _DistrIndex;
+                return true;
+            }
+            return false;
+        }
+        bool AddSingleDistributedStirrup(cflgANASj3RaLD0PGIJ.DetailInfo _collst, out RO3dDataLib.IRO3dReItem _stlst, out int[] indexs)
+        {
+            _stlst = null;
+            indexs = null;
+            if (null == _collst)
+            {
+                return false;
+            }
+            // A single stirrup is modelled as one group with a count of 1 and a 1 mm length and
+            // step, converted into model units. This lets it use the distributed path.
+            ypse8tVX02erRgFrCIm.BarGroup[] _ce = new ypse8tVX02erRgFrCIm.BarGroup[] { new ypse8tVX02erRgFrCIm.BarGroup() };
+            _ce[0].SkZqs7Jkb = RcadSystem.Pref.Convert(1, Rcad.Common.EUnit.MM, Unit);
+            _ce[0].UoYhPEtV5 = RcadSystem.Pref.Convert(1, Rcad.Common.EUnit.MM, Unit);
+            _ce[0].LYKVC0rCp = 0.0;
+            _ce[0].oieiDr9xW = 1;
+            ExportItems.ContourSegments _rebs = new ExportItems.ContourSegments(_ce);
+            return AddDistributedStirrup(_collst, _rebs, out _stlst, out indexs);
+        }
+
+	}
+}

@@ -1,0 +1,17 @@
+using Autodesk.Revit.DB;
+using REX.Geometry;
+using REX.Common;
+using REX.SteelConnection;
+
+namespace REX.DSteelConnB2CEP.Main
+{
+  /// <summary>
+  /// Extension object bound to the given extension; it adds no members of its own.
+  /// </summary>
+  public class Structure : REXExtensionObject
+  {
+    public Structure(REXExtension Ext) : base(Ext)
+    {
+    }
+  }
+}

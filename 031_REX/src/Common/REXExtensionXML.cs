@@ -1,0 +1,8 @@
+using Autodesk.REX.Common;
+
+namespace REX.Common
+{
+	class REXExtensionXML : Autodesk.REX.Common.REXXMLHelper
+	{
+	}
+}
