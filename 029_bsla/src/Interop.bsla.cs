@@ -456,6 +456,11 @@ namespace bsla
         [DispId(16)]
         [return: MarshalAs(UnmanagedType.Interface)]
         public virtual extern RCSlabWizard StartWizard();
+
+        public virtual extern event _IRCSlabEvents_GeometryModifiedEventHandler GeometryModified;
+        public virtual extern event _IRCSlabEvents_LoadsModifiedEventHandler LoadsModified;
+        public virtual extern event _IRCSlabEvents_ReinforcementModifiedEventHandler ReinforcementModified;
+        public virtual extern event _IRCSlabEvents_ResultsModifiedEventHandler ResultsModified;
     }
 
     [ComImport]
