@@ -11,7 +11,7 @@ using RoadDataModel.Road;
 using RoadDataModel.Topography;
 using RoadDataModel.Curves.Common;
 using System.Globalization;
-using RoadDataModel.Resources;
+using Strings = RoadDataModel.Resources.Strings;
 using REX.Common;
 
 namespace RoadDataModel

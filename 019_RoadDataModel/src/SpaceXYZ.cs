@@ -5,7 +5,7 @@ using RoadDataModel.Curves.Vertical;
 using RoadDataModel.Curves.Horizontal;
 using RoadDataModel.Topography;
 
-namespace RoadDataModel
+namespace RoadDataModel.Common
 {
     [Serializable]
     public class SpaceXYZ : TemporaryXYZ
@@ -29,7 +29,7 @@ namespace RoadDataModel
         }
 
         public SpaceXYZ(double x, double y)
-            : base(x, y)
+            : base(x, y, null)
         {
         }
 
@@ -163,7 +163,7 @@ namespace RoadDataModel
         /// <summary>
         /// Uses a strict tolerance: a difference exactly equal to the delta counts as unequal.
         /// </summary>
-        public bool Equal2D(RoadDataModel.SpaceXYZ otherPoint)
+        public bool Equal2D(RoadDataModel.Common.SpaceXYZ otherPoint)
         {
             bool equal = true;
             equal &= (Math.Abs(this.X - otherPoint.X) < Constants.DeltaInDoubleComparsion);
@@ -174,7 +174,7 @@ namespace RoadDataModel
         /// <summary>
         /// Z is compared only when both points have it; if either Z is null, the 2D result stands.
         /// </summary>
-        public bool Equal3D(RoadDataModel.SpaceXYZ otherPoint)
+        public bool Equal3D(RoadDataModel.Common.SpaceXYZ otherPoint)
         {
             bool equal = Equal2D(otherPoint);
             if ((this.Z != null) && (otherPoint.Z != null))

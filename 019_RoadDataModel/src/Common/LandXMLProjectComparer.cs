@@ -76,7 +76,7 @@ namespace RoadDataModel.Common
                         List<TrimDescriptor> cmds = new List<TrimDescriptor>();
                         cmds.Add(new TrimDescriptor(
                                 index.RoadIndex, index.AlignmentIndex,
-                                startPos, endPos));
+                                startPos, endPos, null));
 
                         //repair of begin and end
                         newProject.ValidateAlignmentParts(cmds, messages, warnings, new List<AlignmentPart>());

@@ -44,12 +44,12 @@ namespace RoadDataModel.Common
             this._center = ComputeGeomByFence(alignmentParts);
         }
 
-        public MovementGeomCenter(List<List<RoadDataModel.SpaceXYZ>> curves)
+        public MovementGeomCenter(List<List<RoadDataModel.Common.SpaceXYZ>> curves)
         {
             this._center = ComputeGeomByFence(curves);
         }
 
-        public void Refresh(List<List<RoadDataModel.SpaceXYZ>> curves)
+        public void Refresh(List<List<RoadDataModel.Common.SpaceXYZ>> curves)
         {
             this._center = ComputeGeomByFence(curves);
         }
@@ -241,7 +241,7 @@ namespace RoadDataModel.Common
         /// Bounding box over raw curve points. Z is never collected here, so the Z shift is always
         /// 0.
         /// </summary>
-        private SpaceXYZ ComputeGeomByFence(List<List<RoadDataModel.SpaceXYZ>> curves)
+        private SpaceXYZ ComputeGeomByFence(List<List<RoadDataModel.Common.SpaceXYZ>> curves)
         {
             Nullable<double> top = null;
             Nullable<double> bottom = null;

@@ -9,7 +9,7 @@ namespace RoadDataModel.Common
     public class UserMessage
     {
 
-        public UserMessage(string message, MessageParam[] parameters)
+        public UserMessage(string message, params MessageParam[] parameters)
         {
             Message = message;
             Parameters = parameters;

@@ -2,7 +2,6 @@ using System;
 using System.IO;
 using System.Collections.Generic;
 using RoadDataModel.Common;
-using RoadDataModel.Road.DrawingHelper;
 using RoadDataModel.Curves.Vertical;
 using RoadDataModel.Curves.Horizontal;
 using RoadDataModel.Resources.Strings;
@@ -860,7 +859,7 @@ namespace RoadDataModel.Road
                     {
 
                         double arcLength = maxLength - maxLength * 0.03;
-                        lastElement.Extend(arcLength, true);
+                        ((Curves.Common.IModifyable)lastElement).Extend(arcLength, true);
                         SpaceXYZ lastP = lastElement.GetCenterCoordinates(lastElement.Length);
                         SpaceXYZ v = GeomUtility.SubXYZ(lastElement.StartPoint, lastP);
                         SpaceXYZ newP = GeomUtility.MovePoint(lastP, v, diff - arcLength);
@@ -871,12 +870,12 @@ namespace RoadDataModel.Road
                     }
                     else
                     {
-                        lastElement.Extend(diff, true);
+                        ((Curves.Common.IModifyable)lastElement).Extend(diff, true);
                     }
                 }
                 else
                 {
-                    lastElement.Extend(diff, true);
+                    ((Curves.Common.IModifyable)lastElement).Extend(diff, true);
                 }
 
                 this.Length = newLength;
@@ -915,7 +914,7 @@ namespace RoadDataModel.Road
                 // After the front trim, element is the first one kept; if the loop found none, it
                 // is the last element.
                 double diff = element.EndLength - elementDev;
-                element.Trim(diff, false);
+                ((Curves.Common.IModifyable)element).Trim(diff, false);
                 this.Start = element.StartLength;
                 this.Length = trimto;
                 this.End = element.StartLength + this.Length;
@@ -941,7 +940,7 @@ namespace RoadDataModel.Road
                 double endElementOldStart = element.StartLength;
                 double endElementOldLength = element.Length;
                 double diff = trimto - element.StartLength;
-                element.Trim(diff, true);
+                ((Curves.Common.IModifyable)element).Trim(diff, true);
                 int index = startIdx + 1;
                 // Everything after the cut element is removed. oldLastIndex is the count before
                 // the loop, and Trim does not change the count.
@@ -970,7 +969,7 @@ namespace RoadDataModel.Road
                 // is extended to length 60.
                 double diff = newLength - (lastElement.StartPoint.X - list[0].StartPoint.X);
                 
-                lastElement.Extend(diff, true);
+                ((Curves.Common.IModifyable)lastElement).Extend(diff, true);
             }
             else
             {
@@ -1016,7 +1015,7 @@ namespace RoadDataModel.Road
                 {
                     startIndex = i;
                     double diffe = newLength - (element.StartPoint.X - list[0].StartPoint.X);
-                    element.Trim(diffe, true);
+                    ((Curves.Common.IModifyable)element).Trim(diffe, true);
                     break;
                 }
             }

@@ -109,7 +109,7 @@ namespace RoadDataModel.Road
         /// <param name="length">The length (distance from start).</param>
         /// <param name="verticalProfile">The vertical profile - if not setm default value: null.</param>
         /// <returns>SpaceXYZ object representing a 3D point</returns>
-        public SpaceXYZ GetPointAtLength(double length, List<IVerticalElement> verticalProfile)
+        public SpaceXYZ GetPointAtLength(double length, List<IVerticalElement> verticalProfile = null)
         {
             // Returns null when the horizontal profile is empty, and when the vertical profile is
             // given but empty.

@@ -1,7 +1,6 @@
 #region
 
 using System;
-using REX.Foundation.Utils;
 using RoadDataModel;
 
 using RoadDataModel.Common;

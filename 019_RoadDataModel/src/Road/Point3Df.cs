@@ -27,6 +27,13 @@ namespace RoadDataModel.Road
             : this((float)x, (float)y, (float)z)
         { }
 
+        /// <summary>
+        /// Takes the coordinates of a point; a point without height gets Z 0.
+        /// </summary>
+        public Point3Df(Common.SpaceXYZ point)
+            : this(point.X, point.Y, point.Z ?? 0.0)
+        { }
+
         public float X
         {
             get { return _X; }

@@ -1,5 +1,3 @@
-using REX.API.Report;
-
 namespace REX.API.Reinforcement
 {
     /// <summary>

@@ -2,7 +2,8 @@ namespace REX.API.Reinforcement.Beam
 {
     /// <summary>
     /// Stirrup distribution choices for beams; numeric values are explicit so stored values stay
-    /// stable.
+    /// stable. FreeDistribution, the beam extension's spelling, equals Free; SpacingAndLength,
+    /// FreeDistributionSymetric and Undefined are the other kinds that extension reads and writes.
     /// </summary>
     public enum DistributionType
     {
@@ -10,5 +11,9 @@ namespace REX.API.Reinforcement.Beam
         BottomDense = 1,
         BothDense = 2,
         Free = 3,
+        FreeDistribution = Free,
+        SpacingAndLength = 4,
+        FreeDistributionSymetric = 5,
+        Undefined = 6,
     }
 }

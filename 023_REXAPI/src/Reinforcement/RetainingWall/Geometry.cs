@@ -1,8 +1,5 @@
 using System.Linq;
 
-using REX.API.Geometry;
-using REX.API.BridgeRoad;
-using REX.API.PointElement;
 
 namespace REX.API.Reinforcement.RetainingWall
 {

@@ -1,0 +1,18 @@
+#!/usr/bin/env bash
+# Builds everything and runs all tests under Mono (screens under Xvfb); ends with 'N passed, N failed'.
+set -uo pipefail
+cd "$(dirname "$0")"
+export MONO_IOMAP=all
+dotnet build REX.sln -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
+runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.console.exe)
+passed=0; failed=0
+for dll in tests/*/bin/Debug/*.Tests.dll; do
+  xml=$(mktemp)
+  xvfb-run -a mono "$runner" "$dll" -noshadow -xml "$xml"
+  p=$(grep -o 'passed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9); f=$(grep -o ' failed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
+  e=$(grep -o ' errors="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
+  passed=$((passed + ${p:-0})); failed=$((failed + ${f:-1} + ${e:-0}))
+  rm -f "$xml"
+done
+echo "$passed passed, $failed failed"
+[ "$failed" -eq 0 ]
