@@ -1,0 +1,19 @@
+// Stand-in for the detailing host's unit value types (Autodesk.SOLRADEX.Common.Units): a number in the
+// drawing's work units and a unit weight in N/m3.
+namespace Autodesk.SOLRADEX.Common.Units
+{
+    public struct WorkUnits
+    {
+        private readonly double value;
+        public WorkUnits(double value) { this.value = value; }
+        public static implicit operator WorkUnits(double v) { return new WorkUnits(v); }
+        public static implicit operator double(WorkUnits v) { return v.value; }
+    }
+
+    public struct N_per_m3
+    {
+        private readonly double value;
+        public N_per_m3(double value) { this.value = value; }
+        public static implicit operator double(N_per_m3 v) { return v.value; }
+    }
+}
