@@ -1,0 +1,222 @@
+// The BIM host's part of the start: the model file read into the BIM-host stand-in's document, the
+// selected elements handed to an external command as the host hands them, and what the run added or
+// changed printed after it.
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using Autodesk.Revit.ApplicationServices;
+using Autodesk.Revit.Attributes;
+using Autodesk.Revit.DB;
+using Autodesk.Revit.DB.Structure;
+using Autodesk.Revit.UI;
+
+namespace Host
+{
+    public static class BimHost
+    {
+        public static int Run(ModelFile model, Type commandType)
+        {
+            UIApplication ui = Load(model);
+            Document doc = ui.ActiveUIDocument.Document;
+            Dictionary<Element, string> before = doc.AllElements.ToDictionary(e => e, Describe);
+
+            Result result = Result.Failed;
+            if (commandType != null)
+            {
+                string message = "";
+                result = Execute((IExternalCommand)Activator.CreateInstance(commandType), ui, ref message);
+                Console.WriteLine("result: " + result + (string.IsNullOrEmpty(message) ? "" : " (" + message + ")"));
+            }
+            foreach (Element element in doc.AllElements)
+            {
+                string now = Describe(element), was;
+                Console.WriteLine((!before.TryGetValue(element, out was) ? "added:   " : was != now ? "changed: " : "         ") + now);
+            }
+            return result == Result.Failed ? 1 : 0;
+        }
+
+        /// <summary>Runs the command as the host does: in a transaction when the command asks for the automatic mode.</summary>
+        public static Result Execute(IExternalCommand command, UIApplication ui, ref string message)
+        {
+            Document doc = ui.ActiveUIDocument.Document;
+            ElementSet selection = ui.ActiveUIDocument.Selection.Elements;
+            TransactionAttribute mode = (TransactionAttribute)Attribute.GetCustomAttribute(command.GetType(), typeof(TransactionAttribute));
+            Transaction transaction = null;
+            if (mode != null && mode.Mode == TransactionMode.Automatic)
+            {
+                transaction = new Transaction(doc, command.GetType().Name);
+                transaction.Start();
+            }
+            Result result = command.Execute(new ExternalCommandData(ui), ref message, selection);
+            if (transaction != null)
+            {
+                // what a command that did not succeed made is taken back
+                if (result == Result.Succeeded)
+                    transaction.Commit();
+                transaction.Dispose();
+            }
+            return result;
+        }
+
+        /// <summary>The host with the model file's elements in its active document and its selection.</summary>
+        public static UIApplication Load(ModelFile model)
+        {
+            Application app = new Application();
+            Document doc = new Document(app, "model", false);
+            UIApplication ui = new UIApplication(app) { ActiveUIDocument = new UIDocument(doc) };
+            Dictionary<string, Element> named = new Dictionary<string, Element>();
+            foreach (ModelFile.Line line in model.Lines)
+            {
+                Element element = Create(doc, line, named);
+                if (element == null)
+                    throw new FormatException("unknown kind of element: " + line.Kind);
+                element.Name = line.Name;
+                named[line.Name] = element;
+                if (line.Has("selected"))
+                    ui.ActiveUIDocument.Selection.Elements.Insert(element);
+            }
+            return ui;
+        }
+
+        private static readonly string[] Known = { "selected", "family", "type", "at", "from", "to", "level", "base", "top", "material", "points", "class", "elevation", "host" };
+
+        private static Element Create(Document doc, ModelFile.Line line, Dictionary<string, Element> named)
+        {
+            Element element;
+            switch (line.Kind)
+            {
+                case "level":
+                    element = doc.AddElement(new Level { Elevation = line.Number("elevation") });
+                    return element;
+                case "material":
+                    element = line["class"] == "steel" ? doc.AddElement<Material>(new MaterialSteel()) : doc.AddElement<Material>(new MaterialConcrete());
+                    break;
+                case "column":
+                case "beam":
+                case "brace":
+                case "footing":
+                    element = doc.AddElement(NewInstance(doc, line, named));
+                    break;
+                case "wall":
+                    Wall wall = doc.AddElement(new Wall { WallType = TypeOf<WallType>(doc, line, named) });
+                    wall.Location = new LocationCurve(LineOf(line));
+                    wall.Category = doc.Settings.Categories.get_Item(BuiltInCategory.OST_Walls);
+                    element = wall;
+                    break;
+                case "floor":
+                    Floor floor = doc.AddElement(new Floor { FloorType = TypeOf<FloorType>(doc, line, named) });
+                    floor.Profile = Outline(line);
+                    floor.Category = doc.Settings.Categories.get_Item(BuiltInCategory.OST_Floors);
+                    element = floor;
+                    break;
+                case "grid":
+                    element = doc.AddElement(new Grid { Curve = LineOf(line) });
+                    return element;
+                default:
+                    return null;
+            }
+            if (line.Has("level"))
+                element.Level = (Level)named[line["level"]];
+            if (line.Has("material"))
+                element.AddParameter(BuiltInParameter.MATERIAL_ID_PARAM, named[line["material"]].Id);
+            foreach (KeyValuePair<string, string> pair in line.Values.Where(p => !Known.Contains(p.Key)))
+                AddParameter(element, pair.Key, pair.Value, named);
+            return element;
+        }
+
+        private static FamilyInstance NewInstance(Document doc, ModelFile.Line line, Dictionary<string, Element> named)
+        {
+            FamilyInstance instance = new FamilyInstance { Symbol = TypeOf<FamilySymbol>(doc, line, named) };
+            switch (line.Kind)
+            {
+                case "column":
+                    instance.StructuralType = StructuralType.Column;
+                    instance.Category = doc.Settings.Categories.get_Item(BuiltInCategory.OST_StructuralColumns);
+                    double[] at = line.Numbers("at");
+                    instance.Location = new LocationPoint(new XYZ(at[0], at[1], at.Length > 2 ? at[2] : 0));
+                    instance.AddParameter(BuiltInParameter.FAMILY_BASE_LEVEL_PARAM, named[line["base"]].Id);
+                    instance.AddParameter(BuiltInParameter.FAMILY_TOP_LEVEL_PARAM, named[line["top"]].Id);
+                    instance.Level = (Level)named[line["base"]];
+                    break;
+                case "footing":
+                    instance.StructuralType = StructuralType.Footing;
+                    instance.Category = doc.Settings.Categories.get_Item(BuiltInCategory.OST_StructuralFoundation);
+                    double[] p = line.Numbers("at");
+                    instance.Location = new LocationPoint(new XYZ(p[0], p[1], p[2]));
+                    break;
+                default:
+                    instance.StructuralType = line.Kind == "beam" ? StructuralType.Beam : StructuralType.Brace;
+                    instance.Category = doc.Settings.Categories.get_Item(BuiltInCategory.OST_StructuralFraming);
+                    instance.Location = new LocationCurve(LineOf(line));
+                    break;
+            }
+            return instance;
+        }
+
+        /// <summary>The element type named by the line's family and type, made on first use; "type.KEY=value" sets its parameters.</summary>
+        private static T TypeOf<T>(Document doc, ModelFile.Line line, Dictionary<string, Element> named) where T : ElementType, new()
+        {
+            string key = "type:" + line["family"] + ":" + line["type"];
+            Element found;
+            if (named.TryGetValue(key, out found))
+                return (T)found;
+            T type = doc.AddElement(new T { Name = line["type"] });
+            FamilySymbol symbol = type as FamilySymbol;
+            if (symbol != null)
+                symbol.Family = doc.AddElement(new Family { Name = line["family"] });
+            foreach (KeyValuePair<string, string> pair in line.Values.Where(p => p.Key.StartsWith("type.")))
+                AddParameter(type, pair.Key.Substring(5), pair.Value, named);
+            WallType wallType = type as WallType;
+            if (wallType != null)
+                wallType.Width = line.Number("type.width");
+            named[key] = type;
+            return type;
+        }
+
+        private static void AddParameter(Element element, string key, string text, Dictionary<string, Element> named)
+        {
+            if (key.StartsWith("type."))
+                return;
+            double number;
+            object value = double.TryParse(text, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out number) ? (object)number
+                : named.ContainsKey(text) ? (object)named[text].Id : text;
+            BuiltInParameter builtIn;
+            if (Enum.TryParse(key, out builtIn))
+                element.AddParameter(builtIn, value);
+            else
+                element.AddParameter(key, value);
+        }
+
+        private static Line LineOf(ModelFile.Line line)
+        {
+            double[] a = line.Numbers("from"), b = line.Numbers("to");
+            return new Line(new XYZ(a[0], a[1], a.Length > 2 ? a[2] : 0), new XYZ(b[0], b[1], b.Length > 2 ? b[2] : 0), true);
+        }
+
+        private static CurveArray Outline(ModelFile.Line line)
+        {
+            double[] xy = line.Numbers("points");
+            CurveArray outline = new CurveArray();
+            for (int i = 0; i < xy.Length; i += 2)
+            {
+                int j = (i + 2) % xy.Length;
+                outline.Append(new Line(new XYZ(xy[i], xy[i + 1], 0), new XYZ(xy[j], xy[j + 1], 0), true));
+            }
+            return outline;
+        }
+
+        /// <summary>An element as printed: its kind, id, name, type, host and parameters.</summary>
+        public static string Describe(Element element)
+        {
+            string text = element.GetType().Name + " " + element.Id + " '" + element.Name + "'";
+            if (element.ObjectType != null)
+                text += " type '" + element.ObjectType.Name + "'";
+            Element host = element is FamilyInstance ? ((FamilyInstance)element).Host : element is Rebar ? ((Rebar)element).Host : null;
+            if (host != null)
+                text += " on " + host.Id;
+            foreach (Parameter parameter in element.Parameters)
+                text += " " + parameter.Definition.Name + "=" + (parameter.AsValueString() ?? parameter.AsString());
+            return text;
+        }
+    }
+}

@@ -1,0 +1,100 @@
+// The start of the program here: a console that plays one host (see the README for the model files).
+using System;
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+
+namespace Host
+{
+    public static class Program
+    {
+        public static int Main(string[] args)
+        {
+            if (args.Length < 3)
+            {
+                Console.WriteLine("usage: Host <revit> <model file> <start class> [more]");
+                return 2;
+            }
+            string host = args[0].ToLowerInvariant();
+            ModelFile model = ModelFile.Read(args[1]);
+            Type start = FindType(args[2]);
+            if (start == null)
+                Console.WriteLine("start class not in the build: " + args[2]);
+            switch (host)
+            {
+                case "revit": return BimHost.Run(model, start);
+                default:
+                    Console.WriteLine("unknown host: " + host);
+                    return 2;
+            }
+        }
+
+        /// <summary>A class of the program by its full name, in the program's assemblies.</summary>
+        public static Type FindType(string fullName)
+        {
+            foreach (string name in new[] { "REX", "REX.DRevit2Robot" })
+            {
+                Type type = Assembly.Load(name).GetType(fullName);
+                if (type != null)
+                    return type;
+            }
+            return null;
+        }
+    }
+
+    /// <summary>
+    /// A model file: one element a line, "kind name key=value ...", '#' starts a comment. A key
+    /// without a value is a flag (as "selected").
+    /// </summary>
+    public class ModelFile
+    {
+        public class Line
+        {
+            public string Kind;
+            public string Name;
+            public Dictionary<string, string> Values = new Dictionary<string, string>(StringComparer.OrdinalIgnoreCase);
+
+            public string this[string key] { get { string value; return Values.TryGetValue(key, out value) ? value : null; } }
+
+            public bool Has(string key) { return Values.ContainsKey(key); }
+
+            public double Number(string key, double fallback = 0)
+            {
+                string value = this[key];
+                return value == null ? fallback : double.Parse(value, System.Globalization.CultureInfo.InvariantCulture);
+            }
+
+            public double[] Numbers(string key)
+            {
+                string value = this[key];
+                return value == null ? null : value.Split(',').Select(v => double.Parse(v, System.Globalization.CultureInfo.InvariantCulture)).ToArray();
+            }
+        }
+
+        public List<Line> Lines = new List<Line>();
+
+        public static ModelFile Read(string path)
+        {
+            ModelFile model = new ModelFile();
+            foreach (string raw in File.ReadAllLines(path))
+            {
+                string text = raw.Split('#')[0].Trim();
+                if (text.Length == 0)
+                    continue;
+                string[] words = text.Split(new[] { ' ', '\t' }, StringSplitOptions.RemoveEmptyEntries);
+                Line line = new Line { Kind = words[0].ToLowerInvariant(), Name = words.Length > 1 ? words[1] : "" };
+                foreach (string word in words.Skip(2))
+                {
+                    int eq = word.IndexOf('=');
+                    if (eq < 0)
+                        line.Values[word] = "";
+                    else
+                        line.Values[word.Substring(0, eq)] = word.Substring(eq + 1);
+                }
+                model.Lines.Add(line);
+            }
+            return model;
+        }
+    }
+}

@@ -1,0 +1,165 @@
+// Stand-in for the analysis program's own side: what the user does in the program before a module runs
+// (open a model, pick objects, open a joint or an RC member for design). The host console that reads a
+// model file calls these to start the running program and fill it; the modules then reach the same
+// program through RobotOM as usual (new RobotApplicationClass() attaches to it).
+using System;
+using System.Linq;
+
+namespace RobotOM
+{
+    public static class RobotHost
+    {
+        /// <summary>Starts the program (once) with a new project of the type and returns it.</summary>
+        public static RobotApplicationClass Start(IRobotProjectType type = IRobotProjectType.I_PT_FRAME_3D)
+        {
+            return RobotApplicationClass.StartRunning(type);
+        }
+
+        /// <summary>The running program.</summary>
+        public static RobotApplicationClass Application
+        {
+            get
+            {
+                if (RobotApplicationClass.Running == null) throw new InvalidOperationException("The program is not running: call RobotHost.Start first.");
+                return RobotApplicationClass.Running;
+            }
+        }
+
+        public static RobotStructure Structure { get { return Application.Project.Structure; } }
+
+        public static RobotNode AddNode(int number, double x, double y, double z)
+        {
+            Structure.Nodes.Create(number, x, y, z);
+            return Structure.Nodes.Get(number);
+        }
+
+        /// <summary>Adds a bar; section and material, when given, are label names (see AddLabel).</summary>
+        public static RobotBar AddBar(int number, int startNode, int endNode, string section = null, string material = null)
+        {
+            Structure.Bars.Create(number, startNode, endNode);
+            var bar = Structure.Bars.Get(number);
+            if (!string.IsNullOrEmpty(section)) bar.SetLabel(IRobotLabelType.I_LT_BAR_SECTION, section);
+            if (!string.IsNullOrEmpty(material)) bar.SetLabel(IRobotLabelType.I_LT_MATERIAL, material);
+            return bar;
+        }
+
+        /// <summary>Adds an object (panel, contour) from its points, given as x, y, z triples.</summary>
+        public static RobotObjObject AddObject(int number, params double[] xyz)
+        {
+            var points = new RobotPointsArrayClass();
+            for (int i = 0; i + 2 < xyz.Length; i += 3) points.Set(i / 3 + 1, xyz[i], xyz[i + 1], xyz[i + 2]);
+            Structure.Objects.CreateContour(number, points);
+            return Structure.Objects.Get(number);
+        }
+
+        /// <summary>Stores a label of the type and name and returns it; its Data (RobotBarSectionData, RobotMaterialData, RobotNodeSupportData ...) is filled by the caller.</summary>
+        public static RobotLabel AddLabel(IRobotLabelType type, string name)
+        {
+            var label = Structure.Labels.Create(type, name);
+            Structure.Labels.Store(label);
+            return label;
+        }
+
+        /// <summary>Gives the label to the objects of the list text ("1to4 7").</summary>
+        public static void SetLabel(IRobotObjectType objects, string list, IRobotLabelType type, string name)
+        {
+            var selection = Structure.Selections.Create(objects);
+            selection.FromText(list);
+            switch (objects)
+            {
+                case IRobotObjectType.I_OT_NODE: Structure.Nodes.SetLabel(selection, type, name); break;
+                case IRobotObjectType.I_OT_BAR: Structure.Bars.SetLabel(selection, type, name); break;
+                default:
+                    for (int i = 1; i <= selection.Count; i++)
+                        if (Structure.Objects.Exist(selection.Get(i)) == 1) Structure.Objects.Get(selection.Get(i)).SetLabel(type, name);
+                    break;
+            }
+        }
+
+        public static RobotSimpleCase AddCase(int number, string name, IRobotCaseNature nature = IRobotCaseNature.I_CN_EXPLOATATION)
+        {
+            return Structure.Cases.CreateSimple(number, name, nature, IRobotCaseAnalizeType.I_CAT_STATIC_LINEAR);
+        }
+
+        /// <summary>Picks objects of the type, as the user does before starting a module ("all" picks all).</summary>
+        public static void Select(IRobotObjectType type, string list)
+        {
+            Structure.Selections.Get(type).FromText(list);
+        }
+
+        /// <summary>
+        /// Stores a joint (new RJointKneeClass(), RJointBeamColumnClass() ...) under the number, at the node,
+        /// between the bars, and returns it to be filled.
+        /// </summary>
+        public static T AddJoint<T>(T joint, int number, IRJointConnectionType type, int node, params int[] bars) where T : RJointConnectionBase
+        {
+            var server = (RJointConnectionServerClass)Application.Project.Connections;
+            var info = (RJointConnectionInfoClass)server.CreateInfo();
+            info.Number = number;
+            info.Type = type;
+            info.Node = node;
+            info.Name = "Joint " + number;
+            foreach (int b in bars) info.Elements.AddOne(b);
+            server.Store(info, (RJointConnection)(object)joint);
+            return joint;
+        }
+
+        /// <summary>Opens the joint for editing: the connection modules work on it (number -1).</summary>
+        public static void OpenJoint(int number)
+        {
+            ((RJointConnectionServerClass)Application.Project.Connections).SetCurrent(number);
+        }
+
+        /// <summary>Adds an RC member (beam, column, footing) of the project and makes it the one open for design.</summary>
+        public static object AddRCMember(IRobotProjectComponentType type, string name, string fromList = null)
+        {
+            var manager = Application.Project.ComponentMngr;
+            var data = manager.Create(type, name, manager.StdLevelName).Data;
+            var member = data as RCMemberBase;
+            if (member != null)
+            {
+                if (!string.IsNullOrEmpty(fromList))
+                {
+                    if (data is bsf.RCFoot) ((bsf.RCFoot)data).CreateFromNodes(fromList);
+                    else if (data is bcl.RCColumn) ((bcl.RCColumn)data).CreateFromBars(fromList);
+                    else if (data is bbm.RCBeam) ((bbm.RCBeam)data).CreateFromBars(fromList);
+                }
+                member.Activate();
+            }
+            return data;
+        }
+
+        public static RobotStorey AddStorey(string name, double level, double height, string objects)
+        {
+            var storey = Structure.Storeys.Create(name);
+            storey.Level = level;
+            storey.Height = height;
+            storey.Objects = objects ?? "";
+            return storey;
+        }
+
+        /// <summary>Stores the forces read with the model at a relative position (0..1) of a bar for a case.</summary>
+        public static void AddBarForces(int bar, int caseNumber, double position, double fx, double fy, double fz, double mx, double my, double mz)
+        {
+            ((RobotResultServerClass)Structure.Results).StoreBarForces(bar, caseNumber, position, fx, fy, fz, mx, my, mz);
+        }
+
+        /// <summary>Stores a result value read with the model, as RobotUniversalResultAccess reads it back.</summary>
+        public static void AddResult(int resultId, int node, int bar, int panel, int calcPoint, int caseNumber, double value)
+        {
+            ((RobotResultServerClass)Structure.Results).StoreValue(resultId, node, bar, panel, calcPoint, caseNumber, value);
+        }
+
+        /// <summary>Sets the active design code of a kind (steel, RC, joints ...).</summary>
+        public static void SetCode(IRobotCodeType type, string code) { Application.Project.Preferences.SetActiveCode(type, code); }
+
+        /// <summary>Lists what the project holds, for the host's report after a run.</summary>
+        public static string Describe()
+        {
+            var s = Structure;
+            var joints = (RJointConnectionServerClass)Application.Project.Connections;
+            return string.Format("nodes {0}, bars {1}, objects {2}, cases {3}, joints {4}",
+                s.Nodes.GetAll().Count, s.Bars.GetAll().Count, s.Objects.GetAll().Count, ((RobotCaseServerClass)s.Cases).Count, joints.GetAllNumbers().Count);
+        }
+    }
+}

@@ -1,0 +1,162 @@
+// Stand-in for the analysis program's steel-joint server (RobotOM.RJointConnectionServer): connections
+// kept by number with their description (RJointConnectionInfo). The joint being edited (number -1) is
+// the one the host opened with SetCurrent.
+using System;
+using System.Collections.Generic;
+using System.Linq;
+
+namespace RobotOM
+{
+    public partial class RJointConnectionServerClass
+    {
+        private readonly SortedDictionary<int, RJointConnectionInfoClass> infos = new SortedDictionary<int, RJointConnectionInfoClass>();
+        private readonly Dictionary<int, RJointConnection> joints = new Dictionary<int, RJointConnection>();
+        private int current = -1;
+
+        /// <summary>The number of the connection being edited, -1 while none is.</summary>
+        public int Current { get { return current; } }
+
+        /// <summary>Stores a connection with its description (the host's model reader does, and SetToRobot does).</summary>
+        public void Store(IRJointConnectionInfo info, IRJointConnection joint)
+        {
+            var i = (RJointConnectionInfoClass)info;
+            if (i.Number <= 0) i.Number = infos.Count == 0 ? 1 : infos.Keys.Max() + 1;
+            infos[i.Number] = i;
+            joints[i.Number] = (RJointConnection)joint;
+            var j = joint as RJointConnectionBase;
+            if (j != null) j.Server = this;
+        }
+
+        /// <summary>Opens the connection of the number for editing (the host does, as the user opens a joint).</summary>
+        public void SetCurrent(int number)
+        {
+            if (!infos.ContainsKey(number)) throw new ArgumentException("No connection " + number);
+            current = number;
+        }
+
+        public RJointConnectionInfo CreateInfo() { return new RJointConnectionInfoClass(); }
+
+        public RJointConnectionInfo GetInfo(int number)
+        {
+            RJointConnectionInfoClass info;
+            return infos.TryGetValue(number == -1 ? current : number, out info) ? info : null;
+        }
+
+        public RJointConnection Get(int number)
+        {
+            RJointConnection joint;
+            return joints.TryGetValue(number == -1 ? current : number, out joint) ? joint : null;
+        }
+
+        /// <summary>A new joint of the type, with its server; it is stored by SetToRobot.</summary>
+        public RJointConnection Create(IRJointConnectionType type)
+        {
+            RJointConnectionBase joint;
+            switch (type)
+            {
+                case IRJointConnectionType.JointT_Column_FixedColumnBase: joint = new RJointFixedColumnBaseClass(); break;
+                case IRJointConnectionType.JointT_Column_PinnedColumnBase: joint = new RJointPinnedColumnBaseClass(); break;
+                case IRJointConnectionType.cmBolted: joint = new RJointKneeClass { Type = type }; break;
+                default: return null;
+            }
+            joint.Server = this;
+            return (RJointConnection)joint;
+        }
+
+        public void Delete(int number)
+        {
+            infos.Remove(number);
+            joints.Remove(number);
+        }
+
+        /// <summary>Which objects the connection commands work on; the stand-in keeps it only.</summary>
+        public void SetExt(IRJointExtType ext) { Ext = ext; }
+
+        internal IRJointExtType Ext { get; private set; }
+
+        public RobotNumbersArray GetAllNumbers()
+        {
+            var numbers = new RobotNumbersArrayClass();
+            foreach (int n in infos.Keys) numbers.AddOne(n);
+            return numbers;
+        }
+    }
+
+    /// <summary>What every joint shares: SetToRobot stores it under its description's number.</summary>
+    [Serializable]
+    public abstract class RJointConnectionBase
+    {
+        internal RJointConnectionServerClass Server;
+
+        public void SetToRobot(IRJointConnectionInfo info)
+        {
+            if (Server == null) throw new InvalidOperationException("The joint belongs to no project.");
+            Server.Store(info, (RJointConnection)this);
+        }
+    }
+
+    public partial class RJointProfileClass
+    {
+        /// <summary>The angle in the unit asked for; Angle holds it in radians.</summary>
+        public double get_AngleExt(IRJointAngleUnit unit) { return IsDegrees(unit) ? Angle * 180.0 / Math.PI : Angle; }
+
+        public void set_AngleExt(IRJointAngleUnit unit, double value) { Angle = IsDegrees(unit) ? value * Math.PI / 180.0 : value; }
+
+        internal static bool IsDegrees(IRJointAngleUnit unit)
+        {
+            return unit == IRJointAngleUnit.ANGLE_DEGREE || unit == IRJointAngleUnit.I_J_AU_DEG;
+        }
+    }
+
+    public partial class RJointKneeBracketClass
+    {
+        private double angle;
+
+        public double get_AngleExt(IRJointAngleUnit unit) { return RJointProfileClass.IsDegrees(unit) ? angle * 180.0 / Math.PI : angle; }
+
+        public void set_AngleExt(IRJointAngleUnit unit, double value) { angle = RJointProfileClass.IsDegrees(unit) ? value * Math.PI / 180.0 : value; }
+    }
+
+    public partial class RJointKneeClass
+    {
+        private readonly Dictionary<IRJointKneeMaterials, string> materials = new Dictionary<IRJointKneeMaterials, string>();
+
+        public string get_Material(IRJointKneeMaterials part)
+        {
+            string name;
+            return materials.TryGetValue(part, out name) ? name : DefComponentMaterial;
+        }
+
+        public void set_Material(IRJointKneeMaterials part, string name) { materials[part] = name; }
+    }
+
+    /// <summary>The material of each element of a column base, by element.</summary>
+    [Serializable]
+    public abstract class RJointColumnBaseBase : RJointConnectionBase
+    {
+        private readonly Dictionary<IRJointColumnBElementType, string> materials = new Dictionary<IRJointColumnBElementType, string>();
+        private readonly Dictionary<int, RobotNamesArrayClass> classes = new Dictionary<int, RobotNamesArrayClass>();
+        private readonly Dictionary<int, RobotNamesArrayClass> dimensionNames = new Dictionary<int, RobotNamesArrayClass>();
+        private readonly Dictionary<int, RobotValuesArrayClass> dimensions = new Dictionary<int, RobotValuesArrayClass>();
+
+        public string GetMaterialName(IRJointColumnBElementType element)
+        {
+            string name;
+            return materials.TryGetValue(element, out name) ? name : "";
+        }
+
+        public void SetMaterialName(IRJointColumnBElementType element, string name) { materials[element] = name; }
+
+        /// <summary>The bolt classes available for the bolt group of the index (the host fills them).</summary>
+        public RobotNamesArray BoltsClassVector(int index) { return Of(classes, index); }
+        public RobotNamesArray BoltsDimensionNamesVector(int index) { return Of(dimensionNames, index); }
+        public RobotValuesArray BoltsDimensionsVector(int index) { return Of(dimensions, index); }
+
+        private static T Of<T>(Dictionary<int, T> map, int index) where T : new()
+        {
+            T v;
+            if (!map.TryGetValue(index, out v)) map[index] = v = new T();
+            return v;
+        }
+    }
+}
