@@ -64,7 +64,7 @@ Module BackgroundExporter
             Dim cntRTRemoveBackground() As Boolean
 
             'Sciezka
-            PrefixPath = RobotModelUtils.GetRobotPath(CType(0, syspathsLib.SYSNPathTypeDummy), CType(9, syspathsLib.SYSNPaths))
+            PrefixPath = RobotModelUtils.GetSystemPath(CType(0, syspathsLib.SYSNPathTypeDummy), CType(9, syspathsLib.SYSNPaths))
 
             'Brak sciezki
             If PrefixPath = "" Then PrefixPath = "C:\"

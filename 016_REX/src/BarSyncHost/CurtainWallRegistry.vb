@@ -173,7 +173,7 @@ Namespace BarSyncHost
             ' found on load.
             Dim data As String = ""
             SerializeCurtainWalls(data)
-            RevitRobotBridge3.ElementIdResolver.SetString("Revit Curtain Walls", data)
+            RevitRobotBridge3.ElementIdResolver.SetStringParam("Revit Curtain Walls", data)
         End Sub
 
         ''' <summary>
@@ -182,7 +182,7 @@ Namespace BarSyncHost
         ''' <remarks></remarks>
         Public Sub LoadCache()
             Dim data As String = ""
-            data = RevitRobotBridge3.ElementIdResolver.GetString("Revit Curtain Walls")
+            data = RevitRobotBridge3.ElementIdResolver.GetStringParam("Revit Curtain Walls")
             DeserializeCurtainWalls(data)
         End Sub
 

@@ -126,7 +126,7 @@ Module BoundaryConditionRegistry
         Dim el As Autodesk.Revit.DB.Element = Nothing
         Dim rbNode As RobotOM.RobotNode = Nothing
 
-        el = RevitSections.SectionLoader.XiH0EOH5c(clb.RevitElemId)
+        el = RevitSections.SectionLoader.GetElement(clb.RevitElemId)
         bErr = False
 
         If Not el Is Nothing Then

@@ -17,11 +17,11 @@ Friend Partial Class ElementIdMapper
                 ' Rebar-side input must hold Revit elements; the cast throws for any other type.
                 e = CType(elementsFrom(it), Autodesk.Revit.DB.Element)
                 id = e.Id.IntegerValue
-                id = gvmWPHq4a(id)
+                id = RobotIdOf(id)
             ElseIf contextFrom = REX.API.Steel.ESteelConnectionContext.FemModel And contextTo = REX.API.Steel.ESteelConnectionContext.Rebar Then
                 ' Analysis-side input holds ids that CInt must be able to convert to Integer.
                 id = CInt(elementsFrom(it))
-                id = udvLDgQbF(id)
+                id = RevitIdOf(id)
             End If
             ' A zero id from either lookup throws away every result and returns Nothing, never a
             ' partial array.

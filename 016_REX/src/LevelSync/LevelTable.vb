@@ -236,8 +236,8 @@ Partial Module LevelTable
     Public Sub EnsureLevel(ByVal name As String, ByVal elevation As Double, ByVal document As Autodesk.Revit.Creation.Document)
         Dim index As Integer = FindLevelIndex(elevation)
         If index < 0 Then
-            Dim newLevel As Autodesk.Revit.DB.Level = RevitSections.SectionLoader.DGCTHOiA6(document, elevation, name)
-            nNxolEadL(document, newLevel)
+            Dim newLevel As Autodesk.Revit.DB.Level = RevitSections.SectionLoader.CreateLevel(document, elevation, name)
+            CreateLevelPlan(document, newLevel)
             RevitRobotBridge2.RevitRobotBridge3.Logger2.WriteEntry(Localization.LocalizedStrings.LevelCreated() & " '" & name & "': " & Trim(Str(elevation)), -1, False, False, True)
             If newLevel IsNot Nothing Then
                 ' EnsureLevel takes the elevation in meters, while AddLevel expects feet and
@@ -255,12 +255,12 @@ Partial Module LevelTable
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function GetStoreyElevation(ByVal storeyIndex As Integer)
-        ' Index 0 is the "---" slot, whose elevation comes from Silbrx7MZ(1). Indices from 1 up
-        ' read XScfAPbQH for that storey.
+        ' Index 0 is the "---" slot, whose elevation comes from GetStoreyBase(1). Indices from 1 up
+        ' read GetStoreyTop for that storey.
         If storeyIndex = 0 Then
-            GetStoreyElevation = Silbrx7MZ(1)
+            GetStoreyElevation = GetStoreyBase(1)
         Else
-            GetStoreyElevation = XScfAPbQH(storeyIndex)
+            GetStoreyElevation = GetStoreyTop(storeyIndex)
         End If
     End Function
 
@@ -274,9 +274,9 @@ Partial Module LevelTable
         For storeyIndex = 1 To RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Count
             If storeyIndex = 1 Then
                 ' The "---" level is ensured once, before storey 1.
-                EnsureLevel("---", Silbrx7MZ(storeyIndex), document)
+                EnsureLevel("---", GetStoreyBase(storeyIndex), document)
             End If
-            EnsureLevel(RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Get(storeyIndex).Name, XScfAPbQH(storeyIndex), document)
+            EnsureLevel(RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Get(storeyIndex).Name, GetStoreyTop(storeyIndex), document)
         Next storeyIndex
     End Sub
 
@@ -366,26 +366,26 @@ Partial Module LevelTable
         Dim storeyTotal As Object = RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Count
         If storeyTotal > 0 Then
             ' Slot 0 stands for "---" and slots 1 to storeyTotal stand for the storeys. Only
-            ' entries that g82v0qmXu leaves at 0 are queued.
+            ' entries that MarkMatchedStoreys leaves at 0 are queued.
             Dim storeyFlags(storeyTotal + 1) As Integer
             For i = 0 To storeyTotal
                 storeyFlags(i) = 0
             Next i
 
-            g82v0qmXu(storeyFlags)
+            MarkMatchedStoreys(storeyFlags)
 
             ' Search the levels without an object assigned to it to set a list of levels that coincide with stories
             For i = 1 To storeyTotal
                 If i = 1 Then
                     If storeyFlags(0) = 0 Then
                         ' Queued as index 0 so that GetStoreyElevation and the creation loop map
-                        ' it back to "---" and Silbrx7MZ(1).
-                        QueueStoreyLevel(i - 1, "---", Silbrx7MZ(i), pendingStoreys, pendingCount)
+                        ' it back to "---" and GetStoreyBase(1).
+                        QueueStoreyLevel(i - 1, "---", GetStoreyBase(i), pendingStoreys, pendingCount)
                     End If
                 End If
                 If storeyFlags(i) = 0 Then
                     QueueStoreyLevel(i, _
-                        RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Get(i).Name, XScfAPbQH(i), pendingStoreys, pendingCount)
+                        RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Get(i).Name, GetStoreyTop(i), pendingStoreys, pendingCount)
                 End If
                 ' Objects are mapped for every storey, whether or not it was queued.
                 MapStoreyObjects(i)
@@ -394,7 +394,7 @@ Partial Module LevelTable
 
         anyPending = False
         ' Each pass tries every marked level from the highest index down. A level for which
-        ' tYmPrXC6X returns False stays marked and is tried again on the next pass. Every pass
+        ' CanMoveLevel returns False stays marked and is tried again on the next pass. Every pass
         ' that moves something clears at least one mark, so levelCount + 1 passes are enough. The
         ' loop stops early once a pass moves nothing.
         For pass = 0 To levelCount
@@ -403,8 +403,8 @@ Partial Module LevelTable
             For j = levelCount - 1 To 0 Step -1
                 If storeyForLevel(j) >= 0 Then
                     Dim elevation As Double = GetStoreyElevation(storeyForLevel(j))
-                    If tYmPrXC6X(j, elevation) Then
-                        gXwmh8wPo(j, elevation)
+                    If CanMoveLevel(j, elevation) Then
+                        MoveLevel(j, elevation)
                         storeyForLevel(j) = -1
                         levelMoved = True
                     Else
@@ -423,9 +423,9 @@ Partial Module LevelTable
         For j = 0 To pendingCount
             i = pendingStoreys(j)
             If i = 0 Then
-                EnsureLevel("---", Silbrx7MZ(1), document)
+                EnsureLevel("---", GetStoreyBase(1), document)
             Else
-                EnsureLevel(RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Get(i).Name, XScfAPbQH(i), document)
+                EnsureLevel(RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Get(i).Name, GetStoreyTop(i), document)
             End If
         Next j
     End Sub
@@ -472,9 +472,9 @@ Partial Module LevelTable
             Dim i As Integer = 1
             Dim point As RobotOM.RobotGeoPoint3D = points.Get(i)
             ' Set Reference Level to the level corresponding to the z-coordinate of the first contour node
-            Dim targetLevel As Autodesk.Revit.DB.Level = RevitSections.SectionLoader.nFNvVsv5N(floor, Autodesk.Revit.DB.BuiltInParameter.LEVEL_PARAM)
+            Dim targetLevel As Autodesk.Revit.DB.Level = RevitSections.SectionLoader.GetParameterLevel(floor, Autodesk.Revit.DB.BuiltInParameter.LEVEL_PARAM)
             If targetLevel IsNot Nothing Then
-                w1nXO4U6p(targetLevel, point.Z)
+                UpdateLevelElevation(targetLevel, point.Z)
             End If
         End If
     End Sub
@@ -517,15 +517,15 @@ Partial Module LevelTable
             If _init Then
                 Dim targetLevel As Autodesk.Revit.DB.Level
 
-                targetLevel = RevitSections.SectionLoader.nFNvVsv5N(wall, Autodesk.Revit.DB.BuiltInParameter.WALL_BASE_CONSTRAINT)
+                targetLevel = RevitSections.SectionLoader.GetParameterLevel(wall, Autodesk.Revit.DB.BuiltInParameter.WALL_BASE_CONSTRAINT)
                 If targetLevel IsNot Nothing Then
                     ' The base follows the lowest contour Z and the top follows the highest.
-                    w1nXO4U6p(targetLevel, sMin)
+                    UpdateLevelElevation(targetLevel, sMin)
                 End If
 
-                targetLevel = RevitSections.SectionLoader.nFNvVsv5N(wall, Autodesk.Revit.DB.BuiltInParameter.WALL_HEIGHT_TYPE)
+                targetLevel = RevitSections.SectionLoader.GetParameterLevel(wall, Autodesk.Revit.DB.BuiltInParameter.WALL_HEIGHT_TYPE)
                 If targetLevel IsNot Nothing Then
-                    w1nXO4U6p(targetLevel, sMax)
+                    UpdateLevelElevation(targetLevel, sMax)
                 End If
             End If
         End If
@@ -551,9 +551,9 @@ Partial Module LevelTable
                 AndAlso System.Math.Abs(n1.Z - n2.Z) < 0.000001 Then
                 ' For beams Set Reference Level to the level corresponding to the bar elevation
 
-                targetLevel = RevitSections.SectionLoader.nFNvVsv5N(instance, Autodesk.Revit.DB.BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM)
+                targetLevel = RevitSections.SectionLoader.GetParameterLevel(instance, Autodesk.Revit.DB.BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM)
                 If targetLevel IsNot Nothing Then
-                    w1nXO4U6p(targetLevel, n1.Z)
+                    UpdateLevelElevation(targetLevel, n1.Z)
                 End If
             End If
             If instance.StructuralType = Autodesk.Revit.DB.Structure.StructuralType.Column Then
@@ -567,14 +567,14 @@ Partial Module LevelTable
                 End If
 
                 ' Top level
-                targetLevel = RevitSections.SectionLoader.nFNvVsv5N(instance, Autodesk.Revit.DB.BuiltInParameter.FAMILY_TOP_LEVEL_PARAM)
+                targetLevel = RevitSections.SectionLoader.GetParameterLevel(instance, Autodesk.Revit.DB.BuiltInParameter.FAMILY_TOP_LEVEL_PARAM)
                 If targetLevel IsNot Nothing Then
-                    w1nXO4U6p(targetLevel, top)
+                    UpdateLevelElevation(targetLevel, top)
                 End If
 
-                targetLevel = RevitSections.SectionLoader.nFNvVsv5N(instance, Autodesk.Revit.DB.BuiltInParameter.FAMILY_BASE_LEVEL_PARAM)
+                targetLevel = RevitSections.SectionLoader.GetParameterLevel(instance, Autodesk.Revit.DB.BuiltInParameter.FAMILY_BASE_LEVEL_PARAM)
                 If targetLevel IsNot Nothing Then
-                    w1nXO4U6p(targetLevel, bottom)
+                    UpdateLevelElevation(targetLevel, bottom)
                 End If
             End If
 
@@ -595,9 +595,9 @@ Partial Module LevelTable
             Dim i As Integer
             For i = 1 To RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Count
                 If i = 1 Then
-                    storeyElevations(0) = Silbrx7MZ(i)
+                    storeyElevations(0) = GetStoreyBase(i)
                 End If
-                storeyElevations(i) = XScfAPbQH(i)
+                storeyElevations(i) = GetStoreyTop(i)
             Next i
         End If
     End Sub

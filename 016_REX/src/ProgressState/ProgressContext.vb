@@ -59,7 +59,7 @@ Partial Module ProgressContext
     ReadOnly Property SafeSteps() As Integer
         Get
             On Error GoTo errEnd
-            Return Context.Engine.System.Tools.Prograss.Steps
+            Return Context.Engine.System.Tools.Progress.Steps
 errEnd:
             Return DefaultSteps
         End Get

@@ -478,7 +478,7 @@ Partial Module RevitFamilyUtils
                 Return bRet
             End If
 
-            folderFiles = RevitSections.SectionLoader.SecondaryLibrary.Catalog.GetFoldersByFile()
+            folderFiles = RevitSections.SectionLoader.SecondaryLibrary.Files.GetCollections()
             fileCount = folderFiles.Count
 
             For Each fileEntry In folderFiles

@@ -507,7 +507,7 @@ Module ParameterSync
         Dim buffer As String = Nothing
         RevitRobotBridge3.RevitSuperBars.Store(buffer)
         ' LoadSuperBarsSetting uses the same key text, "Revit Super Bars".
-        RevitRobotBridge3.ElementIdResolver.pIpiMMIeZ("Revit Super Bars", buffer)
+        RevitRobotBridge3.ElementIdResolver.SetStringParam("Revit Super Bars", buffer)
     End Sub
     '
     Public Sub WriteRobotRuids(ByVal rs As REX.DRevit2Robot.clRobotRUIDs, ByVal name As String)
@@ -540,7 +540,7 @@ Module ParameterSync
         ' These writes go to the base keys, but ReadElemRuidParameters reads the Update keys. A
         ' value written here is read back only after CopyRuidParameters has run.
         WriteRobotElemRuids(RevitRobotBridge3.ElemNodeRuids, RuidLoadCasesKey)
-        WriteRobotElemRuids(RevitRobotBridge3.t0ILCGtuns, RuidLoadCombinationsKey)
+        WriteRobotElemRuids(RevitRobotBridge3.ElemCombinationRuids, RuidLoadCombinationsKey)
     End Sub
     '
     Public Sub WriteLoadRuidParameter()
@@ -829,7 +829,7 @@ Module ParameterSync
     Public Sub LoadSuperBarsSetting()
         Dim buffer As String
         buffer = ""
-        buffer = RevitRobotBridge3.ElementIdResolver.s6eE6Dtnf("Revit Super Bars")
+        buffer = RevitRobotBridge3.ElementIdResolver.GetStringParam("Revit Super Bars")
         ' An empty result from the stored setting falls back to the RS_SuperBars parameter on
         ' SelectedElement.
         If buffer = "" Then
@@ -859,7 +859,7 @@ Module ParameterSync
     '
     Public Sub ReadElemRuidParameters()
         ReadRobotElemRuids(RevitRobotBridge3.ElemNodeRuids, RuidUpdateLoadCasesKey)
-        ReadRobotElemRuids(RevitRobotBridge3.t0ILCGtuns, RuidUpdateLoadCombinationsKey)
+        ReadRobotElemRuids(RevitRobotBridge3.ElemCombinationRuids, RuidUpdateLoadCombinationsKey)
     End Sub
     '
     Public Sub ReadLoadRuidParameter()

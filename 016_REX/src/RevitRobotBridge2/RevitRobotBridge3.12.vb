@@ -512,7 +512,7 @@ Namespace RevitRobotBridge2
                     ParameterSync.WriteOpeningRuidParameter()
 
                     RobotUids = projectRobotUids
-                    ParameterSync.WriteRobotUidParameter()
+                    ParameterSync.WriteOpeningRuidParameter()
                     RuidsB = projectRuidsB
                     ParameterSync.WriteLoadRuidParameter()
                     ObjectRuids = projectObjectRuids

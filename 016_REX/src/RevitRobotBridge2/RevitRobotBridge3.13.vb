@@ -500,7 +500,7 @@ Partial Module RevitRobotBridge3
                             uniqueIdParameter = Nothing
 
                             If IsSynced Then
-                                ErrorCount = ElementIdResolver.GetRobotNumber(revitElement)
+                                ErrorCount = ElementIdResolver.GetPairedId(revitElement)
                             Else
                                 ' robot reference is skipped for copied elements
                                 If (Not RevitParameters.IsCopiedRevitElement(revitElement)) Then
@@ -533,7 +533,7 @@ Partial Module RevitRobotBridge3
                                     ' Outside the Robot selection the number is zeroed, so Exist
                                     ' fails and the panel is not updated. The element is still
                                     ' recorded below.
-                                    If Not ActiveRobotSelection.Contains(BarCount) Then
+                                    If Not ObjectSelection.Contains(BarCount) Then
                                         BarCount = 0
                                     End If
                                 End If

@@ -117,7 +117,7 @@ Partial Module RevitRobotBridge3
             ' element is skipped entirely.
             ErrorCount = 0
             If (resolveIds = True) Then
-                ErrorCount = ElementIdResolver.GetUniqueNumber(currentElt)
+                ErrorCount = ElementIdResolver.GetPairedId(currentElt)
                 If ErrorCount > 0 Then
                     ' Keys are built with Str, which puts a leading space before positive numbers
                     ' (Str(12) is " 12"). Any lookup must use the same form. Only the first

@@ -32,7 +32,6 @@ Partial Module RevitRobotBridge3
 #End Region ' Global Variables for RobotOM
 
     Public Const ASW_FOOTING_BEAMS_NAME As String = "Revit footing"
-    Public Const InchToMetres As Double = 0.0254
 
 #End Region ' M Global Variables and Constants
 

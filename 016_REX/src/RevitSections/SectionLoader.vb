@@ -157,7 +157,7 @@ Partial Module SectionLoader
             ' A library folder is in NameIndex once it has been scanned. After that, the name is
             ' looked up in the index instead of the file system.
             If PrimaryLibrary IsNot Nothing AndAlso PrimaryLibrary.NameIndex.Contains(ss) Then
-                colPaths = PrimaryLibrary.Files.Lookup(sResName)
+                colPaths = PrimaryLibrary.Files.GetCollection(sResName)
                 ss = ""
                 If colPaths IsNot Nothing Then
                     ' Collection items are 1-based, so the first path listed for the name is
@@ -222,7 +222,7 @@ Partial Module SectionLoader
         ' ReDim (0) leaves one empty slot. The counts, not the array sizes, mark how many entries
         ' are valid.
         ReDim RevitFamilyTools.RevitFamilyUtils.LoadedFamilyNames(0)
-        RevitFamilyTools.RevitFamilyUtils.LoadedFamilyCount = 0
+        RevitFamilyTools.RevitFamilyUtils.LoadedFamilyNameCount = 0
 
         ReDim JournalItems(0)
         JournalItemCount = 0
@@ -234,7 +234,7 @@ Partial Module SectionLoader
 
         ' This searches the family names kept by RevitFamilyUtils, not JournalItems. With Option
         ' Compare Text the match ignores case.
-        For i = 0 To RevitFamilyTools.RevitFamilyUtils.LoadedFamilyCount - 1
+        For i = 0 To RevitFamilyTools.RevitFamilyUtils.LoadedFamilyNameCount - 1
             If RevitFamilyTools.RevitFamilyUtils.LoadedFamilyNames(i) = snm_tochk Then
                 JournalContains = True
                 Exit Function
@@ -250,7 +250,7 @@ Partial Module SectionLoader
         ' Keys with an id take the form "id name". Str puts a sign space before positive numbers,
         ' which Trim removes, so 42 and "HEA200" give "42 HEA200".
         Dim sKey As String = Trim(Str(FIn)) & " " & snm_tochk
-        For i = 0 To RevitFamilyTools.RevitFamilyUtils.LoadedFamilyCount - 1
+        For i = 0 To RevitFamilyTools.RevitFamilyUtils.LoadedFamilyNameCount - 1
             If RevitFamilyTools.RevitFamilyUtils.LoadedFamilyNames(i) = sKey Then
                 JournalContainsWithId = True
                 Exit Function

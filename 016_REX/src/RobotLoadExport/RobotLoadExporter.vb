@@ -686,7 +686,7 @@ Details1:
                 ' The first bar in index order that holds the point wins, so a point at a shared
                 ' node goes to the lower-index bar.
                 If geom.test_point_on_segment(barStart, barEnd, loadPoint, Tolerance) Then
-                    barNumber = RevitRobotBridge3.MemberNumbers(idx)
+                    barNumber = RevitRobotBridge3.ElementNumbers(idx)
                     'distance from the start point to the load point
                     Dim barLength As Double = geom.PointsDistance(barStart, barEnd)
                     distance = geom.PointsDistance(barStart, loadPoint)
@@ -872,7 +872,7 @@ Details1:
                         ReDim Preserve startDistances(segmentCount)
                         ReDim Preserve endDistances(segmentCount)
                         barIndices(segmentCount - 1) = barIndex
-                        barNumbers(segmentCount - 1) = RevitRobotBridge3.MemberNumbers(barIndex)
+                        barNumbers(segmentCount - 1) = RevitRobotBridge3.ElementNumbers(barIndex)
                         reversedFlags(segmentCount - 1) = reversed
                         startDistances(segmentCount - 1) = startDistance
                         endDistances(segmentCount - 1) = endDistance

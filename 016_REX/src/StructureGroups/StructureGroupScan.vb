@@ -22,11 +22,11 @@ Partial Module StructureGroupScan
     End Sub
 
     Public Sub Execute()
-        RSTBS_CreateGroups()
+        RSTBS_ConfigureGroups()
     End Sub
 
     Public Sub ProcessGroups()
-        RSTBS_ProcessGroups()
+        RSTBS_DeleteGroup()
     End Sub
 #Region "Implementation"
 

@@ -69,7 +69,7 @@ errEnd:
     Function GetProfessionalProductName(ByVal pr_offset As SYSNProductEnum, ByVal MultiVersCNFGR1 As String, ByVal vers As String) As String
 
         GetProfessionalProductName = ""
-        Dim mys As String = pIpiMMIeZ(pr_offset, MultiVersCNFGR1, vers)
+        Dim mys As String = GetProductName(pr_offset, MultiVersCNFGR1, vers)
 
         ' An empty result, or Nothing, which VB compares equal to "", returns "".
         If mys <> "" Then GetProfessionalProductName = mys & "Prof"

@@ -2,7 +2,7 @@ Option Compare Text
 Namespace REX.DRevit2Robot
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class RawRevitToRobotCmds
-  Inherits REX.DRevit2Robot.OptionsBase
+  Inherits Global.REX.DRevit2Robot.OptionsBase
 
 #Region "Windows Form Designer generated code "
 

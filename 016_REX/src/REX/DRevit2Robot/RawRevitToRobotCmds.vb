@@ -39,7 +39,7 @@ Public Class RawRevitToRobotCmds
   End Sub
 
   Private Sub RawRevitToRobotCmds_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-    FormHelper.WindowHelper.CentreLeFormOnRevit(Me)
+    Global.SharedUtilities.SharedConstants.CenterDialog(Me)
     RadioButton1_CheckedChanged()
     RawRevitToRobotCmds_Validated()
   End Sub
@@ -51,11 +51,11 @@ Public Class RawRevitToRobotCmds
   End Sub
 
   Private Sub LinkLabelHelp_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabelHelp.LinkClicked
-    FormHelper.WindowHelper.LinkLabel_ShowHelp(0)
+    Global.SharedUtilities.SharedConstants.ShowHelp(0)
   End Sub
 
   Private Sub LinkLabelAbout_LinkClicked(ByVal sender As Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabelAbout.LinkClicked
-    FormHelper.WindowHelper.LinkLabel_ShowAbout(0)
+    Global.SharedUtilities.SharedConstants.ShowAbout(0)
   End Sub
 
   ''' <summary>

@@ -159,7 +159,7 @@ Namespace REX.DRevit2Robot
         ProgressContext.SetTitle(LocalizedStrings.Update())
         RevitRobotBridge3.RevitParameters.PAR_Debug = False
         ProgressContext.SetText(LocalizedStrings.Update1())
-        RevitRobotBridge3.SendToRobotUpdatePoc("")
+        RevitRobotBridge3.TransferAction("")
         ' CreatedUI stays True if the update threw. Epilog receives it along with message and the
         ' current Failed result.
         CreatedUI = False
@@ -201,7 +201,7 @@ Namespace REX.DRevit2Robot
             ProgressContext.SetTitle(LocalizedStrings.Update())
             RevitRobotBridge3.RevitParameters.PAR_Debug = False
             ProgressContext.SetText(LocalizedStrings.UpdateFile())
-            RevitRobotBridge3.SendToRobotUpdatePoc(FileName)
+            RevitRobotBridge3.TransferAction(FileName)
             CreatedUI = False
           Catch ex As Exception
             message = LocalizedStrings.GP()

@@ -14,7 +14,7 @@ Public Class UpdateOptions
     Public ResultsEnabled As Boolean = True
 
     Private Sub UpdateOptions_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        OEPlatnostOkna(Me)
+        SharedConstants.SetHelpContextID(Me)
         NastavujDataDoVzhledu()
         ' Reset on every load so a reused, hidden dialog starts out cancelled again.
         Cancelled = True

@@ -4,7 +4,7 @@ Public Class AddSectionDatabase
     Public OriginalWidth As Integer
 
     Private Sub AddSectionDatabase_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        FormHelper.WindowHelper.CenterToParent(Me)
+        Global.SharedUtilities.SharedConstants.CenterDialog(Me)
         ' This must run before Expand_Collapse. The expand branch restores OriginalWidth, so it
         ' has to hold the designer width.
         SaveOriginalWidth()
@@ -269,11 +269,11 @@ Public Class AddSectionDatabase
     End Sub
 
     Private Sub LinkLabelAbout_Click(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabelAbout.LinkClicked
-        FormHelper.WindowHelper.Help_OnlineVideoTutorials(1)
+        Global.SharedUtilities.SharedConstants.ShowHelp(1)
     End Sub
 
     Private Sub LinkLabelHelp_Click(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabelHelp.LinkClicked
-        FormHelper.WindowHelper.Help_Manual(1)
+        Global.SharedUtilities.SharedConstants.ShowHelp(1)
     End Sub
 
     ''' <summary>

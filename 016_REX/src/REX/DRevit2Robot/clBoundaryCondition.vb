@@ -1,4 +1,5 @@
 Imports REX.DRevit2Robot.REX.Common
+Imports REX.DRevit2Robot.REX.Common.Engine.Support
 
 Imports Autodesk.Revit
 Imports Autodesk.Revit.DB
