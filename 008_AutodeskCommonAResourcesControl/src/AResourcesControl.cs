@@ -110,9 +110,8 @@ namespace Autodesk.Common.AResourcesControl
             m_SubPath = SubPath;
 
             string path = ExecutingAssembly.Location;
-            // The directory is everything before the last backslash; a location without one would
-            // make Substring throw.
-            int nIndex = path.LastIndexOf("\\");
+            // The directory is everything before the last directory separator.
+            int nIndex = path.LastIndexOf(System.IO.Path.DirectorySeparatorChar);
             path = path.Substring(0, nIndex);
             string aname = ExecutingAssembly.GetName().Name;
 
@@ -122,7 +121,7 @@ namespace Autodesk.Common.AResourcesControl
         public Manager(Assembly ExecutingAssembly, long Lang)
         {
             string path = ExecutingAssembly.Location;
-            int nIndex = path.LastIndexOf("\\");
+            int nIndex = path.LastIndexOf(System.IO.Path.DirectorySeparatorChar);
             path = path.Substring(0, nIndex);
             string aname = ExecutingAssembly.GetName().Name;
 
@@ -239,7 +238,7 @@ namespace Autodesk.Common.AResourcesControl
         public string GetCulturePath(Assembly ExecutingAssembly, long Lang)
         {
             string path = ExecutingAssembly.Location;
-            int nIndex = path.LastIndexOf("\\");
+            int nIndex = path.LastIndexOf(System.IO.Path.DirectorySeparatorChar);
             path = path.Substring(0, nIndex) + "\\" + GetCultureInfoName(Lang);
 
             return path;

@@ -111,7 +111,10 @@ namespace RobotOM
 
     public partial class RobotPreferencesClass
     {
-        public string GetLanguage(IRobotLanguage kind) { return "en"; }
+        /// <summary>The program's language code (1: English, 33: French, 48: Polish ...), as the host sets it.</summary>
+        public static int Language = 1;
+
+        public int GetLanguage(IRobotLanguage kind) { return Language; }
 
         public string GetDirectory(IRobotDirectory kind)
         {

@@ -337,7 +337,7 @@ namespace RobotOM
 
     public interface IRobotPreferences
     {
-        string GetLanguage(IRobotLanguage kind);
+        int GetLanguage(IRobotLanguage kind);
         string GetDirectory(IRobotDirectory kind);
     }
 

@@ -1,9 +1,9 @@
 using REX.Common.Geometry;
 using REX.ContentGenerator.Families;
-using REX.DSteelConnColumnB.Data;
+using static REX.DSteelConnColumnB.Data;
 using System;
 using ConnectionBase;
-using SteelConnections2;
+using SteelConnections;
 
 namespace AnchorBoltModels
 {
@@ -37,7 +37,7 @@ namespace AnchorBoltModels
         public double GetBoltDiameter()
         {
             // Looks up the bolt family type by the diameter name stored in the anchor data.
-            REXFamilyType_Bolt bolt = connection.b0Isft2cE.RevitFactoryAccess().bv().DFLHbQlch(AnchorData.Bolts.diameterName);
+            REXFamilyType_Bolt bolt = connection.Extension.RevitFactoryAccess.GetSettings().GetBolt(AnchorData.Bolts.diameterName);
             return bolt.Parameters.Diameter;
         }
 
@@ -48,10 +48,10 @@ namespace AnchorBoltModels
         {
             // The top of the anchor sits L1 above whichever reference level applies to the current
             // check branch.
-            if (connection.Checks.KD9y9QTeE())
-                return connection.Checks.SGQOc1XuQ() + AnchorData.Tigle.L1;
+            if (connection.Checks.GetIsUpperPlate())
+                return connection.Checks.GetPlateTopHeight() + AnchorData.Tigle.L1;
 
-            return connection.Anchors.b0Isft2cE() + AnchorData.Tigle.L1;
+            return connection.Anchors.GetElevation() + AnchorData.Tigle.L1;
         }
 
         /// <summary>
@@ -100,16 +100,16 @@ namespace AnchorBoltModels
             // The default enum value is handled as a plate anchor.
             if (AnchorData.Type == default(AnchorParams.AnchorType) || AnchorParams.AnchorType.plate == AnchorData.Type)
             {
-                if (connection.Checks.KD9y9QTeE())
+                if (connection.Checks.GetIsUpperPlate())
                 {
-                    rStart.z = connection.Checks.SGQOc1XuQ() - AnchorData.Tigle.L2;
+                    rStart.z = connection.Checks.GetPlateTopHeight() - AnchorData.Tigle.L2;
                 }
                 else
                 {
-                    rStart.z = connection.Anchors.b0Isft2cE() - AnchorData.Tigle.L2;
+                    rStart.z = connection.Anchors.GetElevation() - AnchorData.Tigle.L2;
                 }
 
-                double thick = connection.Gussets.SGQOc1XuQ().thick;
+                double thick = connection.Gussets.AnchorPlate.thick;
                 // The plate part runs down from the shaft bottom, over the gusset thickness plus
                 // L3.
                 extrusion = CreateHexExtrusion(rStart, radius, dir1, dir2in, dir3in, thick + AnchorData.Tigle.L3);
@@ -120,13 +120,13 @@ namespace AnchorBoltModels
             }
             else if (AnchorParams.AnchorType.rod == AnchorData.Type)
             {
-                if (connection.Checks.KD9y9QTeE())
+                if (connection.Checks.GetIsUpperPlate())
                 {
-                    rStart.z = connection.Checks.SGQOc1XuQ() - AnchorData.Tigle.L2;
+                    rStart.z = connection.Checks.GetPlateTopHeight() - AnchorData.Tigle.L2;
                 }
                 else
                 {
-                    rStart.z = connection.Anchors.b0Isft2cE() - AnchorData.Tigle.L2;
+                    rStart.z = connection.Anchors.GetElevation() - AnchorData.Tigle.L2;
                 }
 
                 double segmentLength = 2.0 * radius;

@@ -7,7 +7,7 @@ using REX.Common.Revit.Geometry;
 using REX.Common.Revit.Steel.Connections;
 using REX.ContentGenerator.Geometry;
 using ConnectionBase;
-using SteelConnections2;
+using SteelConnections;
 using AnchorPlateParams = REX.DSteelConnColumnB.Data.AnchorPlateParams;
 using AnchorParams = REX.DSteelConnColumnB.Data.AnchorParams;
 
@@ -40,15 +40,15 @@ namespace AnchorPlateElements
         /// </summary>
         public double GetAdditionalZOffset()
         {
-            return connection.Angles.GetLowLevel() - connection.Holes.Ltcb.Tigle.L2 - AnchorPlate.thick;
+            return connection.Angles.GetBaseLevel() - connection.Holes.AnchorData.Tigle.L2 - AnchorPlate.thick;
         }
 
         public REXSolid BuildPlateSolid( REXxyz pin )
         {
             // No plate when none is set or when the anchor is a rod or simple type.
             if( !AnchorPlate.exist || 
-                AnchorParams.AnchorType.rod == connection.Holes.Ltcb.Type || 
-                AnchorParams.AnchorType.simple == connection.Holes.Ltcb.Type )
+                AnchorParams.AnchorType.rod == connection.Holes.AnchorData.Type || 
+                AnchorParams.AnchorType.simple == connection.Holes.AnchorData.Type )
                 return null;
             REXxyz shiftSolidVec = new REXxyz( pin.x, pin.y, GetAdditionalZOffset() );
             REXxyz xaxis = new REXxyz( 1, 0, 0 );
@@ -63,7 +63,7 @@ namespace AnchorPlateElements
                 anchor.Circle( 0.5 * AnchorPlate.length );
                 ret = anchor;
             }
-            else if( AnchorPlate.type == AnchorPlateParams.AnchorPlateType.plate )
+            else if( AnchorPlate.type == AnchorPlateParams.AnchorPlateType.rect )
             {
                 // Moves the corner so the rectangle is centred on the pin.
                 shiftSolidVec.x = shiftSolidVec.x - 0.5 * AnchorPlate.length;

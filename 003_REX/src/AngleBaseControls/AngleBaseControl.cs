@@ -77,11 +77,11 @@ namespace AngleBaseControls
         protected override void SetDialog_CodeIndependent()
         {
             // Lists are cleared before filling so repeated calls do not duplicate items.
-            m_RevitProfileAngleCtrl.hb().Items.Clear();
-            m_RevitProfileAngleCtrl.hb().Items.AddRange(ThisData.Global.availableMaterials);
+            m_RevitProfileAngleCtrl.GetMaterialComboBox().Items.Clear();
+            m_RevitProfileAngleCtrl.GetMaterialComboBox().Items.AddRange(ThisData.Global.availableMaterials);
 
-            m_RevitProfileAngleCtrl.jTJAFJOVJ().Items.Clear();
-            m_RevitProfileAngleCtrl.SGQOc1XuQ(ThisMainExtension.RevitFactoryAccess().bv().be.Keys.ToArray());
+            m_RevitProfileAngleCtrl.GetSectionComboBox().Items.Clear();
+            m_RevitProfileAngleCtrl.AddSectionItems(ThisMainExtension.RevitFactoryAccess.GetSettings().Sections.Keys.ToArray());
             m_RevitProfileAngleCtrl.SetLayout(ThisData.Angles.section, null);
             GradeComboBox.Items.Clear();
             DiameterComboBox.Items.Clear();
@@ -125,7 +125,7 @@ namespace AngleBaseControls
 
         protected override void SetDialog_Robot()
         {
-            robotProfileControl.vTyfM3IKC(ThisData.Angles.section, SetDialog);
+            robotProfileControl.SetupDialog(ThisData.Angles.section, SetDialog);
 
             GradeComboBox.Items.Clear();
             DiameterComboBox.Items.Clear();
@@ -155,10 +155,10 @@ namespace AngleBaseControls
 
             // Requires an interface of type 4 and an index of zero from the Robot factory before
             // the profile is read through the pinned base joint's square part.
-            if (ThisMainExtension.IsInterfaceType4() && ((ColumnBaseJoint.ColumnBaseExtension)ThisExtension).RobotFactoryAccess().ia() == 0)
+            if (ThisMainExtension.IsInterfaceType4 && ((ColumnBaseJoint.ColumnBaseExtension)ThisExtension).RobotFactoryAccess.GetJointKind() == 0)
             {
                 // Set Base Plate dialog first
-                robotProfileControl.SetDialog(((RobotOM.IRJointColumnSquare)((RobotOM.IRJointPinnedColumnBase) ((ColumnBaseJoint.ColumnBaseExtension)ThisExtension).RobotFactoryAccess().r1w1gJjJq()).Square).Profile, ((ColumnBaseJoint.ColumnBaseExtension)ThisExtension).RobotFactoryAccess().elUqMkkuq());
+                robotProfileControl.SetDialog(((RobotOM.IRJointColumnSquare)((RobotOM.IRJointPinnedColumnBase) ((ColumnBaseJoint.ColumnBaseExtension)ThisExtension).RobotFactoryAccess.GetPinnedJoint()).Square).Profile, ((ColumnBaseJoint.ColumnBaseExtension)ThisExtension).RobotFactoryAccess.GetConnectionInfo());
             }
         }
 

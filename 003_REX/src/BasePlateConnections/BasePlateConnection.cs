@@ -2,9 +2,9 @@ namespace BasePlateConnections
 {
 	using REX.Common.Geometry;
 	using REX.Common.Revit.Steel.Connections;
-	using REX.DSteelConnColumnB.Data;
+	using static REX.DSteelConnColumnB.Data;
 	using ConnectionBase;
-	using SteelConnections2;
+	using SteelConnections;
 	
 	/// <summary>
 	/// Builds the base plate solid, centred on the column axis in plan.
@@ -37,10 +37,10 @@ namespace BasePlateConnections
 		{
 			// The plate rests on the weld level, raised by the weld size only when that flag is
 			// set.
-			double num = connection.Welds.b0Isft2cE();
-			if (connection.Welds.e8jbChR1v)
+			double num = connection.Welds.GetLevel();
+			if (connection.Welds.isActive)
 			{
-				num += connection.Welds.lfCfeNcBE().tg;
+				num += connection.Welds.Foot.tg;
 			}
 			return num;
 		}

@@ -1,6 +1,6 @@
 using REX.Common.Geometry;
 using REX.Common.Revit.Steel.Connections;
-using REX.DSteelConnColumnB.Data;
+using static REX.DSteelConnColumnB.Data;
 
 namespace BearingConnections
 {
@@ -10,7 +10,7 @@ namespace BearingConnections
     /// </summary>
     internal class BearingConnectElement : ConnectionBase.ConnectElementBase, IConnectElement
     {
-        public BearingConnectElement(SteelConnections2.SteelColumnConnection conn) : base(conn)
+        public BearingConnectElement(SteelConnections.SteelColumnConnection conn) : base(conn)
         {
             this.materialName = "Material - bearing";
         }
@@ -38,7 +38,7 @@ namespace BearingConnections
         /// </summary>
         public double GetBaseLevel()
         {
-            return base.connection.Notes.GetBaseLevel() + base.connection.Notes.GetParameters().thick;
+            return base.connection.Notes.GetElevation() + base.connection.Notes.Plate().thick;
         }
 
         /// <summary>

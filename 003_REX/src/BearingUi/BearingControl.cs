@@ -1,12 +1,9 @@
 using System.Collections.Generic;
 using System.Windows.Forms;
-using REX.Common.REXMan;
 using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
-using REX.Common.REXUnits;
-using REX.Common.Database;
+using static REX.Common.REXUnits;
 using REX.Common.Engine.Controls;
-using REX.Common.Common;
 
 namespace BearingUi
 {

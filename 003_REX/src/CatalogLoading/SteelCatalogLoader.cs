@@ -111,6 +111,55 @@ namespace CatalogLoading
         }
 
         /// <summary>
+        /// Of the two roll shape types, 1 is the I/H section (sized by B and H).
+        /// </summary>
+        internal bool IsHSection( int shapeType )
+        {
+            return 1 == shapeType;
+        }
+
+        /// <summary>
+        /// Of the two roll shape types, 3 is the angle (sized by its two legs).
+        /// </summary>
+        internal bool IsLSection( int shapeType )
+        {
+            return 3 == shapeType;
+        }
+
+        internal bool IsProfileL( string name )
+        {
+            REXFamilyType_DBSection section;
+            return Sections.TryGetValue( name, out section ) && IsLSection( section.Parameters.Description.SHAPE_TYPE );
+        }
+
+        /// <summary>
+        /// The I/H roll sections, sorted by name.
+        /// </summary>
+        internal SortedDictionary< string, REXFamilyType_DBSection > GetSortedIprofiles()
+        {
+            return GetSortedSections( IsHSection );
+        }
+
+        /// <summary>
+        /// The angle roll sections, sorted by name.
+        /// </summary>
+        internal SortedDictionary< string, REXFamilyType_DBSection > GetSortedLprofiles()
+        {
+            return GetSortedSections( IsLSection );
+        }
+
+        private SortedDictionary< string, REXFamilyType_DBSection > GetSortedSections( Func< int, bool > isShape )
+        {
+            SortedDictionary< string, REXFamilyType_DBSection > sorted = new SortedDictionary< string, REXFamilyType_DBSection >();
+            foreach( KeyValuePair< string, REXFamilyType_DBSection > pair in Sections )
+            {
+                if( isShape( pair.Value.Parameters.Description.SHAPE_TYPE ) )
+                    sorted.Add( pair.Key, pair.Value );
+            }
+            return sorted;
+        }
+
+        /// <summary>
         /// Reloads everything; each loader clears its own collection first, so calling this twice
         /// leaves no duplicates.
         /// </summary>

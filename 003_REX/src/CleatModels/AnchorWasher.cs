@@ -1,7 +1,7 @@
 using REX.Common.Geometry;
 using REX.Common.Revit.Steel.Connections;
 
-using REX.DSteelConnColumnB.Data;
+using static REX.DSteelConnColumnB.Data;
 using ConnectionBase;
 using SteelConnections;
 
@@ -55,7 +55,7 @@ namespace CleatModels
     /// <returns>height</returns>
     public double equivalentV()
     {
-      return connection.Angles.equivalentV();
+      return connection.Angles.GetBaseLevel();
     }
 
     /// <summary>

@@ -4,19 +4,12 @@ using System.Windows.Forms;
 using System.Drawing;
 using System.ComponentModel;
 using REX.Common;
-using REX.Common.Diagnostics;
 using REX.Common.Engine.Controls;
 using Autodesk.REX.Framework.ApplicationServices;
 using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
-using REX.DSteelConnColumnB.Data;
-using REX.DSteelConnColumnB.Data.Specifications;
-using REX.DSteelConnColumnB.Data.Structures.Components;
-using REX.DSteelConnColumnB.Data.Structures.Components.Plates;
-using REX.DSteelConnColumnB.Extensions;
+using static REX.DSteelConnColumnB.Data;
 using REX.Geometry;
-using REX.Geometry.Points;
-using REX.Geometry.Vectors;
 using REX.DSteelConnColumnB.Resources; using REX.DSteelConnColumnB.Resources.Strings;
 
 namespace ColumnBaseAnchorage
@@ -34,7 +27,7 @@ namespace ColumnBaseAnchorage
         private REX.Common.Engine.Controls.REXIndexLabel l1IndexLabel;
         private REX.Common.Engine.Controls.REXIndexLabel eHIndexLabel;
         private REX.Common.Engine.Controls.REXIndexLabel eVIndexLabel;
-        private ImageCombo.ImageComboBox typeComboBoxImage;
+        private ImageComboControls.ImageComboBox typeComboBoxImage;
         private System.Windows.Forms.ComboBox classMaterComboBox;
         private System.Windows.Forms.ComboBox diameterComboBox;
         private System.Windows.Forms.Label classMaterLabel;
@@ -52,7 +45,7 @@ namespace ColumnBaseAnchorage
         private System.Windows.Forms.Label eVLabel;
         private System.Windows.Forms.Label nHLabel;
         private System.Windows.Forms.Label nVLabel;
-        private ImageCombo.ImageComboBox arrangeComboBoxImage;
+        private ImageComboControls.ImageComboBox arrangeComboBoxImage;
         private REX.Common.Engine.Controls.REXIndexLabel nVIndexLabel;
         private System.Windows.Forms.Label mLabel;
         private Autodesk.REX.Controls.REXEditBox mEditBox;
@@ -206,7 +199,7 @@ namespace ColumnBaseAnchorage
         {
             // For fixed joints under 515/514, the column count is forced to 2 before the boxes are
             // filled from the data.
-            if (RobotIntegration.ColumnBaseConnection.JointKind.Fixed == base.ThisMainExtension.RobotFactoryAccess().GetJointKind())
+            if (RobotIntegration.ColumnBaseConnection.JointKind.Fixed == base.ThisMainExtension.RobotFactoryAccess.GetJointKind())
             {
                 if (515 == (int)base.ThisData.Global.code
                 || 514 == (int)base.ThisData.Global.code)
@@ -218,7 +211,7 @@ namespace ColumnBaseAnchorage
             {
                 // Under 508 the diameter list is loaded on anchor type change instead (see
                 // TypeComboBoxImage_SelectedIndexChanged). Here 0 is passed for all other codes.
-                base.ThisMainExtension.RobotFactoryAccess().LoadAnchorBoltDiameters(0);
+                base.ThisMainExtension.RobotFactoryAccess.LoadAnchorBoltDiameters(0);
             }
 
             SetArrangementSelection();
@@ -1710,7 +1703,7 @@ namespace ColumnBaseAnchorage
         /// </summary>
         private void ArrangeComboBoxImage_SelectedIndexChanged(object sender, EventArgs e)
         {
-            var comboBox = sender as ImageCombo.ImageComboBox; switch (comboBox.SelectedIndex)
+            var comboBox = sender as ImageComboControls.ImageComboBox; switch (comboBox.SelectedIndex)
             {
                 case 0:
                     base.ThisData.Anchors.Bolts.arrangement = REX.DSteelConnColumnB.Data.FootBoltsParams.BoltsArrangement.TwoVertical;
@@ -1737,7 +1730,7 @@ namespace ColumnBaseAnchorage
 
         private void TypeComboBoxImage_SelectedIndexChanged(object sender, EventArgs e)
         {
-            var comboBox = sender as ImageCombo.ImageComboBox; switch (comboBox.SelectedIndex)
+            var comboBox = sender as ImageComboControls.ImageComboBox; switch (comboBox.SelectedIndex)
             {
                 // Positions 0 and 2 both select a plate anchor and differ only in plate shape:
                 // rect or tube.
@@ -1775,13 +1768,13 @@ namespace ColumnBaseAnchorage
                     base.ThisData.Anchors.Type = REX.DSteelConnColumnB.Data.AnchorParams.AnchorType.simple;
                     break;
             }
-            if ( base.ThisMainExtension.IsInterfaceType4() 
+            if ( base.ThisMainExtension.IsInterfaceType4 
             &&   508 == (int)base.ThisData.Global.code )
             {
                 // The diameter list is reloaded for the chosen anchor type, passing the combo
                 // position plus one. Position 0 therefore loads with 1, and SetDialog_Robot's own
                 // load uses 0.
-                base.ThisMainExtension.RobotFactoryAccess().LoadAnchorBoltDiameters(comboBox.SelectedIndex+1);
+                base.ThisMainExtension.RobotFactoryAccess.LoadAnchorBoltDiameters(comboBox.SelectedIndex+1);
   
                 // The current text is captured before Clear, because clearing the items would lose
                 // the visible selection.
@@ -1921,7 +1914,7 @@ namespace ColumnBaseAnchorage
             this.l3IndexLabel = new REX.Common.Engine.Controls.REXIndexLabel();
             this.l2IndexLabel = new REX.Common.Engine.Controls.REXIndexLabel();
             this.l1IndexLabel = new REX.Common.Engine.Controls.REXIndexLabel();
-            this.typeComboBoxImage = new ImageCombo.ImageComboBox();
+            this.typeComboBoxImage = new ImageComboControls.ImageComboBox();
             this.spacesGroupBox = new System.Windows.Forms.GroupBox();
             this.arrangePictureBox = new Autodesk.REX.Controls.REXPictureBox();
             this.mIndexLabel = new REX.Common.Engine.Controls.REXIndexLabel();
@@ -1931,7 +1924,7 @@ namespace ColumnBaseAnchorage
             this.mLabel = new System.Windows.Forms.Label();
             this.mEditBox = new Autodesk.REX.Controls.REXEditBox();
             this.arrangeLabel = new System.Windows.Forms.Label();
-            this.arrangeComboBoxImage = new ImageCombo.ImageComboBox();
+            this.arrangeComboBoxImage = new ImageComboControls.ImageComboBox();
             this.nHEditBox = new Autodesk.REX.Controls.REXEditBox();
             this.nVEditBox = new Autodesk.REX.Controls.REXEditBox();
             this.eVLabel = new System.Windows.Forms.Label();

@@ -8,7 +8,6 @@ using REX.Common.Steel.Connections;
 using REX.DSteelConnColumnB;
 using REX.DSteelConnColumnB.Resources.Dialogs;
 using REX.DSteelConnColumnB.Resources.Strings;
-using c;
 using ColumnDialogs;
 using PlatesDialog;
 using ColumnStiffeners;
@@ -143,7 +142,7 @@ namespace ColumnBaseJoint
                 anchorage.SetDialog();
                 welds.SetDialog();
                 foot.SetDialog();
-                mainForm.Text = Texts.RexModuleDescription;
+                mainForm.Text = Texts.RexModuleDescription();
             }
             UpdateTitleAndDialogs();
         }
@@ -202,15 +201,15 @@ namespace ColumnBaseJoint
             Layout.ConstOptions |= 1L;
             // The last argument orders the pages, from 0 for the column to 8 for the foot; the
             // code parameters page added later takes 9.
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Column", "", Texts.LayoutColumn, 2L, columnDialog, null, 0));
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "EndPlate", "", Texts.LayoutEndPlate, 2L, endPlate, null, 1));
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Stiffeners", "", Texts.LayoutStiffeners, 2L, stiffeners, null, 2));
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Angles", "", Texts.LayoutAngles, 2L, angles, null, 3));
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Anchorage", "", Texts.LayoutAnchorage, 2L, anchorage, null, 4));
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Wedge", "", Texts.LayoutWedge, 2L, wedge, null, 5));
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Bearning", "", Texts.LayoutBearning, 2L, bearing, null, 6));
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Welds", "", Texts.LayoutWelds, 2L, welds, null, 7));
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Foot", "", Texts.LayoutFoot, 2L, foot, null, 8));
+            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Column", "", Texts.LayoutColumn(), 2L, columnDialog, null, 0));
+            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "EndPlate", "", Texts.LayoutEndPlate(), 2L, endPlate, null, 1));
+            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Stiffeners", "", Texts.LayoutStiffeners(), 2L, stiffeners, null, 2));
+            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Angles", "", Texts.LayoutAngles(), 2L, angles, null, 3));
+            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Anchorage", "", Texts.LayoutAnchorage(), 2L, anchorage, null, 4));
+            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Wedge", "", Texts.LayoutWedge(), 2L, wedge, null, 5));
+            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Bearning", "", Texts.LayoutBearning(), 2L, bearing, null, 6));
+            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Welds", "", Texts.LayoutWelds(), 2L, welds, null, 7));
+            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Foot", "", Texts.LayoutFoot(), 2L, foot, null, 8));
             CurrentFactory.OnCreateLayout();
             // The foot page is always added above and then removed here outside interface type 4.
             if (!IsInterfaceType4)
@@ -264,7 +263,7 @@ namespace ColumnBaseJoint
 
         public override bool OnCanRun()
         {
-            return this.RunQuestion(Texts.MessageBoxCaptionQuestion, Texts.MessageBoxErrorQuestion);
+            return this.RunQuestion(Texts.MessageBoxCaptionQuestion(), Texts.MessageBoxErrorQuestion());
         }
 
         public override void OnRun()
@@ -307,11 +306,11 @@ namespace ColumnBaseJoint
         {
             if (name == "REX_ModuleDescription")
             {
-                return Texts.RexModuleDescription;
+                return Texts.RexModuleDescription();
             }
             if (name == "REX_VersionInfo")
             {
-                return Texts.RexVersionInfo;
+                return Texts.RexVersionInfo();
             }
             return Texts.Manager.GetString(name);
         }
@@ -447,7 +446,7 @@ namespace ColumnBaseJoint
             base.System.SystemBase.Errors.AddError("MyError", message, null, level);
             if (level == (REXErrorLevel)4)
             {
-                MessageBox.Show(ThisApplication.GetExtension().GetWindowForParent(), message, Texts.RexModuleDescription, MessageBoxButtons.OK);
+                MessageBox.Show(ThisApplication.GetExtension().GetWindowForParent(), message, Texts.RexModuleDescription(), MessageBoxButtons.OK);
                 ExtensionContext.Control.ShowErrorsDialog = false;
             }
         }
@@ -486,7 +485,7 @@ namespace ColumnBaseJoint
                     if (codeParams != null)
                     {
                         codeParams.SetLayout();
-                        Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "CodeParams", "", Texts.LayoutCodeParams, 2L, codeParams, null, 9));
+                        Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "CodeParams", "", Texts.LayoutCodeParams(), 2L, codeParams, null, 9));
                         Layout.Setup();
                         if (currentName.Length > 0)
                         {
@@ -503,7 +502,7 @@ namespace ColumnBaseJoint
                     if (codeParamsCM66 != null)
                     {
                         codeParamsCM66.SetLayout();
-                        Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "CodeParams", "", Texts.LayoutCodeParams, 2L, codeParamsCM66, null, 9));
+                        Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "CodeParams", "", Texts.LayoutCodeParams(), 2L, codeParamsCM66, null, 9));
                         Layout.Setup();
                         if (currentName.Length > 0)
                         {
@@ -519,7 +518,7 @@ namespace ColumnBaseJoint
                     if (codeParamsPN90 != null)
                     {
                         codeParamsPN90.SetLayout();
-                        Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "CodeParams", "", Texts.LayoutCodeParams, 2L, codeParamsPN90, null, 9));
+                        Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "CodeParams", "", Texts.LayoutCodeParams(), 2L, codeParamsPN90, null, 9));
                         Layout.Setup();
                         if (currentName.Length > 0)
                         {
@@ -563,11 +562,11 @@ namespace ColumnBaseJoint
             // followed by the active code name.
             if ((int)RobotFactoryAccess.GetJointKind() == 0)
             {
-                mainForm.Text = Texts.RobotColumnBPinned;
+                mainForm.Text = Texts.RobotColumnBPinned();
             }
             else
             {
-                mainForm.Text = Texts.RobotColumnBFixed;
+                mainForm.Text = Texts.RobotColumnBFixed();
             }
             mainForm.Text += " - ";
             mainForm.Text += RobotFactoryAccess.GetActiveCode2();

@@ -23,7 +23,7 @@ using RG=REX.ContentGenerator;
 using CatalogLoading;
 using ColumnBaseJoint;
 using ConnectionBase;
-using SteelConnections2;
+using SteelConnections;
 
 namespace ColumnBasePlate
 {
@@ -131,7 +131,7 @@ namespace ColumnBasePlate
 			base.ThisMainExtension.ThisData.AdditionalParameters = this.connection;
 			if (1 == list2.Count)
 			{
-				this.connection.PartKind = SteelColumnConnection.ConnectionPartKind.Connection;
+				this.connection.PartKind = SteelColumnConnection.ConnectionPartKind.Extension;
 				base.ThisMainExtension.ThisData.SerializeContext = Data.ESerializeContext.CONNECTION;
 				// When the connection's stored parameters load, ExtensionIndex holds the id of the
 				// column it was built on. The column list is then replaced by that column, so any
@@ -171,7 +171,7 @@ namespace ColumnBasePlate
 			base.ThisMainExtension.ThisData.SerializeContext = Data.ESerializeContext.ADDITIONAL;
 			// Reading the column's own stored data can fill ColumnCount with the id of a
 			// connection instance made earlier for this column.
-			bool flag = ((REXParametersControl<Autodesk.Revit.ApplicationServices.Application, Element>)((REXExtension)base.ThisMainExtension).Revit.Parameters).LoadFromHost(this.connection.Sections.Instance);
+			bool flag = ((REXParametersControl<Autodesk.Revit.ApplicationServices.Application, Element>)((REXExtension)base.ThisMainExtension).Revit.Parameters).LoadFromHost(this.connection.Sections.ColumnInstance);
 			// Only when the user selected a bare column: if the column records a still existing
 			// connection instance, that instance is loaded and edited instead of starting a new
 			// one.
@@ -189,7 +189,7 @@ namespace ColumnBasePlate
 						FamilyInstance familyInstance3 = element2 as FamilyInstance;
 						if (familyInstance3 != null)
 						{
-							this.connection.PartKind = SteelColumnConnection.ConnectionPartKind.Connection;
+							this.connection.PartKind = SteelColumnConnection.ConnectionPartKind.Extension;
 							base.ThisMainExtension.ThisData.SerializeContext = Data.ESerializeContext.CONNECTION;
 							this.connection.IsModified = ((REXParametersControl<Autodesk.Revit.ApplicationServices.Application, Element>)((REXExtension)base.ThisMainExtension).Revit.Parameters).LoadFromHost(familyInstance3);
 							this.connection.HostInstance = familyInstance3;
@@ -211,9 +211,9 @@ namespace ColumnBasePlate
 				throw new ConnectionException(Texts.RvtErrorColumnNotDetected());
 			}
 			REXAnalyseElement analyseElement = new REXAnalyseElement(cmndData);
-			connection.Sections.Element = analyseElement.GetElemSteel(element);
+			connection.Sections.SteelElement = analyseElement.GetElemSteel(element);
 
-			this.connection.Sections.Instance = element;
+			this.connection.Sections.ColumnInstance = element;
 			this.connection.ExtensionIndex = element.Id.IntegerValue;
 		}
 
@@ -224,8 +224,8 @@ namespace ColumnBasePlate
 		/// </summary>
 		private void AnalyzeColumnGeometry()
 		{
-			FamilyInstance column = connection.Sections.Instance;
-			REXElement mainElem = connection.Sections.Element;
+			FamilyInstance column = connection.Sections.ColumnInstance;
+			REXElement mainElem = connection.Sections.SteelElement;
 			if (mainElem == null)
 			{
 				throw new ConnectionException(Texts.RvtErrorColumnSectionInvalid());
@@ -262,8 +262,8 @@ namespace ColumnBasePlate
 		/// </summary>
 		private void ReadColumnSection()
 		{
-			REXElement rexelement = this.connection.Sections.Element;
-			FamilyInstance familyInstance = this.connection.Sections.Instance;
+			REXElement rexelement = this.connection.Sections.SteelElement;
+			FamilyInstance familyInstance = this.connection.Sections.ColumnInstance;
 			if (REXGeomUtility.GetFamilyMaterial(familyInstance) != StructuralMaterialType.Steel)
 			{
 				throw new ConnectionException(Texts.RvtErrorColumnMaterialInvalid());
@@ -390,7 +390,7 @@ namespace ColumnBasePlate
 			REXxyz globalPointOnPlaneOfDistanceToPoint3 = new REXxyz(0.0, 1.0, 0.0);
 			REXxyz v1w = new REXxyz(0.0, 0.0, 1.0);
 			this.analyzer.SetConnectionLCS(globalPointOnPlaneOfDistanceToPoint2, globalPointOnPlaneOfDistanceToPoint3, v1w, connection.Point);
-			double angleOfEl = this.analyzer.GetAngleOfEl(globalPointOnPlaneOfDistanceToPoint, globalBasePoint, connection.Sections.Element);
+			double angleOfEl = this.analyzer.GetAngleOfEl(globalPointOnPlaneOfDistanceToPoint, globalBasePoint, connection.Sections.SteelElement);
 			// At 0 or ±π the global axes already line up with the section, up to sign, so no
 			// second call is made.
 			if (!REXGeomUtilityBase.IsZero(angleOfEl) && !REXGeomUtilityBase.IsEqual(Math.Abs(angleOfEl), 3.141592653589793))
@@ -419,24 +419,24 @@ namespace ColumnBasePlate
 			Data thisData = base.ThisMainExtension.ThisData;
 			// An empty or missing steel catalog leaves a one-item placeholder list. This keeps
 			// availableMaterials[0] valid for the default component material below.
-			if (this.GetSettings().SteelNames() == null || this.GetSettings().SteelNames().Count < 1)
+			if (this.GetSettings().SteelNames == null || this.GetSettings().SteelNames.Count < 1)
 			{
 				Data.GlobalParams global = thisData.Global;
 				global.availableMaterials = new string[] { None };
 			}
 			else
 			{
-				thisData.Global.availableMaterials = this.GetSettings().SteelNames().ToArray();
+				thisData.Global.availableMaterials = this.GetSettings().SteelNames.ToArray();
 			}
 			thisData.Global.defComponentMaterialName = thisData.Global.availableMaterials[0];
-			if (this.GetSettings().ConcreteNames() == null || this.GetSettings().ConcreteNames().Count < 1)
+			if (this.GetSettings().ConcreteNames == null || this.GetSettings().ConcreteNames.Count < 1)
 			{
 				Data.GlobalParams globalConcretes = thisData.Global;
 				globalConcretes.availableConcrets = new string[] { None };
 			}
 			else
 			{
-				thisData.Global.availableConcrets = this.GetSettings().ConcreteNames().ToArray();
+				thisData.Global.availableConcrets = this.GetSettings().ConcreteNames.ToArray();
 			}
 			// Bolt diameter and class arrays are sized from the catalogs. When a catalog is empty
 			// they have zero length, and the [0] reads further down in the defaults branch would
@@ -449,12 +449,12 @@ namespace ColumnBasePlate
 			this.GetSettings().Bolts.Keys.CopyTo(thisData.Global.availableAnchorBoltDiameters, 0);
 			thisData.Global.availableAnchorBoltsClasses = new string[this.GetSettings().BoltClasses.Count];
 			this.GetSettings().BoltClasses.Keys.CopyTo(thisData.Global.availableAnchorBoltsClasses, 0);
-			thisData.Global.code = JointCodeNumber.COLUMN_BASE;
+			thisData.Global.code = JointCodeNumber.UNKNOWN;
 			// The base type is worked out again here because this method is also reached after a
 			// connection has been loaded, where the stored value may differ from the column's
 			// releases.
-			int int1 = this.connection.Sections.Instance.get_Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_TYPE).AsInteger();
-			int int2 = this.connection.Sections.Instance.get_Parameter(BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_TYPE).AsInteger();
+			int int1 = this.connection.Sections.ColumnInstance.get_Parameter(BuiltInParameter.STRUCTURAL_START_RELEASE_TYPE).AsInteger();
+			int int2 = this.connection.Sections.ColumnInstance.get_Parameter(BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_TYPE).AsInteger();
 			Data.GlobalParams global2 = thisData.Global;
 			Data.ColumnBaseType baseType;
 			if (1 != int1 && 1 != int2)
@@ -497,7 +497,7 @@ namespace ColumnBasePlate
 				thisData.Angles.diameter = this.GetSettings().Bolts[thisData.Global.availableBoltDiameters[0]].Parameters.Diameter / this.unitScale;
 				// This reads SteelNames()[0] directly instead of the placeholder, so it relies on
 				// the steel catalog not being empty.
-				thisData.Angles.materalName = (thisData.Angles.section.materialName = this.GetSettings().SteelNames()[0]);
+				thisData.Angles.materalName = (thisData.Angles.section.materialName = this.GetSettings().SteelNames[0]);
 				if (this.GetSettings().Sections.Count > 0)
 				{
 					thisData.Angles.section.name = this.GetSettings().Sections.First<KeyValuePair<string, RG.Families.REXFamilyType_DBSection>>().Key;
@@ -533,7 +533,7 @@ namespace ColumnBasePlate
 				thisData.Anchors.AnchorPlate.width = 0.1;
 				thisData.Anchors.AnchorPlate.type = Data.AnchorPlateParams.AnchorPlateType.rect;
 				thisData.Anchors.Bolts.diameterName = thisData.Global.availableBoltDiameters[0];
-				thisData.Anchors.Bolts.diameter = 0.0;
+				thisData.Anchors.Bolts.diameter = 0;
 				thisData.Anchors.Bolts.className = thisData.Global.availableBoltsClasses[0];
 				switch (thisData.SectionShapeType.sectionShapeType)
 				{
@@ -560,7 +560,7 @@ namespace ColumnBasePlate
 				thisData.Anchors.Tigle.L3 = 0.08;
 				// L4 depends on the anchor diameter that the Holes part reports at this point,
 				// even though Bolts.diameter was set to 0 just above.
-				thisData.Anchors.Tigle.L4 = 5.0 * this.connection.Holes.GetAnchorDiameter();
+				thisData.Anchors.Tigle.L4 = 5.0 * this.connection.Holes.GetBoltDiameter();
 				thisData.Wedge.type = Data.WedgeParams.Types.no;
 				thisData.Wedge.width = 0.055;
 				thisData.Wedge.length = 0.055;
@@ -631,49 +631,49 @@ namespace ColumnBasePlate
 			{
 				this.connection.ColumnData.Column.materialName = None;
 			}
-			if (this.GetSettings().FindMaterial(this.connection.Welds.GetParameters().materialName) == null)
+			if (this.GetSettings().FindMaterial(this.connection.Welds.Foot.materialName) == null)
 			{
-				this.connection.ColumnData.Foot.materialName = this.GetSettings().ConcreteNames()[0];
+				this.connection.ColumnData.Foot.materialName = this.GetSettings().ConcreteNames[0];
 			}
-			if (this.GetSettings().FindMaterial(this.connection.Notes.GetParameters().materialName) == null)
+			if (this.GetSettings().FindMaterial(this.connection.Notes.Plate().materialName) == null)
 			{
-				this.connection.Notes.GetParameters().materialName = thisData.Global.defComponentMaterialName;
+				this.connection.Notes.Plate().materialName = thisData.Global.defComponentMaterialName;
 			}
-			if (this.GetSettings().FindMaterial(this.connection.Records.GetData().materialName) == null)
+			if (this.GetSettings().FindMaterial(this.connection.Records.GetBearing().materialName) == null)
 			{
-				this.connection.Records.GetData().materialName = thisData.Global.defComponentMaterialName;
+				this.connection.Records.GetBearing().materialName = thisData.Global.defComponentMaterialName;
 			}
-			if (this.GetSettings().FindMaterial(this.connection.Anchors.GetParameters().materialName) == null)
+			if (this.GetSettings().FindMaterial(this.connection.Anchors.DownPlate().materialName) == null)
 			{
-				this.connection.Anchors.GetParameters().materialName = thisData.Global.defComponentMaterialName;
+				this.connection.Anchors.DownPlate().materialName = thisData.Global.defComponentMaterialName;
 			}
-			if (this.GetSettings().FindMaterial(this.connection.Plates.GetData().materialName) == null)
+			if (this.GetSettings().FindMaterial(this.connection.Plates.GetBasePlate().materialName) == null)
 			{
-				this.connection.Plates.GetData().materialName = thisData.Global.defComponentMaterialName;
+				this.connection.Plates.GetBasePlate().materialName = thisData.Global.defComponentMaterialName;
 			}
-			if (this.GetSettings().FindMaterial(this.connection.Stiffeners.GetData().section.materialName) == null)
+			if (this.GetSettings().FindMaterial(this.connection.Stiffeners.Wedge.section.materialName) == null)
 			{
-				this.connection.Stiffeners.GetData().section.materialName = thisData.Global.defComponentMaterialName;
+				this.connection.Stiffeners.Wedge.section.materialName = thisData.Global.defComponentMaterialName;
 			}
-			if (this.GetSettings().FindMaterial(this.connection.Holes.GetData().Bolts.materialName) == null)
+			if (this.GetSettings().FindMaterial(this.connection.Holes.AnchorData.Bolts.materialName) == null)
 			{
-				this.connection.Holes.GetData().Bolts.materialName = thisData.Global.defComponentMaterialName;
+				this.connection.Holes.AnchorData.Bolts.materialName = thisData.Global.defComponentMaterialName;
 			}
-			if (this.GetSettings().FindMaterial(this.connection.Gussets.GetPart().materialName) == null)
+			if (this.GetSettings().FindMaterial(this.connection.Gussets.AnchorPlate.materialName) == null)
 			{
-				this.connection.Gussets.GetPart().materialName = thisData.Global.defComponentMaterialName;
+				this.connection.Gussets.AnchorPlate.materialName = thisData.Global.defComponentMaterialName;
 			}
-			if (this.GetSettings().FindMaterial(this.connection.Cleats.GetPart().materialName) == null)
+			if (this.GetSettings().FindMaterial(this.connection.Cleats.GetWasherParams().materialName) == null)
 			{
-				this.connection.Cleats.GetPart().materialName = thisData.Global.defComponentMaterialName;
+				this.connection.Cleats.GetWasherParams().materialName = thisData.Global.defComponentMaterialName;
 			}
-			if (this.GetSettings().FindMaterial(this.connection.Checks.GetData().materialName) == null)
+			if (this.GetSettings().FindMaterial(this.connection.Checks.GetUpPlate().materialName) == null)
 			{
-				this.connection.Checks.GetData().materialName = thisData.Global.defComponentMaterialName;
+				this.connection.Checks.GetUpPlate().materialName = thisData.Global.defComponentMaterialName;
 			}
-			if (this.GetSettings().FindMaterial(this.connection.Exports.GetProfile().section.materialName) == null)
+			if (this.GetSettings().FindMaterial(this.connection.Exports.Angles.section.materialName) == null)
 			{
-				this.connection.Exports.GetProfile().section.materialName = thisData.Global.defComponentMaterialName;
+				this.connection.Exports.Angles.section.materialName = thisData.Global.defComponentMaterialName;
 			}
 		}
 
@@ -726,12 +726,12 @@ namespace ColumnBasePlate
 			}
 			if (connectionInstances.Count > 0)
 			{
-				this.connection.PartKind = SteelColumnConnection.ConnectionPartKind.Connection;
+				this.connection.PartKind = SteelColumnConnection.ConnectionPartKind.Extension;
 				base.ThisMainExtension.ThisData.SerializeContext = Data.ESerializeContext.CONNECTION;
 				base.ThisMainExtension.ThisData.AdditionalParameters = this.connection;
 				List<int> deletedIds = new List<int>();
 				List<int> hostIds = new List<int>();
-				Autodesk.REX.Common.IREXProgress progress = base.ThisExtension.System.SystemBase.Tools.Prograss;
+				Autodesk.REX.Common.IREXProgress progress = base.ThisExtension.System.SystemBase.Tools.Progress;
 				progress.Show(base.ThisExtension.GetWindowForParent());
 				progress.Steps = connectionInstances.Count + 1;
 				progress.Position = 0;
@@ -805,24 +805,24 @@ namespace ColumnBasePlate
 		{
 			this.GetSettings().LoadCatalogs();
 			Data thisData = base.ThisMainExtension.ThisData;
-			if (this.GetSettings().SteelNames() == null || this.GetSettings().SteelNames().Count < 1)
+			if (this.GetSettings().SteelNames == null || this.GetSettings().SteelNames.Count < 1)
 			{
 				Data.GlobalParams global = thisData.Global;
 				global.availableMaterials = new string[] { None };
 			}
 			else
 			{
-				thisData.Global.availableMaterials = this.GetSettings().SteelNames().ToArray();
+				thisData.Global.availableMaterials = this.GetSettings().SteelNames.ToArray();
 			}
 			thisData.Global.defComponentMaterialName = thisData.Global.availableMaterials[0];
-			if (this.GetSettings().ConcreteNames() == null || this.GetSettings().ConcreteNames().Count < 1)
+			if (this.GetSettings().ConcreteNames == null || this.GetSettings().ConcreteNames.Count < 1)
 			{
 				Data.GlobalParams global2 = thisData.Global;
 				global2.availableConcrets = new string[] { None };
 			}
 			else
 			{
-				thisData.Global.availableConcrets = this.GetSettings().ConcreteNames().ToArray();
+				thisData.Global.availableConcrets = this.GetSettings().ConcreteNames.ToArray();
 			}
 			thisData.Global.availableBoltDiameters = new string[this.GetSettings().Bolts.Count];
 			this.GetSettings().Bolts.Keys.CopyTo(thisData.Global.availableBoltDiameters, 0);
@@ -855,7 +855,7 @@ namespace ColumnBasePlate
 				string suffix = "";
 				for (int i = 0; i < 50; i++)
 				{
-					string name = string.Format("{0}({1}){2}", Texts.RvtFamilyName(), this.connection.Sections.Instance.Id.IntegerValue, suffix);
+					string name = string.Format("{0}({1}){2}", Texts.RvtFamilyName(), this.connection.Sections.ColumnInstance.Id.IntegerValue, suffix);
 					bool exists = false;
 					foreach (Family family in families)
 					{
@@ -872,7 +872,7 @@ namespace ColumnBasePlate
 				}
 			}
 			Guid guid = Guid.NewGuid();
-			return string.Format("{0}({1})-{2}", Texts.RvtFamilyName(), this.connection.Sections.Instance.Id.IntegerValue, guid.ToString());
+			return string.Format("{0}({1})-{2}", Texts.RvtFamilyName(), this.connection.Sections.ColumnInstance.Id.IntegerValue, guid.ToString());
 		}
 
 		private List<FamilyInstance> GetInstancesOfSymbol(FamilySymbol symbol)
@@ -895,7 +895,7 @@ namespace ColumnBasePlate
 
 		private bool IsWeldsVisible()
 		{
-			return this.connection.Welds.IsVisible;
+			return this.connection.Welds.isActive;
 		}
 
 		private bool IsBearingVisible()
@@ -931,34 +931,34 @@ namespace ColumnBasePlate
 		/// </summary>
 		private bool IsLabelsVisible()
 		{
-			this.connection.Labels.IsVisible = true;
+			this.connection.Labels.IncludeStiffeners = true;
 			if (base.ThisData.Global.columnBaseType == 0)
 			{
-				this.connection.Labels.IsVisible = !(base.ThisData.BaseStiffTypes.stiffType == Data.BaseStiffTypesParams.StiffTypes.none);
+				this.connection.Labels.IncludeStiffeners = !(base.ThisData.BaseStiffTypes.stiffType == Data.BaseStiffTypesParams.StiffTypes.none);
 			}
 			else if (base.ThisData.Global.columnBaseType == Data.ColumnBaseType.PINNED)
 			{
 				switch (base.ThisData.BaseStiffTypes.pinnCompl)
 				{
 				case Data.BaseStiffTypesParams.PinnCompls.angles:
-					this.connection.Labels.IsVisible = false;
+					this.connection.Labels.IncludeStiffeners = false;
 					break;
 				case Data.BaseStiffTypesParams.PinnCompls.none:
 				case Data.BaseStiffTypesParams.PinnCompls.welds:
 					if (base.ThisData.BaseStiffTypes.stiffType == 0)
 					{
-						this.connection.Labels.IsVisible = false;
+						this.connection.Labels.IncludeStiffeners = false;
 					}
 					break;
 				}
 			}
-			return this.connection.Labels.IsVisible;
+			return this.connection.Labels.IncludeStiffeners;
 		}
 
 		private bool IsExportsVisible()
 		{
-			this.connection.Exports.IsVisible = base.ThisData.Global.columnBaseType == Data.ColumnBaseType.PINNED && base.ThisData.BaseStiffTypes.pinnCompl == Data.BaseStiffTypesParams.PinnCompls.angles;
-			return this.connection.Exports.IsVisible;
+			this.connection.Exports.IsMirrored = base.ThisData.Global.columnBaseType == Data.ColumnBaseType.PINNED && base.ThisData.BaseStiffTypes.pinnCompl == Data.BaseStiffTypesParams.PinnCompls.angles;
+			return this.connection.Exports.IsMirrored;
 		}
 
 		private bool IsStiffenersVisible()
@@ -1011,7 +1011,7 @@ namespace ColumnBasePlate
 		{
 			if (this.IsPlatesVisible())
 			{
-				if (this.connection.Plates.IsRequired())
+				if (this.connection.Plates.HasBasePlate())
 				{
 					REXSolid plateSolid = this.connection.Plates.GetSolid();
 					if (plateSolid != null)
@@ -1171,7 +1171,7 @@ namespace ColumnBasePlate
 		{
 			return new object[]
 			{
-				connection.Sections.Instance
+				connection.Sections.ColumnInstance
 			};
 		}
 
@@ -1285,24 +1285,24 @@ namespace ColumnBasePlate
 		{
 			this.GetSettings().LoadCatalogs();
 			Data thisData = base.ThisMainExtension.ThisData;
-			if (this.GetSettings().SteelNames() == null || this.GetSettings().SteelNames().Count < 1)
+			if (this.GetSettings().SteelNames == null || this.GetSettings().SteelNames.Count < 1)
 			{
 				Data.GlobalParams global = thisData.Global;
 				global.availableMaterials = new string[] { None };
 			}
 			else
 			{
-				thisData.Global.availableMaterials = this.GetSettings().SteelNames().ToArray();
+				thisData.Global.availableMaterials = this.GetSettings().SteelNames.ToArray();
 			}
 			thisData.Global.defComponentMaterialName = thisData.Global.availableMaterials[0];
-			if (this.GetSettings().ConcreteNames() == null || this.GetSettings().ConcreteNames().Count < 1)
+			if (this.GetSettings().ConcreteNames == null || this.GetSettings().ConcreteNames.Count < 1)
 			{
 				Data.GlobalParams global2 = thisData.Global;
 				global2.availableConcrets = new string[] { None };
 			}
 			else
 			{
-				thisData.Global.availableConcrets = this.GetSettings().ConcreteNames().ToArray();
+				thisData.Global.availableConcrets = this.GetSettings().ConcreteNames.ToArray();
 			}
 			thisData.Global.availableBoltDiameters = new string[this.GetSettings().Bolts.Count];
 			this.GetSettings().Bolts.Keys.CopyTo(thisData.Global.availableBoltDiameters, 0);
@@ -1312,7 +1312,7 @@ namespace ColumnBasePlate
 			this.GetSettings().Bolts.Keys.CopyTo(thisData.Global.availableAnchorBoltDiameters, 0);
 			thisData.Global.availableAnchorBoltsClasses = new string[this.GetSettings().BoltClasses.Count];
 			this.GetSettings().BoltClasses.Keys.CopyTo(thisData.Global.availableAnchorBoltsClasses, 0);
-			thisData.Global.code = JointCodeNumber.COLUMN_BASE;
+			thisData.Global.code = JointCodeNumber.UNKNOWN;
 		}
 
 		public override void LoadDB(EContentType type, string code)
@@ -1339,22 +1339,22 @@ namespace ColumnBasePlate
 			if (econtentType == EContentType.MK_MATERIAL)
 			{
 				this.GetSettings().LoadMaterials();
-				if (this.GetSettings().SteelNames() == null || this.GetSettings().SteelNames().Count < 1)
+				if (this.GetSettings().SteelNames == null || this.GetSettings().SteelNames.Count < 1)
 				{
 					Data.GlobalParams global = base.ThisData.Global;
 					global.availableMaterials = new string[] { None };
 				}
 				else
 				{
-					base.ThisData.Global.availableMaterials = this.GetSettings().SteelNames().ToArray();
+					base.ThisData.Global.availableMaterials = this.GetSettings().SteelNames.ToArray();
 				}
-				if (this.GetSettings().ConcreteNames() == null || this.GetSettings().ConcreteNames().Count < 1)
+				if (this.GetSettings().ConcreteNames == null || this.GetSettings().ConcreteNames.Count < 1)
 				{
 					Data.GlobalParams global2 = base.ThisData.Global;
 					global2.availableConcrets = new string[] { None };
 					return;
 				}
-				base.ThisData.Global.availableConcrets = this.GetSettings().ConcreteNames().ToArray();
+				base.ThisData.Global.availableConcrets = this.GetSettings().ConcreteNames.ToArray();
 				return;
 			}
 			// DB_WELD content reloads the section catalog from the given code. All other unhandled

@@ -7,7 +7,7 @@ namespace ColumnBaseTypeUi
 	using ConnectionEditing;
 	using REX.Common;
 	using REX.DSteelConnColumnB;
-	using REX.DSteelConnColumnB.Data;
+	using static REX.DSteelConnColumnB.Data;
 
 	using System.Windows.Forms;
 
@@ -288,7 +288,7 @@ namespace ColumnBaseTypeUi
 			// Any section other than R_RHS_W is forced to welds and the angles option is disabled.
 			// This runs before the welds and angles buttons are synchronised, so they show the
 			// forced value.
-			if (this.ThisData.SectionShapeType.sectionShapeType != SectionShapeTypeParams.SectionShapeType.R_RHS_W)
+			if (this.ThisData.SectionShapeType.sectionShapeType != SectionShapeTypeParams.SectionShapeType.R)
 			{
 				this.ThisData.BaseStiffTypes.pinnCompl = BaseStiffTypesParams.PinnCompls.welds;
 				this.anglesRadioButton.Enabled = false;
@@ -358,7 +358,7 @@ namespace ColumnBaseTypeUi
 			// Only for code values 515 and 514: sections other than R_RHS_W are forced to welds
 			// before the welds and angles buttons are synchronised.
 			if (((int)ThisData.Global.code == 515 || (int)ThisData.Global.code == 514)
-				&& ThisData.SectionShapeType.sectionShapeType != SectionShapeTypeParams.SectionShapeType.R_RHS_W)
+				&& ThisData.SectionShapeType.sectionShapeType != SectionShapeTypeParams.SectionShapeType.R)
 			{
 				ThisData.BaseStiffTypes.pinnCompl = BaseStiffTypesParams.PinnCompls.welds;
 			}
@@ -579,8 +579,8 @@ namespace ColumnBaseTypeUi
 			this.ThisData.BaseStiffTypes.stiffType = BaseStiffTypesParams.StiffTypes.none;			
 			this.FitLayouts();
             ColumnBaseExtension extension = (ColumnBaseExtension)ThisExtension;
-			extension.Welds().lfCfeNcBE();
-		   extension.Anchorage().ef();
+			extension.Welds.RefreshStiffenerState();
+		   extension.Anchorage.RefreshAll();
 		}
 
 		private void SimpleStiffenersRadioButton_CheckedChanged(object a, System.EventArgs b)
@@ -595,9 +595,9 @@ namespace ColumnBaseTypeUi
             ColumnBaseExtension extension = (ColumnBaseExtension)ThisExtension;
 			// Stiffeners().SetDialog is called only when stiffeners exist. The none handler skips
 			// it because the Stiffeners page is hidden.
-			extension.Stiffeners().SetDialog();
-			extension.Welds().lfCfeNcBE();
-           extension.Anchorage().ef();
+			extension.Stiffeners.SetDialog();
+			extension.Welds.RefreshStiffenerState();
+           extension.Anchorage.RefreshAll();
 		}
 
 		private void StiffenersWithPlateRadioButton_CheckedChanged(object a, System.EventArgs b)
@@ -610,9 +610,9 @@ namespace ColumnBaseTypeUi
 			this.ThisData.BaseStiffTypes.stiffType = BaseStiffTypesParams.StiffTypes.trapezoid;
 			this.FitLayouts();
             ColumnBaseExtension extension = (ColumnBaseExtension)ThisExtension;
-			extension.Stiffeners().SetDialog();
-			extension.Welds().lfCfeNcBE();
-            extension.Anchorage().ef();
+			extension.Stiffeners.SetDialog();
+			extension.Welds.RefreshStiffenerState();
+            extension.Anchorage.RefreshAll();
 		}
 
 		private void WeldsRadioButton_CheckedChanged(object a, System.EventArgs b)
@@ -628,9 +628,9 @@ namespace ColumnBaseTypeUi
 			// changes.
 			this.RefreshControlVisibility();
 			ColumnBaseExtension extension = (ColumnBaseExtension)ThisExtension;
-			extension.Stiffeners().SetDialog();
-			extension.Welds().lfCfeNcBE();
-			extension.Anchorage().ef();
+			extension.Stiffeners.SetDialog();
+			extension.Welds.RefreshStiffenerState();
+			extension.Anchorage.RefreshAll();
 		}
 
 		private void AnglesRadioButton_CheckedChanged(object a, System.EventArgs b)
@@ -648,8 +648,8 @@ namespace ColumnBaseTypeUi
 			{
 				this.FitLayouts();
 				ColumnBaseExtension extension = (ColumnBaseExtension)ThisExtension;
-				extension.Welds().lfCfeNcBE();
-				extension.Anchorage().ef();
+				extension.Welds.RefreshStiffenerState();
+				extension.Anchorage.RefreshAll();
 			}
 			else
 			{
@@ -692,7 +692,7 @@ namespace ColumnBaseTypeUi
 			if (this.ThisData.BaseStiffTypes.pinnCompl == REX.DSteelConnColumnB.Data.BaseStiffTypesParams.PinnCompls.welds)
 			{
 				this.stiffenersTypeGroupBox.Enabled = true;
-				if (this.ThisData.SectionShapeType.sectionShapeType == SectionShapeTypeParams.SectionShapeType.R_RHS_W)
+				if (this.ThisData.SectionShapeType.sectionShapeType == SectionShapeTypeParams.SectionShapeType.R)
 				{
 					this.stiffenersWithPlateRadioButton.Enabled = true;
 				}
@@ -715,7 +715,7 @@ namespace ColumnBaseTypeUi
 			// disabled, and the plate variant is available for R_RHS_W and R.
 			if ((int)this.ThisData.Global.code == 515 || (int)this.ThisData.Global.code == 514)
 			{
-				if (this.ThisData.SectionShapeType.sectionShapeType != SectionShapeTypeParams.SectionShapeType.R_RHS_W)		
+				if (this.ThisData.SectionShapeType.sectionShapeType != SectionShapeTypeParams.SectionShapeType.R)		
    				{
 					this.anglesRadioButton.Enabled = false;
 				}
@@ -738,7 +738,7 @@ namespace ColumnBaseTypeUi
 			}
 			this.stiffenersTypeGroupBox.Enabled = true;
 			this.anglesGroupBox.Enabled = false;
-			if (this.ThisData.SectionShapeType.sectionShapeType == SectionShapeTypeParams.SectionShapeType.R_RHS_W ||
+			if (this.ThisData.SectionShapeType.sectionShapeType == SectionShapeTypeParams.SectionShapeType.R ||
 				this.ThisData.SectionShapeType.sectionShapeType == SectionShapeTypeParams.SectionShapeType.R)
 			{
 				this.stiffenersWithPlateRadioButton.Enabled = true;

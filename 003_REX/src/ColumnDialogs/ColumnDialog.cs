@@ -404,7 +404,7 @@ namespace ColumnDialogs
               // With design code 514 or 515 and a pinned joint, one fixed picture is shown
               // whatever the section shape or upper plate setting.
               if (((int)ThisData.Global.code == CODE_CM66_ADD || (int)ThisData.Global.code == CODE_CM66) &&
-                  ((ColumnBaseExtension)ThisExtension).RobotFactoryAccess().GetJointKind() == ColumnBaseConnection.JointKind.Pinned)
+                  ((ColumnBaseExtension)ThisExtension).RobotFactoryAccess.GetJointKind() == ColumnBaseConnection.JointKind.Pinned)
               {
                 pictureBox.Image = Resources.BmpColumnCm66LRdiag();
               }
@@ -560,7 +560,7 @@ namespace ColumnDialogs
             new BaseTypePinnControl(ThisExtension);
           pinnedColumnGui.Location = new Point(0, 0);
           pinnedColumnGui.LayoutChanged += UpdateSectionImage;
-          pinnedColumnGui.LayoutChanged += ((ColumnBaseExtension)ThisExtension).EndPlate().UpdateSectionImage;
+          pinnedColumnGui.LayoutChanged += ((ColumnBaseExtension)ThisExtension).EndPlate.UpdatePicture;
           pinnedColumnGui.LayoutChanged += UpdateFieldStates;
         }
 
@@ -576,7 +576,7 @@ namespace ColumnDialogs
             new BaseStiffenersPanel(ThisExtension);
           baseStiffnessGui.Location = new Point(0, 0);
           baseStiffnessGui.StiffenersChanged += UpdateSectionImage;
-          baseStiffnessGui.StiffenersChanged += ((ColumnBaseExtension)ThisExtension).EndPlate().UpdateSectionImage;
+          baseStiffnessGui.StiffenersChanged += ((ColumnBaseExtension)ThisExtension).EndPlate.UpdatePicture;
           baseStiffnessGui.StiffenersChanged += UpdateFieldStates;
         }
         StiffenersTypePanel.Controls.Add(baseStiffnessGui);
@@ -608,7 +608,7 @@ namespace ColumnDialogs
 
       // ApplyRadiusAndShowDialog is passed as the callback the Robot element control runs after
       // the column data changes.
-      RobotElemWithLabels.SetLayout(ThisData.Column, ApplyRadiusAndShowDialog);
+      RobotElemWithLabels.SetupDialog(ThisData.Column, ApplyRadiusAndShowDialog);
       SetLayout_Common();
     }
 
@@ -621,7 +621,7 @@ namespace ColumnDialogs
 
     public void ApplyRadiusAndShowDialog()
     {
-      ((ColumnBaseExtension)ThisExtension).Anchorage().SetBasicIldDependentOnHeight(ThisData.Column.Dimens.h / 2);
+      ((ColumnBaseExtension)ThisExtension).Anchorage.SetMSpacing(ThisData.Column.Dimens.h / 2);
       // Calls the base SetDialog, which refreshes every field from the updated data.
       base.SetDialog();
     }
@@ -646,14 +646,14 @@ namespace ColumnDialogs
     {
       SetDialog_Common();
       jointNoName.SetDialog();
-      if (ThisMainExtension.IsInterfaceType4())
-        RobotElemWithLabels.SetDialog(((ColumnBaseExtension)ThisExtension).RobotFactoryAccess().GetBaseProfile(), ((ColumnBaseExtension)ThisExtension).RobotFactoryAccess().GetConnectionInfo());
-      ((ColumnBaseExtension)ThisExtension).Stiffeners().ChangeStiffnessTypeImage();
-      ((ColumnBaseExtension)ThisExtension).Anchorage().HardnessDetermine();
+      if (ThisMainExtension.IsInterfaceType4)
+        RobotElemWithLabels.SetConnection(((ColumnBaseExtension)ThisExtension).RobotFactoryAccess.GetBaseProfile(), ((ColumnBaseExtension)ThisExtension).RobotFactoryAccess.GetConnectionInfo());
+      ((ColumnBaseExtension)ThisExtension).Stiffeners.RefreshAll();
+      ((ColumnBaseExtension)ThisExtension).Anchorage.RefreshAll();
 
       // Uses the same joint kind test as Query_Robot, so the panel used here is the one
       // SetLayout_Common created. The other panel may still be null.
-      if (((ColumnBaseExtension)ThisExtension).RobotFactoryAccess().GetJointKind() == ColumnBaseConnection.JointKind.Pinned)
+      if (((ColumnBaseExtension)ThisExtension).RobotFactoryAccess.GetJointKind() == ColumnBaseConnection.JointKind.Pinned)
       {
         pinnedColumnGui.RefreshControlVisibility();
         pinnedColumnGui.SetDialog();
@@ -671,8 +671,8 @@ namespace ColumnDialogs
     protected override void SetDialog_CodeIndependent()
     {
       SetDialog_Common();
-      ThisMainExtension.Stiffeners().ChangeStiffnessTypeImage();
-      ThisMainExtension.Anchorage().HardnessDetermine();
+      ThisMainExtension.Stiffeners.RefreshAll();
+      ThisMainExtension.Anchorage.RefreshAll();
 
       // Branches on the same test as Query_Revit, so the panel used matches the one built during
       // layout.
@@ -711,13 +711,13 @@ namespace ColumnDialogs
       jointNoName.SetData();
       RobotElemWithLabels.SetData();
 
-      if (ThisMainExtension.RobotFactoryAccess().GetJointKind() == ColumnBaseConnection.JointKind.Pinned)
+      if (ThisMainExtension.RobotFactoryAccess.GetJointKind() == ColumnBaseConnection.JointKind.Pinned)
       {
         pinnedColumnGui.SetData();
       }
       else
       {
-         baseStiffnessGui.SetDataToStiffenersObject();
+         baseStiffnessGui.SetData();
       }
 
       SetData_Common();
@@ -734,7 +734,7 @@ namespace ColumnDialogs
         }
         else if (baseStiffnessGui != null)
         {
-          baseStiffnessGui.SetDataToStiffenersObject();
+          baseStiffnessGui.SetData();
         }
       }
       // elemPanelRevit exists only after InitializeControl_CodeIndependent, so it is checked
@@ -762,7 +762,7 @@ namespace ColumnDialogs
       {
         case QUERY_PIN_COLUMN:
           // A Robot joint counts as pinned only when the factory reports JointKind.Pinned.
-          return ColumnBaseConnection.JointKind.Pinned == ((ColumnBaseExtension)ThisExtension).RobotFactoryAccess().GetJointKind();
+          return ColumnBaseConnection.JointKind.Pinned == ((ColumnBaseExtension)ThisExtension).RobotFactoryAccess.GetJointKind();
       }
       return null;
     }

@@ -5,11 +5,11 @@ using Autodesk.REX.Controls;
 using ColumnBaseJoint;
 using ConnectionEditing;
 using ControlUnitHelpers;
-using ImageCombo;
+using ImageComboControls;
 using REX.Common;
 using REX.Common.Engine.Controls;
 using REX.Common.Steel.Connections;
-using REX.DSteelConnColumnB.Data;
+using static REX.DSteelConnColumnB.Data;
 using REX.DSteelConnColumnB.Properties;
 using REX.DSteelConnColumnB.Resources.Strings;
 using RobotIntegration;
@@ -588,7 +588,7 @@ namespace ColumnStiffeners
 			switch (base.ThisData.BaseStiffTypes.stiffType)
 			{
 			case BaseStiffTypesParams.StiffTypes.simple:
-				if (base.ThisData.BaseStiffTypes.pinnCompl == BaseStiffTypesParams.PinnCompls.welds && (base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_514 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_515))
+				if (base.ThisData.BaseStiffTypes.pinnCompl == BaseStiffTypesParams.PinnCompls.welds && (base.ThisData.Global.code == JointCodeNumber.EURO || base.ThisData.Global.code == JointCodeNumber.CM66))
 				{
 					wsLabel.Text = Texts.WedgeCtrlSpacing();
 					hsIndexLabel.Text = "h{r} =";
@@ -678,7 +678,7 @@ namespace ColumnStiffeners
 			case BaseStiffTypesParams.StiffTypes.simple:
 				// In the wedge case, only the pinnComplStiff fields are written. The break skips
 				// the simpleStiff writes below, so the ls, d1 and d2 boxes are ignored.
-				if (base.ThisData.BaseStiffTypes.pinnCompl == BaseStiffTypesParams.PinnCompls.welds && (base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_514 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_515))
+				if (base.ThisData.BaseStiffTypes.pinnCompl == BaseStiffTypesParams.PinnCompls.welds && (base.ThisData.Global.code == JointCodeNumber.EURO || base.ThisData.Global.code == JointCodeNumber.CM66))
 				{
 					base.ThisData.Stiffeners.pinnComplStiff.length = base.DFM.GetDataBase(hsEditBox);
 					base.ThisData.Stiffeners.pinnComplStiff.width = base.DFM.GetDataBase(wsEditBox);
@@ -746,7 +746,7 @@ namespace ColumnStiffeners
 			case "SetShapeParam":
 				// Robot recomputes the section shape from the column profile before each combo
 				// fill, so the I, O and R branches follow the current Robot section.
-				base.ThisData.SectionShapeType.sectionShapeType = base.ThisMainExtension.RobotFactoryAccess().MapSectionShape(base.ThisData.Column.shapeType);
+				base.ThisData.SectionShapeType.sectionShapeType = base.ThisMainExtension.RobotFactoryAccess.MapSectionShape(base.ThisData.Column.shapeType);
 				break;
 			case "ShowProperControls":
 				ShowProperControlsRobot();
@@ -1023,14 +1023,14 @@ namespace ColumnStiffeners
 			tpEditBox.OnDisableAction = ((flag4 && !flag3) ? Autodesk.REX.Controls.Common.EOnDisable.KeepValue : Autodesk.REX.Controls.Common.EOnDisable.EmptyText);
 			tpEditBox.Enabled = (flag4 && !flag3);
 			// AISC 514 and 515 never use the cut dimensions.
-			if (base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_515 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_514)
+			if (base.ThisData.Global.code == JointCodeNumber.CM66 || base.ThisData.Global.code == JointCodeNumber.EURO)
 			{
 				d1Label.Enabled = (d2Label.Enabled = false);
 				d1IndexLabel.Enabled = (d2IndexLabel.Enabled = false);
 				d1EditBox.OnDisableAction = (d2EditBox.OnDisableAction = Autodesk.REX.Controls.Common.EOnDisable.EmptyText);
 				d1EditBox.Enabled = (d2EditBox.Enabled = false);
 			}
-			else if (base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_508 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_523 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_524 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_526)
+			else if (base.ThisData.Global.code == JointCodeNumber.PN03200 || base.ThisData.Global.code == JointCodeNumber.EURO2004 || base.ThisData.Global.code == JointCodeNumber.EURO2004_POL || base.ThisData.Global.code == JointCodeNumber.EURO2004_FRA)
 			{
 				if (flag4 || base.ThisData.BaseStiffTypes.isUpperPlate)
 				{
@@ -1058,7 +1058,7 @@ namespace ColumnStiffeners
 				case SectionShapeTypeParams.SectionShapeType.O:
 					// For O sections under 514 or 515, ws never applies. Otherwise it applies only
 					// to Variant1, and to any complex layout.
-					if (base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_515 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_514 || (base.ThisData.Stiffeners.simpleStiff.subType != StiffParams.SubTypes.Variant1 && (base.ThisData.BaseStiffTypes.stiffType == BaseStiffTypesParams.StiffTypes.simple || base.ThisData.BaseStiffTypes.stiffType == BaseStiffTypesParams.StiffTypes.trapezoid)))
+					if (base.ThisData.Global.code == JointCodeNumber.CM66 || base.ThisData.Global.code == JointCodeNumber.EURO || (base.ThisData.Stiffeners.simpleStiff.subType != StiffParams.SubTypes.Variant1 && (base.ThisData.BaseStiffTypes.stiffType == BaseStiffTypesParams.StiffTypes.simple || base.ThisData.BaseStiffTypes.stiffType == BaseStiffTypesParams.StiffTypes.trapezoid)))
 					{
 						flag2 = false;
 					}
@@ -1067,7 +1067,7 @@ namespace ColumnStiffeners
 					switch (base.ThisData.BaseStiffTypes.stiffType)
 					{
 					case BaseStiffTypesParams.StiffTypes.simple:
-						if (base.ThisData.Global.code != JointCodeNumber.AISC_ColumnBase_515 && base.ThisData.Global.code != JointCodeNumber.AISC_ColumnBase_514)
+						if (base.ThisData.Global.code != JointCodeNumber.CM66 && base.ThisData.Global.code != JointCodeNumber.EURO)
 						{
 							if (base.ThisData.Stiffeners.simpleStiff.subType == StiffParams.SubTypes.Variant2 || base.ThisData.Stiffeners.simpleStiff.subType == StiffParams.SubTypes.Variant5)
 							{
@@ -1084,7 +1084,7 @@ namespace ColumnStiffeners
 						}
 						break;
 					case BaseStiffTypesParams.StiffTypes.trapezoid:
-						if (base.ThisData.Global.code != JointCodeNumber.AISC_ColumnBase_515 && base.ThisData.Global.code != JointCodeNumber.AISC_ColumnBase_514)
+						if (base.ThisData.Global.code != JointCodeNumber.CM66 && base.ThisData.Global.code != JointCodeNumber.EURO)
 						{
 							// Trapezoid R keeps ws only for Variant1 outside 514 and 515, or for a
 							// subtype other than Variant0 under 514 and 515. Every other case
@@ -1179,18 +1179,18 @@ namespace ColumnStiffeners
 			RefreshProperControls();
 			// The anchorage page depends on the stiffener layout, so it is refreshed on every
 			// pick, including programmatic selection during the combo fill.
-			base.ThisMainExtension.Anchorage().RefreshAll();
+			base.ThisMainExtension.Anchorage.RefreshAll();
 			bool flag = false;
-			JointCodeNumber jointCodeNumber = JointCodeNumber.AISC_ColumnBase_514;
+			JointCodeNumber jointCodeNumber = JointCodeNumber.EURO;
 			if (base.IsRobotContext)
 			{
-				flag = (base.ThisMainExtension.RobotFactoryAccess().GetJointKind() == ColumnBaseConnection.JointKind.Pinned);
+				flag = (base.ThisMainExtension.RobotFactoryAccess.GetJointKind() == ColumnBaseConnection.JointKind.Pinned);
 				jointCodeNumber = base.ThisData.Global.code;
 				// Under Robot, the weld page is refreshed only for pinned welded joints under AISC
 				// 514 or 515. The code-independent path refreshes it for any pinned welded joint.
-				if (flag && BaseStiffTypesParams.PinnCompls.welds == base.ThisData.BaseStiffTypes.pinnCompl && (JointCodeNumber.AISC_ColumnBase_514 == jointCodeNumber || JointCodeNumber.AISC_ColumnBase_515 == jointCodeNumber))
+				if (flag && BaseStiffTypesParams.PinnCompls.welds == base.ThisData.BaseStiffTypes.pinnCompl && (JointCodeNumber.EURO == jointCodeNumber || JointCodeNumber.CM66 == jointCodeNumber))
 				{
-					base.ThisMainExtension.Welds().RefreshData();
+					base.ThisMainExtension.Welds.RefreshStiffenerState();
 				}
 			}
 			else
@@ -1199,7 +1199,7 @@ namespace ColumnStiffeners
 				jointCodeNumber = base.ThisData.Global.code;
 				if (flag && BaseStiffTypesParams.PinnCompls.welds == base.ThisData.BaseStiffTypes.pinnCompl)
 				{
-					base.ThisMainExtension.Welds().RefreshData();
+					base.ThisMainExtension.Welds.RefreshStiffenerState();
 				}
 			}
 		}
@@ -1281,14 +1281,14 @@ namespace ColumnStiffeners
 					typeComboBoxImage.Items.Add(new ImageComboItem(i));
 				}
 			}
-			if (base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_515 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_514)
+			if (base.ThisData.Global.code == JointCodeNumber.CM66 || base.ThisData.Global.code == JointCodeNumber.EURO)
 			{
 				stiffTypeImageList.Images.Clear();
 				// The joint kind comes from Robot when IsInterfaceType4 is true, and from stored
 				// data otherwise. A joint that is neither fixed nor pinned, or pinned without
 				// welds, leaves the combo empty.
-				bool flag = (!base.ThisMainExtension.IsInterfaceType4()) ? (base.ThisData.Global.columnBaseType == ColumnBaseType.FIXED) : (ColumnBaseConnection.JointKind.Fixed == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess().GetJointKind());
-				bool flag2 = (!base.ThisMainExtension.IsInterfaceType4()) ? (base.ThisData.Global.columnBaseType == ColumnBaseType.PINNED) : (ColumnBaseConnection.JointKind.Pinned == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess().GetJointKind());
+				bool flag = (!base.ThisMainExtension.IsInterfaceType4) ? (base.ThisData.Global.columnBaseType == ColumnBaseType.FIXED) : (ColumnBaseConnection.JointKind.Fixed == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess.GetJointKind());
+				bool flag2 = (!base.ThisMainExtension.IsInterfaceType4) ? (base.ThisData.Global.columnBaseType == ColumnBaseType.PINNED) : (ColumnBaseConnection.JointKind.Pinned == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess.GetJointKind());
 				if (flag)
 				{
 					switch (base.ThisData.BaseStiffTypes.stiffType)
@@ -1358,7 +1358,7 @@ namespace ColumnStiffeners
 		/// </summary>
 		private void FillComboForOSection()
 		{
-			if (base.ThisData.Global.columnBaseType == ColumnBaseType.FIXED || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_523 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_524 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_526 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_508)
+			if (base.ThisData.Global.columnBaseType == ColumnBaseType.FIXED || base.ThisData.Global.code == JointCodeNumber.EURO2004 || base.ThisData.Global.code == JointCodeNumber.EURO2004_POL || base.ThisData.Global.code == JointCodeNumber.EURO2004_FRA || base.ThisData.Global.code == JointCodeNumber.PN03200)
 			{
 				if (!base.ThisData.BaseStiffTypes.isUpperPlate)
 				{
@@ -1388,7 +1388,7 @@ namespace ColumnStiffeners
 					}
 				}
 			}
-			else if (base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_515 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_514)
+			else if (base.ThisData.Global.code == JointCodeNumber.CM66 || base.ThisData.Global.code == JointCodeNumber.EURO)
 			{
 				stiffTypeImageList.Images.Clear();
 				stiffTypeImageList.Images.Add(Resources.ComboStiffProfO5());
@@ -1427,7 +1427,7 @@ namespace ColumnStiffeners
 
 		private void FillComboForRSection()
 		{
-			if (base.ThisData.Global.columnBaseType == ColumnBaseType.FIXED || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_526 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_524 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_523 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_508)
+			if (base.ThisData.Global.columnBaseType == ColumnBaseType.FIXED || base.ThisData.Global.code == JointCodeNumber.EURO2004_FRA || base.ThisData.Global.code == JointCodeNumber.EURO2004_POL || base.ThisData.Global.code == JointCodeNumber.EURO2004 || base.ThisData.Global.code == JointCodeNumber.PN03200)
 			{
 				if (!base.ThisData.BaseStiffTypes.isUpperPlate)
 				{
@@ -1467,7 +1467,7 @@ namespace ColumnStiffeners
 					}
 				}
 			}
-			else if (base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_515 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_514)
+			else if (base.ThisData.Global.code == JointCodeNumber.CM66 || base.ThisData.Global.code == JointCodeNumber.EURO)
 			{
 				// The pinned R list under 514 and 515 is a single stiffener picture plus "no
 				// wedge".
@@ -1691,24 +1691,24 @@ namespace ColumnStiffeners
 		/// </summary>
 		private void SetProperPictureRobot()
 		{
-			bool flag = ColumnBaseConnection.JointKind.Fixed == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess().GetJointKind();
-			bool flag2 = ColumnBaseConnection.JointKind.Pinned == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess().GetJointKind();
+			bool flag = ColumnBaseConnection.JointKind.Fixed == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess.GetJointKind();
+			bool flag2 = ColumnBaseConnection.JointKind.Pinned == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess.GetJointKind();
 			if (flag)
 			{
-				if (base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_523 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_524 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_526 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_508)
+				if (base.ThisData.Global.code == JointCodeNumber.EURO2004 || base.ThisData.Global.code == JointCodeNumber.EURO2004_POL || base.ThisData.Global.code == JointCodeNumber.EURO2004_FRA || base.ThisData.Global.code == JointCodeNumber.PN03200)
 				{
 					SetPictureRobotGeneral();
 				}
-				else if (base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_514 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_515)
+				else if (base.ThisData.Global.code == JointCodeNumber.EURO || base.ThisData.Global.code == JointCodeNumber.CM66)
 				{
 					SetFixedPictureRobotAisc();
 				}
 			}
-			else if (flag2 && (base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_523 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_526 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_524 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_508))
+			else if (flag2 && (base.ThisData.Global.code == JointCodeNumber.EURO2004 || base.ThisData.Global.code == JointCodeNumber.EURO2004_FRA || base.ThisData.Global.code == JointCodeNumber.EURO2004_POL || base.ThisData.Global.code == JointCodeNumber.PN03200))
 			{
 				SetPictureRobotGeneral();
 			}
-			else if (flag2 && (base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_514 || base.ThisData.Global.code == JointCodeNumber.AISC_ColumnBase_515))
+			else if (flag2 && (base.ThisData.Global.code == JointCodeNumber.EURO || base.ThisData.Global.code == JointCodeNumber.CM66))
 			{
 				SetPinnedPictureRobotAisc();
 			}

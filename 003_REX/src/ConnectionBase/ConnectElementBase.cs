@@ -1,4 +1,4 @@
-using SteelConnections2;
+using SteelConnections;
 
 
 namespace ConnectionBase

@@ -1,11 +1,11 @@
 namespace DownPlateElements
 {
 	using ConnectionBase;
-	using SteelConnections2;
+	using SteelConnections;
 	using REX.Common.Geometry;
 	using REX.Common;
 	using REX.Common.Revit.Steel.Connections;
-	using REX.DSteelConnColumnB.Data;
+	using static REX.DSteelConnColumnB.Data;
 
 	/// <summary>
 	/// Plate solid whose size and material come from ColumnData.Plates.Down.
@@ -28,18 +28,18 @@ namespace DownPlateElements
 		/// </summary>
 		public double GetElevation()
 		{
-			if (base.connection.Records.lfCfeNcBE())
+			if (base.connection.Records.HasBearing())
 			{
-				return base.connection.Records.b0Isft2cE() + base.connection.Records.e8jbChR1v().thick; 
+				return base.connection.Records.GetBaseLevel() + base.connection.Records.GetBearing().thick; 
 			}
-			if (base.connection.Plates.lfCfeNcBE())
+			if (base.connection.Plates.HasBasePlate())
 			{
-				return base.connection.Plates.b0Isft2cE() + base.connection.Plates.e8jbChR1v().thick;
+				return base.connection.Plates.GetPlateLevel() + base.connection.Plates.GetBasePlate().thick;
 			}
-			double num = base.connection.Welds.b0Isft2cE();
-			if (base.connection.Welds.e8jbChR1v)
+			double num = base.connection.Welds.GetLevel();
+			if (base.connection.Welds.isActive)
 			{
-				num += base.connection.Welds.lfCfeNcBE().tg;
+				num += base.connection.Welds.Foot.tg;
 			}
 			return num;
 		}

@@ -3,9 +3,9 @@ namespace PinnedStiffenedConnections
 	using System;
 	using REX.Common.Geometry;
 	using REX.Common.Revit.Steel.Connections;
-	using REX.DSteelConnColumnB.Data;
+	using static REX.DSteelConnColumnB.Data;
 	using ConnectionBase;
-	using SteelConnections2;
+	using SteelConnections;
 	
 	
 	/// <summary>
@@ -35,7 +35,7 @@ namespace PinnedStiffenedConnections
 		/// </summary>
 		public double GetStiffenerBaseLevel()
 		{
-			return connection.Anchors.b0Isft2cE() + connection.Anchors.lfCfeNcBE().thick;
+			return connection.Anchors.GetElevation() + connection.Anchors.DownPlate().thick;
 		}
 
 		internal REXSolid GetCapPlateSolids()

@@ -1,4 +1,4 @@
-using REX.DSteelConnColumnB.Data;
+using static REX.DSteelConnColumnB.Data;
 using REX.Common.Geometry;
 using REX.Common.Revit.Steel.Connections;
 
@@ -10,7 +10,7 @@ namespace PlateConnections
     /// </summary>
     internal sealed class TopPlateElement : ConnectionBase.ConnectElementBase, IConnectElement
     {
-        public TopPlateElement(SteelConnections2.SteelColumnConnection conn) : base(conn)
+        public TopPlateElement(SteelConnections.SteelColumnConnection conn) : base(conn)
         {
             materialName = "Material - top plate";
         }
@@ -52,14 +52,14 @@ namespace PlateConnections
         /// </summary>
         public double GetPlateTopHeight()
         {
-            double re = connection.Anchors.GetBaseLevel() + connection.Anchors.GetBasePlate().thick;
+            double re = connection.Anchors.GetElevation() + connection.Anchors.DownPlate().thick;
             if (BaseStiffTypesParams.StiffTypes.simple == connection.ColumnData.BaseStiffTypes.stiffType)
             {
-                re += connection.Ribs.GetRibParams().height;
+                re += connection.Ribs.SimpleStiff.height;
             }
             else if (BaseStiffTypesParams.StiffTypes.trapezoid == connection.ColumnData.BaseStiffTypes.stiffType)
             {
-                re += connection.Dimensions.GetBraceParams().height;
+                re += connection.Dimensions.GetTrapezoidStiff().height;
             }
             return re;
         }

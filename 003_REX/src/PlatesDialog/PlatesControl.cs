@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using Autodesk.REX.Controls;
 using Steel.PlateEditors;
 using REX.Common;
-using REX.Common.Plugins;
 using ConnectionEditing;
 
 namespace PlatesDialog

@@ -350,7 +350,7 @@ namespace RobotIntegration
                             // CM66 or for an R section, so it is sent as a simple stiffener.
                             // SetStiffenersData moves the trapezoid dimensions into the simple
                             // fields to match.
-                            if (m_codeNumber == JointCodeNumber.EN1993_1_8 || m_codeNumber == JointCodeNumber.CM66 || d.SectionShapeType.sectionShapeType == Data.SectionShapeTypeParams.SectionShapeType.R)
+                            if (m_codeNumber == JointCodeNumber.EURO || m_codeNumber == JointCodeNumber.CM66 || d.SectionShapeType.sectionShapeType == Data.SectionShapeTypeParams.SectionShapeType.R)
                             {
                                 m_fixedREX.StiffType = RobotOM.IRJointFixedColumnBaseStiffType.FixedColumnBase_SimpleStiff;
                             }
@@ -387,7 +387,7 @@ namespace RobotIntegration
                                     ColumnBaseExtension Extension = (ColumnBaseExtension)ThisExtension;
                                     Data d = Extension.ThisData;
 
-                                    if (m_codeNumber == JointCodeNumber.EN1993_1_8 || m_codeNumber == JointCodeNumber.CM66 || d.SectionShapeType.sectionShapeType == Data.SectionShapeTypeParams.SectionShapeType.R)
+                                    if (m_codeNumber == JointCodeNumber.EURO || m_codeNumber == JointCodeNumber.CM66 || d.SectionShapeType.sectionShapeType == Data.SectionShapeTypeParams.SectionShapeType.R)
                                     {
                                         m_pinnedREX.StiffType = RobotOM.IRJointPinnedColumnBaseStiffType.PinnedColumnBase_SimpleStiff;
                                     }
@@ -484,7 +484,7 @@ namespace RobotIntegration
             REXUnits un = ThisExtension.Units;
 
             // Despite its name, this flag is true for EN1993_1_8 as well as CM66.
-            bool isTypeCM66 = m_codeNumber == JointCodeNumber.EN1993_1_8 || m_codeNumber == JointCodeNumber.CM66;
+            bool isTypeCM66 = m_codeNumber == JointCodeNumber.EURO || m_codeNumber == JointCodeNumber.CM66;
             // && binds tighter than ||. The block runs for every fixed joint, and for a pinned
             // joint only when the code is neither EN1993_1_8 nor CM66 and pinnCompl is zero.
             if ((m_type != JointKind.Pinned) || !isTypeCM66 && (int)ThisData.BaseStiffTypes.pinnCompl == 0)
@@ -646,16 +646,16 @@ namespace RobotIntegration
                 switch (m_codeNumber)
                 {
                     case JointCodeNumber.CM66:
-                    case JointCodeNumber.EN1993_1_8:
-                    case JointCodeNumber.EN1993_PN:
-                    case JointCodeNumber.EN1998_1:
-                    case JointCodeNumber.EN1998_PN:
+                    case JointCodeNumber.EURO:
+                    case JointCodeNumber.EURO2004_POL:
+                    case JointCodeNumber.EURO2004:
+                    case JointCodeNumber.EURO2004_FRA:
                         m_fixedREX.Anchor.Bolts.ClassName = ap.Bolts.className;
                         break;
-                    case JointCodeNumber.PN82_90:
+                    case JointCodeNumber.PN03200:
                         m_fixedREX.Anchor.Bolts.MaterialName = ap.Bolts.materialName;
                         break;
-                    case JointCodeNumber.AD2000: break;
+                    case JointCodeNumber.UNKNOWN: break;
                 }
 
                 m_fixedREX.Anchor.Bolts.DiameterName = ap.Bolts.diameterName;
@@ -663,9 +663,9 @@ namespace RobotIntegration
                 m_fixedREX.Anchor.Bolts.Rows = ap.Bolts.rows;
 
                 double spH = un.Interface(ap.Bolts.spacingH, DefaultUnits, 1.0, REXInterfaceType.WPF);
-                if (m_codeNumber == JointCodeNumber.EN1993_PN ||
-                    m_codeNumber == JointCodeNumber.EN1998_PN ||
-                    m_codeNumber == JointCodeNumber.EN1998_1)
+                if (m_codeNumber == JointCodeNumber.EURO2004_POL ||
+                    m_codeNumber == JointCodeNumber.EURO2004_FRA ||
+                    m_codeNumber == JointCodeNumber.EURO2004)
                 {
                     // For EN1993_PN, EN1998_PN and EN1998_1, the host stores twice the horizontal
                     // spacing shown in the form. For example, 0.1 in the form is written as 0.2.
@@ -719,7 +719,7 @@ namespace RobotIntegration
                 switch (m_codeNumber)
                 {
                     case JointCodeNumber.CM66:
-                    case JointCodeNumber.EN1993_1_8:
+                    case JointCodeNumber.EURO:
                         {
                             m_pinnedREX.Anchor.Bolts.ClassName = ap.Bolts.className;
                             // For CM66 and EN1993_1_8, a pinned base always gets one column and
@@ -729,23 +729,23 @@ namespace RobotIntegration
                             m_pinnedREX.Anchor.Bolts.Rows = 2;
                         }
                         break;
-                    case JointCodeNumber.EN1993_PN:
-                    case JointCodeNumber.EN1998_1:
-                    case JointCodeNumber.EN1998_PN:
+                    case JointCodeNumber.EURO2004_POL:
+                    case JointCodeNumber.EURO2004:
+                    case JointCodeNumber.EURO2004_FRA:
                         {
                             m_pinnedREX.Anchor.Bolts.ClassName = ap.Bolts.className;
                             m_pinnedREX.Anchor.Bolts.Cols = ap.Bolts.cols;
                             m_pinnedREX.Anchor.Bolts.Rows = ap.Bolts.rows;
                         }
                         break;
-                    case JointCodeNumber.PN82_90:
+                    case JointCodeNumber.PN03200:
                         {
                             m_pinnedREX.Anchor.Bolts.MaterialName = ap.Bolts.materialName;
                             m_pinnedREX.Anchor.Bolts.Cols = ap.Bolts.cols;
                             m_pinnedREX.Anchor.Bolts.Rows = ap.Bolts.rows;
                         }
                         break;
-                    case JointCodeNumber.AD2000: break;
+                    case JointCodeNumber.UNKNOWN: break;
                 }
 
                 m_pinnedREX.Anchor.Bolts.SpacingH = un.Interface(ap.Bolts.spacingH, DefaultUnits, 1.0, REXInterfaceType.WPF);
@@ -1210,7 +1210,7 @@ namespace RobotIntegration
                 }
             }
 
-            bool isTypeCM66 = m_codeNumber == JointCodeNumber.EN1993_1_8 || m_codeNumber == JointCodeNumber.CM66;
+            bool isTypeCM66 = m_codeNumber == JointCodeNumber.EURO || m_codeNumber == JointCodeNumber.CM66;
             // Pinned joints under EN1993_1_8 or CM66, or with a complement (pinnCompl not zero),
             // skip the simple-to-trapezoid remapping below. This matches the condition used on
             // write.
@@ -1319,24 +1319,24 @@ namespace RobotIntegration
                 switch (jointCode)
                 {
                     case JointCodeNumber.CM66:
-                    case JointCodeNumber.EN1993_1_8:
-                    case JointCodeNumber.EN1993_PN:
-                    case JointCodeNumber.EN1998_1:
-                    case JointCodeNumber.EN1998_PN:
+                    case JointCodeNumber.EURO:
+                    case JointCodeNumber.EURO2004_POL:
+                    case JointCodeNumber.EURO2004:
+                    case JointCodeNumber.EURO2004_FRA:
                         ap.Bolts.className = m_fixedREX.Anchor.Bolts.ClassName;
                         break;
-                    case JointCodeNumber.PN82_90:
+                    case JointCodeNumber.PN03200:
                         ap.Bolts.materialName = m_fixedREX.Anchor.Bolts.MaterialName;
                         break;
-                    case JointCodeNumber.AD2000: break;
+                    case JointCodeNumber.UNKNOWN: break;
                 }
                 ap.Bolts.diameterName = m_fixedREX.Anchor.Bolts.DiameterName;
                 ap.Bolts.cols = m_fixedREX.Anchor.Bolts.Cols;
                 ap.Bolts.rows = m_fixedREX.Anchor.Bolts.Rows;
                 ap.Bolts.spacingH = un.Base(m_fixedREX.Anchor.Bolts.SpacingH, DefaultUnits, REXInterfaceType.WPF);
-                if (m_codeNumber == JointCodeNumber.EN1993_PN ||
-                    m_codeNumber == JointCodeNumber.EN1998_PN ||
-                    m_codeNumber == JointCodeNumber.EN1998_1)
+                if (m_codeNumber == JointCodeNumber.EURO2004_POL ||
+                    m_codeNumber == JointCodeNumber.EURO2004_FRA ||
+                    m_codeNumber == JointCodeNumber.EURO2004)
                 {
                     // This reverses the doubling done in SetAnchorData for the same three codes.
                     // For example, a stored 0.2 is shown as 0.1.
@@ -1395,30 +1395,30 @@ namespace RobotIntegration
                 switch (m_codeNumber)
                 {
                     case JointCodeNumber.CM66:
-                    case JointCodeNumber.EN1993_1_8:
+                    case JointCodeNumber.EURO:
                         {
                             ap.Bolts.className = m_pinnedREX.Anchor.Bolts.ClassName;
                             ap.Bolts.cols = 1;
                             ap.Bolts.rows = 2;
                         }
                         break;
-                    case JointCodeNumber.EN1993_PN:
-                    case JointCodeNumber.EN1998_1:
-                    case JointCodeNumber.EN1998_PN:
+                    case JointCodeNumber.EURO2004_POL:
+                    case JointCodeNumber.EURO2004:
+                    case JointCodeNumber.EURO2004_FRA:
                         {
                             ap.Bolts.className = m_pinnedREX.Anchor.Bolts.ClassName;
                             ap.Bolts.cols = m_pinnedREX.Anchor.Bolts.Cols;
                             ap.Bolts.rows = m_pinnedREX.Anchor.Bolts.Rows;
                         }
                         break;
-                    case JointCodeNumber.PN82_90:
+                    case JointCodeNumber.PN03200:
                         {
                             ap.Bolts.materialName = m_pinnedREX.Anchor.Bolts.MaterialName;
                             ap.Bolts.cols = m_pinnedREX.Anchor.Bolts.Cols;
                             ap.Bolts.rows = m_pinnedREX.Anchor.Bolts.Rows;
                         }
                         break;
-                    case JointCodeNumber.AD2000: break;
+                    case JointCodeNumber.UNKNOWN: break;
                 }
 
                 ap.Bolts.spacingH = un.Base(m_pinnedREX.Anchor.Bolts.SpacingH, DefaultUnits, REXInterfaceType.WPF);
@@ -1725,13 +1725,13 @@ namespace RobotIntegration
 
             switch (m_codeNumber)
             {
-                case JointCodeNumber.EN1993_PN:
-                case JointCodeNumber.EN1998_1:
-                case JointCodeNumber.EN1998_PN: ReadEC3Params(); break;
+                case JointCodeNumber.EURO2004_POL:
+                case JointCodeNumber.EURO2004:
+                case JointCodeNumber.EURO2004_FRA: ReadEC3Params(); break;
                 case JointCodeNumber.CM66:
-                case JointCodeNumber.EN1993_1_8: ReadCM66Params(); break;
-                case JointCodeNumber.PN82_90: ReadPN90Params(); break;
-                case JointCodeNumber.AD2000: break;
+                case JointCodeNumber.EURO: ReadCM66Params(); break;
+                case JointCodeNumber.PN03200: ReadPN90Params(); break;
+                case JointCodeNumber.UNKNOWN: break;
             }
 
             return true;
@@ -1770,21 +1770,21 @@ namespace RobotIntegration
             }
             switch (m_codeNumber)
             {
-                case JointCodeNumber.EN1993_PN:
-                case JointCodeNumber.EN1998_1:
-                case JointCodeNumber.EN1998_PN: SetEC3Params(); break;
+                case JointCodeNumber.EURO2004_POL:
+                case JointCodeNumber.EURO2004:
+                case JointCodeNumber.EURO2004_FRA: SetEC3Params(); break;
                 case JointCodeNumber.CM66:
-                case JointCodeNumber.EN1993_1_8: SetCM66Params(); break;
-                case JointCodeNumber.PN82_90: SetPN90Params(); break;
-                case JointCodeNumber.AD2000: break;
+                case JointCodeNumber.EURO: SetCM66Params(); break;
+                case JointCodeNumber.PN03200: SetPN90Params(); break;
+                case JointCodeNumber.UNKNOWN: break;
             }
             if (null != m_j_info)
             {
                 // After a save with messages, the joint info is taken from the column's joint list
                 // if that list reports a change. This happens before the joint is written.
-                if (need_msg && ext.Column().Joints().WasChanged)
+                if (need_msg && ext.Column.GetJointNoName().WasChanged)
                 {
-                    m_j_info = ext.Column().Joints().JointInfo;
+                    m_j_info = ext.Column.GetJointNoName().JointInfo;
                 }
                 // The flag is cleared while the joint is written so that a "RASS:Refresh" notice
                 // raised during the write is ignored by OnCommand. It is set again once the write
@@ -2275,13 +2275,13 @@ namespace RobotIntegration
                 {
                     RefreshConnection();
                     ThisMainExtension.ApplyCodeParamsLayout();
-                    ThisMainExtension.RefreshControls();
+                    ThisMainExtension.SetAllDialogs();
                     PositionDialog();
                 }
                 else if (name == "RASS:UpdateParams")
                 {
                     RefreshConnection();
-                    ThisMainExtension.RefreshControls();
+                    ThisMainExtension.SetAllDialogs();
                 }
                 else if (name == "RASS:CodeChanged")
                 {
@@ -2290,12 +2290,12 @@ namespace RobotIntegration
                     // returned.
                     switch (ThisData.Global.code)
                     {
-                        case JointCodeNumber.PN82_90:
+                        case JointCodeNumber.PN03200:
                         case JointCodeNumber.CM66:
-                        case JointCodeNumber.EN1993_1_8:
-                        case JointCodeNumber.EN1993_PN:
-                        case JointCodeNumber.EN1998_1:
-                        case JointCodeNumber.EN1998_PN:
+                        case JointCodeNumber.EURO:
+                        case JointCodeNumber.EURO2004_POL:
+                        case JointCodeNumber.EURO2004:
+                        case JointCodeNumber.EURO2004_FRA:
                             ThisMainExtension.CreateCodeParams();
                             ThisMainExtension.UpdateTitleAndDialogs();
                             ThisMainExtension.ApplyCodeParamsData();
@@ -2309,7 +2309,7 @@ namespace RobotIntegration
                 {
                     RobotDataManagers.LoadSteelMaterials(ref ThisData.Global.availableMaterials, GetApplication());
                     RobotDataManagers.LoadConcreteMaterials(ref ThisData.Global.availableConcrets, GetApplication());
-                    ThisMainExtension.RefreshControls();
+                    ThisMainExtension.SetAllDialogs();
                 }
                 else if (name == "RASS:UnitsChanged")
                 {
@@ -2317,7 +2317,7 @@ namespace RobotIntegration
                 }
                 else if (name == "RASS:UpdateJointsNoName")
                 {
-                    ThisMainExtension.Column().Joints().UpdateJointsNoName();
+                    ThisMainExtension.Column.GetJointNoName().UpdateJointsNoName();
                 }
             }
             return false;

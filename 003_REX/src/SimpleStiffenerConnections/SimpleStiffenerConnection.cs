@@ -1,7 +1,7 @@
 using System;
 using ConnectionBase;
 using FoundationPlateConnections;
-using SteelConnections2;
+using SteelConnections;
 using REX.Common.Geometry;
 using REX.Common.Revit.Steel.Connections;
 
@@ -28,7 +28,7 @@ namespace SimpleStiffenerConnections
         /// </summary>
         public double GetLevel()
         {
-            return connection.Anchors.GetLevel() + connection.Anchors.Plate.thick;
+            return connection.Anchors.GetElevation() + connection.Anchors.DownPlate().thick;
         }
         internal REXSolid CreateSimpleStiffSolid()
         {
@@ -44,7 +44,7 @@ namespace SimpleStiffenerConnections
             REXxyz dirl = new REXxyz(1.0, 0.0);
             REXxyz dirh = new REXxyz(0.0, 0.0, 1.0);
             REXxyz dirlsec = new REXxyz(0.0, 1.0, 0.0);
-            REXSolid giveRectCombinSolid = connection.Ribs.GiveRectCombinSolid(ptLeft, dirl, dirh, dirlsec, lz, SimpleStiff.height);
+            REXSolid giveRectCombinSolid = connection.Ribs.BuildStiffenerSolid(ptLeft, dirl, dirh, dirlsec, lz, SimpleStiff.height);
             if (giveRectCombinSolid != null)
             {
                 solidCompound.AddSolid(giveRectCombinSolid);
@@ -53,7 +53,7 @@ namespace SimpleStiffenerConnections
             ptLeft.y = -thic;
             // Flipping the x direction mirrors the first stiffener onto the opposite face.
             dirl.x = -dirl.x;
-            giveRectCombinSolid = connection.Ribs.GiveRectCombinSolid(ptLeft, dirl, dirh, dirlsec, lz, SimpleStiff.height);
+            giveRectCombinSolid = connection.Ribs.BuildStiffenerSolid(ptLeft, dirl, dirh, dirlsec, lz, SimpleStiff.height);
             if (giveRectCombinSolid != null)
             {
                 solidCompound.AddSolid(giveRectCombinSolid);
@@ -82,7 +82,7 @@ namespace SimpleStiffenerConnections
             REXxyz dirh = new REXxyz(0.0, 0.0, 1.0);
             // The start point is moved back by half the thickness across the diagonal so the plate
             // is centred on the corner line.
-            REXSolid giveRectCombinSolid = connection.Ribs.GiveRectCombinSolid(new REXxyz(ly - dirl.x * thic, lz - dirl.y * thic, GetLevel()), ptLeft, dirh, dirl, hor_len, SimpleStiff.height);
+            REXSolid giveRectCombinSolid = connection.Ribs.BuildStiffenerSolid(new REXxyz(ly - dirl.x * thic, lz - dirl.y * thic, GetLevel()), ptLeft, dirh, dirl, hor_len, SimpleStiff.height);
          
             if (giveRectCombinSolid != null)
             {
@@ -91,21 +91,21 @@ namespace SimpleStiffenerConnections
             // This vector has no z part, unlike the other corners.
             ptLeft = new REXxyz(-ly, lz).GetUnitVector();
             dirl = new REXxyz(lz, ly, 0.0).GetUnitVector();
-            giveRectCombinSolid = connection.Ribs.GiveRectCombinSolid(new REXxyz(-ly - dirl.x * thic, lz - dirl.y * thic, GetLevel()), ptLeft, dirh, dirl, hor_len, SimpleStiff.height);
+            giveRectCombinSolid = connection.Ribs.BuildStiffenerSolid(new REXxyz(-ly - dirl.x * thic, lz - dirl.y * thic, GetLevel()), ptLeft, dirh, dirl, hor_len, SimpleStiff.height);
             if (giveRectCombinSolid != null)
             {
                 solidCompound.AddSolid(giveRectCombinSolid);
             }
             ptLeft = new REXxyz(-ly, -lz, 0).GetUnitVector();
             dirl = new REXxyz(-lz, ly, 0.0).GetUnitVector();
-            giveRectCombinSolid = connection.Ribs.GiveRectCombinSolid(new REXxyz(-ly - dirl.x * thic, -lz - dirl.y * thic, GetLevel()), ptLeft, dirh, dirl, hor_len, SimpleStiff.height);
+            giveRectCombinSolid = connection.Ribs.BuildStiffenerSolid(new REXxyz(-ly - dirl.x * thic, -lz - dirl.y * thic, GetLevel()), ptLeft, dirh, dirl, hor_len, SimpleStiff.height);
             if (giveRectCombinSolid != null)
             {
                 solidCompound.AddSolid(giveRectCombinSolid);
             }
             ptLeft = new REXxyz(ly, -lz, 0).GetUnitVector();
             dirl = new REXxyz(lz, ly, 0.0).GetUnitVector();
-            giveRectCombinSolid = connection.Ribs.GiveRectCombinSolid(new REXxyz(ly - dirl.x * thic, -lz - dirl.y * thic, GetLevel()), ptLeft, dirh, dirl, hor_len, SimpleStiff.height);
+            giveRectCombinSolid = connection.Ribs.BuildStiffenerSolid(new REXxyz(ly - dirl.x * thic, -lz - dirl.y * thic, GetLevel()), ptLeft, dirh, dirl, hor_len, SimpleStiff.height);
             if (giveRectCombinSolid != null)
             {
                 solidCompound.AddSolid(giveRectCombinSolid);
@@ -121,10 +121,10 @@ namespace SimpleStiffenerConnections
             REXCompoundSolid one = new REXCompoundSolid();
             switch (SimpleStiff.subType)
             {
-                case REX.DSteelConnColumnB.Data.StiffParams.SubTypes.simple://条形加劲肋
+                case REX.DSteelConnColumnB.Data.StiffParams.SubTypes.Variant0://条形加劲肋
                     one.AddSolid(CreateSimpleStiffSolid());
                     break;
-                case REX.DSteelConnColumnB.Data.StiffParams.SubTypes.zshaped://角钢加焊接钢板加劲肋
+                case REX.DSteelConnColumnB.Data.StiffParams.SubTypes.Variant1://角钢加焊接钢板加劲肋
                     one.AddSolid(CreateCornerStiffSolid());
                     break;
                 default:

@@ -6,7 +6,7 @@ using REX.ContentGenerator.Geometry;
 using REX.ContentGenerator.Families;
 using REX.Common.Revit.Steel.Connections;
 using ConnectionBase;
-using SteelConnections2;
+using SteelConnections;
 
 namespace SteelAngleConnections
 {
@@ -37,7 +37,7 @@ namespace SteelAngleConnections
         /// </summary>
         public bool BoltPar(out double Diam, out double Diag, out double H)
         {
-            REX.ContentGenerator.Families.REXFamilyType_Bolt bt = connection.docgen.Settings.BoltSettings.GetBoltType(Angles.diam);
+            REX.ContentGenerator.Families.REXFamilyType_Bolt bt = connection.Extension.RevitFactoryAccess.GetSettings().GetBolt(Angles.diam);
 
             Diam = 0;
             Diag = 0;
@@ -65,7 +65,7 @@ namespace SteelAngleConnections
 
         public double BaseHeight()
         {
-            double zdim = connection.Anchors.Height + connection.Anchors.Plate.thick;
+            double zdim = connection.Anchors.GetElevation() + connection.Anchors.DownPlate().thick;
             return zdim;
         }
 
@@ -86,7 +86,7 @@ namespace SteelAngleConnections
             double headHY = (2 * Angles.section.Dimens.tf + connection.ColumnData.Column.Dimens.tw) + 2*headH;
 
             REX.Common.Revit.Steel.Connections.Bolt b = new REX.Common.Revit.Steel.Connections.Bolt(headDiag, headH, diam, headHY, diam, headH, 
-                (2 * Angles.section.Dimens.tf + connection.ColumnData.Column.Dimens.tw), org, dirY, REX.Common.Revit.Steel.Connections.EBoltAlign.ALIGNED_HEAD_WITH_Y);
+                (2 * Angles.section.Dimens.tf + connection.ColumnData.Column.Dimens.tw), org, dirY, REX.Common.Revit.Steel.Connections.EBoltAlign.Bottom);
 
 
             return b.GetSolid();
@@ -98,7 +98,7 @@ namespace SteelAngleConnections
 
             // Only the first contour of the catalog shape is extruded, so any inner contours are
             // ignored.
-            Contour_Section cShape = connection.docgen.Settings.GetCompoundShape(Angles.section.name);
+            Contour_Section cShape = connection.Extension.RevitFactoryAccess.GetSectionContour(Angles.section.name);
 
             if (cShape == null || cShape.Shape == null || cShape.Shape.Count<1)
                 return null;

@@ -4,7 +4,7 @@ using Autodesk.REX.Controls.Common;
 using ColumnBaseJoint;
 using ConnectionEditing;
 using REX.Common;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 
 namespace SteelColumnCodeParams
 {
@@ -88,7 +88,7 @@ namespace SteelColumnCodeParams
 			this.SetDialog_Common();
 			// Robot path: the length box is editable only when Robot reports a joint connection in
 			// edit mode; a null connection or any other definition type locks it.
-			RobotOM.IRJointConnectionInfo rjconn = ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess().elUqMkkuq();
+			RobotOM.IRJointConnectionInfo rjconn = ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess.GetConnectionInfo();
 			this.LcEditBox.Enabled = (rjconn != null && rjconn.DefType == RobotOM.IRJointConnectionDefType.I_RJCD_EDIT);
 		}
 

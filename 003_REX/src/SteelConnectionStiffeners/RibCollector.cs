@@ -1,6 +1,6 @@
 using REX.Common.Revit.Steel.Connections; // IConnectElement
 using G3D	= REX.Common.Geometry;
-using REX.DSteelConnColumnB.Data;
+using static REX.DSteelConnColumnB.Data;
 
 namespace SteelConnectionStiffeners
 {
@@ -75,8 +75,8 @@ namespace SteelConnectionStiffeners
 		/// </summary>
 		public double CalcXms()
 		{
-			return base.connection.Anchors.b0Isft2cE()
-				+ base.connection.Anchors.lfCfeNcBE().thick;
+			return base.connection.Anchors.GetElevation()
+				+ base.connection.Anchors.DownPlate().thick;
 		}
 
 		#region functions
@@ -109,7 +109,7 @@ namespace SteelConnectionStiffeners
 			xtr.LineToX(c);
             // True gives a plain c by h rectangle (+c, +h, -c, -h back to ss). Otherwise the outer
             // top corner is cut using SimpleStiff sizes, even for complex stiffeners.
-            if (base.connection.Checks.KD9y9QTeE() == true)
+            if (base.connection.Checks.GetIsUpperPlate() == true)
 			{
 				xtr.LineToY(h);
 				xtr.LineToX(-c);
@@ -246,32 +246,32 @@ namespace SteelConnectionStiffeners
             // Pinned bases read SimpleStiff.subType, and others read pinnComplStiffType. Both are
             // compared as PinnComplStiffTypes values, and each letter adds its set: x top, y web,
             // bf four-side.
-            int stiffType = base.connection.ColumnData.Global.columnBaseType == CBGlobalParams.ColumnBaseType.pinned 
+            int stiffType = base.connection.ColumnData.Global.columnBaseType == ColumnBaseType.PINNED 
                             ? (int)this.SimpleStiff.subType : (int)base.connection.ColumnData.BaseStiffTypes.pinnComplStiffType;
             switch (stiffType)
             {
-                case (int)BaseStiffTypesParams.PinnComplStiffTypes.x:
+                case (int)BaseStiffTypesParams.PinnComplStiffTypes.LRdiag:
                     sld.AddSolid(BuildTopStiffeners());
                     break;
-                case (int)BaseStiffTypesParams.PinnComplStiffTypes.y:
+                case (int)BaseStiffTypesParams.PinnComplStiffTypes.Ldiag:
                     sld.AddSolid(BuildWebStiffeners());
                     break;
-                case (int)BaseStiffTypesParams.PinnComplStiffTypes.bf:
+                case (int)BaseStiffTypesParams.PinnComplStiffTypes.Rdiag:
                     sld.AddSolid(BuildFourSideStiffeners());
                     break;
-                case (int)BaseStiffTypesParams.PinnComplStiffTypes.xy:
+                case (int)BaseStiffTypesParams.PinnComplStiffTypes.LRI:
                     sld.AddSolid(BuildTopStiffeners());
                     sld.AddSolid(BuildWebStiffeners());
                     break;
-                case (int)BaseStiffTypesParams.PinnComplStiffTypes.xbf:
+                case (int)BaseStiffTypesParams.PinnComplStiffTypes.RI:
                     sld.AddSolid(BuildTopStiffeners());
                     sld.AddSolid(BuildFourSideStiffeners());
                     break;
-                case (int)BaseStiffTypesParams.PinnComplStiffTypes.ybf:
+                case (int)BaseStiffTypesParams.PinnComplStiffTypes.LI:
                     sld.AddSolid(BuildWebStiffeners());
                     sld.AddSolid(BuildFourSideStiffeners());
                     break;
-                case (int)BaseStiffTypesParams.PinnComplStiffTypes.xybf:
+                case (int)BaseStiffTypesParams.PinnComplStiffTypes.none:
                     sld.AddSolid(BuildTopStiffeners());
                     sld.AddSolid(BuildWebStiffeners());
                     sld.AddSolid(BuildFourSideStiffeners());

@@ -8,7 +8,7 @@ using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
 using REX.Common.Engine.Controls;
 using REX.Common.Steel.Connections;
-using REX.DSteelConnColumnB.Data;
+using static REX.DSteelConnColumnB.Data;
 using REX.DSteelConnColumnB.Properties;
 
 namespace SteelConnectionWelds
@@ -422,8 +422,8 @@ namespace SteelConnectionWelds
 
 			// The additional plate weld is offered only for the axial rigid codes, plain or
 			// seismic.
-			if ((JointCodeNumber.AXIAL_RIGID_COLUMN_JOINT == code) 
-			    || (JointCodeNumber.SEISMIC_AXIAL_RIGID_COLUMN_JOINT == code))
+			if ((JointCodeNumber.EURO == code) 
+			    || (JointCodeNumber.CM66 == code))
 			{
 				AddPlateCheckBox.Enabled = true;
 				// Setting Checked to the value it already has raises no CheckedChanged, so the
@@ -460,8 +460,8 @@ namespace SteelConnectionWelds
 			
 			//Parameters relating to pinned (hinge) column base.
 			if ((isPin) &&
-			    ((JointCodeNumber.AXIAL_RIGID_COLUMN_JOINT == code) ||
-			     (JointCodeNumber.SEISMIC_AXIAL_RIGID_COLUMN_JOINT == code)))
+			    ((JointCodeNumber.EURO == code) ||
+			     (JointCodeNumber.CM66 == code)))
 			{
 				BearningLabel.Visible = true;
 				abIndexLabel.Visible = true;
@@ -546,7 +546,7 @@ namespace SteelConnectionWelds
 				case IsPinnedQuery:
 					// Pinned is true only when the Robot joint kind equals Pinned; any other kind
 					// counts as fixed.
-					return (ColumnBaseConnection.JointKind.Pinned == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess().GetJointKind());
+					return (ColumnBaseConnection.JointKind.Pinned == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess.GetJointKind());
 					
 				default:
 					break;
@@ -591,7 +591,7 @@ namespace SteelConnectionWelds
 			}
 			
 			//Setting logic.
-			if ((ThisData.BaseStiffTypes.stiffType != BaseStiffTypesParams.StiffTypes.no) ||
+			if ((ThisData.BaseStiffTypes.stiffType != BaseStiffTypesParams.StiffTypes.none) ||
 			    ((BaseStiffTypesParams.PinnCompls.welds == ThisData.BaseStiffTypes.pinnCompl) && 
 			     (BaseStiffTypesParams.PinnComplStiffTypes.none != ThisData.BaseStiffTypes.pinnComplStiffType)))
 			{
@@ -620,8 +620,8 @@ namespace SteelConnectionWelds
 			
 			//Setting logic.
 			if ((isPin) && (BaseStiffTypesParams.PinnCompls.welds == ThisData.BaseStiffTypes.pinnCompl) && 
-			    ((JointCodeNumber.AXIAL_RIGID_COLUMN_JOINT == code) || 
-			     (JointCodeNumber.SEISMIC_AXIAL_RIGID_COLUMN_JOINT == code)))
+			    ((JointCodeNumber.EURO == code) || 
+			     (JointCodeNumber.CM66 == code)))
 			{
 				BearningLabel.Enabled = true;
 				abIndexLabel.Enabled = true;
@@ -671,7 +671,7 @@ namespace SteelConnectionWelds
 		{
 			//Change image on the assumption of wedges.
 			//Setting logic.
-			if ((ThisData.BaseStiffTypes.stiffType != BaseStiffTypesParams.StiffTypes.no) ||
+			if ((ThisData.BaseStiffTypes.stiffType != BaseStiffTypesParams.StiffTypes.none) ||
 			    (ThisData.BaseStiffTypes.pinnCompl == BaseStiffTypesParams.PinnCompls.welds))
 			{
 				if (ThisData.Wedge.type == WedgeParams.Types.no)

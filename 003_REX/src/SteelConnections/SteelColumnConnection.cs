@@ -36,7 +36,7 @@ namespace SteelConnections
         public AnchorPlateElements.AnchorPlateConnectElement Gussets = null;
         public CleatModels.AnchorWasher Cleats = null;
         public Connections.ColumnBaseAnchors.AnchorBoltElement Angles = null;
-        public XuRdXws99Yb3VjX1H7Z.RibCollector Ribs = null;
+        public SteelConnectionStiffeners.RibCollector Ribs = null;
         public StiffenerConnections.StiffenerConnectElement Dimensions = null;
         public PinnedStiffenedConnections.PinnedStiffenedConnection Clearances = null;
         public SimpleStiffenerConnections.SimpleStiffenerConnection Materials = null;
@@ -82,7 +82,7 @@ namespace SteelConnections
             Gussets = new AnchorPlateElements.AnchorPlateConnectElement(this);
             Cleats = new CleatModels.AnchorWasher(this);
             Angles = new Connections.ColumnBaseAnchors.AnchorBoltElement(this);
-            Ribs = new XuRdXws99Yb3VjX1H7Z.RibCollector(this);
+            Ribs = new SteelConnectionStiffeners.RibCollector(this);
             Dimensions = new StiffenerConnections.StiffenerConnectElement(this);
             Clearances = new PinnedStiffenedConnections.PinnedStiffenedConnection(this);
             Materials = new SimpleStiffenerConnections.SimpleStiffenerConnection(this);

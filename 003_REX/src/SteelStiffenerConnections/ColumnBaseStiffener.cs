@@ -1,7 +1,7 @@
 using System;
 using System.Runtime.CompilerServices;
 
-using REX.DSteelConnColumnB.Data;
+using static REX.DSteelConnColumnB.Data;
 using REX.Common;
 using REX.Common.Geometry;
 using REX.Common.Revit.Steel.Connections;
@@ -12,7 +12,7 @@ namespace SteelStiffenerConnections {
 	/// top of the base plate.
 	/// </summary>
 	internal sealed class ColumnBaseStiffener : ConnectionBase.ConnectElementBase, IConnectElement {
-		public ColumnBaseStiffener(SteelConnections2.SteelColumnConnection conn)
+		public ColumnBaseStiffener(SteelConnections.SteelColumnConnection conn)
 			: base(conn) {
 			materialName = "Material - stiff simple";
 		}
@@ -25,7 +25,7 @@ namespace SteelStiffenerConnections {
 		/// thickness.
 		/// </summary>
 		public double GetStiffenerLevel() {
-			return base.connection.Anchors.GetBaseLevel() + base.connection.Anchors.GetBasePlate().thick;
+			return base.connection.Anchors.GetElevation() + base.connection.Anchors.DownPlate().thick;
 		}
 		/// <summary>
 		/// Places count ribs evenly around the column, starting at startAngle (in radians). For
@@ -50,7 +50,7 @@ namespace SteelStiffenerConnections {
 				// Starts at the column surface, shifted back half a thickness along the tangent so
 				// the plate is centred on the radial line.
 				REXxyz org = new REXxyz(radius * cos - dir3.x * halfThick, radius * sin - dir3.y * halfThick, GetStiffenerLevel());
-				REXSolid ribSolid = base.connection.Ribs.CreateRib(org, dir, dir2, dir3, ribLength, height);
+				REXSolid ribSolid = base.connection.Ribs.BuildStiffenerSolid(org, dir, dir2, dir3, ribLength, height);
 				// Ribs that come back null are left out; the compound may end up empty.
 				if (null != ribSolid) {
 					compoundSolid.AddSolid(ribSolid);

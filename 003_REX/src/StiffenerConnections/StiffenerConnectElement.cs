@@ -1,6 +1,6 @@
 using REX.Common.Geometry;
 using REX.Common.Revit.Steel.Connections;
-using REX.DSteelConnColumnB.Data;
+using static REX.DSteelConnColumnB.Data;
 
 namespace StiffenerConnections
 {
@@ -10,7 +10,7 @@ namespace StiffenerConnections
 	/// </summary>
 	internal sealed class StiffenerConnectElement : ConnectionBase.ConnectElementBase, IConnectElement
 	{
-		public StiffenerConnectElement(SteelConnections2.SteelColumnConnection conn) : base(conn)
+		public StiffenerConnectElement(SteelConnections.SteelColumnConnection conn) : base(conn)
 		{
 			this.materialName = "Material - stiff trapezoid";
 		}
@@ -67,7 +67,7 @@ namespace StiffenerConnections
 		/// </summary>
 		public double GetBaseLevel()
 		{
-			return base.connection.Anchors.GetBaseLevel() + base.connection.Anchors.GetParameters().thick;
+			return base.connection.Anchors.GetElevation() + base.connection.Anchors.DownPlate().thick;
 		}
 
 		/// <summary>
@@ -89,7 +89,7 @@ namespace StiffenerConnections
 			rexextrusion.StartContour(rexxyz, new REXxyz(), rexxyz2, rexxyz3, rexxyz4);
 			// Rectangular checks give a plain rectangle; otherwise each end rises to the vertical
 			// cut and then slopes to the flat top.
-			if (base.connection.Checks.IsRectangular())
+			if (base.connection.Checks.GetIsUpperPlate())
 			{
 				rexextrusion.LineToY(this.GetStiffHeight());
 				rexextrusion.LineToX(num);
@@ -155,7 +155,7 @@ namespace StiffenerConnections
 			REXxyz dirZ = new REXxyz(0.0, 1.0, 0.0);
 			double length = 0.5 * (this.GetStiffLength() - base.connection.ColumnData.Column.Dimens.h);
 			double height = this.GetStiffHeight();
-			REXSolid rexsolid = base.connection.Ribs.BuildRibSolid(rexxyz, dirX, dirY, dirZ, length, height);
+			REXSolid rexsolid = base.connection.Ribs.BuildStiffenerSolid(rexxyz, dirX, dirY, dirZ, length, height);
 			if (rexsolid != null)
 			{
 				rexcompoundSolid.AddSolid(rexsolid);
@@ -164,7 +164,7 @@ namespace StiffenerConnections
 			rexxyz.y = -num2;
 			// Mirrors the second rib to run in -X from the other flange tip.
 			dirX.x = -dirX.x;
-			rexsolid = base.connection.Ribs.BuildRibSolid(rexxyz, dirX, dirY, dirZ, length, height);
+			rexsolid = base.connection.Ribs.BuildStiffenerSolid(rexxyz, dirX, dirY, dirZ, length, height);
 			if (rexsolid != null)
 			{
 				rexcompoundSolid.AddSolid(rexsolid);
@@ -189,7 +189,7 @@ namespace StiffenerConnections
 			double length = 0.5 * (this.GetTrapezoidStiff().width - base.connection.ColumnData.Column.Dimens.bf - this.GetStiffThickness());
 			double height = this.GetStiffHeight();
 			REXCompoundSolid rexcompoundSolid = new REXCompoundSolid();
-			REXSolid rexsolid = base.connection.Ribs.BuildRibSolid(rexxyz, dirX, dirY, dirZ, length, height);
+			REXSolid rexsolid = base.connection.Ribs.BuildStiffenerSolid(rexxyz, dirX, dirY, dirZ, length, height);
 			if (rexsolid != null)
 			{
 				rexcompoundSolid.AddSolid(rexsolid);
@@ -198,7 +198,7 @@ namespace StiffenerConnections
 			rexxyz.y = -num2;
 			dirX.y = -dirX.y;
 			dirZ.x = -dirZ.x;
-			rexsolid = base.connection.Ribs.BuildRibSolid(rexxyz, dirX, dirY, dirZ, length, height);
+			rexsolid = base.connection.Ribs.BuildStiffenerSolid(rexxyz, dirX, dirY, dirZ, length, height);
 			if (rexsolid != null)
 			{
 				rexcompoundSolid.AddSolid(rexsolid);
@@ -221,28 +221,28 @@ namespace StiffenerConnections
 			double length = 0.5 * (this.GetTrapezoidStiff().width - base.connection.ColumnData.Column.Dimens.bf - this.GetStiffThickness());
 			double height = this.GetStiffHeight();
 			REXCompoundSolid rexcompoundSolid = new REXCompoundSolid();
-			REXSolid rexsolid = base.connection.Ribs.BuildRibSolid(rexxyz, dirX, dirY, dirZ, length, height);
+			REXSolid rexsolid = base.connection.Ribs.BuildStiffenerSolid(rexxyz, dirX, dirY, dirZ, length, height);
 			if (rexsolid != null)
 			{
 				rexcompoundSolid.AddSolid(rexsolid);
 			}
 			rexxyz.x = -num;
 			dirZ.x = 1.0;
-			rexsolid = base.connection.Ribs.BuildRibSolid(rexxyz, dirX, dirY, dirZ, length, height);
+			rexsolid = base.connection.Ribs.BuildStiffenerSolid(rexxyz, dirX, dirY, dirZ, length, height);
 			if (rexsolid != null)
 			{
 				rexcompoundSolid.AddSolid(rexsolid);
 			}
 			rexxyz.y = -num2;
 			dirX.y = -1.0;
-			rexsolid = base.connection.Ribs.BuildRibSolid(rexxyz, dirX, dirY, dirZ, length, height);
+			rexsolid = base.connection.Ribs.BuildStiffenerSolid(rexxyz, dirX, dirY, dirZ, length, height);
 			if (rexsolid != null)
 			{
 				rexcompoundSolid.AddSolid(rexsolid);
 			}
 			rexxyz.x = num;
 			dirZ.x = -1.0;
-			rexsolid = base.connection.Ribs.BuildRibSolid(rexxyz, dirX, dirY, dirZ, length, height);
+			rexsolid = base.connection.Ribs.BuildStiffenerSolid(rexxyz, dirX, dirY, dirZ, length, height);
 			if (rexsolid != null)
 			{
 				rexcompoundSolid.AddSolid(rexsolid);

@@ -2,9 +2,9 @@ namespace TrapezoidConnections
 {
 	using REX.Common.Geometry;
 	using REX.Common.Revit.Steel.Connections;
-	using REX.DSteelConnColumnB.Data;
+	using static REX.DSteelConnColumnB.Data;
 	using ConnectionBase;
-	using SteelConnections2;
+	using SteelConnections;
 	
 	/// <summary>
 	/// Builds the trapezoid stiffener geometry; which solids are produced depends on the stiffener
@@ -25,7 +25,7 @@ namespace TrapezoidConnections
 
 		internal REXSolid GetSingleTrapezoidSolid()
 		{
-			return connection.Dimensions.SGQOc1XuQ();
+			return connection.Dimensions.BuildFlangeStiffeners();
 		}
 
 		/// <summary>
@@ -34,8 +34,8 @@ namespace TrapezoidConnections
 		internal REXSolid GetTrapezoidSolids()
 		{
 			REXCompoundSolid rEXCompoundSolid = new REXCompoundSolid();
-			rEXCompoundSolid.AddSolid(connection.Dimensions.SGQOc1XuQ());
-			rEXCompoundSolid.AddSolid(connection.Dimensions.wtZJx5olD());
+			rEXCompoundSolid.AddSolid(connection.Dimensions.BuildFlangeStiffeners());
+			rEXCompoundSolid.AddSolid(connection.Dimensions.BuildWebStiffeners());
 			return rEXCompoundSolid;
 		}
 

@@ -60,7 +60,7 @@ namespace UiControlHelpers
                     l.ForeColor = enabled ? System.Drawing.SystemColors.ControlText : System.Drawing.SystemColors.ControlDark;
                 }
 
-                ImageCombo.ImageComboBox usr = control as ImageCombo.ImageComboBox;
+                ImageComboControls.ImageComboBox usr = control as ImageComboControls.ImageComboBox;
                 if (usr != null)
                 {
                     usr.Enabled = enabled;

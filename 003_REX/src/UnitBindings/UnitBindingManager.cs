@@ -7,6 +7,7 @@ using REX.Common;
 
 using Autodesk.REX.Common;
 using Autodesk.REX.Controls;
+using Autodesk.REX.Controls.Common;
 using Autodesk.REX.Controls.CREXEditbox;
 
 namespace UnitBindings {

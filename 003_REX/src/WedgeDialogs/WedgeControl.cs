@@ -13,9 +13,10 @@ using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
 using ColumnBaseJoint;
 using ConnectionEditing;
-using ImageCombo;
+using ImageComboControls;
 using RobotIntegration;
 using Data = REX.DSteelConnColumnB.Data;
+using UserCtrlProfile = REX.DSteelConnColumnB.Resources.Dialogs.Revit.UserCtrlProfile;
 
 namespace WedgeDialogs
 {
@@ -100,7 +101,7 @@ namespace WedgeDialogs
 		{
 			SetLayout_Common();
 
-			userCtrlProfile.SetLayoutProfileControlB(ThisData.Wedge.section, OnSectionChanged);
+			userCtrlProfile.SetupDialog(ThisData.Wedge.section, OnSectionChanged);
 		}
 
 		protected override void SetDialog_Common()
@@ -147,7 +148,7 @@ namespace WedgeDialogs
 		{
 			SetDialog_Common();
 
-			ColumnBaseConnection tmp = ((ColumnBaseExtension)ThisExtension).RobotFactoryAccess();
+			ColumnBaseConnection tmp = ((ColumnBaseExtension)ThisExtension).RobotFactoryAccess;
 			userCtrlProfile.SetDialog(tmp.GetWedgeProfile(), tmp.GetConnectionInfo());
 
 			switch (ThisData.Wedge.type)
@@ -289,11 +290,11 @@ namespace WedgeDialogs
 		/// </summary>
 		private void OnSectionChanged()
 		{
-            if (ThisMainExtension.IsInterfaceType4())
+            if (ThisMainExtension.IsInterfaceType4)
             {
                 FillRobotLabel();
             }
-            else if (ThisMainExtension.IsInterfaceType1())
+            else if (ThisMainExtension.IsInterfaceType1)
             {
                 UpdateProfTypeName();
             }
@@ -313,8 +314,8 @@ namespace WedgeDialogs
 		
         private void UpdateProfTypeName()
         {
-            String profName = section.profileCombo.SelectedItem.ToString();
-            if (ThisMainExtension.RevitFactoryAccess().STILP.IsProfileL(profName))
+            String profName = section.GetSectionComboBox().SelectedItem.ToString();
+            if (ThisMainExtension.RevitFactoryAccess.GetSettings().IsProfileL(profName))
             {
                 ThisData.Wedge.profType = Data.WedgeParams.ProfTypes.prof_L;
             }
@@ -326,7 +327,7 @@ namespace WedgeDialogs
 
 		private void FillRobotLabel()
 		{
-			userCtrlProfile.sectionButton.Text = ((RobotOM.IRJointProfile)((ColumnBaseExtension)ThisExtension).RobotFactoryAccess().GetWedgeProfile()).Section;
+			userCtrlProfile.sectionButton.Text = ((RobotOM.IRJointProfile)((ColumnBaseExtension)ThisExtension).RobotFactoryAccess.GetWedgeProfile()).Section;
 		}
 
 		/// <summary>
@@ -365,7 +366,7 @@ namespace WedgeDialogs
 			}
 			SetAppearanceOptions();
 
-			((ColumnBaseExtension)ThisExtension).Welds().InvalidateBBox();
+			((ColumnBaseExtension)ThisExtension).Welds.RefreshWedgeState();
 		}
 
 		/// <summary>
@@ -395,12 +396,12 @@ namespace WedgeDialogs
 
 		private void FillMats()
 		{
-			section.materialCombo.Items.Clear();
-			section.materialCombo.Items.AddRange(ThisData.Global.availableMaterials);
+			section.GetMaterialComboBox().Items.Clear();
+			section.GetMaterialComboBox().Items.AddRange(ThisData.Global.availableMaterials);
 
-			section.profileCombo.Items.Clear();
-            section.FillCommonProfiles(ThisMainExtension.RevitFactoryAccess().STILP.GetSortedIprofiles().Keys.ToArray());
-            section.FillCommonProfiles(ThisMainExtension.RevitFactoryAccess().STILP.GetSortedLprofiles().Keys.ToArray());
+			section.GetSectionComboBox().Items.Clear();
+            section.AddSectionItems(ThisMainExtension.RevitFactoryAccess.GetSettings().GetSortedIprofiles().Keys.ToArray());
+            section.AddSectionItems(ThisMainExtension.RevitFactoryAccess.GetSettings().GetSortedLprofiles().Keys.ToArray());
 		}
 		
 		private void FillRobotMats()
@@ -492,10 +493,10 @@ namespace WedgeDialogs
 		/// </summary>
 		private void DisableMaterialGroup()
 		{
-			section.profileCombo.SelectedIndex = -1;
-			section.materialCombo.SelectedIndex = -1;
-			section.profileCombo.Enabled = false;
-			section.materialCombo.Enabled = false;
+			section.GetSectionComboBox().SelectedIndex = -1;
+			section.GetMaterialComboBox().SelectedIndex = -1;
+			section.GetSectionComboBox().Enabled = false;
+			section.GetMaterialComboBox().Enabled = false;
 		}
 
 		private void DisableRobotControls()
@@ -516,10 +517,10 @@ namespace WedgeDialogs
 		{
 			// A cross of plates needs a material but no rolled profile, so only the material combo
 			// stays active.
-			section.profileCombo.SelectedIndex = -1;
-			section.profileCombo.Enabled = false;
-			section.materialCombo.Enabled = true;
-			section.SetSelectedMaterial(ThisData.Wedge.section.materialName);
+			section.GetSectionComboBox().SelectedIndex = -1;
+			section.GetSectionComboBox().Enabled = false;
+			section.GetMaterialComboBox().Enabled = true;
+			section.SelectMaterial(ThisData.Wedge.section.materialName);
 		}
 		
 		private void EnableRobotXControls()
@@ -541,10 +542,10 @@ namespace WedgeDialogs
 
 		private void ShowUserCtrlWithGroup()
 		{
-			section.profileCombo.Enabled = true;
-			section.materialCombo.Enabled = true;
-			section.SetSelectedMaterial(ThisData.Wedge.section.materialName);
-			section.SetSelectedProfile(ThisData.Wedge.section.name);
+			section.GetSectionComboBox().Enabled = true;
+			section.GetMaterialComboBox().Enabled = true;
+			section.SelectMaterial(ThisData.Wedge.section.materialName);
+			section.SelectSection(ThisData.Wedge.section.name);
 		}
 
 		private void EnableRobotControls()
@@ -592,7 +593,7 @@ namespace WedgeDialogs
 			this.hwLabel = new System.Windows.Forms.Label();
 			this.sectionPanel = new System.Windows.Forms.Panel();
 			this.TypeLabel = new System.Windows.Forms.Label();
-			this.TypeComboBoxImage = new ImageCombo.ImageComboBox();
+			this.TypeComboBoxImage = new ImageComboControls.ImageComboBox();
 			this.ThickBox = new Autodesk.REX.Controls.REXEditBox();
 			this.bwEditBox = new Autodesk.REX.Controls.REXEditBox();
 			this.lwEditBox = new Autodesk.REX.Controls.REXEditBox();
@@ -841,7 +842,7 @@ namespace WedgeDialogs
 		private REX.Common.Engine.Controls.REXIndexLabel bwIndexLabel;
 		private REX.Common.Engine.Controls.REXIndexLabel lwIndexLabel;
 		private System.Windows.Forms.Label TypeLabel;
-		private ImageCombo.ImageComboBox TypeComboBoxImage;
+		private ImageComboControls.ImageComboBox TypeComboBoxImage;
 		public Autodesk.REX.Controls.REXEditBox ThickBox;
 		private System.Windows.Forms.ImageList imageList1;
 		private System.Windows.Forms.Panel sectionPanel;

@@ -8,7 +8,7 @@ using REX.Common.Revit.Geometry;
 using REX.Common.Revit.Steel.Connections;
 using REX.ContentGenerator.Geometry;
 using ConnectionBase;
-using SteelConnections2;
+using SteelConnections;
 using WedgeParams = REX.DSteelConnColumnB.Data.WedgeParams;
 
 
@@ -122,7 +122,7 @@ namespace WedgeElements
         {
             REXExtrusion solid = new REXExtrusion( Wedge.length, false );
 
-            Contour_Section section = connection.m_Control.m_gs.GetRollSectionByName( Wedge.section.name );
+            Contour_Section section = connection.Extension.RevitFactoryAccess.GetSectionContour( Wedge.section.name );
             // Returns null if the section is unknown or has no shape or no contour elements.
             if( null == section || ( null == section.Shape ) || ( 1 > section.Shape.Count ) )
             {
@@ -153,7 +153,7 @@ namespace WedgeElements
                                 solid.StartContour( startPoint, arc.Start, xaxis, yaxis, normal );
                                 isFirst = true;
                             }
-                            solid.ArcTo( arc.End, arc.GetMiddlePoint( ECoords.XYZ ) );
+                            solid.ArcTo( arc.End, arc.GetMiddlePoint() );
                         }
                         break;
                     case EContElemType.Line:
@@ -181,7 +181,7 @@ namespace WedgeElements
                 return null;
 
             REXSolid solid = null;
-            if( WedgeParams.Types.roll_section == Wedge.type )
+            if( WedgeParams.Types.prof == Wedge.type )
             {
                 solid = GetSolidFromSection();
             }

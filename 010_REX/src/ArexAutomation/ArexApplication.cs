@@ -1,6 +1,6 @@
 using System;
 using Autodesk.REX.Common;
-using yLv8r0qpP89NB9m7bCh;
+using Logging;
 
 namespace ArexAutomation
 {

@@ -9,7 +9,13 @@ namespace ModeDefinitions
         {
             Disabled,
             Enabled,
-            Automatic
+            Automatic,
+            // Bitness of the process: a 32-bit process creates COM objects in process (external
+            // activation disabled), a 64-bit one through the external server (enabled).
+            X86 = Disabled,
+            X64 = Enabled,
+            REXBit_x64 = Enabled,
+            External = Enabled
         }
     }
 }

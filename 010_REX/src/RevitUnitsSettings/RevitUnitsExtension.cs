@@ -98,8 +98,8 @@ namespace RevitUnitsSettings
             }
             catch (Exception E)
             {
-                yLv8r0qpP89NB9m7bCh.Logger.WriteLine("");
-                yLv8r0qpP89NB9m7bCh.Logger.Log(yLv8r0qpP89NB9m7bCh.Logger.LogSeverity.EXC, "Setting unit exception!: " + e.Name, E);
+                Logging.Logger.WriteLine("");
+                Logging.Logger.Log(Logging.Logger.LogSeverity.EXC, "Setting unit exception!: " + e.Name, E);
             }
         }
 

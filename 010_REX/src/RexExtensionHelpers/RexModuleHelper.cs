@@ -321,7 +321,7 @@ namespace RexExtensionHelpers
 					if (text2 != null)
 					{
 						text2 = text2.Replace("%vern", application.GetVersion(REXVersionType.VER_PRODUCT));
-						text2 = text2.Replace("%verc", s2xPJh7IqbJYqhkZc9A.VersionFormatter.apc(application.GetType().Assembly.GetName().Version, true));
+						text2 = text2.Replace("%verc", Versioning.VersionFormatter.FormatVersion(application.GetType().Assembly.GetName().Version, true));
 						// Stored texts carry a literal backslash-n sequence, which is turned into
 						// real line breaks here.
 						text2 = text2.Replace("\\n", "\n");
@@ -370,7 +370,7 @@ namespace RexExtensionHelpers
 					if (text != null)
 					{
 						text = text.Replace("%verp", rEXExtensionSettingsContext.MinVersion);
-						text = text.Replace("%vere", s2xPJh7IqbJYqhkZc9A.VersionFormatter.apc(context.Product.Version, true));
+						text = text.Replace("%vere", Versioning.VersionFormatter.FormatVersion(context.Product.Version, true));
 						text = text.Replace("\\n", "\n");
 						MessageBox.Show(context.Control.Parent, text, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 					}

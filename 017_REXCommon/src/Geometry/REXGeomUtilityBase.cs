@@ -4,6 +4,7 @@ using Autodesk.Common;
 
 namespace REX.Common.Geometry
 {
+    using Math = System.Math;
     public class REXGeomUtilityBase
     {
         /// <summary>

@@ -8,24 +8,35 @@ namespace REX.Common.Geometry
     WITH_PROBABLE_ARC
   }
 
+  // The callers spell the members in several ways; every spelling is kept, with equal values.
   public enum ESolidType
   {
     extrusion=0,
     sweep,
     blend,
-    compound
+    compound,
+    Extrusion = extrusion,
+    Sweep = sweep,
+    Blend = blend,
+    CompoundSolid = compound
   }
 
   public enum ESweepElem
   {
     profile=0,
-    path
+    path,
+    Profile = profile,
+    Path = path
   }
 
   public enum ESectionPosition
   {
     start=0,
-    end
+    end,
+    Start = start,
+    FirstSection = start,
+    End = end,
+    SecondSection = end
   };
 
   public enum EContElemType
@@ -33,7 +44,12 @@ namespace REX.Common.Geometry
     contour=0,
     line,
     circle,
-    arc
+    arc,
+    Line = line,
+    LINE = line,
+    Circle = circle,
+    Arc = arc,
+    ARC = arc
   }
 
   /// <summary>

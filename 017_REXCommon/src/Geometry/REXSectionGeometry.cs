@@ -4,6 +4,7 @@ using System.Linq;
 
 namespace REX.Common.Geometry
 {
+    using Math = System.Math;
     /// <summary>
     /// defines the function of Section's Geometry;
     /// calculates the section's type;

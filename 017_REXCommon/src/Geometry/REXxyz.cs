@@ -4,6 +4,7 @@ using System.Security.Permissions;
 
 namespace REX.Common.Geometry
 {
+    using Math = System.Math;
     /// <summary>
     /// Serialization stores only x, y and z; Tag is not written and is null after deserializing.
     /// </summary>

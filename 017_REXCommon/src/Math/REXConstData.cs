@@ -2,6 +2,7 @@ using System;
 
 namespace REX.Common.Math
 {
+    using Math = System.Math;
     internal static class REXConstData
     {
         /// <summary>

@@ -4,6 +4,7 @@ using REX.Common.Geometry;
 
 namespace REX.Common.Math
 {
+    using Math = System.Math;
     /// <summary>
     /// An edge between two points, carrying a list of distinct inner points that can be ordered
     /// from Start towards End; most geometry here uses only x and y.

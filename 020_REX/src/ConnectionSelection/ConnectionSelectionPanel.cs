@@ -8,7 +8,7 @@ namespace ConnectionSelection
 	using System;
 	using System.Drawing;
 	using System.Windows.Forms;
-	using WMcmsjwEpYFZoWZSBA;
+	using ImageComboControls;
 	
 	internal partial class ConnectionSelectionPanel
 	{

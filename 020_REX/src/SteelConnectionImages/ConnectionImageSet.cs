@@ -6,7 +6,7 @@ namespace SteelConnectionImages
 	using System.Drawing;
 	using System.Resources;
 	using System.Windows.Forms;
-	using WMcmsjwEpYFZoWZSBA;
+	using ImageComboControls;
 	
 	/// <summary>
 	/// Holds the six connection thumbnails and the set of background diagrams for one seat side.

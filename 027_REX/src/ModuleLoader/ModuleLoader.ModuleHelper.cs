@@ -223,9 +223,9 @@ namespace ModuleLoader
 			if (File.Exists(text))
 			{
 				// Each module path is recorded once so it can be used later for resolution.
-				if (!ExtensionPathRegistry.ModulePaths.Contains(modulePath))
+				if (!App.Resolving.AssemblyResolver.extraSearchPaths.Contains(modulePath))
 				{
-					ExtensionPathRegistry.ModulePaths.Add(modulePath);
+					App.Resolving.AssemblyResolver.extraSearchPaths.Add(modulePath);
 				}
 				Autodesk.REX.Common.REXApplicationInstance rEXApplicationInstance = new Autodesk.REX.Common.REXApplicationInstance();
 				// Loading succeeds only when the dll exposes the type
@@ -365,7 +365,7 @@ namespace ModuleLoader
 			{
 				if (flag)
 				{
-					string text = MessageTextProvider.GetText(REX_Application.GetExtension().System.SystemBase, "REXMainContextBadVersion");
+					string text = RexResources.ResourceKeys.GetText(REX_Application.GetExtension().System.SystemBase, "REXMainContextBadVersion");
 					if (text != null)
 					{
 						text = text.Replace("%verp", rEXExtensionSettingsContext.MinVersion);
@@ -376,7 +376,7 @@ namespace ModuleLoader
 				}
 				else
 				{
-					string text2 = MessageTextProvider.GetText(REX_Application.GetExtension().System.SystemBase, "REXMainContextNotSupported");
+					string text2 = RexResources.ResourceKeys.GetText(REX_Application.GetExtension().System.SystemBase, "REXMainContextNotSupported");
 					if (text2 != null)
 					{
 						text2 = text2.Replace("\\n", "\n");

@@ -7,10 +7,8 @@ using REX.DSteelConnTubeTruss.Resources.Strings;
 using Autodesk.REX.Common;
 using Autodesk.REX.Controls;
 using REX.Common;
-using REX.Common.Diagnostics;
 using REX.Common.Robot;
 using REX.Common.Robot.Tools;
-using REX.Common.Units;
 using REX.DSteelConnTubeTruss;
 using RobotOM;
 using REX.DSteelConnTubeTruss.Resources;
@@ -160,7 +158,7 @@ namespace SteelConnExtension
 
 		public override bool OnCanRun()
 		{
-			return RunQuestion(Texts.GetMessageBoxRunQuestion(), Texts.GetMessageBoxErrorQuestion());
+			return RunQuestion(Texts.GetMessageBoxCaptionQuestion(), Texts.GetMessageBoxErrorQuestion());
 		}
 
 		public override void OnRun()
@@ -375,7 +373,7 @@ namespace SteelConnExtension
 			{
 				mainForm.Text = Texts.GetRobotTube();
 				mainForm.Text += " - ";
-				mainForm.Text += robotConnector.GetCodeName();
+				mainForm.Text += robotConnector.GetActiveCode();
 			}
 		}
 

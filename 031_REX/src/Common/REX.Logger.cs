@@ -21,7 +21,7 @@ namespace REX.Common
     private string srcName = "";
 
     //Log level
-    public enum Level { OFF=0, CRITICAL, ERROR, WARNING, NOTICE, LOG, DEBUG};
+    public enum Level { OFF=0, CRITICAL, ERROR, WARNING, NOTICE, LOG, DEBUG, Error = ERROR };
     private Level lev;
 
     //LogCategory

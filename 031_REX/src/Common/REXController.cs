@@ -19,6 +19,10 @@ namespace REX.Common
     /// </summary>
     static Autodesk.REX.Common.IREXLocalCommon localCommon = null;
     /// <summary>
+    /// The context of the current run: the last one an application was created with.
+    /// </summary>
+    static public Autodesk.REX.Common.REXContext m_Context = new Autodesk.REX.Common.REXContext();
+    /// <summary>
     /// Set context for processing REX 
     /// </summary>
     /// <param name="Context"></param>

@@ -14,7 +14,7 @@ namespace REX.Common
         {
             // The first subkey whose name contains VersionName is used; a missing Directories key
             // or a bad value stops the search and returns null.
-            RegistryKey RootKey = Registry.LocalMachine.OpenSubKey(@"SOFTWARE\Autodesk\Structural\SOLRADEX\RBCT");
+            RegistryKey RootKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(@"SOFTWARE\Autodesk\Structural\SOLRADEX\RBCT");
             if (RootKey != null)
             {
                 string[] sk = RootKey.GetSubKeyNames();

@@ -1,5 +1,5 @@
 using REX.Common.Geometry;
-using REX.DSteelConnColumnB.Data;
+using static REX.DSteelConnColumnB.Data;
 using g = REX.Common.Geometry;
 
 namespace Connections.ColumnBaseAnchors
@@ -10,7 +10,7 @@ namespace Connections.ColumnBaseAnchors
     /// </summary>
     class AnchorBoltElement : ConnectionBase.ConnectElementBase, REX.Common.Revit.Steel.Connections.IConnectElement
     {
-        public AnchorBoltElement(SteelConnections2.SteelColumnConnection conn) : base(conn) { }
+        public AnchorBoltElement(SteelConnections.SteelColumnConnection conn) : base(conn) { }
 
 
         public AnchorParams AnchorSettings() { return connection.ColumnData.Anchors; }
@@ -21,11 +21,11 @@ namespace Connections.ColumnBaseAnchors
         /// </summary>
         public double GetBaseLevel()
         {
-            double z = connection.Anchors.b0Isft2cE() + connection.Anchors.lfCfeNcBE().thick;
-            if (connection.ColumnData.BaseStiffTypes.stiffType != StiffPlateType.None)
+            double z = connection.Anchors.GetElevation() + connection.Anchors.DownPlate().thick;
+            if (connection.ColumnData.BaseStiffTypes.stiffType != BaseStiffTypesParams.StiffTypes.none)
             {
-                if (connection.Checks.KD9y9QTeE())
-                    z = connection.Checks.SGQOc1XuQ() + connection.Checks.e8jbChR1v().thick;
+                if (connection.Checks.GetIsUpperPlate())
+                    z = connection.Checks.GetPlateTopHeight() + connection.Checks.GetUpPlate().thick;
             }
             return z;
         }
@@ -33,16 +33,16 @@ namespace Connections.ColumnBaseAnchors
         REXSolid BuildAnchorSolid(REXxyz boltPos, REXxyz xVec, REXxyz yVec, REXxyz padPlateNormal)
         {
             REXCompoundSolid compound = new REXCompoundSolid();
-            REXSolid anchorSolid = connection.Holes.SGQOc1XuQ(boltPos, xVec, yVec, padPlateNormal);
+            REXSolid anchorSolid = connection.Holes.BuildAnchorSolid(boltPos, xVec, yVec, padPlateNormal);
             if (anchorSolid != null)
                 compound.AddSolid(anchorSolid);
-            anchorSolid = connection.Cleats.lfCfeNcBE(boltPos);
+            anchorSolid = connection.Cleats.BuildPlateSolid(boltPos);
             if (anchorSolid != null)
             {
                 anchorSolid.SetMaterial(connection.Cleats.GetMaterial(true));
                 compound.AddSolid(anchorSolid);
             }
-            anchorSolid = connection.Gussets.lfCfeNcBE(boltPos);
+            anchorSolid = connection.Gussets.BuildPlateSolid(boltPos);
             if (anchorSolid != null)
             {
                 anchorSolid.SetMaterial(connection.Gussets.GetMaterial(true));

@@ -1,15 +1,15 @@
 using REX.Common.Geometry;
-using REX.DSteelConnColumnB.Data;
+using static REX.DSteelConnColumnB.Data;
 using g = REX.Common.Geometry;
 
 namespace Connections.ColumnBaseStiffeners
 {
     sealed class SimpleStiffenerElement : ConnectionBase.ConnectElementBase, REX.Common.Revit.Steel.Connections.IConnectElement
     {
-        public SimpleStiffenerElement(SteelConnections2.SteelColumnConnection conn)
+        public SimpleStiffenerElement(SteelConnections.SteelColumnConnection conn)
             : base(conn) { materialName = "Material - stiff simple"; }
 
-        public double GetBaseLevel() { return connection.Anchors.b0Isft2cE() + connection.Anchors.lfCfeNcBE().thick; }
+        public double GetBaseLevel() { return connection.Anchors.GetElevation() + connection.Anchors.DownPlate().thick; }
 
         public StiffParams SimpleStiffParams() { return connection.ColumnData.Stiffeners.simpleStiff; }
 
@@ -23,28 +23,28 @@ namespace Connections.ColumnBaseStiffeners
             REXSolid stiffener = null;
             switch (connection.ColumnData.BaseStiffTypes.pinnComplStiffType)
             {
-                case BaseStiffType.SimpleNoControl:
-                case BaseStiffType.SimpleNoControlSwitched:
+                case BaseStiffTypesParams.PinnComplStiffTypes.Ldiag:
+                case BaseStiffTypesParams.PinnComplStiffTypes.Rdiag:
                     {
-                        stiffener = connection.Dimensions.SGQOc1XuQ();
+                        stiffener = connection.Dimensions.BuildFlangeStiffeners();
                         break;
                     }
-                case BaseStiffType.SimpleControlToBasePlate:
-                case BaseStiffType.SimpleControlToBasePlateSwitched:
+                case BaseStiffTypesParams.PinnComplStiffTypes.LI:
+                case BaseStiffTypesParams.PinnComplStiffTypes.RI:
                     {
                         // The check flag is forced on for this build and then restored, so callers
                         // see the flag unchanged afterwards.
-                        bool b = connection.Checks.KD9y9QTeE();
-                        connection.Checks.bc(true);
-                        stiffener = connection.Dimensions.SGQOc1XuQ();
-                        connection.Checks.bc(b);
+                        bool b = connection.Checks.GetIsUpperPlate();
+                        connection.Checks.SetIsUpperPlate(true);
+                        stiffener = connection.Dimensions.BuildFlangeStiffeners();
+                        connection.Checks.SetIsUpperPlate(b);
                         break;
                     }
-                case BaseStiffType.SimpleControlToCenter:
-                case BaseStiffType.SimpleControlToCenterSwitched:
+                case BaseStiffTypesParams.PinnComplStiffTypes.LRdiag:
+                case BaseStiffTypesParams.PinnComplStiffTypes.LRI:
                     {
                         // 0.7853981633974483 is pi/4 (45 degrees).
-                        stiffener = connection.Coatings.lfCfeNcBE(0.7853981633974483, 4);
+                        stiffener = connection.Coatings.BuildRadialStiffeners(0.7853981633974483, 4);
                         break;
                     }
                 default:

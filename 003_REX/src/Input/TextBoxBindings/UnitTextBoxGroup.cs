@@ -45,7 +45,7 @@ namespace Input.TextBoxBindings
         /// Default mode stores numbers; ByLcid stores raw text. Getters and setters for the other
         /// mode return 0, "" or false.
         /// </summary>
-        CultureLoading.CultureLoadMode valueKind;
+        CultureSources.CultureLoadMode valueKind;
         NumberFormatInfo numberFormat;
 
         public event ValueChangedHandler InvalidValueChanged
@@ -64,7 +64,7 @@ namespace Input.TextBoxBindings
             remove { focusLeft -= value; }
         }
 
-        public UnitTextBoxGroup(REXExtension extension, int CountTexBox, CultureLoading.CultureLoadMode TypeDataBox)
+        public UnitTextBoxGroup(REXExtension extension, int CountTexBox, CultureSources.CultureLoadMode TypeDataBox)
         {
             rexExtension = extension;
             // Negative counts are clamped to zero.
@@ -74,7 +74,7 @@ namespace Input.TextBoxBindings
                 valueKind = TypeDataBox;
                 entries = new TextBoxEntry[boxCount];
             }
-            numberFormat = ResourceCulture.CultureHelper.get_SystemUICulture().NumberFormat;
+            numberFormat = CultureResources.CultureHelper.SystemCulture.NumberFormat;
         }
 
         /// <summary>
@@ -154,7 +154,7 @@ namespace Input.TextBoxBindings
             if (IsValidIndex(index))
             {
                 // Stored value is in internal units; GetDisplayValue converts it for showing.
-                if (valueKind == CultureLoading.CultureLoadMode.Default)
+                if (valueKind == CultureSources.CultureLoadMode.Default)
                     return entries[index].NumericValue;
             }
             return 0.0;
@@ -163,7 +163,7 @@ namespace Input.TextBoxBindings
         {
             if (IsValidIndex(index))
             {
-                if (valueKind == CultureLoading.CultureLoadMode.ByLcid)
+                if (valueKind == CultureSources.CultureLoadMode.ByLcid)
                     return entries[index].TextValue;
             }
             return "";
@@ -172,7 +172,7 @@ namespace Input.TextBoxBindings
         {
             if (IsValidIndex(index))
             {
-                if (valueKind == CultureLoading.CultureLoadMode.Default)
+                if (valueKind == CultureSources.CultureLoadMode.Default)
                 {
                     TextBoxEntry temp = entries[index];
                     return rexExtension.Units.I2D(temp.NumericValue, temp.UnitType,
@@ -185,7 +185,7 @@ namespace Input.TextBoxBindings
         {
             if (IsValidIndex(index))
             {
-                if (valueKind == CultureLoading.CultureLoadMode.ByLcid)
+                if (valueKind == CultureSources.CultureLoadMode.ByLcid)
                     return entries[index].TextValue;
             }
             return "";
@@ -210,7 +210,7 @@ namespace Input.TextBoxBindings
         {
             if (IsValidIndex(index))
             {
-                if (valueKind == CultureLoading.CultureLoadMode.Default)
+                if (valueKind == CultureSources.CultureLoadMode.Default)
                 {
                     updating = true;
                     TextBoxEntry temp = entries[index];
@@ -231,7 +231,7 @@ namespace Input.TextBoxBindings
         {
             if (IsValidIndex(index))
             {
-                if (valueKind == CultureLoading.CultureLoadMode.ByLcid)
+                if (valueKind == CultureSources.CultureLoadMode.ByLcid)
                 {
                     updating = true;
                     TextBoxEntry temp = entries[index];
@@ -248,7 +248,7 @@ namespace Input.TextBoxBindings
         {
             if (IsValidIndex(index))
             {
-                if (valueKind == CultureLoading.CultureLoadMode.Default)
+                if (valueKind == CultureSources.CultureLoadMode.Default)
                 {
                     updating = true;
                     TextBoxEntry temp = entries[index];
@@ -268,7 +268,7 @@ namespace Input.TextBoxBindings
         {
             if (IsValidIndex(index))
             {
-                if (valueKind == CultureLoading.CultureLoadMode.ByLcid)
+                if (valueKind == CultureSources.CultureLoadMode.ByLcid)
                 {
                     updating = true;
                     TextBoxEntry temp = entries[index];
@@ -350,7 +350,7 @@ namespace Input.TextBoxBindings
             TextBox tb = temp.Box;
             string sText = tb.Text;
             bool[] bRes = new bool[2];
-            if (valueKind == CultureLoading.CultureLoadMode.Default)
+            if (valueKind == CultureSources.CultureLoadMode.Default)
             {
                 double dCurResult;
                 // Both ',' and '.' are treated as the decimal separator, so "1.5" and "1,5" parse
@@ -425,7 +425,7 @@ namespace Input.TextBoxBindings
 
         void RefreshDisplay(int index)
         {
-            if (valueKind == CultureLoading.CultureLoadMode.Default)
+            if (valueKind == CultureSources.CultureLoadMode.Default)
             {
                 updating = true;
                 TextBoxEntry temp = entries[index];

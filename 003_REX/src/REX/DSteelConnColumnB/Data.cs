@@ -1384,7 +1384,7 @@ namespace REX.DSteelConnColumnB
             /// never serialized, and copies keep their constructor values.
             /// </summary>
             public string defComponentMaterialName = "";
-            public JointCodeNumber code = JointCodeNumber.SC_GLOB_CODE0527; // design code
+            public JointCodeNumber code = JointCodeNumber.UNKNOWN; // design code
             public ColumnBaseType columnBaseType;
             public bool isFromStructure = false;
             /// <summary>

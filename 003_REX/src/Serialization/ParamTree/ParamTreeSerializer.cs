@@ -9,9 +9,9 @@ namespace Serialization.ParamTree
         /// their children are still walked under the current parent. The "name" attribute becomes
         /// the node name and every other attribute is stored as a value.
         /// </summary>
-        static void BuildTree(XmlNode node, f.ParamNode parent )
+        static void BuildTree(XmlNode node, ParamNode parent )
         {
-            f.ParamNode curParent = parent;
+            ParamNode curParent = parent;
             if (node.NodeType == XmlNodeType.Element )
             {
                 string nodeName = node.Name;
@@ -20,17 +20,17 @@ namespace Serialization.ParamTree
                 if (nodeNameAttr != null)
                     name = nodeNameAttr.Value;
 
-                f.ParamNode newNode = new f.ParamNode(
+                ParamNode newNode = new ParamNode(
                     parent, nodeName, name);
 
                 foreach (XmlAttribute attr in node.Attributes)
                     if (attr.Name != "name")
-                        newNode.ll5VQC0Hd(attr.Name, attr.Value);
+                        newNode.SetAttribute(attr.Name, attr.Value);
 
                 if (parent == null)
                     parent = newNode;
                 else
-                    parent.qi5iTRrEq( newNode );
+                    parent.AddChild( newNode );
 
                 curParent = newNode;
             }
@@ -39,30 +39,30 @@ namespace Serialization.ParamTree
                 BuildTree(child, curParent);
         }
 
-        public static f.ParamNode LoadTree(string filename)
+        public static ParamNode LoadTree(string filename)
         {
             XmlDocument doc = new XmlDocument();
             // Resolver is cleared so external entities and DTDs are not fetched while loading.
             doc.XmlResolver = null;
             // A synthetic root collects the document element. A missing file returns this empty
             // root, not null.
-            f.ParamNode root = new f.ParamNode(null, "", "");
+            ParamNode root = new ParamNode(null, "", "");
             if (System.IO.File.Exists(filename))
             {
                 doc.Load(filename);
                 BuildTree(doc, root);
                 if (root != null)
-                    if (root.HgT3Wj9WU() == 1)
+                    if (root.Count == 1)
                     {
-                        root.Mb29EaTdZ( 0 ).LjDCPJKRC = null;
-                        root = root.Mb29EaTdZ( 0 );
+                        root.GetChild( 0 ).Parent = null;
+                        root = root.GetChild( 0 );
                     }
                     else return null;
             }
             return root;
         }
 
-        public static void SaveTree(string filename, f.ParamNode root)
+        public static void SaveTree(string filename, ParamNode root)
         {
             XmlDocument xmlDoc = new XmlDocument();
             XmlDeclaration xmldecl;
@@ -73,19 +73,19 @@ namespace Serialization.ParamTree
             xmlDoc.Save(filename);
         }
 
-        static void WriteNode(XmlDocument xmlDoc, XmlNode parent, f.ParamNode curNode )
+        static void WriteNode(XmlDocument xmlDoc, XmlNode parent, ParamNode curNode )
         {
-            XmlElement curXmlNode = xmlDoc.CreateElement(curNode.kbBPtqHgm );
+            XmlElement curXmlNode = xmlDoc.CreateElement(curNode.Level );
             // The name attribute is written only when non-empty, mirroring how loading defaults a
             // missing one to "".
-            if (curNode.Cf2tMvqrE != "") 
-                curXmlNode.SetAttribute("name", curNode.Cf2tMvqrE);
+            if (curNode.Name != "") 
+                curXmlNode.SetAttribute("name", curNode.Name);
 
-            foreach (string k in curNode.qOLRygmOP.Keys)
-                curXmlNode.SetAttribute(k, curNode.qOLRygmOP[k]);
+            foreach (string k in curNode.Attributes.Keys)
+                curXmlNode.SetAttribute(k, curNode.Attributes[k]);
 
             parent.AppendChild(curXmlNode);
-            foreach (f.ParamNode child in curNode)
+            foreach (ParamNode child in curNode)
                 WriteNode(xmlDoc, curXmlNode, child);
 
         }

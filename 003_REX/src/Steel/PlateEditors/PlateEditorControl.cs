@@ -4,9 +4,9 @@ using ColumnBaseJoint;
 using ConnectionEditing;
 using REX.Common;
 using REX.Common.Engine.Controls;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 using REX.Common.Steel.Connections;
-using REX.DSteelConnColumnB.Data;
+using static REX.DSteelConnColumnB.Data;
 using System;
 using System.ComponentModel;
 using System.Drawing;
@@ -552,10 +552,10 @@ namespace Steel.PlateEditors
 				break;
 			case PlateRole.Base:
 			{
-				// Outside interface type 4 the code is treated as T513, so the base plate follows
-				// isBasePlate; under any code other than T513 or P513 it stays disabled.
-				JointCodeNumber code = base.ThisMainExtension.IsInterfaceType4() ? base.ThisData.Global.code : JointCodeNumber.T513;
-				if (JointCodeNumber.T513 == code || JointCodeNumber.P513 == code)
+				// Outside interface type 4 the code is treated as 513 (NORGE), so the base plate follows
+				// isBasePlate; under any code other than 513 it stays disabled.
+				JointCodeNumber code = base.ThisMainExtension.IsInterfaceType4 ? base.ThisData.Global.code : JointCodeNumber.NORGE;
+				if (JointCodeNumber.NORGE == code)
 				{
 					base.Enabled = base.ThisData.Plates.isBasePlate;
 					if (base.ThisData.Plates.isBasePlate)
@@ -572,7 +572,7 @@ namespace Steel.PlateEditors
 					}
 					break;
 				}
-				// Reached only for codes other than T513 and P513.
+				// Reached only for codes other than 513.
 				base.Enabled = false;
 				lpEditBox.OnDisableAction = EOnDisable.Remember;
 				wpEditBox.OnDisableAction = EOnDisable.Remember;
@@ -607,7 +607,7 @@ namespace Steel.PlateEditors
 					base.ThisData.Plates.Down.materialName = materialComboBox.SelectedItem.ToString();
 					base.ThisData.Bearing.materialName = base.ThisData.Plates.Down.materialName;
 					base.ThisData.Bearing.Plate.materialName = base.ThisData.Bearing.materialName;
-					base.ThisMainExtension.Bearing().RefreshMaterial();
+					base.ThisMainExtension.Bearing.SetMaterialComboBoxes();
 					break;
 				case PlateRole.Base:
 					base.ThisData.Plates.Base.materialName = materialComboBox.SelectedItem.ToString();
@@ -631,7 +631,7 @@ namespace Steel.PlateEditors
 				// materialName is written later by SetData_Common.
 				base.ThisData.Bearing.materialName = materialComboBox.SelectedItem.ToString();
 				base.ThisData.Bearing.Plate.materialName = base.ThisData.Bearing.materialName;
-				((ColumnBaseExtension)base.ThisExtension).Bearing().RefreshMaterial();
+				((ColumnBaseExtension)base.ThisExtension).Bearing.SetMaterialComboBoxes();
 			}
 		}
 	}

@@ -1,6 +1,7 @@
 using REX.Common;
 using REX.DSteelConnColumnB;
-using REX.DSteelConnColumnB.Data;
+using static REX.DSteelConnColumnB.Data;
+using REX.Common.Steel.Connections;
 using System;
 using System.ComponentModel;
 using System.Windows.Forms;
@@ -84,9 +85,9 @@ namespace SteelConnectionColumn.Ui
       // The upper plate option is open under code _527 for any type, for the trapezoid type except
       // under _515 and _514, and for simple stiffeners under every code, and it requires an H
       // section; otherwise it is cleared and disabled.
-      if (ThisData.Global.code == codes._527 || ((RadioButton2.Checked && (ThisData.Global.code != codes._515 && ThisData.Global.code != codes._514)) || RadioButton1.Checked))
+      if (ThisData.Global.code == JointCodeNumber.UNKNOWN || ((RadioButton2.Checked && (ThisData.Global.code != JointCodeNumber.CM66 && ThisData.Global.code != JointCodeNumber.EURO)) || RadioButton1.Checked))
       {
-        if (ThisData.SectionShapeType.sectionShapeType == SectionShapeTypeParams.SectionShapeType.HSection)
+        if (ThisData.SectionShapeType.sectionShapeType == SectionShapeTypeParams.SectionShapeType.I)
           CheckBox1.Enabled = true;
         else
         {
@@ -143,8 +144,8 @@ namespace SteelConnectionColumn.Ui
 
       SetEnabled();
 
-			((ColumnBaseExtension)ThisExtension).Welds().SetEnableCheckBoxes();
-			((ColumnBaseExtension)ThisExtension).Anchorage().ChangeImage();
+			((ColumnBaseExtension)ThisExtension).Welds.RefreshStiffenerState();
+			((ColumnBaseExtension)ThisExtension).Anchorage.RefreshAll();
     }
 
     private void RadioButton1_Click(object sender, EventArgs e)
@@ -154,7 +155,7 @@ namespace SteelConnectionColumn.Ui
         return;
       // Under _515 and _514 the simple button stores complex when the upper plate is set, which
       // keeps stiffType and isUpperPlate consistent.
-      if ((ThisData.Global.code == codes._515 || ThisData.Global.code == codes._514))
+      if ((ThisData.Global.code == JointCodeNumber.CM66 || ThisData.Global.code == JointCodeNumber.EURO))
       {
         if (ThisData.BaseStiffTypes.isUpperPlate)
           ThisData.BaseStiffTypes.stiffType = BaseStiffTypesParams.StiffTypes.complex;
@@ -165,10 +166,10 @@ namespace SteelConnectionColumn.Ui
         ThisData.BaseStiffTypes.stiffType = BaseStiffTypesParams.StiffTypes.simple;
 
       SetEnabled();
-			((ColumnBaseExtension)ThisExtension).Stiffeners().SetDialog();
+			((ColumnBaseExtension)ThisExtension).Stiffeners.SetDialog();
 
-			((ColumnBaseExtension)ThisExtension).Welds().SetEnableCheckBoxes();
-			((ColumnBaseExtension)ThisExtension).Anchorage().ChangeImage();
+			((ColumnBaseExtension)ThisExtension).Welds.RefreshStiffenerState();
+			((ColumnBaseExtension)ThisExtension).Anchorage.RefreshAll();
     }
 
     private void RadioButton2_CheckedChanged(object sender, EventArgs e)
@@ -179,10 +180,10 @@ namespace SteelConnectionColumn.Ui
       ThisData.BaseStiffTypes.stiffType = BaseStiffTypesParams.StiffTypes.trapezoid;
 
       SetEnabled();
-			((ColumnBaseExtension)ThisExtension).Stiffeners().SetDialog();
+			((ColumnBaseExtension)ThisExtension).Stiffeners.SetDialog();
 
-			((ColumnBaseExtension)ThisExtension).Welds().SetEnableCheckBoxes();
-			((ColumnBaseExtension)ThisExtension).Anchorage().ChangeImage();
+			((ColumnBaseExtension)ThisExtension).Welds.RefreshStiffenerState();
+			((ColumnBaseExtension)ThisExtension).Anchorage.RefreshAll();
     }
 
     private void CheckBox1_CheckedChanged(object sender, EventArgs e)
@@ -196,7 +197,7 @@ namespace SteelConnectionColumn.Ui
         ThisData.BaseStiffTypes.isUpperPlate = false;
 
       // For the other codes the type stays as chosen; only the flag changes.
-      if (ThisData.Global.code == codes._515 || ThisData.Global.code == codes._514)
+      if (ThisData.Global.code == JointCodeNumber.CM66 || ThisData.Global.code == JointCodeNumber.EURO)
       {
         if (ThisData.BaseStiffTypes.isUpperPlate)
           ThisData.BaseStiffTypes.stiffType = BaseStiffTypesParams.StiffTypes.complex;
@@ -205,10 +206,10 @@ namespace SteelConnectionColumn.Ui
       }
 
       StiffenersChanged();
-			((ColumnBaseExtension)ThisExtension).Stiffeners().SetDialog();
+			((ColumnBaseExtension)ThisExtension).Stiffeners.SetDialog();
 
-			((ColumnBaseExtension)ThisExtension).Welds().SetEnableCheckBoxes();
-			((ColumnBaseExtension)ThisExtension).Anchorage().ChangeImage();
+			((ColumnBaseExtension)ThisExtension).Welds.RefreshStiffenerState();
+			((ColumnBaseExtension)ThisExtension).Anchorage.RefreshAll();
     }
     /// <summary>
     /// Enables the stiffeners with plate only for H and R sections
@@ -218,7 +219,7 @@ namespace SteelConnectionColumn.Ui
 
       // Trapezoid stiffeners are offered only for H and R sections; the upper plate state is then
       // recomputed, since it depends on the section too.
-      if (ThisData.SectionShapeType.sectionShapeType == SectionShapeTypeParams.SectionShapeType.HSection || ThisData.SectionShapeType.sectionShapeType == SectionShapeTypeParams.SectionShapeType.R)
+      if (ThisData.SectionShapeType.sectionShapeType == SectionShapeTypeParams.SectionShapeType.I || ThisData.SectionShapeType.sectionShapeType == SectionShapeTypeParams.SectionShapeType.R)
         RadioButton2.Enabled = true;
       else
         RadioButton2.Enabled = false;

@@ -2,8 +2,7 @@ using REX.Common;
 using REX.Common.Revit.Steel.Connections;
 using REX.Common.Revit.Geometry;
 using REX.Common.Geometry;
-using REX.DSteelConnColumnB.Data;
-using REX.DSteelConnBase.Data;
+using static REX.DSteelConnColumnB.Data;
 
 namespace SteelConnections.ColumnSolids
 {
@@ -16,7 +15,7 @@ namespace SteelConnections.ColumnSolids
         // Конструируются ли ребра
         public bool IncludeStiffeners = false;
 
-        public StiffenedColumnElement(SteelConnections2.SteelColumnConnection conn)
+        public StiffenedColumnElement(SteelConnections.SteelColumnConnection conn)
             : base(conn)
         {
         }
@@ -102,7 +101,7 @@ namespace SteelConnections.ColumnSolids
 
             // The extra part is added only when its own condition holds, and only after the main
             // stiffener solid.
-            if (connection.Checks.KD9y9QTeE())
+            if (connection.Checks.GetIsUpperPlate())
             {
                 solid = connection.Checks.GetSolid();
                 if (null != solid)

@@ -2,12 +2,9 @@ using REX.Common;
 using REX.Common.Revit.Steel.Connections;
 using REX.Common.Revit.Geometry;
 using REX.Common.Geometry;
-using REX.Common.Unmanaged;
-using REX.Common.Revit.Infrastructure;
 using Autodesk.Revit.DB;
 using Autodesk.Revit.DB.Structure;
-using REX.DSteelConnColumnB.Data;
-using REX.DSteelConnBase.Data;
+using static REX.DSteelConnColumnB.Data;
 
 namespace SteelConnections.Columns
 {
@@ -20,7 +17,7 @@ namespace SteelConnections.Columns
         public FamilyInstance ColumnInstance = null;
         public REXElement SteelElement = null;
 
-        public ColumnMaterialElement(SteelConnections2.SteelColumnConnection conn)
+        public ColumnMaterialElement(SteelConnections.SteelColumnConnection conn)
             : base(conn)
         {
             this.materialName = "Material - column";

@@ -10,7 +10,6 @@ using REX.DSteelConnGuss;
 using RobotOM;
 using REX.Common.Robot.Tools;
 using static REX.DSteelConnGuss.Data;
-using REX.DSteelConnGuss.UI;
 
 namespace App.SteelGussetCross
 {
@@ -300,7 +299,7 @@ namespace App.SteelGussetCross
 		#region ФУНКЦИИ ЗАПОЛНЕНИЯ ФОРМЫ, ВЫЧИСЛЕНИЙ и ИЗМЕНЕНИи
 		public void ImportAll()
 		{
-			REXObject parent = this.ThisExtension;
+			REXExtension parent = this.ThisExtension;
 			SteelConnBracing.BracingExtension control = parent as SteelConnBracing.BracingExtension;
 			// ReadBoltVectors runs before ReadFromRobot because ReadConnector looks up each bolt
 			// diameter in the size list it fills.
@@ -313,14 +312,14 @@ namespace App.SteelGussetCross
 
 		public void Reload()
 		{
-			REXObject parent = this.ThisExtension;
+			REXExtension parent = this.ThisExtension;
 			SteelConnBracing.BracingExtension control = parent as SteelConnBracing.BracingExtension;
 			control.GetConnectionData();
 		}
 
 		public void Save()
 		{
-			REXObject parent = this.ThisExtension;
+			REXExtension parent = this.ThisExtension;
 			SteelConnBracing.BracingExtension control = parent as SteelConnBracing.BracingExtension;
 			this.statusHandler += new MessageHandler(control.ShowError);
 			this.WriteToRobot();
@@ -329,7 +328,7 @@ namespace App.SteelGussetCross
 
 		public bool TryLoad()
 		{
-			REXObject parent = this.ThisExtension;
+			REXExtension parent = this.ThisExtension;
 			SteelConnBracing.BracingExtension control = parent as SteelConnBracing.BracingExtension;
 			this.statusHandler += new MessageHandler(control.ShowError);
 
@@ -345,7 +344,7 @@ namespace App.SteelGussetCross
 		
 		private bool WriteToRobot()
 		{
-			REXObject parent = this.ThisExtension;
+			REXExtension parent = this.ThisExtension;
 			SteelConnBracing.BracingExtension control = parent as SteelConnBracing.BracingExtension;
 
 			REX.DSteelConnGuss.Data cleeeega = control.GetConnectionData();
@@ -417,7 +416,7 @@ namespace App.SteelGussetCross
 
 		private bool ReadFromRobot()
 		{
-			REXObject parent = this.ThisExtension;
+			REXExtension parent = this.ThisExtension;
 			SteelConnBracing.BracingExtension control = parent as SteelConnBracing.BracingExtension;
 
 			REX.DSteelConnGuss.Data cleeeega = control.GetConnectionData();
@@ -467,7 +466,7 @@ namespace App.SteelGussetCross
 
 		public bool ReadBoltVectors()
 		{
-			REXObject parent = this.ThisExtension;
+			REXExtension parent = this.ThisExtension;
 			SteelConnBracing.BracingExtension control = parent as SteelConnBracing.BracingExtension;
 
 			REX.DSteelConnGuss.Data cleeeega = control.GetConnectionData();
@@ -482,7 +481,7 @@ namespace App.SteelGussetCross
 
 		private bool ReadConnection()
 		{
-			REXObject parent = this.ThisExtension;
+			REXExtension parent = this.ThisExtension;
 			SteelConnBracing.BracingExtension control = parent as SteelConnBracing.BracingExtension;
 
 			this.ActiveApplication = control.Robot.RobotApplication as RobotOM.RobotApplication;

@@ -172,6 +172,9 @@ namespace REX.DSteelConnGuss
         {
             bolted,
             welded,
+            // The joint's names: a hinged end is bolted, a fixed end welded.
+            HINGE = bolted,
+            FIX = welded,
         }
 
         /// <summary>

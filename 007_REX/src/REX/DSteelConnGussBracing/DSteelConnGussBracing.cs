@@ -31,7 +31,6 @@ namespace REX.DSteelConnGussBracing
             {
                 case REXVersionType.Autodesk:
                 case REXVersionType.Release:
-                case REXVersionType.Version:
                     return "1.0";
 
                 case REXVersionType.Test:

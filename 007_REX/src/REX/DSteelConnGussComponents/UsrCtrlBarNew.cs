@@ -7,10 +7,11 @@ using Autodesk.REX.Common;
 using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
 using REX.Common;
+using ImageComboControls;
 using REX.Common.Engine.Controls;
 using REX.Common.Robot.Components;
 using REX.Common.Robot.Tools;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 using REX.DSteelConnGuss;
 using System.Drawing;
 using RobotOM;
@@ -128,7 +129,7 @@ namespace REX.DSteelConnGussComponents
             ControlLayoutHelper.ApplyLayout(ThisExtension, this);
             if (REXInterfaceType.idDOTNET != m_IntType)
             {
-                m_ControlRobotProfile.SetLayout(thisBar.section, new SetDialogDelegate(SetDialog));
+                m_ControlRobotProfile.SetSection(thisBar.section, new SetDialogDelegate(SetDialog));
             }
             // The braces hold the label's index part. With m_IndexNumber = 2 the label reads "h{2}
             // =".
@@ -195,7 +196,7 @@ namespace REX.DSteelConnGussComponents
             {
                 // m_RProfile and m_RRigidDiaphCompProfile are null until the SetDialog overload
                 // with two arguments has stored them.
-                m_ControlRobotProfile.SetDialog(m_RProfile, m_RRigidDiaphCompProfile);
+                m_ControlRobotProfile.LoadProfile(m_RProfile, m_RRigidDiaphCompProfile);
                 m_ControlRobotProfile.usrCtrlProfile.sectionButton.Enabled = !m_ThisExtensionData.globalParams.isFromStructure;
                 m_ControlRobotProfile.usrCtrlProfile.materialCombo.Enabled = !m_ThisExtensionData.globalParams.isFromStructure;
             }
@@ -407,7 +408,7 @@ namespace REX.DSteelConnGussComponents
                     (control as REXEditBox).OnDisableAction = ((!visible) ? EOnDisable.Disable : EOnDisable.GreyOut);
                 }
             }
-            ComboImageHelper.ControlState.Set(positionComboBox, visible, false);
+            UiControlHelpers.ControlEnabler.SetComboBoxState(positionComboBox, visible, false);
             // This runs after the loop, so the eccentricity box's own rule wins. It needs both
             // visible and continuous.
             ec1EditBox.Enabled = visible && continuous;

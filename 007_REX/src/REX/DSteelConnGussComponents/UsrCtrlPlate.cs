@@ -6,8 +6,9 @@ using System.Windows.Forms;
 using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
 using REX.Common;
+using ImageComboControls;
 using REX.Common.Engine.Controls;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 using REX.DSteelConnGuss;
 
 namespace REX.DSteelConnGussComponents
@@ -708,7 +709,7 @@ namespace REX.DSteelConnGussComponents
 		/// </summary>
 		public void SetLayout()
 		{
-			ControlLayoutHelper.dc(ThisExtension, this);
+			ControlLayoutHelper.ApplyLayout(ThisExtension, this);
 			dfm.AddUnitObject(lpEditBox, EnumUnits.Dimensions_ConnectionDim, 1);
 			dfm.AddUnitObject(hpEditBox, EnumUnits.Dimensions_ConnectionDim, 1);
 			dfm.AddUnitObject(tpEditBox, EnumUnits.Dimensions_ConnectionDim, 1);
@@ -857,24 +858,24 @@ namespace REX.DSteelConnGussComponents
 		private void FillTypeComboBox()
 		{
 			typeComboBox.Items.Clear();
-			typeComboBox.RjGxsbfBt().Images.Clear();
+			typeComboBox.GetImageList().Images.Clear();
 			// Each picture is sized to 55 by 55.
-			typeComboBox.RjGxsbfBt().ImageSize = new Size(55, 55);
+			typeComboBox.GetImageList().ImageSize = new Size(55, 55);
 			switch (plate.fixType)
 			{
 			case Data.FixTypeParams.bolted:
-				typeComboBox.RjGxsbfBt().Images.Add((Image)resourceManager.GetObject(comboImageNames[0]));
-				typeComboBox.RjGxsbfBt().Images.Add((Image)resourceManager.GetObject(comboImageNames[1]));
+				typeComboBox.GetImageList().Images.Add((Image)resourceManager.GetObject(comboImageNames[0]));
+				typeComboBox.GetImageList().Images.Add((Image)resourceManager.GetObject(comboImageNames[1]));
 				typeComboBox.Items.Add(new ImageComboItem(0));
 				typeComboBox.Items.Add(new ImageComboItem(1));
 				break;
 			case Data.FixTypeParams.welded:
 				if (connectionData.globalParams.code == Data.JointCodeNumber.CM66 || connectionData.globalParams.code == Data.JointCodeNumber.EURO)
 				{
-					typeComboBox.RjGxsbfBt().Images.Add((Image)resourceManager.GetObject(comboImageNames[2]));
-					typeComboBox.RjGxsbfBt().Images.Add((Image)resourceManager.GetObject(comboImageNames[3]));
-					typeComboBox.RjGxsbfBt().Images.Add((Image)resourceManager.GetObject(comboImageNames[4]));
-					typeComboBox.RjGxsbfBt().Images.Add((Image)resourceManager.GetObject(comboImageNames[5]));
+					typeComboBox.GetImageList().Images.Add((Image)resourceManager.GetObject(comboImageNames[2]));
+					typeComboBox.GetImageList().Images.Add((Image)resourceManager.GetObject(comboImageNames[3]));
+					typeComboBox.GetImageList().Images.Add((Image)resourceManager.GetObject(comboImageNames[4]));
+					typeComboBox.GetImageList().Images.Add((Image)resourceManager.GetObject(comboImageNames[5]));
 					typeComboBox.Items.Add(new ImageComboItem(0));
 					typeComboBox.Items.Add(new ImageComboItem(1));
 					typeComboBox.Items.Add(new ImageComboItem(2));
@@ -882,9 +883,9 @@ namespace REX.DSteelConnGussComponents
 				}
 				else
 				{
-					typeComboBox.RjGxsbfBt().Images.Add((Image)resourceManager.GetObject(comboImageNames[2]));
-					typeComboBox.RjGxsbfBt().Images.Add((Image)resourceManager.GetObject(comboImageNames[3]));
-					typeComboBox.RjGxsbfBt().Images.Add((Image)resourceManager.GetObject(comboImageNames[4]));
+					typeComboBox.GetImageList().Images.Add((Image)resourceManager.GetObject(comboImageNames[2]));
+					typeComboBox.GetImageList().Images.Add((Image)resourceManager.GetObject(comboImageNames[3]));
+					typeComboBox.GetImageList().Images.Add((Image)resourceManager.GetObject(comboImageNames[4]));
 					typeComboBox.Items.Add(new ImageComboItem(0));
 					typeComboBox.Items.Add(new ImageComboItem(1));
 					typeComboBox.Items.Add(new ImageComboItem(2));

@@ -78,8 +78,8 @@ namespace App.Resolving
             }
             // Reached when nothing loads or the module folder is absent; the miss is logged and
             // null lets the default failure continue.
-            yLv8r0qpP89NB9m7bCh.Logger.c07Ds6CAQ("Engine");
-            yLv8r0qpP89NB9m7bCh.Logger.b2h8u11jR(yLv8r0qpP89NB9m7bCh.Logger.LogSeverity.dIwqQqY5P, "Referenced assembly not found!:" + args.Name);
+            global::Logging.Logger.SetSource("Engine");
+            global::Logging.Logger.Write(global::Logging.Logger.LogSeverity.Error, "Referenced assembly not found!:" + args.Name);
             return null;
         }
 

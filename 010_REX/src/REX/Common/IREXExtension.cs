@@ -43,6 +43,7 @@ namespace REX.Common
         /// Kod reprezentuje schopnost získat jméno rozšíření pro program účely (Description).
         /// </summary>
         Description,
+        RegisteredLicense,
     }
 
     /// <summary>

@@ -8,7 +8,7 @@ namespace REX.Common
 	using App.Resolving;
 	using App.Config2;
 	using RexExtensionHelpers;
-	using yLv8r0qpP89NB9m7bCh;
+	using Logging;
 
 	/// <summary>
 	/// Hosts one extension: turns the host's context into run settings, creates the extension, then
@@ -192,6 +192,7 @@ namespace REX.Common
 				if (!OnCreate()) return false;
 				CultureHelper.SetResourceAssembly(null);
 				RexContext = AppContext;
+				REXController.m_Context = AppContext;
 				// Extension name falls back to the assembly name when empty, so later logging and
 				// settings have a name.
 				if (ThisContext.Extension.Name == null || ThisContext.Extension.Name == "")
@@ -208,6 +209,8 @@ namespace REX.Common
 				}
 
 				ThisExtension.Initialize();
+				// A user interface choice made by the start in the run context is explicit.
+				if (ThisContext.Control.Flags.UserInterface) ThisExtension.ExtensionContext.Control.UserInterface = ThisContext.Control.UserInterface;
 				List<String> keysBase = new List<String>();
 				// A version mismatch still loads a culture by LCID and reads settings, so that the
 				// second check below can report in the right language before returning false.
@@ -344,6 +347,9 @@ namespace REX.Common
 					// true.
 					ThisExtension.Run();
 				}
+				// The start reads the outcome from the context; a result the run set itself stays.
+				if (ThisContext.Extension.Result == REXResultType.Unknown)
+					ThisContext.Extension.Result = ThisExtension.System.HasErrors() ? REXResultType.Error : (result ? REXResultType.Ok : REXResultType.Cancel);
 				System.Windows.Forms.Cursor.Current = System.Windows.Forms.Cursors.Default;
 				System.Windows.Forms.Application.ThreadException -= new System.Threading.ThreadExceptionEventHandler(OnThreadException);
 				return result;
@@ -542,9 +548,15 @@ namespace REX.Common
 
 	//-----------  Applicatioin & Extension functions access  -----------//
 
+		private REXExtension assignedExtension;
+
+		/// <summary>
+		/// The extension from GetExtension, unless one was assigned.
+		/// </summary>
 		public REXExtension ThisExtension 
 		{ 
-			get { return this.GetExtension(); }
+			get { return assignedExtension ?? this.GetExtension(); }
+			set { assignedExtension = value; }
 		}
 		public REXApplication ThisApplication { get { return this; } }
 		public REXContext ThisContext { get { return RexContext; } }

@@ -332,7 +332,7 @@ namespace REX.Common
 
             SetupCommands();
 
-            UI.ResetMenus();
+            UI.ApplyHiddenCommands();
             Layout.Setup();
             
             OnLoadJournalingData();

@@ -234,6 +234,11 @@ namespace REX.Common
       CBS,
       OperationClear,
       OperationEditTemplate,
+      ContextApiCommand,
+      SoftReset,
+      DataLoadFromCoordinator,
+      DataSaveToCoordinator,
+      USER_CONTENT,
     }
 
     public enum REXStandardOwner : int
@@ -415,6 +420,7 @@ namespace REX.Common
 
     public enum OperationStatus : int {
       OperationStatusOK,
+      OperationStatusOk = OperationStatusOK,
       OperationStatusError,
       OperationStatusErrorData,
       OperationStatusBadExtension,
@@ -884,7 +890,7 @@ namespace REX.Common
       }
     }
 
-    protected void Toolbox_SelectItem(object sender, CREXToolbox.ItemSelectionEventArgs e) {
+    protected void Toolbox_SelectItem(object sender, Autodesk.REX.Controls.CREXToolbox.ItemSelectionEventArgs e) {
       if (this.ThisExtension.Layout.DisableEvents) {
         return;
       }

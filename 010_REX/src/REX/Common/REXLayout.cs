@@ -7,6 +7,7 @@ using System.Drawing;
 
 namespace REX.Common
 {
+    using CREXToolbox = Autodesk.REX.Controls.CREXToolbox;
     /// <summary>
     /// Ordered list of layout items and groups shown in the toolbox; selecting an item switches the
     /// UI to that item's option set.
@@ -502,7 +503,7 @@ namespace REX.Common
             // Bit 65536 in any layout's options or the constant options triggers a resize to the
             // largest sizes found.
             if ((Options & 65536L) != 0)
-                m_UI.Resize_End(AllControlsSize, AllBottomControlsSize, Options);
+                m_UI.ResizeFormForLayout(AllControlsSize, AllBottomControlsSize, Options);
 
             Toolbox.ResumeLayout();
             m_DisableEvents = false;
@@ -587,11 +588,11 @@ namespace REX.Common
             return (REXLayoutItem)TBI.Tag;
         }
 
-        public void Select(CREXToolbox.Toolbox.Item TBI)
+        public void Select(Autodesk.REX.Controls.CREXToolbox.Toolbox.Item TBI)
         {
             ToolboxSelect(TBI);
         }
-        public void DeSelect(CREXToolbox.Toolbox.Item TBI)
+        public void DeSelect(Autodesk.REX.Controls.CREXToolbox.Toolbox.Item TBI)
         {
             ToolboxDeSelect(TBI);
         }

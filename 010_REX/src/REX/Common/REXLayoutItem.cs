@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using System.Windows.Forms;
-using REXUI;
+using static REX.Common.REXUI;
 
 namespace REX.Common
 {
@@ -15,7 +15,10 @@ namespace REX.Common
         public enum LayoutType
         {
             Group = 1,
-            Layout = 2
+            Layout = 2,
+            Folder = Group,
+            Item = Layout,
+            Results = Layout
         }
         public bool Visible;
         public string GroupName;

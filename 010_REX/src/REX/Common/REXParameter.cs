@@ -13,7 +13,8 @@ namespace REX.Common
             Missing,
             Ok,
             Copied,
-            Other
+            Other,
+            Deleted
         }
 
         public enum ParameterType

@@ -1,7 +1,7 @@
 using System;
+using Logging;
 using System.Collections.Generic;
 using Autodesk.REX.Common;
-using Autodesk.REX.ExtensibilityMgr;
 using System.IO;
 using Microsoft.Win32;
 using App.Config2;
@@ -213,7 +213,7 @@ namespace REX.Common
             foreach (string RCADVersionName in RCADVersionNames)
             {
                 string RCADPathCFG = "";
-                RegistryKey reg = Registry.LocalMachine;
+                RegistryKey reg = Microsoft.Win32.Registry.LocalMachine;
                 if (reg != null)
                 {
                     RegistryKey reg2 = reg.OpenSubKey("SOFTWARE\\Autodesk\\Structural\\SOLRADEX\\RBCT\\" + RCADVersionName + "\\Directories");

@@ -1,6 +1,6 @@
 using System;
+using Logging;
 using System.Collections.Generic;
-using Autodesk.REX.ExtensibilityMgr;
 using Autodesk.REX.Common;
 using Autodesk.Revit.UI;
 using Autodesk.Revit.DB;

@@ -1,6 +1,5 @@
 using System;
 using System.Collections.Generic;
-using Autodesk.REX.ExtensibilityMgr;
 using Autodesk.REX.Common;
 using Autodesk.Revit.Collections;
 using REX.Common.Revit.Parameters;

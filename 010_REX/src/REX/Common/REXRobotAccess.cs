@@ -1,6 +1,7 @@
 namespace REX.Common
 {
     using System;
+    using Logging;
     using System.Windows.Forms;
     using REX.Common;
     using REX.Common.Robot.Parameters;
@@ -8,7 +9,6 @@ namespace REX.Common
     using RobotUnits;
     using Autodesk.REX.Common;
     using Autodesk.Common.AResourcesControl;
-    using REX.Common.RDATransformation;
     using REX.Reinforcement;
 
     /// <summary>

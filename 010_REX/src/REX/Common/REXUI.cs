@@ -10,7 +10,7 @@ namespace REX.Common
     /// <summary>
     /// This class represents the UI of REX
     /// </summary>
-    public class REXUI
+    public partial class REXUI
     {
 
         /// <summary>
@@ -1209,7 +1209,7 @@ namespace REX.Common
                 webBrowser = new REXWebBrowser();
             }
             webBrowser.URL = URL;
-            webBrowser.WB = GetNoteWebBrowser();
+            webBrowser.Browser = GetNoteWebBrowser();
             webBrowser.Start();
         }
 

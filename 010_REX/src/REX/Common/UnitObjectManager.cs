@@ -3,7 +3,6 @@ using Autodesk.REX.Common;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using Autodesk.REX.Controls.Common;
-using REX.Common.DesignHelper;
 
 namespace REX.Common
 {
@@ -450,7 +449,7 @@ namespace REX.Common
 					// its current value.
 					if ((unitObject.GetState() == EControlState.Ok || unitObject.GetState() == EControlState.Undefined) && unitObject.DataType != EControlType.Text)
 					{
-						double myValue = GetDataBase(myUnitObject);
+						double myValue = GetDataBase(unitObject);
 						// With REXInterfaceType.Other, the interface units are resolved by
 						// contextWorkName. Otherwise they are resolved by the product type.
 						if (contextWork == REXInterfaceType.Other)
@@ -494,7 +493,7 @@ namespace REX.Common
 					IUnitObject unitObject = myUnitObject.UnitObject;
 					if ((unitObject.GetState() == EControlState.Ok || unitObject.GetState() == EControlState.Undefined) && unitObject.DataType != EControlType.Text)
 					{
-						List<double> Values = GetComplexDataBase(myUnitObject);
+						List<double> Values = GetComplexDataBase(unitObject);
 						double Value;
 						foreach (double d in Values)
 						{

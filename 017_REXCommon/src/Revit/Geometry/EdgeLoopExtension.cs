@@ -4,6 +4,7 @@ using REX.Common.Geometry;
 
 namespace REX.Common.Revit.Geometry
 {
+    using Math = System.Math;
     internal static class EdgeLoopExtension
     {
         /// <summary>

@@ -9,6 +9,7 @@ using REX.Common.Geometry;
 
 namespace REX.Common.Revit.Geometry
 {
+    using Math = System.Math;
     public class REXAnalyseElement
     {
         ExternalCommandData m_commandData;
@@ -451,7 +452,7 @@ namespace REX.Common.Revit.Geometry
                     bool localCoord = false;
                     TransformRvt baseTransform = null;
                     List<Autodesk.Revit.DB.Face[]> faces = new List<Autodesk.Revit.DB.Face[]>();
-                    IList<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
+                    List<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
 
                     this.m_typeCurveObj = GetGeomElement(LookGeometry, curves, faces, ref baseTransform, ref localCoord, true);
 
@@ -528,7 +529,7 @@ namespace REX.Common.Revit.Geometry
                     bool localCoord = false;
                     TransformRvt baseTransform = null;
                     List<Autodesk.Revit.DB.Face[]> faces = new List<Autodesk.Revit.DB.Face[]>();
-                    IList<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
+                    List<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
 
                     this.m_typeCurveObj = GetGeomElement(LookGeometry, curves, faces, ref baseTransform, ref localCoord, true);
 
@@ -625,7 +626,7 @@ namespace REX.Common.Revit.Geometry
                 }
 
                 List<PatternFace> patterns = new List<PatternFace>();
-                bool localCoordFace;
+                List<XYZArray> localCoordFace;
                 XYZ DrivingPt = new XYZ(0, 0, 1);
 
                 try
@@ -886,7 +887,7 @@ namespace REX.Common.Revit.Geometry
                     bool localCoord = false;
                     TransformRvt baseTransform = null;
                     List<Autodesk.Revit.DB.Face[]> faces = new List<Autodesk.Revit.DB.Face[]>();
-                    IList<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
+                    List<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
 
                     this.m_typeCurveObj = GetGeomElement(LookGeometry, curves, faces, ref baseTransform, ref localCoord, true);
 
@@ -966,7 +967,7 @@ namespace REX.Common.Revit.Geometry
                     bool localCoord = false;
                     TransformRvt baseTransform = null;
                     List<Autodesk.Revit.DB.Face[]> faces = new List<Autodesk.Revit.DB.Face[]>();
-                    IList<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
+                    List<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
 
                     this.m_typeCurveObj = GetGeomElement(LookGeometry, curves, faces, ref baseTransform, ref localCoord, true);
 
@@ -1267,7 +1268,7 @@ namespace REX.Common.Revit.Geometry
                 if ((LookGeometry != null) && (LookGeometry.Objects.Size != 0))
                 {
                     bool localCoord = false;
-                    IList<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
+                    List<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
                     List<Autodesk.Revit.DB.Face[]> faces = new List<Autodesk.Revit.DB.Face[]>();
 
                     this.m_typeCurveObj = GetGeomElement(LookGeometry, curves, faces, analyzeInstance);
@@ -1391,7 +1392,7 @@ namespace REX.Common.Revit.Geometry
                 if ((LookGeometry != null) && (LookGeometry.Objects.Size != 0))
                 {
                     bool localCoord = false;
-                    IList<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
+                    List<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
                     List<Autodesk.Revit.DB.Face[]> faces = new List<Autodesk.Revit.DB.Face[]>();
 
                     this.m_typeCurveObj = GetGeomElement(LookGeometry, curves, faces, true);
@@ -1634,7 +1635,7 @@ namespace REX.Common.Revit.Geometry
                     bool localCoord = false;
                     TransformRvt baseTransform = null;
                     List<Autodesk.Revit.DB.Face[]> faces = new List<Autodesk.Revit.DB.Face[]>();
-                    IList<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
+                    List<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
 
                     this.m_typeCurveObj = GetGeomElement(LookGeometry, curves, faces, ref baseTransform, ref localCoord, true);
 
@@ -1707,7 +1708,7 @@ namespace REX.Common.Revit.Geometry
                     bool localCoord = false;
 
                     List<Autodesk.Revit.DB.Face[]> faces = new List<Autodesk.Revit.DB.Face[]>();
-                    IList<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
+                    List<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
 
                     this.m_typeCurveObj = GetGeomElement(LookGeometry, curves, faces, true);
 
@@ -1827,7 +1828,7 @@ namespace REX.Common.Revit.Geometry
                     Sketch sketch = null;
                     TransformRvt transform = null;
                     List<Autodesk.Revit.DB.Face[]> faces = new List<Autodesk.Revit.DB.Face[]>();
-                    IList<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
+                    List<Autodesk.Revit.DB.Curve> curves = new List<Autodesk.Revit.DB.Curve>();
 
                     this.m_typeCurveObj = GetGeomElement(LookGeometry, curves, faces, ref transform, ref localCoord, true);
 

@@ -10,6 +10,7 @@ using REX.Common.Geometry;
 
 namespace REX.Common.Revit.Geometry
 {
+    using Math = System.Math;
     public class REXElement : IDisposable
     {
         /// <summary>

@@ -34,7 +34,11 @@ namespace REX.Common.Revit.Geometry
     FOUNDATION,
     WALL,
     OPENING,
-    FLOOR
+    FLOOR,
+    None = NULL,
+    Beam = BEAM,
+    Column = COLUMN,
+    Floor = FLOOR
   }
 
   public enum REXCurveType

@@ -62,6 +62,19 @@ namespace REX.Common.Revit.Geometry
         }
 
         /// <summary>
+        /// Takes over the frame of another transform (its vectors are copied).
+        /// </summary>
+        public void CreateTransform(TransformRvt transform)
+        {
+            if (transform == null)
+                return;
+            BasisX = transform.BasisX.Clone();
+            BasisY = transform.BasisY.Clone();
+            BasisZ = transform.BasisZ.Clone();
+            Origin = transform.Origin.Clone();
+        }
+
+        /// <summary>
         /// get DbleTransformation
         /// </summary>
         public REX.Common.Geometry.TransformDbl GetTransformDbl()

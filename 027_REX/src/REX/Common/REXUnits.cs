@@ -11,8 +11,8 @@ namespace REX.Common
 	public class REXUnits: REXExtensionObject
 	{
         /// <summary>
-        /// Every member name must hold an underscore after its first character, since GetUnitName
-        /// keeps only the part after the first '_'.
+        /// The first name declared for each value must hold an underscore after its first character,
+        /// since GetUnitName keeps only the part after the first '_'.
         /// </summary>
         public enum EnumUnits
         {
@@ -72,7 +72,71 @@ namespace REX.Common
             Cost_CostCurrDivVol, 
             Cost_CostCurrDivMass, 
             Cost_CostCurrDivTimeWork, 
-            Cost_CostCurrDivTimeMachine
+            Cost_CostCurrDivTimeMachine,
+
+            // Other spellings used by the callers, each equal to the unit category it names (or,
+            // where the spelling names none, to the category of the values it is used for).
+            // GetUnitName always uses the first name declared for a value, i.e. the one above.
+            Length = Dimensions_Length,
+            LENGTH = Dimensions_Length,
+            EUT_LENGTH = Dimensions_Length,
+            ut_Length = Dimensions_Length,
+            eLength = Dimensions_Length,
+            UNITS_LENGTH = Dimensions_Length,
+            LEN = Dimensions_Length,
+            LENGTH_UNITS_ID = Dimensions_Length,
+            rmLENGTH = Dimensions_Length,
+            eU_LENGTH = Dimensions_Length,
+            enUnitsDecimalFeet = Dimensions_Length,
+            LUnit = Dimensions_SectionDim,
+            UNIT_LENGTH = Dimensions_SectionDim,
+            SectionDimension = Dimensions_SectionDim,
+            SectionDim = Dimensions_SectionDim,
+            SI = Dimensions_ConnectionDim,
+            rmDEFAULT = Dimensions_ConnectionDim,
+            Length_mm = Dimensions_ConnectionDim,
+            LengthMill = Dimensions_ConnectionDim,
+            EU_Length_mm = Dimensions_ConnectionDim,
+            ANGLE = Dimensions_Angle,
+            rmDEGREES = Dimensions_Angle,
+            eU_DEGREE = Dimensions_Angle,
+            enUnitsDegreesDecimal = Dimensions_Angle,
+            Default = Dimensions_Angle,
+            Length_cm_N = Geometry_Surface,
+            FORCE = Forces_Force,
+            MeasureStress = Forces_Stress,
+            PERCENT = Other_Percent,
+            Ratio = Other_Coefficient,
+            rmCOEFFICIENT = Other_Coefficient,
+            rotation3d = Other_Coefficient,
+            NONE = Other_Coefficient,
+            rmNONE = Other_Coefficient,
+            NoDimension = Other_Coefficient,
+            ADIMENSIONLESS = Other_Coefficient,
+            EUT_DIMENSION_LESS = Other_Coefficient,
+            EU_Arbitrary = Other_Coefficient,
+            Number = Other_Number,
+            NUMBER = Other_Number,
+            eU_NUMBER = Other_Number,
+            TEXT = Other_Text
+        }
+
+        /// <summary>
+        /// The first name declared for each value (fields come in declaration order), so that an
+        /// alias gives the same unit name as the category it stands for.
+        /// </summary>
+        static readonly System.Collections.Generic.Dictionary<EnumUnits, string> firstNames = FirstNames();
+
+        static System.Collections.Generic.Dictionary<EnumUnits, string> FirstNames()
+        {
+            var names = new System.Collections.Generic.Dictionary<EnumUnits, string>();
+            foreach (System.Reflection.FieldInfo field in typeof(EnumUnits).GetFields(System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Static))
+            {
+                EnumUnits value = (EnumUnits)field.GetValue(null);
+                if (!names.ContainsKey(value))
+                    names.Add(value, field.Name);
+            }
+            return names;
         }
 
         /// <summary>
@@ -82,7 +146,9 @@ namespace REX.Common
         /// </summary>
         public static string GetUnitName(EnumUnits u)
         {
-            string enumName = System.Enum.GetName(typeof(EnumUnits), u);
+            string enumName;
+            if (!firstNames.TryGetValue(u, out enumName))
+                return "";
             int indexSeparator = enumName.IndexOf('_');
             // An underscore at index 0 is also rejected, so an empty suffix never yields a bare
             // "UC_".
@@ -263,9 +329,29 @@ namespace REX.Common
 			else
 				return BaseValue;
 		}
+		public double Interface(double BaseValue, EnumUnits UnitType, double Power, REXInterfaceType InterfaceType)
+		{
+			string UnitName = GetUnitName(UnitType);
+			if (UnitName != "")
+				return Interface(BaseValue, UnitName, Power, InterfaceType);
+			else
+				return BaseValue;
+		}
 		public double Interface(double BaseValue, EnumUnits UnitType, REXInterfaceType InterfaceType)
 		{
 			return Interface(BaseValue, UnitType, 1, InterfaceType);
+		}
+		/// <summary>
+		/// The interface type comes from the product type of the hosting context, as in
+		/// BaseFromInterface.
+		/// </summary>
+		public double Interface(double BaseValue, EnumUnits UnitType, int Power)
+		{
+			return Interface(BaseValue, UnitType, Power, ThisExtension.Context.Product.Type);
+		}
+		public double Interface(double BaseValue, EnumUnits UnitType)
+		{
+			return Interface(BaseValue, UnitType, 1, ThisExtension.Context.Product.Type);
 		}
 		public double Interface(double BaseValue, string UnitName, REXInterfaceType InterfaceType)
 		{

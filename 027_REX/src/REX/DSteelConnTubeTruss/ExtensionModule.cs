@@ -1,7 +1,6 @@
 using System;
 
 using Autodesk.REX.Common;
-using tbc2VkpSCjkxo5F8gl;
 
 namespace REX.DSteelConnTubeTruss
 {

@@ -89,12 +89,12 @@ namespace REX.Common.Revit.Steel.Connections
         private double[] GetHexShape(double diameter)
         {
             double[] benchmark = new double[18]{
-Math.Cos(0)*diameter/2,Math.Sin(0)*diameter/2,0,
-Math.Cos(Math.PI/3)*diameter/2,Math.Sin(Math.PI/3)*diameter/2,0,
-Math.Cos(2*Math.PI/3)*diameter/2,Math.Sin(2*Math.PI/3)*diameter/2,0,
-Math.Cos(3*Math.PI/3)*diameter/2, Math.Sin(3*Math.PI/3)*diameter/2, 0,
-Math.Cos(4*Math.PI/3)*diameter/2,Math.Sin(4*Math.PI/3)*diameter/2,0,
-Math.Cos(5*Math.PI/3)*diameter/2, Math.Sin(5*Math.PI/3)*diameter/2, 0};
+System.Math.Cos(0)*diameter/2,System.Math.Sin(0)*diameter/2,0,
+System.Math.Cos(System.Math.PI/3)*diameter/2,System.Math.Sin(System.Math.PI/3)*diameter/2,0,
+System.Math.Cos(2*System.Math.PI/3)*diameter/2,System.Math.Sin(2*System.Math.PI/3)*diameter/2,0,
+System.Math.Cos(3*System.Math.PI/3)*diameter/2, System.Math.Sin(3*System.Math.PI/3)*diameter/2, 0,
+System.Math.Cos(4*System.Math.PI/3)*diameter/2,System.Math.Sin(4*System.Math.PI/3)*diameter/2,0,
+System.Math.Cos(5*System.Math.PI/3)*diameter/2, System.Math.Sin(5*System.Math.PI/3)*diameter/2, 0};
 
             return benchmark;
         }

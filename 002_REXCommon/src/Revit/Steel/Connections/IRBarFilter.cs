@@ -14,6 +14,6 @@ namespace REX.Common.Revit.Steel.Connections
     /// </summary>
     public interface IConnectElement
     {
-        Geometry.REXSolid GetSolid();
+        REX.Common.Geometry.REXSolid GetSolid();
     }
 }

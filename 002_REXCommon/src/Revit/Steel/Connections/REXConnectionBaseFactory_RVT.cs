@@ -20,7 +20,6 @@ using System.Windows.Forms;
 
 using REX.Common.Steel.Connections;
 
-using REXMaterialsPlugin;
 
 namespace REX.Common.Revit.Steel.Connections
 {

@@ -544,7 +544,7 @@ namespace REX.Common.Revit.Steel.Connections
 
                                     TransformRvt plane_trans = REXGeomUtility.GetAnyTransformOfPlane(centre_xyz, normal_xyz_unit);
 
-                                    Ellipse ell = CommandData.Application.Application.Create.NewEllipse(centre_xyz, cir.R, cir.R, plane_trans.BasisX, plane_trans.BasisY, 0, 2 * Math.PI);
+                                    Ellipse ell = CommandData.Application.Application.Create.NewEllipse(centre_xyz, cir.R, cir.R, plane_trans.BasisX, plane_trans.BasisY, 0, 2 * System.Math.PI);
 
                                     ca.Append(ell);
                                 }

@@ -18,7 +18,7 @@ namespace Autodesk.Revit.DB
         /// Copies items from an existing collection.
         /// </summary>
         /// <param name="array"> The collection. </param>
-        public XYZArray(IList<XYZ> array)
+        public XYZArray(IEnumerable<XYZ> array)
         {
             // Copies the references into this list; a null argument throws from AddRange.
             base.AddRange(array);

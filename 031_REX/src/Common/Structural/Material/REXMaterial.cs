@@ -4,6 +4,7 @@ using System.Windows.Forms;
 
 namespace REX.Common.Structural.Material
 {
+    using Math = System.Math;
     /// <summary>
     /// Represents a Material object and its properties.
     /// </summary>

@@ -2,6 +2,7 @@ using System;
 
 namespace REX.Common.Structural.Material
 {
+    using Math = System.Math;
     /// <summary>
     /// Class representing a Concrete material
     /// </summary>

@@ -174,7 +174,7 @@ namespace REX.DSteelConnColumnB.Resources.Dialogs
         var ext = (ColumnBaseExtension) ThisExtension;
         ext.ThisData.Global.Location.X = this.Location.X;
         ext.ThisData.Global.Location.Y = this.Location.Y;
-        RobotLayout.DialogLocation(ext.RobotFactoryAccess().GetDialog(), ref ext.ThisData.Global.Location, true);
+        RobotLayout.DialogLocation(ext.RobotFactoryAccess.GetApplication(), ref ext.ThisData.Global.Location, true);
       }
     }
   }

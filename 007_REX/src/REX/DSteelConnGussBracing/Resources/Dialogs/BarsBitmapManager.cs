@@ -11,7 +11,7 @@ namespace REX.DSteelConnGussBracing.Resources.Dialogs
     /// </summary>
     public class BarsBitmapManager
     {
-        DSteelConnGuss.Base.DiagSections diagSections;
+        DiagSections diagSections;
 
         string[] leftUpperImages;
         string[] leftLowerImages;
@@ -39,7 +39,7 @@ namespace REX.DSteelConnGussBracing.Resources.Dialogs
                                    ref string[] rightUpper_images,
                                    ref string[] rightLower_images,
                                    ref string[] cont24_images, 
-                                   DSteelConnGuss.Base.DiagSections diagSections,
+                                   DiagSections diagSections,
                                    Bitmap bmpBar1,
                                    Bitmap bmpBar2,
                                    Bitmap bmpBar3,
@@ -148,7 +148,7 @@ namespace REX.DSteelConnGussBracing.Resources.Dialogs
             // composite keeps a transparent base, so the plate shows through wherever no diagonal
             // is drawn.
             pictureBox.BackgroundImage =
-                Properties.Resources.BmpPlateBackround
+                Properties.Resources.BmpPlateBackround()
                 ;
 
             // The composite is created at the picture box's current size, so it should be called

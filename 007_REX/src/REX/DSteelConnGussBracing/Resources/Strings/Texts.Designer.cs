@@ -46,244 +46,164 @@ namespace REX.DSteelConnGussBracing.Resources.Strings {
             }
         }
         
-        internal static string AddStiffColTypeDouble {
-            get {
-                return TextResources.GetString("AddStiffColTypeDouble", resourceCulture);
-            }
+        internal static string AddStiffColTypeDouble() {
+            return TextResources.GetString("AddStiffColTypeDouble", resourceCulture);
         }
         
-        internal static string AddStiffColTypeLeft {
-            get {
-                return TextResources.GetString("AddStiffColTypeLeft", resourceCulture);
-            }
+        internal static string AddStiffColTypeLeft() {
+            return TextResources.GetString("AddStiffColTypeLeft", resourceCulture);
         }
         
-        internal static string AddStiffColTypeNone {
-            get {
-                return TextResources.GetString("AddStiffColTypeNone", resourceCulture);
-            }
+        internal static string AddStiffColTypeNone() {
+            return TextResources.GetString("AddStiffColTypeNone", resourceCulture);
         }
         
-        internal static string AddStiffColTypePlate {
-            get {
-                return TextResources.GetString("AddStiffColTypePlate", resourceCulture);
-            }
+        internal static string AddStiffColTypePlate() {
+            return TextResources.GetString("AddStiffColTypePlate", resourceCulture);
         }
         
-        internal static string AddStiffColTypeRight {
-            get {
-                return TextResources.GetString("AddStiffColTypeRight", resourceCulture);
-            }
+        internal static string AddStiffColTypeRight() {
+            return TextResources.GetString("AddStiffColTypeRight", resourceCulture);
         }
         
-        internal static string Bar {
-            get {
-                return TextResources.GetString("Bar", resourceCulture);
-            }
+        internal static string Bar() {
+            return TextResources.GetString("Bar", resourceCulture);
         }
         
-        internal static string Bolts {
-            get {
-                return TextResources.GetString("Bolts", resourceCulture);
-            }
+        internal static string Bolts() {
+            return TextResources.GetString("Bolts", resourceCulture);
         }
         
-        internal static string DemoVersionInfo {
-            get {
-                return TextResources.GetString("DemoVersionInfo", resourceCulture);
-            }
+        internal static string DemoVersionInfo() {
+            return TextResources.GetString("DemoVersionInfo", resourceCulture);
         }
         
-        internal static string Empty {
-            get {
-                return TextResources.GetString("Empty", resourceCulture);
-            }
+        internal static string Empty() {
+            return TextResources.GetString("Empty", resourceCulture);
         }
         
-        internal static string Error_BeamMaterial {
-            get {
-                return TextResources.GetString("Error_BeamMaterial", resourceCulture);
-            }
+        internal static string Error_BeamMaterial() {
+            return TextResources.GetString("Error_BeamMaterial", resourceCulture);
         }
         
-        internal static string Error_BeamNotSelected {
-            get {
-                return TextResources.GetString("Error_BeamNotSelected", resourceCulture);
-            }
+        internal static string Error_BeamNotSelected() {
+            return TextResources.GetString("Error_BeamNotSelected", resourceCulture);
         }
         
-        internal static string Error_ColumnMaterial {
-            get {
-                return TextResources.GetString("Error_ColumnMaterial", resourceCulture);
-            }
+        internal static string Error_ColumnMaterial() {
+            return TextResources.GetString("Error_ColumnMaterial", resourceCulture);
         }
         
-        internal static string Error_ColumnNotSelected {
-            get {
-                return TextResources.GetString("Error_ColumnNotSelected", resourceCulture);
-            }
+        internal static string Error_ColumnNotSelected() {
+            return TextResources.GetString("Error_ColumnNotSelected", resourceCulture);
         }
         
-        internal static string Error_ElementGeometry {
-            get {
-                return TextResources.GetString("Error_ElementGeometry", resourceCulture);
-            }
+        internal static string Error_ElementGeometry() {
+            return TextResources.GetString("Error_ElementGeometry", resourceCulture);
         }
         
-        internal static string Error_SectionIncomplete {
-            get {
-                return TextResources.GetString("Error_SectionIncomplete", resourceCulture);
-            }
+        internal static string Error_SectionIncomplete() {
+            return TextResources.GetString("Error_SectionIncomplete", resourceCulture);
         }
         
-        internal static string ErrorCheckGeom {
-            get {
-                return TextResources.GetString("ErrorCheckGeom", resourceCulture);
-            }
+        internal static string ErrorCheckGeom() {
+            return TextResources.GetString("ErrorCheckGeom", resourceCulture);
         }
         
-        internal static string ErrorSelect {
-            get {
-                return TextResources.GetString("ErrorSelect", resourceCulture);
-            }
+        internal static string ErrorSelect() {
+            return TextResources.GetString("ErrorSelect", resourceCulture);
         }
         
-        internal static string ErrorSelectType {
-            get {
-                return TextResources.GetString("ErrorSelectType", resourceCulture);
-            }
+        internal static string ErrorSelectType() {
+            return TextResources.GetString("ErrorSelectType", resourceCulture);
         }
         
-        internal static string Layout_Bars13 {
-            get {
-                return TextResources.GetString("Layout_Bars13", resourceCulture);
-            }
+        internal static string Layout_Bars13() {
+            return TextResources.GetString("Layout_Bars13", resourceCulture);
         }
         
-        internal static string Layout_Bars24 {
-            get {
-                return TextResources.GetString("Layout_Bars24", resourceCulture);
-            }
+        internal static string Layout_Bars24() {
+            return TextResources.GetString("Layout_Bars24", resourceCulture);
         }
         
-        internal static string Layout_Bolts {
-            get {
-                return TextResources.GetString("Layout_Bolts", resourceCulture);
-            }
+        internal static string Layout_Bolts() {
+            return TextResources.GetString("Layout_Bolts", resourceCulture);
         }
         
-        internal static string Layout_Brackets {
-            get {
-                return TextResources.GetString("Layout_Brackets", resourceCulture);
-            }
+        internal static string Layout_Brackets() {
+            return TextResources.GetString("Layout_Brackets", resourceCulture);
         }
         
-        internal static string Layout_Connectors13 {
-            get {
-                return TextResources.GetString("Layout_Connectors13", resourceCulture);
-            }
+        internal static string Layout_Connectors13() {
+            return TextResources.GetString("Layout_Connectors13", resourceCulture);
         }
         
-        internal static string Layout_Connectors24 {
-            get {
-                return TextResources.GetString("Layout_Connectors24", resourceCulture);
-            }
+        internal static string Layout_Connectors24() {
+            return TextResources.GetString("Layout_Connectors24", resourceCulture);
         }
         
-        internal static string Layout_Geometry {
-            get {
-                return TextResources.GetString("Layout_Geometry", resourceCulture);
-            }
+        internal static string Layout_Geometry() {
+            return TextResources.GetString("Layout_Geometry", resourceCulture);
         }
         
-        internal static string Layout_Plate {
-            get {
-                return TextResources.GetString("Layout_Plate", resourceCulture);
-            }
+        internal static string Layout_Plate() {
+            return TextResources.GetString("Layout_Plate", resourceCulture);
         }
         
-        internal static string Layout_Stiffeners {
-            get {
-                return TextResources.GetString("Layout_Stiffeners", resourceCulture);
-            }
+        internal static string Layout_Stiffeners() {
+            return TextResources.GetString("Layout_Stiffeners", resourceCulture);
         }
         
-        internal static string Layout_Welds {
-            get {
-                return TextResources.GetString("Layout_Welds", resourceCulture);
-            }
+        internal static string Layout_Welds() {
+            return TextResources.GetString("Layout_Welds", resourceCulture);
         }
         
-        internal static string LIST_Data {
-            get {
-                return TextResources.GetString("LIST_Data", resourceCulture);
-            }
+        internal static string LIST_Data() {
+            return TextResources.GetString("LIST_Data", resourceCulture);
         }
         
-        internal static string LIST_Results {
-            get {
-                return TextResources.GetString("LIST_Results", resourceCulture);
-            }
+        internal static string LIST_Results() {
+            return TextResources.GetString("LIST_Results", resourceCulture);
         }
         
-        internal static string MessageBox_CaptionQuestion {
-            get {
-                return TextResources.GetString("MessageBox_CaptionQuestion", resourceCulture);
-            }
+        internal static string MessageBox_CaptionQuestion() {
+            return TextResources.GetString("MessageBox_CaptionQuestion", resourceCulture);
         }
         
-        internal static string MessageBox_ErrorQuestion {
-            get {
-                return TextResources.GetString("MessageBox_ErrorQuestion", resourceCulture);
-            }
+        internal static string MessageBox_ErrorQuestion() {
+            return TextResources.GetString("MessageBox_ErrorQuestion", resourceCulture);
         }
         
-        internal static string REVIT_Family {
-            get {
-                return TextResources.GetString("REVIT_Family", resourceCulture);
-            }
+        internal static string REVIT_Family() {
+            return TextResources.GetString("REVIT_Family", resourceCulture);
         }
         
-        internal static string REVIT_Type {
-            get {
-                return TextResources.GetString("REVIT_Type", resourceCulture);
-            }
+        internal static string REVIT_Type() {
+            return TextResources.GetString("REVIT_Type", resourceCulture);
         }
         
-        internal static string REX_ModuleDescription {
-            get {
-                return TextResources.GetString("REX_ModuleDescription", resourceCulture);
-            }
+        internal static string REX_ModuleDescription() {
+            return TextResources.GetString("REX_ModuleDescription", resourceCulture);
         }
         
-        internal static string REX_VersionInfo {
-            get {
-                return TextResources.GetString("REX_VersionInfo", resourceCulture);
-            }
+        internal static string REX_VersionInfo() {
+            return TextResources.GetString("REX_VersionInfo", resourceCulture);
         }
         
-        internal static string ROBOT_B2CFrameKnee {
-            get {
-                return TextResources.GetString("ROBOT_B2CFrameKnee", resourceCulture);
-            }
+        internal static string ROBOT_B2CFrameKnee() {
+            return TextResources.GetString("ROBOT_B2CFrameKnee", resourceCulture);
         }
         
-        internal static string ROBOT_Beam2Column {
-            get {
-                return TextResources.GetString("ROBOT_Beam2Column", resourceCulture);
-            }
+        internal static string ROBOT_Beam2Column() {
+            return TextResources.GetString("ROBOT_Beam2Column", resourceCulture);
         }
         
-        internal static string ROBOT_GussBracing {
-            get {
-                return TextResources.GetString("ROBOT_GussBracing", resourceCulture);
-            }
+        internal static string ROBOT_GussBracing() {
+            return TextResources.GetString("ROBOT_GussBracing", resourceCulture);
         }
         
-        internal static string Welds {
-            get {
-                return TextResources.GetString("Welds", resourceCulture);
-            }
+        internal static string Welds() {
+            return TextResources.GetString("Welds", resourceCulture);
         }
     }
 }

@@ -52,7 +52,7 @@ namespace REX.Common.Revit.Concrete
 			// BinaryWriter.Write(string) rejects.
 			FamilyName = string.Empty;
 			TypeName = string.Empty;
-			FaceType = Common.Revit.Geometry.REXFaceType.Top;
+			FaceType = Common.Revit.Geometry.REXFaceType.TOP;
 			X = 0;
 			Y = 0;
 			Angle = 0;

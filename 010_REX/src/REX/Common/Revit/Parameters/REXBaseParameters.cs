@@ -7,7 +7,7 @@ using Autodesk.Revit.UI;
 using Autodesk.Revit.DB;
 using REX.Common.Parameters;
 using RexConfiguration;
-using yLv8r0qpP89NB9m7bCh;
+using Logging;
 
 namespace REX.Common.Revit.Parameters
 {

@@ -93,7 +93,7 @@ namespace REX.Common.Revit.Parameters
 			if (prefence != null)
 			{
 				string GetString = "";
-				prefence.RegionalSettings.Save( out GetString );
+				prefence.RegionalSettings.Save( ref GetString );
 				// An empty saved string returns false and leaves Strings as it was.
 				if (!String.IsNullOrEmpty(GetString))
 				{

@@ -1,7 +1,6 @@
 using System;
 using System.Collections.Generic;
 using RobotOM;
-using Autodesk.REX.Controls.Forms.Panel;
 using System.Windows.Forms;
 using System.IO;
 using REX.Common;

@@ -61,7 +61,7 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs {
 			this.HorizontalUsrCtrlPlate.SetDialog();
 			// Pushes the stored weld size into the edit box in base units. SetData reads it back
 			// the same way.
-			this.dfm.SetDataBase(this.abEditBox, this.data.brackets.ab);
+			this.dfm.SetDataBase(this.abEditBox, this.data.brackets.BracketOffset);
 			// Setting Checked fires CheckedChanged, which already runs the setter. The explicit
 			// assignment on the next line covers the case where the box already held that value
 			// but the field did not, since both fields start as true.
@@ -75,7 +75,7 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs {
 		public void SetData() {
 			this.VerticalUsrCtrlPlate.SetData();
 			this.HorizontalUsrCtrlPlate.SetData();
-			this.data.brackets.ab = this.dfm.GetDataBase(this.abEditBox);
+			this.data.brackets.BracketOffset = this.dfm.GetDataBase(this.abEditBox);
 		}
 
 		///<summary>

@@ -357,10 +357,10 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
             // Both bars receive the same chord profile, read fresh from the Robot connector on
             // each call.
             LeftUsrCtrlDiagonalBar.SetDiagonalParams(diagLeft, 
-                                                        ((TubeTrussExtension)ThisExtension).GetRobotConnector().GetChordProfile(), 
+                                                        ((TubeTrussExtension)ThisExtension).GetRobotConnector().GetJointInfo(), 
                                                         diagProfLeft);
             RightUsrCtrlDiagonalBar.SetDiagonalParams(diagRight, 
-                                                        ((TubeTrussExtension)ThisExtension).GetRobotConnector().GetChordProfile(), 
+                                                        ((TubeTrussExtension)ThisExtension).GetRobotConnector().GetJointInfo(), 
                                                         diagProfRight);
         }
 

@@ -5,7 +5,7 @@ using System.Windows.Forms;
 using Autodesk.REX.Common;
 using Autodesk.REX.Controls;
 using REX.Common;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 using REX.Common.Engine.Controls;
 using REX.Common.Robot.Components;
 using RobotOM;
@@ -20,7 +20,7 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
 
         private GroupBox ChordGroupBox;
 
-        private TubeTypeComboBox TubeTypeComboBoxImage;
+        private ImageComboControls.ImageComboBox TubeTypeComboBoxImage;
 
         private Label TypeLabel;
 
@@ -124,7 +124,7 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
             this.pictureBox = new Autodesk.REX.Controls.REXPictureBox();
             this.ChordGroupBox = new System.Windows.Forms.GroupBox();
             this.ChordUsrCtrlBar = new REX.DSteelConnTubeTruss.Resources.Dialogs.UsrCtrlBar();
-            this.TubeTypeComboBoxImage = new TubeTypeComboBox();
+            this.TubeTypeComboBoxImage = new ImageComboControls.ImageComboBox();
             this.TypeLabel = new System.Windows.Forms.Label();
             this.EccentrityLabel = new System.Windows.Forms.Label();
             this.e0EditBox = new Autodesk.REX.Controls.REXEditBox();
@@ -1002,7 +1002,7 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
             TubeTypeImageList.Images.Add(Properties.Resources.ComboTubeTypeNBitmap());
             TubeTypeImageList.Images.Add(Properties.Resources.ComboTubeTypeKBitmap());
             TubeTypeImageList.Images.Add(Properties.Resources.ComboTubeTypeKTBitmap());
-            TubeTypeComboBoxImage.AssignImageList(TubeTypeImageList);
+            TubeTypeComboBoxImage.SetImageList(TubeTypeImageList);
             TubeTypeComboBoxImage.Items.Clear();
             TubeTypeComboBoxImage.Items.Add(new ImageComboItem(0));
             TubeTypeComboBoxImage.Items.Add(new ImageComboItem(1));
@@ -1083,10 +1083,10 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
                 // post, minus the diagonal's half-footprint. For a run of 110 at α = 45°,
                 // half-post 50 and half-footprint 70.7, the gap is 110 − 50 − 70.7 = −10.7. The
                 // result can be negative, because nothing clamps it.
-                m_dialogData.diagRight.g = num5 / Math.Tan(m_dialogData.diagRight.alpha) - num3 - num;
+                m_dialogData.diagRight.Gap = num5 / Math.Tan(m_dialogData.diagRight.alpha) - num3 - num;
                 // Same formula for the left diagonal, with its angle shifted by 90° as in the
                 // half-footprint above.
-                m_dialogData.diagLeft.g = num5 / Math.Tan(m_dialogData.diagLeft.alpha - 1.5707963267948966) - num3 - num2;
+                m_dialogData.diagLeft.Gap = num5 / Math.Tan(m_dialogData.diagLeft.alpha - 1.5707963267948966) - num3 - num2;
                 ((SteelConnExtension.TubeTrussExtension)base.ThisExtension).GetDiagonalsControl().SetGaps();
             }
         }

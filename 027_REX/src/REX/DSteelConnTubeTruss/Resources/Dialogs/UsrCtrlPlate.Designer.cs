@@ -8,7 +8,7 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
     using REX.Common.Engine.Controls;
     using Autodesk.REX.Controls;
     using Autodesk.REX.Controls.Common;
-    using REX.Common.REXUnits;
+    using static REX.Common.REXUnits;
     using REX.DSteelConnTubeTruss.Resources.Strings;
     using REX.DSteelConnTubeTruss.Resources.Other;
 

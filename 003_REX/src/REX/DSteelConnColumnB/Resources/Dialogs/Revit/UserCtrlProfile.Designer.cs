@@ -185,16 +185,16 @@ namespace REX.DSteelConnColumnB.Resources.Dialogs.Revit {
         return;
       }
       if (section != null) {
-        var item = GetColumnExtension().RevitFactoryAccess().GetSectionDatabase().GetSectionByName(comboBoxSection.SelectedItem.ToString());
+        var item = GetColumnExtension().RevitFactoryAccess.GetSettings().GetSection(comboBoxSection.SelectedItem.ToString());
         if (item != null) {
           section.name = item.Parameters.GetName();
           section.familyName = item.FamilyName;
           section.shapeType = item.Parameters.Description.SHAPE_TYPE;
           section.type = item.Parameters.Description.SHAPE_TYPE;
-          if (GetColumnExtension().RevitFactoryAccess().GetSectionDatabase().IsHSection(item.Parameters.Description.SHAPE_TYPE)) {
+          if (GetColumnExtension().RevitFactoryAccess.GetSettings().IsHSection(item.Parameters.Description.SHAPE_TYPE)) {
             section.Dimens.b = item.Parameters.Dimensions.B;
             section.Dimens.h = item.Parameters.Dimensions.H;
-          } else if (GetColumnExtension().RevitFactoryAccess().GetSectionDatabase().IsLSection(item.Parameters.Description.SHAPE_TYPE)) {
+          } else if (GetColumnExtension().RevitFactoryAccess.GetSettings().IsLSection(item.Parameters.Description.SHAPE_TYPE)) {
             section.Dimens.bf = item.Parameters.Dimensions.VPY;
             section.Dimens.bf2 = item.Parameters.Dimensions.VY;
             section.Dimens.b = section.Dimens.bf + section.Dimens.bf2;

@@ -11,7 +11,7 @@ using System.Drawing;
 using System.IO;
 using System.Diagnostics;
 
-namespace REX.Shared.Common
+namespace REX.Common
 {
     /// <summary>
     /// Utility class that provides methods for handling access shared REX modules.

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Reflection;
 using System.IO;
 
-namespace REX.Shared.Common
+namespace REX.Common
 {
     public class REXSharedAssemblies
     {
