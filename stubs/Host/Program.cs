@@ -13,7 +13,7 @@ namespace Host
         {
             if (args.Length < 3)
             {
-                Console.WriteLine("usage: Host <revit> <model file> <start class> [more]");
+                Console.WriteLine("usage: Host <revit|robot> <model file> <start class> [more]");
                 return 2;
             }
             string host = args[0].ToLowerInvariant();
@@ -24,6 +24,7 @@ namespace Host
             switch (host)
             {
                 case "revit": return BimHost.Run(model, start);
+                case "robot": return AnalysisHost.Run(model, start);
                 default:
                     Console.WriteLine("unknown host: " + host);
                     return 2;
