@@ -304,7 +304,7 @@ namespace Autodesk.REX.Common
 		Common = 1,
 		VER_BASEMODULE_INTERNAL = Common,
 		COMMON = Common,
-		REX_VERSION_CORE = Common,
+		REX_VERSION_CORE = Engine,
 		REX_VERSION_REX = Common,
 		Controls = 2,
 		VER_CONTROLMODULE = Controls,

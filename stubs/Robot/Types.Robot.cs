@@ -49,8 +49,17 @@ namespace RobotOM
         I_BSNDV_ZI = 7,
     }
 
+    /// <summary>The program's section shape codes (the channel family 37-40 as the modules' comments give them).</summary>
     public enum IRobotBarSectionShapeType
     {
+        I_BSST_UNKNOWN = 0,
+        I_BSST_UPN = 37,
+        I_BSST_UPE = 38,
+        I_BSST_CEE = 39,
+        I_BSST_CHANNEL = 40,
+        I_BSST_TEE = 41,
+        I_BSST_IPE = 42,
+        I_BSST_SOLID = 43,
     }
 
     public enum IRobotBarTensionCompression

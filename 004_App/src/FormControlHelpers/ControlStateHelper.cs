@@ -2,16 +2,11 @@ using System;
 using System.Drawing;
 using System.Windows.Forms;
 using Autodesk.REX.Controls;
-using Autodesk.REX.Interop.RobotOM;
 using Autodesk.REX.Common;
-using Autodesk.REX.STUBasic;
-using Autodesk.REX.Steel.CustomModules;
 
 using REX.Common;
-using REX.CO;
 using REX.Common.Engine.Controls;
-using REX.Common.Algo;
-using REX.CustomModules;
+using ImageComboControls;
 using REX.DSteelConnBeamData;
 
 namespace FormControlHelpers
@@ -59,7 +54,7 @@ namespace FormControlHelpers
     {
       REXEditBox ebox;
       Label lbl;
-      ElementsComboBox cbox;
+      ImageComboBox cbox;
       CheckBox ckb;
       GroupBox gbox;
 
@@ -73,7 +68,7 @@ namespace FormControlHelpers
         if ( lbl != null)
           lbl.ForeColor = readOnly ? SystemColors.ControlText : SystemColors.ControlDark;
 
-        cbox = c as ElementsComboBox;
+        cbox = c as ImageComboBox;
         if (cbox != null)
           cbox.Enabled = readOnly;
 

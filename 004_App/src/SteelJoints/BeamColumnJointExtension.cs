@@ -205,9 +205,9 @@ namespace SteelJoints
 			REXUnits units = base.ThisExtension.Units;
 			angleJoint.Element.DistFromUpperBeamEdge = units.Interface(angle.distance, this.unitsDimension, 1, Autodesk.REX.Common.REXInterfaceType.REXInterface_Click);
 			angleJoint.Element.Length = units.Interface(angle.length.val, this.unitsDimension, 1, Autodesk.REX.Common.REXInterfaceType.REXInterface_Click);
-			angleJoint.ConnectorsBeam = angle.joint2beam;
-			angleJoint.ConnectorsMain = angle.joint2main;
-			angleJoint.Element.ProfilePosition = angle.position;
+			angleJoint.ConnectorsBeam = (RobotOM.IRJointConnectorsType)angle.joint2beam;
+			angleJoint.ConnectorsMain = (RobotOM.IRJointConnectorsType)angle.joint2main;
+			angleJoint.Element.ProfilePosition = (RobotOM.IRJointAngleProfilePosition)angle.position;
 			angleJoint.Element.Profile.Material = angle.section.materialName;
 			// The model stores the flag as an int: 1 for true, 0 for false.
 			angleJoint.CenterElement = ((!angle.center) ? 0 : 1);
@@ -222,9 +222,9 @@ namespace SteelJoints
 			REXUnits units = base.ThisExtension.Units;
 			angle.distance = units.BaseFromInterface(angleJoint.Element.DistFromUpperBeamEdge, this.unitsDimension);
 			angle.length.val = units.BaseFromInterface(angleJoint.Element.Length, this.unitsDimension);
-			angle.joint2beam = angleJoint.ConnectorsBeam;
-			angle.joint2main = angleJoint.ConnectorsMain;
-			angle.position = angleJoint.Element.ProfilePosition;
+			angle.joint2beam = (FixType)angleJoint.ConnectorsBeam;
+			angle.joint2main = (FixType)angleJoint.ConnectorsMain;
+			angle.position = (Position)angleJoint.Element.ProfilePosition;
 			REX.Common.Robot.Tools.RobotDataManagers.ReadSectionData(angleJoint.Element.Profile, ref angle.section, this.RobotApp, units, this.connectionInfo.DefType);
 			angle.section.materialName = angleJoint.Element.Profile.Material;
 			// Any positive CenterElement counts as true; zero and negatives count as false.
@@ -271,7 +271,7 @@ namespace SteelJoints
 			// The cast sets a value first; the switch then overrides it for every listed element
 			// kind, and both web and web_left variants map to the same web element type. Any value
 			// the switch does not list keeps the plain cast.
-			ElemTypeC elemTypeC = extension.GetSelectElementControl().UWi5GTJiu.nZoU1Kwsq();
+			ElemTypeC elemTypeC = extension.GetSelectElementControl().SeatEditor.GetElemType();
 			joint.ElementType = (RobotOM.IRJointBeamColumnElementType)elemTypeC;
 			switch (elemTypeC)
 			{

@@ -1,7 +1,4 @@
 using Autodesk.REX.Common;
-using f;
-using kU3yt5rTOStoAK7JShV;
-using N7gI4ArLLlnmmSCW3vn;
 using REX.Common;
 using System;
 using System.Collections.Generic;
@@ -253,9 +250,9 @@ namespace ExtensionLoading
 			{
 				// The module folder is added once to a shared path list before the extension is
 				// loaded.
-				if (!wGd3GYrhflAGPhWALKT.Wa5NWkrn4FjG7Lri7qw.e1pEVKB1O.Contains(modulePath))
+				if (!App.Resolving.AssemblyResolver.extraSearchPaths.Contains(modulePath))
 				{
-					wGd3GYrhflAGPhWALKT.Wa5NWkrn4FjG7Lri7qw.e1pEVKB1O.Add(modulePath);
+					App.Resolving.AssemblyResolver.extraSearchPaths.Add(modulePath);
 				}
 				REXApplicationInstance rexapplicationInstance = new REXApplicationInstance();
 				if (rexapplicationInstance.LoadExtension(text, "REX." + applicationName + ".Application"))
@@ -339,7 +336,7 @@ namespace ExtensionLoading
 						// %vern becomes the module version and %verc the assembly version, and the
 						// escaped "\n" becomes a real newline.
 						text2 = text2.Replace("%vern", application.GetVersion(REXVersionType.MODULE));
-						text2 = text2.Replace("%verc", sRmuDRrbqs1C3ejublo.e1pEVKB1O(application.GetType().Assembly.GetName().Version, true));
+						text2 = text2.Replace("%verc", Versioning.VersionFormatter.FormatVersion(application.GetType().Assembly.GetName().Version, true));
 						text2 = text2.Replace("\\n", "\n");
 						MessageBox.Show(context.Control.Parent, text2, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 					}
@@ -379,18 +376,18 @@ namespace ExtensionLoading
 			{
 				if (flag2)
 				{
-					string text = nYpFy0rPdNhsBEODLE2.S7uroSh2e(application.GetExtension().System.SystemBase, "REXMainContextBadVersion");
+					string text = RexResources.ResourceKeys.GetText(application.GetExtension().System.SystemBase, "REXMainContextBadVersion");
 					if (text != null)
 					{
 						text = text.Replace("%verp", rexextensionSettingsContext.MinVersion);
-						text = text.Replace("%vere", sRmuDRrbqs1C3ejublo.e1pEVKB1O(context.Product.Version, true));
+						text = text.Replace("%vere", Versioning.VersionFormatter.FormatVersion(context.Product.Version, true));
 						text = text.Replace("\\n", "\n");
 						MessageBox.Show(context.Control.Parent, text, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 					}
 				}
 				else
 				{
-					string text2 = nYpFy0rPdNhsBEODLE2.S7uroSh2e(application.GetExtension().System.SystemBase, "REXMainContextNotSupported");
+					string text2 = RexResources.ResourceKeys.GetText(application.GetExtension().System.SystemBase, "REXMainContextNotSupported");
 					if (text2 != null)
 					{
 						text2 = text2.Replace("\\n", "\n");

@@ -1,6 +1,5 @@
 using Autodesk.REX.Common;
 using ConnectionModel;
-using QkP7epg5Rga5Pb7d1EJ;
 using REX.Common;
 using REX.Common.Robot.Layout;
 using REX.Common.Robot.Tools;
@@ -70,7 +69,7 @@ namespace SteelColumnConnections
 			if (ThisApplication.Context2.Product.Type == REXInterfaceType.DSTEELCONNCOLUMN)
 			{
 				jointModel = new JointModel(this);
-				jointModel.dv();
+				jointModel.Initialize();
 			}
 		}
 
@@ -122,7 +121,7 @@ namespace SteelColumnConnections
 			this.UpdateData();
 			if (ThisApplication.Context2.Product.Type == REXInterfaceType.DSTEELCONNCOLUMN)
 			{
-				this.jointModel.SSPNEFpAP();
+				this.jointModel.StoreData();
 			}
 		}
 
@@ -140,7 +139,7 @@ namespace SteelColumnConnections
 			if (ThisApplication.Context2.Product.Type == REXInterfaceType.DSTEELCONNCOLUMN && this.jointModel != null)
 			{
 				this.isRunning = true;
-				this.jointModel.e1pEVKB1O();
+				this.jointModel.SaveJoint();
 				this.isRunning = false;
 			}
 		}
@@ -229,7 +228,7 @@ namespace SteelColumnConnections
 					// and then rebuilds dialogs, layouts and the dialog position, in that order.
 					if (!this.isRunning && (string)command.CommandObject == "RASS:Refresh")
 					{
-						this.jointModel.kJTWibSxb();
+						this.jointModel.Refresh();
 						this.CreatePlateControls();
 						this.RefreshDialogs();
 						this.UpdateLayouts();
@@ -237,15 +236,15 @@ namespace SteelColumnConnections
 					}
 					else if ((string)command.CommandObject == "RASS:UpdateParams")
 					{
-						this.jointModel.kJTWibSxb();
+						this.jointModel.Refresh();
 						this.RefreshDialogs();
 					}
 					else if ((string)command.CommandObject == "RASS:CodeChanged")
 					{
-						this.jointModel.kJTWibSxb();
+						this.jointModel.Refresh();
 						// Only base plate and column-only kinds are handled after a code change;
 						// any other kind returns false without reaching the base handler.
-						switch (this.jointModel.hY3lURMwG())
+						switch (this.jointModel.GetConnectionKind())
 						{
 						case ConnectionData.ConnectionKind.BasePlate:
 						case ConnectionData.ConnectionKind.ColumnOnly:
@@ -262,8 +261,8 @@ namespace SteelColumnConnections
 					{
 						// Steel and concrete lists are reloaded by reference into the connection
 						// data before the dialogs are refreshed to show them.
-						RobotDataManagers.LoadSteelMaterials(ref this.connectionData.co.S7uroSh2e, this.jointModel.RLSi0aEbV);
-						RobotDataManagers.LoadConcreteMaterials(ref this.connectionData.co.cu, this.jointModel.RLSi0aEbV);
+						RobotDataManagers.LoadSteelMaterials(ref this.connectionData.Steels.Names, this.jointModel.RobotApp);
+						RobotDataManagers.LoadConcreteMaterials(ref this.connectionData.Concretes.Names, this.jointModel.RobotApp);
 						this.RefreshDialogs();
 					}
 					else if ((string)command.CommandObject != "RASS:BoltsChanged")
@@ -375,7 +374,7 @@ namespace SteelColumnConnections
 				{
 					this.Layout.RemoveLayout("L3");
 				}
-				ConnectionData.ConnectionKind connectionKind = this.jointModel.hY3lURMwG();
+				ConnectionData.ConnectionKind connectionKind = this.jointModel.GetConnectionKind();
 				if (connectionKind == ConnectionData.ConnectionKind.BasePlate)
 				{
 					if (this.plateControl != null)
@@ -407,7 +406,7 @@ namespace SteelColumnConnections
 		{
 			if (ThisApplication.Context2.Product.Type == REXInterfaceType.DSTEELCONNCOLUMN)
 			{
-				ConnectionData.ConnectionKind connectionKind = this.jointModel.hY3lURMwG();
+				ConnectionData.ConnectionKind connectionKind = this.jointModel.GetConnectionKind();
 				// Controls are created once and reused; they are never disposed here when the kind
 				// changes.
 				if (connectionKind == ConnectionData.ConnectionKind.BasePlate)
@@ -431,12 +430,12 @@ namespace SteelColumnConnections
 				// The title is the product name, " - ", and the joint text.
 				this.mainForm.Text = Texts.ROBOT_ColumnC();
 				this.mainForm.Text += " - ";
-				this.mainForm.Text += this.jointModel.iEtfcxGfH();
+				this.mainForm.Text += this.jointModel.GetJointName();
 				if (this.columnControl != null)
 				{
 					this.columnControl.SetDialog();
 				}
-				if (this.jointModel.hY3lURMwG() == ConnectionData.ConnectionKind.BasePlate)
+				if (this.jointModel.GetConnectionKind() == ConnectionData.ConnectionKind.BasePlate)
 				{
 					if (this.plateControl != null)
 					{
@@ -458,7 +457,7 @@ namespace SteelColumnConnections
 				{
 					this.columnControl.SetData();
 				}
-				if (this.jointModel.hY3lURMwG() == ConnectionData.ConnectionKind.BasePlate)
+				if (this.jointModel.GetConnectionKind() == ConnectionData.ConnectionKind.BasePlate)
 				{
 					if (this.plateControl != null)
 					{
@@ -476,8 +475,8 @@ namespace SteelColumnConnections
 		{
 			// The stored location is passed by reference and updated before the form is moved to
 			// it.
-			RobotLayout.DialogLocation(this.jointModel.RLSi0aEbV, ref this.connectionData.co.e1pEVKB1O, false);
-			this.mainForm.Location = new Point(this.connectionData.co.e1pEVKB1O.X, this.connectionData.co.e1pEVKB1O.Y);
+			RobotLayout.DialogLocation(this.jointModel.RobotApp, ref this.connectionData.Settings.DialogPosition, false);
+			this.mainForm.Location = new Point(this.connectionData.Settings.DialogPosition.X, this.connectionData.Settings.DialogPosition.Y);
 		}
 	}
 }

@@ -1,4 +1,5 @@
 using System;
+using ImageComboControls;
 
 namespace AngleProviders
 {
@@ -80,29 +81,29 @@ namespace AngleProviders
 			beamData = data;
 			angleParams = parameters;
 			firstCombo.Items.Clear();
-			firstCombo.j9tq5RjgC().ImageSize = new System.Drawing.Size(55, 55);
-			firstCombo.j9tq5RjgC().Images.Add((System.Drawing.Bitmap)resourceManager.GetObject(ComboImages[0]));
-			firstCombo.j9tq5RjgC().Images.Add((System.Drawing.Bitmap)resourceManager.GetObject(ComboImages[1]));
+			firstCombo.GetImageList().ImageSize = new System.Drawing.Size(55, 55);
+			firstCombo.GetImageList().Images.Add((System.Drawing.Bitmap)resourceManager.GetObject(ComboImages[0]));
+			firstCombo.GetImageList().Images.Add((System.Drawing.Bitmap)resourceManager.GetObject(ComboImages[1]));
 			firstCombo.Items.Add(new REX.Common.Engine.Controls.ImageComboItem(0));
 			firstCombo.Items.Add(new REX.Common.Engine.Controls.ImageComboItem(1));
 			secondCombo.Items.Clear();
-			secondCombo.j9tq5RjgC().ImageSize = new System.Drawing.Size(55, 55);
-			secondCombo.j9tq5RjgC().Images.Add((System.Drawing.Bitmap)resourceManager.GetObject(ComboImages[2]));
-			secondCombo.j9tq5RjgC().Images.Add((System.Drawing.Bitmap)resourceManager.GetObject(ComboImages[3]));
+			secondCombo.GetImageList().ImageSize = new System.Drawing.Size(55, 55);
+			secondCombo.GetImageList().Images.Add((System.Drawing.Bitmap)resourceManager.GetObject(ComboImages[2]));
+			secondCombo.GetImageList().Images.Add((System.Drawing.Bitmap)resourceManager.GetObject(ComboImages[3]));
 			secondCombo.Items.Add(new REX.Common.Engine.Controls.ImageComboItem(0));
 			secondCombo.Items.Add(new REX.Common.Engine.Controls.ImageComboItem(1));
 			thirdCombo.Items.Clear();
-			thirdCombo.j9tq5RjgC().ImageSize = new System.Drawing.Size(55, 55);
+			thirdCombo.GetImageList().ImageSize = new System.Drawing.Size(55, 55);
 			// The third combo takes entries 5 then 4, reversed compared with the other combos, so
 			// item 0 shows ComboImages[5].
-			thirdCombo.j9tq5RjgC().Images.Add((System.Drawing.Bitmap)resourceManager.GetObject(ComboImages[5]));
-			thirdCombo.j9tq5RjgC().Images.Add((System.Drawing.Bitmap)resourceManager.GetObject(ComboImages[4]));
+			thirdCombo.GetImageList().Images.Add((System.Drawing.Bitmap)resourceManager.GetObject(ComboImages[5]));
+			thirdCombo.GetImageList().Images.Add((System.Drawing.Bitmap)resourceManager.GetObject(ComboImages[4]));
 			thirdCombo.Items.Add(new REX.Common.Engine.Controls.ImageComboItem(0));
 			thirdCombo.Items.Add(new REX.Common.Engine.Controls.ImageComboItem(1));
 			fourthCombo.Items.Clear();
-			fourthCombo.j9tq5RjgC().ImageSize = new System.Drawing.Size(55, 55);
-			fourthCombo.j9tq5RjgC().Images.Add((System.Drawing.Bitmap)resourceManager.GetObject(ComboImages[6]));
-			fourthCombo.j9tq5RjgC().Images.Add((System.Drawing.Bitmap)resourceManager.GetObject(ComboImages[7]));
+			fourthCombo.GetImageList().ImageSize = new System.Drawing.Size(55, 55);
+			fourthCombo.GetImageList().Images.Add((System.Drawing.Bitmap)resourceManager.GetObject(ComboImages[6]));
+			fourthCombo.GetImageList().Images.Add((System.Drawing.Bitmap)resourceManager.GetObject(ComboImages[7]));
 			fourthCombo.Items.Add(new REX.Common.Engine.Controls.ImageComboItem(0));
 			fourthCombo.Items.Add(new REX.Common.Engine.Controls.ImageComboItem(1));
 		}

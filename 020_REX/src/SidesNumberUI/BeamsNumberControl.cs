@@ -55,7 +55,7 @@ namespace SidesNumberUI
                 this.selectionPanel.ApplySelection();
                 if (this.extension.GetSelectElementControl().Preview != null)
                 {
-                    this.extension.GetSelectElementControl().Preview.RefreshView();
+                    this.extension.GetSelectElementControl().Preview.RefreshOptions();
                 }
                 ((RassExtensionInterface) this.ThisExtension).SetVisibleLayouts();
             }

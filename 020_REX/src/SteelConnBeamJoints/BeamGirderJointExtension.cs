@@ -2,10 +2,8 @@ using System;
 using System.Text;
 
 using Autodesk.REX.Common;
-using Autodesk.REX.Common.Robot;
-using Autodesk.REX.Common.Robot.Development;
-using Autodesk.REX.Common.Robot.Tools;
-using Autodesk.REX.Common.Robot.XmlIo;
+using REX.Common;
+using REX.Common.Robot.Tools;
 
 using App.SteelConnection;
 
@@ -667,7 +665,7 @@ namespace SteelConnBeamJoints
                             robotAngle.ConnectorsMain = RobotOM.IRJointConnectorsType.I_CT_WELDED;
                             break;
                     }
-                    robotAngle.Element.ProfilePosition = angle.position;
+                    robotAngle.Element.ProfilePosition = (RobotOM.IRJointAngleProfilePosition)angle.position;
                     robotAngle.Element.Profile.Section = angle.section.name;
                     robotAngle.Element.Profile.Material = angle.section.materialName;
                     robotAngle.CenterElement = angle.center ? 1 : 0;
@@ -702,7 +700,7 @@ namespace SteelConnBeamJoints
                             angle.joint2main = REX.DSteelConnBeamData.Data.FixType.welded;
                             break;
                     }
-                    angle.position = robotAngle.Element.ProfilePosition;
+                    angle.position = (REX.DSteelConnBeamData.Data.Position)robotAngle.Element.ProfilePosition;
                     REX.Common.Robot.Tools.RobotDataManagers.ReadSectionData( robotAngle.Element.Profile , ref angle.section , Application , units, connectionInfo.DefType );
                     // The material is set from the profile after ReadSectionData, so the profile's
                     // material is the one that remains.
@@ -768,7 +766,7 @@ namespace SteelConnBeamJoints
                         ( SteelConnectionExtension ) ThisExtension;
 
                     RobotOM.IRJointElementType type =
-                        (RobotOM.IRJointElementType)trueParent.GetSelectElementControl().hy.t8Ol3vDNt();
+                        (RobotOM.IRJointElementType)trueParent.GetSelectElementControl().ElementSelector.GetElementType();
 
                     beamGirder.ElementType = type;
                     beamGirder.IsSymetric = selection.symmetrical;

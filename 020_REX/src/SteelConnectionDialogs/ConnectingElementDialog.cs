@@ -6,6 +6,7 @@ using System;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
+using ImageComboControls;
 using SteelConnectionHelpers;
 using ConnectionSelection;
 using LayoutHelpers;
@@ -154,7 +155,7 @@ namespace SteelConnectionDialogs
 
 		public void SetLayout()
 		{
-			LayoutHelper.Tf3Mu3sru((SteelConnectionExtension)ThisExtension, this);
+			LayoutHelper.ApplyLayout((SteelConnectionExtension)ThisExtension, this);
 			selectionPanel.SetSelectionCombo(ref elementsComboBoxImage);
 		}
 

@@ -4,6 +4,7 @@ using REX.DSteelConnBeamData;
 using System;
 using System.Drawing;
 using System.Windows.Forms;
+using ImageComboControls;
 namespace SteelConnectionHelpers
 {
 	internal class ControlStateHelper

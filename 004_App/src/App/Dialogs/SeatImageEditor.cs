@@ -2,16 +2,11 @@ using System;
 using System.Drawing;
 using System.Windows.Forms;
 using Autodesk.REX.Controls;
-using Autodesk.REX.Interop.RobotOM;
 using Autodesk.REX.Common;
-using Autodesk.REX.STUBasic;
-using Autodesk.REX.Steel.CustomModules;
 
 using REX.Common;
-using REX.CO;
 using REX.Common.Engine.Controls;
-using REX.Common.Algo;
-using REX.CustomModules;
+using ImageComboControls;
 using REX.DSteelConnBeamData;
 using App.Extensions;
 
@@ -24,7 +19,7 @@ namespace App.Dialogs
     private SteelConnectionExtension m_REXExt;
 
     private System.Windows.Forms.PictureBox m_Pict;
-    private ElementsComboBox m_CBElemType;
+    private ImageComboBox m_CBElemType;
 
     private REX.DSteelConnBeamData.Data m_BeamData;
 
@@ -58,7 +53,7 @@ namespace App.Dialogs
     }
     #endregion
     #region Member functions
-    public void SetComboBox(ref ElementsComboBox CBElemType)
+    public void SetComboBox(ref ImageComboBox CBElemType)
     {
       // Must be called before RefreshSeatImages or ApplySelectedSeat, which use the combo without
       // a null check.
@@ -105,8 +100,8 @@ namespace App.Dialogs
         m_CBElemType.Visible = true;
 
       m_CBElemType.Items.Clear();
-      m_CBElemType.ImageList.ImageSize = new Size(55, 55);
-      m_CBElemType.ImageList.Dispose();
+      m_CBElemType.GetImageList().ImageSize = new Size(55, 55);
+      m_CBElemType.GetImageList().Dispose();
 
       Data.ElemTypeC iElemType = GetElemType();
 
@@ -125,8 +120,8 @@ namespace App.Dialogs
           {
             // Each seat family offers two pictures, the L version first and the T version second.
             // This is why every seat case adds exactly two items, 0 and 1.
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[14]));
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[16]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[14]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[16]));
             m_CBElemType.Items.Add(new ImageComboItem(0));
             m_CBElemType.Items.Add(new ImageComboItem(1));
             break;
@@ -135,8 +130,8 @@ namespace App.Dialogs
         case Data.ElemTypeC.lseats_web:
         case Data.ElemTypeC.tseats_web:
           {
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[4]));
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[6]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[4]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[6]));
             m_CBElemType.Items.Add(new ImageComboItem(0));
             m_CBElemType.Items.Add(new ImageComboItem(1));
             break;
@@ -145,8 +140,8 @@ namespace App.Dialogs
         case Data.ElemTypeC.angles_lseats_web:
         case Data.ElemTypeC.angles_tseats_web:
           {
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[8]));
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[10]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[8]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[10]));
             m_CBElemType.Items.Add(new ImageComboItem(0));
             m_CBElemType.Items.Add(new ImageComboItem(1));
             break;
@@ -155,8 +150,8 @@ namespace App.Dialogs
         case Data.ElemTypeC.plates_lseats_web_left:
         case Data.ElemTypeC.plates_tseats_web_left:
           {
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[27]));
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[28]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[27]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[28]));
             m_CBElemType.Items.Add(new ImageComboItem(0));
             m_CBElemType.Items.Add(new ImageComboItem(1));
             break;
@@ -165,8 +160,8 @@ namespace App.Dialogs
         case Data.ElemTypeC.lseats_web_left:
         case Data.ElemTypeC.tseats_web_left:
           {
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[22]));
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[23]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[22]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[23]));
             m_CBElemType.Items.Add(new ImageComboItem(0));
             m_CBElemType.Items.Add(new ImageComboItem(1));
             break;
@@ -175,8 +170,8 @@ namespace App.Dialogs
         case Data.ElemTypeC.angles_lseats_web_left:
         case Data.ElemTypeC.angles_tseats_web_left:
           {
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[24]));
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[25]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[24]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[25]));
             m_CBElemType.Items.Add(new ImageComboItem(0));
             m_CBElemType.Items.Add(new ImageComboItem(1));
             break;
@@ -185,8 +180,8 @@ namespace App.Dialogs
         case Data.ElemTypeC.lseats_flange:
         case Data.ElemTypeC.tseats_flange:
           {
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[5]));
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[7]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[5]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[7]));
             m_CBElemType.Items.Add(new ImageComboItem(0));
             m_CBElemType.Items.Add(new ImageComboItem(1));
             break;
@@ -195,8 +190,8 @@ namespace App.Dialogs
         case Data.ElemTypeC.plates_lseats_flange:
         case Data.ElemTypeC.plates_tseats_flange:
           {
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[15]));
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[17]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[15]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[17]));
             m_CBElemType.Items.Add(new ImageComboItem(0));
             m_CBElemType.Items.Add(new ImageComboItem(1));
             break;
@@ -205,8 +200,8 @@ namespace App.Dialogs
         case Data.ElemTypeC.angles_lseats_flange:
         case Data.ElemTypeC.angles_tseats_flange:
           {
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[9]));
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[11]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[9]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[11]));
             m_CBElemType.Items.Add(new ImageComboItem(0));
             m_CBElemType.Items.Add(new ImageComboItem(1));
             break;
@@ -216,7 +211,7 @@ namespace App.Dialogs
             // Layouts without a seat get a single picture whose resource name sits at the element
             // type's own index in the combo name array, so that array must be at least as long as
             // the largest such index plus one.
-            m_CBElemType.ImageList.Images.Add((Bitmap)resEv(m_strTabCBElemType[(int)iElemType]));
+            m_CBElemType.GetImageList().Images.Add((Bitmap)resEv(m_strTabCBElemType[(int)iElemType]));
             m_CBElemType.Items.Add(new ImageComboItem(0));
             break;
           }

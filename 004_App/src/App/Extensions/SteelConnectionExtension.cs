@@ -15,7 +15,7 @@ namespace App.Extensions
 	{
 		public REX.DSteelConnB2C.Resources.Dialogs.UsrCtrlSelectElement SelectElementControl;
 		private Data m_data;
-		private k.SteelConnectionResults m_results;
+		private SteelConnectionResults m_results;
 		private MainForm m_dialog;
 		private MainControl m_mainControl;
 		private BeamColumnJointExtension m_design;
@@ -39,7 +39,7 @@ namespace App.Extensions
 		public SteelConnectionExtension(REXApplication App): base(App)
 		{
 			m_data = new Data(this);
-			m_results = new k.SteelConnectionResults(this);
+			m_results = new SteelConnectionResults(this);
 			
 			isCopying = false;
 		}
@@ -288,7 +288,7 @@ namespace App.Extensions
 		/// </summary>
 		public RJointProfile GetLUSeat()
 		{
-			if (this.GetBeamData().SeatLeft.seatType == Data.SeatsData.SeatType.L)
+			if (this.GetBeamData().SeatLeft.seatType == Data.SeatsParams.SeatType.seatL)
 				return ((IRJointBeamSeatL)((IRJointBeamColumn)this.GetConnection().GetBeamColumnJoint()).LSeatLeftUp).Profile;
 			else
 				return ((IRJointBeamSeatT)((IRJointBeamColumn)this.GetConnection().GetBeamColumnJoint()).TSeatLeftUp).Profile;
@@ -296,7 +296,7 @@ namespace App.Extensions
 		
 		public RJointProfile GetLLSeat()
 		{
-			if (this.GetBeamData().SeatLeft.seatType == Data.SeatsData.SeatType.L)
+			if (this.GetBeamData().SeatLeft.seatType == Data.SeatsParams.SeatType.seatL)
 				return ((IRJointBeamSeatL)((IRJointBeamColumn)this.GetConnection().GetBeamColumnJoint()).LSeatLeftDown).Profile;
 			else
 				return ((IRJointBeamSeatT)((IRJointBeamColumn)this.GetConnection().GetBeamColumnJoint()).TSeatLeftDown).Profile;
@@ -306,7 +306,7 @@ namespace App.Extensions
 		{
 			// The right-side seat getters use SeatRight's type, which can differ from the left
 			// side's when the joint is not symmetrical.
-			if (this.GetBeamData().SeatRight.seatType == Data.SeatsData.SeatType.L)
+			if (this.GetBeamData().SeatRight.seatType == Data.SeatsParams.SeatType.seatL)
 				return ((IRJointBeamSeatL)((IRJointBeamColumn)this.GetConnection().GetBeamColumnJoint()).LSeatRightUp).Profile;
 			else
 				return ((IRJointBeamSeatT)((IRJointBeamColumn)this.GetConnection().GetBeamColumnJoint()).TSeatRightUp).Profile;
@@ -314,7 +314,7 @@ namespace App.Extensions
 		
 		public RJointProfile GetRLSeat()
 		{
-			if (this.GetBeamData().SeatRight.seatType == Data.SeatsData.SeatType.L)
+			if (this.GetBeamData().SeatRight.seatType == Data.SeatsParams.SeatType.seatL)
 				return ((IRJointBeamSeatL)((IRJointBeamColumn)this.GetConnection().GetBeamColumnJoint()).LSeatRightDown).Profile;
 			else
 				return ((IRJointBeamSeatT)((IRJointBeamColumn)this.GetConnection().GetBeamColumnJoint()).TSeatRightDown).Profile;
@@ -670,7 +670,7 @@ namespace App.Extensions
 			return this.m_data;
 		}
 		
-		public k.SteelConnectionResults GetResultsStore()
+		public SteelConnectionResults GetResultsStore()
 		{
 			return this.m_results;
 		}
@@ -796,7 +796,7 @@ namespace App.Extensions
 			// in the GT1 host.
 			if (this.ThisApplication.Context2.Product.Type == REXInterfaceType.GT1)
 			{
-				if (this.m_data.Selection.beamType == Data.BeamType.I)
+				if (this.m_data.Selection.beamType == Data.SelectionParams.BeamType.I)
 				{
 					this.m_dialog.Text = REX.DSteelConnB2C.Resources.Strings.Texts.IBeamFormTitle();
 				}
@@ -1033,7 +1033,7 @@ namespace App.Extensions
 			
 			// The beam type read at creation decides between the web and flange image sets.
 			// Changing the beam type later does not rebuild these pages.
-			if (this.GetBeamData().Selection.beamType == REX.DSteelConnBeamData.Data.BeamType.I)
+			if (this.GetBeamData().Selection.beamType == REX.DSteelConnBeamData.Data.SelectionParams.BeamType.I)
 			{
 				this.m_ctrlPlates = new UsrCtrlAngles(this, plateWebLeftBitmaps, plateWebRightBitmaps, plateWebLeftCombos, plateWebRightCombos,
 				                                   this.GetBeamData(), Data.DialogType.plate,
@@ -1144,7 +1144,7 @@ namespace App.Extensions
 			
 			// Angle pages get a separate image list for the main side as well as the left and
 			// right ones.
-			if (this.GetBeamData().Selection.beamType == REX.DSteelConnBeamData.Data.BeamType.I)
+			if (this.GetBeamData().Selection.beamType == REX.DSteelConnBeamData.Data.SelectionParams.BeamType.I)
 			{
 				this.m_ctrlAngles = new UsrCtrlAngles(this, angleWebLeftBitmaps, angleWebRightBitmaps, angleWebMainBitmaps, angleWebLeftCombos, angleWebRightCombos,
 				                                   this.GetBeamData(), Data.DialogType.angle,
@@ -1229,7 +1229,7 @@ namespace App.Extensions
 			CheckBitmaps(seatCombos, verifyBitmaps);
 			
 			// Seat pages pass no right-side combo list; seatCombos is used as the only combo set.
-			if (this.GetBeamData().Selection.beamType == Data.BeamType.I)
+			if (this.GetBeamData().Selection.beamType == Data.SelectionParams.BeamType.I)
 			{
 				this.m_ctrlSeats = new UsrCtrlAngles(this, seatWebLeftBitmaps, seatWebRightBitmaps, seatCombos, null,
 				                                   this.GetBeamData(), Data.DialogType.seat,
@@ -1388,7 +1388,7 @@ namespace App.Extensions
 			CheckBitmaps(weldFlangeRightBitmaps, verifyBitmaps);
 			
 			// The welds page uses the section caption and the welds caption for its two captions.
-			if (this.GetBeamData().Selection.beamType == REX.DSteelConnBeamData.Data.BeamType.I)
+			if (this.GetBeamData().Selection.beamType == REX.DSteelConnBeamData.Data.SelectionParams.BeamType.I)
 			{
 				this.m_ctrlWelds = new UsrCtrlAngles(this, weldWebLeftBitmaps, weldWebRightBitmaps, null, null,
 				                                   this.GetBeamData(), Data.DialogType.weld,
@@ -1455,7 +1455,7 @@ namespace App.Extensions
 			
 			// The seat and bracket welds page follows the same beam-type choice as the other
 			// component pages.
-			if (this.GetBeamData().Selection.beamType == REX.DSteelConnBeamData.Data.BeamType.I)
+			if (this.GetBeamData().Selection.beamType == REX.DSteelConnBeamData.Data.SelectionParams.BeamType.I)
 			{
 				this.m_ctrlWeldsSB = new UsrCtrlAngles(this, sbWeldWebLeftBitmaps, sbWeldWebRightBitmaps, null, null,
 				                                   this.GetBeamData(), Data.DialogType.sb_weld,

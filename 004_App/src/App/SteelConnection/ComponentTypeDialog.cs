@@ -1,6 +1,7 @@
 using System;
 using System.ComponentModel;
 using System.Windows.Forms;
+using ImageComboControls;
 using REX.Common;
 using REX.Common.Robot.Tools;
 using App.Dialogs;
@@ -13,7 +14,7 @@ namespace App.SteelConnection
 
 		private REXDFM dfm;
 
-		private SteelConnectionExtension extension;
+		private App.Extensions.SteelConnectionExtension extension;
 
 		private bool updating;
 
@@ -25,7 +26,7 @@ namespace App.SteelConnection
 
 		private GroupBox connectingElementGroupBox;
 
-		private ElementsComboBox elementsComboBoxImage;
+		private ImageComboBox elementsComboBoxImage;
 
 		private Label typeConnectionLabel;
 
@@ -59,12 +60,12 @@ namespace App.SteelConnection
 		{
 			// Positions this panel through the shared connection layout helper for the same
 			// extension; the cast assumes ThisExtension is a SteelConnectionExtension.
-			ConnectionLayout.TTnNJdCpZ((SteelConnectionExtension)(object)ThisExtension, this);
+			LayoutHelpers.LayoutHelper.ApplyLayout(ThisExtension, this);
 		}
 
 		public void SetDialog()
 		{
-			extension = (SteelConnectionExtension)(object)ThisExtension;
+			extension = (App.Extensions.SteelConnectionExtension)(object)ThisExtension;
 			data = extension.GetBeamData();
 			// Checkbox writes below would fire the CheckedChanged handlers; the flag makes them
 			// return at once so loading data does not rewrite the selection.
@@ -264,7 +265,7 @@ namespace App.SteelConnection
 			angleCheckBox = new CheckBox();
 			plateCheckBox = new CheckBox();
 			typeConnectionLabel = new Label();
-			elementsComboBoxImage = new ElementsComboBox();
+			elementsComboBoxImage = new ImageComboBox();
 			materialComboBox = new ComboBox();
 			elemsMaterCheckBox = new CheckBox();
 			connectingElementGroupBox.SuspendLayout();

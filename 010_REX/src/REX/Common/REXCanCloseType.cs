@@ -19,5 +19,20 @@ namespace REX.Common
         /// Check
         /// </summary>
         Check = 2,
+
+        /// <summary>
+        /// Close, as some modules spell it (the default close type)
+        /// </summary>
+        None = Close,
+
+        /// <summary>
+        /// Close, as some modules spell it (the default close type)
+        /// </summary>
+        CanClose = Close,
+
+        /// <summary>
+        /// Close, as some modules spell it (the default close type)
+        /// </summary>
+        RUN = Close,
     }
 }

@@ -1,5 +1,4 @@
 using REX.Common;
-using REX.Common.Windows.Controls;
 using System;
 using Autodesk.REX.Common;
 

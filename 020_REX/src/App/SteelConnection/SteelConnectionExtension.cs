@@ -120,7 +120,7 @@ namespace App.SteelConnection
 				RobotDataManagers.ReadSectionData(model.GetRightBeamProfile(), ref this.GetJointData().BeamLeft, oApplication, this.Units, ((IRJointConnectionInfo)model.GetConnectionInfo()).DefType);
             }
             this.profilesControl.CopyRightToLeft();
-			this.SelectElementControl.geometryControl.RefreshDialog();
+			this.SelectElementControl.geometryControl.SetDialog();
             this.stiffenersControl.CopyRightToLeft();
             this.plateControl.CopyRightToLeft();
             if (this.GetJointData().Selection.symmetrical)
@@ -236,7 +236,7 @@ namespace App.SteelConnection
 
 		public RJointProfile GetMainProfile()
 		{
-			return this.GetModel().GetMainProfile();
+			return this.GetModel().GetGirderProfile();
 		}
 		public RJointProfile GetLeftAngle()
 		{
@@ -645,7 +645,7 @@ namespace App.SteelConnection
         {
 			settingDialogs = true;
 			SelectElementControl.SetDialog();
-			profilesControl.SetDialog(GetModel().GetConnectionInfo(), GetModel().GetMainProfile(), ((IRJointBeamGirderBeam)((IRJointBeamGirder)GetModel().GetGirder()).BeamRight).Profile, ((IRJointBeamGirderBeam)((IRJointBeamGirder)GetModel().GetGirder()).BeamLeft).Profile);
+			profilesControl.SetDialog(GetModel().GetConnectionInfo(), GetModel().GetGirderProfile(), ((IRJointBeamGirderBeam)((IRJointBeamGirder)GetModel().GetGirder()).BeamRight).Profile, ((IRJointBeamGirderBeam)((IRJointBeamGirder)GetModel().GetGirder()).BeamLeft).Profile);
 			anglesControl.SetDialog();
 			plateControl.SetDialog();
 			stiffenersControl.SetDialog();

@@ -179,15 +179,23 @@ namespace REX.DSteelConnBeamData
 			/// </summary>
 			public Point Location = new Point(1, 1);
 
+			/// <summary>column: the beam-to-column connection under the name the beam page uses.</summary>
 			public enum ConnectionType
 			{
 				b2c,
-				b2g
+				b2g,
+				column = b2c
 			}
+			/// <summary>The pages also name the two bolt layouts by the CM66 bolt position (outwards,
+			/// inwards) and by the shear planes (single, double).</summary>
 			public enum BoltsType
 			{
 				vertical,
-				horizontal
+				horizontal,
+				OUTWARDS = vertical,
+				INWARDS = horizontal,
+				single = vertical,
+				double_shear = horizontal
 			}
 		}
 
@@ -209,11 +217,17 @@ namespace REX.DSteelConnBeamData
 		}
 
 //	VALUES
-		public enum Position {long_p, short_p};
+		/// <summary>Two positions; the pages also name them by side (LEFT, RIGHT), by seat profile
+		/// position (inside, outside) and "called" for the first.</summary>
+		public enum Position {long_p, short_p, called = long_p, LEFT = long_p, RIGHT = short_p, inside = long_p, outside = short_p};
 
-		public enum FixType {bolted, welded};
+		/// <summary>Two fixings, set from two-choice image combos by index; the pages name the first
+		/// (bolted) also none, SSP, shearBolts, friction, Flexible, LEFT and default_method, and the
+		/// second (welded) also Welded, fixed_s, Rigid and RIGHT.</summary>
+		public enum FixType {bolted, welded, none = bolted, SSP = bolted, shearBolts = bolted, friction = bolted, Flexible = bolted, LEFT = bolted, default_method = bolted, Welded = welded, fixed_s = welded, Rigid = welded, RIGHT = welded};
 
-		public enum WeldType {butt, fillet};
+		/// <summary>fully: the full-penetration weld, i.e. the butt weld.</summary>
+		public enum WeldType {butt, fillet, fully = butt};
 
 		public enum Side {left, main, right};
 		/// <summary>
@@ -612,8 +626,11 @@ namespace REX.DSteelConnBeamData
 
 		public class SelectionParams
 		{
-			public enum StiffType {long_s, short_s};
-			public enum BeamType {web, flange};
+			public enum StiffType {long_s, short_s, stiff_long = long_s, stiff_short = short_s};
+			/// <summary>The main member's part the beam meets; the pages also call the web side I (an
+			/// I-section main member) and the flange side welded; channel stands for a channel-section beam, which the beam page
+			/// treats apart.</summary>
+			public enum BeamType {web, flange, channel, I = web, welded = flange};
 			public bool plate;
 			public bool angle;
 			public bool stiff;

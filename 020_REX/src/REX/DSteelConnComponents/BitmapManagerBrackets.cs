@@ -1,7 +1,6 @@
 using System.Drawing;
 using System.Windows.Forms;
 using REX.Common;
-using REX.Common.UnitsConverter;
 using REX.DSteelConnBeamData;
 using REX.DSteelConnComponents;
 using REX.Common.Robot;

@@ -4,7 +4,6 @@ using System.Windows.Forms;
 using Autodesk.REX.Common;
 using Autodesk.REX.Controls;
 
-using REX.Common.UnitsConverter;
 
 using REX.DSteelConnBeamData;
 using REX.Common.Robot;
@@ -20,7 +19,6 @@ namespace REX.DSteelConnComponents
 	/// </summary>
 	public class UserControlRevitElem : REX.Common.REXExtensionControl
 	{
-		private RevitElemParams elemParams;
 		private SectionParams sectionParams;
 		private System.ComponentModel.IContainer components;
 
@@ -50,7 +48,7 @@ namespace REX.DSteelConnComponents
 		/// </summary>
 		public void SetLayout(SectionParams section)
 		{
-			LayoutHelpers.LayoutHelper.Tf3Mu3sru(ThisExtension, this);
+			LayoutHelpers.LayoutHelper.ApplyLayout(ThisExtension, this);
 
 			sectionParams = section;
 		}

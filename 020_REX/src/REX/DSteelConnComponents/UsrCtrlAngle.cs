@@ -2,11 +2,11 @@ using System;
 using System.Drawing;
 using System.ComponentModel;
 using System.Windows.Forms;
+using ImageComboControls;
 
 using REX.Common;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 using REX.Common.Engine.Controls;
-using REX.Common.Defines;
 using REX.Common.Robot.Tools;
 
 using Autodesk.REX.Common;
@@ -356,7 +356,7 @@ namespace REX.DSteelConnComponents
 		  #endregion
 		  public void SetLayout()
 		  {
-				LayoutHelper.setDFM( ThisExtension, this );
+				LayoutHelper.ApplyLayout( ThisExtension, this );
 
 				dfm.AddUnitObject( daEditBox, EnumUnits.Dimensions_ConnectionDim, 1 );
 				dfm.AddUnitObject( laEditBox, EnumUnits.Dimensions_ConnectionDim, 1 );
@@ -371,7 +371,7 @@ namespace REX.DSteelConnComponents
 				}
 				else
 				{
-					userControlProfile.gb( angle_data.section, new SetDialogDelegate( SetDialog ) );
+					userControlProfile.BindSection( angle_data.section, new SetDialogDelegate( SetDialog ) );
 				}
 
 				boltsPosCheckBox.Visible = false;

@@ -386,7 +386,7 @@ namespace REX.DSteelConnComponents
 
                 // Bracket welds count only for the big connection type, and then only when stiff
                 // is set. For any other connection type only seat welds can make this tab visible.
-                if (data.Global.connectionType == PD1.Data.Connection.big)
+                if (data.Global.connectionType == PD1.Data.GlobalParams.ConnectionType.b2c)
                 {
                     isBracketWeldedLeft = stiff;
                     isBracketWeldedRight = stiff;

@@ -6,19 +6,17 @@ using System.Windows.Forms;
 using RobotOM;
 using REX.Common;
 using REX.Common.Robot.Tools;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 using REX.Common.Robot.Components;
 using REX.Common.Robot;
 using Autodesk.Common;
-using Autodesk.Common.Engine;
 using Autodesk.REX.Common;
 using REX.Common.Engine.Controls;
 
 using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
 using REX.DSteelConnBeamData;
-using REX.DSteelConnBeamData.Data;
-using REX.DSteelConnBeamData.Data.HelperEnums;
+using static REX.DSteelConnBeamData.Data;
 
 
 namespace REX.DSteelConnComponents
@@ -29,7 +27,7 @@ namespace REX.DSteelConnComponents
 	public class UsrCtrlBeam : REXExtensionControl, RassExtensionDialInterface
 	{
 		private BeamParams iData;
-		private DSteelConnBeamData.Data.Data dataAllk;
+		private DSteelConnBeamData.Data dataAllk;
 		private bool RightColumn;
 		private SectionParams iSectionParams;
 		private RJointProfile iRJprofile;
@@ -63,7 +61,7 @@ namespace REX.DSteelConnComponents
 			InitializeComponent();
 		}
 
-		internal void Initialize(REXExtension thisExtension, BeamParams data, SectionParams ss, DSteelConnBeamData.Data.Data dataAll, bool isRight)
+		internal void Initialize(REXExtension thisExtension, BeamParams data, SectionParams ss, DSteelConnBeamData.Data dataAll, bool isRight)
 		{
 			ThisExtension = thisExtension;
 			iSectionParams = ss;
@@ -101,7 +99,7 @@ namespace REX.DSteelConnComponents
 			SetLayoutHandler = setDialogDelegate;
 			if (REXInterfaceType.Extension != ThisExtension.ThisApplication.Context2.Product.Type)
 			{
-				m_ControlProfile.SetLayout(iSectionParams, SetLayoutHandler);
+				m_ControlProfile.BindSection(iSectionParams, SetLayoutHandler);
 			}
 			// Units must be registered before SetDialog pushes base values into these boxes.
 			dfm.AddUnitObject(cutDownEdit, EnumUnits.Dimensions_ConnectionDim, 1);
@@ -140,7 +138,7 @@ namespace REX.DSteelConnComponents
 		{
 			if (REXInterfaceType.Extension != ThisExtension.ThisApplication.Context2.Product.Type)
 			{
-				m_ControlProfile.SetDialog(iRJprofile, iRJconnInfo);
+				m_ControlProfile.SetJointProfile(iRJprofile, iRJconnInfo);
 
 				// A second profile is pushed only when the connection comes from the structure,
 				// this is the right-hand side with no left beam, and the beam type matches the

@@ -2,6 +2,7 @@ using System;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
+using ImageComboControls;
 using REX.Common;
 using REX.Common.Robot.Tools;
 using REX.Common.Engine.Controls;
@@ -288,7 +289,7 @@ namespace REX.DSteelConnComponents
         /// </summary>
         public void SetLayout()
         {
-            LayoutHelpers.LayoutHelper.TranslateControls(ThisExtension, this);
+            LayoutHelpers.LayoutHelper.ApplyLayout(ThisExtension, this);
             // Registers the edit boxes with the unit converter so GetDataBase and SetDataBase
             // convert between the displayed unit and the stored value.
             this.redim.AddUnitObject(lbEditBox, RUnits.EnumUnits.Dimensions_ConnectionDim, 1);

@@ -2,6 +2,7 @@ namespace REX.DSteelConnComponents
 {
     using System;
     using System.Windows.Forms;
+    using ImageComboControls;
     using System.Drawing;
     using System.ComponentModel;
     using Autodesk.REX.Controls;
@@ -9,7 +10,7 @@ namespace REX.DSteelConnComponents
     using REX.Common.Engine;
     using REX.Common.Engine.Controls;
 
-    using REX.Common.REXUnits;
+    using static REX.Common.REXUnits;
     using REX.Common.Robot.Tools;
     using REX.DSteelConnBeamData;
     using Autodesk.REX.Controls.Common;
@@ -362,7 +363,7 @@ namespace REX.DSteelConnComponents
 
         public void SetLayout()
         {
-            LayoutHelper.SetUnits(this.ThisExtension, this);
+            LayoutHelper.ApplyLayout(this.ThisExtension, this);
             this.DFM.AddUnitObject(hpEditBox, EnumUnits.Dimensions_ConnectionDim, 1);
             this.DFM.AddUnitObject(len2Item, EnumUnits.Dimensions_ConnectionDim, 1);
             this.DFM.AddUnitObject(len1Item, EnumUnits.Dimensions_ConnectionDim, 1);

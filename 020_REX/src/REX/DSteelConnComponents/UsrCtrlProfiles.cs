@@ -74,7 +74,7 @@ namespace REX.DSteelConnComponents
 
         public void SetLayout()
         {
-            LayoutHelpers.LayoutHelper.Tf3Mu3sru(ThisExtension, this);
+            LayoutHelpers.LayoutHelper.ApplyLayout(ThisExtension, this);
 
             if (REXInterfaceType.REX_INTERFACE_PRODUCT_DS == typeOfInterface)
             {
@@ -82,7 +82,7 @@ namespace REX.DSteelConnComponents
             }
             else
             {
-                m_GirderLabels.SetLayout(m_Data.Girder, new SetDialogDelegate(SetDialog));
+                m_GirderLabels.BindSection(m_Data.Girder, new SetDialogDelegate(SetDialog));
             }
             
             usrCtrlBeamLeft.SetLayoutConditional(new SetDialogDelegate(SetDialog));
@@ -116,7 +116,7 @@ namespace REX.DSteelConnComponents
             }
             else
             {
-                m_GirderLabels.SetDialog(m_girder, m_JointInfo);
+                m_GirderLabels.SetJointProfile(m_girder, m_JointInfo);
                 m_GirderLabels.Enabled = !m_Data.Global.isFromStructure;
             }
             usrCtrlBeamLeft.SetJointInfo(m_beamLeft, m_JointInfo);

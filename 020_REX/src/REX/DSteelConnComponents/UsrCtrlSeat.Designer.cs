@@ -4,6 +4,7 @@ using System;
 using REX.Common;
 using RobotOM;
 using System.Windows.Forms;
+using ImageComboControls;
 
 namespace REX.DSteelConnComponents
 {

@@ -74,7 +74,7 @@ namespace REX.DSteelConnComponents
 		public void SetLayout()
 		{
 			// Layout
-			LayoutHelper.SetLayoutBase(ThisExtension, this);
+			LayoutHelper.ApplyLayout(ThisExtension, this);
 			m_Images.UpdateCombos(ref Conn2MainComboBoxImage, ref Conn2BeamComboBoxImage, ref PositionComboBoxImage, m_Data, m_seatParams);
 			m_DFM.AddUnitObject(lsEditBox, REXUnits.EnumUnits.Dimensions_ConnectionDim, 1);
 			// The length must be strictly positive. A value of zero is rejected by this tiny
@@ -87,7 +87,7 @@ namespace REX.DSteelConnComponents
 			}
 			else
 			{
-				ucProfile.SetLayout(m_seatParams.section, new SetDialogDelegate(SetDialog));
+				ucProfile.BindSection(m_seatParams.section, new SetDialogDelegate(SetDialog));
 			}
 			
 			Conn2MainLabel.Text = m_mainText;

@@ -99,7 +99,7 @@ namespace REX.DSteelConnComponents
 
         public void SetLayout()
         {
-            LayoutHelpers.LayoutHelper.Tf3Mu3sru(ThisExtension, this);
+            LayoutHelpers.LayoutHelper.ApplyLayout(ThisExtension, this);
 
             //
             // REXUnits.AddUnitObject(nxUnitObject,iUnitsType)

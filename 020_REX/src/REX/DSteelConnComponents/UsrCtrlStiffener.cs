@@ -3,6 +3,7 @@ using REX.Common.Robot.Tools;
 using System;
 using System.ComponentModel;
 using System.Windows.Forms;
+using ImageComboControls;
 using REX.Common;
 using REX.Common.Robot;
 using System.Drawing;
@@ -97,7 +98,7 @@ namespace REX.DSteelConnComponents
         /// </summary>
         public void SetLayout()
         {
-            LayoutHelpers.LayoutHelper.SetHelpInfo(ThisExtension, this);
+            LayoutHelpers.LayoutHelper.ApplyLayout(ThisExtension, this);
 
             dfm.AddUnitObject(h1sEditBox, REXUnits.EnumUnits.Dimensions_ConnectionDim);
             dfm.AddUnitObject(h2sEditBox, REXUnits.EnumUnits.Dimensions_ConnectionDim);

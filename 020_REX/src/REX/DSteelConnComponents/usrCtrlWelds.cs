@@ -8,7 +8,7 @@ using Autodesk.REX.Controls.Common;
 using LayoutHelpers;
 using REX.Common;
 using REX.Common.Engine.Controls;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 using REX.Common.Robot.Tools;
 using REX.DSteelConnBeamData;
 

@@ -6,6 +6,7 @@ using Rcad.Common.Reinforcement;
 
 namespace REX.Common.Reinforcement
 {
+	using Math = System.Math;
 
 	/// <summary>
 	/// Facade over one RO3d manager; the four writers built in the constructor all share it, so

@@ -1,6 +1,6 @@
 using System.Collections.Generic;
 using RobotOM;
-using REXUnits;
+using static REX.Common.REXUnits;
 using Autodesk.REX.Common;
 
 using REX.Common.Geometry;

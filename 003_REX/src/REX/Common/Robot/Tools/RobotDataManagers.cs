@@ -1,5 +1,5 @@
 using RobotOM;
-using REXUnits;
+using static REX.Common.REXUnits;
 using Autodesk.REX.Common;
 using REX.Common.Robot.Tools;
 using REX.Common.Geometry;
@@ -13,7 +13,7 @@ namespace REX.Common.Robot.Tools
 
         // Read section geometry data
 	
-        public static bool ReadSectionData(string sectionName, string material, ref SectionParams section, RobotApplication robotApp, REXUnits.REXUnits units, IRJointConnectionDefType defType)
+        public static bool ReadSectionData(string sectionName, string material, ref SectionParams section, RobotApplication robotApp, REXUnits units, IRJointConnectionDefType defType)
         {
             section.name = sectionName;
             section.materialName = material;
@@ -23,7 +23,7 @@ namespace REX.Common.Robot.Tools
             return ReadSectionDataCore(ref section, 0, 0, robotApp, units, defType);
         }
 	
-        public static bool ReadSectionData(RJointProfile profile, ref SectionParams section, RobotApplication robotApp, REXUnits.REXUnits units, IRJointConnectionDefType defType)
+        public static bool ReadSectionData(RJointProfile profile, ref SectionParams section, RobotApplication robotApp, REXUnits units, IRJointConnectionDefType defType)
         {
             // A null profile returns false and leaves section untouched.
             if (profile == null)
@@ -35,7 +35,7 @@ namespace REX.Common.Robot.Tools
             return ReadSectionDataCore(ref section, 0, 0, robotApp, units, defType);
         }
 	
-        public static bool ReadSectionData(int node, RJointProfile profile, ref SectionParams section, RobotApplication robotApp, REXUnits.REXUnits units, IRJointConnectionDefType defType)
+        public static bool ReadSectionData(int node, RJointProfile profile, ref SectionParams section, RobotApplication robotApp, REXUnits units, IRJointConnectionDefType defType)
         {
             if (profile == null)
                 return false;
@@ -54,7 +54,7 @@ namespace REX.Common.Robot.Tools
 
         // Read section geometry data core
 
-        private static bool ReadSectionDataCore(ref SectionParams section, int node, int barNumber, RobotApplication robotApp, REXUnits.REXUnits units, IRJointConnectionDefType defType)
+        private static bool ReadSectionDataCore(ref SectionParams section, int node, int barNumber, RobotApplication robotApp, REXUnits units, IRJointConnectionDefType defType)
         {
             IRobotLabel label;
             IRobotBarSectionData sectionData = null;
@@ -197,7 +197,7 @@ namespace REX.Common.Robot.Tools
         /// For a cantilever column the project label is skipped and the section is always loaded
         /// from the database by name.
         /// </summary>
-        private static bool ReadConcreteSectionDataCore(SectionParams section, RobotApplication robotApp, REXUnits.REXUnits units, IRJointConnectionDefType defType, string sectionName)
+        private static bool ReadConcreteSectionDataCore(SectionParams section, RobotApplication robotApp, REXUnits units, IRJointConnectionDefType defType, string sectionName)
         {
             IRobotLabel label;
             IRobotBarSectionData sectionData = null;

@@ -4,7 +4,7 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 using Autodesk.REX.Common;
-using REXController = Autodesk.REX.Controls.REXController;
+using REXController = REX.Common.REXController;
 using REX.Common.Robot.Tools;
 using REX.Common.Robot.Layout;
 using RobotOM;
@@ -136,7 +136,7 @@ namespace REX.Common.Robot.Components
 
         internal void BindSection(SectionParams params_, SetDialogDelegate dialogdelegate_)
         {
-            LayoutHelper.Instance.DialogLocation(ThisExtension, this);
+            DialogLayoutHelper.Instance.InitByExtension(ThisExtension, this);
             params1 = params_;
             dialogdelegate = dialogdelegate_;
             usrCtrlProfileLabels.BindSection(params_, dialogdelegate_);
@@ -397,7 +397,7 @@ namespace REX.Common.Robot.Components
 
         internal void BindSection(SectionParams section, SetDialogDelegate dialogdelegate_)
         {
-            LayoutHelper.Instance.DialogLocation(ThisExtension, this);
+            DialogLayoutHelper.Instance.InitByExtension(ThisExtension, this);
             m_RobotApp = ThisExtension.Robot.RobotApplication as RobotApplication;
             m_Section = section;
             dialogDelegate = dialogdelegate_;

@@ -38,7 +38,7 @@ namespace REX.Common.Robot.Tools
         /// </summary>
         public static bool IsIsoscelesProfile(SectionParams m_Section)
         {
-            return (Math.Abs((double) (m_Section.Dimens.h - m_Section.Dimens.b)) < 1E-12);
+            return (System.Math.Abs((double) (m_Section.Dimens.h - m_Section.Dimens.b)) < 1E-12);
         }
 
         public static bool LoadConcreteMaterials(ref string[] AvailableMaterials, RobotApplication RobotApp)

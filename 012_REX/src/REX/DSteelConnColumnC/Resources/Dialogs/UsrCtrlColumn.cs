@@ -139,7 +139,7 @@ namespace REX.DSteelConnColumnC.Resources.Dialogs
         /// </summary>
         public void SetLayout()
         {
-            LayoutHelper.Instance.SetLayout((SteelConnectionExtension)ThisExtension, this);
+            LayoutHelper.Instance.ApplyLayout((SteelConnectionExtension)ThisExtension, this);
             // Connection data is fetched here as well as in SetDialog, so the field is filled even
             // if SetLayout runs first.
             ud = ((SteelConnectionExtension)ThisExtension).GetConnectionData();

@@ -61,7 +61,7 @@ namespace REX.DSteelConnColumnC.Resources.Dialogs
 		#region Methods
 		public void SetLayout()
 		{
-			LayoutHelper.Instance.SetLanguage((SteelConnectionExtension)this.ThisExtension, this);
+			LayoutHelper.Instance.ApplyLayout((SteelConnectionExtension)this.ThisExtension, this);
 		}
 
 		public void SetDialog()

@@ -75,7 +75,7 @@ namespace REX.DSteelConnColumnC.Resources.Dialogs
 
 		public void SetLayout()
 		{
-			LayoutHelper.Instance.SetLayout((SteelConnectionExtension)ThisExtension, this);
+			LayoutHelper.Instance.ApplyLayout((SteelConnectionExtension)ThisExtension, this);
 		}
 
 		public void SetDialog()
@@ -87,7 +87,7 @@ namespace REX.DSteelConnColumnC.Resources.Dialogs
 			dfm.SetDataBase((IUnitObject)nbdm_BP_Thick, connectionData.cPlateData.BpThickness);
 			dfm.SetDataBase((IUnitObject)nbdm_TP_Thick, connectionData.cPlateData.TpThickness);
 			cbm_MatMembers.Items.Clear();
-			cbm_MatMembers.Items.AddRange(connectionData.cDescriptionListData.MaterialMembersList);
+			cbm_MatMembers.Items.AddRange(connectionData.Steels.Names);
 			// A stored material not in the list leaves no selection, and SetData then keeps the
 			// stored name.
 			cbm_MatMembers.SelectedItem = connectionData.cPlateData.Material;
@@ -142,7 +142,7 @@ namespace REX.DSteelConnColumnC.Resources.Dialogs
 		public void SetProperPicture()
 		{
 			// Other foot types leave the previous picture, initially the rectangular foot.
-			switch (connectionData.cConnectType.eConnectionType)
+			switch (connectionData.Foot.Type)
 			{
 			case ConnectionModel.ConnectionData.FootTypes.FootType.None:
 				pbm_Picture.Image = REX.DSteelConnColumnC.Properties.Resources.PlateFootRectBitmap();

@@ -34,7 +34,7 @@ namespace REX.Common.Robot.Components
 		internal void SetSection(SectionParams aSection, SetDialogDelegate aDelegate)
 		{
             DialogLayoutHelper.Instance.InitByExtension(this.ThisExtension, this);
-            usrCtrlProfile.AssignSection(aSection, aDelegate);
+            usrCtrlProfile.BindSection(aSection, aDelegate);
 		}
 		internal void LoadProfile(RJointProfile aProfile, RJointConnectionInfo aInfo)
 		{

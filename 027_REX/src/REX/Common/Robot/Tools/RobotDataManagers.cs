@@ -292,7 +292,7 @@ namespace REX.Common.Robot.Tools
         {
             // Equal height and width within 1e-12 count as isosceles, which tolerates rounding
             // from unit conversion.
-            if (Math.Abs(m_Section.Dimens.h - m_Section.Dimens.b) < 1e-12)
+            if (System.Math.Abs(m_Section.Dimens.h - m_Section.Dimens.b) < 1e-12)
                 return true;
             else
                 return false;
