@@ -307,10 +307,11 @@ namespace Autodesk.REX.Common
 		REX_VERSION_CORE = Engine,
 		REX_VERSION_REX = Common,
 		Controls = 2,
-		VER_CONTROLMODULE = Controls,
+		// the controls and maths modules are built into the base module here: one version
+		VER_CONTROLMODULE = Common,
 		CONTROLS = Controls,
 		Math = 3,
-		VER_MATHMODULE = Math,
+		VER_MATHMODULE = Common,
 		MATH = Math,
 		Engine = 4,
 		VER_PRODUCT_INTERNAL = Engine,
