@@ -44,7 +44,7 @@ internal class RebarEntity : Rcad.Common.Reinforcement.RCADRnfEntity
     /// read must sit between Open and KillEdAll.
     /// </summary>
     internal RebarEntity(RCADSystem _sys, long _id)
-        : base(_sys, _sys.Trash.fOLUSKDVX())
+        : base(_sys, _sys.Trash.GetDefaultAreaName())
     {
         ObjectId = _id;
         ObjType = rcSys.Tool.IdToRcadEnt((int)ObjectId).ObjectType();

@@ -107,7 +107,7 @@ namespace BarZoning
 			// The database lookup takes the diameter in work units, while the record stores
 			// meters.
 			double srcVal = system.Pref.Convert(barSet.Diameter(), EUnit.M, system.Pref.Unit.Work);
-			IRbcrBarNormRecordData barDiamParams = system.Database.AHpVCo2sA().vyiJErJfU(steel, srcVal);
+			IRbcrBarNormRecordData barDiamParams = system.Database.GetBarDatabase().GetBarRecord(steel, srcVal);
 			ParameterRecord result3;
 			if (barDiamParams == null)
 			{
@@ -131,8 +131,8 @@ namespace BarZoning
 				}
 				// The start hook length goes to Scale and the end hook length to Weight. Both are
 				// converted from work units to meters.
-				result.Scale = system.Pref.Convert(system.Database.AHpVCo2sA().ZLT2ydSnC(BarZoneHelper.GetHookLength(barDiamParams, result.Precision, isStirrup, isSeismic), steel, srcVal, isStirrup, result.Precision), system.Pref.Unit.Work, EUnit.M);
-				result.Weight = system.Pref.Convert(system.Database.AHpVCo2sA().ZLT2ydSnC(BarZoneHelper.GetHookLength(barDiamParams, result.Order, isStirrup, isSeismic), steel, srcVal, isStirrup, result.Order), system.Pref.Unit.Work, EUnit.M);
+				result.Scale = system.Pref.Convert(system.Database.GetBarDatabase().ApplyHookGabaritCorrection(BarZoneHelper.GetHookLength(barDiamParams, result.Precision, isStirrup, isSeismic), steel, srcVal, isStirrup, result.Precision), system.Pref.Unit.Work, EUnit.M);
+				result.Weight = system.Pref.Convert(system.Database.GetBarDatabase().ApplyHookGabaritCorrection(BarZoneHelper.GetHookLength(barDiamParams, result.Order, isStirrup, isSeismic), steel, srcVal, isStirrup, result.Order), system.Pref.Unit.Work, EUnit.M);
 				bool flag3 = isStirrup;
 				if (flag3)
 				{

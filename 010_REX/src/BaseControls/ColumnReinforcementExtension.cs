@@ -8,7 +8,7 @@ namespace BaseControls
     using REX.Common;
     using REX.Common.Geometry;
     using REX.Common.Robot;
-    using REX.Common.REXSystem;
+    using static REX.Common.REXSystem;
     using REX.ContentGenerator;
     using REX.ContentGenerator.Families;
     using REX.ContentGenerator.Converters;
@@ -191,8 +191,8 @@ namespace BaseControls
                 }
                 catch (Exception ex)
                 {
-                    Logger.Write("");
-                    Logger.WriteMessage(Logger.LogSeverity.Error, "RSA: RCT column geometry definition exception!: ", ex);
+                    Logging.Logger.Write("");
+                    Logging.Logger.Write(Logging.Logger.LogSeverity.Error, "RSA: RCT column geometry definition exception!: ", ex);
                 }
             }
         }
@@ -202,7 +202,7 @@ namespace BaseControls
         /// AddedBars. The bar type, steel and hooks are resolved only for the first item of each
         /// group, and every later item in that group reuses them. This method always returns true.
         /// </summary>
-        private bool StoreHostBars(SectionModels.SectionData reinforcement, BarLayout layout, string directory, string databaseName, string shapeLibraryName)
+        private bool StoreHostBars(SectionModels.SectionData reinforcement, RebarData3.BarLayout layout, string directory, string databaseName, string shapeLibraryName)
         {
             ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
             ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
@@ -237,11 +237,11 @@ namespace BaseControls
                         // The bar set is looked up through the shape variant of the first bar. Its
                         // diameter names the bar-type family, and the first bar of each group can
                         // pick a different layout record.
-                        barSet = layout.Records[pattern.Variant].DefaultValue as RebarModel.BarSet;
+                        barSet = layout.Segments[pattern.Variant].DefaultValue as RebarModel.BarSet;
                         bend = data.SectionParams.MainSteel;
 
                         description.Steel = bend.GetMaterial().GetName();
-                        description.BarSize = barSet.GetName();
+                        description.BarSize = barSet.GetValue();
 
                         REXFamilyType type = converter.GetFamily(description, EElementType.RebarBarType, EMaterial.Reinforced, ECategoryType.Rebar);
                         barType = type as REXFamilyType_RebarBarType;
@@ -270,11 +270,11 @@ namespace BaseControls
 
                     if (i == 0)
                     {
-                        barSet = layout.Records[state.Kind].DefaultValue as RebarModel.BarSet;
+                        barSet = layout.Segments[state.Kind].DefaultValue as RebarModel.BarSet;
                         bend = data.BarLayout.TransverseSteel;
 
                         description.Steel = bend.GetMaterial().GetName();
-                        description.BarSize = barSet.GetName();
+                        description.BarSize = barSet.GetValue();
 
                         REXFamilyType type = converter.GetFamily(description, EElementType.RebarBarType, EMaterial.Reinforced, ECategoryType.Rebar);
                         barType = type as REXFamilyType_RebarBarType;
@@ -315,11 +315,11 @@ namespace BaseControls
 
                     if (i == 0)
                     {
-                        barSet = layout.Records[pattern.Variant].DefaultValue as RebarModel.BarSet;
+                        barSet = layout.Segments[pattern.Variant].DefaultValue as RebarModel.BarSet;
                         bend = data.SectionParams.SecondarySteel;
 
                         description.Steel = bend.GetMaterial().GetName();
-                        description.BarSize = barSet.GetName();
+                        description.BarSize = barSet.GetValue();
 
                         REXFamilyType type = converter.GetFamily(description, EElementType.RebarBarType, EMaterial.Reinforced, ECategoryType.Rebar);
                         barType = type as REXFamilyType_RebarBarType;
@@ -451,16 +451,16 @@ namespace BaseControls
                         int barStarts = 0;
 
                         // Calculation object
-                        iYV6FZjyGcvQI8I5Lf1.ReinforcementCalculator reinforcementCalculator = new iYV6FZjyGcvQI8I5Lf1.ReinforcementCalculator();
+                        iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder reinforcementCalculator = new iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder();
 
                         // Physical sizes of the column
                         Sections.SectionData sectionData = new Sections.SectionData();
 
                         // Table for reinforcement
-                        BarLayout layout = new BarLayout();
+                        RebarData3.BarLayout layout = new RebarData3.BarLayout();
                         // Three records, one for each bar group, indexed by the constants at the
                         // top of the class.
-                        layout.Records = new ParameterValues.ParameterRecord[] { new ParameterValues.ParameterRecord(), new ParameterValues.ParameterRecord(), new ParameterValues.ParameterRecord() };
+                        layout.Segments = new ParameterValues.ParameterRecord[] { new ParameterValues.ParameterRecord(), new ParameterValues.ParameterRecord(), new ParameterValues.ParameterRecord() };
 
                         // barStarts is 0, so these values are fixed at 0, 1 and 2.
                         sectionData.RowCount = barStarts;
@@ -545,8 +545,8 @@ namespace BaseControls
                         }
 
                         RebarDetailing.RebarShapeBuilder shapeBuilder = new RebarDetailing.RebarShapeBuilder(exporter.GetShapeCode(), transform);
-                        List<RebarData2.RebarShape2> hostBars = new List<RebarData2.RebarShape2>();
-                        List<RebarData2.RebarShape2> hostTrans = new List<RebarData2.RebarShape2>();
+                        List<RebarShapeLoad.RebarShape2> hostBars = new List<RebarShapeLoad.RebarShape2>();
+                        List<RebarShapeLoad.RebarShape2> hostTrans = new List<RebarShapeLoad.RebarShape2>();
 
                         ReinforcedColumn.ColumnReinforcementData.AddedReinforcement addedBars = ((ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension).GetExtensionData().AddedBars;
 
@@ -557,7 +557,7 @@ namespace BaseControls
                             for (int i = 0; i < result.NodeCount; i++)
                             {
                                 // get new bar from the table
-                                RebarData2.RebarShape2 bar = shapeBuilder.CreateBeamBarShape(addedBars.LongitudinalBars()[i]);
+                                RebarShapeLoad.RebarShape2 bar = shapeBuilder.CreateBeamBarShape(addedBars.LongitudinalBars()[i]);
 
                                 // add to the collection
                                 hostBars.Add(bar);
@@ -571,7 +571,7 @@ namespace BaseControls
                             for (int i = 0; i < result.EdgeCount; i++)
                             {
                                 // get new bar from the table
-                                RebarData2.RebarShape2 bar = shapeBuilder.CreateBeamBarShape(addedBars.SideBars()[i]);
+                                RebarShapeLoad.RebarShape2 bar = shapeBuilder.CreateBeamBarShape(addedBars.SideBars()[i]);
                                 // Side bars are given their own subtype code so the host can tell
                                 // them apart from main bars.
                                 bar.SetBarSubType((butl.IRCBarSubType)8192);
@@ -588,7 +588,7 @@ namespace BaseControls
                             for (int i = 0; i < result.PartCount; i++)
                             {
                                 // get new bar from the table
-                                RebarData2.RebarShape2 bar = shapeBuilder.CreateBarShape(addedBars.Stirrups()[i]);
+                                RebarShapeLoad.RebarShape2 bar = shapeBuilder.CreateBarShape(addedBars.Stirrups()[i]);
                                 bar.SetBarType((butl.IRCBarType)2);
                                 bar.SetBarSubType((butl.IRCBarSubType)0);
 
@@ -622,8 +622,8 @@ namespace BaseControls
                         if (DataLoaded)
                         {
                             reinforcement.RemoveAll();
-                            List<RebarData2.RebarShape2> bars = new List<RebarData2.RebarShape2>();
-                            List<RebarData2.RebarShape2> stirrups = new List<RebarData2.RebarShape2>();
+                            List<RebarShapeLoad.RebarShape2> bars = new List<RebarShapeLoad.RebarShape2>();
+                            List<RebarShapeLoad.RebarShape2> stirrups = new List<RebarShapeLoad.RebarShape2>();
 
                             ReinforcedColumn.ColumnReinforcementData.ReinforcementSet secondaryReinf = ((ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension).GetExtensionData().SecondaryReinf;
                             
@@ -634,7 +634,7 @@ namespace BaseControls
                                 for (int i = 0; i < secondaryReinf.LongitudinalBars().Count; i++)
                                 {
                                     //get new bar from the table
-                                    RebarData2.RebarShape2 bar = shapeBuilder.CreateBeamBarShape(secondaryReinf.LongitudinalBars()[i]);
+                                    RebarShapeLoad.RebarShape2 bar = shapeBuilder.CreateBeamBarShape(secondaryReinf.LongitudinalBars()[i]);
                                     //add to the collection
                                     bars.Add(bar);
                                 }
@@ -644,7 +644,7 @@ namespace BaseControls
                             {
                                 for (int i = 0; i < secondaryReinf.Stirrups().Count; i++)
                                 {
-                                    RebarData2.RebarShape2 bar = shapeBuilder.CreateBarShape(secondaryReinf.Stirrups()[i]);
+                                    RebarShapeLoad.RebarShape2 bar = shapeBuilder.CreateBarShape(secondaryReinf.Stirrups()[i]);
                                     stirrups.Add(bar);
                                 }
                             }
@@ -673,8 +673,8 @@ namespace BaseControls
                     }
                     catch (Exception ex)
                     {
-                        Logger.Write("");
-                        Logger.WriteMessage(Logger.LogSeverity.Error, "Reinforcement export exception!: ", ex);
+                        Logging.Logger.Write("");
+                        Logging.Logger.Write(Logging.Logger.LogSeverity.Error, "Reinforcement export exception!: ", ex);
                     }
                 }
             }
@@ -716,12 +716,12 @@ namespace BaseControls
             ColumnReinforcement.ColumnReinforcementHelper.ApplyReinforcement(exporter, data.SecondaryReinf);
 
             // Combination
-            data.ResultSet.Items.Clear();
+            data.ResultSet.Rows.Clear();
             // The result tables are rebuilt from scratch. The arbitrary layout is turned on only
             // if at least one item was loaded.
             data.LoadResultsTables(REX.DReinfColumn.Resources.Strings.Texts.StandardBar(), REX.DReinfColumn.Resources.Strings.Texts.StirrupTie());
 
-            extension.SetHasArbitraryLayout(data.ResultSet.Items.Count > 0);
+            extension.SetHasArbitraryLayout(data.ResultSet.Rows.Count > 0);
 
             extension.ToggleArbitraryLayout(extension.HasArbitraryLayout());
 
@@ -730,9 +730,9 @@ namespace BaseControls
 
             extension.GetExtensionData().StateBlock.Refresh();
 
-            extension.GetExtensionData().SectionParams.Initialize(Autodesk.REX.Common.REXInterfaceType.COLUMN, ThisApplication.Context2.Engine.Units.UnitsSystem, column.Steel.get_SelectedName(RobotOM.IRConcrSteelType.I_CST_CC_LONGITUDINAL));
+            extension.GetExtensionData().SectionParams.ApplyUnits(Autodesk.REX.Common.REXInterfaceType.COLUMN, ThisApplication.Context2.Engine.Units.UnitsSystem, column.Steel.get_SelectedName(RobotOM.IRConcrSteelType.I_CST_CC_LONGITUDINAL));
 
-            extension.GetExtensionData().BarLayout.Initialize(Autodesk.REX.Common.REXInterfaceType.COLUMN, ThisApplication.Context2.Engine.Units.UnitsSystem, column.Steel.get_SelectedName(RobotOM.IRConcrSteelType.I_CST_CC_TRANSVERSAL));
+            extension.GetExtensionData().BarLayout.ApplyUnits(Autodesk.REX.Common.REXInterfaceType.COLUMN, ThisApplication.Context2.Engine.Units.UnitsSystem, column.Steel.get_SelectedName(RobotOM.IRConcrSteelType.I_CST_CC_TRANSVERSAL));
 
             data.SetExtended(true);
 
@@ -745,7 +745,7 @@ namespace BaseControls
         /// every other kind. The bend and hook lengths are looked up with the diameter and the
         /// rounded hook angles in degrees.
         /// </summary>
-        private void SetSecondaryBars(ref Sections.SectionData sectionData, ref BarLayout layout, RebarBendCalc.BendDiameterCalculator calculator, bool ribbed)
+        private void SetSecondaryBars(ref Sections.SectionData sectionData, ref RebarData3.BarLayout layout, RebarBendCalc.BendDiameterCalculator calculator, bool ribbed)
         {
             ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
             ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
@@ -763,7 +763,7 @@ namespace BaseControls
                 sectionData.CoverDepth = data.SectionParams.CoverFactor * data.SectionParams.SecondaryBars.Diameter();
             }
 
-            ParameterValues.ParameterRecord[] records = layout.Records;
+            ParameterValues.ParameterRecord[] records = layout.Segments;
             records[1].LowerBound = data.SectionParams.SecondaryBars.Diameter();
             records[1].Precision = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.SectionParams.SecondaryStartHook.GetAngle());
             records[1].Order = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.SectionParams.SecondaryEndHook.GetAngle());
@@ -782,7 +782,7 @@ namespace BaseControls
         /// Geometry, which were set by SetLongitudinalBars. UpperBound and Tolerance both receive
         /// the same stirrup bend length.
         /// </summary>
-        private void SetStirrups(ref Sections.SectionData sectionData, ref BarLayout layout, RebarBendCalc.BendDiameterCalculator calculator, bool ribbed)
+        private void SetStirrups(ref Sections.SectionData sectionData, ref RebarData3.BarLayout layout, RebarBendCalc.BendDiameterCalculator calculator, bool ribbed)
         {
             ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
             ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
@@ -800,14 +800,14 @@ namespace BaseControls
             sectionData.IsLocked = data.BarLayout.IsLocked;
             SetStirrupIndices(ref sectionData);
 
-            ParameterValues.ParameterRecord[] records = layout.Records;
+            ParameterValues.ParameterRecord[] records = layout.Segments;
             records[2].LowerBound = data.BarLayout.StirrupBars.Diameter();
-            records[2].Precision = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.BarLayout.StartHook.GetAngle());
-            records[2].Order = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.BarLayout.EndHook.GetAngle());
+            records[2].Precision = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.BarLayout.FirstStirrupHook.GetAngle());
+            records[2].Order = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.BarLayout.SecondStirrupHook.GetAngle());
             records[2].Name = data.BarLayout.TransverseSteel.GetMaterial().GetName();
             records[2].DefaultValue = data.BarLayout.StirrupBars;
-            records[2].CurrentValue = data.BarLayout.GetStartHook();
-            records[2].LimitValue = data.BarLayout.GetEndHook();
+            records[2].CurrentValue = data.BarLayout.GetFirstHook();
+            records[2].LimitValue = data.BarLayout.GetSecondHook();
             records[2].UpperBound = calculator.GetStirrupBendLength(records[2].Name, ribbed, records[2].LowerBound, records[2].Precision);
             records[2].Tolerance = calculator.GetStirrupBendLength(records[2].Name, ribbed, records[2].LowerBound, records[2].Precision);
             records[2].Scale = calculator.GetStirrupHookLength(records[2].Name, ribbed, records[2].LowerBound, records[2].Precision);
@@ -819,7 +819,7 @@ namespace BaseControls
         /// section uses four sides in the order H, B, H, B, with at least 2 bars on each side. For
         /// example, BarCountB 1 and BarCountH 3 give {3, 2, 3, 2}.
         /// </summary>
-        private void SetLongitudinalBars(ref Sections.SectionData sectionData, ref BarLayout layout, RebarBendCalc.BendDiameterCalculator calculator, bool ribbed)
+        private void SetLongitudinalBars(ref Sections.SectionData sectionData, ref RebarData3.BarLayout layout, RebarBendCalc.BendDiameterCalculator calculator, bool ribbed)
         {
             ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
             ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
@@ -838,7 +838,7 @@ namespace BaseControls
                 sectionData.LayerIndices = new int[] { countH, countB, countH, countB };
             }
 
-            ParameterValues.ParameterRecord[] records = layout.Records;
+            ParameterValues.ParameterRecord[] records = layout.Segments;
             records[0].LowerBound = data.SectionParams.MainBars.Diameter();
             records[0].Precision = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.SectionParams.MainStartHook.GetAngle());
             records[0].Order = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.SectionParams.MainEndHook.GetAngle());
@@ -995,10 +995,10 @@ namespace BaseControls
                 }
             }
 
-            data.ResultSet.Items.Clear();
+            data.ResultSet.Rows.Clear();
             data.LoadResultsTables(REX.DReinfColumn.Resources.Strings.Texts.StandardBar(), REX.DReinfColumn.Resources.Strings.Texts.StirrupTie());
 
-            extension.SetHasArbitraryLayout(data.ResultSet.Items.Count > 0);
+            extension.SetHasArbitraryLayout(data.ResultSet.Rows.Count > 0);
 
             extension.ToggleArbitraryLayout(extension.HasArbitraryLayout());
 
@@ -1048,7 +1048,7 @@ namespace BaseControls
                 sectionData.IsSymmetric = reinfSettings.FormworkOnly;
                 parameters.Add("COLPARAM", sectionData);
                 parameters.Add("REINFORCEMENT", reinforcement);
-                ParameterDialogLauncher launcher = new ParameterDialogLauncher(extension);
+                RcadExport.ParameterDialogLauncher launcher = new RcadExport.ParameterDialogLauncher(extension);
                 launcher.Run(parameters);
                 return true;
             }

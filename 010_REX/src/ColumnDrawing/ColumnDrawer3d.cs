@@ -133,8 +133,8 @@ namespace ColumnDrawing
 
 			InternalUnit = EUnit.M;
 
-			RcadSystem.Database.GetCurrentUnitSystem().Length = _unit;
-	        RcadSystem.Database.GetCurrentUnitSystem().Mass = _massunit;
+			RcadSystem.Database.GetBarDatabase().LengthUnit = _unit;
+	        RcadSystem.Database.GetBarDatabase().MassUnit = _massunit;
 
 			Interactive();
 
@@ -146,7 +146,7 @@ namespace ColumnDrawing
 			// The progress bar is sized for 7 steps, although ReportStage can be called with 14
 			// different codes.
 			int count = 7;
-			ShowProgress(Strings.Texts.ProgressHeader(), count);
+			ShowProgress(REX.DReinfColumn.Resources.Strings.Texts.ProgressHeader(), count);
 		}
 
 		public void ReportStage(int progress)
@@ -293,7 +293,7 @@ namespace ColumnDrawing
 			catch(Exception e)
 			{
 				System.Windows.Forms.MessageBox.Show(
-					"Drawing generator error: " + e.Message, Strings.Texts.NameColumn());
+					"Drawing generator error: " + e.Message, REX.DReinfColumn.Resources.Strings.Texts.NameColumn());
 			}
 		}
 
@@ -310,7 +310,7 @@ namespace ColumnDrawing
             catch( Exception e )
             {
                 System.Windows.Forms.MessageBox.Show(
-                    "RO3d copying error: " + e.Message, Strings.Texts.NameColumn() );
+                    "RO3d copying error: " + e.Message, REX.DReinfColumn.Resources.Strings.Texts.NameColumn() );
             }
 		}
 
@@ -322,9 +322,9 @@ namespace ColumnDrawing
 			// Revit names are formatted from the element name. Robot names are built from the
 			// position with the "C" argument.
 			if (AppendsLevelValue)
-				DrawingData.ElementName = RcadSystem.Tool.GetFormatString.GetName(DrawingData.ElementName);
+				DrawingData.ElementName = RcadSystem.Tool.steelDraw.UniqueElementName(DrawingData.ElementName);
 			else if (UsesPositionName)
-				DrawingData.ElementName = RcadSystem.Tool.GetFormatString.GetNameWithoutPostfix( DrawingData.Position, "C");
+				DrawingData.ElementName = RcadSystem.Tool.steelDraw.UniqueElementNameWithSuffix( DrawingData.Position, "C");
 
             // Robot labels use the position; other hosts use the element name.
             ElementLabel = UsesPositionName ? DrawingData.Position : DrawingData.ElementName;
@@ -491,7 +491,7 @@ namespace ColumnDrawing
 			pointTo.AddVal(ThirdDSizes, ThirdDSizes, ColumnHeight);
 
 			IROId idOfCreated = null;
-			if (ReinforcementModel.GetSolidBuilder().CreateBox(pointFrom, pointTo, out idOfCreated))
+			if (ReinforcementModel.GetSolidBuilder().CreateBoxFromPoints(pointFrom, pointTo, out idOfCreated))
 				BoundaryIds.Add(idOfCreated);
 		}
 
@@ -533,7 +533,7 @@ namespace ColumnDrawing
 			}
 
 			IROId idOfCreated = null;
-			if (ReinforcementModel.GetSolidBuilder().CreateBox( pointFrom, pointTo, out idOfCreated))
+			if (ReinforcementModel.GetSolidBuilder().CreateBoxFromPoints( pointFrom, pointTo, out idOfCreated))
 				BoundaryIds.Add(idOfCreated);
 		}
 
@@ -560,7 +560,7 @@ namespace ColumnDrawing
 					//2 points
 					basePoint = new RCADPoint(arrayOfPoints[0]);
 					topPoint = arrayOfPoints[0] + new RCADVector(0, 0, ColumnHeight);
-					ReinforcementModel.GetSolidBuilder().CreateCylinder(
+					ReinforcementModel.GetSolidBuilder().CreateCircleSweepBody(
 						basePoint, topPoint,
 						radius, radius, radius,
 						out BodyId, ref defBody);
@@ -577,7 +577,7 @@ namespace ColumnDrawing
 						SectionPoints[0].X, 
 						SectionPoints[0].Y,
 						SectionPoints[0].Z + ColumnHeight));
-					ReinforcementModel.GetSolidBuilder().CreateExtrusion(
+					ReinforcementModel.GetSolidBuilder().CreateSweepBody(
 						SectionPoints, 
 						arrayOfPoints, 
 						out BodyId, ref defBody);
@@ -603,7 +603,7 @@ namespace ColumnDrawing
 
 			// Main layout bars are built only when added bars are active and no extra data is
 			// present.
-			if (data.AddedBars.IsActive() && !data.HasExtraData)
+			if (data.AddedBars.IsEnabled() && !data.HasExtraData)
 			{
 				ReportStage(4);
 				bool useAdditional = false;
@@ -629,28 +629,28 @@ namespace ColumnDrawing
 					CreateBarGroups(columnSection.Parts, columnSection.Cells);
 			}
 
-			if (data.SecondaryReinf.IsActive())
+			if (data.SecondaryReinf.IsEnabled())
 			{
-				for (int i = 0; i < data.SecondaryReinf.GetGroups().Count; i++)
+				for (int i = 0; i < data.SecondaryReinf.Stirrups().Count; i++)
 				{
-					GeometryState group = data.SecondaryReinf.GetGroups()[i].GetGeometry();
+					GeometryState group = data.SecondaryReinf.Stirrups()[i].GetGeometryState();
 					// Zone lists are matched to groups by index; a group with no zone entry, or an
 					// empty one, falls back to a default distribution.
-					if (data.SecondaryReinf.GetGroupZones().Count > i &&
-						data.SecondaryReinf.GetGroupZones()[i].GetCount() > 0)
-						CreateGroupBars(group, data.SecondaryReinf.GetGroupZones()[i].GetPoints());
+					if (data.SecondaryReinf.Zones().Count > i &&
+						data.SecondaryReinf.Zones()[i].GetZoneCount() > 0)
+						CreateGroupBars(group, data.SecondaryReinf.Zones()[i].GetZones());
 					else
 						CreateDefaultGroupBars(group);
 				}
 
-				for (int i = 0; i < data.SecondaryReinf.GetSingleBars().Count; i++)
+				for (int i = 0; i < data.SecondaryReinf.Bars().Count; i++)
 				{
-					PointPattern bar = data.SecondaryReinf.GetSingleBars()[i].GetPattern();
+					PointPattern bar = data.SecondaryReinf.Bars()[i].GetShapeData();
 					// Same index rule for single bars: without zones the bar is created once, with
 					// no spacing.
-					if (data.SecondaryReinf.GetSingleZones().Count > i &&
-						data.SecondaryReinf.GetSingleZones()[i].GetCount() > 0)
-						CreateSpacedBars(bar, data.SecondaryReinf.GetSingleZones()[i].GetPoints());
+					if (data.SecondaryReinf.BarZones().Count > i &&
+						data.SecondaryReinf.BarZones()[i].GetZoneCount() > 0)
+						CreateSpacedBars(bar, data.SecondaryReinf.BarZones()[i].GetZones());
 					else
 						CreateSingleBar(bar);
 				}
@@ -759,7 +759,7 @@ namespace ColumnDrawing
                 // below the top. Example: height 3.0 and TopDepth 0.5 give a 2.5 span.
                 double wpp = ColumnHeight - TopDepth;
 				int id;
-				ReinforcementModel.GetRebarWriter().CreateLinearDistribution(
+				ReinforcementModel.GetRebarWriter().AddZoneDistribution(
 					DrawingElement, 
 					SectionPoints[0], 
 					SectionPoints[0] + new RCADVector(0, 0, wpp),
@@ -797,7 +797,7 @@ namespace ColumnDrawing
 
                 int id;
                 //creation
-                ReinforcementModel.GetRebarWriter().CreateFreeDistribution(
+                ReinforcementModel.GetRebarWriter().AddFreeDistribution(
                     DrawingElement,
                     offsets,
                     angles,
@@ -833,7 +833,7 @@ namespace ColumnDrawing
 				}
 				diameter = RcadSystem.Pref.Convert(diameter, UserUnit, InternalUnit);
 				IRO3dReBar rebar;
-				ReinforcementModel.GetRebarWriter().CreateRebar(
+				ReinforcementModel.GetRebarWriter().AddBarShapeSegments(
 					DrawingElement,
 					barData,
 					name,
@@ -879,7 +879,7 @@ namespace ColumnDrawing
                 }
 				double[] p2 = REXGeomUtilityBase.AddXYZ(p1, REXGeomUtilityBase.MultiplyVector(aBor, barLen));
 				//set
-				ReinforcementModel.GetRebarWriter().CreateLinearDistribution(
+				ReinforcementModel.GetRebarWriter().AddZoneDistribution(
 					DrawingElement, 
 					new RCADPoint(p1),
 					new RCADPoint(p2), 
@@ -1017,7 +1017,7 @@ namespace ColumnDrawing
 					barLen += _distributionZones[i].Y;
 				}
 				double[] p2 = REXGeomUtilityBase.AddXYZ(p1, REXGeomUtilityBase.MultiplyVector(aBor, barLen));
-				ReinforcementModel.GetRebarWriter().CreateLinearDistribution(
+				ReinforcementModel.GetRebarWriter().AddZoneDistribution(
 					DrawingElement,
 					new RCADPoint(p1),
 					new RCADPoint(p2),

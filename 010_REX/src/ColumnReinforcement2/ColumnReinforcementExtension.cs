@@ -148,7 +148,7 @@ namespace ColumnReinforcement2
                 geometry.SetShortDescription = text;
                 // The geometry has already been built, so the model loaded by IsOwner is not
                 // needed any more.
-                ColumnModel.Clear();
+                ColumnModel.ClearEntries();
                 return geometry;
             }
             return null;
@@ -163,12 +163,12 @@ namespace ColumnReinforcement2
                 {
             Autodesk.Revit.DB.FamilyInstance instance = element as Autodesk.Revit.DB.FamilyInstance;
             // Clearing first keeps elements from an earlier call out of the validation.
-            ColumnModel.Clear();
-            if (instance != null && this.HasConcreteMaterial(instance) && ColumnModel.AddElement(element) && ColumnModel.Validate(false, App.Levels.LevelFlags.None))
+            ColumnModel.ClearEntries();
+            if (instance != null && this.HasConcreteMaterial(instance) && ColumnModel.AcceptElement(element) && ColumnModel.Validate(false, App.Levels.LevelFlags.None))
             {
 				return true;
 			}
-            ColumnModel.Clear();
+            ColumnModel.ClearEntries();
             return false;
         }
 
@@ -180,20 +180,20 @@ namespace ColumnReinforcement2
         /// </summary>
         public bool IsOwner(List<object> elements)
                 {
-            ColumnModel.Clear();
+            ColumnModel.ClearEntries();
             for (int i = 0; i < elements.Count; i++)
             {
                 Autodesk.Revit.DB.Element element = elements[i] as Autodesk.Revit.DB.Element;
-                ColumnModel.AddElement(element);
+                ColumnModel.AcceptElement(element);
             }
-            if (ColumnModel.GetCount() > 0)
+            if (ColumnModel.GetEntryCount() > 0)
             {
                 if (ColumnModel.Validate(false, App.Levels.LevelFlags.None))
                 {
 					return true;
 				}
             }
-            ColumnModel.Clear();
+            ColumnModel.ClearEntries();
             return false;
         }
 
@@ -350,7 +350,7 @@ namespace ColumnReinforcement2
             if (extension.GetItems().Count != 0)
             {
                 this.SynchronizeElements(extension.GetItems());
-                if (ColumnModel.GetCount() == 0)
+                if (ColumnModel.GetEntryCount() == 0)
                 {
                     extension.SetCreateFail();
                     return;
@@ -625,9 +625,9 @@ namespace ColumnReinforcement2
             // example, with 5 columns and 3 steps taken, the position moves forward by 2. If more
             // steps were taken than there are columns, the difference is negative and the position
             // moves back.
-            if (this.progressStepCount != ColumnModel.GetCount())
+            if (this.progressStepCount != ColumnModel.GetEntryCount())
             {
-                int step = ColumnModel.GetCount() - this.progressStepCount;
+                int step = ColumnModel.GetEntryCount() - this.progressStepCount;
                 ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension;
                 extension.System.SystemBase.Tools.Prograss.Position += step;
             }
@@ -642,7 +642,7 @@ namespace ColumnReinforcement2
         {
             this.CorrectProgress();
             BarCatalog.ClearCaches();
-            ColumnModel.Clear();
+            ColumnModel.ClearEntries();
             ModelView.EndUpdate();
             this.ClearHostedLists();
         }
@@ -675,18 +675,18 @@ namespace ColumnReinforcement2
                 {
                     if (this.HasConcreteMaterial(instances[i]))
                     {
-						ColumnModel.AddElement(instances[i]);
+						ColumnModel.AcceptElement(instances[i]);
 					}
                 }
                 App.Levels.LevelFlags level = App.Levels.LevelFlags.None;
-                if (ColumnModel.GetCount() != 0)
+                if (ColumnModel.GetEntryCount() != 0)
                 {
                     // Both error lists are reported even on success, so warnings still reach the
                     // user. Because of the && short-circuit, the catalog is initialized only if
                     // validation passes.
                     bool result = ColumnModel.Validate(false, level) && BarCatalog.Initialize();
-                    ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).ReportErrors(ColumnModel.GetErrors());
-                    ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).ReportErrors(BarCatalog.GetErrors());
+                    ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).ReportErrors(ColumnModel.GetProblems());
+                    ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).ReportErrors(BarCatalog.Errors);
                     return result;
                 }
                 ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).ReportError(Texts.ErrorElement(), Autodesk.REX.Common.REXErrorLevel.Error);
@@ -709,10 +709,10 @@ namespace ColumnReinforcement2
 			{
 				// The parameter state of each valid column is recorded in model order and applied
 				// together after the loop.
-				REX.Common.REXParameter.ParameterState[] array = new REX.Common.REXParameter.ParameterState[ColumnModel.GetCount()];
-				for(int i = 0; i < ColumnModel.GetCount(); i ++)
+				REX.Common.REXParameter.ParameterState[] array = new REX.Common.REXParameter.ParameterState[ColumnModel.GetEntryCount()];
+				for(int i = 0; i < ColumnModel.GetEntryCount(); i ++)
 				{
-					Autodesk.Revit.DB.Element element = ColumnModel.GetElement(i);
+					Autodesk.Revit.DB.Element element = ColumnModel.GetFamilyInstance(i);
 					array[i] = extension.Revit.Parameters.State(element);
 					List<Autodesk.Revit.DB.Element> list = new List<Autodesk.Revit.DB.Element>();
 					List<string> extensionsIdFromElement = this.ThisExtension.Revit.Parameters.GetExtensionsIdFromElement(element, ref list);
@@ -737,8 +737,8 @@ namespace ColumnReinforcement2
         {
             // Catalog errors come before model errors. Collection stops at the first error that
             // TryGetErrorMessage marks as final, and that error's message is included.
-            List<Diagnostics.TypedException> lotPattern = ColumnModel.GetErrors();
-            List<Diagnostics.TypedException> rebarLayout = BarCatalog.GetErrors();
+            List<Diagnostics.TypedException> lotPattern = ColumnModel.GetProblems();
+            List<Diagnostics.TypedException> rebarLayout = BarCatalog.Errors;
             List<string> list = new List<string>();
             for (int i = 0; i < rebarLayout.Count; i++)
             {
@@ -809,9 +809,9 @@ namespace ColumnReinforcement2
                         materialName = storedBend.GetMaterial().GetName();
                     }
                 }
-                if (storedBarSet.GetName() != "")
+                if (storedBarSet.GetValue() != "")
                 {
-                    barName = storedBarSet.GetName();
+                    barName = storedBarSet.GetValue();
                 }
             }
         }
@@ -825,9 +825,9 @@ namespace ColumnReinforcement2
             {
                 RebarHook rebarHook = new RebarHook(hook.Name, hook.Angle, hook.LengthFactory);
                 RebarHook storedHook = Helpers.RebarMaterialHelper.ReadRebarHookData(BarCatalog.GetHookType(rebarHook, Autodesk.Revit.DB.Structure.RebarStyle.Standard));
-                if (storedHook.GetName() != "")
+                if (storedHook.GetValue() != "")
                 {
-                    hookName = storedHook.GetName();
+                    hookName = storedHook.GetValue();
                 }
             }
         }
@@ -848,9 +848,9 @@ namespace ColumnReinforcement2
 				{
 					RebarHook rebarHook = new RebarHook(hook.Name, hook.Angle, hook.LengthFactory);
 					RebarHook storedHook = Helpers.RebarMaterialHelper.ReadRebarHookData(BarCatalog.GetHookType(rebarHook, Autodesk.Revit.DB.Structure.RebarStyle.Standard));
-					if(storedHook.GetName() != "")
+					if(storedHook.GetValue() != "")
 					{
-						hookName = storedHook.GetName();
+						hookName = storedHook.GetValue();
 					}
 				}
             }
@@ -871,8 +871,8 @@ namespace ColumnReinforcement2
                 {
                     coverDistance = storedCover;
                     distance = storedCover.Distance;
-                    name = storedCover.GetName();
-                    index = ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).GetExtensionData().GetCoverIndex(storedCover.GetName());
+                    name = storedCover.GetValue();
+                    index = ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).GetExtensionData().GetCoverIndex(storedCover.GetValue());
                 }
                 else
                 {
@@ -916,7 +916,7 @@ namespace ColumnReinforcement2
 					}
                 }
                 rebar = new REX.API.Reinforcement.Rebar();
-                rebar.Name = barSet.GetName();
+                rebar.Name = barSet.GetValue();
                 rebar.Diameter = barSet.Diameter();
                 rebar.BendDiameter = bend.GetBendDiameter();
                 rebar.MaterialBar = materialSteel;
@@ -933,7 +933,7 @@ namespace ColumnReinforcement2
             if (null != rebarHook)
             {
                 hook = new REX.API.Reinforcement.Hook();
-                hook.Name = rebarHook.GetName();
+                hook.Name = rebarHook.GetValue();
                 hook.Angle = rebarHook.GetAngle();
                 hook.LengthFactory = rebarHook.GetLengthFactor();
             }
@@ -949,7 +949,7 @@ namespace ColumnReinforcement2
             if (null != coverDistance)
             {
                 cover = new REX.API.Reinforcement.Cover();
-                cover.Name = coverDistance.GetName();
+                cover.Name = coverDistance.GetValue();
                 cover.Distance = coverDistance.Distance;
             }
             return cover;

@@ -37,7 +37,7 @@ using RebarPlacement2;
 using ReinforcedColumn;
 using ReinforcementColumnDrawing;
 using Stirrups;
-using WcJ4ocIQll8gAMTyJOJ;
+using RebarData3;
 
 namespace ColumnReinforcement3
 {
@@ -87,12 +87,12 @@ namespace ColumnReinforcement3
 			if (ident.Name.Trim().Length < 1)
 				ident.Name = Texts.NameColumn();
 			//
-			if (myExt.GetExtensionData().SecondaryReinf.IsActive())
+			if (myExt.GetExtensionData().SecondaryReinf.IsEnabled())
 			{
 				// When secondary reinforcement is active, the result tables are cleared and
 				// reloaded before the arbitrary-layout mode is switched on. This keeps stale rows
 				// from mixing with the reloaded ones.
-				myExt.GetExtensionData().ResultSet.Items.Clear();
+				myExt.GetExtensionData().ResultSet.Rows.Clear();
 				myExt.GetExtensionData().LoadResultsTables(Texts.StandardBar(), Texts.StirrupTie());
 				myExt.SetHasArbitraryLayout(true);
 				myExt.ToggleArbitraryLayout(myExt.HasArbitraryLayout());
@@ -108,7 +108,7 @@ namespace ColumnReinforcement3
         void IDialogHandler.OnSetDialogs()
         {
             var myExt = ThisExtension as ColumnReinforcementExtension;
-            if (myExt.GetExtensionData().SecondaryReinf.IsActive())
+            if (myExt.GetExtensionData().SecondaryReinf.IsEnabled())
                 myExt.SetHasArbitraryLayout(true);
 
             // Defaults are applied first. A saved data file, if present, then overrides them.
@@ -131,7 +131,7 @@ namespace ColumnReinforcement3
             // bottom bars (ColumnCount) and slot 2 the stirrups (Priority). These index fields
             // double as slot numbers, so they must stay 0, 1 and 2.
             bpar.ParameterCount = 3;
-            bpar.Parameters = new ParameterRecord[bpar.ParameterCount];
+            bpar.Segments = new ParameterRecord[bpar.ParameterCount];
             //data retrieval
             bar.Step(Texts.ListType1());
             transferUIdataToDbase(ref spar, myExt);
@@ -144,20 +144,20 @@ namespace ColumnReinforcement3
             fillParPairColumn(ref spar, ref bpar, myExt);
             RebarsSettings(ref spar, ref bpar, myExt);
             bar.Step(Texts.ListType3());
-            ReinforcementCalculator calculator = new ReinforcementCalculator();
+            iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder calculator = new iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder();
             SectionModels.SectionData r_a = calculator.Calculate(ref spar, bpar);
             string label, name, path;
             GetDatabaseTablePaths(out label, out name, out path);
             bar.Step(Texts.AreaParamGlobal());
             // AddedBars is reset but kept active, so only bars from this run are recorded into it.
-            if (myExt.GetExtensionData().AddedBars.IsActive())
+            if (myExt.GetExtensionData().AddedBars.IsEnabled())
             {
                 myExt.GetExtensionData().AddedBars.Reset();
-                myExt.GetExtensionData().AddedBars.SetActive(true);
+                myExt.GetExtensionData().AddedBars.SetEnabled(true);
                 writeBarTypeToCorg(r_a, bpar, label, name, path);
             }
             bar.Step(Texts.AreaTheorGlobal());
-            if (myExt.GetExtensionData().SecondaryReinf.IsActive())
+            if (myExt.GetExtensionData().SecondaryReinf.IsEnabled())
             {
                 // Bar types are written to the secondary database only when the table label or
                 // name differs from the stored one. Lines 151 and 152 then store the current pair,
@@ -180,7 +180,7 @@ namespace ColumnReinforcement3
             rcad_input_data_const.Add("COLPARAM", spar);
             rcad_input_data_const.Add("REINFORCEMENT", r_a);
             rcad_input_data_const.Add("DRAWINGDATA", db);
-            rcad_input_data_const.Add("BARPARAM", BarZoneHelper.GetBarTypes(bpar.Parameters));
+            rcad_input_data_const.Add("BARPARAM", BarZoneHelper.GetBarTypes(bpar.Segments));
             ProgressReporter rcad_main_data = null;
             if (isSolradexCreate3d)
                 rcad_main_data = new ColumnDrawer3d(rcadSystem, rcad_input_data_const, Rcad.Common.EUnit.M, Rcad.Common.EUnit.KG, (REXExtensionObject)this);
@@ -194,7 +194,7 @@ namespace ColumnReinforcement3
             DrawingHelper.PrepareView(rcad_main_data, rcadSystem, db.UserPositioning);
             // Secondary reinforcement and extra data are cleared, so the next run neither rewrites
             // these bars nor starts with the controls disabled.
-            myExt.GetExtensionData().SecondaryReinf.SetActive(false);
+            myExt.GetExtensionData().SecondaryReinf.SetEnabled(false);
             myExt.GetExtensionData().SecondaryReinf.Reset();
             myExt.GetExtensionData().HasExtraData = false;
 
@@ -275,19 +275,19 @@ namespace ColumnReinforcement3
         {
             // The cast with "as" yields null for any other collection type, and in that case no
             // bar sets are loaded.
-            List<string> materiallist = rcadSystem.Database.GetBarDatabase().GetBarNames() as List<string>;
+            List<string> materiallist = rcadSystem.Database.GetBarDatabase().GetDiameterNames() as List<string>;
             if (materiallist != null)
             {
                 for (int i = 0; i < materiallist.Count; i++)
                 {
                     string material = materiallist[i];
-                    List<string> matlist = rcadSystem.Database.GetBarDatabase().GetSteelNames(material) as List<string>;
+                    List<string> matlist = rcadSystem.Database.GetBarDatabase().GetSteelNamesForDiameter(material) as List<string>;
                     if (matlist != null)
                     {
                         // The database diameter is given in the work unit and is converted to
                         // metres here.
                         BarSet mat = new BarSet(
-							material, rcadSystem.Pref.Convert(rcadSystem.Database.GetBarDatabase().GetDiameter(material),
+							material, rcadSystem.Pref.Convert(rcadSystem.Database.GetBarDatabase().GetDiameterFromName(material),
 							rcadSystem.Pref.Unit.Work, EUnit.M));
                         for (int j = 0; j < matlist.Count; j++)
                         {
@@ -308,14 +308,14 @@ namespace ColumnReinforcement3
             // The first hook entry is the "none" choice with angle 0. One entry per database angle
             // follows it.
             RebarHook db = new RebarHook(Texts.ComboNull(), 0, 0.0);
-            a_data.TopBarSet.AddHook(db);
+            a_data.TopBarSet.AddPoint(db);
 
             List<int> list = rcadSystem.Database.GetBarDatabase().GetHookAngles();
 
             for (int i = 0; i < list.Count; i++)
             {
                 db = new RebarHook(list[i].ToString(), list[i], 0.0);
-                a_data.TopBarSet.AddHook(db);
+                a_data.TopBarSet.AddPoint(db);
             }
         }
         //
@@ -455,7 +455,7 @@ namespace ColumnReinforcement3
             var bar = exData.GetExtensionData().SectionParams;
             //
             a_data.RowCount = 0;
-            bpar.Parameters[a_data.RowCount] = BarZoneHelper.CreateBarResult(
+            bpar.Segments[a_data.RowCount] = BarZoneHelper.CreateBarResult(
 				rcadSystem, bar.TopBarSelected.GetMaterial().GetName(), //material type
 				bar.TopDiameter,
 				bar.TopBarPreset,
@@ -463,7 +463,7 @@ namespace ColumnReinforcement3
 			// The cover is CoverEnd scaled by the LowerBound of the top-bar record. For monolithic
 			// shape, line 419 recomputes it from the bottom-bar record.
 			a_data.CoverDepth = exData.GetExtensionData().SectionParams.CoverEnd *
-				bpar.Parameters[a_data.RowCount].LowerBound;
+				bpar.Segments[a_data.RowCount].LowerBound;
             //
             a_data.Spacing = exData.GetExtensionData().SectionParams.SpacingStart;
             a_data.Width = exData.GetExtensionData().SectionParams.SpacingEnd;
@@ -471,7 +471,7 @@ namespace ColumnReinforcement3
             partCommon(ref a_data, exData);
             //
             a_data.ColumnCount = 1;
-			bpar.Parameters[a_data.ColumnCount] = BarZoneHelper.CreateBarResult(
+			bpar.Segments[a_data.ColumnCount] = BarZoneHelper.CreateBarResult(
 				rcadSystem, bar.BottomBarSelected.GetMaterial().GetName(), //material type
 				bar.BottomDiameter,
 				bar.MountPreset,
@@ -479,7 +479,7 @@ namespace ColumnReinforcement3
 			a_data.Shape = (RoleKind)exData.GetExtensionData().SectionParams.BarShape;
 			if (a_data.Shape == RoleKind.Monolithic)
 				a_data.CoverDepth = exData.GetExtensionData().SectionParams.CoverEnd *
-					bpar.Parameters[a_data.ColumnCount].LowerBound;
+					bpar.Segments[a_data.ColumnCount].LowerBound;
 		}
 		//
 		private void partCommon(ref Sections.SectionData a_data, ColumnReinforcementExtension exData)
@@ -513,20 +513,20 @@ namespace ColumnReinforcement3
             //
             a_data.Priority = 2;
             // The final argument is true only for the stirrup record. Both bar records pass false.
-            bpar.Parameters[a_data.Priority] = BarZoneHelper.CreateBarResult(
+            bpar.Segments[a_data.Priority] = BarZoneHelper.CreateBarResult(
 				rcadSystem, br.StirrupBar.GetMaterial().GetName(), //material type
-				br.StirrupDiameter,
-				br.GetStartHook(),
-				br.GetEndHook(),
+				br.EdgeDistance,
+				br.GetFirstHook(),
+				br.GetSecondHook(),
 				true);
             //
             a_data.Orientation = (StepKind)exData.GetExtensionData().BarLayout.StirrupKind;
             // This must run after Orientation is set, because the index pair depends on it.
             SetTypeSkarForSection(ref a_data);
             //
-            a_data.Inertia = exData.GetExtensionData().BarLayout.Spacing;
-            a_data.InertiaY = exData.GetExtensionData().BarLayout.Spacing;
-            a_data.TorsionConstant = exData.GetExtensionData().BarLayout.Spacing;
+            a_data.Inertia = exData.GetExtensionData().BarLayout.RegularSpacing;
+            a_data.InertiaY = exData.GetExtensionData().BarLayout.RegularSpacing;
+            a_data.TorsionConstant = exData.GetExtensionData().BarLayout.RegularSpacing;
             a_data.ShearArea = exData.GetExtensionData().BarLayout.EndSpacing;
             a_data.IsLocked = exData.GetExtensionData().BarLayout.EndZoneLength;
             StirrupsSettings(ref a_data, exData);
@@ -649,10 +649,10 @@ namespace ColumnReinforcement3
                     // the shape's Variant.
                     if (i == 0)
                     {
-                        mat = bpar.Parameters[shape.Variant].DefaultValue as BarSet;
+                        mat = bpar.Segments[shape.Variant].DefaultValue as BarSet;
                         par = gen.SectionParams.TopBarSelected;
                         desc1.Steel = par.GetMaterial().GetName(); //material type
-                        desc1.BarSize = mat.GetBarSize();
+                        desc1.BarSize = mat.GetValue();
                         REXFamilyType family = converter.GetFamily(desc1,
                             EElementType.REX_GENERATOR_ELEMENTTYPE_BARTYPE,
                             EMaterial.REX_GENERATOR_MATERIAL_STEEL,
@@ -665,7 +665,7 @@ namespace ColumnReinforcement3
                     // Each bar receives the label of the previous one as its tag. The first bar
                     // gets an empty tag.
                     placer.PlaceRebarWithHooksAndTag(rebar, type1, hook1, hook2, tag);
-                    gen.AddedBars.GetMainBars().Add(rebar);
+                    gen.AddedBars.Bars().Add(rebar);
                     tag = rebar.Label;
                 }
             }
@@ -681,10 +681,10 @@ namespace ColumnReinforcement3
                     {
                         // The stirrup group reads its slot from the geometry state's Kind and
                         // takes steel from the stirrup bar setting.
-                        mat = bpar.Parameters[state.Kind].DefaultValue as BarSet;
+                        mat = bpar.Segments[state.Kind].DefaultValue as BarSet;
                         par = gen.BarLayout.StirrupBar;
                         desc1.Steel = par.GetMaterial().GetName(); //material type
-                        desc1.BarSize = mat.GetBarSize();
+                        desc1.BarSize = mat.GetValue();
                         REXFamilyType family = converter.GetFamily(desc1,
                             EElementType.REX_GENERATOR_ELEMENTTYPE_BARTYPE,
                             EMaterial.REX_GENERATOR_MATERIAL_STEEL,
@@ -696,7 +696,7 @@ namespace ColumnReinforcement3
                     placer.ConfigureStirrupHooks(stirrup, hook1, hook2);
                     placer.PlaceBarWithHooksAndTagFlag(stirrup, type1, hook1, hook2, tag,
                         gen.BarLayout.StirrupKind != 3);
-                    gen.AddedBars.GetStirrups().Add(stirrup);
+                    gen.AddedBars.Stirrups().Add(stirrup);
                     tag = stirrup.Mark;
                 }
             }
@@ -711,10 +711,10 @@ namespace ColumnReinforcement3
                     {
                         // Extra bars take steel from the bottom-bar selection and are stored apart
                         // from the main bars.
-                        mat = bpar.Parameters[shape.Variant].DefaultValue as BarSet;
+                        mat = bpar.Segments[shape.Variant].DefaultValue as BarSet;
                         par = gen.SectionParams.BottomBarSelected;
                         desc1.Steel = par.GetMaterial().GetName(); //material type
-                        desc1.BarSize = mat.GetBarSize();
+                        desc1.BarSize = mat.GetValue();
                         REXFamilyType family = converter.GetFamily(desc1,
                             EElementType.REX_GENERATOR_ELEMENTTYPE_BARTYPE,
                             EMaterial.REX_GENERATOR_MATERIAL_STEEL,
@@ -725,7 +725,7 @@ namespace ColumnReinforcement3
                     }
                     placer.ConfigureRebarHooks(rebar, hook1, hook2);
                     placer.PlaceRebarWithHooksAndTag(rebar, type1, hook1, hook2, tag);
-                    gen.AddedBars.GetExtraBars().Add(rebar);
+                    gen.AddedBars.ExtraBars().Add(rebar);
                     tag = rebar.Label;
                 }
             }
@@ -734,7 +734,7 @@ namespace ColumnReinforcement3
                 for (int i = 0; i < penCD.Cells.Length; i++)
                 {
                     ZoneLayout zone = new ZoneLayout(penCD.Cells[i]);
-                    gen.AddedBars.GetZones().Add(zone);
+                    gen.AddedBars.Zones().Add(zone);
                 }
             }
             // The converter is closed only when the method reaches this point. The early return
@@ -759,15 +759,15 @@ namespace ColumnReinforcement3
 
             BarSet mat = null;
             RebarBend par = null;
-            ReinforcementSet reinf = gen.SecondaryReinf;
+            ReinforcedColumn.ColumnReinforcementData.ReinforcementSet reinf = gen.SecondaryReinf;
 
             if (reinf != null &&
-                reinf.GetMainBars() != null &&
-                reinf.GetMainBars().Count > 0)
+                reinf.Bars() != null &&
+                reinf.Bars().Count > 0)
             {
-                for (int j = 0; j < reinf.GetMainBars().Count; j++)
+                for (int j = 0; j < reinf.Bars().Count; j++)
                 {
-                    RebarBar rebar = reinf.GetMainBars()[j];
+                    RebarBar rebar = reinf.Bars()[j];
                     PointPattern shape = rebar.GetShapeData();
                     // A bar matches on diameter and steel name. If nothing matches, the first
                     // loaded bar set and its first bar are used, which requires at least one
@@ -775,14 +775,14 @@ namespace ColumnReinforcement3
                     mat = FindBarSet(shape.Radius, shape.Label, out par);
                     if (mat == null)
                     {
-                        mat = gen.TopBarSet.GetBarSets()[0];
+                        mat = gen.TopBarSet.Sections()[0];
                         par = mat.GetBar(0);
                     }
 					FindHookByAngle(shape.StartIndex);
                     FindHookByAngle(shape.EndIndex);
                     desc1.Steel = par.GetMaterial().GetName(); //material type
 
-                    desc1.BarSize = mat.GetBarSize();
+                    desc1.BarSize = mat.GetValue();
                     REXFamilyType family = converter.GetFamily(desc1,
                         EElementType.REX_GENERATOR_ELEMENTTYPE_BARTYPE,
                         EMaterial.REX_GENERATOR_MATERIAL_STEEL,
@@ -796,24 +796,24 @@ namespace ColumnReinforcement3
                     placer.PlaceRebarWithHooks(rebar, type1, hook1, hook2);
                 }
             }
-            if (reinf.GetStirrups() != null &&
-                reinf.GetStirrups().Count > 0)
+            if (reinf.Stirrups() != null &&
+                reinf.Stirrups().Count > 0)
             {
-                for (int j = 0; j < reinf.GetStirrups().Count; j++)
+                for (int j = 0; j < reinf.Stirrups().Count; j++)
                 {
-                    StirrupShape stirrup = reinf.GetStirrups()[j];
+                    StirrupShape stirrup = reinf.Stirrups()[j];
 					GeometryState state = stirrup.GetGeometryState();
                     mat = FindBarSet(state.OriginX, state.Label, out par);
                     if (mat == null)
                     {
-                        mat = gen.TopBarSet.GetBarSets()[0];
+                        mat = gen.TopBarSet.Sections()[0];
                         par = mat.GetBar(0);
                     }
 					FindHookByAngle(state.StartIndex);
                     FindHookByAngle(state.EndIndex);
                     desc1.Steel = par.GetMaterial().GetName(); //material type
 
-                    desc1.BarSize = mat.GetBarSize();
+                    desc1.BarSize = mat.GetValue();
 					REXFamilyType family = converter.GetFamily(desc1,
                         EElementType.REX_GENERATOR_ELEMENTTYPE_BARTYPE,
                         EMaterial.REX_GENERATOR_MATERIAL_STEEL,
@@ -837,7 +837,7 @@ namespace ColumnReinforcement3
             par_out = null;
             ColumnReinforcementExtension myExt = ThisExtension as ColumnReinforcementExtension;
             var gen = myExt.GetExtensionData();
-            foreach (BarSet mat in gen.TopBarSet.GetBarSets())
+            foreach (BarSet mat in gen.TopBarSet.Sections())
             {
                 // Diameters are compared within 1e-5. The first set that matches on both diameter
                 // and steel name wins, and null is returned when none does.
@@ -859,7 +859,7 @@ namespace ColumnReinforcement3
         {
             ColumnReinforcementExtension myExt = ThisExtension as ColumnReinforcementExtension;
             var gen = myExt.GetExtensionData();
-            ReadOnlyCollection<RebarHook> hooks = gen.TopBarSet.GetHooks();
+            ReadOnlyCollection<RebarHook> hooks = gen.TopBarSet.Points();
             foreach (RebarHook hook in hooks)
             {
                 // The stored angle is converted from radians to degrees (×180/π) before comparing.

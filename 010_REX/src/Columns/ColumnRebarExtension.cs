@@ -4,7 +4,7 @@ using System.Windows.Forms;
 
 using Rcad.Common;
 
-namespace Columns {
+namespace RebarExport {
    internal partial class ColumnRebarExtension : REX.Common.REXExtensionObject, App.Dialogs.IDialogHandler {
       /// <summary>
       /// Returns the index of the layout record that describes this bar, adding one if none
@@ -12,7 +12,7 @@ namespace Columns {
       /// belongs with index k in the other. Both are passed by ref because a new, longer array
       /// replaces each one.
       /// </summary>
-      private int FindOrAddBar(ref BarLayouts.BarLayout layout, ref RCAD_DB_Bar[] bars, bool isStirrup, RebarModel.BarSet barSet, GroupedUnitModel.RebarBend bend, PlainUnitModel.RebarHook startHook, PlainUnitModel.RebarHook endHook)
+      private int FindOrAddBar(ref RebarData3.BarLayout layout, ref RCAD_DB_Bar[] bars, bool isStirrup, RebarModel.BarSet barSet, GroupedUnitModel.RebarBend bend, PlainUnitModel.RebarHook startHook, PlainUnitModel.RebarHook endHook)
       {
          double diameter = barSet.Diameter();
          double bendDiameter = 0.0;
@@ -37,14 +37,14 @@ namespace Columns {
             endAngle = (int)Math.Round(endHook.GetAngle() * 180.0 / Math.PI);
          }
          int index = -1;
-         if (layout.Records != null) {
-            for (int k = 0; k < layout.Records.Length; k++) {
+         if (layout.Segments != null) {
+            for (int k = 0; k < layout.Segments.Length; k++) {
                // A record matches only if diameter, bend diameter, hook bend diameter, both hook
                // angles and steel name all agree. Record fields stand in for bar data: LowerBound
                // is the bar diameter, Tolerance the bend diameter, UpperBound the hook bend
                // diameter, Precision the start angle, Order the end angle. The same Tolerance
                // constant bounds all five comparisons, including the whole-degree angles.
-               if (Math.Abs(layout.Records[k].LowerBound - diameter) < Tolerance && Math.Abs(layout.Records[k].Tolerance - bendDiameter) < Tolerance && Math.Abs(layout.Records[k].UpperBound - hookBendDiameter) < Tolerance && Math.Abs(layout.Records[k].Precision - startAngle) < Tolerance && Math.Abs(layout.Records[k].Order - endAngle) < Tolerance && layout.Records[k].Name == bend.GetMaterial().GetName()) {
+               if (Math.Abs(layout.Segments[k].LowerBound - diameter) < Tolerance && Math.Abs(layout.Segments[k].Tolerance - bendDiameter) < Tolerance && Math.Abs(layout.Segments[k].UpperBound - hookBendDiameter) < Tolerance && Math.Abs(layout.Segments[k].Precision - startAngle) < Tolerance && Math.Abs(layout.Segments[k].Order - endAngle) < Tolerance && layout.Segments[k].Name == bend.GetMaterial().GetName()) {
                   return k;
                }
             }
@@ -57,7 +57,7 @@ namespace Columns {
             ParameterValues.ParameterRecord[] newRecords = new ParameterValues.ParameterRecord[index + 1] ;
             for (int k = 0; k < index; k++) {
                newBars[k] = bars[k];
-               newRecords[k] = layout.Records[k];
+               newRecords[k] = layout.Segments[k];
             }
             // Record fields hold bar data rather than what their names suggest. CurrentValue and
             // LimitValue keep the start and end hook objects and DefaultValue keeps the bar set.
@@ -74,10 +74,10 @@ namespace Columns {
             if (startHook != null) {
                // Scale and Weight hold the catalogue hook lengths for the start and end hooks.
                // Where a hook is absent, the field stays at its default.
-               newRecords[index].Scale = BarCatalog.GetHookLength(startHook.GetAngle(), barSet.GetBarSize(), bend.GetMaterial().GetName(), isStirrup);
+               newRecords[index].Scale = BarCatalog.GetHookLength(startHook.GetAngle(), barSet.GetValue(), bend.GetMaterial().GetName(), isStirrup);
             }
             if (endHook != null) {
-               newRecords[index].Weight = BarCatalog.GetHookLength(endHook.GetAngle(), barSet.GetBarSize(), bend.GetMaterial().GetName(), isStirrup);
+               newRecords[index].Weight = BarCatalog.GetHookLength(endHook.GetAngle(), barSet.GetValue(), bend.GetMaterial().GetName(), isStirrup);
             }
             // Dimensions are filled in on the new array slot before the arrays are swapped in. If
             // no family is found, the bar keeps its default values.
@@ -85,7 +85,7 @@ namespace Columns {
             // Swapping only after the copy is done keeps the caller's arrays unchanged if anything
             // above throws.
             bars = newBars;
-            layout.Records = newRecords;
+            layout.Segments = newRecords;
          }
          return index;
       }
@@ -97,18 +97,18 @@ namespace Columns {
          if (diameter != 0.0) {
             SteelData.SteelMaterial material = BarCatalog.GetSteelMaterial(barType);
             bar.Diameter = GetUcParameterValue(diameter, "UC_SectionDiam");
-            bar.BarBendFormerDiam = GetUcParameterValue(BarCatalog.GetBendFormerDiameter(barType, style), "UC_Coeff");
+            bar.BarBendFormerDiam = GetUcParameterValue(BarCatalog.GetBendDiameterByStyle(barType, style), "UC_Coeff");
             // Both bend former diameters here come from the same lookup, so stirrups use the bar
             // value.
             bar.StirrupBendFormerDiam = bar.BarBendFormerDiam;
-            bar.HookBendFormerDiam = GetUcParameterValue(BarCatalog.GetBendFormerDiameter(barType, style), "UC_Coeff");
+            bar.HookBendFormerDiam = GetUcParameterValue(BarCatalog.GetBendDiameterByStyle(barType, style), "UC_Coeff");
             bar.Steel = steel;
             // This is the cross-section area, used to turn unit weight into mass per length. For
             // example, a diameter of 0.02 gives about 3.14e-4, and multiplying by a unit weight of
             // 78.5 gives about 0.0247 per length.
             double area = Math.PI * diameter * diameter / 4.0;
             // A missing steel material gives a mass of zero instead of an exception.
-            bar.Mass = (material != null) ? material.GetUnitWeight() : 0.0;
+            bar.Mass = (material != null) ? material.GetDensity() : 0.0;
             bar.Mass = GetUcParameterValue(bar.Mass * area, "UC_ForceDistLen");
             bar.BarHookLen90 = GetRightAngleHookLength(barType, hookType, diameter);
             bar.BarHookLen180 = GetHalfTurnHookLength(barType, hookType, diameter);
@@ -124,7 +124,7 @@ namespace Columns {
          REX.ContentGenerator.Families.REXRebarBarTypeDescription description = new REX.ContentGenerator.Families.REXRebarBarTypeDescription(BarCatalog.DatabaseName());
          description.Directory = BarCatalog.HookAngles();
          description.Steel = bend.GetMaterial().GetName();
-         description.BarSize = barSet.GetBarSize();
+         description.BarSize = barSet.GetValue();
          REX.ContentGenerator.Families.REXFamilyType family = converter.GetFamily(description, REX.ContentGenerator.Families.EElementType.Undefined, REX.ContentGenerator.Families.EMaterial.Undefined, REX.ContentGenerator.Families.ECategoryType.Api_Category_ReinforcingBars);
          // If no family matches, every bar field keeps its previous value.
          if (family != null) {
@@ -143,7 +143,7 @@ namespace Columns {
          description = null;
          converter.Close();
       }
-      private bool WriteLayout(SectionModels.SectionData section, BarLayouts.BarLayout layout)
+      private bool WriteLayout(SectionModels.SectionData section, RebarData3.BarLayout layout)
       {
          return WriteLayoutNamed(section, layout, BarCatalog.BarLibraryName());
       }
@@ -151,7 +151,7 @@ namespace Columns {
       /// Main bars, stirrups and extra bars each take their type and hooks from the layout record
       /// chosen by their first element. Every later element in the same group reuses that type.
       /// </summary>
-      private bool WriteLayoutNamed(SectionModels.SectionData section, BarLayouts.BarLayout layout, string libraryName)
+      private bool WriteLayoutNamed(SectionModels.SectionData section, RebarData3.BarLayout layout, string libraryName)
       {
          ColumnReinforcement4.ColumnReinforcementExtension extension = ThisExtension as ColumnReinforcement4.ColumnReinforcementExtension;
          ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
@@ -170,16 +170,16 @@ namespace Columns {
                // Only the first node picks the record. Its Variant must be a valid index into
                // layout.Records.
                if (k == 0) {
-                  barType = (layout.Records[pattern.Variant].DefaultValue as Autodesk.Revit.DB.Structure.RebarBarType);
-                  startHookType = (layout.Records[pattern.Variant].CurrentValue as Autodesk.Revit.DB.Structure.RebarHookType);
-                  endHookType = (layout.Records[pattern.Variant].LimitValue as Autodesk.Revit.DB.Structure.RebarHookType);
-                  BarCatalog.ConvertToFamilyTypes(barType, startHookType, endHookType, out barFamily, out startHookFamily, out endHookFamily);
+                  barType = (layout.Segments[pattern.Variant].DefaultValue as Autodesk.Revit.DB.Structure.RebarBarType);
+                  startHookType = (layout.Segments[pattern.Variant].CurrentValue as Autodesk.Revit.DB.Structure.RebarHookType);
+                  endHookType = (layout.Segments[pattern.Variant].LimitValue as Autodesk.Revit.DB.Structure.RebarHookType);
+                  BarCatalog.GetREXFamilyTypes(barType, startHookType, endHookType, out barFamily, out startHookFamily, out endHookFamily);
                }
                placer.ConfigureRebarHooks(bar, startHookFamily, endHookFamily);
                // The previous bar's label is passed on so that each tag follows from the one
                // before it within the group.
                placer.PlaceRebarWithHooksAndTag(bar, barFamily, startHookFamily, endHookFamily, previousLabel);
-               data.AddedBars.GetMainBars().Add(bar);
+               data.AddedBars.Bars().Add(bar);
                previousLabel = bar.Label;
             }
          }
@@ -187,17 +187,17 @@ namespace Columns {
             string previousMark = "";
             for (int k = 0; k < section.Parts.Length; k++) {
                Stirrups.StirrupShape stirrup = new Stirrups.StirrupShape(section.Parts[k]);
-               GeometryModel.GeometryState geometry = stirrup.GetGeometry();
+               GeometryModel.GeometryState geometry = stirrup.GetGeometryState();
                if (k == 0) {
-                  barType = (layout.Records[geometry.Kind].DefaultValue as Autodesk.Revit.DB.Structure.RebarBarType);
-                  startHookType = (layout.Records[geometry.Kind].CurrentValue as Autodesk.Revit.DB.Structure.RebarHookType);
-                  endHookType = (layout.Records[geometry.Kind].LimitValue as Autodesk.Revit.DB.Structure.RebarHookType);
-                  BarCatalog.ConvertToFamilyTypes(barType, startHookType, endHookType, out barFamily, out startHookFamily, out endHookFamily);
+                  barType = (layout.Segments[geometry.Kind].DefaultValue as Autodesk.Revit.DB.Structure.RebarBarType);
+                  startHookType = (layout.Segments[geometry.Kind].CurrentValue as Autodesk.Revit.DB.Structure.RebarHookType);
+                  endHookType = (layout.Segments[geometry.Kind].LimitValue as Autodesk.Revit.DB.Structure.RebarHookType);
+                  BarCatalog.GetREXFamilyTypes(barType, startHookType, endHookType, out barFamily, out startHookFamily, out endHookFamily);
                }
                placer.ConfigureStirrupHooks(stirrup, startHookFamily, endHookFamily);
                // Stirrup tagging is turned off when the layout type is 3.
                placer.PlaceBarWithHooksAndTagFlag(stirrup, barFamily, startHookFamily, endHookFamily, previousMark, !(extension.GetExtensionData().BarLayout.LayoutType == 3));
-               data.AddedBars.GetStirrups().Add(stirrup);
+               data.AddedBars.Stirrups().Add(stirrup);
                previousMark = stirrup.Mark;
             }
          }
@@ -206,15 +206,15 @@ namespace Columns {
                RebarBars.RebarBar edgeBar = new RebarBars.RebarBar(section.Edges[k]);
                RebarGeometry.PointPattern pattern = edgeBar.GetShapeData();
                if (k == 0) {
-                  barType = (layout.Records[pattern.Variant].DefaultValue as Autodesk.Revit.DB.Structure.RebarBarType);
-                  startHookType = (layout.Records[pattern.Variant].CurrentValue as Autodesk.Revit.DB.Structure.RebarHookType);
-                  endHookType = (layout.Records[pattern.Variant].LimitValue as Autodesk.Revit.DB.Structure.RebarHookType);
-                  BarCatalog.ConvertToFamilyTypes(barType, startHookType, endHookType, out barFamily, out startHookFamily, out endHookFamily);
+                  barType = (layout.Segments[pattern.Variant].DefaultValue as Autodesk.Revit.DB.Structure.RebarBarType);
+                  startHookType = (layout.Segments[pattern.Variant].CurrentValue as Autodesk.Revit.DB.Structure.RebarHookType);
+                  endHookType = (layout.Segments[pattern.Variant].LimitValue as Autodesk.Revit.DB.Structure.RebarHookType);
+                  BarCatalog.GetREXFamilyTypes(barType, startHookType, endHookType, out barFamily, out startHookFamily, out endHookFamily);
                }
                placer.ConfigureRebarHooks(edgeBar, startHookFamily, endHookFamily);
                // Extra bars are placed without tags, so no previous label is carried between them.
                placer.PlaceRebarWithHooks(edgeBar, barFamily, startHookFamily, endHookFamily);
-               data.AddedBars.GetAdditionalBars().Add(edgeBar);
+               data.AddedBars.ExtraBars().Add(edgeBar);
             }
          }
          // Zones only record their layout and place no bars.
@@ -233,7 +233,7 @@ namespace Columns {
       /// and the bend steel. Hook families are created empty here instead of being converted from
       /// Revit hook types.
       /// </summary>
-      private bool WriteLayoutFamilies(SectionModels.SectionData section, BarLayouts.BarLayout layout, string libraryName)
+      private bool WriteLayoutFamilies(SectionModels.SectionData section, RebarData3.BarLayout layout, string libraryName)
       {
          ColumnReinforcement4.ColumnReinforcementExtension extension = ThisExtension as ColumnReinforcement4.ColumnReinforcementExtension;
          ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
@@ -253,12 +253,12 @@ namespace Columns {
                RebarBars.RebarBar bar = new RebarBars.RebarBar(section.Nodes[k]);
                RebarGeometry.PointPattern pattern = bar.GetShapeData();
                if (k == 0) {
-                  barSet = (layout.Records[pattern.Variant].DefaultValue as RebarModel.BarSet);
+                  barSet = (layout.Segments[pattern.Variant].DefaultValue as RebarModel.BarSet);
                   // The bend comes from the section parameters for main bars and extra bars, and
                   // from the bar layout for stirrups.
                   bend = data.SectionParams.MainBarBend;
                   description.Steel = bend.GetMaterial().GetName();
-                  description.BarSize = barSet.GetBarSize();
+                  description.BarSize = barSet.GetValue();
                   REX.ContentGenerator.Families.REXFamilyType family = converter.GetFamily(description, REX.ContentGenerator.Families.EElementType.Undefined, REX.ContentGenerator.Families.EMaterial.Undefined, REX.ContentGenerator.Families.ECategoryType.Api_Category_ReinforcingBars);
                   barFamily = (family as REX.ContentGenerator.Families.REXFamilyType_RebarBarType);
                   // New, empty hook families are created for each group, so placement gets
@@ -269,7 +269,7 @@ namespace Columns {
                placer.ConfigureRebarHooks(bar, startHookFamily, endHookFamily);
                // Main bar tagging is turned off when the layout type is 3.
                placer.PlaceRebarWithHooksAndTagFlag(bar, barFamily, startHookFamily, endHookFamily, previousLabel, !(extension.GetExtensionData().BarLayout.LayoutType == 3));
-               data.AddedBars.GetMainBars().Add(bar);
+               data.AddedBars.Bars().Add(bar);
                previousLabel = bar.Label;
             }
          }
@@ -277,12 +277,12 @@ namespace Columns {
             string previousMark = "";
             for (int k = 0; k < section.Parts.Length; k++) {
                Stirrups.StirrupShape stirrup = new Stirrups.StirrupShape(section.Parts[k]);
-               GeometryModel.GeometryState geometry = stirrup.GetGeometry();
+               GeometryModel.GeometryState geometry = stirrup.GetGeometryState();
                if (k == 0) {
-                  barSet = (layout.Records[geometry.Kind].DefaultValue as RebarModel.BarSet);
+                  barSet = (layout.Segments[geometry.Kind].DefaultValue as RebarModel.BarSet);
                   bend = data.BarLayout.StirrupBend;
                   description.Steel = bend.GetMaterial().GetName();
-                  description.BarSize = barSet.GetBarSize();
+                  description.BarSize = barSet.GetValue();
                   REX.ContentGenerator.Families.REXFamilyType family = converter.GetFamily(description, REX.ContentGenerator.Families.EElementType.Undefined, REX.ContentGenerator.Families.EMaterial.Undefined, REX.ContentGenerator.Families.ECategoryType.Api_Category_ReinforcingBars);
                   barFamily = (family as REX.ContentGenerator.Families.REXFamilyType_RebarBarType);
                   startHookFamily = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
@@ -290,7 +290,7 @@ namespace Columns {
                }
                placer.ConfigureStirrupHooks(stirrup, startHookFamily, endHookFamily);
                placer.PlaceBarWithHooksAndTag(stirrup, barFamily, startHookFamily, endHookFamily, previousMark);
-               data.AddedBars.GetStirrups().Add(stirrup);
+               data.AddedBars.Stirrups().Add(stirrup);
                previousMark = stirrup.Mark;
             }
          }
@@ -300,10 +300,10 @@ namespace Columns {
                RebarBars.RebarBar edgeBar = new RebarBars.RebarBar(section.Edges[k]);
                RebarGeometry.PointPattern pattern = edgeBar.GetShapeData();
                if (k == 0) {
-                  barSet = (layout.Records[pattern.Variant].DefaultValue as RebarModel.BarSet);
+                  barSet = (layout.Segments[pattern.Variant].DefaultValue as RebarModel.BarSet);
                   bend = data.SectionParams.AdditionalBarBend;
                   description.Steel = bend.GetMaterial().GetName();
-                  description.BarSize = barSet.GetBarSize();
+                  description.BarSize = barSet.GetValue();
                   REX.ContentGenerator.Families.REXFamilyType family = converter.GetFamily(description, REX.ContentGenerator.Families.EElementType.Undefined, REX.ContentGenerator.Families.EMaterial.Undefined, REX.ContentGenerator.Families.ECategoryType.Api_Category_ReinforcingBars);
                   barFamily = (family as REX.ContentGenerator.Families.REXFamilyType_RebarBarType);
                   startHookFamily = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
@@ -311,7 +311,7 @@ namespace Columns {
                }
                placer.ConfigureRebarHooks(edgeBar, startHookFamily, endHookFamily);
                placer.PlaceRebarWithHooksAndTag(edgeBar, barFamily, startHookFamily, endHookFamily, previousLabel);
-               data.AddedBars.GetAdditionalBars().Add(edgeBar);
+               data.AddedBars.ExtraBars().Add(edgeBar);
                previousLabel = edgeBar.Label;
             }
          }
@@ -325,7 +325,7 @@ namespace Columns {
          converter.Close();
          return true;
       }
-      private bool UpdateLayout(BarLayouts.BarLayout layout)
+      private bool UpdateLayout(RebarData3.BarLayout layout)
       {
          return UpdateLayoutNamed(layout, BarCatalog.BarLibraryName());
       }
@@ -334,7 +334,7 @@ namespace Columns {
       /// a named shape. If no shape is found, it falls back to the layout record for its variant or
       /// kind.
       /// </summary>
-      private bool UpdateLayoutNamed(BarLayouts.BarLayout layout, string libraryName)
+      private bool UpdateLayoutNamed(RebarData3.BarLayout layout, string libraryName)
       {
          ColumnReinforcement4.ColumnReinforcementExtension extension = ThisExtension as ColumnReinforcement4.ColumnReinforcementExtension;
          ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
@@ -353,9 +353,9 @@ namespace Columns {
          GroupedUnitModel.RebarBend bend = null;
          ReinforcedColumn.ColumnReinforcementData.ReinforcementSet reinforcement = data.SecondaryReinf;
          // The loop runs only when there is a secondary set with at least one main bar.
-         if (reinforcement != null && reinforcement.GetMainBars() != null && reinforcement.GetMainBars().Count > 0) {
-            for (int k = 0; k < reinforcement.GetMainBars().Count; k++) {
-               RebarBars.RebarBar bar = reinforcement.GetMainBars()[k];
+         if (reinforcement != null && reinforcement.Bars() != null && reinforcement.Bars().Count > 0) {
+            for (int k = 0; k < reinforcement.Bars().Count; k++) {
+               RebarBars.RebarBar bar = reinforcement.Bars()[k];
                RebarGeometry.PointPattern pattern = bar.GetShapeData();
                // barSet is reset for every bar, so a match found for the previous bar never
                // carries over.
@@ -366,7 +366,7 @@ namespace Columns {
                   barSet = FindShapeByName(FindShapeNameByLength(pattern.Radius, pattern.Label), pattern.Label, out bend);
                   if (barSet != null) {
                      description.Steel = bend.GetMaterial().GetName();
-                     description.BarSize = barSet.GetBarSize();
+                     description.BarSize = barSet.GetValue();
                      REX.ContentGenerator.Families.REXFamilyType family = converter.GetFamily(description, REX.ContentGenerator.Families.EElementType.Undefined, REX.ContentGenerator.Families.EMaterial.Undefined, REX.ContentGenerator.Families.ECategoryType.Api_Category_ReinforcingBars);
                      barFamily = (family as REX.ContentGenerator.Families.REXFamilyType_RebarBarType);
                      startHookFamily = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
@@ -376,27 +376,27 @@ namespace Columns {
                // The record fallback runs both outside extended mode and when no named shape
                // matches.
                if (barSet == null) {
-                  barType = (layout.Records[pattern.Variant].DefaultValue as Autodesk.Revit.DB.Structure.RebarBarType);
-                  startHookType = (layout.Records[pattern.Variant].CurrentValue as Autodesk.Revit.DB.Structure.RebarHookType);
-                  endHookType = (layout.Records[pattern.Variant].LimitValue as Autodesk.Revit.DB.Structure.RebarHookType);
-                  BarCatalog.ConvertToFamilyTypes(barType, startHookType, endHookType, out barFamily, out startHookFamily, out endHookFamily);
+                  barType = (layout.Segments[pattern.Variant].DefaultValue as Autodesk.Revit.DB.Structure.RebarBarType);
+                  startHookType = (layout.Segments[pattern.Variant].CurrentValue as Autodesk.Revit.DB.Structure.RebarHookType);
+                  endHookType = (layout.Segments[pattern.Variant].LimitValue as Autodesk.Revit.DB.Structure.RebarHookType);
+                  BarCatalog.GetREXFamilyTypes(barType, startHookType, endHookType, out barFamily, out startHookFamily, out endHookFamily);
                }
                // Bars are placed again without being added to AddedBars.
                placer.ConfigureRebarHooks(bar, startHookFamily, endHookFamily);
                placer.PlaceRebarWithHooks(bar, barFamily, startHookFamily, endHookFamily);
             }
          }
-         if (reinforcement != null && reinforcement.GetStirrups() != null && reinforcement.GetStirrups().Count > 0) {
-            for (int k = 0; k < reinforcement.GetStirrups().Count; k++) {
-               Stirrups.StirrupShape stirrup = reinforcement.GetStirrups()[k];
-               GeometryModel.GeometryState geometry = stirrup.GetGeometry();
+         if (reinforcement != null && reinforcement.Stirrups() != null && reinforcement.Stirrups().Count > 0) {
+            for (int k = 0; k < reinforcement.Stirrups().Count; k++) {
+               Stirrups.StirrupShape stirrup = reinforcement.Stirrups()[k];
+               GeometryModel.GeometryState geometry = stirrup.GetGeometryState();
                barSet = null;
                if (data.IsExtended()) {
                   // For stirrups, the shape is looked up from the geometry's OriginX value.
                   barSet = FindShapeByName(FindShapeNameByLength(geometry.OriginX, geometry.Label), geometry.Label, out bend);
                   if (barSet != null) {
                      description.Steel = bend.GetMaterial().GetName();
-                     description.BarSize = barSet.GetBarSize();
+                     description.BarSize = barSet.GetValue();
                      REX.ContentGenerator.Families.REXFamilyType family = converter.GetFamily(description, REX.ContentGenerator.Families.EElementType.Undefined, REX.ContentGenerator.Families.EMaterial.Undefined, REX.ContentGenerator.Families.ECategoryType.Api_Category_ReinforcingBars);
                      barFamily = (family as REX.ContentGenerator.Families.REXFamilyType_RebarBarType);
                      startHookFamily = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
@@ -404,10 +404,10 @@ namespace Columns {
                   }
                }
                if (barSet == null) {
-                  barType = (layout.Records[geometry.Kind].DefaultValue as Autodesk.Revit.DB.Structure.RebarBarType);
-                  startHookType = (layout.Records[geometry.Kind].CurrentValue as Autodesk.Revit.DB.Structure.RebarHookType);
-                  endHookType = (layout.Records[geometry.Kind].LimitValue as Autodesk.Revit.DB.Structure.RebarHookType);
-                  BarCatalog.ConvertToFamilyTypes(barType, startHookType, endHookType, out barFamily, out startHookFamily, out endHookFamily);
+                  barType = (layout.Segments[geometry.Kind].DefaultValue as Autodesk.Revit.DB.Structure.RebarBarType);
+                  startHookType = (layout.Segments[geometry.Kind].CurrentValue as Autodesk.Revit.DB.Structure.RebarHookType);
+                  endHookType = (layout.Segments[geometry.Kind].LimitValue as Autodesk.Revit.DB.Structure.RebarHookType);
+                  BarCatalog.GetREXFamilyTypes(barType, startHookType, endHookType, out barFamily, out startHookFamily, out endHookFamily);
                }
                placer.ConfigureStirrupHooks(stirrup, startHookFamily, endHookFamily);
                placer.PlaceBarWithHooks(stirrup, barFamily, startHookFamily, endHookFamily);

@@ -35,7 +35,7 @@ namespace ComboBinding
             foreach (RebarModel.BarSet imBarNorm in items)
             {
                 records.Add(imBarNorm);
-                this.Items.Add(imBarNorm.GetName());
+                this.Items.Add(imBarNorm.GetValue());
             }
         }
 
@@ -59,7 +59,7 @@ namespace ComboBinding
             foreach (PlainUnitModel.RebarHook imBar in items)
             {
                 records.Add(imBar);
-                this.Items.Add(imBar.GetName());
+                this.Items.Add(imBar.GetValue());
             }
         }
         #endregion
@@ -90,7 +90,7 @@ namespace ComboBinding
             RebarModel.BarSet imBarNorm = record as RebarModel.BarSet;
             if (null != imBarNorm)
             {
-                SelectItemByText(imBarNorm.GetName());
+                SelectItemByText(imBarNorm.GetValue());
             }
             else
             {
@@ -106,7 +106,7 @@ namespace ComboBinding
                     PlainUnitModel.RebarHook imBar = record as PlainUnitModel.RebarHook;
                     if (null != imBar)
                     {
-                        SelectItemByText(imBar.GetName());
+                        SelectItemByText(imBar.GetValue());
                     }
                 }
             }
@@ -130,7 +130,7 @@ namespace ComboBinding
                 imBarNorm = obj as RebarModel.BarSet;
                 if (null != imBarNorm)
                 {
-                    if (imBarNorm.GetName() == tmpStr)
+                    if (imBarNorm.GetValue() == tmpStr)
                     {
                         return obj;
                     }
@@ -151,7 +151,7 @@ namespace ComboBinding
                 imBar = obj as PlainUnitModel.RebarHook;
                 if (null != imBar)
                 {
-                    if (imBar.GetName() == tmpStr)
+                    if (imBar.GetValue() == tmpStr)
                     {
                         return obj;
                     }

@@ -2925,7 +2925,7 @@ namespace ConcreteElements
         {
             ConcreteMaterials.Clear();
             CoverTypes.Clear();
-            Materials materials = RevitDocument.Settings.Materials;
+            Autodesk.Revit.DB.Materials materials = RevitDocument.Settings.Materials;
             foreach (Material item in materials)
             {
                 MaterialConcrete materialConcrete = item as MaterialConcrete;

@@ -1,7 +1,6 @@
 using System;
 using System.Windows.Forms;
 
-using REX = REX.Common;
 
 namespace Drawing
 {
@@ -147,7 +146,7 @@ namespace Drawing
         /// <param name="drawingName">Drawing to check</param>
         /// <param name="message">Warning message</param>
         /// <param name="caption">Warning caption</param>
-        internal static bool ConfirmClose(REX.REXExtension extension, Rcad.Common.RCADSystem rcad, 
+        internal static bool ConfirmClose(REX.Common.REXExtension extension, Rcad.Common.RCADSystem rcad, 
             bool isDeveloperMode, string drawingName, string message, string caption)
         {
             // Developer mode saving...

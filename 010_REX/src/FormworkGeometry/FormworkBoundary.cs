@@ -9,7 +9,7 @@ namespace FormworkGeometry
     class FormworkBoundary : Rcad.Common.Acad.RCADFormwork
     {
         internal FormworkBoundary(Rcad.Common.RCADSystem rcSys)
-            : this(rcSys, rcSys.Trash.fOLUSKDVX())
+            : this(rcSys, rcSys.Trash.GetDefaultAreaName())
         {
         }
 

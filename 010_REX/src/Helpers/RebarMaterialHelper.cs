@@ -13,7 +13,6 @@ using Autodesk.Revit;
 using Autodesk.Revit.DB.ExtensibleStorage;
 
 using Autodesk.REX.Common;
-using Autodesk.REX.Controls.Components;
 
 using System.Xml.Serialization;
 

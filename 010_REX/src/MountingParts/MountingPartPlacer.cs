@@ -5,7 +5,6 @@ using RUI = Autodesk.Revit.UI;
 using RCR = Autodesk.Revit.Creation;
 using REXContext = Autodesk.REX.Common.REXContext;
 
-using REX = REX.Common;
 using REXG = REX.Common.Geometry;
 using REXRVT = REX.Common.Revit;
 using REXRVTG = REX.Common.Revit.Geometry;
@@ -49,7 +48,7 @@ namespace MountingParts
         /// Constructor
         /// </summary>
         /// <param name="Extension">REX extension (SystemCore information are stored in its <see cref="REXContext"/>).</param>
-        public MountingPartPlacer(REX.REXExtension Extension)
+        public MountingPartPlacer(REX.Common.REXExtension Extension)
         {
             commandData = Extension.Revit.CommandData();
             creationDoc = commandData.Application.ActiveUIDocument.Document.Create;
@@ -259,7 +258,7 @@ namespace MountingParts
             // The origin is dropped so that the rotated direction vector below gets only the
             // rotation of the element, not its position.
             rvtT.Origin = new RDB.XYZ();
-            RDB.FamilyInstance rfi = rmei.familyInst;
+            RDB.FamilyInstance rfi = (RDB.FamilyInstance)rmei.familyInst;
             REXRVTG.PatternFace targetFace = null;
             foreach (REXRVTG.PatternFace pf in rmei.faces)
             {

@@ -63,8 +63,8 @@ namespace RcadExport
 			catch (System.Exception e)
 			{
 				// Failures are logged and swallowed, so callers never see an exception.
-				Engine.Logger.Write("");
-				Engine.Logger.Log(Engine.Logger.LogSeverity.Error, Rcad.Common.RCADTXT.GetErrorText(), e);
+				Logging.Logger.Write("");
+				Logging.Logger.Log(Logging.Logger.LogSeverity.Error, Rcad.Common.RCADTXT.GetErrorText(), e);
 			}
 		}
 	}

@@ -72,7 +72,7 @@ namespace RebarConversion
                 rebarShape.Label = bar.GetShapeCode2();
                 rebarShape.Point = bar.Positions[i].ToArray();
                 rebarShape.Dimensions = bar.Dimensions;
-                rebarShape.Placement = bar.Transform;
+                rebarShape.Placement = bar.ShapeTransform;
                 // Point and origin stay in model coordinates here; the Local variant transforms
                 // them.
                 rebarShape.Placement.Origin = bar.Positions[i].ToArray();
@@ -109,14 +109,14 @@ namespace RebarConversion
                 {
                     item.Label = settings.LongSteelName;
                 }
-                item.StartDirection = REXGeomUtilityBase.UnitVector(TransformVector(bar.StartHook.GetDirection().ToArray()));
-                item.EndDirection = REXGeomUtilityBase.UnitVector(TransformVector(bar.EndHook.GetDirection().ToArray()));
+                item.StartDirection = REXGeomUtilityBase.UnitVector(TransformVector(bar.StartHook.GetOrientation().ToArray()));
+                item.EndDirection = REXGeomUtilityBase.UnitVector(TransformVector(bar.EndHook.GetOrientation().ToArray()));
                 double[] axis = bar.ReadDirectionX().ToArray();
                 item.AxisVector = TransformVector(axis);
                 item.StartIndex = (int)bar.StartHook.GetHookType();
-                item.StartAngle = bar.StartHook.GetAngle();
+                item.StartAngle = bar.StartHook.GetX();
                 item.EndIndex = (int)bar.EndHook.GetHookType();
-                item.EndAngle = bar.EndHook.GetAngle();
+                item.EndAngle = bar.EndHook.GetX();
                 item.BendRadius = bar.GetBendRadius();
                 // Width duplicates the bend radius, and TypeIndex duplicates the point count of
                 // the group.
@@ -146,9 +146,9 @@ namespace RebarConversion
                 // axes, so the elements share no placement with the bar.
                 rebarShape.Placement = new TransformDbl();
                 rebarShape.Placement.Origin = TransformPoints(bar.Positions[i].ToArray());
-                rebarShape.Placement.BasisX = REXGeomUtilityBase.UnitVector(TransformVector(bar.Transform.BasisX));
-                rebarShape.Placement.BasisY = REXGeomUtilityBase.UnitVector(TransformVector(bar.Transform.BasisY));
-                rebarShape.Placement.BasisZ = REXGeomUtilityBase.UnitVector(TransformVector(bar.Transform.BasisZ));
+                rebarShape.Placement.BasisX = REXGeomUtilityBase.UnitVector(TransformVector(bar.ShapeTransform.BasisX));
+                rebarShape.Placement.BasisY = REXGeomUtilityBase.UnitVector(TransformVector(bar.ShapeTransform.BasisY));
+                rebarShape.Placement.BasisZ = REXGeomUtilityBase.UnitVector(TransformVector(bar.ShapeTransform.BasisZ));
                 rebarShape.Direction = REXGeomUtilityBase.UnitVector(TransformVector(bar.XAxisVector));
                 rebarShape.Position = (int)bar.GetBarType();
                 rebarShape.Group = (int)bar.GetBarSubType();
@@ -179,14 +179,14 @@ namespace RebarConversion
                 {
                     item.Label = settings.LongSteelName;
                 }
-                item.StartDirection = REXGeomUtilityBase.UnitVector(TransformVector(bar.StartHook.GetDirection().ToArray()));
-                item.EndDirection = REXGeomUtilityBase.UnitVector(TransformVector(bar.EndHook.GetDirection().ToArray()));
+                item.StartDirection = REXGeomUtilityBase.UnitVector(TransformVector(bar.StartHook.GetOrientation().ToArray()));
+                item.EndDirection = REXGeomUtilityBase.UnitVector(TransformVector(bar.EndHook.GetOrientation().ToArray()));
                 double[] axis = bar.ReadDirectionX().ToArray();
                 item.AxisVector = REXGeomUtilityBase.UnitVector(TransformVector(axis));
                 item.StartIndex = (int)bar.StartHook.GetHookType();
-                item.StartAngle = bar.StartHook.GetAngle();
+                item.StartAngle = bar.StartHook.GetX();
                 item.EndIndex = (int)bar.EndHook.GetHookType();
-                item.EndAngle = bar.EndHook.GetAngle();
+                item.EndAngle = bar.EndHook.GetX();
                 item.BendRadius = bar.GetBendRadius();
                 item.Width = item.BendRadius;
                 item.StyleIndex = bar.GetPointGroup(i).Count;
@@ -215,14 +215,14 @@ namespace RebarConversion
             {
                 result.Label = settings.LongSteelName;
             }
-            result.StartDirection = REXGeomUtilityBase.UnitVector(TransformVector(bar.StartHook.GetDirection().ToArray()));
-            result.EndDirection = REXGeomUtilityBase.UnitVector(TransformVector(bar.EndHook.GetDirection().ToArray()));
+            result.StartDirection = REXGeomUtilityBase.UnitVector(TransformVector(bar.StartHook.GetOrientation().ToArray()));
+            result.EndDirection = REXGeomUtilityBase.UnitVector(TransformVector(bar.EndHook.GetOrientation().ToArray()));
             double[] directionX = bar.ReadDirectionX().ToArray();
             result.AxisVector = REXGeomUtilityBase.UnitVector(TransformVector(directionX));
             result.StartIndex = (int)bar.StartHook.GetHookType();
-            result.StartAngle = bar.StartHook.GetAngle();
+            result.StartAngle = bar.StartHook.GetX();
             result.EndIndex = (int)bar.EndHook.GetHookType();
-            result.EndAngle = bar.EndHook.GetAngle();
+            result.EndAngle = bar.EndHook.GetX();
             result.BendRadius = bar.GetBendRadius();
             result.Width = result.BendRadius;
             result.StyleIndex = bar.GetPointGroup(0).Count;
@@ -256,17 +256,17 @@ namespace RebarConversion
         {
             GeometryState shape = BuildBarShape(bar, flatten);
             StirrupShape result = new StirrupShape(shape);
-            result.SetGeometry(shape);
+            result.SetGeometryState(shape);
             result.UpdateGeometry();
             result.Mark = bar.GetShapeCode2();
             // The position is the first point of the transformed outline, not a bar position.
-            result.Position = REXGeomUtilityBase.GetXYZ(result.GetGeometry().PrimaryCurve, 0);
+            result.Position = REXGeomUtilityBase.GetXYZ(result.GetGeometryState().PrimaryCurve, 0);
             result.Dimensions = bar.Dimensions;
             result.Placement = new TransformDbl();
             result.Position.CopyTo(result.Placement.Origin, 0);
-            result.Placement.BasisX = REXGeomUtilityBase.UnitVector(TransformVector(bar.Transform.BasisX));
-            result.Placement.BasisY = REXGeomUtilityBase.UnitVector(TransformVector(bar.Transform.BasisY));
-            result.Placement.BasisZ = REXGeomUtilityBase.UnitVector(TransformVector(bar.Transform.BasisZ));
+            result.Placement.BasisX = REXGeomUtilityBase.UnitVector(TransformVector(bar.ShapeTransform.BasisX));
+            result.Placement.BasisY = REXGeomUtilityBase.UnitVector(TransformVector(bar.ShapeTransform.BasisY));
+            result.Placement.BasisZ = REXGeomUtilityBase.UnitVector(TransformVector(bar.ShapeTransform.BasisZ));
             result.Direction = REXGeomUtilityBase.UnitVector(TransformVector(bar.XAxisVector));
             result.Quantity = (int)bar.GetBarType();
             result.Variant = (int)bar.GetBarSubType();
@@ -288,17 +288,17 @@ namespace RebarConversion
             {
                 result.Label = settings.LongSteelName;
             }
-            result.StartTangents = REXGeomUtilityBase.UnitVector(TransformVector(bar.StartHook.GetDirection().ToArray()));
-            result.EndTangents = REXGeomUtilityBase.UnitVector(TransformVector(bar.EndHook.GetDirection().ToArray()));
+            result.StartTangents = REXGeomUtilityBase.UnitVector(TransformVector(bar.StartHook.GetOrientation().ToArray()));
+            result.EndTangents = REXGeomUtilityBase.UnitVector(TransformVector(bar.EndHook.GetOrientation().ToArray()));
             result.ControlPolygon = REXGeomUtilityBase.UnitVector(TransformVector(bar.ReadDirectionX().ToArray()));
             double[] directionX = REXGeomUtilityBase.UnitVector(bar.ReadDirectionX().ToArray());
             result.StartPoint = TransformVector(directionX);
             result.StartIndex = (int)bar.StartHook.GetHookType();
-            result.MinParameter = bar.StartHook.GetAngle();
+            result.MinParameter = bar.StartHook.GetX();
             result.EndIndex = (int)bar.EndHook.GetHookType();
-            result.MaxParameter = bar.EndHook.GetAngle();
+            result.MaxParameter = bar.EndHook.GetX();
             result.OriginZ = bar.GetBendRadius();
-            result.BendRadius = result.OriginZ;
+            result.OriginY = result.OriginZ;
             // A group counts as closed only when its first and last points are equal and the shape
             // code string is not empty; a closed outline repeats its start point, so the degree is
             // one less than the point count.
@@ -561,12 +561,12 @@ namespace RebarConversion
                         StirrupShape item2 = BuildBarGroup(item, true);
                         double[] direction = new double[3];
                         List<ProfilePoint> item3 = BuildBendSegments(item, out direction);
-                        GeometryState shape = item2.GetGeometry();
+                        GeometryState shape = item2.GetGeometryState();
                         // The run direction overwrites the control polygon, so the shape direction
                         // set by BuildBarShape is replaced. shape is read back and set again
                         // because it may be a value type.
                         direction.CopyTo(shape.ControlPolygon, 0);
-                        item2.SetGeometry(shape);
+                        item2.SetGeometryState(shape);
                         shapes.Add(shape);
                         segments.Add(item3);
                         stirrups.Add(item2);
@@ -703,9 +703,9 @@ namespace RebarConversion
                         double[] direction = new double[3];
                         bool reversed = false;
                         List<ProfilePoint> item2 = BuildSpacingSegments(item, out direction, out reversed);
-                        GeometryState shape = stirrup.GetGeometry();
+                        GeometryState shape = stirrup.GetGeometryState();
                         direction.CopyTo(shape.ControlPolygon, 0);
-                        stirrup.SetGeometry(shape);
+                        stirrup.SetGeometryState(shape);
                         shapes.Add(shape);
                         shapeSegments.Add(item2);
                         shapeDirections.Add(direction);

@@ -5,7 +5,7 @@ namespace RebarData
     /// <summary>
     /// Per-bar arrays are indexed in parallel by bar index.
     /// </summary>
-    internal class RebarBarData : VZAgt9Vh88GNbCx09VS.RebarBase
+    internal class RebarBarData : RebarShapes2.RebarBase
     {
         public RebarModel.BarSet[] Segments;
         public PlainUnitModel.RebarHook[] Bars;

@@ -1,6 +1,6 @@
 using Rcad.Common;
 using RBCTCOMSERVERLib;
-using REX.Geometry;
+using REX.Common.Geometry;
 
 namespace RebarDbAccess
 {

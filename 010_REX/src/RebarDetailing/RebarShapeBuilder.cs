@@ -83,13 +83,13 @@ namespace RebarDetailing
             RebarShape2 _RebarShape = CreateBarShape(_GenRnf);
             _RebarShape.SetShapeCode("RoundStirrup");
             // The stirrup width is reduced by one bar diameter, and the height is taken as given.
-            _RebarShape.Dimensions.A = _SectionA - _GenRnf.GetGeometry().OriginX;
+            _RebarShape.Dimensions.A = _SectionA - _GenRnf.GetGeometryState().OriginX;
             _RebarShape.Dimensions.B = _SectionB;
             //the point of origin of the stirrup
             RobotPoint _Point = _RebarShape.Positions[0];
             // The origin is lowered by 1.5 diameters along Z. For example, OriginX = 0.02 lowers
             // it by 0.03.
-            _Point.SetZ(_Point.GetZ() - (1.5 * _GenRnf.GetGeometry().OriginX));
+            _Point.SetZ(_Point.GetZ() - (1.5 * _GenRnf.GetGeometryState().OriginX));
             return _RebarShape;
         }
         /// <summary>
@@ -101,13 +101,13 @@ namespace RebarDetailing
         {
             if (_GenRnf == null) return null;
 
-            GeometryState _Bar = _GenRnf.GetGeometry();
+            GeometryState _Bar = _GenRnf.GetGeometryState();
 
             RebarShape2 _NewRebar = new RebarShape2(false);
             _NewRebar.SetShapeCode(_GenRnf.Mark);
             _NewRebar.Dimensions = new
                 REX.ContentGenerator.Families.REXRebarShapeDimensions(_GenRnf.Dimensions);
-            _NewRebar.LocalTransform = new TransformDbl(_GenRnf.Placement);
+            _NewRebar.ShapeTransform = new TransformDbl(_GenRnf.Placement);
             _NewRebar.XAxisVector = new double[3];
             _GenRnf.Direction.CopyTo(_NewRebar.XAxisVector, 0);
 
@@ -123,16 +123,16 @@ namespace RebarDetailing
                 _NewRebar.SetBarSubType(butl.IRCBarSubType.I_RCBST_NONE);
             }
             _NewRebar.SetSteelType(butl.IRCSteelType.I_RCST_TRANSVERSAL);
-            _NewRebar.SetBendRadius(_Bar.BendRadius);
+            _NewRebar.SetBendRadius(_Bar.OriginY);
             _NewRebar.SetClearance(_Bar.OriginZ);
             _NewRebar.SetDiameter(_Bar.OriginX);
 
             _NewRebar.StartHook.SetX(_Bar.StartIndex);
-            _NewRebar.StartHook.SetZ(_Bar.BendRadius);
+            _NewRebar.StartHook.SetZ(_Bar.OriginY);
             _NewRebar.StartHook.SetY(_Bar.MinParameter);
 
             _NewRebar.EndHook.SetX(_Bar.EndIndex);
-            _NewRebar.EndHook.SetZ(_Bar.BendRadius);
+            _NewRebar.EndHook.SetZ(_Bar.OriginY);
             _NewRebar.EndHook.SetY(_Bar.MaxParameter);
 
             //Find the rebar dimensions
@@ -250,7 +250,7 @@ namespace RebarDetailing
             _NewRebar.SetShapeCode(_GenRnf.Label);
             _NewRebar.Dimensions = new
                 REX.ContentGenerator.Families.REXRebarShapeDimensions(_GenRnf.Dimensions);
-            _NewRebar.LocalTransform = new TransformDbl(_GenRnf.Placement);
+            _NewRebar.ShapeTransform = new TransformDbl(_GenRnf.Placement);
 
             _NewRebar.XAxisVector = new double[3];
             _GenRnf.Direction.CopyTo(_NewRebar.XAxisVector, 0);
@@ -425,7 +425,7 @@ namespace RebarDetailing
             AddGeometryDimensions(_RebarDimPattern, ref _Bar, ref _NewRebar, _ArchOffset, _ClearCover);
 
             //Setup rebar attributes
-            _NewRebar.SetBendRadius(UnitScale * _Bar.BendRadius);
+            _NewRebar.SetBendRadius(UnitScale * _Bar.OriginY);
             _NewRebar.SetDiameter(UnitScale * _Bar.OriginX);
             _NewRebar.SetShapeCode(_RebarShapeName);
 
@@ -513,7 +513,7 @@ namespace RebarDetailing
             _NewRebar.EndHook.SetY(_Offset);
             _NewRebar.EndHook.SetZ(_ClrCover1);
 
-            _NewRebar.SetBendRadius(UnitScale * _Bar.BendRadius);
+            _NewRebar.SetBendRadius(UnitScale * _Bar.OriginY);
             _NewRebar.SetDiameter(UnitScale * _Bar.OriginX);
             _NewRebar.SetShapeCode(_RebarShapeName);
 
@@ -562,7 +562,7 @@ namespace RebarDetailing
             _NewRebar.EndHook.SetY(_TotalHorDistToCBarCenter);
             _NewRebar.EndHook.SetZ(_ClearCover);
 
-            _NewRebar.SetBendRadius(UnitScale * _GenRnf.BendRadius);
+            _NewRebar.SetBendRadius(UnitScale * _GenRnf.OriginY);
             _NewRebar.SetDiameter(UnitScale * _GenRnf.OriginX);
             _NewRebar.SetShapeCode("RoundStirrup");
 
@@ -632,7 +632,7 @@ namespace RebarDetailing
             _NewRebar.EndHook.SetY(_TotalDiffHorAxisDist);
             _NewRebar.EndHook.SetZ(_ClearCover);
 
-            _NewRebar.SetBendRadius(UnitScale * _Bar.BendRadius);
+            _NewRebar.SetBendRadius(UnitScale * _Bar.OriginY);
             _NewRebar.SetDiameter(UnitScale * _Bar.OriginX);
             _NewRebar.SetShapeCode("RoundStirrup");
 
@@ -706,7 +706,7 @@ namespace RebarDetailing
             _NewRebar.EndHook.SetY(_Pos);
             _NewRebar.EndHook.SetZ(_ClearCover);
 
-            _NewRebar.SetBendRadius(UnitScale * _Bar.BendRadius);
+            _NewRebar.SetBendRadius(UnitScale * _Bar.OriginY);
             _NewRebar.SetDiameter(UnitScale * _Bar.OriginX);
 
             _NewRebar.SetShapeCode(_RebarShapeName);
@@ -760,7 +760,7 @@ namespace RebarDetailing
             _NewRebar.EndHook.SetY(_TotalDiffHorAxisDist);
             _NewRebar.EndHook.SetZ(_ClearCover);
 
-            _NewRebar.SetBendRadius(UnitScale * _Bar.BendRadius);
+            _NewRebar.SetBendRadius(UnitScale * _Bar.OriginY);
             _NewRebar.SetDiameter(UnitScale * _Bar.OriginX);
             _NewRebar.SetShapeCode(_RebarShapeName);
 

@@ -13,7 +13,7 @@ using REX.Common.Robot;
 using REX.DReinfColumn.Resources.Strings;
 using App.Dialogs;
 using App.Zoning;
-using BarLayouts;
+using RebarData3;
 using ColumnReinforcement4;
 using ConcreteElements;
 using GeometryModel;
@@ -54,7 +54,7 @@ namespace RebarExport
 
             // Binding para la creación de datos de muestra en el caso de solo querer armar pilares
             // No se realiza conexión con Robot ni se lleva a cabo el calculo de posiciones de armado.
-            SectionDataBuilder builder = new SectionDataBuilder();
+            iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder builder = new iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder();
 
             Rcad.Common.RCAD_DB_Bar[] bars = null;
 
@@ -175,7 +175,7 @@ namespace RebarExport
                 }
                 else
                 {
-                    extension.GetExtensionData().AddedBars.SetActive(false);
+                    extension.GetExtensionData().AddedBars.SetEnabled(false);
                 }
             }
 
@@ -211,7 +211,7 @@ namespace RebarExport
             new VectorOps();
 
             Sections.SectionData section = new Sections.SectionData();
-            FillSectionData(ref section, extension);
+            SetBaseParameters(ref section, extension);
             // The bottom reference is applied before the import and again after it, because the
             // import can change the source program and the geometry that this call reads.
             extension.GetExtensionData().ApplyBottomReference(
@@ -275,8 +275,8 @@ namespace RebarExport
                                 // Importación desde RSA
                                 if (!fromRst)
                                 {
-                                    addedBars.SetActive(false);
-                                    secondaryReinf.SetActive(true);
+                                    addedBars.SetEnabled(false);
+                                    secondaryReinf.SetEnabled(true);
                                     secondaryReinf.Reset();
 
 
@@ -328,7 +328,7 @@ namespace RebarExport
                                 else
                                 {
                                     // la conexión se puede haber definido en RST en la ultima conexión
-                                    if (addedBars.IsActive())
+                                    if (addedBars.IsEnabled())
                                     {
                                         extension.GetExtensionData().SectionParams.Clear();
                                         // Takes the first steel material, so this path expects
@@ -351,7 +351,7 @@ namespace RebarExport
                                         extension.System.SystemBase.Tools.Prograss.Step();
                                     sectionData = builder.SetLayers(patterns, geometryStates, profiles);
 
-                                    if (!addedBars.IsActive())
+                                    if (!addedBars.IsEnabled())
                                     {
                                         extension.GetExtensionData().SourceProgram = REX.DReinfColumn.eSourceProgram.RSA;
                                         extension.GetExtensionData().HasExtraData = true;
@@ -432,10 +432,10 @@ namespace RebarExport
             {
                 // por defecto la importacion de datos asumimos que se ha importatdo datos de vigas.
                 // Puede ir en cualquier punto de esta función
-                extension.GetExtensionData().AddedBars.SetActive(true);
+                extension.GetExtensionData().AddedBars.SetEnabled(true);
             }
 
-            if (extension.GetExtensionData().AddedBars.IsActive())
+            if (extension.GetExtensionData().AddedBars.IsEnabled())
             {
                 // Extended data builds the column, beam and span bar groups; otherwise stirrups,
                 // hooked bars and cross bars are built. Both paths feed the same layout and bar
@@ -480,7 +480,7 @@ namespace RebarExport
             if ((robotImport && !importFromRobot) || 
                 ((fromRCad && (!formworkOnly))))
             {
-                if (extension.GetExtensionData().SecondaryReinf.IsActive())
+                if (extension.GetExtensionData().SecondaryReinf.IsEnabled())
                 {
                     ApplyRebarBarTypes(
                         RobotSettings.BarDbName,
@@ -536,7 +536,7 @@ namespace RebarExport
             // secondary bars or stirrups, or when running from RCad or when an export is forced.
             if (!extension.GetExtensionData().HasExtraData ||
                 (extension.GetExtensionData().SourceProgram != REX.DReinfColumn.eSourceProgram.RST &&
-                extension.GetExtensionData().SecondaryReinf.IsActive() &&
+                extension.GetExtensionData().SecondaryReinf.IsEnabled() &&
                 (extension.GetExtensionData().SecondaryReinf.Bars().Count > 0 ||
                 extension.GetExtensionData().SecondaryReinf.Stirrups().Count > 0)) ||
                 (fromRCad || ForceExport))
@@ -569,7 +569,7 @@ namespace RebarExport
                 // the set is still active after Reset.
                 extension.GetExtensionData().AddedBars.Reset();
 
-                if (extension.GetExtensionData().AddedBars.IsActive())
+                if (extension.GetExtensionData().AddedBars.IsEnabled())
 				{
                     if (extension.GetExtensionData().IsExtended())
                     {

@@ -29,19 +29,19 @@ namespace RebarExport
         {
             ColumnReinforcementExtension REXExtension = (ColumnReinforcementExtension)ThisExtension;
 
-            ReadOnlyCollection<RebarBarType> barTypes = this.BarCatalog.qiyzjrlAe();
-            ReadOnlyCollection<RebarHookType> hookTypes = this.BarCatalog.VKnBBco47u();
+            ReadOnlyCollection<RebarBarType> barTypes = this.BarCatalog.BarTypes;
+            ReadOnlyCollection<RebarHookType> hookTypes = this.BarCatalog.StandardHookTypes;
             ReadOnlyCollection<RebarCoverType> coverTypes = ColumnModel.GetCoverTypes();
 
             // The top set's lists are cleared before refilling, so repeated calls do not duplicate
             // entries.
-            REXExtension.GetExtensionData().TopBarSet.pU9c7rqOh();
-            REXExtension.GetExtensionData().TopBarSet.io();
-            REXExtension.GetExtensionData().TopBarSet.rFgtJ4mV2();
+            REXExtension.GetExtensionData().TopBarSet.ClearSections();
+            REXExtension.GetExtensionData().TopBarSet.ClearPoints();
+            REXExtension.GetExtensionData().TopBarSet.ClearAreas();
 
             for (int i = 0; i < barTypes.Count; i++)
             {
-                Materials2.Material2 material = this.BarCatalog.aai(barTypes[i]);
+                Materials2.Material2 material = this.BarCatalog.GetSteelMaterial(barTypes[i]);
 
                 // A missing or empty-named material is replaced with a placeholder material that
                 // carries a localized name.
@@ -52,23 +52,23 @@ namespace RebarExport
                 }
 
                 // The same catalog value is passed for all three bend values.
-                GroupedUnitModel.RebarBend bend = new GroupedUnitModel.RebarBend(this.BarCatalog.INmnxom6g(barTypes[i]), this.BarCatalog.INmnxom6g(barTypes[i]), this.BarCatalog.INmnxom6g(barTypes[i]), material);
-                RebarModel.BarSet barSet = new RebarModel.BarSet(barTypes[i].Name, this.BarCatalog.jYXAG8DTm(barTypes[i]), bend);
+                GroupedUnitModel.RebarBend bend = new GroupedUnitModel.RebarBend(this.BarCatalog.GetBendDiameter(barTypes[i]), this.BarCatalog.GetBendDiameter(barTypes[i]), this.BarCatalog.GetBendDiameter(barTypes[i]), material);
+                RebarModel.BarSet barSet = new RebarModel.BarSet(barTypes[i].Name, this.BarCatalog.GetBarDiameter(barTypes[i]), bend);
 
-                REXExtension.GetExtensionData().TopBarSet.e3Jek7rpT(barSet);
+                REXExtension.GetExtensionData().TopBarSet.AddSection(barSet);
             }
 
             // The first hook is a "none" entry with zero values, so the hook index 0 means no
             // hook.
             PlainUnitModel.RebarHook hook = new PlainUnitModel.RebarHook(REX.DReinfColumn.Resources.Strings.Texts.ComboNull(), 0, 0);
-            REXExtension.GetExtensionData().TopBarSet.XHLj07iZ2(hook);
+            REXExtension.GetExtensionData().TopBarSet.AddPoint(hook);
 
             // The loop is 1-based and reads hookTypes[i - 1], so every document hook follows the
             // "none" entry.
             for (int i = 1; i <= hookTypes.Count; i++)
             {
                 hook = new PlainUnitModel.RebarHook(hookTypes[i - 1].Name, this.BarCatalog.c07Ds6CAQ(hookTypes[i - 1]), this.BarCatalog.JNISenq9Q(hookTypes[i - 1]));
-                REXExtension.GetExtensionData().TopBarSet.XHLj07iZ2(hook);
+                REXExtension.GetExtensionData().TopBarSet.AddPoint(hook);
             }
 
             string defaultCoverName = ColumnModel.GetFullLabel(ColumnModel.GetFirstEntryElement());
@@ -77,14 +77,14 @@ namespace RebarExport
             for (int i = 0; i < coverTypes.Count; i++)
             {
                 CoverModel.CoverDistance cover = new CoverModel.CoverDistance(coverTypes[i].Name, Helpers.RebarMaterialHelper.BaseSectionChar(ThisContext, coverTypes[i].CoverDistance));
-                REXExtension.GetExtensionData().TopBarSet.im(cover);
+                REXExtension.GetExtensionData().TopBarSet.AddArea(cover);
 
                 // The default cover is applied only for an interactive run. In an API context the
                 // defaults are left unchanged.
-                if (cover.x1VVe1GpQ() == defaultCoverName && !ThisExtension.ExtensionContext.Control.APIContext)
+                if (cover.GetValue() == defaultCoverName && !ThisExtension.ExtensionContext.Control.APIContext)
                 {
-                    REXExtension.GetExtensionData().BarLayout.Ys8zsCfRv = cover;
-                    REXExtension.GetExtensionData().LleyolL9U(cover.Distance);
+                    REXExtension.GetExtensionData().BarLayout.Cover = cover;
+                    REXExtension.GetExtensionData().SetUnitFactor(cover.Distance);
                     // Defaults are applied after the cover distance is set, so they are based on
                     // the new cover.
                     REXExtension.GetExtensionData().SetDefaults();
@@ -92,9 +92,9 @@ namespace RebarExport
             }
 
             // Only the bottom set is cleared here. It is not refilled in this method.
-            REXExtension.GetExtensionData().BottomBarSet.pU9c7rqOh();
-            REXExtension.GetExtensionData().BottomBarSet.io();
-            REXExtension.GetExtensionData().BottomBarSet.rFgtJ4mV2();
+            REXExtension.GetExtensionData().BottomBarSet.ClearSections();
+            REXExtension.GetExtensionData().BottomBarSet.ClearPoints();
+            REXExtension.GetExtensionData().BottomBarSet.ClearAreas();
         }
 
         /// <summary>
@@ -104,27 +104,27 @@ namespace RebarExport
         {
             ColumnReinforcementExtension REXExtension = (ColumnReinforcementExtension)ThisExtension;
 
-            ReadOnlyCollection<RebarModel.BarSet> barSets = this.BarCatalog.BarSizes();
+            ReadOnlyCollection<RebarModel.BarSet> barSets = this.BarCatalog.BarSizes;
             ReadOnlyCollection<PlainUnitModel.RebarHook> hooks = this.BarCatalog.HookAngles();
             ReadOnlyCollection<Autodesk.Revit.DB.Structure.RebarCoverType> coverTypes = ColumnModel.GetCoverTypes();
 
-            REXExtension.GetExtensionData().TopBarSet.pU9c7rqOh();
-            REXExtension.GetExtensionData().TopBarSet.io();
-            REXExtension.GetExtensionData().TopBarSet.rFgtJ4mV2();
+            REXExtension.GetExtensionData().TopBarSet.ClearSections();
+            REXExtension.GetExtensionData().TopBarSet.ClearPoints();
+            REXExtension.GetExtensionData().TopBarSet.ClearAreas();
 
             for (int i = 0; i < barSets.Count; i++)
             {
-                REXExtension.GetExtensionData().TopBarSet.e3Jek7rpT(barSets[i]);
+                REXExtension.GetExtensionData().TopBarSet.AddSection(barSets[i]);
             }
 
             PlainUnitModel.RebarHook hook = new PlainUnitModel.RebarHook(REX.DReinfColumn.Resources.Strings.Texts.ComboNull(), 0, 0);
-            REXExtension.GetExtensionData().TopBarSet.XHLj07iZ2(hook);
+            REXExtension.GetExtensionData().TopBarSet.AddPoint(hook);
 
             // The loop starts at 1, so the first stored hook is skipped and the freshly created
             // "none" entry takes its place.
             for (int i = 1; i < hooks.Count; i++)
             {
-                REXExtension.GetExtensionData().TopBarSet.XHLj07iZ2(hooks[i]);
+                REXExtension.GetExtensionData().TopBarSet.AddPoint(hooks[i]);
             }
 
             string defaultCoverName = ColumnModel.GetFullLabel(ColumnModel.GetFirstEntryElement());
@@ -132,14 +132,14 @@ namespace RebarExport
             for (int i = 0; i < coverTypes.Count; i++)
             {
                 CoverModel.CoverDistance cover = new CoverModel.CoverDistance(coverTypes[i].Name, Helpers.RebarMaterialHelper.BaseSectionChar(ThisContext, coverTypes[i].CoverDistance));
-                REXExtension.GetExtensionData().TopBarSet.im(cover);
+                REXExtension.GetExtensionData().TopBarSet.AddArea(cover);
 
                 // Unlike PopulateReinforcementData, this path applies the default cover even when
                 // running in an API context.
-                if (cover.x1VVe1GpQ() == defaultCoverName)
+                if (cover.GetValue() == defaultCoverName)
                 {
-                    REXExtension.GetExtensionData().BarLayout.Ys8zsCfRv = cover;
-                    REXExtension.GetExtensionData().LleyolL9U(cover.Distance);
+                    REXExtension.GetExtensionData().BarLayout.Cover = cover;
+                    REXExtension.GetExtensionData().SetUnitFactor(cover.Distance);
                     REXExtension.GetExtensionData().SetDefaults();
                 }
             }
@@ -156,7 +156,7 @@ namespace RebarExport
         /// <param name="bars">bars of the column</param>
         /// <param name="extension">Extension</param>
         /// <param name="generateSecondary">If true the secondary reinforcement is generated too</param>
-        private void ReinforceBars(SectionModels.SectionData reinforcement, Sections.SectionData sectionParams, WcJ4ocIQll8gAMTyJOJ.BarLayout layout, Rcad.Common.RCAD_DB_Bar[] bars, ColumnReinforcementExtension extension, bool generateSecondary )
+        private void ReinforceBars(SectionModels.SectionData reinforcement, Sections.SectionData sectionParams, RebarData3.BarLayout layout, Rcad.Common.RCAD_DB_Bar[] bars, ColumnReinforcementExtension extension, bool generateSecondary )
         {                        
             // Post-generation correction is switched on only when ManagedRebars holds at least one
             // item. It is reset to false first so that a previous run does not carry the setting
@@ -210,18 +210,18 @@ namespace RebarExport
                 ItemKind endKind = ItemKind.Down;
 
                 
-                if (addedBars.e3Jek7rpT())
+                if (addedBars.IsEnabled())
                 {
                     // An empty main-bar list counts as a failure, so the main-bar error is
                     // reported even though no path was checked.
-                    success = addedBars.rFgtJ4mV2().Count == 0 ? false : true;
+                    success = addedBars.Bars().Count == 0 ? false : true;
 
                     
-                    for (int i = 0; i < addedBars.rFgtJ4mV2().Count; i++)
+                    for (int i = 0; i < addedBars.Bars().Count; i++)
                     {
 
-                        RebarBars.RebarBar bar = addedBars.rFgtJ4mV2()[i];
-                        RebarGeometry.PointPattern pattern = bar.pz();
+                        RebarBars.RebarBar bar = addedBars.Bars()[i];
+                        RebarGeometry.PointPattern pattern = bar.GetShapeData();
 
                         if (extension.GetExtensionData().IsExtended())
                         {
@@ -239,9 +239,9 @@ namespace RebarExport
                             // In the plain mode, the layout entry chosen by the pattern variant
                             // supplies the bar type and both hook types. The "as" casts give null
                             // when the stored object is not of the Revit type.
-                            barType = layout.x1VVe1GpQ[pattern.Variant].Z45e6j1fu as RebarBarType;
-                            startHookType = layout.x1VVe1GpQ[pattern.Variant].SZjOZmNVi as RebarHookType;
-                            endHookType = layout.x1VVe1GpQ[pattern.Variant].S8dtW8734 as RebarHookType;
+                            barType = layout.Segments[pattern.Variant].DefaultValue as RebarBarType;
+                            startHookType = layout.Segments[pattern.Variant].CurrentValue as RebarHookType;
+                            endHookType = layout.Segments[pattern.Variant].LimitValue as RebarHookType;
                             // The points are adjusted for the chosen bar type before the ends are
                             // derived and the path is checked, so the check sees the adjusted
                             // geometry.
@@ -276,13 +276,13 @@ namespace RebarExport
 
                     // Success is false only when there are no group bars and the shape is also
                     // RoleKind.NoType. Either condition on its own leaves success true.
-                    success = addedBars.hy().Count == 0 && sectionParams.Shape == RoleKind.NoType ? false : true;
+                    success = addedBars.ExtraBars().Count == 0 && sectionParams.Shape == RoleKind.NoType ? false : true;
 
-                    for (int i = 0; i < addedBars.hy().Count; i++)
+                    for (int i = 0; i < addedBars.ExtraBars().Count; i++)
                     {
 
-                        RebarBars.RebarBar groupBar = addedBars.hy()[i];
-                        RebarGeometry.PointPattern pattern = groupBar.pz();
+                        RebarBars.RebarBar groupBar = addedBars.ExtraBars()[i];
+                        RebarGeometry.PointPattern pattern = groupBar.GetShapeData();
 
                         if (extension.GetExtensionData().IsExtended())
                         {
@@ -294,9 +294,9 @@ namespace RebarExport
                         }
                         else
                         {
-                            barType = layout.x1VVe1GpQ[pattern.Variant].Z45e6j1fu as RebarBarType;
-                            startHookType = layout.x1VVe1GpQ[pattern.Variant].SZjOZmNVi as RebarHookType;
-                            endHookType = layout.x1VVe1GpQ[pattern.Variant].S8dtW8734 as RebarHookType;
+                            barType = layout.Segments[pattern.Variant].DefaultValue as RebarBarType;
+                            startHookType = layout.Segments[pattern.Variant].CurrentValue as RebarHookType;
+                            endHookType = layout.Segments[pattern.Variant].LimitValue as RebarHookType;
                             this.AdjustBarPoints(ref pattern.Points, barType);
                         }
 
@@ -320,13 +320,13 @@ namespace RebarExport
 
                     // This reassignment discards any failure found in the group-bar loop above,
                     // and the stirrup phase starts out failed only when it has no stirrups.
-                    success = addedBars.VNZHsSfrl().Count == 0 ? false : true;
+                    success = addedBars.Stirrups().Count == 0 ? false : true;
 
-                    for (int i = 0; i < addedBars.VNZHsSfrl().Count; i++)
+                    for (int i = 0; i < addedBars.Stirrups().Count; i++)
                     {
-                        Stirrups.StirrupShape stirrup = addedBars.VNZHsSfrl()[i];
+                        Stirrups.StirrupShape stirrup = addedBars.Stirrups()[i];
 
-                        GeometryModel.GeometryState geometry = stirrup.dIwqQqY5P();
+                        GeometryModel.GeometryState geometry = stirrup.GetGeometryState();
 
                         if (extension.GetExtensionData().IsExtended())
                         {
@@ -338,9 +338,9 @@ namespace RebarExport
                         }
                         else
                         {
-                            barType = layout.x1VVe1GpQ[geometry.Kind].Z45e6j1fu as RebarBarType;
-                            startHookType = layout.x1VVe1GpQ[geometry.Kind].SZjOZmNVi as RebarHookType;
-                            endHookType = layout.x1VVe1GpQ[geometry.Kind].S8dtW8734 as RebarHookType;
+                            barType = layout.Segments[geometry.Kind].DefaultValue as RebarBarType;
+                            startHookType = layout.Segments[geometry.Kind].CurrentValue as RebarHookType;
+                            endHookType = layout.Segments[geometry.Kind].LimitValue as RebarHookType;
 
                             // Rectangular-cylinder sections keep the stirrup curve unadjusted.
                             // Every other section type is first adjusted to the bar type.
@@ -381,7 +381,7 @@ namespace RebarExport
                         // The stirrup's profile points are taken from the entry with the same
                         // index in pU9c7rqOh, so that list must be at least as long as the stirrup
                         // list.
-                        ProfilePoint[] points = addedBars.pU9c7rqOh()[i].S8dtW8734();
+                        ProfilePoint[] points = addedBars.Zones()[i].GetZones();
 
                         for (int j = 0; j < points.Length; j++)
                         {
@@ -415,10 +415,10 @@ namespace RebarExport
                     // Success is reset for the secondary bars, so an earlier failure is not
                     // carried into this phase.
                     success = true;
-                    for (int i = 0; i < secondary.rFgtJ4mV2().Count; i++)
+                    for (int i = 0; i < secondary.Bars().Count; i++)
                     {
-                        RebarBars.RebarBar secondaryBar = secondary.rFgtJ4mV2()[i];
-                        RebarGeometry.PointPattern pattern = secondaryBar.pz();
+                        RebarBars.RebarBar secondaryBar = secondary.Bars()[i];
+                        RebarGeometry.PointPattern pattern = secondaryBar.GetShapeData();
 
 
                         if (extension.GetExtensionData().IsExtended())
@@ -432,9 +432,9 @@ namespace RebarExport
                         }
                         else
                         {
-                            barType = layout.x1VVe1GpQ[pattern.Variant].Z45e6j1fu as RebarBarType;
-                            startHookType = layout.x1VVe1GpQ[pattern.Variant].SZjOZmNVi as RebarHookType;
-                            endHookType = layout.x1VVe1GpQ[pattern.Variant].S8dtW8734 as RebarHookType;
+                            barType = layout.Segments[pattern.Variant].DefaultValue as RebarBarType;
+                            startHookType = layout.Segments[pattern.Variant].CurrentValue as RebarHookType;
+                            endHookType = layout.Segments[pattern.Variant].LimitValue as RebarHookType;
 
                             this.AdjustBarPoints(ref pattern.Points, barType);
                         }
@@ -443,10 +443,10 @@ namespace RebarExport
                         // A secondary bar with a matching non-empty profile entry is added as a
                         // continuous bar and checked per point. Otherwise only its path is checked
                         // and nothing is added.
-                        if (secondary.ik().Count > i && secondary.ik()[i] != null && secondary.ik()[i].jYXAG8DTm() > 0)
+                        if (secondary.BarZones().Count > i && secondary.BarZones()[i] != null && secondary.BarZones()[i].GetZoneCount() > 0)
                         {
 
-                            ProfilePoint[] points = secondary.ik()[i].S8dtW8734();
+                            ProfilePoint[] points = secondary.BarZones()[i].GetZones();
 
                             if (extension.GetExtensionData().IsExtended())
                                 rebarIndex = BarCatalog.AddContinuousRebar(pattern.Points, pattern.AxisVector, barSet, startHook, endHook
@@ -495,11 +495,11 @@ namespace RebarExport
                     // This reset discards the result of the secondary-bar loop before any report.
                     // Only the secondary-stirrup result reaches the error below.
                     success = true;
-                    for (int i = 0; i < secondary.VNZHsSfrl().Count; i++)
+                    for (int i = 0; i < secondary.Stirrups().Count; i++)
                     {
-                        Stirrups.StirrupShape secondaryStirrup = secondary.VNZHsSfrl()[i];
+                        Stirrups.StirrupShape secondaryStirrup = secondary.Stirrups()[i];
 
-                        GeometryModel.GeometryState geometry = secondaryStirrup.dIwqQqY5P();
+                        GeometryModel.GeometryState geometry = secondaryStirrup.GetGeometryState();
 
                         if (extension.GetExtensionData().IsExtended())
                         {
@@ -511,9 +511,9 @@ namespace RebarExport
                         }
                         else
                         {
-                            barType = layout.x1VVe1GpQ[geometry.Kind].Z45e6j1fu as RebarBarType;
-                            startHookType = layout.x1VVe1GpQ[geometry.Kind].SZjOZmNVi as RebarHookType;
-                            endHookType = layout.x1VVe1GpQ[geometry.Kind].S8dtW8734 as RebarHookType;
+                            barType = layout.Segments[geometry.Kind].DefaultValue as RebarBarType;
+                            startHookType = layout.Segments[geometry.Kind].CurrentValue as RebarHookType;
+                            endHookType = layout.Segments[geometry.Kind].LimitValue as RebarHookType;
                             if(sectionParams.SectionType != REXSectionType.RectangularCylinder)
                             this.AdjustBarPoints(ref geometry.PrimaryCurve, barType);
                         }
@@ -540,10 +540,10 @@ namespace RebarExport
                         // The stirrup is added whether or not a profile entry exists. The
                         // per-point checks run only when the matching entry is non-null and
                         // non-empty.
-                        if (secondary.pU9c7rqOh().Count > i && secondary.pU9c7rqOh()[i] != null && secondary.pU9c7rqOh()[i].jYXAG8DTm() > 0)
+                        if (secondary.Zones().Count > i && secondary.Zones()[i] != null && secondary.Zones()[i].GetZoneCount() > 0)
                         {
 
-                            ProfilePoint[] points = secondary.pU9c7rqOh()[i].S8dtW8734();
+                            ProfilePoint[] points = secondary.Zones()[i].GetZones();
 
 
                             for (int j = 0; j < points.Length; j++)
@@ -596,7 +596,7 @@ namespace RebarExport
             {
                 // The parts are placed in list order. The first exception stops the rest of the
                 // placement and is reported.
-                List<MountingPart> lMountingPart = REXExtension.GetExtensionData().MountingList.x1VVe1GpQ;
+                List<MountingPart> lMountingPart = REXExtension.GetExtensionData().MountingList.Parts;
 
                 for (int i = 0; i < lMountingPart.Count; i++)
                 {
@@ -644,8 +644,8 @@ namespace RebarExport
                 parameters.Add("REINFORCEMENT", reinforcement);
                 parameters.Add("BARPARAM", bars);
 
-                VqPxO0DhWJyXbC3fQTV.ParameterDialogLauncher launcher = new VqPxO0DhWJyXbC3fQTV.ParameterDialogLauncher(extension);
-                launcher.bIhBngdcm(parameters);
+                RcadExport.ParameterDialogLauncher launcher = new RcadExport.ParameterDialogLauncher(extension);
+                launcher.Run(parameters);
 
                 return true;
             }

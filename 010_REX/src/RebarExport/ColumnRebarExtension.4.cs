@@ -20,16 +20,16 @@ namespace RebarExport
             // when an explicit cover value exists.
             CoverModel.CoverDistance defMat = new CoverModel.CoverDistance(this.BuildCoverName(str.BarLayout.Cover), str.BarLayout.Cover);
 
-            if (str.BarLayout.CoverValue != null)
+            if (str.BarLayout.Cover != null)
             {
                 // A cover value with no name is given one built from its own distance before use,
                 // so it is never passed on unnamed.
-                if (str.BarLayout.CoverValue.GetValue() == string.Empty)
+                if (str.BarLayout.Cover.GetValue() == string.Empty)
                 {
-                    str.BarLayout.CoverValue.SetValue(this.BuildCoverName(str.BarLayout.CoverValue.Distance));
+                    str.BarLayout.Cover.SetValue(this.BuildCoverName(str.BarLayout.Cover.Distance));
                 }
 
-                defMat = str.BarLayout.CoverValue;
+                defMat = str.BarLayout.Cover;
             }
 
             // The same cover is used for all three faces.
@@ -169,7 +169,7 @@ namespace RebarExport
         /// <param name="dv">Возращаемые параметры продольных стержней</param>
         /// <param name="rinf">Возращаемые параметры армирования</param>
         /// <param name="column">Строительная конструкция</param>
-        private void BuildStirrups(ref Sections.SectionData tPar, ref WcJ4ocIQll8gAMTyJOJ.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
+        private void BuildStirrups(ref Sections.SectionData tPar, ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
         {
             ReinforcedColumn.ColumnReinforcementData oef = column.GetExtensionData();
 
@@ -238,7 +238,7 @@ namespace RebarExport
         /// <param name="dv">Возращаемые параметры продольных стержней</param>
         /// <param name="rinf">Возращаемые параметры армирования</param>
         /// <param name="column">Строительная конструкция</param>
-        private void BuildColumnBars(ref Sections.SectionData tPar, ref WcJ4ocIQll8gAMTyJOJ.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
+        private void BuildColumnBars(ref Sections.SectionData tPar, ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
         {
             ReinforcedColumn.ColumnReinforcementData oef = column.GetExtensionData();
 
@@ -290,7 +290,7 @@ namespace RebarExport
         /// <param name="dv">Возращаемые параметры продольных стержней</param>
         /// <param name="rinf">Возращаемые параметры армирования</param>
         /// <param name="column">Строительная конструкция</param>
-        private void BuildBeamBars(ref Sections.SectionData tPar, ref WcJ4ocIQll8gAMTyJOJ.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
+        private void BuildBeamBars(ref Sections.SectionData tPar, ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
         {
             ReinforcedColumn.ColumnReinforcementData oef = column.GetExtensionData();
 
@@ -321,7 +321,7 @@ namespace RebarExport
         /// <param name="dv">Возращаемые параметры продольных стержней</param>
         /// <param name="rinf">Возращаемые параметры армирования</param>
         /// <param name="column">Строительная конструкция</param>
-        private void BuildSpanBars(ref Sections.SectionData tPar, ref WcJ4ocIQll8gAMTyJOJ.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
+        private void BuildSpanBars(ref Sections.SectionData tPar, ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
         {
             ReinforcedColumn.ColumnReinforcementData oef = column.GetExtensionData();
 
@@ -383,7 +383,7 @@ namespace RebarExport
             indices[1] = changetemp;
 
             tPar.Indices = indices;
-            tPar.Priority = this.FindOrAddBar(ref dv, ref rinf, true, csgeom.MainBarSet, csgeom.MainBend, csgeom.GetStartHook(), csgeom.GetEndHook());
+            tPar.Priority = this.FindOrAddBar(ref dv, ref rinf, true, csgeom.MainBarSet, csgeom.MainBar, csgeom.GetFirstHook(), csgeom.GetSecondHook());
         }
 
         /// <summary>Рассчитать и показать данные</summary>
@@ -392,7 +392,7 @@ namespace RebarExport
         /// <param name="cp">Слои арматуры</param>
         /// <param name="dv">Возращаемые параметры продольных стержней</param>
         /// <param name="rinf">Возращаемые параметры армирования</param>
-        private void ProcessBarLists(ref List<RebarGeometry.PointPattern> bd, ref List<GeometryModel.GeometryState> rn, ref List<SteelData.SteelMaterial> cp, ref WcJ4ocIQll8gAMTyJOJ.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf)
+        private void ProcessBarLists(ref List<RebarGeometry.PointPattern> bd, ref List<GeometryModel.GeometryState> rn, ref List<SteelData.SteelMaterial> cp, ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf)
         {
             // Updated items are collected in new lists and then written back into the same list
             // objects, so the caller's references see the changes. This works whether the items
@@ -454,7 +454,7 @@ namespace RebarExport
         /// <param name="dv">Возращаемые параметры продольных стержней</param>
         /// <param name="rinf">Возращаемые параметры армирования</param>
         /// <param name="column">Строительная конструкция</param>
-        private void BuildHookedBars(ref Sections.SectionData tPar, ref WcJ4ocIQll8gAMTyJOJ.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
+        private void BuildHookedBars(ref Sections.SectionData tPar, ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
         {
             ReinforcedColumn.ColumnReinforcementData oef = column.GetExtensionData();
 
@@ -498,7 +498,7 @@ namespace RebarExport
         /// <param name="dv">Возращаемые параметры продольных стержней</param>
         /// <param name="rinf">Возращаемые параметры армирования</param>
         /// <param name="column">Строительная конструкция</param>
-        private void BuildCrossBars(ref Sections.SectionData tPar, ref WcJ4ocIQll8gAMTyJOJ.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
+        private void BuildCrossBars(ref Sections.SectionData tPar, ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
         {
             ReinforcedColumn.ColumnReinforcementData oef = column.GetExtensionData();
 
@@ -506,8 +506,8 @@ namespace RebarExport
 
             Autodesk.Revit.DB.Structure.RebarBarType mainBarType = this.BarCatalog.GetBarType(cs.MainBarSet);
 
-            Autodesk.Revit.DB.Structure.RebarHookType startHook = this.BarCatalog.GetHookType(cs.GetStartHook(), Autodesk.Revit.DB.Structure.RebarStyle.Standard);
-            Autodesk.Revit.DB.Structure.RebarHookType endHook = this.BarCatalog.GetHookType(cs.GetEndHook(), Autodesk.Revit.DB.Structure.RebarStyle.Standard);
+            Autodesk.Revit.DB.Structure.RebarHookType startHook = this.BarCatalog.GetHookType(cs.GetFirstHook(), Autodesk.Revit.DB.Structure.RebarStyle.Standard);
+            Autodesk.Revit.DB.Structure.RebarHookType endHook = this.BarCatalog.GetHookType(cs.GetSecondHook(), Autodesk.Revit.DB.Structure.RebarStyle.Standard);
 
             Autodesk.Revit.DB.Structure.RebarStyle rebEnd = this.BarCatalog.GetHookStyle(startHook);
 
@@ -516,7 +516,7 @@ namespace RebarExport
                 rebEnd = this.BarCatalog.GetHookStyle(endHook);
             }
 
-            Materials2.Material2 nd = cs.MainBend.GetMaterial();
+            Materials2.Material2 nd = cs.MainBar.GetMaterial();
 
             tPar.Orientation = (App.Steps.StepKind)cs.StepType;
 
@@ -578,7 +578,7 @@ namespace RebarExport
         /// <param name="cp">Слои арматуры</param>
         /// <param name="dv">Возращаемые параметры продольных стержней</param>
         /// <param name="rinf">Возращаемые параметры армирования</param>
-        private void ProcessHookedBarLists(ref List<RebarGeometry.PointPattern> bd, ref List<GeometryModel.GeometryState> rn, ref List<SteelData.SteelMaterial> cp, ref WcJ4ocIQll8gAMTyJOJ.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf)
+        private void ProcessHookedBarLists(ref List<RebarGeometry.PointPattern> bd, ref List<GeometryModel.GeometryState> rn, ref List<SteelData.SteelMaterial> cp, ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf)
         {
             Autodesk.Revit.DB.Structure.RebarBarType barType;
 
@@ -713,13 +713,13 @@ namespace RebarExport
         /// <param name="startHook">Тип верхних крюков стержней</param>
         /// <param name="endHook">Тип нижних крюков стержней</param>
         /// <returns>Индекс стержней</returns>
-        private int FindOrAddBarEntry(ref WcJ4ocIQll8gAMTyJOJ.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, string layer, Autodesk.Revit.DB.Structure.RebarStyle rebEnd, Autodesk.Revit.DB.Structure.RebarBarType barType, Autodesk.Revit.DB.Structure.RebarHookType startHook, Autodesk.Revit.DB.Structure.RebarHookType endHook)
+        private int FindOrAddBarEntry(ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, string layer, Autodesk.Revit.DB.Structure.RebarStyle rebEnd, Autodesk.Revit.DB.Structure.RebarBarType barType, Autodesk.Revit.DB.Structure.RebarHookType startHook, Autodesk.Revit.DB.Structure.RebarHookType endHook)
         {
             // A placeholder material name is replaced by the bar type's own material. An empty
             // result then falls back to the localized empty-material text.
             if (layer == REX.DReinfColumn.Resources.Strings.Texts.FormTypeMaterialNull())
             {
-                layer = this.BarCatalog.GetMaterialName(barType);
+                layer = this.BarCatalog.GetBarMaterialName(barType);
             }
 
             if (layer == string.Empty)
@@ -736,19 +736,19 @@ namespace RebarExport
             int botHook = (int)System.Math.Round((this.BarCatalog.GetHookAngle(endHook) * 180) / System.Math.PI);
             int lenStr = -1;
 
-            if (dv.Records != null)
+            if (dv.Segments != null)
             {
-                for (int i = 0; i < dv.Records.Length; i++)
+                for (int i = 0; i < dv.Segments.Length; i++)
                 {
                     // A record matches only when the diameter, bend diameter, both hook angles
                     // (within Tolerance) and the material name all match. Duplicate bars therefore
                     // share one index.
-                    if ((System.Math.Abs(dv.Records[i].LowerBound - diam) < Tolerance)
-                        && (System.Math.Abs(dv.Records[i].Tolerance - diamContainer) < Tolerance)
-                        && (System.Math.Abs(dv.Records[i].UpperBound - diamRebar) < Tolerance)
-                        && (System.Math.Abs(dv.Records[i].Precision - topHook) < Tolerance)
-                        && (System.Math.Abs(dv.Records[i].Order - botHook) < Tolerance)
-                        && (dv.Records[i].Name == layer))
+                    if ((System.Math.Abs(dv.Segments[i].LowerBound - diam) < Tolerance)
+                        && (System.Math.Abs(dv.Segments[i].Tolerance - diamContainer) < Tolerance)
+                        && (System.Math.Abs(dv.Segments[i].UpperBound - diamRebar) < Tolerance)
+                        && (System.Math.Abs(dv.Segments[i].Precision - topHook) < Tolerance)
+                        && (System.Math.Abs(dv.Segments[i].Order - botHook) < Tolerance)
+                        && (dv.Segments[i].Name == layer))
                     {
                         return i;
                     }
@@ -771,7 +771,7 @@ namespace RebarExport
                 for (int i = 0; i < leng; i++)
                 {
                     rinfn[i] = rinf[i];
-                    rt[i] = dv.Records[i];
+                    rt[i] = dv.Segments[i];
                 }
 
                 rt[leng].LowerBound = diam;
@@ -810,7 +810,7 @@ namespace RebarExport
                 // Both the bar array and the records are replaced together, and RecordCount
                 // follows the new length.
                 rinf = rinfn;
-                dv.Records = rt;
+                dv.Segments = rt;
                 dv.RecordCount = rt.Length;
             }
 

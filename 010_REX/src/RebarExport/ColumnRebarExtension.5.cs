@@ -17,7 +17,7 @@ using RebarModel;
 using ReinforcedColumn;
 using SteelData;
 using Stirrups;
-using WcJ4ocIQll8gAMTyJOJ;
+using RebarData3;
 namespace RebarExport
 {
     internal partial class ColumnRebarExtension : REXExtensionObject, IDialogHandler
@@ -109,10 +109,10 @@ namespace RebarExport
                     stirrupInfo.OriginX = BarCatalog.GetBarDiameter(barType);
                     stirrupInfo.IsValid = false;
                     stirrupInfo.Scale = 0.0;
-                    stirrupInfo.StirrupDiameter =
+                    stirrupInfo.OriginX =
                         BarCatalog.GetBarCodeDiameter(barType);
                     stirrupInfo.OriginZ =
-                        stirrupInfo.StirrupDiameter;
+                        stirrupInfo.OriginX;
                     // The start hook feeds EndIndex and MaxParameter and the end hook feeds
                     // StartIndex and MinParameter; the crossover is kept consistently in both
                     // branches.
@@ -174,7 +174,7 @@ namespace RebarExport
                     StirrupShape stirrup = new StirrupShape(stirrupInfo);
                     stirrup.Update();
                     // Add the created stirrup to the reinforcement set
-                    reinData.GetListStirrups().Add(stirrup);
+                    reinData.Stirrups().Add(stirrup);
                     // Update the created stirrup
                     stirrupInfo = stirrup.GetGeometryState();
 
@@ -214,13 +214,13 @@ namespace RebarExport
                         ProfilePoint[] zonePoints = new ProfilePoint[1];
                         zonePoints[0] = zonePoint;
                         ZoneLayout zoneLayout = new ZoneLayout(zonePoints);
-                        reinData.GetListStirrupGroups().Add(zoneLayout);
+                        reinData.Zones().Add(zoneLayout);
                     }
                     else
                     {
                         // An empty zone is still added so the group list stays index-aligned with
                         // the stirrup list.
-                        reinData.GetListStirrupGroups().Add(new ZoneLayout());
+                        reinData.Zones().Add(new ZoneLayout());
                     }
                 }
                 else
@@ -345,26 +345,26 @@ namespace RebarExport
         private bool GroupOverlappingRebars()
         {
             ColumnReinforcementData.ReinforcementSet reinData = ((ColumnReinforcementExtension)this.ThisExtension).GetExtensionData().SecondaryReinf;
-            reinData.GetListStirrupGroups();
-            if (reinData.GetListStirrups().Count > 0)
+            reinData.Zones();
+            if (reinData.Stirrups().Count > 0)
             {
-                bool[] bBarInd = new bool[reinData.GetListStirrups().Count];
+                bool[] bBarInd = new bool[reinData.Stirrups().Count];
                 List<List<StirrupShape>> lBarsGrop = new List<List<StirrupShape>>();
 
                 // The outer loop stops one short of the end, so the last stirrup never starts its
                 // own group; it can only join an earlier one.
-                for (int i = 0; i < reinData.GetListStirrups().Count - 1; i++)
+                for (int i = 0; i < reinData.Stirrups().Count - 1; i++)
                 {
                     List<StirrupShape> gBars = new List<StirrupShape>();
                     // An already grouped stirrup still adds an empty list, keeping the group list
                     // indexed by stirrup.
                     if (!bBarInd[i])
                     {
-                        StirrupShape bar = reinData.GetListStirrups()[i];
+                        StirrupShape bar = reinData.Stirrups()[i];
                         gBars.Add(bar);
-                        for (int j = i + 1; j < reinData.GetListStirrups().Count; j++)
+                        for (int j = i + 1; j < reinData.Stirrups().Count; j++)
                         {
-                            StirrupShape jBar = reinData.GetListStirrups()[j];
+                            StirrupShape jBar = reinData.Stirrups()[j];
                             if (jBar.EqualsShape(bar))
                             {
                                 bBarInd[j] = true;
@@ -832,7 +832,7 @@ namespace RebarExport
          
         private string FindShapeNameByLength(double diam, string barCode)
         {
-            ICollection<BarSet> diamBars = BarCatalog.BarSizes();
+            ICollection<BarSet> diamBars = BarCatalog.BarSizes;
             foreach (BarSet diamBar in diamBars)
             {
                 // The first size whose diameter is within tolerance and holds a bar of that
@@ -843,7 +843,7 @@ namespace RebarExport
                     {
                         if (bar.GetMaterial().GetName() == barCode)
                         {
-                            return diamBar.GetName();
+                            return diamBar.GetValue();
                         }
                     }
                 }
@@ -857,11 +857,11 @@ namespace RebarExport
         private BarSet FindShapeByName(string dArr, string barCode, out RebarBend lpIn)
         {
             lpIn = null;
-            ICollection<BarSet> diamBars = BarCatalog.BarSizes();
+            ICollection<BarSet> diamBars = BarCatalog.BarSizes;
 
             foreach (BarSet item in diamBars)
             {
-                if (item.GetName() == dArr)
+                if (item.GetValue() == dArr)
                 {
                     foreach (RebarBend bar in item.Bars())
                     {

@@ -27,7 +27,7 @@ using ParameterValues;
 using ReinforcedColumn;
 using GeometryModel;
 using RebarGeometry;
-using RebarLayouts;
+using RebarData3;
 using ColumnReinforcement4;
 
 namespace RebarExport
@@ -60,7 +60,7 @@ namespace RebarExport
 		/// </summary>
 		private RDStructure.RebarBarType FindBarTypeByDiameter(double diameter, string materialName)
 		{
-			ReadOnlyCollection<RDStructure.RebarBarType> readOnlyCollection = BarCatalog.GetBarTypes();
+			ReadOnlyCollection<RDStructure.RebarBarType> readOnlyCollection = BarCatalog.BarTypes;
 			foreach (RDStructure.RebarBarType rebarBarType in readOnlyCollection)
 			{
 				if (Math.Abs(BarCatalog.GetBarDiameter(rebarBarType) - diameter) < 0.001)
@@ -86,7 +86,7 @@ namespace RebarExport
 
 		private RDStructure.RebarBarType FindBarTypeByName(string barTypeName)
 		{
-			ReadOnlyCollection<RDStructure.RebarBarType> readOnlyCollection = BarCatalog.GetBarTypes();
+			ReadOnlyCollection<RDStructure.RebarBarType> readOnlyCollection = BarCatalog.BarTypes;
 			if (readOnlyCollection.Count > 0)
 			{
 				foreach (RDStructure.RebarBarType rebarBarType in readOnlyCollection)
@@ -157,7 +157,7 @@ namespace RebarExport
 			{
 				return false;
 			}
-			ParameterRecord record = layout.Rows[pattern.Variant];
+			ParameterRecord record = layout.Segments[pattern.Variant];
 			pattern.Width = record.Tolerance;
 			pattern.Radius = record.LowerBound;
 			pattern.UpperValue = record.UpperBound;
@@ -183,7 +183,7 @@ namespace RebarExport
 			{
 				return false;
 			}
-			ParameterRecord record = layout.Rows[state.Kind];
+			ParameterRecord record = layout.Segments[state.Kind];
 			state.BaseValue = record.Tolerance;
 			state.OriginX = record.LowerBound;
 			state.OriginZ = record.UpperBound;
@@ -206,7 +206,7 @@ namespace RebarExport
 			{
 				return false;
 			}
-			ParameterRecord record = layout.Rows[pattern.Variant];
+			ParameterRecord record = layout.Segments[pattern.Variant];
 			pattern.Width = record.Tolerance;
 			pattern.Radius = record.LowerBound;
 			pattern.UpperValue = record.UpperBound;
@@ -223,7 +223,7 @@ namespace RebarExport
 			{
 				return false;
 			}
-			ParameterRecord record = layout.Rows[state.Kind];
+			ParameterRecord record = layout.Segments[state.Kind];
 			state.BaseValue = record.Tolerance;
 			state.OriginX = record.LowerBound;
 			state.OriginZ = record.UpperBound;
@@ -288,7 +288,7 @@ namespace RebarExport
 			data.BarLayout.Clear();
 			data.AreaList.Clear();
 			data.MountingList.Clear();
-			if (data.SourceProgram != eSourceProgram.RST && data.SecondaryReinf.IsActive())
+			if (data.SourceProgram != eSourceProgram.RST && data.SecondaryReinf.IsEnabled())
 			{
 				data.LoadResultsTables(Texts.StandardBar(), Texts.StirrupTie());
 			}
@@ -409,7 +409,7 @@ namespace RebarExport
 				bool flag = this.ColumnModel.Validate(true, levelFlags) && BarCatalog.LoadBarTypes();
 				((ColumnReinforcementExtension)ThisExtension).SetHasSecondaryBars(this.ModelView.ValidateMountingParts());
 				((ColumnReinforcementExtension)ThisExtension).ReportErrors(this.ColumnModel.GetProblems());
-				((ColumnReinforcementExtension)ThisExtension).ReportErrors(BarCatalog.GetProblems());
+				((ColumnReinforcementExtension)ThisExtension).ReportErrors(BarCatalog.Errors);
 				return flag;
 			}
 			else
@@ -432,7 +432,7 @@ namespace RebarExport
 				bool flag3 = this.ColumnModel.Validate(false, levelFlags2) && flag2;
 				((ColumnReinforcementExtension)ThisExtension).SetHasSecondaryBars(this.ModelView.ValidateMountingParts());
 				((ColumnReinforcementExtension)ThisExtension).ReportErrors(this.ColumnModel.GetProblems());
-				((ColumnReinforcementExtension)ThisExtension).ReportErrors(BarCatalog.GetProblems());
+				((ColumnReinforcementExtension)ThisExtension).ReportErrors(BarCatalog.Errors);
 				return flag3;
 			}
 		}
@@ -621,7 +621,7 @@ namespace RebarExport
 		private void SaveRebarParameters(ColumnReinforcementExtension extension)
 		{
 			ColumnReinforcementData.ElementLists elementLists = extension.GetExtensionData().TopBarSet;
-			ReadOnlyCollection<RDStructure.Rebar> readOnlyCollection = BarCatalog.GetCreatedRebars();
+			ReadOnlyCollection<RDStructure.Rebar> readOnlyCollection = BarCatalog.Rebars;
 			ReadOnlyCollection<RDB.Element> readOnlyCollection2 = this.ModelView.GetPlacedElements();
 			for (int i = 0; i < this.ColumnModel.GetEntryCount(); i++)
 			{
@@ -676,7 +676,7 @@ namespace RebarExport
 		{
 			ColumnReinforcementExtension extension = (ColumnReinforcementExtension)ThisExtension;
 			SectionModels.SectionData sectionModel = default(SectionModels.SectionData);
-			iYV6FZjyGcvQI8I5Lf1.ReinfAreaCalculator calculator = new iYV6FZjyGcvQI8I5Lf1.ReinfAreaCalculator();
+			iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder calculator = new iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder();
 			VectorMath2.VectorOps vectorOps = new VectorMath2.VectorOps();
 			RCAD.RCAD_DB_Bar[] bars = null;
 			BarLayout layout = default(BarLayout);
@@ -689,8 +689,8 @@ namespace RebarExport
 				this.IsDialogShown = true;
 			}
 			Sections.SectionData section = default(Sections.SectionData);
-			FillSectionData(ref section, extension);
-			if (extension.GetExtensionData().AddedBars.IsActive())
+			SetBaseParameters(ref section, extension);
+			if (extension.GetExtensionData().AddedBars.IsEnabled())
 			{
 				if (extension.GetExtensionData().IsExtended())
 				{
@@ -780,7 +780,7 @@ namespace RebarExport
 				this.CollectHostedRebars();
 				this.CollectHostedElements();
 				this.PrepareRebarData();
-				if (extension.GetExtensionData().SourceProgram != eSourceProgram.RST && extension.GetExtensionData().SecondaryReinf.IsActive())
+				if (extension.GetExtensionData().SourceProgram != eSourceProgram.RST && extension.GetExtensionData().SecondaryReinf.IsEnabled())
 				{
 					extension.SetHasArbitraryLayout(true);
 				}

@@ -65,7 +65,7 @@ namespace RebarExport
 				if (null != crBarType)
 				{
 					currData.RowName = crBarType.Name;
-					currData.RowDiameter = BarCatalog.GetNominalDiameter(crBarType);
+					currData.RowDiameter = BarCatalog.GetBarDiameter(crBarType);
 					currData.RowGroup = BarCatalog.GetBarDistanceMm(crBarType);
 				}
 				Parameter tmpParam = ManagedRebars[i0].get_Parameter(BuiltInParameter.REBAR_ELEM_QUANTITY_OF_BARS);
@@ -80,7 +80,7 @@ namespace RebarExport
 					currData.RowLength = ((ColumnReinforcementExtension)ThisExtension).Units.BaseFromInterface(tmpParam.AsDouble(), REXUnits.EnumUnits.Dimensions_Length);
 				}
 
-				((ColumnReinforcementExtension)ThisExtension).GetExtensionData().ResultSet.Records.Add(currData);
+				((ColumnReinforcementExtension)ThisExtension).GetExtensionData().ResultSet.Rows.Add(currData);
 			}
 
 			#endregion
@@ -672,7 +672,7 @@ namespace RebarExport
 		/// <param name="section">Данные сечения.</param>
 		/// <param name="calculator">Расчет размеров сечения.</param>
 		/// <returns>Успешно ли выполнена трансформация.</returns>
-		private bool TransformSectionGeometry(SectionData section, SectionCalculator calculator)
+		private bool TransformSectionGeometry(SectionData section, iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder calculator)
 		{
 			ColumnReinforcementExtension extension = (ColumnReinforcementExtension)ThisExtension;
 
@@ -733,7 +733,7 @@ namespace RebarExport
 				// set share one transform, so they stay consistent with each other. Any exception
 				// reports false, and some bars may already have been moved by then.
 				ColumnReinforcementData.AddedReinforcement addedBars = extension.GetExtensionData().AddedBars;
-				foreach (RebarBars.RebarBar bar in addedBars.GetMainBars())
+				foreach (RebarBars.RebarBar bar in addedBars.Bars())
 				{
 					bar.Transform(transform);
 				}
@@ -741,17 +741,17 @@ namespace RebarExport
 				{
 					bar.Transform(transform);
 				}
-				foreach (StirrupShape stirrup in addedBars.GetStirrups())
+				foreach (StirrupShape stirrup in addedBars.Stirrups())
 				{
 					stirrup.Transform(transform);
 				}
 
 				ColumnReinforcementData.ReinforcementSet secondaryReinf = extension.GetExtensionData().SecondaryReinf;
-				foreach (RebarBars.RebarBar bar in secondaryReinf.GetMainBars())
+				foreach (RebarBars.RebarBar bar in secondaryReinf.Bars())
 				{
 					bar.Transform(transform);
 				}
-				foreach (StirrupShape stirrup in secondaryReinf.GetStirrups())
+				foreach (StirrupShape stirrup in secondaryReinf.Stirrups())
 				{
 					stirrup.Transform(transform);
 				}

@@ -6,7 +6,7 @@ using Autodesk.Revit.DB.Structure;
 using REX.Common;
 using REX.Common.Revit.Geometry;
 using REX.Common.Geometry;
-using REX.Common.REXSystem;
+using static REX.Common.REXSystem;
 using REX.ContentGenerator.Converters;
 using REX.DReinfColumn;
 using REX.DReinfColumn.Resources;
@@ -24,7 +24,7 @@ using RebarGeometry;
 using RebarLengths;
 using RebarShapeLoad;
 using ReinforcedColumn;
-using ReinforcementLayout;
+using RebarData3;
 using RobotGeometry;
 using RobotRebarExport;
 using Stirrups;
@@ -41,7 +41,7 @@ namespace RebarExport
 		/// Bars are written only when writeReinforcement is set and either forceWrite is set or a
 		/// current column already exists.
 		/// </summary>
-		bool BuildRobotColumn(Sections.SectionData section, Rcad.Common.RCAD_DB_Bar[] bars, SectionModels.SectionData model, BarLayout layout, ColumnReinforcementExtension extension, bool writeReinforcement, bool forceWrite, MaterialData material, SectionLayoutCalculator calculator)
+		bool BuildRobotColumn(Sections.SectionData section, Rcad.Common.RCAD_DB_Bar[] bars, SectionModels.SectionData model, RebarData3.BarLayout layout, ColumnReinforcementExtension extension, bool writeReinforcement, bool forceWrite, MaterialData material, iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder calculator)
 		{
 			// Reading RobotApplication can throw when Robot is not running, so any exception
 			// counts as "not available" rather than surfacing.
@@ -80,7 +80,7 @@ namespace RebarExport
 				this.UpdateLayoutNamed(layout, exporter.GetShapeLibraryName());
 			
 			if (!reinfConfigIsSet)
-				exporter.BuildColumnProject(Strings.Texts.NameColumn());
+				exporter.BuildColumnProject(REX.DReinfColumn.Resources.Strings.Texts.NameColumn());
 			
 			bcl.RCColumn column = null;
 			
@@ -208,7 +208,7 @@ namespace RebarExport
 					{
 						for (int i = 0; i < model.NodeCount; i++)
 						{
-							RebarShape2 shape = builder.CreateBeamBarShape(addedBars.GetMainBars()[i]);
+							RebarShape2 shape = builder.CreateBeamBarShape(addedBars.Bars()[i]);
 							shape.SetBarType(butl.IRCBarType.RBT_LONGITUDINAL);
 							shape.SetBarSubType(butl.IRCBarSubType.RBST_NO);
 							mainLongitudinal.Add(shape);
@@ -219,7 +219,7 @@ namespace RebarExport
 					{
 						for (int i = 0; i < model.EdgeCount; i++)
 						{
-							RebarShape2 shape = builder.CreateBeamBarShape(addedBars.GetAdditionalBars()[i]);
+							RebarShape2 shape = builder.CreateBeamBarShape(addedBars.ExtraBars()[i]);
 							shape.SetBarType(butl.IRCBarType.RBT_LONGITUDINAL);
 							// Additional bars stay longitudinal but are tagged with the spiral
 							// subtype, which sets them apart from the main bars.
@@ -241,7 +241,7 @@ namespace RebarExport
 								// diameter / 18. Each of its positions is then set in Y and Z from
 								// ElasticModulus and Inertia, lowered by half the stirrup
 								// diameter.
-								stirrup = builder.BuildStirrupShape(addedBars.GetStirrups()[i], stirrupParam, diameter / 18);
+								stirrup = builder.BuildStirrupShape(addedBars.Stirrups()[i], stirrupParam, diameter / 18);
 								stirrup.SetDirectionY(new RobotPoint(0, 1, 0));
 								
 								foreach (RobotPoint position in stirrup.Positions)
@@ -251,7 +251,7 @@ namespace RebarExport
 								}
 							}
 							else
-								stirrup = builder.CreateBarShape(addedBars.GetStirrups()[i]);
+								stirrup = builder.CreateBarShape(addedBars.Stirrups()[i]);
 					
 							stirrup.SetBarType(butl.IRCBarType.RBT_TRANSVERSAL);
 							stirrup.SetBarSubType(butl.IRCBarSubType.RBST_NO);
@@ -266,13 +266,13 @@ namespace RebarExport
 					List<RebarShape2> secondaryLongitudinal = new List<RebarShape2>();
 					List<RebarShape2> secondaryTransversal = new List<RebarShape2>();
 					
-					if (secondaryReinf.GetStirrups().Count > 0)
+					if (secondaryReinf.Stirrups().Count > 0)
 					{
 						// The stirrup distributions are matched to the stirrups by position, so
 						// both lists must have the same order and at least the same length. The
 						// same holds for bar distributions further down.
 						int index = 0;
-						foreach (StirrupShape stirrupShape in secondaryReinf.GetStirrups())
+						foreach (StirrupShape stirrupShape in secondaryReinf.Stirrups())
 						{
 							RebarShape2 shape = builder.CreateBarShape(stirrupShape);
 							shape.SetBarType(butl.IRCBarType.RBT_TRANSVERSAL);
@@ -286,17 +286,17 @@ namespace RebarExport
 						}
 					}
 
-					if (secondaryReinf.GetMainBars().Count > 0)
+					if (secondaryReinf.Bars().Count > 0)
 					{
 						int index = 0;
-						foreach (RebarBar bar in secondaryReinf.GetMainBars())
+						foreach (RebarBar bar in secondaryReinf.Bars())
 						{
 							RebarShape2 shape = builder.CreateBeamBarShape(bar);
 							shape.SetBarType(butl.IRCBarType.RBT_LONGITUDINAL);
 							shape.SetBarSubType(butl.IRCBarSubType.RBST_NO);
 	
 							if (secondaryReinf.GetBarDistributions()[index].GetSegmentCount() > 0)
-								builder.AddSegmentPointsAlongX(bar.GetPattern(), shape, secondaryReinf.GetBarDistributions()[index].GetSegments());
+								builder.AddSegmentPointsAlongX(bar.GetShapeData(), shape, secondaryReinf.GetBarDistributions()[index].GetSegments());
 							
 							secondaryLongitudinal.Add(shape);
 							index++;
@@ -473,9 +473,9 @@ namespace RebarExport
 			
 			// Only the first main bar's pattern is looked up, so all main bars are taken to share
 			// one bar type.
-			if (data.AddedBars.GetMainBars().Count > 0)
+			if (data.AddedBars.Bars().Count > 0)
 			{
-				PointPattern mainPattern = data.AddedBars.GetMainBars()[0].GetPattern();
+				PointPattern mainPattern = data.AddedBars.Bars()[0].GetShapeData();
 
 				RebarBarType barType = null;
 				
@@ -502,13 +502,13 @@ namespace RebarExport
 				{
 					int idInt = barType.Id.IntegerValue;
 					IDs.Add(idInt);
-					descriptions.Add(Strings.Texts.RebarDescMainBar());
+					descriptions.Add(REX.DReinfColumn.Resources.Strings.Texts.RebarDescMainBar());
 				}
 			}
 			
-			if (data.AddedBars.GetAdditionalBars().Count > 0)
+			if (data.AddedBars.ExtraBars().Count > 0)
 			{
-				PointPattern additionalPattern = data.AddedBars.GetAdditionalBars()[0].GetPattern();
+				PointPattern additionalPattern = data.AddedBars.ExtraBars()[0].GetShapeData();
 				
 				RebarBarType barType = null;
 				
@@ -531,18 +531,18 @@ namespace RebarExport
 				{
 					int idInt = barType.Id.IntegerValue;
 					IDs.Add(idInt);
-					descriptions.Add(Strings.Texts.RebarDescAddBar());
+					descriptions.Add(REX.DReinfColumn.Resources.Strings.Texts.RebarDescAddBar());
 				}
 			}
 
 			
 			// Secondary bars are listed only when the data did not come from RST. Unlike the main
 			// set, each one is added, so duplicate IDs may appear.
-			if ((data.SourceProgram != eSourceProgram.RST) && (data.SecondaryReinf.GetMainBars().Count > 0))
+			if ((data.SourceProgram != eSourceProgram.RST) && (data.SecondaryReinf.Bars().Count > 0))
 			{
-				for(int i = 0; i < data.SecondaryReinf.GetMainBars().Count; i++)
+				for(int i = 0; i < data.SecondaryReinf.Bars().Count; i++)
 				{
-					PointPattern pattern = data.SecondaryReinf.GetMainBars()[i].GetPattern();
+					PointPattern pattern = data.SecondaryReinf.Bars()[i].GetShapeData();
 					RebarBarType barType = null;
 					if (data.IsExtended())
 					{
@@ -563,7 +563,7 @@ namespace RebarExport
 					{
 						int idInt = barType.Id.IntegerValue;
 						IDs.Add(idInt);
-						descriptions.Add(Strings.Texts.RebarDescArbitBar());
+						descriptions.Add(REX.DReinfColumn.Resources.Strings.Texts.RebarDescArbitBar());
 					}
 				}
 			}
@@ -612,7 +612,7 @@ namespace RebarExport
 					{					
 						localIdInt = rebar.GetTypeId().IntegerValue;
 						IDs.Add(localIdInt);
-						descriptions.Add(Strings.Texts.RebarDescArbitBar());
+						descriptions.Add(REX.DReinfColumn.Resources.Strings.Texts.RebarDescArbitBar());
 					}
 				}
 			}
@@ -634,9 +634,9 @@ namespace RebarExport
 			else
 				descriptions.Clear();
 			
-			if (data.AddedBars.GetStirrups().Count > 0)
+			if (data.AddedBars.Stirrups().Count > 0)
 			{
-				GeometryState stirrupGeometry = data.AddedBars.GetStirrups()[0].GetGeometryState();
+				GeometryState stirrupGeometry = data.AddedBars.Stirrups()[0].GetGeometryState();
 				
 				RebarBarType barType = null;
 				
@@ -660,17 +660,17 @@ namespace RebarExport
 				{
 					int idInt = barType.Id.IntegerValue;
 					IDs.Add(idInt);
-					descriptions.Add(Strings.Texts.RebarDescStirrups());
+					descriptions.Add(REX.DReinfColumn.Resources.Strings.Texts.RebarDescStirrups());
 				}
 			}
 
 
 			
-			if ((data.SourceProgram != eSourceProgram.RST) && (data.SecondaryReinf.GetStirrups().Count > 0))
+			if ((data.SourceProgram != eSourceProgram.RST) && (data.SecondaryReinf.Stirrups().Count > 0))
 			{
-				for(int i = 0; i < data.SecondaryReinf.GetStirrups().Count; i++)
+				for(int i = 0; i < data.SecondaryReinf.Stirrups().Count; i++)
 				{
-					GeometryState geometry = data.SecondaryReinf.GetStirrups()[i].GetGeometryState();
+					GeometryState geometry = data.SecondaryReinf.Stirrups()[i].GetGeometryState();
 					
 					RebarBarType barType = null;
 					
@@ -693,7 +693,7 @@ namespace RebarExport
 					{
 						int idInt = barType.Id.IntegerValue;
 						IDs.Add(idInt);
-						descriptions.Add(Strings.Texts.RebarDescArbitStir());
+						descriptions.Add(REX.DReinfColumn.Resources.Strings.Texts.RebarDescArbitStir());
 					}
 				}
 			}
@@ -736,7 +736,7 @@ namespace RebarExport
 					{
 						localIdInt = rebar.GetTypeId().IntegerValue;
 						IDs.Add(localIdInt);
-						descriptions.Add(Strings.Texts.RebarDescArbitStir());
+						descriptions.Add(REX.DReinfColumn.Resources.Strings.Texts.RebarDescArbitStir());
 					}
 				}
 			}

@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Windows.Forms;
 using REX.Common;
 using Autodesk.RO.BarNormDb.Interop;
-using REX.Geometry;
+using REX.Common.Geometry;
 using REX.ContentGenerator.Converters;
 using REX.ContentGenerator.Families;
 using App.Dialogs;
@@ -15,7 +15,7 @@ using ReinforcedColumn;
 using GeometryModel;
 using RebarGeometry;
 using ColumnReinforcement4;
-using RebarDirectories;
+using nVXcybVvWTGsy91tKen;
 
 using Autodesk.RO.Ge.Interop;
 
@@ -34,7 +34,7 @@ namespace RebarExport
             REXFamilyConverter familyConverter = new REXFamilyConverter();
             familyConverter.Settings.DatabaseAccess = EDBAccess.Full;
             REXRebarBarTypeDescription desc = new REXRebarBarTypeDescription(comment);                
-            desc.Directory = ((DirectoryProvider)BarCatalog).HookAngles();
+            desc.Directory = ((nVXcybVvWTGsy91tKen.DirectoryProvider)BarCatalog).HookAngles();
 
             ColumnReinforcementData extensionData = ((ColumnReinforcementExtension)this.ThisExtension).GetExtensionData();
             ColumnReinforcementData.AddedReinforcement addedBars = extensionData.AddedBars;
@@ -43,8 +43,8 @@ namespace RebarExport
             int condition = 0;
             // Fallbacks come from the first catalog entry, so BarSizes() and HookAngles() must not
             // be empty or this throws before any group is processed.
-            BarSet defaultBarSize = BarCatalog.BarSizes()[0];             
-            RebarBend defaultBar = BarCatalog.BarSizes()[0].GetBar(0);             
+            BarSet defaultBarSize = BarCatalog.BarSizes[0];             
+            RebarBend defaultBar = BarCatalog.BarSizes[0].GetBar(0);             
             RebarHook defaultHook = BarCatalog.HookAngles()[0];
 
             ColumnReinforcementData.ColumnBarParams ycb = ((ColumnReinforcementExtension)this.ThisExtension).GetExtensionData().SectionParams;
@@ -55,7 +55,7 @@ namespace RebarExport
             {
                 // The length checks keep the index read below in range. Without list entries the
                 // group gets the catalog defaults, not an error.
-                if (addedBars.GetMainBars().Count > 0 && longDiams.Count > condition && longSteels.Count > condition)
+                if (addedBars.Bars().Count > 0 && longDiams.Count > condition && longSteels.Count > condition)
                 {
                     longDiam = longDiams[condition];
                     longBarSteel = longSteels[condition];
@@ -64,28 +64,28 @@ namespace RebarExport
                     // below are filled in either way.
                     if (topLayer)
                     {
-                        for (int index = 0; index < addedBars.GetMainBars().Count; index++)
+                        for (int index = 0; index < addedBars.Bars().Count; index++)
                         {
-                            PointPattern _3331StudsLeft = addedBars.GetMainBars()[index].GetPattern();
+                            PointPattern _3331StudsLeft = addedBars.Bars()[index].GetShapeData();
                             // PointPattern is passed by ref and stored back through SetPattern
                             // only when a bar type was found. Patterns with no match keep their
                             // old diameter and hook values.
                             if (ApplyRebarBarFamily(familyConverter, desc, ref _3331StudsLeft, longDiam, longBarSteel))
-                                addedBars.GetMainBars()[index].SetPattern(_3331StudsLeft);
+                                addedBars.Bars()[index].SetShapeData(_3331StudsLeft);
                         }
                     }
 
                     // Only the first bar of the group sets the stored hook presets and names. Hook
                     // indexes in later bars do not reach the section parameters.
                     ycb.TopDiameter = FindShapeByName(longDiam, longBarSteel, out ycb.TopBarSelected);
-                    ycb.TopBarPreset = FindHookByAngle(addedBars.GetMainBars()[0].GetPattern().StartIndex);
-                    ycb.StirrupPreset = FindHookByAngle(addedBars.GetMainBars()[0].GetPattern().EndIndex);
+                    ycb.TopBarPreset = FindHookByAngle(addedBars.Bars()[0].GetShapeData().StartIndex);
+                    ycb.StirrupPreset = FindHookByAngle(addedBars.Bars()[0].GetShapeData().EndIndex);
                     ycb.TopBarSteel = longBarSteel;
                     ycb.TopDiameterName = longDiam;
                     // The cast drops any fraction, so a hook index of 135.0 is stored as "135";
                     // the sign is kept here, while the lookup switches use its absolute value.
-                    ycb.TopBarName = ((int)addedBars.GetMainBars()[0].GetPattern().StartIndex).ToString();
-                    ycb.StirrupName = ((int)addedBars.GetMainBars()[0].GetPattern().EndIndex).ToString();
+                    ycb.TopBarName = ((int)addedBars.Bars()[0].GetShapeData().StartIndex).ToString();
+                    ycb.StirrupName = ((int)addedBars.Bars()[0].GetShapeData().EndIndex).ToString();
 
                     condition++;
                 }
@@ -105,7 +105,7 @@ namespace RebarExport
             {
                 // The index only moves when the group has bars, matching the branch above where it
                 // moves only after a successful read.
-                if (addedBars.GetMainBars().Count > 0)
+                if (addedBars.Bars().Count > 0)
                 {
                     condition++;
                 }
@@ -159,16 +159,16 @@ namespace RebarExport
             // Only the first secondary entry is checked against the list length, but the loop
             // reads condition+index. With 3 secondary bars, condition 2 and 3 list entries, index
             // 1 reads entry 3 and is out of range.
-            if (secondaryBars.GetMainBars().Count > 0 && longDiams.Count>condition && longSteels.Count>condition)
+            if (secondaryBars.Bars().Count > 0 && longDiams.Count>condition && longSteels.Count>condition)
             {
-                for (int index = 0; index < secondaryBars.GetMainBars().Count; index++)
+                for (int index = 0; index < secondaryBars.Bars().Count; index++)
                 {
-                    PointPattern _3531StudsMIddle = secondaryBars.GetMainBars()[index].GetPattern();
+                    PointPattern _3531StudsMIddle = secondaryBars.Bars()[index].GetShapeData();
                     longDiam = longDiams[condition+index]; longBarSteel = longSteels[condition+index];
                     if (ApplyRebarBarFamily(familyConverter, desc, ref _3531StudsMIddle, longDiam, longBarSteel))
-                        secondaryBars.GetMainBars()[index].SetPattern(_3531StudsMIddle);
+                        secondaryBars.Bars()[index].SetShapeData(_3531StudsMIddle);
                 }
-                condition = condition + secondaryBars.GetMainBars().Count;
+                condition = condition + secondaryBars.Bars().Count;
             }
 
             // Stirrup lists are separate from the longitudinal lists, so their index starts again
@@ -180,47 +180,47 @@ namespace RebarExport
 
             if (!skipAddedBars)
             {
-                if (addedBars.GetStirrups().Count > 0 && stirrSteels.Count > condition && stirrDiams.Count > condition)
+                if (addedBars.Stirrups().Count > 0 && stirrSteels.Count > condition && stirrDiams.Count > condition)
                 {
                     longDiam = stirrDiams[condition]; longBarSteel = stirrSteels[condition];
 
                     if (topLayer == true)
                     {
-                        for (int index = 0; index < addedBars.GetStirrups().Count; index++)
+                        for (int index = 0; index < addedBars.Stirrups().Count; index++)
                         {
-                            GeometryState _5ofStirrsFace = addedBars.GetStirrups()[index].GetShape();
+                            GeometryState _5ofStirrsFace = addedBars.Stirrups()[index].GetGeometryState();
                             if (ApplyStirrupFamily(familyConverter, desc, ref _5ofStirrsFace, longDiam, longBarSteel))
-                                addedBars.GetStirrups()[index].SetShape(_5ofStirrsFace);
+                                addedBars.Stirrups()[index].SetGeometryState(_5ofStirrsFace);
                         }
                     }
 
                     ycs.StirrupBarSize = FindShapeByName(longDiam, longBarSteel, out ycs.StirrupBar);
-                    ycs.FirstStartHook = FindHookByAngle(addedBars.GetStirrups()[0].GetShape().StartIndex);
-                    ycs.FirstEndHook = FindHookByAngle(addedBars.GetStirrups()[0].GetShape().EndIndex);
+                    ycs.FirstStirrupHook = FindHookByAngle(addedBars.Stirrups()[0].GetGeometryState().StartIndex);
+                    ycs.SecondStirrupHook = FindHookByAngle(addedBars.Stirrups()[0].GetGeometryState().EndIndex);
                     // With a single stirrup the second hook pair copies the first, so the second
                     // hook values are always set.
-                    if (addedBars.GetStirrups().Count > 1)
+                    if (addedBars.Stirrups().Count > 1)
                     {
-                        ycs.SecondStartHook = FindHookByAngle(addedBars.GetStirrups()[1].GetShape().StartIndex);
-                        ycs.SecondEndHook = FindHookByAngle(addedBars.GetStirrups()[1].GetShape().EndIndex);
+                        ycs.FirstTieHook = FindHookByAngle(addedBars.Stirrups()[1].GetGeometryState().StartIndex);
+                        ycs.SecondTieHook = FindHookByAngle(addedBars.Stirrups()[1].GetGeometryState().EndIndex);
                     }
                     else
                     {
-                        ycs.SecondStartHook = ycs.FirstStartHook;
-                        ycs.SecondEndHook = ycs.FirstEndHook;
+                        ycs.FirstTieHook = ycs.FirstStirrupHook;
+                        ycs.SecondTieHook = ycs.SecondStirrupHook;
                     }
                     ycs.StirrupSteel = longBarSteel ; ycs.StirrupBarSizeName = longDiam;
-                    ycs.FirstStartHookName = ((int)addedBars.GetStirrups()[0].GetShape().StartIndex).ToString();
-                    ycs.FirstEndHookName = ((int)addedBars.GetStirrups()[0].GetShape().EndIndex).ToString();
-                    if (addedBars.GetStirrups().Count > 1)
+                    ycs.FirstStirrupName = ((int)addedBars.Stirrups()[0].GetGeometryState().StartIndex).ToString();
+                    ycs.SecondStirrupName = ((int)addedBars.Stirrups()[0].GetGeometryState().EndIndex).ToString();
+                    if (addedBars.Stirrups().Count > 1)
                     {
-                        ycs.SecondStartHookName = ((int)addedBars.GetStirrups()[1].GetShape().StartIndex).ToString();
-                        ycs.SecondEndHookName = ((int)addedBars.GetStirrups()[1].GetShape().EndIndex).ToString();
+                        ycs.FirstTieName = ((int)addedBars.Stirrups()[1].GetGeometryState().StartIndex).ToString();
+                        ycs.SecondTieName = ((int)addedBars.Stirrups()[1].GetGeometryState().EndIndex).ToString();
                     }
                     else
                     {
-                        ycs.SecondStartHookName = ycs.FirstStartHookName;
-                        ycs.SecondEndHookName = ycs.FirstEndHookName;
+                        ycs.FirstTieName = ycs.FirstStirrupName;
+                        ycs.SecondTieName = ycs.SecondStirrupName;
                     }
                     condition++;
                 }
@@ -231,24 +231,24 @@ namespace RebarExport
 
                     // Default stirrup hooks use the third catalog hook angle, not the first as
                     // longitudinal bars do, so HookAngles() needs at least three entries here.
-                    ycs.FirstStartHook = ycs.FirstEndHook = ycs.SecondStartHook = ycs.SecondEndHook= BarCatalog.HookAngles()[2];
+                    ycs.FirstStirrupHook = ycs.SecondStirrupHook = ycs.FirstTieHook = ycs.SecondTieHook= BarCatalog.HookAngles()[2];
 
                     ycs.StirrupSteel = defaultBar.GetMaterial().GetName();
                     ycs.StirrupBarSizeName = defaultBarSize.GetValue();
-                    ycs.FirstStartHookName = BarCatalog.HookAngles()[2].GetValue();
-                    ycs.FirstEndHookName = BarCatalog.HookAngles()[2].GetValue();
+                    ycs.FirstStirrupName = BarCatalog.HookAngles()[2].GetValue();
+                    ycs.SecondStirrupName = BarCatalog.HookAngles()[2].GetValue();
 
                     // Both branches give the same value, because the second names match the first
                     // names either way.
-                    if (addedBars.GetStirrups().Count > 1)
+                    if (addedBars.Stirrups().Count > 1)
                     {
-                        ycs.SecondStartHookName = BarCatalog.HookAngles()[2].GetValue();
-                        ycs.SecondEndHookName = BarCatalog.HookAngles()[2].GetValue();
+                        ycs.FirstTieName = BarCatalog.HookAngles()[2].GetValue();
+                        ycs.SecondTieName = BarCatalog.HookAngles()[2].GetValue();
                     }
                     else
                     {
-                        ycs.SecondStartHookName = ycs.FirstStartHookName;
-                        ycs.SecondEndHookName = ycs.FirstEndHookName;
+                        ycs.FirstTieName = ycs.FirstStirrupName;
+                        ycs.SecondTieName = ycs.SecondStirrupName;
                     }
                 }
             }
@@ -256,7 +256,7 @@ namespace RebarExport
             {
                 // Keeps the stirrup index in step when added stirrups are skipped, as is done for
                 // the longitudinal groups.
-                if (addedBars.GetStirrups().Count > 0)
+                if (addedBars.Stirrups().Count > 0)
                 {
                     condition++;
                 }
@@ -264,16 +264,16 @@ namespace RebarExport
 
             // As with the secondary main bars, only the first stirrup entry is bounds-checked
             // before the loop reads condition+index.
-            if (secondaryBars.GetStirrups().Count > 0 && stirrSteels.Count>condition && stirrDiams.Count>condition)
+            if (secondaryBars.Stirrups().Count > 0 && stirrSteels.Count>condition && stirrDiams.Count>condition)
             {
-                for (int index = 0; index < secondaryBars.GetStirrups().Count; index++)
+                for (int index = 0; index < secondaryBars.Stirrups().Count; index++)
                 {
-                    GeometryState _3631StirrsMiddle = secondaryBars.GetStirrups()[index].GetShape();
+                    GeometryState _3631StirrsMiddle = secondaryBars.Stirrups()[index].GetGeometryState();
                     longDiam = stirrDiams[condition+index]; longBarSteel = stirrSteels[condition+index];
                     if(ApplyStirrupFamily(familyConverter, desc, ref _3631StirrsMiddle, longDiam, longBarSteel))
-                        secondaryBars.GetStirrups()[index].SetShape(_3631StirrsMiddle);
+                        secondaryBars.Stirrups()[index].SetGeometryState(_3631StirrsMiddle);
                 }
-                condition = condition + secondaryBars.GetStirrups().Count;
+                condition = condition + secondaryBars.Stirrups().Count;
             }
             // Closes the converter only on a normal return. An exception above skips this call.
             familyConverter.Close();

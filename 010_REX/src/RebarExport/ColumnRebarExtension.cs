@@ -1,17 +1,14 @@
 #region
 using Autodesk.REX.Common;
-using Autodesk.REX.Framework;
 
 using REX.Common.Robot;
 using REX.Common.Robot.REX;
 using REX.Common.Robot.REX.Setting3D;
-using REX.Common.Strings;
-using REX.Common.Utility;
 using REX.ContentGenerator.Converters;
 using REX.ContentGenerator.Sketch;
 using REX.DReinfColumn;
 using REX.DReinfColumn.Resources.Strings;
-using REX.Geometry.Common;
+using REX.Common.Geometry;
 using REX.Reinforcement;
 using REX.Common.Revit.Geometry;
 using REX.ContentGenerator.Rvt;

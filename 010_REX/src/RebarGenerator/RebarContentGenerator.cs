@@ -22,7 +22,7 @@ using App.RevitGeometry;
 
 namespace RebarGenerator
 {
-  internal class RebarContentGenerator : DirectoryProvider
+  internal class RebarContentGenerator : nVXcybVvWTGsy91tKen.DirectoryProvider
   {
     const bool bTryArea = true;
 
@@ -79,15 +79,15 @@ namespace RebarGenerator
       {
         // The directory is saved and restored, because replacing the description with one for the
         // current database name would otherwise lose it.
-        string strDirectory = this.ContentDBDescription.Directory;
-        this.ContentDBDescription = new REXRebarBarTypeDescription(this.m_strDatabaseName);
-        this.ContentDBDescription.Directory = strDirectory;
+        string strDirectory = this.mREXRebarBarTypeDescription.Directory;
+        this.mREXRebarBarTypeDescription = new REXRebarBarTypeDescription(this.mBarDatabaseName);
+        this.mREXRebarBarTypeDescription.Directory = strDirectory;
       }
       catch (Exception ex)
       {
         // A bad database name is logged and flagged, but the method still goes on to validation
         // and list filling.
-        Logger.Write(Logger.LogSeverity.Error,
+        Logging.Logger.Write(Logging.Logger.LogSeverity.Error,
           "Wrong database name for Content Generator!", ex);
         ThisExtension.SetCreateFail();
       }
@@ -102,43 +102,43 @@ namespace RebarGenerator
     /// </summary>
     public bool SelectBarLibrary(string strDatabase)
     {
-      m_strDatabaseName = strDatabase;
-      m_strPlanName = "";
+      mBarDatabaseName = strDatabase;
+      mBarDatabaseNameBasic = "";
 
-      switch (m_strDatabaseName)
+      switch (mBarDatabaseName)
       {
         case "bar_BAEL 99":
         case "bar_BAEL M":
         case "bar_BAEL M_modif":
         case "bar_NF A 35-027":
-          m_strPlanName = "barlib7_nf";
+          mBarDatabaseNameBasic = "barlib7_nf";
           break;
 
         case "bar_BS 8666_2000":
         case "bar_BS 8666_2005":
         case "bar_IS_456_2000":
-          m_strPlanName = "barlib7_bs";
+          mBarDatabaseNameBasic = "barlib7_bs";
           break;
 
         case "bar_ACI 318-08":
         case "bar_ACI 318-08_Metric":
-          m_strPlanName = "barlib7_aci";
+          mBarDatabaseNameBasic = "barlib7_aci";
           break;
 
         case "bar_STAS 10107_090.mdb":
-          m_strPlanName = "barlib7_gb";
+          mBarDatabaseNameBasic = "barlib7_gb";
           break;
 
         case "bar_NS 3473E 1999.mdb":
-          m_strPlanName = "barlib_ns";
+          mBarDatabaseNameBasic = "barlib_ns";
           break;
 
         default:
-          m_strPlanName = "barlib7_iso";
+          mBarDatabaseNameBasic = "barlib7_iso";
           break;
       }
 
-      if (m_strPlanName != "")
+      if (mBarDatabaseNameBasic != "")
         return true;
 
       return false;
@@ -150,12 +150,12 @@ namespace RebarGenerator
     /// </summary>
     public void ClearRebarLists()
     {
-      if (null != m_aArrayOfEventObjects)
-        m_aArrayOfEventObjects.Clear();
-      if (null != m_aCommittedBars)
-        m_aCommittedBars.Clear();
-      if (null != m_aCommittedAreaReinforcements)
-        m_aCommittedAreaReinforcements.Clear();
+      if (null != mErrorList)
+        mErrorList.Clear();
+      if (null != mRebarList)
+        mRebarList.Clear();
+      if (null != mRebarFloorList)
+        mRebarFloorList.Clear();
       if (null != m_aGeomBars)
         m_aGeomBars.Clear();
       if (null != m_aGeomRoundBars)
@@ -252,14 +252,14 @@ namespace RebarGenerator
 
     public string DatabaseName
     {
-      get { return this.m_strDatabaseName; }
-      set { this.m_strDatabaseName = value; }
+      get { return this.mBarDatabaseName; }
+      set { this.mBarDatabaseName = value; }
     }
 
     public string BarLibraryName
     {
-      get { return this.m_strPlanName; }
-      set { this.m_strPlanName = value; }
+      get { return this.mBarDatabaseNameBasic; }
+      set { this.mBarDatabaseNameBasic = value; }
     }
 
     #region Public Methods
@@ -297,9 +297,9 @@ namespace RebarGenerator
       RebarBarData gBars = new RebarBarData();
       // Done marks a polyline bar. Active, used by the overloads that take angles and a radius,
       // marks an arc bar.
-      gBars.Kind = StateKind.Done;
-      gBars.ReferencePoint = pts[0];
-      gBars.EndPoints = REXGeomUtility.XYZArrayConvert(roundTopPts);
+      gBars.Side = StateKind.Done;
+      gBars.StartPoint = pts[0];
+      gBars.Points = REXGeomUtility.XYZArrayConvert(roundTopPts);
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
@@ -307,13 +307,13 @@ namespace RebarGenerator
       gBars.IsLocked = true;
       // Without an explicit normal, the normal starts as a copy of the reference point. This
       // equality is what later puts the layout on the normal side.
-      gBars.Normal = XyzExtensions.Copy(gBars.ReferencePoint);
+      gBars.EndPoint = XyzExtensions.Copy(gBars.StartPoint);
       // Angles and lengths are converted after all fields are set. Fields not given here are
       // converted from their default values.
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       gBars.Description = positionName;
 
       m_aGeomBars.Add(gBars);
@@ -330,19 +330,19 @@ namespace RebarGenerator
       XYZArray pts = REXGeomUtility.XYZArrayConvert(areaTopPts);
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Done;
-      gBars.ReferencePoint = pts[0];
-      gBars.EndPoints = REXGeomUtility.XYZArrayConvert(roundTopPts);
+      gBars.Side = StateKind.Done;
+      gBars.StartPoint = pts[0];
+      gBars.Points = REXGeomUtility.XYZArrayConvert(roundTopPts);
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
       gBars.Layouts = hookTypeAry;
       gBars.IsLocked = true;
-      gBars.Normal = REXGeomUtility.XYZArrayConvert(normal)[0];
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.EndPoint = REXGeomUtility.XYZArrayConvert(normal)[0];
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       gBars.Description = positionName;
 
       m_aGeomBars.Add(gBars);
@@ -357,19 +357,19 @@ namespace RebarGenerator
       RebarBend[] hookTypeAry = new RebarBend[1] { barType };
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Done;
-      gBars.ReferencePoint = areaTopPt;
-      gBars.EndPoints = roundTopPts;
+      gBars.Side = StateKind.Done;
+      gBars.StartPoint = areaTopPt;
+      gBars.Points = roundTopPts;
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
       gBars.Layouts = hookTypeAry;
       gBars.IsLocked = true;
-      gBars.Normal = XyzExtensions.Copy(gBars.ReferencePoint);
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.EndPoint = XyzExtensions.Copy(gBars.StartPoint);
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       gBars.Description = positionName;
 
       m_aGeomBars.Add(gBars);
@@ -384,19 +384,19 @@ namespace RebarGenerator
       RebarBend[] hookTypeAry = new RebarBend[1] { barType };
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Done;
-      gBars.ReferencePoint = areaTopPt;
-      gBars.EndPoints = roundTopPts;
+      gBars.Side = StateKind.Done;
+      gBars.StartPoint = areaTopPt;
+      gBars.Points = roundTopPts;
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
       gBars.Layouts = hookTypeAry;
       gBars.IsLocked = true;
-      gBars.Normal = normal;
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.EndPoint = normal;
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       gBars.Description = positionName;
 
       m_aGeomBars.Add(gBars);
@@ -417,22 +417,22 @@ namespace RebarGenerator
       XYZArray pts = REXGeomUtility.XYZArrayConvert(areaTopPts);
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Active;
-      gBars.ReferencePoint = pts[0];
-      gBars.EndPoints = REXGeomUtility.XYZArrayConvert(roundTopPts);
-      gBars.StartAngle = horifactor;
-      gBars.EndAngle = vertfactor;
-      gBars.Radius = diameterRound;
+      gBars.Side = StateKind.Active;
+      gBars.StartPoint = pts[0];
+      gBars.Points = REXGeomUtility.XYZArrayConvert(roundTopPts);
+      gBars.LeftExtension = horifactor;
+      gBars.RightExtension = vertfactor;
+      gBars.BendRadius = diameterRound;
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
       gBars.Layouts = hookTypeAry;
       gBars.IsLocked = true;
-      gBars.Normal = XyzExtensions.Copy(gBars.ReferencePoint);
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.EndPoint = XyzExtensions.Copy(gBars.StartPoint);
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       gBars.Description = positionName;
 
       m_aGeomBars.Add(gBars);
@@ -449,22 +449,22 @@ namespace RebarGenerator
       XYZArray pts = REXGeomUtility.XYZArrayConvert(areaTopPts);
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Active;
-      gBars.ReferencePoint = pts[0];
-      gBars.EndPoints = REXGeomUtility.XYZArrayConvert(roundTopPts);
-      gBars.StartAngle = horifactor;
-      gBars.EndAngle = vertfactor;
-      gBars.Radius = diameterRound;
+      gBars.Side = StateKind.Active;
+      gBars.StartPoint = pts[0];
+      gBars.Points = REXGeomUtility.XYZArrayConvert(roundTopPts);
+      gBars.LeftExtension = horifactor;
+      gBars.RightExtension = vertfactor;
+      gBars.BendRadius = diameterRound;
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
       gBars.Layouts = hookTypeAry;
       gBars.IsLocked = true;
-      gBars.Normal = REXGeomUtility.XYZArrayConvert(normal)[0];
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.EndPoint = REXGeomUtility.XYZArrayConvert(normal)[0];
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       gBars.Description = positionName;
 
       m_aGeomBars.Add(gBars);
@@ -482,22 +482,22 @@ namespace RebarGenerator
       aEndPt.Append(roundTopPts);
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Active;
-      gBars.ReferencePoint = areaTopPts;
-      gBars.EndPoints = aEndPt;
-      gBars.StartAngle = horifactor;
-      gBars.EndAngle = vertfactor;
-      gBars.Radius = diameterRound;
+      gBars.Side = StateKind.Active;
+      gBars.StartPoint = areaTopPts;
+      gBars.Points = aEndPt;
+      gBars.LeftExtension = horifactor;
+      gBars.RightExtension = vertfactor;
+      gBars.BendRadius = diameterRound;
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
       gBars.Layouts = hookTypeAry;
       gBars.IsLocked = true;
-      gBars.Normal = XyzExtensions.Copy(gBars.ReferencePoint);
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.EndPoint = XyzExtensions.Copy(gBars.StartPoint);
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       gBars.Description = positionName;
 
       m_aGeomBars.Add(gBars);
@@ -515,22 +515,22 @@ namespace RebarGenerator
       aEndPt.Append(roundTopPts);
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Active;
-      gBars.ReferencePoint = areaTopPts;
-      gBars.EndPoints = aEndPt;
-      gBars.StartAngle = horifactor;
-      gBars.EndAngle = vertfactor;
-      gBars.Radius = diameterRound;
+      gBars.Side = StateKind.Active;
+      gBars.StartPoint = areaTopPts;
+      gBars.Points = aEndPt;
+      gBars.LeftExtension = horifactor;
+      gBars.RightExtension = vertfactor;
+      gBars.BendRadius = diameterRound;
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
       gBars.Layouts = hookTypeAry;
       gBars.IsLocked = true;
-      gBars.Normal = normal;
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.EndPoint = normal;
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       gBars.Description = positionName;
 
       m_aGeomBars.Add(gBars);
@@ -551,19 +551,19 @@ namespace RebarGenerator
       XYZArray pts = REXGeomUtility.XYZArrayConvert(areaTopPts);
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Done;
-      gBars.ReferencePoint = pts[0];
-      gBars.EndPoints = REXGeomUtility.XYZArrayConvert(roundTopPts);
+      gBars.Side = StateKind.Done;
+      gBars.StartPoint = pts[0];
+      gBars.Points = REXGeomUtility.XYZArrayConvert(roundTopPts);
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
       gBars.Layouts = hookTypeAry;
       gBars.IsLocked = false;
-      gBars.Normal = XyzExtensions.Copy(gBars.ReferencePoint);
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.EndPoint = XyzExtensions.Copy(gBars.StartPoint);
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       gBars.Description = positionName;
 
       m_aGeomAreaBars.Add(gBars);
@@ -580,19 +580,19 @@ namespace RebarGenerator
       XYZArray pts = REXGeomUtility.XYZArrayConvert(areaTopPts);
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Done;
-      gBars.ReferencePoint = pts[0];
-      gBars.EndPoints = REXGeomUtility.XYZArrayConvert(roundTopPts);
+      gBars.Side = StateKind.Done;
+      gBars.StartPoint = pts[0];
+      gBars.Points = REXGeomUtility.XYZArrayConvert(roundTopPts);
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
       gBars.Layouts = hookTypeAry;
       gBars.IsLocked = false;
-      gBars.Normal = REXGeomUtility.XYZArrayConvert(normal)[0];
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.EndPoint = REXGeomUtility.XYZArrayConvert(normal)[0];
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       gBars.Description = positionName;
 
       m_aGeomAreaBars.Add(gBars);
@@ -607,19 +607,19 @@ namespace RebarGenerator
       RebarBend[] hookTypeAry = new RebarBend[1] { barType };
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Done;
-      gBars.ReferencePoint = areaTopPt;
-      gBars.EndPoints = roundTopPts;
+      gBars.Side = StateKind.Done;
+      gBars.StartPoint = areaTopPt;
+      gBars.Points = roundTopPts;
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
       gBars.Layouts = hookTypeAry;
       gBars.IsLocked = false;
-      gBars.Normal = XyzExtensions.Copy(gBars.ReferencePoint);
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.EndPoint = XyzExtensions.Copy(gBars.StartPoint);
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       gBars.Description = positionName;
 
       m_aGeomAreaBars.Add(gBars);
@@ -634,19 +634,19 @@ namespace RebarGenerator
       RebarBend[] hookTypeAry = new RebarBend[1] { barType };
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Done;
-      gBars.ReferencePoint = areaTopPt;
-      gBars.EndPoints = roundTopPts;
+      gBars.Side = StateKind.Done;
+      gBars.StartPoint = areaTopPt;
+      gBars.Points = roundTopPts;
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
       gBars.Layouts = hookTypeAry;
       gBars.IsLocked = false;
-      gBars.Normal = normal;
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.EndPoint = normal;
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       gBars.Description = positionName;
 
       m_aGeomAreaBars.Add(gBars);
@@ -667,13 +667,13 @@ namespace RebarGenerator
         vstoryparams.EndOffset = spcNon;
         vstoryparams.Index = aryNumbers;
 
-        m_aGeomBars[nBarIdx].Host = hostObj;
+        m_aGeomBars[nBarIdx].HostElement = hostObj;
         vstoryparams.Width = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.Width);
         vstoryparams.EndOffset = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.EndOffset);
         vstoryparams.StartOffset = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.StartOffset);
         vstoryparams.Rotation = RebarMaterialHelper.InterfaceAngle(ThisContext, vstoryparams.Rotation);
         vstoryparams.Depth = RebarMaterialHelper.InterfaceAngle(ThisContext, vstoryparams.Depth);
-        vstoryparams.Origin = ConvertPoint(vstoryparams.Origin);
+        vstoryparams.Origin = ConvertAISettingsType(vstoryparams.Origin);
         return CreateBarStoryHori(vstoryparams, m_aGeomBars[nBarIdx]);
       }
       return false;
@@ -697,13 +697,13 @@ namespace RebarGenerator
         vstoryparams.Width = cover_horz;
         vstoryparams.Shape = barOrient;
 
-        m_aGeomBars[nBarIdx].Host = hostObj;
+        m_aGeomBars[nBarIdx].HostElement = hostObj;
         vstoryparams.Width = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.Width);
         vstoryparams.EndOffset = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.EndOffset);
         vstoryparams.StartOffset = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.StartOffset);
         vstoryparams.Rotation = RebarMaterialHelper.InterfaceAngle(ThisContext, vstoryparams.Rotation);
         vstoryparams.Depth = RebarMaterialHelper.InterfaceAngle(ThisContext, vstoryparams.Depth);
-        vstoryparams.Origin = ConvertPoint(vstoryparams.Origin);
+        vstoryparams.Origin = ConvertAISettingsType(vstoryparams.Origin);
         return CreateBarStoryVert(vstoryparams, m_aGeomBars[nBarIdx]);
       }
       return false;
@@ -721,13 +721,13 @@ namespace RebarGenerator
         vstoryparams.Width = cover_horz;
         vstoryparams.Shape = barOrient;
 
-        m_aGeomBars[nBarIdx].Host = hostObj;
+        m_aGeomBars[nBarIdx].HostElement = hostObj;
         vstoryparams.Width = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.Width);
         vstoryparams.EndOffset = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.EndOffset);
         vstoryparams.StartOffset = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.StartOffset);
         vstoryparams.Rotation = RebarMaterialHelper.InterfaceAngle(ThisContext, vstoryparams.Rotation);
         vstoryparams.Depth = RebarMaterialHelper.InterfaceAngle(ThisContext, vstoryparams.Depth);
-        vstoryparams.Origin = ConvertPoint(vstoryparams.Origin);
+        vstoryparams.Origin = ConvertAISettingsType(vstoryparams.Origin);
         return CreateBarStoryVert(vstoryparams, m_aGeomBars[nBarIdx]);
       }
       return false;
@@ -743,13 +743,13 @@ namespace RebarGenerator
         vstoryparams.EndOffset = spcNon;
         vstoryparams.Index = aryNumbers;
 
-        m_aGeomAreaBars[nBarIdx].Host = hostObj;
+        m_aGeomAreaBars[nBarIdx].HostElement = hostObj;
         vstoryparams.Width = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.Width);
         vstoryparams.EndOffset = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.EndOffset);
         vstoryparams.StartOffset = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.StartOffset);
         vstoryparams.Rotation = RebarMaterialHelper.InterfaceAngle(ThisContext, vstoryparams.Rotation);
         vstoryparams.Depth = RebarMaterialHelper.InterfaceAngle(ThisContext, vstoryparams.Depth);
-        vstoryparams.Origin = ConvertPoint(vstoryparams.Origin);
+        vstoryparams.Origin = ConvertAISettingsType(vstoryparams.Origin);
         return CreateBarStoryHori(vstoryparams, m_aGeomAreaBars[nBarIdx]);
       }
       return false;
@@ -769,13 +769,13 @@ namespace RebarGenerator
         vstoryparams.Width = cover_horz;
         vstoryparams.Shape = barOrient;
 
-        m_aGeomAreaBars[nBarIdx].Host = hostObj;
+        m_aGeomAreaBars[nBarIdx].HostElement = hostObj;
         vstoryparams.Width = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.Width);
         vstoryparams.EndOffset = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.EndOffset);
         vstoryparams.StartOffset = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.StartOffset);
         vstoryparams.Rotation = RebarMaterialHelper.InterfaceAngle(ThisContext, vstoryparams.Rotation);
         vstoryparams.Depth = RebarMaterialHelper.InterfaceAngle(ThisContext, vstoryparams.Depth);
-        vstoryparams.Origin = ConvertPoint(vstoryparams.Origin);
+        vstoryparams.Origin = ConvertAISettingsType(vstoryparams.Origin);
         return CreateBarStoryVert(vstoryparams, m_aGeomAreaBars[nBarIdx]);
       }
       return false;
@@ -793,13 +793,13 @@ namespace RebarGenerator
         vstoryparams.Width = cover_horz;
         vstoryparams.Shape = barOrient;
 
-        m_aGeomAreaBars[nBarIdx].Host = hostObj;
+        m_aGeomAreaBars[nBarIdx].HostElement = hostObj;
         vstoryparams.Width = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.Width);
         vstoryparams.EndOffset = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.EndOffset);
         vstoryparams.StartOffset = RebarMaterialHelper.InterfaceSectionChar(ThisContext, vstoryparams.StartOffset);
         vstoryparams.Rotation = RebarMaterialHelper.InterfaceAngle(ThisContext, vstoryparams.Rotation);
         vstoryparams.Depth = RebarMaterialHelper.InterfaceAngle(ThisContext, vstoryparams.Depth);
-        vstoryparams.Origin = ConvertPoint(vstoryparams.Origin);
+        vstoryparams.Origin = ConvertAISettingsType(vstoryparams.Origin);
         return CreateBarStoryVert(vstoryparams, m_aGeomAreaBars[nBarIdx]);
       }
       return false;
@@ -819,18 +819,18 @@ namespace RebarGenerator
       XYZArray pts = REXGeomUtility.XYZArrayConvert(areaTopPts);
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Done;
-      gBars.EndPoints = REXGeomUtility.XYZArrayConvert(roundTopPts);
-      gBars.ReferencePoint = pts[0];
+      gBars.Side = StateKind.Done;
+      gBars.Points = REXGeomUtility.XYZArrayConvert(roundTopPts);
+      gBars.StartPoint = pts[0];
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
-      gBars.Host = hostObj;
+      gBars.HostElement = hostObj;
       gBars.Layouts = hookTypeAry;
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       gBars.Description = positionName;
 
       return CreateBarStoryHori(gBars);
@@ -844,19 +844,19 @@ namespace RebarGenerator
       RebarBend[] hookTypeAry = new RebarBend[1] { barType };
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Done;
-      gBars.EndPoints = roundTopPts;
-      gBars.ReferencePoint = areaTopPt;
+      gBars.Side = StateKind.Done;
+      gBars.Points = roundTopPts;
+      gBars.StartPoint = areaTopPt;
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
-      gBars.Host = hostObj;
+      gBars.HostElement = hostObj;
       gBars.Layouts = hookTypeAry;
       gBars.IsLocked = false;
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       gBars.Description = positionName;
 
       return CreateBarStoryHori(gBars);
@@ -872,20 +872,20 @@ namespace RebarGenerator
       XYZArray pts = REXGeomUtility.XYZArrayConvert(areaTopPts);
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Active;
-      gBars.EndPoints = REXGeomUtility.XYZArrayConvert(roundTopPts);
-      gBars.ReferencePoint = pts[0];
-      gBars.Radius = diameterRound;
+      gBars.Side = StateKind.Active;
+      gBars.Points = REXGeomUtility.XYZArrayConvert(roundTopPts);
+      gBars.StartPoint = pts[0];
+      gBars.BendRadius = diameterRound;
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
-      gBars.Host = hostObj;
+      gBars.HostElement = hostObj;
       gBars.Layouts = hookTypeAry;
       gBars.IsLocked = false;
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       gBars.Description = positionName;
 
       return CreateBarStoryHori(gBars);
@@ -902,20 +902,20 @@ namespace RebarGenerator
       arrayPts.Append(roundTopPts);
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Active;
-      gBars.EndPoints = arrayPts;
-      gBars.ReferencePoint = areaTopPts;
-      gBars.Radius = diameterRound;
+      gBars.Side = StateKind.Active;
+      gBars.Points = arrayPts;
+      gBars.StartPoint = areaTopPts;
+      gBars.BendRadius = diameterRound;
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
-      gBars.Host = hostObj;
+      gBars.HostElement = hostObj;
       gBars.Layouts = hookTypeAry;
       gBars.IsLocked = false;
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       gBars.Description = positionName;
 
       return CreateBarStoryHori(gBars);
@@ -946,22 +946,22 @@ namespace RebarGenerator
       gbarround.StartOffset = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gbarround.StartOffset);
       gbarround.Rotation = RebarMaterialHelper.InterfaceAngle(ThisContext, gbarround.Rotation);
       gbarround.Depth = RebarMaterialHelper.InterfaceAngle(ThisContext, gbarround.Depth);
-      gbarround.Origin = ConvertPoint(gbarround.Origin);
+      gbarround.Origin = ConvertAISettingsType(gbarround.Origin);
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Done;
-      gBars.ReferencePoint = roundbarsPts[0];
-      gBars.EndPoints = REXGeomUtility.XYZArrayConvert(roundTopPts);
+      gBars.Side = StateKind.Done;
+      gBars.StartPoint = roundbarsPts[0];
+      gBars.Points = REXGeomUtility.XYZArrayConvert(roundTopPts);
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
       gBars.Layouts = hookTypeAry;
-      gBars.Host = hostObj;
+      gBars.HostElement = hostObj;
       gBars.IsLocked = false;
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
 
       return CreateBarStoryRound(gbarround, gBars);
     }
@@ -987,21 +987,21 @@ namespace RebarGenerator
       gbarround.StartOffset = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gbarround.StartOffset);
       gbarround.Rotation = RebarMaterialHelper.InterfaceAngle(ThisContext, gbarround.Rotation);
       gbarround.Depth = RebarMaterialHelper.InterfaceAngle(ThisContext, gbarround.Depth);
-      gbarround.Origin = ConvertPoint(gbarround.Origin);
+      gbarround.Origin = ConvertAISettingsType(gbarround.Origin);
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Done;
-      gBars.ReferencePoint = areaTopPts;
-      gBars.EndPoints = aryPts;
+      gBars.Side = StateKind.Done;
+      gBars.StartPoint = areaTopPts;
+      gBars.Points = aryPts;
       gBars.Bars = diameterStirrupAry;
       gBars.HookKinds = hookStateAry;
       gBars.Segments = barUsedAry;
       gBars.Layouts = hookTypeAry;
-      gBars.Host = hostObj;
+      gBars.HostElement = hostObj;
       gBars.IsLocked = false;
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
 
       return CreateBarStoryRound(gbarround, gBars);
     }
@@ -1020,17 +1020,17 @@ namespace RebarGenerator
       XYZArray pts = REXGeomUtility.XYZArrayConvert(normal);
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Done;
-      gBars.ReferencePoint = pts[0];
-      gBars.EndPoints = REXGeomUtility.XYZArrayConvert(roundTopPts);
+      gBars.Side = StateKind.Done;
+      gBars.StartPoint = pts[0];
+      gBars.Points = REXGeomUtility.XYZArrayConvert(roundTopPts);
       gBars.Bars = diameterStirrupAry;
       gBars.Segments = barUsedAry;
       gBars.Layouts = hookTypeAry;
-      gBars.Host = hostObj;
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.HostElement = hostObj;
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       cover_horz = RebarMaterialHelper.InterfaceSectionChar(ThisContext, cover_horz);
       cover_vert = RebarMaterialHelper.InterfaceSectionChar(ThisContext, cover_vert);
 
@@ -1044,17 +1044,17 @@ namespace RebarGenerator
       RebarBend[] hookTypeAry = new RebarBend[2] { barType1, barType2 };
 
       RebarBarData gBars = new RebarBarData();
-      gBars.Kind = StateKind.Done;
-      gBars.ReferencePoint = normal;
-      gBars.EndPoints = roundTopPts;
+      gBars.Side = StateKind.Done;
+      gBars.StartPoint = normal;
+      gBars.Points = roundTopPts;
       gBars.Bars = diameterStirrupAry;
       gBars.Segments = barUsedAry;
       gBars.Layouts = hookTypeAry;
-      gBars.Host = hostObj;
-      gBars.EndAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.EndAngle);
-      gBars.StartAngle = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.StartAngle);
-      gBars.Radius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.Radius);
-      gBars.EndPoints = ConvertPoints(gBars.EndPoints);
+      gBars.HostElement = hostObj;
+      gBars.RightExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.RightExtension);
+      gBars.LeftExtension = RebarMaterialHelper.InterfaceAngle(ThisContext, gBars.LeftExtension);
+      gBars.BendRadius = RebarMaterialHelper.InterfaceSectionChar(ThisContext, gBars.BendRadius);
+      gBars.Points = ConvertAISettingsType(gBars.Points);
       cover_horz = RebarMaterialHelper.InterfaceSectionChar(ThisContext, cover_horz);
       cover_vert = RebarMaterialHelper.InterfaceSectionChar(ThisContext, cover_vert);
 
@@ -1072,7 +1072,7 @@ namespace RebarGenerator
     private bool CreateBarStoryHori(BarSegmentData vstoryParams, RebarBarData barItem)
     {
       CurveArray arcs = new CurveArray();
-      Element hostObj = barItem.Host;
+      Element hostObj = barItem.HostElement;
 
       double lsB = barItem.Segments[0].Diameter;
       double d1 = barItem.Layouts[0].GetBendDiameter();
@@ -1083,15 +1083,15 @@ namespace RebarGenerator
 
       bool lsJ = false;
 
-      if (barItem.Kind == StateKind.Done)
+      if (barItem.Side == StateKind.Done)
       {
-        bool vert_orient = IsVertOrientation(barItem.EndPoints);
+        bool vert_orient = IsVertOrientation(barItem.Points);
 
-        for (int i = 0; i < barItem.EndPoints.Size - 1; i++)
+        for (int i = 0; i < barItem.Points.Size - 1; i++)
         {
           int n = i + 1;
-          XYZ pk = barItem.EndPoints[i];
-          XYZ p0 = barItem.EndPoints[n];
+          XYZ pk = barItem.Points[i];
+          XYZ p0 = barItem.Points[n];
           if (i == 0)
           {
             // The first point is shifted along the segment only when a start hook exists. For a
@@ -1101,20 +1101,20 @@ namespace RebarGenerator
           }
           // The last point is adjusted the same way when an end hook exists. For a bar with one
           // segment, both ends are handled in the same pass.
-          if (i == barItem.EndPoints.Size - 2)
+          if (i == barItem.Points.Size - 2)
           {
             p0 = ExtendEndPoint(p0, pk, barItem.Bars[1], vert_orient ? -lsB : 0.0);
           }
           // Segments whose ends are too close are dropped. Such a segment adds neither a line nor
           // a point to the list sent to the family provider.
-          if (!CheckThePointsTooClose(pk, p0))
+          if (!CheckPtEquality(pk, p0))
           {
             // Both ends are pushed along the normal by the start offset before the line is built.
             // This places the bar inside the host.
-            pk = ResetPointByDistance(barItem.Normal, pk, vstoryParams.StartOffset);
-            p0 = ResetPointByDistance(barItem.Normal, p0, vstoryParams.StartOffset);
+            pk = OffsetPoint(barItem.EndPoint, pk, vstoryParams.StartOffset);
+            p0 = OffsetPoint(barItem.EndPoint, p0, vstoryParams.StartOffset);
 
-            Line l = GeometryFactory.NewLineBound(pk, p0);
+            Line l = mCreApp.NewLineBound(pk, p0);
             arcs.Append(l);
 
             // The point list is built as a polyline. The first kept segment adds both of its ends,
@@ -1136,28 +1136,28 @@ namespace RebarGenerator
         XYZ vertex = new XYZ(1.0, 0.0, 0.0);
         XYZ b0 = new XYZ(0.0, 1.0, 0.0);
 
-        XYZ center = barItem.EndPoints[0];
-        center = ResetPointByDistance(barItem.Normal, center, vstoryParams.StartOffset);
+        XYZ center = barItem.Points[0];
+        center = OffsetPoint(barItem.EndPoint, center, vstoryParams.StartOffset);
         refpt = new REXxyz(center.X * 0.3048, center.Y * 0.3048, center.Z * 0.3048);
 
         double diameter = d1 / 2.0 + lsB;
         double radius = 0.0;
-        double cover = barItem.StartAngle;
-        double horiz_factor = barItem.EndAngle;
+        double cover = barItem.LeftExtension;
+        double horiz_factor = barItem.RightExtension;
         if (cover > horiz_factor)
         {
-          horiz_factor = barItem.StartAngle;
-          cover = barItem.EndAngle;
+          horiz_factor = barItem.LeftExtension;
+          cover = barItem.RightExtension;
         }
 
         // The arc length between the two end angles is converted to meters. For example, a span
         // from 0.5 rad to 2.0 rad on a radius of 1.0 ft gives 1.5 × 1.0 × 0.3048 = 0.4572.
-        dOffset = Math.Abs(horiz_factor - cover) * barItem.Radius * 0.3048;
+        dOffset = Math.Abs(horiz_factor - cover) * barItem.BendRadius * 0.3048;
         // This is the angle taken up by half a bend plus one bar at the radius: 2·asin((d/2)/R).
         // For example, d = 0.2 and R = 1.0 give 2·asin(0.1) ≈ 0.2003 rad. With a zero radius the
         // angle stays 0, which avoids dividing by zero.
-        if (barItem.Radius != 0.0)
-          radius = Math.Asin((diameter / 2.0) / barItem.Radius) * 2.0;
+        if (barItem.BendRadius != 0.0)
+          radius = Math.Asin((diameter / 2.0) / barItem.BendRadius) * 2.0;
 
         // Each end that carries a hook is widened by that angle, so the hook has room on the arc.
         // An end with no hook keeps its original angle.
@@ -1188,9 +1188,9 @@ namespace RebarGenerator
 
         // The arc is built as two halves that meet at alpha. The X and Y unit axes fix the plane
         // of both halves as the global XY plane.
-        Arc arc1 = GeometryFactory.NewArc(center, barItem.Radius, cover, alpha, vertex, b0);
+        Arc arc1 = mCreApp.NewArc(center, barItem.BendRadius, cover, alpha, vertex, b0);
         arcs.Append(arc1);
-        Arc arc2 = GeometryFactory.NewArc(center, barItem.Radius, alpha, horiz_factor, vertex, b0);
+        Arc arc2 = mCreApp.NewArc(center, barItem.BendRadius, alpha, horiz_factor, vertex, b0);
         arcs.Append(arc2);
         // The start hook is set to Outer and the end hook to Inner. These values overwrite what
         // the caller passed for an arc bar.
@@ -1209,9 +1209,9 @@ namespace RebarGenerator
       {
         // The shared description is overwritten with this bar's steel and size before the family
         // lookup. Any later lookup sees these values until they are set again.
-        ContentDBDescription.Steel = barItem.Layouts[0].GetMaterial().GetName();
-        ContentDBDescription.BarSize = barItem.Segments[0].GetValue();
-        REXFamilyType items = RebarFamilyProvider.GetFamily(ContentDBDescription,
+        mREXRebarBarTypeDescription.Steel = barItem.Layouts[0].GetMaterial().GetName();
+        mREXRebarBarTypeDescription.BarSize = barItem.Segments[0].GetValue();
+        REXFamilyType items = mREXFamilyConverter.GetFamily(mREXRebarBarTypeDescription,
                 EElementType.Bar,
                 EMaterial.Rebar,
                 ECategoryType.Reinforcing_Bars);
@@ -1253,13 +1253,13 @@ namespace RebarGenerator
           else
             aEndRebarHookType.Parameters.Angle = EHookAngles.EHA_0;
 
-          REXxyz e332 = new REXxyz(barItem.ReferencePoint.X, barItem.ReferencePoint.Y, barItem.ReferencePoint.Z);
+          REXxyz e332 = new REXxyz(barItem.StartPoint.X, barItem.StartPoint.Y, barItem.StartPoint.Z);
           REXFamilyType_Rebar bar = null;
           if (null != itemType)
           {
-            bar = RebarFamilyProvider.GetRebar(list, e332,
+            bar = mREXFamilyConverter.GetRebar(list, e332,
               itemType, barItem.IsLocked, aStartRebarHookType,
-              aEndRebarHookType, m_strPlanName,
+              aEndRebarHookType, mBarDatabaseNameBasic,
               barItem.Description);
           }
           if (null == bar)
@@ -1269,16 +1269,16 @@ namespace RebarGenerator
           // other side.
           if (bar.Inversed)
           {
-            barItem.ReferencePoint = REXGeomUtility.MultiplyVector(barItem.ReferencePoint, -1.0);
+            barItem.StartPoint = REXGeomUtility.MultiplyVector(barItem.StartPoint, -1.0);
           }
-          rebar = RebarFactory.CreateRebar(bar, hostObj);
+          rebar = mRVTFamilyConverter.CreateRebar(bar, hostObj);
         }
       }
       else
       {
-        ContentDBDescription.Steel = barItem.Layouts[0].GetMaterial().GetName();
-        ContentDBDescription.BarSize = barItem.Segments[0].GetValue();
-        REXFamilyType items = RebarFamilyProvider.GetFamily(ContentDBDescription,
+        mREXRebarBarTypeDescription.Steel = barItem.Layouts[0].GetMaterial().GetName();
+        mREXRebarBarTypeDescription.BarSize = barItem.Segments[0].GetValue();
+        REXFamilyType items = mREXFamilyConverter.GetFamily(mREXRebarBarTypeDescription,
                 EElementType.Bar,
                 EMaterial.Rebar,
                 ECategoryType.Reinforcing_Bars);
@@ -1314,43 +1314,43 @@ namespace RebarGenerator
         else
           aEndRebarHookType.Parameters.Angle = EHookAngles.EHA_0;
 
-        REXxyz e332 = new REXxyz(barItem.ReferencePoint.X, barItem.ReferencePoint.Y, barItem.ReferencePoint.Z);
+        REXxyz e332 = new REXxyz(barItem.StartPoint.X, barItem.StartPoint.Y, barItem.StartPoint.Z);
         REXFamilyType_Rebar bar = null;
         if (null != itemType)
         {
           // The round bar is described by its center in meters, its diameter (2 × radius × 0.3048)
           // and its arc length in meters, dOffset.
-          bar = RebarFamilyProvider.GetRoundRebar(refpt, e332,
-            2.0 * barItem.Radius * 0.3048, dOffset, itemType, barItem.IsLocked,
+          bar = mREXFamilyConverter.GetRoundRebar(refpt, e332,
+            2.0 * barItem.BendRadius * 0.3048, dOffset, itemType, barItem.IsLocked,
             aStartRebarHookType, aEndRebarHookType);
         }
         if (null == bar)
           return false;
         if (bar.Inversed)
         {
-          barItem.ReferencePoint = REXGeomUtility.MultiplyVector(barItem.ReferencePoint, -1.0);
+          barItem.StartPoint = REXGeomUtility.MultiplyVector(barItem.StartPoint, -1.0);
         }
-        rebar = RebarFactory.CreateRebar(bar, hostObj);
+        rebar = mRVTFamilyConverter.CreateRebar(bar, hostObj);
       }
       if (null == rebar)
         return false;
       bool bIsrebarStart = true;
       // The bars are laid out on the normal side only while the reference point still equals the
       // normal, which is the default the Add methods set.
-      if (!REXGeomUtility.CheckTheSamePoint(barItem.ReferencePoint, barItem.Normal))
+      if (!REXGeomUtility.CheckTheSamePoint(barItem.StartPoint, barItem.EndPoint))
         bIsrebarStart = false;
       // Index is used as the bar count and EndOffset as the spacing of the layout.
       SetRebarLayout(rebar, vstoryParams.Index, vstoryParams.EndOffset, bIsrebarStart);
-      m_aCommittedBars.Add(rebar);
+      mRebarList.Add(rebar);
       return true;
     }
 
     private bool CreateBarStoryVert(BarSegmentData vstoryParams, RebarBarData barItem)
     {
-      Element hostObj = barItem.Host;
+      Element hostObj = barItem.HostElement;
       CurveArray arcs = new CurveArray();
 
-      bool vert_orient = IsVertOrientation(barItem.EndPoints);
+      bool vert_orient = IsVertOrientation(barItem.Points);
 
       double lsB = barItem.Segments[0].Diameter;
 
@@ -1371,15 +1371,15 @@ namespace RebarGenerator
       // grows by pos.
       for (int i = 0; i < vstoryParams.Index; i++)
       {
-        XYZ refpt = REXGeomUtility.TransofrmSinglePtFlat2Global(barItem.ReferencePoint, lsk * fnq);
+        XYZ refpt = REXGeomUtility.TransofrmSinglePtFlat2Global(barItem.StartPoint, lsk * fnq);
         arcs.Clear();
         list.Clear();
-        for (int j = 0; j < barItem.EndPoints.Size - 1; j++)
+        for (int j = 0; j < barItem.Points.Size - 1; j++)
         {
           int n = j + 1;
 
-          XYZ pk = XyzExtensions.Copy(barItem.EndPoints[j]);
-          XYZ p0 = XyzExtensions.Copy(barItem.EndPoints[n]);
+          XYZ pk = XyzExtensions.Copy(barItem.Points[j]);
+          XYZ p0 = XyzExtensions.Copy(barItem.Points[n]);
 
           // Each point is moved to the origin, transformed by the offset and then moved back. This
           // applies the transform relative to the given origin rather than the global zero.
@@ -1396,18 +1396,18 @@ namespace RebarGenerator
           {
             pk = ExtendEndPoint(pk, p0, barItem.Bars[0], lsB);
           }
-          if (j == barItem.EndPoints.Size - 2 && !vert_orient)
+          if (j == barItem.Points.Size - 2 && !vert_orient)
           {
             p0 = ExtendEndPoint(p0, pk, barItem.Bars[1], lsB);
           }
-          if (!CheckThePointsTooClose(pk, p0))
+          if (!CheckPtEquality(pk, p0))
           {
             // Coordinates are rounded to 9 decimals, so each copy's points and reference point are
             // passed to the provider at the same precision.
             pk = new XYZ(Math.Round(pk.X, 9), Math.Round(pk.Y, 9), Math.Round(pk.Z, 9));
             p0 = new XYZ(Math.Round(p0.X, 9), Math.Round(p0.Y, 9), Math.Round(p0.Z, 9));
 
-            Line line = GeometryFactory.NewLineBound(pk, p0);
+            Line line = mCreApp.NewLineBound(pk, p0);
             arcs.Append(line);
 
             if (list.Count == 0)
@@ -1426,10 +1426,10 @@ namespace RebarGenerator
 
         // generate bar and set parameters
         Rebar rebar = null;
-        ContentDBDescription.Steel = barItem.Layouts[0].GetMaterial().GetName();
-        ContentDBDescription.BarSize = barItem.Segments[0].GetValue();
+        mREXRebarBarTypeDescription.Steel = barItem.Layouts[0].GetMaterial().GetName();
+        mREXRebarBarTypeDescription.BarSize = barItem.Segments[0].GetValue();
 
-        REXFamilyType items = RebarFamilyProvider.GetFamily(ContentDBDescription,
+        REXFamilyType items = mREXFamilyConverter.GetFamily(mREXRebarBarTypeDescription,
                 EElementType.Bar,
                 EMaterial.Rebar,
                 ECategoryType.Reinforcing_Bars);
@@ -1471,18 +1471,18 @@ namespace RebarGenerator
           REXFamilyType_Rebar bar = null;
           if (null != itemType)
           {
-            bar = RebarFamilyProvider.GetRebar(list, e332,
+            bar = mREXFamilyConverter.GetRebar(list, e332,
               itemType, barItem.IsLocked, aStartRebarHookType,
-              aEndRebarHookType, m_strPlanName);
+              aEndRebarHookType, mBarDatabaseNameBasic);
           }
           if (null == bar)
             return false;
-          rebar = RebarFactory.CreateRebar(bar, hostObj);
+          rebar = mRVTFamilyConverter.CreateRebar(bar, hostObj);
         }
 
         if (null == rebar)
           return false;
-        m_aCommittedBars.Add(rebar);
+        mRebarList.Add(rebar);
         // The shape parameter is reset to 0 after creation.
         REXGeomUtility.SetParameter(rebar, BuiltInParameter.REBAR_SHAPE, 0);
         // The offset is advanced so the next copy lands one step further out.
@@ -1499,7 +1499,7 @@ namespace RebarGenerator
     private bool CreateBarStoryHori(RebarBarData barItem)
     {
       CurveArray arcs = new CurveArray();
-      Element hostObj = barItem.Host;
+      Element hostObj = barItem.HostElement;
       double lsB = barItem.Segments[0].Diameter;
       double d1 = barItem.Layouts[0].GetBendDiameter();
 
@@ -1507,26 +1507,26 @@ namespace RebarGenerator
 
       bool lsJ = false;
 
-      if (barItem.Kind == StateKind.Done)
+      if (barItem.Side == StateKind.Done)
       {
-        bool vert_orient = IsVertOrientation(barItem.EndPoints);
+        bool vert_orient = IsVertOrientation(barItem.Points);
 
-        for (int i = 0; i < barItem.EndPoints.Size - 1; i++)
+        for (int i = 0; i < barItem.Points.Size - 1; i++)
         {
           int n = i + 1;
-          XYZ pk = barItem.EndPoints[i];
-          XYZ p0 = barItem.EndPoints[n];
+          XYZ pk = barItem.Points[i];
+          XYZ p0 = barItem.Points[n];
           if (i == 0)
           {
             pk = ExtendEndPoint(pk, p0, barItem.Bars[0], vert_orient ? -lsB : 0.0);
           }
-          if (i == barItem.EndPoints.Size - 2)
+          if (i == barItem.Points.Size - 2)
           {
             p0 = ExtendEndPoint(p0, pk, barItem.Bars[1], vert_orient ? -lsB : 0.0);
           }
-          if (!CheckThePointsTooClose(pk, p0))
+          if (!CheckPtEquality(pk, p0))
           {
-            Line l = GeometryFactory.NewLineBound(pk, p0);
+            Line l = mCreApp.NewLineBound(pk, p0);
             arcs.Append(l);
 
             if (list.Count == 0)
@@ -1545,22 +1545,22 @@ namespace RebarGenerator
         XYZ vertex = new XYZ(1.0, 0.0, 0.0);
         XYZ b0 = new XYZ(0.0, 1.0, 0.0);
 
-        XYZ center = barItem.EndPoints[0];
+        XYZ center = barItem.Points[0];
 
         double diameter = d1 / 2.0 + lsB;
         double radius = 0.0;
-        double cover = barItem.StartAngle;
-        double horiz_factor = barItem.EndAngle;
+        double cover = barItem.LeftExtension;
+        double horiz_factor = barItem.RightExtension;
         if (cover > horiz_factor)
         {
-          cover = barItem.EndAngle;
-          horiz_factor = barItem.StartAngle;
+          cover = barItem.RightExtension;
+          horiz_factor = barItem.LeftExtension;
         }
 
         // This uses the same widening angle as the spaced variant above: 2·asin((d/2)/R). It stays
         // 0 when the radius is 0.
-        if (barItem.Radius != 0.0)
-          radius = Math.Asin((diameter / 2.0) / barItem.Radius) * 2.0;
+        if (barItem.BendRadius != 0.0)
+          radius = Math.Asin((diameter / 2.0) / barItem.BendRadius) * 2.0;
 
         if (null != barItem.Bars[0])
           cover -= radius;
@@ -1581,9 +1581,9 @@ namespace RebarGenerator
 
         horiz_factor = alpha + (alpha - cover);
 
-        Arc arc = GeometryFactory.NewArc(center, barItem.Radius, cover, alpha, vertex, b0);
+        Arc arc = mCreApp.NewArc(center, barItem.BendRadius, cover, alpha, vertex, b0);
         arcs.Append(arc);
-        arc = GeometryFactory.NewArc(center, barItem.Radius, alpha, horiz_factor, vertex, b0);
+        arc = mCreApp.NewArc(center, barItem.BendRadius, alpha, horiz_factor, vertex, b0);
         arcs.Append(arc);
         barItem.HookKinds[0] = ItemKind.Outer;
         barItem.HookKinds[1] = ItemKind.Inner;
@@ -1595,10 +1595,10 @@ namespace RebarGenerator
       Rebar rebar = null;
       if (!lsJ)
       {
-        ContentDBDescription.Steel = barItem.Layouts[0].GetMaterial().GetName();
-        ContentDBDescription.BarSize = barItem.Segments[0].GetValue();
+        mREXRebarBarTypeDescription.Steel = barItem.Layouts[0].GetMaterial().GetName();
+        mREXRebarBarTypeDescription.BarSize = barItem.Segments[0].GetValue();
 
-        REXFamilyType items = RebarFamilyProvider.GetFamily(ContentDBDescription,
+        REXFamilyType items = mREXFamilyConverter.GetFamily(mREXRebarBarTypeDescription,
                 EElementType.Bar,
                 EMaterial.Rebar,
                 ECategoryType.Reinforcing_Bars);
@@ -1636,25 +1636,25 @@ namespace RebarGenerator
           else
             aEndRebarHookType.Parameters.Angle = EHookAngles.EHA_0;
 
-          REXxyz e332 = new REXxyz(barItem.ReferencePoint.X, barItem.ReferencePoint.Y, barItem.ReferencePoint.Z);
+          REXxyz e332 = new REXxyz(barItem.StartPoint.X, barItem.StartPoint.Y, barItem.StartPoint.Z);
           REXFamilyType_Rebar bar = null;
           if (null != itemType)
           {
-            bar = RebarFamilyProvider.GetRebar(list, e332,
+            bar = mREXFamilyConverter.GetRebar(list, e332,
               itemType, barItem.IsLocked, aStartRebarHookType,
-              aEndRebarHookType, m_strPlanName,
+              aEndRebarHookType, mBarDatabaseNameBasic,
               barItem.Description);
           }
 
           if (null == bar)
             return false;
 
-          rebar = RebarFactory.CreateRebar(bar, hostObj);
+          rebar = mRVTFamilyConverter.CreateRebar(bar, hostObj);
         }
       }
 
       if (null == rebar) return false;
-      m_aCommittedBars.Add(rebar);
+      mRebarList.Add(rebar);
       REXGeomUtility.SetParameter(rebar, BuiltInParameter.REBAR_SHAPE, 0);
 
       return true;
@@ -1682,13 +1682,13 @@ namespace RebarGenerator
         endAngle += 2.0 * Math.PI;
       endAngle += startAngle;
 
-      Arc arc = GeometryFactory.NewArc(center, gbarround.Width, startAngle, endAngle, vertex, b0);
+      Arc arc = mCreApp.NewArc(center, gbarround.Width, startAngle, endAngle, vertex, b0);
       arcs.Append(arc);
 
       Rebar rebar = null;
       if (null == rebar)
         return false;
-      m_aCommittedBars.Add(rebar);
+      mRebarList.Add(rebar);
       REXGeomUtility.SetParameter(rebar, BuiltInParameter.REBAR_SHAPE, 0);
       return true;
     }
@@ -1697,19 +1697,19 @@ namespace RebarGenerator
     /// This creates area reinforcement over a closed outline. Each top and bottom direction is
     /// given spacing, bar type and hook type, or switched off when its bar type is missing.
     /// </summary>
-    private bool CreateAreaReinforcement(RebarBase areaItem, double spacing1, double spacing2, int nDirection)
+    private bool CreateAreaReinforcement(RebarShapes2.RebarBase areaItem, double spacing1, double spacing2, int nDirection)
     {
       CurveArray curves = new CurveArray();
       // The points are treated as a closed loop: the last point connects back to the first. Edges
       // that are too short are skipped.
-      for (int i = 0; i < areaItem.EndPoints.Size; i++)
+      for (int i = 0; i < areaItem.Points.Size; i++)
       {
-        int n = i == areaItem.EndPoints.Size - 1 ? 0 : i + 1;
-        XYZ pk = areaItem.EndPoints[i];
-        XYZ p0 = areaItem.EndPoints[n];
-        if (!CheckThePointsTooClose(pk, p0))
+        int n = i == areaItem.Points.Size - 1 ? 0 : i + 1;
+        XYZ pk = areaItem.Points[i];
+        XYZ p0 = areaItem.Points[n];
+        if (!CheckPtEquality(pk, p0))
         {
-          Line l = GeometryFactory.NewLineBound(pk, p0);
+          Line l = mCreApp.NewLineBound(pk, p0);
           curves.Append(l);
         }
       }
@@ -1718,8 +1718,8 @@ namespace RebarGenerator
       // passed to the area-reinforcement factory.
       XYZ majorDirection = new XYZ(0.9999, 0.0111, 0.0);
       majorDirection = REXGeomUtility.UnitVector(majorDirection);
-      AreaReinforcement areaRein = AreaReinforcementFactory.NewAreaReinforcement(areaItem.Host, curves, majorDirection);
-      m_aCommittedAreaReinforcements.Add(areaRein);
+      AreaReinforcement areaRein = mCreDoc.NewAreaReinforcement(areaItem.HostElement, curves, majorDirection);
+      mRebarFloorList.Add(areaRein);
 
       ElementId hookTypeId = null;
       ElementId barTypeId = null;
@@ -1849,8 +1849,8 @@ namespace RebarGenerator
       stirrup1 = new RebarHook("180", 180, 10.0);
       m_UserFriendlyBarList.Add(stirrup1);
 
-      List<REXFamilyType> items = RebarFamilyProvider.GetFamilies(ContentDBDescription.Directory,
-                                                m_strDatabaseName,
+      List<REXFamilyType> items = mREXFamilyConverter.GetFamilies(mREXRebarBarTypeDescription.Directory,
+                                                mBarDatabaseName,
                                                 ECategoryType.Reinforcing_Bars);
 
       for (int i = 0; i < items.Count; i++)
@@ -1932,16 +1932,16 @@ namespace RebarGenerator
 
       if (m_UserFriendlyBarList.Count == 0)
       {
-        m_aArrayOfEventObjects.Add(new TypedException(ViewKind.HookListEmpty));
+        mErrorList.Add(new TypedException(ViewKind.HookListEmpty));
       }
 
       if (m_BarDescriptionShapeList.Count == 0)
       {
-        m_aArrayOfEventObjects.Add(new TypedException(ViewKind.BarListEmpty));
+        mErrorList.Add(new TypedException(ViewKind.BarListEmpty));
       }
 
       // The method succeeds only when no event object is pending.
-      if (m_aArrayOfEventObjects.Count == 0)
+      if (mErrorList.Count == 0)
       {
         return true;
       }
@@ -1988,13 +1988,13 @@ namespace RebarGenerator
 
     public double GetHookLength(double length, string size, string steel, bool bar)
     {
-      if (null == ContentDBDescription)
+      if (null == mREXRebarBarTypeDescription)
         return 0.0;
 
-      ContentDBDescription.Steel = steel;
-      ContentDBDescription.BarSize = size;
+      mREXRebarBarTypeDescription.Steel = steel;
+      mREXRebarBarTypeDescription.BarSize = size;
 
-      REXFamilyType items = RebarFamilyProvider.GetFamily(ContentDBDescription,
+      REXFamilyType items = mREXFamilyConverter.GetFamily(mREXRebarBarTypeDescription,
               EElementType.Bar,
               EMaterial.Rebar,
               ECategoryType.Reinforcing_Bars);

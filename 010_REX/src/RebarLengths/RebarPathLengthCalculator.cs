@@ -4,8 +4,6 @@ using System.Windows.Forms;
 using System.Drawing;
 using REX.API;
 using REX.Common;
-using REX.Common.Application;
-using REX.Common.Nomenclature;
 namespace RebarLengths
 {
     internal partial class RebarPathLengthCalculator:RebarGenerator.RebarContentGenerator
@@ -366,7 +364,7 @@ namespace RebarLengths
                     // first and last transformed points.
                     double rotStart = REX.Common.Revit.Geometry.REXGeomUtility.AngleAlpha(rvtCenter, xYZArray[0]);
                     double rotEnd = REX.Common.Revit.Geometry.REXGeomUtility.AngleAlpha(rvtCenter, xYZArray[xYZArray.Size - 1]);
-                    array[i] = base.AddArcPaths(rvtCenter, rotStart, rotEnd, radius, normal, rebarBarType, hookStart, hookEnd, barNorm, barShape);
+                    array[i] = base.AddArcXyzPaths(rvtCenter, rotStart, rotEnd, radius, normal, rebarBarType, hookStart, hookEnd, barNorm, barShape);
                 }
             }
             // The group array has one slot per column at the time of the call. The Check methods
@@ -404,7 +402,7 @@ namespace RebarLengths
                     rvtCenter = REX.Common.Revit.Geometry.REXGeomUtility.TransformSinglePt2Global(rvtCenter, rvtTransform);
                     double rotStart = REX.Common.Revit.Geometry.REXGeomUtility.AngleAlpha(rvtCenter, xYZArray[0]);
                     double rotEnd = REX.Common.Revit.Geometry.REXGeomUtility.AngleAlpha(rvtCenter, xYZArray[xYZArray.Size - 1]);
-                    array[j] = base.AddArcPaths(rvtCenter, rotStart, rotEnd, radius, xYZ, rebarBarType, hookStart, hookEnd, barNorm, barShape, xYZ2);
+                    array[j] = base.AddArcXyzPathsWithTail(rvtCenter, rotStart, rotEnd, radius, xYZ, rebarBarType, hookStart, hookEnd, barNorm, barShape, xYZ2);
                 }
             }
             pathRebarGroups.Add(array);
@@ -521,7 +519,7 @@ namespace RebarLengths
                     // The last index comes from the caller's points. The transformed array is
                     // expected to have the same size.
                     double rotEnd = REX.Common.Revit.Geometry.REXGeomUtility.AngleAlpha(rvtCenter, xYZArray[points.Size - 1]);
-                    array[i] = base.AddArcPaths(rvtCenter, rotStart, rotEnd, radius, normal, rebarBarType, hookStart, hookEnd, barNorm, barShape);
+                    array[i] = base.AddArcXyzPaths(rvtCenter, rotStart, rotEnd, radius, normal, rebarBarType, hookStart, hookEnd, barNorm, barShape);
                 }
             }
             pathRebarGroups.Add(array);
@@ -554,7 +552,7 @@ namespace RebarLengths
                     rvtCenter = REX.Common.Revit.Geometry.REXGeomUtility.TransformSinglePt2Global(rvtCenter, rvtTransform);
                     double rotStart = REX.Common.Revit.Geometry.REXGeomUtility.AngleAlpha(rvtCenter, xYZArray[0]);
                     double rotEnd = REX.Common.Revit.Geometry.REXGeomUtility.AngleAlpha(rvtCenter, xYZArray[points.Size - 1]);
-                    array[i] = base.AddArcPaths(rvtCenter, rotStart, rotEnd, radius, normal, rebarBarType, hookStart, hookEnd, barNorm, barShape, val);
+                    array[i] = base.AddArcXyzPathsWithTail(rvtCenter, rotStart, rotEnd, radius, normal, rebarBarType, hookStart, hookEnd, barNorm, barShape, val);
                 }
             }
             pathRebarGroups.Add(array);
@@ -805,12 +803,12 @@ namespace RebarLengths
                     double radius = rEXElementArc.radius;
                     Autodesk.Revit.DB.XYZ centerPoint = REX.Common.Revit.Geometry.REXGeomUtility.TransformSinglePt2Global(rEXElementArc.rvtCenterPoint, rvtTransform);
                     App.Toggles.ToggleState barDir = ((!rEXElementArc.sideOrient) ? App.Toggles.ToggleState.bdInside : App.Toggles.ToggleState.bdOutside);
-                    if (!base.UpdatePathRebarCurve(array[i], familyInst, centerPoint, radius, firstDistance, secondDistance, option, barDir))
+                    if (!base.AddBarSeriesAt(array[i], familyInst, centerPoint, radius, firstDistance, secondDistance, option, barDir))
                     {
                         return false;
                     }
                 }
-                else if (!base.UpdatePathRebar(array[i], familyInst, firstDistance, secondDistance, option))
+                else if (!base.AddBarSeries(array[i], familyInst, firstDistance, secondDistance, option))
                 {
                     return false;
                 }
@@ -883,12 +881,12 @@ namespace RebarLengths
                     double radius = rEXElementArc.radius;
                     Autodesk.Revit.DB.XYZ centerPoint = REX.Common.Revit.Geometry.REXGeomUtility.TransformSinglePt2Global(rEXElementArc.rvtCenterPoint, rvtTransform);
                     App.Toggles.ToggleState barDir = ((!rEXElementArc.sideOrient) ? App.Toggles.ToggleState.bdInside : App.Toggles.ToggleState.bdOutside);
-                    if (!base.UpdatePathRebarCurve(array[i], familyInst, centerPoint, radius, firstDistance, secondDistance, option, barDir))
+                    if (!base.AddBarSeriesAt(array[i], familyInst, centerPoint, radius, firstDistance, secondDistance, option, barDir))
                     {
                         return false;
                     }
                 }
-                else if (!base.UpdatePathRebar(array[i], familyInst, firstDistance, secondDistance, option))
+                else if (!base.AddBarSeries(array[i], familyInst, firstDistance, secondDistance, option))
                 {
                     return false;
                 }
@@ -958,12 +956,12 @@ namespace RebarLengths
                     double radius = rEXElementArc.radius;
                     Autodesk.Revit.DB.XYZ centerPoint = REX.Common.Revit.Geometry.REXGeomUtility.TransformSinglePt2Global(rEXElementArc.rvtCenterPoint, rvtTransform);
                     App.Toggles.ToggleState barDir = ((!rEXElementArc.sideOrient) ? App.Toggles.ToggleState.bdInside : App.Toggles.ToggleState.bdOutside);
-                    if (!base.UpdateSimplePathRebarCurve(array[i], familyInst, centerPoint, radius, firstDistance, secondDistance, option, barDir))
+                    if (!base.AddSimpleBarSeriesAt(array[i], familyInst, centerPoint, radius, firstDistance, secondDistance, option, barDir))
                     {
                         return false;
                     }
                 }
-                else if (!base.UpdateSimplePathRebar(array[i], familyInst, firstDistance, secondDistance, option))
+                else if (!base.AddSimpleBarSeries(array[i], familyInst, firstDistance, secondDistance, option))
                 {
                     return false;
                 }
@@ -1032,12 +1030,12 @@ namespace RebarLengths
                     double radius = rEXElementArc.radius;
                     Autodesk.Revit.DB.XYZ centerPoint = REX.Common.Revit.Geometry.REXGeomUtility.TransformSinglePt2Global(rEXElementArc.rvtCenterPoint, rvtTransform);
                     App.Toggles.ToggleState barDir = ((!rEXElementArc.sideOrient) ? App.Toggles.ToggleState.bdInside : App.Toggles.ToggleState.bdOutside);
-                    if (!base.UpdateSimplePathRebarCurve(array[i], familyInst, centerPoint, radius, firstDistance, secondDistance, option, barDir))
+                    if (!base.AddSimpleBarSeriesAt(array[i], familyInst, centerPoint, radius, firstDistance, secondDistance, option, barDir))
                     {
                         return false;
                     }
                 }
-                else if (!base.UpdateSimplePathRebar(array[i], familyInst, firstDistance, secondDistance, option))
+                else if (!base.AddSimpleBarSeries(array[i], familyInst, firstDistance, secondDistance, option))
                 {
                     return false;
                 }
@@ -1159,14 +1157,14 @@ namespace RebarLengths
                     double endAngle = GetArcEndAngle(element);
                     startAngle = startAngle + ChordAngle(startChord, length);
                     endAngle += ChordAngle(endChord, length);
-                    if (!base.AddArcPathRebar(familyInst, centerPoint, globalNormal, length, startAngle, endAngle, barDir, barType, hookStart, hookEnd, barNorm, barShape))
+                    if (!base.CreateCircularRebar(familyInst, centerPoint, globalNormal, length, startAngle, endAngle, barDir, barType, hookStart, hookEnd, barNorm, barShape))
                     {
                         return false;
                     }
                 }
                 else if (!IsCircular(globalPoints))
                 {
-                    if (!base.AddPathRebarToHost(familyInst, globalPoints, globalNormal, barType, hookStart, hookEnd, barNorm, barShape))
+                    if (!base.CreateRebar(familyInst, globalPoints, globalNormal, barType, hookStart, hookEnd, barNorm, barShape))
                     {
                         return false;
                     }
@@ -1178,7 +1176,7 @@ namespace RebarLengths
                     // The circle's centre is the midpoint of the global bounding box, because the
                     // points here are already transformed.
                     Autodesk.Revit.DB.XYZ rvtCenter = new Autodesk.Revit.DB.XYZ(boundaryBox[0].X + (boundaryBox[1].X - boundaryBox[0].X) / 2.0, boundaryBox[0].Y + (boundaryBox[1].Y - boundaryBox[0].Y) / 2.0, boundaryBox[0].Z + (boundaryBox[1].Z - boundaryBox[0].Z) / 2.0);
-                    if (!base.AddPathRebarToHost(familyInst, rvtCenter, radius2, globalNormal, barType, hookStart, hookEnd, barNorm, barShape))
+                    if (!base.CreateRebar(familyInst, rvtCenter, radius2, globalNormal, barType, hookStart, hookEnd, barNorm, barShape))
                     {
                         return false;
                     }
@@ -1299,14 +1297,14 @@ namespace RebarLengths
                     double endAngle = GetArcEndAngle(element);
                     startAngle = startAngle + ChordAngle(startChord, length);
                     endAngle += ChordAngle(endChord, length);
-                    if (!base.AddArcPathRebar(familyInst, centerPoint, globalNormal, length, startAngle, endAngle, barDir, barType, hookStart, hookEnd, barNorm, barShape))
+                    if (!base.CreateCircularRebar(familyInst, centerPoint, globalNormal, length, startAngle, endAngle, barDir, barType, hookStart, hookEnd, barNorm, barShape))
                     {
                         return false;
                     }
                 }
                 else if (!IsCircular(globalPoints))
                 {
-                    if (!base.AddPathRebarToHost(familyInst, globalPoints, globalNormal, barType, hookStart, hookEnd, barNorm, barShape))
+                    if (!base.CreateRebar(familyInst, globalPoints, globalNormal, barType, hookStart, hookEnd, barNorm, barShape))
                     {
                         return false;
                     }
@@ -1316,7 +1314,7 @@ namespace RebarLengths
                     double radius2 = REX.Common.Revit.Geometry.REXGeomUtility.GetRadius(globalPoints);
                     Autodesk.Revit.DB.XYZArray boundaryBox = REX.Common.Revit.Geometry.REXGeomUtility.GetBoundaryBox(globalPoints);
                     Autodesk.Revit.DB.XYZ rvtCenter = new Autodesk.Revit.DB.XYZ(boundaryBox[0].X + (boundaryBox[1].X - boundaryBox[0].X) / 2.0, boundaryBox[0].Y + (boundaryBox[1].Y - boundaryBox[0].Y) / 2.0, boundaryBox[0].Z + (boundaryBox[1].Z - boundaryBox[0].Z) / 2.0);
-                    if (!base.AddPathRebarToHost(familyInst, rvtCenter, radius2, globalNormal, barType, hookStart, hookEnd, barNorm, barShape))
+                    if (!base.CreateRebar(familyInst, rvtCenter, radius2, globalNormal, barType, hookStart, hookEnd, barNorm, barShape))
                     {
                         return false;
                     }
@@ -1424,7 +1422,7 @@ namespace RebarLengths
                 double radius = REX.Common.Revit.Geometry.REXGeomUtility.GetRadius(globalPoints);
                 Autodesk.Revit.DB.XYZArray boundaryBox = REX.Common.Revit.Geometry.REXGeomUtility.GetBoundaryBox(globalPoints);
                 Autodesk.Revit.DB.XYZ rvtCenter = new Autodesk.Revit.DB.XYZ(boundaryBox[0].X + (boundaryBox[1].X - boundaryBox[0].X) / 2.0, boundaryBox[0].Y + (boundaryBox[1].Y - boundaryBox[0].Y) / 2.0, boundaryBox[0].Z + (boundaryBox[1].Z - boundaryBox[0].Z) / 2.0);
-                if (!base.AddCircularPathRebar(familyInst, rvtCenter, radius, startParameter, endParameter, xYZ, barType, hookStart, hookEnd, barNorm, barShape))
+                if (!base.CreateSpiralRebar(familyInst, rvtCenter, radius, startParameter, endParameter, xYZ, barType, hookStart, hookEnd, barNorm, barShape))
                 {
                     return false;
                 }
@@ -1511,7 +1509,7 @@ namespace RebarLengths
         /// </summary>
         private void RaiseRebarCreated()
         {
-            System.Collections.ObjectModel.ReadOnlyCollection<Autodesk.Revit.DB.Structure.Rebar> rebars = GetCreatedRebars();
+            System.Collections.ObjectModel.ReadOnlyCollection<Autodesk.Revit.DB.Structure.Rebar> rebars = Rebars;
             if (rebars.Count > 0 && rebarCreated != null)
             {
                 rebarCreated(rebars[rebars.Count - 1]);

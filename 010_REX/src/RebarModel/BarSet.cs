@@ -9,7 +9,7 @@ namespace RebarModel
     /// Holds a name, a main bar diameter and an ordered list of bends; equality compares all three,
     /// so order of bends matters.
     /// </summary>
-    internal class BarSet : HookContracts.TextValue
+    internal class BarSet : TextValues.TextValue
     {
         private List<GroupedUnitModel.RebarBend> bars;
         private double diameter;
@@ -149,7 +149,7 @@ namespace RebarModel
 	        {
 		        // Cast to the base so the name is compared with its operator and this operator is
 		        // not called again.
-		        if ((HookContracts.TextValue)a != (HookContracts.TextValue)b)
+		        if ((TextValues.TextValue)a != (TextValues.TextValue)b)
 			        return false;
 
 		        if (System.Math.Abs(a.Diameter()  - b.Diameter() ) > d)

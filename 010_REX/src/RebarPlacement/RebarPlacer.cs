@@ -4,7 +4,7 @@ using System.Collections.Generic;
 using REX.ContentGenerator.Converters;
 using REX.ContentGenerator.Families;
 using REX.ContentGenerator.Geometry;
-using REX.Geometry;
+using REX.Common.Geometry;
 using REX.Reinforcement;
 
 using GeometryModel;

@@ -29,13 +29,13 @@ namespace RebarPlacement2
             data = ((ColumnReinforcement4.ColumnReinforcementExtension)this.HostExtension.ThisExtension).GetExtensionData();
             // Main, extra and added bars are built only when the added-bar set reports true and no
             // extra data is present; the secondary set below is handled on its own check.
-            if (data.AddedBars.e3Jek7rpT() && !data.HasExtraData)
+            if (data.AddedBars.IsEnabled() && !data.HasExtraData)
             {
                 bool hasExtraBars = false;
                 // ClassifyBars fills the main and extra index arrays that SelectBars then uses to
                 // pick bars out of the added-bar list; each index must be valid for that list.
-                ReinforcementColumnDrawing.ColumnSectionDrawer.ClassifyBars(ColumnParams, LleyolL9U.VNZHsSfrl, out MainBars, out act, out mainBarIndices, out extraBarIndices, out hasExtraBars);
-                SelectBars(data.AddedBars.rFgtJ4mV2(), extraBarIndices, mainBarIndices, hasExtraBars, out extraBars, out mainBars);
+                ReinforcementColumnDrawing.ColumnSectionDrawer.ClassifyBars(ColumnParams, columnSection.Nodes, out MainBars, out backUpValues2, out mainBarIndices, out extraBarIndices, out hasExtraBars);
+                SelectBars(data.AddedBars.Bars(), extraBarIndices, mainBarIndices, hasExtraBars, out extraBars, out mainBars);
                 if (mainBars != null)
                 {
                     // A bar with a non-empty Label is placed through the shape library; an empty
@@ -58,55 +58,55 @@ namespace RebarPlacement2
                     }
                     else
                     {
-                        CreateFreeBar(act);
+                        CreateFreeBar(backUpValues2);
                     }
                 }
 
-                if (data.AddedBars.hy().Count > 0)
+                if (data.AddedBars.ExtraBars().Count > 0)
                 {
-                    if (data.AddedBars.hy()[0].Label != "")
+                    if (data.AddedBars.ExtraBars()[0].Label != "")
                     {
-                        PlaceBarSet(data.AddedBars.hy().ToArray());
+                        PlaceBarSet(data.AddedBars.ExtraBars().ToArray());
                     }
                     else
                     {
-                        CreateFreeBar(LleyolL9U.pU9c7rqOh);
+                        CreateFreeBar(columnSection.Edges);
                     }
                 }
 
                 // Stirrups are placed only when each stirrup has a matching zone layout, because
                 // PlaceStirrups pairs the two arrays by index.
-                if (data.AddedBars.VNZHsSfrl().Count > 0 && data.AddedBars.pU9c7rqOh().Count == data.AddedBars.VNZHsSfrl().Count)
+                if (data.AddedBars.Stirrups().Count > 0 && data.AddedBars.Zones().Count == data.AddedBars.Stirrups().Count)
                 {
                     // An empty Mark or "RoundStirrup" has no library shape, so these stirrups are
                     // drawn as grouped geometry instead.
-                    if (data.AddedBars.VNZHsSfrl()[0].Mark != "" && data.AddedBars.VNZHsSfrl()[0].Mark != "RoundStirrup")
+                    if (data.AddedBars.Stirrups()[0].Mark != "" && data.AddedBars.Stirrups()[0].Mark != "RoundStirrup")
                     {
-                        PlaceStirrups(data.AddedBars.VNZHsSfrl().ToArray(), data.AddedBars.pU9c7rqOh().ToArray());
+                        PlaceStirrups(data.AddedBars.Stirrups().ToArray(), data.AddedBars.Zones().ToArray());
                     }
                     else
                     {
-                        CreateBarGroups(LleyolL9U.aql, LleyolL9U.XHLj07iZ2);
+                        CreateBarGroups(columnSection.Parts, columnSection.Cells);
                     }
                 }
             }
 
-            if (data.SecondaryReinf.e3Jek7rpT())
+            if (data.SecondaryReinf.IsEnabled())
             {
-                for (int i = 0; i < data.SecondaryReinf.VNZHsSfrl().Count; i++)
+                for (int i = 0; i < data.SecondaryReinf.Stirrups().Count; i++)
                 {
-                    Stirrups.StirrupShape stirrup = data.SecondaryReinf.VNZHsSfrl()[i];
+                    Stirrups.StirrupShape stirrup = data.SecondaryReinf.Stirrups()[i];
                     // A stirrup whose zone layout is absent or has no zones is placed as a single
                     // stirrup over a nominal 1 mm zone.
-                    if (data.SecondaryReinf.pU9c7rqOh().Count > i && data.SecondaryReinf.pU9c7rqOh()[i].GetZoneCount() > 0)
+                    if (data.SecondaryReinf.Zones().Count > i && data.SecondaryReinf.Zones()[i].GetZoneCount() > 0)
                     {
                         if (stirrup.Mark != "" && stirrup.Mark != "RoundStirrup")
                         {
-                            PlaceZonedStirrup(stirrup, data.SecondaryReinf.pU9c7rqOh()[i]);
+                            PlaceZonedStirrup(stirrup, data.SecondaryReinf.Zones()[i]);
                         }
                         else
                         {
-                            CreateGroupBars(stirrup.dIwqQqY5P(), data.SecondaryReinf.pU9c7rqOh()[i].GetZones());
+                            CreateGroupBars(stirrup.GetGeometryState(), data.SecondaryReinf.Zones()[i].GetZones());
                         }
                     }
                     else if (stirrup.Mark != "" && stirrup.Mark != "RoundStirrup")
@@ -115,11 +115,11 @@ namespace RebarPlacement2
                     }
                     else
                     {
-                        CreateDefaultGroupBars(stirrup.dIwqQqY5P());
+                        CreateDefaultGroupBars(stirrup.GetGeometryState());
                     }
                 }
 
-                if (data.SecondaryReinf.rFgtJ4mV2().Count > 0)
+                if (data.SecondaryReinf.Bars().Count > 0)
                 {
                     List<List<RebarBars.RebarBar>> list;
                     List<int> order;
@@ -139,11 +139,11 @@ namespace RebarPlacement2
                                     {
                                         if (bar.Label != "")
                                         {
-                                            PlaceZonedBar(bar, data.SecondaryReinf.ik()[order[barIndex]]);
+                                            PlaceZonedBar(bar, data.SecondaryReinf.BarZones()[order[barIndex]]);
                                         }
                                         else
                                         {
-                                            CreateSpacedBars(bar.GetShapeData(), data.SecondaryReinf.ik()[order[barIndex]].GetZones());
+                                            CreateSpacedBars(bar.GetShapeData(), data.SecondaryReinf.BarZones()[order[barIndex]].GetZones());
                                         }
 
                                         barIndex++;
@@ -184,18 +184,18 @@ namespace RebarPlacement2
                     }
                     else
                     {
-                        for (int j = 0; j < data.SecondaryReinf.rFgtJ4mV2().Count; j++)
+                        for (int j = 0; j < data.SecondaryReinf.Bars().Count; j++)
                         {
-                            RebarBars.RebarBar bar = data.SecondaryReinf.rFgtJ4mV2()[j];
-                            if (data.SecondaryReinf.ik().Count > j && data.SecondaryReinf.ik()[j].GetZoneCount() > 0)
+                            RebarBars.RebarBar bar = data.SecondaryReinf.Bars()[j];
+                            if (data.SecondaryReinf.BarZones().Count > j && data.SecondaryReinf.BarZones()[j].GetZoneCount() > 0)
                             {
                                 if (bar.Label != "")
                                 {
-                                    PlaceZonedBar(bar, data.SecondaryReinf.ik()[j]);
+                                    PlaceZonedBar(bar, data.SecondaryReinf.BarZones()[j]);
                                 }
                                 else
                                 {
-                                    CreateSpacedBars(bar.GetShapeData(), data.SecondaryReinf.ik()[j].GetZones());
+                                    CreateSpacedBars(bar.GetShapeData(), data.SecondaryReinf.BarZones()[j].GetZones());
                                 }
                             }
                             else if (bar.Label != "")
@@ -222,16 +222,16 @@ namespace RebarPlacement2
         {
             groups = new List<List<RebarBars.RebarBar>>();
             order = new List<int>();
-            if (data.SecondaryReinf.rFgtJ4mV2().Count > 0)
+            if (data.SecondaryReinf.Bars().Count > 0)
             {
                 // Ids start at 0, so a bar is "zoned" only when the zone list is shorter than the
                 // bar list; a bar whose layout has zones but sits within the list keeps id 0 as
                 // well.
-                int[] groupIds = new int[data.SecondaryReinf.rFgtJ4mV2().Count];
+                int[] groupIds = new int[data.SecondaryReinf.Bars().Count];
                 int unzonedCount = 0;
-                for (int i = 0; i < data.SecondaryReinf.rFgtJ4mV2().Count; i++)
+                for (int i = 0; i < data.SecondaryReinf.Bars().Count; i++)
                 {
-                    if (data.SecondaryReinf.ik().Count > i && data.SecondaryReinf.ik()[i].GetZoneCount() == 0)
+                    if (data.SecondaryReinf.BarZones().Count > i && data.SecondaryReinf.BarZones()[i].GetZoneCount() == 0)
                     {
                         groupIds[i] = -1;
                         unzonedCount++;
@@ -249,11 +249,11 @@ namespace RebarPlacement2
                     {
                         changed = false;
                         int firstIndex = -1;
-                        foreach (RebarBars.RebarBar first in data.SecondaryReinf.rFgtJ4mV2())
+                        foreach (RebarBars.RebarBar first in data.SecondaryReinf.Bars())
                         {
                             firstIndex++;
                             int secondIndex = -1;
-                            foreach (RebarBars.RebarBar second in data.SecondaryReinf.rFgtJ4mV2())
+                            foreach (RebarBars.RebarBar second in data.SecondaryReinf.Bars())
                             {
                                 secondIndex++;
                                 // Only bars still at -1 can be absorbed as the second of a pair,
@@ -288,22 +288,22 @@ namespace RebarPlacement2
                     }
 
                     List<RebarBars.RebarBar> zonedBars = new List<RebarBars.RebarBar>();
-                    for (int j = 0; j < data.SecondaryReinf.rFgtJ4mV2().Count; j++)
+                    for (int j = 0; j < data.SecondaryReinf.Bars().Count; j++)
                     {
                         if (groupIds[j] == 0)
                         {
-                            zonedBars.Add(data.SecondaryReinf.rFgtJ4mV2()[j]);
+                            zonedBars.Add(data.SecondaryReinf.Bars()[j]);
                             order.Add(j);
                         }
                     }
 
                     groups.Add(zonedBars);
                     List<RebarBars.RebarBar> singleBars = new List<RebarBars.RebarBar>();
-                    for (int k = 0; k < data.SecondaryReinf.rFgtJ4mV2().Count; k++)
+                    for (int k = 0; k < data.SecondaryReinf.Bars().Count; k++)
                     {
                         if (groupIds[k] == -1)
                         {
-                            singleBars.Add(data.SecondaryReinf.rFgtJ4mV2()[k]);
+                            singleBars.Add(data.SecondaryReinf.Bars()[k]);
                         }
                     }
 
@@ -313,11 +313,11 @@ namespace RebarPlacement2
                     for (int l = 1; l < nextGroupId; l++)
                     {
                         List<RebarBars.RebarBar> group = new List<RebarBars.RebarBar>();
-                        for (int m = 0; m < data.SecondaryReinf.rFgtJ4mV2().Count; m++)
+                        for (int m = 0; m < data.SecondaryReinf.Bars().Count; m++)
                         {
                             if (groupIds[m] == l)
                             {
-                                group.Add(data.SecondaryReinf.rFgtJ4mV2()[m]);
+                                group.Add(data.SecondaryReinf.Bars()[m]);
                             }
                         }
 
@@ -380,7 +380,7 @@ namespace RebarPlacement2
                     item.ShapeIdx = shapeIndex;
                     Rcad.Common.RCADPoint origin = base.RcadSystem.Pref.Convert(BarShapes.BarShapeBuilder.PlacementOrigin(bar), this.UserUnit, this.InternalUnit);
                     Rcad.Common.RCADVector[] axes = BarShapes.BarShapeBuilder.PlacementAxes(bar);
-                    base.ReinforcementModel.dIwqQqY5P().agl(item, origin, axes);
+                    base.ReinforcementModel.GetElementWriter().SetShapeCoordSystem(item, origin, axes);
                     // A distribution index of 0 is stored as -1 on the item.
                     item.DistributionIdx = ((distributionIndex != 0) ? distributionIndex : (-1));
                     base.ApplyBarPosition(item, default(RO3dDataLib.EROReBarPositionType), new int[] { 1 });
@@ -413,7 +413,7 @@ namespace RebarPlacement2
                     new Rcad.Common.RCADVector(0.0, 0.0, 1.0)
                 };
 
-                ReinforcementModel.age().JjK00mZ6F(this.DrawingElement, x.Label, shape.Label, RcadSystem.Pref.Convert(shape.Radius, this.UserUnit, this.InternalUnit), SortedDim, origin, axes, shape.StartIndex, shape.EndIndex, RcadSystem.Pref.Convert(shape.StartAngle, this.UserUnit, this.InternalUnit), RcadSystem.Pref.Convert(shape.EndAngle, this.UserUnit, this.InternalUnit), true, out result);
+                ReinforcementModel.GetRebarWriter().AddParameterBar(this.DrawingElement, x.Label, shape.Label, RcadSystem.Pref.Convert(shape.Radius, this.UserUnit, this.InternalUnit), SortedDim, origin, axes, shape.StartIndex, shape.EndIndex, RcadSystem.Pref.Convert(shape.StartAngle, this.UserUnit, this.InternalUnit), RcadSystem.Pref.Convert(shape.EndAngle, this.UserUnit, this.InternalUnit), true, out result);
                 return result;
             }
             catch
@@ -427,7 +427,7 @@ namespace RebarPlacement2
             try
             {
                 int result = 0;
-                GeometryModel.GeometryState geometry = x.dIwqQqY5P();
+                GeometryModel.GeometryState geometry = x.GetGeometryState();
                 x.GetDimensions(out System.Collections.Generic.SortedList<string, double> SortedDim);
                 int index;
                 for (index = 0; index < SortedDim.Values.Count; index++)
@@ -444,7 +444,7 @@ namespace RebarPlacement2
                 };
 
                 RO3dDataLib.IRO3dReBar value;
-                ReinforcementModel.age().Z45e6j1fu(this.DrawingElement, x.Mark, geometry.Label, RcadSystem.Pref.Convert(geometry.OriginX, this.UserUnit, this.InternalUnit), SortedDim, origin, axes, geometry.StartIndex, geometry.EndIndex, RcadSystem.Pref.Convert(geometry.MinParameter, this.UserUnit, this.InternalUnit), RcadSystem.Pref.Convert(geometry.MaxParameter, this.UserUnit, this.InternalUnit), false, out result, out value);
+                ReinforcementModel.GetRebarWriter().AddParameterBarDetailed(this.DrawingElement, x.Mark, geometry.Label, RcadSystem.Pref.Convert(geometry.OriginX, this.UserUnit, this.InternalUnit), SortedDim, origin, axes, geometry.StartIndex, geometry.EndIndex, RcadSystem.Pref.Convert(geometry.MinParameter, this.UserUnit, this.InternalUnit), RcadSystem.Pref.Convert(geometry.MaxParameter, this.UserUnit, this.InternalUnit), false, out result, out value);
                 // If the call above throws before value is set, the catch returns 0 and the
                 // stirrup type is not applied.
                 value.StirrupType = Ebin;
@@ -475,7 +475,7 @@ namespace RebarPlacement2
                     angles[i] = Rcad.Common.RCADVector.Angle(zz, axis);
                 }
 
-                ReinforcementModel.age().agp(this.DrawingElement, offsets, angles, org, new Rcad.Common.RCADVector(0.0, 0.0, 1.0), out int nDist);
+                ReinforcementModel.GetRebarWriter().AddFreeDistribution(this.DrawingElement, offsets, angles, org, new Rcad.Common.RCADVector(0.0, 0.0, 1.0), out int nDist);
                 return nDist;
             }
             catch
@@ -493,7 +493,7 @@ namespace RebarPlacement2
                 // minus TopDepth; for example a height of 3.0 and a depth of 0.5 give a run of
                 // 2.5.
                 double Length = ColumnHeight - TopDepth;
-                ReinforcementModel.age().w5fH6q1TN(this.DrawingElement, SectionPoints[0], SectionPoints[0] + new Rcad.Common.RCADVector(0.0, 0.0, Length), 0.0, zones, out int DistributionIndex);
+                ReinforcementModel.GetRebarWriter().AddZoneDistribution(this.DrawingElement, SectionPoints[0], SectionPoints[0] + new Rcad.Common.RCADVector(0.0, 0.0, Length), 0.0, zones, out int DistributionIndex);
                 return DistributionIndex;
             }
             catch
@@ -517,7 +517,7 @@ namespace RebarPlacement2
                         item.ShapeIdx = shapeIndex;
                         Rcad.Common.RCADPoint origin = base.RcadSystem.Pref.Convert(BarShapes.BarShapeBuilder.FrameOrigin(stirrups[i]), this.UserUnit, this.InternalUnit);
                         Rcad.Common.RCADVector[] axes = BarShapes.BarShapeBuilder.FrameAxes(stirrups[i]);
-                        base.ReinforcementModel.dIwqQqY5P().agl(item, origin, axes);
+                        base.ReinforcementModel.GetElementWriter().SetShapeCoordSystem(item, origin, axes);
                         item.DistributionIdx = ((distributionIndex != 0) ? distributionIndex : (-1));
                         base.ApplyBarPosition(item, default(RO3dDataLib.EROReBarPositionType), new int[] { 1 });
                     }
@@ -537,8 +537,8 @@ namespace RebarPlacement2
                 int shapeIndex = CreateStirrupShape(stirrup, RO3dDataLib.EROStirrupType.roStirrupOpen);
                 Primitives.ProfilePoint[] slices = ERB.GetZones();
                 Rcad.Common.Reinforcement.RCADDistrZone[] zones = BarZoning.BarZoneHelper.ToDistributionZones(slices, base.RcadSystem, 0.0, this.UserUnit, this.InternalUnit);
-                double[] xYZ = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(stirrup.dIwqQqY5P().PrimaryCurve, 0);
-                double[] p = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(stirrup.dIwqQqY5P().ControlPolygon);
+                double[] xYZ = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(stirrup.GetGeometryState().PrimaryCurve, 0);
+                double[] p = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(stirrup.GetGeometryState().ControlPolygon);
                 // Run length is the first slice's X plus the sum of every slice's Y; for example X
                 // = 0.05 with Y values 0.3 and 0.4 gives 0.75.
                 double length = slices[0].X;
@@ -549,14 +549,14 @@ namespace RebarPlacement2
                 }
 
                 double[] xYZ2 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(xYZ, REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(p, length));
-                ReinforcementModel.age().w5fH6q1TN(this.DrawingElement, new Rcad.Common.RCADPoint(xYZ), new Rcad.Common.RCADPoint(xYZ2), 0.0, zones, out int DistributionIndex);
+                ReinforcementModel.GetRebarWriter().AddZoneDistribution(this.DrawingElement, new Rcad.Common.RCADPoint(xYZ), new Rcad.Common.RCADPoint(xYZ2), 0.0, zones, out int DistributionIndex);
                 if (shapeIndex > 0)
                 {
                     RO3dDataLib.IRO3dReItem item = this.DrawingElement.Reinforcement.Items.Append();
                     item.ShapeIdx = shapeIndex;
                     Rcad.Common.RCADPoint origin = base.RcadSystem.Pref.Convert(BarShapes.BarShapeBuilder.FrameOrigin(stirrup), this.UserUnit, this.InternalUnit);
                     Rcad.Common.RCADVector[] axes = BarShapes.BarShapeBuilder.FrameAxes(stirrup);
-                    base.ReinforcementModel.dIwqQqY5P().agl(item, origin, axes);
+                    base.ReinforcementModel.GetElementWriter().SetShapeCoordSystem(item, origin, axes);
                     item.DistributionIdx = ((DistributionIndex != 0) ? DistributionIndex : (-1));
                     base.ApplyBarPosition(item, default(RO3dDataLib.EROReBarPositionType), new int[] { 1 });
                     return true;
@@ -601,14 +601,14 @@ namespace RebarPlacement2
                 // The start point moves back by the first slice's X, so the distribution begins
                 // ahead of the bar's first point.
                 xYZ = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(xYZ, REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(direction, 0.0 - slices[0].X));
-                ReinforcementModel.age().w5fH6q1TN(this.DrawingElement, new Rcad.Common.RCADPoint(xYZ), new Rcad.Common.RCADPoint(xYZ2), 0.0, zones, out int DistributionIndex);
+                ReinforcementModel.GetRebarWriter().AddZoneDistribution(this.DrawingElement, new Rcad.Common.RCADPoint(xYZ), new Rcad.Common.RCADPoint(xYZ2), 0.0, zones, out int DistributionIndex);
                 if (shapeIndex > 0)
                 {
                     RO3dDataLib.IRO3dReItem item = this.DrawingElement.Reinforcement.Items.Append();
                     item.ShapeIdx = shapeIndex;
                     Rcad.Common.RCADPoint origin = base.RcadSystem.Pref.Convert(BarShapes.BarShapeBuilder.PlacementOrigin(J), this.UserUnit, this.InternalUnit);
                     Rcad.Common.RCADVector[] axes = BarShapes.BarShapeBuilder.PlacementAxes(J);
-                    base.ReinforcementModel.dIwqQqY5P().agl(item, origin, axes);
+                    base.ReinforcementModel.GetElementWriter().SetShapeCoordSystem(item, origin, axes);
                     item.DistributionIdx = ((DistributionIndex != 0) ? DistributionIndex : (-1));
                     base.ApplyBarPosition(item, default(RO3dDataLib.EROReBarPositionType), new int[] { 1 });
                     return true;
@@ -636,7 +636,7 @@ namespace RebarPlacement2
                 item.ShapeIdx = shapeIndex;
                 Rcad.Common.RCADPoint origin = base.RcadSystem.Pref.Convert(BarShapes.BarShapeBuilder.PlacementOrigin(J), this.UserUnit, this.InternalUnit);
                 Rcad.Common.RCADVector[] axes = BarShapes.BarShapeBuilder.PlacementAxes(J);
-                base.ReinforcementModel.dIwqQqY5P().agl(item, origin, axes);
+                base.ReinforcementModel.GetElementWriter().SetShapeCoordSystem(item, origin, axes);
                 // Unlike PlaceBarSet, this builds the distribution only after the shape succeeds,
                 // and passes the bar alone, giving a zero offset and angle.
                 int distributionIndex = CreateBarDistribution(J, new RebarBars.RebarBar[1]

@@ -277,15 +277,15 @@ namespace RebarShapeLoad
                                 for (segment = 0; segment < nCount; segment++)
                                 {
                                     attribute = data.GetAttribute("RBCR_ATT_BOUNDARYSEGMENT", segment);
-                                    if (segment == 0 && StartHook.GetAngle() != 0)
+                                    if (segment == 0 && StartHook.GetX() != 0)
                                     {
                                         // poloměr ohybu na začátku
-                                        attribute.SetDoubleValue("RBCR_PAR_BEND_RADIUS", 0.5 * StartHook.GetBendDiameter() * 1000, -1);
+                                        attribute.SetDoubleValue("RBCR_PAR_BEND_RADIUS", 0.5 * StartHook.GetZ() * 1000, -1);
                                     }
-                                    else if (segment == nCount - 1 && EndHook.GetAngle() != 0)
+                                    else if (segment == nCount - 1 && EndHook.GetX() != 0)
                                     {
                                         // poloměr ohybu na konci
-                                        attribute.SetDoubleValue("RBCR_PAR_BEND_RADIUS", 0.5 * EndHook.GetBendDiameter() * 1000, -1);
+                                        attribute.SetDoubleValue("RBCR_PAR_BEND_RADIUS", 0.5 * EndHook.GetZ() * 1000, -1);
                                     }
                                     else
                                     {
@@ -344,10 +344,10 @@ namespace RebarShapeLoad
                             sh[2].SetZ(sh[2].GetZ() * 1000);
                             attribute.SetPoint3dValue("RBCR_PAR_BOUNDARYSEGMENT_CIRCLETHIRDPOINT", sh[2].ToArray(), -1);
 
-                            if (StartHook.GetAngle() != 0)
+                            if (StartHook.GetX() != 0)
                             {
                                 // poloměr ohybu na začátku
-                                attribute.SetDoubleValue("RBCR_PAR_BEND_RADIUS", 0.5 * StartHook.GetBendDiameter() * 1000, -1);
+                                attribute.SetDoubleValue("RBCR_PAR_BEND_RADIUS", 0.5 * StartHook.GetZ() * 1000, -1);
                             }
                             else
                             {
@@ -385,15 +385,15 @@ namespace RebarShapeLoad
 
                                 attribute.SetPoint3dValue("RBCR_PAR_BOUNDARYSEGMENT_FIRSTPOINT", sh, -1); // prvni bod 
 
-                                if (segment == 0 && StartHook.GetAngle() != 0)
+                                if (segment == 0 && StartHook.GetX() != 0)
                                 {
                                     // poloměr ohybu na začátku
-                                    attribute.SetDoubleValue("RBCR_PAR_BEND_RADIUS", 0.5 * StartHook.GetBendDiameter() * 1000, -1);
+                                    attribute.SetDoubleValue("RBCR_PAR_BEND_RADIUS", 0.5 * StartHook.GetZ() * 1000, -1);
                                 }
-                                else if (segment == PointGroups[p].Count - 1 && EndHook.GetAngle() != 0)
+                                else if (segment == PointGroups[p].Count - 1 && EndHook.GetX() != 0)
                                 {
                                     // poloměr ohybu na konci
-                                    attribute.SetDoubleValue("RBCR_PAR_BEND_RADIUS", 0.5 * EndHook.GetBendDiameter() * 1000, -1);
+                                    attribute.SetDoubleValue("RBCR_PAR_BEND_RADIUS", 0.5 * EndHook.GetZ() * 1000, -1);
                                 }
                                 else
                                 {
@@ -417,10 +417,10 @@ namespace RebarShapeLoad
                         // Hook angles are stored in degrees and passed to the editor in radians,
                         // e.g. 90° / 57.2957795131 = 1.5708; lengths are converted from metres to
                         // millimetres.
-                        attribute.SetDoubleValue("RBCR_PAR_BAR_HOOKA1", StartHook.GetAngle() / RadToDeg, -1);
-                        attribute.SetDoubleValue("RBCR_PAR_BAR_HOOKL1", StartHook.GetLength() * 1000, -1);
-                        attribute.SetDoubleValue("RBCR_PAR_BAR_HOOKA2", EndHook.GetAngle() / RadToDeg, -1);
-                        attribute.SetDoubleValue("RBCR_PAR_BAR_HOOKL2", EndHook.GetLength() * 1000, -1);
+                        attribute.SetDoubleValue("RBCR_PAR_BAR_HOOKA1", StartHook.GetX() / RadToDeg, -1);
+                        attribute.SetDoubleValue("RBCR_PAR_BAR_HOOKL1", StartHook.GetY() * 1000, -1);
+                        attribute.SetDoubleValue("RBCR_PAR_BAR_HOOKA2", EndHook.GetX() / RadToDeg, -1);
+                        attribute.SetDoubleValue("RBCR_PAR_BAR_HOOKL2", EndHook.GetY() * 1000, -1);
 
                         // The editor data is written back to the bar before the refresh and close.
                         // Direction, position, span and steel are set afterwards on the bar object
@@ -615,10 +615,10 @@ namespace RebarShapeLoad
                 SetShapeCode(ROBarAttribute.GetStringValue("RBCR_PAR_CODE", -1));
 
                 ROBarAttribute = ROBarData.GetAttribute("RBCR_ATT_BAR_DEFPARAM", -1);
-                StartHook.SetAngle(ROBarAttribute.GetDoubleValue("RBCR_PAR_BAR_HOOKA1", -1) * RadToDeg);
-                StartHook.SetLength(ROBarAttribute.GetDoubleValue("RBCR_PAR_BAR_HOOKL1", -1) / 1000);
-                EndHook.SetAngle(ROBarAttribute.GetDoubleValue("RBCR_PAR_BAR_HOOKA2", -1) * RadToDeg);
-                EndHook.SetLength(ROBarAttribute.GetDoubleValue("RBCR_PAR_BAR_HOOKL2", -1) / 1000);
+                StartHook.SetX(ROBarAttribute.GetDoubleValue("RBCR_PAR_BAR_HOOKA1", -1) * RadToDeg);
+                StartHook.SetY(ROBarAttribute.GetDoubleValue("RBCR_PAR_BAR_HOOKL1", -1) / 1000);
+                EndHook.SetX(ROBarAttribute.GetDoubleValue("RBCR_PAR_BAR_HOOKA2", -1) * RadToDeg);
+                EndHook.SetY(ROBarAttribute.GetDoubleValue("RBCR_PAR_BAR_HOOKL2", -1) / 1000);
 
                 // Reset so the first nonzero bend radius read below is kept. The value stored is
                 // twice the editor radius, a diameter in metres, e.g. 16 mm becomes 0.032.
@@ -811,7 +811,7 @@ namespace RebarShapeLoad
                         // Moves the start point half a bar diameter further out along the first
                         // segment. Each point must already be in global coordinates for the length
                         // to be in metres, e.g. a 0.2 m segment with a 0.02 m bar becomes 0.21 m.
-                        if (StartHook.GetLength() > 0.001 && i == 1)
+                        if (StartHook.GetY() > 0.001 && i == 1)
                         {
                             double[] x1prvniBod, x12druhyBod, direction;
                             x1prvniBod = shapePoints[0].ToArray();
@@ -830,7 +830,7 @@ namespace RebarShapeLoad
                         }
 
                         // Does the same for the end point along the last segment.
-                        if (EndHook.GetLength() > 0.001 && i == count)
+                        if (EndHook.GetY() > 0.001 && i == count)
                         {
                             double[] x1prvniBod, x12druhyBod, direction;
                             x1prvniBod = shapePoints[i].ToArray();
@@ -868,7 +868,7 @@ namespace RebarShapeLoad
                 // Hook directions are the start and end segments turned 90° in the local XY plane,
                 // with the turn sense set by the sign of the hook angle. Z is kept from the
                 // segment, and the result is converted to global.
-                if (StartHook.GetAngle() > -0.001)
+                if (StartHook.GetX() > -0.001)
                 {
                     startHookDir[0] = -startSegment[1];
                     startHookDir[1] = startSegment[0];
@@ -880,9 +880,9 @@ namespace RebarShapeLoad
                 }
 
                 startHookDir = REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Global(startHookDir, transform);
-                StartHook.SetDirection(new RobotGeometry.RobotPoint(startHookDir[0], startHookDir[1], startHookDir[2]));
+                StartHook.SetOrientation(new RobotGeometry.RobotPoint(startHookDir[0], startHookDir[1], startHookDir[2]));
 
-                if (EndHook.GetAngle() > -0.001)
+                if (EndHook.GetX() > -0.001)
                 {
                     endHookDir[0] = endSegment[1];
                     endHookDir[1] = -endSegment[0];
@@ -894,7 +894,7 @@ namespace RebarShapeLoad
                 }
 
                 endHookDir = REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Global(endHookDir, transform);
-                EndHook.SetDirection(new RobotGeometry.RobotPoint(endHookDir[0], endHookDir[1], endHookDir[2]));
+                EndHook.SetOrientation(new RobotGeometry.RobotPoint(endHookDir[0], endHookDir[1], endHookDir[2]));
 
                 // úklid
                 ROBarAttribute = null;

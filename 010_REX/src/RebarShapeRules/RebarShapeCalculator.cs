@@ -346,40 +346,40 @@ namespace RebarShapeRules
                   // 90.0000000000028, which becomes 90. A bend read as 1.5707963 gives 89.9999984,
                   // which becomes 89 and would then match none of the 90-degree branches in the
                   // shape methods.
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
                 case 102:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
                 case 103:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
@@ -387,22 +387,22 @@ namespace RebarShapeRules
                   // This case, like the others that set only pointGroup and bendRadius, reports no
                   // hook angle, length or direction even though the bar has a bend.
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 105:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 120:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
@@ -411,290 +411,290 @@ namespace RebarShapeRules
                 // also changes the other.
                 case 200:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   // The end hook is always read from the last segment, while the start hook uses
                   // segments 0 and 1. For a two-segment bar, Segments[Count - 1] is Segments[1],
                   // so both hooks read the same bend.
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = startDirection;
                   break;
                 case 201:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 202:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 203:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 220:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 221:
                 case 2210:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 222:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 223:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
                 case 224:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
                 case 233:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 234:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 // The end hook points against the start hook, along the negated normal. reversed
                 // is set to false explicitly here, which gives the same value as its default.
                 case 300:
                   pointGroup = 1;
                   reversed = false;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 326:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 // This case reads only an end hook, plus the start length. startAngle stays 0 and
                 // startDirection stays a zero vector.
                 case 329:
                   pointGroup = 0;
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
-                  startLength = shape.Segments[0].GetLength();
+                  bendRadius = shape.Segments[1].GetZ();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
+                  startLength = shape.Segments[0].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   break;
                 case 330:
                   pointGroup = 3;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 331:
                   pointGroup = 3;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 332:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 333:
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 334:
                   pointGroup = 3;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 335:
                   pointGroup = 4;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 // The start direction is the binormal and the end direction is its negation, so
                 // the two hooks point to opposite sides.
                 case 400:
                   pointGroup = 2;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 420:
                   pointGroup = 2;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 421:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 422:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 426:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 428:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 429:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 430:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 // In the 500-series cases with reversed set to true, the start direction is taken
                 // from the binormal and the end direction from the negated normal. The two hooks
@@ -702,186 +702,186 @@ namespace RebarShapeRules
                 case 500:
                   pointGroup = 2;
                   reversed = true;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 520:
                   pointGroup = 2;
                   reversed = true;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 521:
                   pointGroup = 2;
                   reversed = true;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 522:
                   pointGroup = 2;
                   reversed = true;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 524:
                   pointGroup = 2;
                   reversed = true;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 525:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 526:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 527:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 // Unlike 529, which uses the same directions, this case leaves reversed false. The
                 // two cases differ only in that flag.
                 case 528:
                   pointGroup = 2;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 529:
                   pointGroup = 2;
                   reversed = true;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 533:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  bendRadius = shape.Segments[1].GetZ();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
@@ -889,71 +889,71 @@ namespace RebarShapeRules
                 // outputs the same way.
                 case 534:
                   pointGroup = 0;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 535:
                   pointGroup = 0;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 621:
                   pointGroup = 3;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 624:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
@@ -962,23 +962,23 @@ namespace RebarShapeRules
                 case 720:
                 case 7200:
                   pointGroup = 4;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
@@ -986,48 +986,48 @@ namespace RebarShapeRules
                   break;
                 case 4240:
                   pointGroup = 0;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 4241:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 5340:
                   pointGroup = 0;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 6210:
                 case 6211:
                   pointGroup = 4;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 // Both hooks point along the negated binormal, so they lie on the same side.
                 case 8001:
                 case 8002:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 // Only the radius is read. pointGroup is not assigned, so it stays 0.
                 case 21000:
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 21104:
                 case 21105:
@@ -1035,27 +1035,27 @@ namespace RebarShapeRules
                 case 21221:
                 case 21222:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 21120:
                 case 21220:
                 case 21223:
                 case 21224:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
                 case 22000:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 22104:
                 case 22105:
@@ -1063,21 +1063,21 @@ namespace RebarShapeRules
                 case 22221:
                 case 22222:
                   pointGroup = 3;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 22120:
                 case 22220:
                 case 22223:
                 case 22224:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
@@ -1091,7 +1091,7 @@ namespace RebarShapeRules
                 case 23223:
                 case 23224:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 24104:
                 case 24105:
@@ -1103,7 +1103,7 @@ namespace RebarShapeRules
                 case 24223:
                 case 24224:
                   pointGroup = 3;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 // For the NF, BS and ISO tables, any shape code not listed makes the method return
                 // false. All outputs then keep the zero defaults set at the top, and the
@@ -1122,148 +1122,148 @@ namespace RebarShapeRules
                   break;
                 case 32:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
                 case 33:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 34:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
                 case 35:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   // As in NF code 200, both outputs refer to one array. A caller that flips or
                   // scales endDirection in place also changes startDirection.
                   endDirection = startDirection;
                   break;
                 case 37:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 38:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 39:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
                 // pointGroup is not assigned here, so it stays 0, while the nearby code 430 sets
                 // it to 1.
                 case 43:
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 430:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 52:
                 case 53:
                 case 55:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 60:
                   pointGroup = 2;
                   reversed = true;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 72:
                   pointGroup = 2;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
@@ -1271,172 +1271,172 @@ namespace RebarShapeRules
                 // bar-radius correction after the switch does not apply.
                 case 73:
                   pointGroup = 2;
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   break;
                 case 74:
                   pointGroup = 2;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 81:
                   pointGroup = 1;
                   reversed = false;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   break;
                 case 85:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
                 case 9900:
                   pointGroup = 0;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 9901:
                   pointGroup = 0;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 9910:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 9911:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 9912:
                   pointGroup = 2;
                   reversed = true;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 9913:
                 case 9920:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 9921:
                   pointGroup = 2;
                   reversed = true;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
@@ -1445,46 +1445,46 @@ namespace RebarShapeRules
                 case 9931:
                 case 9932:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 9950:
                 case 9951:
                   pointGroup = 4;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
@@ -1492,10 +1492,10 @@ namespace RebarShapeRules
                 case 9961:
                 case 9962:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 21000:
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 21104:
                 case 21105:
@@ -1503,27 +1503,27 @@ namespace RebarShapeRules
                 case 21221:
                 case 21222:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 21120:
                 case 21220:
                 case 21223:
                 case 21224:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
                 case 22000:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 22104:
                 case 22105:
@@ -1531,21 +1531,21 @@ namespace RebarShapeRules
                 case 22221:
                 case 22222:
                   pointGroup = 3;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 22120:
                 case 22220:
                 case 22223:
                 case 22224:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
@@ -1559,7 +1559,7 @@ namespace RebarShapeRules
                 case 23223:
                 case 23224:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 24104:
                 case 24105:
@@ -1571,7 +1571,7 @@ namespace RebarShapeRules
                 case 24223:
                 case 24224:
                   pointGroup = 3;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 default:
                   return false;
@@ -1584,441 +1584,441 @@ namespace RebarShapeRules
                   break;
                 case 101:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
                 case 104:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 105:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 120:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
                 case 202:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 220:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 221:
                 case 2210:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 222:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 223:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
                 case 224:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
                 case 300:
                   pointGroup = 1;
                   reversed = false;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   break;
                 case 420:
                   pointGroup = 2;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 421:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 422:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 // pointGroup is left at its default of 0. That is the same value NF sets
                 // explicitly for this code.
                 case 4240:
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 4241:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 // Unlike NF code 428, which reads only the radius, the ISO version reads only an
                 // end hook and no radius.
                 case 428:
                   pointGroup = 2;
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 429:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 430:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 500:
                   pointGroup = 2;
                   reversed = true;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 520:
                   pointGroup = 2;
                   reversed = true;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 521:
                   pointGroup = 2;
                   reversed = true;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 522:
                   pointGroup = 2;
                   reversed = true;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 524:
                   pointGroup = 2;
                   reversed = true;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetBinormal().GetX(),
-                    shape.GetBinormal().GetY(),
-                    shape.GetBinormal().GetZ()
+                    shape.ReadDirectionZ().GetX(),
+                    shape.ReadDirectionZ().GetY(),
+                    shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 525:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 526:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 527:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 528:
                   pointGroup = 2;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 529:
                   pointGroup = 2;
                   reversed = true;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 533:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  bendRadius = shape.Segments[1].GetZ();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 534:
                   pointGroup = 0;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 535:
                   pointGroup = 0;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 621:
                   pointGroup = 3;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 // The same code in the NF table reads both hooks. Under ISO it yields only
                 // pointGroup 1 and a radius.
                 case 624:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 720:
                 case 7200:
                   pointGroup = 4;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetNormal().GetX(),
-                    -shape.GetNormal().GetY(),
-                    -shape.GetNormal().GetZ()
+                    -shape.ReadDirectionY().GetX(),
+                    -shape.ReadDirectionY().GetY(),
+                    -shape.ReadDirectionY().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
@@ -2026,38 +2026,38 @@ namespace RebarShapeRules
                   break;
                 case 5340:
                   pointGroup = 0;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 6210:
                 case 6211:
                   pointGroup = 4;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 8001:
                 case 8002:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
-                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetBendAngle() * RadiansToDegrees));
-                  endLength = shape.Segments[shape.Segments.Count - 1].GetLength();
+                  endAngle = (int) ((shape.Segments[shape.Segments.Count - 1].GetX() * RadiansToDegrees));
+                  endLength = shape.Segments[shape.Segments.Count - 1].GetY();
                   endDirection = new double[3]
                   {
-                    -shape.GetBinormal().GetX(),
-                    -shape.GetBinormal().GetY(),
-                    -shape.GetBinormal().GetZ()
+                    -shape.ReadDirectionZ().GetX(),
+                    -shape.ReadDirectionZ().GetY(),
+                    -shape.ReadDirectionZ().GetZ()
                   };
                   endDirection = angleMath.Normalize(endDirection);
                   break;
                 case 21000:
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 21104:
                 case 21105:
@@ -2065,27 +2065,27 @@ namespace RebarShapeRules
                 case 21221:
                 case 21222:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 21120:
                 case 21220:
                 case 21223:
                 case 21224:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
                 case 22000:
                   pointGroup = 2;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 22104:
                 case 22105:
@@ -2093,21 +2093,21 @@ namespace RebarShapeRules
                 case 22221:
                 case 22222:
                   pointGroup = 3;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 22120:
                 case 22220:
                 case 22223:
                 case 22224:
                   pointGroup = 1;
-                  startAngle = (int) ((shape.Segments[1].GetBendAngle() * RadiansToDegrees));
-                  bendRadius = shape.Segments[1].GetBendRadius();
-                  startLength = shape.Segments[0].GetLength();
+                  startAngle = (int) ((shape.Segments[1].GetX() * RadiansToDegrees));
+                  bendRadius = shape.Segments[1].GetZ();
+                  startLength = shape.Segments[0].GetY();
                   startDirection = new double[3]
                   {
-                    shape.GetNormal().GetX(),
-                    shape.GetNormal().GetY(),
-                    shape.GetNormal().GetZ()
+                    shape.ReadDirectionY().GetX(),
+                    shape.ReadDirectionY().GetY(),
+                    shape.ReadDirectionY().GetZ()
                   };
                   startDirection = angleMath.Normalize(startDirection);
                   break;
@@ -2121,7 +2121,7 @@ namespace RebarShapeRules
                 case 23223:
                 case 23224:
                   pointGroup = 1;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 case 24104:
                 case 24105:
@@ -2133,7 +2133,7 @@ namespace RebarShapeRules
                 case 24223:
                 case 24224:
                   pointGroup = 3;
-                  bendRadius = shape.Segments[1].GetBendRadius();
+                  bendRadius = shape.Segments[1].GetZ();
                   break;
                 default:
                   return false;
@@ -2149,7 +2149,7 @@ namespace RebarShapeRules
           // cases that never read a radius keep exactly 0. For example, a segment radius of 0.05
           // with a bar radius of 0.008 gives 0.042.
           if (bendRadius > 0.0)
-            bendRadius = bendRadius - shape.GetBarRadius();
+            bendRadius = bendRadius - shape.GetDiameter() / 2.0;
           // Bend angles may come back signed, but callers get only magnitudes. For example, a bend
           // of -π/2 becomes -90 after the cast and 90 here. Which side a hook turns to is carried
           // by startDirection, not by the angle's sign.

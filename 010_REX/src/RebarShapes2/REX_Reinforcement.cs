@@ -4,13 +4,13 @@ using System.Linq;
 using Autodesk.Revit.UI;
 using Autodesk.Revit.DB;
 using Autodesk.Revit.DB.Structure;
-using REX.Geometry;
+using REX.Common.Geometry;
 using Autodesk.Revit.DB.ExtensibleStorage;
 
 namespace RebarShapes2
 {
 	//異形鉄筋作成及び登録用データ保持クラス
-	class RebarBase
+	internal class RebarBase
 	{
 		public Autodesk.Revit.DB.Element HostElement;       //変更・生成対象Element(Host)
 		public App.States.StateKind Side;
@@ -92,7 +92,7 @@ namespace w57puLBpp8Z7kKECh7Y
 			data.MinParameter = _dblHookStartLen;
 			data.MaxParameter = _dblHookEndLen;
 			data.Scale = _dblCover;
-			data.BendRadius = _dblBend;
+			data.OriginY = _dblBend;
 			data.OriginZ = _dblHookBend;
 			data.IsValid = _blnIsClosed;
 			data.Kind = _Mat;
@@ -172,7 +172,7 @@ namespace w57puLBpp8Z7kKECh7Y
 			data.StartIndex = Src.StartIndex;
 			data.EndIndex = Src.EndIndex;
 			data.Scale = Src.Scale;
-			data.BendRadius = Src.BendRadius;
+			data.OriginY = Src.OriginY;
 			data.OriginZ = Src.OriginZ;
 			data.IsValid = Src.IsValid;
 			data.Kind = Src.Kind;
@@ -239,7 +239,7 @@ namespace w57puLBpp8Z7kKECh7Y
 			data.StartIndex = Source.StartIndex;
 			data.EndIndex = Source.EndIndex;
 			data.Scale = Source.Scale;
-			data.BendRadius = Source.BendRadius;
+			data.OriginY = Source.OriginY;
 			data.OriginZ = Source.OriginZ;
 			data.IsValid = Source.IsValid;
 			data.Kind = Source.Kind;

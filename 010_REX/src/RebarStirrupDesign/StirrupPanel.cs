@@ -132,8 +132,8 @@ namespace RebarStirrupDesign
 				rexComboBox1.TextBoxMode = true;
 				rexComboBox1.Size = new Size(85, 21);
 				ThisExtension.DFM.AddUnitObject((IUnitObject)rexComboBox1.EditBox, REXUnits.EnumUnits.Dimensions_SectionDim, 1);
-				ThisExtension.DFM.SetBaseMaxValue((IUnitObject)rexComboBox1.EditBox, true, loc_Layout.GetMaxStirrupDiameter());
-				ThisExtension.DFM.SetBaseMinValue((IUnitObject)rexComboBox1.EditBox, true, loc_Layout.GetMinStirrupDiameter());
+				ThisExtension.DFM.SetBaseMaxValue((IUnitObject)rexComboBox1.EditBox, true, loc_Layout.GetMaxEdgeDistance());
+				ThisExtension.DFM.SetBaseMinValue((IUnitObject)rexComboBox1.EditBox, true, loc_Layout.GetMinEdgeDistance());
 				((TextBox)rexComboBox1.EditBox).TabIndex = rexComboBox1.TabIndex;
 			}
 			else
@@ -142,8 +142,8 @@ namespace RebarStirrupDesign
 				rexComboBox1.TextBoxMode = false;
 				rexComboBox1.Size = new Size(127, 21);
 				ThisExtension.DFM.AddUnitObject((IUnitObject)rexComboBox1, REXUnits.EnumUnits.Dimensions_SectionDim, 1);
-				ThisExtension.DFM.SetBaseMaxValue((IUnitObject)rexComboBox1, true, loc_Layout.GetMaxStirrupDiameter());
-				ThisExtension.DFM.SetBaseMinValue((IUnitObject)rexComboBox1, true, loc_Layout.GetMinStirrupDiameter());
+				ThisExtension.DFM.SetBaseMaxValue((IUnitObject)rexComboBox1, true, loc_Layout.GetMaxEdgeDistance());
+				ThisExtension.DFM.SetBaseMinValue((IUnitObject)rexComboBox1, true, loc_Layout.GetMinEdgeDistance());
 			}
 			// The stirrup diameter slot gets an edit box that is never placed on the form. This
 			// keeps id 0 registered, so GetDataBase(ItemStirrupDiameter) and the id 0 branch in
@@ -161,47 +161,47 @@ namespace RebarStirrupDesign
 			// These are only the initial layout limits. GetControlBoundaries and
 			// GetUpToBeamControlBoundaries later replace them with maxima derived from the
 			// geometry.
-			pUnitManagerOfExt.SetBaseMaxValue(ItemSpacing, true, loc_Layout.GetSpacingMax());
-			pUnitManagerOfExt.SetBaseMaxValue(ItemZoneSpacing, true, loc_Layout.GetZoneSpacingMax());
-			pUnitManagerOfExt.SetBaseMaxValue(ItemZoneLength, true, loc_Layout.GetZoneLengthMax());
-			pUnitManagerOfExt.SetBaseMaxValue(ItemTieDistance, true, loc_Layout.GetTieDistanceMax());
+			pUnitManagerOfExt.SetBaseMaxValue(ItemSpacing, true, loc_Layout.GetMaxRegularSpacing());
+			pUnitManagerOfExt.SetBaseMaxValue(ItemZoneSpacing, true, loc_Layout.GetMaxDenseSpacing());
+			pUnitManagerOfExt.SetBaseMaxValue(ItemZoneLength, true, loc_Layout.GetMaxDenseZoneLength());
+			pUnitManagerOfExt.SetBaseMaxValue(ItemTieDistance, true, loc_Layout.GetMaxTieOffset());
 
 			//min values
-			if (loc_Layout.GetSpacingMin() < loc_Layout.GetSpacingMax())
+			if (loc_Layout.GetMinRegularSpacing() < loc_Layout.GetMaxRegularSpacing())
 			{
-				pUnitManagerOfExt.SetBaseMinValue(ItemSpacing, true, loc_Layout.GetSpacingMin());
+				pUnitManagerOfExt.SetBaseMinValue(ItemSpacing, true, loc_Layout.GetMinRegularSpacing());
 			}
-			if (loc_Layout.GetZoneSpacingMin() < loc_Layout.GetZoneSpacingMax())
+			if (loc_Layout.GetMinDenseSpacing() < loc_Layout.GetMaxDenseSpacing())
 			{
-				pUnitManagerOfExt.SetBaseMinValue(ItemZoneSpacing, true, loc_Layout.GetZoneSpacingMin());
+				pUnitManagerOfExt.SetBaseMinValue(ItemZoneSpacing, true, loc_Layout.GetMinDenseSpacing());
 			}
-			if (loc_Layout.GetZoneLengthMin() < loc_Layout.GetZoneLengthMax())
+			if (loc_Layout.GetMinDenseZoneLength() < loc_Layout.GetMaxDenseZoneLength())
 			{
-				pUnitManagerOfExt.SetBaseMinValue(ItemZoneLength, true, loc_Layout.GetZoneLengthMin());
+				pUnitManagerOfExt.SetBaseMinValue(ItemZoneLength, true, loc_Layout.GetMinDenseZoneLength());
 			}
-			if (loc_Layout.GetTieDistanceMin() < loc_Layout.GetTieDistanceMax())
+			if (loc_Layout.GetMinTieOffset() < loc_Layout.GetMaxTieOffset())
 			{
-				pUnitManagerOfExt.SetBaseMinValue(ItemTieDistance, true, loc_Layout.GetTieDistanceMin());
+				pUnitManagerOfExt.SetBaseMinValue(ItemTieDistance, true, loc_Layout.GetMinTieOffset());
 			}
 
 			if (isSpiralRC == true)
 			{
-				ThisExtension.DFM.SetDataBase((IUnitObject)rexComboBox1.EditBox, loc_Layout.StirrupDiameter);
+				ThisExtension.DFM.SetDataBase((IUnitObject)rexComboBox1.EditBox, loc_Layout.EdgeDistance);
 			}
 			else
 			{
 				// When FillBarCombo reports false, the stored diameter is written straight into
 				// the combo so the field is not left blank.
-				if (!pControlDataModel.FillBarCombo(rexComboBox1, pControlDataModel.TopBarSet.GetCoverDistances(), loc_Layout.StirrupCover))
+				if (!pControlDataModel.FillBarCombo(rexComboBox1, pControlDataModel.TopBarSet.Areas(), loc_Layout.Cover))
 				{
-					ThisExtension.DFM.SetDataBase((IUnitObject)rexComboBox1, loc_Layout.StirrupDiameter);
+					ThisExtension.DFM.SetDataBase((IUnitObject)rexComboBox1, loc_Layout.EdgeDistance);
 				}
 			}
 
-			pUnitManagerOfExt.SetDataBase(ItemTieDistance, loc_Layout.TieDistance);
-			pUnitManagerOfExt.SetDataBase(ItemSpacing, loc_Layout.Spacing);
-			pUnitManagerOfExt.SetDataBase(ItemZoneSpacing, loc_Layout.ZoneSpacing);
-			pUnitManagerOfExt.SetDataBase(ItemZoneLength, loc_Layout.ZoneLength);
+			pUnitManagerOfExt.SetDataBase(ItemTieDistance, loc_Layout.TieOffset);
+			pUnitManagerOfExt.SetDataBase(ItemSpacing, loc_Layout.RegularSpacing);
+			pUnitManagerOfExt.SetDataBase(ItemZoneSpacing, loc_Layout.DenseSpacing);
+			pUnitManagerOfExt.SetDataBase(ItemZoneLength, loc_Layout.DenseZoneLength);
 			pUnitManagerOfExt.SetDataBase(ItemMiddleLength, Get_SpacingOfRebars());
 			UpdateImageComboBoxSection();
 			// Stored indices outside the combo's item range are ignored, and the previous field
@@ -215,13 +215,13 @@ namespace RebarStirrupDesign
 			{
 				currentStirrupType = loc_Layout.TieCount;
 			}
-			pDiametersOfStirrup = loc_Layout.StartHook;
-			pDNominal_stirrups = loc_Layout.StartHookSpecial;
-			pDiaAnchor_stirrups = loc_Layout.EndHook;
-			pBarExposure_stirrups = loc_Layout.EndHookSpecial;
-			pBarSet = loc_Layout.SelectedBarSet;
-			pBarBend = loc_Layout.SelectedBend;
-			pActualKK1 = loc_Layout.StirrupCover;
+			pDiametersOfStirrup = loc_Layout.FirstStirrupHook;
+			pDNominal_stirrups = loc_Layout.FirstTieHook;
+			pDiaAnchor_stirrups = loc_Layout.SecondStirrupHook;
+			pBarExposure_stirrups = loc_Layout.SecondTieHook;
+			pBarSet = loc_Layout.MainBarSet;
+			pBarBend = loc_Layout.MainBar;
+			pActualKK1 = loc_Layout.Cover;
 			UpdateCombosLongigBarsDiam();
 			// Each selection is guarded on a non-empty list, because setting SelectedIndex on an
 			// empty combo throws.
@@ -265,7 +265,7 @@ namespace RebarStirrupDesign
 				aLayout.TieCount = currentStirrupType;
 				if (isSpiralRC == true)
 				{
-					aLayout.StirrupDiameter = ThisExtension.DFM.GetDataBase((IUnitObject)rexComboBox1.EditBox);
+					aLayout.EdgeDistance = ThisExtension.DFM.GetDataBase((IUnitObject)rexComboBox1.EditBox);
 				}
 				else
 				{
@@ -273,30 +273,30 @@ namespace RebarStirrupDesign
 					// was chosen, the stored value is left unchanged.
 					if (pActualKK1 != null)
 					{
-						aLayout.StirrupDiameter = pActualKK1.Distance;
+						aLayout.EdgeDistance = pActualKK1.Distance;
 					}
 				}
-				aLayout.TieDistance = pUnitManagerOfExt.GetDataBase(ItemTieDistance);
-				aLayout.Spacing = pUnitManagerOfExt.GetDataBase(ItemSpacing);
-				aLayout.ZoneSpacing = pUnitManagerOfExt.GetDataBase(ItemZoneSpacing);
-				aLayout.ZoneLength = pUnitManagerOfExt.GetDataBase(ItemZoneLength);
+				aLayout.TieOffset = pUnitManagerOfExt.GetDataBase(ItemTieDistance);
+				aLayout.RegularSpacing = pUnitManagerOfExt.GetDataBase(ItemSpacing);
+				aLayout.DenseSpacing = pUnitManagerOfExt.GetDataBase(ItemZoneSpacing);
+				aLayout.DenseZoneLength = pUnitManagerOfExt.GetDataBase(ItemZoneLength);
 				aLayout.TieLegKind = (int)GetTieLegCount();
 				aLayout.ArrangementKind = (int)GetArrangementKind();
-				aLayout.SelectedBarSet = pBarSet;
-				aLayout.SelectedBend = pBarBend;
-				aLayout.StartHook = pDiametersOfStirrup;
-				aLayout.StartHookSpecial = pDNominal_stirrups;
-				aLayout.EndHook = pDiaAnchor_stirrups;
-				aLayout.EndHookSpecial = pBarExposure_stirrups;
-				aLayout.BarSetName = pBarSet.GetName();
+				aLayout.MainBarSet = pBarSet;
+				aLayout.MainBar = pBarBend;
+				aLayout.FirstStirrupHook = pDiametersOfStirrup;
+				aLayout.FirstTieHook = pDNominal_stirrups;
+				aLayout.SecondStirrupHook = pDiaAnchor_stirrups;
+				aLayout.SecondTieHook = pBarExposure_stirrups;
+				aLayout.BarSetName = pBarSet.GetValue();
 				aLayout.BendMaterialName = pBarBend.GetMaterial().GetName();
-				aLayout.StartHookName = pDiametersOfStirrup.GetName();
-				aLayout.StartHookSpecialName = pDNominal_stirrups.GetName();
-				aLayout.EndHookName = pDiaAnchor_stirrups.GetName();
-				aLayout.EndHookSpecialName = pBarExposure_stirrups.GetName();
+				aLayout.FirstStirrupName = pDiametersOfStirrup.GetValue();
+				aLayout.FirstTieName = pDNominal_stirrups.GetValue();
+				aLayout.SecondStirrupName = pDiaAnchor_stirrups.GetValue();
+				aLayout.SecondTieName = pBarExposure_stirrups.GetValue();
 				aLayout.UpToBeam = rdoTiesUpToBeam.Checked;
 				aLayout.IsSpiral = chkSpiral.Checked;
-				aLayout.StirrupCover = pActualKK1;
+				aLayout.Cover = pActualKK1;
 				aLayout.CoverIndex = GetCoverIndex();
 				// A cover name is stored only for list-based entries. In spiral mode pActualKK1 is
 				// built with an empty name from typed text.
@@ -304,7 +304,7 @@ namespace RebarStirrupDesign
 				{
 					if (pActualKK1 != null)
 					{
-						aLayout.CoverName = pActualKK1.GetName();
+						aLayout.CoverName = pActualKK1.GetValue();
 					}
 				}
 			}
@@ -359,22 +359,22 @@ namespace RebarStirrupDesign
 
 		int GetDiametersOfStirrupIndex()
 		{
-			return pControlDataModel.TopBarSet.IndexOfHook(pDiametersOfStirrup);
+			return pControlDataModel.TopBarSet.IndexOfPoint(pDiametersOfStirrup);
 		}
 
 		int GetDNominalIndex()
 		{
-			return pControlDataModel.TopBarSet.IndexOfHook(pDNominal_stirrups);
+			return pControlDataModel.TopBarSet.IndexOfPoint(pDNominal_stirrups);
 		}
 
 		int GetDiaAnchorIndex()
 		{
-			return pControlDataModel.TopBarSet.IndexOfHook(pDiaAnchor_stirrups);
+			return pControlDataModel.TopBarSet.IndexOfPoint(pDiaAnchor_stirrups);
 		}
 
 		int GetBarExposureIndex()
 		{
-			return pControlDataModel.TopBarSet.IndexOfHook(pBarExposure_stirrups);
+			return pControlDataModel.TopBarSet.IndexOfPoint(pBarExposure_stirrups);
 		}
 
 		int GetCoverIndex()
@@ -606,7 +606,7 @@ namespace RebarStirrupDesign
                 cmbBarBend.Enabled = false;
                 cmbBarBend.BackColor = System.Drawing.SystemColors.Window;
             }
-            cmbBarDiamFlatlegs.SetUnitRecords(pControlDataModel.TopBarSet.GetBarSets());
+            cmbBarDiamFlatlegs.SetUnitRecords(pControlDataModel.TopBarSet.Sections());
 		}
 
 		void FillSectionCombo()
@@ -674,15 +674,15 @@ namespace RebarStirrupDesign
             // two combos therefore select and write different fields depending on this index.
             if (currentSectionIndex != 3)
             {
-				cmbBarsDiamLongitudi.SetPlainUnitRecords(pControlDataModel.TopBarSet.GetHooks());
-				cmbBarsDiamStirups.SetPlainUnitRecords(pControlDataModel.TopBarSet.GetHooks());
+				cmbBarsDiamLongitudi.SetPlainUnitRecords(pControlDataModel.TopBarSet.Points());
+				cmbBarsDiamStirups.SetPlainUnitRecords(pControlDataModel.TopBarSet.Points());
 			}
 			// If the lists are still empty, including for index 3, they are filled from the same
 			// hook set so the combos always have items.
 			if (cmbBarsDiamLongitudi.Items.Count == 0)
 			{
-				cmbBarsDiamLongitudi.SetPlainUnitRecords(pControlDataModel.TopBarSet.GetHooks());
-				cmbBarsDiamStirups.SetPlainUnitRecords(pControlDataModel.TopBarSet.GetHooks());
+				cmbBarsDiamLongitudi.SetPlainUnitRecords(pControlDataModel.TopBarSet.Points());
+				cmbBarsDiamStirups.SetPlainUnitRecords(pControlDataModel.TopBarSet.Points());
 			}
 			if (currentSectionIndex != 3)
 			{
@@ -1030,7 +1030,7 @@ namespace RebarStirrupDesign
 			// typed value instead.
 			if (isInitializeOk && !rexComboBox1.TextBoxMode && rexComboBox1.SelectedIndex >= 0)
 			{
-				pActualKK1 = pControlDataModel.TopBarSet.GetCoverDistance(rexComboBox1.SelectedIndex);
+				pActualKK1 = pControlDataModel.TopBarSet.GetArea(rexComboBox1.SelectedIndex);
 			}
 		}
 

@@ -968,7 +968,7 @@ namespace ReinforcedColumn
 						// the same material replaces it with the set name.
 						double value = bar.GetShapeData().Diameter * 1000d;
 						record.RowName = value.ToString();
-						string material = bar.GetShapeData().MaterialName;
+						string material = bar.GetShapeData().Label;
 						value = bar.GetShapeData().Diameter;
 						foreach (BarSet barSet in TopBarSet.Sections())
 						{

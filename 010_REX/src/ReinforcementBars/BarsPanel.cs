@@ -558,31 +558,31 @@ namespace ReinforcementBars
 
             ColumnReinforcementData.ColumnBarParams module_options = Rudsection.SectionParams;
 
-            edit_Boxes.FHNcYjMpm(0, uc_Coeff);
-            edit_Boxes.FHNcYjMpm(1, uc_SectionDiam);
-            edit_Boxes.FHNcYjMpm(2, uc_ReinfMain_Diameter);
-            edit_Boxes.FHNcYjMpm(3, uc_L1Val);
-            edit_Boxes.FHNcYjMpm(4, uc_L2Val);
-            edit_Boxes.FHNcYjMpm(5, uc_L3Val);
+            edit_Boxes.AddUnitItem(0, uc_Coeff);
+            edit_Boxes.AddUnitItem(1, uc_SectionDiam);
+            edit_Boxes.AddUnitItem(2, uc_ReinfMain_Diameter);
+            edit_Boxes.AddUnitItem(3, uc_L1Val);
+            edit_Boxes.AddUnitItem(4, uc_L2Val);
+            edit_Boxes.AddUnitItem(5, uc_L3Val);
 
-            edit_Boxes.CDv46qi9Y(0, true, module_options.GetMaxSpacing());
+            edit_Boxes.SetBaseMaxValue(0, true, module_options.GetMaxSpacing());
 
-            edit_Boxes.YgxgxOSFO(0, true, module_options.GetMinCover());
+            edit_Boxes.SetBaseMinValue(0, true, module_options.GetMinCover());
 
-            edit_Boxes.t4rbLjMIX(uc_L1Val, true, module_options.GetHalfHeight());
-            edit_Boxes.G5dWkiRlr(uc_L1Val, true, 0);
+            edit_Boxes.SetBaseMaxValue(uc_L1Val, true, module_options.GetHalfHeight());
+            edit_Boxes.SetBaseMinValue(uc_L1Val, true, 0);
 
-            edit_Boxes.t4rbLjMIX(uc_L2Val, true, module_options.GetHalfHeightCopy());
-            edit_Boxes.G5dWkiRlr(uc_L2Val, true, module_options.SpacingStart);
+            edit_Boxes.SetBaseMaxValue(uc_L2Val, true, module_options.GetHalfHeightCopy());
+            edit_Boxes.SetBaseMinValue(uc_L2Val, true, module_options.SpacingStart);
 
-            edit_Boxes.t4rbLjMIX(uc_L3Val, true, module_options.GetMaxCornerRadius());
-            edit_Boxes.G5dWkiRlr(uc_L3Val, true, 0);
+            edit_Boxes.SetBaseMaxValue(uc_L3Val, true, module_options.GetMaxCornerRadius());
+            edit_Boxes.SetBaseMinValue(uc_L3Val, true, 0);
 
-            edit_Boxes.vf(0, module_options.CoverEnd);
+            edit_Boxes.SetDataBase(0, module_options.CoverEnd);
 
-            edit_Boxes.VSWSZN2iS(uc_L1Val, module_options.SpacingStart);
-            edit_Boxes.VSWSZN2iS(uc_L2Val, module_options.SpacingEnd);
-            edit_Boxes.VSWSZN2iS(uc_L3Val, module_options.SpacingMiddle);
+            edit_Boxes.SetDataBase(uc_L1Val, module_options.SpacingStart);
+            edit_Boxes.SetDataBase(uc_L2Val, module_options.SpacingEnd);
+            edit_Boxes.SetDataBase(uc_L3Val, module_options.SpacingMiddle);
 
             uc_BarMain_Count.Minimum = 2;
             uc_BarShear_Count.Minimum = 2;
@@ -672,10 +672,10 @@ namespace ReinforcementBars
                 section_options.CoverTop = (double)uc_BarShear_Count.Value;
                 section_options.CoverBottom = (double)uc_ReinfShear_StartNumber.Value;
 
-                section_options.CoverEnd = edit_Boxes.goYOMSkIp(0);
-                section_options.SpacingStart = edit_Boxes.JyxeFbpLQ(uc_L1Val);
-                section_options.SpacingEnd = edit_Boxes.JyxeFbpLQ(uc_L2Val);
-                section_options.SpacingMiddle = edit_Boxes.JyxeFbpLQ(uc_L3Val);
+                section_options.CoverEnd = edit_Boxes.GetDataBase(0);
+                section_options.SpacingStart = edit_Boxes.GetDataBase(uc_L1Val);
+                section_options.SpacingEnd = edit_Boxes.GetDataBase(uc_L2Val);
+                section_options.SpacingMiddle = edit_Boxes.GetDataBase(uc_L3Val);
 
                 // These store catalogue positions found by searching the current records in
                 // Rudsection.TopBarSet, not the combo indexes.
@@ -704,14 +704,14 @@ namespace ReinforcementBars
                 section_options.TopDiameter = topDiameter;
                 section_options.BottomDiameter = bottomDiameter;
 
-                section_options.TopBarName = topBarPreset.x1VVe1GpQ();
-                section_options.StirrupName = stirrupPreset.x1VVe1GpQ();
-                section_options.TopDiameterName = topDiameter.x1VVe1GpQ();
-                section_options.LleyolL9U = topBarSelected.GetMaterial().e3Jek7rpT();
-                section_options.BottomDiameterName = bottomDiameter.x1VVe1GpQ();
-                section_options.BottomDiameterSelection = bottomBarSelected.GetMaterial().e3Jek7rpT();
-                section_options.BottomBarName = mountPreset.x1VVe1GpQ();
-                section_options.MountName = tiePreset.x1VVe1GpQ();
+                section_options.TopBarName = topBarPreset.GetValue();
+                section_options.StirrupName = stirrupPreset.GetValue();
+                section_options.TopDiameterName = topDiameter.GetValue();
+                section_options.TopDiameterSelection = topBarSelected.GetMaterial().GetName();
+                section_options.BottomDiameterName = bottomDiameter.GetValue();
+                section_options.BottomDiameterSelection = bottomBarSelected.GetMaterial().GetName();
+                section_options.BottomBarName = mountPreset.GetValue();
+                section_options.MountName = tiePreset.GetValue();
             }
         }
 
@@ -730,38 +730,38 @@ namespace ReinforcementBars
         /// </summary>
         public double ComputeSpacingHeight()
         {
-            return Rudsection.Geometry.Height - edit_Boxes.JyxeFbpLQ(uc_L2Val);
+            return Rudsection.Geometry.Height - edit_Boxes.GetDataBase(uc_L2Val);
         }
 
         // methods returning the catalogue index of the selected records
         private int returnSelectedIndexReinfBar_SettingsReinf_shear_start()
         {
-            return Rudsection.TopBarSet.iq(mountPreset);
+            return Rudsection.TopBarSet.IndexOfPoint(mountPreset);
         }
 
         private int returnSelectedIndexSettingsReinf_shear_end()
         {
-            return Rudsection.TopBarSet.iq(tiePreset);
+            return Rudsection.TopBarSet.IndexOfPoint(tiePreset);
         }
 
         private int returnSelectedIndexReinfBarName()
         {
-            return Rudsection.TopBarSet.iq(topBarPreset);
+            return Rudsection.TopBarSet.IndexOfPoint(topBarPreset);
         }
 
         private int returnSelectedIndexSettingsReinf()
         {
-            return Rudsection.TopBarSet.iq(stirrupPreset);
+            return Rudsection.TopBarSet.IndexOfPoint(stirrupPreset);
         }
 
         private int returnSelectedIndexReinfBarNameShear()
         {
-            return Rudsection.TopBarSet.N3p8yyj92(topDiameter);
+            return Rudsection.TopBarSet.IndexOfSection(topDiameter);
         }
 
         private int returnSelectedIndexReinfBarShear()
         {
-            return Rudsection.TopBarSet.N3p8yyj92(bottomDiameter);
+            return Rudsection.TopBarSet.IndexOfSection(bottomDiameter);
         }
 
         private int returnSelectedIndexReinfBar_SettingsReinf()
@@ -905,7 +905,7 @@ namespace ReinforcementBars
             uc_CMB_ShearDiam.SetPlainUnitRecords(m_col);
             uc_CMB_Bar_Closed_end.SetPlainUnitRecords(m_col);
 
-            System.Collections.ObjectModel.ReadOnlyCollection<BarSet> s_col = Rudsection.TopBarSet.EPNN1aIEp();
+            System.Collections.ObjectModel.ReadOnlyCollection<BarSet> s_col = Rudsection.TopBarSet.Sections();
             uc_Bar_Main.SetUnitRecords(s_col);
             uc_CMB_Bar_Closed_start.SetUnitRecords(s_col);
         }
@@ -947,7 +947,7 @@ namespace ReinforcementBars
                     barCombo.SetGroupedUnitRecords(setcmbbar.Bars());
                 }
 
-                edit_Boxes.vf(boxNumber, barshearlen);
+                edit_Boxes.SetDataBase(boxNumber, barshearlen);
 
                 if ((barSetId != null) && (barCombo.Items.Count > 0))
                     barCombo.SetSelectedRecord(barSetId);

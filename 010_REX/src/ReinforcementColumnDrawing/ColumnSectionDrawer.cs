@@ -251,8 +251,8 @@ namespace ReinforcementColumnDrawing
 			rcadSystem.Pref.Unit.User		=	drawUnit;
 			
 			// The database length and mass units follow the caller's units, not the drawing unit.
-			rcadSystem.Database.GetUnits().LengthUnit	=	_unit;
-			rcadSystem.Database.GetUnits().MassUnit		=	_massunit;
+			rcadSystem.Database.GetBarDatabase().LengthUnit	=	_unit;
+			rcadSystem.Database.GetBarDatabase().MassUnit		=	_massunit;
 
 			InitProgress();
 		}
@@ -269,7 +269,7 @@ namespace ReinforcementColumnDrawing
 			if(drawingData.DrawPulledBars)
 				++oNum;
 			
-			ShowProgress(Strings.Texts.ProgressHeader(), oNum);
+			ShowProgress(REX.DReinfColumn.Resources.Strings.Texts.ProgressHeader(), oNum);
 		}
 
 		/// <summary>
@@ -448,12 +448,12 @@ namespace ReinforcementColumnDrawing
 				// from the position with suffix "C" and registers the element under the position.
 				if(isProfessional)
 				{
-					oldname =	rcadSystem.Tool.ElementManager.UniqueElementName(oldname);
+					oldname =	rcadSystem.Tool.steelDraw.UniqueElementName(oldname);
 					name =		oldname;
 				}
 				else if(isGenerator)
 				{
-					oldname =	rcadSystem.Tool.ElementManager.UniqueElementNameWithSuffix(pos, "C");
+					oldname =	rcadSystem.Tool.steelDraw.UniqueElementNameWithSuffix(pos, "C");
 					name =		oldname;
 				}
 			}
@@ -661,7 +661,7 @@ namespace ReinforcementColumnDrawing
 			double offs =					rcadSystem.Tool.OnScreenLen(5);
 
 			pts =							new RCADPointArray();
-			dBnd =							rcadSystem.Tool.Boundary(rcadSystem.Trash.GetLayerEntities(LayerNames.ViewLayer));
+			dBnd =							rcadSystem.Tool.Boundary(rcadSystem.Trash.GetIdsByName(LayerNames.ViewLayer));
 
 			RCADPoint pt =					new RCADPoint(viewEntity.GetBoundary().Min);
 			pt.AddVal(0.5 * viewEntity.GetWidth(), -offs, 0);
@@ -677,7 +677,7 @@ namespace ReinforcementColumnDrawing
 			DrawAxis(pts, drawingData.AxisVertical, LayerNames.ViewLayer);
 			
 			pts =							new RCADPointArray();
-			dBnd =							rcadSystem.Tool.Boundary(rcadSystem.Trash.GetLayerEntities(LayerNames.SectionLayer));
+			dBnd =							rcadSystem.Tool.Boundary(rcadSystem.Trash.GetIdsByName(LayerNames.SectionLayer));
 
 			pt =							new RCADPoint(sectionEntity.GetBoundary().Min);
 			pt.AddVal(0.5 * sectionEntity.GetWidth(), -offs, 0);
@@ -742,7 +742,7 @@ namespace ReinforcementColumnDrawing
 			// The table height is top level minus bottom level, without the offsets.
 			tableColumns[0].ColumnHeight =				tableColumns[0].LevelTop - tableColumns[0].LevelBottom;
 			
-			RCADBoundary dBnd =						rcadSystem.Tool.Boundary(rcadSystem.Trash.GetLayerEntities(LayerNames.ViewLayer));
+			RCADBoundary dBnd =						rcadSystem.Tool.Boundary(rcadSystem.Trash.GetIdsByName(LayerNames.ViewLayer));
 
 			RCADSymbolLevel lev =					rcadSystem.Rcad.Level(pars, LayerNames.ViewLayer);
 			long id =								lev.Draw();
@@ -771,7 +771,7 @@ namespace ReinforcementColumnDrawing
 			pars.Add("PULLSIDE", ESide.LEFT);
 			pars.Add("DISTANCE", _offset);
 
-			RCADBoundary dBnd =						rcadSystem.Tool.Boundary(rcadSystem.Trash.GetLayerEntities(LayerNames.ViewLayer));
+			RCADBoundary dBnd =						rcadSystem.Tool.Boundary(rcadSystem.Trash.GetIdsByName(LayerNames.ViewLayer));
 
 			pars.Add("BORDER", dBnd);
 			pars.Add("HAVENUMBER", true);
@@ -827,7 +827,7 @@ namespace ReinforcementColumnDrawing
 			SortedList pars =					new SortedList();
 			int i;
 
-			RCADBoundary dBnd =						rcadSystem.Tool.Boundary(rcadSystem.Trash.GetLayerEntities(LayerNames.SectionLayer));
+			RCADBoundary dBnd =						rcadSystem.Tool.Boundary(rcadSystem.Trash.GetIdsByName(LayerNames.SectionLayer));
 			
 			RCADRnfPullBar[] pull =					new RCADRnfPullBar[stirrups.Length];
 			
@@ -907,17 +907,17 @@ namespace ReinforcementColumnDrawing
 				pars =			new SortedList();
 				
 				// SteelIndex selects the bar catalogue entry, whose diameter is always in mm.
-				int iSteel =				reinforcement.Parts[i].SteelIndex;
+				int iSteel =				reinforcement.Parts[i].Kind;
 				
 				double dInnDiam =			rcadSystem.Pref.Convert(barParams[iSteel].Diameter, EUnit.MM, drawUnit);
 				pars.Add("DIAMETER", dInnDiam);
 				
-				double dCover =				rcadSystem.Pref.Convert(reinforcement.Parts[i].Cover, sourceUnit, drawUnit);
+				double dCover =				rcadSystem.Pref.Convert(reinforcement.Parts[i].Scale, sourceUnit, drawUnit);
 				pars.Add("COVER", dCover);
 				
 				pars.Add("STEEL", barParams[iSteel].Steel);
 				
-				pars.Add("HOOKANGLES", new int[2]{reinforcement.Parts[i].StartHookAngle, reinforcement.Parts[i].EndHookAngle});
+				pars.Add("HOOKANGLES", new int[2]{reinforcement.Parts[i].StartIndex, reinforcement.Parts[i].EndIndex});
 				
 				RCADPointArray pts;
 				RCADPoint pt;
@@ -953,7 +953,7 @@ namespace ReinforcementColumnDrawing
 					
 					case REXSectionType.RECTANGLE:
 					{
-						pts =			new RCADPointArray(rcadSystem.Pref.Convert(reinforcement.Parts[i].Points, sourceUnit, drawUnit));
+						pts =			new RCADPointArray(rcadSystem.Pref.Convert(reinforcement.Parts[i].SecondaryCurve, sourceUnit, drawUnit));
 						pts.Z =			0;
 						pars.Add("POINTS", pts);
 						pars.Add("ISCLOSED", false);
@@ -966,7 +966,7 @@ namespace ReinforcementColumnDrawing
 					
 					case REXSectionType.FLANGE:
 					{
-						pts =				new RCADPointArray(rcadSystem.Pref.Convert(reinforcement.Parts[i].Points, sourceUnit, drawUnit));
+						pts =				new RCADPointArray(rcadSystem.Pref.Convert(reinforcement.Parts[i].SecondaryCurve, sourceUnit, drawUnit));
 						pts.Z =				0;
 						pars.Add("POINTS", pts);
 						pars.Add("ISCLOSED", true);
@@ -977,7 +977,7 @@ namespace ReinforcementColumnDrawing
 					
 					case REXSectionType.X_SHAPE:
 					{
-						pts =				new RCADPointArray(rcadSystem.Pref.Convert(reinforcement.Parts[i].Points, sourceUnit, drawUnit));
+						pts =				new RCADPointArray(rcadSystem.Pref.Convert(reinforcement.Parts[i].SecondaryCurve, sourceUnit, drawUnit));
 						pts.Z =				0;
 						pars.Add("POINTS", pts);
 						pars.Add("ISCLOSED", true);
@@ -1374,7 +1374,7 @@ namespace ReinforcementColumnDrawing
 					RCADPoint pt =							new RCADPoint(stirrups[i].GetBoundary().Min);
 					// The rectangular boundary starts one cover to the left of the stirrup, at the
 					// bottom of the view, and spans the view height.
-					pt.AddVal(-rcadSystem.Pref.Convert(reinforcement.Parts[i].Cover, sourceUnit, drawUnit), viewEntity.GetBoundary().Min.Y - pt.Y, 0);
+					pt.AddVal(-rcadSystem.Pref.Convert(reinforcement.Parts[i].Scale, sourceUnit, drawUnit), viewEntity.GetBoundary().Min.Y - pt.Y, 0);
 					
 					pts.Add(new RCADPoint(pt));
 					
@@ -1414,7 +1414,7 @@ namespace ReinforcementColumnDrawing
 			SortedList pars =						new SortedList();
 			RCADVector vec;
 			
-			RCADBoundary sectBnd =						rcadSystem.Tool.Boundary(rcadSystem.Trash.GetLayerEntities(LayerNames.SectionLayer));
+			RCADBoundary sectBnd =						rcadSystem.Tool.Boundary(rcadSystem.Trash.GetIdsByName(LayerNames.SectionLayer));
 			
 			pars =								new SortedList();
 			vec =								new RCADVector(
@@ -1452,7 +1452,7 @@ namespace ReinforcementColumnDrawing
 			
 			pars.Clear();
 			
-			sectBnd =							rcadSystem.Tool.Boundary(rcadSystem.Trash.GetLayerEntities(LayerNames.ViewLayer));
+			sectBnd =							rcadSystem.Tool.Boundary(rcadSystem.Trash.GetIdsByName(LayerNames.ViewLayer));
 																	
 			vec =								new RCADVector(
 													new RCADPoint(sectBnd.Max.X,
@@ -1500,7 +1500,7 @@ namespace ReinforcementColumnDrawing
 			if(column.SectionType != REXSectionType.CIRCLE)
 			{
 				SortedList pars =			new SortedList();
-				RCADBoundary dBnd =				rcadSystem.Tool.Boundary(rcadSystem.Trash.GetLayerEntities(LayerNames.SectionLayer));
+				RCADBoundary dBnd =				rcadSystem.Tool.Boundary(rcadSystem.Trash.GetIdsByName(LayerNames.SectionLayer));
 				
 				RCADVector vec =					new RCADVector(
 													new RCADPoint(sectionEntity.GetBoundary().Min.X,
@@ -1551,7 +1551,7 @@ namespace ReinforcementColumnDrawing
 			SortedList pars =		new SortedList();
 			// The section limits use the section layer extent, but the lower limits use the
 			// section outline.
-			RCADBoundary dBnd =			rcadSystem.Tool.Boundary(rcadSystem.Trash.GetLayerEntities(LayerNames.SectionLayer));
+			RCADBoundary dBnd =			rcadSystem.Tool.Boundary(rcadSystem.Trash.GetIdsByName(LayerNames.SectionLayer));
 
 			pars.Add("SCALE", rcadSystem.Pref.Scale);
 			pars.Add("TABLETSPACING", rcadSystem.Tool.OnScreenLen(2.5));
@@ -1570,7 +1570,7 @@ namespace ReinforcementColumnDrawing
 			// Initialising graphics data outputter for [VIEW] area
 			pars.Clear();
 			
-			dBnd =					rcadSystem.Tool.Boundary(rcadSystem.Trash.GetLayerEntities(LayerNames.ViewLayer));
+			dBnd =					rcadSystem.Tool.Boundary(rcadSystem.Trash.GetIdsByName(LayerNames.ViewLayer));
 			
 			pars.Add("SCALE", rcadSystem.Pref.Scale);
 			pars.Add("TABLETSPACING", rcadSystem.Tool.OnScreenLen(2.5));
@@ -1896,7 +1896,7 @@ namespace ReinforcementColumnDrawing
 		{
 			SortedList pars =				new SortedList();
 			
-			RCADPoint pt =					rcadSystem.Tool.Boundary(rcadSystem.Trash.GetLayerEntities(LayerNames.ViewLayer)).Max
+			RCADPoint pt =					rcadSystem.Tool.Boundary(rcadSystem.Trash.GetIdsByName(LayerNames.ViewLayer)).Max
 												+ new RCADPoint(wide, 0, 0);
 			
 			pars.Add("POINT", pt);
@@ -1966,7 +1966,7 @@ namespace ReinforcementColumnDrawing
 					tems.Add(drawingData.ElementQuantity.ToString());
 			}
 
-			RCADBoundary dBnd =						rcadSystem.Tool.Boundary(rcadSystem.Trash.GetLayerEntities(LayerNames.ViewLayer));
+			RCADBoundary dBnd =						rcadSystem.Tool.Boundary(rcadSystem.Trash.GetIdsByName(LayerNames.ViewLayer));
 			
 			RCADPoint pt =							new RCADPoint(
 															viewEntity.GetBoundary().Min.X
@@ -1988,9 +1988,9 @@ namespace ReinforcementColumnDrawing
 
 		private void ArrangeLayers(double wide)
 		{
-			RCADBoundary viewBnd =					rcadSystem.Tool.Boundary(rcadSystem.Trash.GetLayerEntities(LayerNames.ViewLayer));
+			RCADBoundary viewBnd =					rcadSystem.Tool.Boundary(rcadSystem.Trash.GetIdsByName(LayerNames.ViewLayer));
 
-			long[] tabId =				rcadSystem.Trash.GetLayerEntities(LayerNames.TableLayer);
+			long[] tabId =				rcadSystem.Trash.GetIdsByName(LayerNames.TableLayer);
 			RCADBoundary tabBnd =			rcadSystem.Tool.Boundary(tabId);
 			
 			// The table moves right of the view by the wide gap. With a sidebar, the sidebar is
@@ -2003,7 +2003,7 @@ namespace ReinforcementColumnDrawing
 
 			if(hasOtherBars)
 			{
-				long[] sideIds =				rcadSystem.Trash.GetLayerEntities(LayerNames.SidebarLayer);
+				long[] sideIds =				rcadSystem.Trash.GetIdsByName(LayerNames.SidebarLayer);
 				
 				if(sideIds.Length > 0)
 				{
@@ -2027,7 +2027,7 @@ namespace ReinforcementColumnDrawing
 			
 			rcadSystem.Tool.MoveObject(tabId, vec);
 			
-			long[] secId =				rcadSystem.Trash.GetLayerEntities(LayerNames.SectionLayer);
+			long[] secId =				rcadSystem.Trash.GetIdsByName(LayerNames.SectionLayer);
 			RCADBoundary secBnd =			rcadSystem.Tool.Boundary(secId);
 			
 			// The section moves below the view, wide apart from its top.
@@ -2038,7 +2038,7 @@ namespace ReinforcementColumnDrawing
 		
 		private int AddElement(string name, string oldname)
 		{
-			int add =					rcadSystem.Tool.ElementManager.CreateElementWithMultiplier(name, drawingData.ElementQuantity);
+			int add =					rcadSystem.Tool.steelDraw.CreateElementWithMultiplier(name, drawingData.ElementQuantity);
 			
 			// Zero means creation failed; nothing is written and 0 goes back to the caller.
 			if(add == 0)
@@ -2054,12 +2054,12 @@ namespace ReinforcementColumnDrawing
 			pars.Add("ADD_DATA", tableColumns);
 			
 			if(drawReinforcement)
-				rcadSystem.Tool.ElementManager.WriteTableData(add, pars);
+				rcadSystem.Tool.steelDraw.WriteTableData(add, pars);
 			
-			rcadSystem.Tool.ElementManager.AddElementsToActiveGroup(new int[]{add});
+			rcadSystem.Tool.steelDraw.AddElementsToActiveGroup(new int[]{add});
 			// Every entity drawn so far becomes a member, so this must run after all drawing of
 			// the element.
-			rcadSystem.Tool.ElementManager.AddMembers(add, rcadSystem.Trash.GetAllEntities());
+			rcadSystem.Tool.steelDraw.AddMembers(add, rcadSystem.Trash.GetIds());
 
 			return add;
 		}

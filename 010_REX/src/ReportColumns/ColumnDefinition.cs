@@ -1,5 +1,5 @@
 using App.Lookups;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 
 namespace ReportColumns
 {

@@ -5,7 +5,7 @@ using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
 using DataGridEditing;
 using REX.Common;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 using REX.Common.Engine.Controls;
 
 namespace RexGridControls {

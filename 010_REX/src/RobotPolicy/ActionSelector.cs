@@ -1246,9 +1246,9 @@ namespace RobotPolicy
                             // the second segment again when there are exactly two.
                             _BarProp = 1;
 
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
 
                             // This group gives only a first vector, taken from the layout's Z
                             // axis. _BarSecond stays zero, and the last-segment values stay 0.
@@ -1290,15 +1290,15 @@ namespace RobotPolicy
                         case 23224:
 
                             _BarProp = 1;
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
 
                             break;
                         case 200:
 
                             _BarProp = 1;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw1 = new double[3];
                             sw1[0] = a.GetDirectionZ().GetX();
                             sw1[1] = a.GetDirectionZ().GetY();
@@ -1307,8 +1307,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             // _BarSecond is the same array object as _BarFirst, not a copy.
                             // Anything that later writes into one of the returned vectors changes
                             // the other as well.
@@ -1322,9 +1322,9 @@ namespace RobotPolicy
                         case 624:
 
                             _BarProp = 1;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw2 = new double[3];
                             sw2[0] = a.GetDirectionZ().GetX();
                             sw2[1] = a.GetDirectionZ().GetY();
@@ -1333,8 +1333,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             // Same axis as the first vector, but read again into a separate array,
                             // so the two outputs do not share storage as they do for 200.
                             double[] sw20 = new double[3];
@@ -1350,9 +1350,9 @@ namespace RobotPolicy
 
                             _BarProp = 1;
                             _BarIsClosed = false;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw3 = new double[3];
                             sw3[0] = a.GetDirectionZ().GetX();
                             sw3[1] = a.GetDirectionZ().GetY();
@@ -1361,8 +1361,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             // The second vector is the reversed Z axis, so the two ends point
                             // opposite ways.
                             double[] sw30 = new double[3];
@@ -1379,12 +1379,12 @@ namespace RobotPolicy
                         case 329:
 
                             _BarProp = 0;
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
 
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarSpacing = a.Segments[0].GetY();
 
                             double[] sw4 = new double[3];
                             sw4[0] = a.GetDirectionZ().GetX();
@@ -1414,7 +1414,7 @@ namespace RobotPolicy
                         case 24224:
 
                             _BarProp = 3;
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
                             break;
 
                         // These stay in group 0 with only the radius.
@@ -1422,7 +1422,7 @@ namespace RobotPolicy
                         case 4240:
                         case 21000:
 
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
                             break;
 
                         // Group 4 shapes with only the radius.
@@ -1431,7 +1431,7 @@ namespace RobotPolicy
                         case 6211:
 
                             _BarProp = 4;
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
                             break;
 
 
@@ -1440,9 +1440,9 @@ namespace RobotPolicy
                         case 420:
 
                             _BarProp = 2;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
 
                             double[] sw5 = new double[3];
                             sw5[0] = a.GetDirectionY().GetX();
@@ -1452,8 +1452,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw50 = new double[3];
                             sw50[0] = -a.GetDirectionY().GetX();
                             sw50[1] = -a.GetDirectionY().GetY();
@@ -1476,7 +1476,7 @@ namespace RobotPolicy
                         case 22000:
 
                             _BarProp = 2;
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
                             break;
 
                         // Closed shapes: first vector along Y, second along the reversed Z axis.
@@ -1489,9 +1489,9 @@ namespace RobotPolicy
 
                             _BarProp = 2;
                             _BarIsClosed = true;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw6 = new double[3];
                             sw6[0] = a.GetDirectionY().GetX();
                             sw6[1] = a.GetDirectionY().GetY();
@@ -1500,8 +1500,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw7 = new double[3];
                             sw7[0] = -a.GetDirectionZ().GetX();
                             sw7[1] = -a.GetDirectionZ().GetY();
@@ -1516,17 +1516,17 @@ namespace RobotPolicy
                         case 528:
 
                             _BarProp = 2;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw8 = new double[3];
                             sw8[0] = -a.GetDirectionY().GetX();
                             sw8[1] = -a.GetDirectionY().GetY();
                             sw8[2] = -a.GetDirectionY().GetZ();
                             _BarFirst = sw8;
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw9 = new double[3];
                             sw9[0] = a.GetDirectionZ().GetX();
                             sw9[1] = a.GetDirectionZ().GetY();
@@ -1540,9 +1540,9 @@ namespace RobotPolicy
 
                             _BarProp = 2;
                             _BarIsClosed = true;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw100 = new double[3];
                             sw100[0] = -a.GetDirectionY().GetX();
                             sw100[1] = -a.GetDirectionY().GetY();
@@ -1551,8 +1551,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw101 = new double[3];
                             sw101[0] = a.GetDirectionZ().GetX();
                             sw101[1] = a.GetDirectionZ().GetY();
@@ -1567,9 +1567,9 @@ namespace RobotPolicy
                         case 533:
 
                             _BarProp = 2;
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
 
                             double[] sw11 = new double[3];
                             sw11[0] = a.GetDirectionZ().GetX();
@@ -1586,9 +1586,9 @@ namespace RobotPolicy
                         case 535:
 
                             _BarProp = 0;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
 
                             double[] sw12 = new double[3];
                             sw12[0] = a.GetDirectionZ().GetX();
@@ -1598,8 +1598,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw120 = new double[3];
                             sw120[0] = a.GetDirectionZ().GetX();
                             sw120[1] = a.GetDirectionZ().GetY();
@@ -1612,7 +1612,7 @@ namespace RobotPolicy
                         case 5340:
 
                             _BarProp = 0;
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
                             break;
                         // Group 4: first vector along the reversed Y axis, second along the
                         // reversed Z axis.
@@ -1620,9 +1620,9 @@ namespace RobotPolicy
                         case 7200:
 
                             _BarProp = 4;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw13 = new double[3];
                             sw13[0] = -a.GetDirectionY().GetX();
                             sw13[1] = -a.GetDirectionY().GetY();
@@ -1631,8 +1631,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw130 = new double[3];
                             sw130[0] = -a.GetDirectionZ().GetX();
                             sw130[1] = -a.GetDirectionZ().GetY();
@@ -1648,9 +1648,9 @@ namespace RobotPolicy
                         case 8002:
 
                             _BarProp = 1;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw14 = new double[3];
                             sw14[0] = -a.GetDirectionY().GetX();
                             sw14[1] = -a.GetDirectionY().GetY();
@@ -1659,8 +1659,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw140 = new double[3];
                             sw140[0] = -a.GetDirectionY().GetX();
                             sw140[1] = -a.GetDirectionY().GetY();
@@ -1703,9 +1703,9 @@ namespace RobotPolicy
                         case 22224:
                             _BarProp = 1;
 
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
 
                             double[] sw15 = new double[3];
                             sw15[0] = a.GetDirectionZ().GetX();
@@ -1729,9 +1729,9 @@ namespace RobotPolicy
                             {
                                 _BarProp = 2;
                             }
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw16 = new double[3];
                             sw16[0] = a.GetDirectionZ().GetX();
                             sw16[1] = a.GetDirectionZ().GetY();
@@ -1740,8 +1740,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw160 = new double[3];
                             sw160[0] = a.GetDirectionZ().GetX();
                             sw160[1] = a.GetDirectionZ().GetY();
@@ -1754,9 +1754,9 @@ namespace RobotPolicy
 
                         case 35:
                             _BarProp = 1;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw17 = new double[3];
                             sw17[0] = a.GetDirectionZ().GetX();
                             sw17[1] = a.GetDirectionZ().GetY();
@@ -1765,8 +1765,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             // As for BA 200, both outputs are the same array object.
                             _BarSecond = _BarFirst;
 
@@ -1794,14 +1794,14 @@ namespace RobotPolicy
                         case 23223:
                         case 23224:
                             _BarProp = 1;
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
                             break;
 
                         // Group 0 with only the radius.
                         case 43:
                         case 21000:
 
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
                             break;
 
                         case 52:
@@ -1813,7 +1813,7 @@ namespace RobotPolicy
                         case 9920:
                         case 22000:
                             _BarProp = 2;
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
                             break;
                         // BS closed shapes: first vector along Y, second along the reversed Z
                         // axis.
@@ -1823,9 +1823,9 @@ namespace RobotPolicy
 
                             _BarProp = 2;
                             _BarIsClosed = true;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw18 = new double[3];
                             sw18[0] = a.GetDirectionY().GetX();
                             sw18[1] = a.GetDirectionY().GetY();
@@ -1834,8 +1834,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw180 = new double[3];
                             sw180[0] = -a.GetDirectionZ().GetX();
                             sw180[1] = -a.GetDirectionZ().GetY();
@@ -1850,9 +1850,9 @@ namespace RobotPolicy
                         case 72:
 
                             _BarProp = 2;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw21 = new double[3];
                             sw21[0] = a.GetDirectionY().GetX();
                             sw21[1] = a.GetDirectionY().GetY();
@@ -1861,8 +1861,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw210 = new double[3];
                             sw210[0] = -a.GetDirectionY().GetX();
                             sw210[1] = -a.GetDirectionY().GetY();
@@ -1878,8 +1878,8 @@ namespace RobotPolicy
                         case 73:
 
                             _BarProp = 2;
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
 
                             double[] sw220 = new double[3];
                             sw220[0] = -a.GetDirectionY().GetX();
@@ -1894,9 +1894,9 @@ namespace RobotPolicy
                         case 81:
                             _BarProp = 1;
                             _BarIsClosed = false;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw24 = new double[3];
                             sw24[0] = a.GetDirectionZ().GetX();
                             sw24[1] = a.GetDirectionZ().GetY();
@@ -1905,8 +1905,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw240 = new double[3];
                             sw240[0] = -a.GetDirectionZ().GetX();
                             sw240[1] = -a.GetDirectionZ().GetY();
@@ -1920,9 +1920,9 @@ namespace RobotPolicy
                         case 9901:
 
                             _BarProp = 0;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw25 = new double[3];
                             sw25[0] = a.GetDirectionZ().GetX();
                             sw25[1] = a.GetDirectionZ().GetY();
@@ -1931,8 +1931,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw250 = new double[3];
                             sw250[0] = a.GetDirectionZ().GetX();
                             sw250[1] = a.GetDirectionZ().GetY();
@@ -1949,9 +1949,9 @@ namespace RobotPolicy
                         case 9932:
 
                             _BarProp = 1;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw26 = new double[3];
                             sw26[0] = -a.GetDirectionY().GetX();
                             sw26[1] = -a.GetDirectionY().GetY();
@@ -1960,8 +1960,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw260 = new double[3];
                             sw260[0] = -a.GetDirectionY().GetX();
                             sw260[1] = -a.GetDirectionY().GetY();
@@ -1977,9 +1977,9 @@ namespace RobotPolicy
                         case 9951:
 
                             _BarProp = 4;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw27 = new double[3];
                             sw27[0] = -a.GetDirectionY().GetX();
                             sw27[1] = -a.GetDirectionY().GetY();
@@ -1988,8 +1988,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw270 = new double[3];
                             sw270[0] = -a.GetDirectionZ().GetX();
                             sw270[1] = -a.GetDirectionZ().GetY();
@@ -2016,7 +2016,7 @@ namespace RobotPolicy
                         case 24223:
                         case 24224:
                             _BarProp = 3;
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
                             break;
 
                         default:
@@ -2047,9 +2047,9 @@ namespace RobotPolicy
 
                             _BarProp = 1;
 
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw28 = new double[3];
                             sw28[0] = a.GetDirectionZ().GetX();
                             sw28[1] = a.GetDirectionZ().GetY();
@@ -2086,7 +2086,7 @@ namespace RobotPolicy
                         case 23224:
 
                             _BarProp = 1;
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
 
                             break;
 
@@ -2094,9 +2094,9 @@ namespace RobotPolicy
                         case 220:
 
                             _BarProp = 1;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw29 = new double[3];
                             sw29[0] = a.GetDirectionZ().GetX();
                             sw29[1] = a.GetDirectionZ().GetY();
@@ -2105,8 +2105,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw290 = new double[3];
                             sw290[0] = a.GetDirectionZ().GetX();
                             sw290[1] = a.GetDirectionZ().GetY();
@@ -2122,9 +2122,9 @@ namespace RobotPolicy
 
                             _BarProp = 1;
                             _BarIsClosed = false;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw31 = new double[3];
                             sw31[0] = a.GetDirectionZ().GetX();
                             sw31[1] = a.GetDirectionZ().GetY();
@@ -2133,8 +2133,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw310 = new double[3];
                             sw310[0] = -a.GetDirectionZ().GetX();
                             sw310[1] = -a.GetDirectionZ().GetY();
@@ -2147,9 +2147,9 @@ namespace RobotPolicy
                         case 420:
 
                             _BarProp = 2;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw32 = new double[3];
                             sw32[0] = a.GetDirectionY().GetX();
                             sw32[1] = a.GetDirectionY().GetY();
@@ -2158,8 +2158,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw320 = new double[3];
                             sw320[0] = -a.GetDirectionY().GetX();
                             sw320[1] = -a.GetDirectionY().GetY();
@@ -2180,7 +2180,7 @@ namespace RobotPolicy
                         case 22000:
 
                             _BarProp = 2;
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
 
                             break;
 
@@ -2190,8 +2190,8 @@ namespace RobotPolicy
                         case 428:
 
                             _BarProp = 2;
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw33 = new double[3];
                             sw33[0] = -a.GetDirectionY().GetX();
                             sw33[1] = -a.GetDirectionY().GetY();
@@ -2211,9 +2211,9 @@ namespace RobotPolicy
 
                             _BarProp = 2;
                             _BarIsClosed = true;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw34 = new double[3];
                             sw34[0] = a.GetDirectionY().GetX();
                             sw34[1] = a.GetDirectionY().GetY();
@@ -2222,8 +2222,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw340 = new double[3];
                             sw340[0] = -a.GetDirectionZ().GetX();
                             sw340[1] = -a.GetDirectionZ().GetY();
@@ -2243,9 +2243,9 @@ namespace RobotPolicy
                             {
                                 _BarIsClosed = true;
                             }
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw35 = new double[3];
                             sw35[0] = -a.GetDirectionY().GetX();
                             sw35[1] = -a.GetDirectionY().GetY();
@@ -2254,8 +2254,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw350 = new double[3];
                             sw350[0] = a.GetDirectionZ().GetX();
                             sw350[1] = a.GetDirectionZ().GetY();
@@ -2269,9 +2269,9 @@ namespace RobotPolicy
                         case 533:
 
                             _BarProp = 2;
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
 
                             double[] sw36 = new double[3];
                             sw36[0] = a.GetDirectionZ().GetX();
@@ -2286,9 +2286,9 @@ namespace RobotPolicy
                         case 534:
                         case 535:
                             _BarProp = 0;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw37 = new double[3];
                             sw37[0] = a.GetDirectionZ().GetX();
                             sw37[1] = a.GetDirectionZ().GetY();
@@ -2297,8 +2297,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw370 = new double[3];
                             sw370[0] = a.GetDirectionZ().GetX();
                             sw370[1] = a.GetDirectionZ().GetY();
@@ -2328,27 +2328,27 @@ namespace RobotPolicy
                         case 24224:
 
                             _BarProp = 3;
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
                             break;
 
                         // Group 0 with only the radius. 333, which BA lists alongside these, is
                         // not accepted under PN.
                         case 4240:
                         case 21000:
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
                             break;
 
                         case 5340:
 
                             _BarProp = 0;
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
                             break;
 
                         case 6210:
                         case 6211:
 
                             _BarProp = 4;
-                            _BarLength = a.Segments[1].GetRadius();
+                            _BarLength = a.Segments[1].GetZ();
                             break;
 
                         // Group 4, as under BA: reversed Y first, reversed Z second.
@@ -2356,9 +2356,9 @@ namespace RobotPolicy
                         case 7200:
 
                             _BarProp = 4;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw38 = new double[3];
                             sw38[0] = -a.GetDirectionY().GetX();
                             sw38[1] = -a.GetDirectionY().GetY();
@@ -2368,8 +2368,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw380 = new double[3];
                             sw380[0] = -a.GetDirectionZ().GetX();
                             sw380[1] = -a.GetDirectionZ().GetY();
@@ -2386,9 +2386,9 @@ namespace RobotPolicy
                         case 8002:
 
                             _BarProp = 1;
-                            _BarMode = (int)(a.Segments[1].GetAngle() * RadToDeg);
-                            _BarLength = a.Segments[1].GetRadius();
-                            _BarSpacing = a.Segments[0].GetLength();
+                            _BarMode = (int)(a.Segments[1].GetX() * RadToDeg);
+                            _BarLength = a.Segments[1].GetZ();
+                            _BarSpacing = a.Segments[0].GetY();
                             double[] sw39 = new double[3];
                             sw39[0] = -a.GetDirectionY().GetX();
                             sw39[1] = -a.GetDirectionY().GetY();
@@ -2398,8 +2398,8 @@ namespace RobotPolicy
 
                             _BarFirst = _mathOps.Normalize(_BarFirst);
 
-                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetAngle() * RadToDeg);
-                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetLength();
+                            _BarType = (int)(a.Segments[a.Segments.Count - 1].GetX() * RadToDeg);
+                            _BarDiameter = a.Segments[a.Segments.Count - 1].GetY();
                             double[] sw390 = new double[3];
                             sw390[0] = -a.GetDirectionY().GetX();
                             sw390[1] = -a.GetDirectionY().GetY();

@@ -1,5 +1,4 @@
 using REX.Common.Geometry;
-using Autodesk.REX.Framework.Application;
 
 
 namespace SectionModels

@@ -28,7 +28,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 		/// and L), then builds ties, zones and bars into a new result. T and L sections whose start
 		/// vertex is not found return a result with only SectionType set.
 		/// </summary>
-		public SectionModels.SectionData Calculate(ref Sections.SectionData input, WcJ4ocIQll8gAMTyJOJ.BarLayout layout)
+		public SectionModels.SectionData Calculate(ref Sections.SectionData input, RebarData3.BarLayout layout)
 		{
 			this.section = input;
 			this.barLayout = layout;
@@ -169,9 +169,9 @@ namespace iYV6FZjyGcvQI8I5Lf1
 		/// π·(Radius/2)², so Radius holds a diameter: 20 gives 314.16. Points of other section
 		/// types add nothing, and a null list gives an empty result.
 		/// </summary>
-		public List<ReinfAreas.CalculationPoints.ReinfArea> ComputeReinfAreas(SectionModels.SectionData layout, Sections.SectionData input, List<ReinfAreas.CalculationPoints.ReinfArea> points, double ratio)
+		public List<REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfArea> ComputeReinfAreas(SectionModels.SectionData layout, Sections.SectionData input, List<REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfArea> points, double ratio)
 		{
-			List<ReinfAreas.CalculationPoints.ReinfArea> list = new List<ReinfAreas.CalculationPoints.ReinfArea>();
+			List<REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfArea> list = new List<REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfArea>();
 			if (points != null)
 			{
 				// The strips are ratio-wide bands along two bounding-box edges. Only bars inside
@@ -180,8 +180,8 @@ namespace iYV6FZjyGcvQI8I5Lf1
 				double[] stripB = this.GetStripRegion(input, ratio, 2);
 				for (int i = 0; i < points.Count; i++)
 				{
-					ReinfAreas.CalculationPoints.ReinfAreaColumn source = points[i] as ReinfAreas.CalculationPoints.ReinfAreaColumn;
-					ReinfAreas.CalculationPoints.ReinfAreaColumn area = new ReinfAreas.CalculationPoints.ReinfAreaColumn(source.Position);
+					REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaColumn source = points[i] as REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaColumn;
+					REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaColumn area = new REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaColumn(source.Position);
 					if (input.SectionType == REX.Common.Geometry.REXSectionType.Polygonal)
 					{
 						int first = 1;
@@ -1635,7 +1635,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 
 		private Sections.SectionData section;
 
-		private WcJ4ocIQll8gAMTyJOJ.BarLayout barLayout;
+		private RebarData3.BarLayout barLayout;
 
 		private SectionModels.SectionData result;
 

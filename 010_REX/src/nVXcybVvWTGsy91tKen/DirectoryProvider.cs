@@ -21,7 +21,7 @@ using PlainUnitModel;
 using Helpers;
 using SteelData;
 using App.ItemKinds;
-using VZAgt9Vh88GNbCx09VS;
+using RebarShapes2;
 
 namespace nVXcybVvWTGsy91tKen
 {
@@ -105,7 +105,7 @@ namespace nVXcybVvWTGsy91tKen
 				}
 				catch ( Exception eExc )
 				{
-					yLv8r0qpP89NB9m7bCh.Logger.Log( yLv8r0qpP89NB9m7bCh.Logger.LogSeverity.Error, "Wrong database name for Content Generator!", eExc );
+					Logging.Logger.Log( Logging.Logger.LogSeverity.Error, "Wrong database name for Content Generator!", eExc );
 					ThisExtension.SetCreateFail();
 				}
 
@@ -126,7 +126,7 @@ namespace nVXcybVvWTGsy91tKen
 				}
 				catch ( Exception eExc )
 				{
-					yLv8r0qpP89NB9m7bCh.Logger.Log( yLv8r0qpP89NB9m7bCh.Logger.LogSeverity.Error, "Wrong database path for Content Generator!", eExc );
+					Logging.Logger.Log( Logging.Logger.LogSeverity.Error, "Wrong database path for Content Generator!", eExc );
 					ThisExtension.SetCreateFail();
 				}
 			}
@@ -560,18 +560,18 @@ namespace nVXcybVvWTGsy91tKen
 			XYZArray tmpSampleBarXYZ = REXGeomUtility.XYZArrayConvert( eLocation );
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Linear;
+			tmpInfoForRebar.Side = StateKind.Linear;
 
-			tmpInfoForRebar.Normal = tmpSampleBarXYZ[ 0 ];
+			tmpInfoForRebar.StartPoint = tmpSampleBarXYZ[ 0 ];
 			tmpInfoForRebar.Points = REXGeomUtility.XYZArrayConvert( eBarDirection );
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Direction = XyzExtensions.Copy( tmpInfoForRebar.Normal );
+			tmpInfoForRebar.EndPoint = XyzExtensions.Copy( tmpInfoForRebar.StartPoint );
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			// Angles and the radius still hold their defaults when they are converted here. Only
 			// the points carry the caller's geometry.
@@ -601,19 +601,19 @@ namespace nVXcybVvWTGsy91tKen
 			XYZArray tmpSampleBarXYZ = REXGeomUtility.XYZArrayConvert( eLocation );
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Linear;
+			tmpInfoForRebar.Side = StateKind.Linear;
 
-			tmpInfoForRebar.Normal = tmpSampleBarXYZ[ 0 ];
+			tmpInfoForRebar.StartPoint = tmpSampleBarXYZ[ 0 ];
 			tmpInfoForRebar.Points = REXGeomUtility.XYZArrayConvert( eBarDirection );
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
 			XYZArray tmpSampleFreeXYZ = REXGeomUtility.XYZArrayConvert( eFreeLocation );
-			tmpInfoForRebar.Direction = tmpSampleFreeXYZ[ 0 ];
+			tmpInfoForRebar.EndPoint = tmpSampleFreeXYZ[ 0 ];
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			mRebarInfoList.Add( tmpInfoForRebar );
@@ -636,18 +636,18 @@ namespace nVXcybVvWTGsy91tKen
 			ItemKind[] tmpHooksOrientationList = new ItemKind[ 2 ] { eHook1Orientation, eHook2Orientation };
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Linear;
+			tmpInfoForRebar.Side = StateKind.Linear;
 
-			tmpInfoForRebar.Normal = eBarDirection;
+			tmpInfoForRebar.StartPoint = eBarDirection;
 			tmpInfoForRebar.Points = eContour;
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Direction = XyzExtensions.Copy( tmpInfoForRebar.Normal );
+			tmpInfoForRebar.EndPoint = XyzExtensions.Copy( tmpInfoForRebar.StartPoint );
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			mRebarInfoList.Add( tmpInfoForRebar );
@@ -671,18 +671,18 @@ namespace nVXcybVvWTGsy91tKen
 			ItemKind[] tmpHooksOrientationList = new ItemKind[ 2 ] { eHook1Orientation, eHook2Orientation };
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Linear;
+			tmpInfoForRebar.Side = StateKind.Linear;
 
-			tmpInfoForRebar.Normal = eBarDirection;
+			tmpInfoForRebar.StartPoint = eBarDirection;
 			tmpInfoForRebar.Points = eContour;
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Direction = eFreeLocation;
+			tmpInfoForRebar.EndPoint = eFreeLocation;
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			mRebarInfoList.Add( tmpInfoForRebar );
@@ -710,23 +710,23 @@ namespace nVXcybVvWTGsy91tKen
 			XYZArray tmpBarDirection = REXGeomUtility.XYZArrayConvert( eBarDirection );
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Curved;
+			tmpInfoForRebar.Side = StateKind.Curved;
 
-			tmpInfoForRebar.Normal = tmpBarDirection[ 0 ];
+			tmpInfoForRebar.StartPoint = tmpBarDirection[ 0 ];
 			tmpInfoForRebar.Points = REXGeomUtility.XYZArrayConvert( eContour );
 			// The start and end lengths and the slope are kept as angles and radius, and they are
 			// converted below into model angle and section units.
-			tmpInfoForRebar.StartAngle = eHookStartLength;
-			tmpInfoForRebar.EndAngle = eHookEndLength;
-			tmpInfoForRebar.Radius = eSlopeValue;
+			tmpInfoForRebar.LeftExtension = eHookStartLength;
+			tmpInfoForRebar.RightExtension = eHookEndLength;
+			tmpInfoForRebar.BendRadius = eSlopeValue;
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Direction = XyzExtensions.Copy( tmpInfoForRebar.Normal );
+			tmpInfoForRebar.EndPoint = XyzExtensions.Copy( tmpInfoForRebar.StartPoint );
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			mRebarInfoList.Add( tmpInfoForRebar );
@@ -753,21 +753,21 @@ namespace nVXcybVvWTGsy91tKen
 			XYZArray tmpBarDirection = REXGeomUtility.XYZArrayConvert( eBarDirection );
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Curved;
+			tmpInfoForRebar.Side = StateKind.Curved;
 
-			tmpInfoForRebar.Normal = tmpBarDirection[ 0 ];
+			tmpInfoForRebar.StartPoint = tmpBarDirection[ 0 ];
 			tmpInfoForRebar.Points = REXGeomUtility.XYZArrayConvert( eContour );
-			tmpInfoForRebar.StartAngle = eHookStartLength;
-			tmpInfoForRebar.EndAngle = eHookEndLength;
-			tmpInfoForRebar.Radius = eSlopeValue;
+			tmpInfoForRebar.LeftExtension = eHookStartLength;
+			tmpInfoForRebar.RightExtension = eHookEndLength;
+			tmpInfoForRebar.BendRadius = eSlopeValue;
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Direction = REXGeomUtility.XYZArrayConvert( eFreeLocation )[ 0 ];
+			tmpInfoForRebar.EndPoint = REXGeomUtility.XYZArrayConvert( eFreeLocation )[ 0 ];
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			mRebarInfoList.Add( tmpInfoForRebar );
@@ -794,21 +794,21 @@ namespace nVXcybVvWTGsy91tKen
 			tmpContourXYZArray.Append( eContourLocation );
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Curved;
+			tmpInfoForRebar.Side = StateKind.Curved;
 
-			tmpInfoForRebar.Normal = eBarDirection;
+			tmpInfoForRebar.StartPoint = eBarDirection;
 			tmpInfoForRebar.Points = tmpContourXYZArray;
-			tmpInfoForRebar.StartAngle = eHookStartLength;
-			tmpInfoForRebar.EndAngle = eHookEndLength;
-			tmpInfoForRebar.Radius = eSlopeValue;
+			tmpInfoForRebar.LeftExtension = eHookStartLength;
+			tmpInfoForRebar.RightExtension = eHookEndLength;
+			tmpInfoForRebar.BendRadius = eSlopeValue;
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Direction = XyzExtensions.Copy( tmpInfoForRebar.Normal );
+			tmpInfoForRebar.EndPoint = XyzExtensions.Copy( tmpInfoForRebar.StartPoint );
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			mRebarInfoList.Add( tmpInfoForRebar );
@@ -837,21 +837,21 @@ namespace nVXcybVvWTGsy91tKen
 			tmpContourXYZArray.Append( eContourLocation );
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Curved;
+			tmpInfoForRebar.Side = StateKind.Curved;
 
-			tmpInfoForRebar.Normal = eBarDirection;
+			tmpInfoForRebar.StartPoint = eBarDirection;
 			tmpInfoForRebar.Points = tmpContourXYZArray;
-			tmpInfoForRebar.StartAngle = eHookStartLength;
-			tmpInfoForRebar.EndAngle = eHookEndLength;
-			tmpInfoForRebar.Radius = eSlopeValue;
+			tmpInfoForRebar.LeftExtension = eHookStartLength;
+			tmpInfoForRebar.RightExtension = eHookEndLength;
+			tmpInfoForRebar.BendRadius = eSlopeValue;
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Direction = eFreeLocation;
+			tmpInfoForRebar.EndPoint = eFreeLocation;
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			mRebarInfoList.Add( tmpInfoForRebar );
@@ -876,18 +876,18 @@ namespace nVXcybVvWTGsy91tKen
 			XYZArray tmpSampleBarXYZ = REXGeomUtility.XYZArrayConvert( eLocation );
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Linear;
+			tmpInfoForRebar.Side = StateKind.Linear;
 
-			tmpInfoForRebar.Normal = tmpSampleBarXYZ[ 0 ];
+			tmpInfoForRebar.StartPoint = tmpSampleBarXYZ[ 0 ];
 			tmpInfoForRebar.Points = REXGeomUtility.XYZArrayConvert( eBarDirection );
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Direction = XyzExtensions.Copy( tmpInfoForRebar.Normal );
+			tmpInfoForRebar.EndPoint = XyzExtensions.Copy( tmpInfoForRebar.StartPoint );
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			// These entries go into the mesh list, so their index is meant for the
@@ -915,18 +915,18 @@ namespace nVXcybVvWTGsy91tKen
 			XYZArray tmpSampleBarXYZ = REXGeomUtility.XYZArrayConvert( eLocation );
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Linear;
+			tmpInfoForRebar.Side = StateKind.Linear;
 
-			tmpInfoForRebar.Normal = tmpSampleBarXYZ[ 0 ];
+			tmpInfoForRebar.StartPoint = tmpSampleBarXYZ[ 0 ];
 			tmpInfoForRebar.Points = REXGeomUtility.XYZArrayConvert( eBarDirection );
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Direction = REXGeomUtility.XYZArrayConvert( eFreeLocation )[ 0 ];
+			tmpInfoForRebar.EndPoint = REXGeomUtility.XYZArrayConvert( eFreeLocation )[ 0 ];
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			mRebarMeshInfoList.Add( tmpInfoForRebar );
@@ -949,18 +949,18 @@ namespace nVXcybVvWTGsy91tKen
 			ItemKind[] tmpHooksOrientationList = new ItemKind[ 2 ] { eHook1Orientation, eHook2Orientation };
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Linear;
+			tmpInfoForRebar.Side = StateKind.Linear;
 
-			tmpInfoForRebar.Normal = eBarDirection;
+			tmpInfoForRebar.StartPoint = eBarDirection;
 			tmpInfoForRebar.Points = eContour;
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Direction = XyzExtensions.Copy( tmpInfoForRebar.Normal );
+			tmpInfoForRebar.EndPoint = XyzExtensions.Copy( tmpInfoForRebar.StartPoint );
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			mRebarMeshInfoList.Add( tmpInfoForRebar );
@@ -984,18 +984,18 @@ namespace nVXcybVvWTGsy91tKen
 			ItemKind[] tmpHooksOrientationList = new ItemKind[ 2 ] { eHook1Orientation, eHook2Orientation };
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Linear;
+			tmpInfoForRebar.Side = StateKind.Linear;
 
-			tmpInfoForRebar.Normal = eBarDirection;
+			tmpInfoForRebar.StartPoint = eBarDirection;
 			tmpInfoForRebar.Points = eContour;
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Direction = eFreeLocation;
+			tmpInfoForRebar.EndPoint = eFreeLocation;
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			mRebarMeshInfoList.Add( tmpInfoForRebar );
@@ -1018,7 +1018,7 @@ namespace nVXcybVvWTGsy91tKen
 				tmpInfoForRebar.EndOffset = eOverhangFromEndPoint;
 				// Index holds the bar count passed on to the layout, and EndOffset the spacing.
 				tmpInfoForRebar.Index = eMeshRebarsCount;
-				mRebarInfoList[ MainId ].Host = eRevitHost;
+				mRebarInfoList[ MainId ].HostElement = eRevitHost;
 
 				tmpInfoForRebar.Width = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Width );
 				tmpInfoForRebar.EndOffset = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.EndOffset );
@@ -1052,7 +1052,7 @@ namespace nVXcybVvWTGsy91tKen
 				// Width holds the rotation radius used for the chord angles of the series.
 				tmpInfoForRebar.Width = eMeshBarForkangRotAngle;
 				tmpInfoForRebar.Shape = eSpacingType;
-				mRebarInfoList[ MainId ].Host = eRevitHost;
+				mRebarInfoList[ MainId ].HostElement = eRevitHost;
 
 				tmpInfoForRebar.Width = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Width );
 				tmpInfoForRebar.EndOffset = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.EndOffset );
@@ -1083,7 +1083,7 @@ namespace nVXcybVvWTGsy91tKen
 				tmpInfoForRebar.Origin = eLocation;
 				tmpInfoForRebar.Width = eMeshBarForkangRotAngle;
 				tmpInfoForRebar.Shape = eSpacingType;
-				mRebarInfoList[ MainId ].Host = eRevitHost;
+				mRebarInfoList[ MainId ].HostElement = eRevitHost;
 
 				tmpInfoForRebar.Width = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Width );
 				tmpInfoForRebar.EndOffset = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.EndOffset );
@@ -1108,7 +1108,7 @@ namespace nVXcybVvWTGsy91tKen
 				tmpInfoForRebar.StartOffset = eOverhangFromBeginPoint;
 				tmpInfoForRebar.EndOffset = eOverhangFromEndPoint;
 				tmpInfoForRebar.Index = eMeshRebarsCount;
-				mRebarMeshInfoList[ MainId ].Host = eRevitHost;
+				mRebarMeshInfoList[ MainId ].HostElement = eRevitHost;
 
 				tmpInfoForRebar.Width = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Width );
 				tmpInfoForRebar.EndOffset = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.EndOffset );
@@ -1141,7 +1141,7 @@ namespace nVXcybVvWTGsy91tKen
 				tmpInfoForRebar.Origin = tmpSampleBarXYZ[ 0 ];
 				tmpInfoForRebar.Width = eMeshBarForkangRotAngle;
 				tmpInfoForRebar.Shape = eSpacingType;
-				mRebarMeshInfoList[ MainId ].Host = eRevitHost;
+				mRebarMeshInfoList[ MainId ].HostElement = eRevitHost;
 
 				tmpInfoForRebar.Width = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Width );
 				tmpInfoForRebar.EndOffset = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.EndOffset );
@@ -1172,7 +1172,7 @@ namespace nVXcybVvWTGsy91tKen
 				tmpInfoForRebar.Origin = eLocation;
 				tmpInfoForRebar.Width = eMeshBarForkangRotAngle;
 				tmpInfoForRebar.Shape = eSpacingType;
-				mRebarMeshInfoList[ MainId ].Host = eRevitHost;
+				mRebarMeshInfoList[ MainId ].HostElement = eRevitHost;
 
 				tmpInfoForRebar.Width = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Width );
 				tmpInfoForRebar.EndOffset = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.EndOffset );
@@ -1201,19 +1201,19 @@ namespace nVXcybVvWTGsy91tKen
 			XYZArray tmpSampleBarXYZ = REXGeomUtility.XYZArrayConvert( eLocation );
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Linear;
+			tmpInfoForRebar.Side = StateKind.Linear;
 
 			tmpInfoForRebar.Points = REXGeomUtility.XYZArrayConvert( eBarDirection );
-			tmpInfoForRebar.Normal = tmpSampleBarXYZ[ 0 ];
+			tmpInfoForRebar.StartPoint = tmpSampleBarXYZ[ 0 ];
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Host = eRevitHost;
-			tmpInfoForRebar.Direction = XyzExtensions.Copy( tmpInfoForRebar.Normal );
+			tmpInfoForRebar.HostElement = eRevitHost;
+			tmpInfoForRebar.EndPoint = XyzExtensions.Copy( tmpInfoForRebar.StartPoint );
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			return BuildRebar( tmpInfoForRebar );
@@ -1235,19 +1235,19 @@ namespace nVXcybVvWTGsy91tKen
 			ItemKind[] tmpHooksOrientationList = new ItemKind[ 2 ] { eHook1Orientation, eHook2Orientation };
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Linear;
+			tmpInfoForRebar.Side = StateKind.Linear;
 
 			tmpInfoForRebar.Points = eBarDirection;
-			tmpInfoForRebar.Normal = eLocation;
+			tmpInfoForRebar.StartPoint = eLocation;
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Host = eRevitHost;
-			tmpInfoForRebar.Direction = XyzExtensions.Copy( tmpInfoForRebar.Normal );
+			tmpInfoForRebar.HostElement = eRevitHost;
+			tmpInfoForRebar.EndPoint = XyzExtensions.Copy( tmpInfoForRebar.StartPoint );
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			return BuildRebar( tmpInfoForRebar );
@@ -1271,20 +1271,20 @@ namespace nVXcybVvWTGsy91tKen
 			XYZArray tmpSampleBarXYZ = REXGeomUtility.XYZArrayConvert( eLocation );
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Curved;
+			tmpInfoForRebar.Side = StateKind.Curved;
 
 			tmpInfoForRebar.Points = REXGeomUtility.XYZArrayConvert( eBarDirection );
-			tmpInfoForRebar.Normal = tmpSampleBarXYZ[ 0 ];
-			tmpInfoForRebar.Radius = eRadius;
+			tmpInfoForRebar.StartPoint = tmpSampleBarXYZ[ 0 ];
+			tmpInfoForRebar.BendRadius = eRadius;
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Host = eRevitHost;
-			tmpInfoForRebar.Direction = XyzExtensions.Copy( tmpInfoForRebar.Normal );
+			tmpInfoForRebar.HostElement = eRevitHost;
+			tmpInfoForRebar.EndPoint = XyzExtensions.Copy( tmpInfoForRebar.StartPoint );
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			return BuildRebar( tmpInfoForRebar );
@@ -1310,20 +1310,20 @@ namespace nVXcybVvWTGsy91tKen
 			tmpContourXYZArray.Append( eBarDirection );
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Curved;
+			tmpInfoForRebar.Side = StateKind.Curved;
 
 			tmpInfoForRebar.Points = tmpContourXYZArray;
-			tmpInfoForRebar.Normal = eLocation;
-			tmpInfoForRebar.Radius = eRadius;
+			tmpInfoForRebar.StartPoint = eLocation;
+			tmpInfoForRebar.BendRadius = eRadius;
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Host = eRevitHost;
-			tmpInfoForRebar.Direction = XyzExtensions.Copy( tmpInfoForRebar.Normal );
+			tmpInfoForRebar.HostElement = eRevitHost;
+			tmpInfoForRebar.EndPoint = XyzExtensions.Copy( tmpInfoForRebar.StartPoint );
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			return BuildRebar( tmpInfoForRebar );
@@ -1365,19 +1365,19 @@ namespace nVXcybVvWTGsy91tKen
 			tmpInfoForSpirRebar.Origin = ConvertAISettingsType( tmpInfoForSpirRebar.Origin );
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Linear;
+			tmpInfoForRebar.Side = StateKind.Linear;
 
-			tmpInfoForRebar.Normal = tmpSampleBarXYZ[ 0 ];
+			tmpInfoForRebar.StartPoint = tmpSampleBarXYZ[ 0 ];
 			tmpInfoForRebar.Points = REXGeomUtility.XYZArrayConvert( eBarDirection );
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Host = eRevitHost;
-			tmpInfoForRebar.Direction = XyzExtensions.Copy( tmpInfoForRebar.Normal );
+			tmpInfoForRebar.HostElement = eRevitHost;
+			tmpInfoForRebar.EndPoint = XyzExtensions.Copy( tmpInfoForRebar.StartPoint );
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			return BuildCircularRebar( tmpInfoForSpirRebar, tmpInfoForRebar );
@@ -1420,19 +1420,19 @@ namespace nVXcybVvWTGsy91tKen
 			tmpInfoForSpirRebar.Origin = ConvertAISettingsType( tmpInfoForSpirRebar.Origin );
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Linear;
+			tmpInfoForRebar.Side = StateKind.Linear;
 
-			tmpInfoForRebar.Normal = eLocation;
+			tmpInfoForRebar.StartPoint = eLocation;
 			tmpInfoForRebar.Points = tmpSampleBarXYZDir;
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Host = eRevitHost;
-			tmpInfoForRebar.Direction = XyzExtensions.Copy( tmpInfoForRebar.Normal );
+			tmpInfoForRebar.HostElement = eRevitHost;
+			tmpInfoForRebar.EndPoint = XyzExtensions.Copy( tmpInfoForRebar.StartPoint );
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			// Unlike the array version, the points of this overload are not converted to model
 			// units.
@@ -1461,18 +1461,18 @@ namespace nVXcybVvWTGsy91tKen
 			RebarBase tmpInfoForRebar = new RebarBase();
 			// Spiral values are not converted, because BuildSpiralRebar passes them straight to
 			// the spiral generator.
-			tmpInfoForRebar.SketchKind = StateKind.Done;
+			tmpInfoForRebar.Side = StateKind.Done;
 
 			tmpInfoForRebar.Points = tmpCenterXYZArray;
-			tmpInfoForRebar.Normal = eBarDirection;
-			tmpInfoForRebar.Radius = eRadius;
+			tmpInfoForRebar.StartPoint = eBarDirection;
+			tmpInfoForRebar.BendRadius = eRadius;
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
-			tmpInfoForRebar.HookOrientations = tmpHooksOrientationList;
+			tmpInfoForRebar.HookStyles = tmpHooksOrientationList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Host = eRevitHost;
-			tmpInfoForRebar.Direction = XyzExtensions.Copy( tmpInfoForRebar.Normal );
-			tmpInfoForRebar.Height = eLength;
-			tmpInfoForRebar.Pitch = eSpirStep;
+			tmpInfoForRebar.HostElement = eRevitHost;
+			tmpInfoForRebar.EndPoint = XyzExtensions.Copy( tmpInfoForRebar.StartPoint );
+			tmpInfoForRebar.BarLength = eLength;
+			tmpInfoForRebar.Angle = eSpirStep;
 
 			return BuildSpiralRebar( tmpInfoForRebar );
 		} // CreateSpiralRebar
@@ -1494,17 +1494,17 @@ namespace nVXcybVvWTGsy91tKen
 			XYZArray tmpSampleBarXYZ = REXGeomUtility.XYZArrayConvert( eLocation );
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Linear;
+			tmpInfoForRebar.Side = StateKind.Linear;
 
-			tmpInfoForRebar.Normal = tmpSampleBarXYZ[ 0 ];
+			tmpInfoForRebar.StartPoint = tmpSampleBarXYZ[ 0 ];
 			tmpInfoForRebar.Points = REXGeomUtility.XYZArrayConvert( eBarDirection );
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Host = eRevitHost;
+			tmpInfoForRebar.HostElement = eRevitHost;
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			eBarOffset = RebarMaterialHelper.InterfaceSectionChar( ThisContext, eBarOffset );
@@ -1527,17 +1527,17 @@ namespace nVXcybVvWTGsy91tKen
 			RebarBarType[] tmpBarsTypeList = new RebarBarType[ 2 ] { eBarType, eBarTypeInside };
 
 			RebarBase tmpInfoForRebar = new RebarBase();
-			tmpInfoForRebar.SketchKind = StateKind.Linear;
+			tmpInfoForRebar.Side = StateKind.Linear;
 
-			tmpInfoForRebar.Normal = eLocation;
+			tmpInfoForRebar.StartPoint = eLocation;
 			tmpInfoForRebar.Points = eBarDirection;
 			tmpInfoForRebar.HookTypes = tmpHooksTypeList;
 			tmpInfoForRebar.BarTypes = tmpBarsTypeList;
-			tmpInfoForRebar.Host = eRevitHost;
+			tmpInfoForRebar.HostElement = eRevitHost;
 
-			tmpInfoForRebar.EndAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.EndAngle );
-			tmpInfoForRebar.StartAngle = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.StartAngle );
-			tmpInfoForRebar.Radius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.Radius );
+			tmpInfoForRebar.RightExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.RightExtension );
+			tmpInfoForRebar.LeftExtension = RebarMaterialHelper.InterfaceAngle( ThisContext, tmpInfoForRebar.LeftExtension );
+			tmpInfoForRebar.BendRadius = RebarMaterialHelper.InterfaceSectionChar( ThisContext, tmpInfoForRebar.BendRadius );
 
 			tmpInfoForRebar.Points = ConvertAISettingsType( tmpInfoForRebar.Points );
 			eBarOffset = RebarMaterialHelper.InterfaceSectionChar( ThisContext, eBarOffset );
@@ -1595,7 +1595,7 @@ namespace nVXcybVvWTGsy91tKen
 			XYZ tmpPoint2;
 			CurveArray tmpBaseSketchContur = new CurveArray();
 
-			Element tmpHost = MainBarInfoData.Host;
+			Element tmpHost = MainBarInfoData.HostElement;
 			RebarStyle tmpStyle = RebarStyle.Standard;
 
 			double tmpCoverDistFromEdge = RebarMaterialHelper.InterfaceSectionChar( ThisContext, GetBarDiameter( MainBarInfoData.BarTypes[ 0 ] ) );
@@ -1624,7 +1624,7 @@ namespace nVXcybVvWTGsy91tKen
 
 			bool tmpIsUps = false;
 
-			if ( MainBarInfoData.SketchKind == StateKind.Linear )
+			if ( MainBarInfoData.Side == StateKind.Linear )
 			{
 				bool tmpCheckClosedContour = CheckConturClosure( MainBarInfoData.Points );
 				int i;
@@ -1648,8 +1648,8 @@ namespace nVXcybVvWTGsy91tKen
 
 					if ( !CheckPtEquality( tmpPoint1, tmpPoint2 ) )
 					{
-						tmpPoint1 = OffsetPoint( MainBarInfoData.Direction, tmpPoint1, MeshSetInfoData.StartOffset );
-						tmpPoint2 = OffsetPoint( MainBarInfoData.Direction, tmpPoint2, MeshSetInfoData.StartOffset );
+						tmpPoint1 = OffsetPoint( MainBarInfoData.EndPoint, tmpPoint1, MeshSetInfoData.StartOffset );
+						tmpPoint2 = OffsetPoint( MainBarInfoData.EndPoint, tmpPoint2, MeshSetInfoData.StartOffset );
 						Line tmpLine = mCreApp.NewLineBound( tmpPoint1, tmpPoint2 );
 						tmpBaseSketchContur.Append( tmpLine );
 					}
@@ -1676,19 +1676,19 @@ namespace nVXcybVvWTGsy91tKen
 				tmpIsUps = true;
 
 				XYZ tmpCenterLoc = MainBarInfoData.Points[ 0 ];
-				tmpCenterLoc = OffsetPoint( MainBarInfoData.Direction, tmpCenterLoc, MeshSetInfoData.StartOffset );
+				tmpCenterLoc = OffsetPoint( MainBarInfoData.EndPoint, tmpCenterLoc, MeshSetInfoData.StartOffset );
 				double tmp_HalfDiamWithCover = tmpBarDiameter / 2 + tmpCoverDistFromEdge;
 				// half angle of the arc
 				double tmpArcAngle = 0;
-				double tmpAngleBeginAng = MainBarInfoData.StartAngle;
-				double tmpAngleEndAng = MainBarInfoData.EndAngle;
+				double tmpAngleBeginAng = MainBarInfoData.LeftExtension;
+				double tmpAngleEndAng = MainBarInfoData.RightExtension;
 				if ( tmpAngleBeginAng > tmpAngleEndAng )
 				{
-					tmpAngleEndAng = MainBarInfoData.StartAngle;
-					tmpAngleBeginAng = MainBarInfoData.EndAngle;
+					tmpAngleEndAng = MainBarInfoData.LeftExtension;
+					tmpAngleBeginAng = MainBarInfoData.RightExtension;
 				}
-				if ( MainBarInfoData.Radius != 0 )
-					tmpArcAngle = Math.Asin( tmp_HalfDiamWithCover / 2 / MainBarInfoData.Radius ) * 2;
+				if ( MainBarInfoData.BendRadius != 0 )
+					tmpArcAngle = Math.Asin( tmp_HalfDiamWithCover / 2 / MainBarInfoData.BendRadius ) * 2;
 				// The arc is widened by that chord angle only at the ends that carry a hook.
 				if ( MainBarInfoData.HookTypes[ 0 ] != null )
 					tmpAngleBeginAng -= tmpArcAngle;
@@ -1708,7 +1708,7 @@ namespace nVXcybVvWTGsy91tKen
 				// Arc length equals the swept angle times the radius, converted from feet to
 				// metres. For example, an angle of π/2 with a radius of 2 ft gives π/2 × 2 ×
 				// 0.3048 ≈ 0.958 m.
-				tmpBarsTotalLength = tmpHalfRadAngle * MainBarInfoData.Radius * 0.3048;
+				tmpBarsTotalLength = tmpHalfRadAngle * MainBarInfoData.BendRadius * 0.3048;
 				tmpCenter = new REXxyz( tmpCenterLoc.X * 0.3048, tmpCenterLoc.Y * 0.3048, tmpCenterLoc.Z * 0.3048 );
 			}
 
@@ -1752,7 +1752,7 @@ namespace nVXcybVvWTGsy91tKen
 			if ( tmpRSampleBar == null )
 				return false;
 
-			REXxyz tmpLoc = new REXxyz( MainBarInfoData.Normal.X, MainBarInfoData.Normal.Y, MainBarInfoData.Normal.Z );
+			REXxyz tmpLoc = new REXxyz( MainBarInfoData.StartPoint.X, MainBarInfoData.StartPoint.Y, MainBarInfoData.StartPoint.Z );
 			if ( !tmpIsUps )
 			{
 				if ( tmpBarList.Count > 1 )
@@ -1765,7 +1765,7 @@ namespace nVXcybVvWTGsy91tKen
 					// the following layout inversion test compares against the direction the bar
 					// really has.
 					if ( tmpRCreatedBar.Inversed )
-						MainBarInfoData.Normal = REXGeomUtility.MultiplyVector( MainBarInfoData.Normal, -1 );
+						MainBarInfoData.StartPoint = REXGeomUtility.MultiplyVector( MainBarInfoData.StartPoint, -1 );
 
 					tmpBar = mRVTFamilyConverter.CreateRebar( tmpRCreatedBar, tmpHost );
 				}
@@ -1774,13 +1774,13 @@ namespace nVXcybVvWTGsy91tKen
 			{
 				// The second argument is the diameter in metres, which is twice the radius in feet
 				// times 0.3048.
-				REXFamilyType_Rebar tmpRCreatedBar = mREXFamilyConverter.GetRoundRebar( tmpCenter, tmpLoc, 2 * MainBarInfoData.Radius * 0.3048, tmpBarsTotalLength, tmpRSampleBar, false, tmpHook[ 0 ], tmpHook[ 1 ] );
+				REXFamilyType_Rebar tmpRCreatedBar = mREXFamilyConverter.GetRoundRebar( tmpCenter, tmpLoc, 2 * MainBarInfoData.BendRadius * 0.3048, tmpBarsTotalLength, tmpRSampleBar, false, tmpHook[ 0 ], tmpHook[ 1 ] );
 
 				if ( tmpRCreatedBar == null )
 					return false;
 
 				if ( tmpRCreatedBar.Inversed )
-					MainBarInfoData.Normal = REXGeomUtility.MultiplyVector( MainBarInfoData.Normal, -1 );
+					MainBarInfoData.StartPoint = REXGeomUtility.MultiplyVector( MainBarInfoData.StartPoint, -1 );
 
 				tmpBar = mRVTFamilyConverter.CreateRebar( tmpRCreatedBar, tmpHost );
 
@@ -1793,7 +1793,7 @@ namespace nVXcybVvWTGsy91tKen
 			bool tmpCheckInversed = true;
 			// The layout is inverted only when the final normal still coincides with the offset
 			// direction.
-			if ( !REXGeomUtility.CheckTheSamePoint( MainBarInfoData.Normal, MainBarInfoData.Direction ) )
+			if ( !REXGeomUtility.CheckTheSamePoint( MainBarInfoData.StartPoint, MainBarInfoData.EndPoint ) )
 			{
 				tmpCheckInversed = false;
 			}
@@ -1810,7 +1810,7 @@ namespace nVXcybVvWTGsy91tKen
 		private bool BuildBarSeriesAt( BarSegmentData MeshSetInfoData, RebarBase MainBarInfoData )
 		{
 			XYZ tmpLocation;
-			Element tmpHost = MainBarInfoData.Host;
+			Element tmpHost = MainBarInfoData.HostElement;
 			CurveArray tmpBaseSketch = new CurveArray();
 
 			bool tmpCheckClosedContour = CheckConturClosure( MainBarInfoData.Points );
@@ -1830,7 +1830,7 @@ namespace nVXcybVvWTGsy91tKen
 			// returns false, and bars already added stay in mRebarList.
 			for ( int j = 0; j < MeshSetInfoData.Index; j++ )
 			{
-				tmpLocation = REXGeomUtility.TransofrmSinglePtFlat2Global( MainBarInfoData.Normal, tmpSide * tmpAngle );
+				tmpLocation = REXGeomUtility.TransofrmSinglePtFlat2Global( MainBarInfoData.StartPoint, tmpSide * tmpAngle );
 				List<REXxyz> tmpBarList = new List<REXxyz>();
 				tmpBaseSketch.Clear();
 
@@ -1955,7 +1955,7 @@ namespace nVXcybVvWTGsy91tKen
 		{
 			CurveArray tmpBaseSketch = new CurveArray();
 
-			Element tmpHost = InfoData.Host;
+			Element tmpHost = InfoData.HostElement;
 			RebarStyle tmpStyle = RebarStyle.Standard;
 
 			double tmpCoverDistFromEdge = RebarMaterialHelper.InterfaceSectionChar( ThisContext, GetBarDiameter( InfoData.BarTypes[ 0 ] ) );
@@ -1978,7 +1978,7 @@ namespace nVXcybVvWTGsy91tKen
 
 			List<REXxyz> tmpBarList = new List<REXxyz>();
 			bool tmpIsUps = false;
-			if ( InfoData.SketchKind == StateKind.Linear )
+			if ( InfoData.Side == StateKind.Linear )
 			{
 				bool tmpCheckClosedContour = CheckConturClosure( InfoData.Points );
 
@@ -2023,15 +2023,15 @@ namespace nVXcybVvWTGsy91tKen
 				double tmp_HalfDiamWithCover = tmpBarDiameter / 2 + tmpCoverDistFromEdge;
 				// half angle of the arc
 				double tmpArcAngle = 0;
-				double tmpAngleBeginAng = InfoData.StartAngle;
-				double tmpAngleEndAng = InfoData.EndAngle;
+				double tmpAngleBeginAng = InfoData.LeftExtension;
+				double tmpAngleEndAng = InfoData.RightExtension;
 				if ( tmpAngleBeginAng > tmpAngleEndAng )
 				{
-					tmpAngleBeginAng = InfoData.EndAngle;
-					tmpAngleEndAng = InfoData.StartAngle;
+					tmpAngleBeginAng = InfoData.RightExtension;
+					tmpAngleEndAng = InfoData.LeftExtension;
 				}
-				if ( InfoData.Radius != 0 )
-					tmpArcAngle = Math.Asin( tmp_HalfDiamWithCover / 2 / InfoData.Radius ) * 2;
+				if ( InfoData.BendRadius != 0 )
+					tmpArcAngle = Math.Asin( tmp_HalfDiamWithCover / 2 / InfoData.BendRadius ) * 2;
 				if ( InfoData.HookTypes[ 0 ] != null )
 					tmpAngleBeginAng -= tmpArcAngle;
 				if ( InfoData.HookTypes[ 1 ] != null )
@@ -2050,15 +2050,15 @@ namespace nVXcybVvWTGsy91tKen
 				double tmpMiddleAngle = tmpAngleBeginAng + ( tmpAngleEndAng - tmpAngleBeginAng ) / 2 + Math.PI;
 				tmpAngleEndAng = tmpMiddleAngle + ( tmpMiddleAngle - tmpAngleBeginAng );
 
-				Arc tmpArc = mCreApp.NewArc( tmpCenterLoc, InfoData.Radius, tmpAngleBeginAng, tmpMiddleAngle, tmpDirF, tmpDirU );
+				Arc tmpArc = mCreApp.NewArc( tmpCenterLoc, InfoData.BendRadius, tmpAngleBeginAng, tmpMiddleAngle, tmpDirF, tmpDirU );
 				tmpBaseSketch.Append( tmpArc );
-				tmpArc = mCreApp.NewArc( tmpCenterLoc, InfoData.Radius, tmpMiddleAngle, tmpAngleEndAng, tmpDirF, tmpDirU );
+				tmpArc = mCreApp.NewArc( tmpCenterLoc, InfoData.BendRadius, tmpMiddleAngle, tmpAngleEndAng, tmpDirF, tmpDirU );
 				tmpBaseSketch.Append( tmpArc );
 
 				// Both the arc sketch and NewRebar expect the hook orientations fixed as Left and
 				// Right, so any orientation supplied by the caller is overwritten here.
-				InfoData.HookOrientations[ 0 ] = ItemKind.Left;
-				InfoData.HookOrientations[ 1 ] = ItemKind.Right;
+				InfoData.HookStyles[ 0 ] = ItemKind.Left;
+				InfoData.HookStyles[ 1 ] = ItemKind.Right;
 			}
 			if ( tmpBaseSketch.Size == 0 )
 				return false;
@@ -2103,7 +2103,7 @@ namespace nVXcybVvWTGsy91tKen
 			{
 				if ( tmpBarList.Count > 1 )
 				{
-					REXxyz tmpLoc = new REXxyz( InfoData.Normal.X, InfoData.Normal.Y, InfoData.Normal.Z );
+					REXxyz tmpLoc = new REXxyz( InfoData.StartPoint.X, InfoData.StartPoint.Y, InfoData.StartPoint.Z );
 					REXFamilyType_Rebar tmpRCreatedBar = mREXFamilyConverter.GetRebar( tmpBarList, tmpLoc, tmpRSampleBar, false, tmpHook[ 0 ], tmpHook[ 1 ], mBarDatabaseNameBasic );
 					if ( tmpRCreatedBar == null )
 						return false;
@@ -2115,7 +2115,7 @@ namespace nVXcybVvWTGsy91tKen
 			{
 				// Only the curved sketch is created directly through the Revit API. Straight
 				// sketches go through the REX converter above.
-				tmpBar = mCreDoc.NewRebar( tmpStyle, InfoData.BarTypes[ 0 ], InfoData.HookTypes[ 0 ], InfoData.HookTypes[ 1 ], tmpHost, InfoData.Normal, tmpBaseSketch, InfoData.GetHookOrientation( 0 ), InfoData.GetHookOrientation( 1 ), true, true );
+				tmpBar = mCreDoc.NewRebar( tmpStyle, InfoData.BarTypes[ 0 ], InfoData.HookTypes[ 0 ], InfoData.HookTypes[ 1 ], tmpHost, InfoData.StartPoint, tmpBaseSketch, InfoData.GetHookOrientation( 0 ), InfoData.GetHookOrientation( 1 ), true, true );
 			}
 
 			if ( tmpBar == null )
@@ -2152,7 +2152,7 @@ namespace nVXcybVvWTGsy91tKen
 			Arc tmpArc = mCreApp.NewArc( tmpCenter, SpiralParamsInfoData.Width, tmpAngleToStart, tmpAngleToEnd, tmpDirF, tmpDirU );
 			tmpBaseSketch.Append( tmpArc );
 
-			Element tmpHost = MainBarInfoData.Host;
+			Element tmpHost = MainBarInfoData.HostElement;
 			RebarStyle tmpStyle = RebarStyle.Standard;
 			if ( MainBarInfoData.HookTypes[ 0 ] != null && MainBarInfoData.HookTypes[ 1 ] != null )
 			{
@@ -2169,7 +2169,7 @@ namespace nVXcybVvWTGsy91tKen
 			else if ( MainBarInfoData.HookTypes[ 1 ] != null )
 				tmpStyle = GetHookStyle( MainBarInfoData.HookTypes[ 1 ] );
 
-			Rebar tmpBar = mCreDoc.NewRebar( tmpStyle, MainBarInfoData.BarTypes[ 0 ], MainBarInfoData.HookTypes[ 0 ], MainBarInfoData.HookTypes[ 1 ], tmpHost, MainBarInfoData.Normal, tmpBaseSketch, MainBarInfoData.GetHookOrientation( 0 ), MainBarInfoData.GetHookOrientation( 1 ), true, true );
+			Rebar tmpBar = mCreDoc.NewRebar( tmpStyle, MainBarInfoData.BarTypes[ 0 ], MainBarInfoData.HookTypes[ 0 ], MainBarInfoData.HookTypes[ 1 ], tmpHost, MainBarInfoData.StartPoint, tmpBaseSketch, MainBarInfoData.GetHookOrientation( 0 ), MainBarInfoData.GetHookOrientation( 1 ), true, true );
 
 			if ( tmpBar == null )
 				return false;
@@ -2182,7 +2182,7 @@ namespace nVXcybVvWTGsy91tKen
 
 		private bool BuildSpiralRebar( RebarBase MainBarInfoData )
 		{
-			Element tmpHost = MainBarInfoData.Host;
+			Element tmpHost = MainBarInfoData.HostElement;
 
 			if ( MainBarInfoData.HookTypes[ 0 ] != null && MainBarInfoData.HookTypes[ 1 ] != null )
 			{
@@ -2195,8 +2195,8 @@ namespace nVXcybVvWTGsy91tKen
 			}
 
 			// Spiral hooks always point right at both ends, whatever the caller asked for.
-			MainBarInfoData.HookOrientations[ 0 ] = ItemKind.Right;
-			MainBarInfoData.HookOrientations[ 1 ] = ItemKind.Right;
+			MainBarInfoData.HookStyles[ 0 ] = ItemKind.Right;
+			MainBarInfoData.HookStyles[ 1 ] = ItemKind.Right;
 
 			Rebar tmpBar = null;
 			RebarBarType tmpSampleBar = MainBarInfoData.BarTypes[ 0 ];
@@ -2234,11 +2234,11 @@ namespace nVXcybVvWTGsy91tKen
 			if ( tmpRSampleBar == null )
 				return false;
 
-			REXxyz tmpLoc = new REXxyz( MainBarInfoData.Normal.X, MainBarInfoData.Normal.Y, MainBarInfoData.Normal.Z );
+			REXxyz tmpLoc = new REXxyz( MainBarInfoData.StartPoint.X, MainBarInfoData.StartPoint.Y, MainBarInfoData.StartPoint.Z );
 			REXxyz tmpCenterLoc = new REXxyz( MainBarInfoData.Points[ 0 ].X, MainBarInfoData.Points[ 0 ].Y, MainBarInfoData.Points[ 0 ].Z );
 			// The diameter passed here is twice the radius, with no metre conversion, unlike the
 			// round bar.
-			REXFamilyType_Rebar tmpRCreatedBar = mREXFamilyConverter.GetSpiralRebar( tmpCenterLoc, tmpLoc, 2 * MainBarInfoData.Radius, MainBarInfoData.Height, MainBarInfoData.Pitch, tmpRSampleBar, false, tmpHook[ 0 ], tmpHook[ 1 ] );
+			REXFamilyType_Rebar tmpRCreatedBar = mREXFamilyConverter.GetSpiralRebar( tmpCenterLoc, tmpLoc, 2 * MainBarInfoData.BendRadius, MainBarInfoData.BarLength, MainBarInfoData.Angle, tmpRSampleBar, false, tmpHook[ 0 ], tmpHook[ 1 ] );
 
 			if ( tmpRCreatedBar == null )
 				return false;
@@ -2281,7 +2281,7 @@ namespace nVXcybVvWTGsy91tKen
 			XYZ tmpNormalDir = new XYZ( 0.9999, 0.0111, 0 );
 
 			tmpNormalDir = REXGeomUtility.UnitVector( tmpNormalDir );
-			AreaReinforcement tmpBarRebarFloor = mCreDoc.NewAreaReinforcement( InfoData.Host, tmpBaseSketch, tmpNormalDir );
+			AreaReinforcement tmpBarRebarFloor = mCreDoc.NewAreaReinforcement( InfoData.HostElement, tmpBaseSketch, tmpNormalDir );
 			mRebarFloorList.Add( tmpBarRebarFloor );
 
 			// tmpHkType and tmpBarType are shared between layers. A layer with no hook of its own
@@ -2402,7 +2402,7 @@ namespace nVXcybVvWTGsy91tKen
 		{
 
 			int tmpNumberOfHooks = 0;
-			Materials tmpMaterials = mDoc.Settings.Materials;
+			Autodesk.Revit.DB.Materials tmpMaterials = mDoc.Settings.Materials;
 
 			RebarBarTypeSet tmpBars = mDoc.RebarBarTypes;
 			RebarHookTypeSet tmpHKs = mDoc.RebarHookTypes;
@@ -2915,11 +2915,11 @@ namespace nVXcybVvWTGsy91tKen
 		{
 			if ( null != eSParam )
 			{
-				eSParam.YieldStrength = RebarMaterialHelper.InterfaceStress( ThisContext, eSParam.YieldStrength );
-				eSParam.TensileStrength = RebarMaterialHelper.InterfaceStress( ThisContext, eSParam.TensileStrength );
+				eSParam.MinimumYieldStress = RebarMaterialHelper.InterfaceStress( ThisContext, eSParam.MinimumYieldStress );
+				eSParam.MinimumTensileStress = RebarMaterialHelper.InterfaceStress( ThisContext, eSParam.MinimumTensileStress );
 				eSParam.ElasticModulus = RebarMaterialHelper.InterfaceStress( ThisContext, eSParam.ElasticModulus );
 				eSParam.ShearModulus = RebarMaterialHelper.InterfaceStress( ThisContext, eSParam.ShearModulus );
-				eSParam.SetUnitWeight( RebarMaterialHelper.InterfaceForceDistVol( ThisContext, eSParam.GetUnitWeight() ) );
+				eSParam.SetDensity( RebarMaterialHelper.InterfaceForceDistVol( ThisContext, eSParam.GetDensity() ) );
 				eSParam.SetThermalExpansion( RebarMaterialHelper.InterfaceTemperature( ThisContext, eSParam.GetThermalExpansion() ) );
 			}
 		} // ConvertSteelToInterface
@@ -2928,11 +2928,11 @@ namespace nVXcybVvWTGsy91tKen
 		{
 			if ( null != eS2Param )
 			{
-				eS2Param.YieldStrength = RebarMaterialHelper.BaseStress( ThisContext, eS2Param.YieldStrength );
-				eS2Param.TensileStrength = RebarMaterialHelper.BaseStress( ThisContext, eS2Param.TensileStrength );
+				eS2Param.MinimumYieldStress = RebarMaterialHelper.BaseStress( ThisContext, eS2Param.MinimumYieldStress );
+				eS2Param.MinimumTensileStress = RebarMaterialHelper.BaseStress( ThisContext, eS2Param.MinimumTensileStress );
 				eS2Param.ElasticModulus = RebarMaterialHelper.BaseStress( ThisContext, eS2Param.ElasticModulus );
 				eS2Param.ShearModulus = RebarMaterialHelper.BaseStress( ThisContext, eS2Param.ShearModulus );
-				eS2Param.SetUnitWeight( RebarMaterialHelper.BaseForceDistVol( ThisContext, eS2Param.GetUnitWeight() ) );
+				eS2Param.SetDensity( RebarMaterialHelper.BaseForceDistVol( ThisContext, eS2Param.GetDensity() ) );
 				eS2Param.SetThermalExpansion( RebarMaterialHelper.BaseTemperature( ThisContext, eS2Param.GetThermalExpansion() ) );
 			}
 		} // ConvertSteelToBase

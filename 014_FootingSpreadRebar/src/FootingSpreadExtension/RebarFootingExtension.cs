@@ -14,6 +14,7 @@ using DrawingOptions;
 using Geometry;
 
 
+using RexExtensions;
 namespace FootingSpreadExtension
 {
   /// <summary>
@@ -918,7 +919,7 @@ namespace FootingSpreadExtension
       BarItem barSteel = null;
       // Rebuilds the families for the stored secondary bars against the current database, then
       // saves.
-      FootingReinforcementData.SecondaryBarSet secondaryBars = data.SecondaryBars;
+      SecondaryBarSet secondaryBars = data.SecondaryBars;
       if (secondaryBars != null && secondaryBars.LinkItemsList() != null && secondaryBars.LinkItemsList().Count > 0)
       {
         for (int i = 0; i < secondaryBars.LinkItemsList().Count; i++)

@@ -17,6 +17,7 @@ using REX.Common.Geometry;
 
 using FootingReinforcement;
 
+using RexExtensions;
 namespace FootingSpreadGeometry
 {
 	// implements input sheet of extension

@@ -16,8 +16,11 @@ using Measurement;
 using RobotFootingExport;
 using DrawingOptions;
 
+using RexExtensions;
 namespace FootingSpreadRebar
 {
+    using BarGeometry = FootingReinforcement.BarGeometry;
+    using RobotBar = RobotFootingExport.RobotBar;
 	internal partial class FootingReinforcementExtension : REXExtensionObject, IExportCommand
 	{
 		private bool ExportFootingToRobot(GenerationContext input, BarParameters barParameters, DowelParameters dowelParameters,
@@ -105,7 +108,7 @@ namespace FootingSpreadRebar
 			RobApp.ChangeFootingGeometry(ref foot, dataGeom.typeFooting == TypeFooting.TRAPEZOID, dx0, dy0, dyp, Isk, Ikn, DofTopp, ct, cb, Hofp, Int, HofTopp, dxp, Rbn);
 
 			// Cover is taken from the top bars and written before the bars are created.
-			foot.CalculationOptions.Cover = host.GetReinforcementData().TopBars.Cover.Value;
+			foot.CalculationOptions.Cover = host.GetReinforcementData().TopBars.Cover;
 
 			#region Заполняем структуры для армирования
 			if (createReiforcement)

@@ -3,17 +3,9 @@ namespace FootingSpreadRebar
     using System;
     using System.Collections.Generic;
     using System.Linq;
-    using AKB3N8FKBUjLD1yhhiL;
-    using BXrU64EtQAc2ykjHY8D;
-    using OaTePCFjyrlFjiiHR4O;
-    using V7G71VEA7hGhNckjhd4;
-    using bn8ZE4Rm10nBM0HoKuV;
-    using ae;
     using FootingReinforcement;
     using Geometry;
-    using iXcDpMEzLmLrcpyVSl3;
-    using p0xDWqflwjZmgDyiVj2;
-    using TkEhtlf8R3EuL4YRqoA;
+    using RexExtensions;
     using REX.Common;
     using Autodesk.Revit.DB;
     using Autodesk.Revit.DB.Structure;
@@ -36,7 +28,7 @@ namespace FootingSpreadRebar
                 double diameter;
                 foreach (Rebar rebar in PrimaryRebars)
                 {
-                    diameter = Controller.mv(rebar.BarType);
+                    diameter = Controller.GetBarDiameter(rebar.BarType);
                     if (!diameters.Contains(diameter))
                     {
                         diameters.Add(diameter);
@@ -45,7 +37,7 @@ namespace FootingSpreadRebar
                 double extraDiameter;
                 foreach (Rebar rebar in ExtraRebars)
                 {
-                    extraDiameter = Controller.mv(rebar.BarType);
+                    extraDiameter = Controller.GetBarDiameter(rebar.BarType);
                     if (!diameters.Contains(extraDiameter))
                     {
                         diameters.Add(extraDiameter);
@@ -68,7 +60,7 @@ namespace FootingSpreadRebar
         {
             List<int> typeIds = new List<int>();
 
-            FootingReinforcementData data = ((ExtensionHost)ThisExtension).pSbwT7mi7();
+            FootingReinforcementData data = ((ExtensionHost)ThisExtension).GetData();
             // A null list is replaced by a local one that the caller never sees. A list that is
             // passed in is cleared, so each entry ends up at the same index as its entry in
             // typeIds.
@@ -85,50 +77,50 @@ namespace FootingSpreadRebar
             // link sets whenever there is one.
             if (data.BarSets.LinkItems().Count > 0)
             {
-                BarGeometry geometry = data.BarSets.LinkItems()[0].PfcE9eCHQ();
+                BarGeometry geometry = data.BarSets.LinkItems()[0].GetGeometry();
                 RebarBarType barType = null;
 
                 // When NeedsRebarUpdate is set, the type is matched by its composed name.
                 // Otherwise it is matched by diameter and steel grade.
                 if (data.NeedsRebarUpdate())
                 {
-                    string groupName = this.FindGroupNameForBar(geometry.Su7SKRg04, geometry.jtYCx6cJc);
-                    string typeName = this.ComposeTypeName(groupName, geometry.jtYCx6cJc);
+                    string groupName = this.FindGroupNameForBar(geometry.Diameter, geometry.Material);
+                    string typeName = this.ComposeTypeName(groupName, geometry.Material);
                     barType = this.FindBarTypeByName(typeName);
                     // pokud nemá přesnou oceli, pak oceli SRe
                     if (barType == null)
                     {
-                        typeName = this.ComposeFallbackTypeName(groupName, geometry.jtYCx6cJc);
+                        typeName = this.ComposeFallbackTypeName(groupName, geometry.Material);
                         barType = this.FindBarTypeByName(typeName);
                     }
                 }
                 else
                 {
                     // vyber typu vyztuže podle prumeru a materialu
-                    barType = this.FindBarTypeByDiameterAndMaterial(geometry.Su7SKRg04, geometry.jtYCx6cJc);
+                    barType = this.FindBarTypeByDiameterAndMaterial(geometry.Diameter, geometry.Material);
                 }
                 int typeId = barType.Id.IntegerValue;
                 typeIds.Add(typeId);
                 descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.RebarDescBottomBar1Text());
 
-                geometry = data.BarSets.LinkItems()[1].PfcE9eCHQ();
+                geometry = data.BarSets.LinkItems()[1].GetGeometry();
                 barType = null;
                 if (data.NeedsRebarUpdate())
                 {
-                    string groupName = this.FindGroupNameForBar(geometry.Su7SKRg04, geometry.jtYCx6cJc);
-                    string typeName = this.ComposeTypeName(groupName, geometry.jtYCx6cJc);
+                    string groupName = this.FindGroupNameForBar(geometry.Diameter, geometry.Material);
+                    string typeName = this.ComposeTypeName(groupName, geometry.Material);
                     barType = this.FindBarTypeByName(typeName);
                     // pokud nemá přesnou oceli, pak oceli SRe
                     if (barType == null)
                     {
-                        typeName = this.ComposeFallbackTypeName(groupName, geometry.jtYCx6cJc);
+                        typeName = this.ComposeFallbackTypeName(groupName, geometry.Material);
                         barType = this.FindBarTypeByName(typeName);
                     }
                 }
                 else
                 {
                     // vyber typu vyztuže podle prumeru a materialu
-                    barType = this.FindBarTypeByDiameterAndMaterial(geometry.Su7SKRg04, geometry.jtYCx6cJc);
+                    barType = this.FindBarTypeByDiameterAndMaterial(geometry.Diameter, geometry.Material);
                 }
                 typeId = barType.Id.IntegerValue;
                 typeIds.Add(typeId);
@@ -139,48 +131,48 @@ namespace FootingSpreadRebar
             // four.
             if (data.BarSets.LinkItems().Count > 2)
             {
-                BarGeometry geometry = data.BarSets.LinkItems()[2].PfcE9eCHQ();
+                BarGeometry geometry = data.BarSets.LinkItems()[2].GetGeometry();
                 RebarBarType barType = null;
 
                 if (data.NeedsRebarUpdate())
                 {
-                    string groupName = this.FindGroupNameForBar(geometry.Su7SKRg04, geometry.jtYCx6cJc);
-                    string typeName = this.ComposeTypeName(groupName, geometry.jtYCx6cJc);
+                    string groupName = this.FindGroupNameForBar(geometry.Diameter, geometry.Material);
+                    string typeName = this.ComposeTypeName(groupName, geometry.Material);
                     barType = this.FindBarTypeByName(typeName);
                     // pokud nemá přesnou oceli, pak oceli SRe
                     if (barType == null)
                     {
-                        typeName = this.ComposeFallbackTypeName(groupName, geometry.jtYCx6cJc);
+                        typeName = this.ComposeFallbackTypeName(groupName, geometry.Material);
                         barType = this.FindBarTypeByName(typeName);
                     }
                 }
                 else
                 {
                     // vyber typu vyztuže podle prumeru a materialu
-                    barType = this.FindBarTypeByDiameterAndMaterial(geometry.Su7SKRg04, geometry.jtYCx6cJc);
+                    barType = this.FindBarTypeByDiameterAndMaterial(geometry.Diameter, geometry.Material);
                 }
                 int typeId = barType.Id.IntegerValue;
                 typeIds.Add(typeId);
                 descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.RebarDescTopBar1Text());
 
-                geometry = data.BarSets.LinkItems()[3].PfcE9eCHQ();
+                geometry = data.BarSets.LinkItems()[3].GetGeometry();
                 barType = null;
                 if (data.NeedsRebarUpdate())
                 {
-                    string groupName = this.FindGroupNameForBar(geometry.Su7SKRg04, geometry.jtYCx6cJc);
-                    string typeName = this.ComposeTypeName(groupName, geometry.jtYCx6cJc);
+                    string groupName = this.FindGroupNameForBar(geometry.Diameter, geometry.Material);
+                    string typeName = this.ComposeTypeName(groupName, geometry.Material);
                     barType = this.FindBarTypeByName(typeName);
                     // pokud nemá přesnou oceli, pak oceli SRe
                     if (barType == null)
                     {
-                        typeName = this.ComposeFallbackTypeName(groupName, geometry.jtYCx6cJc);
+                        typeName = this.ComposeFallbackTypeName(groupName, geometry.Material);
                         barType = this.FindBarTypeByName(typeName);
                     }
                 }
                 else
                 {
                     // vyber typu vyztuže podle prumeru a materialu
-                    barType = this.FindBarTypeByDiameterAndMaterial(geometry.Su7SKRg04, geometry.jtYCx6cJc);
+                    barType = this.FindBarTypeByDiameterAndMaterial(geometry.Diameter, geometry.Material);
                 }
                 typeId = barType.Id.IntegerValue;
                 typeIds.Add(typeId);
@@ -189,24 +181,24 @@ namespace FootingSpreadRebar
 
             if (data.BarSets.AnchorItems().Count > 0)
             {
-                BarGeometry geometry = data.BarSets.AnchorItems()[0].PfcE9eCHQ();
+                BarGeometry geometry = data.BarSets.AnchorItems()[0].GetGeometry();
                 RebarBarType barType = null;
                 if (data.NeedsRebarUpdate())
                 {
-                    string groupName = this.FindGroupNameForBar(geometry.Su7SKRg04, geometry.jtYCx6cJc);
-                    string typeName = this.ComposeTypeName(groupName, geometry.jtYCx6cJc);
+                    string groupName = this.FindGroupNameForBar(geometry.Diameter, geometry.Material);
+                    string typeName = this.ComposeTypeName(groupName, geometry.Material);
                     barType = this.FindBarTypeByName(typeName);
                     // pokud nemá přesnou oceli, pak oceli SRe
                     if (barType == null)
                     {
-                        typeName = this.ComposeFallbackTypeName(groupName, geometry.jtYCx6cJc);
+                        typeName = this.ComposeFallbackTypeName(groupName, geometry.Material);
                         barType = this.FindBarTypeByName(typeName);
                     }
                 }
                 else
                 {
                     // vyber typu vyztuže podle prumeru a materialu
-                    barType = this.FindBarTypeByDiameterAndMaterial(geometry.Su7SKRg04, geometry.jtYCx6cJc);
+                    barType = this.FindBarTypeByDiameterAndMaterial(geometry.Diameter, geometry.Material);
                 }
                 int typeId = barType.Id.IntegerValue;
                 typeIds.Add(typeId);
@@ -218,24 +210,24 @@ namespace FootingSpreadRebar
             {
                 for (int itemIndex = 0; itemIndex < data.SecondaryBars.LinkItemsList().Count; itemIndex++)
                 {
-                    BarGeometry geometry = data.SecondaryBars.LinkItemsList()[itemIndex].PfcE9eCHQ();
+                    BarGeometry geometry = data.SecondaryBars.LinkItemsList()[itemIndex].GetGeometry();
                     RebarBarType barType = null;
                     if (data.NeedsRebarUpdate())
                     {
-                        string groupName = this.FindGroupNameForBar(geometry.Su7SKRg04, geometry.jtYCx6cJc);
-                        string typeName = this.ComposeTypeName(groupName, geometry.jtYCx6cJc);
+                        string groupName = this.FindGroupNameForBar(geometry.Diameter, geometry.Material);
+                        string typeName = this.ComposeTypeName(groupName, geometry.Material);
                         barType = this.FindBarTypeByName(typeName);
                         // pokud nemá přesnou oceli, pak oceli SRe
                         if (barType == null)
                         {
-                            typeName = this.ComposeFallbackTypeName(groupName, geometry.jtYCx6cJc);
+                            typeName = this.ComposeFallbackTypeName(groupName, geometry.Material);
                             barType = this.FindBarTypeByName(typeName);
                         }
                     }
                     else
                     {
                         // vyber typu vyztuže podle prumeru a materialu
-                        barType = this.FindBarTypeByDiameterAndMaterial(geometry.Su7SKRg04, geometry.jtYCx6cJc);
+                        barType = this.FindBarTypeByDiameterAndMaterial(geometry.Diameter, geometry.Material);
                     }
                     // Secondary bars with no matching type add nothing, so later positions shift
                     // by one for each bar that is skipped.
@@ -250,8 +242,8 @@ namespace FootingSpreadRebar
 
             if (ExtraRebars.Count > 0)
             {
-                var element = ElementCounter.MtJcxUXBO();
-                var converter = Controller.PfcE9eCHQ();
+                var element = ElementCounter.GetMainElement();
+                var converter = Controller.GetConverter();
                 if (converter == null)
                 {
                     converter = new RVTFamilyConverter(commandData, true);
@@ -299,7 +291,7 @@ namespace FootingSpreadRebar
         {
             List<int> typeIds = new List<int>();
 
-            FootingReinforcementData data = ((ExtensionHost)ThisExtension).pSbwT7mi7();
+            FootingReinforcementData data = ((ExtensionHost)ThisExtension).GetData();
             if (descriptions == null)
             {
                 descriptions = new List<string>(); //jen logování stringů
@@ -313,25 +305,25 @@ namespace FootingSpreadRebar
             // The same size and grade are later applied to all of them.
             if (data.BarSets.BarItems().Count > 0)
             {
-                HookParametersRecord record = data.BarSets.BarItems()[0].CJGmyKAOS();
+                HookParametersRecord record = data.BarSets.BarItems()[0].GetRecord();
                 RebarBarType barType = null;
 
                 if (data.NeedsRebarUpdate())
                 {
-                    string groupName = this.FindGroupNameForBar(record.yjPYX8Wxg, record.TfoPGMUDr);
-                    string typeName = this.ComposeTypeName(groupName, record.TfoPGMUDr);
+                    string groupName = this.FindGroupNameForBar(record.Diameter, record.Material);
+                    string typeName = this.ComposeTypeName(groupName, record.Material);
                     barType = this.FindBarTypeByName(typeName);
                     // pokud nemá přesnou oceli, pak oceli SRe
                     if (barType == null)
                     {
-                        typeName = this.ComposeFallbackTypeName(groupName, record.TfoPGMUDr);
+                        typeName = this.ComposeFallbackTypeName(groupName, record.Material);
                         barType = this.FindBarTypeByName(typeName);
                     }
                 }
                 else
                 {
                     // vyber typu vyztuže podle prumeru a materialu
-                    barType = this.FindBarTypeByDiameterAndMaterial(record.yjPYX8Wxg, record.TfoPGMUDr);
+                    barType = this.FindBarTypeByDiameterAndMaterial(record.Diameter, record.Material);
                 }
                 int typeId = barType.Id.IntegerValue;
                 typeIds.Add(typeId);
@@ -343,25 +335,25 @@ namespace FootingSpreadRebar
             {
                 for (int itemIndex = 0; itemIndex < data.SecondaryBars.BarItemsList().Count; itemIndex++)
                 {
-                    HookParametersRecord record = data.SecondaryBars.BarItemsList()[itemIndex].CJGmyKAOS();
+                    HookParametersRecord record = data.SecondaryBars.BarItemsList()[itemIndex].GetRecord();
                     RebarBarType barType = null;
 
                     if (data.NeedsRebarUpdate())
                     {
-                        string groupName = this.FindGroupNameForBar(record.yjPYX8Wxg, record.TfoPGMUDr);
-                        string typeName = this.ComposeTypeName(groupName, record.TfoPGMUDr);
+                        string groupName = this.FindGroupNameForBar(record.Diameter, record.Material);
+                        string typeName = this.ComposeTypeName(groupName, record.Material);
                         barType = this.FindBarTypeByName(typeName);
                         // pokud nemá přesnou oceli, pak oceli SRe
                         if (barType == null)
                         {
-                            typeName = this.ComposeFallbackTypeName(groupName, record.TfoPGMUDr);
+                            typeName = this.ComposeFallbackTypeName(groupName, record.Material);
                             barType = this.FindBarTypeByName(typeName);
                         }
                     }
                     else
                     {
                         // vyber typu vyztuže podle prumeru a materialu
-                        barType = this.FindBarTypeByDiameterAndMaterial(record.yjPYX8Wxg, record.TfoPGMUDr);
+                        barType = this.FindBarTypeByDiameterAndMaterial(record.Diameter, record.Material);
                     }
                     if (barType != null)
                     {
@@ -374,8 +366,8 @@ namespace FootingSpreadRebar
 
             if (ExtraRebars.Count > 0)
             {
-                var element = ElementCounter.MtJcxUXBO();
-                var converter = Controller.PfcE9eCHQ();
+                var element = ElementCounter.GetMainElement();
+                var converter = Controller.GetConverter();
                 if (converter == null)
                 {
                     converter = new RVTFamilyConverter(commandData, true);
@@ -416,7 +408,7 @@ namespace FootingSpreadRebar
         /// </summary>
         private string ComposeTypeName(string groupName, string steel)
         {
-            string suffix = ((k.NamingSource)Controller).p44WhZcBj();
+            string suffix = ((FootingReinforcement.NamingSource)Controller).GetStandardName();
             if (suffix.Length > 4)
             {
                 suffix = suffix.Substring(4);
@@ -430,7 +422,7 @@ namespace FootingSpreadRebar
         /// </summary>
         private string ComposeFallbackTypeName(string groupName, string steel)
         {
-            string prefix = ((k.NamingSource)Controller).p44WhZcBj();
+            string prefix = ((FootingReinforcement.NamingSource)Controller).GetStandardName();
             return REXGeomUtilityBase.ConnectString(new string[] { prefix, "-", steel, "-", groupName });
         }
 
@@ -449,24 +441,24 @@ namespace FootingSpreadRebar
                 // the model.
                 familyConverter.Settings.DatabaseAccess = EDBAccess.FamiliesLoad_And_TypeLoad;
                 REXRebarBarTypeDescription barTypeDescription = new REXRebarBarTypeDescription(familyName);
-                barTypeDescription.Directory = ((IDirectoryProvider)Controller).iquu1L3Td();
+                barTypeDescription.Directory = ((IDirectoryProvider)Controller).GetDirectory();
 
-                FootingReinforcementData data = ((ExtensionHost)ThisExtension).pSbwT7mi7();
-                FootingReinforcementData.BarSetBase barSets = data.BarSets;
-                FootingReinforcementData.SecondaryBarSet secondaryBars = data.SecondaryBars;
+                FootingReinforcementData data = ((ExtensionHost)ThisExtension).GetData();
+                BarSetBase barSets = data.BarSets;
+                SecondaryBarSet secondaryBars = data.SecondaryBars;
                 string barSize = "";
                 string steel = "";
                 // This is the running position in barSizes and steelGrades. It follows the order
                 // in which BuildBarTypeIds lists the bars.
                 int index = 0;
                 // These first entries are the defaults for any group that has no data or no sizes.
-                BarBendingShape defaultShape = Controller.ea3yyVnI6()[0];
-                BarItem defaultBar = Controller.ea3yyVnI6()[0].jjtRtR1No(0);
-                PolarSegment defaultHook = Controller.iquu1L3Td()[0];
+                BarBendingShape defaultShape = Controller.GetBendingShapes()[0];
+                BarItem defaultBar = Controller.GetBendingShapes()[0].GetItem(0);
+                PolarSegment defaultHook = Controller.GetHookSegments()[0];
 
                 FootingReinforcementData.TopBarParams topBars = data.TopBars;
                 BarGeometry topGeometry;
-                FootingReinforcementData.DjciVgfhU1walaJrcIT bottomBars;
+                FootingReinforcementData.BottomBarParams bottomBars;
                 BarGeometry bottomGeometry;
                 FootingReinforcementData.SpacingParams spacing;
                 BarGeometry anchorGeometry;
@@ -487,43 +479,43 @@ namespace FootingSpreadRebar
                         steel = steelGrades[index];
                         if (updateBars)
                         {
-                            topGeometry = barSets.LinkItems()[0].PfcE9eCHQ();
+                            topGeometry = barSets.LinkItems()[0].GetGeometry();
                             // The geometry is written back only when a family was found. Otherwise
                             // the stored bar keeps its values.
                             if (this.ApplyBarFamily(familyConverter, barTypeDescription, ref topGeometry, barSize, steel))
                             {
-                                barSets.LinkItems()[0].HIgRGDQfQ(topGeometry);
+                                barSets.LinkItems()[0].SetGeometry(topGeometry);
                             }
                         }
                         // The value returned goes to the layout, and the out parameter fills the
                         // bar choice from the same size and grade.
                         topBars.SecondaryLayout = this.FindGroupAndBar(barSize, steel, out topBars.SecondaryBarChoice);
-                        topBars.HookType = this.wfmEmel3j6(barSets.LinkItems()[0].PfcE9eCHQ().MtJcxUXBO);
+                        topBars.HookType = this.FindHookByAngle(barSets.LinkItems()[0].GetGeometry().StartHookAngle);
 
                         // The steel grade goes into the bar name and the size goes into the layout
                         // name. This pairing is repeated for every group below.
                         topBars.SecondaryBarName = steel;
                         topBars.SecondaryLayoutName = barSize;
-                        topBars.SecondaryHookName = barSets.LinkItems()[0].PfcE9eCHQ().MtJcxUXBO.ToString();
+                        topBars.SecondaryHookName = barSets.LinkItems()[0].GetGeometry().StartHookAngle.ToString();
 
                         index++;
                         barSize = barSizes[index];
                         steel = steelGrades[index];
                         if (updateBars)
                         {
-                            topGeometry = barSets.LinkItems()[1].PfcE9eCHQ();
+                            topGeometry = barSets.LinkItems()[1].GetGeometry();
                             if (this.ApplyBarFamily(familyConverter, barTypeDescription, ref topGeometry, barSize, steel))
                             {
-                                barSets.LinkItems()[1].HIgRGDQfQ(topGeometry);
+                                barSets.LinkItems()[1].SetGeometry(topGeometry);
                             }
                         }
 
                         topBars.Layout = this.FindGroupAndBar(barSize, steel, out topBars.BarChoice);
-                        topBars.BarType = this.wfmEmel3j6(barSets.LinkItems()[1].PfcE9eCHQ().MtJcxUXBO);
+                        topBars.BarType = this.FindHookByAngle(barSets.LinkItems()[1].GetGeometry().StartHookAngle);
 
                         topBars.BarName = steel;
                         topBars.LayoutName = barSize;
-                        topBars.HookName = barSets.LinkItems()[1].PfcE9eCHQ().MtJcxUXBO.ToString();
+                        topBars.HookName = barSets.LinkItems()[1].GetGeometry().StartHookAngle.ToString();
                         index++;
                     }
                     else
@@ -537,12 +529,12 @@ namespace FootingSpreadRebar
                         topBars.BarChoice = defaultBar;
                         topBars.BarType = defaultHook;
 
-                        topBars.SecondaryBarName = defaultBar.bqCEnnn6S().aak();
-                        topBars.SecondaryLayoutName = defaultShape.jjtRtR1No();
-                        topBars.SecondaryHookName = defaultHook.jjtRtR1No();
-                        topBars.BarName = defaultBar.bqCEnnn6S().aak();
-                        topBars.LayoutName = defaultShape.jjtRtR1No();
-                        topBars.HookName = defaultHook.jjtRtR1No();
+                        topBars.SecondaryBarName = defaultBar.GetBar().GetName();
+                        topBars.SecondaryLayoutName = defaultShape.GetName();
+                        topBars.SecondaryHookName = defaultHook.GetName();
+                        topBars.BarName = defaultBar.GetBar().GetName();
+                        topBars.LayoutName = defaultShape.GetName();
+                        topBars.HookName = defaultHook.GetName();
                     }
                 }
                 else if (barSets.LinkItems().Count > 0)
@@ -561,37 +553,37 @@ namespace FootingSpreadRebar
                         steel = steelGrades[index];
                         if (updateBars)
                         {
-                            bottomGeometry = barSets.LinkItems()[2].PfcE9eCHQ();
+                            bottomGeometry = barSets.LinkItems()[2].GetGeometry();
                             if (this.ApplyBarFamily(familyConverter, barTypeDescription, ref bottomGeometry, barSize, steel))
                             {
-                                barSets.LinkItems()[2].HIgRGDQfQ(bottomGeometry);
+                                barSets.LinkItems()[2].SetGeometry(bottomGeometry);
                             }
                         }
                         bottomBars.SecondaryLayout = this.FindGroupAndBar(barSize, steel, out bottomBars.SecondaryBarChoice);
-                        bottomBars.HookType = this.wfmEmel3j6(barSets.LinkItems()[2].PfcE9eCHQ().MtJcxUXBO);
+                        bottomBars.HookType = this.FindHookByAngle(barSets.LinkItems()[2].GetGeometry().StartHookAngle);
 
                         bottomBars.SecondaryBarName = steel;
                         bottomBars.SecondaryLayoutName = barSize;
-                        bottomBars.SecondaryHookName = barSets.LinkItems()[2].PfcE9eCHQ().MtJcxUXBO.ToString();
+                        bottomBars.SecondaryHookName = barSets.LinkItems()[2].GetGeometry().StartHookAngle.ToString();
 
                         index++;
                         barSize = barSizes[index];
                         steel = steelGrades[index];
                         if (updateBars)
                         {
-                            bottomGeometry = barSets.LinkItems()[3].PfcE9eCHQ();
+                            bottomGeometry = barSets.LinkItems()[3].GetGeometry();
                             if (this.ApplyBarFamily(familyConverter, barTypeDescription, ref bottomGeometry, barSize, steel))
                             {
-                                barSets.LinkItems()[3].HIgRGDQfQ(bottomGeometry);
+                                barSets.LinkItems()[3].SetGeometry(bottomGeometry);
                             }
                         }
 
                         bottomBars.Layout = this.FindGroupAndBar(barSize, steel, out bottomBars.BarChoice);
-                        bottomBars.BarType = this.wfmEmel3j6(barSets.LinkItems()[3].PfcE9eCHQ().MtJcxUXBO);
+                        bottomBars.BarType = this.FindHookByAngle(barSets.LinkItems()[3].GetGeometry().StartHookAngle);
 
                         bottomBars.BarName = steel;
                         bottomBars.LayoutName = barSize;
-                        bottomBars.HookName = barSets.LinkItems()[3].PfcE9eCHQ().MtJcxUXBO.ToString();
+                        bottomBars.HookName = barSets.LinkItems()[3].GetGeometry().StartHookAngle.ToString();
                         index++;
                     }
                     else
@@ -603,12 +595,12 @@ namespace FootingSpreadRebar
                         bottomBars.BarChoice = defaultBar;
                         bottomBars.BarType = defaultHook;
 
-                        bottomBars.SecondaryBarName = defaultBar.bqCEnnn6S().aak();
-                        bottomBars.SecondaryLayoutName = defaultShape.jjtRtR1No();
-                        bottomBars.SecondaryHookName = defaultHook.jjtRtR1No();
-                        bottomBars.BarName = defaultBar.bqCEnnn6S().aak();
-                        bottomBars.LayoutName = defaultShape.jjtRtR1No();
-                        bottomBars.HookName = defaultHook.jjtRtR1No();
+                        bottomBars.SecondaryBarName = defaultBar.GetBar().GetName();
+                        bottomBars.SecondaryLayoutName = defaultShape.GetName();
+                        bottomBars.SecondaryHookName = defaultHook.GetName();
+                        bottomBars.BarName = defaultBar.GetBar().GetName();
+                        bottomBars.LayoutName = defaultShape.GetName();
+                        bottomBars.HookName = defaultHook.GetName();
                     }
                 }
                 else if (barSets.LinkItems().Count > 2)
@@ -630,22 +622,22 @@ namespace FootingSpreadRebar
                         {
                             for (int itemIndex = 0; itemIndex < barSets.AnchorItems().Count; itemIndex++)
                             {
-                                anchorGeometry = barSets.AnchorItems()[itemIndex].PfcE9eCHQ();
+                                anchorGeometry = barSets.AnchorItems()[itemIndex].GetGeometry();
                                 if (this.ApplyBarFamily(familyConverter, barTypeDescription, ref anchorGeometry, barSize, steel))
                                 {
-                                    barSets.AnchorItems()[itemIndex].HIgRGDQfQ(anchorGeometry);
+                                    barSets.AnchorItems()[itemIndex].SetGeometry(anchorGeometry);
                                 }
                             }
                         }
                         spacing.Layout = this.FindGroupAndBar(barSize, steel, out spacing.BarChoice);
                         // Both hook ends of the anchor are taken from the first anchor set only.
-                        spacing.BarType = this.wfmEmel3j6(barSets.AnchorItems()[0].PfcE9eCHQ().MtJcxUXBO);
-                        spacing.SecondaryBarType = this.wfmEmel3j6(barSets.AnchorItems()[0].PfcE9eCHQ().KO2dHgjJp);
+                        spacing.BarType = this.FindHookByAngle(barSets.AnchorItems()[0].GetGeometry().StartHookAngle);
+                        spacing.SecondaryBarType = this.FindHookByAngle(barSets.AnchorItems()[0].GetGeometry().EndHookAngle);
 
                         spacing.BarName = steel;
                         spacing.LayoutName = barSize;
-                        spacing.HookName = barSets.AnchorItems()[0].PfcE9eCHQ().MtJcxUXBO.ToString();
-                        spacing.SecondaryName = barSets.AnchorItems()[0].PfcE9eCHQ().KO2dHgjJp.ToString();
+                        spacing.HookName = barSets.AnchorItems()[0].GetGeometry().StartHookAngle.ToString();
+                        spacing.SecondaryName = barSets.AnchorItems()[0].GetGeometry().EndHookAngle.ToString();
                         index++;
                     }
                     else
@@ -654,10 +646,10 @@ namespace FootingSpreadRebar
                         spacing.BarChoice = defaultBar;
                         spacing.BarType = defaultHook;
                         spacing.SecondaryBarType = defaultHook;
-                        spacing.BarName = defaultBar.bqCEnnn6S().aak();
-                        spacing.LayoutName = defaultShape.jjtRtR1No();
-                        spacing.HookName = defaultHook.jjtRtR1No();
-                        spacing.SecondaryName = defaultHook.jjtRtR1No();
+                        spacing.BarName = defaultBar.GetBar().GetName();
+                        spacing.LayoutName = defaultShape.GetName();
+                        spacing.HookName = defaultHook.GetName();
+                        spacing.SecondaryName = defaultHook.GetName();
                     }
                 }
                 else if (barSets.AnchorItems().Count > 0)
@@ -672,13 +664,13 @@ namespace FootingSpreadRebar
                 {
                     for (int itemIndex = 0; itemIndex < secondaryBars.LinkItemsList().Count; itemIndex++)
                     {
-                        secondaryGeometry = secondaryBars.LinkItemsList()[itemIndex].PfcE9eCHQ();
+                        secondaryGeometry = secondaryBars.LinkItemsList()[itemIndex].GetGeometry();
                         barSize = barSizes[index + itemIndex];
                         steel = steelGrades[index + itemIndex];
 
                         if (this.ApplyBarFamily(familyConverter, barTypeDescription, ref secondaryGeometry, barSize, steel))
                         {
-                            secondaryBars.LinkItemsList()[itemIndex].HIgRGDQfQ(secondaryGeometry);
+                            secondaryBars.LinkItemsList()[itemIndex].SetGeometry(secondaryGeometry);
                         }
                     }
                     index += secondaryBars.LinkItemsList().Count;
@@ -698,19 +690,19 @@ namespace FootingSpreadRebar
                         {
                             for (int itemIndex = 0; itemIndex < barSets.BarItems().Count; itemIndex++)
                             {
-                                stirrupRecord = barSets.BarItems()[itemIndex].CJGmyKAOS();
+                                stirrupRecord = barSets.BarItems()[itemIndex].GetRecord();
                                 if (this.ApplyRebarBarType(familyConverter, barTypeDescription, ref stirrupRecord, barSize, steel))
                                 {
-                                    barSets.BarItems()[itemIndex].x5uBaPTnU(stirrupRecord);
+                                    barSets.BarItems()[itemIndex].SetRecord(stirrupRecord);
                                 }
                             }
                         }
                         stirrups.Layout = this.FindGroupAndBar(barSize, steel, out stirrups.BarChoice);
-                        stirrups.BarType = this.wfmEmel3j6(barSets.BarItems()[0].CJGmyKAOS().iz);
+                        stirrups.BarType = this.FindHookByAngle(barSets.BarItems()[0].GetRecord().StartHookAngle);
 
                         stirrups.BarName = steel;
                         stirrups.LayoutName = barSize;
-                        stirrups.HookName = barSets.BarItems()[0].CJGmyKAOS().iz.ToString();
+                        stirrups.HookName = barSets.BarItems()[0].GetRecord().StartHookAngle.ToString();
                         index++;
                     }
                     else
@@ -719,11 +711,11 @@ namespace FootingSpreadRebar
                         stirrups.BarChoice = defaultBar;
                         // The stirrup default uses the third hook entry, not the first hook entry
                         // that the other groups use.
-                        stirrups.BarType = Controller.iquu1L3Td()[2];
+                        stirrups.BarType = Controller.GetHookSegments()[2];
 
-                        stirrups.BarName = defaultBar.bqCEnnn6S().aak();
-                        stirrups.LayoutName = defaultShape.jjtRtR1No();
-                        stirrups.HookName = Controller.iquu1L3Td()[2].jjtRtR1No();
+                        stirrups.BarName = defaultBar.GetBar().GetName();
+                        stirrups.LayoutName = defaultShape.GetName();
+                        stirrups.HookName = Controller.GetHookSegments()[2].GetName();
                     }
                 }
                 else if (barSets.BarItems().Count > 0)
@@ -737,12 +729,12 @@ namespace FootingSpreadRebar
                 {
                     for (int itemIndex = 0; itemIndex < secondaryBars.BarItemsList().Count; itemIndex++)
                     {
-                        secondaryRecord = secondaryBars.BarItemsList()[itemIndex].CJGmyKAOS();
+                        secondaryRecord = secondaryBars.BarItemsList()[itemIndex].GetRecord();
                         barSize = stirrupBarSizes[index + itemIndex];
                         steel = stirrupSteelGrades[index + itemIndex];
                         if (this.ApplyRebarBarType(familyConverter, barTypeDescription, ref secondaryRecord, barSize, steel))
                         {
-                            secondaryBars.BarItemsList()[itemIndex].x5uBaPTnU(secondaryRecord);
+                            secondaryBars.BarItemsList()[itemIndex].SetRecord(secondaryRecord);
                         }
                     }
                     index += secondaryBars.BarItemsList().Count;
@@ -773,44 +765,44 @@ namespace FootingSpreadRebar
                 // This cast is made on the assumption that a RebarBarType category request returns
                 // this subtype.
                 REXFamilyType_RebarBarType rebarFamilyType = familyType as REXFamilyType_RebarBarType;
-                geometry.Su7SKRg04 = rebarFamilyType.Parameters.BarDiameter;
-                geometry.xFgr519Xv = rebarFamilyType.Parameters.StandardBendDiamBar;
-                geometry.abi = rebarFamilyType.Parameters.StandardBendDiamHook;
-                geometry.jtYCx6cJc = steel;
+                geometry.Diameter = rebarFamilyType.Parameters.BarDiameter;
+                geometry.BendDiameter = rebarFamilyType.Parameters.StandardBendDiamBar;
+                geometry.HookBendDiameter = rebarFamilyType.Parameters.StandardBendDiamHook;
+                geometry.Material = steel;
                 // The hook angle is compared without its sign, so -90 and 90 pick the same hook
                 // length.
-                int hookAngle = Math.Abs(geometry.MtJcxUXBO);
+                int hookAngle = Math.Abs(geometry.StartHookAngle);
                 switch (hookAngle)
                 {
                     case 90:
-                        geometry.abf = rebarFamilyType.Parameters.BarHook.Angle90;
+                        geometry.StartHookLength = rebarFamilyType.Parameters.BarHook.Angle90;
                         break;
                     case 135:
-                        geometry.abf = rebarFamilyType.Parameters.BarHook.Angle135;
+                        geometry.StartHookLength = rebarFamilyType.Parameters.BarHook.Angle135;
                         break;
                     case 180:
-                        geometry.abf = rebarFamilyType.Parameters.BarHook.Angle180;
+                        geometry.StartHookLength = rebarFamilyType.Parameters.BarHook.Angle180;
                         break;
                     // Any angle other than 90, 135 or 180 gets a hook length of 0.
                     default:
-                        geometry.abf = 0;
+                        geometry.StartHookLength = 0;
                         break;
                 }
                 // The second end of the bar follows the same angle-to-length rule as the first
                 // end.
-                switch (Math.Abs(geometry.KO2dHgjJp))
+                switch (Math.Abs(geometry.EndHookAngle))
                 {
                     case 90:
-                        geometry.TfoPGMUDr = rebarFamilyType.Parameters.BarHook.Angle90;
+                        geometry.EndHookLength = rebarFamilyType.Parameters.BarHook.Angle90;
                         break;
                     case 135:
-                        geometry.TfoPGMUDr = rebarFamilyType.Parameters.BarHook.Angle135;
+                        geometry.EndHookLength = rebarFamilyType.Parameters.BarHook.Angle135;
                         break;
                     case 180:
-                        geometry.TfoPGMUDr = rebarFamilyType.Parameters.BarHook.Angle180;
+                        geometry.EndHookLength = rebarFamilyType.Parameters.BarHook.Angle180;
                         break;
                     default:
-                        geometry.TfoPGMUDr = 0;
+                        geometry.EndHookLength = 0;
                         break;
                 }
                 return true;

@@ -3,6 +3,7 @@ using System.Windows.Forms;
 using Autodesk.Revit.UI;
 using REX.Common;
 
+using FootingReinforcement;
 namespace FootingSpreadRebar
 {
     partial class FootingReinforcementExtension : REXExtensionObject, IExportCommand
@@ -22,9 +23,9 @@ namespace FootingSpreadRebar
             if (elementumType != null)
             {
                 var stirrupBarType = elementumType as REX.ContentGenerator.Families.REXFamilyType_RebarBarType;
-                currentBar.BarDiameter = stirrupBarType.Parameters.BarDiameter;
-                currentBar.BendDiameterBar = stirrupBarType.Parameters.StirrupBendDiamBar;
-                currentBar.BendDiameterHook = stirrupBarType.Parameters.StirrupBendDiamHook;
+                currentBar.Diameter = stirrupBarType.Parameters.BarDiameter;
+                currentBar.BendDiameter = stirrupBarType.Parameters.StirrupBendDiamBar;
+                currentBar.HookBendDiameter = stirrupBarType.Parameters.StirrupBendDiamHook;
                 currentBar.Grade = sGrade;
                 // Math.Abs lets a hook turned either way match, so -135 uses the 135 hook length.
                 switch (Math.Abs(currentBar.StartHookAngle))

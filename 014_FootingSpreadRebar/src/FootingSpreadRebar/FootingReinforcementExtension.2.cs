@@ -2,37 +2,16 @@ using System;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using Autodesk.REX.Common;
-using ae;
-using ag;
-using ai;
-using bn8ZE4Rm10nBM0HoKuV;
-using BXrU64EtQAc2ykjHY8D;
-using DrawingOptions;
-using EWU1lLEH2RCKW0CgPiy;
-using fanFCu54UsFkBGC3Nsj;
-using Fb3XOfEc2xfR1TwQhM1;
-using fEqfXnmalXQBEaAZanQ;
-using FlPqT25WnPvIheN8bav;
 using FootingReinforcement;
-using hobUV8EjL9bJrsSytGk;
-using iXcDpMEzLmLrcpyVSl3;
-using k;
-using LdOeXHFxQOPD3Eo7AIa;
-using Lg4LK5Ex315lrxuX7Cm;
+using RobotFootingExport;
+using DrawingOptions;
 using Measurement;
-using mZdq3w5KlT3tfKkJfvC;
-using nCJAoP5sPSUP57EZ3DF;
-using p0xDWqflwjZmgDyiVj2;
-using TkEhtlf8R3EuL4YRqoA;
-using UMWr8cFpN7f05SWdkRp;
-using V7G71VEA7hGhNckjhd4;
-using VOJJSaFM8MVwGy8QuPE;
-using XD1VnJ5lJw98ZSXUq5h;
-using Xo4Y7vEfQx8k1ntWFhE;
+using RexExtensions;
 using eSourceProgram = REX.DReinfFootingSpread.eSourceProgram;
 
 namespace FootingSpreadRebar
 {
+    using BarGeometry = FootingReinforcement.BarGeometry;
     internal partial class FootingReinforcementExtension : REX.Common.REXExtensionObject, IExportCommand
     {
         /// <summary>
@@ -166,7 +145,7 @@ namespace FootingSpreadRebar
             Rcad.Common.RCAD_DB_Bar[] rcadBars = null;
             PointGeometryData pointData = default(PointGeometryData);
             BarParameters barParameters = default(BarParameters);
-            FootingSectionInfo sectionInfo = new FootingSectionInfo();
+            FootingOutline sectionInfo = new FootingOutline();
             GenerationContext genContext = default(GenerationContext);
             DowelParameters dowelParameters = default(DowelParameters);
             DrawingOptionsValues drawingOptions = default(DrawingOptionsValues);
@@ -189,7 +168,7 @@ namespace FootingSpreadRebar
                         List<HookParametersRecord> hookRecords;
                         List<List<CurveSegment>> hookCurves, linkCurves;
                         List<NamedItem> namedItems;
-                        LayoutInfo layoutInfo;
+                        ConcreteStrength layoutInfo;
                         List<BarEntry> barEntries;
                         List<RebarBar> rebarBars;
                         List<double[]> barVectors, hookVectors;
@@ -236,8 +215,8 @@ namespace FootingSpreadRebar
                                 out rebarBars,
                                 out isUnchanged))
                             {
-                                FootingReinforcementData.BarSetBase barSets = ext.GetData().BarSets;
-                                FootingReinforcementData.SecondaryBarSet secondaryBars = ext.GetData().SecondaryBars;
+                                BarSetBase barSets = ext.GetData().BarSets;
+                                SecondaryBarSet secondaryBars = ext.GetData().SecondaryBars;
 
                                 // isUnchanged reports that the calculation produced the same
                                 // layout. In that case the secondary bar lists are kept, and only
@@ -271,11 +250,11 @@ namespace FootingSpreadRebar
                                     // and the detailed builder is used otherwise.
                                     if (ext.GetData().NeedsRebarUpdate())
                                     {
-                                        BuildSecondaryRebarsSimple(ref barGeometries, ref hookRecords, ref namedItems, ref pointData, ref rcadBars);
+                                        RenumberBarsByDatabase(ref barGeometries, ref hookRecords, ref namedItems, ref pointData, ref rcadBars);
                                     }
                                     else
                                     {
-                                        BuildSecondaryRebarsDetailed(ref barGeometries, ref hookRecords, ref namedItems, ref pointData, ref rcadBars);
+                                        RenumberBarsByRevitTypes(ref barGeometries, ref hookRecords, ref namedItems, ref pointData, ref rcadBars);
                                     }
 
                                     // The geometry and vector lists are copied by index, so they
@@ -359,14 +338,14 @@ namespace FootingSpreadRebar
                         }
                         catch (Exception e)
                         {
-                            Log.WriteLine("");
-                            Log.WriteException(Log.Severity.Error, "Reinforcement import exception!: ", e);
+                            Logging.Logger.WriteLine("");
+                            Logging.Logger.WriteException(Logging.Logger.LogSeverity.Error, "Reinforcement import exception!: ", e);
                             ext.System.SystemBase.Tools.Prograss.Hide();
                             return;
                         }
 
                         // 継手長が指定されているかの判定
-                        if (jointLength.GetName() != "" && jointLength.Value >= 0.01)
+                        if (jointLength.GetName() != "" && jointLength.distance >= 0.01)
                         {
                             ElementCounter.SetJointLengths(jointLength, jointLength, jointLength, null, null);
                         }
@@ -479,13 +458,13 @@ namespace FootingSpreadRebar
 
                     try
                     {
-                        LayoutInfo layoutData = ElementCounter.GetLayoutInfo();
+                        ConcreteStrength layoutData = ElementCounter.GetLayoutInfo();
                         int exportedCount = 0;
                         if (FootingReinforcementData.FileVersion < 8d)
                         {
                             SyncGeometryData(ext.GetData());
                         }
-                        ExportToRobot(genContext, barParameters, dowelParameters, drawingOptions, pointData, result, rcadBars, ext, runFromRobot, exportOption, layoutData, out exportedCount);
+                        ExportFootingToRobot(genContext, barParameters, dowelParameters, drawingOptions, pointData, result, rcadBars, ext, runFromRobot, exportOption, layoutData, out exportedCount);
                         if (!isFootingLoaded)
                         {
                             ext.System.SystemBase.Tools.Prograss.Steps = 1;
@@ -493,8 +472,8 @@ namespace FootingSpreadRebar
                     }
                     catch (Exception e)
                     {
-                        Log.WriteLine("");
-                        Log.WriteException(Log.Severity.Error, "Reinforcement export exception!: ", e);
+                        Logging.Logger.WriteLine("");
+                        Logging.Logger.WriteException(Logging.Logger.LogSeverity.Error, "Reinforcement export exception!: ", e);
                     }
                 }
                 if (!isFootingLoaded)

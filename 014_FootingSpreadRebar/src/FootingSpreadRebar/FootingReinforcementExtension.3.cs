@@ -17,6 +17,8 @@ using Measurement;
 
 using Texts = REX.DReinfFootingSpread.Resources.Strings.Texts;
 
+using FootingReinforcement;
+using RexExtensions;
 namespace FootingSpreadRebar
 {
     internal partial class FootingReinforcementExtension : REXExtensionObject, IExportCommand

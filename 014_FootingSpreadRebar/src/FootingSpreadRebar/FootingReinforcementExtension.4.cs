@@ -6,9 +6,10 @@ using REX.DReinfFootingSpread.Resources.Strings;
 using REX.Common;
 using REXErrorLevel = Autodesk.REX.Common.REXErrorLevel;
 
+using FootingReinforcement;
 namespace FootingSpreadRebar
 {
-    internal partial class FootingReinforcementExtension : REXExtensionObject, TkEhtlf8R3EuL4YRqoA.IExportCommand
+    internal partial class FootingReinforcementExtension : REXExtensionObject, FootingReinforcement.IExportCommand
     {
         /// <summary>
         /// Builds the footing bars in the model in four groups: main bars, then dowels, then
@@ -17,9 +18,9 @@ namespace FootingSpreadRebar
         /// data needs a rebar update, bars are built from a bending shape found by diameter and
         /// name. Otherwise they are built from the bar type and hook types in steel.Bars.
         /// </summary>
-        private void GenerateFootingRebars(mZdq3w5KlT3tfKkJfvC.CalculationResult result, FlPqT25WnPvIheN8bav.GenerationContext context,
-            fanFCu54UsFkBGC3Nsj.PointGeometryData steel, Rcad.Common.RCAD_DB_Bar[] bars,
-            p0xDWqflwjZmgDyiVj2.ExtensionHost backend, bool usegenoutput)
+        private void GenerateFootingRebars(FootingReinforcement.CalculationResult result, FootingReinforcement.GenerationContext context,
+            FootingReinforcement.PointGeometryData steel, Rcad.Common.RCAD_DB_Bar[] bars,
+            RexExtensions.ExtensionHost backend, bool usegenoutput)
         {
             // Reset on every call so a setting left over from an earlier run never carries over.
             // It is switched on only when ExtraRebars holds at least one entry.
@@ -33,11 +34,11 @@ namespace FootingSpreadRebar
             Autodesk.Revit.DB.Structure.RebarHookType rht2 = null;
             // These defaults are overwritten per bar by the Resolve*Directions methods before any
             // create call reads them.
-            aa.BarDirection hook1foward = aa.BarDirection.inward;
-            aa.BarDirection hook2foward = aa.BarDirection.outward;
+            FootingReinforcement.BarDirection hook1foward = FootingReinforcement.BarDirection.inward;
+            FootingReinforcement.BarDirection hook2foward = FootingReinforcement.BarDirection.outward;
 
-            OaTePCFjyrlFjiiHR4O.BarBendingShape rbShape = null;
-            AKB3N8FKBUjLD1yhhiL.BarItem rbId = null;
+            FootingReinforcement.BarBendingShape rbShape = null;
+            FootingReinforcement.BarItem rbId = null;
             Geometry.PolarSegment rh1 = null;
             Geometry.PolarSegment rh2 = null;
 
@@ -73,8 +74,8 @@ namespace FootingSpreadRebar
                             rbShape = FindGroupAndBar(FindGroupNameForBar(be.Diameter, be.BarName), be.BarName, out rbId);
                             if (rbShape == null)
                                 continue;
-                            rh1 = ResolveHookSegment(be.StartHook);
-                            rh2 = ResolveHookSegment(be.EndHook);
+                            rh1 = FindHookByAngle(be.StartHook);
+                            rh2 = FindHookByAngle(be.EndHook);
                         }
                         else
                         {
@@ -153,8 +154,8 @@ namespace FootingSpreadRebar
                             rbShape = FindGroupAndBar(FindGroupNameForBar(be.Diameter, be.BarName), be.BarName, out rbId);
                             if (rbShape == null)
                                 continue;
-                            rh1 = ResolveHookSegment(be.StartHook);
-                            rh2 = ResolveHookSegment(be.EndHook);
+                            rh1 = FindHookByAngle(be.StartHook);
+                            rh2 = FindHookByAngle(be.EndHook);
                         }
                         else
                         {
@@ -201,8 +202,8 @@ namespace FootingSpreadRebar
                             rbShape = FindGroupAndBar(FindGroupNameForBar(be.Diameter, be.BarName), be.BarName, out rbId);
                             if (rbShape == null)
                                 continue;
-                            rh1 = ResolveHookSegment(be.StartHook);
-                            rh2 = ResolveHookSegment(be.EndHook);
+                            rh1 = FindHookByAngle(be.StartHook);
+                            rh2 = FindHookByAngle(be.EndHook);
                         }
                         else
                         {
@@ -284,8 +285,8 @@ namespace FootingSpreadRebar
                             rbShape = FindGroupAndBar(FindGroupNameForBar(be.Diameter, be.BarName), be.BarName, out rbId);
                             if (rbShape == null)
                                 continue;
-                            rh1 = ResolveHookSegment(be.StartHook);
-                            rh2 = ResolveHookSegment(be.EndHook);
+                            rh1 = FindHookByAngle(be.StartHook);
+                            rh2 = FindHookByAngle(be.EndHook);
                         }
                         else
                         {
@@ -301,7 +302,7 @@ namespace FootingSpreadRebar
                         // The reference axis for stirrups in this group always points down (0, 0,
                         // -1). Both column kinds pass the same arguments.
                         double[] rd = new double[] { 0, 0, -1 };
-                        if (context.ColumnType == mPOJvBfjKcvikfrXNsg.ColumnKind.Rectangular)
+                        if (context.ColumnType == FootingReinforcement.ColumnKind.Rectangular)
                         {
                             if (backend.GetFootingData().NeedsRebarUpdate())
                             {
@@ -362,8 +363,8 @@ namespace FootingSpreadRebar
                             rbShape = FindGroupAndBar(FindGroupNameForBar(be.Diameter, be.BarName), be.BarName, out rbId);
                             if (rbShape == null)
                                 continue;
-                            rh1 = ResolveHookSegment(be.StartHook);
-                            rh2 = ResolveHookSegment(be.EndHook);
+                            rh1 = FindHookByAngle(be.StartHook);
+                            rh2 = FindHookByAngle(be.EndHook);
                         }
                         else
                         {
@@ -443,30 +444,30 @@ namespace FootingSpreadRebar
         /// and the end hook to outward, and a negative hook value flips that end. This method
         /// always returns true.
         /// </summary>
-        private bool ResolveBarDirections(V7G71VEA7hGhNckjhd4.BarGeometry be, 
-            out aa.BarDirection hook1foward, out aa.BarDirection hook2foward)
+        private bool ResolveBarDirections(FootingReinforcement.BarGeometry be, 
+            out FootingReinforcement.BarDirection hook1foward, out FootingReinforcement.BarDirection hook2foward)
         {
-            hook1foward = aa.BarDirection.inward;
-            hook2foward = aa.BarDirection.outward;
+            hook1foward = FootingReinforcement.BarDirection.inward;
+            hook2foward = FootingReinforcement.BarDirection.outward;
             if (be.StartHook < 0)
-                hook1foward = aa.BarDirection.outward;
+                hook1foward = FootingReinforcement.BarDirection.outward;
             if (be.EndHook < 0)
-                hook2foward = aa.BarDirection.inward;
+                hook2foward = FootingReinforcement.BarDirection.inward;
             return true;
         }
 
         /// <summary>
         /// Applies the same sign rule as ResolveBarDirections, here to hook parameter records.
         /// </summary>
-        private bool ResolveBendDirections(BXrU64EtQAc2ykjHY8D.HookParametersRecord be,
-            out aa.BarDirection hook1foward, out aa.BarDirection hook2foward)
+        private bool ResolveBendDirections(FootingReinforcement.HookParametersRecord be,
+            out FootingReinforcement.BarDirection hook1foward, out FootingReinforcement.BarDirection hook2foward)
         {
-            hook1foward = aa.BarDirection.inward;
-            hook2foward = aa.BarDirection.outward;
+            hook1foward = FootingReinforcement.BarDirection.inward;
+            hook2foward = FootingReinforcement.BarDirection.outward;
             if (be.StartHook < 0)
-                hook1foward = aa.BarDirection.outward;
+                hook1foward = FootingReinforcement.BarDirection.outward;
             if (be.EndHook < 0)
-                hook2foward = aa.BarDirection.inward;
+                hook2foward = FootingReinforcement.BarDirection.inward;
             return true;
         }
 
@@ -474,14 +475,14 @@ namespace FootingSpreadRebar
         /// Applies the sign rule first. Then, if the direction differs from the unit axis by more
         /// than 0.001 in any component, both ends are inverted.
         /// </summary>
-        private bool ResolveDirectionsWithAxis(BXrU64EtQAc2ykjHY8D.HookParametersRecord be, out aa.BarDirection hook1foward, out aa.BarDirection hook2foward, double[] oldiz)
+        private bool ResolveDirectionsWithAxis(FootingReinforcement.HookParametersRecord be, out FootingReinforcement.BarDirection hook1foward, out FootingReinforcement.BarDirection hook2foward, double[] oldiz)
         {
-            hook1foward = aa.BarDirection.inward;
-            hook2foward = aa.BarDirection.outward;
+            hook1foward = FootingReinforcement.BarDirection.inward;
+            hook2foward = FootingReinforcement.BarDirection.outward;
             if (be.StartHook < 0)
-                hook1foward = aa.BarDirection.outward;
+                hook1foward = FootingReinforcement.BarDirection.outward;
             if (be.EndHook < 0)
-                hook2foward = aa.BarDirection.inward;
+                hook2foward = FootingReinforcement.BarDirection.inward;
 
 
             var ii = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(be.Direction);
@@ -493,19 +494,19 @@ namespace FootingSpreadRebar
                 Math.Abs(be.Direction[1] - oi[1]) > 0.001 ||
                 Math.Abs(be.Direction[2] - oi[2]) > 0.001)
             {
-                if (hook1foward == aa.BarDirection.outward)
-                    hook1foward = aa.BarDirection.inward;
+                if (hook1foward == FootingReinforcement.BarDirection.outward)
+                    hook1foward = FootingReinforcement.BarDirection.inward;
                 else
-                    hook1foward = aa.BarDirection.outward;
-                if (hook2foward == aa.BarDirection.outward)
-                    hook2foward = aa.BarDirection.inward;
+                    hook1foward = FootingReinforcement.BarDirection.outward;
+                if (hook2foward == FootingReinforcement.BarDirection.outward)
+                    hook2foward = FootingReinforcement.BarDirection.inward;
                 else
-                    hook2foward = aa.BarDirection.outward;
+                    hook2foward = FootingReinforcement.BarDirection.outward;
             }
             return true;
         }
 
-        private bool RunRCadExport(FlPqT25WnPvIheN8bav.GenerationContext geometry, XD1VnJ5lJw98ZSXUq5h.BarParameters barParams, nCJAoP5sPSUP57EZ3DF.DowelParameters dowelParams, DrawingOptions.DrawingOptionsValues options, fanFCu54UsFkBGC3Nsj.PointGeometryData steelParams, mZdq3w5KlT3tfKkJfvC.CalculationResult reinfObject, Rcad.Common.RCAD_DB_Bar[] barDatabase, p0xDWqflwjZmgDyiVj2.ExtensionHost backend)
+        private bool RunRCadExport(FootingReinforcement.GenerationContext geometry, FootingReinforcement.BarParameters barParams, FootingReinforcement.DowelParameters dowelParams, DrawingOptions.DrawingOptionsValues options, FootingReinforcement.PointGeometryData steelParams, FootingReinforcement.CalculationResult reinfObject, Rcad.Common.RCAD_DB_Bar[] barDatabase, RexExtensions.ExtensionHost backend)
         {
             // The export runs only in the "RCad" run context. In any other context the method
             // returns false and does nothing.
@@ -535,7 +536,7 @@ namespace FootingSpreadRebar
                 dic.Add("REINFOBJ", reinfObject);
                 dic.Add("BARDBASE", barDatabase);
 
-                var cn = new lX6AyHf3wbrX2XHwYjs.RCadExporter(backend);
+                var cn = new FootingReinforcement.RCadExporter(backend);
                 cn.GetData(dic);
 
                 return true;
@@ -548,7 +549,7 @@ namespace FootingSpreadRebar
         /// The total number of bars used to size the progress bar. For example, 8 bars, 4 dowels
         /// and 6 stirrups give 18.
         /// </summary>
-        private int CountBars(mZdq3w5KlT3tfKkJfvC.CalculationResult result)
+        private int CountBars(FootingReinforcement.CalculationResult result)
         {
             int sum = 0;
             sum += result.BarCount;

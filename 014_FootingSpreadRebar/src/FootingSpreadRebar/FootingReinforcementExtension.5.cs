@@ -12,6 +12,7 @@ using Measurement;
 using DrawingOptions;
 #endregion
 
+using RexExtensions;
 namespace FootingSpreadRebar {
 	internal partial class FootingReinforcementExtension : REX.Common.REXExtensionObject, IExportCommand {
         /// <summary>
@@ -57,7 +58,7 @@ namespace FootingSpreadRebar {
 				// A chosen distance with an empty name gets a generated name before it is used.
 				// This way every distance handed to ElementCounter carries a name.
 				if (UI_lateral.HookChoice.GetName() == "") {
-					UI_lateral.HookChoice.SetName(BuildCoverParameterName(UI_lateral.HookChoice.Value));
+					UI_lateral.HookChoice.SetName(BuildCoverParameterName(UI_lateral.HookChoice.distance));
 				}
 				lateral = UI_lateral.HookChoice;
 			}
@@ -65,7 +66,7 @@ namespace FootingSpreadRebar {
 			var interior = new NamedDistance(BuildCoverParameterName(UI_interior.Cover), UI_interior.Cover);
 			if (UI_interior.HookChoice != null) {
 				if (UI_interior.HookChoice.GetName() == "") {
-					UI_interior.HookChoice.SetName(BuildCoverParameterName(UI_interior.HookChoice.Value));
+					UI_interior.HookChoice.SetName(BuildCoverParameterName(UI_interior.HookChoice.distance));
 				}
 				interior = UI_interior.HookChoice;
 			}
@@ -77,7 +78,7 @@ namespace FootingSpreadRebar {
 			var inferior_lateralLen = new NamedDistance(BuildCoverParameterName(UI_lateral.Spacing), UI_lateral.Spacing);
 			if (UI_lateral.SecondaryHookChoice != null) {
 				if (UI_lateral.SecondaryHookChoice.GetName() == "") {
-					UI_lateral.SecondaryHookChoice.SetName(BuildCoverParameterName(UI_lateral.SecondaryHookChoice.Value));
+					UI_lateral.SecondaryHookChoice.SetName(BuildCoverParameterName(UI_lateral.SecondaryHookChoice.distance));
 				}
 				inferior_lateralLen = UI_lateral.SecondaryHookChoice;
 			}
@@ -85,7 +86,7 @@ namespace FootingSpreadRebar {
 			var inferior_lateralDist = new NamedDistance(BuildCoverParameterName(UI_lateral.Length), UI_lateral.Length);
 			if (UI_lateral.ExtraHookChoice != null) {
 				if (UI_lateral.ExtraHookChoice.GetName() == "") {
-					UI_lateral.ExtraHookChoice.SetName(BuildCoverParameterName(UI_lateral.ExtraHookChoice.Value));
+					UI_lateral.ExtraHookChoice.SetName(BuildCoverParameterName(UI_lateral.ExtraHookChoice.distance));
 				}
 				inferior_lateralDist = UI_lateral.ExtraHookChoice;
 			}
@@ -93,7 +94,7 @@ namespace FootingSpreadRebar {
 			var superior_lateralLen = new NamedDistance(BuildCoverParameterName(UI_interior.Spacing), UI_interior.Spacing);
 			if (UI_interior.SecondaryHookChoice != null) {
 				if (UI_interior.SecondaryHookChoice.GetName() == "") {
-					UI_interior.SecondaryHookChoice.SetName(BuildCoverParameterName(UI_interior.SecondaryHookChoice.Value));
+					UI_interior.SecondaryHookChoice.SetName(BuildCoverParameterName(UI_interior.SecondaryHookChoice.distance));
 				}
 				superior_lateralLen = UI_interior.SecondaryHookChoice;
 			}
@@ -101,7 +102,7 @@ namespace FootingSpreadRebar {
 			var superior_lateralDist = new NamedDistance(BuildCoverParameterName(UI_interior.Length), UI_interior.Length);
 			if (UI_interior.ExtraHookChoice != null) {
 				if (UI_interior.ExtraHookChoice.GetName() == "") {
-					UI_interior.ExtraHookChoice.SetName(BuildCoverParameterName(UI_interior.ExtraHookChoice.Value));
+					UI_interior.ExtraHookChoice.SetName(BuildCoverParameterName(UI_interior.ExtraHookChoice.distance));
 				}
 				superior_lateralDist = UI_interior.ExtraHookChoice;
 			}
@@ -312,12 +313,12 @@ namespace FootingSpreadRebar {
 			if (inverseHookr_int_top == null) {
 				specialr_int_top = Controller.GetRebarStyle(hookr_int_top);
 			}
-			var segm_int_top = UI_interior.SecondaryBarChoice.GetBarData();
+			var segm_int_top = UI_interior.SecondaryBarChoice.GetSteel();
 			if (barParameters.BottomEnabled == true) {
 				// The secondary layout is added first and its id is stored as BottomBarId. The
 				// main layout follows and is stored as BottomSecondaryBarId. Code that reads these
 				// ids depends on this order.
-				barParameters.BottomBarId = AddRevitRebar(ref geometryData, ref bars, segm_int_top.GetSegments(), specialr_int_top, barr_int_top, inverseHookr_int_top, hookr_int_top);
+				barParameters.BottomBarId = AddBarFromRevitType(ref geometryData, ref bars, segm_int_top.GetName(), specialr_int_top, barr_int_top, inverseHookr_int_top, hookr_int_top);
 
 				barr_int_top = Controller.GetBarType(UI_interior.Layout);
 				hookr_int_top = Controller.GetHookType(UI_interior.BarType, RebarStyle.Standard);
@@ -326,10 +327,10 @@ namespace FootingSpreadRebar {
 				if (inverseHookr_int_top == null) {
 					specialr_int_top = Controller.GetRebarStyle(hookr_int_top);
 				}
-				segm_int_top = UI_interior.BarChoice.GetBarData();
+				segm_int_top = UI_interior.BarChoice.GetSteel();
 				barParameters.BottomSpacing = UI_interior.Spacing;
 				barParameters.BottomEdgeX = UI_interior.EdgeX;
-				barParameters.BottomSecondaryBarId = AddRevitRebar(ref geometryData, ref bars, segm_int_top.GetSegments(), specialr_int_top, barr_int_top, inverseHookr_int_top, hookr_int_top);
+				barParameters.BottomSecondaryBarId = AddBarFromRevitType(ref geometryData, ref bars, segm_int_top.GetName(), specialr_int_top, barr_int_top, inverseHookr_int_top, hookr_int_top);
 			}
 
 			var barr_lat_sup = Controller.GetBarType(UI_lateral.SecondaryLayout);
@@ -339,13 +340,13 @@ namespace FootingSpreadRebar {
 			if (inverseHookr_lat_sup == null) {
 				specialr_lat_sup = Controller.GetRebarStyle(hookr_lat_sup);
 			}
-			var segm_lat_sup = UI_lateral.SecondaryBarChoice.GetBarData();
+			var segm_lat_sup = UI_lateral.SecondaryBarChoice.GetSteel();
 			barParameters.TopCover = UI_lateral.Cover;
 			barParameters.TopLength = UI_lateral.Length;
 			barParameters.TopEdgeY = UI_lateral.EdgeY;
 			// The top mat follows the same pattern: the secondary layout becomes TopBarId and the
 			// main layout becomes TopSecondaryBarId.
-			barParameters.TopBarId = AddRevitRebar(ref geometryData, ref bars, segm_lat_sup.GetSegments(), specialr_lat_sup, barr_lat_sup, inverseHookr_lat_sup, hookr_lat_sup);
+			barParameters.TopBarId = AddBarFromRevitType(ref geometryData, ref bars, segm_lat_sup.GetName(), specialr_lat_sup, barr_lat_sup, inverseHookr_lat_sup, hookr_lat_sup);
 
 			barr_lat_sup = Controller.GetBarType(UI_lateral.Layout);
 			hookr_lat_sup = Controller.GetHookType(UI_lateral.BarType, RebarStyle.Standard);
@@ -354,10 +355,10 @@ namespace FootingSpreadRebar {
 			if (inverseHookr_lat_sup == null) {
 				specialr_lat_sup = Controller.GetRebarStyle(hookr_lat_sup);
 			}
-			segm_lat_sup = UI_lateral.BarChoice.GetBarData();
+			segm_lat_sup = UI_lateral.BarChoice.GetSteel();
 			barParameters.TopSpacing = UI_lateral.Spacing;
 			barParameters.TopEdgeX = UI_lateral.EdgeX;
-			barParameters.TopSecondaryBarId = AddRevitRebar(ref geometryData, ref bars, segm_lat_sup.GetSegments(), specialr_lat_sup, barr_lat_sup, inverseHookr_lat_sup, hookr_lat_sup);
+			barParameters.TopSecondaryBarId = AddBarFromRevitType(ref geometryData, ref bars, segm_lat_sup.GetName(), specialr_lat_sup, barr_lat_sup, inverseHookr_lat_sup, hookr_lat_sup);
 		}
 
 		/// <summary>
@@ -394,7 +395,7 @@ namespace FootingSpreadRebar {
 			// As in the detailed version, bottom bars are added only when IsTrapezoid is set, and
 			// top bars are always added.
 			if (barParameters.BottomEnabled == true) {
-				barParameters.BottomBarId = AddShapeRebar(ref geometryData, ref bars, false, mdlBar, barChoice, inverseHook, hook);
+				barParameters.BottomBarId = AddBarFromDatabase(ref geometryData, ref bars, false, mdlBar, barChoice, inverseHook, hook);
 
 				mdlBar = UI_interior.Layout;
 				barChoice = UI_interior.BarChoice;
@@ -402,7 +403,7 @@ namespace FootingSpreadRebar {
 				inverseHook = UI_interior.BarType;
 				barParameters.BottomSpacing = UI_interior.Spacing;
 				barParameters.BottomEdgeX = UI_interior.EdgeX;
-				barParameters.BottomSecondaryBarId = AddShapeRebar(ref geometryData, ref bars, false, mdlBar, barChoice, inverseHook, hook);
+				barParameters.BottomSecondaryBarId = AddBarFromDatabase(ref geometryData, ref bars, false, mdlBar, barChoice, inverseHook, hook);
 			}
 
 			mdlBar = UI_lateral.SecondaryLayout;
@@ -412,7 +413,7 @@ namespace FootingSpreadRebar {
 			barParameters.TopCover = UI_lateral.Cover;
 			barParameters.TopLength = UI_lateral.Length;
 			barParameters.TopEdgeY = UI_lateral.EdgeY;
-			barParameters.TopBarId = AddShapeRebar(ref geometryData, ref bars, false, mdlBar, barChoice, inverseHook, hook);
+			barParameters.TopBarId = AddBarFromDatabase(ref geometryData, ref bars, false, mdlBar, barChoice, inverseHook, hook);
 
 			mdlBar = UI_lateral.Layout;
 			barChoice = UI_lateral.BarChoice;
@@ -420,7 +421,7 @@ namespace FootingSpreadRebar {
 			inverseHook = UI_lateral.BarType;
 			barParameters.TopSpacing = UI_lateral.Spacing;
 			barParameters.TopEdgeX = UI_lateral.EdgeX;
-			barParameters.TopSecondaryBarId = AddShapeRebar(ref geometryData, ref bars, false, mdlBar, barChoice, inverseHook, hook);
+			barParameters.TopSecondaryBarId = AddBarFromDatabase(ref geometryData, ref bars, false, mdlBar, barChoice, inverseHook, hook);
 		}
 
 		/// <summary>
@@ -457,7 +458,7 @@ namespace FootingSpreadRebar {
 			if (hookr == null) {
 				specialr = Controller.GetRebarStyle(inverseHookr);
 			}
-			var segm = Ui.BarChoice.GetBarData();
+			var segm = Ui.BarChoice.GetSteel();
 
 			dowelParameters.IsEnabled = Ui.IsStandard;
 			dowelParameters.CoverLimit = Ui.CoverLimit;
@@ -465,7 +466,7 @@ namespace FootingSpreadRebar {
 				var varexp2 = new NamedDistance(BuildCoverParameterName(Ui.CoverLimit), Ui.CoverLimit);
 				if (Ui.HookChoice != null) {
 					if (Ui.HookChoice.GetName() == "") {
-						Ui.HookChoice.SetName(BuildCoverParameterName(Ui.HookChoice.Value));
+						Ui.HookChoice.SetName(BuildCoverParameterName(Ui.HookChoice.distance));
 					}
 					varexp2 = Ui.HookChoice;
 				}
@@ -488,7 +489,7 @@ namespace FootingSpreadRebar {
 			if (dowelParameters.IsEnabled == true) {
 				// A bar is registered and an id assigned only for enabled dowels, so BarId is left
 				// unset otherwise.
-				dowelParameters.BarId = AddRevitRebar(ref geometryData, ref bars, segm.GetSegments(), specialr, barr, inverseHookr, hookr);
+				dowelParameters.BarId = AddBarFromRevitType(ref geometryData, ref bars, segm.GetName(), specialr, barr, inverseHookr, hookr);
 			}
 		}
 
@@ -536,7 +537,7 @@ namespace FootingSpreadRebar {
 			if (dowelParameters.IsEnabled == true) {
 				// The hooks are passed as primary then secondary. The detailed version passes the
 				// inverse hook first.
-				dowelParameters.BarId = AddShapeRebar(ref geometryData, ref bars, false, mdlBar, barChoice, hook, secondaryHook);
+				dowelParameters.BarId = AddBarFromDatabase(ref geometryData, ref bars, false, mdlBar, barChoice, hook, secondaryHook);
 			}
 		}
 
@@ -560,7 +561,7 @@ namespace FootingSpreadRebar {
 			if (inverseHookr == null) {
 				specialr = Controller.GetRebarStyle(hookr);
 			}
-			var segm = UI_bothSides.BarChoice.GetBarData();
+			var segm = UI_bothSides.BarChoice.GetSteel();
 
 			// MinSpacing is stored as Scale and SpacingValue as Tolerance. IsAutoSpacing turns the
 			// stirrups on or off.
@@ -573,7 +574,7 @@ namespace FootingSpreadRebar {
 				var varexp2 = new NamedDistance(BuildCoverParameterName(UI_bothSides.MinSpacing), UI_bothSides.MinSpacing);
 				if (UI_bothSides.HookChoice != null) {
 					if (UI_bothSides.HookChoice.GetName() == "") {
-						UI_bothSides.HookChoice.SetName(BuildCoverParameterName(UI_bothSides.HookChoice.Value));
+						UI_bothSides.HookChoice.SetName(BuildCoverParameterName(UI_bothSides.HookChoice.distance));
 					}
 					varexp2 = UI_bothSides.HookChoice;
 				}
@@ -583,7 +584,7 @@ namespace FootingSpreadRebar {
 			if (options.IsEnabled == true) {
 				// Mode receives the id of the added stirrup bar, and only when the stirrups are
 				// enabled.
-				options.Mode = AddRevitRebar(ref geometryData, ref bars, segm.GetSegments(), specialr, barr, inverseHookr, hookr);
+				options.Mode = AddBarFromRevitType(ref geometryData, ref bars, segm.GetName(), specialr, barr, inverseHookr, hookr);
 			}
 		}
 
@@ -610,7 +611,7 @@ namespace FootingSpreadRebar {
 			options.Tolerance = UI_bothSides.SpacingValue;
 
 			if (options.IsEnabled == true) {
-				options.Mode = AddShapeRebar(ref geometryData, ref bars, false, mdlBarr, barChoice, hookr, hook);
+				options.Mode = AddBarFromDatabase(ref geometryData, ref bars, false, mdlBarr, barChoice, hookr, hook);
 			}
 		}
 		#endregion

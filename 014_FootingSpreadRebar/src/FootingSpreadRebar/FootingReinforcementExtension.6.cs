@@ -1,4 +1,7 @@
+using FootingReinforcement;
+using RexExtensions;
 namespace FootingSpreadRebar {
+    using BarGeometry = FootingReinforcement.BarGeometry;
     using System;
     using System.Collections.Generic;
 
@@ -332,7 +335,7 @@ namespace FootingSpreadRebar {
         private void FillBarFromDatabase(ref Rcad.Common.RCAD_DB_Bar bar, BarBendingShape shape, BarItem item) {
             REX.ContentGenerator.Converters.REXFamilyConverter converter = new REX.ContentGenerator.Converters.REXFamilyConverter();
             converter.Settings.DatabaseAccess = (REX.ContentGenerator.Converters.EDBAccess)1;
-            REX.ContentGenerator.Families.REXRebarBarTypeDescription description = new REX.ContentGenerator.Families.REXRebarBarTypeDescription(((NamingSource)Controller).GetContext());
+            REX.ContentGenerator.Families.REXRebarBarTypeDescription description = new REX.ContentGenerator.Families.REXRebarBarTypeDescription(((NamingSource)Controller).GetStandardName());
             ((REX.ContentGenerator.Families.REXDBDescription)description).Directory = ((IDirectoryProvider)Controller).GetDirectory();
             description.Steel = item.GetMaterial().GetName();
             description.BarSize = shape.GetSizeName();

@@ -16,8 +16,10 @@ using REX.ContentGenerator.Geometry;
 
 using FootingReinforcement;
 
+using RexExtensions;
 namespace FootingSpreadRebar
 {
+    using BarGeometry = FootingReinforcement.BarGeometry;
     internal partial class FootingReinforcementExtension : REXExtensionObject, IExportCommand
     {
         /// <summary>
@@ -268,7 +270,7 @@ namespace FootingSpreadRebar
 
             // This method updates existing bars in the database from the secondary set. It does
             // not create new bar entries.
-            FootingReinforcementData.SecondaryBarSet secondary = data.SecondaryBars;
+            SecondaryBarSet secondary = data.SecondaryBars;
             // An empty or missing link list skips straight to the stirrup items.
             if(secondary!=null && secondary.LinkItemsList()!=null && secondary.LinkItemsList().Count > 0)
             {
@@ -374,7 +376,7 @@ namespace FootingSpreadRebar
         private bool ExportRebarBars(ref PointGeometryData pointData, ref RCAD_DB_Bar[] bars)
         {
             ExtensionHost thisExtnt = (ExtensionHost)ThisExtension;
-            FootingReinforcementData.SecondaryBarSet secondary = thisExtnt.GetReinforcementData().SecondaryBars;
+            SecondaryBarSet secondary = thisExtnt.GetReinforcementData().SecondaryBars;
             // The secondary set is cleared and disabled first. An early return therefore leaves it
             // empty and disabled, and it is re-enabled only after every rebar has been read.
             secondary.Reset();
@@ -448,7 +450,7 @@ namespace FootingSpreadRebar
                     else if (norm != null) { record.Direction = norm.getDblArray(); }
                     // The returned index links this record to its entry in pointData and bars,
                     // which ExportLayout later reads back.
-                    record.BarIndex = AddBarDefinition(ref pointData, ref bars, record.BarName, RebarStyle.StirrupTie, rbarType, hook1, hook2);
+                    record.BarIndex = AddBarFromRevitType(ref pointData, ref bars, record.BarName, RebarStyle.StirrupTie, rbarType, hook1, hook2);
 
                     List<REXxyz> points = conk.GetPointList(true);
                     record.PointCount = points.Count; // число точек контура
@@ -513,7 +515,7 @@ namespace FootingSpreadRebar
                     if (bNorm != null) { ppt.Direction = bNorm.getDblArray(); }
                     else if (norm != null) { ppt.Direction = norm.getDblArray(); }
                     ppt.BarName = Controller.GetBarName(rbarType);
-                    ppt.BarIndex = AddBarDefinition(ref pointData, ref bars, ppt.BarName, RebarStyle.Standard, rbarType, hook1, hook2);
+                    ppt.BarIndex = AddBarFromRevitType(ref pointData, ref bars, ppt.BarName, RebarStyle.Standard, rbarType, hook1, hook2);
 
                     List<REXxyz> points = conk.GetPointList(true);
                     ppt.PointCount = points.Count; // число точек контура

@@ -1,9 +1,7 @@
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using Autodesk.REX.Framework.ApplicationServices;
 using Autodesk.REX.Common;
-using Autodesk.REX.Framework;
 using Autodesk.RO.BarNorm;
 using REX.Common;
 using Autodesk.RO.BarShape;
@@ -21,11 +19,11 @@ using Autodesk.Revit.DB.Architecture;
 using System.Windows.Forms;
 using REX.Common.Revit.Geometry;
 using REX.Common.Robot.Design;
-using REX.Common.Functions.FontConvert;
 
+using FootingReinforcement;
 namespace FootingSpreadRebar
 {
-	internal partial class FootingReinforcementExtension : REXExtensionObject, TkEhtlf8R3EuL4YRqoA.IExportCommand
+	internal partial class FootingReinforcementExtension : REXExtensionObject, FootingReinforcement.IExportCommand
 	{
 		/// <summary>
 		/// Builds groups of secondary bars by overlap: each bar not yet claimed by an earlier bar
@@ -34,26 +32,26 @@ namespace FootingSpreadRebar
 		/// </summary>
 		private bool GroupBarsByOverlap()
 		{
-			FootingReinforcement.FootingReinforcementData.SecondaryBarSet barSet = ((p0xDWqflwjZmgDyiVj2.ExtensionHost)(object)ThisExtension).GetReinforcementData().SecondaryBars;
+			FootingReinforcement.SecondaryBarSet barSet = ((RexExtensions.ExtensionHost)(object)ThisExtension).GetReinforcementData().SecondaryBars;
 			barSet.HookItemsList();
 			if (barSet.BarItemsList().Count > 0)
 			{
 				bool[] assigned = new bool[barSet.BarItemsList().Count];
-				System.Collections.Generic.List<System.Collections.Generic.List<EWU1lLEH2RCKW0CgPiy.RebarBar>> groups = new System.Collections.Generic.List<System.Collections.Generic.List<EWU1lLEH2RCKW0CgPiy.RebarBar>>();
+				System.Collections.Generic.List<System.Collections.Generic.List<FootingReinforcement.RebarBar>> groups = new System.Collections.Generic.List<System.Collections.Generic.List<FootingReinforcement.RebarBar>>();
 				// The last bar is never a group start, so a lone last bar that overlaps nothing
 				// ends up in no group.
 				for (int first = 0; first < barSet.BarItemsList().Count - 1; first++)
 				{
-					System.Collections.Generic.List<EWU1lLEH2RCKW0CgPiy.RebarBar> group = new System.Collections.Generic.List<EWU1lLEH2RCKW0CgPiy.RebarBar>();
+					System.Collections.Generic.List<FootingReinforcement.RebarBar> group = new System.Collections.Generic.List<FootingReinforcement.RebarBar>();
 					// A bar already claimed still adds an empty group, so the number of groups is
 					// one less than the bar count.
 					if (!assigned[first])
 					{
-						EWU1lLEH2RCKW0CgPiy.RebarBar bar = barSet.BarItemsList()[first];
+						FootingReinforcement.RebarBar bar = barSet.BarItemsList()[first];
 						group.Add(bar);
 						for (int next = first + 1; next < barSet.BarItemsList().Count; next++)
 						{
-							EWU1lLEH2RCKW0CgPiy.RebarBar other = barSet.BarItemsList()[next];
+							FootingReinforcement.RebarBar other = barSet.BarItemsList()[next];
 							// Overlap is tested only against the group's first bar, not against
 							// bars added later.
 							if (other.Overlaps(bar))
@@ -105,7 +103,7 @@ namespace FootingSpreadRebar
 		/// Same lookup as the Revit overload, but for bending-shape hook segments. Returns 0 when
 		/// no segment is at PI.
 		/// </summary>
-		private double GetHook180Length(OaTePCFjyrlFjiiHR4O.BarBendingShape shape, global::Geometry.PolarSegment hook, double scale)
+		private double GetHook180Length(FootingReinforcement.BarBendingShape shape, global::Geometry.PolarSegment hook, double scale)
 		{
 			double angle = System.Math.PI;
 			double hookAngle;
@@ -180,7 +178,7 @@ namespace FootingSpreadRebar
 		/// <summary>
 		/// Segment version of the 45/135 lookup. Returns 0 when nothing matches.
 		/// </summary>
-		private double GetHook45Or135Length(OaTePCFjyrlFjiiHR4O.BarBendingShape shape, global::Geometry.PolarSegment hook, double scale)
+		private double GetHook45Or135Length(FootingReinforcement.BarBendingShape shape, global::Geometry.PolarSegment hook, double scale)
 		{
 			double angle, hookAngle;
 			if (null != hook)
@@ -261,7 +259,7 @@ namespace FootingSpreadRebar
 		/// <summary>
 		/// Segment version of the 90/270 lookup. Returns 0 when nothing matches.
 		/// </summary>
-		private double GetHook90Or270Length(OaTePCFjyrlFjiiHR4O.BarBendingShape shape, global::Geometry.PolarSegment hook, double scale)
+		private double GetHook90Or270Length(FootingReinforcement.BarBendingShape shape, global::Geometry.PolarSegment hook, double scale)
 		{
 			double angle, hookAngle;
 			if (null != hook)
@@ -300,7 +298,7 @@ namespace FootingSpreadRebar
 		/// <summary>
 		/// Linear search with exact, case-sensitive name match. Returns the first match, or null.
 		/// </summary>
-		private ai.NamedItem FindByName(List<ai.NamedItem> items, string name)
+		private FootingReinforcement.NamedItem FindByName(List<FootingReinforcement.NamedItem> items, string name)
 		{
 			for (int index = 0; index < items.Count; index++)
 			{
@@ -447,7 +445,7 @@ namespace FootingSpreadRebar
 		/// normal. It needs at least two points; with only two, a third point is made by offsetting
 		/// along axis × normal.
 		/// </summary>
-		private void ComputeBarHookDirections(double[] points, double[] normal, double[] startDirection, double[] endDirection, ref aa.BarDirection startHook, ref aa.BarDirection endHook)
+		private void ComputeBarHookDirections(double[] points, double[] normal, double[] startDirection, double[] endDirection, ref FootingReinforcement.BarDirection startHook, ref FootingReinforcement.BarDirection endHook)
 		{
 			int startIndex = 0, nextIndex = 1;
 			int thirdIndex = 2;
@@ -508,15 +506,15 @@ namespace FootingSpreadRebar
 			// given normal, so reversed winding gives mirrored hooks.
 			if (!(REX.Common.Geometry.REXGeomUtilityBase.CheckTheSamePoint(normal, faceNormal)))
 			{
-				startHook = startSide == 1 ? aa.BarDirection.eUp : aa.BarDirection.eDown;
-				endHook = endSide == 1 ? aa.BarDirection.eDown : aa.BarDirection.eUp;
+				startHook = startSide == 1 ? FootingReinforcement.BarDirection.eUp : FootingReinforcement.BarDirection.eDown;
+				endHook = endSide == 1 ? FootingReinforcement.BarDirection.eDown : FootingReinforcement.BarDirection.eUp;
 				return;
 			}
 			// Always true after the early return above. Both refs are assigned on every path.
 			if (REX.Common.Geometry.REXGeomUtilityBase.CheckTheSamePoint(normal, faceNormal))
 			{
-				startHook = startSide == 1 ? aa.BarDirection.eDown : aa.BarDirection.eUp;
-				endHook = endSide == 1 ? aa.BarDirection.eUp : aa.BarDirection.eDown;
+				startHook = startSide == 1 ? FootingReinforcement.BarDirection.eDown : FootingReinforcement.BarDirection.eUp;
+				endHook = endSide == 1 ? FootingReinforcement.BarDirection.eUp : FootingReinforcement.BarDirection.eDown;
 			}
 		}
 
@@ -528,7 +526,7 @@ namespace FootingSpreadRebar
 		private string LoadDesignDescription(double value, string text)
 		{
 			string description = "";
-			p0xDWqflwjZmgDyiVj2.ExtensionHost host = (p0xDWqflwjZmgDyiVj2.ExtensionHost)(object)ThisExtension;
+			RexExtensions.ExtensionHost host = (RexExtensions.ExtensionHost)(object)ThisExtension;
 			DesignSettings settings = new DesignSettings(host);
 			if (settings.LoadSettings())
 			{
@@ -619,12 +617,12 @@ namespace FootingSpreadRebar
 		/// </summary>
 		private string FindGroupNameForBar(double diameter, string itemName)
 		{
-			ReadOnlyCollection<OaTePCFjyrlFjiiHR4O.BarBendingShape> shapes = Controller.GetBendingShapes();
-			foreach (OaTePCFjyrlFjiiHR4O.BarBendingShape shape in shapes)
+			ReadOnlyCollection<FootingReinforcement.BarBendingShape> shapes = Controller.GetBendingShapes();
+			foreach (FootingReinforcement.BarBendingShape shape in shapes)
 			{
 				if (System.Math.Abs(shape.GetDiameter() - diameter) < 1e-05)
 				{
-					foreach (AKB3N8FKBUjLD1yhhiL.BarItem item in shape.GetBarItems())
+					foreach (FootingReinforcement.BarItem item in shape.GetBarItems())
 					{
 						if (item.GetDefinition().GetName() == itemName)
 						{
@@ -640,15 +638,15 @@ namespace FootingSpreadRebar
 		/// Matches on shape name and item name. On no match, both the return value and bar are
 		/// null.
 		/// </summary>
-		private OaTePCFjyrlFjiiHR4O.BarBendingShape FindGroupAndBar(string groupName, string itemName, out AKB3N8FKBUjLD1yhhiL.BarItem bar)
+		private FootingReinforcement.BarBendingShape FindGroupAndBar(string groupName, string itemName, out FootingReinforcement.BarItem bar)
 		{
 			bar = null;
-			ReadOnlyCollection<OaTePCFjyrlFjiiHR4O.BarBendingShape> shapes = Controller.GetBendingShapes();
-			foreach (OaTePCFjyrlFjiiHR4O.BarBendingShape shape in shapes)
+			ReadOnlyCollection<FootingReinforcement.BarBendingShape> shapes = Controller.GetBendingShapes();
+			foreach (FootingReinforcement.BarBendingShape shape in shapes)
 			{
 				if (shape.GetName() == groupName)
 				{
-					foreach (AKB3N8FKBUjLD1yhhiL.BarItem item in shape.GetBarItems())
+					foreach (FootingReinforcement.BarItem item in shape.GetBarItems())
 					{
 						if (item.GetDefinition().GetName() == itemName)
 						{
@@ -773,13 +771,13 @@ namespace FootingSpreadRebar
 		/// the multiplier times the diameter, and the angle is rounded to whole degrees. Returns
 		/// false, leaving geometry untouched, when the index is out of range.
 		/// </summary>
-		private bool ApplyShapeHookData(ref V7G71VEA7hGhNckjhd4.BarGeometry geometry, fanFCu54UsFkBGC3Nsj.PointGeometryData data)
+		private bool ApplyShapeHookData(ref FootingReinforcement.BarGeometry geometry, FootingReinforcement.PointGeometryData data)
 		{
 			if (geometry.SegmentIndex < 0 || geometry.SegmentIndex > data.Segments.Length - 1)
 			{
 				return false;
 			}
-			igj6MPEQZr2KmwsvVER.GeometrySegment segment = data.Segments[geometry.SegmentIndex];
+			FootingReinforcement.GeometrySegment segment = data.Segments[geometry.SegmentIndex];
 			geometry.Name = segment.Name;
 			geometry.Diameter = segment.Diameter;
 			geometry.Material = segment.Material;
@@ -798,13 +796,13 @@ namespace FootingSpreadRebar
 		/// <summary>
 		/// Same as ApplyShapeHookData, but fills a hook parameters record.
 		/// </summary>
-		private bool ApplyShapeHookDataToRecord(ref BXrU64EtQAc2ykjHY8D.HookParametersRecord record, fanFCu54UsFkBGC3Nsj.PointGeometryData data)
+		private bool ApplyShapeHookDataToRecord(ref FootingReinforcement.HookParametersRecord record, FootingReinforcement.PointGeometryData data)
 		{
 			if (record.SegmentIndex < 0 || record.SegmentIndex > data.Segments.Length - 1)
 			{
 				return false;
 			}
-			igj6MPEQZr2KmwsvVER.GeometrySegment segment = data.Segments[record.SegmentIndex];
+			FootingReinforcement.GeometrySegment segment = data.Segments[record.SegmentIndex];
 			record.Name = segment.Name;
 			record.Diameter = segment.Diameter;
 			record.Material = segment.Material;

@@ -13,17 +13,11 @@ using REX.DReinfFootingSpread.Resources.Strings;
 using bsf;
 using FootingReinforcement;
 using Geometry;
-using BXrU64EtQAc2ykjHY8D;
-using V7G71VEA7hGhNckjhd4;
-using b9LR2PT1btnyQX6f3D;
-using fanFCu54UsFkBGC3Nsj;
-using iXcDpMEzLmLrcpyVSl3;
-using igj6MPEQZr2KmwsvVER;
-using p0xDWqflwjZmgDyiVj2;
-using TkEhtlf8R3EuL4YRqoA;
+using RexExtensions;
 
 namespace FootingSpreadRebar
 {
+    using BarGeometry = FootingReinforcement.BarGeometry;
     /// <summary>
     /// Class that represent reinforcement of footing of type spread in Revit.
     /// </summary>
@@ -35,24 +29,24 @@ namespace FootingSpreadRebar
         /// </summary>
         private bool FillPrimaryPoint(ref BarGeometry bar, PointGeometryData data)
         {
-            if ((bar.H39GImZPB < 0) || (bar.H39GImZPB > (data.GssE7MqIS.Length - 1)))
+            if ((bar.SegmentIndex < 0) || (bar.SegmentIndex > (data.Segments.Length - 1)))
                 return false;
 
-            GeometrySegment definition = data.GssE7MqIS[bar.H39GImZPB];
+            GeometrySegment definition = data.Segments[bar.SegmentIndex];
 
-            bar.xFgr519Xv = definition.CJGmyKAOS;
-            bar.Su7SKRg04 = definition.HIgRGDQfQ;
-            bar.abi = definition.x5uBaPTnU;
+            bar.BendDiameter = definition.BendDiameter;
+            bar.Diameter = definition.Diameter;
+            bar.HookBendDiameter = definition.HookBendDiameter;
 
             // Each slope length is the segment value times the polar length factor. For example, a
             // factor of 1.5 and a value of 2.0 give 3.0.
-            PolarSegment slopeDefinition = definition.KO2dHgjJp as PolarSegment;
-            bar.abf = slopeDefinition.GetLengthFactor() * definition.HIgRGDQfQ;
-            bar.MtJcxUXBO = PointConverter.PfcE9eCHQ(slopeDefinition.bqCEnnn6S());
+            PolarSegment slopeDefinition = definition.FirstHook as PolarSegment;
+            bar.StartHookLength = slopeDefinition.GetLengthFactor() * definition.Diameter;
+            bar.StartHookAngle = PointConverter.ToDegrees(slopeDefinition.GetAngle());
 
-            slopeDefinition = definition.mm as PolarSegment;
-            bar.TfoPGMUDr = slopeDefinition.GetLengthFactor() * definition.HIgRGDQfQ;
-            bar.KO2dHgjJp = PointConverter.PfcE9eCHQ(slopeDefinition.bqCEnnn6S());
+            slopeDefinition = definition.SecondHook as PolarSegment;
+            bar.EndHookLength = slopeDefinition.GetLengthFactor() * definition.Diameter;
+            bar.EndHookAngle = PointConverter.ToDegrees(slopeDefinition.GetAngle());
 
             return true;
         }
@@ -63,22 +57,22 @@ namespace FootingSpreadRebar
         /// </summary>
         private bool FillHookPoint(ref HookParametersRecord hook, PointGeometryData data)
         {
-            if ((hook.jXNFxs9g2 < 0) || (hook.jXNFxs9g2 > (data.GssE7MqIS.Length - 1)))
+            if ((hook.SegmentIndex < 0) || (hook.SegmentIndex > (data.Segments.Length - 1)))
                 return false;
 
-            GeometrySegment definition = data.GssE7MqIS[hook.jXNFxs9g2];
+            GeometrySegment definition = data.Segments[hook.SegmentIndex];
 
-            hook.jb = definition.CJGmyKAOS;
-            hook.yjPYX8Wxg = definition.HIgRGDQfQ;
-            hook.fr43TsIbD = definition.x5uBaPTnU;
+            hook.BendDiameter = definition.BendDiameter;
+            hook.Diameter = definition.Diameter;
+            hook.HookBendDiameter = definition.HookBendDiameter;
 
-            PolarSegment slopeDefinition = definition.KO2dHgjJp as PolarSegment;
-            hook.JPGwxVOlo = slopeDefinition.GetLengthFactor() * definition.HIgRGDQfQ;
-            hook.iz = PointConverter.PfcE9eCHQ(slopeDefinition.bqCEnnn6S());
+            PolarSegment slopeDefinition = definition.FirstHook as PolarSegment;
+            hook.StartHookLength = slopeDefinition.GetLengthFactor() * definition.Diameter;
+            hook.StartHookAngle = PointConverter.ToDegrees(slopeDefinition.GetAngle());
 
-            slopeDefinition = definition.mm as PolarSegment;
-            hook.ja = slopeDefinition.GetLengthFactor() * definition.HIgRGDQfQ;
-            hook.oIY9AOCnS = PointConverter.PfcE9eCHQ(slopeDefinition.bqCEnnn6S());
+            slopeDefinition = definition.SecondHook as PolarSegment;
+            hook.EndHookLength = slopeDefinition.GetLengthFactor() * definition.Diameter;
+            hook.EndHookAngle = PointConverter.ToDegrees(slopeDefinition.GetAngle());
 
             return true;
         }
@@ -111,20 +105,20 @@ namespace FootingSpreadRebar
             // fields not set here keep their stored values.
             FootingReinforcementData.CatalogEntry units = new FootingReinforcementData.CatalogEntry();
             units.CopyFrom(data.Catalog);
-            units.Index = ElementCounter.m53Ezx5FRC();
-            units.LayoutName = ElementCounter.aXLvuXxCK();
-            units.BarName = ElementCounter.cujTTmcRY();
-            units.BarLabel = ElementCounter.gj();
-            units.Diameter = ElementCounter.ABdLNgOeD();
-            units.IsCurved = ElementCounter.iquu1L3Td();
-            units.IsHooked = ElementCounter.LPo0B2WiA();
+            units.Index = ElementCounter.Count();
+            units.LayoutName = ElementCounter.LayoutName;
+            units.BarName = ElementCounter.BarName;
+            units.BarLabel = ElementCounter.BarLabel;
+            units.Diameter = ElementCounter.Diameter;
+            units.IsCurved = ElementCounter.IsCurved;
+            units.IsHooked = ElementCounter.IsHooked;
             data.Catalog = units;
 
-            data.GeometryLink.sfQBK3WqP2();
-            data.TopBars.sfQBK3WqP2();
-            data.Spacing.sfQBK3WqP2();
-            data.Stirrups.sfQBK3WqP2();
-            data.BottomBars.sfQBK3WqP2();
+            data.GeometryLink.Refresh();
+            data.TopBars.Refresh();
+            data.Spacing.Refresh();
+            data.Stirrups.Refresh();
+            data.BottomBars.Refresh();
 
             #endregion </Threat reinforcement data>
 
@@ -132,7 +126,7 @@ namespace FootingSpreadRebar
 
             // Bar entries are filled for any source program other than RST, and only when the
             // secondary bar check passes.
-            if ((data.SourceProgram != eSourceProgram.RST) && (data.SecondaryBars.h9PxGWtCm()))
+            if ((data.SourceProgram != eSourceProgram.RST) && (data.SecondaryBars.DataEnabled()))
                 data.PopulateBarEntries(Texts.StandardBarText(), Texts.StirrupTieText());
 
             #endregion </Reinforcement usage>
@@ -172,7 +166,7 @@ namespace FootingSpreadRebar
             // An empty selection reports an error and stops before any footing is collected.
             if (SelectedElements.Size == 0)
             {
-                ((ExtensionHost)ThisExtension).Vo9SqBD61(Texts.ErrorSelectText(), REXErrorLevel.Error);
+                ((ExtensionHost)ThisExtension).ReportError(Texts.ErrorSelectText(), REXErrorLevel.Error);
                 return false;
             }
 
@@ -232,9 +226,9 @@ namespace FootingSpreadRebar
             // Without the reset only the first element would find its bars.
             rebarEnumerator = FilteredElements.GetEnumerator();
             rebarEnumerator.Reset();
-            for (int i = 0; i < ElementCounter.m53Ezx5FRC(); i++)
+            for (int i = 0; i < ElementCounter.Count(); i++)
             {
-                Element ele = ElementCounter.xFgr519Xv(i);
+                Element ele = ElementCounter.GetElement(i);
                 rebarEnumerator.Reset();
                 while (rebarEnumerator.MoveNext())
                 {
@@ -278,15 +272,15 @@ namespace FootingSpreadRebar
 
         private void SaveRebarParameters(ExtensionHost host)
         {
-            FootingReinforcementData.ReinforcementCatalog catalog = host.pSbwT7mi7().Catalog;
+            FootingReinforcementData.ReinforcementCatalog catalog = host.GetData().Catalog;
 
             if (catalog != null)
             {
-                ReadOnlyCollection<Rebar> source = Controller.mt();
+                ReadOnlyCollection<Rebar> source = Controller.GetRebars();
 
-                for (int i = 0; i < ElementCounter.m53Ezx5FRC(); i++)
+                for (int i = 0; i < ElementCounter.Count(); i++)
                 {
-                    Element ele = ElementCounter.xFgr519Xv(i);
+                    Element ele = ElementCounter.GetElement(i);
                     // Indexes are cleared per element, so the catalog holds only the bar ids of
                     // the footing being saved when its own parameters are written.
                     catalog.ClearIndexes();
@@ -317,7 +311,7 @@ namespace FootingSpreadRebar
 
             // Only version 1 and 2 data take the path that sorts existing bars by state and
             // removes them. Version 0 and version 3 or higher load bars from the document instead.
-            if (host.pSbwT7mi7().VersionData < 3 && host.pSbwT7mi7().VersionData > 0)
+            if (host.GetData().VersionData < 3 && host.GetData().VersionData > 0)
             {
                 //parse all rebar's for category foundation
                 while (rebarEnumerator.MoveNext())
@@ -331,17 +325,17 @@ namespace FootingSpreadRebar
                 }
 
                 //so remove old rebars, but in neasted function
-                host.OljgYCAJj(false);
+                host.SetBarsAuto(false);
             }
             else
             {
                 this.LoadRebarsFromDocument();
                 this.LoadRebarShapes();
 
-                if ((host.pSbwT7mi7().SourceProgram != eSourceProgram.RST) && (host.pSbwT7mi7().SecondaryBars.h9PxGWtCm()))
+                if ((host.GetData().SourceProgram != eSourceProgram.RST) && (host.GetData().SecondaryBars.DataEnabled()))
                 {
                     //collect all rebar objects
-                    host.OljgYCAJj(true);
+                    host.SetBarsAuto(true);
                 }
             }
 
@@ -354,8 +348,8 @@ namespace FootingSpreadRebar
 
             // When an update is needed, the controller is reset before hosted bars are collected
             // and the flag is cleared again at the end of the method.
-            if (host.pSbwT7mi7().NeedsRebarUpdate())
-                ((IDirectoryProvider)this.Controller).PfcE9eCHQ();
+            if (host.GetData().NeedsRebarUpdate())
+                ((IDirectoryProvider)this.Controller).ResetDatabases();
 
             while (rebarEnumerator.MoveNext())
             {
@@ -379,8 +373,8 @@ namespace FootingSpreadRebar
                 if (barType != null)
                 {
                     bar.DiameterText = barType.Name;
-                    bar.Diameter = Controller.mv(barType);
-                    bar.BarName = Controller.jXNFxs9g2(barType);
+                    bar.Diameter = Controller.GetBarDiameter(barType);
+                    bar.BarName = Controller.GetBarName(barType);
                 }
 
                 Parameter parameter = ExtraRebars[i].get_Parameter(BuiltInParameter.REBAR_ELEM_QUANTITY_OF_BARS);
@@ -399,20 +393,20 @@ namespace FootingSpreadRebar
                 }
 
                 //add created unique bar at the new list of unique bars.
-                host.pSbwT7mi7().Entries.GssE7MqIS.Add(bar);
+                host.GetData().Entries.Items.Add(bar);
             }
 
-            if (host.pSbwT7mi7().NeedsRebarUpdate())
-                this.Controller.PfcE9eCHQ(false);
+            if (host.GetData().NeedsRebarUpdate())
+                this.Controller.ResetData(false);
 
             // Returns true only when extra bars exist, exactly one footing is selected and a UI is
             // present. In every other case the cleanup call runs and false is returned.
-            if (ExtraRebars.Count > 0 && this.ElementCounter.m53Ezx5FRC() == 1 && !host.ExtensionContext.Control.NoUI)
+            if (ExtraRebars.Count > 0 && this.ElementCounter.Count() == 1 && !host.ExtensionContext.Control.NoUI)
             {
                 return true;
             }
 
-            host.OljgYCAJj(false);
+            host.SetBarsAuto(false);
             return false;
         }
 
@@ -428,7 +422,7 @@ namespace FootingSpreadRebar
                 return elementList;
 
             //remove possible object
-            this.ElementCounter.PfcE9eCHQ();
+            this.ElementCounter.Clear();
 
             // A footing can enter the list three ways: selected directly, as a member of a
             // selected group, or as the host of a selected rebar. AddUniqueFamilyInstance keeps a
@@ -481,7 +475,7 @@ namespace FootingSpreadRebar
             // The states array must hold at least as many entries as the element counter reports.
             REXParameter.ParameterState defaultState = REXParameter.ParameterState.Ok;
 
-            for (int i = 0; i < ElementCounter.m53Ezx5FRC(); i++)
+            for (int i = 0; i < ElementCounter.Count(); i++)
             {
                 // A single Ok or Other state means the question is not asked.
                 if ((states[i] == REXParameter.ParameterState.Ok) ||
@@ -506,7 +500,7 @@ namespace FootingSpreadRebar
             // Declining raises a fatal level with an empty message, which ends the run.
             if (result == DialogResult.No)
             {
-                ((ExtensionHost)ThisExtension).Vo9SqBD61("", REXErrorLevel.Fatal);
+                ((ExtensionHost)ThisExtension).ReportError("", REXErrorLevel.Fatal);
             }
         }
 

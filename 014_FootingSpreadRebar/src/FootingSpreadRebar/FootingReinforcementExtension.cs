@@ -15,11 +15,13 @@ using REX.Common;
 using REX.Common.Geometry;
 using REX.Common.Revit;
 using REX.Common.Revit.Geometry;
-using REX.Common.REXParameter;
+using static REX.Common.REXParameter;
 using REX.DReinfFootingSpread;
 using res = REX.DReinfFootingSpread.Resources.Strings;
 
 
+using FootingReinforcement;
+using RexExtensions;
 namespace FootingSpreadRebar
 {
     internal partial class FootingReinforcementExtension : REXExtensionObject, IExportCommand
@@ -78,7 +80,7 @@ namespace FootingSpreadRebar
             Controller = new RebarDataSource( Extension );
 
             ElementCounter = new ElementContext( Extension, ModelSourceKind.FLOOR );
-            Controller.ie( ElementCounter );
+            Controller.AttachElements( ElementCounter );
 
             extensionHost = (ExtensionHost)Extension;
 
@@ -89,8 +91,8 @@ namespace FootingSpreadRebar
         {
             get
             {
-                ParamSection sectionC = ElementCounter.oIY9AOCnS(REXSectionTypeCut.cutC);
-                ParamSection sectionD = ElementCounter.oIY9AOCnS(REXSectionTypeCut.cutD);
+                ParamSection sectionC = ElementCounter.GetParamSection(REXSectionTypeCut.cutC);
+                ParamSection sectionD = ElementCounter.GetParamSection(REXSectionTypeCut.cutD);
 
                 if ((sectionC.type == REXSectionType.SECTION_T) || (sectionC.type == REXSectionType.SECTION_I) ||
                     (sectionD.type == REXSectionType.SECTION_T) || (sectionD.type == REXSectionType.SECTION_I))
@@ -110,8 +112,8 @@ namespace FootingSpreadRebar
             {
                 // Only the first column section's cut A decides the column type; any shape other
                 // than null, circular or rectangular becomes OTHER.
-                ColumnSectionProvider column = ElementCounter.gf();
-                ParamSection section = column.jtYCx6cJc(0, REXSectionTypeCut.cutA);
+                ColumnSectionProvider column = ElementCounter.First();
+                ParamSection section = column.GetParamSection(0, REXSectionTypeCut.cutA);
                 switch (section.type)
                 {
                     case REXSectionType.NULL: return TypeColumn.NULL;
@@ -205,8 +207,8 @@ namespace FootingSpreadRebar
 
             // A source program that is still unset is treated as RST, so later branches comparing
             // against RSA, SOLRADEX or RST always see a definite value.
-            if (p0.pSbwT7mi7().OdViZSdb6 == eSourceProgram.NULL)
-                p0.pSbwT7mi7().OdViZSdb6 = eSourceProgram.RST;
+            if (p0.GetData().SourceProgram == eSourceProgram.NULL)
+                p0.GetData().SourceProgram = eSourceProgram.RST;
 
             bool selectedColumn = false;
 
@@ -237,15 +239,15 @@ namespace FootingSpreadRebar
                                 // failure.
                                 if (el.Id.IntegerValue == elementIds[0])
                                 {
-                                    p0.pSbwT7mi7().eBMrqd4Ae = 0;
-                                    Controller.pSb3rT7mi7();
-                                    ElementCounter.PfcE9eCHQ();
+                                    p0.GetData().LoadCount = 0;
+                                    Controller.Reset();
+                                    ElementCounter.Clear();
                                     SelectedElements.Insert(el);
-                                    ElementCounter.CJGmyKAOS(el);
+                                    ElementCounter.AddComponent(el);
                                     // A foundation that yields no element in the counter ends the
                                     // search without marking the column as selected, so the
                                     // dialogs are not set up.
-                                    if (ElementCounter.m53Ezx5FRC() <= 0)
+                                    if (ElementCounter.Count() <= 0)
                                     {
                                         break;
                                     }
@@ -263,7 +265,7 @@ namespace FootingSpreadRebar
                         // The prompt is shown at most once per create: after the user declines,
                         // betweenMessage stays false and later failures no longer ask or skip.
                         if (betweenMessage)
-                            betweenMessage = p0.SYw12XJtx();
+                            betweenMessage = p0.ConfirmNewerDataLoad();
                         if (betweenMessage)
                             skipElements = true;
                     }
@@ -279,10 +281,10 @@ namespace FootingSpreadRebar
                 // CHECK IF ANY FOUNDATION IS IN THE model
                 if( !skipElements && ValidateSelectedElements() )
                 {
-                    ParameterState[] data = new ParameterState[ElementCounter.m53Ezx5FRC()];
-                    for (int i = 0; i < ElementCounter.m53Ezx5FRC(); i++)
+                    ParameterState[] data = new ParameterState[ElementCounter.Count()];
+                    for (int i = 0; i < ElementCounter.Count(); i++)
                     {
-                        Element element = ElementCounter.xFgr519Xv(i);
+                        Element element = ElementCounter.GetElement(i);
                         data[i] = p0.Revit.Parameters.State(element);
                         List<Element> extensions = new List<Element>();
                         List<string> names = ThisExtension.Revit.Parameters.GetExtensionsIdFromElement(element, ref extensions);
@@ -291,11 +293,11 @@ namespace FootingSpreadRebar
                         if (names.Contains(ThisApplication.Context2.Extension.Name))
                         {
                             if (!p0.Revit.Parameters.LoadFromHost(element))
-                                if ((p0.pSbwT7mi7().Status == REXExtensionData.OperationStatus.OperationStatusNewExtension) ||
-                                    (p0.pSbwT7mi7().Status == REXExtensionData.OperationStatus.OperationStatusErrorData))
+                                if ((p0.GetData().Status == REXExtensionData.OperationStatus.OperationStatusNewExtension) ||
+                                    (p0.GetData().Status == REXExtensionData.OperationStatus.OperationStatusErrorData))
                                 {
                                     if (betweenMessage)
-                                        betweenMessage = p0.SYw12XJtx();
+                                        betweenMessage = p0.ConfirmNewerDataLoad();
                                     if (betweenMessage)
                                     {
                                         skipElements = true;
@@ -303,15 +305,15 @@ namespace FootingSpreadRebar
                                     }
 
                                 }
-                                else if (p0.pSbwT7mi7().Status == REXExtensionData.OperationStatus.OperationStatusDiffrentGeometry)
+                                else if (p0.GetData().Status == REXExtensionData.OperationStatus.OperationStatusDiffrentGeometry)
                                 {
-                                    p0.Vo9SqBD61(res.Texts.ErrorCheckGeomText(), Autodesk.REX.Common.REXErrorLevel.Error);
+                                    p0.ReportError(res.Texts.ErrorCheckGeomText(), Autodesk.REX.Common.REXErrorLevel.Error);
                                     skipElements = true;
                                     break;
                                 }
-                                else if (p0.pSbwT7mi7().Status == REXExtensionData.OperationStatus.OperationStatusDiffrentParams)
+                                else if (p0.GetData().Status == REXExtensionData.OperationStatus.OperationStatusDiffrentParams)
                                 {
-                                    p0.Vo9SqBD61(res.Texts.ErrorCheckReinfText(), Autodesk.REX.Common.REXErrorLevel.Error);
+                                    p0.ReportError(res.Texts.ErrorCheckReinfText(), Autodesk.REX.Common.REXErrorLevel.Error);
                                     skipElements = true;
                                     break;
                                 }
@@ -319,23 +321,23 @@ namespace FootingSpreadRebar
                             // Without a stored bar database the controller is reset to its
                             // defaults; otherwise it is reloaded from the stored name, but only
                             // when that name is not empty.
-                            if (!p0.pSbwT7mi7().gnGZH0eQQ())
+                            if (!p0.GetData().HasBarDatabase())
                             {
-                                ((IDirectoryProvider)Controller).PfcE9eCHQ();
+                                ((IDirectoryProvider)Controller).ResetDatabases();
                             }
-                            else if (p0.pSbwT7mi7().ob.Length > 0)
+                            else if (p0.GetData().BarDatabaseName.Length > 0)
                             {
-                                Controller.HIgRGDQfQ(p0.pSbwT7mi7().ob);
-                                Controller.PfcE9eCHQ(false);
+                                Controller.SetBarDatabase(p0.GetData().BarDatabaseName);
+                                Controller.ResetData(false);
                             }
 
 
-                            if ((p0.pSbwT7mi7().OdViZSdb6 == eSourceProgram.RSA) ||
-                                (p0.pSbwT7mi7().OdViZSdb6 == eSourceProgram.SOLRADEX))
+                            if ((p0.GetData().SourceProgram == eSourceProgram.RSA) ||
+                                (p0.GetData().SourceProgram == eSourceProgram.SOLRADEX))
                             {
-                                if (p0.pSbwT7mi7().oa.h9PxGWtCm())
+                                if (p0.GetData().SecondaryBars.DataEnabled())
                                 {
-                                    p0.OljgYCAJj(true);
+                                    p0.SetBarsAuto(true);
                                 }
                             }
                             if (selectedColumn)
@@ -345,9 +347,9 @@ namespace FootingSpreadRebar
 
                     if (!skipElements)
                     {
-                        if (p0.pSbwT7mi7().LoadedRegionalSettings != null)
+                        if (p0.GetData().LoadedRegionalSettings != null)
                         {
-                            RegionalSettings = p0.pSbwT7mi7().LoadedRegionalSettings.Selected.Name;
+                            RegionalSettings = p0.GetData().LoadedRegionalSettings.Selected.Name;
                             // The regional settings question is asked only outside Robot and RCad,
                             // and only while no earlier prompt has been declined; answering No
                             // marks create as failed and writes nothing.
@@ -384,7 +386,7 @@ namespace FootingSpreadRebar
 
                     REXContext context = ThisExtension.ThisApplication.Context2;
 
-                    bool pinSupports = p0.pSbwT7mi7().BVRl3PlZH;
+                    bool pinSupports = p0.GetData().PinSupports;
 
                     reinfSettings.Read(ref context);
 
@@ -392,15 +394,15 @@ namespace FootingSpreadRebar
 
                     // Bar type ids are built only when bar data is present or the extra bar set
                     // has entries; otherwise the ids read from the context are kept.
-                    if (p0.pSbwT7mi7().oa.h9PxGWtCm() || (p0.pSbwT7mi7().S7XUvvgdY.h9PxGWtCm() && p0.pSbwT7mi7().S7XUvvgdY.LFuGdgcnE().Count > 0))
+                    if (p0.GetData().SecondaryBars.DataEnabled() || (p0.GetData().BarSets.DataEnabled() && p0.GetData().BarSets.LinkItems().Count > 0))
                     {
                         reinfSettings.RstBarRebarBarFamilyId = BuildBarTypeIds(reinfSettings.BarFuncDesc);
                         reinfSettings.RstStirRebarBarFamilyId = BuildExtraBarTypeIds(reinfSettings.StirFuncDesc);
                     }
 
-                    reinfSettings.BarDbName = p0.pSbwT7mi7().ob;
-                    reinfSettings.ShapeDbName = p0.pSbwT7mi7().ltF4kfhpE;
-                    reinfSettings.ReinfCode = p0.pSbwT7mi7().McQatZZ7G;
+                    reinfSettings.BarDbName = p0.GetData().BarDatabaseName;
+                    reinfSettings.ShapeDbName = p0.GetData().ShapeDatabaseName;
+                    reinfSettings.ReinfCode = p0.GetData().DesignCode;
                     reinfSettings.CultureInfoName = RegionalSettings;
                     // The object is marked as reinforced when primary bars exist or pinned
                     // supports are set, even without bars.
@@ -419,42 +421,42 @@ namespace FootingSpreadRebar
 
             // Loaded data counts only on create and only when the stored geometry can be
             // synchronised; any other case reports a fatal load error and returns false.
-            if (onCreate && SyncGeometryData(dReinfFootingSpread.pSbwT7mi7()))
+            if (onCreate && SyncGeometryData(dReinfFootingSpread.GetData()))
             {
-                if (dReinfFootingSpread.pSbwT7mi7().gnGZH0eQQ())
+                if (dReinfFootingSpread.GetData().HasBarDatabase())
                 {
-                    Controller.HIgRGDQfQ(dReinfFootingSpread.pSbwT7mi7().ob);
-                    Controller.PfcE9eCHQ(false);
+                    Controller.SetBarDatabase(dReinfFootingSpread.GetData().BarDatabaseName);
+                    Controller.ResetData(false);
                 }
 
                 // Each stored block is refreshed before the dialogs are set up, so the dialogs
                 // read the refreshed values.
-                dReinfFootingSpread.pSbwT7mi7().xaF8V14SR.sfQBK3WqP2();
-                dReinfFootingSpread.pSbwT7mi7().MmTVy38kr.sfQBK3WqP2();
-                dReinfFootingSpread.pSbwT7mi7().OWxCqvPTe.sfQBK3WqP2();
-                dReinfFootingSpread.pSbwT7mi7().ny.sfQBK3WqP2();
-                dReinfFootingSpread.pSbwT7mi7().fXlf29kot.sfQBK3WqP2();
+                dReinfFootingSpread.GetData().GeometryLink.Refresh();
+                dReinfFootingSpread.GetData().TopBars.Refresh();
+                dReinfFootingSpread.GetData().Spacing.Refresh();
+                dReinfFootingSpread.GetData().Stirrups.Refresh();
+                dReinfFootingSpread.GetData().BottomBars.Refresh();
 
-                if (dReinfFootingSpread.pSbwT7mi7().gnGZH0eQQ())
+                if (dReinfFootingSpread.GetData().HasBarDatabase())
                     OnSetDialogs();
 
                 // LOAD ADDITIONAL INFO
-                if (dReinfFootingSpread.pSbwT7mi7().OdViZSdb6 != eSourceProgram.RST)
+                if (dReinfFootingSpread.GetData().SourceProgram != eSourceProgram.RST)
                 {
-                    if (dReinfFootingSpread.pSbwT7mi7().oa.h9PxGWtCm())
+                    if (dReinfFootingSpread.GetData().SecondaryBars.DataEnabled())
                     {
-                        dReinfFootingSpread.pSbwT7mi7().nz.GssE7MqIS.Clear();
-                        dReinfFootingSpread.pSbwT7mi7().oe(res.Texts.StandardBarText( ), res.Texts.StirrupTieText( ));
-                        dReinfFootingSpread.OljgYCAJj(true);
-                        dReinfFootingSpread.GssE7MqIS(dReinfFootingSpread.LFuGdgcnE());
+                        dReinfFootingSpread.GetData().Entries.Items.Clear();
+                        dReinfFootingSpread.GetData().PopulateBarEntries(res.Texts.StandardBarText( ), res.Texts.StirrupTieText( ));
+                        dReinfFootingSpread.SetBarsAuto(true);
+                        dReinfFootingSpread.ApplyBarSettings(dReinfFootingSpread.GetBarSettings());
                     }
 
                     // When both lists in the extra set are empty, that set is turned off and the
                     // matching flag is raised.
-                    if ((dReinfFootingSpread.pSbwT7mi7().S7XUvvgdY.LFuGdgcnE().Count == 0) && (dReinfFootingSpread.pSbwT7mi7().S7XUvvgdY.JdgBiAdGP().Count == 0))
+                    if ((dReinfFootingSpread.GetData().BarSets.LinkItems().Count == 0) && (dReinfFootingSpread.GetData().BarSets.AnchorItems().Count == 0))
                     {
-                        dReinfFootingSpread.pSbwT7mi7().S7XUvvgdY.yi5eHY6ll(false);
-                        dReinfFootingSpread.pSbwT7mi7().RhL7PVjrL = true;
+                        dReinfFootingSpread.GetData().BarSets.SetDataEnabled(false);
+                        dReinfFootingSpread.GetData().IsManualOverride = true;
                     }
 
                     isDataChanged = true;
@@ -463,7 +465,7 @@ namespace FootingSpreadRebar
                 return true;
             }
 
-            dReinfFootingSpread.Vo9SqBD61(res.Texts.ErrorLoadFilesDataText(), Autodesk.REX.Common.REXErrorLevel.Fatal);
+            dReinfFootingSpread.ReportError(res.Texts.ErrorLoadFilesDataText(), Autodesk.REX.Common.REXErrorLevel.Fatal);
             return false;
         }
 
@@ -471,7 +473,7 @@ namespace FootingSpreadRebar
         {
             ExtensionHost data = (ExtensionHost)ThisExtension;
 
-            RefreshFootingContext(data.pSbwT7mi7());
+            RefreshFootingContext(data.GetData());
         }
     }
 }

@@ -2,6 +2,8 @@ using System;
 
 namespace Geometry
 {
+	using FootingReinforcement;
+
 	internal class PolarSegment : NamedElement
 	{
 		private double angle;

@@ -2,7 +2,7 @@ using System;
 
 namespace Measurement
 {
-    using ab;
+    using FootingReinforcement;
 
     /// <summary>
     /// A name paired with a distance; equality compares the distance within a tolerance and defers

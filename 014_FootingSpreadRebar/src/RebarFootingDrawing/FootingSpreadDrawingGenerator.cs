@@ -15,8 +15,10 @@ using RO3dDataLib;
 using DrawingOptions;
 using FootingReinforcement;
 
+using RexExtensions;
 namespace RebarFootingDrawing
 {
+    using BarGeometry = FootingReinforcement.BarGeometry;
   /// <summary>
   /// Builds the footing's reinforcement model in several stages. The order matters because each
   /// stage uses state left in fields by the one before it.
@@ -299,7 +301,7 @@ namespace RebarFootingDrawing
     /// </summary>
     protected void CreateMainElement()
     {
-      if (ro3dModel.CJGmyKAOS().PfcE9eCHQ(EROElementType.RO3d_Footing,
+      if (ro3dModel.GetElementWriter().TryAppendElement(EROElementType.RO3d_Footing,
           system.Tool.HvhBkVpPm.YBcxJ36qy(drawingData.ElementName), drawingData.ElementQuantity, out mainElement))
       {
         // If creation fails, mainElementId stays null and later calls that use mainElement or its
@@ -348,7 +350,7 @@ namespace RebarFootingDrawing
       FindTopBody(ref center);
       FindBottomBody(ref center);
       // Must run after both body lists are filled, since it takes their ids as arrays.
-      ro3dModel.CJGmyKAOS().CJGmyKAOS(mainElement, topBodyIds.ToArray(), bottomBodyIds.ToArray());
+      ro3dModel.GetElementWriter().AppendSolidBodies(mainElement, topBodyIds.ToArray(), bottomBodyIds.ToArray());
       AddHeightDimension();
       AddAxes(center);
       AddDimensions(center);
@@ -364,7 +366,7 @@ namespace RebarFootingDrawing
       // height.
       points.Add(startPoints.Min + new RCADPoint(0d, 0d, height));
       EROCoteType[] coteTypes = new EROCoteType[] { (EROCoteType)2, (EROCoteType)1 };
-      ro3dModel.jtYCx6cJc().HIgRGDQfQ(mainElement, offset, points, coteTypes);
+      ro3dModel.GetAxisWriter().CreateCotes(mainElement, offset, points, coteTypes);
     }
 
     private void AddDimensions(RCADPoint center)
@@ -378,14 +380,14 @@ namespace RebarFootingDrawing
       RCADPoint end = new RCADPoint(startPoints.Max.X, center.Y, startPoints.Min.Z);
       double before = Math.Abs(center.X - startPoints.Min.X);
       double after = Math.Abs(startPoints.Max.X - center.X);
-      ro3dModel.CJGmyKAOS().x5uBaPTnU(mainElement, start, end,
+      ro3dModel.GetElementWriter().AppendSolidSection(mainElement, start, end,
         new double[] { before }, new double[] { flipX ? -after : after });
 
       start = new RCADPoint(center.X, startPoints.Min.Y, startPoints.Min.Z);
       end = new RCADPoint(center.X, startPoints.Max.Y, startPoints.Min.Z);
       before = Math.Abs(center.Y - startPoints.Min.Y);
       after = Math.Abs(startPoints.Max.Y - center.Y);
-      ro3dModel.CJGmyKAOS().x5uBaPTnU(mainElement, start, end,
+      ro3dModel.GetElementWriter().AppendSolidSection(mainElement, start, end,
         new double[] { before }, new double[] { flipY ? -after : after });
 
       // The vertical dimension line starts 10 cm above the top. Half of that extra is put before
@@ -393,7 +395,7 @@ namespace RebarFootingDrawing
       double extra = system.Pref.Convert(10d, EUnit.CM, modelUnit);
       start = new RCADPoint(center.X, center.Y, startPoints.Min.Z + height + extra);
       end = new RCADPoint(center.X, center.Y, startPoints.Min.Z);
-      ro3dModel.CJGmyKAOS().x5uBaPTnU(mainElement, start, end,
+      ro3dModel.GetElementWriter().AppendSolidSection(mainElement, start, end,
         new double[] { 0.5 * extra }, new double[] { height + 0.5 * extra });
     }
 
@@ -530,13 +532,13 @@ namespace RebarFootingDrawing
       {
         RCADPoint start = new RCADPoint(startPoints.Min.X, center.Y, 0d);
         RCADPoint end = new RCADPoint(startPoints.Max.X, center.Y, 0d);
-        ro3dModel.jtYCx6cJc().PfcE9eCHQ(mainElement, start, end, drawingData.AxisHorizontal);
+        ro3dModel.GetAxisWriter().CreateAxis(mainElement, start, end, drawingData.AxisHorizontal);
       }
       if (drawingData.AxisVertical.Length > 0)
       {
         RCADPoint start = new RCADPoint(center.X, startPoints.Min.Y, 0d);
         RCADPoint end = new RCADPoint(center.X, startPoints.Max.Y, 0d);
-        ro3dModel.jtYCx6cJc().PfcE9eCHQ(mainElement, start, end, drawingData.AxisVertical);
+        ro3dModel.GetAxisWriter().CreateAxis(mainElement, start, end, drawingData.AxisVertical);
       }
     }
 
@@ -550,7 +552,7 @@ namespace RebarFootingDrawing
       RO3dBody body = null;
       // The base slab is created only when thicker than 0.0001 model units. Its top lies
       // topThickness above the base outline.
-      if (topThickness > 0.0001 && ro3dModel.PfcE9eCHQ().tq(startPoints.Min, startPoints.Max +
+      if (topThickness > 0.0001 && ro3dModel.GetSolidBuilder().CreateBoxBody(startPoints.Min, startPoints.Max +
         new RCADVector(0, 0, topThickness), out id, ref body))
       {
         center = startPoints.Min + 0.5 * (startPoints.Max - startPoints.Min);
@@ -563,7 +565,7 @@ namespace RebarFootingDrawing
         // face.
         if (height - topThickness > 0.0001)
         {
-          ro3dModel.PfcE9eCHQ().tq(endPoints.Min, endPoints.Max +
+          ro3dModel.GetSolidBuilder().CreateBoxBody(endPoints.Min, endPoints.Max +
             new RCADVector(0, 0, -height + topThickness), out id, ref body);
         }
       }
@@ -575,7 +577,7 @@ namespace RebarFootingDrawing
         // top is not above the slab.
         if (endPoints.Min.Z - basePoints.Min.Z > 0.0001)
         {
-          ro3dModel.PfcE9eCHQ().Su7SKRg04(basePoints, endPoints, out id, ref body);
+          ro3dModel.GetSolidBuilder().CreatePyramidBody(basePoints, endPoints, out id, ref body);
         }
       }
 
@@ -607,7 +609,7 @@ namespace RebarFootingDrawing
           columnPoints = system.Pref.Convert(columnPoints, unit, modelUnit);
           RCADPoint bottom = new RCADPoint(columnPoints[0]);
           RCADPoint top = columnPoints[0] + new RCADVector(0, 0, extraHeight);
-          if (ro3dModel.PfcE9eCHQ().MtJcxUXBO(bottom, top, size, size, size, out id))
+          if (ro3dModel.GetSolidBuilder().CreateCircleSweepFromPoints(bottom, top, size, size, size, out id))
           {
             bottomBodyIds.Add(id);
             // Only one column body is ever added.
@@ -617,7 +619,7 @@ namespace RebarFootingDrawing
         else
         {
           center = supportPoints.Min + 0.5 * (supportPoints.Max - supportPoints.Min);
-          if (ro3dModel.PfcE9eCHQ().HIgRGDQfQ(supportPoints, pt, out id))
+          if (ro3dModel.GetSolidBuilder().CreateSweepFromPoints(supportPoints, pt, out id))
           {
             bottomBodyIds.Add(id);
           }
@@ -776,7 +778,7 @@ namespace RebarFootingDrawing
         for (int i = 0; i < shapes.Length; i++)
           shapes[i].Points = system.Pref.Convert(shapes[i].Points, unit, modelUnit);
         diameter = system.Pref.Convert(diameter, unit, modelUnit);
-        ro3dModel.tn().PfcE9eCHQ(mainElement, shapes, name, diameter, startHook, endHook, withDistribution, out shapId);
+        ro3dModel.GetRebarWriter().AddBarShape(mainElement, shapes, name, diameter, startHook, endHook, withDistribution, out shapId);
         return shapId;
       }
       catch
@@ -849,7 +851,7 @@ namespace RebarFootingDrawing
         }
         int distrId;
         // Dowels are rotated about the vertical axis through the root's first point.
-        ro3dModel.tn().to(mainElement, offsets, angles, rootPoints[0], new RCADVector(0, 0, 1), out distrId);
+        ro3dModel.GetRebarWriter().AddFreeDistribution(mainElement, offsets, angles, rootPoints[0], new RCADVector(0, 0, 1), out distrId);
         return distrId;
       }
       catch
@@ -875,7 +877,7 @@ namespace RebarFootingDrawing
         }
         int distrId;
         // Unlike dowels, records are rotated about the root's own direction.
-        ro3dModel.tn().to(mainElement, offsets, angles, rootPoints[0], rootDir, out distrId);
+        ro3dModel.GetRebarWriter().AddFreeDistribution(mainElement, offsets, angles, rootPoints[0], rootDir, out distrId);
         return distrId;
       }
       catch
@@ -935,7 +937,7 @@ namespace RebarFootingDrawing
           origin = new RCADPoint(endPoints.Min.ToArray());
         }
         int distrId;
-        ro3dModel.tn().jtYCx6cJc(mainElement, origin, origin + length * dir, 0d, zones, out distrId);
+        ro3dModel.GetRebarWriter().AddZoneDistribution(mainElement, origin, origin + length * dir, 0d, zones, out distrId);
         return distrId;
       }
       catch
@@ -964,7 +966,7 @@ namespace RebarFootingDrawing
           length += segments[i].Length;
         double[] end = REXGeomUtilityBase.AddXYZ(start, REXGeomUtilityBase.MultiplyVector(dir, length));
         start = REXGeomUtilityBase.AddXYZ(start, REXGeomUtilityBase.MultiplyVector(dir, -segments[0].Offset));
-        ro3dModel.tn().jtYCx6cJc(mainElement, new RCADPoint(start), new RCADPoint(end), 0d, zones, out distrId);
+        ro3dModel.GetRebarWriter().AddZoneDistribution(mainElement, new RCADPoint(start), new RCADPoint(end), 0d, zones, out distrId);
         return distrId;
       }
       catch
@@ -1053,7 +1055,7 @@ namespace RebarFootingDrawing
           length += segments[i].Length;
         double[] end = REXGeomUtilityBase.AddXYZ(start, REXGeomUtilityBase.MultiplyVector(dir, length));
         start = REXGeomUtilityBase.AddXYZ(start, REXGeomUtilityBase.MultiplyVector(dir, -segments[0].Offset));
-        ro3dModel.tn().jtYCx6cJc(mainElement, new RCADPoint(start), new RCADPoint(end), 0d, zones, out distrId);
+        ro3dModel.GetRebarWriter().AddZoneDistribution(mainElement, new RCADPoint(start), new RCADPoint(end), 0d, zones, out distrId);
         return distrId;
       }
       catch

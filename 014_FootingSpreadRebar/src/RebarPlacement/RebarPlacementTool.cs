@@ -7,8 +7,10 @@ using RO3dDataLib;
 using Rcad.Common;
 using Rcad.Common.Reinforcement;
 
+using FootingReinforcement;
 namespace RebarPlacement
 {
+    using BarGeometry = FootingReinforcement.BarGeometry;
     internal class RebarPlacementTool : PlacementBase
     {
         private RebarLayout extension_data;
@@ -150,7 +152,7 @@ namespace RebarPlacement
                             }
                             else
                             {
-                                BarShape[] rebarPrimitivesArr = new BarShape[Gr.Count];
+                                HookParametersRecord[] rebarPrimitivesArr = new HookParametersRecord[Gr.Count];
                                 for (int i = 0; i < Gr.Count; i++)
                                 {
                                     rebarPrimitivesArr[i] = Gr[i].GetRebarParams();
@@ -293,7 +295,7 @@ namespace RebarPlacement
 
             RebarElement[][] resList;
 
-            if (dowelParams.Kind == ShapeKind.Radial)
+            if (dowelParams.Shape == ShapeKind.Radial)
             {
                 int[] indexes;
                 // indexes[i] is the cluster number of shps[i]. It is used to put the original
@@ -619,7 +621,7 @@ namespace RebarPlacement
             try
             {
                 int shapeIdx = 0;
-                BarShape prims = primitive.GetRebarParams();
+                HookParametersRecord prims = primitive.GetRebarParams();
                 SortedList<string, double> pars;
                 primitive.GetParameters(out pars);
                 for (int i = 0; i < pars.Values.Count; i++)
@@ -808,7 +810,7 @@ namespace RebarPlacement
                 Rcad.Common.Reinforcement.RCADDistrZone[] rDist = ParamFactory.CreateZones(vlk, system, 0d, unit, modelUnit);
                 int distrIdx;
 
-                BarShape primitive = RebarPrimitive.GetRebarParams();
+                HookParametersRecord primitive = RebarPrimitive.GetRebarParams();
                 double[] backup = REXGeomUtilityBase.GetXYZ(primitive.Origin, 0);
                 double[] basis = null;
                 if (primitive.SecondaryDirection != null)

@@ -5,15 +5,15 @@ using RobotFootingExport;
 namespace RexExtensions
 {
     /// <summary>
-    /// Adds nothing to FootingSpreadExtension2 except implementing af.IExtensionModule.
+    /// Adds nothing to FootingSpreadExtension2 except implementing IExtensionModule.
     /// </summary>
-    class ExtensionHost : FootingSpreadExtension2, af.IExtensionModule
+    class ExtensionHost : FootingSpreadExtension2, IExtensionModule
     {
         /// <summary>
-        /// Passes the host's extension object straight to the base.
+        /// Passes the module application straight to the base.
         /// </summary>
-        public ExtensionHost(REX.Common.REXExtension Extension)
-            : base(Extension)
+        public ExtensionHost(REX.Common.REXApplication App)
+            : base(App)
         {
         }
     }

@@ -49,7 +49,7 @@ namespace AccessUnitsExtensions
       {
 
         // Only created when the host system is reached through COM.
-        accessUnitsControl = new E5pCUGAMQA3TNLrhJJA.AccessUnitsControl(this);
+        accessUnitsControl = new App.Rex.UnitsAccessControl(this);
 
       }
 

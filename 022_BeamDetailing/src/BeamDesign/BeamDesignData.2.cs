@@ -2,6 +2,13 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using BarGroups;
+using BarItems;
+using CoverTypes;
+using CurvedShapes;
+using DetailModels;
+using RebarHooks;
+using RebarMaterials;
 
 namespace BeamDesign
 {
@@ -209,11 +216,11 @@ namespace BeamDesign
 
             if (Anchorage != null && Anchorage.IsEnabled())
             {
-                if (Anchorage.GetShapes().Count > 0)
+                if (Anchorage.GetLoads().Count > 0)
                 {
-                    for (int i = 0; i < Anchorage.GetShapes().Count; i++)
+                    for (int i = 0; i < Anchorage.GetLoads().Count; i++)
                     {
-                        CurvedRebarShape Ltmpbar = Anchorage.GetShapes()[i];
+                        CurvedRebarShape Ltmpbar = Anchorage.GetLoads()[i];
                         Descriptor tmpReinfFormExportBar = new Descriptor();
                         tmpReinfFormExportBar.Value = Ltmpbar.Mark;
                         tmpReinfFormExportBar.Label = strChpName;
@@ -617,8 +624,8 @@ namespace BeamDesign
                 // run for all types.
                 if (interfaceType == (Autodesk.REX.Common.REXInterfaceType)3 || interfaceType == (Autodesk.REX.Common.REXInterfaceType)4)
                 {
-                    beamData.UpdateBarSelection(ref TopBarItem, Material, ref TopBarInfo, TopBarSize, normName);
-                    beamData.UpdateBarSelection(ref BottomBarItem, BottomMaterial, ref BottomBarInfo, BottomBarSize, normName);
+                    beamData.FindLayerForBar(ref TopBarItem, Material, ref TopBarInfo, TopBarSize, normName);
+                    beamData.FindLayerForBar(ref BottomBarItem, BottomMaterial, ref BottomBarInfo, BottomBarSize, normName);
                 }
             }
 
@@ -682,8 +689,8 @@ namespace BeamDesign
                 // The index arguments pair as follows: top bar with BottomBarCount and bottom bar
                 // with Kind. ResolveLayer may rewrite the size, index and material fields through
                 // ref.
-                TopBarItem = beamData.GetBarItem(Material, BottomBarCount);
-                BottomBarItem = beamData.GetBarItem(BottomMaterial, Kind);
+                TopBarItem = beamData.GetSectionByName(Material, BottomBarCount);
+                BottomBarItem = beamData.GetSectionByName(BottomMaterial, Kind);
 
                 TopBarInfo = beamData.ResolveLayer(TopBarItem, ref TopBarSize, ref StirrupCount, ref Material);
                 BottomBarInfo = beamData.ResolveLayer(BottomBarItem, ref BottomBarSize, ref LayerIndex, ref BottomMaterial);

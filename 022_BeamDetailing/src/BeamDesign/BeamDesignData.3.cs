@@ -1,4 +1,4 @@
-using ar;
+using DesignModes;
 using System;
 using System.Collections.Generic;
 using System.IO;
@@ -799,20 +799,20 @@ List < int > span;
 List < double > add;
 double l;
 // Only the trailing value l is used here, and it is subtracted from the length.
-owner.Results.TryParseWeightedTerms(GetBarName(i), out span, out add, out l);
+owner.ResultSet.TryParseWeightedTerms(GetBarName(i), out span, out add, out l);
 double length;
-ar.DesignMode mode = owner.Concrete.LayoutKind;
+DesignModes.DesignMode mode = owner.Concrete.LayoutKind;
 if(mode == DesignMode.Default1 || mode == DesignMode.Default2) {
-length = owner.SpanGeometry.GeomSpan[i] - owner.Results.Offsets[i] - l - 0.5 * owner.SpanGeometry.GeomSupp[i] - 0.5 * owner.SpanGeometry.GeomSupp[i + 1] - owner.Concrete.StartBarSet.GetDiameter();
+length = owner.SpanGeometry.GeomSpan[i] - owner.ResultSet.Offsets[i] - l - 0.5 * owner.SpanGeometry.GeomSupp[i] - 0.5 * owner.SpanGeometry.GeomSupp[i + 1] - owner.Concrete.SpanBarSet.GetDiameter();
 }else {
-length = owner.SpanGeometry.GeomSpan[i] - owner.Results.Offsets[i] - l - 0.5 * owner.SpanGeometry.GeomSupp[i] - 0.5 * owner.SpanGeometry.GeomSupp[i + 1];
+length = owner.SpanGeometry.GeomSpan[i] - owner.ResultSet.Offsets[i] - l - 0.5 * owner.SpanGeometry.GeomSupp[i] - 0.5 * owner.SpanGeometry.GeomSupp[i + 1];
 }
 bool locked = owner.Concrete.IsLocked;
 bool secondLayer = owner.Concrete.HasSecondLayer;
 // When locked without a second layer, half of each end bar diameter is also taken off. For
 // example, 0.5*(0.02 + 0.02) = 0.02.
 if(locked && !secondLayer) {
-length -= 0.5 * (owner.Concrete.EndBarSet.GetDiameter() + owner.Concrete.StartBarSet.GetDiameter());
+length -= 0.5 * (owner.Concrete.EndBarSet.GetDiameter() + owner.Concrete.SpanBarSet.GetDiameter());
 }
 BottomCoords[i] = length;
 }

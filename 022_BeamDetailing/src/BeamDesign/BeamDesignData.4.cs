@@ -3,6 +3,11 @@ using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.IO;
 using REX.Common;
+using BarItems;
+using CoverTypes;
+using CurvedShapes;
+using DetailModels;
+using RebarHooks;
 
 namespace BeamDesign
 {

@@ -2,6 +2,11 @@ using System;
 #region Namespaces
 using System.IO;
 using Autodesk.REX.Common;
+using BarItems;
+using CoverTypes;
+using DesignModes;
+using RebarHooks;
+using RebarMaterials;
 #endregion
 namespace BeamDesign
 {
@@ -156,9 +161,9 @@ namespace BeamDesign
 				// set uses c, while the span and end sets use d.
 				if (a==REXInterfaceType.REX_RBV_INTERFACE_TYPE_BEGIN || a==REXInterfaceType.REX_RBV_INTERFACE_TYPE_END)
 				{
-					owner.ConvertBarSet(ref SpanBarSet, SpanBarKey, ref SpanStirrups, SpanBarSpec, d);
-					owner.ConvertBarSet(ref MiddleBarSet, MiddleBarKey, ref MiddleStirrups, MiddleBarSpec, c);
-					owner.ConvertBarSet(ref EndBarSet, EndBarKey, ref EndStirrups, EndBarSpec, d);
+					owner.FindLayerForBar(ref SpanBarSet, SpanBarKey, ref SpanStirrups, SpanBarSpec, d);
+					owner.FindLayerForBar(ref MiddleBarSet, MiddleBarKey, ref MiddleStirrups, MiddleBarSpec, c);
+					owner.FindLayerForBar(ref EndBarSet, EndBarKey, ref EndStirrups, EndBarSpec, d);
 				}
 			}
 
@@ -207,9 +212,9 @@ namespace BeamDesign
 				{
 					LayoutKind=DesignMode.Default;
 				}
-				SpanBarSet=owner.FindBar(SpanBarKey, SpanBarIndex);
-				MiddleBarSet=owner.FindBar(MiddleBarKey, MiddleBarIndex);
-				EndBarSet=owner.FindBar(EndBarKey, EndBarIndex);
+				SpanBarSet=owner.GetSectionByName(SpanBarKey, SpanBarIndex);
+				MiddleBarSet=owner.GetSectionByName(MiddleBarKey, MiddleBarIndex);
+				EndBarSet=owner.GetSectionByName(EndBarKey, EndBarIndex);
 				SpanStirrups=owner.ResolveLayer(SpanBarSet, ref SpanBarSpec, ref SpanBarStyle, ref SpanBarKey);
 				MiddleStirrups=owner.ResolveLayer(MiddleBarSet, ref MiddleBarSpec, ref MiddleBarStyle, ref MiddleBarKey);
 				EndStirrups=owner.ResolveLayer(EndBarSet, ref EndBarSpec, ref EndBarStyle, ref EndBarKey);
@@ -590,21 +595,21 @@ namespace BeamDesign
 			{
 				// The arrays are sized to the source's span count before copying, so every index
 				// of the source is copied.
-				Setup(source.SpanCount());
+				Setup(source.GetCount());
 				owner=source.owner;
 				source.CopyTo(this);
 			}
 
 			public void CopyTo(SpanArrays a)
 			{
-				CopyRange(a, a.SpanCount());
+				CopyRange(a, a.GetCount());
 			}
 
 			public void CopyRange(SpanArrays a, int b)
 			{
 				// Copies only the first min(b, both span counts) entries, and the target
 				// recomputes each copied span through UpdateSpan.
-				int num=Math.Min(b, Math.Min(a.SpanCount(), SpanCount()));
+				int num=Math.Min(b, Math.Min(a.GetCount(), GetCount()));
 				int i=0;
 				while (i<num)
 				{
@@ -643,7 +648,7 @@ namespace BeamDesign
 				}
 				// When the target has more spans than this object, the bar flag at index b-1 is
 				// taken from the bottom bar flag at index b-2.
-				if (a.SpanCount()>SpanCount())
+				if (a.GetCount()>GetCount())
 				{
 					a.SpanHasBars[b-1]=a.BottomHasBars[b-2];
 				}
@@ -747,11 +752,11 @@ namespace BeamDesign
 				if (a==REXInterfaceType.REX_RBV_INTERFACE_TYPE_BEGIN || a==REXInterfaceType.REX_RBV_INTERFACE_TYPE_END)
 				{
 					int i=0;
-					while (i<SpanCount())
+					while (i<GetCount())
 					{
-						owner.ConvertBarSet(ref SpanBarSets[i], SpanBarKeys[i], ref SpanStirrupSets[i], SpanBarSpecs[i], c);
-						owner.ConvertBarSet(ref SideBarSets[i], SideBarKeys[i], ref SideStirrupSets[i], SideBarSpecs[i], c);
-						owner.ConvertBarSet(ref BottomBarSets[i], BottomBarKeys[i], ref BottomStirrupSets[i], BottomBarSpecs[i], c);
+						owner.FindLayerForBar(ref SpanBarSets[i], SpanBarKeys[i], ref SpanStirrupSets[i], SpanBarSpecs[i], c);
+						owner.FindLayerForBar(ref SideBarSets[i], SideBarKeys[i], ref SideStirrupSets[i], SideBarSpecs[i], c);
+						owner.FindLayerForBar(ref BottomBarSets[i], BottomBarKeys[i], ref BottomStirrupSets[i], BottomBarSpecs[i], c);
 						i++;
 					}
 				}
@@ -765,7 +770,7 @@ namespace BeamDesign
 					SelectedSpan=1;
 				}
 				int i=0;
-				while (i<SpanCount())
+				while (i<GetCount())
 				{
 					// Negative covers are zeroed, except for the exact -0.00001 value that Setup
 					// assigns.

@@ -2,6 +2,11 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using REX.Common;
+using BarItems;
+using CurvedShapes;
+using DetailModels;
+using RebarHooks;
+using RebarMaterials;
 
 namespace BeamDesign
 {
@@ -17,9 +22,9 @@ namespace BeamDesign
             /// </summary>
             private void ReCalculate(int index)
             {
-                this.SpanBarSets[index] = owner.GetBarItem(this.SpanBarKeys[index], this.SpanBarIndexes[index]);
-                this.SideBarSets[index] = owner.GetBarItem(this.SideBarKeys[index], this.SideBarIndexes[index]);
-                this.BottomBarSets[index] = owner.GetBarItem(this.BottomBarKeys[index], this.BottomBarIndexes[index]);
+                this.SpanBarSets[index] = owner.GetSectionByName(this.SpanBarKeys[index], this.SpanBarIndexes[index]);
+                this.SideBarSets[index] = owner.GetSectionByName(this.SideBarKeys[index], this.SideBarIndexes[index]);
+                this.BottomBarSets[index] = owner.GetSectionByName(this.BottomBarKeys[index], this.BottomBarIndexes[index]);
                 // ResolveLayer takes the spec, style and key by ref and may replace them. It
                 // therefore runs after the bar sets it depends on and before anything reads those
                 // fields.

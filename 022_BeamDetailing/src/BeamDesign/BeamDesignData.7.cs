@@ -2,9 +2,9 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using REX.Common;
-using cflgANASj3RaLD0PGIJ;
+using DetailModels;
 using ContourSegments = ExportItems.ContourSegments;
-using CurvedRebarShape = g.CurvedRebarShape;
+using CurvedRebarShape = CurvedShapes.CurvedRebarShape;
 
 namespace BeamDesign
 {

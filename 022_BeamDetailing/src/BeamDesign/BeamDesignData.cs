@@ -5,6 +5,9 @@ using Autodesk.REX.Common;
 using Autodesk.REX.Controls;
 using REX.DReinfBeam;
 using REX.Reinforcement;
+using BarItems;
+using RebarHooks;
+using RebarMaterials;
 namespace BeamDesign
 {
 	internal partial class BeamDesignData : REX.Common.REXData
@@ -61,7 +64,7 @@ namespace BeamDesign
 			this.Results.InitializeCollections();
 			this.BarIdent.Clear();
 			this.Calculations.Entries.Clear();
-			this.LoadCases.Clear();
+			this.LoadCases.InitializeLists();
 			this.Anchorage.InitializeLists();
 		}
 		public BeamDesignData(REX.Common.REXExtension Ext) : base(Ext)
@@ -550,8 +553,8 @@ namespace BeamDesign
 		/// </summary>
 		public void CopySpanArrays(BeamDesignData.SpanArrays source, BeamDesignData.SpanArrays target)
 		{
-			target.Setup(source.SpanCount());
-			for (int i = 0; i < source.SpanCount(); i++)
+			target.Setup(source.GetCount());
+			for (int i = 0; i < source.GetCount(); i++)
 			{
 				target.SpanHasBars[i] = source.SpanHasBars[i];
 				target.BottomHasBars[i] = source.BottomHasBars[i];
@@ -574,7 +577,7 @@ namespace BeamDesign
 				target.SpanRightCover[i] = source.SpanRightCover[i];
 				target.BottomRightCover[i] = source.BottomRightCover[i];
 			}
-			for (int i = 0; i < source.SpanCount(); i++)
+			for (int i = 0; i < source.GetCount(); i++)
 			{
 				source.SpanHasBars[i] = false;
 				source.BottomHasBars[i] = false;

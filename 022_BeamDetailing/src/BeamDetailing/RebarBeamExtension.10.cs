@@ -30,10 +30,10 @@ using SourceAdapters;
 using ExtensionCommands;
 using GeometryModels;
 using BarLists;
-using Llf2nPiAyIfAQWc1DUh;
-using Hr6qgUisT4ZU0cDkE3X;
-using QEAnKuHbdfbsxDhXJaY;
-using WfqnBBH83Urc9Stowot;
+using BarItems;
+using RebarHooks;
+using StirrupModels;
+using BarModels;
 
 namespace BeamDetailing
 {
@@ -159,9 +159,9 @@ namespace BeamDetailing
 
       foreach (BarItem i_rt in listBarTypes)
       {
-        if (Math.Abs(i_rt.TwHO7XO0H() - diam) < XaRAaNtTmr)
+        if (Math.Abs(i_rt.TwHO7XO0H() - diam) < AngleTolerance)
         {
-          foreach (j.MaterialItem i_rh in i_rt.tb())
+          foreach (RebarMaterials.MaterialItem i_rh in i_rt.tb())
           {
             if (i_rh.er().nm() == direction)
             {
@@ -180,7 +180,7 @@ namespace BeamDetailing
     /// <param name="direction">Smer v roviné průřezu</param>
     /// <param name="position">Nalezená poloha</param>
     /// <returns></returns>
-    private BarItem GetRebarShapeByDir(String code, String direction, out j.MaterialItem position)
+    private BarItem GetRebarShapeByDir(String code, String direction, out RebarMaterials.MaterialItem position)
     {
       // position stays null whenever the method returns null.
       position = null;
@@ -189,7 +189,7 @@ namespace BeamDetailing
       {
         if (i_rt.pddVWRpbL() == code)
         {
-          foreach (j.MaterialItem i_rh in i_rt.tb())
+          foreach (RebarMaterials.MaterialItem i_rh in i_rt.tb())
           {
             if (i_rh.er().nm() == direction)
             {
@@ -215,7 +215,7 @@ namespace BeamDetailing
       {
         // The stored value is multiplied by 180 / π and compared with the absolute angle within
         // DiOA2CrK9Y, so -90 and 90 find the same hook. Returns null when none matches.
-        if (Math.Abs(i_st.nt() * (180 / System.Math.PI) - System.Math.Abs((double)angle)) < DiOA2CrK9Y)
+        if (Math.Abs(i_st.nt() * (180 / System.Math.PI) - System.Math.Abs((double)angle)) < AngleTolerance)
         {
           return i_st;
         }
@@ -335,7 +335,7 @@ namespace BeamDetailing
       // An empty selection reports a user error and stops before any hosts are collected.
       if (iDwVNgEGhg.Size == 0)
       {
-        ((BeamReinforcementExtension)ThisExtension).x0hHpooSn(Texts.ErrorSelect(), REXErrorLevel.RE_USER_ERROR);
+        ((BeamReinforcementExtension)ThisExtension).ReportError(Texts.ErrorSelect(), REXErrorLevel.RE_USER_ERROR);
         return false;
       }
       List<FamilyInstance> verifiedFI = GetListOfVerifiedHosts();
@@ -397,7 +397,7 @@ namespace BeamDetailing
         // A clear length below the minimum bending radius, or within tolerance of it, is replaced
         // by 1.25 times that radius. A short leg is therefore lengthened rather than kept at the
         // limit.
-        if (extendAmount < barMinBendingR || System.Math.Abs(extendAmount - barMinBendingR) < DiOA2CrK9Y)
+        if (extendAmount < barMinBendingR || System.Math.Abs(extendAmount - barMinBendingR) < AngleTolerance)
           extendAmount = barMinBendingR * 1.25;
 
         // The diameter taken off above is added back before the point is moved.
@@ -441,7 +441,7 @@ namespace BeamDetailing
 
         double[] direction = REXGeomUtilityBase.UnitVector(REXGeomUtilityBase.SubXYZ(p2, p1));
         double extendAmount = REXGeomUtilityBase.GetLength(p1, p2) - usedDiamAsNoZero;
-        if (extendAmount < barMinBendingR || System.Math.Abs(extendAmount - barMinBendingR) < DiOA2CrK9Y)
+        if (extendAmount < barMinBendingR || System.Math.Abs(extendAmount - barMinBendingR) < AngleTolerance)
           extendAmount = barMinBendingR * 1.25;
 
         extendAmount += usedDiamAsNoZero;
@@ -508,17 +508,17 @@ namespace BeamDetailing
       // ExportRebarData walk later.
       Tl6VrNI5tX = REXGeomUtility.FilterElements(doc, new Type[] { typeof(Autodesk.Revit.DB.Structure.Rebar) });
 
-      SROVIvvfHO = Tl6VrNI5tX.GetEnumerator();
+      RebarEnumerator = Tl6VrNI5tX.GetEnumerator();
 
       for (int i = 0; i < BarCollection.ERPAzigK8m(); i++)//for each BeamID , delete
       {
         Element elementSync = BarCollection.ispStMuOT(i);
 
         // The enumerator is shared by every host, so it must be rewound before each pass.
-        SROVIvvfHO.Reset();
-        while (SROVIvvfHO.MoveNext())
+        RebarEnumerator.Reset();
+        while (RebarEnumerator.MoveNext())
         {
-          Autodesk.Revit.DB.Structure.Rebar bar = SROVIvvfHO.Current as Autodesk.Revit.DB.Structure.Rebar;
+          Autodesk.Revit.DB.Structure.Rebar bar = RebarEnumerator.Current as Autodesk.Revit.DB.Structure.Rebar;
           if (bar != null)
           {
             if (bar.Host.Id.IntegerValue == elementSync.Id.IntegerValue)
@@ -589,7 +589,7 @@ namespace BeamDetailing
         Element host = BarCollection.ispStMuOT(i);
         // Span and support ids are cleared for each host, so the ids saved with a host are only
         // those gathered in this pass.
-        results.USE5L96Gt();
+        results.ClearSpanIds();
         results.ClearSupportIds();
 
         foreach (Rebar rebar in rebars)
@@ -676,7 +676,7 @@ namespace BeamDetailing
     {
       // Rewinds the shared enumerator and empties both lists, so the pass starts from the first
       // rebar with nothing left over from an earlier run.
-      SROVIvvfHO.Reset();
+      RebarEnumerator.Reset();
       nz.Clear();
       Z3FV8cUMUQ.Clear();
       //pokud byly vyplneny jiz parametry na neasocitovanych prutech, zeptam se jestli je chce uživatel i tak smazat.
@@ -697,7 +697,7 @@ namespace BeamDetailing
           DialogResult result = MessageBox.Show(ThisExtension.ThisApplication.Context2.Control.Parent, Texts.ErrorReinforcementInfo(), Texts.RexModuleDescription(), MessageBoxButtons.YesNo);
           if (result == DialogResult.No)
           {
-            ((BeamReinforcementExtension)ThisExtension).x0hHpooSn("", REXErrorLevel.RE_ERROR_WARNING);
+            ((BeamReinforcementExtension)ThisExtension).ReportError("", REXErrorLevel.RE_ERROR_WARNING);
             // Declining reports an empty warning and stops before any rebar data is collected.
             return false;
           }
@@ -709,9 +709,9 @@ namespace BeamDetailing
       {
 
 
-        while (SROVIvvfHO.MoveNext())
+        while (RebarEnumerator.MoveNext())
         {
-          Autodesk.Revit.DB.Structure.Rebar rebar = SROVIvvfHO.Current as Autodesk.Revit.DB.Structure.Rebar;
+          Autodesk.Revit.DB.Structure.Rebar rebar = RebarEnumerator.Current as Autodesk.Revit.DB.Structure.Rebar;
           if (rebar != null)
           {
 
@@ -736,7 +736,7 @@ namespace BeamDetailing
         // This runs after ExportRebarData, so it can re-enable arbitrary mode that ExportRebarData
         // has just disabled.
         if (thisExt.GetBeamData().SourceProgram != eSourceProgram.RST
-        && thisExt.GetBeamData().Anchorage.v0A76hGBE())
+        && thisExt.GetBeamData().Anchorage.IsEnabled())
         {
           thisExt.SetArbitraryEnabled(true);
         }
@@ -761,9 +761,9 @@ namespace BeamDetailing
       }
       // Reading continues from the enumerator's current position without a Reset. Callers must
       // rewind it first, or earlier rebars are skipped.
-      while (SROVIvvfHO.MoveNext())
+      while (RebarEnumerator.MoveNext())
       {
-        Autodesk.Revit.DB.Structure.Rebar rebar = SROVIvvfHO.Current as Autodesk.Revit.DB.Structure.Rebar;
+        Autodesk.Revit.DB.Structure.Rebar rebar = RebarEnumerator.Current as Autodesk.Revit.DB.Structure.Rebar;
         if (rebar != null)
         {
           TryAddHostedRebar(rebar);
@@ -771,34 +771,34 @@ namespace BeamDetailing
       }
       RemoveStaleRebars();
 
-      for (int i = 0; i < O46VifuBTg.Count; i++)
+      for (int i = 0; i < transverseRebars.Count; i++)
       {
         // One descriptor is built per collected rebar. Label holds the shape style, Value the
         // shape name, Category the bar type name, Priority the bar count, and Weight the spacing
         // converted from interface to base length units. Fields whose bar type or parameter is
         // missing keep their defaults.
         BeamDesignData.Descriptor descriptor = new BeamDesignData.Descriptor();
-        descriptor.Label = O46VifuBTg[i].RebarShape.RebarStyle.ToString();
-        descriptor.Value = ((Autodesk.Revit.DB.Element)O46VifuBTg[i].RebarShape).Name;
-        Autodesk.Revit.DB.Structure.RebarBarType rbt = REXGeomUtility.GetRebarBarType(O46VifuBTg[i], ActiveDocument);
+        descriptor.Label = transverseRebars[i].RebarShape.RebarStyle.ToString();
+        descriptor.Value = ((Autodesk.Revit.DB.Element)transverseRebars[i].RebarShape).Name;
+        Autodesk.Revit.DB.Structure.RebarBarType rbt = REXGeomUtility.GetRebarBarType(transverseRebars[i], ActiveDocument);
         if (rbt != null)
         {
           descriptor.Category = ((Autodesk.Revit.DB.Element)rbt).Name;
           descriptor.Scale = BarLookup.jbspHMLw5(rbt);
           descriptor.Key = BarLookup.mjGxX9gfX(rbt);
         }
-        Autodesk.Revit.DB.Parameter param = ((Autodesk.Revit.DB.Element)O46VifuBTg[i]).get_Parameter(Autodesk.Revit.DB.BuiltInParameter.REBAR_ELEM_QUANTITY_OF_BARS);
+        Autodesk.Revit.DB.Parameter param = ((Autodesk.Revit.DB.Element)transverseRebars[i]).get_Parameter(Autodesk.Revit.DB.BuiltInParameter.REBAR_ELEM_QUANTITY_OF_BARS);
         if (param != null)
         {
           descriptor.Priority = param.AsInteger();
         }
 
-        param = ((Autodesk.Revit.DB.Element)O46VifuBTg[i]).get_Parameter(Autodesk.Revit.DB.BuiltInParameter.REBAR_ELEM_BAR_SPACING);
+        param = ((Autodesk.Revit.DB.Element)transverseRebars[i]).get_Parameter(Autodesk.Revit.DB.BuiltInParameter.REBAR_ELEM_BAR_SPACING);
         if (param != null)
         {
           descriptor.Weight = ((BeamReinforcementExtension)ThisExtension).Units.BaseFromInterface(param.AsDouble(), EnumUnits.Dimensions_Length);
         }
-        ((BeamReinforcementExtension)ThisExtension).GetBeamData().Calculations.WbMAKvCyv.Add(descriptor);
+        ((BeamReinforcementExtension)ThisExtension).GetBeamData().Calculations.Entries.Add(descriptor);
       }
 
       if (thisExt.GetBeamData().GetLocked())
@@ -809,7 +809,7 @@ namespace BeamDetailing
 
       // Returns true only with at least one rebar, exactly one host beam and a UI. Every other
       // case disables arbitrary mode.
-      if (O46VifuBTg.Count > 0 && BarCollection.ERPAzigK8m() == 1 && thisExt.ExtensionContext.Control.NoUI == false)
+      if (transverseRebars.Count > 0 && BarCollection.ERPAzigK8m() == 1 && thisExt.ExtensionContext.Control.NoUI == false)
       {
         return true;
       }
@@ -853,7 +853,7 @@ namespace BeamDetailing
           StructuralType st = tmp_fi.StructuralType;
           if (tmp_fi != null && st.Equals(StructuralType.Beam))
           {
-            bObOudlt4(fi, tmp_fi);
+            AddUniqueFamilyInstance(fi, tmp_fi);
           }
         }
 
@@ -869,7 +869,7 @@ namespace BeamDetailing
 
               if (st.Equals(StructuralType.Beam))
               {
-                bObOudlt4(fi, tmp_fi);
+                AddUniqueFamilyInstance(fi, tmp_fi);
               }
             }
           }
@@ -889,7 +889,7 @@ namespace BeamDetailing
             StructuralType st = tmp_fi.StructuralType;
             if (st.Equals(StructuralType.Beam))
             {
-              bObOudlt4(fi, tmp_fi);
+              AddUniqueFamilyInstance(fi, tmp_fi);
             }
 
           }
@@ -917,7 +917,7 @@ namespace BeamDetailing
                 StructuralType st = tmp_fi.StructuralType;
                 if (st.Equals(StructuralType.Beam))
                 {
-                  bObOudlt4(fi, tmp_fi);
+                  AddUniqueFamilyInstance(fi, tmp_fi);
                 }
               }
             }
@@ -953,7 +953,7 @@ namespace BeamDetailing
       // A No answer only reports an empty warning. The method returns nothing, so the caller is
       // not stopped here.
       if (result == DialogResult.No)
-        ((BeamReinforcementExtension)ThisExtension).x0hHpooSn("", REXErrorLevel.RE_ERROR_WARNING);
+        ((BeamReinforcementExtension)ThisExtension).ReportError("", REXErrorLevel.RE_ERROR_WARNING);
 
     }
 
@@ -990,7 +990,7 @@ namespace BeamDetailing
       else
         FillRebarLayout(ref barParams, ref steelParams, ref bars, thisExt);
 
-      o.ShrinkageParams shrinkageParams = default(o.ShrinkageParams);
+      ShrinkageModels.ShrinkageParams shrinkageParams = default(ShrinkageModels.ShrinkageParams);
       if (thisExt.GetBeamData().GetLocked())
         FillDefaultRebarLayout(ref shrinkageParams, ref barParams, ref steelParams, ref bars, thisExt);
       else
@@ -1004,7 +1004,7 @@ namespace BeamDetailing
       double extDiam = (thisExt.IsBusy() == true
           && extWeld_StaypadR > 0) ? extWeld_StaypadR / 2 : 0.0;
 
-      result = calculator.CalculateReinfAreas(reinforcement, geometryParams, thisExt.GetBeamData().ExtraSpans.tUPIyd25v
+      result = calculator.CalculateReinfAreas(reinforcement, geometryParams, thisExt.GetBeamData().ExtraSpans.ReinfAreas
         , extDiam
         , thisExt.GetBeamData().ScaleFactor());
 

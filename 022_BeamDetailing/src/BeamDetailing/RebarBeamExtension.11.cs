@@ -22,14 +22,14 @@ using ExportModels;
 using GeometryModels;
 using ImportSessions;
 using ProgressTracking;
-using RebarGroups;
 using RebarShapes;
 using ShrinkageModels;
 using StirrupModels;
+using CurvedShapes;
 
 namespace BeamDetailing
 {
-    internal partial class RebarBeamExtension : REXExtensionObject, ExtensionCommands.IExtensionCommand
+    internal partial class RebarBeamExtension : REXExtensionObject, ExtensionCommands.IRebarExtension
     {
         /// <summary>
         /// Reads the reinforcement settings only when the extension runs inside Robot; in any other
@@ -141,7 +141,7 @@ namespace BeamDetailing
             List<double> listOfXcoord = new List<double>();
             List<double> listOfZcoord = new List<double>();
             double[] origin = new double[3] { 0, 0, 0 };
-            BeamGeometryCalculator calculator = new BeamGeometryCalculator(session.GetContext(), origin, 0, 0);
+            BeamGeometryCalculator calculator = new BeamGeometryCalculator(session.GetShapeCode(), origin, 0, 0);
             BeamDesignData beamData = extension.GetBeamData();
             DataGeometry geometry = beamData.SpanGeometry;
             double[] supportPositions = new double[geometry.GeomNumberSupp];
@@ -193,9 +193,9 @@ namespace BeamDetailing
 
             // The same cover thickness is applied to bottom, top and sides, also on a reused beam.
             IRCBeamCalcOptions beamCalcOptions = rCBeam.CalculationOptions;
-            beamCalcOptions.CoverBottom = extension.GetBeamData().Settings.Cover.Thickness;
-            beamCalcOptions.CoverTop = extension.GetBeamData().Settings.Cover.Thickness;
-            beamCalcOptions.CoverSide = extension.GetBeamData().Settings.Cover.Thickness;
+            beamCalcOptions.CoverBottom = extension.GetBeamData().Concrete.LinkSet.Thickness;
+            beamCalcOptions.CoverTop = extension.GetBeamData().Concrete.LinkSet.Thickness;
+            beamCalcOptions.CoverSide = extension.GetBeamData().Concrete.LinkSet.Thickness;
 
             if (bResizeBefore)
             {
@@ -204,8 +204,8 @@ namespace BeamDetailing
                 // saving parameters.
                 if (bResizeAfter || hasProjectBeam)
                 {
-                    List<RebarGroup> barCages = new List<RebarGroup>();
-                    List<RebarGroup> barCagesExt = new List<RebarGroup>();
+                    List<RebarShapeLoad.RebarShape2> barCages = new List<RebarShapeLoad.RebarShape2>();
+                    List<RebarShapeLoad.RebarShape2> barCagesExt = new List<RebarShapeLoad.RebarShape2>();
 
                     double[] basePoint = new double[3] { 0, 0, 0 };
                     CoordinateArrayHelper coordinateHelper = new CoordinateArrayHelper();
@@ -229,7 +229,7 @@ namespace BeamDetailing
 
                     transformDbl.Origin = basePoint;
 
-                    BeamGeometryCalculator barCalculator = new BeamGeometryCalculator(session.GetContext(), transformDbl);
+                    BeamGeometryCalculator barCalculator = new BeamGeometryCalculator(session.GetShapeCode(), transformDbl);
                     if (loadCases.GetEnabled())
                     {
                         if (reinforcementObject.SecondaryGroupCount > 0)
@@ -238,7 +238,7 @@ namespace BeamDetailing
                             {
                                 for (int k = 0; k < reinforcementObject.SecondaryGroupCount; k++)
                                 {
-                                    RebarGroup bar = barCalculator.CreateBar(loadCases.GetSecondaryGroups()[j][k]);
+                                    RebarShapeLoad.RebarShape2 bar = barCalculator.CreateBar(loadCases.GetSecondaryGroups()[j][k]);
                                     bar.SetType(IRCBarType.irbtBar);
                                     bar.SetSubType(IRCBarSubType.irstBottomAllBeam);
                                     // The story index is cast to ushort, so a negative or too
@@ -254,7 +254,7 @@ namespace BeamDetailing
                             {
                                 for (int m = 0; m < reinforcementObject.GroupCount; m++)
                                 {
-                                    RebarGroup bar = barCalculator.CreateBar(loadCases.GetGroups()[l][m]);
+                                    RebarShapeLoad.RebarShape2 bar = barCalculator.CreateBar(loadCases.GetGroups()[l][m]);
                                     bar.SetType(IRCBarType.irbtBar);
                                     bar.SetSubType(IRCBarSubType.irstBottomLeftBeam);
                                     bar.SetNumber((ushort)FindStoryIndex(geometryParams, loadCases.GetGroups()[l][m]));
@@ -270,7 +270,7 @@ namespace BeamDetailing
                             {
                                 for (int i5 = 0; i5 < reinforcementObject.ColumnBarCounts[n]; i5++)
                                 {
-                                    RebarGroup bar = barCalculator.CreateBar(loadCases.GetColumns()[n][i5]);
+                                    RebarShapeLoad.RebarShape2 bar = barCalculator.CreateBar(loadCases.GetColumns()[n][i5]);
                                     bar.SetType(IRCBarType.irbtBar);
                                     bar.SetSubType(IRCBarSubType.irstBottomAllBeam);
                                     bar.SetNumber((ushort)FindStoryIndex(geometryParams, loadCases.GetColumns()[n][i5]));
@@ -284,7 +284,7 @@ namespace BeamDetailing
                             {
                                 for (int i9 = 0; i9 < reinforcementObject.RowBarCounts[i8]; i9++)
                                 {
-                                    RebarGroup bar = barCalculator.CreateBar(loadCases.GetRows()[i8][i9]);
+                                    RebarShapeLoad.RebarShape2 bar = barCalculator.CreateBar(loadCases.GetRows()[i8][i9]);
                                     bar.SetType(IRCBarType.irbtBar);
                                     bar.SetSubType(IRCBarSubType.irstBottomLeftBeam);
                                     bar.SetNumber((ushort)FindStoryIndex(geometryParams, loadCases.GetRows()[i8][i9]));
@@ -299,7 +299,7 @@ namespace BeamDetailing
                         {
                             for (int j = 0; j < reinforcementObject.SingleBars.GetLength(0); j++)
                             {
-                                RebarGroup bar = barCalculator.CreateBar(loadCases.GetSingles()[j]);
+                                RebarShapeLoad.RebarShape2 bar = barCalculator.CreateBar(loadCases.GetSingles()[j]);
                                 bar.SetType(IRCBarType.irbtStud);
                                 bar.SetSubType(IRCBarSubType.irstUndefined);
                                 bar.SetNumber((ushort)FindStoryIndex(geometryParams, loadCases.GetSingles()[j]));
@@ -311,7 +311,7 @@ namespace BeamDetailing
                         {
                             for (int j = 0; j < reinforcementObject.Stirrups.GetLength(0); j++)
                             {
-                                RebarGroup bar = barCalculator.CreateStirrup(loadCases.GetRecords()[j]);
+                                RebarShapeLoad.RebarShape2 bar = barCalculator.CreateStirrup(loadCases.GetRecords()[j]);
                                 bar.SetType(IRCBarType.irbtStirrup);
                                 bar.SetSubType(IRCBarSubType.irstUndefined);
                                 // The spacing at index j is paired with stirrup j, so
@@ -325,7 +325,7 @@ namespace BeamDetailing
                         {
                             for (int j = 0; j < reinforcementObject.Links.GetLength(0); j++)
                             {
-                                RebarGroup bar = barCalculator.CreateStirrup(loadCases.GetLinks()[j]);
+                                RebarShapeLoad.RebarShape2 bar = barCalculator.CreateStirrup(loadCases.GetExtraRecords()[j]);
                                 bar.SetNumber(1);
                                 bar.SetType(IRCBarType.irbtLink);
                                 bar.SetSubType(IRCBarSubType.irstUndefined);
@@ -336,17 +336,17 @@ namespace BeamDetailing
 
                         // Story indices are computed only for stirrups and links; main bars get
                         // their story through SetNumber instead.
-                        foreach (RebarGroup bar in barCagesExt)
+                        foreach (RebarShapeLoad.RebarShape2 bar in barCagesExt)
                         {
                             List<short> dims = GetPointStoryIndices(geometryParams, bar, transformDbl);
-                            bar.StoryIndices = dims;
+                            bar.Spans = dims;
                         }
 
                     }
 
 
-                    List<RebarGroup> barCagesAd = new List<RebarGroup>();
-                    List<RebarGroup> barCagesSt = new List<RebarGroup>();
+                    List<RebarShapeLoad.RebarShape2> barCagesAd = new List<RebarShapeLoad.RebarShape2>();
+                    List<RebarShapeLoad.RebarShape2> barCagesSt = new List<RebarShapeLoad.RebarShape2>();
 
                     if (anchorage.IsEnabled())
                     {
@@ -356,7 +356,7 @@ namespace BeamDetailing
                             int nodeIndex = 0;
                             foreach (DetailInfo destBar in anchorage.GetNodes())
                             {
-                                RebarGroup bar = barCalculator.CreateStirrup(destBar);
+                                RebarShapeLoad.RebarShape2 bar = barCalculator.CreateStirrup(destBar);
                                 bar.SetType(IRCBarType.irbtStirrup);
                                 bar.SetSubType(IRCBarSubType.irstUndefined);
 
@@ -379,14 +379,14 @@ namespace BeamDetailing
                                 nodeIndex++;
                             }
 
-                            foreach (RebarGroup barCageSt in barCagesSt)
+                            foreach (RebarShapeLoad.RebarShape2 barCageSt in barCagesSt)
                             {
                                 List<short> siDims = GetPointStoryIndices(geometryParams, barCageSt, transformDbl);
-                                barCageSt.StoryIndices = siDims;
+                                barCageSt.Spans = siDims;
                             }
                         }
 
-                        if (anchorage.GetShapes().Count > 0)
+                        if (anchorage.GetLoads().Count > 0)
                         {
                             double[] boundaryBox = REXGeomUtilityBase.GetBoundaryBox(geometryParams.Points);
 
@@ -396,9 +396,9 @@ namespace BeamDetailing
                             double midHeight = (boundaryBox[1] + boundaryBox[4]) / 2.0;
 
                             int shapeIndex = 0;
-                            foreach (CurvedRebarShape sourceReinforcementBar in anchorage.GetShapes())
+                            foreach (CurvedRebarShape sourceReinforcementBar in anchorage.GetLoads())
                             {
-                                RebarGroup bar = barCalculator.CreateBar(sourceReinforcementBar);
+                                RebarShapeLoad.RebarShape2 bar = barCalculator.CreateBar(sourceReinforcementBar);
                                 bar.SetType(IRCBarType.irbtBar);
                                 bar.SetNumber((ushort)FindStoryIndex(geometryParams, sourceReinforcementBar));
                                 if (sourceReinforcementBar.GetPlacement().Coordinates[4] < midHeight)
@@ -428,20 +428,20 @@ namespace BeamDetailing
                     if (loadCases.GetEnabled())
                     {
                         for (int f = 0; f < barCages.Count; f++)
-                            steps = steps + barCages[f].GetOffsets().Count;
+                            steps = steps + barCages[f].AsReadOnlyPositions().Count;
 
                         for (int g = 0; g < barCagesExt.Count; g++)
-                            steps = steps + barCagesExt[g].GetOffsets().Count;
+                            steps = steps + barCagesExt[g].AsReadOnlyPositions().Count;
 
                     }
 
                     if (anchorage.IsEnabled())
                     {
                         for (int h = 0; h < barCagesAd.Count; h++)
-                            steps = steps + barCagesAd[h].GetOffsets().Count;
+                            steps = steps + barCagesAd[h].AsReadOnlyPositions().Count;
 
                         for (int i = 0; i < barCagesSt.Count; i++)
-                            steps = steps + barCagesSt[i].GetOffsets().Count;
+                            steps = steps + barCagesSt[i].AsReadOnlyPositions().Count;
                     }
 
                     steps = steps + 4;
@@ -474,8 +474,8 @@ namespace BeamDetailing
                     // The design data is locked and the results are reset only after the bars have
                     // been added, before the parameters are saved against the beam's unique id.
                     extension.GetBeamData().SetLocked(true);
-                    extension.GetBeamData().DesignNote = session.GetDesignNote();
-                    extension.GetBeamData().Results.InitializeLists();
+                    extension.GetBeamData().DesignNote = session.GetBarDatabaseName();
+                    extension.GetBeamData().Results.InitializeCollections();
 
                     IRConcrBeam concreteBeam = (IRConcrBeam)rCBeam;
                     extension.Robot.Parameters.SaveToHost(concreteBeam.UniqueId,

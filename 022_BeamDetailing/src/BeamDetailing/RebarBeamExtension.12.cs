@@ -16,22 +16,24 @@ using ImportSessions;
 using RebarGrouping;
 using BeamGeometry;
 using RebarHooks;
-using RebarPlacements;
+using PlacementModels;
 using BarGroups;
 using NamedItems;
 using ProgressTracking;
 using RebarShapes;
-using Details;
+using DetailModels;
 using CoverTypes;
-using RebarGroups;
 using SupportTypes;
 using RebarConversion;
+using CurvedShapes;
+using HookModels;
 
 namespace BeamDetailing
 {
+    using PlacementModels;
 	#region class RebarBeamExtension
 
-	internal partial class RebarBeamExtension : REXExtensionObject, ExtensionCommands.IExtensionCommand
+	internal partial class RebarBeamExtension : REXExtensionObject, ExtensionCommands.IRebarExtension
 	{
 		/// <summary>
 		/// Reads the beam and its reinforcement from the analysis model and prepares the bar data.
@@ -111,12 +113,12 @@ namespace BeamDetailing
 			butl.RCReinforcement reinforcement = (butl.RCReinforcement)((bbm.IRCBeam)beam).Reinforcement;
 			butl.RCReinforcingBars bars = ((butl.IRCReinforcement)reinforcement).Bars;
 
-			if (hasBeam && !ImportSession.HasReinforcement((RobotOM.IRConcrReinforcement)reinforcement))
+			if (hasBeam && !ImportSession.HasParametricBars((RobotOM.IRConcrReinforcement)reinforcement))
 			{
 				loadedFromHost = false;
 				BeamDesignData.AnchorageData anchorage = extension.GetBeamData().Anchorage;
 				BeamDesignData.DataStore loadCases = extension.GetBeamData().LoadCases;
-				loadCases.SetEnabled(ImportSession.HasReinforcement((RobotOM.IRConcrReinforcement)reinforcement));
+				loadCases.SetEnabled(ImportSession.HasParametricBars((RobotOM.IRConcrReinforcement)reinforcement));
 				loadCases.InitializeLists();
 				anchorage.SetEnabled(false);
 				anchorage.InitializeLists();
@@ -160,7 +162,7 @@ namespace BeamDetailing
 					RebarGroupBuilder builder = new RebarGroupBuilder();
 					// A null progress reporter is passed for an existing beam, so grouping runs
 					// without the dialog.
-					List<RebarGroup> groups = builder.GroupBarsWithProgress(reinforcement, bars, hasBeam ? null : extension.System.SystemBase.Tools.Prograss);
+					List<RebarShapeLoad.RebarShape2> groups = builder.BuildGroupsWithProgress(reinforcement, bars, hasBeam ? null : extension.System.SystemBase.Tools.Prograss);
 					TransformDbl barTransform = new TransformDbl();
 					// This basis maps the bar's local X onto global Y, local Y onto Z and local Z
 					// onto X, so bars read from the section frame line up with the beam axis along
@@ -204,10 +206,10 @@ namespace BeamDetailing
 			{
 				BeamDesignData.AnchorageData anchorage = extension.GetBeamData().Anchorage;
 				BeamDesignData.DataStore loadCases = extension.GetBeamData().LoadCases;
-				loadCases.SetEnabled(ImportSession.HasReinforcement((RobotOM.IRConcrReinforcement)reinforcement));
+				loadCases.SetEnabled(ImportSession.HasParametricBars((RobotOM.IRConcrReinforcement)reinforcement));
 				// The anchorage is reset only when it holds neither nodes nor stirrups, so data
 				// loaded from the host is kept.
-				if (anchorage.GetNodes().Count == 0 && anchorage.GetStirrups().Count == 0)
+				if (anchorage.GetNodes().Count == 0 && anchorage.GetLoads().Count == 0)
 				{
 					anchorage.SetEnabled(false);
 					anchorage.InitializeLists();
@@ -216,8 +218,8 @@ namespace BeamDetailing
 				{
 					// With load cases enabled, the single stored cover is used for side, top and
 					// bottom alike, and the calculated covers below are skipped.
-					double cover = extension.GetBeamData().CoverOptions.Cover;
-					CoverTypeInfo coverType = new CoverTypeInfo(BuildCoverTypeName(cover), cover);
+					double cover = extension.GetBeamData().Concrete.MiddleSpacing;
+					CoverTypeInfo coverType = new CoverTypeInfo(GetCoverName(cover), cover);
 					BarCollection.SetCovers(coverType, coverType, coverType, null, null);
 				}
 				else
@@ -227,7 +229,7 @@ namespace BeamDetailing
 					// In this branch the stirrup shapes feed the bar maximum and the node
 					// placements feed the stirrup maximum, and both then enter the cover
 					// reduction.
-					foreach (CurvedRebarShape shape in anchorage.GetStirrups())
+					foreach (CurvedRebarShape shape in anchorage.GetLoads())
 					{
 						curD = shape.GetBarData().Diameter;
 						if (curD > maxBarDiam)
@@ -259,17 +261,17 @@ namespace BeamDetailing
 				double coverSide = calcOptions.CoverSide - maxStirrupDiam - 0.5 * maxBarDiam;
 				if (coverSide < 0d)
 					coverSide = 0d;
-				CoverTypeInfo bottom = new CoverTypeInfo(BuildCoverTypeName(coverBottom), coverBottom);
-				CoverTypeInfo top = new CoverTypeInfo(BuildCoverTypeName(coverTop), coverTop);
-				CoverTypeInfo side = new CoverTypeInfo(BuildCoverTypeName(coverSide), coverSide);
+				CoverTypeInfo bottom = new CoverTypeInfo(GetCoverName(coverBottom), coverBottom);
+				CoverTypeInfo top = new CoverTypeInfo(GetCoverName(coverTop), coverTop);
+				CoverTypeInfo side = new CoverTypeInfo(GetCoverName(coverSide), coverSide);
 				// The argument order is side, top, bottom, which differs from the order the three
 				// values are computed in.
 				BarCollection.SetCovers(side, top, bottom, null, null);
 			}
 
-			extension.GetBeamData().DesignNote = session.GetDesignNote();
-			extension.GetBeamData().SourceName = session.GetSourceName();
-			extension.GetBeamData().Remarks = session.GetCodeRemarks(
+			extension.GetBeamData().DesignNote = session.GetBarDatabaseName();
+			extension.GetBeamData().SourceName = session.GetShapeDatabaseName();
+			extension.GetBeamData().Remarks = session.GetCodeName(
 				((RobotOM.IRobotApplication)(RobotOM.RobotApplication)ThisExtension.Robot.RobotApplication).Project.Preferences.GetActiveCodeNumber((RobotOM.IRobotCodeType)3));
 			return true;
 		}
@@ -293,14 +295,14 @@ namespace BeamDetailing
 			return 0;
 		}
 		List<short> GetPointStoryIndices(
-			GeometryParams geometry, RebarGroup group, TransformDbl transformGl
+			GeometryParams geometry, RebarShapeLoad.RebarShape2 group, TransformDbl transformGl
 		)
 		{
 			List<short> res = new List<short>();
-			for (int i = 0; i < group.GetPoints().Count; i++)
+			for (int i = 0; i < group.AsReadOnlyPositions().Count; i++)
 			{
 				double[] pnt_Z;
-				pnt_Z = group.GetPoints()[i].GetCoordinates();
+				pnt_Z = group.AsReadOnlyPositions()[i].GetCoordinates();
 				pnt_Z = REXGeomUtilityBase.TransformSinglePt2Global(pnt_Z, transformGl);
 				for (int j = 0; j < geometry.LevelCount; j++)
 				{
@@ -333,7 +335,7 @@ namespace BeamDetailing
 					// rounding are listed separately.
 					if (!list.Contains(curD)) list.Add(curD);
 				}
-				foreach (Rebar val2 in O46VifuBTg)
+				foreach (Rebar val2 in transverseRebars)
 				{
 					curD = BarLookup.GetBarDiameter(val2.BarType);
 					if (!list.Contains(curD)) list.Add(curD);
@@ -367,15 +369,15 @@ namespace BeamDetailing
 				{
 					string key = BuildBarTypeKey(bar_prop.Diameter, bar_prop.Material);
 					string transKey = BuildSuffixedBarTypeName(key, bar_prop.Material);
-					barType = FindBarTypeByName(transKey);
+					barType = GetBarTypeByName(transKey);
 					if (barType == null)
 					{
 						transKey = BuildPrefixedBarTypeName(key, bar_prop.Material);
-						barType = FindBarTypeByName(transKey);
+						barType = GetBarTypeByName(transKey);
 					}
 				}
 				else
-					barType = FindBarType(bar_prop.Diameter, bar_prop.Material);
+					barType = GetBarTypeByDiameter(bar_prop.Diameter, bar_prop.Material);
 				// IDs and descriptions are appended together, so index i in one list always
 				// describes index i in the other.
 				if (barType != null)
@@ -394,15 +396,15 @@ namespace BeamDetailing
 				{
 					string key = BuildBarTypeKey(bar_prop.Diameter, bar_prop.Material);
 					string transKey = BuildSuffixedBarTypeName(key, bar_prop.Material);
-					barType = FindBarTypeByName(transKey);
+					barType = GetBarTypeByName(transKey);
 					if (barType == null)
 					{
 						transKey = BuildPrefixedBarTypeName(key, bar_prop.Material);
-						barType = FindBarTypeByName(transKey);
+						barType = GetBarTypeByName(transKey);
 					}
 				}
 				else
-					barType = FindBarType(bar_prop.Diameter, bar_prop.Material);
+					barType = GetBarTypeByDiameter(bar_prop.Diameter, bar_prop.Material);
 				if (barType != null)
 				{
 					int odd_typeID = barType.Id.IntegerValue;
@@ -429,15 +431,15 @@ namespace BeamDetailing
 						{
 							string key = BuildBarTypeKey(add_bar_prop.Diameter, add_bar_prop.Material);
 							string transKey = BuildSuffixedBarTypeName(key, add_bar_prop.Material);
-							add_barType = FindBarTypeByName(transKey);
+							add_barType = GetBarTypeByName(transKey);
 							if (add_barType == null)
 							{
 								transKey = BuildPrefixedBarTypeName(key, add_bar_prop.Material);
-								add_barType = FindBarTypeByName(transKey);
+								add_barType = GetBarTypeByName(transKey);
 							}
 						}
 						else
-							add_barType = FindBarType(add_bar_prop.Diameter, add_bar_prop.Material);
+							add_barType = GetBarTypeByDiameter(add_bar_prop.Diameter, add_bar_prop.Material);
 						if (add_barType != null)
 						{
 							int add_even_typeID = add_barType.Id.IntegerValue;
@@ -463,15 +465,15 @@ namespace BeamDetailing
 						{
 							string key = BuildBarTypeKey(add_bar_prop.Diameter, add_bar_prop.Material);
 							string transKey = BuildSuffixedBarTypeName(key, add_bar_prop.Material);
-							add_barType = FindBarTypeByName(transKey);
+							add_barType = GetBarTypeByName(transKey);
 							if (add_barType == null)
 							{
 								transKey = BuildPrefixedBarTypeName(key, add_bar_prop.Material);
-								add_barType = FindBarTypeByName(transKey);
+								add_barType = GetBarTypeByName(transKey);
 							}
 						}
 						else
-							add_barType = FindBarType(add_bar_prop.Diameter, add_bar_prop.Material);
+							add_barType = GetBarTypeByDiameter(add_bar_prop.Diameter, add_bar_prop.Material);
 						if (add_barType != null)
 						{
 							int add_even_typeID = add_barType.Id.IntegerValue;
@@ -491,15 +493,15 @@ namespace BeamDetailing
 				{
 					string key = BuildBarTypeKey(add_bar_prop.Diameter, add_bar_prop.Material);
 					string transKey = BuildSuffixedBarTypeName(key, add_bar_prop.Material);
-					add_barType = FindBarTypeByName(transKey);
+					add_barType = GetBarTypeByName(transKey);
 					if (add_barType == null)
 					{
 						transKey = BuildPrefixedBarTypeName(key, add_bar_prop.Material);
-						add_barType = FindBarTypeByName(transKey);
+						add_barType = GetBarTypeByName(transKey);
 					}
 				}
 				else
-					add_barType = FindBarType(add_bar_prop.Diameter, add_bar_prop.Material);
+					add_barType = GetBarTypeByDiameter(add_bar_prop.Diameter, add_bar_prop.Material);
 				if (add_barType != null)
 				{
 					int add_even_typeID = add_barType.Id.IntegerValue;
@@ -509,27 +511,27 @@ namespace BeamDetailing
 				}
 			}
 			//[Stirrups]
-			if (my_params.SourceProgram != REX.DReinfBeam.eSourceProgram.RST && my_params.Anchorage.GetStirrups().Count > 0)
+			if (my_params.SourceProgram != REX.DReinfBeam.eSourceProgram.RST && my_params.Anchorage.GetLoads().Count > 0)
 			{
 				BarHookData add_bar_prop;
 				RebarBarType add_barType;
-				for (int st_type = 0; st_type < my_params.Anchorage.GetStirrups().Count;st_type++)
+				for (int st_type = 0; st_type < my_params.Anchorage.GetLoads().Count;st_type++)
 				{
-					add_bar_prop = my_params.Anchorage.GetStirrups()[st_type].GetBarData();
+					add_bar_prop = my_params.Anchorage.GetLoads()[st_type].GetBarData();
 					add_barType = null;
 					if (my_params.GetLocked())
 					{
 						string key = BuildBarTypeKey(add_bar_prop.Diameter, add_bar_prop.Material);
 						string transKey = BuildSuffixedBarTypeName(key, add_bar_prop.Material);
-						add_barType = FindBarTypeByName(transKey);
+						add_barType = GetBarTypeByName(transKey);
 						if (add_barType == null)
 						{
 							transKey = BuildPrefixedBarTypeName(key, add_bar_prop.Material);
-							add_barType = FindBarTypeByName(transKey);
+							add_barType = GetBarTypeByName(transKey);
 						}
 					}
 					else
-						add_barType = FindBarType(add_bar_prop.Diameter, add_bar_prop.Material);
+						add_barType = GetBarTypeByDiameter(add_bar_prop.Diameter, add_bar_prop.Material);
 					if (add_barType != null)
 					{
 						int add_even_typeID = add_barType.Id.IntegerValue;
@@ -540,7 +542,7 @@ namespace BeamDetailing
 				}
 			}
 			//[Baked-stirrups]
-			if (O46VifuBTg.Count > 0)
+			if (transverseRebars.Count > 0)
 			{
 				REXElement rLnk = BarCollection.GetHostElement();
 				// This copies the host transform and rotates its axes (Y to X, Z to Y, X to Z) to
@@ -563,7 +565,7 @@ namespace BeamDetailing
 				double[] pBA = new double[3] { Math.Abs(partGlTrVert.BasisZ[0]), Math.Abs(partGlTrVert.BasisZ[1]), Math.Abs(partGlTrVert.BasisZ[2]) };
 				REXxyz Sxyz, Sxyz2; double d; int l;
 				double[] sAx;
-				foreach (Rebar rebar in O46VifuBTg)
+				foreach (Rebar rebar in transverseRebars)
 				{
 					irvt.GetRebarContour(rebar, out Sxyz, out d, out l, out Sxyz2);
 					sAx = new double[3] { Math.Abs(Sxyz.x), Math.Abs(Sxyz.y), Math.Abs(Sxyz.z) };

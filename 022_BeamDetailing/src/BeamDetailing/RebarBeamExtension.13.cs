@@ -10,14 +10,20 @@ using REX.ContentGenerator.Converters;
 using REX.ContentGenerator.Families;
 
 using REX.DReinfBeam;
-using REX.DReinfBeam.Resources;
+using Strings = REX.DReinfBeam.Resources.Strings;
 
 using BeamDesign;
 using BeamReinforcement;
+using BarItems;
+using CurvedShapes;
+using HookModels;
+using RebarHooks;
+using RebarMaterials;
 
 
 namespace BeamDetailing
 {
+    using PlacementModels;
     internal partial class RebarBeamExtension : REXExtensionObject, ExtensionCommands.IRebarExtension
     {
         /// <summary>
@@ -57,12 +63,12 @@ namespace BeamDetailing
                     string topSteelGrade = GetSteelGradeForProductDB(topParam.Steel, topParam.BarDiameter);
                     string topTypeName = REXGeomUtilityBase.ConnectString(((ProgramSources.ProgramSource)BarLookup).GetPrefix(), "-", topParam.BarDiameter, "-", topSteelGrade);
 
-                    topBarType = GetRebarBarType(topTypeName);
+                    topBarType = GetBarTypeByName(topTypeName);
 
                     if (topBarType == null)
                     {
                         topTypeName = BuildPrefixedBarTypeName(topSteelGrade, topParam.BarDiameter);
-                        topBarType = GetRebarBarType(topTypeName);
+                        topBarType = GetBarTypeByName(topTypeName);
                     }
 
                 }
@@ -80,9 +86,9 @@ namespace BeamDetailing
                     descriptions.Add(Strings.Texts.RebarDescMainStirrups());
                 }
             }
-            if (beamData.LoadCases.GetSecondaryRecords().Count > 0)
+            if (beamData.LoadCases.GetExtraRecords().Count > 0)
             {
-                RebarPlacement bottomParam = beamData.LoadCases.GetSecondaryRecords()[0].GetRBSGeneratorParam();
+                RebarPlacement bottomParam = beamData.LoadCases.GetExtraRecords()[0].GetRBSGeneratorParam();
                 Autodesk.Revit.DB.Structure.RebarBarType bottomBarType = null;
 
                 if (beamData.GetLocked())
@@ -90,12 +96,12 @@ namespace BeamDetailing
                     string bottomSteelGrade = GetSteelGradeForProductDB(bottomParam.Steel, bottomParam.BarDiameter);
                     string bottomTypeName = REXGeomUtilityBase.ConnectString(((ProgramSources.ProgramSource)BarLookup).GetPrefix(), "-", bottomParam.BarDiameter, "-", bottomSteelGrade);
 
-                    bottomBarType = GetRebarBarType(bottomTypeName);
+                    bottomBarType = GetBarTypeByName(bottomTypeName);
 
                     if (bottomBarType == null)
                     {
                         bottomTypeName = BuildPrefixedBarTypeName(bottomSteelGrade, bottomParam.BarDiameter);
-                        bottomBarType = GetRebarBarType(bottomTypeName);
+                        bottomBarType = GetBarTypeByName(bottomTypeName);
                     }
 
                 }
@@ -132,12 +138,12 @@ namespace BeamDetailing
                             // anti-shrink bars, and then fall back to the prefixed form.
                             string stirrupTypeName = BuildSuffixedBarTypeName(stirrupSteelGrade, stirrupParam.BarDiameter);
 
-                            stirrupBarType = GetRebarBarType(stirrupTypeName);
+                            stirrupBarType = GetBarTypeByName(stirrupTypeName);
 
                             if (stirrupBarType == null)
                             {
                                 stirrupTypeName = BuildPrefixedBarTypeName(stirrupSteelGrade, stirrupParam.BarDiameter);
-                                stirrupBarType = GetRebarBarType(stirrupTypeName);
+                                stirrupBarType = GetBarTypeByName(stirrupTypeName);
                             }
 
                         }
@@ -157,7 +163,7 @@ namespace BeamDetailing
                 }
             }
 
-            if (O46VifuBTg.Count > 0)
+            if (transverseRebars.Count > 0)
             {
                 REXElement sectionXY = BarCollection.GetSectionXY();
                 TransformDbl sectionTransform = new TransformDbl(sectionXY.rvtTransform.GetTransformDbl());
@@ -186,7 +192,7 @@ namespace BeamDetailing
                 // opposite ways count as the same direction.
                 double[] sectionDirection = new double[3] { Math.Abs(rotatedTransform.BasisZ[0]), Math.Abs(rotatedTransform.BasisZ[1]), Math.Abs(rotatedTransform.BasisZ[2]) };
 
-                foreach (Autodesk.Revit.DB.Structure.Rebar rebar in O46VifuBTg)
+                foreach (Autodesk.Revit.DB.Structure.Rebar rebar in transverseRebars)
                 {
 
                     REXxyz contourNormal, contourPoint;
@@ -306,8 +312,8 @@ namespace BeamDetailing
                     // Names and hook items come from the first bar of the first group, so that
                     // group must hold at least one item.
                     section.Name = loadCases.GetSecondaryGroups()[0][0].GetBarInfo().Angle.ToString();
-                    section.TopBarItem = FindBarItem(size, steel, out section.TopBarInfo);
-                    section.TopSection = FindHookItem(loadCases.GetSecondaryGroups()[0][0].GetBarInfo().Angle);
+                    section.TopBarItem = GetRebarShapeByDir(size, steel, out section.TopBarInfo);
+                    section.TopSection = SetStayPadType(loadCases.GetSecondaryGroups()[0][0].GetBarInfo().Angle);
                     index++;
                 }
                 else
@@ -343,8 +349,8 @@ namespace BeamDetailing
                     section.BottomBarSize = steel;
                     section.BottomSize = size;
                     section.Label = loadCases.GetGroups()[0][0].GetBarInfo().Angle.ToString();
-                    section.BottomBarItem = FindBarItem(size, steel, out section.BottomBarInfo);
-                    section.StirrupSection = FindHookItem(loadCases.GetGroups()[0][0].GetBarInfo().Angle);
+                    section.BottomBarItem = GetRebarShapeByDir(size, steel, out section.BottomBarInfo);
+                    section.StirrupSection = SetStayPadType(loadCases.GetGroups()[0][0].GetBarInfo().Angle);
                     index++;
                 }
                 else
@@ -399,17 +405,17 @@ namespace BeamDetailing
                                 }
                             }
 
-                            spanData.SetBarNames(spanIndex, false, size, steel, shapes[0].GetBarInfo().Angle.ToString());
+                            spanData.SetBarDesDesignBarDescription(spanIndex, false, size, steel, shapes[0].GetBarInfo().Angle.ToString());
                             MaterialItem material = null;
-                            BarItem barItem = FindBarItem(size, steel, out material);
-                            HookItem hookItem = FindHookItem(shapes[0].GetBarInfo().Angle);
-                            spanData.SetBarItems(spanIndex, false, barItem, material, hookItem);
+                            BarItem barItem = GetRebarShapeByDir(size, steel, out material);
+                            HookItem hookItem = SetStayPadType(shapes[0].GetBarInfo().Angle);
+                            spanData.SetDesignGeometryReinfData(spanIndex, false, barItem, material, hookItem);
                             index++;
                         }
                         else
                         {
-                            spanData.SetBarItems(spanIndex, false, defaultBar, defaultMaterial, defaultHook);
-                            spanData.SetBarNames(spanIndex, false, defaultBar.GetName(), defaultMaterial.GetGrade().GetName(), defaultHook.GetName());
+                            spanData.SetDesignGeometryReinfData(spanIndex, false, defaultBar, defaultMaterial, defaultHook);
+                            spanData.SetBarDesDesignBarDescription(spanIndex, false, defaultBar.GetName(), defaultMaterial.GetGrade().GetName(), defaultHook.GetName());
                         }
                     }
                     else if (shapes.Count > 0)
@@ -445,17 +451,17 @@ namespace BeamDetailing
                                 }
                             }
 
-                            auxSpanData.SetBarNames(spanIndex, true, size, steel, shapes[0].GetBarInfo().Angle.ToString());
+                            auxSpanData.SetBarDesDesignBarDescription(spanIndex, true, size, steel, shapes[0].GetBarInfo().Angle.ToString());
                             MaterialItem material = null;
-                            BarItem barItem = FindBarItem(size, steel, out material);
-                            HookItem hookItem = FindHookItem(shapes[0].GetBarInfo().Angle);
-                            auxSpanData.SetBarItems(spanIndex, true, barItem, material, hookItem);
+                            BarItem barItem = GetRebarShapeByDir(size, steel, out material);
+                            HookItem hookItem = SetStayPadType(shapes[0].GetBarInfo().Angle);
+                            auxSpanData.SetDesignGeometryReinfData(spanIndex, true, barItem, material, hookItem);
                             index++;
                         }
                         else
                         {
-                            auxSpanData.SetBarItems(spanIndex, true, defaultBar, defaultMaterial, defaultHook);
-                            auxSpanData.SetBarNames(spanIndex, true, defaultBar.GetName(), defaultMaterial.GetGrade().GetName(), defaultHook.GetName());
+                            auxSpanData.SetDesignGeometryReinfData(spanIndex, true, defaultBar, defaultMaterial, defaultHook);
+                            auxSpanData.SetBarDesDesignBarDescription(spanIndex, true, defaultBar.GetName(), defaultMaterial.GetGrade().GetName(), defaultHook.GetName());
                         }
                     }
                     else if (shapes.Count > 0)
@@ -466,7 +472,7 @@ namespace BeamDetailing
                 }
             }
 
-            BeamDesignData.ConcreteMaterial stirrupData = (ThisExtension as BeamReinforcementExtension).GetBeamData().StirrupData;
+            BeamDesignData.ConcreteMaterial stirrupData = (ThisExtension as BeamReinforcementExtension).GetBeamData().Concrete;
             if (!skipMainBars)
             {
                 if (loadCases.GetSingles().Count > 0 && barSizes.Count > index && barSteels.Count > index)
@@ -488,7 +494,7 @@ namespace BeamDetailing
 
                     stirrupData.MiddleBarSpec = steel;
                     stirrupData.MiddleBarKey = size;
-                    stirrupData.MiddleBarSet = FindBarItem(size, steel, out stirrupData.MiddleStirrups);
+                    stirrupData.MiddleBarSet = GetRebarShapeByDir(size, steel, out stirrupData.MiddleStirrups);
                     index++;
                 }
                 else
@@ -506,19 +512,19 @@ namespace BeamDetailing
 
             // Anchorage items are updated even when updateBars is false and when main bars are
             // skipped. Each item takes its own consecutive slot starting at index.
-            if (anchorage.GetItems().Count > 0 && barSizes.Count > index && barSteels.Count > index)
+            if (anchorage.GetLoads().Count > 0 && barSizes.Count > index && barSteels.Count > index)
             {
-                for (int item = 0; item < anchorage.GetItems().Count; item++)
+                for (int item = 0; item < anchorage.GetLoads().Count; item++)
                 {
-                    BarHookData barData = anchorage.GetItems()[item].GetBarInfo();
+                    BarHookData barData = anchorage.GetLoads()[item].GetBarInfo();
                     size = barSizes[index + item];
                     steel = barSteels[index + item];
                     if (ApplyBarTypeParameters(converter, description, ref barData, size, steel))
                     {
-                        anchorage.GetItems()[item].SetBarInfo(barData);
+                        anchorage.GetLoads()[item].SetBarInfo(barData);
                     }
                 }
-                index += anchorage.GetItems().Count;
+                index += anchorage.GetLoads().Count;
             }
 
             // Stirrup slots are counted from the start of the stirrup lists, independently of the
@@ -560,16 +566,16 @@ namespace BeamDetailing
                         stirrupData.SideGroupKey = stirrupData.TopGroupKey;
                         stirrupData.BottomSideKey = stirrupData.BottomGroupKey;
                     }
-                    stirrupData.SpanBarSet = FindBarItem(size, steel, out stirrupData.SpanStirrups);
-                    stirrupData.TopGroup = FindHookItem(loadCases.GetRecords()[0].GetRBSGeneratorParam().HookStart);
+                    stirrupData.SpanBarSet = GetRebarShapeByDir(size, steel, out stirrupData.SpanStirrups);
+                    stirrupData.TopGroup = SetStayPadType(loadCases.GetRecords()[0].GetRBSGeneratorParam().HookStart);
                     // SideGroup takes record 0's end hook, while SideGroupKey above comes from
                     // record 1's start hook. The keys and the hook items are not set from the same
                     // sources.
-                    stirrupData.SideGroup = FindHookItem(loadCases.GetRecords()[0].GetRBSGeneratorParam().HookEnd);
+                    stirrupData.SideGroup = SetStayPadType(loadCases.GetRecords()[0].GetRBSGeneratorParam().HookEnd);
                     if (loadCases.GetRecords().Count > 1)
                     {
-                        stirrupData.BottomGroup = FindHookItem(loadCases.GetRecords()[1].GetRBSGeneratorParam().HookStart);
-                        stirrupData.BottomSideGroup = FindHookItem(loadCases.GetRecords()[1].GetRBSGeneratorParam().HookEnd);
+                        stirrupData.BottomGroup = SetStayPadType(loadCases.GetRecords()[1].GetRBSGeneratorParam().HookStart);
+                        stirrupData.BottomSideGroup = SetStayPadType(loadCases.GetRecords()[1].GetRBSGeneratorParam().HookEnd);
                     }
                     else
                     {
@@ -601,28 +607,28 @@ namespace BeamDetailing
                     }
                 }
 
-                if (loadCases.GetSecondaryRecords().Count > 0 && stirrupSteels.Count > index && stirrupSizes.Count > index)
+                if (loadCases.GetExtraRecords().Count > 0 && stirrupSteels.Count > index && stirrupSizes.Count > index)
                 {
                     size = stirrupSizes[index];
                     steel = stirrupSteels[index];
 
                     if (updateBars)
                     {
-                        for (int item = 0; item < loadCases.GetSecondaryRecords().Count; item++)
+                        for (int item = 0; item < loadCases.GetExtraRecords().Count; item++)
                         {
-                            RebarPlacement placement = loadCases.GetSecondaryRecords()[item].GetRBSGeneratorParam();
+                            RebarPlacement placement = loadCases.GetExtraRecords()[item].GetRBSGeneratorParam();
                             if (ApplyRebarBarType(converter, description, ref placement, size, steel))
                             {
-                                loadCases.GetSecondaryRecords()[item].SetRBSGeneratorParam(placement);
+                                loadCases.GetExtraRecords()[item].SetRBSGeneratorParam(placement);
                             }
                         }
                     }
 
                     stirrupData.EndBarSpec = steel;
                     stirrupData.EndBarKey = size;
-                    stirrupData.TopBarKey = loadCases.GetSecondaryRecords()[0].GetRBSGeneratorParam().HookStart.ToString();
-                    stirrupData.EndBarSet = FindBarItem(size, steel, out stirrupData.EndStirrups);
-                    stirrupData.TopBarGroup = FindHookItem(loadCases.GetSecondaryRecords()[0].GetRBSGeneratorParam().HookStart);
+                    stirrupData.TopBarKey = loadCases.GetExtraRecords()[0].GetRBSGeneratorParam().HookStart.ToString();
+                    stirrupData.EndBarSet = GetRebarShapeByDir(size, steel, out stirrupData.EndStirrups);
+                    stirrupData.TopBarGroup = SetStayPadType(loadCases.GetExtraRecords()[0].GetRBSGeneratorParam().HookStart);
                     index++;
                 }
                 else
@@ -641,7 +647,7 @@ namespace BeamDetailing
                 {
                     index++;
                 }
-                if (loadCases.GetSecondaryRecords().Count > 0)
+                if (loadCases.GetExtraRecords().Count > 0)
                 {
                     index++;
                 }

@@ -1,5 +1,10 @@
+using BarNorms;
+using HookModels;
+using RebarHooks;
+using AngleConversion;
 namespace BeamDetailing
 {
+    using PlacementModels;
     using System;
     using Autodesk.Revit.DB.Structure;
     using System.Collections.Generic;
@@ -8,7 +13,7 @@ namespace BeamDetailing
     using REX.ContentGenerator.Converters;
     using BeamDesign;
 
-    partial class RebarBeamExtension : REXExtensionObject, global::ExtensionCommands.IRebarExtension
+    partial class RebarBeamExtension : REXExtensionObject, ExtensionCommands.IRebarExtension
     {
         #region Methods
 

@@ -13,9 +13,19 @@ using REX.Common.Revit.Geometry;
 using REX.Common.Revit;
 using REX.Common.Robot;
 using REX.DReinfBeam;
+using BarGroups;
+using BarModels;
+using CurvedShapes;
+using DetailModels;
+using HookModels;
+using NamedItems;
+using ProgressTracking;
+using ShrinkageModels;
+using StirrupModels;
 
 namespace BeamDetailing
 {
+    using PlacementModels;
     internal partial class RebarBeamExtension : REX.Common.REXExtensionObject, ExtensionCommands.IRebarExtension
     {
         /// <summary>
@@ -30,7 +40,7 @@ namespace BeamDetailing
             // naplneni pole vyztuzi - z navrzenych prutu
             if (param != null)
             {
-                for (int i = 0; i < param.GetRebarCount(); i++)
+                for (int i = 0; i < param.SpanIdCount(); i++)
                 {
                     Autodesk.Revit.DB.ElementId elementId = new Autodesk.Revit.DB.ElementId(param.GetSpanId(i));
                     // An id that no longer resolves to a Rebar in the active document is skipped.
@@ -83,13 +93,13 @@ namespace BeamDetailing
         /// </summary>
         protected void RemoveStaleRebars()
         {
-            int count = O46VifuBTg.Count - 1;
+            int count = transverseRebars.Count - 1;
             for (int i = count; i >= 0; i--)
             {
-                Autodesk.Revit.DB.Element RebarElement = O46VifuBTg[i];
+                Autodesk.Revit.DB.Element RebarElement = transverseRebars[i];
                 if (RebarElement != null && ThisExtension.Revit.Parameters.State(RebarElement) != REX.Common.REXParameter.ParameterState.Deleted)
                 {
-                    O46VifuBTg.Remove(O46VifuBTg[i]);
+                    transverseRebars.Remove(transverseRebars[i]);
                 }
             }
         }
@@ -103,7 +113,7 @@ namespace BeamDetailing
             {
                 if (rebar.Host.Id.IntegerValue == BarCollection.GetElement(j).Id.IntegerValue)
                 {
-                    O46VifuBTg.Add(rebar);
+                    transverseRebars.Add(rebar);
                     return true;
                 }
             }
@@ -120,7 +130,7 @@ namespace BeamDetailing
             // naplneni pole vyztuzi - z navrzenych prutu
             BeamDesign.BeamDesignData.DesignResults param = ext.GetBeamData().Results;
 
-            for (int i = 0; i < param.GetRebarCount(); i++)
+            for (int i = 0; i < param.SpanIdCount(); i++)
             {
                 Autodesk.Revit.DB.ElementId elementId = new Autodesk.Revit.DB.ElementId(param.GetSpanId(i));
 
@@ -153,7 +163,7 @@ namespace BeamDetailing
 
             if (param != null)
             {
-                for (int i = 0; i < param.GetElementCount(); i++)
+                for (int i = 0; i < param.SupportIdCount(); i++)
                 {
                     Autodesk.Revit.DB.ElementId elementId = new Autodesk.Revit.DB.ElementId(param.GetSupportId(i));
                     Autodesk.Revit.DB.Element element = this.CommandData.Application.ActiveUIDocument.Document.get_Element(elementId);
@@ -177,7 +187,7 @@ namespace BeamDetailing
         {
             BeamDesign.BeamDesignData.DesignResults param = ext.GetBeamData().Results;
 
-            for (int i = 0; i < param.GetElementCount(); i++)
+            for (int i = 0; i < param.SupportIdCount(); i++)
             {
                 Autodesk.Revit.DB.ElementId elementId = new Autodesk.Revit.DB.ElementId(param.GetSupportId(i));
                 Autodesk.Revit.DB.Element element = this.CommandData.Application.ActiveUIDocument.Document.get_Element(elementId);
@@ -292,13 +302,13 @@ namespace BeamDetailing
                 }
                 else
                 {
-                    ((BeamReinforcement.BeamReinforcementExtension)ThisExtension).AddMessage(REX.DReinfBeam.Resources.Strings.Texts.ErrorElement(), Autodesk.REX.Common.REXErrorLevel.Error);
+                    ((BeamReinforcement.BeamReinforcementExtension)ThisExtension).ReportError(REX.DReinfBeam.Resources.Strings.Texts.ErrorElement(), Autodesk.REX.Common.REXErrorLevel.Error);
                     return false;
                 }
             }
             else
             {
-                ((BeamReinforcement.BeamReinforcementExtension)ThisExtension).AddMessage(REX.DReinfBeam.Resources.Strings.Texts.ErrorSelectType(), Autodesk.REX.Common.REXErrorLevel.Error);
+                ((BeamReinforcement.BeamReinforcementExtension)ThisExtension).ReportError(REX.DReinfBeam.Resources.Strings.Texts.ErrorSelectType(), Autodesk.REX.Common.REXErrorLevel.Error);
                 return false;
             }
         }
@@ -439,7 +449,7 @@ namespace BeamDetailing
                         // Pokud je z Robota format ze schemy musi se to predelat.
                         try
                         {
-                            ext.GetBeamData().LoadCases.Initialize();
+                            ext.GetBeamData().LoadCases.InitializeLists();
                             ext.GetBeamData().Anchorage.InitializeLists();
 
                             if (TryBuildReinforcement(beam, out Nodes, out rebarsData, out RebarBeamNodes, out releasesData, out pos, out backBars, out wallPlaneBars, out isPanel))
@@ -456,7 +466,7 @@ namespace BeamDetailing
                                     // vyplneni bocnich stran
                                     foreach (CurvedRebarShape bar in backBars)
                                     {
-                                        slabReinforcementData.GetCurvedBars().Add(bar);
+                                        slabReinforcementData.GetLoads().Add(bar);
                                         slabReinforcementData.GetSupports().Add(new ExportItems.ContourSegments());
                                     }
 
@@ -618,11 +628,11 @@ namespace BeamDetailing
             // Side bars go out when the source is RST and there are stored O46VifuBTg entries, or
             // when the source is not RST and the run comes from RCad or from Robot without nodes.
             // Formwork-only runs never export them.
-            bool exportSideBars = !formworkOnly && ((ext.GetBeamData().SourceProgram == eSourceProgram.RST && O46VifuBTg.Count > 0) || (ext.GetBeamData().SourceProgram != eSourceProgram.RST && (runFromRCad || (runFromRobot && !runWithNodes))));
+            bool exportSideBars = !formworkOnly && ((ext.GetBeamData().SourceProgram == eSourceProgram.RST && transverseRebars.Count > 0) || (ext.GetBeamData().SourceProgram != eSourceProgram.RST && (runFromRCad || (runFromRobot && !runWithNodes))));
             // Even when exportSideBars holds for a non-RST source, the element export below needs
             // a non-empty O46VifuBTg. The family export later in the run needs only
             // exportSideBars.
-            if (exportSideBars && O46VifuBTg.Count > 0)
+            if (exportSideBars && transverseRebars.Count > 0)
             {
                 ExportRebars(ref steelParameters, ref barTypes);
             }
@@ -727,7 +737,7 @@ namespace BeamDetailing
                 // holds curved bars or nodes, or always for RCad runs and loaded data.
                 if (!ext.GetBeamData().HasOverrides
                     || (ext.GetBeamData().SourceProgram != eSourceProgram.RST && ext.GetBeamData().Anchorage.IsEnabled()
-                        && (ext.GetBeamData().Anchorage.GetCurvedBars().Count > 0 || ext.GetBeamData().Anchorage.GetNodes().Count > 0))
+                        && (ext.GetBeamData().Anchorage.GetLoads().Count > 0 || ext.GetBeamData().Anchorage.GetNodes().Count > 0))
                     || (runFromRCad || HasLoadedData))
                 {
                     ext.GetBeamData().SourceName = BarLookup.GetSourceName();
@@ -751,7 +761,7 @@ namespace BeamDetailing
 
                     // LoadCases is reinitialised before its enabled flag is read, so the branch
                     // below sees the state after initialisation.
-                    ext.GetBeamData().LoadCases.Initialize();
+                    ext.GetBeamData().LoadCases.InitializeLists();
 
                     if (ext.GetBeamData().LoadCases.GetEnabled())
                     {
@@ -814,7 +824,7 @@ namespace BeamDetailing
         {
             BeamReinforcement.BeamReinforcementExtension ext = (BeamReinforcement.BeamReinforcementExtension)ThisExtension;
 
-            List<Autodesk.Revit.DB.FamilyInstance> famInsLi = GetFamilyInstances();
+            List<Autodesk.Revit.DB.FamilyInstance> famInsLi = GetListOfVerifiedHosts();
 
             // pole stavu
             REX.Common.REXParameter.ParameterState[] parametersState = new REX.Common.REXParameter.ParameterState[famInsLi.Count];
@@ -872,16 +882,16 @@ namespace BeamDetailing
         {
             BeamReinforcement.BeamReinforcementExtension ext = (BeamReinforcement.BeamReinforcementExtension)ThisExtension;
 
-            ext.GetBeamData().Geometry.Reload();
+            ext.GetBeamData().Geometry.Reset();
            
             // typ form: ramu
             ext.GetBeamData().FrameType.Reload();
            
             // dalsi pro form - ramu
             ext.GetBeamData().FrameData.Reload();
-            ext.GetBeamData().Shear.Reload();
-            ext.GetBeamData().SpanData.Reload();
-            ext.GetBeamData().AuxSpanData.Reload();
+            ext.GetBeamData().Shear.Reset();
+            ext.GetBeamData().SpanData.Reset();
+            ext.GetBeamData().AuxSpanData.Reset();
 
             // polygon
             ext.GetBeamData().ExtraSpans.Reload();
@@ -936,9 +946,9 @@ namespace BeamDetailing
                 ProcessedRebars.Clear();
             }
 
-            if (O46VifuBTg != null)
+            if (transverseRebars != null)
             {
-                O46VifuBTg.Clear();
+                transverseRebars.Clear();
             }
 
             if (ElementsToProcess != null)

@@ -8,11 +8,18 @@ using REX.Reinforcement.ReinfAreas;
 using BeamDesign;
 using BeamReinforcement;
 using SourceAdapters;
-using Geometry = REX.Common.Revit.Geometry;
+using BarItems;
+using BarTypes;
+using CoverTypes;
+using RebarHooks;
+using RebarMaterials;
+using SupportTypes;
 using RXG = REX.Common.Geometry;
 
 namespace BeamDetailing
 {
+    using Geometry = REX.Common.Revit.Geometry;
+
     /// <summary>
     /// Класс для управления процессом армирования
     /// </summary>
@@ -270,7 +277,7 @@ namespace BeamDetailing
             // entries.
             set3.GetBeamData().Results.ClearSections();
             set3.GetBeamData().Results.ClearConnections();
-            set3.GetBeamData().Results.ClearCoverTypes();
+            set3.GetBeamData().Results.ClearJoints();
             #region Заполняем данные арматуры
             for (int i = 0; i < rebarBarType.Count; i++)
             {
@@ -334,7 +341,7 @@ namespace BeamDetailing
 
             set3.GetBeamData().Results.ClearSections();
             set3.GetBeamData().Results.ClearConnections();
-            set3.GetBeamData().Results.ClearCoverTypes();
+            set3.GetBeamData().Results.ClearJoints();
             int i;
             #region Заполняем данные арматуры
             for (i = 0; i < skeletSet.Count; i++)
@@ -424,7 +431,7 @@ namespace BeamDetailing
             beamData.AuxSpanData.Reset();
             beamData.ExtraSpans.Reset();
             beamData.Supports.Reset();
-            if (beamData.SourceProgram != eSourceProgram.RST && beamData.Anchorage.IsSet())
+            if (beamData.SourceProgram != eSourceProgram.RST && beamData.Anchorage.IsEnabled())
             {
                 beamData.BuildResults(Texts.StandardBar(), Texts.StirrupTie());
             }
@@ -474,10 +481,10 @@ namespace BeamDetailing
             {
                 if (reinfAreasBeam.LoadFromHost(BarCollection.GetSpanHost(curSpan)) == true)
                 {
-                    beamData.ExtraSpans.AreaList.Clear();
+                    beamData.ExtraSpans.ReinfAreas.Clear();
                     for (int i = 0; i < reinfAreasBeam.ReinfAreasList.Count; i++)
                     {
-                        beamData.ExtraSpans.AreaList.Add(reinfAreasBeam.ReinfAreasList[i]);
+                        beamData.ExtraSpans.ReinfAreas.Add(reinfAreasBeam.ReinfAreasList[i]);
                     }
                     resultRead = true;
                 }

@@ -8,11 +8,11 @@ using REX.Common.Revit.Concrete;
 using REX.Common.Revit.Geometry;
 using Rcad.Common;
 using BarGroups;
-using BarHooks;
+using HookModels;
 using BarItems;
 using BarLists;
 using BeamDesign;
-using BeamDetails;
+using DetailModels;
 using BeamReinforcement;
 using DesignModes;
 using ExportItems;
@@ -22,10 +22,11 @@ using HostSets;
 using RebarEnds;
 using RebarHooks;
 using RebarMaterials;
-using RebarPlacements;
+using PlacementModels;
 using RebarShapes;
 using ReinforcementSources;
 using ShapeSources;
+using EndConditions;
 
 namespace BeamDetailing
 {
@@ -44,7 +45,7 @@ namespace BeamDetailing
       // is reset first so a value from an earlier run never carries over.
       BarLookup.GetRebarTools().Settings.RebarPostGenerateCorrection = false;
 
-      if (O46VifuBTg != null && O46VifuBTg.Count > 0)
+      if (transverseRebars != null && transverseRebars.Count > 0)
       {
         BarLookup.GetRebarTools().Settings.RebarPostGenerateCorrection = true;
       }
@@ -132,12 +133,12 @@ namespace BeamDetailing
             {
               // A shape with no matching bar item is skipped without clearing the flag, so it
               // produces no warning.
-              barItem = FindBarItem(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+              barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
               if (barItem == null)
                 continue;
 
-              hookBottom = GetHook(hanger.BottomFigure);
-              hookTop = GetHook(hanger.TopFigure);
+              hookBottom = SetStayPadType(hanger.BottomFigure);
+              hookTop = SetStayPadType(hanger.TopFigure);
             }
             else
             {
@@ -224,7 +225,7 @@ namespace BeamDetailing
 
           if (!isExceptionNotNull)
           {
-            mp.AddNewMessage(REX.DReinfBeam.Resources.Strings.Texts.ErrorStirrupGener(), REXErrorLevel.Warning);
+            mp.ReportError(REX.DReinfBeam.Resources.Strings.Texts.ErrorStirrupGener(), REXErrorLevel.Warning);
           }
           #endregion
 
@@ -242,12 +243,12 @@ namespace BeamDetailing
             #region stirrupsPosition
             if (mp.GetBeamData().GetLocked())
             {
-              barItem = FindBarItem(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+              barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
               if (barItem == null)
                 continue;
 
-              hookBottom = GetHook(hanger.BottomFigure);
-              hookTop = GetHook(hanger.TopFigure);
+              hookBottom = SetStayPadType(hanger.BottomFigure);
+              hookTop = SetStayPadType(hanger.TopFigure);
             }
             else
             {
@@ -313,7 +314,7 @@ namespace BeamDetailing
 
           if (!isExceptionNotNull)
           {
-            mp.AddNewMessage(REX.DReinfBeam.Resources.Strings.Texts.ErrorShrikeGener(), REXErrorLevel.Warning);
+            mp.ReportError(REX.DReinfBeam.Resources.Strings.Texts.ErrorShrikeGener(), REXErrorLevel.Warning);
           }
           #endregion
 
@@ -333,12 +334,12 @@ namespace BeamDetailing
               #region stirrupsPosition
               if (mp.GetBeamData().GetLocked())
               {
-                barItem = FindBarItem(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+                barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
                 if (barItem == null)
                   continue;
 
-                hookBottom = GetHook(hanger.BottomFigure);
-                hookTop = GetHook(hanger.TopFigure);
+                hookBottom = SetStayPadType(hanger.BottomFigure);
+                hookTop = SetStayPadType(hanger.TopFigure);
               }
               else
               {
@@ -379,7 +380,7 @@ namespace BeamDetailing
 
           if (!isExceptionNotNull)
           {
-            mp.AddNewMessage(REX.DReinfBeam.Resources.Strings.Texts.ErrorBarsTopGener(), REXErrorLevel.Warning);
+            mp.ReportError(REX.DReinfBeam.Resources.Strings.Texts.ErrorBarsTopGener(), REXErrorLevel.Warning);
           }
           #endregion
 
@@ -399,12 +400,12 @@ namespace BeamDetailing
               #region stirrupsPosition
               if (mp.GetBeamData().GetLocked())
               {
-                barItem = FindBarItem(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+                barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
                 if (barItem == null)
                   continue;
 
-                hookBottom = GetHook(hanger.BottomFigure);
-                hookTop = GetHook(hanger.TopFigure);
+                hookBottom = SetStayPadType(hanger.BottomFigure);
+                hookTop = SetStayPadType(hanger.TopFigure);
               }
               else
               {
@@ -441,7 +442,7 @@ namespace BeamDetailing
 
           if (!isExceptionNotNull)
           {
-            mp.AddNewMessage(REX.DReinfBeam.Resources.Strings.Texts.ErrorBarsBotGener(), REXErrorLevel.Warning);
+            mp.ReportError(REX.DReinfBeam.Resources.Strings.Texts.ErrorBarsBotGener(), REXErrorLevel.Warning);
           }
           #endregion
 
@@ -462,12 +463,12 @@ namespace BeamDetailing
                 #region stirrupsPosition
                 if (mp.GetBeamData().GetLocked())
                 {
-                  barItem = FindBarItem(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+                  barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
                   if (barItem == null)
                     continue;
 
-                  hookBottom = GetHook(hanger.BottomFigure);
-                  hookTop = GetHook(hanger.TopFigure);
+                  hookBottom = SetStayPadType(hanger.BottomFigure);
+                  hookTop = SetStayPadType(hanger.TopFigure);
                 }
                 else
                 {
@@ -505,7 +506,7 @@ namespace BeamDetailing
 
           if (!isExceptionNotNull)
           {
-            mp.AddNewMessage(REX.DReinfBeam.Resources.Strings.Texts.ErrorBarsAddTopGener(), REXErrorLevel.Warning);
+            mp.ReportError(REX.DReinfBeam.Resources.Strings.Texts.ErrorBarsAddTopGener(), REXErrorLevel.Warning);
           }
           #endregion
 
@@ -526,12 +527,12 @@ namespace BeamDetailing
                 #region stirrupsPosition
                 if (mp.GetBeamData().GetLocked())
                 {
-                  barItem = FindBarItem(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+                  barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
                   if (barItem == null)
                     continue;
 
-                  hookBottom = GetHook(hanger.BottomFigure);
-                  hookTop = GetHook(hanger.TopFigure);
+                  hookBottom = SetStayPadType(hanger.BottomFigure);
+                  hookTop = SetStayPadType(hanger.TopFigure);
                 }
                 else
                 {
@@ -569,7 +570,7 @@ namespace BeamDetailing
 
           if (!isExceptionNotNull)
           {
-            mp.AddNewMessage(REX.DReinfBeam.Resources.Strings.Texts.ErrorBarsAddBotGener(), REXErrorLevel.Warning);
+            mp.ReportError(REX.DReinfBeam.Resources.Strings.Texts.ErrorBarsAddBotGener(), REXErrorLevel.Warning);
           }
           #endregion
 
@@ -587,12 +588,12 @@ namespace BeamDetailing
             #region stirrupsPosition
             if (mp.GetBeamData().GetLocked())
             {
-              barItem = FindBarItem(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+              barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
               if (barItem == null)
                 continue;
 
-              hookBottom = GetHook(hanger.BottomFigure);
-              hookTop = GetHook(hanger.TopFigure);
+              hookBottom = SetStayPadType(hanger.BottomFigure);
+              hookTop = SetStayPadType(hanger.TopFigure);
             }
             else
             {
@@ -632,21 +633,21 @@ namespace BeamDetailing
           #region anchorage bars
           isExceptionNotNull = true;
 
-          for (i1 = 0; i1 < anchorage.GetShapes().Count; i1++)
+          for (i1 = 0; i1 < anchorage.GetLoads().Count; i1++)
           {
-            var hangerItem = anchorage.GetShapes()[i1];
+            var hangerItem = anchorage.GetLoads()[i1];
             var hanger = hangerItem.GetGeometry();
             hanger.Transform(tr);
 
             #region stirrupsPosition
             if (mp.GetBeamData().GetLocked())
             {
-              barItem = FindBarItem(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+              barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
               if (barItem == null)
                 continue;
 
-              hookBottom = GetHook(hanger.BottomFigure);
-              hookTop = GetHook(hanger.TopFigure);
+              hookBottom = SetStayPadType(hanger.BottomFigure);
+              hookTop = SetStayPadType(hanger.TopFigure);
             }
             else
             {
@@ -682,7 +683,7 @@ namespace BeamDetailing
           if (!isExceptionNotNull)
           {
             // Anchorage bar failures are reported with the same text as extra stirrups.
-            mp.AddNewMessage(REX.DReinfBeam.Resources.Strings.Texts.ErrorShrikeGener(), REXErrorLevel.Warning);
+            mp.ReportError(REX.DReinfBeam.Resources.Strings.Texts.ErrorShrikeGener(), REXErrorLevel.Warning);
           }
           #endregion
 
@@ -698,12 +699,12 @@ namespace BeamDetailing
             #region stirrupsPosition
             if (mp.GetBeamData().GetLocked())
             {
-              barItem = FindBarItem(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+              barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
               if (barItem == null)
                 continue;
 
-              hookBottom = GetHook(hanger.BottomFigure);
-              hookTop = GetHook(hanger.TopFigure);
+              hookBottom = SetStayPadType(hanger.BottomFigure);
+              hookTop = SetStayPadType(hanger.TopFigure);
             }
             else
             {
@@ -753,7 +754,7 @@ namespace BeamDetailing
 
           if (!isExceptionNotNull)
           {
-            mp.AddNewMessage(REX.DReinfBeam.Resources.Strings.Texts.ErrorStirrupGener(), REXErrorLevel.Warning);
+            mp.ReportError(REX.DReinfBeam.Resources.Strings.Texts.ErrorStirrupGener(), REXErrorLevel.Warning);
           }
           #endregion
         }
@@ -762,7 +763,7 @@ namespace BeamDetailing
       catch (Exception ex)
       {
         // Only the exception message is kept. Bars created before the failure stay in the model.
-        mp.AddNewMessage(ex.Message, REXErrorLevel.Warning);
+        mp.ReportError(ex.Message, REXErrorLevel.Warning);
       }
     }
 
@@ -781,7 +782,7 @@ namespace BeamDetailing
       }
       catch (Exception ex)
       {
-        mp.AddNewMessage(ex.Message, REXErrorLevel.Warning);
+        mp.ReportError(ex.Message, REXErrorLevel.Warning);
       }
     }
   }

@@ -200,17 +200,17 @@ namespace BeamDetailing
 
 			BeamDesign.BeamDesignData beamData = extension.GetBeamData();
 			REX.DReinfBeam.DataGeometry geometry = beamData.SpanGeometry;
-			BeamDesign.BeamDesignData.ConcreteMaterial material = beamData.Material;
+			BeamDesign.BeamDesignData.ConcreteMaterial material = beamData.Concrete;
 
-			CoverModels.CoverTypeInfo coverType = new CoverModels.CoverTypeInfo(GetCoverTypeName(material.MiddleSpacing),material.MiddleSpacing);
+			CoverTypes.CoverTypeInfo coverType = new CoverTypes.CoverTypeInfo(GetCoverName(material.MiddleSpacing),material.MiddleSpacing);
 
-			if (beamData.Material.LinkSet!=null)
+			if (beamData.Concrete.LinkSet!=null)
 			{
-				if (beamData.Material.LinkSet.GetName()=="")
+				if (beamData.Concrete.LinkSet.GetName()=="")
 				{
-					beamData.Material.LinkSet.SetName(GetCoverTypeName(beamData.Material.LinkSet.Value));
+					beamData.Concrete.LinkSet.SetName(GetCoverName(beamData.Concrete.LinkSet.Value));
 				}
-				coverType=beamData.Material.LinkSet;
+				coverType=beamData.Concrete.LinkSet;
 			}
 
 
@@ -306,11 +306,11 @@ namespace BeamDetailing
 		/// </summary>
 		void FillBarsFromGeometry(ref StirrupModels.StirrupParameters stirrupParams, ref BarLists.SteelParameters steelParams, ref RCAD_DB_Bar[] barDatabase, BeamReinforcement.BeamReinforcementExtension extension) {
 
-			BeamDesign.BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Material;
+			BeamDesign.BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Concrete;
 			BeamDesign.BeamDesignData.BeamResultSet results = extension.GetBeamData().Results;
 			REX.DReinfBeam.DataGeometry geometry=extension.GetBeamData().SpanGeometry;
 
-			RebarBarType barType = BarLookup.GetRevitBarType(material.StirrupBarType);
+			RebarBarType barType = BarLookup.GetRevitBarType(material.SpanBarSet);
 			RebarHookType endHook=null,startHook=null;
 
 			if (material.LayoutKind==DesignModes.DesignMode.Default2)
@@ -331,7 +331,7 @@ namespace BeamDetailing
 			if (startHook==null)
 				rebarStyle=BarLookup.GetRebarStyle(endHook);
 
-			BarTypeModels.BarTypeEntry barTypeEntry=material.SpanStirrups.GetBarType();
+			BarTypes.BarTypeEntry barTypeEntry=material.SpanStirrups.GetBarType();
 			// With no bar type entry, an empty name is passed to FindOrAddBar.
 			string barTypeName=barTypeEntry!=null ? barTypeEntry.GetName():"";
 
@@ -340,7 +340,7 @@ namespace BeamDetailing
 
 
 			stirrupParams.Spacing = material.MiddleSpacing;
-			stirrupParams.Arrangement = material.Arrangement;
+			stirrupParams.Arrangement = material.LayoutKind;
 			stirrupParams.LayoutKind = material.LayoutKind;
 
 
@@ -398,7 +398,7 @@ namespace BeamDetailing
 				}
 				else
 				{
-					double stirrupDiameter=material.StirrupBarType.GetDiameter();
+					double stirrupDiameter=material.SpanBarSet.GetDiameter();
 					double endDiameter=material.EndBarSet.GetDiameter();
 					for (int zone=0;zone<zoneCount;zone++)
 					{
@@ -453,20 +453,20 @@ namespace BeamDetailing
 		/// </summary>
 		void FillBarsFromSpans(ref StirrupModels.StirrupParameters stirrupParams, ref BarLists.SteelParameters steelParams, ref RCAD_DB_Bar[] barDatabase, BeamReinforcement.BeamReinforcementExtension extension) {
 
-			BeamDesign.BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Material;
+			BeamDesign.BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Concrete;
 			BeamDesign.BeamDesignData.BeamResultSet results = extension.GetBeamData().Results;
 			REX.DReinfBeam.DataGeometry geometry=extension.GetBeamData().SpanGeometry;
 
 			if (material.LayoutKind==DesignModes.DesignMode.Default2)
 			{
-				stirrupParams.BarIndex = FindOrAddRecord(ref steelParams,ref barDatabase,true,material.StirrupBarType,material.SpanStirrups,material.BottomGroup,material.BottomSideGroup);
+				stirrupParams.BarIndex = FindOrAddRecord(ref steelParams,ref barDatabase,true,material.SpanBarSet,material.SpanStirrups,material.BottomGroup,material.BottomSideGroup);
 			}
 			else
 			{
-				stirrupParams.BarIndex = FindOrAddRecord(ref steelParams,ref barDatabase,true,material.StirrupBarType,material.SpanStirrups,material.TopGroup,material.SideGroup);
+				stirrupParams.BarIndex = FindOrAddRecord(ref steelParams,ref barDatabase,true,material.SpanBarSet,material.SpanStirrups,material.TopGroup,material.SideGroup);
 			}
 			stirrupParams.Spacing = material.MiddleSpacing;
-			stirrupParams.Arrangement = material.Arrangement;
+			stirrupParams.Arrangement = material.LayoutKind;
 			stirrupParams.LayoutKind = material.LayoutKind;
 
 
@@ -521,7 +521,7 @@ namespace BeamDetailing
 				else
 				{
 					stirrupParams.IsCustomLayout[span]=true;
-					double stirrupDiameter=material.StirrupBarType.GetDiameter();
+					double stirrupDiameter=material.SpanBarSet.GetDiameter();
 					double endDiameter=material.EndBarSet.GetDiameter();
 					for (int zone=0;zone<zoneCount;zone++)
 					{

@@ -1,24 +1,33 @@
 using System;
 using System.Collections.Generic;
+using BarItems;
+using BarModels;
+using BarTypes;
+using HookModels;
+using NamedItems;
+using RebarHooks;
+using RebarMaterials;
+using ShrinkageModels;
 namespace BeamDetailing
 {
+    using PlacementModels;
     using REX.Common;
     using Autodesk.Revit.DB.Structure;
     using Rcad.Common;
     using BeamReinforcement;
-    internal partial class RebarBeamExtension:REXExtensionObject,ExtensionCommands.IExtensionCommand{
+    internal partial class RebarBeamExtension:REXExtensionObject,ExtensionCommands.IRebarExtension{
     /// <summary>
     /// Fills the bottom and top bar tables, the support and span zone tables and the auxiliary
     /// support tables in parameters. Every bar goes through FindOrAddBar, so zones with the same
     /// name, style, type and hooks can share one id in bars.
     /// </summary>
     private void FillRebarLayout(ref BarParameters parameters,ref BarLists.SteelParameters steel,ref RCAD_DB_Bar[]bars,BeamReinforcementExtension extension){
-    var transverse=extension.GetBeamData().Transverse;
+    var transverse=extension.GetBeamData().Concrete;
     var shear=extension.GetBeamData().Shear;
     var spanData=extension.GetBeamData().SpanData;
     var auxSpanData=extension.GetBeamData().AuxSpanData;
     var geometry=extension.GetBeamData().SpanGeometry;
-    BarLookup.GetBarType(transverse.MainBar);
+    BarLookup.GetBarType(transverse.SpanBarSet);
     var barType=BarLookup.GetBarType(shear.BottomBarItem);
     var endHook=BarLookup.GetHookType(shear.StirrupSection,RebarStyle.Standard);
     var startHook=endHook;
@@ -108,19 +117,19 @@ namespace BeamDetailing
     // starts, and spans land after the supports.
     int zone=0;
     for(int support=0;support<supportCount;support++){
-    barType=BarLookup.GetBarType(spanData.GetSupportBar(support));
-    endHook=BarLookup.GetHookType(spanData.GetSupportHook(support),RebarStyle.Standard);
+    barType=BarLookup.GetBarType(spanData.Get_beamGeometryAnchorage(support));
+    endHook=BarLookup.GetHookType(spanData.Get_designGeometryReinfAnchorage(support),RebarStyle.Standard);
     startHook=endHook;
     style=BarLookup.GetStyle(startHook);
     if(startHook==null)
     style=BarLookup.GetStyle(endHook);
-    entry=spanData.GetSupportMaterial(support).GetEntry();
+    entry=spanData.GetResultsOfGeometryAnchorage(support).GetEntry();
     name=entry!=null?entry.GetName():"";
     // When a support has no bars, its id keeps the array default of 0 and its count is 0. Readers
     // should check the count before using the id.
-    if(spanData.HasSupportBars(support)){
+    if(spanData.CanDrawBluePDFSup1(support)){
     zoneIds[support]=FindOrAddBar(ref steel,ref bars,name,style,barType,startHook,endHook);
-    zoneCounts[support]=spanData.GetSupportBarCount(support);
+    zoneCounts[support]=spanData.GetBluePDFSup1Number(support);
     }else{
     zoneCounts[support]=0;
     }
@@ -128,41 +137,41 @@ namespace BeamDetailing
     // clamped at 0, and the inner side is the length less MiddleSpacing. With one support only
     // this first branch runs.
     if(support==0){
-    zoneStarts[support]=spanData.GetSupportStartExtension(support);
-    zoneEnds[support]=spanData.GetSupportRightLength(support)-transverse.MiddleSpacing;
+    zoneStarts[support]=spanData.GetOffsetSupportPlateSup2(support);
+    zoneEnds[support]=spanData.GetXWall(support)-transverse.MiddleSpacing;
     if(zoneStarts[support]<0)
     zoneStarts[support]=0;
     }else if(support==supportCount-1){
     // For the last support the start is its left length less MiddleSpacing, for example 500 - 150
     // = 350, and the end is the extension clamped at 0.
-    zoneStarts[support]=spanData.GetSupportLeftLength(support)-transverse.MiddleSpacing;
-    zoneEnds[support]=spanData.GetSupportEndExtension(support);
+    zoneStarts[support]=spanData.GetXBeam(support)-transverse.MiddleSpacing;
+    zoneEnds[support]=spanData.Get_beamOffset(support);
     if(zoneEnds[support]<0)
     zoneEnds[support]=0;
     }else{
     // Interior supports use the full left and right lengths with no spacing taken off.
-    zoneStarts[support]=spanData.GetSupportLeftLength(support);
-    zoneEnds[support]=spanData.GetSupportRightLength(support);
+    zoneStarts[support]=spanData.GetXBeam(support);
+    zoneEnds[support]=spanData.GetXWall(support);
     }
     zone++;
     }
     for(int span=0;span<spanCount;span++){
-    barType=BarLookup.GetBarType(spanData.GetSpanBar(span));
-    endHook=BarLookup.GetHookType(spanData.GetSpanHook(span),RebarStyle.Standard);
+    barType=BarLookup.GetBarType(spanData.GetBeamGeometry(span));
+    endHook=BarLookup.GetHookType(spanData.Get_designGeometryReinf(span),RebarStyle.Standard);
     startHook=endHook;
     style=BarLookup.GetStyle(startHook);
     if(startHook==null)
     style=BarLookup.GetStyle(endHook);
-    entry=spanData.GetSpanMaterial(span).GetEntry();
+    entry=spanData.Get_resultsOfGeometry(span).GetEntry();
     name=entry!=null?entry.GetName():"";
-    if(spanData.HasSpanBars(span)){
+    if(spanData.CanDrawBluePDFSpan(span)){
     zoneIds[zone]=FindOrAddBar(ref steel,ref bars,name,style,barType,startHook,endHook);
-    zoneCounts[zone]=spanData.GetSpanBarCount(span);
+    zoneCounts[zone]=spanData.GetBluePDFSpanNumber(span);
     }else{
     zoneCounts[zone]=0;
     }
-    zoneStarts[zone]=spanData.GetSpanStartOffset(span);
-    zoneEnds[zone]=spanData.GetSpanEndOffset(span);
+    zoneStarts[zone]=spanData.GetBeamOffsetLeft(span);
+    zoneEnds[zone]=spanData.GetBeamOffsetRight(span);
     zone++;
     }
     parameters.ZoneBarIds=zoneIds;
@@ -172,33 +181,33 @@ namespace BeamDetailing
     // The auxiliary tables are indexed by support only, with no span entries, and follow the same
     // end-support rules as the main zones.
     for(int support=0;support<supportCount;support++){
-    barType=BarLookup.GetBarType(auxSpanData.GetSupportBar(support));
-    endHook=BarLookup.GetHookType(auxSpanData.GetSupportHook(support),RebarStyle.Standard);
+    barType=BarLookup.GetBarType(auxSpanData.Get_beamGeometryAnchorage(support));
+    endHook=BarLookup.GetHookType(auxSpanData.Get_designGeometryReinfAnchorage(support),RebarStyle.Standard);
     startHook=endHook;
     style=BarLookup.GetStyle(startHook);
     if(startHook==null)
     style=BarLookup.GetStyle(endHook);
-    entry=auxSpanData.GetSupportMaterial(support).GetEntry();
+    entry=auxSpanData.GetResultsOfGeometryAnchorage(support).GetEntry();
     name=entry!=null?entry.GetName():"";
-    if(auxSpanData.HasSupportBars(support)){
+    if(auxSpanData.CanDrawBluePDFSup1(support)){
     auxIds[support]=FindOrAddBar(ref steel,ref bars,name,style,barType,startHook,endHook);
-    auxCounts[support]=auxSpanData.GetSupportBarCount(support);
+    auxCounts[support]=auxSpanData.GetBluePDFSup1Number(support);
     }else{
     auxCounts[support]=0;
     }
     if(support==0){
-    auxStarts[support]=auxSpanData.GetSupportStartExtension(support);
-    auxEnds[support]=auxSpanData.GetSupportRightLength(support)-transverse.MiddleSpacing;
+    auxStarts[support]=auxSpanData.GetOffsetSupportPlateSup2(support);
+    auxEnds[support]=auxSpanData.GetXWall(support)-transverse.MiddleSpacing;
     if(auxStarts[support]<0)
     auxStarts[support]=0;
     }else if(support==supportCount-1){
-    auxStarts[support]=auxSpanData.GetSupportLeftLength(support)-transverse.MiddleSpacing;
-    auxEnds[support]=auxSpanData.GetSupportEndExtension(support);
+    auxStarts[support]=auxSpanData.GetXBeam(support)-transverse.MiddleSpacing;
+    auxEnds[support]=auxSpanData.Get_beamOffset(support);
     if(auxEnds[support]<0)
     auxEnds[support]=0;
     }else{
-    auxStarts[support]=auxSpanData.GetSupportLeftLength(support);
-    auxEnds[support]=auxSpanData.GetSupportRightLength(support);
+    auxStarts[support]=auxSpanData.GetXBeam(support);
+    auxEnds[support]=auxSpanData.GetXWall(support);
     }
     }
     parameters.AuxBarIds=auxIds;
@@ -211,7 +220,7 @@ namespace BeamDetailing
     /// items through FindOrAddRecord rather than from looked-up types.
     /// </summary>
     private void FillRecordRebarLayout(ref BarParameters parameters,ref BarLists.SteelParameters steel,ref RCAD_DB_Bar[]bars,BeamReinforcementExtension extension){
-    var transverse=extension.GetBeamData().Transverse;
+    var transverse=extension.GetBeamData().Concrete;
     var shear=extension.GetBeamData().Shear;
     var spanData=extension.GetBeamData().SpanData;
     var auxSpanData=extension.GetBeamData().AuxSpanData;
@@ -281,37 +290,37 @@ namespace BeamDetailing
     // index.
     int zone=0;
     for(int support=0;support<supportCount;support++){
-    if(spanData.HasSupportBars(support)){
-    zoneIds[support]=FindOrAddRecord(ref steel,ref bars,false,spanData.GetSupportBar(support),spanData.GetSupportMaterial(support),spanData.GetSupportHook(support),spanData.GetSupportHook(support));
-    zoneCounts[support]=spanData.GetSupportBarCount(support);
+    if(spanData.CanDrawBluePDFSup1(support)){
+    zoneIds[support]=FindOrAddRecord(ref steel,ref bars,false,spanData.Get_beamGeometryAnchorage(support),spanData.GetResultsOfGeometryAnchorage(support),spanData.Get_designGeometryReinfAnchorage(support),spanData.Get_designGeometryReinfAnchorage(support));
+    zoneCounts[support]=spanData.GetBluePDFSup1Number(support);
     }else{
     zoneCounts[support]=0;
     }
     if(support==0){
-    zoneStarts[support]=spanData.GetSupportStartExtension(support);
-    zoneEnds[support]=spanData.GetSupportRightLength(support)-transverse.MiddleSpacing;
+    zoneStarts[support]=spanData.GetOffsetSupportPlateSup2(support);
+    zoneEnds[support]=spanData.GetXWall(support)-transverse.MiddleSpacing;
     if(zoneStarts[support]<0)
     zoneStarts[support]=0;
     }else if(support==supportCount-1){
-    zoneStarts[support]=spanData.GetSupportLeftLength(support)-transverse.MiddleSpacing;
-    zoneEnds[support]=spanData.GetSupportEndExtension(support);
+    zoneStarts[support]=spanData.GetXBeam(support)-transverse.MiddleSpacing;
+    zoneEnds[support]=spanData.Get_beamOffset(support);
     if(zoneEnds[support]<0)
     zoneEnds[support]=0;
     }else{
-    zoneStarts[support]=spanData.GetSupportLeftLength(support);
-    zoneEnds[support]=spanData.GetSupportRightLength(support);
+    zoneStarts[support]=spanData.GetXBeam(support);
+    zoneEnds[support]=spanData.GetXWall(support);
     }
     zone++;
     }
     for(int span=0;span<spanCount;span++){
-    if(spanData.HasSpanBars(span)){
-    zoneIds[zone]=FindOrAddRecord(ref steel,ref bars,false,spanData.GetSpanBar(span),spanData.GetSpanMaterial(span),spanData.GetSpanHook(span),spanData.GetSpanHook(span));
-    zoneCounts[zone]=spanData.GetSpanBarCount(span);
+    if(spanData.CanDrawBluePDFSpan(span)){
+    zoneIds[zone]=FindOrAddRecord(ref steel,ref bars,false,spanData.GetBeamGeometry(span),spanData.Get_resultsOfGeometry(span),spanData.Get_designGeometryReinf(span),spanData.Get_designGeometryReinf(span));
+    zoneCounts[zone]=spanData.GetBluePDFSpanNumber(span);
     }else{
     zoneCounts[zone]=0;
     }
-    zoneStarts[zone]=spanData.GetSpanStartOffset(span);
-    zoneEnds[zone]=spanData.GetSpanEndOffset(span);
+    zoneStarts[zone]=spanData.GetBeamOffsetLeft(span);
+    zoneEnds[zone]=spanData.GetBeamOffsetRight(span);
     zone++;
     }
     parameters.ZoneBarIds=zoneIds;
@@ -319,25 +328,25 @@ namespace BeamDetailing
     parameters.ZoneEndOffsets=zoneEnds;
     parameters.ZoneBarCounts=zoneCounts;
     for(int support=0;support<supportCount;support++){
-    if(auxSpanData.HasSupportBars(support)){
-    auxIds[support]=FindOrAddRecord(ref steel,ref bars,false,auxSpanData.GetSupportBar(support),auxSpanData.GetSupportMaterial(support),auxSpanData.GetSupportHook(support),auxSpanData.GetSupportHook(support));
-    auxCounts[support]=auxSpanData.GetSupportBarCount(support);
+    if(auxSpanData.CanDrawBluePDFSup1(support)){
+    auxIds[support]=FindOrAddRecord(ref steel,ref bars,false,auxSpanData.Get_beamGeometryAnchorage(support),auxSpanData.GetResultsOfGeometryAnchorage(support),auxSpanData.Get_designGeometryReinfAnchorage(support),auxSpanData.Get_designGeometryReinfAnchorage(support));
+    auxCounts[support]=auxSpanData.GetBluePDFSup1Number(support);
     }else{
     auxCounts[support]=0;
     }
     if(support==0){
-    auxStarts[support]=auxSpanData.GetSupportStartExtension(support);
-    auxEnds[support]=auxSpanData.GetSupportRightLength(support)-transverse.MiddleSpacing;
+    auxStarts[support]=auxSpanData.GetOffsetSupportPlateSup2(support);
+    auxEnds[support]=auxSpanData.GetXWall(support)-transverse.MiddleSpacing;
     if(auxStarts[support]<0)
     auxStarts[support]=0;
     }else if(support==supportCount-1){
-    auxStarts[support]=auxSpanData.GetSupportLeftLength(support)-transverse.MiddleSpacing;
-    auxEnds[support]=auxSpanData.GetSupportEndExtension(support);
+    auxStarts[support]=auxSpanData.GetXBeam(support)-transverse.MiddleSpacing;
+    auxEnds[support]=auxSpanData.Get_beamOffset(support);
     if(auxEnds[support]<0)
     auxEnds[support]=0;
     }else{
-    auxStarts[support]=auxSpanData.GetSupportLeftLength(support);
-    auxEnds[support]=auxSpanData.GetSupportRightLength(support);
+    auxStarts[support]=auxSpanData.GetXBeam(support);
+    auxEnds[support]=auxSpanData.GetXWall(support);
     }
     }
     parameters.AuxBarIds=auxIds;
@@ -350,7 +359,7 @@ namespace BeamDetailing
     /// spacing in shrinkage are left as they came in.
     /// </summary>
     private void FillEndHookRebar(ref ShrinkageParams shrinkage,ref BarParameters parameters,ref BarLists.SteelParameters steel,ref RCAD_DB_Bar[]bars,BeamReinforcementExtension extension){
-    var transverse=extension.GetBeamData().Transverse;
+    var transverse=extension.GetBeamData().Concrete;
     var barType=BarLookup.GetBarType(transverse.EndBarSet);
     var endHook=BarLookup.GetHookType(transverse.TopBarGroup,RebarStyle.Standard);
     var startHook=endHook;
@@ -381,7 +390,7 @@ namespace BeamDetailing
     /// spacing, whatever the transverse settings are.
     /// </summary>
     private void FillDefaultRebarLayout(ref ShrinkageParams shrinkage,ref BarParameters parameters,ref BarLists.SteelParameters steel,ref RCAD_DB_Bar[]bars,BeamReinforcementExtension extension){
-    var transverse=extension.GetBeamData().Transverse;
+    var transverse=extension.GetBeamData().Concrete;
     shrinkage.Enabled=transverse.IsLocked;
     if(shrinkage.Enabled){
     shrinkage.EndBarId=FindOrAddRecord(ref steel,ref bars,true,transverse.EndBarSet,transverse.EndStirrups,transverse.TopBarGroup,transverse.TopBarGroup);

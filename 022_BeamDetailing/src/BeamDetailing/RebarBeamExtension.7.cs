@@ -1,16 +1,22 @@
 using System;
 using System.Collections.Generic;
+using BarItems;
+using BarNorms;
+using CurvedShapes;
+using DetailModels;
+using HookModels;
+using NamedItems;
+using ProgressTracking;
+using RebarFamilies;
+using RebarHooks;
+using RebarMaterials;
+using DesignModes;
 
 namespace BeamDetailing
 {
+    using PlacementModels;
     internal partial class RebarBeamExtension : REX.Common.REXExtensionObject, ExtensionCommands.IRebarExtension
     {
-        private const Double AngleTolerance = 10E-6;
-
-        protected ReinforcementSources.BarTypeLookup BarLookup;
-
-        protected HostSets.BeamSourceService BarCollection;
-
         /// <summary>
         /// Gives every bar and stirrup the index of a shared record, adding records and dbBars
         /// entries as needed. Bars are processed before stirrups, so on an empty Records array the
@@ -35,9 +41,9 @@ namespace BeamDetailing
                 // The struct items from foreach cannot be changed in place, so a copy is modified
                 // and collected into a new list.
                 BarHookData bar = item;
-                barItem = GetBarItem(ResolveBarSize(bar.Diameter, bar.Steel), bar.Steel, out material);
-                startHook = GetHookItem(bar.StartHook);
-                endHook = GetHookItem(bar.EndHook);
+                barItem = GetRebarShapeByDir(ResolveBarSize(bar.Diameter, bar.Steel), bar.Steel, out material);
+                startHook = SetStayPadType(bar.StartHook);
+                endHook = SetStayPadType(bar.EndHook);
 
                 bar.RecordIndex = FindOrAddRecord(ref parameters, ref dbBars,
                                                    false, barItem, material, startHook, endHook);
@@ -49,9 +55,9 @@ namespace BeamDetailing
             {
                 RebarPlacement stirrup = item;
 
-                barItem = GetBarItem(ResolveBarSize(stirrup.Diameter, stirrup.Steel), stirrup.Steel, out material);
-                startHook = GetHookItem(stirrup.StartHook);
-                endHook = GetHookItem(stirrup.EndHook);
+                barItem = GetRebarShapeByDir(ResolveBarSize(stirrup.Diameter, stirrup.Steel), stirrup.Steel, out material);
+                startHook = SetStayPadType(stirrup.StartHook);
+                endHook = SetStayPadType(stirrup.EndHook);
 
                 stirrup.RecordIndex = FindOrAddRecord(ref parameters, ref dbBars,
                                                     true, barItem, material, startHook, endHook);
@@ -398,8 +404,8 @@ namespace BeamDetailing
 
                     builder.ApplyStirrupHooks(stirrup, startHookFamily, endHookFamily);
                     // The last argument is true in every mode except Default2.
-                    builder.BuildStirrup(stirrup, barFamily, startHookFamily, endHookFamily, previousStirrupName, !(extension.GetBeamData().Settings.Mode == DesignMode.Default2));
-                    beamData.LoadCases.GetStirrups().Add(stirrup);
+                    builder.BuildStirrup(stirrup, barFamily, startHookFamily, endHookFamily, previousStirrupName, !(extension.GetBeamData().Concrete.LayoutKind == DesignMode.Default2));
+                    beamData.LoadCases.GetRecords().Add(stirrup);
                     previousStirrupName = stirrup.Name;
                 }
             }
@@ -420,7 +426,7 @@ namespace BeamDetailing
 
                     builder.ApplyStirrupHooks(link, startHookFamily, endHookFamily);
                     builder.BuildLink(link, barFamily, startHookFamily, endHookFamily, previousLinkName);
-                    beamData.LoadCases.GetLinks().Add(link);
+                    beamData.LoadCases.GetExtraRecords().Add(link);
                     previousLinkName = link.Name;
                 }
             }
@@ -450,7 +456,7 @@ namespace BeamDetailing
                         layerBars.Add(shape);
                         previousBarName = shape.Name;
                     }
-                    beamData.LoadCases.GetBottomLayers().Add(layerBars);
+                    beamData.LoadCases.GetGroups().Add(layerBars);
                 }
             }
 
@@ -477,7 +483,7 @@ namespace BeamDetailing
                         layerBars.Add(shape);
                         previousBarName = shape.Name;
                     }
-                    beamData.LoadCases.GetTopLayers().Add(layerBars);
+                    beamData.LoadCases.GetSecondaryGroups().Add(layerBars);
                 }
             }
             if (reinforcement.SideLayers != null)
@@ -504,7 +510,7 @@ namespace BeamDetailing
                         layerBars.Add(shape);
                         previousBarName = shape.Name;
                     }
-                    beamData.LoadCases.GetSideLayers().Add(layerBars);
+                    beamData.LoadCases.GetRows().Add(layerBars);
                 }
             }
 
@@ -530,7 +536,7 @@ namespace BeamDetailing
                         layerBars.Add(shape);
                         previousBarName = shape.Name;
                     }
-                    beamData.LoadCases.GetSupportLayers().Add(layerBars);
+                    beamData.LoadCases.GetColumns().Add(layerBars);
                 }
             }
 
@@ -550,7 +556,7 @@ namespace BeamDetailing
                     }
                     builder.ApplyBarHooks(shape, startHookFamily, endHookFamily);
                     builder.BuildBar(shape, barFamily, startHookFamily, endHookFamily, previousLooseName);
-                    beamData.LoadCases.GetLooseBars().Add(shape);
+                    beamData.LoadCases.GetSingles().Add(shape);
                     previousLooseName = shape.Name;
                 }
             }
@@ -574,7 +580,7 @@ namespace BeamDetailing
                             }
                             segments.Add(segmentItem);
                         }
-                        beamData.LoadCases.GetContours().Add(segments);
+                        beamData.LoadCases.GetGrids().Add(segments);
                     }
                 }
             }
@@ -595,7 +601,7 @@ namespace BeamDetailing
                             }
                             outerSegments.Add(segmentItem);
                         }
-                        beamData.LoadCases.GetOuterContours().Add(outerSegments);
+                        beamData.LoadCases.GetExtraGrids().Add(outerSegments);
                     }
                 }
             }

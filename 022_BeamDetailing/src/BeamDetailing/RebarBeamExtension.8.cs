@@ -1,28 +1,28 @@
 namespace BeamDetailing
 {
-    using ar;
+    using DesignModes;
     using BarLists;
     using BeamDesign;
     using BeamReinforcement;
-    using cflgANASj3RaLD0PGIJ;
-    using crnrCWVW9xnF9iSe12N;
+    using DetailModels;
+    using PlacementModels;
     using ExportItems;
     using ExportModels;
     using ExtensionCommands;
-    using g;
-    using Hr6qgUisT4ZU0cDkE3X;
-    using j;
-    using Llf2nPiAyIfAQWc1DUh;
-    using lphrHRVuSGxF25rmu2c;
+    using CurvedShapes;
+    using RebarHooks;
+    using RebarMaterials;
+    using BarItems;
+    using HookModels;
     using ProgramSources;
     using REX.Common;
     using REX.ContentGenerator.Converters;
     using REX.ContentGenerator.Families;
     using System;
     using System.Collections.Generic;
-    using VT58JUVsLhiW5Fqc27u;
+    using RebarFamilies;
 
-    internal partial class RebarBeamExtension : REXExtensionObject, IExtensionCommand
+    internal partial class RebarBeamExtension : REXExtensionObject, ExtensionCommands.IRebarExtension
     {
         /// <summary>
         /// Converts the bars of the given reinforcement object to REX rebar families.
@@ -83,7 +83,7 @@ namespace BeamDetailing
                         // index must be valid for REXReinfBeamLayout.xJZV3yy27. barShape is
                         // assigned in every group but never read afterwards in this method.
                         barType = REXReinfBeamLayout.xJZV3yy27[DMI.mjGxX9gfX].rNLmb31dE as BarItem;
-                        standard = REXDocumentData.Vjps5psyp.agv;
+                        standard = REXDocumentData.Concrete.agv;
                         barShape = REXReinfBeamLayout.xJZV3yy27[DMI.mjGxX9gfX].Cl6MNZXno as HookItem;
 
                         // search for the REX family / type with the given bar properties
@@ -108,11 +108,11 @@ namespace BeamDetailing
                     // Only this group passes a flag, which is true whenever the design mode is
                     // anything other than DesignMode.Default2. The second group uses UoYhPEtV5
                     // with no such flag.
-                    tsk.oieiDr9xW(MyBarIn, family, hookStart, hookEnd, FSUP, (rexExtension.GetBeamData().Vjps5psyp.rcUMBF9tL != DesignMode.Default2));
+                    tsk.oieiDr9xW(MyBarIn, family, hookStart, hookEnd, FSUP, (rexExtension.GetBeamData().Concrete.LayoutKind != DesignMode.Default2));
                     // Bars are recorded in the design data only after the builder has processed
                     // them. The recorded object therefore carries the identifier (Cl6MNZXno) that
                     // the builder assigned.
-                    REXDocumentData.LoadCases.di3IaWYCS().Add(MyBarIn);
+                    REXDocumentData.LoadCases.GetRecords().Add(MyBarIn);
                     FSUP = MyBarIn.Cl6MNZXno;
                 }
             }
@@ -132,7 +132,7 @@ namespace BeamDetailing
                         // the same array used for the first group, but takes its steel from
                         // Z9dFAH1pp instead of agv.
                         barType = REXReinfBeamLayout.xJZV3yy27[DMI.mjGxX9gfX].rNLmb31dE as BarItem;
-                        standard = REXDocumentData.Vjps5psyp.Z9dFAH1pp;
+                        standard = REXDocumentData.Concrete.Z9dFAH1pp;
                         barShape = REXReinfBeamLayout.xJZV3yy27[DMI.mjGxX9gfX].Cl6MNZXno as HookItem;
 
                         // search for the REX family / type with the given bar properties
@@ -148,7 +148,7 @@ namespace BeamDetailing
                     tsk.QDMWQDanu(MyBarIn, hookStart, hookEnd);
 
                     tsk.UoYhPEtV5(MyBarIn, family, hookStart, hookEnd, FSUN);
-                    REXDocumentData.LoadCases.FFptoGeBO().Add(MyBarIn);
+                    REXDocumentData.LoadCases.GetExtraRecords().Add(MyBarIn);
                     FSUN = MyBarIn.Cl6MNZXno;
                 }
             }
@@ -196,7 +196,7 @@ namespace BeamDetailing
 
                     // Rows are added even when the inner count is zero, which records an empty
                     // list for that row.
-                    REXDocumentData.LoadCases.F8n8FwTg5().Add(barLayer);
+                    REXDocumentData.LoadCases.GetGroups().Add(barLayer);
                 }
             }
 
@@ -236,7 +236,7 @@ namespace BeamDetailing
                         ID = MyBarIn.Cl6MNZXno;
                     }
 
-                    REXDocumentData.LoadCases.UjWyWwCQJ().Add(barLayer);
+                    REXDocumentData.LoadCases.GetSecondaryGroups().Add(barLayer);
                 }
             }
 
@@ -260,7 +260,7 @@ namespace BeamDetailing
                             // The span lookup fills all three out values, but barType and barShape
                             // are overwritten on the next lines. Only standard is kept from it.
                             // The boolean is true here and false for the SpanData rows below.
-                            REXDocumentData.AuxSpanData.Vjps5psyp(i, true, out barType, out standard, out barShape);
+                            REXDocumentData.AuxSpanData.GetDesignGeometryReinfData(i, true, out barType, out standard, out barShape);
 
                             barType = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].rNLmb31dE as BarItem;
                             barShape = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].Cl6MNZXno as HookItem;
@@ -282,7 +282,7 @@ namespace BeamDetailing
                         ID = MyBarIn.Cl6MNZXno;
                     }
 
-                    REXDocumentData.LoadCases.HnnH5kMdH().Add(barLayer);
+                    REXDocumentData.LoadCases.GetRows().Add(barLayer);
                 }
             }
 
@@ -301,7 +301,7 @@ namespace BeamDetailing
 
                         if (j == 0)
                         {
-                            REXDocumentData.SpanData.Vjps5psyp(i, false, out barType, out standard, out barShape);
+                            REXDocumentData.SpanData.GetDesignGeometryReinfData(i, false, out barType, out standard, out barShape);
 
                             barType = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].rNLmb31dE as BarItem;
                             barShape = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].Cl6MNZXno as HookItem;
@@ -323,7 +323,7 @@ namespace BeamDetailing
                         ID = MyBarIn.Cl6MNZXno;
                     }
 
-                    REXDocumentData.LoadCases.oHWYW8Iuo().Add(barLayer);
+                    REXDocumentData.LoadCases.GetColumns().Add(barLayer);
                 }
             }
 
@@ -341,7 +341,7 @@ namespace BeamDetailing
                     if (j == 0)
                     {
                         barType = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].rNLmb31dE as BarItem;
-                        standard = REXDocumentData.Vjps5psyp.qpf6Y12Tg;
+                        standard = REXDocumentData.Concrete.qpf6Y12Tg;
                         barShape = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].Cl6MNZXno as HookItem;
 
                         // search for the REX family / type with the given bar properties
@@ -357,7 +357,7 @@ namespace BeamDetailing
                     tsk.EjqDPSdW5(MyBarIn, hookStart, hookEnd);
 
                     tsk.Cl6MNZXno(MyBarIn, family, hookStart, hookEnd, ID);
-                    REXDocumentData.LoadCases.gcWuvp7yU().Add(MyBarIn);
+                    REXDocumentData.LoadCases.GetSingles().Add(MyBarIn);
                     ID = MyBarIn.Cl6MNZXno;
                 }
             }
@@ -385,7 +385,7 @@ namespace BeamDetailing
                             rebarLayer.Add(Rebar);
                         }
 
-                        REXDocumentData.LoadCases.pCCx9cPiE().Add(rebarLayer);
+                        REXDocumentData.LoadCases.GetGrids().Add(rebarLayer);
                     }
                 }
             }
@@ -410,7 +410,7 @@ namespace BeamDetailing
                             rebarLayer.Add(Rebar);
                         }
 
-                        REXDocumentData.LoadCases.ykcPgC1KY().Add(rebarLayer);
+                        REXDocumentData.LoadCases.GetExtraGrids().Add(rebarLayer);
                     }
                 }
             }
@@ -470,11 +470,11 @@ namespace BeamDetailing
             {
                 // Unlike the first method, the family is resolved for every bar, not once per
                 // group, because each bar can map to a different preset type.
-                if ((sstirrup.FFptoGeBO() != null) && (sstirrup.FFptoGeBO().Count > 0))
+                if ((sstirrup.GetLoads() != null) && (sstirrup.GetLoads().Count > 0))
                 {
-                    for (int i = 0; i < sstirrup.FFptoGeBO().Count; i++)
+                    for (int i = 0; i < sstirrup.GetLoads().Count; i++)
                     {
-                        CurvedRebarShape barIn = sstirrup.FFptoGeBO()[i];
+                        CurvedRebarShape barIn = sstirrup.GetLoads()[i];
                         BarHookData MyBarIn = barIn.xdQAH0pTv();
 
                         // get portfolio type
@@ -484,7 +484,7 @@ namespace BeamDetailing
                         // are used below.
                         if (REXDocumentData.GetLocked())
                         {
-                            barType1 = l3PAIeCTJj(
+                            barType1 = GetRebarShapeByDir(
                                 DkpABa7aHP(MyBarIn.C0ZNNIVp3, MyBarIn.mxwHl4KSY),
                                 MyBarIn.mxwHl4KSY,
                                 out standard);
@@ -541,7 +541,7 @@ namespace BeamDetailing
                         barType1 = null;
                         if (REXDocumentData.GetLocked())
                         {
-                            barType1 = l3PAIeCTJj(
+                            barType1 = GetRebarShapeByDir(
                                 DkpABa7aHP(MyBarIn.xEx8nlQ3u, MyBarIn.gsUE9OLJM),
                                 MyBarIn.gsUE9OLJM,
                                 out standard);

@@ -7,9 +7,9 @@ namespace BeamDetailing
     using Autodesk.Revit.DB.Structure;
     using Autodesk.Revit.UI;
     using Autodesk.Revit.UI.Selection;
-    using Hr6qgUisT4ZU0cDkE3X;
-    using HkOaqPim8jmT3caNK9r;
-    using Llf2nPiAyIfAQWc1DUh;
+    using RebarHooks;
+    using NamedItems;
+    using BarItems;
     using ExtensionCommands;
     using BarLists;
     using Rcad.Common;
@@ -18,13 +18,13 @@ namespace BeamDetailing
     using REX.Common.Revit.Geometry;
     using REX.ContentGenerator.Converters;
     using REX.ContentGenerator.Geometry;
-    using lphrHRVuSGxF25rmu2c;
+    using HookModels;
     using ReinforcementSources;
-    using g;
+    using CurvedShapes;
     using HostSets;
-    using ypse8tVX02erRgFrCIm;
-    using crnrCWVW9xnF9iSe12N;
-    using cflgANASj3RaLD0PGIJ;
+    using BarGroups;
+    using PlacementModels;
+    using DetailModels;
     using REX.Common.Revit;
     using ExportItems;
     using BeamDesign;
@@ -48,7 +48,7 @@ namespace BeamDetailing
             // With no bars to read, anchorage data is switched off and false is returned, so
             // callers see the empty case as "nothing exported" and not as an empty but enabled
             // set.
-            if (O46VifuBTg.Count == 0)
+            if (transverseRebars.Count == 0)
             {
                 data.SetEnabled(false);
                 return false;
@@ -86,9 +86,9 @@ namespace BeamDetailing
                 converter = new RVTFamilyConverter(CommandData, true);
             }
 
-            for (int indRebar = 0; indRebar < O46VifuBTg.Count; indRebar++)
+            for (int indRebar = 0; indRebar < transverseRebars.Count; indRebar++)
             {
-                var revitBar = O46VifuBTg[indRebar];
+                var revitBar = transverseRebars[indRebar];
                 double geomLength;
                 REXxyz rebarPathNormal;
                 int cntBars;
@@ -343,7 +343,7 @@ namespace BeamDetailing
                     // rather than the elements list.
                     var stirrup = new CurvedRebarShape(crnr);
                     stirrup.transformBar(rebarTransform);
-                    data.FFptoGeBO().Add(stirrup);
+                    data.GetLoads().Add(stirrup);
                     BarGroup body = new BarGroup();
                     // Only sets of more than one bar get a group. Single bars add an empty entry
                     // so the supports list stays aligned with FFptoGeBO.
@@ -764,8 +764,8 @@ namespace BeamDetailing
         /// <param name="dirEnd">направление для конца стержня.</param>
         /// <param name="xbegin">начало вдоль х.</param>
         /// <param name="xend">конец вдоль х.</param>
-        private void ComputeBendDirections(double[] path, double[] dirBegin, double[] dirEnd, ref Ws1OgqqArUMpQBZoB3p.EndCondition xbegin,
-                                     ref Ws1OgqqArUMpQBZoB3p.EndCondition xend)
+        private void ComputeBendDirections(double[] path, double[] dirBegin, double[] dirEnd, ref EndConditions.EndCondition xbegin,
+                                     ref EndConditions.EndCondition xend)
         {
              // начало и конец 
             int indPoint1 = 0;
@@ -852,13 +852,13 @@ namespace BeamDetailing
             // result matches the contour's direction of travel.
             if (normal[2] < 0)
             {
-                xbegin = (eqlxbegin == 1) ? Ws1OgqqArUMpQBZoB3p.EndCondition.End : Ws1OgqqArUMpQBZoB3p.EndCondition.Start;
-                xend = (eqlxend == 1) ? Ws1OgqqArUMpQBZoB3p.EndCondition.Start : Ws1OgqqArUMpQBZoB3p.EndCondition.End;
+                xbegin = (eqlxbegin == 1) ? EndConditions.EndCondition.End : EndConditions.EndCondition.Start;
+                xend = (eqlxend == 1) ? EndConditions.EndCondition.Start : EndConditions.EndCondition.End;
             }
             else
             {
-                xbegin = (eqlxbegin == 1) ? Ws1OgqqArUMpQBZoB3p.EndCondition.Start : Ws1OgqqArUMpQBZoB3p.EndCondition.End;
-                xend = (eqlxend == 1) ? Ws1OgqqArUMpQBZoB3p.EndCondition.End : Ws1OgqqArUMpQBZoB3p.EndCondition.Start;
+                xbegin = (eqlxbegin == 1) ? EndConditions.EndCondition.Start : EndConditions.EndCondition.End;
+                xend = (eqlxend == 1) ? EndConditions.EndCondition.End : EndConditions.EndCondition.Start;
             }
         }
 
@@ -870,8 +870,8 @@ namespace BeamDetailing
         /// <param name="dirEnd">направление для конца стержня.</param>
         /// <param name="xbegin">начало вдоль х.</param>
         /// <param name="xend">конец вдоль х.</param>
-        private void ComputeEndConditions(double[] path, double[] dirBegin, double[] dirEnd, ref Ws1OgqqArUMpQBZoB3p.EndCondition xbegin,
-                                     ref Ws1OgqqArUMpQBZoB3p.EndCondition xend)
+        private void ComputeEndConditions(double[] path, double[] dirBegin, double[] dirEnd, ref EndConditions.EndCondition xbegin,
+                                     ref EndConditions.EndCondition xend)
         {
             // начальная и конечна точки
             int startPoint = 0;
@@ -902,8 +902,8 @@ namespace BeamDetailing
             {
                 if (dirEnd[2] > 0)
                 {
-                    xbegin = Ws1OgqqArUMpQBZoB3p.EndCondition.End;
-                    xend = Ws1OgqqArUMpQBZoB3p.EndCondition.Start;
+                    xbegin = EndConditions.EndCondition.End;
+                    xend = EndConditions.EndCondition.Start;
                     return;
                 }
             }
@@ -911,14 +911,14 @@ namespace BeamDetailing
             {
                 if (dirEnd[2] < 0)
                 {
-                    xbegin = Ws1OgqqArUMpQBZoB3p.EndCondition.End;
-                    xend = Ws1OgqqArUMpQBZoB3p.EndCondition.Start;
+                    xbegin = EndConditions.EndCondition.End;
+                    xend = EndConditions.EndCondition.Start;
                     return;
                 }
             }
 
-            xbegin = Ws1OgqqArUMpQBZoB3p.EndCondition.Start;
-            xend = Ws1OgqqArUMpQBZoB3p.EndCondition.End;
+            xbegin = EndConditions.EndCondition.Start;
+            xend = EndConditions.EndCondition.End;
         }
         #endregion Methods
     }

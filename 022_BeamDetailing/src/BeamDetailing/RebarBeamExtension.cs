@@ -18,7 +18,7 @@ namespace BeamDetailing
     /// <summary>
     /// Class operating reinforcement of host objects. Find in database or create reinforcement elements.
     /// </summary>
-    partial class RebarBeamExtension : REXExtensionObject, ExtensionCommands.IExtensionCommand
+    partial class RebarBeamExtension : REXExtensionObject, ExtensionCommands.IRebarExtension
     {
         #region Definice konstant pro porovnání reálných čísel
         /// <summary>
@@ -95,7 +95,7 @@ namespace BeamDetailing
         private List<int> SelectedRebarIds;
         private IList<Element> RebarElements;
 
-        private BeamModels.RCBeam currentBeam;
+        private bbm.RCBeam currentBeam;
 
         #endregion
 
@@ -166,7 +166,7 @@ namespace BeamDetailing
             ProcessedRebars.Clear();
             ElementsToProcess.Clear();
 
-            if (extension.GetBeamData().SourceProgram == REX.DReinfBeam.eSourceProgram.none)
+            if (extension.GetBeamData().SourceProgram == REX.DReinfBeam.eSourceProgram.NotSet)
             {
                 extension.GetBeamData().SourceProgram = REX.DReinfBeam.eSourceProgram.RST;
             }
@@ -307,9 +307,9 @@ namespace BeamDetailing
                         {
                             ((SourceAdapters.IOperationGuard)BarLookup).Reset();
                         }
-                        else if (extension.GetBeamData().BarDatabaseName.Length > 0)
+                        else if (extension.GetBeamData().DesignNote.Length > 0)
                         {
-                            BarLookup.Initialize(extension.GetBeamData().BarDatabaseName);
+                            BarLookup.Initialize(extension.GetBeamData().DesignNote);
                             BarLookup.Reset(false);
                         }
 
@@ -317,7 +317,7 @@ namespace BeamDetailing
                         // analysis programs, since native data is handled elsewhere.
                         if (extension.GetBeamData().SourceProgram == REX.DReinfBeam.eSourceProgram.RSA || extension.GetBeamData().SourceProgram == REX.DReinfBeam.eSourceProgram.SOLRADEX)
                         {
-                            if (extension.GetBeamData().ArbitraryReinforcement.IsEnabled())
+                            if (extension.GetBeamData().Anchorage.IsEnabled())
                             {
                                 extension.SetArbitraryEnabled(true);
                             }
@@ -398,15 +398,15 @@ namespace BeamDetailing
 
                 // Bar family ids are only gathered when arbitrary reinforcement or bottom
                 // additional bars exist, since only those bars need explicit types.
-                if (extension.GetBeamData().ArbitraryReinforcement.IsEnabled() || (extension.GetBeamData().AdditionalBars.IsEnabled() && extension.GetBeamData().AdditionalBars.GetBottomBars().Count > 0))
+                if (extension.GetBeamData().Anchorage.IsEnabled() || (extension.GetBeamData().LoadCases.GetEnabled() && extension.GetBeamData().LoadCases.GetGroups().Count > 0))
                 {
                     ReinfSettings.RstBarRebarBarFamilyId = CollectBarTypeIds(ReinfSettings.BarFuncDesc);
                     ReinfSettings.RstStirRebarBarFamilyId = CollectBarTypeIds2(ReinfSettings.StirFuncDesc);
                 }
 
-                ReinfSettings.BarDbName = extension.GetBeamData().BarDatabaseName;
-                ReinfSettings.ShapeDbName = extension.GetBeamData().ShapeDatabaseName;
-                ReinfSettings.ReinfCode = extension.GetBeamData().ReinforcementCode;
+                ReinfSettings.BarDbName = extension.GetBeamData().DesignNote;
+                ReinfSettings.ShapeDbName = extension.GetBeamData().SourceName;
+                ReinfSettings.ReinfCode = extension.GetBeamData().Remarks;
                 ReinfSettings.CultureInfoName = regionalSettingsName;
                 
 
@@ -435,7 +435,7 @@ namespace BeamDetailing
             {
                 if (extension.GetBeamData().IsBarDatabaseSet())
                 {
-                    BarLookup.Initialize(extension.GetBeamData().BarDatabaseName);
+                    BarLookup.Initialize(extension.GetBeamData().DesignNote);
                     BarLookup.Reset(false);
                 }
 
@@ -464,18 +464,18 @@ namespace BeamDetailing
                 if (extension.GetBeamData().SourceProgram != REX.DReinfBeam.eSourceProgram.RST)
                 {
                     IsSourceImported = true;
-                    if (extension.GetBeamData().ArbitraryReinforcement.IsEnabled())
+                    if (extension.GetBeamData().Anchorage.IsEnabled())
                     {
-                        extension.GetBeamData().ArbitraryLayout.Items.Clear();
-                        extension.GetBeamData().AddArbitraryBarTypes(REX.DReinfBeam.Resources.Strings.Texts.StandardBar(), REX.DReinfBeam.Resources.Strings.Texts.StirrupTie());
+                        extension.GetBeamData().Calculations.Entries.Clear();
+                        extension.GetBeamData().BuildResults(REX.DReinfBeam.Resources.Strings.Texts.StandardBar(), REX.DReinfBeam.Resources.Strings.Texts.StirrupTie());
                         extension.SetArbitraryEnabled(true);
                         extension.ToggleArbitraryLayout(extension.IsArbitraryEnabled());
                     }
                     // Additional bars are switched off when neither top nor bottom lists contain
                     // bars, and the flag records that this was done automatically.
-                    if (extension.GetBeamData().AdditionalBars.GetTopBars().Count == 0 && extension.GetBeamData().AdditionalBars.GetBottomBars().Count == 0)
+                    if (extension.GetBeamData().LoadCases.GetSecondaryGroups().Count == 0 && extension.GetBeamData().LoadCases.GetGroups().Count == 0)
                     {
-                        extension.GetBeamData().AdditionalBars.SetEnabled(false);
+                        extension.GetBeamData().LoadCases.SetEnabled(false);
                         extension.GetBeamData().AdditionalBarsDisabled = true;
                     }
                     HasLoadedData = true;

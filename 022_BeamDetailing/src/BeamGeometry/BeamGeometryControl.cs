@@ -3,12 +3,14 @@ using System.Windows.Forms;
 using static REX.DReinfBeam.Resources.Strings.Texts;
 using Autodesk.REX.Common;
 using Autodesk.REX.Controls;
+using CREXEditbox = Autodesk.REX.Controls.CREXEditbox;
 using REX.Geometry;
 using REX.API;
 using BeamReinforcement;
 using BeamDesign;
 using BeamParameters;
 using ExtensionSupport;
+using ExtensionLaunching;
 
 namespace BeamGeometry
 {
@@ -25,7 +27,7 @@ namespace BeamGeometry
 		public void ShowPanel()
 		{
 			BeamReinforcementExtension extension = (BeamReinforcementExtension)ThisExtension;
-			ExtensionLauncher.RegisterControl(extension, this);
+			ExtensionLauncher.ApplyLabels(extension, this);
 		}
 
 		public void LoadBeamData()
@@ -132,10 +134,10 @@ namespace BeamGeometry
 			if (ThisApplication.Context2.Product.Type == REXInterfaceType.Structure)
 			{
 				// Whole floors
-				beamData.CrossSection.WholeFloors = new bool[3 * beamData.SpanGeometry.GeomNumberSpan];
-				for (int ii = 0; ii < beamData.CrossSection.WholeFloors.Length; ii++)
+				beamData.CrossSection.SpanFlags = new bool[3 * beamData.SpanGeometry.GeomNumberSpan];
+				for (int ii = 0; ii < beamData.CrossSection.SpanFlags.Length; ii++)
 				{
-					beamData.CrossSection.WholeFloors[ii] = true;
+					beamData.CrossSection.SpanFlags[ii] = true;
 				}
 			}
 		}

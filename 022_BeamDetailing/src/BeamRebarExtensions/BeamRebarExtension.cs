@@ -8,16 +8,14 @@ using Autodesk.Revit.DB;
 using Autodesk.Revit.ApplicationServices;
 using Autodesk.Revit;
 using Autodesk.Revit.DB.Structure;
-using Eq3kqgVvVYqRtX16P3P;
-using lp73YBqsdrFU1tEKEmZ;
-using Llf2nPiAyIfAQWc1DUh;
-using hFrar5iuB8XYIepM8N5;
+using BarItems;
+using BarTypes;
 using REX.Reinforcement;
-using HkOaqPim8jmT3caNK9r;
+using NamedItems;
 using REX.DReinfBeam.Resources.Strings;
 using REX.Reinforcement.ReinfAreas;
 using REX.Reinforcement.ReinfAreas.CalculationPoints;
-using Zl15KTiitN7BUh2CYwq;
+using CoverTypes;
 using REX.API.Reinforcement.Beam;
 using BeamDetailing;
 using BeamReinforcement;
@@ -30,7 +28,7 @@ namespace BeamRebarExtensions
     /// starts generation. rebarCounter and stepCounter drive the progress bar, with one step per
     /// analytical beam.
     /// </summary>
-    class BeamRebarExtension : BeamDetailing.RebarBeamExtension, VkBxXHJrIUrOT0Yne7f.AutomationEngine
+    class BeamRebarExtension : BeamDetailing.RebarBeamExtension, REX.API.Common.AutomationEngine
     {
         int rebarCounter;
         int stepCounter;
@@ -251,8 +249,8 @@ namespace BeamRebarExtensions
                 REX.DReinfBeam.DataGeometry DataGeom = data as REX.DReinfBeam.DataGeometry;
                 // The offsets are copied into the loaded geometry so that, as in Compare, a
                 // difference in offsets alone never rejects a template.
-                ext.GetBeamData().Geometry.Xoffset = DataGeom.Xoffset;
-                ext.GetBeamData().Geometry.Yoffset = DataGeom.Yoffset;
+                ext.GetBeamData().SpanGeometry.Xoffset = DataGeom.Xoffset;
+                ext.GetBeamData().SpanGeometry.Yoffset = DataGeom.Yoffset;
                 if (ext.GetBeamData().Geometry != DataGeom)
                         return false;
                 return true;
@@ -279,7 +277,7 @@ namespace BeamRebarExtensions
             BeamReinforcementExtension ext = (BeamReinforcementExtension)ThisExtension;
 
             // An undefined source program defaults to RST.
-            if(ext.GetBeamData().SourceProgram == REX.DReinfBeam.eSourceProgram.Undefined)
+            if(ext.GetBeamData().SourceProgram == REX.DReinfBeam.eSourceProgram.NotSet)
                     ext.GetBeamData().SourceProgram = REX.DReinfBeam.eSourceProgram.RST;
 
             if (ext.GetExtraObjects().Count != 0)
@@ -296,26 +294,26 @@ namespace BeamRebarExtensions
                 // The section is always set up as rectangular. Only width, height, length and slab
                 // height are taken over.
                 ext.GetGeometry().Type = REX.API.Reinforcement.Beam.SectionType.Rectangular;
-                ext.GetGeometry().WidthBeam  = ext.GetBeamData().Geometry.GeomBBeam;
-                ext.GetGeometry().HeightBeam = ext.GetBeamData().Geometry.GeomHBeam;
-                ext.GetGeometry().LengthBeam = ext.GetBeamData().Geometry.GeomLength;
-                ext.GetGeometry().HeightSlab = ext.GetBeamData().Geometry.GeomH1;
+                ext.GetGeometry().WidthBeam  = ext.GetBeamData().SpanGeometry.GeomBBeam;
+                ext.GetGeometry().HeightBeam = ext.GetBeamData().SpanGeometry.GeomHBeam;
+                ext.GetGeometry().LengthBeam = ext.GetBeamData().SpanGeometry.GeomLength;
+                ext.GetGeometry().HeightSlab = ext.GetBeamData().SpanGeometry.GeomH1;
                 // Prevzani vsech nastavitelnych dat
                 //Pole
-                for (int i = 0; i < ext.GetBeamData().Geometry.GeomNumberSpan; i++)
+                for (int i = 0; i < ext.GetBeamData().SpanGeometry.GeomNumberSpan; i++)
                 {
                     // Supports are added below as a separate list. As the loops further down use
                     // it, a beam of n spans has n+1 supports, indexed 0..n.
-                    ext.GetGeometry().AddSpan(ext.GetBeamData().Geometry.GeomSpan[i]);
+                    ext.GetGeometry().AddSpan(ext.GetBeamData().SpanGeometry.GeomSpan[i]);
                 }
                 //Podpora
-                for (int i = 0; i < ext.GetBeamData().Geometry.GeomNumberSupp; i++)
+                for (int i = 0; i < ext.GetBeamData().SpanGeometry.GeomNumberSupp; i++)
                 {
                     REX.API.Reinforcement.Beam.Support support = new REX.API.Reinforcement.Beam.Support();
                     
                     // The DOWN_SEPERATE bit decides between a span end and a continuous support.
                     // If Place stays Undefined below, the type is overwritten with End.
-                    if( (ext.GetBeamData().Geometry.GeomSuppConnect[i] & REX.DReinfBeam.TypeSupportConnect.DOWN_SEPERATE ) != 0)
+                    if( (ext.GetBeamData().SpanGeometry.GeomSuppConnect[i] & REX.DReinfBeam.TypeSupportConnect.DOWN_SEPERATE ) != 0)
                         support.Type = REX.API.Reinforcement.Beam.SupportType.SpanEnd;
                     else
                         support.Type = REX.API.Reinforcement.Beam.SupportType.ContinuousSpan;
@@ -323,161 +321,161 @@ namespace BeamRebarExtensions
                     // The same stored value is reinterpreted as SupportConnectFlags. Either
                     // upper-side flag places the support on the right side. Otherwise Place keeps
                     // its default, which the next check treats as Undefined.
-                    tPKDE1qHLXUdk503G92.SupportConnectFlags place = (tPKDE1qHLXUdk503G92.SupportConnectFlags)ext.GetBeamData().Geometry.GeomSuppConnect[i];
-                    if (  ( place & tPKDE1qHLXUdk503G92.SupportConnectFlags.UpLeftExist ) != 0 || (place & tPKDE1qHLXUdk503G92.SupportConnectFlags.UpRightExist) != 0)
+                    SupportTypes.SupportConnectFlags place = (SupportTypes.SupportConnectFlags)ext.GetBeamData().SpanGeometry.GeomSuppConnect[i];
+                    if (  ( place & SupportTypes.SupportConnectFlags.UpLeftExist ) != 0 || (place & SupportTypes.SupportConnectFlags.UpRightExist) != 0)
                         support.Place = SupportPlace.RightSide;
 
                     if (support.Place == SupportPlace.Undefined)
                         support.Type = SupportType.End;
-                    support.Width = ext.GetBeamData().Geometry.GeomSupp[i];
+                    support.Width = ext.GetBeamData().SpanGeometry.GeomSupp[i];
 
                     ext.GetGeometry().AddSupport(support);
                 }
                 // Pruty v poli + specialni vyztuz
-                ext.GetLongitudinalBars().BarBottom            = ToRebar(ext.GetBeamData().MainBars.BottomBar, ext.GetBeamData().MainBars.BottomMaterial);
-                ext.GetLongitudinalBars().BarTop               = ToRebar(ext.GetBeamData().MainBars.TopBar, ext.GetBeamData().MainBars.TopMaterial);
-                ext.GetLongitudinalBars().HookBottom           = ToHook(ext.GetBeamData().MainBars.BottomHook);
-                ext.GetLongitudinalBars().HookTop              = ToHook(ext.GetBeamData().MainBars.TopHook);
-                ext.GetLongitudinalBars().BendingLengthTopStartBar    = ext.GetBeamData().MainBars.BendingLengthTopStart;
-                ext.GetLongitudinalBars().BendingLengthTopEndBar      = ext.GetBeamData().MainBars.BendingLengthTopEnd;
-                ext.GetLongitudinalBars().NumberBarBottom      = ext.GetBeamData().MainBars.NumberBottom;
-                ext.GetLongitudinalBars().NumberBarTop         = ext.GetBeamData().MainBars.NumberTop;
-                ext.GetLongitudinalBars().BendingLengthBottomStartBar = ext.GetBeamData().MainBars.BendingLengthBottomStart;
-                ext.GetLongitudinalBars().BendingLengthBottomEndBar   = ext.GetBeamData().MainBars.BendingLengthBottomEnd;
-                ext.GetLongitudinalBars().DivideOverSupport           = ext.GetBeamData().MainBars.DivideOverSupport;
-                ext.GetLongitudinalBars().LengthSupport               = ext.GetBeamData().MainBars.LengthSupport;
+                ext.GetBarsMain().BarBottom            = ToRebar(ext.GetBeamData().Shear.BottomBarItem, ext.GetBeamData().Shear.BottomBarInfo);
+                ext.GetBarsMain().BarTop               = ToRebar(ext.GetBeamData().Shear.TopBarItem, ext.GetBeamData().Shear.TopBarInfo);
+                ext.GetBarsMain().HookBottom           = ToHook(ext.GetBeamData().Shear.StirrupSection);
+                ext.GetBarsMain().HookTop              = ToHook(ext.GetBeamData().Shear.TopSection);
+                ext.GetBarsMain().BendingLengthTopStartBar    = ext.GetBeamData().Shear.BottomStartOffset;
+                ext.GetBarsMain().BendingLengthTopEndBar      = ext.GetBeamData().Shear.BottomEndOffset;
+                ext.GetBarsMain().NumberBarBottom      = ext.GetBeamData().Shear.Order;
+                ext.GetBarsMain().NumberBarTop         = ext.GetBeamData().Shear.Index;
+                ext.GetBarsMain().BendingLengthBottomStartBar = ext.GetBeamData().Shear.TopStartOffset;
+                ext.GetBarsMain().BendingLengthBottomEndBar   = ext.GetBeamData().Shear.Depth;
+                ext.GetBarsMain().DivideOverSupport           = ext.GetBeamData().Shear.HasStirrups;
+                ext.GetBarsMain().LengthSupport               = ext.GetBeamData().Shear.SpacingOffset;
                 // Staticka vyztuz
-                ext.GetStirrups().BarStirrup           = ToRebar(ext.GetBeamData().Stirrups.StirrupBar, ext.GetBeamData().Stirrups.StirrupMaterial);
-                ext.GetStirrups().BarAdditionalLongitudinal = ToRebar(ext.GetBeamData().Stirrups.LongitudinalBar, ext.GetBeamData().Stirrups.LongitudinalMaterial);
-                ext.GetStirrups().BarAdditionalStirrup = ToRebar(ext.GetBeamData().Stirrups.AdditionalStirrupBar, ext.GetBeamData().Stirrups.AdditionalStirrupMaterial);
+                ext.GetStirrups().BarStirrup           = ToRebar(ext.GetBeamData().Concrete.SpanBarSet, ext.GetBeamData().Concrete.SpanStirrups);
+                ext.GetStirrups().BarAdditionalLongitudinal = ToRebar(ext.GetBeamData().Concrete.MiddleBarSet, ext.GetBeamData().Concrete.MiddleStirrups);
+                ext.GetStirrups().BarAdditionalStirrup = ToRebar(ext.GetBeamData().Concrete.EndBarSet, ext.GetBeamData().Concrete.EndStirrups);
                 // The stirrup hook comes from GetStirrupHook, not from a field. OnRun stores it
                 // back under two different names depending on the shape.
-                ext.GetStirrups().HookStirrup          = ToHook(ext.GetBeamData().Stirrups.GetStirrupHook());
-                ext.GetStirrups().HookAdditionalStirrup= ToHook(ext.GetBeamData().Stirrups.AdditionalStirrupHook);
-                ext.GetStirrups().Checked              = ext.GetBeamData().Stirrups.Checked;
-                ext.GetStirrups().Cover                = ToCover(ext.GetBeamData().Stirrups.Cover);
-                ext.GetStirrups().Space                = ext.GetBeamData().Stirrups.Space;
+                ext.GetStirrups().HookStirrup          = ToHook(ext.GetBeamData().Concrete.GetStirrupHook());
+                ext.GetStirrups().HookAdditionalStirrup= ToHook(ext.GetBeamData().Concrete.SideGroup);
+                ext.GetStirrups().Checked              = ext.GetBeamData().Concrete.IsLocked;
+                ext.GetStirrups().Cover                = ToCover(ext.GetBeamData().Concrete.LinkSet);
+                ext.GetStirrups().Space                = ext.GetBeamData().Concrete.EndSpacing;
                 // Shape mapping is not in order: Default3 maps to Special and Default2 maps to
                 // Free. OnRun uses the reverse mapping, and the two switches must stay in sync. A
                 // value not listed leaves TypeShape as it was.
-                switch (ext.GetBeamData().Stirrups.Shape)
+                switch (ext.GetBeamData().Concrete.LayoutKind)
                 {
-                    case ar.DesignMode.Default0: ext.GetStirrups().TypeShape = StirrupShape.First_Shape; break;
-                    case ar.DesignMode.Default1: ext.GetStirrups().TypeShape = StirrupShape.Second_Shape; break;
-                    case ar.DesignMode.Default3: ext.GetStirrups().TypeShape = StirrupShape.Special_Shape; break;
-                    case ar.DesignMode.Default2: ext.GetStirrups().TypeShape = StirrupShape.Free_Shape; break;
+                    case DesignModes.DesignMode.Default0: ext.GetStirrups().TypeShape = StirrupShape.First_Shape; break;
+                    case DesignModes.DesignMode.Default1: ext.GetStirrups().TypeShape = StirrupShape.Second_Shape; break;
+                    case DesignModes.DesignMode.Default3: ext.GetStirrups().TypeShape = StirrupShape.Special_Shape; break;
+                    case DesignModes.DesignMode.Default2: ext.GetStirrups().TypeShape = StirrupShape.Free_Shape; break;
                 }
-                ext.GetStirrupsDistribution().CheckedLeftSupport         = ext.GetBeamData().Distribution.CheckedLeftSupport;
-                ext.GetStirrupsDistribution().CheckedRightSupport        = ext.GetBeamData().Distribution.CheckedRightSupport;
-                ext.GetStirrupsDistribution().DistanceOnLeftEdgeSupport  = ext.GetBeamData().Distribution.DistanceOnLeftEdgeSupport;
-                ext.GetStirrupsDistribution().DistanceOnRightEdgeSupport = ext.GetBeamData().Distribution.DistanceOnRightEdgeSupport;
-                ext.GetStirrupsDistribution().DistanceToLeftEdgeSupport  = ext.GetBeamData().Distribution.DistanceToLeftEdgeSupport;
-                ext.GetStirrupsDistribution().DistanceToRightEdgeSupport = ext.GetBeamData().Distribution.DistanceToRightEdgeSupport;
+                ext.GetStirrupsDistribution().CheckedLeftSupport         = ext.GetBeamData().ResultSet.CheckedLeftSupport;
+                ext.GetStirrupsDistribution().CheckedRightSupport        = ext.GetBeamData().ResultSet.CheckedRightSupport;
+                ext.GetStirrupsDistribution().DistanceOnLeftEdgeSupport  = ext.GetBeamData().ResultSet.DistanceOnLeftEdgeSupport;
+                ext.GetStirrupsDistribution().DistanceOnRightEdgeSupport = ext.GetBeamData().ResultSet.DistanceOnRightEdgeSupport;
+                ext.GetStirrupsDistribution().DistanceToLeftEdgeSupport  = ext.GetBeamData().ResultSet.DistanceToLeftEdgeSupport;
+                ext.GetStirrupsDistribution().DistanceToRightEdgeSupport = ext.GetBeamData().ResultSet.DistanceToRightEdgeSupport;
 
-                ext.GetStirrupsDistribution().CheckedDifferentDistributionAdditionalStirrup = ext.GetBeamData().Stirrups.DifferentAdditionalDistribution;
-                ext.GetStirrupsDistribution().SpacingAdditionalStirrup = ext.GetBeamData().Stirrups.AdditionalSpacing;
+                ext.GetStirrupsDistribution().CheckedDifferentDistributionAdditionalStirrup = ext.GetBeamData().Concrete.HasSecondLayer;
+                ext.GetStirrupsDistribution().SpacingAdditionalStirrup = ext.GetBeamData().Concrete.LinkSpacing;
 
-                for (int i = 0; i < ext.GetBeamData().Geometry.GeomNumberSpan; i++)
+                for (int i = 0; i < ext.GetBeamData().SpanGeometry.GeomNumberSpan; i++)
                 {
                     REX.API.Reinforcement.Beam.DistributionParam param = new REX.API.Reinforcement.Beam.DistributionParam();
-                    param.DistanceFirstZone  = ext.GetBeamData().Distribution.GetDistanceFirstZone(i);
-                    param.DistanceSecondZone = ext.GetBeamData().Distribution.GetDistanceSecondZone(i);
-                    param.DistanceThirdZone  = ext.GetBeamData().Distribution.GetDistanceThirdZone(i);
-                    param.LengthFirstZone    = ext.GetBeamData().Distribution.GetLengthFirstZone(i);
-                    param.LengthSecondZone   = ext.GetBeamData().Distribution.GetLengthSecondZone(i);
-                    param.LengthThirdZone    = ext.GetBeamData().Distribution.GetLengthThirdZone(i);
-                    param.DistanceToLeftEdge = ext.GetBeamData().Distribution.GetDistanceToLeftEdge(i);
-                    param.DistanceToRightEdge = ext.GetBeamData().Distribution.GetDistanceToRightEdge(i);
-                    param.FreeDistribution   = ext.GetBeamData().Distribution.GetFreeDistribution(i);
+                    param.DistanceFirstZone  = ext.GetBeamData().ResultSet.GetDistanceFirstZone(i);
+                    param.DistanceSecondZone = ext.GetBeamData().ResultSet.GetDistanceSecondZone(i);
+                    param.DistanceThirdZone  = ext.GetBeamData().ResultSet.GetDistanceThirdZone(i);
+                    param.LengthFirstZone    = ext.GetBeamData().ResultSet.GetLengthFirstZone(i);
+                    param.LengthSecondZone   = ext.GetBeamData().ResultSet.GetLengthSecondZone(i);
+                    param.LengthThirdZone    = ext.GetBeamData().ResultSet.GetLengthThirdZone(i);
+                    param.DistanceToLeftEdge = ext.GetBeamData().ResultSet.GetDistanceToLeftEdge(i);
+                    param.DistanceToRightEdge = ext.GetBeamData().ResultSet.GetDistanceToRightEdge(i);
+                    param.FreeDistribution   = ext.GetBeamData().ResultSet.GetBarName(i);
                     // KindIndexes are rewritten here too, as 0 none, 1 free, 2 spacing and length,
                     // 3 free symmetric. This keeps them consistent with Kinds. FreeSymmetric is
                     // passed to the model as plain FreeDistribution.
-                    switch (ext.GetBeamData().Distribution.Kinds[i])
+                    switch (ext.GetBeamData().ResultSet.Kinds[i])
                     {
                         case BarLayout.BarKind.SpacingAndLength:
                             param.TypeDistance = REX.API.Reinforcement.Beam.DistributionType.SpacingAndLength;
-                            ext.GetBeamData().Distribution.KindIndexes[i] = 2;
+                            ext.GetBeamData().ResultSet.BarNumbers[i] = 2;
                             break;
                         case BarLayout.BarKind.Free:
                             param.TypeDistance = REX.API.Reinforcement.Beam.DistributionType.FreeDistribution;
-                            ext.GetBeamData().Distribution.KindIndexes[i] = 1;
+                            ext.GetBeamData().ResultSet.BarNumbers[i] = 1;
                             break;
                         case BarLayout.BarKind.FreeSymmetric:
                             param.TypeDistance = REX.API.Reinforcement.Beam.DistributionType.FreeDistribution;
-                            ext.GetBeamData().Distribution.KindIndexes[i] = 3;
+                            ext.GetBeamData().ResultSet.BarNumbers[i] = 3;
                             break;
                         default:
                             param.TypeDistance = REX.API.Reinforcement.Beam.DistributionType.Undefined;
-                            ext.GetBeamData().Distribution.KindIndexes[i] = 0;
+                            ext.GetBeamData().ResultSet.BarNumbers[i] = 0;
                             break;
                     }
                     // The free distribution is written back to the stored data right after it was
                     // read, with no change in between.
-                    ext.GetBeamData().Distribution.SetFreeDistribution(i, param.FreeDistribution);
+                    ext.GetBeamData().ResultSet.SetBarName(i, param.FreeDistribution);
                     ext.GetStirrupsDistribution().AddDistributionParam(i, param);
                 }
 
                 // Additional bars are attached to supports. Support 0 takes the Start data of span
                 // 0, and support i+1 takes the End data of span i. With 2 spans this gives
                 // supports 0, 1 and 2, and the Start data of later spans is never read here.
-                for (int i = 0; i < ext.GetBeamData().Geometry.GeomNumberSpan; i++)
+                for (int i = 0; i < ext.GetBeamData().SpanGeometry.GeomNumberSpan; i++)
                 {
                     REX.API.Reinforcement.Beam.ReinforcementParam param = new REX.API.Reinforcement.Beam.ReinforcementParam();
                     if( i == 0)
                     {
-                        param.Checked = ext.GetBeamData().AdditionalBarsSecond.StartChecked[i];
-                        param.Bar = ToRebar(ext.GetBeamData().AdditionalBarsSecond.StartBar[i], ext.GetBeamData().AdditionalBarsSecond.StartMaterial[i]);
-                        param.Hook = ToHook(ext.GetBeamData().AdditionalBarsSecond.StartHook[i]);
-                        param.LengthEdgeStart = ext.GetBeamData().AdditionalBarsSecond.StartLengthEdgeStart[i];
-                        param.LengthEdgeEnd = ext.GetBeamData().AdditionalBarsSecond.StartLengthEdgeEnd[i];
-                        param.NumberBar = ext.GetBeamData().AdditionalBarsSecond.StartNumberBar[i];
+                        param.Checked = ext.GetBeamData().AuxSpanData.SpanHasBars[i];
+                        param.Bar = ToRebar(ext.GetBeamData().AuxSpanData.SpanBarSets[i], ext.GetBeamData().AuxSpanData.SpanStirrupSets[i]);
+                        param.Hook = ToHook(ext.GetBeamData().AuxSpanData.SpanBarGroups[i]);
+                        param.LengthEdgeStart = ext.GetBeamData().AuxSpanData.SpanLeftCover[i];
+                        param.LengthEdgeEnd = ext.GetBeamData().AuxSpanData.SpanRightCover[i];
+                        param.NumberBar = ext.GetBeamData().AuxSpanData.SpanBarCounts[i];
 
                         ext.GetAdditionalBarsSecond().AddOnSupport(i, param);
                     }
                     param = new REX.API.Reinforcement.Beam.ReinforcementParam();
-                    param.Checked = ext.GetBeamData().AdditionalBarsSecond.EndChecked[i];
-                    param.Bar = ToRebar(ext.GetBeamData().AdditionalBarsSecond.EndBar[i], ext.GetBeamData().AdditionalBarsSecond.EndMaterial[i]);
-                    param.Hook = ToHook(ext.GetBeamData().AdditionalBarsSecond.EndHook[i]);
-                    param.LengthEdgeStart = ext.GetBeamData().AdditionalBarsSecond.EndLengthEdgeStart[i];
-                    param.LengthEdgeEnd = ext.GetBeamData().AdditionalBarsSecond.EndLengthEdgeEnd[i];
-                    param.NumberBar = ext.GetBeamData().AdditionalBarsSecond.EndNumberBar[i];
+                    param.Checked = ext.GetBeamData().AuxSpanData.BottomHasBars[i];
+                    param.Bar = ToRebar(ext.GetBeamData().AuxSpanData.BottomBarSets[i], ext.GetBeamData().AuxSpanData.BottomStirrupSets[i]);
+                    param.Hook = ToHook(ext.GetBeamData().AuxSpanData.BottomBarGroups[i]);
+                    param.LengthEdgeStart = ext.GetBeamData().AuxSpanData.BottomLeftCover[i];
+                    param.LengthEdgeEnd = ext.GetBeamData().AuxSpanData.BottomRightCover[i];
+                    param.NumberBar = ext.GetBeamData().AuxSpanData.BottomBarCounts[i];
 
                     ext.GetAdditionalBarsSecond().AddOnSupport(i + 1, param);
                 }
 
                 // Same support layout as the second set, but the first set also has one in-span
                 // entry per span.
-                for (int i = 0; i < ext.GetBeamData().Geometry.GeomNumberSpan; i++)
+                for (int i = 0; i < ext.GetBeamData().SpanGeometry.GeomNumberSpan; i++)
                 {
                     REX.API.Reinforcement.Beam.ReinforcementParam param = new REX.API.Reinforcement.Beam.ReinforcementParam();
                     if( i == 0)
                     {
-                        param.Checked = ext.GetBeamData().AdditionalBarsFirst.StartChecked[i];
-                        param.Bar = ToRebar(ext.GetBeamData().AdditionalBarsFirst.StartBar[i], ext.GetBeamData().AdditionalBarsFirst.StartMaterial[i]);
-                        param.Hook = ToHook(ext.GetBeamData().AdditionalBarsFirst.StartHook[i]);
-                        param.LengthEdgeStart = ext.GetBeamData().AdditionalBarsFirst.StartLengthEdgeStart[i];
-                        param.LengthEdgeEnd = ext.GetBeamData().AdditionalBarsFirst.StartLengthEdgeEnd[i];
-                        param.NumberBar = ext.GetBeamData().AdditionalBarsFirst.StartNumberBar[i];
+                        param.Checked = ext.GetBeamData().SpanData.SpanHasBars[i];
+                        param.Bar = ToRebar(ext.GetBeamData().SpanData.SpanBarSets[i], ext.GetBeamData().SpanData.SpanStirrupSets[i]);
+                        param.Hook = ToHook(ext.GetBeamData().SpanData.SpanBarGroups[i]);
+                        param.LengthEdgeStart = ext.GetBeamData().SpanData.SpanLeftCover[i];
+                        param.LengthEdgeEnd = ext.GetBeamData().SpanData.SpanRightCover[i];
+                        param.NumberBar = ext.GetBeamData().SpanData.SpanBarCounts[i];
 
                         ext.GetAdditionalBarsFirst().AddOnSupport(i, param);
                     }
                     param = new REX.API.Reinforcement.Beam.ReinforcementParam();
-                    param.Checked = ext.GetBeamData().AdditionalBarsFirst.EndChecked[i];
-                    param.Bar = ToRebar(ext.GetBeamData().AdditionalBarsFirst.EndBar[i], ext.GetBeamData().AdditionalBarsFirst.EndMaterial[i]);
-                    param.Hook = ToHook(ext.GetBeamData().AdditionalBarsFirst.EndHook[i]);
-                    param.LengthEdgeStart = ext.GetBeamData().AdditionalBarsFirst.EndLengthEdgeStart[i];
-                    param.LengthEdgeEnd = ext.GetBeamData().AdditionalBarsFirst.EndLengthEdgeEnd[i];
-                    param.NumberBar = ext.GetBeamData().AdditionalBarsFirst.EndNumberBar[i];
+                    param.Checked = ext.GetBeamData().SpanData.BottomHasBars[i];
+                    param.Bar = ToRebar(ext.GetBeamData().SpanData.BottomBarSets[i], ext.GetBeamData().SpanData.BottomStirrupSets[i]);
+                    param.Hook = ToHook(ext.GetBeamData().SpanData.BottomBarGroups[i]);
+                    param.LengthEdgeStart = ext.GetBeamData().SpanData.BottomLeftCover[i];
+                    param.LengthEdgeEnd = ext.GetBeamData().SpanData.BottomRightCover[i];
+                    param.NumberBar = ext.GetBeamData().SpanData.BottomBarCounts[i];
 
                     ext.GetAdditionalBarsFirst().AddOnSupport(i + 1, param);
 
                     param = new REX.API.Reinforcement.Beam.ReinforcementParam();
-                    param.Checked = ext.GetBeamData().AdditionalBarsFirst.SpanChecked[i];
-                    param.Bar = ToRebar(ext.GetBeamData().AdditionalBarsFirst.SpanBar[i], ext.GetBeamData().AdditionalBarsFirst.SpanMaterial[i]);
-                    param.Hook = ToHook(ext.GetBeamData().AdditionalBarsFirst.SpanHook[i]);
-                    param.LengthEdgeStart = ext.GetBeamData().AdditionalBarsFirst.SpanLengthEdgeStart[i];
-                    param.LengthEdgeEnd = ext.GetBeamData().AdditionalBarsFirst.SpanLengthEdgeEnd[i];
-                    param.NumberBar = ext.GetBeamData().AdditionalBarsFirst.SpanNumberBar[i];
+                    param.Checked = ext.GetBeamData().SpanData.SideHasBars[i];
+                    param.Bar = ToRebar(ext.GetBeamData().SpanData.SideBarSets[i], ext.GetBeamData().SpanData.SideStirrupSets[i]);
+                    param.Hook = ToHook(ext.GetBeamData().SpanData.SideBarGroups[i]);
+                    param.LengthEdgeStart = ext.GetBeamData().SpanData.SideLeftCover[i];
+                    param.LengthEdgeEnd = ext.GetBeamData().SpanData.SideRightCover[i];
+                    param.NumberBar = ext.GetBeamData().SpanData.SideBarCounts[i];
 
                     ext.GetAdditionalBarsFirst().AddOnSpan( i, param );
                 }
@@ -506,77 +504,77 @@ namespace BeamRebarExtensions
 
             #region Vystupni hodnoty
 
-            ext.GetBeamData().MainBars.BendingLengthTopStart    = ext.GetLongitudinalBars().BendingLengthTopStartBar;
-            ext.GetBeamData().MainBars.BendingLengthTopEnd      = ext.GetLongitudinalBars().BendingLengthTopEndBar;
-            ext.GetBeamData().MainBars.NumberBottom             = ext.GetLongitudinalBars().NumberBarBottom;
-            ext.GetBeamData().MainBars.NumberTop                = ext.GetLongitudinalBars().NumberBarTop;
-            ext.GetBeamData().MainBars.BendingLengthBottomStart = ext.GetLongitudinalBars().BendingLengthBottomStartBar;
-            ext.GetBeamData().MainBars.BendingLengthBottomEnd   = ext.GetLongitudinalBars().BendingLengthBottomEndBar;
-            ext.GetBeamData().MainBars.DivideOverSupport        = ext.GetLongitudinalBars().DivideOverSupport;
-            ext.GetBeamData().MainBars.LengthSupport            = ext.GetLongitudinalBars().LengthSupport;
+            ext.GetBeamData().Shear.BottomStartOffset    = ext.GetBarsMain().BendingLengthTopStartBar;
+            ext.GetBeamData().Shear.BottomEndOffset      = ext.GetBarsMain().BendingLengthTopEndBar;
+            ext.GetBeamData().Shear.Order             = ext.GetBarsMain().NumberBarBottom;
+            ext.GetBeamData().Shear.Index                = ext.GetBarsMain().NumberBarTop;
+            ext.GetBeamData().Shear.TopStartOffset = ext.GetBarsMain().BendingLengthBottomStartBar;
+            ext.GetBeamData().Shear.Depth   = ext.GetBarsMain().BendingLengthBottomEndBar;
+            ext.GetBeamData().Shear.HasStirrups        = ext.GetBarsMain().DivideOverSupport;
+            ext.GetBeamData().Shear.SpacingOffset            = ext.GetBarsMain().LengthSupport;
 
             //        Nejprovm ulozim parametry, ktere se da menit
-            ext.GetBeamData().Stirrups.Checked  = ext.GetStirrups().Checked;
-            ext.GetBeamData().Stirrups.Space    = ext.GetStirrups().Space;
+            ext.GetBeamData().Concrete.IsLocked  = ext.GetStirrups().Checked;
+            ext.GetBeamData().Concrete.EndSpacing    = ext.GetStirrups().Space;
             switch (ext.GetStirrups().TypeShape)
             {
                 case StirrupShape.First_Shape:
-                    ext.GetBeamData().Stirrups.Shape = ar.DesignMode.Default0; break;
+                    ext.GetBeamData().Concrete.LayoutKind = DesignModes.DesignMode.Default0; break;
                 case StirrupShape.Second_Shape:
-                    ext.GetBeamData().Stirrups.Shape = ar.DesignMode.Default1; break;
+                    ext.GetBeamData().Concrete.LayoutKind = DesignModes.DesignMode.Default1; break;
                 case StirrupShape.Special_Shape:
-                    ext.GetBeamData().Stirrups.Shape = ar.DesignMode.Default3; break;
+                    ext.GetBeamData().Concrete.LayoutKind = DesignModes.DesignMode.Default3; break;
                 case StirrupShape.Free_Shape:
-                    ext.GetBeamData().Stirrups.Shape = ar.DesignMode.Default2; break;
+                    ext.GetBeamData().Concrete.LayoutKind = DesignModes.DesignMode.Default2; break;
             }
-            ext.GetBeamData().Distribution.CheckedLeftSupport = ext.GetStirrupsDistribution().CheckedLeftSupport;
-            ext.GetBeamData().Distribution.CheckedRightSupport = ext.GetStirrupsDistribution().CheckedRightSupport;
-            ext.GetBeamData().Distribution.DistanceOnLeftEdgeSupport = ext.GetStirrupsDistribution().DistanceOnLeftEdgeSupport;
-            ext.GetBeamData().Distribution.DistanceOnRightEdgeSupport = ext.GetStirrupsDistribution().DistanceOnRightEdgeSupport;
-            ext.GetBeamData().Distribution.DistanceToLeftEdgeSupport = ext.GetStirrupsDistribution().DistanceToLeftEdgeSupport;
-            ext.GetBeamData().Distribution.DistanceToRightEdgeSupport = ext.GetStirrupsDistribution().DistanceToRightEdgeSupport;
+            ext.GetBeamData().ResultSet.CheckedLeftSupport = ext.GetStirrupsDistribution().CheckedLeftSupport;
+            ext.GetBeamData().ResultSet.CheckedRightSupport = ext.GetStirrupsDistribution().CheckedRightSupport;
+            ext.GetBeamData().ResultSet.DistanceOnLeftEdgeSupport = ext.GetStirrupsDistribution().DistanceOnLeftEdgeSupport;
+            ext.GetBeamData().ResultSet.DistanceOnRightEdgeSupport = ext.GetStirrupsDistribution().DistanceOnRightEdgeSupport;
+            ext.GetBeamData().ResultSet.DistanceToLeftEdgeSupport = ext.GetStirrupsDistribution().DistanceToLeftEdgeSupport;
+            ext.GetBeamData().ResultSet.DistanceToRightEdgeSupport = ext.GetStirrupsDistribution().DistanceToRightEdgeSupport;
 
-            ext.GetBeamData().Stirrups.DifferentAdditionalDistribution = ext.GetStirrupsDistribution().CheckedDifferentDistributionAdditionalStirrup;
-            ext.GetBeamData().Stirrups.AdditionalSpacing = ext.GetStirrupsDistribution().SpacingAdditionalStirrup;
+            ext.GetBeamData().Concrete.HasSecondLayer = ext.GetStirrupsDistribution().CheckedDifferentDistributionAdditionalStirrup;
+            ext.GetBeamData().Concrete.LinkSpacing = ext.GetStirrupsDistribution().SpacingAdditionalStirrup;
 
             // Spans that have no distribution parameter keep their stored values.
-            for (int i = 0; i < ext.GetBeamData().Geometry.GeomNumberSpan; i++)
+            for (int i = 0; i < ext.GetBeamData().SpanGeometry.GeomNumberSpan; i++)
             {
                 REX.API.Reinforcement.Beam.DistributionParam param = ext.GetStirrupsDistribution().GetDistributionParam(i);
                 if (param != null)
                 {
-                    ext.GetBeamData().Distribution.SetDistanceFirstZone(i, param.DistanceFirstZone);
-                    ext.GetBeamData().Distribution.SetDistanceSecondZone(i, param.DistanceSecondZone);
-                    ext.GetBeamData().Distribution.SetDistanceThirdZone(i, param.DistanceThirdZone);
-                    ext.GetBeamData().Distribution.SetLengthFirstZone(i, param.LengthFirstZone);
-                    ext.GetBeamData().Distribution.SetLengthSecondZone(i, param.LengthSecondZone);
-                    ext.GetBeamData().Distribution.SetLengthThirdZone(i, param.LengthThirdZone);
-                    ext.GetBeamData().Distribution.SetDistanceToLeftEdge(i, param.DistanceToLeftEdge);
-                    ext.GetBeamData().Distribution.SetDistanceToRightEdge(i, param.DistanceToRightEdge);
+                    ext.GetBeamData().ResultSet.SetDistanceFirstZone(i, param.DistanceFirstZone);
+                    ext.GetBeamData().ResultSet.SetDistanceSecondZone(i, param.DistanceSecondZone);
+                    ext.GetBeamData().ResultSet.SetDistanceThirdZone(i, param.DistanceThirdZone);
+                    ext.GetBeamData().ResultSet.SetLengthFirstZone(i, param.LengthFirstZone);
+                    ext.GetBeamData().ResultSet.SetLengthSecondZone(i, param.LengthSecondZone);
+                    ext.GetBeamData().ResultSet.SetLengthThirdZone(i, param.LengthThirdZone);
+                    ext.GetBeamData().ResultSet.SetDistanceToLeftEdge(i, param.DistanceToLeftEdge);
+                    ext.GetBeamData().ResultSet.SetDistanceToRightEdge(i, param.DistanceToRightEdge);
 
                     switch (param.TypeDistance)
                     {
                         case REX.API.Reinforcement.Beam.DistributionType.SpacingAndLength:
-                            ext.GetBeamData().Distribution.Kinds[i] = BarLayout.BarKind.SpacingAndLength;
-                            ext.GetBeamData().Distribution.KindIndexes[i] = 2;
+                            ext.GetBeamData().ResultSet.Kinds[i] = BarLayout.BarKind.SpacingAndLength;
+                            ext.GetBeamData().ResultSet.BarNumbers[i] = 2;
                             break;
                         case REX.API.Reinforcement.Beam.DistributionType.FreeDistribution:
-                            ext.GetBeamData().Distribution.Kinds[i] = BarLayout.BarKind.Free;
-                            ext.GetBeamData().Distribution.KindIndexes[i] = 1;
+                            ext.GetBeamData().ResultSet.Kinds[i] = BarLayout.BarKind.Free;
+                            ext.GetBeamData().ResultSet.BarNumbers[i] = 1;
                             break;
                         // FreeDistributionSymetric is handled here, although OnCreate never
                         // produces it; there, FreeSymmetric is sent to the model as plain
                         // FreeDistribution.
                         case REX.API.Reinforcement.Beam.DistributionType.FreeDistributionSymetric:
-                            ext.GetBeamData().Distribution.Kinds[i] = BarLayout.BarKind.FreeSymmetric;
-                            ext.GetBeamData().Distribution.KindIndexes[i] = 3;
+                            ext.GetBeamData().ResultSet.Kinds[i] = BarLayout.BarKind.FreeSymmetric;
+                            ext.GetBeamData().ResultSet.BarNumbers[i] = 3;
                             break;
                         default:
-                            ext.GetBeamData().Distribution.Kinds[i] = BarLayout.BarKind.None;
-                            ext.GetBeamData().Distribution.KindIndexes[i] = 0;
+                            ext.GetBeamData().ResultSet.Kinds[i] = BarLayout.BarKind.None;
+                            ext.GetBeamData().ResultSet.BarNumbers[i] = 0;
                             break;
                     }
-                    ext.GetBeamData().Distribution.SetFreeDistribution(i, param.FreeDistribution);
+                    ext.GetBeamData().ResultSet.SetBarName(i, param.FreeDistribution);
                 }
             }
 
@@ -585,37 +583,37 @@ namespace BeamRebarExtensions
             // because the next span sees the support from the other side. Example:
             // EndLengthEdgeStart[0]=30 and EndLengthEdgeEnd[0]=50 give StartLengthEdgeEnd[1]=30
             // and StartLengthEdgeStart[1]=50.
-            for (int i = 0; i < ext.GetBeamData().Geometry.GeomNumberSpan; i++)
+            for (int i = 0; i < ext.GetBeamData().SpanGeometry.GeomNumberSpan; i++)
             {
                 REX.API.Reinforcement.Beam.ReinforcementParam param = ext.GetAdditionalBarsSecond().GetOnSupport(i + 1);
                 // The checked flag is cleared first, so a support with no parameter counts as
                 // unchecked.
-                ext.GetBeamData().AdditionalBarsSecond.EndChecked[i] = false;
+                ext.GetBeamData().AuxSpanData.BottomHasBars[i] = false;
                 if (param != null)
                 {
-                    StoreBar( param.Bar, ref ext.GetBeamData().AdditionalBarsSecond.EndBarName[i], ref ext.GetBeamData().AdditionalBarsSecond.EndMaterialName[i] );
-                    StoreHook(param.Hook, ref ext.GetBeamData().AdditionalBarsSecond.EndHookName[i]);
-                    ext.GetBeamData().AdditionalBarsSecond.EndChecked[i] = param.Checked;
-                    ext.GetBeamData().AdditionalBarsSecond.EndLengthEdgeStart[i] = param.LengthEdgeStart;
-                    ext.GetBeamData().AdditionalBarsSecond.EndLengthEdgeEnd[i] = param.LengthEdgeEnd;
-                    ext.GetBeamData().AdditionalBarsSecond.EndNumberBar[i] = param.NumberBar;
-                    if (i < ext.GetBeamData().Geometry.GeomNumberSpan - 1)
+                    StoreBar( param.Bar, ref ext.GetBeamData().AuxSpanData.BottomBarKeys[i], ref ext.GetBeamData().AuxSpanData.BottomBarSpecs[i] );
+                    StoreHook(param.Hook, ref ext.GetBeamData().AuxSpanData.MiddleBarKeys[i]);
+                    ext.GetBeamData().AuxSpanData.BottomHasBars[i] = param.Checked;
+                    ext.GetBeamData().AuxSpanData.BottomLeftCover[i] = param.LengthEdgeStart;
+                    ext.GetBeamData().AuxSpanData.BottomRightCover[i] = param.LengthEdgeEnd;
+                    ext.GetBeamData().AuxSpanData.BottomBarCounts[i] = param.NumberBar;
+                    if (i < ext.GetBeamData().SpanGeometry.GeomNumberSpan - 1)
                     {
-                        ext.GetBeamData().AdditionalBarsSecond.StartBarName[i + 1] = ext.GetBeamData().AdditionalBarsSecond.EndBarName[i];
-                        ext.GetBeamData().AdditionalBarsSecond.StartMaterialName[i + 1] = ext.GetBeamData().AdditionalBarsSecond.EndMaterialName[i];
-                        ext.GetBeamData().AdditionalBarsSecond.StartHookName[i + 1] = ext.GetBeamData().AdditionalBarsSecond.EndHookName[i];
-                        ext.GetBeamData().AdditionalBarsSecond.StartChecked[i + 1] = ext.GetBeamData().AdditionalBarsSecond.EndChecked[i];
-                        ext.GetBeamData().AdditionalBarsSecond.StartLengthEdgeEnd[i + 1]   = ext.GetBeamData().AdditionalBarsSecond.EndLengthEdgeStart[i];
-                        ext.GetBeamData().AdditionalBarsSecond.StartLengthEdgeStart[i + 1] = ext.GetBeamData().AdditionalBarsSecond.EndLengthEdgeEnd[i];
-                        ext.GetBeamData().AdditionalBarsSecond.StartNumberBar[i + 1] = ext.GetBeamData().AdditionalBarsSecond.EndNumberBar[i];
+                        ext.GetBeamData().AuxSpanData.SpanBarKeys[i + 1] = ext.GetBeamData().AuxSpanData.BottomBarKeys[i];
+                        ext.GetBeamData().AuxSpanData.SpanBarSpecs[i + 1] = ext.GetBeamData().AuxSpanData.BottomBarSpecs[i];
+                        ext.GetBeamData().AuxSpanData.TopBarKeys[i + 1] = ext.GetBeamData().AuxSpanData.MiddleBarKeys[i];
+                        ext.GetBeamData().AuxSpanData.SpanHasBars[i + 1] = ext.GetBeamData().AuxSpanData.BottomHasBars[i];
+                        ext.GetBeamData().AuxSpanData.SpanRightCover[i + 1]   = ext.GetBeamData().AuxSpanData.BottomLeftCover[i];
+                        ext.GetBeamData().AuxSpanData.SpanLeftCover[i + 1] = ext.GetBeamData().AuxSpanData.BottomRightCover[i];
+                        ext.GetBeamData().AuxSpanData.SpanBarCounts[i + 1] = ext.GetBeamData().AuxSpanData.BottomBarCounts[i];
                     }
                 }
                 else
                 {
                     // With no bar on this support, the mirrored Start flag of the next span is
                     // cleared as well, so both views of the support agree.
-                    if (i + 1 < ext.GetBeamData().Geometry.GeomNumberSpan)
-                        ext.GetBeamData().AdditionalBarsSecond.StartChecked[i + 1] = false;
+                    if (i + 1 < ext.GetBeamData().SpanGeometry.GeomNumberSpan)
+                        ext.GetBeamData().AuxSpanData.SpanHasBars[i + 1] = false;
                 }
                 // Only support 0 has no preceding span, so its Start data is read directly from
                 // the model.
@@ -624,57 +622,57 @@ namespace BeamRebarExtensions
                     param = ext.GetAdditionalBarsSecond().GetOnSupport(i);
                     if (param != null)
                     {
-                        StoreBar(param.Bar, ref ext.GetBeamData().AdditionalBarsSecond.StartBarName[i], ref ext.GetBeamData().AdditionalBarsSecond.StartMaterialName[i]);
-                        StoreHook(param.Hook, ref ext.GetBeamData().AdditionalBarsSecond.StartHookName[i]);
-                        ext.GetBeamData().AdditionalBarsSecond.StartChecked[i] = param.Checked;
-                        ext.GetBeamData().AdditionalBarsSecond.StartLengthEdgeStart[i] = param.LengthEdgeStart;
-                        ext.GetBeamData().AdditionalBarsSecond.StartLengthEdgeEnd[i]   = param.LengthEdgeEnd;
-                        ext.GetBeamData().AdditionalBarsSecond.StartNumberBar[i] = param.NumberBar;
+                        StoreBar(param.Bar, ref ext.GetBeamData().AuxSpanData.SpanBarKeys[i], ref ext.GetBeamData().AuxSpanData.SpanBarSpecs[i]);
+                        StoreHook(param.Hook, ref ext.GetBeamData().AuxSpanData.TopBarKeys[i]);
+                        ext.GetBeamData().AuxSpanData.SpanHasBars[i] = param.Checked;
+                        ext.GetBeamData().AuxSpanData.SpanLeftCover[i] = param.LengthEdgeStart;
+                        ext.GetBeamData().AuxSpanData.SpanRightCover[i]   = param.LengthEdgeEnd;
+                        ext.GetBeamData().AuxSpanData.SpanBarCounts[i] = param.NumberBar;
                     }
                 }
 
                 param = ext.GetAdditionalBarsSecond().GetOnSpan(i);
                 if (param != null)
                 {
-                    StoreBar(param.Bar, ref ext.GetBeamData().AdditionalBarsSecond.SpanBarName[i], ref ext.GetBeamData().AdditionalBarsSecond.SpanMaterialName[i]);
-                    StoreHook(param.Hook, ref ext.GetBeamData().AdditionalBarsSecond.SpanHookName[i]);
-                    ext.GetBeamData().AdditionalBarsSecond.SpanChecked[i] = param.Checked;
-                    ext.GetBeamData().AdditionalBarsSecond.SpanLengthEdgeStart[i] = param.LengthEdgeStart;
-                    ext.GetBeamData().AdditionalBarsSecond.SpanLengthEdgeEnd[i] = param.LengthEdgeEnd;
-                    ext.GetBeamData().AdditionalBarsSecond.SpanNumberBar[i] = param.NumberBar;
+                    StoreBar(param.Bar, ref ext.GetBeamData().AuxSpanData.SideBarKeys[i], ref ext.GetBeamData().AuxSpanData.SideBarSpecs[i]);
+                    StoreHook(param.Hook, ref ext.GetBeamData().AuxSpanData.LinkKeys[i]);
+                    ext.GetBeamData().AuxSpanData.SideHasBars[i] = param.Checked;
+                    ext.GetBeamData().AuxSpanData.SideLeftCover[i] = param.LengthEdgeStart;
+                    ext.GetBeamData().AuxSpanData.SideRightCover[i] = param.LengthEdgeEnd;
+                    ext.GetBeamData().AuxSpanData.SideBarCounts[i] = param.NumberBar;
                 }
             }
 
-            for (int i = 0; i < ext.GetBeamData().Geometry.GeomNumberSpan; i++)
+            for (int i = 0; i < ext.GetBeamData().SpanGeometry.GeomNumberSpan; i++)
             {
                 REX.API.Reinforcement.Beam.ReinforcementParam param = ext.GetAdditionalBarsFirst().GetOnSupport(i + 1);
                 // For the first set, the span flag is also cleared first, so spans with no
                 // parameter end up unchecked.
-                ext.GetBeamData().AdditionalBarsFirst.SpanChecked[i] = false;
-                ext.GetBeamData().AdditionalBarsFirst.EndChecked[i] = false;
+                ext.GetBeamData().SpanData.SideHasBars[i] = false;
+                ext.GetBeamData().SpanData.BottomHasBars[i] = false;
                 if (param != null)
                 {
-                    StoreBar(param.Bar, ref ext.GetBeamData().AdditionalBarsFirst.EndBarName[i], ref ext.GetBeamData().AdditionalBarsFirst.EndMaterialName[i]);
-                    StoreHook(param.Hook, ref ext.GetBeamData().AdditionalBarsFirst.EndHookName[i]);
-                    ext.GetBeamData().AdditionalBarsFirst.EndChecked[i] = param.Checked;
-                    ext.GetBeamData().AdditionalBarsFirst.EndLengthEdgeStart[i] = param.LengthEdgeStart;
-                    ext.GetBeamData().AdditionalBarsFirst.EndLengthEdgeEnd[i] = param.LengthEdgeEnd;
-                    ext.GetBeamData().AdditionalBarsFirst.EndNumberBar[i] = param.NumberBar;
-                    if (i < ext.GetBeamData().Geometry.GeomNumberSpan - 1)
+                    StoreBar(param.Bar, ref ext.GetBeamData().SpanData.BottomBarKeys[i], ref ext.GetBeamData().SpanData.BottomBarSpecs[i]);
+                    StoreHook(param.Hook, ref ext.GetBeamData().SpanData.MiddleBarKeys[i]);
+                    ext.GetBeamData().SpanData.BottomHasBars[i] = param.Checked;
+                    ext.GetBeamData().SpanData.BottomLeftCover[i] = param.LengthEdgeStart;
+                    ext.GetBeamData().SpanData.BottomRightCover[i] = param.LengthEdgeEnd;
+                    ext.GetBeamData().SpanData.BottomBarCounts[i] = param.NumberBar;
+                    if (i < ext.GetBeamData().SpanGeometry.GeomNumberSpan - 1)
                     {
-                        ext.GetBeamData().AdditionalBarsFirst.StartBarName[i + 1] = ext.GetBeamData().AdditionalBarsFirst.EndBarName[i];
-                        ext.GetBeamData().AdditionalBarsFirst.StartMaterialName[i + 1] = ext.GetBeamData().AdditionalBarsFirst.EndMaterialName[i];
-                        ext.GetBeamData().AdditionalBarsFirst.StartHookName[i + 1] = ext.GetBeamData().AdditionalBarsFirst.EndHookName[i];
-                        ext.GetBeamData().AdditionalBarsFirst.StartChecked[i + 1] = ext.GetBeamData().AdditionalBarsFirst.EndChecked[i];
-                        ext.GetBeamData().AdditionalBarsFirst.StartLengthEdgeEnd[i + 1]   = ext.GetBeamData().AdditionalBarsFirst.EndLengthEdgeStart[i];
-                        ext.GetBeamData().AdditionalBarsFirst.StartLengthEdgeStart[i + 1] = ext.GetBeamData().AdditionalBarsFirst.EndLengthEdgeEnd[i];
-                        ext.GetBeamData().AdditionalBarsFirst.StartNumberBar[i + 1] = ext.GetBeamData().AdditionalBarsFirst.EndNumberBar[i];
+                        ext.GetBeamData().SpanData.SpanBarKeys[i + 1] = ext.GetBeamData().SpanData.BottomBarKeys[i];
+                        ext.GetBeamData().SpanData.SpanBarSpecs[i + 1] = ext.GetBeamData().SpanData.BottomBarSpecs[i];
+                        ext.GetBeamData().SpanData.TopBarKeys[i + 1] = ext.GetBeamData().SpanData.MiddleBarKeys[i];
+                        ext.GetBeamData().SpanData.SpanHasBars[i + 1] = ext.GetBeamData().SpanData.BottomHasBars[i];
+                        ext.GetBeamData().SpanData.SpanRightCover[i + 1]   = ext.GetBeamData().SpanData.BottomLeftCover[i];
+                        ext.GetBeamData().SpanData.SpanLeftCover[i + 1] = ext.GetBeamData().SpanData.BottomRightCover[i];
+                        ext.GetBeamData().SpanData.SpanBarCounts[i + 1] = ext.GetBeamData().SpanData.BottomBarCounts[i];
                     }
                 }
                 else
                 {
-                    if (i + 1 < ext.GetBeamData().Geometry.GeomNumberSpan)
-                        ext.GetBeamData().AdditionalBarsFirst.StartChecked[i + 1] = false;
+                    if (i + 1 < ext.GetBeamData().SpanGeometry.GeomNumberSpan)
+                        ext.GetBeamData().SpanData.SpanHasBars[i + 1] = false;
                 }
 
                 if (i == 0)
@@ -682,24 +680,24 @@ namespace BeamRebarExtensions
                     param = ext.GetAdditionalBarsFirst().GetOnSupport(i);
                     if (param != null)
                     {
-                        StoreBar(param.Bar, ref ext.GetBeamData().AdditionalBarsFirst.StartBarName[i], ref ext.GetBeamData().AdditionalBarsFirst.StartMaterialName[i]);
-                        StoreHook(param.Hook, ref ext.GetBeamData().AdditionalBarsFirst.StartHookName[i]);
-                        ext.GetBeamData().AdditionalBarsFirst.StartChecked[i] = param.Checked;
-                        ext.GetBeamData().AdditionalBarsFirst.StartLengthEdgeStart[i] = param.LengthEdgeStart;
-                        ext.GetBeamData().AdditionalBarsFirst.StartLengthEdgeEnd[i]   = param.LengthEdgeEnd;
-                        ext.GetBeamData().AdditionalBarsFirst.StartNumberBar[i] = param.NumberBar;
+                        StoreBar(param.Bar, ref ext.GetBeamData().SpanData.SpanBarKeys[i], ref ext.GetBeamData().SpanData.SpanBarSpecs[i]);
+                        StoreHook(param.Hook, ref ext.GetBeamData().SpanData.TopBarKeys[i]);
+                        ext.GetBeamData().SpanData.SpanHasBars[i] = param.Checked;
+                        ext.GetBeamData().SpanData.SpanLeftCover[i] = param.LengthEdgeStart;
+                        ext.GetBeamData().SpanData.SpanRightCover[i]   = param.LengthEdgeEnd;
+                        ext.GetBeamData().SpanData.SpanBarCounts[i] = param.NumberBar;
                     }
                 }
 
                 param = ext.GetAdditionalBarsFirst().GetOnSpan(i);
                 if (param != null)
                 {
-                    StoreBar(param.Bar, ref ext.GetBeamData().AdditionalBarsFirst.SpanBarName[i], ref ext.GetBeamData().AdditionalBarsFirst.SpanMaterialName[i]);
-                    StoreHook(param.Hook, ref ext.GetBeamData().AdditionalBarsFirst.SpanHookName[i]);
-                    ext.GetBeamData().AdditionalBarsFirst.SpanChecked[i] = param.Checked;
-                    ext.GetBeamData().AdditionalBarsFirst.SpanLengthEdgeStart[i] = param.LengthEdgeStart;
-                    ext.GetBeamData().AdditionalBarsFirst.SpanLengthEdgeEnd[i] = param.LengthEdgeEnd;
-                    ext.GetBeamData().AdditionalBarsFirst.SpanNumberBar[i] = param.NumberBar;
+                    StoreBar(param.Bar, ref ext.GetBeamData().SpanData.SideBarKeys[i], ref ext.GetBeamData().SpanData.SideBarSpecs[i]);
+                    StoreHook(param.Hook, ref ext.GetBeamData().SpanData.LinkKeys[i]);
+                    ext.GetBeamData().SpanData.SideHasBars[i] = param.Checked;
+                    ext.GetBeamData().SpanData.SideLeftCover[i] = param.LengthEdgeStart;
+                    ext.GetBeamData().SpanData.SideRightCover[i] = param.LengthEdgeEnd;
+                    ext.GetBeamData().SpanData.SideBarCounts[i] = param.NumberBar;
                 }
             }
 
@@ -720,34 +718,34 @@ namespace BeamRebarExtensions
                 ext.GetBeamData().Areas.Items.Add(buf);
             }
             
-            StoreBar(ext.GetLongitudinalBars().BarBottom, ref ext.GetBeamData().MainBars.BottomBarName,       ref ext.GetBeamData().MainBars.BottomMaterialName);
-            StoreBar(ext.GetLongitudinalBars().BarTop, ref ext.GetBeamData().MainBars.TopBarName,      ref ext.GetBeamData().MainBars.TopMaterialName);
-            StoreBar(ext.GetStirrups().BarStirrup, ref ext.GetBeamData().Stirrups.StirrupBarName,   ref ext.GetBeamData().Stirrups.StirrupMaterialName);
-            StoreBar(ext.GetStirrups().BarAdditionalLongitudinal, ref ext.GetBeamData().Stirrups.LongitudinalBarName,           ref ext.GetBeamData().Stirrups.LongitudinalMaterialName);
-            StoreBar(ext.GetStirrups().BarAdditionalStirrup, ref ext.GetBeamData().Stirrups.AdditionalStirrupBarName,     ref ext.GetBeamData().Stirrups.AdditionalStirrupMaterialName);
-            StoreHook(ext.GetLongitudinalBars().HookBottom, ref ext.GetBeamData().MainBars.BottomHookName);
-            StoreHook(ext.GetLongitudinalBars().HookTop, ref ext.GetBeamData().MainBars.TopHookName);
-            StoreHook(ext.GetStirrups().HookAdditionalStirrup, ref ext.GetBeamData().Stirrups.AdditionalStirrupHookName);
+            StoreBar(ext.GetBarsMain().BarBottom, ref ext.GetBeamData().Shear.BottomMaterial,       ref ext.GetBeamData().Shear.BottomBarSize);
+            StoreBar(ext.GetBarsMain().BarTop, ref ext.GetBeamData().Shear.Material,      ref ext.GetBeamData().Shear.TopBarSize);
+            StoreBar(ext.GetStirrups().BarStirrup, ref ext.GetBeamData().Concrete.SpanBarKey,   ref ext.GetBeamData().Concrete.SpanBarSpec);
+            StoreBar(ext.GetStirrups().BarAdditionalLongitudinal, ref ext.GetBeamData().Concrete.MiddleBarKey,           ref ext.GetBeamData().Concrete.MiddleBarSpec);
+            StoreBar(ext.GetStirrups().BarAdditionalStirrup, ref ext.GetBeamData().Concrete.EndBarKey,     ref ext.GetBeamData().Concrete.EndBarSpec);
+            StoreHook(ext.GetBarsMain().HookBottom, ref ext.GetBeamData().Shear.Label);
+            StoreHook(ext.GetBarsMain().HookTop, ref ext.GetBeamData().Shear.Name);
+            StoreHook(ext.GetStirrups().HookAdditionalStirrup, ref ext.GetBeamData().Concrete.SideGroupKey);
             // Free-shape stirrups store any hook. Other shapes go through StoreStirrupHook, which
             // accepts only angles from 90 to 180 degrees.
             if (ext.GetStirrups().TypeShape == StirrupShape.Free_Shape)
-                StoreHook(ext.GetStirrups().HookStirrup, ref ext.GetBeamData().Stirrups.FreeShapeHookName);
+                StoreHook(ext.GetStirrups().HookStirrup, ref ext.GetBeamData().Concrete.BottomGroupKey);
             else
-                StoreStirrupHook(ext.GetStirrups().HookStirrup, ref ext.GetBeamData().Stirrups.StirrupHookName);
-            StoreCover(ext.GetStirrups().Cover, ref ext.GetBeamData().Stirrups.Cover, ref ext.GetBeamData().Stirrups.CoverDistance,
-                                  ref ext.GetBeamData().Stirrups.CoverName, ref ext.GetBeamData().Stirrups.CoverIndex);
+                StoreStirrupHook(ext.GetStirrups().HookStirrup, ref ext.GetBeamData().Concrete.TopGroupKey);
+            StoreCover(ext.GetStirrups().Cover, ref ext.GetBeamData().Concrete.LinkSet, ref ext.GetBeamData().Concrete.MiddleSpacing,
+                                  ref ext.GetBeamData().Concrete.LinkKey, ref ext.GetBeamData().Concrete.LinkIndex);
             // One of two paths for filling the bar and hook lists. After that, each stored section
             // runs Update before generation reads it.
             if (ext.GetBeamData().UsesStoredLists())
                 PopulateFromStoredLists();
             else
                 PopulateRebarLibrary();
-            ext.GetBeamData().Settings.Update();
-            ext.GetBeamData().AdditionalBarsFirst.Update();
-            ext.GetBeamData().AdditionalBarsSecond.Update();
-            ext.GetBeamData().MainBars.Update();
-            ext.GetBeamData().Stirrups.Update();
-            ext.GetBeamData().Distribution.Update();
+            ext.GetBeamData().Concrete.Reset();
+            ext.GetBeamData().SpanData.Update();
+            ext.GetBeamData().AuxSpanData.Update();
+            ext.GetBeamData().Shear.Reset();
+            ext.GetBeamData().Concrete.Reset();
+            ext.GetBeamData().ResultSet.Update();
             ext.GetBeamData().Areas.Update();
             #endregion
             //      a ted zaciname vyztuzovat
@@ -907,12 +905,12 @@ namespace BeamRebarExtensions
                     material = null;
                 // The bend diameter is passed three times, once for each bend diameter field of
                 // the material item.
-                j.MaterialItem tmp = new j.MaterialItem(bar.BendDiameter, bar.BendDiameter, bar.BendDiameter, material);
+                RebarMaterials.MaterialItem tmp = new RebarMaterials.MaterialItem(bar.BendDiameter, bar.BendDiameter, bar.BendDiameter, material);
                 BarItem pb = new BarItem(bar.Name, bar.Diameter, tmp);
                 BarItem found = CoverDistanceConverter.ResolveBar(ActiveDocument, BarLookup.FindBar(pb));
                 if (found.GetMaterialCount() > 0)
                 {
-                    j.MaterialItem first = found.GetMaterial(0);
+                    RebarMaterials.MaterialItem first = found.GetMaterial(0);
                     if (null != first.GetEntry())
                         materialName = first.GetEntry().GetName();
                 }
@@ -925,8 +923,8 @@ namespace BeamRebarExtensions
         {
             if( hook != null)
             {
-                Hr6qgUisT4ZU0cDkE3X.HookItem tmp = new Hr6qgUisT4ZU0cDkE3X.HookItem(hook.Name,hook.Angle,hook.LengthFactory);
-                Hr6qgUisT4ZU0cDkE3X.HookItem pn = CoverDistanceConverter.ResolveHook(BarLookup.FindHook(tmp, RebarStyle.Standard));
+                RebarHooks.HookItem tmp = new RebarHooks.HookItem(hook.Name,hook.Angle,hook.LengthFactory);
+                RebarHooks.HookItem pn = CoverDistanceConverter.ResolveHook(BarLookup.FindHook(tmp, RebarStyle.Standard));
                 if (pn.GetName() != "")
                     hookName = pn.GetName();
             }
@@ -946,8 +944,8 @@ namespace BeamRebarExtensions
                     Math.Abs(aaa - hook.Angle) < 0.00001 ||
                     Math.Abs(bbb - hook.Angle) < 0.00001)
                 {
-                    Hr6qgUisT4ZU0cDkE3X.HookItem tmp = new Hr6qgUisT4ZU0cDkE3X.HookItem(hook.Name, hook.Angle, hook.LengthFactory);
-                    Hr6qgUisT4ZU0cDkE3X.HookItem pn = CoverDistanceConverter.ResolveHook(BarLookup.FindHook(tmp, RebarStyle.Standard));
+                    RebarHooks.HookItem tmp = new RebarHooks.HookItem(hook.Name, hook.Angle, hook.LengthFactory);
+                    RebarHooks.HookItem pn = CoverDistanceConverter.ResolveHook(BarLookup.FindHook(tmp, RebarStyle.Standard));
                     if (pn.GetName() != "")
                         hookName = pn.GetName();
                 }
@@ -962,7 +960,7 @@ namespace BeamRebarExtensions
         {
             if (cover != null)
             {
-                CoverTypeInfo tmp = ((BeamReinforcementExtension)ThisExtension).GetBeamData().FindCover(cover.Name, -1);
+                CoverTypeInfo tmp = ((BeamReinforcementExtension)ThisExtension).GetBeamData().FindLayerByName(cover.Name, -1);
                 if (null != tmp)
                 {
                     coverType = tmp;
@@ -984,7 +982,7 @@ namespace BeamRebarExtensions
         /// a NamedItem, or whose name equals the "no material" text, gives a rebar with no
         /// material.
         /// </summary>
-        REX.API.Reinforcement.Rebar ToRebar(BarItem bar, j.MaterialItem material)
+        REX.API.Reinforcement.Rebar ToRebar(BarItem bar, RebarMaterials.MaterialItem material)
         {
             REX.API.Reinforcement.Rebar r = null;
             if (bar != null && material != null)
@@ -1018,7 +1016,7 @@ namespace BeamRebarExtensions
         /// <summary>
         /// A null hook maps to null, which the model reads as "no hook".
         /// </summary>
-        REX.API.Reinforcement.Hook ToHook(Hr6qgUisT4ZU0cDkE3X.HookItem hook)
+        REX.API.Reinforcement.Hook ToHook(RebarHooks.HookItem hook)
         {
             REX.API.Reinforcement.Hook h = null;
             if (hook != null)

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using System.Text;
 using REX.Common;
+using BeamGeometry;
 
 namespace BeamReinforcement
 {
@@ -109,7 +110,7 @@ namespace BeamReinforcement
                     if (ExtensionContext.Control.APIContext) extensionHandler = new BeamRebarExtensions.BeamRebarExtension(this);
                     else extensionHandler = new BeamDetailing.RebarBeamExtension(this);
                 }
-                else if (ThisApplication.Context2.Product.Type == Autodesk.REX.Common.REXInterfaceType.AutoCAD)
+                else if (ThisApplication.Context2.Product.Type == Autodesk.REX.Common.REXInterfaceType.Robot)
                 {
                     if (ExtensionContext.Control.APIContext) extensionHandler = new App.Extensions.ExtensionAdapter(this);
                     else extensionHandler = new App.Host.BeamReinforcementExtension(this);
@@ -185,7 +186,7 @@ namespace BeamReinforcement
             Layout.ConstOptions = 2065L;
             Layout.ConstOptions |= 49216L;
             if (ThisApplication.Context2.Product.Type == Autodesk.REX.Common.REXInterfaceType.Revit) Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L1", "", REX.DReinfBeam.Resources.Strings.Texts.ListType1(), 4L, sectionDrawPanel, geometryControl, 0));
-            else if (ThisApplication.Context2.Product.Type == Autodesk.REX.Common.REXInterfaceType.AutoCAD) Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L1", "", REX.DReinfBeam.Resources.Strings.Texts.ListType1(), 4L, sectionDrawPanel, geometryControl, 0));
+            else if (ThisApplication.Context2.Product.Type == Autodesk.REX.Common.REXInterfaceType.Robot) Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L1", "", REX.DReinfBeam.Resources.Strings.Texts.ListType1(), 4L, sectionDrawPanel, geometryControl, 0));
             else if (ThisApplication.Context2.Product.Type == Autodesk.REX.Common.REXInterfaceType.SOLRADEX) Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L1", "", REX.DReinfBeam.Resources.Strings.Texts.ListType1(), 4L, sectionDrawPanel, geomSolradexControl, 0));
             // The last argument is the page order. L7 to L10 take the later slots when they are
             // added.

@@ -3,12 +3,19 @@ using System.Collections;
 using Rcad.Common;
 using Rcad.Common.Acad;
 using Rcad.Common.Reinforcement;
+using BarModels;
+using DesignModes;
+using DrawingViews;
+using HookModels;
+using ShrinkageModels;
+using StirrupModels;
 
 using TPT					= Rcad.Common.RCADPoint;
 using TPA					= Rcad.Common.RCADPointArray;
 
 namespace BeamReinforcement2
 {
+    using PlacementModels;
 	internal class BeamReinforcementDrawer : DrawingView
 	{
 		#region Constant
@@ -628,7 +635,7 @@ namespace BeamReinforcement2
 				// secondary ones. The order matches arRnfStrMain.
 				if (i < prRebarData.WhM8KlHE1.Length) zoneGroups = prRebarData.WhM8KlHE1[i];
 				else zoneGroups = prRebarData.P3DD2xq4W[i - prRebarData.WhM8KlHE1.Length];
-				RCADDistrZone[] zonArray = reXfN1ZrPSuvUJe1Jx.nstelVUErfndPN5VyQ.BuildDistrZonesFromGroups(zoneGroups, rcad, startX, unit, outUnit);
+				RCADDistrZone[] zonArray = reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.BuildDistrZonesFromGroups(zoneGroups, rcad, startX, unit, outUnit);
 				arStirrupParam.Add("ZONE", zonArray);
 				stirrupZones[i] = rcad.Rcad.DistrLinearZone(arStirrupParam, "VIEW");
 				stirrupZones[i].U2AI9cLx51();

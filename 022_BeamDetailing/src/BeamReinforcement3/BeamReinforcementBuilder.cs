@@ -12,10 +12,18 @@ using REX.Common.Geometry;
 using REX.Common.Reinforcement;
 using RBCTCOMSERVERLib;
 using REX.DReinfBeam;
-using REX.DReinfBeam.Resources;
+using Strings = REX.DReinfBeam.Resources.Strings;
+using BarGroups;
+using BarModels;
+using DrawingViews;
+using HookModels;
+using ShrinkageModels;
+using StirrupModels;
+using DesignModes;
 
 namespace BeamReinforcement3
 {
+    using PlacementModels;
     /// <summary>
     /// Builds the 3D reinforcement model of a multi-span beam from the parameter set and copies it
     /// into the host model, then generates drawings. Length inputs arrive in Unit and are converted
@@ -549,7 +557,7 @@ namespace BeamReinforcement3
             ShowStatus(4);
             // Longitudinal, bent and torsion bars and stirrups are only added when this check
             // passes and there are no overrides. Diaphragm bars below are added regardless.
-            if (a.LoadCases.v0A76hGBE() && !a.HasOverrides)
+            if (a.LoadCases.GetEnabled() && !a.HasOverrides)
             {
                 #region Top Long
                 if (ReinfObject.tUPIyd25v > 0)
@@ -652,14 +660,14 @@ namespace BeamReinforcement3
             #region Diaphragms as corners
             // A group is used only when a matching group entry exists with a positive count.
             // Otherwise the bar is placed as a single stirrup.
-            if (a.Anchorage.v0A76hGBE())
+            if (a.Anchorage.IsEnabled())
             {
-                for (int i = 0; i < a.Anchorage.di3IaWYCS().Count; i++)
+                for (int i = 0; i < a.Anchorage.GetNodes().Count; i++)
                 {
-                    RebarPlacement crn = a.Anchorage.di3IaWYCS()[i].SkZqs7Jkb();
+                    RebarPlacement crn = a.Anchorage.GetNodes()[i].SkZqs7Jkb();
                     #region groups
-                    if (a.Anchorage.pCCx9cPiE().Count > i && a.Anchorage.pCCx9cPiE()[i].jbspHMLw5() > 0 &&
-                        AddSingleBar(crn, a.Anchorage.pCCx9cPiE()[i].RjVu2Cc5d(), out a0, out y))
+                    if (a.Anchorage.GetElements().Count > i && a.Anchorage.GetElements()[i].jbspHMLw5() > 0 &&
+                        AddSingleBar(crn, a.Anchorage.GetElements()[i].RjVu2Cc5d(), out a0, out y))
                     {
                         SetBarPosition(a0, EROReBarPositionType.Normal, y);
                     }
@@ -676,16 +684,16 @@ namespace BeamReinforcement3
             #endregion
 
             #region Diaphragms as stirrups
-            if (a.Anchorage.v0A76hGBE())
+            if (a.Anchorage.IsEnabled())
             {
-                for (int i = 0; i < a.Anchorage.FFptoGeBO().Count; i++)
+                for (int i = 0; i < a.Anchorage.GetLoads().Count; i++)
                 {
-                    BarHookData bCasda = a.Anchorage.FFptoGeBO()[i].xdQAH0pTv();
+                    BarHookData bCasda = a.Anchorage.GetLoads()[i].xdQAH0pTv();
                     EROReBarPositionType type;
                     #region groups
-                    if (a.Anchorage.ykcPgC1KY().Count > i && a.Anchorage.ykcPgC1KY()[i].jbspHMLw5() > 0)
+                    if (a.Anchorage.GetSupports().Count > i && a.Anchorage.GetSupports()[i].jbspHMLw5() > 0)
                     {
-                        if (AddBarAtPosition(bCasda, a.Anchorage.ykcPgC1KY()[i].RjVu2Cc5d(), out a0, out y, out type))
+                        if (AddBarAtPosition(bCasda, a.Anchorage.GetSupports()[i].RjVu2Cc5d(), out a0, out y, out type))
                         {
                             SetBarPosition(a0, type, y);
                         }
@@ -1142,7 +1150,7 @@ namespace BeamReinforcement3
         {
             try
             {
-                RCADDistrZone[] rcZone = reXfN1ZrPSuvUJe1Jx.nstelVUErfndPN5VyQ.BuildDistrZonesFromGroups(olas, RcadSystem, 0,
+                RCADDistrZone[] rcZone = reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.BuildDistrZonesFromGroups(olas, RcadSystem, 0,
                    Unit, MassUnit);
                 int ndistr;
 
@@ -1256,7 +1264,7 @@ namespace BeamReinforcement3
         {
             try
             {
-                RCADDistrZone[] rcZone = reXfN1ZrPSuvUJe1Jx.nstelVUErfndPN5VyQ.BuildDistrZones(olas, RcadSystem, 0,
+                RCADDistrZone[] rcZone = reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.BuildDistrZones(olas, RcadSystem, 0,
                    Unit, MassUnit);
                 int ndistr;
                 double[] ptO = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(bck.SkZqs7Jkb, 0);
@@ -1284,7 +1292,7 @@ namespace BeamReinforcement3
             {
                 RCADDistrZone[] rcZone;
 
-                rcZone = reXfN1ZrPSuvUJe1Jx.nstelVUErfndPN5VyQ.BuildDistrZones(grp, RcadSystem, 0,
+                rcZone = reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.BuildDistrZones(grp, RcadSystem, 0,
                    Unit, MassUnit);
                 // The first zone starts exactly at the bar, with no leading offset.
                 rcZone[0].dOffsetBeg = 0;

@@ -3,9 +3,20 @@ using System.Collections.Generic;
 using REX.Common.Geometry;
 using REX.Reinforcement.ReinfAreas.CalculationPoints;
 using CoordinateArrays;
+using BarGroups;
+using BarLists;
+using BarModels;
+using ExportItems;
+using ExportModels;
+using GeometryModels;
+using HookModels;
+using ShrinkageModels;
+using StirrupModels;
+using DesignModes;
 
 namespace BeamSectionDesign
 {
+    using PlacementModels;
     internal class BeamReinforcementCalculator
     {
         private GeometryParams geometry;

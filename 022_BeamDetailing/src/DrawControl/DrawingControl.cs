@@ -3016,7 +3016,7 @@ namespace DrawControl
 		/// </summary>
 		public void ClearControl()
 		{
-			pictDraw.StartFresh ();
+			pictDraw.FreeBitmaps();
 			pictDraw.Dispose();
 			hScroll.Dispose();
 		}

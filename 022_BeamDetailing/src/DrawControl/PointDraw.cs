@@ -2,13 +2,13 @@ using System.Drawing;
 namespace DrawControl
 {
 	/// <summary>
-	/// Integer point whose coordinates are multiplied by Coeff and rounded when used in polygon
+	/// Point in drawing units whose coordinates are multiplied by Coeff and rounded when used in polygon
 	/// methods.
 	/// </summary>
 	public class PointDraw
 	{
-		public int X;
-		public int Y;
+		public double X;
+		public double Y;
 		public PointDraw ()
 		{
 			X=0;

@@ -24,7 +24,7 @@ namespace DrawingTools
 
   {
 
-    public static bool PrepareView(AtiC84Eod2hUIVJ3Ga.DrawingView view, RCADSystem rcad, bool moveAllObjects)
+    public static bool PrepareView(DrawingViews.DrawingView view, RCADSystem rcad, bool moveAllObjects)
 
     {
 
@@ -44,7 +44,7 @@ namespace DrawingTools
       // them.
       rcad.Tool.MouseWait();
 
-      view.U2AI9cLx51();
+      view.Execute();
 
       rcad.Tool.ZoomAll();
 

@@ -5,7 +5,6 @@ using System.Drawing;
 using System.Drawing.Drawing2D;
 namespace PictureGrid
 {
-    using GK7pckuD14otdfd431;
    
     internal partial class MultiPictureBox : UserControl
     {

@@ -16,7 +16,7 @@ namespace RcadDrawingExport
         RbctRcad rcad;
         RbctAutoCAD autoCad;
         RCADSystem system;
-        AtiC84Eod2hUIVJ3Ga.DrawingView drawer;
+        DrawingViews.DrawingView drawer;
         #endregion
 
         #region Constructor and Destructor
@@ -42,7 +42,7 @@ namespace RcadDrawingExport
             // never see a failure.
             try
             {
-                if (ExtensionGate.WQZm71CCojLWBuL4vJ.eu(ThisExtension))
+                if (ExtensionGate.DetailingHostGate.IsConnected(ThisExtension))
                 {
                     rcad = (RbctRcad)ThisExtension.RCAD.RCad;
                     autoCad = (RbctAutoCAD)ThisExtension.RCAD.AutoCAD;

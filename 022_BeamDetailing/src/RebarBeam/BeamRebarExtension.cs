@@ -5,7 +5,7 @@ namespace RebarBeam
     using System.Collections.Generic;
     using System.Windows.Forms;
 
-    class BeamRebarExtension : REX.Common.REXExtensionObject, ExtensionCommands.IExtensionHandler
+    class BeamRebarExtension : REX.Common.REXExtensionObject, ExtensionCommands.IRebarExtension
     {
         Rcad.Common.RCADSystem rbcr;
         private bool initComplete;
@@ -26,7 +26,7 @@ namespace RebarBeam
         /// The source program is set to SOLRADEX only when it is still unset, so an existing source is
         /// kept.
         /// </summary>
-        void ExtensionCommands.IExtensionHandler.OnCreate()
+        void ExtensionCommands.IRebarExtension.OnCreate()
         {
             this.rbcr = new Rcad.Common.RCADSystem("RBCR", (RBCTCOMSERVERLib.RbctRcad)this.ThisExtension.RCAD.RCad, (RBCTCOMSERVERLib.RbctAutoCAD)this.ThisExtension.RCAD.AutoCAD);
             if (this.rbcr == null)
@@ -34,19 +34,19 @@ namespace RebarBeam
                 ((BeamReinforcement.BeamReinforcementExtension)this.ThisExtension).SetCreateFail(Rcad.Common.RCADTXT.ErrorServerError());
                 return;
             }
-            if (((BeamReinforcement.BeamReinforcementExtension)this.ThisExtension).GetBeamData().SourceProgram == REX.DReinfBeam.eSourceProgram.eNone)
+            if (((BeamReinforcement.BeamReinforcementExtension)this.ThisExtension).GetBeamData().SourceProgram == REX.DReinfBeam.eSourceProgram.NotSet)
             {
                 ((BeamReinforcement.BeamReinforcementExtension)this.ThisExtension).GetBeamData().SourceProgram = REX.DReinfBeam.eSourceProgram.SOLRADEX;
             }
         }
 
-        bool ExtensionCommands.IExtensionHandler.OnClear()
+        bool ExtensionCommands.IRebarExtension.OnClear()
         {
             return true;
         }
 
 
-        bool ExtensionCommands.IExtensionHandler.OnDataLoaded(bool Empty)
+        bool ExtensionCommands.IRebarExtension.OnDataLoaded(bool Empty)
         {
             BeamReinforcement.BeamReinforcementExtension extension = (BeamReinforcement.BeamReinforcementExtension)this.ThisExtension;
             BeamDesign.BeamDesignData data = extension.GetBeamData();
@@ -56,7 +56,7 @@ namespace RebarBeam
                 data.BarIdent.Name = REX.DReinfBeam.Resources.Strings.Texts.NameBeam();
             if (data.Anchorage.IsEnabled())
             {
-                data.Calculations.Lines.Clear();
+                data.Calculations.Entries.Clear();
                 data.BuildResults(REX.DReinfBeam.Resources.Strings.Texts.StandardBar(), REX.DReinfBeam.Resources.Strings.Texts.StirrupTie());
                 extension.SetArbitraryEnabled(true);
 
@@ -71,7 +71,7 @@ namespace RebarBeam
             return true;
         }
 
-        void ExtensionCommands.IExtensionHandler.OnSetDialogs()
+        void ExtensionCommands.IRebarExtension.OnSetDialogs()
         {
             BeamReinforcement.BeamReinforcementExtension extension = (BeamReinforcement.BeamReinforcementExtension)this.ThisExtension;
 
@@ -82,7 +82,7 @@ namespace RebarBeam
             this.LoadDefaultPrefence();
         }
 
-        void ExtensionCommands.IExtensionHandler.OnRun()
+        void ExtensionCommands.IRebarExtension.OnRun()
         {
             this.DoSteel();
 
@@ -109,7 +109,7 @@ namespace RebarBeam
             progress.Show(progressSteps);
 
             progress.Step(REX.DReinfBeam.Resources.Strings.Texts.ListType1());
-            SortedList<int, cb1kAZVmIBuvCRGjFfB.BarNormResult> completeReinfSet = new SortedList<int, cb1kAZVmIBuvCRGjFfB.BarNormResult>();
+            SortedList<int, BarNorms.BarNormResult> completeReinfSet = new SortedList<int, BarNorms.BarNormResult>();
 
             GeometryModels.GeometryParams geomParams = this.SolradexGeometryParameters(extension);
 
@@ -120,18 +120,18 @@ namespace RebarBeam
             // index of its bar type in m_ArrayDistinctiveBarType, and the calculator and the
             // drawing refer to bar types by that index. Reordering these calls renumbers every bar
             // type.
-            QEAnKuHbdfbsxDhXJaY.StirrupParameters stirParams;
-            stirParams = new QEAnKuHbdfbsxDhXJaY.StirrupParameters();
+            StirrupModels.StirrupParameters stirParams;
+            stirParams = new StirrupModels.StirrupParameters();
             LoadStirrupParameters(ref stirParams, ref completeReinfSet, extension, ref lineId);
 
-            o.ShrinkageParams xDimAndNumbParams;
-            xDimAndNumbParams = new o.ShrinkageParams();
+            ShrinkageModels.ShrinkageParams xDimAndNumbParams;
+            xDimAndNumbParams = new ShrinkageModels.ShrinkageParams();
             LoadXDimAndNumberingParameters(ref xDimAndNumbParams, ref completeReinfSet, extension, ref lineId);
 
             progress.Step(REX.DReinfBeam.Resources.Strings.Texts.ListType3());
 
-            WfqnBBH83Urc9Stowot.BarParameters barParams;
-            barParams = new WfqnBBH83Urc9Stowot.BarParameters();
+            BarModels.BarParameters barParams;
+            barParams = new BarModels.BarParameters();
             LoadBarParameters(ref barParams, ref completeReinfSet, geomParams, extension, ref lineId);
 
             progress.Step(REX.DReinfBeam.Resources.Strings.Texts.ListType4());
@@ -144,7 +144,7 @@ namespace RebarBeam
 
             BarLists.SteelParameters steelParams = new BarLists.SteelParameters();
             steelParams.m_DistinctiveBarTypeCnt = completeReinfSet.Count;
-            steelParams.m_ArrayDistinctiveBarType = new cb1kAZVmIBuvCRGjFfB.BarNormResult[steelParams.m_DistinctiveBarTypeCnt];
+            steelParams.m_ArrayDistinctiveBarType = new BarNorms.BarNormResult[steelParams.m_DistinctiveBarTypeCnt];
             for (int i = 0; i < steelParams.m_DistinctiveBarTypeCnt; i++)
             {
                 // Looked up by key, not by position. This works only because every id drawn from
@@ -163,7 +163,7 @@ namespace RebarBeam
             GetConcreteClass(out concrClass, out stirrupsSteelGrade, out longBarSteelGrade);
             // The lists are reinitialised before the calculation results are appended. Without
             // this, repeated runs would pile up bar records.
-            if (extension.GetBeamData().LoadCases.IsEnabled())
+            if (extension.GetBeamData().LoadCases.GetEnabled())
             {
                 extension.GetBeamData().LoadCases.InitializeLists();
                 extension.GetBeamData().LoadCases.SetEnabled(true);
@@ -207,9 +207,9 @@ namespace RebarBeam
             inputParameters.Add("SHRINKPARAM", xDimAndNumbParams);
             inputParameters.Add("STEELPARAM", steelParams);
             inputParameters.Add("STIRPARAM", stirParams);
-            inputParameters.Add("BARDBASE", reXfN1ZrPSuvUJe1Jx.BarNormFactory.ToRcadBars(steelParams.m_ArrayDistinctiveBarType));
+            inputParameters.Add("BARDBASE", reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.ToRcadBars(steelParams.m_ArrayDistinctiveBarType));
             inputParameters.Add("DRAWINGDATA", SOLRADEXDrawingData);
-            AtiC84Eod2hUIVJ3Ga.DrawingView result = null;
+            DrawingViews.DrawingView result = null;
             // The run context chosen in the constructor picks the output: a 3D builder, a shape
             // drawing, or a 2D drawing.
             if (createEC3)
@@ -228,7 +228,7 @@ namespace RebarBeam
             DrawingTools.DrawingHelper.PrepareView(result, rbcr, SOLRADEXDrawingData.UserPositioning);
         }
 
-        private void LoadBarParameters(ref WfqnBBH83Urc9Stowot.BarParameters barParams, ref SortedList<int, cb1kAZVmIBuvCRGjFfB.BarNormResult> completeReinfSet, GeometryModels.GeometryParams geomParams, BeamReinforcement.BeamReinforcementExtension extension, ref int lineId)
+        private void LoadBarParameters(ref BarModels.BarParameters barParams, ref SortedList<int, BarNorms.BarNormResult> completeReinfSet, GeometryModels.GeometryParams geomParams, BeamReinforcement.BeamReinforcementExtension extension, ref int lineId)
         {
             BeamDesign.BeamDesignData.SectionData longBarData = extension.GetBeamData().Shear;
             barParams.UseGeometryParameters = longBarData.HasStirrups && extension.GetBeamData().SpanGeometry.GeomNumberSpan > 1;
@@ -268,7 +268,7 @@ namespace RebarBeam
             // Only the first element's id is registered. With several spans every element holds
             // the same id, so one bar type serves all spans.
             completeReinfSet.Add(barParams.BarCntArrayBasic[0],
-                reXfN1ZrPSuvUJe1Jx.BarNormFactory.CreateBarNorm(this.rbcr, longBarData.BottomBarInfo.GetBarType().GetName(), longBarData.BottomBarItem, longBarData.StirrupSection, longBarData.StirrupSection, false));
+                reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, longBarData.BottomBarInfo.GetBarType().GetName(), longBarData.BottomBarItem, longBarData.StirrupSection, longBarData.StirrupSection, false));
 
             barParams.BarCntRectTop = longBarData.Index;
             if (barParams.UseGeometryParameters)
@@ -298,15 +298,15 @@ namespace RebarBeam
                 barParams.XEndRectTop = new double[1] { longBarData.BottomEndOffset };
             }
             completeReinfSet.Add(barParams.BarCntArrayRectTop[0],
-                reXfN1ZrPSuvUJe1Jx.BarNormFactory.CreateBarNorm(this.rbcr, longBarData.TopBarInfo.GetBarType().GetName(), longBarData.TopBarItem, longBarData.TopSection, longBarData.TopSection, false));
+                reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, longBarData.TopBarInfo.GetBarType().GetName(), longBarData.TopBarItem, longBarData.TopSection, longBarData.TopSection, false));
         }
 
-        private void LoadBarAdditionParameters(ref WfqnBBH83Urc9Stowot.BarParameters barParams, ref SortedList<int, cb1kAZVmIBuvCRGjFfB.BarNormResult> completeReinfSet, GeometryModels.GeometryParams geomParams, BeamReinforcement.BeamReinforcementExtension extension, ref int lineId)
+        private void LoadBarAdditionParameters(ref BarModels.BarParameters barParams, ref SortedList<int, BarNorms.BarNormResult> completeReinfSet, GeometryModels.GeometryParams geomParams, BeamReinforcement.BeamReinforcementExtension extension, ref int lineId)
         {
             BeamDesign.BeamDesignData.SpanArrays stirrups = extension.GetBeamData().AuxSpanData;
             BeamDesign.BeamDesignData.SpanArrays stirrupsOpen = extension.GetBeamData().SpanData;
 
-            BeamDesign.BeamDesignData.ConcreteMaterial settings = extension.GetBeamData().ReinforcementSettings;
+            BeamDesign.BeamDesignData.ConcreteMaterial settings = extension.GetBeamData().Concrete;
 
             int nI = geomParams.SpanCount;
 
@@ -328,11 +328,11 @@ namespace RebarBeam
             {
                 if (i == 0)
                 {
-                    barParams.XBeg[i] = stirrups.GetStartOffset(i);
+                    barParams.XBeg[i] = stirrups.GetOffsetSupportPlateSup2(i);
                     // The first zone starts at the start offset and stops one MiddleSpacing short
                     // of its zone end. A negative start is raised to 0, so the zone never begins
                     // before the beam.
-                    barParams.XEnd[i] = stirrups.GetZoneEnd(i) - settings.MiddleSpacing;
+                    barParams.XEnd[i] = stirrups.GetXWall(i) - settings.MiddleSpacing;
                     if (barParams.XBeg[i] < 0)
                         barParams.XBeg[i] = 0;
                 }
@@ -340,62 +340,62 @@ namespace RebarBeam
                 {
                     // The last zone begins one MiddleSpacing before its zone start, and a negative
                     // end offset is clamped to 0.
-                    barParams.XBeg[i] = stirrups.GetZoneStart(i) - settings.MiddleSpacing;
-                    barParams.XEnd[i] = stirrups.GetEndOffset(i);
+                    barParams.XBeg[i] = stirrups.GetXBeam(i) - settings.MiddleSpacing;
+                    barParams.XEnd[i] = stirrups.Get_beamOffset(i);
                     if (barParams.XEnd[i] < 0)
                         barParams.XEnd[i] = 0;
                 }
                 else
                 {
-                    barParams.XBeg[i] = stirrups.GetZoneStart(i);
-                    barParams.XEnd[i] = stirrups.GetZoneEnd(i);
+                    barParams.XBeg[i] = stirrups.GetXBeam(i);
+                    barParams.XEnd[i] = stirrups.GetXWall(i);
                 }
                 barParams.StirCnt[i] = lineId++;
 
                 if (i < nI)
                 {
-                    completeReinfSet.Add(barParams.StirCnt[i], reXfN1ZrPSuvUJe1Jx.BarNormFactory.CreateBarNorm(this.rbcr, stirrups.SpanStirrupSets[i].GetBarType().GetName(), stirrups.SpanBarSets[i], stirrups.SpanBarGroups[i], stirrups.SpanBarGroups[i], false));
+                    completeReinfSet.Add(barParams.StirCnt[i], reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, stirrups.SpanStirrupSets[i].GetBarType().GetName(), stirrups.SpanBarSets[i], stirrups.SpanBarGroups[i], stirrups.SpanBarGroups[i], false));
                     // Integer division drops the remainder. For example, 10 bars over BarCntBasic
                     // = 4 gives 10 / 3 = 3. A span without bars gets 0.
                     barParams.StirDist[i] = stirrups.SpanHasBars[i] ? stirrups.SpanBarCounts[i] / (barParams.BarCntBasic - 1) : 0;
                 }
                 else
                 {
-                    completeReinfSet.Add(barParams.StirCnt[i], reXfN1ZrPSuvUJe1Jx.BarNormFactory.CreateBarNorm(this.rbcr, stirrups.BottomStirrupSets[i - 1].GetBarType().GetName(), stirrups.BottomBarSets[i - 1], stirrups.BottomBarGroups[i - 1], stirrups.BottomBarGroups[i - 1], false));
+                    completeReinfSet.Add(barParams.StirCnt[i], reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, stirrups.BottomStirrupSets[i - 1].GetBarType().GetName(), stirrups.BottomBarSets[i - 1], stirrups.BottomBarGroups[i - 1], stirrups.BottomBarGroups[i - 1], false));
                     barParams.StirDist[i] = stirrups.BottomHasBars[i - 1] ? stirrups.BottomBarCounts[i - 1] / (barParams.BarCntBasic - 1) : 0;
                 }
 
                 if (i == 0)
                 {
-                    barParams.XBegind[i] = stirrupsOpen.GetStartOffset(i);
-                    barParams.XEndind[i] = stirrupsOpen.GetZoneEnd(i) - settings.MiddleSpacing;
+                    barParams.XBegind[i] = stirrupsOpen.GetOffsetSupportPlateSup2(i);
+                    barParams.XEndind[i] = stirrupsOpen.GetXWall(i) - settings.MiddleSpacing;
                     if (barParams.XBegind[i] < 0)
                         barParams.XBegind[i] = 0;
                 }
                 else if (i == nI)
                 {
-                    barParams.XBegind[i] = stirrupsOpen.GetZoneStart(i) - settings.MiddleSpacing;
-                    barParams.XEndind[i] = stirrupsOpen.GetEndOffset(i);
+                    barParams.XBegind[i] = stirrupsOpen.GetXBeam(i) - settings.MiddleSpacing;
+                    barParams.XEndind[i] = stirrupsOpen.Get_beamOffset(i);
                     if (barParams.XEndind[i] < 0)
                         barParams.XEndind[i] = 0;
                 }
                 else
                 {
-                    barParams.XBegind[i] = stirrupsOpen.GetZoneStart(i);
-                    barParams.XEndind[i] = stirrupsOpen.GetZoneEnd(i);
+                    barParams.XBegind[i] = stirrupsOpen.GetXBeam(i);
+                    barParams.XEndind[i] = stirrupsOpen.GetXWall(i);
                 }
                 barParams.StirCntind[i] = lineId++;
 
                 if (i < nI)
                 {
-                    completeReinfSet.Add(barParams.StirCntind[i], reXfN1ZrPSuvUJe1Jx.BarNormFactory.CreateBarNorm(this.rbcr, stirrupsOpen.SpanStirrupSets[i].GetBarType().GetName(), stirrupsOpen.SpanBarSets[i], stirrupsOpen.SpanBarGroups[i], stirrupsOpen.SpanBarGroups[i], false));
+                    completeReinfSet.Add(barParams.StirCntind[i], reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, stirrupsOpen.SpanStirrupSets[i].GetBarType().GetName(), stirrupsOpen.SpanBarSets[i], stirrupsOpen.SpanBarGroups[i], stirrupsOpen.SpanBarGroups[i], false));
                     // Open stirrups divide by BarCntRectTop, not BarCntBasic. This matches the
                     // top/rect bar count set in LoadBarParameters, which must therefore run first.
                     barParams.StirDistind[i] = stirrupsOpen.SpanHasBars[i] ? stirrupsOpen.SpanBarCounts[i] / (barParams.BarCntRectTop - 1) : 0;
                 }
                 else
                 {
-                    completeReinfSet.Add(barParams.StirCntind[i], reXfN1ZrPSuvUJe1Jx.BarNormFactory.CreateBarNorm(this.rbcr, stirrupsOpen.BottomStirrupSets[i - 1].GetBarType().GetName(), stirrupsOpen.BottomBarSets[i - 1], stirrupsOpen.BottomBarGroups[i - 1], stirrupsOpen.BottomBarGroups[i - 1], false));
+                    completeReinfSet.Add(barParams.StirCntind[i], reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, stirrupsOpen.BottomStirrupSets[i - 1].GetBarType().GetName(), stirrupsOpen.BottomBarSets[i - 1], stirrupsOpen.BottomBarGroups[i - 1], stirrupsOpen.BottomBarGroups[i - 1], false));
                     barParams.StirDistind[i] = stirrupsOpen.BottomHasBars[i - 1] ? stirrupsOpen.BottomBarCounts[i - 1] / (barParams.BarCntRectTop - 1) : 0;
                 }
             }
@@ -405,17 +405,17 @@ namespace RebarBeam
             int nJ = nI + 1;
             for (int i = 0; i < nI; i++)
             {
-                barParams.XBegind[nJ + i] = stirrupsOpen.GetSpanZoneStart(i);
-                barParams.XEndind[nJ + i] = stirrupsOpen.GetSpanZoneEnd(i);
+                barParams.XBegind[nJ + i] = stirrupsOpen.GetBeamOffsetLeft(i);
+                barParams.XEndind[nJ + i] = stirrupsOpen.GetBeamOffsetRight(i);
                 barParams.StirCntind[nJ + i] = lineId++;
-                completeReinfSet.Add(barParams.StirCntind[nJ + i], reXfN1ZrPSuvUJe1Jx.BarNormFactory.CreateBarNorm(this.rbcr, stirrupsOpen.SideStirrupSets[i].GetBarType().GetName(), stirrupsOpen.SideBarSets[i], stirrupsOpen.SideBarGroups[i], stirrupsOpen.SideBarGroups[i], false));
+                completeReinfSet.Add(barParams.StirCntind[nJ + i], reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, stirrupsOpen.SideStirrupSets[i].GetBarType().GetName(), stirrupsOpen.SideBarSets[i], stirrupsOpen.SideBarGroups[i], stirrupsOpen.SideBarGroups[i], false));
                 barParams.StirDistind[nJ + i] = stirrupsOpen.SideHasBars[i] ? stirrupsOpen.SideBarCounts[i] / (barParams.BarCntRectTop - 1) : 0;
             }
         }
 
-        private void LoadXDimAndNumberingParameters(ref o.ShrinkageParams xDimAndNumbParams, ref SortedList<int, cb1kAZVmIBuvCRGjFfB.BarNormResult> completeReinfSet, BeamReinforcement.BeamReinforcementExtension extension, ref int lineId)
+        private void LoadXDimAndNumberingParameters(ref ShrinkageModels.ShrinkageParams xDimAndNumbParams, ref SortedList<int, BarNorms.BarNormResult> completeReinfSet, BeamReinforcement.BeamReinforcementExtension extension, ref int lineId)
         {
-            BeamDesign.BeamDesignData.ConcreteMaterial data = extension.GetBeamData().ReinforcementSettings;
+            BeamDesign.BeamDesignData.ConcreteMaterial data = extension.GetBeamData().Concrete;
             xDimAndNumbParams.UseDimensions = data.IsLocked;
             // Multi-span X dimensions are written only when there is no second layer.
             xDimAndNumbParams.WriteXDimMultipleSpan = !data.HasSecondLayer;
@@ -425,28 +425,28 @@ namespace RebarBeam
             // numbering bar is registered with null groups and false for the last argument, unlike
             // the end stirrups.
             xDimAndNumbParams.StirCntNumber = lineId++;
-            completeReinfSet.Add(xDimAndNumbParams.StirCntNumber, reXfN1ZrPSuvUJe1Jx.BarNormFactory.CreateBarNorm(this.rbcr, data.EndStirrups.GetBarType().GetName(), data.EndBarSet, data.TopBarGroup, data.TopBarGroup, true));
+            completeReinfSet.Add(xDimAndNumbParams.StirCntNumber, reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, data.EndStirrups.GetBarType().GetName(), data.EndBarSet, data.TopBarGroup, data.TopBarGroup, true));
             xDimAndNumbParams.NumberingBarId = lineId++;
-            completeReinfSet.Add(xDimAndNumbParams.NumberingBarId, reXfN1ZrPSuvUJe1Jx.BarNormFactory.CreateBarNorm(this.rbcr, data.MiddleStirrups.GetBarType().GetName(), data.MiddleBarSet, null, null, false));
+            completeReinfSet.Add(xDimAndNumbParams.NumberingBarId, reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, data.MiddleStirrups.GetBarType().GetName(), data.MiddleBarSet, null, null, false));
         }
 
-        private void LoadStirrupParameters(ref QEAnKuHbdfbsxDhXJaY.StirrupParameters stirParams, ref SortedList<int, cb1kAZVmIBuvCRGjFfB.BarNormResult> completeReinfSet, BeamReinforcement.BeamReinforcementExtension extension, ref int lineId)
+        private void LoadStirrupParameters(ref StirrupModels.StirrupParameters stirParams, ref SortedList<int, BarNorms.BarNormResult> completeReinfSet, BeamReinforcement.BeamReinforcementExtension extension, ref int lineId)
         {
-            BeamDesign.BeamDesignData.ConcreteMaterial settings = extension.GetBeamData().ReinforcementSettings;
+            BeamDesign.BeamDesignData.ConcreteMaterial settings = extension.GetBeamData().Concrete;
             stirParams.Mode = settings.LayoutKind;
             stirParams.Cover = settings.MiddleSpacing;
-            stirParams.Layout = settings.StirrupLayout;
+            stirParams.Layout = settings.LayoutKind;
 
             // The stirrup bar type always takes the first id of the run. Default2 mode pairs the
             // bottom groups. Every other mode pairs the top and side groups.
             stirParams.BarTypeId = lineId++;
-            if (settings.LayoutKind == ar.DesignMode.Default2)
+            if (settings.LayoutKind == DesignModes.DesignMode.Default2)
             {
-                completeReinfSet.Add(stirParams.BarTypeId, reXfN1ZrPSuvUJe1Jx.BarNormFactory.CreateBarNorm(this.rbcr, settings.SpanStirrups.GetBarType().GetName(), settings.StirrupBarSet, settings.BottomGroup, settings.BottomSideGroup, true));
+                completeReinfSet.Add(stirParams.BarTypeId, reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, settings.SpanStirrups.GetBarType().GetName(), settings.SpanBarSet, settings.BottomGroup, settings.BottomSideGroup, true));
             }
             else
             {
-                completeReinfSet.Add(stirParams.BarTypeId, reXfN1ZrPSuvUJe1Jx.BarNormFactory.CreateBarNorm(this.rbcr, settings.SpanStirrups.GetBarType().GetName(), settings.StirrupBarSet, settings.TopGroup, settings.SideGroup, true));
+                completeReinfSet.Add(stirParams.BarTypeId, reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, settings.SpanStirrups.GetBarType().GetName(), settings.SpanBarSet, settings.TopGroup, settings.SideGroup, true));
             }
 
             BeamDesign.BeamDesignData.BeamResultSet results = extension.GetBeamData().ResultSet;
@@ -483,7 +483,7 @@ namespace RebarBeam
                 stirParams.Positions[i] = new double[zoneCount];
 
                 // Both diameters are read per span but do not change between spans.
-                double stirrupDiameter = settings.StirrupBarSet.GetDiameter();
+                double stirrupDiameter = settings.SpanBarSet.GetDiameter();
                 double endDiameter = settings.EndBarSet.GetDiameter();
                 stirParams.IsCustom[i] = results.Kinds[i] == BarLayout.BarKind.Custom;
 
@@ -503,7 +503,7 @@ namespace RebarBeam
                         // (0.012 + 0.01) = 0.011, giving 0.621.
                         stirParams.Counts[i][k] = termValues[k];
                         stirParams.Positions[i][k] = termCounts[k] * termValues[k];
-                        if (settings.LayoutKind == ar.DesignMode.Default1 || settings.LayoutKind == ar.DesignMode.Default2)
+                        if (settings.LayoutKind == DesignModes.DesignMode.Default1 || settings.LayoutKind == DesignModes.DesignMode.Default2)
                             stirParams.Positions[i][k] += stirrupDiameter;
                         if (settings.IsLocked && !settings.HasSecondLayer)
                             stirParams.Positions[i][k] += 0.5 * (endDiameter + stirrupDiameter);
@@ -611,11 +611,11 @@ namespace RebarBeam
 
             // Edge indexes depend on the design mode. Any mode other than these three leaves
             // EdgeIndexes unassigned.
-            if (data.ReinforcementSettings.LayoutKind == ar.DesignMode.Default1)
+            if (data.Concrete.LayoutKind == DesignModes.DesignMode.Default1)
                 geomParams.EdgeIndexes = new int[] { 1, 3 };
-            else if (data.ReinforcementSettings.LayoutKind == ar.DesignMode.Single)
+            else if (data.Concrete.LayoutKind == DesignModes.DesignMode.Single)
                 geomParams.EdgeIndexes = new int[] { 1 };
-            else if (data.ReinforcementSettings.LayoutKind == ar.DesignMode.Default2)
+            else if (data.Concrete.LayoutKind == DesignModes.DesignMode.Default2)
                 geomParams.EdgeIndexes = new int[] { 2, 4 };
 
             geomParams.SpanCount = data.SpanGeometry.GeomSpan.Length;
@@ -677,27 +677,27 @@ namespace RebarBeam
             REX.ContentGenerator.Converters.REXFamilyConverter converter = new REX.ContentGenerator.Converters.REXFamilyConverter();
             converter.Settings.DatabaseAccess = REX.ContentGenerator.Converters.EDBAccess.ReadWrite;
             REX.ContentGenerator.Families.REXRebarBarTypeDescription typeDescriptor = new REX.ContentGenerator.Families.REXRebarBarTypeDescription(concrClass);
-            VT58JUVsLhiW5Fqc27u.RebarFamilyBuilder translator = new VT58JUVsLhiW5Fqc27u.RebarFamilyBuilder(stirrupsSteelGrade, longBarSteelGrade);
+            RebarFamilies.RebarFamilyBuilder translator = new RebarFamilies.RebarFamilyBuilder(stirrupsSteelGrade, longBarSteelGrade);
             REX.ContentGenerator.Families.REXFamilyType_RebarBarType family = null;
             REX.ContentGenerator.Families.REXFamilyType_RebarHook leftHookType = null;
             REX.ContentGenerator.Families.REXFamilyType_RebarHook rightHookType = null;
-            Llf2nPiAyIfAQWc1DUh.BarItem lineInfo = null;
-            j.MaterialItem barinfo = null;
+            BarItems.BarItem lineInfo = null;
+            RebarMaterials.MaterialItem barinfo = null;
 
             BeamDesign.BeamDesignData.AnchorageData anchorage = transalatedSolradexData.Anchorage;
             // Each curved bar is matched to a bar item by diameter and steel name. When nothing
             // matches, the first bar item and its first material are used instead, which requires
             // Results to hold at least one bar item, as InitDiameterString provides.
-            if (anchorage != null && anchorage.GetCurvedBars() != null && anchorage.GetCurvedBars().Count > 0)
+            if (anchorage != null && anchorage.GetLoads() != null && anchorage.GetLoads().Count > 0)
             {
-                for (int i = 0; i < anchorage.GetCurvedBars().Count; i++)
+                for (int i = 0; i < anchorage.GetLoads().Count; i++)
                 {
-                    g.CurvedRebarShape bar = anchorage.GetCurvedBars()[i];
-                    lphrHRVuSGxF25rmu2c.BarHookData barType = bar.GetHookData();
+                    CurvedShapes.CurvedRebarShape bar = anchorage.GetLoads()[i];
+                    HookModels.BarHookData barType = bar.GetHookData();
                     lineInfo = GetBarShapeInfo(barType.Diameter, barType.SteelName, out barinfo);
                     if (lineInfo == null)
                     {
-                        lineInfo = transalatedSolradexData.Results.GetBarItems()[0];
+                        lineInfo = transalatedSolradexData.Results.GetSections()[0];
                         barinfo = lineInfo.GetMaterial(0);
                     }
                     GetShapeInfo(barType.StartAngle);
@@ -724,12 +724,12 @@ namespace RebarBeam
             {
                 for (int i = 0; i < anchorage.GetNodes().Count; i++)
                 {
-                    cflgANASj3RaLD0PGIJ.DetailInfo bar = anchorage.GetNodes()[i];
-                    crnrCWVW9xnF9iSe12N.RebarPlacement barType = bar.GetPlacement();
+                    DetailModels.DetailInfo bar = anchorage.GetNodes()[i];
+                    PlacementModels.RebarPlacement barType = bar.GetPlacement();
                     lineInfo = GetBarShapeInfo(barType.Diameter, barType.SteelName, out barinfo);
                     if (lineInfo == null)
                     {
-                        lineInfo = transalatedSolradexData.Results.GetBarItems()[0];
+                        lineInfo = transalatedSolradexData.Results.GetSections()[0];
                         barinfo = lineInfo.GetMaterial(0);
                     }
                     GetShapeInfo(barType.StartAngle);
@@ -774,30 +774,30 @@ namespace RebarBeam
                 return false;
             }
 
-            VT58JUVsLhiW5Fqc27u.RebarFamilyBuilder translator = new VT58JUVsLhiW5Fqc27u.RebarFamilyBuilder(stirrupsSteelGrade, typeDescriptor.Directory, true);
+            RebarFamilies.RebarFamilyBuilder translator = new RebarFamilies.RebarFamilyBuilder(stirrupsSteelGrade, typeDescriptor.Directory, true);
 
             REX.ContentGenerator.Families.REXFamilyType_RebarBarType family = null;
             REX.ContentGenerator.Families.REXFamilyType_RebarHook leftHookType = null;
             REX.ContentGenerator.Families.REXFamilyType_RebarHook rightHookType = null;
 
-            Llf2nPiAyIfAQWc1DUh.BarItem lineInfo = null;
-            j.MaterialItem barinfo = null;
-            Hr6qgUisT4ZU0cDkE3X.HookItem shapeInfo = null;
+            BarItems.BarItem lineInfo = null;
+            RebarMaterials.MaterialItem barinfo = null;
+            RebarHooks.HookItem shapeInfo = null;
 
             if (reinforcingObject.MainBars != null)
             {
                 string lastName = "";
                 for (int i = 0; i < reinforcingObject.MainBarCount; i++)
                 {
-                    cflgANASj3RaLD0PGIJ.DetailInfo bar = new cflgANASj3RaLD0PGIJ.DetailInfo(reinforcingObject.MainBars[i]);
-                    crnrCWVW9xnF9iSe12N.RebarPlacement barType = bar.GetPlacement();
+                    DetailModels.DetailInfo bar = new DetailModels.DetailInfo(reinforcingObject.MainBars[i]);
+                    PlacementModels.RebarPlacement barType = bar.GetPlacement();
                     // The family type is looked up only for the first bar of the group, and later
                     // bars reuse it. lastName carries the previous bar's type name into the next
                     // translation.
                     if (i == 0)
                     {
-                        lineInfo = steelParams.m_ArrayDistinctiveBarType[barType.BarIndex].BarInfo as Llf2nPiAyIfAQWc1DUh.BarItem;
-                        barinfo = data.ReinforcementSettings.SpanStirrups;
+                        lineInfo = steelParams.m_ArrayDistinctiveBarType[barType.BarIndex].BarInfo as BarItems.BarItem;
+                        barinfo = data.Concrete.SpanStirrups;
 
                         typeDescriptor.Steel = barinfo.GetBarType().GetName();
                         typeDescriptor.BarSize = lineInfo.GetDiameterString();
@@ -812,8 +812,8 @@ namespace RebarBeam
 
                     translator.TranslateDbShapeRecord(bar, leftHookType, rightHookType);
                     // The last argument is true for every mode except Default2.
-                    translator.TranslateRebarBarType(bar, family, leftHookType, rightHookType, lastName, !(data.ReinforcementSettings.LayoutKind == ar.DesignMode.Default2));
-                    data.LoadCases.GetNodes().Add(bar);
+                    translator.TranslateRebarBarType(bar, family, leftHookType, rightHookType, lastName, !(data.Concrete.LayoutKind == DesignModes.DesignMode.Default2));
+                    data.LoadCases.GetRecords().Add(bar);
 
                     lastName = bar.TypeName;
                 }
@@ -824,12 +824,12 @@ namespace RebarBeam
                 string lastName = "";
                 for (int i = 0; i < reinforcingObject.AdditionalBarCount; i++)
                 {
-                    cflgANASj3RaLD0PGIJ.DetailInfo bar = new cflgANASj3RaLD0PGIJ.DetailInfo(reinforcingObject.AdditionalBars[i]);
-                    crnrCWVW9xnF9iSe12N.RebarPlacement barType = bar.GetPlacement();
+                    DetailModels.DetailInfo bar = new DetailModels.DetailInfo(reinforcingObject.AdditionalBars[i]);
+                    PlacementModels.RebarPlacement barType = bar.GetPlacement();
                     if (i == 0)
                     {
-                        lineInfo = steelParams.m_ArrayDistinctiveBarType[barType.BarIndex].BarInfo as Llf2nPiAyIfAQWc1DUh.BarItem;
-                        barinfo = data.ReinforcementSettings.EndStirrups;
+                        lineInfo = steelParams.m_ArrayDistinctiveBarType[barType.BarIndex].BarInfo as BarItems.BarItem;
+                        barinfo = data.Concrete.EndStirrups;
 
                         typeDescriptor.Steel = barinfo.GetBarType().GetName();
                         typeDescriptor.BarSize = lineInfo.GetDiameterString();
@@ -844,7 +844,7 @@ namespace RebarBeam
 
                     translator.TranslateDbShapeRecord(bar, leftHookType, rightHookType);
                     translator.TranslateAdditionalBarType(bar, family, leftHookType, rightHookType, lastName);
-                    data.LoadCases.GetCurvedBars().Add(bar);
+                    data.LoadCases.GetExtraRecords().Add(bar);
 
                     lastName = bar.TypeName;
                 }
@@ -856,16 +856,16 @@ namespace RebarBeam
                 // items, so all rows are expected to be that long.
                 for (int i = 0, arrayDimension = reinforcingObject.TopRectBars.GetLength(0); i < arrayDimension; i++)
                 {
-                    System.Collections.Generic.List<g.CurvedRebarShape> line = new System.Collections.Generic.List<g.CurvedRebarShape>();
+                    System.Collections.Generic.List<CurvedShapes.CurvedRebarShape> line = new System.Collections.Generic.List<CurvedShapes.CurvedRebarShape>();
 
                     string lastName = "";
                     for (int k = 0; k < reinforcingObject.TopRectBarCount; k++)
                     {
-                        g.CurvedRebarShape bar = new g.CurvedRebarShape(reinforcingObject.TopRectBars[i][k]);
-                        lphrHRVuSGxF25rmu2c.BarHookData barType = bar.GetHookData();
+                        CurvedShapes.CurvedRebarShape bar = new CurvedShapes.CurvedRebarShape(reinforcingObject.TopRectBars[i][k]);
+                        HookModels.BarHookData barType = bar.GetHookData();
                         if (k == 0)
                         {
-                            lineInfo = steelParams.m_ArrayDistinctiveBarType[barType.BarIndex].BarInfo as Llf2nPiAyIfAQWc1DUh.BarItem;
+                            lineInfo = steelParams.m_ArrayDistinctiveBarType[barType.BarIndex].BarInfo as BarItems.BarItem;
                             barinfo = data.Shear.BottomBarInfo;
 
                             typeDescriptor.Steel = barinfo.GetBarType().GetName();
@@ -886,7 +886,7 @@ namespace RebarBeam
 
                         lastName = bar.TypeName;
                     }
-                    data.LoadCases.GetTopRectBars().Add(line);
+                    data.LoadCases.GetSecondaryGroups().Add(line);
                 }
             }
 
@@ -894,16 +894,16 @@ namespace RebarBeam
             {
                 for (int i = 0, arrayDimension = reinforcingObject.BottomRectBars.GetLength(0); i < arrayDimension; i++)
                 {
-                    System.Collections.Generic.List<g.CurvedRebarShape> line = new System.Collections.Generic.List<g.CurvedRebarShape>();
+                    System.Collections.Generic.List<CurvedShapes.CurvedRebarShape> line = new System.Collections.Generic.List<CurvedShapes.CurvedRebarShape>();
 
                     string lastName = "";
                     for (int k = 0; k < reinforcingObject.BottomRectBarCount; k++)
                     {
-                        g.CurvedRebarShape bar = new g.CurvedRebarShape(reinforcingObject.BottomRectBars[i][k]);
-                        lphrHRVuSGxF25rmu2c.BarHookData barType = bar.GetHookData();
+                        CurvedShapes.CurvedRebarShape bar = new CurvedShapes.CurvedRebarShape(reinforcingObject.BottomRectBars[i][k]);
+                        HookModels.BarHookData barType = bar.GetHookData();
                         if (k == 0)
                         {
-                            lineInfo = steelParams.m_ArrayDistinctiveBarType[barType.BarIndex].BarInfo as Llf2nPiAyIfAQWc1DUh.BarItem;
+                            lineInfo = steelParams.m_ArrayDistinctiveBarType[barType.BarIndex].BarInfo as BarItems.BarItem;
                             barinfo = data.Shear.TopBarInfo;
 
                             typeDescriptor.Steel = barinfo.GetBarType().GetName();
@@ -924,7 +924,7 @@ namespace RebarBeam
 
                         lastName = bar.TypeName;
                     }
-                    data.LoadCases.GetBottomRectBars().Add(line);
+                    data.LoadCases.GetGroups().Add(line);
                 }
             }
 
@@ -932,18 +932,18 @@ namespace RebarBeam
             {
                 for (int i = 0; i < reinforcingObject.FirstLayerCounts.Length; i++)
                 {
-                    System.Collections.Generic.List<g.CurvedRebarShape> line = new System.Collections.Generic.List<g.CurvedRebarShape>();
+                    System.Collections.Generic.List<CurvedShapes.CurvedRebarShape> line = new System.Collections.Generic.List<CurvedShapes.CurvedRebarShape>();
 
                     string lastName = "";
                     for (int k = 0; k < reinforcingObject.FirstLayerCounts[i]; k++)
                     {
-                        g.CurvedRebarShape bar = new g.CurvedRebarShape(reinforcingObject.FirstLayerBars[i][k]);
+                        CurvedShapes.CurvedRebarShape bar = new CurvedShapes.CurvedRebarShape(reinforcingObject.FirstLayerBars[i][k]);
                         bar.GetHookData();
                         // The family is looked up only while i is 0, so lines after the first
                         // reuse the family found for line 0.
                         if (i == 0)
                         {
-                            data.AuxSpanData.GetLayerData(i, true, out lineInfo, out barinfo, out shapeInfo);
+                            data.AuxSpanData.GetDesignGeometryReinfData(i, true, out lineInfo, out barinfo, out shapeInfo);
 
                             typeDescriptor.Steel = barinfo.GetBarType().GetName();
                             typeDescriptor.BarSize = lineInfo.GetDiameterString();
@@ -963,7 +963,7 @@ namespace RebarBeam
 
                         lastName = bar.TypeName;
                     }
-                    data.LoadCases.GetFirstLayerBars().Add(line);
+                    data.LoadCases.GetRows().Add(line);
                 }
             }
 
@@ -971,16 +971,16 @@ namespace RebarBeam
             {
                 for (int i = 0; i < reinforcingObject.SecondLayerCounts.Length; i++)
                 {
-                    System.Collections.Generic.List<g.CurvedRebarShape> line = new System.Collections.Generic.List<g.CurvedRebarShape>();
+                    System.Collections.Generic.List<CurvedShapes.CurvedRebarShape> line = new System.Collections.Generic.List<CurvedShapes.CurvedRebarShape>();
 
                     string lastName = "";
                     for (int k = 0; k < reinforcingObject.SecondLayerCounts[i]; k++)
                     {
-                        g.CurvedRebarShape bar = new g.CurvedRebarShape(reinforcingObject.SecondLayerBars[i][k]);
+                        CurvedShapes.CurvedRebarShape bar = new CurvedShapes.CurvedRebarShape(reinforcingObject.SecondLayerBars[i][k]);
                         bar.GetHookData();
                         if (i == 0)
                         {
-                            data.SpanData.GetLayerData(i, false, out lineInfo, out barinfo, out shapeInfo);
+                            data.SpanData.GetDesignGeometryReinfData(i, false, out lineInfo, out barinfo, out shapeInfo);
 
                             typeDescriptor.Steel = barinfo.GetBarType().GetName();
                             typeDescriptor.BarSize = lineInfo.GetDiameterString();
@@ -1000,7 +1000,7 @@ namespace RebarBeam
 
                         lastName = bar.TypeName;
                     }
-                    data.LoadCases.GetSecondLayerBars().Add(line);
+                    data.LoadCases.GetColumns().Add(line);
                 }
             }
 
@@ -1009,12 +1009,12 @@ namespace RebarBeam
                 string lastName = "";
                 for (int i = 0; i < reinforcingObject.StirrupBarCount; i++)
                 {
-                    g.CurvedRebarShape bar = new g.CurvedRebarShape(reinforcingObject.StirrupBars[i]);
-                    lphrHRVuSGxF25rmu2c.BarHookData barType = bar.GetHookData();
+                    CurvedShapes.CurvedRebarShape bar = new CurvedShapes.CurvedRebarShape(reinforcingObject.StirrupBars[i]);
+                    HookModels.BarHookData barType = bar.GetHookData();
                     if (i == 0)
                     {
-                        lineInfo = steelParams.m_ArrayDistinctiveBarType[barType.BarIndex].BarInfo as Llf2nPiAyIfAQWc1DUh.BarItem;
-                        barinfo = data.ReinforcementSettings.MiddleStirrups;
+                        lineInfo = steelParams.m_ArrayDistinctiveBarType[barType.BarIndex].BarInfo as BarItems.BarItem;
+                        barinfo = data.Concrete.MiddleStirrups;
 
                         typeDescriptor.Steel = barinfo.GetBarType().GetName();
                         typeDescriptor.BarSize = lineInfo.GetDiameterString();
@@ -1029,7 +1029,7 @@ namespace RebarBeam
 
                     translator.TranslateShapeRecord(bar, leftHookType, rightHookType);
                     translator.TranslateShapeBarType(bar, family, leftHookType, rightHookType, lastName);
-                    data.LoadCases.GetStirrupShapes().Add(bar);
+                    data.LoadCases.GetSingles().Add(bar);
                     lastName = bar.TypeName;
                 }
             }
@@ -1050,7 +1050,7 @@ namespace RebarBeam
                                 segments = new ExportItems.ContourSegments(reinforcingObject.Contours[i][k]);
                             contour.Add(segments);
                         }
-                        data.LoadCases.GetElements().Add(contour);
+                        data.LoadCases.GetGrids().Add(contour);
                     }
                 }
             }
@@ -1069,7 +1069,7 @@ namespace RebarBeam
                                 segments = new ExportItems.ContourSegments(reinforcingObject.SideContours[i][k]);
                             contour.Add(segments);
                         }
-                        data.LoadCases.GetSupports().Add(contour);
+                        data.LoadCases.GetExtraGrids().Add(contour);
                     }
                 }
             }
@@ -1126,7 +1126,7 @@ namespace RebarBeam
             }
 
             Data.Geometry.Reset();
-            Data.ReinforcementSettings.ApplyInterface((Autodesk.REX.Common.REXInterfaceType)3, ThisApplication.Context2.Engine.Units.UnitsSystem, this.rbcr.Pref.Material.BarSteel, this.rbcr.Pref.Material.StirrupSteel);
+            Data.Concrete.ApplyInterface((Autodesk.REX.Common.REXInterfaceType)3, ThisApplication.Context2.Engine.Units.UnitsSystem, this.rbcr.Pref.Material.BarSteel, this.rbcr.Pref.Material.StirrupSteel);
             Data.ResultSet.Reset();
             Data.Shear.UpdateUnits((Autodesk.REX.Common.REXInterfaceType)3, ThisApplication.Context2.Engine.Units.UnitsSystem, this.rbcr.Pref.Material.BarSteel);
             Data.SpanData.ApplyInterface((Autodesk.REX.Common.REXInterfaceType)3, ThisApplication.Context2.Engine.Units.UnitsSystem, this.rbcr.Pref.Material.BarSteel);
@@ -1146,7 +1146,7 @@ namespace RebarBeam
         #endregion
 
         #region DB
-        void ExtensionCommands.IExtensionHandler.OnDataBack()
+        void ExtensionCommands.IRebarExtension.OnDataBack()
         {
         }
 
@@ -1163,15 +1163,15 @@ namespace RebarBeam
                     {
                         // One bar item per steel name, with its diameter converted from work units
                         // to metres. Each bar name becomes a material with zero values.
-                        Llf2nPiAyIfAQWc1DUh.BarItem barItem = new Llf2nPiAyIfAQWc1DUh.BarItem(steelName, this.rbcr.Pref.Convert(this.rbcr.Database.GetBarDatabase().GetDiameter(steelName), this.rbcr.Pref.Unit.Work, Rcad.Common.EUnit.M));
+                        BarItems.BarItem barItem = new BarItems.BarItem(steelName, this.rbcr.Pref.Convert(this.rbcr.Database.GetBarDatabase().GetDiameter(steelName), this.rbcr.Pref.Unit.Work, Rcad.Common.EUnit.M));
                         for (int k = 0; k < barNames.Count; k++)
                         {
-                            hFrar5iuB8XYIepM8N5.BarTypeEntry barTypeEntry = new hFrar5iuB8XYIepM8N5.BarTypeEntry();
+                            BarTypes.BarTypeEntry barTypeEntry = new BarTypes.BarTypeEntry();
                             barTypeEntry.SetName(barNames[k]);
-                            j.MaterialItem material = new j.MaterialItem(0d, 0d, 0d, barTypeEntry);
+                            RebarMaterials.MaterialItem material = new RebarMaterials.MaterialItem(0d, 0d, 0d, barTypeEntry);
                             barItem.AddMaterial(material);
                         }
-                        Data.Results.AddBarItem(barItem);
+                        Data.Results.AddSection(barItem);
                     }
                 }
             }
@@ -1181,14 +1181,14 @@ namespace RebarBeam
         {
             // The first hook item is the empty choice with angle 0, and database angles follow in
             // database order.
-            Hr6qgUisT4ZU0cDkE3X.HookItem mTypesLine = new Hr6qgUisT4ZU0cDkE3X.HookItem(REX.DReinfBeam.Resources.Strings.Texts.ComboNull(), 0, 0d);
-            Data.Results.AddHookItem(mTypesLine);
+            RebarHooks.HookItem mTypesLine = new RebarHooks.HookItem(REX.DReinfBeam.Resources.Strings.Texts.ComboNull(), 0, 0d);
+            Data.Results.AddConnection(mTypesLine);
 
             List<int> hookAngles = this.rbcr.Database.GetBarDatabase().GetHookAngles();
             for (int i = 0; i < hookAngles.Count; i++)
             {
-                mTypesLine = new Hr6qgUisT4ZU0cDkE3X.HookItem(hookAngles[i].ToString(), hookAngles[i], 0d);
-                Data.Results.AddHookItem(mTypesLine);
+                mTypesLine = new RebarHooks.HookItem(hookAngles[i].ToString(), hookAngles[i], 0d);
+                Data.Results.AddConnection(mTypesLine);
             }
         }
         #endregion
@@ -1198,16 +1198,16 @@ namespace RebarBeam
         /// name, and sets material to that match. It returns null and a null material when none
         /// match.
         /// </summary>
-        private Llf2nPiAyIfAQWc1DUh.BarItem GetBarShapeInfo(double diameter, string steelName, out j.MaterialItem material)
+        private BarItems.BarItem GetBarShapeInfo(double diameter, string steelName, out RebarMaterials.MaterialItem material)
         {
             material = null;
             BeamReinforcement.BeamReinforcementExtension extension = (BeamReinforcement.BeamReinforcementExtension)this.ThisExtension;
             BeamDesign.BeamDesignData data = extension.GetBeamData();
-            foreach (Llf2nPiAyIfAQWc1DUh.BarItem item in data.Results.GetBarItems())
+            foreach (BarItems.BarItem item in data.Results.GetSections())
             {
                 if (Math.Abs(item.GetDiameter() - diameter) < 0.00001)
                 {
-                    foreach (j.MaterialItem bar in item.GetMaterials())
+                    foreach (RebarMaterials.MaterialItem bar in item.GetMaterials())
                     {
                         if (bar.GetBarType().GetName() == steelName)
                         {
@@ -1220,13 +1220,13 @@ namespace RebarBeam
             return null;
         }
 
-        private Hr6qgUisT4ZU0cDkE3X.HookItem GetShapeInfo(int angle)
+        private RebarHooks.HookItem GetShapeInfo(int angle)
         {
             BeamReinforcement.BeamReinforcementExtension extension = (BeamReinforcement.BeamReinforcementExtension)this.ThisExtension;
             BeamDesign.BeamDesignData data = extension.GetBeamData();
-            System.Collections.ObjectModel.ReadOnlyCollection<Hr6qgUisT4ZU0cDkE3X.HookItem> shapeList = data.Results.GetHookItems();
+            System.Collections.ObjectModel.ReadOnlyCollection<RebarHooks.HookItem> shapeList = data.Results.GetConnections();
 
-            foreach (Hr6qgUisT4ZU0cDkE3X.HookItem item in shapeList)
+            foreach (RebarHooks.HookItem item in shapeList)
             {
                 // The stored angle is multiplied by 180/π before it is compared with the integer
                 // angle, using a 1e-5 tolerance. The first match wins, and null means no match.

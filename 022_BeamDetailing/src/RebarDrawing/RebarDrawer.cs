@@ -61,7 +61,7 @@ namespace RebarDrawing
 						// If the item could not be created, _item may be null here, or still hold
 						// the item from the previous call, since AddShapeGroup reports success
 						// even when no shape was made.
-						__n18fb9190f158beed021b4f73(_item,
+						SetBarPosition(_item,
 							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_TOP, _typemulti ? new int[] { i + 1 } : indexUDL);
 					}
 				}
@@ -73,7 +73,7 @@ namespace RebarDrawing
 							AddBarGroup(_SL.GetGroups()[i].ToArray(), out _item);
 						else
 							AddBarElement(ReinfObject.NHFBIr390[i], out _item);
-						__n18fb9190f158beed021b4f73(_item,
+						SetBarPosition(_item,
 							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_BOTTOM, _typemulti ? new int[] { i + 1 } : indexUDL);
 					}
 				}
@@ -92,10 +92,10 @@ namespace RebarDrawing
 							// Every column entry is tagged as top, whichever branch sets its span
 							// index.
 							if (i < GeometryParams.sVxyBULnK)
-								__n18fb9190f158beed021b4f73(_item,
+								SetBarPosition(_item,
 									RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_TOP, new int[] { i + 1 });
 							else
-								__n18fb9190f158beed021b4f73(_item, RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_TOP,
+								SetBarPosition(_item, RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_TOP,
 									new int[] { i == GeometryParams.sVxyBULnK ? 1 : i - GeometryParams.sVxyBULnK });
 						}
 
@@ -114,7 +114,7 @@ namespace RebarDrawing
 							if (_SL.GetRows()[i][0].Cl6MNZXno != "")
 								AddBarGroup(_SL.GetRows()[i].ToArray(), out _item);
 							else AddBarElement(ReinfObject.xqS5aOyWg[i], out _item);
-							__n18fb9190f158beed021b4f73(_item,
+							SetBarPosition(_item,
 								i == 0 ? RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_LEFT : RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_RIGHT,
 								new int[] { i > 0 ? i : i + 1 });
 						}
@@ -130,7 +130,7 @@ namespace RebarDrawing
 					}
 					// Single bars form one item and are tagged with all span indexes, in both the
 					// single-span and multi-span modes.
-					__n18fb9190f158beed021b4f73(_item, RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_TOP, indexUDL);
+					SetBarPosition(_item, RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_TOP, indexUDL);
 				}
 
 				// The stirrup item array is reset before each record loop so that a null result is
@@ -155,7 +155,7 @@ namespace RebarDrawing
 						{
 							// Index i into this array assumes it is at least as long as the record
 							// list.
-							crnrCWVW9xnF9iSe12N.RebarPlacement[] stl = new crnrCWVW9xnF9iSe12N.RebarPlacement[] { ReinfObject.xJZV3yy27[i] };
+							PlacementModels.RebarPlacement[] stl = new PlacementModels.RebarPlacement[] { ReinfObject.xJZV3yy27[i] };
 							AddStirrupsWithDistribution(stl, ReinfObject.WhM8KlHE1, StirrupType, out _stitem);
 						}
 					}
@@ -165,28 +165,28 @@ namespace RebarDrawing
 						{
 							// Stirrups carry no section position and are always tagged with span
 							// 1.
-							__n18fb9190f158beed021b4f73(_stitem[j], RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, new int[] { 1 });
+							SetBarPosition(_stitem[j], RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, new int[] { 1 });
 						}
 					}
 				}
 				_stitem = null;
 				// Same pass as above for the second stirrup set, which always uses the beam
 				// stirrup type instead of the configured one.
-				for (int i = 0; i < _SL.FFptoGeBO().Count; i++)
+				for (int i = 0; i < _SL.GetExtraRecords().Count; i++)
 				{
-					if (_SL.FFptoGeBO()[i].Cl6MNZXno != "")
+					if (_SL.GetExtraRecords()[i].Cl6MNZXno != "")
 					{
 						if (_SL.GetExtraGrids() != null && _SL.GetExtraGrids().Count > i)
 						{
 							if (_SL.GetExtraGrids()[i] != null)
-								AddStirrupItems(_SL.FFptoGeBO()[i], _SL.GetExtraGrids()[i].ToArray(), RO3dDataLib.EROStirrupType.RO3D_STIRRUP_BEAM, out _stitem);
+								AddStirrupItems(_SL.GetExtraRecords()[i], _SL.GetExtraGrids()[i].ToArray(), RO3dDataLib.EROStirrupType.RO3D_STIRRUP_BEAM, out _stitem);
 						}
 					}
 					else
 					{
 						if (ReinfObject.QsCcUMqw8 != null && ReinfObject.P3DD2xq4W != null)
 						{
-							crnrCWVW9xnF9iSe12N.RebarPlacement[] stl = new crnrCWVW9xnF9iSe12N.RebarPlacement[] { ReinfObject.QsCcUMqw8[i] };
+							PlacementModels.RebarPlacement[] stl = new PlacementModels.RebarPlacement[] { ReinfObject.QsCcUMqw8[i] };
 							AddStirrupsWithDistribution(stl, ReinfObject.P3DD2xq4W, RO3dDataLib.EROStirrupType.RO3D_STIRRUP_BEAM, out _stitem);
 						}
 					}
@@ -194,7 +194,7 @@ namespace RebarDrawing
 					{
 						for (int j = 0; j < _stitem.Length; j++)
 						{
-							__n18fb9190f158beed021b4f73(_stitem[j], RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, new int[] { 1 });
+							SetBarPosition(_stitem[j], RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, new int[] { 1 });
 						}
 					}
 				}
@@ -202,39 +202,39 @@ namespace RebarDrawing
 			int[] indextemp = null;
 			// The anchorage section runs even when the designed-bar section above was skipped, and
 			// _item may still hold an item created there.
-			if (beamData.Anchorage.GetEnabled())
+			if (beamData.Anchorage.IsEnabled())
 			{
 
-				for (int i = 0; i < beamData.Anchorage.GetRecords().Count; i++)
+				for (int i = 0; i < beamData.Anchorage.GetNodes().Count; i++)
 				{
-					cflgANASj3RaLD0PGIJ.DetailInfo st = beamData.Anchorage.GetRecords()[i];
+					DetailModels.DetailInfo st = beamData.Anchorage.GetNodes()[i];
 					// A grid with a positive count gets a distributed stirrup; otherwise a single
 					// stirrup is placed. If the shaped variant is not taken or fails, the code
 					// falls back to the bar-data variant.
-					if (beamData.Anchorage.GetGrids().Count > i && beamData.Anchorage.GetGrids()[i].jbspHMLw5() > 0)
+					if (beamData.Anchorage.GetElements().Count > i && beamData.Anchorage.GetElements()[i].jbspHMLw5() > 0)
 					{
-						if (st.Cl6MNZXno != "" && AddDistributedStirrup(st, beamData.Anchorage.GetGrids()[i], out _item, out indextemp))
-							__n18fb9190f158beed021b4f73(_item,
+						if (st.Cl6MNZXno != "" && AddDistributedStirrup(st, beamData.Anchorage.GetElements()[i], out _item, out indextemp))
+							SetBarPosition(_item,
 							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, indextemp);
 						else
-							if (AddSingleBar(st.SkZqs7Jkb(), beamData.Anchorage.GetGrids()[i].RjVu2Cc5d(), out _item, out indextemp))
-							__n18fb9190f158beed021b4f73(_item,
+							if (AddSingleBar(st.SkZqs7Jkb(), beamData.Anchorage.GetElements()[i].RjVu2Cc5d(), out _item, out indextemp))
+							SetBarPosition(_item,
 							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, indextemp);
 					}
 					else
 					{
 						if (st.Cl6MNZXno != "" && AddSingleDistributedStirrup(st, out _item, out indextemp))
-							__n18fb9190f158beed021b4f73(_item,
+							SetBarPosition(_item,
 							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, indextemp);
 						else
 							if (AddSingleStirrup(st.SkZqs7Jkb(), out _item, out indextemp))
-							__n18fb9190f158beed021b4f73(_item,
+							SetBarPosition(_item,
 							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, indextemp);
 					}
 				}
-				if (beamData.Anchorage.FFptoGeBO().Count > 0)
+				if (beamData.Anchorage.GetLoads().Count > 0)
 				{
-					List<List<g.CurvedRebarShape>> _lstlb = new List<List<g.CurvedRebarShape>>();
+					List<List<CurvedShapes.CurvedRebarShape>> _lstlb = new List<List<CurvedShapes.CurvedRebarShape>>();
 					List<int> _lstlbindex = new List<int>();
 
 					// The grouping result comes in a fixed order. Slot 0 holds bars with grid
@@ -246,19 +246,19 @@ namespace RebarDrawing
 						if (_lstlb.Count > 0)
 						{
 							int k = 0;
-							foreach (List<g.CurvedRebarShape> _lb in _lstlb)
+							foreach (List<CurvedShapes.CurvedRebarShape> _lb in _lstlb)
 							{
 								if (k == 0)
 								{
 									int m = 0;
-									foreach (g.CurvedRebarShape _templ in _lb)
+									foreach (CurvedShapes.CurvedRebarShape _templ in _lb)
 									{
 										RO3dDataLib.EROReBarPositionType _erobp;
-										if (_templ.Cl6MNZXno != "" && AddDistributedBar(_templ, beamData.Anchorage.GetExtraGrids()[_lstlbindex[m]], out _item, out indextemp, out _erobp))
-											__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+										if (_templ.Cl6MNZXno != "" && AddDistributedBar(_templ, beamData.Anchorage.GetSupports()[_lstlbindex[m]], out _item, out indextemp, out _erobp))
+											SetBarPosition(_item, _erobp, indextemp);
 										else
-											if (AddBarAtPosition(_templ.xdQAH0pTv(), beamData.Anchorage.GetExtraGrids()[_lstlbindex[m]].RjVu2Cc5d(), out _item, out indextemp, out _erobp))
-											__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+											if (AddBarAtPosition(_templ.xdQAH0pTv(), beamData.Anchorage.GetSupports()[_lstlbindex[m]].RjVu2Cc5d(), out _item, out indextemp, out _erobp))
+											SetBarPosition(_item, _erobp, indextemp);
 										// m walks in step with _lstlbindex, which lists original
 										// indexes only for slot 0.
 										m++;
@@ -266,14 +266,14 @@ namespace RebarDrawing
 								}
 								else if (k == 1)
 								{
-									foreach (g.CurvedRebarShape _templ in _lb)
+									foreach (CurvedShapes.CurvedRebarShape _templ in _lb)
 									{
 										RO3dDataLib.EROReBarPositionType _erobp;
 										if (_templ.Cl6MNZXno != "" && AddShapeBar(_templ, out _item, out indextemp, out _erobp))
-											__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+											SetBarPosition(_item, _erobp, indextemp);
 										else
 											if (AddBarWithPosition(_templ.xdQAH0pTv(), out _item, out indextemp, out _erobp))
-											__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+											SetBarPosition(_item, _erobp, indextemp);
 									}
 								}
 								else
@@ -284,18 +284,18 @@ namespace RebarDrawing
 									{
 										RO3dDataLib.EROReBarPositionType _erobp;
 										if (AddShapeGroup(_lb.ToArray(), out _item, out indextemp, out _erobp))
-											__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+											SetBarPosition(_item, _erobp, indextemp);
 									}
 									else
 									{
-										lphrHRVuSGxF25rmu2c.BarHookData[] _lbs = new lphrHRVuSGxF25rmu2c.BarHookData[_lb.Count];
+										HookModels.BarHookData[] _lbs = new HookModels.BarHookData[_lb.Count];
 										for (int j = 0; j < _lb.Count; j++)
 										{
 											_lbs[j] = _lb[j].xdQAH0pTv();
 										}
 										RO3dDataLib.EROReBarPositionType _erobp;
 										{if (AddBarsWithDistribution(_lbs, out _item, out indextemp, out _erobp))
-											__n18fb9190f158beed021b4f73(_item, _erobp, indextemp); }
+											SetBarPosition(_item, _erobp, indextemp); }
 									}
 								}
 								k++;
@@ -307,27 +307,27 @@ namespace RebarDrawing
 					{
 						// No zero-count bars means no grouping, so each bar is handled on its own
 						// by its grid count.
-						for (int i = 0; i < beamData.Anchorage.FFptoGeBO().Count; i++)
+						for (int i = 0; i < beamData.Anchorage.GetLoads().Count; i++)
 						{
-							g.CurvedRebarShape _templ = beamData.Anchorage.FFptoGeBO()[i];
+							CurvedShapes.CurvedRebarShape _templ = beamData.Anchorage.GetLoads()[i];
 
-							if (beamData.Anchorage.GetExtraGrids().Count > i && beamData.Anchorage.GetExtraGrids()[i].jbspHMLw5() > 0)
+							if (beamData.Anchorage.GetSupports().Count > i && beamData.Anchorage.GetSupports()[i].jbspHMLw5() > 0)
 							{
 								RO3dDataLib.EROReBarPositionType _erobp;
-								if (_templ.Cl6MNZXno != "" && AddDistributedBar(_templ, beamData.Anchorage.GetExtraGrids()[i], out _item, out indextemp, out _erobp))
-									__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+								if (_templ.Cl6MNZXno != "" && AddDistributedBar(_templ, beamData.Anchorage.GetSupports()[i], out _item, out indextemp, out _erobp))
+									SetBarPosition(_item, _erobp, indextemp);
 								else
-									if (AddBarAtPosition(_templ.xdQAH0pTv(), beamData.Anchorage.GetExtraGrids()[i].RjVu2Cc5d(), out _item, out indextemp, out _erobp))
-									__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+									if (AddBarAtPosition(_templ.xdQAH0pTv(), beamData.Anchorage.GetSupports()[i].RjVu2Cc5d(), out _item, out indextemp, out _erobp))
+									SetBarPosition(_item, _erobp, indextemp);
 							}
 							else
 							{
 								RO3dDataLib.EROReBarPositionType _erobp;
 								if (_templ.Cl6MNZXno != "" && AddShapeBar(_templ, out _item, out indextemp, out _erobp))
-									__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+									SetBarPosition(_item, _erobp, indextemp);
 								else
 									if (AddBarWithPosition(_templ.xdQAH0pTv(), out _item, out indextemp, out _erobp))
-									__n18fb9190f158beed021b4f73(_item, _erobp, indextemp);
+									SetBarPosition(_item, _erobp, indextemp);
 							}
 						}
 					}
@@ -340,7 +340,7 @@ namespace RebarDrawing
 		/// _statidx. It adds nothing unless every station matches that one on this value and the
 		/// station and zone arrays are the same length.
 		/// </summary>
-		void AddSymmetricStirrups(cflgANASj3RaLD0PGIJ.DetailInfo[] _station, List<ExportItems.ContourSegments>[] _REBprestation, int _statidx, RO3dDataLib.EROStirrupType _stype, out RO3dDataLib.IRO3dReItem[] stitem)
+		void AddSymmetricStirrups(DetailModels.DetailInfo[] _station, List<ExportItems.ContourSegments>[] _REBprestation, int _statidx, RO3dDataLib.EROStirrupType _stype, out RO3dDataLib.IRO3dReItem[] stitem)
 		{
 			stitem = null;
 			if (_station == null)
@@ -367,11 +367,11 @@ namespace RebarDrawing
 				stitem[i].ShapeIdx = _shapeIndex;
 
 				int _distrIndex = CreateZoneDistribution(_REBprestation[i].ToArray());
-				cflgANASj3RaLD0PGIJ.DetailInfo _sti = new cflgANASj3RaLD0PGIJ.DetailInfo(_station[i]);
+				DetailModels.DetailInfo _sti = new DetailModels.DetailInfo(_station[i]);
 				_sti.__n4d35023547cab0761c3b2192(LocalTransform);
-				RCADPoint _pos = RcadSystem.Pref.Convert(J3NXb4VHIC79gG9V4rG.bo.C0ZNNIVp3(_sti), Unit, MassUnit);
+				RCADPoint _pos = RcadSystem.Pref.Convert(ShapePlacement.GetOrigin(_sti), Unit, MassUnit);
 
-				Rcad.Common.RCADVector[] _vec = J3NXb4VHIC79gG9V4rG.bo.Cl6MNZXno(_sti);
+				Rcad.Common.RCADVector[] _vec = ShapePlacement.GetAxes(_sti);
 
 				Reinforcement.SkZqs7Jkb().oieiDr9xW(stitem[i], _pos, _vec);
 				// Distribution index 0 means none was created, and the item takes -1 for no
@@ -385,17 +385,17 @@ namespace RebarDrawing
 		/// returns false when there are no zero-count bars, and callers then place each bar on its
 		/// own.
 		/// </summary>
-		bool GroupLongitudinalBars(out List<List<g.CurvedRebarShape>> _newol, out List<int> _lstbm)
+		bool GroupLongitudinalBars(out List<List<CurvedShapes.CurvedRebarShape>> _newol, out List<int> _lstbm)
 		{
-			_newol = new List<List<g.CurvedRebarShape>>();
+			_newol = new List<List<CurvedShapes.CurvedRebarShape>>();
 			_lstbm = new List<int>();
-			if (beamData.Anchorage.FFptoGeBO().Count > 0)
+			if (beamData.Anchorage.GetLoads().Count > 0)
 			{
-				int[] _lcount = new int[beamData.Anchorage.FFptoGeBO().Count];
+				int[] _lcount = new int[beamData.Anchorage.GetLoads().Count];
 				int _num = 0;
-				for (int i = 0; i < beamData.Anchorage.FFptoGeBO().Count; i++)
+				for (int i = 0; i < beamData.Anchorage.GetLoads().Count; i++)
 				{
-					if (beamData.Anchorage.GetExtraGrids().Count > i && beamData.Anchorage.GetExtraGrids()[i].jbspHMLw5() == 0)
+					if (beamData.Anchorage.GetSupports().Count > i && beamData.Anchorage.GetSupports()[i].jbspHMLw5() == 0)
 					{
 						_lcount[i] = -1;
 						_num++;
@@ -413,11 +413,11 @@ namespace RebarDrawing
 					{
 						_islb = false;
 						int _p = -1;
-						foreach (g.CurvedRebarShape _dl in beamData.Anchorage.FFptoGeBO())
+						foreach (CurvedShapes.CurvedRebarShape _dl in beamData.Anchorage.GetLoads())
 						{
 							_p++;
 							int _p1 = -1;
-							foreach (g.CurvedRebarShape _dl1 in beamData.Anchorage.FFptoGeBO())
+							foreach (CurvedShapes.CurvedRebarShape _dl1 in beamData.Anchorage.GetLoads())
 							{
 								_p1++;
 								if (!Object.ReferenceEquals(_dl, _dl1) && _lcount[_p1] == -1)
@@ -441,34 +441,34 @@ namespace RebarDrawing
 							if (_islb) break;
 						}
 					}
-					List<g.CurvedRebarShape> _newb = new List<g.CurvedRebarShape>();
-					for (int i = 0; i < beamData.Anchorage.FFptoGeBO().Count; i++)
+					List<CurvedShapes.CurvedRebarShape> _newb = new List<CurvedShapes.CurvedRebarShape>();
+					for (int i = 0; i < beamData.Anchorage.GetLoads().Count; i++)
 					{
 						if (_lcount[i] == 0)
 						{
-							_newb.Add(beamData.Anchorage.FFptoGeBO()[i]);
+							_newb.Add(beamData.Anchorage.GetLoads()[i]);
 							_lstbm.Add(i);
 						}
 					}
 					_newol.Add(_newb);
-					List<g.CurvedRebarShape> _newl = new List<g.CurvedRebarShape>();
-					for (int i = 0; i < beamData.Anchorage.FFptoGeBO().Count; i++)
+					List<CurvedShapes.CurvedRebarShape> _newl = new List<CurvedShapes.CurvedRebarShape>();
+					for (int i = 0; i < beamData.Anchorage.GetLoads().Count; i++)
 					{
 						if (_lcount[i] == -1)
 						{
-							_newl.Add(beamData.Anchorage.FFptoGeBO()[i]);
+							_newl.Add(beamData.Anchorage.GetLoads()[i]);
 						}
 					}
 					_newol.Add(_newl);
 
 					for (int k = 1; k < _lindex; k++)
 					{
-						List<g.CurvedRebarShape> _lk = new List<g.CurvedRebarShape>();
-						for (int i = 0; i < beamData.Anchorage.FFptoGeBO().Count; i++)
+						List<CurvedShapes.CurvedRebarShape> _lk = new List<CurvedShapes.CurvedRebarShape>();
+						for (int i = 0; i < beamData.Anchorage.GetLoads().Count; i++)
 						{
 							if (_lcount[i] == k)
 							{
-								_lk.Add(beamData.Anchorage.FFptoGeBO()[i]);
+								_lk.Add(beamData.Anchorage.GetLoads()[i]);
 							}
 						}
 						_newol.Add(_lk);
@@ -481,14 +481,14 @@ namespace RebarDrawing
 			}
 			return false;
 		}
-		bool TryAddBarGroup(g.CurvedRebarShape[] _l)
+		bool TryAddBarGroup(CurvedShapes.CurvedRebarShape[] _l)
 		{
 			RO3dDataLib.IRO3dReItem _item;
 			int[] indextemp;
 			RO3dDataLib.EROReBarPositionType _erobptemp;
 			return AddShapeGroup(_l, out _item, out indextemp, out _erobptemp);
 		}
-		bool AddBarGroup(g.CurvedRebarShape[] _l, out RO3dDataLib.IRO3dReItem _item)
+		bool AddBarGroup(CurvedShapes.CurvedRebarShape[] _l, out RO3dDataLib.IRO3dReItem _item)
 		{
 			int[] indextemp;
 			RO3dDataLib.EROReBarPositionType _erobptemp;
@@ -499,14 +499,14 @@ namespace RebarDrawing
 		/// cannot tell whether anything was added. It throws on an empty array because _l[0] is
 		/// read unchecked.
 		/// </summary>
-		bool AddShapeGroup(g.CurvedRebarShape[] _l, out RO3dDataLib.IRO3dReItem _item, out int[] indexs, out RO3dDataLib.EROReBarPositionType _erobp)
+		bool AddShapeGroup(CurvedShapes.CurvedRebarShape[] _l, out RO3dDataLib.IRO3dReItem _item, out int[] indexs, out RO3dDataLib.EROReBarPositionType _erobp)
 		{
 			_item = null;
 			indexs = null;
 			_erobp = RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE;
 			if (_l == null)
 				return false;
-			g.CurvedRebarShape _templ = _l[0];
+			CurvedShapes.CurvedRebarShape _templ = _l[0];
 			// The first shape in the group supplies the shape for the whole group; the others feed
 			// only the distribution offsets.
 			int shapeIndex = CreateBarShape(_templ);
@@ -515,15 +515,15 @@ namespace RebarDrawing
 			{
 				_item = Element.Reinforcement.Items.Append();
 				_item.ShapeIdx = shapeIndex;
-				g.CurvedRebarShape _templtemp = new g.CurvedRebarShape(_templ);
+				CurvedShapes.CurvedRebarShape _templtemp = new CurvedShapes.CurvedRebarShape(_templ);
 				_templtemp.__n4d35023547cab0761c3b2192(LocalTransform);
 				// If the bar's position cannot be classified, it falls back to span 1, with the
 				// position type set by the classifier's out value.
 				if (!ClassifyBarPosition(new RCADPointArray(_templtemp.xdQAH0pTv().SkZqs7Jkb), out indexs, out _erobp))
 					indexs = new int[] { 1 };
-				RCADPoint _pos = RcadSystem.Pref.Convert(J3NXb4VHIC79gG9V4rG.bo.mxwHl4KSY(_templtemp),
+				RCADPoint _pos = RcadSystem.Pref.Convert(ShapePlacement.GetOrigin(_templtemp),
 					Unit, MassUnit);
-				RCADVector[] _vec = J3NXb4VHIC79gG9V4rG.bo.rNLmb31dE(_templtemp);
+				RCADVector[] _vec = ShapePlacement.GetAxes(_templtemp);
 
 				Reinforcement.SkZqs7Jkb().oieiDr9xW(_item, _pos, _vec);
 				_item.DistributionIdx = _distrIndex == 0 ? -1 : _distrIndex;
@@ -534,19 +534,19 @@ namespace RebarDrawing
 		/// Returns the new shape index, or 0 on null input or on any exception. Callers treat 0 as
 		/// failure.
 		/// </summary>
-		int CreateBarShape(g.CurvedRebarShape _this)
+		int CreateBarShape(CurvedShapes.CurvedRebarShape _this)
 		{
 			try
 			{
 				if (_this == null)
 					return 0;
-				g.CurvedRebarShape _templ = new g.CurvedRebarShape(_this);
+				CurvedShapes.CurvedRebarShape _templ = new CurvedShapes.CurvedRebarShape(_this);
 				// The shape is moved into local coordinates on a copy, so the caller's object is
 				// left unchanged.
 				_templ.__n4d35023547cab0761c3b2192(LocalTransform);
 				int _shapeIndex = 0;
 
-				lphrHRVuSGxF25rmu2c.BarHookData _g = _templ.xdQAH0pTv();
+				HookModels.BarHookData _g = _templ.xdQAH0pTv();
 
 				SortedList<string, double> _asl;
 				_templ.mxwHl4KSY(out _asl);
@@ -575,17 +575,17 @@ namespace RebarDrawing
 				return 0;
 			}
 		}
-        private int CreateStirrupShape(cflgANASj3RaLD0PGIJ.DetailInfo _this, RO3dDataLib.EROStirrupType _stype)
+        private int CreateStirrupShape(DetailModels.DetailInfo _this, RO3dDataLib.EROStirrupType _stype)
         {
             try
             {
                 if (_this == null)
                     return 0;
-                cflgANASj3RaLD0PGIJ.DetailInfo _sti = new cflgANASj3RaLD0PGIJ.DetailInfo(_this);
+                DetailModels.DetailInfo _sti = new DetailModels.DetailInfo(_this);
                 _sti.__n4d35023547cab0761c3b2192(LocalTransform);
                 int _shapeIndex = 0;
 
-                crnrCWVW9xnF9iSe12N.RebarPlacement _g = _sti.SkZqs7Jkb();
+                PlacementModels.RebarPlacement _g = _sti.SkZqs7Jkb();
 
                 SortedList<string, double> _asl;
                 _sti.mxwHl4KSY(out _asl);
@@ -613,11 +613,11 @@ namespace RebarDrawing
                 return 0;
             }
         }
-        private int CreateStirrupDistribution(cflgANASj3RaLD0PGIJ.DetailInfo _this, cflgANASj3RaLD0PGIJ.DetailInfo[] vec)
+        private int CreateStirrupDistribution(DetailModels.DetailInfo _this, DetailModels.DetailInfo[] vec)
         {
             try
             {
-                cflgANASj3RaLD0PGIJ.DetailInfo _thiscollect = new cflgANASj3RaLD0PGIJ.DetailInfo(_this);
+                DetailModels.DetailInfo _thiscollect = new DetailModels.DetailInfo(_this);
                 _thiscollect.__n4d35023547cab0761c3b2192(LocalTransform);
 
                 RCADPoint pThis = new RCADPoint(RcadSystem.Pref.Convert(_thiscollect.xEx8nlQ3u.Origin, Unit, MassUnit));
@@ -626,7 +626,7 @@ namespace RebarDrawing
                 double[] _pangle = new double[vec.Length];
                 for (int i = 0; i < vec.Length; i++)
                 {
-                    cflgANASj3RaLD0PGIJ.DetailInfo _tempcolleacc = new cflgANASj3RaLD0PGIJ.DetailInfo(vec[i]);
+                    DetailModels.DetailInfo _tempcolleacc = new DetailModels.DetailInfo(vec[i]);
                     _tempcolleacc.__n4d35023547cab0761c3b2192(LocalTransform);
                     RCADPoint pColl = new RCADPoint(RcadSystem.Pref.Convert(_tempcolleacc.xEx8nlQ3u.Origin, Unit, MassUnit));
                     // Each stirrup copy is placed by its offset from the reference origin.
@@ -643,11 +643,11 @@ namespace RebarDrawing
                 return 0;
             }
         }
-        private int CreateBarDistribution(g.CurvedRebarShape _this, g.CurvedRebarShape[] vec)
+        private int CreateBarDistribution(CurvedShapes.CurvedRebarShape _this, CurvedShapes.CurvedRebarShape[] vec)
         {
             try
             {
-                g.CurvedRebarShape _thiscollect = new g.CurvedRebarShape(_this);
+                CurvedShapes.CurvedRebarShape _thiscollect = new CurvedShapes.CurvedRebarShape(_this);
                 _thiscollect.__n4d35023547cab0761c3b2192(LocalTransform);
 
                 RCADPoint pThis = new RCADPoint(RcadSystem.Pref.Convert(_thiscollect.xEx8nlQ3u.Origin, Unit, MassUnit));
@@ -656,7 +656,7 @@ namespace RebarDrawing
                 double[] _pangle = new double[vec.Length];
                 for (int i = 0; i < vec.Length; i++)
                 {
-                    g.CurvedRebarShape _tempcolleacc = new g.CurvedRebarShape(vec[i]);
+                    CurvedShapes.CurvedRebarShape _tempcolleacc = new CurvedShapes.CurvedRebarShape(vec[i]);
                     _tempcolleacc.__n4d35023547cab0761c3b2192(LocalTransform);
                     RCADPoint pColl = new RCADPoint(RcadSystem.Pref.Convert(_tempcolleacc.xEx8nlQ3u.Origin, Unit, MassUnit));
                     vecs[i] = new RCADVector(pThis, pColl);
@@ -680,7 +680,7 @@ namespace RebarDrawing
             {
                 // Null zone entries are passed on as null, keeping the array aligned with span
                 // order.
-                ypse8tVX02erRgFrCIm.BarGroup[][] _ce = new ypse8tVX02erRgFrCIm.BarGroup[_rebs.GetLength(0)][];
+                BarGroups.BarGroup[][] _ce = new BarGroups.BarGroup[_rebs.GetLength(0)][];
                 for (int i = 0; i < _rebs.GetLength(0); i++)
                 {
                     if (_rebs[i] != null)
@@ -688,7 +688,7 @@ namespace RebarDrawing
                     else
                         _ce[i] = null;
                 }
-                RCADDistrZone[] _zne = reXfN1ZrPSuvUJe1Jx.nstelVUErfndPN5VyQ.BuildDistrZonesFromGroups(_ce, RcadSystem, 0.0, Unit, MassUnit);
+                RCADDistrZone[] _zne = reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.BuildDistrZonesFromGroups(_ce, RcadSystem, 0.0, Unit, MassUnit);
                 int _DistrIndex = 0;
                 // The zones run along the beam axis from the first reference point to a point
                 // BeamLength further along x.
@@ -701,12 +701,12 @@ namespace RebarDrawing
                 return 0;
             }
         }
-        void AddStirrup(cflgANASj3RaLD0PGIJ.DetailInfo _collst, ExportItems.ContourSegments[] _rebs, RO3dDataLib.EROStirrupType _stype)
+        void AddStirrup(DetailModels.DetailInfo _collst, ExportItems.ContourSegments[] _rebs, RO3dDataLib.EROStirrupType _stype)
         {
             RO3dDataLib.IRO3dReItem[] _stlst = null;
             AddStirrupItems(_collst, _rebs, _stype, out _stlst);
         }
-        void AddStirrupItems(cflgANASj3RaLD0PGIJ.DetailInfo _collst, ExportItems.ContourSegments[] _rebs, RO3dDataLib.EROStirrupType _stype, out RO3dDataLib.IRO3dReItem[] _stlst)
+        void AddStirrupItems(DetailModels.DetailInfo _collst, ExportItems.ContourSegments[] _rebs, RO3dDataLib.EROStirrupType _stype, out RO3dDataLib.IRO3dReItem[] _stlst)
         {
             _stlst = null;
             if (null == _collst)
@@ -722,17 +722,17 @@ namespace RebarDrawing
                 _stlst[0] = Element.Reinforcement.Items.Append();
                 _stlst[0].ShapeIdx = _shapeIndex;
 
-                cflgANASj3RaLD0PGIJ.DetailInfo _sti = new cflgANASj3RaLD0PGIJ.DetailInfo(_collst);
+                DetailModels.DetailInfo _sti = new DetailModels.DetailInfo(_collst);
                 _sti.__n4d35023547cab0761c3b2192(LocalTransform);
-                RCADPoint _pos = RcadSystem.Pref.Convert(J3NXb4VHIC79gG9V4rG.bo.C0ZNNIVp3(_sti), Unit, MassUnit);
+                RCADPoint _pos = RcadSystem.Pref.Convert(ShapePlacement.GetOrigin(_sti), Unit, MassUnit);
 
-                RCADVector[] _vec = J3NXb4VHIC79gG9V4rG.bo.Cl6MNZXno(_sti);
+                RCADVector[] _vec = ShapePlacement.GetAxes(_sti);
 
                 Reinforcement.SkZqs7Jkb().oieiDr9xW(_stlst[0], _pos, _vec);
                 _stlst[0].DistributionIdx = _distrIndex == 0 ? -1 : _distrIndex;
             }
         }
-        bool AddDistributedStirrup(cflgANASj3RaLD0PGIJ.DetailInfo _collst, ExportItems.ContourSegments _rebs, out RO3dDataLib.IRO3dReItem _stlst, out int[] indexs)
+        bool AddDistributedStirrup(DetailModels.DetailInfo _collst, ExportItems.ContourSegments _rebs, out RO3dDataLib.IRO3dReItem _stlst, out int[] indexs)
         {
             _stlst = null;
             indexs = null;
@@ -743,16 +743,16 @@ namespace RebarDrawing
                     return false;
                 }
                 int _shapeIndex = CreateStirrupShape(_collst, RO3dDataLib.EROStirrupType.RO3D_STIRRUP_WALLPIECE);
-                ypse8tVX02erRgFrCIm.BarGroup[] _ce = _rebs.RjVu2Cc5d();
-                RCADDistrZone[] _zne = reXfN1ZrPSuvUJe1Jx.nstelVUErfndPN5VyQ.BuildDistrZones(_ce, RcadSystem, 0.0, Unit, MassUnit);
+                BarGroups.BarGroup[] _ce = _rebs.RjVu2Cc5d();
+                RCADDistrZone[] _zne = reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.BuildDistrZones(_ce, RcadSystem, 0.0, Unit, MassUnit);
                 // The first zone's starting offset is cleared so the distribution begins right at
                 // the stirrup base point. The call throws on an empty zone array, and the catch
                 // turns that into false.
                 _zne[0].dOffsetBeg = 0.0;
                 int _DistrIndex = 0;
-                cflgANASj3RaLD0PGIJ.DetailInfo _sti = new cflgANASj3RaLD0PGIJ.DetailInfo(_collst);
+                DetailModels.DetailInfo _sti = new DetailModels.DetailInfo(_collst);
                 _sti.__n4d35023547cab0761c3b2192(LocalTransform);
-                crnrCWVW9xnF9iSe12N.RebarPlacement _stiplanptc = _sti.SkZqs7Jkb();
+                PlacementModels.RebarPlacement _stiplanptc = _sti.SkZqs7Jkb();
                 // The distribution runs from the stirrup base point along its first direction, or
                 // along the fallback direction when the first is null.
                 double[] revbssoffset = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(_stiplanptc.SkZqs7Jkb, 0);
@@ -784,9 +784,9 @@ namespace RebarDrawing
                 {
                     _stlst = Element.Reinforcement.Items.Append();
                     _stlst.ShapeIdx = _shapeIndex;
-                    RCADPoint _pos = RcadSystem.Pref.Convert(J3NXb4VHIC79gG9V4rG.bo.C0ZNNIVp3(_sti), Unit, MassUnit);
+                    RCADPoint _pos = RcadSystem.Pref.Convert(ShapePlacement.GetOrigin(_sti), Unit, MassUnit);
 
-                    RCADVector[] _vec = J3NXb4VHIC79gG9V4rG.bo.Cl6MNZXno(_sti);
+                    RCADVector[] _vec = ShapePlacement.GetAxes(_sti);
 
                     Reinforcement.SkZqs7Jkb().oieiDr9xW(_stlst, _pos, _vec);
                     _stlst.DistributionIdx = _DistrIndex == 0 ? -1 : _DistrIndex;
@@ -799,7 +799,7 @@ namespace RebarDrawing
                 return false;
             }
         }
-        bool AddDistributedBar(g.CurvedRebarShape _templ, ExportItems.ContourSegments _rebs, out RO3dDataLib.IRO3dReItem _item, out int[] indexs, out RO3dDataLib.EROReBarPositionType _erobp)
+        bool AddDistributedBar(CurvedShapes.CurvedRebarShape _templ, ExportItems.ContourSegments _rebs, out RO3dDataLib.IRO3dReItem _item, out int[] indexs, out RO3dDataLib.EROReBarPositionType _erobp)
         {
             _item = null;
             indexs = null;
@@ -811,18 +811,18 @@ namespace RebarDrawing
                     return false;
                 }
                 int shapeIndex = CreateBarShape(_templ);
-                ypse8tVX02erRgFrCIm.BarGroup[] _ce = _rebs.RjVu2Cc5d();
+                BarGroups.BarGroup[] _ce = _rebs.RjVu2Cc5d();
                 if (_ce.Length > 0)
                 {
                     // The first group's offset is cleared on the shared group array, which also
                     // changes the caller's data.
                     _ce[0].LYKVC0rCp = 0;
                 }
-                RCADDistrZone[] _zne = reXfN1ZrPSuvUJe1Jx.nstelVUErfndPN5VyQ.BuildDistrZones(_ce, RcadSystem, 0.0, Unit, MassUnit);
+                RCADDistrZone[] _zne = reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.BuildDistrZones(_ce, RcadSystem, 0.0, Unit, MassUnit);
                 int _DistrIndex = 0;
-                g.CurvedRebarShape _templtemp = new g.CurvedRebarShape(_templ);
+                CurvedShapes.CurvedRebarShape _templtemp = new CurvedShapes.CurvedRebarShape(_templ);
                 _templtemp.__n4d35023547cab0761c3b2192(LocalTransform);
-                lphrHRVuSGxF25rmu2c.BarHookData _g = _templtemp.xdQAH0pTv();
+                HookModels.BarHookData _g = _templtemp.xdQAH0pTv();
                 double[] revbssoffset = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(_g.SkZqs7Jkb, 0);
                 double[] stervdirx = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(_g.EjqDPSdW5);
                 // The small start value keeps the end point clear of the start when the lengths
@@ -843,9 +843,9 @@ namespace RebarDrawing
                 {
                     _item = Element.Reinforcement.Items.Append();
                     _item.ShapeIdx = shapeIndex;
-                    RCADPoint _pos = RcadSystem.Pref.Convert(J3NXb4VHIC79gG9V4rG.bo.mxwHl4KSY(_templtemp),
+                    RCADPoint _pos = RcadSystem.Pref.Convert(ShapePlacement.GetOrigin(_templtemp),
                      Unit, MassUnit);
-                    RCADVector[] _vec = J3NXb4VHIC79gG9V4rG.bo.rNLmb31dE(_templtemp);
+                    RCADVector[] _vec = ShapePlacement.GetAxes(_templtemp);
 
                     Reinforcement.SkZqs7Jkb().oieiDr9xW(_item, _pos, _vec);
                     _item.DistributionIdx = _DistrIndex == 0 ? -1 : _DistrIndex;
@@ -858,7 +858,7 @@ namespace RebarDrawing
                 return false;
             }
         }
-        bool AddShapeBar(g.CurvedRebarShape _templ, out RO3dDataLib.IRO3dReItem _item, out int[] _indexe, out RO3dDataLib.EROReBarPositionType _erobp)
+        bool AddShapeBar(CurvedShapes.CurvedRebarShape _templ, out RO3dDataLib.IRO3dReItem _item, out int[] _indexe, out RO3dDataLib.EROReBarPositionType _erobp)
         {
             _indexe = null;
             _item = null;
@@ -872,11 +872,11 @@ namespace RebarDrawing
             {
                 _item = Element.Reinforcement.Items.Append();
                 _item.ShapeIdx = shapeIndex;
-                g.CurvedRebarShape _templtemp = new g.CurvedRebarShape(_templ);
+                CurvedShapes.CurvedRebarShape _templtemp = new CurvedShapes.CurvedRebarShape(_templ);
                 _templtemp.__n4d35023547cab0761c3b2192(LocalTransform);
-                RCADPoint _pos = RcadSystem.Pref.Convert(J3NXb4VHIC79gG9V4rG.bo.mxwHl4KSY(_templtemp),
+                RCADPoint _pos = RcadSystem.Pref.Convert(ShapePlacement.GetOrigin(_templtemp),
                  Unit, MassUnit);
-                RCADVector[] _vec = J3NXb4VHIC79gG9V4rG.bo.rNLmb31dE(_templtemp);
+                RCADVector[] _vec = ShapePlacement.GetAxes(_templtemp);
                 Reinforcement.SkZqs7Jkb().oieiDr9xW(_item, _pos, _vec);
                 int[] _indexs;
                 if (!ClassifyBarPosition(new RCADPointArray(_templtemp.xdQAH0pTv().SkZqs7Jkb), out _indexs, out _erobp))
@@ -884,13 +884,13 @@ namespace RebarDrawing
                 _indexe = _indexs;
                 // A single bar still gets a one-element distribution made from itself, so its
                 // offset is zero.
-                int _DistrIndex = CreateBarDistribution(_templ, new g.CurvedRebarShape[] { _templ });
+                int _DistrIndex = CreateBarDistribution(_templ, new CurvedShapes.CurvedRebarShape[] { _templ });
                 _item.DistributionIdx = _DistrIndex == 0 ? -1 : _DistrIndex;
                 return true;
             }
             return false;
         }
-        bool AddSingleDistributedStirrup(cflgANASj3RaLD0PGIJ.DetailInfo _collst, out RO3dDataLib.IRO3dReItem _stlst, out int[] indexs)
+        bool AddSingleDistributedStirrup(DetailModels.DetailInfo _collst, out RO3dDataLib.IRO3dReItem _stlst, out int[] indexs)
         {
             _stlst = null;
             indexs = null;
@@ -900,7 +900,7 @@ namespace RebarDrawing
             }
             // A single stirrup is modelled as one group with a count of 1 and a 1 mm length and
             // step, converted into model units. This lets it use the distributed path.
-            ypse8tVX02erRgFrCIm.BarGroup[] _ce = new ypse8tVX02erRgFrCIm.BarGroup[] { new ypse8tVX02erRgFrCIm.BarGroup() };
+            BarGroups.BarGroup[] _ce = new BarGroups.BarGroup[] { new BarGroups.BarGroup() };
             _ce[0].SkZqs7Jkb = RcadSystem.Pref.Convert(1, Rcad.Common.EUnit.MM, Unit);
             _ce[0].UoYhPEtV5 = RcadSystem.Pref.Convert(1, Rcad.Common.EUnit.MM, Unit);
             _ce[0].LYKVC0rCp = 0.0;

@@ -5,12 +5,10 @@ using RobotOM;
 
 namespace RebarGrouping
 {
-    using j6sgmnfbjbr1B7rdhEs;
-    using NHHO4vfrCeCg2KplMdU;
     using butl;
 
     /// <summary>
-    /// Collects Robot reinforcing bars into RebarGroup objects and then merges groups, either those
+    /// Collects Robot reinforcing bars into RebarShapeLoad.RebarShape2 objects and then merges groups, either those
     /// that compare equal with == or those CeiIW4gGX calls compatible.
     /// </summary>
     internal class RebarGroupBuilder
@@ -22,14 +20,14 @@ namespace RebarGrouping
         /// </summary>
         /// <param name="rebar">bar for manage</param>
         /// <returns>result</returns>
-        public RebarGroup CreateGroup(RCReinforcingBar rebar)
+        public RebarShapeLoad.RebarShape2 CreateGroup(RCReinforcingBar rebar)
         {
             // A null bar gives null, not an empty group.
             if (rebar == null)
             {
                 return null;
             }
-            RebarGroup result = new RebarGroup();
+            RebarShapeLoad.RebarShape2 result = new RebarShapeLoad.RebarShape2();
             result.pddVWRpbL(rebar);
             return result;
         }
@@ -43,7 +41,7 @@ namespace RebarGrouping
         /// </summary>
         /// <param name="rebars">bars data</param>
         /// <returns>result</returns>
-        public List<RebarGroup> GroupBars(IRCReinforcement reinforcement, IRConcrReinforcingBars rebars)
+        public List<RebarShapeLoad.RebarShape2> GroupBars(IRCReinforcement reinforcement, IRConcrReinforcingBars rebars)
         {
             // Null or empty input returns null; a list is returned only when there is at least one
             // bar, and it may still be empty.
@@ -53,13 +51,13 @@ namespace RebarGrouping
             }
             if (rebars.Count > 0)
             {
-                List<RebarGroup> result = new List<RebarGroup>();
+                List<RebarShapeLoad.RebarShape2> result = new List<RebarShapeLoad.RebarShape2>();
                 bool addNew = true;
                 // Last ROBarEditorId seen; consecutive bars with the same id are built from the
                 // previous group. Starting at 0 means a first bar with id 0 reaches lastAdded
                 // while it is still null.
                 int x = 0; // id bar
-                RebarGroup lastAdded = null;
+                RebarShapeLoad.RebarShape2 lastAdded = null;
 
                 // Robot collections here are 1-based, so z runs from 1 to Count.
                 for (int z = 1; z <= rebars.Count; z++)
@@ -67,7 +65,7 @@ namespace RebarGrouping
                     // Parametric bars are skipped.
                     if (rebars.get_item(z).IsParametric == false)
                     {
-                        RebarGroup A = null;
+                        RebarShapeLoad.RebarShape2 A = null;
                         addNew = true;
                         try
                         {
@@ -76,16 +74,16 @@ namespace RebarGrouping
                             {
                                 // A bar with the same editor id as the one before it is copied
                                 // from lastAdded instead of being read again from the model.
-                                A = new RebarGroup(lastAdded);
-                                A.qd((RCReinforcingBar)rebars.get_item(z), lastAdded);
+                                A = new RebarShapeLoad.RebarShape2(lastAdded);
+                                A.CopyShapeFrom((RCReinforcingBar)rebars.get_item(z), lastAdded);
                             }
                             else
                             {
-                                A = new RebarGroup();
-                                A.TwHO7XO0H(reinforcement, rebars.get_item(z));
+                                A = new RebarShapeLoad.RebarShape2();
+                                A.ReadBarData(reinforcement, rebars.get_item(z));
                                 // Fills entry 0 with a value derived from entry 0; the merge loops
                                 // later copy these values per entry.
-                                A.pddVWRpbL(0, A.e8OuYkQGc(A.qa(0)));
+                                A.pddVWRpbL(0, A.ExtendStraightSegment(A.GetPointGroup(0)));
                                 x = currentID;
                                 lastAdded = A;
                             }
@@ -115,7 +113,7 @@ namespace RebarGrouping
         /// <summary>
         /// Same as GroupBars, but merges compatible groups rather than equal ones.
         /// </summary>
-        public List<RebarGroup> GroupBarsCompatible(IRCReinforcement reinforcement, IRConcrReinforcingBars rebars)
+        public List<RebarShapeLoad.RebarShape2> GroupBarsCompatible(IRCReinforcement reinforcement, IRConcrReinforcingBars rebars)
         {
             if (rebars == null)
             {
@@ -123,30 +121,30 @@ namespace RebarGrouping
             }
             if (rebars.Count > 0)
             {
-                List<RebarGroup> result = new List<RebarGroup>();
+                List<RebarShapeLoad.RebarShape2> result = new List<RebarShapeLoad.RebarShape2>();
                 bool addNew = true;
                 int x = 0; // id bar
-                RebarGroup lastAdded = null;
+                RebarShapeLoad.RebarShape2 lastAdded = null;
 
                 for (int z = 1; z <= rebars.Count; z++)
                 {
                     if (rebars.get_item(z).IsParametric == false)
                     {
-                        RebarGroup A = null;
+                        RebarShapeLoad.RebarShape2 A = null;
                         addNew = true;
                         try
                         {
                             int currentID = rebars.get_item(z).ROBarEditorId;
                             if (currentID == x)
                             {
-                                A = new RebarGroup(lastAdded);
-                                A.qd((RCReinforcingBar)rebars.get_item(z), lastAdded);
+                                A = new RebarShapeLoad.RebarShape2(lastAdded);
+                                A.CopyShapeFrom((RCReinforcingBar)rebars.get_item(z), lastAdded);
                             }
                             else
                             {
-                                A = new RebarGroup();
-                                A.TwHO7XO0H(reinforcement, rebars.get_item(z));
-                                A.pddVWRpbL(0, A.e8OuYkQGc(A.qa(0)));
+                                A = new RebarShapeLoad.RebarShape2();
+                                A.ReadBarData(reinforcement, rebars.get_item(z));
+                                A.pddVWRpbL(0, A.ExtendStraightSegment(A.GetPointGroup(0)));
                                 x = currentID;
                                 lastAdded = A;
                             }
@@ -174,7 +172,7 @@ namespace RebarGrouping
         /// No editor-id reuse: each bar is read on its own, and bars for which B94nSDER1 returns
         /// false are left out. Parametric bars are not filtered here.
         /// </summary>
-        public List<RebarGroup> GroupBarsSimple(RCReinforcement reinforcement, RCReinforcingBars rebars)
+        public List<RebarShapeLoad.RebarShape2> GroupBarsSimple(RCReinforcement reinforcement, RCReinforcingBars rebars)
         {
             if (rebars == null)
             {
@@ -182,11 +180,11 @@ namespace RebarGrouping
             }
             if (rebars.Count > 0)
             {
-                List<RebarGroup> result = new List<RebarGroup>();
+                List<RebarShapeLoad.RebarShape2> result = new List<RebarShapeLoad.RebarShape2>();
                 for (int z = 1; z <= rebars.Count; z++)
                 {
-                    RebarGroup rebarCurveData = new RebarGroup();
-                    if (rebarCurveData.B94nSDER1(reinforcement, rebars[z]))
+                    RebarShapeLoad.RebarShape2 rebarCurveData = new RebarShapeLoad.RebarShape2();
+                    if (rebarCurveData.ReadBarData(reinforcement, rebars[z]))
                     {
                         result.Add(rebarCurveData);
                     }
@@ -204,21 +202,21 @@ namespace RebarGrouping
         /// Calls progress.Step once per bar, including skipped or failed ones, so a bar count of N
         /// gives exactly N steps.
         /// </summary>
-        public List<RebarGroup> GroupBarsWithProgress(RCReinforcement reinforcement, RCReinforcingBars rebars, IREXProgress progress)
+        public List<RebarShapeLoad.RebarShape2> GroupBarsWithProgress(RCReinforcement reinforcement, RCReinforcingBars rebars, IREXProgress progress)
         {
             if (rebars == null)
             {
                 return null;
             }
-            RebarGroup lastAdded = null;
+            RebarShapeLoad.RebarShape2 lastAdded = null;
             if (rebars.Count > 0)
             {
-                List<RebarGroup> result = new List<RebarGroup>();
+                List<RebarShapeLoad.RebarShape2> result = new List<RebarShapeLoad.RebarShape2>();
                 bool addNew = true;
                 int x = 0; // id bar
                 for (int z = 1; z <= rebars.Count; z++)
                 {
-                    RebarGroup A = null;
+                    RebarShapeLoad.RebarShape2 A = null;
                     addNew = true;
                     try
                     {
@@ -227,14 +225,14 @@ namespace RebarGrouping
                         int currentID = (rebars[z] as RobotOM.IRConcrReinforcingBar).ROBarEditorId;
                         if (currentID == x)
                         {
-                            A = new RebarGroup(lastAdded);
-                            A.qd(rebars[z], lastAdded);
+                            A = new RebarShapeLoad.RebarShape2(lastAdded);
+                            A.CopyShapeFrom(rebars[z], lastAdded);
                         }
                         else
                         {
-                            A = new RebarGroup();
-                            A.B94nSDER1(reinforcement, rebars[z]);
-                            A.pddVWRpbL(0, A.e8OuYkQGc(A.qa(0)));
+                            A = new RebarShapeLoad.RebarShape2();
+                            A.ReadBarData(reinforcement, rebars[z]);
+                            A.pddVWRpbL(0, A.ExtendStraightSegment(A.GetPointGroup(0)));
                             x = currentID;
                             lastAdded = A;
                         }
@@ -266,7 +264,7 @@ namespace RebarGrouping
         /// <summary>
         /// Progress variant of GroupBarsCompatible with the same per-bar stepping.
         /// </summary>
-        public List<RebarGroup> GroupBarsWithProgressCompatible(RCReinforcement reinforcement, RCReinforcingBars rebars, IREXProgress progress)
+        public List<RebarShapeLoad.RebarShape2> GroupBarsWithProgressCompatible(RCReinforcement reinforcement, RCReinforcingBars rebars, IREXProgress progress)
         {
             if (rebars == null)
             {
@@ -274,28 +272,28 @@ namespace RebarGrouping
             }
             if (rebars.Count > 0)
             {
-                List<RebarGroup> result = new List<RebarGroup>();
+                List<RebarShapeLoad.RebarShape2> result = new List<RebarShapeLoad.RebarShape2>();
                 bool addNew = true;
                 int x = 0; // id bar
-                RebarGroup lastAdded = null;
+                RebarShapeLoad.RebarShape2 lastAdded = null;
 
                 for (int z = 1; z <= rebars.Count; z++)
                 {
-                    RebarGroup A = null;
+                    RebarShapeLoad.RebarShape2 A = null;
                     addNew = true;
                     try
                     {
                         int currentID = (rebars[z] as RobotOM.IRConcrReinforcingBar).ROBarEditorId;
                         if (currentID == x)
                         {
-                            A = new RebarGroup(lastAdded);
-                            A.qd(rebars[z], lastAdded);
+                            A = new RebarShapeLoad.RebarShape2(lastAdded);
+                            A.CopyShapeFrom(rebars[z], lastAdded);
                         }
                         else
                         {
-                            A = new RebarGroup();
-                            A.B94nSDER1(reinforcement, rebars[z]);
-                            A.pddVWRpbL(0, A.e8OuYkQGc(A.qa(0)));
+                            A = new RebarShapeLoad.RebarShape2();
+                            A.ReadBarData(reinforcement, rebars[z]);
+                            A.pddVWRpbL(0, A.ExtendStraightSegment(A.GetPointGroup(0)));
                             x = currentID;
                             lastAdded = A;
                         }
@@ -327,7 +325,7 @@ namespace RebarGrouping
         /// Merges one pair per pass and restarts, because removing from the list ends both foreach
         /// loops; with n groups this runs up to n-1 passes of O(n²) comparisons.
         /// </summary>
-        public bool MergeEqualGroups(ref List<RebarGroup> table)
+        public bool MergeEqualGroups(ref List<RebarShapeLoad.RebarShape2> table)
         {
             if (table.Count > 1)
             {
@@ -336,25 +334,25 @@ namespace RebarGrouping
                 {
                     agregationProcess = false;
                     int indexOuter, indexConverter;
-                    foreach (RebarGroup bar in table)
+                    foreach (RebarShapeLoad.RebarShape2 bar in table)
                     {
                         indexOuter = -1;
-                        foreach (RebarGroup bar2 in table)
+                        foreach (RebarShapeLoad.RebarShape2 bar2 in table)
                         {
                             indexOuter++;
                             // Reference check keeps a group from matching itself; == is the
-                            // RebarGroup operator.
+                            // RebarShapeLoad.RebarShape2 operator.
                             if (!object.ReferenceEquals(bar, bar2) && (bar == bar2))
                             {
                                 indexConverter = -1;
-                                foreach (RebarEntry barVal in bar2.ei)
+                                foreach (RobotGeometry.RobotPoint barVal in bar2.Positions)
                                 {
                                     indexConverter++;
-                                    bar.ei.Add(barVal);
+                                    bar.Positions.Add(barVal);
                                     // The appended entry at the end of bar.ei gets the value of
                                     // the same index in bar2, so entries and their values stay
                                     // paired.
-                                    bar.pddVWRpbL(bar.ei.Count - 1, bar2.qa(indexConverter));
+                                    bar.pddVWRpbL(bar.Positions.Count - 1, bar2.GetPointGroup(indexConverter));
                                 }
                                 // indexOuter is bar2's position; removing it is safe only because
                                 // both loops break straight after.
@@ -376,10 +374,10 @@ namespace RebarGrouping
         }
 
         /// <summary>
-        /// Same pass-and-restart merge as MergeEqualGroups, with RebarGroup.CeiIW4gGX as the match
+        /// Same pass-and-restart merge as MergeEqualGroups, with RebarShapeLoad.RebarShape2.CeiIW4gGX as the match
         /// test.
         /// </summary>
-        public bool MergeCompatibleGroups(ref List<RebarGroup> table)
+        public bool MergeCompatibleGroups(ref List<RebarShapeLoad.RebarShape2> table)
         {
             if (table.Count > 1)
             {
@@ -388,20 +386,20 @@ namespace RebarGrouping
                 {
                     agregationProcess = false;
                     int indexOuter, indexConverter;
-                    foreach (RebarGroup bar in table)
+                    foreach (RebarShapeLoad.RebarShape2 bar in table)
                     {
                         indexOuter = -1;
-                        foreach (RebarGroup bar2 in table)
+                        foreach (RebarShapeLoad.RebarShape2 bar2 in table)
                         {
                             indexOuter++;
-                            if (!object.ReferenceEquals(bar, bar2) && (RebarGroup.CeiIW4gGX(bar, bar2)))
+                            if (!object.ReferenceEquals(bar, bar2) && (RebarShapeLoad.RebarShape2.IsSameGeometry(bar, bar2)))
                             {
                                 indexConverter = -1;
-                                foreach (RebarEntry barVal in bar2.ei)
+                                foreach (RobotGeometry.RobotPoint barVal in bar2.Positions)
                                 {
                                     indexConverter++;
-                                    bar.ei.Add(barVal);
-                                    bar.pddVWRpbL(bar.ei.Count - 1, bar2.qa(indexConverter));
+                                    bar.Positions.Add(barVal);
+                                    bar.pddVWRpbL(bar.Positions.Count - 1, bar2.GetPointGroup(indexConverter));
                                 }
                                 table.RemoveAt(indexOuter);
                                 agregationProcess = true;

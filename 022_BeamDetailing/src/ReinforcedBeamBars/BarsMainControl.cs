@@ -3,19 +3,19 @@ using System.Collections.ObjectModel;
 using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
-using ap;
-using aDxZR3AeBQp0amwJceP;
+using ExtensionLaunching;
 using Autodesk.REX.Controls;
 using BarPlacement.Ui;
 using BeamDesign;
 using BeamReinforcement;
-using Hr6qgUisT4ZU0cDkE3X;
-using j;
-using Llf2nPiAyIfAQWc1DUh;
-using mbVpClHqJifP9IqdKHL;
+using RebarHooks;
+using RebarMaterials;
+using BarItems;
 using ReinforcementBarsUI;
 using REX.Common;
 using Stirrup;
+using BarComboControls;
+using BeamParameters;
 using EditBox = Autodesk.REX.Controls.CREXEditbox.EditBox;
 using EFractialRound = Autodesk.REX.Controls.CREXEditbox.EFractialRound;
 
@@ -567,7 +567,7 @@ namespace ReinforcedBeamBars
 
 		public void RegisterControl()
 		{
-			ExtensionLauncher.SkZqs7Jkb((BeamReinforcementExtension)ThisExtension, this);
+			ExtensionLauncher.ApplyLabels((BeamReinforcementExtension)ThisExtension, this);
 		}
 
 		public void LoadFromDesignData()
@@ -605,8 +605,8 @@ namespace ReinforcedBeamBars
 			binder.FyUy9rSRq(6, true, kPage.MinimumClearance());
 			binder.FyUy9rSRq(7, true, kPage.ExtraClearance());
 			binder.FyUy9rSRq(8, true, 0.0);
-			binder.jh(1, designData.SpanGeometry.GeomLength - 2.0 * designData.Vjps5psyp.agw);
-			binder.jh(3, designData.SpanGeometry.GeomLength - 2.0 * designData.Vjps5psyp.agw);
+			binder.jh(1, designData.SpanGeometry.GeomLength - 2.0 * designData.Concrete.agw);
+			binder.jh(3, designData.SpanGeometry.GeomLength - 2.0 * designData.Concrete.agw);
 			binder.jh(4, kPage.TopStartOffset);
 			binder.jh(5, kPage.Depth);
 			binder.jh(6, kPage.BottomStartOffset);
@@ -728,22 +728,22 @@ namespace ReinforcedBeamBars
 
 		private int GetBottomHookIndex()
 		{
-			return designData.Results.UjWyWwCQJ(bottomHook);
+			return designData.Results.IndexOfConnection(bottomHook);
 		}
 
 		private int GetTopHookIndex()
 		{
-			return designData.Results.UjWyWwCQJ(topHook);
+			return designData.Results.IndexOfConnection(topHook);
 		}
 
 		private int GetTopBarIndex()
 		{
-			return designData.Results.F8n8FwTg5(topBar);
+			return designData.Results.IndexOfSection(topBar);
 		}
 
 		private int GetBottomBarIndex()
 		{
-			return designData.Results.F8n8FwTg5(bottomBar);
+			return designData.Results.IndexOfSection(bottomBar);
 		}
 
 		private int GetTopMaterialIndex()
@@ -764,12 +764,12 @@ namespace ReinforcedBeamBars
 		public void ClampCountMinimums()
 		{
 			StirrupSettingsControl kItem = ((BeamReinforcementExtension)base.ThisExtension).GetBeamControl();
-			((BeamReinforcementExtension)base.ThisExtension).LGxhedd2S();
+			((BeamReinforcementExtension)base.ThisExtension).GetBarsAddControl();
 			decimal d = new decimal(0);
 			decimal d2 = new decimal(0);
 			switch (kItem.GetArrangement())
 			{
-			case ar.DesignMode.LYKVC0rCp:
+			case DesignModes.DesignMode.LYKVC0rCp:
 				d = new decimal(4);
 				d2 = new decimal(4);
 				break;
@@ -800,7 +800,7 @@ namespace ReinforcedBeamBars
 			// This is the beam height minus twice the spacing, minus a diameter and a quarter of
 			// it. For example, 0.6 - 0.1 - 0.02 - 0.005 = 0.475. A shallow beam gives a negative
 			// result, which is floored at 0.
-			double num2 = designData.SpanGeometry.GeomHBeam - 2.0 * kItem.GetSpacingValue() - kItem.bTeLon8sj().TwHO7XO0H() - kItem.bTeLon8sj().TwHO7XO0H() / 4.0;
+			double num2 = designData.SpanGeometry.GeomHBeam - 2.0 * kItem.GetSpacingValue() - kItem.GetMainBarItem().TwHO7XO0H() - kItem.GetMainBarItem().TwHO7XO0H() / 4.0;
 			if (num2 < 0.0)
 			{
 				num2 = 0.0;
@@ -928,10 +928,10 @@ namespace ReinforcedBeamBars
 			comboBox5.Enabled = materialEditable;
 			comboBox4.BackColor = SystemColors.Window;
 			comboBox5.BackColor = SystemColors.Window;
-			ReadOnlyCollection<BarItem> sections = designData.Results.fdQ6EYWpI();
+			ReadOnlyCollection<BarItem> sections = designData.Results.GetSections();
 			comboBox2.AF1qHs1K3(sections);
 			comboBox7.AF1qHs1K3(sections);
-			ReadOnlyCollection<HookItem> items = designData.Results.Ul99WgcOi();
+			ReadOnlyCollection<HookItem> items = designData.Results.GetConnections();
 			comboBox1.tUPIyd25v(items);
 			comboBox8.tUPIyd25v(items);
 		}
@@ -955,7 +955,7 @@ namespace ReinforcedBeamBars
 			if (barItem != null)
 			{
 				double num = 0.0;
-				if (designData.Results.xhaQqxfrW() > 0)
+				if (designData.Results.SectionCount() > 0)
 				{
 					num = barItem.TwHO7XO0H();
 					materialCombo.oyfi0f9Ml(barItem.tb());
@@ -978,7 +978,7 @@ namespace ReinforcedBeamBars
 		/// </summary>
 		private void Binder_CellValueChanged(object sender, int index, string text)
 		{
-			((BeamReinforcementExtension)base.ThisExtension).LGxhedd2S();
+			((BeamReinforcementExtension)base.ThisExtension).GetBarsAddControl();
 			lengthEdited = false;
 			switch (index)
 			{
@@ -1007,7 +1007,7 @@ namespace ReinforcedBeamBars
 			case 8:
 				if (lengthEdited)
 				{
-					((BeamReinforcementExtension)base.ThisExtension).GetLayoutHost().AF1qHs1K3(3);
+					((BeamReinforcementExtension)base.ThisExtension).GetLayoutHost().SelectRegion(3);
 				}
 				break;
 			}
@@ -1072,7 +1072,7 @@ namespace ReinforcedBeamBars
 		{
 			if (isLoaded)
 			{
-				BarsAddControl barsAddControl = ((BeamReinforcementExtension)base.ThisExtension).LGxhedd2S();
+				BarsAddControl barsAddControl = ((BeamReinforcementExtension)base.ThisExtension).GetBarsAddControl();
 				barsAddControl.NormalizeSpanValues();
 			}
 		}
@@ -1108,7 +1108,7 @@ namespace ReinforcedBeamBars
 			}
 			if (isLoaded)
 			{
-				((BeamReinforcementExtension)base.ThisExtension).GetLayoutHost().AF1qHs1K3(3);
+				((BeamReinforcementExtension)base.ThisExtension).GetLayoutHost().SelectRegion(3);
 			}
 		}
 	}

@@ -11,12 +11,12 @@ using BeamDesign;
 using BeamReinforcement;
 using ReinforcedBeamBars;
 using Stirrup;
-using ap;
-using j;
-using Hr6qgUisT4ZU0cDkE3X;
-using Llf2nPiAyIfAQWc1DUh;
-using mbVpClHqJifP9IqdKHL;
-using aDxZR3AeBQp0amwJceP;
+using RebarMaterials;
+using RebarHooks;
+using BarItems;
+using ExtensionLaunching;
+using BarComboControls;
+using BeamParameters;
 using ImageResources = REX.DReinfBeam.Resources.Images.Images;
 
 namespace ReinforcementBarsUI
@@ -1006,7 +1006,7 @@ namespace ReinforcementBarsUI
 
         public void RegisterControl()
         {
-            ExtensionLauncher.SkZqs7Jkb((BeamReinforcementExtension)this.ThisExtension, this);
+            ExtensionLauncher.ApplyLabels((BeamReinforcementExtension)this.ThisExtension, this);
         }
 
         /// <summary>
@@ -1083,7 +1083,7 @@ namespace ReinforcementBarsUI
             {
                 BeamDesignData.SpanArrays steelConfig = m_ConfML.SpanData;
                 steelConfig.SelectedSpan = m_nLevel;
-                Int32 nBarNum = steelConfig.MrpBuHOAT();
+                Int32 nBarNum = steelConfig.GetCount();
                 for (int j = 0; j < nBarNum; j++)
                 {
                     steelConfig.TopBarKeys[j] = steelConfig.SpanBarGroups[j].pddVWRpbL();
@@ -1328,7 +1328,7 @@ namespace ReinforcementBarsUI
         {
             BeamDesignData.SpanArrays steelConfig = m_ConfML.SpanData;
 
-            if (iLeftBar - 1 <= steelConfig.MrpBuHOAT())
+            if (iLeftBar - 1 <= steelConfig.GetCount())
             {
                 if (iLeftBar == m_ConfML.SpanGeometry.GeomNumberSupp - 1)
                     return steelConfig.BottomLeftCover[iLeftBar - 1] + m_ConfML.GetSupportPosition(iLeftBar);
@@ -1343,7 +1343,7 @@ namespace ReinforcementBarsUI
         {
             BeamDesignData.SpanArrays steelConfig = m_ConfML.SpanData;
 
-            if (iMidLeft - 1 <= steelConfig.MrpBuHOAT())
+            if (iMidLeft - 1 <= steelConfig.GetCount())
             {
                 if (iMidLeft == m_ConfML.SpanGeometry.GeomNumberSupp - 1)
                     return steelConfig.BottomRightCover[iMidLeft - 1] + m_ConfML.GetSupportPosition(iMidLeft) / 2.0;
@@ -1358,7 +1358,7 @@ namespace ReinforcementBarsUI
         {
             BeamDesignData.SpanArrays steelConfig = m_ConfML.SpanData;
 
-            if (iMidRight - 1 <= steelConfig.MrpBuHOAT())
+            if (iMidRight - 1 <= steelConfig.GetCount())
             {
                 if (iMidRight == m_ConfML.SpanGeometry.GeomNumberSupp - 1)
                     return steelConfig.BottomRightCover[iMidRight - 1];
@@ -1371,7 +1371,7 @@ namespace ReinforcementBarsUI
         {
             BeamDesignData.SpanArrays steelConfig = m_ConfML.SpanData;
 
-            if (iRightBar - 1 <= steelConfig.MrpBuHOAT())
+            if (iRightBar - 1 <= steelConfig.GetCount())
             {
                 if (iRightBar == 0)
                     return steelConfig.SpanRightCover[iRightBar];
@@ -1383,7 +1383,7 @@ namespace ReinforcementBarsUI
         public double GetSpanValue(Int32 nLvl)
         {
             BeamDesignData.SpanArrays steelConfig = m_ConfML.SpanData;
-            if (nLvl <= steelConfig.MrpBuHOAT())
+            if (nLvl <= steelConfig.GetCount())
                 return steelConfig.SideLeftCover[nLvl];
             else return 0;
         }
@@ -1391,7 +1391,7 @@ namespace ReinforcementBarsUI
         public double GetSpanDiameter(Int32 nLvl)
         {
             BeamDesignData.SpanArrays steelConfig = m_ConfML.SpanData;
-            if (nLvl <= steelConfig.MrpBuHOAT())
+            if (nLvl <= steelConfig.GetCount())
                 return steelConfig.SideRightCover[nLvl];
             else return 0;
         }
@@ -1399,7 +1399,7 @@ namespace ReinforcementBarsUI
         public bool HasLeftBar(Int32 nLvl)
         {
             BeamDesignData.SpanArrays steelConfig = m_ConfML.SpanData;
-            if (nLvl - 1 <= steelConfig.MrpBuHOAT())
+            if (nLvl - 1 <= steelConfig.GetCount())
             {
                 if (nLvl == 0)
                     return steelConfig.SpanHasBars[nLvl];
@@ -1412,7 +1412,7 @@ namespace ReinforcementBarsUI
         public bool HasMiddleBar(Int32 nLvl)
         {
             BeamDesignData.SpanArrays steelConfig = m_ConfML.SpanData;
-            if (nLvl <= steelConfig.MrpBuHOAT())
+            if (nLvl <= steelConfig.GetCount())
                 return steelConfig.SideHasBars[nLvl];
             return false;
         }
@@ -1489,12 +1489,12 @@ namespace ReinforcementBarsUI
             edDiam2.Enabled = false;
             edDiam3.Enabled = false;
 
-            System.Collections.ObjectModel.ReadOnlyCollection<BarItem> aMD = m_ConfML.Results.fdQ6EYWpI();
+            System.Collections.ObjectModel.ReadOnlyCollection<BarItem> aMD = m_ConfML.Results.GetSections();
             cboLeftBar.AF1qHs1K3(aMD);
             cboMiddleBar.AF1qHs1K3(aMD);
             cboRightBar.AF1qHs1K3(aMD);
 
-            System.Collections.ObjectModel.ReadOnlyCollection<HookItem> hMD = m_ConfML.Results.Ul99WgcOi();
+            System.Collections.ObjectModel.ReadOnlyCollection<HookItem> hMD = m_ConfML.Results.GetConnections();
             cboLeftBarHook.tUPIyd25v(hMD);
             cboMiddleBarHook.tUPIyd25v(hMD);
             cboRightBarHook.tUPIyd25v(hMD);
@@ -1829,7 +1829,7 @@ namespace ReinforcementBarsUI
             if (rOItem0 != null)
             {
                 double nTempDim = 0.0;
-                if (m_ConfML.Results.xhaQqxfrW() > 0)
+                if (m_ConfML.Results.SectionCount() > 0)
                 {
                     nTempDim = rOItem0.TwHO7XO0H();
                     cbMaterial.oyfi0f9Ml(rOItem0.tb());
@@ -1890,7 +1890,7 @@ namespace ReinforcementBarsUI
             ((System.Windows.Forms.ListControl)cboRightBarHook).SelectedIndex = steelConfig.MiddleBarIndexes[nLevelId];
             steelConfig.BottomBarGroups[nLevelId] = cboRightBarHook.sVxyBULnK() as HookItem;
 
-            steelConfig.txFpJWa3o(nLevelId, m_ConfML.Vjps5psyp.agw, m_ConfML.Vjps5psyp.LGxhedd2S);
+            steelConfig.txFpJWa3o(nLevelId, m_ConfML.Concrete.agw, m_ConfML.Concrete.SpanBarSet);
         }
 
         /// <summary>
@@ -2166,7 +2166,7 @@ namespace ReinforcementBarsUI
                 SectionDrawPanel webobjects = thisECExtension.GetLayoutHost();
 
                 // The other panels are told about the new span using a 0-based index.
-                thisECExtension.GetBarsControl().bObOudlt4(m_nLevel - 1);
+                thisECExtension.GetBarsControl().SelectSpan(m_nLevel - 1);
                 thisECExtension.I2RULE65I().NHFBIr390(m_nLevel - 1);
 
                 // The section region is refreshed only while the reinforcement page is the one
@@ -2239,7 +2239,7 @@ namespace ReinforcementBarsUI
                 // used instead.
                 if (nDefMinDist < MinDistance)
                     nDefMinDist = m_ConfML.DefaultUnitFactor;
-                steelConfig.txFpJWa3o(nIndex, nDefMinDist, defConfig.bTeLon8sj());
+                steelConfig.txFpJWa3o(nIndex, nDefMinDist, defConfig.GetMainBarItem());
                 double nDistSup = 0.0, nDistInf = 0.0;
                 nDistSup = steelConfig.ukSF42P3N(nIndex, nDefMinDist);
                 nDistInf = steelConfig.oHWYW8Iuo(nIndex, nDefMinDist);
@@ -2248,7 +2248,7 @@ namespace ReinforcementBarsUI
                 if (nDistSup < nDistInf)
                     m_EditBoxList.FyUy9rSRq(0, true, nDistSup);
                 nDistSup = steelConfig.xhaQqxfrW(nIndex, nDefMinDist);
-                nDistInf = steelConfig.Ul99WgcOi(nIndex, nDefMinDist, defConfig.bTeLon8sj());
+                nDistInf = steelConfig.Ul99WgcOi(nIndex, nDefMinDist, defConfig.GetMainBarItem());
                 if (nDistSup < nDistInf)
                 {
                     m_EditBoxList.FyUy9rSRq(1, true, nDistSup);
@@ -2267,7 +2267,7 @@ namespace ReinforcementBarsUI
                 if (nDistSup < nDistInf)
                     m_EditBoxList.FyUy9rSRq(3, true, nDistSup);
                 nDistSup = steelConfig.ahm(nIndex, nDefMinDist);
-                nDistInf = steelConfig.QxUjuQ3TV(nIndex, nDefMinDist, defConfig.bTeLon8sj());
+                nDistInf = steelConfig.QxUjuQ3TV(nIndex, nDefMinDist, defConfig.GetMainBarItem());
                 if (nDistSup < nDistInf)
                 {
                     m_EditBoxList.FyUy9rSRq(4, true, nDistSup);
@@ -2415,7 +2415,7 @@ namespace ReinforcementBarsUI
         private void UpdateSelectedByPosition(int Index)
         {
             BeamDesignData.SpanArrays steelConfig = m_ConfML.SpanData;
-            if (Index < steelConfig.MrpBuHOAT() - 1)
+            if (Index < steelConfig.GetCount() - 1)
             {
                 steelConfig.SpanHasBars[Index + 1] = steelConfig.BottomHasBars[Index];
                 steelConfig.SpanBarIndexes[Index + 1] = steelConfig.BottomBarIndexes[Index];

@@ -1,3 +1,11 @@
+using BarComboControls;
+using BarItems;
+using BeamParameters;
+using CoverTypes;
+using DesignModes;
+using RebarHooks;
+using RebarMaterials;
+using ExtensionLaunching;
 namespace Stirrup
 {
 	using System;
@@ -13,6 +21,7 @@ namespace Stirrup
 	using BeamReinforcement;
 	using ReinforcedBeamBars;
 	using REX.Common.Engine.Controls;
+	using ImageComboControls;
 	using REX.DReinfBeam.Resources.Images;
 
 	internal class StirrupSettingsControl : REX.Common.REXExtensionControl
@@ -87,7 +96,7 @@ namespace Stirrup
 		}
 		public void ShowSettingsDialog()
 		{
-			ExtensionLauncher.ShowStirrupDialog((BeamReinforcementExtension) ThisExtension, this);
+			ExtensionLauncher.ApplyLabels((BeamReinforcementExtension) ThisExtension, this);
 		}
 		public void LoadStirrupData()
 		{
@@ -100,7 +109,7 @@ namespace Stirrup
 				materialsEditable = true;
 			}
 			binder = new ParameterBinder(extension, 6, extension.ThisApplication.Context2.Product.Type);
-			BeamDesignData.ConcreteMaterial material = designData.Material;
+			BeamDesignData.ConcreteMaterial material = designData.Concrete;
 			spanNumber = material.SpanNumber;
 			// In these product types the cover is typed as a number; otherwise it is picked from a
 			// list of named cover types. coverTextMode records which one is active, and every
@@ -139,11 +148,11 @@ namespace Stirrup
 			{
 				ThisExtension.DFM.SetDataBase(edMainStirCover.EditBox, material.MiddleSpacing);
 			}
-			else if (!designData.FillUnitComboBox(edMainStirCover, designData.Results.GetCoverTypes(), material.LinkSet))
+			else if (!designData.FillUnitComboBox(edMainStirCover, designData.Results.GetJoints(), material.LinkSet))
 			{
 				ThisExtension.DFM.SetDataBase(edMainStirCover, material.MiddleSpacing);
 			}
-			binder.SetValue(1, material.StirrupSpacing);
+			binder.SetValue(1, material.EndSpacing);
 			binder.SetValue(5, material.LinkSpacing);
 			FillLists();
 			FillHookComboBoxes();
@@ -151,7 +160,7 @@ namespace Stirrup
 			sideHook = material.SideGroup;
 			bottomHook = material.BottomGroup;
 			bottomSideHook = material.BottomSideGroup;
-			spanBar = material.SpanBar;
+			spanBar = material.SpanBarSet;
 			spanMaterial = material.SpanStirrups;
 			middleBar = material.MiddleBarSet;
 			middleMaterial = material.MiddleStirrups;
@@ -189,9 +198,9 @@ namespace Stirrup
 			}
 			// A stored index outside the four shape entries is ignored and the previous value of
 			// stirrupType, 0 for a first load, is used instead.
-			if ((material.StirrupTypeIndex < comboBoxImage1.Items.Count) && (material.StirrupTypeIndex >= 0))
+			if ((material.BarOption < comboBoxImage1.Items.Count) && (material.BarOption >= 0))
 			{
-				stirrupType = material.StirrupTypeIndex;
+				stirrupType = material.BarOption;
 			}
 			if (comboBoxImage1.Items.Count > 0)
 			{
@@ -221,7 +230,7 @@ namespace Stirrup
 		{
 			if ((designData != null) && (binder != null))
 			{
-				BeamDesignData.ConcreteMaterial material = designData.Material;
+				BeamDesignData.ConcreteMaterial material = designData.Concrete;
 				material.SpanNumber = spanNumber;
 				material.TopGroupIndex = GetTopHookIndex();
 				material.BottomGroupIndex = GetBottomHookIndex();
@@ -234,21 +243,21 @@ namespace Stirrup
 				material.EndBarIndex = GetEndBarIndex();
 				material.EndBarStyle = GetEndBarStyle();
 				material.TopBarIndex = GetTopBarHookIndex();
-				material.StirrupTypeIndex = stirrupType;
+				material.BarOption = stirrupType;
 				material.LayoutKind = GetArrangement();
 				material.TopGroup = topHook;
 				material.SideGroup = sideHook;
 				material.BottomGroup = bottomHook;
 				material.BottomSideGroup = bottomSideHook;
 				material.TopBarGroup = topBarHook;
-				material.SpanBar = spanBar;
+				material.SpanBarSet = spanBar;
 				material.MiddleBarSet = middleBar;
 				material.EndBarSet = endBar;
 				material.SpanStirrups = spanMaterial;
 				material.MiddleStirrups = middleMaterial;
 				material.EndStirrups = endMaterial;
 				material.IsLocked = checkBox1.Checked;
-				material.StirrupSpacing = binder.GetValue(1);
+				material.EndSpacing = binder.GetValue(1);
 				// The typed value is read straight from the box in text mode; in list mode
 				// MiddleSpacing is left unchanged when no cover type is selected.
 				if (coverTextMode)
@@ -356,39 +365,39 @@ namespace Stirrup
 		}
 		private int GetTopHookIndex()
 		{
-			return designData.Results.IndexOfHook(topHook);
+			return designData.Results.IndexOfConnection(topHook);
 		}
 		private int GetBottomHookIndex()
 		{
-			return designData.Results.IndexOfHook(bottomHook);
+			return designData.Results.IndexOfConnection(bottomHook);
 		}
 		private int GetSideHookIndex()
 		{
-			return designData.Results.IndexOfHook(sideHook);
+			return designData.Results.IndexOfConnection(sideHook);
 		}
 		private int GetBottomSideHookIndex()
 		{
-			return designData.Results.IndexOfHook(bottomSideHook);
+			return designData.Results.IndexOfConnection(bottomSideHook);
 		}
 		private int GetTopBarHookIndex()
 		{
-			return designData.Results.IndexOfHook(topBarHook);
+			return designData.Results.IndexOfConnection(topBarHook);
 		}
 		private int GetSpanBarIndex()
 		{
-			return designData.Results.IndexOfBar(spanBar);
+			return designData.Results.IndexOfSection(spanBar);
 		}
 		private int GetMiddleBarIndex()
 		{
-			return designData.Results.IndexOfBar(middleBar);
+			return designData.Results.IndexOfSection(middleBar);
 		}
 		private int GetEndBarIndex()
 		{
-			return designData.Results.IndexOfBar(endBar);
+			return designData.Results.IndexOfSection(endBar);
 		}
 		private int GetCoverTypeIndex()
 		{
-			return designData.Results.IndexOfCoverType(coverType);
+			return designData.Results.IndexOfJoint(coverType);
 		}
 		public BarItem GetMainBarItem()
 		{
@@ -403,15 +412,15 @@ namespace Stirrup
 			switch (stirrupType)
 			{
 				case 1:
-					return DesignMode.Open;
+					return DesignModes.DesignMode.Open;
 
 				case 2:
-					return DesignMode.Closed;
+					return DesignModes.DesignMode.Closed;
 
 				case 3:
-					return DesignMode.Default2;
+					return DesignModes.DesignMode.Default2;
 			}
-			return DesignMode.Default;
+			return DesignModes.DesignMode.Default;
 		}
 		/// <summary>
 		/// Reads TextBoxMode on the control itself rather than coverTextMode; the two are set
@@ -486,9 +495,9 @@ namespace Stirrup
 			comboBox10.BackColor = SystemColors.Window;
 			label5.ForeColor = SystemColors.ControlText;
 			label6.ForeColor = SystemColors.ControlText;
-			ReadOnlyCollection<HookItem> col = designData.Results.GetHooks();
+			ReadOnlyCollection<HookItem> col = designData.Results.GetConnections();
 			comboBox11.AddHooks(col);
-			ReadOnlyCollection<BarItem> col2 = designData.Results.GetBars();
+			ReadOnlyCollection<BarItem> col2 = designData.Results.GetSections();
 			comboBox2.AddBars(col2);
 			comboBox5.AddBars(col2);
 			comboBox8.AddBars(col2);
@@ -528,7 +537,7 @@ namespace Stirrup
 			mainControl.ClampCountMinimums();
 			if (isLoaded)
 			{
-				extension.GetPreviewControl().RefreshPreview();
+				extension.GetLayoutHost().RebuildDrawing();
 				extension.GetBarsAddControl().NormalizeSpanValues();
 				extension.GetBarsControl().UpdateBars();
 			}
@@ -545,7 +554,7 @@ namespace Stirrup
 			if (bar != null)
 			{
 				double diameter = 0.0;
-				if (designData.Results.GetMaterialCount() > 0)
+				if (designData.Results.SectionCount() > 0)
 				{
 					diameter = bar.GetDiameter();
 					materialComboBox.AddMaterials(bar.GetMaterials());
@@ -571,15 +580,15 @@ namespace Stirrup
 			comboBox3.Items.Clear();
 			if (stirrupType != 3)
 			{
-				comboBox1.AddHooks(designData.Results.GetHooks());
-				comboBox3.AddHooks(designData.Results.GetHooks());
+				comboBox1.AddHooks(designData.Results.GetConnections());
+				comboBox3.AddHooks(designData.Results.GetConnections());
 			}
 			// If the lists are still empty, shape 3 ended up with no hooks, so they are filled the
 			// same way as for the other shapes.
 			if (comboBox1.Items.Count == 0)
 			{
-				comboBox1.AddHooks(designData.Results.GetHooks());
-				comboBox3.AddHooks(designData.Results.GetHooks());
+				comboBox1.AddHooks(designData.Results.GetConnections());
+				comboBox3.AddHooks(designData.Results.GetConnections());
 			}
 			if (stirrupType != 3)
 			{
@@ -643,7 +652,7 @@ namespace Stirrup
 			}
 			if (isLoaded)
 			{
-				extension.GetPreviewControl().RefreshPreview();
+				extension.GetLayoutHost().RebuildDrawing();
 			}
 		}
 		private void comboBox3_SelectedIndexChanged(object sender, EventArgs e)
@@ -709,7 +718,7 @@ namespace Stirrup
 			UpdateAdditionalStirrups();
 			if (isLoaded && checkBox1.Checked)
 			{
-				((BeamReinforcementExtension) ThisExtension).GetPreviewControl().RefreshPreview();
+				((BeamReinforcementExtension) ThisExtension).GetLayoutHost().RebuildDrawing();
 			}
 		}
 		/// <summary>
@@ -722,11 +731,11 @@ namespace Stirrup
 			{
 				if (edMainStirCover.SelectedIndex >= 0)
 				{
-					coverType = designData.Results.GetCoverType(edMainStirCover.SelectedIndex);
-					if (isLoaded && (designData.Material.MiddleSpacing != coverType.Value))
+					coverType = designData.Results.GetJoint(edMainStirCover.SelectedIndex);
+					if (isLoaded && (designData.Concrete.MiddleSpacing != coverType.Value))
 					{
-						designData.Material.MiddleSpacing = coverType.Value;
-						((BeamReinforcementExtension) ThisExtension).GetPreviewControl().RefreshPreview();
+						designData.Concrete.MiddleSpacing = coverType.Value;
+						((BeamReinforcementExtension) ThisExtension).GetLayoutHost().RebuildDrawing();
 					}
 				}
 			}
@@ -777,10 +786,10 @@ namespace Stirrup
 					}
 				}
 			}
-			if (((coverType != null) && isLoaded) && (designData.Material.MiddleSpacing != coverType.Value))
+			if (((coverType != null) && isLoaded) && (designData.Concrete.MiddleSpacing != coverType.Value))
 			{
-				designData.Material.MiddleSpacing = coverType.Value;
-				extension.GetPreviewControl().RefreshPreview();
+				designData.Concrete.MiddleSpacing = coverType.Value;
+				extension.GetLayoutHost().RebuildDrawing();
 			}
 		}
 		private void edMainStirCover_Leave(object sender, EventArgs e)
@@ -929,7 +938,7 @@ namespace Stirrup
 			}
 			if (isLoaded)
 			{
-				((BeamReinforcementExtension) ThisExtension).GetPreviewControl().RefreshPreview();
+				((BeamReinforcementExtension) ThisExtension).GetLayoutHost().RebuildDrawing();
 			}
 		}
 		protected override void Dispose(bool disposing)

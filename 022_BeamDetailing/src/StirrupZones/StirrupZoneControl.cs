@@ -4,12 +4,12 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 using Autodesk.REX.Controls.CREXEditbox;
-using ap;
 using BeamDesign;
 using BeamReinforcement;
 using REX.Common;
 using REX.Common.Engine.Controls;
 using REX.DReinfBeam.Resources.Images;
+using BeamParameters;
 
 namespace StirrupZones
 {
@@ -133,7 +133,7 @@ namespace StirrupZones
 		#endregion
 		#region "Public Functions"
 
-		public void RegisterControl() {aDxZR3AeBQp0amwJceP.ExtensionLauncher.SkZqs7Jkb((BeamReinforcementExtension) this.ThisExtension, this);}
+		public void RegisterControl() {ExtensionLaunching.ExtensionLauncher.ApplyLabels((BeamReinforcementExtension) this.ThisExtension, this);}
 		/// <summary>
         /// This function sets initial values
         /// </summary>
@@ -156,7 +156,7 @@ namespace StirrupZones
             // the same numbers are the index values seen in OnValueChanged and OnValueEdited.
             // Reordering these calls changes which data field each box writes.
             this.m_ObjZone = new ParameterBinder((REXExtension)fm, 14, fm.ThisApplication.Context2.Product.Type);
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             this.m_iSpan = csc.StartSpan;
             this.m_ObjZone.UoYhPEtV5(0, this.edDl);
             this.m_ObjZone.UoYhPEtV5(1, this.edDr);
@@ -217,7 +217,7 @@ namespace StirrupZones
             // commit.
             if (this.m_gSC != null && this.m_ObjZone != null)
             {
-                BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+                BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
                 // Saves the span the user was viewing so that InitializeLayout can reopen on the
                 // same span.
                 csc.StartSpan = this.m_iSpan;
@@ -291,7 +291,7 @@ namespace StirrupZones
         public void RefreshZone()
         {
             // Lengths are recomputed before UpdateZone reads them back into the boxes.
-            this.m_gSC.MrpBuHOAT.UpdateLengths();
+            this.m_gSC.ResultSet.UpdateLengths();
             
             int i;
             // The bool result is ignored. If there is no current span, i is -1, and GetBarKind(-1)
@@ -304,7 +304,7 @@ namespace StirrupZones
             // have no edS content to rebuild.
             if (this.GetBarKind(i) == BarLayout.BarKind.UoYhPEtV5)
             {
-                this.ApplySpacingText(this.m_gSC.MrpBuHOAT.bObOudlt4(i));
+                this.ApplySpacingText(this.m_gSC.ResultSet.GetBarName(i));
             }
         }
 
@@ -315,7 +315,7 @@ namespace StirrupZones
         /// </summary>
         public BarLayout.BarKind GetBarKind(int a_iSpan)
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
                 switch (csc.BarNumbers[a_iSpan])
@@ -338,7 +338,7 @@ namespace StirrupZones
         /// </summary>
         public double GetDisplayValue(int a_iSpan)
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
                 if (this.GetBarKind(a_iSpan) == BarLayout.BarKind.xdQAH0pTv)
@@ -351,7 +351,7 @@ namespace StirrupZones
         }
         public double GetPrimaryArea(int a_iSpan)
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
                 return csc.PrimaryArea[a_iSpan];
@@ -364,7 +364,7 @@ namespace StirrupZones
         /// </summary>
         public double GetSpanLength(int a_iSpan)
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
                 return csc.ExtraArea[a_iSpan];
@@ -377,7 +377,7 @@ namespace StirrupZones
         /// </summary>
         public double GetNetLength(int a_iSpan)
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
                 if (this.GetBarKind(a_iSpan) == BarLayout.BarKind.xdQAH0pTv)
@@ -393,7 +393,7 @@ namespace StirrupZones
         /// </summary>
         public double GetReducedLength(int a_iSpan)
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
                 if (this.GetBarKind(a_iSpan) == BarLayout.BarKind.LYKVC0rCp)
@@ -406,7 +406,7 @@ namespace StirrupZones
         }
         public double GetNetPitch(int a_iSpan)
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
                 return csc.Pitch[a_iSpan] - csc.BottomCoords[a_iSpan];
@@ -415,7 +415,7 @@ namespace StirrupZones
         }
         public double GetCoverOffset(int a_iSpan)
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
                 return csc.Offsets[a_iSpan];
@@ -424,7 +424,7 @@ namespace StirrupZones
         }
         public double GetHookOffset(int a_iSpan)
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
                 return csc.BottomCoords[a_iSpan];
@@ -433,7 +433,7 @@ namespace StirrupZones
         }
         public string GetZoneLabel(int a_iSpan)
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
                 return csc.BarNames[a_iSpan];
@@ -446,7 +446,7 @@ namespace StirrupZones
         /// </summary>
         public double GetLeftExtension()
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (csc.IsContinuous)
             {
                 return csc.MidDepth;
@@ -459,7 +459,7 @@ namespace StirrupZones
         /// </summary>
         public double GetRightExtension()
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (csc.IsCantilever)
             {
                 return csc.CoverAdjust;
@@ -468,7 +468,7 @@ namespace StirrupZones
         }
         public double GetLeftCover()
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (csc.IsContinuous)
             {
                 return csc.StartDepth;
@@ -477,7 +477,7 @@ namespace StirrupZones
         }
         public double GetRightCover()
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (csc.IsCantilever)
             {
                 return csc.EndDepth;
@@ -495,7 +495,7 @@ namespace StirrupZones
         }
         public double GetStartValue(int a_iSpan)
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
                 if (this.GetBarKind(a_iSpan) == BarLayout.BarKind.xdQAH0pTv)
@@ -508,7 +508,7 @@ namespace StirrupZones
         }
         public double GetTotalLength(int a_iSpan)
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
                 return csc.Depths[a_iSpan];
@@ -517,7 +517,7 @@ namespace StirrupZones
         }
         public double GetMinimumSpacing(int a_iSpan)
         {
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
                 return csc.Pitch[a_iSpan];
@@ -820,7 +820,7 @@ namespace StirrupZones
             // Cleared on entry. Only the cases that store a value set it again, and OnValueEdited
             // reads it afterwards.
             this.m_bDataModified = false;
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             int ni;
             if (this.TryGetCurrentIndex(out ni))
             {
@@ -997,7 +997,7 @@ namespace StirrupZones
                             // data, never for values pushed by code while m_bIsSetting is false.
                             if (this.m_bIsSetting && this.m_bDataModified)
                             {
-                                ((BeamReinforcementExtension)this.ThisExtension).GetLayoutHost().AF1qHs1K3(2);
+                                ((BeamReinforcementExtension)this.ThisExtension).GetLayoutHost().SelectRegion(2);
                             }
                             break;
                         }
@@ -1008,7 +1008,7 @@ namespace StirrupZones
                         {
                             if (this.m_bIsSetting && this.m_bDataModified)
                             {
-                                ((BeamReinforcementExtension)this.ThisExtension).GetLayoutHost().AF1qHs1K3(2);
+                                ((BeamReinforcementExtension)this.ThisExtension).GetLayoutHost().SelectRegion(2);
                             }
                             break;
                         }
@@ -1016,13 +1016,13 @@ namespace StirrupZones
                         {
                             if (this.m_bIsSetting && this.m_bDataModified)
                             {
-                                ((BeamReinforcementExtension)this.ThisExtension).GetLayoutHost().AF1qHs1K3(2);
+                                ((BeamReinforcementExtension)this.ThisExtension).GetLayoutHost().SelectRegion(2);
                                 // Rewrites edS in normalized form after a successful parse.
                                 // m_bParsing stops the rewrite from parsing again, and
                                 // ApplySpacingText sets it while it runs.
                                 if (!this.m_bParsing)
                                 {
-                                    BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+                                    BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
                                     string text;
                                     double remainder;
                                     if (this.TryParseSpacingText(out text, out remainder))
@@ -1054,7 +1054,7 @@ namespace StirrupZones
         private void OnTypeChanged(object sender, System.EventArgs e)
         {
             int ni;
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (this.TryGetCurrentIndex(out ni))
             {
                 // The combo index is the stored type number. Kinds is updated together with it,
@@ -1069,7 +1069,7 @@ namespace StirrupZones
                 this.UpdateZoneType(ni);
             }
             if (this.m_bIsSetting) {
-                ((BeamReinforcementExtension)this.ThisExtension).GetLayoutHost().AF1qHs1K3(2);
+                ((BeamReinforcementExtension)this.ThisExtension).GetLayoutHost().SelectRegion(2);
             }
         }
 
@@ -1091,11 +1091,11 @@ namespace StirrupZones
                 this.UpdateZone();
                 BeamReinforcementExtension extension = (BeamReinforcementExtension)this.ThisExtension;
                 extension.GetLayoutHost();
-                extension.LGxhedd2S().aSWrUhpUh(this.m_iSpan - 1);
-                extension.GetBarsControl().bObOudlt4(this.m_iSpan - 1);
+                extension.GetBarsAddControl().aSWrUhpUh(this.m_iSpan - 1);
+                extension.GetBarsControl().SelectSpan(this.m_iSpan - 1);
                 // Only the layout named "L3" needs its own span selection kept in step.
                 if (extension.Layout.Current.Name == "L3") {
-                    extension.GetLayoutHost().WhM8KlHE1(2, this.m_iSpan - 1);
+                    extension.GetLayoutHost().SetRegionValue(2, this.m_iSpan - 1);
                 }
                 this.m_bIsSetting = true;
             }
@@ -1109,7 +1109,7 @@ namespace StirrupZones
         private void OnStartCheckedChanged(object sender, System.EventArgs e)
         {
             int ni;
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             // The start end-zone flag exists only for the first span, so it is stored only when
             // span 0 is current. The group state and picture follow the checkbox for any span.
             if (this.TryGetCurrentIndex(out ni) && ni == 0) {
@@ -1118,7 +1118,7 @@ namespace StirrupZones
             this.SetGroupEnabled(this.groupBox4.Controls, this.checkBox1.Checked);
             this.UpdateSupportImage();
             if (this.m_bIsSetting) {
-                ((BeamReinforcementExtension)this.ThisExtension).GetLayoutHost().AF1qHs1K3(2);
+                ((BeamReinforcementExtension)this.ThisExtension).GetLayoutHost().SelectRegion(2);
             }
         }
 
@@ -1130,7 +1130,7 @@ namespace StirrupZones
         private void OnEndCheckedChanged(object sender, System.EventArgs e)
         {
             int ni;
-            BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+            BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             // The end end-zone flag exists only for the last span, so it is stored only when that
             // span is current.
             if (this.TryGetCurrentIndex(out ni) && ni == (this.m_gSC.SpanGeometry.GeomNumberSpan - 1))
@@ -1141,7 +1141,7 @@ namespace StirrupZones
             this.UpdateSupportImage();
             if (this.m_bIsSetting)
             {
-                ((BeamReinforcementExtension)this.ThisExtension).GetLayoutHost().AF1qHs1K3(2);
+                ((BeamReinforcementExtension)this.ThisExtension).GetLayoutHost().SelectRegion(2);
             }
         }
 
@@ -1154,7 +1154,7 @@ namespace StirrupZones
             int ni;
             if (this.TryGetCurrentIndex(out ni))
             {
-                BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+                BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
                 csc.Depths[ni] = csc.NetSpanValue(ni);
                 if (this.GetBarKind(ni) == BarLayout.BarKind.xdQAH0pTv)
                 {
@@ -1174,15 +1174,15 @@ namespace StirrupZones
             int ni;
             if (this.TryGetCurrentIndex(out ni))
             {
-                BeamDesignData.BeamResultSet csc = this.m_gSC.MrpBuHOAT;
+                BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
                 csc.LGxhedd2S(ni);
 
                 // The lower limit for an end length at an outer support of zero position:
                 // h0y2gXgwf plus half of bTeLon8sj().TwHO7XO0H(), less 5E-06. For example, 0.05 +
                 // 0.5 * 0.02 - 0.000005 = 0.059995. The small margin lets a value equal to the
                 // limit pass the comparison.
-                double supportLimit = ((BeamReinforcementExtension)this.ThisExtension).GetBeamControl().h0y2gXgwf() + 0.5 * 
-                              ((BeamReinforcementExtension)this.ThisExtension).GetBeamControl().bTeLon8sj().TwHO7XO0H() - 5E-06;
+                double supportLimit = ((BeamReinforcementExtension)this.ThisExtension).GetBeamControl().GetSpacingValue() + 0.5 * 
+                              ((BeamReinforcementExtension)this.ThisExtension).GetBeamControl().GetMainBarItem().TwHO7XO0H() - 5E-06;
                 double startMin = 0.0;
                 double endMin = 0.0;
                 // Only the first span at a zero first support position gets a start minimum. The
@@ -1371,7 +1371,7 @@ namespace StirrupZones
                 List<double> spacings = new List<double>();
                 List<int> counts;
                 List<string> terms;
-                if (this.m_gSC.MrpBuHOAT.TryParseLabelTerms(str, out counts, out terms)) {
+                if (this.m_gSC.ResultSet.TryParseLabelTerms(str, out counts, out terms)) {
                     double spacing = 0.0;
                     double total = 0.0;
                     int termIndex = 0;
@@ -1389,45 +1389,45 @@ namespace StirrupZones
                         termIndex++;
                     }
                     this.m_bParsing = false;
-                    text = this.m_gSC.MrpBuHOAT.FormatTerms(counts, spacings);
-                    ar.DesignMode mode = extension.GetBeamControl().waLWXLrAQ();
+                    text = this.m_gSC.ResultSet.FormatTerms(counts, spacings);
+                    DesignModes.DesignMode mode = extension.GetBeamControl().GetArrangement();
                     // Free length = span - start length - terms - half of each adjacent support.
                     // For example, 6.0 - 0.3 - 0.7 - 0.2 - 0.2 = 4.6. In these two design modes,
                     // bTeLon8sj().TwHO7XO0H() is subtracted as well.
-                    if (mode == ar.DesignMode.LYKVC0rCp || mode == ar.DesignMode.Default2) {
-                        sum = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.MrpBuHOAT.Offsets[this.m_iSpan - 1])
+                    if (mode == DesignModes.DesignMode.LYKVC0rCp || mode == DesignModes.DesignMode.Default2) {
+                        sum = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                                 - total - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1] - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan]
-                                - extension.GetBeamControl().bTeLon8sj().TwHO7XO0H();
+                                - extension.GetBeamControl().GetMainBarItem().TwHO7XO0H();
                     } else {
-                        sum = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.MrpBuHOAT.Offsets[this.m_iSpan - 1])
+                        sum = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                                 - total - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1] - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan];
                     }
-                    bool hasFlange = extension.GetBeamControl().nOA9aQ73t();
-                    bool isSymmetric = extension.GetBeamControl().mqSzG6P6p();
+                    bool hasFlange = extension.GetBeamControl().IsStirrupUsed();
+                    bool isSymmetric = extension.GetBeamControl().IsDifferentAddStirrup();
                     // When nOA9aQ73t() is true and mqSzG6P6p() is false, half the sum of the two
                     // TwHO7XO0H() values is subtracted as well.
                     if (hasFlange && !isSymmetric) {
-                        double correction = 0.5 * (extension.GetBeamControl().bTeLon8sj().TwHO7XO0H() + 
-                                  extension.GetBeamControl().PqOAAGrHyl().TwHO7XO0H());
+                        double correction = 0.5 * (extension.GetBeamControl().GetMainBarItem().TwHO7XO0H() + 
+                                  extension.GetBeamControl().GetSideBarItem().TwHO7XO0H());
                         sum -= correction;
                     }
                     return true;
                 }
             } else {
-                ar.DesignMode mode = extension.GetBeamControl().waLWXLrAQ();
-                if (mode == ar.DesignMode.LYKVC0rCp || mode == ar.DesignMode.Default2) {
-                    sum = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.MrpBuHOAT.Offsets[this.m_iSpan - 1])
+                DesignModes.DesignMode mode = extension.GetBeamControl().GetArrangement();
+                if (mode == DesignModes.DesignMode.LYKVC0rCp || mode == DesignModes.DesignMode.Default2) {
+                    sum = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                             - (0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1]) - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan]
-                            - extension.GetBeamControl().bTeLon8sj().TwHO7XO0H();
+                            - extension.GetBeamControl().GetMainBarItem().TwHO7XO0H();
                 } else {
-                    sum = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.MrpBuHOAT.Offsets[this.m_iSpan - 1])
+                    sum = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                             - (0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1]) - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan];
                 }
-                bool hasFlange = extension.GetBeamControl().nOA9aQ73t();
-                bool isSymmetric = extension.GetBeamControl().mqSzG6P6p();
+                bool hasFlange = extension.GetBeamControl().IsStirrupUsed();
+                bool isSymmetric = extension.GetBeamControl().IsDifferentAddStirrup();
                 if (hasFlange && !isSymmetric) {
-                    double correction = 0.5 * (extension.GetBeamControl().bTeLon8sj().TwHO7XO0H() + 
-                              extension.GetBeamControl().PqOAAGrHyl().TwHO7XO0H());
+                    double correction = 0.5 * (extension.GetBeamControl().GetMainBarItem().TwHO7XO0H() + 
+                              extension.GetBeamControl().GetSideBarItem().TwHO7XO0H());
                     sum -= correction;
                 }
             }
@@ -1503,12 +1503,12 @@ namespace StirrupZones
             {
                 List<int> counts;
                 List<double> spacings;
-                this.m_gSC.MrpBuHOAT.TryParseTerms(a_text, out counts, out spacings);
+                this.m_gSC.ResultSet.TryParseTerms(a_text, out counts, out spacings);
                 // When the terms do not fit, both lists have been emptied. The stored formula is
                 // then cleared, and the loop below writes nothing.
                 if (!this.FitsSpan(this.m_iSpan, ref spacings, ref counts))
                 {
-                    this.m_gSC.MrpBuHOAT.BarNames[this.m_iSpan-1] = "";
+                    this.m_gSC.ResultSet.BarNames[this.m_iSpan-1] = "";
                 }
                 string text = "";
                 double d = 0.0;
@@ -1528,40 +1528,40 @@ namespace StirrupZones
 						text, 
 						((int)counts[i]).ToString(), 
 						" ", 
-						this.m_gSC.MrpBuHOAT.TimesSymbol(), 
+						this.m_gSC.ResultSet.TimesSymbol(), 
 						" ", 
 						spacingText, 
 						" "
 					});
                     if (i < spacings.Count - 1)
                     {
-                        text = text + this.m_gSC.MrpBuHOAT.PlusSymbol() + " ";
+                        text = text + this.m_gSC.ResultSet.PlusSymbol() + " ";
                     }
                 }
                 // The remainder below is computed from the same terms as TryParseSpacingText, so
                 // slot 1 matches what parsing the displayed text would give.
                 this.edS.SetValue(text);
                 BeamReinforcementExtension extension = (BeamReinforcementExtension)this.ThisExtension;
-                ar.DesignMode mode = extension.GetBeamControl().waLWXLrAQ();
+                DesignModes.DesignMode mode = extension.GetBeamControl().GetArrangement();
                 double remainder;
-                if (mode == ar.DesignMode.LYKVC0rCp ||
-                    mode == ar.DesignMode.Default2)
+                if (mode == DesignModes.DesignMode.LYKVC0rCp ||
+                    mode == DesignModes.DesignMode.Default2)
                 {
-                    remainder = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.MrpBuHOAT.Offsets[this.m_iSpan - 1])
+                    remainder = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                             - d - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1] - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan]
-                            - extension.GetBeamControl().bTeLon8sj().TwHO7XO0H();
+                            - extension.GetBeamControl().GetMainBarItem().TwHO7XO0H();
                 }
                 else
                 {
-                    remainder = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.MrpBuHOAT.Offsets[this.m_iSpan - 1])
+                    remainder = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                             - d - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1] - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan];
                 }
-                bool hasFlange = extension.GetBeamControl().nOA9aQ73t();
-                bool isSymmetric = extension.GetBeamControl().mqSzG6P6p();
+                bool hasFlange = extension.GetBeamControl().IsStirrupUsed();
+                bool isSymmetric = extension.GetBeamControl().IsDifferentAddStirrup();
                 if (hasFlange && !isSymmetric)
                 {
-                    double correction = 0.5 * (extension.GetBeamControl().bTeLon8sj().TwHO7XO0H()
-                        + extension.GetBeamControl().PqOAAGrHyl().TwHO7XO0H());
+                    double correction = 0.5 * (extension.GetBeamControl().GetMainBarItem().TwHO7XO0H()
+                        + extension.GetBeamControl().GetSideBarItem().TwHO7XO0H());
                     remainder -= correction;
                 }
                 this.m_ObjZone.jh(1, remainder);
@@ -1571,26 +1571,26 @@ namespace StirrupZones
 
             this.edS.SetValue("");
             BeamReinforcementExtension fm = (BeamReinforcementExtension)this.ThisExtension;
-            ar.DesignMode designMode = fm.GetBeamControl().waLWXLrAQ();
+            DesignModes.DesignMode designMode = fm.GetBeamControl().GetArrangement();
             double emptyRemainder;
-            if (designMode == ar.DesignMode.LYKVC0rCp ||
-                designMode == ar.DesignMode.Default2)
+            if (designMode == DesignModes.DesignMode.LYKVC0rCp ||
+                designMode == DesignModes.DesignMode.Default2)
             {
-                emptyRemainder = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.MrpBuHOAT.Offsets[this.m_iSpan - 1])
+                emptyRemainder = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                         - (0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1]) - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan]
-                        - fm.GetBeamControl().bTeLon8sj().TwHO7XO0H();
+                        - fm.GetBeamControl().GetMainBarItem().TwHO7XO0H();
             }
             else
             {
-                emptyRemainder = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.MrpBuHOAT.Offsets[this.m_iSpan - 1])
+                emptyRemainder = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                         - (0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1]) - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan];
             }
-            bool flange = fm.GetBeamControl().nOA9aQ73t();
-            bool symmetric = fm.GetBeamControl().mqSzG6P6p();
+            bool flange = fm.GetBeamControl().IsStirrupUsed();
+            bool symmetric = fm.GetBeamControl().IsDifferentAddStirrup();
             if (flange && !symmetric)
             {
-                double flangeCorrection = 0.5 * (fm.GetBeamControl().bTeLon8sj().TwHO7XO0H() 
-                        + fm.GetBeamControl().PqOAAGrHyl().TwHO7XO0H());
+                double flangeCorrection = 0.5 * (fm.GetBeamControl().GetMainBarItem().TwHO7XO0H() 
+                        + fm.GetBeamControl().GetSideBarItem().TwHO7XO0H());
                 emptyRemainder -= flangeCorrection;
             }
             this.m_ObjZone.jh(1, emptyRemainder);

@@ -2,6 +2,10 @@ using System;
 using System.Text;
 using Rcad.Common.Reinforcement;
 using Rcad.Common;
+using BarGroups;
+using BarItems;
+using BarNorms;
+using RebarHooks;
 
 namespace reXfN1ZrPSuvUJe1Jx
 {

@@ -1,4 +1,4 @@
-using Engine;
+using Logging;
 
 namespace App.Errors
 {

@@ -16,6 +16,9 @@ namespace App.Features
         Primary = 1,
         Secondary = 2,
         Tertiary = 0x4,
-        Quaternary = 0x8
+        Quaternary = 0x8,
+        // The names below are those the callers use; each has a value of its own.
+        Both = Primary | Secondary,
+        Combined = 0x10
     }
 }

@@ -1,5 +1,5 @@
 using System;
-using REX.Geometry;
+using REX.Common.Geometry;
 
 namespace App.Geometry
 {

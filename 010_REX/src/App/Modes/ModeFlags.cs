@@ -11,6 +11,9 @@ namespace App.Modes
         Edit = 4,
         Create = 8,
         Delete = 0x10,
-        Admin = 0x20
+        Admin = 0x20,
+        // The names below are those the callers use; each has a value of its own.
+        Execute = 0x40,
+        Modify = 0x80
     }
 }

@@ -3,9 +3,7 @@ using System.Collections.Generic;
 using REX.Common;
 using REX.Common.Revit.Concrete;
 using Autodesk.REX.Controls.Common;
-using REX.DReinfColumn.Document.Structs;
 using REX.DReinfColumn;
-using REX.DReinfColumn.Resources.Collections;
 
 
 namespace App.MountParams

@@ -8,6 +8,11 @@ namespace App.Roles
        Families = 1,
        Familly = 2,
        Owner = 3,
-       Language = 4
-    }
+       Language = 4,
+       // The names below are those the callers use; each has a value of its own.
+       Monolithic = 5,
+       NoType = 6,
+       Sections = 7,
+       Spliced = 8
+   }
 }

@@ -7,6 +7,10 @@ namespace App.States
     {
         Idle = 0,
         Active = 1,
-        Done = 2
+        Done = 2,
+        // The names below are those the callers use; each has a value of its own.
+        Curved = 3,
+        Linear = 4,
+        New = 5
     }
 }

@@ -10,6 +10,9 @@ namespace App.Toggles
     enum ToggleState
     {
         Off  = 0,
-        On  = 1
+        On  = 1,
+        // The names below are those the callers use; each has a value of its own.
+        bdInside = 2,
+        bdOutside = 3
     }
 }

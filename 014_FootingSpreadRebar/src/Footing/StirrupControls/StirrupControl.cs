@@ -8,6 +8,9 @@ using REX.DReinfFootingSpread.Resources.Images;
 using FootingReinforcement;
 using Measurement;
 using Geometry;
+using RexExtensions;
+using Autodesk.REX.Controls;
+using ImageComboControls;
 namespace Footing.StirrupControls {
     internal class StirrupControl : REXExtensionControl {
         private System.ComponentModel.IContainer components = null;
@@ -359,7 +362,7 @@ namespace Footing.StirrupControls {
                 if(isTextMode) {
                     stirrups.MinSpacing=ThisExtension.DFM.GetDataBase(this.editBox2.EditBox);
                 } else {
-                    if(selectedDiameter!=null) stirrups.MinSpacing=selectedDiameter.Value;
+                    if(selectedDiameter!=null) stirrups.MinSpacing=selectedDiameter.distance;
                 }
                 stirrups.HookChoice=selectedDiameter;
                 stirrups.HookIndex=GetDiameterIndex();
@@ -415,7 +418,7 @@ namespace Footing.StirrupControls {
             if(editBox2.TextBoxMode) {
                 return ThisExtension.DFM.GetDataBase(editBox2.EditBox);
             } else {
-                if(selectedDiameter!=null) return selectedDiameter.Value; else return ThisExtension.DFM.GetDataBase(editBox2);
+                if(selectedDiameter!=null) return selectedDiameter.distance; else return ThisExtension.DFM.GetDataBase(editBox2);
             }
         }
         public bool IsStirrupEnabled() {
@@ -654,9 +657,9 @@ namespace Footing.StirrupControls {
                 if(isTextMode) {
                     // Reads selectedDiameter.Value without a null check. LoadData always sets it
                     // to a non-null value.
-                    ThisExtension.DFM.SetDataBase(this.editBox2.EditBox,this.selectedDiameter.Value);
+                    ThisExtension.DFM.SetDataBase(this.editBox2.EditBox,this.selectedDiameter.distance);
                 } else {
-                    if(!footingData.FillHookCombo(editBox2,footingData.Catalog.GetDiameters(),selectedDiameter)) ThisExtension.DFM.SetDataBase(this.editBox2,this.selectedDiameter.Value);
+                    if(!footingData.FillHookCombo(editBox2,footingData.Catalog.GetDiameters(),selectedDiameter)) ThisExtension.DFM.SetDataBase(this.editBox2,this.selectedDiameter.distance);
                 }
             } else {
                 if(!isTextMode) this.editBox2.SelectedIndex=-1;

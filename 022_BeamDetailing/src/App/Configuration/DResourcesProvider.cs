@@ -5,7 +5,7 @@ using System.Runtime.Versioning;
 using System.Windows.Forms;
 using System.Xml.Schema;
 using App.Host;
-using ZpI6jYJXLYEZCSZFrIr;
+using PluginHosting;
 
 namespace App.Configuration
 {

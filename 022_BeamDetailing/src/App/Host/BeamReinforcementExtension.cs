@@ -66,15 +66,15 @@ namespace App.Host
             // The host must be at least this build. Otherwise creation fails and the message shows
             // the required version next to the installed one.
             string requiredVersion = "23.3.0.3434";
-            if (false == session.K1pCESaa9(requiredVersion))
+            if (false == session.IsVersionAtLeast(requiredVersion))
             {
                 string format = Texts.RobotVersionInfo();
-                string message = string.Format(format, requiredVersion, session.hs());
+                string message = string.Format(format, requiredVersion, session.GetProgramVersion());
                 extension.SetCreateFail(message);
                 return;
             }
 
-            IRConcrBeam beam = (IRConcrBeam)session.hn();
+            IRConcrBeam beam = (IRConcrBeam)session.GetSelectedBeam();
 
             // Data saved as SolradexAB is treated as RSA from here on.
             if (extension.GetBeamData().SourceProgram == REX.DReinfBeam.eSourceProgram.SolradexAB)
@@ -105,7 +105,7 @@ namespace App.Host
 
         private void FillBarDatabase(IRConcrBeam beam, ref BeamDesignData.DesignResults results)
         {
-            var database = new aa.BarDatabaseAccess();
+            var database = new BarDatabases.BarDatabaseAccess();
             database.pddVWRpbL(beam.Steel.BarsDatabasePath);
             var access = (IBarNormDbAccess)database.goAfWmCyG;
             // Names are gathered first, without duplicates, so that each bar size appears once
@@ -129,7 +129,7 @@ namespace App.Host
 
             foreach (string barName in barNames)
             {
-                var bar = new Llf2nPiAyIfAQWc1DUh.BarItem(barName, 0d);
+                var bar = new BarItems.BarItem(barName, 0d);
                 for (int steel = 0; steel < steelCount; ++steel)
                 {
                     int diameterCount = access.Steel_DiamSize(steel);
@@ -144,9 +144,9 @@ namespace App.Host
                             // steel grade that lists the name, so the diameter of the last
                             // matching grade is the one kept.
                             bar.B94nSDER1(access.GetSteelDiam(steel, diameter) * (isMetric ? 0.001 : 0.0254));
-                            var barType = new hFrar5iuB8XYIepM8N5.BarTypeEntry();
+                            var barType = new BarTypes.BarTypeEntry();
                             barType.cRIhevV2s(access.GetSteel(steel));
-                            var material = new j.MaterialItem(0d, 0d, 0d, barType);
+                            var material = new RebarMaterials.MaterialItem(0d, 0d, 0d, barType);
                             bar.sz(material);
                         }
                     }
@@ -163,7 +163,7 @@ namespace App.Host
 
             // The empty "none" hook entry is added before the database angles, so it always sits
             // first in the connection list.
-            results.AddConnection(new Hr6qgUisT4ZU0cDkE3X.HookItem(Texts.ComboNull(), 0, 0d));
+            results.AddConnection(new RebarHooks.HookItem(Texts.ComboNull(), 0, 0d));
             int angleCount = access.HookAngleSize();
             for (int angleIndex = 0; angleIndex < angleCount; ++angleIndex)
             {
@@ -172,8 +172,8 @@ namespace App.Host
                 // bar without a hook.
                 if (angle > 0)
                 {
-                    var text = ThisExtension.Units.DisplayTextFromBase(G44v9PA8bDZSgeeWhDx.AngleConverter.LYKVC0rCp(angle), REX.Common.REXUnits.EnumUnits.Dimensions_Angle, true);
-                    results.AddConnection(new Hr6qgUisT4ZU0cDkE3X.HookItem(text, G44v9PA8bDZSgeeWhDx.AngleConverter.LYKVC0rCp(angle), 0d));
+                    var text = ThisExtension.Units.DisplayTextFromBase(AngleConversion.AngleConverter.ToRadians(angle), REX.Common.REXUnits.EnumUnits.Dimensions_Angle, true);
+                    results.AddConnection(new RebarHooks.HookItem(text, AngleConversion.AngleConverter.ToRadians(angle), 0d));
                 }
             }
         }
@@ -309,16 +309,16 @@ namespace App.Host
             BeamDesignData data = extension.GetBeamData();
             DataGeometry geometry = data.SpanGeometry;
             bbm.RCBeam beam = null;
-            beam = session.hn();
+            beam = session.GetSelectedBeam();
             GeometryParams geometryParams = BuildGeometryParams(extension);
             List<double> startPositions = new List<double>();
             List<double> endPositions = new List<double>();
             double endValue = 0;
             double startValue = 0;
             double[] origin = { 0, 0, 0 };
-            var calculator = new q.BeamGeometryCalculator(session.ShW2tLvdw(), origin, 0d, 0d);
+            var calculator = new q.BeamGeometryCalculator(session.GetShapeCode(), origin, 0d, 0d);
             double[] positions = new double[geometry.GeomNumberSupp];
-            List<ImportSession.eaNgUPflUt8KPyQHAGU> supportKinds = new List<ImportSession.eaNgUPflUt8KPyQHAGU>();
+            List<ImportSession.FreeEnd> supportKinds = new List<ImportSession.FreeEnd>();
             int support;
             double supportWidth;
             double sumSupp = 0;
@@ -355,25 +355,25 @@ namespace App.Host
                     sumSupp = 0;
                 }
 
-                supportKinds.Add(ImportSession.eaNgUPflUt8KPyQHAGU.S7NC73ipaN);
+                supportKinds.Add(ImportSession.FreeEnd.L_and_R);
             }
 
-            pUI2n0iXoZugHTpu4C3.ProgressTracker progress = null;
+            ProgressTracking.ProgressTracker progress = null;
             calculator.QPev8T8AY(geometry.GeomNumberSpan, geometryParams.iMPAwmTou, positions, geometry.GeomSupp, geometryParams.rTk3LnWeu, geometryParams.bObOudlt4, out startValue, out endValue, out startPositions, out endPositions);
-            session.IggtJgir7(ref beam, startPositions, endPositions, supportKinds, startValue, endValue, progress);
+            session.BuildBeamGeometry(ref beam, startPositions, endPositions, supportKinds, startValue, endValue, progress);
         }
 
-        private REX.API.Reinforcement.Rebar CreateRebar(Llf2nPiAyIfAQWc1DUh.BarItem bar, j.MaterialItem material)
+        private REX.API.Reinforcement.Rebar CreateRebar(BarItems.BarItem bar, RebarMaterials.MaterialItem material)
         {
             return new REX.API.Reinforcement.Rebar();
         }
 
-        private REX.API.Reinforcement.Hook CreateHook(Hr6qgUisT4ZU0cDkE3X.HookItem hook)
+        private REX.API.Reinforcement.Hook CreateHook(RebarHooks.HookItem hook)
         {
             return new REX.API.Reinforcement.Hook();
         }
 
-        private REX.API.Reinforcement.Cover CreateCover(Zl15KTiitN7BUh2CYwq.CoverTypeInfo cover)
+        private REX.API.Reinforcement.Cover CreateCover(CoverTypes.CoverTypeInfo cover)
         {
             return new REX.API.Reinforcement.Cover();
         }
@@ -386,14 +386,14 @@ namespace App.Host
                 isDataLoaded = true;
                 ImportSession session = new ImportSession();
                 BeamDesignData data = extension.GetBeamData();
-                IRConcrBeam beam = (IRConcrBeam)session.hn();
-                string barDbName = session.Fy76ItjTK();
+                IRConcrBeam beam = (IRConcrBeam)session.GetSelectedBeam();
+                string barDbName = session.GetBarDatabaseName();
                 // A file designed with a different bar database can only be reopened when its
                 // source is RST. Otherwise loading stops with an error naming the database it was
                 // saved with.
                 if (eSourceProgram.RST != data.SourceProgram && barDbName != data.DesignNote)
                 {
-                    extension.x0hHpooSn(string.Format(Texts.I2RULE65I(), data.DesignNote), REXErrorLevel.I_ERR);
+                    extension.ReportError(string.Format(Texts.I2RULE65I(), data.DesignNote), REXErrorLevel.I_ERR);
                     return false;
                 }
 
@@ -432,9 +432,9 @@ namespace App.Host
                     extension.ToggleArbitraryLayout(extension.IsArbitraryEnabled());
                     var models = new BeamDesignData.IBeamModel[] {
                         data.Geometry,
-                        data.Vjps5psyp,
+                        data.Concrete,
                         data.Shear,
-                        data.MrpBuHOAT,
+                        data.ResultSet,
                         data.SpanData,
                         data.AuxSpanData
                     };
@@ -447,7 +447,7 @@ namespace App.Host
             }
             else
             {
-                extension.x0hHpooSn(Texts.ErrorLoadFilesData(), REXErrorLevel.I_ERR);
+                extension.ReportError(Texts.ErrorLoadFilesData(), REXErrorLevel.I_ERR);
             }
 
             return loaded;
@@ -458,7 +458,7 @@ namespace App.Host
             var extension = (BeamReinforcement.BeamReinforcementExtension)ThisExtension;
             BeamDesignData data = extension.GetBeamData();
             ImportSession session = new ImportSession();
-            IRConcrBeam beam = (IRConcrBeam)session.hn();
+            IRConcrBeam beam = (IRConcrBeam)session.GetSelectedBeam();
             DataGeometry geometry = ReadGeometry(beam);
             // Existing host bars are read in again each time the dialogs are set up. The anchorage
             // lists and the bar-table entries are cleared first so that entries do not accumulate.
@@ -491,7 +491,7 @@ namespace App.Host
                 {
                     double cover = beam.CalculationOptions.CoverBottom;
                     data.DefaultUnitFactor = cover / 2;
-                    data.Vjps5psyp.MiddleSpacing = cover / 2;
+                    data.Concrete.MiddleSpacing = cover / 2;
                 }
 
                 data.Results = snapshot;
@@ -499,9 +499,9 @@ namespace App.Host
 
             // The per-span collections are resized only when the span count has changed, so
             // matching data is kept as it is.
-            if (geometry.GeomNumberSpan != data.MrpBuHOAT.SpanCount())
+            if (geometry.GeomNumberSpan != data.ResultSet.SpanCount())
             {
-                data.MrpBuHOAT.Setup(beam.Geometry.SpanNumber);
+                data.ResultSet.Setup(beam.Geometry.SpanNumber);
                 data.Shear.Setup(beam.Geometry.SpanNumber);
                 data.SpanData.Setup(beam.Geometry.SpanNumber);
                 data.AuxSpanData.Setup(beam.Geometry.SpanNumber);
@@ -509,13 +509,13 @@ namespace App.Host
 
             data.Geometry.Reset();
 
-            data.Vjps5psyp.ApplyInterface(REXInterfaceType.REX, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_TRANSVERSAL), beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_TRANSVERSAL));
-            data.MrpBuHOAT.Reset();
+            data.Concrete.ApplyInterface(REXInterfaceType.REX, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_TRANSVERSAL), beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_TRANSVERSAL));
+            data.ResultSet.Reset();
             data.Shear.UpdateUnits(REXInterfaceType.REX, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_LONGITUDINAL));
             data.SpanData.ApplyInterface(REXInterfaceType.REX, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_LONGITUDINAL));
             data.AuxSpanData.ApplyInterface(REXInterfaceType.REX, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_LONGITUDINAL));
             data.SetLocked(true);
-            data.DesignNote = session.Fy76ItjTK();
+            data.DesignNote = session.GetBarDatabaseName();
         }
 
         void ExtensionCommands.IRebarExtension.OnRun()
@@ -529,23 +529,23 @@ namespace App.Host
                 reinfSettings.BarDbName = extension.GetBeamData().DesignNote;
                 reinfSettings.ShapeDbName = extension.GetBeamData().SourceName;
                 ImportSession session = new ImportSession((RobotApplication)ThisExtension.Robot.RobotApplication, reinfSettings);
-                IRConcrBeam beam = (IRConcrBeam)session.hn();
-                var diameters = new SortedList<int, cb1kAZVmIBuvCRGjFfB.BarNormResult>();
+                IRConcrBeam beam = (IRConcrBeam)session.GetSelectedBeam();
+                var diameters = new SortedList<int, BarNorms.BarNormResult>();
                 GeometryParams geometryParams = BuildGeometryParams(extension);
-                var database = new aa.BarDatabaseAccess();
+                var database = new BarDatabases.BarDatabaseAccess();
                 database.pddVWRpbL(beam.Steel.BarsDatabasePath);
                 reinfSettings.IsFreezed = beam.Reinforcement.IsFrozen;
                 // A shared running index keys every diameter entry. The fill calls must keep this
                 // order so each parameter block gets the indices it expects.
                 int index = 0;
 
-                var stirrupParams = default(QEAnKuHbdfbsxDhXJaY.StirrupParameters);
+                var stirrupParams = default(StirrupModels.StirrupParameters);
                 FillStirrupParameters(ref stirrupParams, ref diameters, extension, ref database, ref index);
 
-                var shrinkageParams = default(o.ShrinkageParams);
+                var shrinkageParams = default(ShrinkageModels.ShrinkageParams);
                 FillShrinkageParameters(ref shrinkageParams, ref diameters, extension, ref database, ref index);
 
-                var barParams = default(WfqnBBH83Urc9Stowot.BarParameters);
+                var barParams = default(BarModels.BarParameters);
                 FillTopBarParameters(ref barParams, ref diameters, geometryParams, extension, ref database, ref index);
                 FillSideBarParameters(ref barParams, ref diameters, geometryParams, extension, ref database, ref index);
                 // The side-bar slot takes the second shrinkage index.
@@ -555,7 +555,7 @@ namespace App.Host
                 // The diameter list is copied out by position. Because the sorted keys are 0..n-1
                 // in sequence, position equals key.
                 steelParams.iMPAwmTou = diameters.Count;
-                steelParams.xJZV3yy27 = new cb1kAZVmIBuvCRGjFfB.BarNormResult[steelParams.iMPAwmTou];
+                steelParams.xJZV3yy27 = new BarNorms.BarNormResult[steelParams.iMPAwmTou];
                 for (int diameter = 0; diameter < steelParams.iMPAwmTou; diameter++)
                 {
                     steelParams.xJZV3yy27[diameter] = diameters[diameter];
@@ -563,7 +563,7 @@ namespace App.Host
 
                 var calculator = new BeamSectionDesign.BeamReinforcementCalculator();
                 ExportModels.ReinforcementObject reinforcement = calculator.Calculate(geometryParams, stirrupParams, barParams, shrinkageParams, steelParams);
-                extension.GetBeamData().LoadCases.SetEnabled(ImportSession.HUPoXTpuB(beam.Reinforcement));
+                extension.GetBeamData().LoadCases.SetEnabled(ImportSession.HasParametricBars(beam.Reinforcement));
 
                 // In the RCad context the results go to the drawing export, and nothing is written
                 // to the model.
@@ -573,16 +573,16 @@ namespace App.Host
                     return;
                 }
 
-                extension.GetBeamData().LoadCases.imKNheV8TW();
-                CreateFamilies(reinforcement, steelParams, GetDirectory(beam.Steel.BarsDatabasePath), session.Fy76ItjTK(), session.NeM4VCYE0());
+                extension.GetBeamData().LoadCases.InitializeLists();
+                CreateFamilies(reinforcement, steelParams, GetDirectory(beam.Steel.BarsDatabasePath), session.GetBarDatabaseName(), session.GetShapeDatabaseName());
 
                 // The longitudinal groups are repeated per span only in per-span mode. Otherwise
                 // there is a single group.
                 int spanGroups = barParams.sVxyBULnK ? geometryParams.sVxyBULnK : 1;
 
                 var store = ((BeamReinforcement.BeamReinforcementExtension)ThisExtension).GetBeamData().LoadCases;
-                var longitudinalBars = new List<j6sgmnfbjbr1B7rdhEs.RebarGroup>();
-                var transverseBars = new List<j6sgmnfbjbr1B7rdhEs.RebarGroup>();
+                var longitudinalBars = new List<RebarShapeLoad.RebarShape2>();
+                var transverseBars = new List<RebarShapeLoad.RebarShape2>();
                 double[] origin = { 0, 0, 0 };
                 var coordinates = new CoordinateArrays.CoordinateArrayHelper();
                 int pointCount = 0;
@@ -604,7 +604,7 @@ namespace App.Host
                 transform.BasisY = new double[] { 1, 0, 0 };
                 transform.BasisZ = new double[] { 0, 1, 0 };
                 transform.Origin = origin;
-                var barCalculator = new q.BeamGeometryCalculator(session.ShW2tLvdw(), transform);
+                var barCalculator = new q.BeamGeometryCalculator(session.GetShapeCode(), transform);
 
                 // long bars
                 if (reinforcement.tUPIyd25v > 0)
@@ -698,7 +698,7 @@ namespace App.Host
                 {
                     for (int item = 0; item < reinforcement.QsCcUMqw8.GetLength(0); item++)
                     {
-                        var bar = barCalculator.pddVWRpbL(store.FFptoGeBO()[item]);
+                        var bar = barCalculator.pddVWRpbL(store.GetExtraRecords()[item]);
                         bar.iYdFrlLoU(1);
                         bar.ek(butl.IRCBarType.I_BT_STIRRUP);
                         bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_DEFAULT);
@@ -712,12 +712,12 @@ namespace App.Host
                 int steps = 0;
                 for (int item = 0; item < longitudinalBars.Count; item++)
                 {
-                    steps += longitudinalBars[item].Z5Rsc501o().Count;
+                    steps += longitudinalBars[item].AsReadOnlyPositions().Count;
                 }
 
                 for (int item = 0; item < transverseBars.Count; item++)
                 {
-                    steps += transverseBars[item].Z5Rsc501o().Count;
+                    steps += transverseBars[item].AsReadOnlyPositions().Count;
                 }
 
                 steps += 5;
@@ -727,10 +727,10 @@ namespace App.Host
                 var beamSteel = (butl.RCSteel)beam.Steel;
                 extension.System.SystemBase.Tools.Prograss.Step();
 
-                foreach (j6sgmnfbjbr1B7rdhEs.RebarGroup bar in transverseBars)
+                foreach (RebarShapeLoad.RebarShape2 bar in transverseBars)
                 {
                     List<short> spans = GetSpanIndices(geometryParams, bar, transform);
-                    bar.minRiNdBx = spans;
+                    bar.Spans = spans;
                 }
 
                 extension.System.SystemBase.Tools.Prograss.Step();
@@ -740,15 +740,15 @@ namespace App.Host
                 {
                     ((butl.IRCReinforcement)beamReinforcement).RemoveAll();
 
-                    var userLongitudinal = new List<j6sgmnfbjbr1B7rdhEs.RebarGroup>();
-                    var userTransverse = new List<j6sgmnfbjbr1B7rdhEs.RebarGroup>();
+                    var userLongitudinal = new List<RebarShapeLoad.RebarShape2>();
+                    var userTransverse = new List<RebarShapeLoad.RebarShape2>();
                     BeamDesignData.AnchorageData anchorage = ((BeamReinforcement.BeamReinforcementExtension)ThisExtension).GetBeamData().Anchorage;
-                    if (anchorage.FFptoGeBO().Count > 0)
+                    if (anchorage.GetLoads().Count > 0)
                     {
-                        for (int item = 0; item < anchorage.FFptoGeBO().Count; item++)
+                        for (int item = 0; item < anchorage.GetLoads().Count; item++)
                         {
-                            var bar = barCalculator.mIQqAVAaW(anchorage.FFptoGeBO()[item]);
-                            bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, anchorage.FFptoGeBO()[item]));
+                            var bar = barCalculator.mIQqAVAaW(anchorage.GetLoads()[item]);
+                            bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, anchorage.GetLoads()[item]));
                             userLongitudinal.Add(bar);
                         }
                     }
@@ -756,7 +756,7 @@ namespace App.Host
                     if (anchorage.GetNodes().Count > 0)
                     {
                         int item = 0;
-                        foreach (cflgANASj3RaLD0PGIJ.DetailInfo detail in anchorage.GetNodes())
+                        foreach (DetailModels.DetailInfo detail in anchorage.GetNodes())
                         {
                             var bar = barCalculator.pddVWRpbL(detail);
                             barCalculator.BIjLjQ2fZ(detail.SkZqs7Jkb(), bar, anchorage.GetElements()[item].RjVu2Cc5d());
@@ -764,28 +764,28 @@ namespace App.Host
                             item++;
                         }
 
-                        foreach (j6sgmnfbjbr1B7rdhEs.RebarGroup bar in userTransverse)
+                        foreach (RebarShapeLoad.RebarShape2 bar in userTransverse)
                         {
                             List<short> spans = GetSpanIndices(geometryParams, bar, transform);
-                            bar.minRiNdBx = spans;
+                            bar.Spans = spans;
                         }
                     }
 
-                    session.minRiNdBx(ref beamReinforcement, ref beamSteel, ref userLongitudinal, ref userTransverse, extension.System.SystemBase.Tools.Prograss, ImportSession.bc.pddVWRpbL);
+                    session.AddBars(ref beamReinforcement, ref beamSteel, ref userLongitudinal, ref userTransverse, extension.System.SystemBase.Tools.Prograss, ImportSession.BarOrigin.Additional);
                 }
 
                 // Generated bars replace the parametric reinforcement unless the host
                 // reinforcement is present and frozen.
-                if (false == ImportSession.HUPoXTpuB(beam.Reinforcement) || false == beam.Reinforcement.IsFrozen)
+                if (false == ImportSession.HasParametricBars(beam.Reinforcement) || false == beam.Reinforcement.IsFrozen)
                 {
                     beam.Reinforcement.RemoveParametric();
-                    session.minRiNdBx(ref beamReinforcement, ref beamSteel, ref longitudinalBars, ref transverseBars, extension.System.SystemBase.Tools.Prograss, default(ImportSession.bc));
+                    session.AddBars(ref beamReinforcement, ref beamSteel, ref longitudinalBars, ref transverseBars, extension.System.SystemBase.Tools.Prograss, ImportSession.BarOrigin.Main);
                 }
 
                 extension.GetBeamData().Results.InitializeCollections();
                 extension.GetBeamData().SourceProgram = REX.DReinfBeam.eSourceProgram.RSA;
                 // The active RC code is stored so a later run can compare against it.
-                extension.GetBeamData().Remarks = session.egFNv0XmE(((RobotApplication)ThisExtension.Robot.RobotApplication).Project.Preferences.GetActiveCodeNumber(IRobotCodeType.I_CT_RC_THEORETICAL_REINF));
+                extension.GetBeamData().Remarks = session.GetCodeName(((RobotApplication)ThisExtension.Robot.RobotApplication).Project.Preferences.GetActiveCodeNumber(IRobotCodeType.I_CT_RC_THEORETICAL_REINF));
                 extension.System.SystemBase.Tools.Prograss.Step();
                 extension.Robot.Parameters.SaveToHost(beam.UniqueId, REX.Common.REXSystem.DataOperationType.Data);
             }
@@ -803,21 +803,21 @@ namespace App.Host
             converter.Settings.DatabaseAccess = EDBAccess.live;
             var description = new REXRebarBarTypeDescription(barDbName);
             ((REXDBDescription)description).Directory = directory;
-            var familyBuilder = new VT58JUVsLhiW5Fqc27u.RebarFamilyBuilder(libraryName, directory);
+            var familyBuilder = new RebarFamilies.RebarFamilyBuilder(libraryName, directory);
             REXFamilyType_RebarBarType barType = null;
             REXFamilyType_RebarHook startHook = null;
             REXFamilyType_RebarHook endHook = null;
-            Llf2nPiAyIfAQWc1DUh.BarItem barItem = null;
-            j.MaterialItem material = null;
-            Hr6qgUisT4ZU0cDkE3X.HookItem hook = null;
+            BarItems.BarItem barItem = null;
+            RebarMaterials.MaterialItem material = null;
+            RebarHooks.HookItem hook = null;
             ReinforcementStage stage;
 
             for (stage = ReinforcementStage.TopLongitudinal; stage <= ReinforcementStage.SideBars; stage++)
             {
                 // The SideBars stage uses a new list, and it is copied into the singles after the
                 // loop.
-                List<List<g.CurvedRebarShape>> groups = null;
-                lphrHRVuSGxF25rmu2c.BarHookData[][] sources = null;
+                List<List<CurvedShapes.CurvedRebarShape>> groups = null;
+                HookModels.BarHookData[][] sources = null;
                 switch (stage)
                 {
                     case ReinforcementStage.TopLongitudinal:
@@ -846,8 +846,8 @@ namespace App.Host
                         }
                     case ReinforcementStage.SideBars:
                         {
-                            groups = new List<List<g.CurvedRebarShape>>();
-                            sources = new lphrHRVuSGxF25rmu2c.BarHookData[1][];
+                            groups = new List<List<CurvedShapes.CurvedRebarShape>>();
+                            sources = new HookModels.BarHookData[1][];
                             sources[0] = reinforcement.D7E1l1TmC;
                             break;
                         }
@@ -860,14 +860,14 @@ namespace App.Host
                 {
                     for (int row = 0; row < sources.Length; row++)
                     {
-                        groups.Add(new List<g.CurvedRebarShape>());
+                        groups.Add(new List<CurvedShapes.CurvedRebarShape>());
                         if (sources[row] != null)
                         {
                             string previousName = "";
                             for (int column = 0; column < sources[row].Length; column++)
                             {
-                                var shape = new g.CurvedRebarShape(sources[row][column]);
-                                lphrHRVuSGxF25rmu2c.BarHookData hookData = shape.xdQAH0pTv();
+                                var shape = new CurvedShapes.CurvedRebarShape(sources[row][column]);
+                                HookModels.BarHookData hookData = shape.xdQAH0pTv();
                                 // The bar type and hooks are resolved once, from the first row,
                                 // and then reused for all later rows of the same stage.
                                 if (row == 0)
@@ -886,23 +886,23 @@ namespace App.Host
                                             }
                                         case ReinforcementStage.TopSupport:
                                             {
-                                                data.SpanData.Vjps5psyp(row, false, out barItem, out material, out hook);
+                                                data.SpanData.GetDesignGeometryReinfData(row, false, out barItem, out material, out hook);
                                                 break;
                                             }
                                         case ReinforcementStage.BottomSupport:
                                             {
-                                                data.AuxSpanData.Vjps5psyp(row, true, out barItem, out material, out hook);
+                                                data.AuxSpanData.GetDesignGeometryReinfData(row, true, out barItem, out material, out hook);
                                                 break;
                                             }
                                         case ReinforcementStage.SideBars:
                                             {
-                                                material = data.Vjps5psyp.MiddleStirrups;
+                                                material = data.Concrete.MiddleStirrups;
                                                 break;
                                             }
                                     }
 
-                                    barItem = steelParams.xJZV3yy27[hookData.FsuY0qLRk].rNLmb31dE as Llf2nPiAyIfAQWc1DUh.BarItem;
-                                    hook = steelParams.xJZV3yy27[hookData.FsuY0qLRk].Cl6MNZXno as Hr6qgUisT4ZU0cDkE3X.HookItem;
+                                    barItem = steelParams.xJZV3yy27[hookData.FsuY0qLRk].rNLmb31dE as BarItems.BarItem;
+                                    hook = steelParams.xJZV3yy27[hookData.FsuY0qLRk].Cl6MNZXno as RebarHooks.HookItem;
                                     description.Steel = material.er().nm();
                                     description.BarSize = barItem.pddVWRpbL();
                                     REXFamilyType family = converter.GetFamily(description, EElementType.I_ET_RebarBarType, EMaterial.I_MAT_REINFORCING_STEEL, ECategoryType.I_CT_REBAR);
@@ -931,8 +931,8 @@ namespace App.Host
             // bars with transverse (stirrup) rebars
             for (stage = ReinforcementStage.Stirrups; stage <= ReinforcementStage.Ties; stage++)
             {
-                crnrCWVW9xnF9iSe12N.RebarPlacement[] placements = null;
-                List<cflgANASj3RaLD0PGIJ.DetailInfo> details = null;
+                PlacementModels.RebarPlacement[] placements = null;
+                List<DetailModels.DetailInfo> details = null;
 
                 switch (stage)
                 {
@@ -945,7 +945,7 @@ namespace App.Host
                     case ReinforcementStage.Ties:
                         {
                             placements = reinforcement.QsCcUMqw8;
-                            details = data.LoadCases.FFptoGeBO();
+                            details = data.LoadCases.GetExtraRecords();
                             break;
                         }
                 }
@@ -957,26 +957,26 @@ namespace App.Host
 
                     for (int item = 0; item < placements.Length; item++)
                     {
-                        var detail = new cflgANASj3RaLD0PGIJ.DetailInfo(placements[item]);
-                        crnrCWVW9xnF9iSe12N.RebarPlacement placement = detail.SkZqs7Jkb();
+                        var detail = new DetailModels.DetailInfo(placements[item]);
+                        PlacementModels.RebarPlacement placement = detail.SkZqs7Jkb();
                         if (item == 0)
                         {
                             switch (stage)
                             {
                                 case ReinforcementStage.Stirrups:
                                     {
-                                        material = data.Vjps5psyp.SpanStirrups;
+                                        material = data.Concrete.SpanStirrups;
                                         break;
                                     }
                                 case ReinforcementStage.Ties:
                                     {
-                                        material = data.Vjps5psyp.EndStirrups;
+                                        material = data.Concrete.EndStirrups;
                                         break;
                                     }
                             }
 
-                            barItem = steelParams.xJZV3yy27[placement.mjGxX9gfX].rNLmb31dE as Llf2nPiAyIfAQWc1DUh.BarItem;
-                            hook = steelParams.xJZV3yy27[placement.mjGxX9gfX].Cl6MNZXno as Hr6qgUisT4ZU0cDkE3X.HookItem;
+                            barItem = steelParams.xJZV3yy27[placement.mjGxX9gfX].rNLmb31dE as BarItems.BarItem;
+                            hook = steelParams.xJZV3yy27[placement.mjGxX9gfX].Cl6MNZXno as RebarHooks.HookItem;
                             description.Steel = material.er().nm();
                             description.BarSize = barItem.pddVWRpbL();
                             REXFamilyType family = converter.GetFamily(description, EElementType.I_ET_RebarBarType, EMaterial.I_MAT_REINFORCING_STEEL, ECategoryType.I_CT_REBAR);
@@ -986,7 +986,7 @@ namespace App.Host
                         }
 
                         familyBuilder.QDMWQDanu(detail, startHook, endHook);
-                        familyBuilder.oieiDr9xW(detail, barType, startHook, endHook, previousName, extension.GetBeamData().Vjps5psyp.LayoutKind != ar.DesignMode.Default2 && stage == ReinforcementStage.Stirrups);
+                        familyBuilder.oieiDr9xW(detail, barType, startHook, endHook, previousName, extension.GetBeamData().Concrete.LayoutKind != DesignModes.DesignMode.Default2 && stage == ReinforcementStage.Stirrups);
                         details.Add(detail);
                         previousName = detail.Cl6MNZXno;
                     }
@@ -1115,15 +1115,15 @@ namespace App.Host
             geometryParams.rTk3LnWeu = 1;
             geometryParams.bObOudlt4 = 3;
             // Any layout mode not listed leaves this array unset.
-            if (extension.GetBeamData().Vjps5psyp.LayoutKind == ar.DesignMode.LYKVC0rCp)
+            if (extension.GetBeamData().Concrete.LayoutKind == DesignModes.DesignMode.LYKVC0rCp)
             {
                 geometryParams.xqS5aOyWg = new int[] { 1, 3 };
             }
-            else if (extension.GetBeamData().Vjps5psyp.LayoutKind == ar.DesignMode.UoYhPEtV5)
+            else if (extension.GetBeamData().Concrete.LayoutKind == DesignModes.DesignMode.UoYhPEtV5)
             {
                 geometryParams.xqS5aOyWg = new int[] { 1 };
             }
-            else if (extension.GetBeamData().Vjps5psyp.LayoutKind == ar.DesignMode.Default2)
+            else if (extension.GetBeamData().Concrete.LayoutKind == DesignModes.DesignMode.Default2)
             {
                 geometryParams.xqS5aOyWg = new int[] { 2, 4 };
             }
@@ -1151,8 +1151,8 @@ namespace App.Host
                 }
             }
 
-            geometryParams.aSWrUhpUh = new bool[extension.GetBeamData().CrossSection.AF1qHs1K3.Length];
-            extension.GetBeamData().CrossSection.AF1qHs1K3.CopyTo(geometryParams.aSWrUhpUh, 0);
+            geometryParams.aSWrUhpUh = new bool[extension.GetBeamData().CrossSection.SpanFlags.Length];
+            extension.GetBeamData().CrossSection.SpanFlags.CopyTo(geometryParams.aSWrUhpUh, 0);
             geometryParams.D7E1l1TmC = (extension.ExtensionContext.Control.RunContext == "SOLRADEXFormwork");
             return geometryParams;
         }
@@ -1161,7 +1161,7 @@ namespace App.Host
         /// Returns the index of the grade named steelName. If no grade matches, it returns the
         /// grade count, which is one past the last index.
         /// </summary>
-        private int FindSteelIndex(string steelName, ref aa.BarDatabaseAccess database)
+        private int FindSteelIndex(string steelName, ref BarDatabases.BarDatabaseAccess database)
         {
             int index = 0;
             for (int count = ((IBarNormDbAccess)database.goAfWmCyG).SteelSize(); index < count; index++)
@@ -1175,27 +1175,27 @@ namespace App.Host
             return index;
         }
 
-        private void FillStirrupParameters(ref QEAnKuHbdfbsxDhXJaY.StirrupParameters stirrupParams, ref SortedList<int, cb1kAZVmIBuvCRGjFfB.BarNormResult> diameters, BeamReinforcement.BeamReinforcementExtension extension, ref aa.BarDatabaseAccess database, ref int index)
+        private void FillStirrupParameters(ref StirrupModels.StirrupParameters stirrupParams, ref SortedList<int, BarNorms.BarNormResult> diameters, BeamReinforcement.BeamReinforcementExtension extension, ref BarDatabases.BarDatabaseAccess database, ref int index)
         {
-            BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Vjps5psyp;
+            BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Concrete;
             stirrupParams.iMPAwmTou = material.LayoutKind;
             stirrupParams.AF1qHs1K3 = material.MiddleSpacing;
             stirrupParams.WhM8KlHE1 = material.bTeLon8sj;
             stirrupParams.xJZV3yy27 = index++;
             BeamDesignData data = extension.GetBeamData();
-            cb1kAZVmIBuvCRGjFfB.BarNormResult diameter;
-            if (material.LayoutKind == ar.DesignMode.Default2)
+            BarNorms.BarNormResult diameter;
+            if (material.LayoutKind == DesignModes.DesignMode.Default2)
             {
-                diameter = CreateBarNormResult(data.Vjps5psyp.SpanStirrups.er().nm(), data.Vjps5psyp.LGxhedd2S, data.Vjps5psyp.BottomGroup, data.Vjps5psyp.BottomSideGroup, ref database);
+                diameter = CreateBarNormResult(data.Concrete.SpanStirrups.er().nm(), data.Concrete.SpanBarSet, data.Concrete.BottomGroup, data.Concrete.BottomSideGroup, ref database);
             }
             else
             {
-                diameter = CreateBarNormResult(data.Vjps5psyp.SpanStirrups.er().nm(), data.Vjps5psyp.LGxhedd2S, data.Vjps5psyp.TopGroup, data.Vjps5psyp.SideGroup, ref database);
+                diameter = CreateBarNormResult(data.Concrete.SpanStirrups.er().nm(), data.Concrete.SpanBarSet, data.Concrete.TopGroup, data.Concrete.SideGroup, ref database);
             }
 
             diameters.Add(stirrupParams.xJZV3yy27, diameter);
 
-            BeamDesignData.BeamResultSet results = extension.GetBeamData().MrpBuHOAT;
+            BeamDesignData.BeamResultSet results = extension.GetBeamData().ResultSet;
 
             stirrupParams.oyfi0f9Ml = new double[results.SpanCount()];
             stirrupParams.NHFBIr390 = new double[results.SpanCount()];
@@ -1224,7 +1224,7 @@ namespace App.Host
                 int count = GetDistributionCount(results, span, out counts, out values);
                 stirrupParams.U2ANcLx51[span] = new double[count];
                 stirrupParams.tUPIyd25v[span] = new double[count];
-                double startDiameter = material.LGxhedd2S.TwHO7XO0H();
+                double startDiameter = material.SpanBarSet.TwHO7XO0H();
                 double endDiameter = material.EndBarSet.TwHO7XO0H();
                 // Spans parsed from a bar-name expression use the parsed terms. Every other span
                 // uses up to three fixed result values.
@@ -1244,7 +1244,7 @@ namespace App.Host
                         // moved by the average of the two diameters.
                         stirrupParams.tUPIyd25v[span][item] = counts[item] * values[item];
 
-                        if (material.LayoutKind == ar.DesignMode.LYKVC0rCp || material.LayoutKind == ar.DesignMode.Default2)
+                        if (material.LayoutKind == DesignModes.DesignMode.LYKVC0rCp || material.LayoutKind == DesignModes.DesignMode.Default2)
                         {
                             stirrupParams.tUPIyd25v[span][item] = stirrupParams.tUPIyd25v[span][item] + startDiameter;
                         }
@@ -1262,7 +1262,7 @@ namespace App.Host
         /// Returns the 1-based span whose axis interval contains the z-midpoint of the shape's
         /// bounding box. A point outside every interval gives 0.
         /// </summary>
-        private int GetSpanIndex(GeometryParams geometryParams, g.CurvedRebarShape shape)
+        private int GetSpanIndex(GeometryParams geometryParams, CurvedShapes.CurvedRebarShape shape)
         {
             double[] box = REXGeomUtilityBase.GetBoundaryBox(shape.xdQAH0pTv().SkZqs7Jkb);
             double center = 0.5 * (box[2] + box[5]);
@@ -1284,12 +1284,12 @@ namespace App.Host
         /// Gives one span number per bar point, in global coordinates. Points that fall outside
         /// every span are skipped, so the result can be shorter than the point list.
         /// </summary>
-        private List<short> GetSpanIndices(GeometryParams geometryParams, j6sgmnfbjbr1B7rdhEs.RebarGroup bar, TransformDbl transform)
+        private List<short> GetSpanIndices(GeometryParams geometryParams, RebarShapeLoad.RebarShape2 bar, TransformDbl transform)
         {
             List<short> spans = new List<short>();
-            for (int item = 0; item < bar.Z5Rsc501o().Count; item++)
+            for (int item = 0; item < bar.AsReadOnlyPositions().Count; item++)
             {
-                double[] point = bar.Z5Rsc501o()[item].uc();
+                double[] point = bar.AsReadOnlyPositions()[item].uc();
                 point = REXGeomUtilityBase.TransformSinglePt2Global(point, transform);
                 for (int span = 0; span < geometryParams.sVxyBULnK; span++)
                 {
@@ -1304,13 +1304,13 @@ namespace App.Host
             return spans;
         }
 
-        private void FillShrinkageParameters(ref o.ShrinkageParams shrinkageParams, ref SortedList<int, cb1kAZVmIBuvCRGjFfB.BarNormResult> diameters, BeamReinforcement.BeamReinforcementExtension extension, ref aa.BarDatabaseAccess database, ref int index)
+        private void FillShrinkageParameters(ref ShrinkageModels.ShrinkageParams shrinkageParams, ref SortedList<int, BarNorms.BarNormResult> diameters, BeamReinforcement.BeamReinforcementExtension extension, ref BarDatabases.BarDatabaseAccess database, ref int index)
         {
-            BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Vjps5psyp;
+            BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Concrete;
             shrinkageParams.iMPAwmTou = material.IsLocked;
             shrinkageParams.WhM8KlHE1 = !material.HasSecondLayer;
             shrinkageParams.oyfi0f9Ml = material.LinkSpacing;
-            cb1kAZVmIBuvCRGjFfB.BarNormResult diameter;
+            BarNorms.BarNormResult diameter;
             shrinkageParams.AF1qHs1K3 = index++;
             diameter = CreateBarNormResult(material.EndStirrups.er().nm(), material.EndBarSet, material.TopBarGroup, material.TopBarGroup, ref database);
             diameters.Add(shrinkageParams.AF1qHs1K3, diameter);
@@ -1380,7 +1380,7 @@ namespace App.Host
             }
         }
 
-        private void FillTopBarParameters(ref WfqnBBH83Urc9Stowot.BarParameters barParams, ref SortedList<int, cb1kAZVmIBuvCRGjFfB.BarNormResult> diameters, GeometryParams geometryParams, BeamReinforcement.BeamReinforcementExtension extension, ref aa.BarDatabaseAccess database, ref int index)
+        private void FillTopBarParameters(ref BarModels.BarParameters barParams, ref SortedList<int, BarNorms.BarNormResult> diameters, GeometryParams geometryParams, BeamReinforcement.BeamReinforcementExtension extension, ref BarDatabases.BarDatabaseAccess database, ref int index)
         {
             BeamDesignData.SectionData section = extension.GetBeamData().Shear;
             BeamDesignData data = extension.GetBeamData();
@@ -1389,7 +1389,7 @@ namespace App.Host
             barParams.sVxyBULnK = section.HasStirrups && extension.GetBeamData().SpanGeometry.GeomNumberSpan > 1;
             barParams.iMPAwmTou = section.Order;
 
-            cb1kAZVmIBuvCRGjFfB.BarNormResult diameter;
+            BarNorms.BarNormResult diameter;
             if (barParams.sVxyBULnK)
             {
                 barParams.WhM8KlHE1 = new int[geometryParams.sVxyBULnK];
@@ -1468,11 +1468,11 @@ namespace App.Host
             diameters.Add(barParams.AF1qHs1K3[0], diameter);
         }
 
-        private void FillSideBarParameters(ref WfqnBBH83Urc9Stowot.BarParameters barParams, ref SortedList<int, cb1kAZVmIBuvCRGjFfB.BarNormResult> diameters, GeometryParams geometryParams, BeamReinforcement.BeamReinforcementExtension extension, ref aa.BarDatabaseAccess database, ref int index)
+        private void FillSideBarParameters(ref BarModels.BarParameters barParams, ref SortedList<int, BarNorms.BarNormResult> diameters, GeometryParams geometryParams, BeamReinforcement.BeamReinforcementExtension extension, ref BarDatabases.BarDatabaseAccess database, ref int index)
         {
             BeamDesignData.SpanArrays auxSpans = extension.GetBeamData().AuxSpanData;
             BeamDesignData.SpanArrays spans = extension.GetBeamData().SpanData;
-            BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Vjps5psyp;
+            BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Concrete;
 
             int spanCount = geometryParams.sVxyBULnK;
             // There is one slot per support (spanCount + 1). The second family also has spanCount
@@ -1489,8 +1489,8 @@ namespace App.Host
             {
                 if (item == 0)
                 {
-                    barParams.xqS5aOyWg[item] = auxSpans.ahj(item);
-                    barParams.bObOudlt4[item] = auxSpans.USE5L96Gt(item) - material.MiddleSpacing;
+                    barParams.xqS5aOyWg[item] = auxSpans.GetOffsetSupportPlateSup2(item);
+                    barParams.bObOudlt4[item] = auxSpans.GetXWall(item) - material.MiddleSpacing;
                     // At the end supports, a negative extent is clamped to zero.
                     if (barParams.xqS5aOyWg[item] < 0)
                     {
@@ -1499,8 +1499,8 @@ namespace App.Host
                 }
                 else if (item == spanCount)
                 {
-                    barParams.xqS5aOyWg[item] = auxSpans.FFptoGeBO(item) - material.MiddleSpacing;
-                    barParams.bObOudlt4[item] = auxSpans.ykcPgC1KY(item);
+                    barParams.xqS5aOyWg[item] = auxSpans.GetXBeam(item) - material.MiddleSpacing;
+                    barParams.bObOudlt4[item] = auxSpans.Get_beamOffset(item);
                     if (barParams.bObOudlt4[item] < 0)
                     {
                         barParams.bObOudlt4[item] = 0;
@@ -1508,15 +1508,15 @@ namespace App.Host
                 }
                 else
                 {
-                    barParams.xqS5aOyWg[item] = auxSpans.FFptoGeBO(item);
-                    barParams.bObOudlt4[item] = auxSpans.USE5L96Gt(item);
+                    barParams.xqS5aOyWg[item] = auxSpans.GetXBeam(item);
+                    barParams.bObOudlt4[item] = auxSpans.GetXWall(item);
                 }
 
                 barParams.x0hHpooSn[item] = index++;
                 if (item < spanCount)
                 {
                     // under span
-                    cb1kAZVmIBuvCRGjFfB.BarNormResult diameter = CreateBarNormResult(auxSpans.SpanStirrupSets[item].er().nm(), auxSpans.SpanBarSets[item], auxSpans.SpanBarGroups[item], auxSpans.SpanBarGroups[item], ref database);
+                    BarNorms.BarNormResult diameter = CreateBarNormResult(auxSpans.SpanStirrupSets[item].er().nm(), auxSpans.SpanBarSets[item], auxSpans.SpanBarGroups[item], auxSpans.SpanBarGroups[item], ref database);
                     diameters.Add(barParams.x0hHpooSn[item], diameter);
                     // Bar counts are divided by the bar count per layer minus one, using integer
                     // division. A layer count of 1 would divide by zero.
@@ -1525,15 +1525,15 @@ namespace App.Host
                 else
                 {
                     // over support
-                    cb1kAZVmIBuvCRGjFfB.BarNormResult diameter = CreateBarNormResult(auxSpans.BottomStirrupSets[item - 1].er().nm(), auxSpans.BottomBarSets[item - 1], auxSpans.BottomBarGroups[item - 1], auxSpans.BottomBarGroups[item - 1], ref database);
+                    BarNorms.BarNormResult diameter = CreateBarNormResult(auxSpans.BottomStirrupSets[item - 1].er().nm(), auxSpans.BottomBarSets[item - 1], auxSpans.BottomBarGroups[item - 1], auxSpans.BottomBarGroups[item - 1], ref database);
                     diameters.Add(barParams.x0hHpooSn[item], diameter);
                     barParams.QsCcUMqw8[item] = auxSpans.BottomHasBars[item - 1] ? auxSpans.BottomBarCounts[item - 1] / (barParams.iMPAwmTou - 1) : 0;
                 }
 
                 if (item == 0)
                 {
-                    barParams.rTk3LnWeu[item] = spans.ahj(item);
-                    barParams.bqnklV84m[item] = spans.USE5L96Gt(item) - material.MiddleSpacing;
+                    barParams.rTk3LnWeu[item] = spans.GetOffsetSupportPlateSup2(item);
+                    barParams.bqnklV84m[item] = spans.GetXWall(item) - material.MiddleSpacing;
                     if (barParams.rTk3LnWeu[item] < 0)
                     {
                         barParams.rTk3LnWeu[item] = 0;
@@ -1541,8 +1541,8 @@ namespace App.Host
                 }
                 else if (item == spanCount)
                 {
-                    barParams.rTk3LnWeu[item] = spans.FFptoGeBO(item) - material.MiddleSpacing;
-                    barParams.bqnklV84m[item] = spans.ykcPgC1KY(item);
+                    barParams.rTk3LnWeu[item] = spans.GetXBeam(item) - material.MiddleSpacing;
+                    barParams.bqnklV84m[item] = spans.Get_beamOffset(item);
                     if (barParams.bqnklV84m[item] < 0)
                     {
                         barParams.bqnklV84m[item] = 0;
@@ -1550,22 +1550,22 @@ namespace App.Host
                 }
                 else
                 {
-                    barParams.rTk3LnWeu[item] = spans.FFptoGeBO(item);
-                    barParams.bqnklV84m[item] = spans.USE5L96Gt(item);
+                    barParams.rTk3LnWeu[item] = spans.GetXBeam(item);
+                    barParams.bqnklV84m[item] = spans.GetXWall(item);
                 }
 
                 barParams.aix[item] = index++;
                 if (item < spanCount)
                 {
                     // under span
-                    cb1kAZVmIBuvCRGjFfB.BarNormResult diameter = CreateBarNormResult(spans.SpanStirrupSets[item].er().nm(), spans.SpanBarSets[item], spans.SpanBarGroups[item], spans.SpanBarGroups[item], ref database);
+                    BarNorms.BarNormResult diameter = CreateBarNormResult(spans.SpanStirrupSets[item].er().nm(), spans.SpanBarSets[item], spans.SpanBarGroups[item], spans.SpanBarGroups[item], ref database);
                     diameters.Add(barParams.aix[item], diameter);
                     barParams.aSWrUhpUh[item] = spans.SpanHasBars[item] ? spans.SpanBarCounts[item] / (barParams.xJZV3yy27 - 1) : 0;
                 }
                 else
                 {
                     // over support
-                    cb1kAZVmIBuvCRGjFfB.BarNormResult diameter = CreateBarNormResult(spans.BottomStirrupSets[item - 1].er().nm(), spans.BottomBarSets[item - 1], spans.BottomBarGroups[item - 1], spans.BottomBarGroups[item - 1], ref database);
+                    BarNorms.BarNormResult diameter = CreateBarNormResult(spans.BottomStirrupSets[item - 1].er().nm(), spans.BottomBarSets[item - 1], spans.BottomBarGroups[item - 1], spans.BottomBarGroups[item - 1], ref database);
                     diameters.Add(barParams.aix[item], diameter);
                     barParams.aSWrUhpUh[item] = spans.BottomHasBars[item - 1] ? spans.BottomBarCounts[item - 1] / (barParams.xJZV3yy27 - 1) : 0;
                 }
@@ -1574,10 +1574,10 @@ namespace App.Host
             int sideStart = spanCount + 1;
             for (int item = 0; item < spanCount; item++)
             {
-                barParams.rTk3LnWeu[sideStart + item] = spans.F8n8FwTg5(item);
-                barParams.bqnklV84m[sideStart + item] = spans.ahk(item);
+                barParams.rTk3LnWeu[sideStart + item] = spans.GetBeamOffsetLeft(item);
+                barParams.bqnklV84m[sideStart + item] = spans.GetBeamOffsetRight(item);
                 barParams.aix[sideStart + item] = index++;
-                cb1kAZVmIBuvCRGjFfB.BarNormResult diameter = CreateBarNormResult(spans.BottomStirrupSets[item].er().nm(), spans.BottomBarSets[item], spans.BottomBarGroups[item], spans.BottomBarGroups[item], ref database);
+                BarNorms.BarNormResult diameter = CreateBarNormResult(spans.BottomStirrupSets[item].er().nm(), spans.BottomBarSets[item], spans.BottomBarGroups[item], spans.BottomBarGroups[item], ref database);
                 diameters.Add(barParams.aix[sideStart + item], diameter);
                 barParams.aSWrUhpUh[sideStart + item] = spans.SideHasBars[item] ? spans.SideBarCounts[item] / (barParams.xJZV3yy27 - 1) : 0;
             }
@@ -1588,18 +1588,18 @@ namespace App.Host
         /// angle. The steel lookup relies on the grade being found, so an unknown name reaches past
         /// the last index.
         /// </summary>
-        private cb1kAZVmIBuvCRGjFfB.BarNormResult CreateBarNormResult(string steelName, Llf2nPiAyIfAQWc1DUh.BarItem bar, Hr6qgUisT4ZU0cDkE3X.HookItem startHook, Hr6qgUisT4ZU0cDkE3X.HookItem endHook, ref aa.BarDatabaseAccess database)
+        private BarNorms.BarNormResult CreateBarNormResult(string steelName, BarItems.BarItem bar, RebarHooks.HookItem startHook, RebarHooks.HookItem endHook, ref BarDatabases.BarDatabaseAccess database)
         {
-            cb1kAZVmIBuvCRGjFfB.BarNormResult result = default(cb1kAZVmIBuvCRGjFfB.BarNormResult);
+            BarNorms.BarNormResult result = default(BarNorms.BarNormResult);
             result.LYKVC0rCp = bar.TwHO7XO0H();
             if (null != startHook)
             {
-                result.oieiDr9xW = G44v9PA8bDZSgeeWhDx.AngleConverter.xdQAH0pTv(startHook.nt());
+                result.oieiDr9xW = AngleConversion.AngleConverter.ToDegrees(startHook.nt());
             }
 
             if (null != endHook)
             {
-                result.lo = G44v9PA8bDZSgeeWhDx.AngleConverter.xdQAH0pTv(endHook.nt());
+                result.lo = AngleConversion.AngleConverter.ToDegrees(endHook.nt());
             }
 
             result.xdQAH0pTv = steelName;
@@ -1617,7 +1617,7 @@ namespace App.Host
             return result;
         }
 
-        private static bool ReadExistingBars(BeamReinforcement.BeamReinforcementExtension extension, GeometryParams geometryParams, DataGeometry geometry, out List<lphrHRVuSGxF25rmu2c.BarHookData> hooks, out List<crnrCWVW9xnF9iSe12N.RebarPlacement> placements, out List<List<ypse8tVX02erRgFrCIm.BarGroup>> groups, out List<HkOaqPim8jmT3caNK9r.NamedItem> materials, out List<g.CurvedRebarShape> shapes, out List<cflgANASj3RaLD0PGIJ.DetailInfo> details)
+        private static bool ReadExistingBars(BeamReinforcement.BeamReinforcementExtension extension, GeometryParams geometryParams, DataGeometry geometry, out List<HookModels.BarHookData> hooks, out List<PlacementModels.RebarPlacement> placements, out List<List<BarGroups.BarGroup>> groups, out List<NamedItems.NamedItem> materials, out List<CurvedShapes.CurvedRebarShape> shapes, out List<DetailModels.DetailInfo> details)
         {
             TransformDbl transform = new TransformDbl();
             transform.BasisX = new double[] {
@@ -1637,7 +1637,7 @@ namespace App.Host
             };
             // Unless the first support has the flagged connection, the frame origin is moved back
             // by the outline's third coordinate.
-            if (((tPKDE1qHLXUdk503G92.SupportConnectFlags[])geometryParams.bqnklV84m)[0] != tPKDE1qHLXUdk503G92.SupportConnectFlags.SkZqs7Jkb)
+            if (((SupportTypes.SupportConnectFlags[])geometryParams.bqnklV84m)[0] != SupportTypes.SupportConnectFlags.SkZqs7Jkb)
             {
                 transform.Origin = new double[] {
                     -geometry.OutlineContur[2],
@@ -1657,10 +1657,10 @@ namespace App.Host
             return ReadExistingBarsWithTransform(extension, geometryParams, geometry, transform, out hooks, out placements, out groups, out materials, out shapes, out details);
         }
 
-        private static bool ReadExistingBarsWithTransform(BeamReinforcement.BeamReinforcementExtension extension, GeometryParams geometryParams, DataGeometry geometry, TransformDbl transform, out List<lphrHRVuSGxF25rmu2c.BarHookData> hooks, out List<crnrCWVW9xnF9iSe12N.RebarPlacement> placements, out List<List<ypse8tVX02erRgFrCIm.BarGroup>> groups, out List<HkOaqPim8jmT3caNK9r.NamedItem> materials, out List<g.CurvedRebarShape> shapes, out List<cflgANASj3RaLD0PGIJ.DetailInfo> details)
+        private static bool ReadExistingBarsWithTransform(BeamReinforcement.BeamReinforcementExtension extension, GeometryParams geometryParams, DataGeometry geometry, TransformDbl transform, out List<HookModels.BarHookData> hooks, out List<PlacementModels.RebarPlacement> placements, out List<List<BarGroups.BarGroup>> groups, out List<NamedItems.NamedItem> materials, out List<CurvedShapes.CurvedRebarShape> shapes, out List<DetailModels.DetailInfo> details)
         {
             ImportSession session = new ImportSession();
-            IRConcrBeam beam = (IRConcrBeam)session.hn();
+            IRConcrBeam beam = (IRConcrBeam)session.GetSelectedBeam();
             IRConcrSteel steel = beam.Steel;
             REX.Common.Robot.RobotReinfSettings settings = new REX.Common.Robot.RobotReinfSettings();
             settings.LongSteelName = steel.get_SelectedName(IRConcrSteelType.I_CST_LONGITUDINAL);
@@ -1668,27 +1668,27 @@ namespace App.Host
             session = new ImportSession((RobotApplication)extension.Robot.RobotApplication, settings);
             butl.RCReinforcement beamReinforcement = (butl.RCReinforcement)beam.Reinforcement;
             butl.RCReinforcingBars bars = beamReinforcement.Bars;
-            hooks = new List<lphrHRVuSGxF25rmu2c.BarHookData>();
-            placements = new List<crnrCWVW9xnF9iSe12N.RebarPlacement>();
-            groups = new List<List<ypse8tVX02erRgFrCIm.BarGroup>>();
-            materials = new List<HkOaqPim8jmT3caNK9r.NamedItem>();
-            shapes = new List<g.CurvedRebarShape>();
-            details = new List<cflgANASj3RaLD0PGIJ.DetailInfo>();
+            hooks = new List<HookModels.BarHookData>();
+            placements = new List<PlacementModels.RebarPlacement>();
+            groups = new List<List<BarGroups.BarGroup>>();
+            materials = new List<NamedItems.NamedItem>();
+            shapes = new List<CurvedShapes.CurvedRebarShape>();
+            details = new List<DetailModels.DetailInfo>();
             if (bars.Count > 0)
             {
                 extension.System.SystemBase.Tools.Prograss.Steps = bars.Count + 8;
-                var steelItem = new HkOaqPim8jmT3caNK9r.NamedItem();
+                var steelItem = new NamedItems.NamedItem();
                 steelItem.mIQqAVAaW = settings.TranSteelStrength;
                 steelItem.cRIhevV2s(settings.TranSteelName);
                 materials.Add(steelItem);
-                steelItem = new HkOaqPim8jmT3caNK9r.NamedItem();
+                steelItem = new NamedItems.NamedItem();
                 steelItem.mIQqAVAaW = settings.LongSteelStrength;
                 steelItem.cRIhevV2s(settings.LongSteelName);
                 materials.Add(steelItem);
                 extension.System.SystemBase.Tools.Prograss.Step();
                 var groupBuilder = new RebarGrouping.RebarGroupBuilder();
-                List<j6sgmnfbjbr1B7rdhEs.RebarGroup> rebarGroups = groupBuilder.GroupBars(beamReinforcement, (IRConcrReinforcingBars)bars);
-                REX.Common.Robot.Reinforcement.eRobotRnfShapeCode shapeCode = session.ShW2tLvdw();
+                List<RebarShapeLoad.RebarShape2> rebarGroups = groupBuilder.BuildGroups(beamReinforcement, (IRConcrReinforcingBars)bars);
+                REX.Common.Robot.Reinforcement.eRobotRnfShapeCode shapeCode = session.GetShapeCode();
                 var reader = new JH6gXwfFRKgL4h45QlT.l7R9HyfNxUQQKjBRIK2(shapeCode, settings, transform);
 
                 reader.MjXE6UGtY(ref rebarGroups, out hooks, out placements, out groups, out shapes, out details);
@@ -1703,41 +1703,41 @@ namespace App.Host
         public static bool ApplyReinforcement(BeamReinforcement.BeamReinforcementExtension extension, ImportSession session, DataGeometry geometry, ref BeamDesignData.AnchorageData anchorage)
         {
             GeometryParams geometryParams = BuildGeometryParams(extension);
-            List<lphrHRVuSGxF25rmu2c.BarHookData> hooks;
-            List<crnrCWVW9xnF9iSe12N.RebarPlacement> placements;
-            List<List<ypse8tVX02erRgFrCIm.BarGroup>> groups;
-            List<g.CurvedRebarShape> shapes;
-            List<cflgANASj3RaLD0PGIJ.DetailInfo> details;
-            List<HkOaqPim8jmT3caNK9r.NamedItem> materials;
+            List<HookModels.BarHookData> hooks;
+            List<PlacementModels.RebarPlacement> placements;
+            List<List<BarGroups.BarGroup>> groups;
+            List<CurvedShapes.CurvedRebarShape> shapes;
+            List<DetailModels.DetailInfo> details;
+            List<NamedItems.NamedItem> materials;
             anchorage.SetEnabled(ReadExistingBars(extension, geometryParams, geometry, out hooks, out placements, out groups, out materials, out shapes, out details));
 
             if (anchorage.IsEnabled() == true)
             {
                 anchorage.SetEnabled(true);
-                foreach (g.CurvedRebarShape shape in shapes)
+                foreach (CurvedShapes.CurvedRebarShape shape in shapes)
                 {
-                    anchorage.FFptoGeBO().Add(shape);
+                    anchorage.GetLoads().Add(shape);
                     anchorage.GetSupports().Add(new ExportItems.ContourSegments());
                 }
 
-                foreach (cflgANASj3RaLD0PGIJ.DetailInfo detail in details)
+                foreach (DetailModels.DetailInfo detail in details)
                 {
                     anchorage.GetNodes().Add(detail);
                 }
 
-                foreach (List<ypse8tVX02erRgFrCIm.BarGroup> group in groups)
+                foreach (List<BarGroups.BarGroup> group in groups)
                 {
                     var segments = new ExportItems.ContourSegments(group.ToArray());
                     anchorage.GetElements().Add(segments);
                 }
 
                 // copy rebar coordinates
-                if (anchorage.FFptoGeBO().Count == hooks.Count)
+                if (anchorage.GetLoads().Count == hooks.Count)
                 {
                     for (int item = 0; item < hooks.Count; item++)
                     {
-                        lphrHRVuSGxF25rmu2c.BarHookData hook = hooks[item];
-                        anchorage.FFptoGeBO()[item].LYKVC0rCp(hook);
+                        HookModels.BarHookData hook = hooks[item];
+                        anchorage.GetLoads()[item].LYKVC0rCp(hook);
                     }
                 }
 
@@ -1745,7 +1745,7 @@ namespace App.Host
                 {
                     for (int item = 0; item < placements.Count; item++)
                     {
-                        crnrCWVW9xnF9iSe12N.RebarPlacement placement = placements[item];
+                        PlacementModels.RebarPlacement placement = placements[item];
                         double[] direction = new double[]
                         {
                             0,
@@ -1782,11 +1782,11 @@ namespace App.Host
             if (null != data.Anchorage && true == data.Anchorage.IsEnabled())
             {
                 // longitudinal bars
-                if (data.Anchorage.FFptoGeBO().Count > 0)
+                if (data.Anchorage.GetLoads().Count > 0)
                 {
-                    for (int item = 0; item < data.Anchorage.FFptoGeBO().Count; item++)
+                    for (int item = 0; item < data.Anchorage.GetLoads().Count; item++)
                     {
-                        g.CurvedRebarShape shape = data.Anchorage.FFptoGeBO()[item];
+                        CurvedShapes.CurvedRebarShape shape = data.Anchorage.GetLoads()[item];
                         var entry = new BeamDesignData.Descriptor();
                         entry.Value = shape.Cl6MNZXno;
                         entry.Label = barLabel;
@@ -1797,11 +1797,11 @@ namespace App.Host
                         entry.Category = diameter.ToString();
                         string steelName = shape.xdQAH0pTv().mxwHl4KSY;
                         diameter = shape.xdQAH0pTv().C0ZNNIVp3;
-                        foreach (Llf2nPiAyIfAQWc1DUh.BarItem bar in data.Results.GetSections())
+                        foreach (BarItems.BarItem bar in data.Results.GetSections())
                         {
                             if (Math.Abs(bar.TwHO7XO0H() - diameter) < 0.001)
                             {
-                                foreach (j.MaterialItem material in bar.tb())
+                                foreach (RebarMaterials.MaterialItem material in bar.tb())
                                 {
                                     if (material.er().nm() == steelName)
                                     {
@@ -1815,7 +1815,7 @@ namespace App.Host
                         entry.Key = steelName;
                         if (item < data.Anchorage.GetSupports().Count && null != data.Anchorage.GetSupports()[item] && data.Anchorage.GetSupports()[item].jbspHMLw5() > 0)
                         {
-                            ypse8tVX02erRgFrCIm.BarGroup[] barGroups = data.Anchorage.GetSupports()[item].RjVu2Cc5d();
+                            BarGroups.BarGroup[] barGroups = data.Anchorage.GetSupports()[item].RjVu2Cc5d();
                             for (int group = 0; group < data.Anchorage.GetSupports()[item].jbspHMLw5(); group++)
                             {
                                 entry.Priority += barGroups[group].oieiDr9xW;
@@ -1838,7 +1838,7 @@ namespace App.Host
                 {
                     for (int item = 0; item < data.Anchorage.GetNodes().Count; item++)
                     {
-                        cflgANASj3RaLD0PGIJ.DetailInfo detail = data.Anchorage.GetNodes()[item];
+                        DetailModels.DetailInfo detail = data.Anchorage.GetNodes()[item];
                         var entry = new BeamDesignData.Descriptor();
                         entry.Value = detail.Cl6MNZXno;
                         entry.Label = stirrupLabel;
@@ -1846,11 +1846,11 @@ namespace App.Host
                         entry.Category = diameter.ToString();
                         string steelName = detail.SkZqs7Jkb().gsUE9OLJM;
                         diameter = detail.SkZqs7Jkb().xEx8nlQ3u;
-                        foreach (Llf2nPiAyIfAQWc1DUh.BarItem bar in data.Results.GetSections())
+                        foreach (BarItems.BarItem bar in data.Results.GetSections())
                         {
                             if (Math.Abs(bar.TwHO7XO0H() - diameter) < 0.001)
                             {
-                                foreach (j.MaterialItem material in bar.tb())
+                                foreach (RebarMaterials.MaterialItem material in bar.tb())
                                 {
                                     if (material.er().nm() == steelName)
                                     {
@@ -1864,7 +1864,7 @@ namespace App.Host
                         entry.Key = steelName;
                         if (data.Anchorage.GetElements()[item] != null && data.Anchorage.GetElements()[item].jbspHMLw5() > 0)
                         {
-                            ypse8tVX02erRgFrCIm.BarGroup[] barGroups = data.Anchorage.GetElements()[item].RjVu2Cc5d();
+                            BarGroups.BarGroup[] barGroups = data.Anchorage.GetElements()[item].RjVu2Cc5d();
                             for (int group = 0; group < data.Anchorage.GetElements()[item].jbspHMLw5(); group++)
                             {
                                 entry.Priority += barGroups[group].oieiDr9xW;
@@ -1935,7 +1935,7 @@ namespace App.Host
             return false;
         }
 
-        private bool TryExportToRcad(GeometryParams geometryParams, QEAnKuHbdfbsxDhXJaY.StirrupParameters stirrupParams, WfqnBBH83Urc9Stowot.BarParameters barParams, o.ShrinkageParams shrinkageParams, ExportModels.ReinforcementObject reinforcement, REX.Common.Robot.RobotReinfSettings settings, BeamReinforcement.BeamReinforcementExtension extension)
+        private bool TryExportToRcad(GeometryParams geometryParams, StirrupModels.StirrupParameters stirrupParams, BarModels.BarParameters barParams, ShrinkageModels.ShrinkageParams shrinkageParams, ExportModels.ReinforcementObject reinforcement, REX.Common.Robot.RobotReinfSettings settings, BeamReinforcement.BeamReinforcementExtension extension)
         {
             if (extension.ExtensionContext.Control.RunContext == "RCad")
             {
@@ -1971,8 +1971,8 @@ namespace App.Host
         {
             var extension = (BeamReinforcement.BeamReinforcementExtension)ThisExtension;
             extension.GetBeamData().Geometry.Reset();
-            extension.GetBeamData().Vjps5psyp.Reset();
-            extension.GetBeamData().MrpBuHOAT.Reset();
+            extension.GetBeamData().Concrete.Reset();
+            extension.GetBeamData().ResultSet.Reset();
             extension.GetBeamData().Shear.Reset();
             extension.GetBeamData().SpanData.Reset();
             extension.GetBeamData().AuxSpanData.Reset();

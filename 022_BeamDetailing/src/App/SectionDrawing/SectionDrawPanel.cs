@@ -99,10 +99,10 @@ namespace App.SectionDrawing
             // Stored span numbers are 1-based. Any value above the span count falls back to span
             // 1. The decrements below turn them into the 0-based region indices that the drawing
             // control uses. A stored 0 stays 0.
-            this.selectedRegions[1] = (this.beamData.StirrupLayout.CurrentSpan <= this.beamData.SpanGeometry.GeomNumberSpan) ? this.beamData.StirrupLayout.CurrentSpan : 1;
-            this.selectedRegions[2] = (this.beamData.Stirrups.CurrentSpan <= this.beamData.SpanGeometry.GeomNumberSpan) ? this.beamData.Stirrups.CurrentSpan : 1;
+            this.selectedRegions[1] = (this.beamData.Concrete.SpanNumber <= this.beamData.SpanGeometry.GeomNumberSpan) ? this.beamData.Concrete.SpanNumber : 1;
+            this.selectedRegions[2] = (this.beamData.Concrete.SpanNumber <= this.beamData.SpanGeometry.GeomNumberSpan) ? this.beamData.Concrete.SpanNumber : 1;
             this.selectedRegions[3] = (this.beamData.Shear.BarIdent <= this.beamData.SpanGeometry.GeomNumberSpan) ? this.beamData.Shear.BarIdent : 1;
-            this.selectedRegions[4] = (this.beamData.SpanData.CurrentSpan <= this.beamData.SpanGeometry.GeomNumberSpan) ? this.beamData.SpanData.CurrentSpan : 1;
+            this.selectedRegions[4] = (this.beamData.SpanData.SelectedSpan <= this.beamData.SpanGeometry.GeomNumberSpan) ? this.beamData.SpanData.SelectedSpan : 1;
             if (this.selectedRegions[1] > 0)
             {
                 this.selectedRegions[1]--;
@@ -785,7 +785,7 @@ namespace App.SectionDrawing
                 List<int> expandedOn;
                 List<double> expandedDim;
                 string couplageStr = zones.GetZoneLabel(span);
-                this.beamData.Stirrups.ExpandSpacing(couplageStr, out expandedOn, out expandedDim);
+                this.beamData.Concrete.ExpandSpacing(couplageStr, out expandedOn, out expandedDim);
                 if ((expandedOn.Count > 0) && (expandedOn.Count == expandedDim.Count))
                 {
                     position += startOffset;
@@ -1304,7 +1304,7 @@ namespace App.SectionDrawing
                         List<double> spacings;
                         double startOffset = zones.GetCoverOffset(i);
                         string couplageStr = zones.GetZoneLabel(i);
-                        this.beamData.Stirrups.ExpandSpacing(couplageStr, out counts, out spacings);
+                        this.beamData.Concrete.ExpandSpacing(couplageStr, out counts, out spacings);
                         if ((counts.Count > 0) && (counts.Count == spacings.Count))
                         {
                             position += startOffset;

@@ -1,3 +1,9 @@
+using BarComboControls;
+using BarItems;
+using BeamParameters;
+using RebarHooks;
+using RebarMaterials;
+using ExtensionLaunching;
 namespace BarPlacement.Ui
 {
 	using Autodesk.REX.Common;
@@ -56,7 +62,7 @@ namespace BarPlacement.Ui
 
 		public void OpenExtensionPanel()
 		{
-			ExtensionLauncher.Open((BeamReinforcementExtension)ThisExtension, this);
+			ExtensionLauncher.ApplyLabels((BeamReinforcementExtension)ThisExtension, this);
 		}
 
 		public void LoadBarModel()
@@ -124,7 +130,7 @@ namespace BarPlacement.Ui
 			if (m_BarAddProperties != null)
 			{
 				m_UC_BarProp.SelectedSpan = m_iCurrentSpan;
-				for (int Index = 0; Index < m_UC_BarProp.SpanCount(); Index++)
+				for (int Index = 0; Index < m_UC_BarProp.GetCount(); Index++)
 				{
 					m_UC_BarProp.TopBarKeys[Index] = m_UC_BarProp.SpanBarGroups[Index].GetKey();
 					m_UC_BarProp.LinkKeys[Index] = m_UC_BarProp.SpanBarGroups[Index].GetKey();
@@ -317,7 +323,7 @@ namespace BarPlacement.Ui
 			// barIndex arguments here are support-based. Index 0 and the last support
 			// (GeomNumberSupp-1) are the outer ends, and the other supports read the span to their
 			// left (m_iSpan-1).
-			if (m_iSpan - 1 <= m_UC_BarProp.SpanCount())
+			if (m_iSpan - 1 <= m_UC_BarProp.GetCount())
 			{
 				if (m_iSpan == m_BarAddProperties.SpanGeometry.GeomNumberSupp - 1)
 				{
@@ -337,7 +343,7 @@ namespace BarPlacement.Ui
 
 		public double GetSpanLowerPosition(int m_iSpan)
 		{
-			if (m_iSpan - 1 <= m_UC_BarProp.SpanCount())
+			if (m_iSpan - 1 <= m_UC_BarProp.GetCount())
 			{
 				if (m_iSpan == m_BarAddProperties.SpanGeometry.GeomNumberSupp - 1)
 				{
@@ -357,7 +363,7 @@ namespace BarPlacement.Ui
 
 		public double GetSpanLoadLower(int m_iSpan)
 		{
-			if (m_iSpan - 1 <= m_UC_BarProp.SpanCount())
+			if (m_iSpan - 1 <= m_UC_BarProp.GetCount())
 			{
 				if (m_iSpan == m_BarAddProperties.SpanGeometry.GeomNumberSupp - 1)
 				{
@@ -370,7 +376,7 @@ namespace BarPlacement.Ui
 
 		public double GetSpanLoadStart(int m_iSpan)
 		{
-			if (m_iSpan - 1 <= m_UC_BarProp.SpanCount())
+			if (m_iSpan - 1 <= m_UC_BarProp.GetCount())
 			{
 				if (m_iSpan == 0)
 				{
@@ -386,7 +392,7 @@ namespace BarPlacement.Ui
 		/// </summary>
 		public double GetSpanLoadValue(int m_iSpan)
 		{
-			if (m_iSpan <= m_UC_BarProp.SpanCount())
+			if (m_iSpan <= m_UC_BarProp.GetCount())
 			{
 				return m_UC_BarProp.SideLeftCover[m_iSpan];
 			}
@@ -395,7 +401,7 @@ namespace BarPlacement.Ui
 
 		public double GetSpanLoadMirror(int m_iSpan)
 		{
-			if (m_iSpan <= m_UC_BarProp.SpanCount())
+			if (m_iSpan <= m_UC_BarProp.GetCount())
 			{
 				return m_UC_BarProp.SideRightCover[m_iSpan];
 			}
@@ -404,7 +410,7 @@ namespace BarPlacement.Ui
 
 		public bool IsLeftBarEnabled(int m_iSpan)
 		{
-			if (m_iSpan - 1 <= m_UC_BarProp.SpanCount())
+			if (m_iSpan - 1 <= m_UC_BarProp.GetCount())
 			{
 				if (m_iSpan == 0)
 				{
@@ -420,7 +426,7 @@ namespace BarPlacement.Ui
 
 		public bool IsSpanFlagged(int m_iSpan)
 		{
-			if (m_iSpan <= m_UC_BarProp.SpanCount())
+			if (m_iSpan <= m_UC_BarProp.GetCount())
 			{
 				return m_UC_BarProp.SideHasBars[m_iSpan];
 			}
@@ -470,11 +476,11 @@ namespace BarPlacement.Ui
 			cboRightBarMat.Enabled = m_materialEditable;
 			edDiam1.Enabled = false;
 			edDiam3.Enabled = false;
-			ReadOnlyCollection<BarItem> barshapes = m_BarAddProperties.Results.GetBarShapes();
+			ReadOnlyCollection<BarItem> barshapes = m_BarAddProperties.Results.GetSections();
 			cboLeftBar.FillBars(barshapes);
 			cboRightBar.FillBars(barshapes);
 
-			ReadOnlyCollection<HookItem> hooks = m_BarAddProperties.Results.GetHooks();
+			ReadOnlyCollection<HookItem> hooks = m_BarAddProperties.Results.GetConnections();
 			cboLeftBarHook.FillHooks(hooks);
 			cboRightBarHook.FillHooks(hooks);
 		}
@@ -709,7 +715,7 @@ namespace BarPlacement.Ui
 			if (selBarShape != null)
 			{
 				double thickness = 0;
-				if (m_BarAddProperties.Results.MaterialCount() > 0)
+				if (m_BarAddProperties.Results.SectionCount() > 0)
 				{
 					thickness = selBarShape.GetDiameter();
 					compMatList.FillMaterials(selBarShape.GetMaterials());
@@ -1237,7 +1243,7 @@ namespace BarPlacement.Ui
 		/// </summary>
 		private void CopyToNext(int Index)//COPY CURRENT TO NEXT
 		{
-			if (Index < m_UC_BarProp.SpanCount() - 1)
+			if (Index < m_UC_BarProp.GetCount() - 1)
 			{
 				m_UC_BarProp.SpanHasBars[Index + 1] = m_UC_BarProp.BottomHasBars[Index];
 				m_UC_BarProp.SpanBarIndexes[Index + 1] = m_UC_BarProp.BottomBarIndexes[Index];

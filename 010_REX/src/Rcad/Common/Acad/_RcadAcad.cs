@@ -53,7 +53,7 @@ namespace Rcad.Common.Acad
         {
             // Overloads without an area use the area name from rcSys.Trash.fOLUSKDVX(). The entity
             // is only built here; it is drawn by a separate call to Draw.
-            return Polyline(_points, rcSys.Trash.fOLUSKDVX());
+            return Polyline(_points, rcSys.Trash.GetDefaultAreaName());
         }
         public RCADPolyline Polyline(RCADPointArray _points, string _area)
         {
@@ -62,7 +62,7 @@ namespace Rcad.Common.Acad
 
         public RCADPolyline Polyline(RCADPointArray _points, ELineType _line)
         {
-            return Polyline(_points, _line, rcSys.Trash.fOLUSKDVX());
+            return Polyline(_points, _line, rcSys.Trash.GetDefaultAreaName());
         }
         public RCADPolyline Polyline(RCADPointArray _points, ELineType _line, string _area)
         {
@@ -71,7 +71,7 @@ namespace Rcad.Common.Acad
 
         public RCADCircle Circle(RCADPoint _center, double _radius)
         {
-            return Circle(_center, _radius, rcSys.Trash.fOLUSKDVX());
+            return Circle(_center, _radius, rcSys.Trash.GetDefaultAreaName());
         }
         public RCADCircle Circle(RCADPoint _center, double _radius, string _area)
         {
@@ -80,7 +80,7 @@ namespace Rcad.Common.Acad
 
         public RCADDimension Dimension(SortedList param)
         {
-            return Dimension(param, rcSys.Trash.fOLUSKDVX());
+            return Dimension(param, rcSys.Trash.GetDefaultAreaName());
         }
         public RCADDimension Dimension(SortedList param, string _area)
         {
@@ -89,7 +89,7 @@ namespace Rcad.Common.Acad
 
         public RCADText Text(SortedList param)
         {
-            return Text(param, rcSys.Trash.fOLUSKDVX());
+            return Text(param, rcSys.Trash.GetDefaultAreaName());
         }
         public RCADText Text(SortedList param, string _area)
         {
@@ -98,7 +98,7 @@ namespace Rcad.Common.Acad
 
         public RCADHatch Hatch(RCADPointArray points)
         {
-            return Hatch(points, rcSys.Trash.fOLUSKDVX());
+            return Hatch(points, rcSys.Trash.GetDefaultAreaName());
         }
         public RCADHatch Hatch(RCADPointArray points, string area)
         {
@@ -108,7 +108,7 @@ namespace Rcad.Common.Acad
 
         public RCADHatch Hatch(RCADPointArray points, double scale)
         {
-            return Hatch(points, scale, rcSys.Trash.fOLUSKDVX());
+            return Hatch(points, scale, rcSys.Trash.GetDefaultAreaName());
         }
         public RCADHatch Hatch(RCADPointArray points, double scale, string area)
         {
@@ -117,7 +117,7 @@ namespace Rcad.Common.Acad
 
         public RCADZigZag ZigZag(RCADPointArray points, double ziglen)
         {
-            return ZigZag(points, ziglen, rcSys.Trash.fOLUSKDVX());
+            return ZigZag(points, ziglen, rcSys.Trash.GetDefaultAreaName());
         }
         public RCADZigZag ZigZag(RCADPointArray points, double ziglen, string area)
         {
@@ -126,7 +126,7 @@ namespace Rcad.Common.Acad
 
         public RCADLeanConcrete LeanConcrete(RCADPointArray points, double thick)
         {
-            return LeanConcrete(points, thick, rcSys.Trash.fOLUSKDVX());
+            return LeanConcrete(points, thick, rcSys.Trash.GetDefaultAreaName());
         }
         public RCADLeanConcrete LeanConcrete(RCADPointArray points, double thick, string area)
         {
@@ -285,7 +285,7 @@ namespace Rcad.Common.Acad
                 objID = objA.ObjectID;
                 bIsDrawn = true;
                 SetBoundary();
-                rcSys.Trash.DS7BDFGOs(sAreaName, ID, EAcadObjectType.CIRCLE);
+                rcSys.Trash.AddAcadObject(sAreaName, ID, EAcadObjectType.CIRCLE);
                 return ID;
             }
             catch

@@ -12,6 +12,8 @@ using REX.DReinfFootingSpread;
 using FootingReinforcement;
 #endregion
 
+using RexExtensions;
+using ImageComboControls;
 namespace Footing.Design.Ui
 {
     internal class GeometryPanel : REXExtensionControl

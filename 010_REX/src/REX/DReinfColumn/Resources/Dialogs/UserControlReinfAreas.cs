@@ -4,7 +4,7 @@ using System.IO;
 using System.Windows.Forms;
 using REX.Common;
 using REX.Common.Engine.Controls;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 using REX.Common.Geometry;
 using REX.Reinforcement.ReinfAreas.CalculationPoints;
 using REX.DReinfColumn.Resources.Strings;
@@ -455,7 +455,7 @@ namespace REX.DReinfColumn.Resources.Dialogs
 
             if (!isSucceeded)
             {
-                MessageBox.Show(ThisExtension.GetForm(), Texts.ErrorCsvData, Texts.RexModuleDescription);
+                MessageBox.Show(ThisExtension.GetForm(), Texts.ErrorCsvData(), Texts.RexModuleDescription());
             }
         }
 
@@ -496,7 +496,7 @@ namespace REX.DReinfColumn.Resources.Dialogs
 
             if (!isSucceeded)
             {
-                MessageBox.Show(ThisExtension.GetForm(), Texts.ErrorCopyPaste, Texts.RexModuleDescription);
+                MessageBox.Show(ThisExtension.GetForm(), Texts.ErrorCopyPaste(), Texts.RexModuleDescription());
             }
         }
         /// <summary>
@@ -580,7 +580,7 @@ namespace REX.DReinfColumn.Resources.Dialogs
 
             // Nothing is changed unless every field parsed and the user confirms removing the
             // existing rows.
-            if (ret == true && DialogResult.OK == MessageBox.Show(ThisExtension.GetForm(), Texts.MsgGridDataRemove, Texts.RexModuleDescription, MessageBoxButtons.OKCancel))
+            if (ret == true && DialogResult.OK == MessageBox.Show(ThisExtension.GetForm(), Texts.MsgGridDataRemove(), Texts.RexModuleDescription(), MessageBoxButtons.OKCancel))
             {
                 // Removes all rows except the last one which contains proposed values.
                 for (int index = dgvAreaReinf.Rows.Count - 1; index > a_iRow; --index)
@@ -1360,11 +1360,11 @@ namespace REX.DReinfColumn.Resources.Dialogs
             {
                 // The five columns go position, required along B and H, then provided along B and
                 // H. MarkReinfAreaSmaller and SetHeights depend on this order and count.
-                io_colInfoTable.Add(new ColumnDefinition(0, Texts.AreaPosition, EnumUnits.Dimensions_Length, 1, 0, a_maxVal));
-                io_colInfoTable.Add(new ColumnDefinition(1, Texts.AreaTheorAlongB, EnumUnits.Geometry_Surface, 1, 0, maxArea));
-                io_colInfoTable.Add(new ColumnDefinition(2, Texts.AreaTheorAlongH, EnumUnits.Geometry_Surface, 1, 0, maxArea));
-                io_colInfoTable.Add(new ColumnDefinition(3, Texts.AreaParamAlongB, EnumUnits.Geometry_Surface, 1, 0, maxArea));
-                io_colInfoTable.Add(new ColumnDefinition(4, Texts.AreaParamAlongH, EnumUnits.Geometry_Surface, 1, 0, maxArea));
+                io_colInfoTable.Add(new ColumnDefinition(0, Texts.AreaPosition(), EnumUnits.Dimensions_Length, 1, 0, a_maxVal));
+                io_colInfoTable.Add(new ColumnDefinition(1, Texts.AreaTheorAlongB(), EnumUnits.Geometry_Surface, 1, 0, maxArea));
+                io_colInfoTable.Add(new ColumnDefinition(2, Texts.AreaTheorAlongH(), EnumUnits.Geometry_Surface, 1, 0, maxArea));
+                io_colInfoTable.Add(new ColumnDefinition(3, Texts.AreaParamAlongB(), EnumUnits.Geometry_Surface, 1, 0, maxArea));
+                io_colInfoTable.Add(new ColumnDefinition(4, Texts.AreaParamAlongH(), EnumUnits.Geometry_Surface, 1, 0, maxArea));
             }
 
             /// <summary>
@@ -1441,9 +1441,9 @@ namespace REX.DReinfColumn.Resources.Dialogs
             {
                 // The three columns go position, required, then provided. The layout must keep an
                 // odd count so MarkReinfAreaSmaller and the read-only split line up.
-                io_colInfoTable.Add(new ColumnDefinition(0, Texts.AreaPosition, EnumUnits.Dimensions_Length, 1, 0, a_maxVal));
-                io_colInfoTable.Add(new ColumnDefinition(1, Texts.AreaTheorGlobal, EnumUnits.Geometry_Surface, 1, 0, maxArea));
-                io_colInfoTable.Add(new ColumnDefinition(2, Texts.AreaParamGlobal, EnumUnits.Geometry_Surface, 1, 0, maxArea));
+                io_colInfoTable.Add(new ColumnDefinition(0, Texts.AreaPosition(), EnumUnits.Dimensions_Length, 1, 0, a_maxVal));
+                io_colInfoTable.Add(new ColumnDefinition(1, Texts.AreaTheorGlobal(), EnumUnits.Geometry_Surface, 1, 0, maxArea));
+                io_colInfoTable.Add(new ColumnDefinition(2, Texts.AreaParamGlobal(), EnumUnits.Geometry_Surface, 1, 0, maxArea));
             }
 
             /// <summary>

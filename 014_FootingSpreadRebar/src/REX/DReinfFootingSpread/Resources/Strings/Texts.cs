@@ -275,6 +275,22 @@ namespace REX.DReinfFootingSpread.Resources.Strings {
             return Manager.GetString("ROBOT_VersionInfo", resourceCulture);
         }
         
+        internal static string CreateFootingCommandText() {
+            return Manager.GetString("CreateFootingCommand", resourceCulture);
+        }
+        
+        internal static string DefaultElementNameText() {
+            return Manager.GetString("DefaultElementName", resourceCulture);
+        }
+        
+        internal static string ErrorCaptionText() {
+            return Manager.GetString("ErrorCaption", resourceCulture);
+        }
+        
+        internal static string ProgressInfoText() {
+            return Manager.GetString("ProgressInfo", resourceCulture);
+        }
+        
         internal static string StandardBarText() {
             return Manager.GetString("StandardBar", resourceCulture);
         }

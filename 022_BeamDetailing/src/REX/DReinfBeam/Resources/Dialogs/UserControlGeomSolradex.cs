@@ -9,6 +9,8 @@ using REX.Common.Engine.Controls;
 using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
 using REX.Common;
+using ImageComboControls;
+using ExtensionLaunching;
 
 namespace REX.DReinfBeam.Resources.Dialogs
 {
@@ -167,8 +169,8 @@ namespace REX.DReinfBeam.Resources.Dialogs
             this.rilSupportLeft = new global::REX.Common.Engine.Controls.REXIndexLabel();
             this.editSupportRight = new global::Autodesk.REX.Controls.REXEditBox();
             this.editSupportLeft = new global::Autodesk.REX.Controls.REXEditBox();
-            this.cboimgSupportRight = new global::ImageComboBox();
-            this.cboimgSupportLeft = new global::ImageComboBox();
+            this.cboimgSupportRight = new global::ImageComboControls.ImageComboBox();
+            this.cboimgSupportLeft = new global::ImageComboControls.ImageComboBox();
             this.grpSection = new global::System.Windows.Forms.GroupBox();
             this.rilSectionH1 = new global::REX.Common.Engine.Controls.REXIndexLabel();
             this.rilSectionL2 = new global::REX.Common.Engine.Controls.REXIndexLabel();
@@ -180,7 +182,7 @@ namespace REX.DReinfBeam.Resources.Dialogs
             this.editSectionL1 = new global::Autodesk.REX.Controls.REXEditBox();
             this.editSectionH = new global::Autodesk.REX.Controls.REXEditBox();
             this.editSectionB = new global::Autodesk.REX.Controls.REXEditBox();
-            this.cboimgSectionType = new global::ImageComboBox();
+            this.cboimgSectionType = new global::ImageComboControls.ImageComboBox();
             this.imglistSectionType = new global::System.Windows.Forms.ImageList(this.components);
             this.imglistSupportType = new global::System.Windows.Forms.ImageList(this.components);
             ((System.ComponentModel.ISupportInitialize)(this.picSection)).BeginInit();
@@ -711,7 +713,7 @@ namespace REX.DReinfBeam.Resources.Dialogs
 
         public void SetLayout()
         {
-            ExtensionLauncher.ApplyLayout(extension, this);
+            ExtensionLauncher.ApplyLabels(extension, this);
         }
 
         public void SetData()
@@ -1079,7 +1081,7 @@ namespace REX.DReinfBeam.Resources.Dialogs
         {
             if (isInitialized)
             {
-                return 4 * (extension.GetBeamControl().GetCover() + extension.GetBeamControl().GetStirrupBar().GetDiameter());
+                return 4 * (extension.GetBeamControl().GetSpacingValue() + extension.GetBeamControl().GetMainBarItem().GetDiameter());
             }
             else
             {
@@ -1199,12 +1201,12 @@ namespace REX.DReinfBeam.Resources.Dialogs
             beamData.SpanGeometry.GeomSuppConnect = SolradexBeamSupport.GetConnectionTypeFromSupportType(supportTypes);
             // There are three zone flags per span. Existing flags keep their position and any new
             // flags start as true.
-            bool[] oldFlags = new bool[beamData.CrossSection.ZoneFlags.Length];
-            beamData.CrossSection.ZoneFlags.CopyTo(oldFlags, 0);
-            beamData.CrossSection.ZoneFlags = new bool[3 * spanCount];
-            for (int i = 0; i < beamData.CrossSection.ZoneFlags.Length; i++)
+            bool[] oldFlags = new bool[beamData.CrossSection.SpanFlags.Length];
+            beamData.CrossSection.SpanFlags.CopyTo(oldFlags, 0);
+            beamData.CrossSection.SpanFlags = new bool[3 * spanCount];
+            for (int i = 0; i < beamData.CrossSection.SpanFlags.Length; i++)
             {
-                beamData.CrossSection.ZoneFlags[i] = i < oldFlags.Length ? oldFlags[i] : true;
+                beamData.CrossSection.SpanFlags[i] = i < oldFlags.Length ? oldFlags[i] : true;
             }
         }
 
@@ -1225,9 +1227,9 @@ namespace REX.DReinfBeam.Resources.Dialogs
             beamData.SpanData.Setup(spanCount);
             previous.CopyTo(beamData.SpanData);
             // Only spans that did not exist before are initialized by the span page.
-            if (previous.SpanCount() < spanCount)
+            if (previous.GetCount() < spanCount)
             {
-                for (int span = previous.SpanCount(); span < spanCount; span++)
+                for (int span = previous.GetCount(); span < spanCount; span++)
                 {
                     extension.GetSpanControl().UpdateSpan(span);
                 }
@@ -1235,9 +1237,9 @@ namespace REX.DReinfBeam.Resources.Dialogs
             BeamDesign.BeamDesignData.SpanArrays previousAux = new BeamDesign.BeamDesignData.SpanArrays(beamData.AuxSpanData);
             beamData.AuxSpanData.Setup(spanCount);
             previousAux.CopyTo(beamData.AuxSpanData);
-            if (previousAux.SpanCount() < spanCount)
+            if (previousAux.GetCount() < spanCount)
             {
-                for (int span = previousAux.SpanCount(); span < spanCount; span++)
+                for (int span = previousAux.GetCount(); span < spanCount; span++)
                 {
                     extension.GetBarsControl().UpdateSpan(span);
                 }
@@ -1246,9 +1248,9 @@ namespace REX.DReinfBeam.Resources.Dialogs
 
         private void ResizeResults()
         {
-            BeamDesign.BeamDesignData.BeamResultSet previous = new BeamDesign.BeamDesignData.BeamResultSet(beamData.Results);
-            beamData.Results.Setup(spanCount);
-            previous.CopyTo(beamData.Results);
+            BeamDesign.BeamDesignData.BeamResultSet previous = new BeamDesign.BeamDesignData.BeamResultSet(beamData.ResultSet);
+            beamData.ResultSet.Setup(spanCount);
+            previous.CopyTo(beamData.ResultSet);
             // The selected span is read before resizing and refreshed last, after any newly added
             // spans.
             extension.GetResultsControl().GetSelectedSpan(out int selectedSpan);

@@ -5,6 +5,7 @@ using System.Windows.Forms;
 using App.SectionDrawing;
 using BeamDesign;
 using BeamReinforcement;
+using ExtensionLaunching;
 
 namespace REX.DReinfBeam.Resources.Dialogs
 {
@@ -157,7 +158,7 @@ namespace REX.DReinfBeam.Resources.Dialogs
         /// </summary>
         public void SetLayout()
         {
-            ExtensionLauncher.ApplyLayout(extension, this);
+            ExtensionLauncher.ApplyLabels(extension, this);
         }
         /// <summary>
         /// set model data
@@ -224,9 +225,9 @@ namespace REX.DReinfBeam.Resources.Dialogs
             int a1 = a - 1;
             // SectionFlags holds three flags per span in left, middle, right order, so span 1 uses
             // indexes 0 to 2 and span 3 uses indexes 6 to 8.
-            chkLeft.Checked = beamData.CrossSection.SectionFlags[3 * a1];
-            chkMiddle.Checked = beamData.CrossSection.SectionFlags[3 * a1 + 1];
-            chkRight.Checked = beamData.CrossSection.SectionFlags[3 * a1 + 2];
+            chkLeft.Checked = beamData.CrossSection.SpanFlags[3 * a1];
+            chkMiddle.Checked = beamData.CrossSection.SpanFlags[3 * a1 + 1];
+            chkRight.Checked = beamData.CrossSection.SpanFlags[3 * a1 + 2];
 
             //span set
             currentSpan = a;
@@ -240,9 +241,9 @@ namespace REX.DReinfBeam.Resources.Dialogs
             // currentSpan is 1-based and must already point at the span shown, or the checkbox
             // states are written into another span's flags.
             int a1 = currentSpan - 1;
-            beamData.CrossSection.SectionFlags[3 * a1] = chkLeft.Checked;
-            beamData.CrossSection.SectionFlags[3 * a1 + 1] = chkMiddle.Checked;
-            beamData.CrossSection.SectionFlags[3 * a1 + 2] = chkRight.Checked;
+            beamData.CrossSection.SpanFlags[3 * a1] = chkLeft.Checked;
+            beamData.CrossSection.SpanFlags[3 * a1 + 1] = chkMiddle.Checked;
+            beamData.CrossSection.SpanFlags[3 * a1 + 2] = chkRight.Checked;
         }
         private void UpdateView()
         {

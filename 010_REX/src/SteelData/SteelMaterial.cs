@@ -1,0 +1,56 @@
+namespace SteelData
+{
+    /// <summary>
+    /// A reinforcement steel with the values the BIM host's steel material gives (Young and shear
+    /// modulus, yield and tensile stress, damping and reduction factor), those the host's
+    /// parameters give (depth, width, strength, resistance, slenderness) and those the analysis
+    /// program takes (elastic modulus, coefficient, safety factor), besides the common values of
+    /// <see cref="Materials2.Material2"/>.
+    /// </summary>
+    internal class SteelMaterial : Materials2.Material2
+    {
+        public double YoungModulus;
+        public double ShearModulus;
+        public double MinimumYieldStress;
+        public double MinimumTensileStress;
+        public double DampingRatio;
+        public double ReductionFactor;
+
+        public double reductionFactor;
+        public double depth;
+        public double width;
+        public double strength;
+        public double resistance;
+        public double slenderness;
+
+        public double ElasticModulus;
+        public double Coefficient;
+        public double SafetyFactor;
+
+        public SteelMaterial()
+        {
+        }
+
+        /// <summary>Copies every value; a null source leaves the defaults.</summary>
+        public SteelMaterial(SteelMaterial source)
+            : base(source)
+        {
+            if (null == (object)source) return;
+            YoungModulus = source.YoungModulus;
+            ShearModulus = source.ShearModulus;
+            MinimumYieldStress = source.MinimumYieldStress;
+            MinimumTensileStress = source.MinimumTensileStress;
+            DampingRatio = source.DampingRatio;
+            ReductionFactor = source.ReductionFactor;
+            reductionFactor = source.reductionFactor;
+            depth = source.depth;
+            width = source.width;
+            strength = source.strength;
+            resistance = source.resistance;
+            slenderness = source.slenderness;
+            ElasticModulus = source.ElasticModulus;
+            Coefficient = source.Coefficient;
+            SafetyFactor = source.SafetyFactor;
+        }
+    }
+}

@@ -1,0 +1,209 @@
+using System;
+
+namespace FootingReinforcement
+{
+    /// <summary>
+    /// One bar definition of the footing's bar catalogue: size, bend diameters, material, the bar
+    /// type and the two hooks (host types, or hook segments for the detailing host). A value type:
+    /// the catalogue is an array that grows by copying.
+    /// </summary>
+    internal struct GeometrySegment
+    {
+        public string Name;
+        public string Material;
+        public double Diameter;
+        public double BendDiameter;
+        public double HookBendDiameter;
+        public object BarType;
+        public object Shape;
+        public object FirstHook;
+        public object SecondHook;
+        public int FirstHookAngle;
+        public int SecondHookAngle;
+        public string FirstHookName;
+        public string SecondHookName;
+
+        public object StartHookType { get { return FirstHook; } set { FirstHook = value; } }
+        public object EndHookType { get { return SecondHook; } set { SecondHook = value; } }
+        public object StartHook { get { return FirstHook; } set { FirstHook = value; } }
+        public object EndHook { get { return SecondHook; } set { SecondHook = value; } }
+    }
+
+    /// <summary>
+    /// The bar catalogue the bars of one footing refer to by index (BarIndex/SegmentIndex). A value
+    /// type, like the other calculation inputs and results: they are filled through ref parameters.
+    /// </summary>
+    internal struct PointGeometryData
+    {
+        public GeometrySegment[] Segments;
+
+        public GeometrySegment[] Items { get { return Segments; } }
+        public GeometrySegment[] Bars { get { return Segments; } }
+    }
+
+    /// <summary>
+    /// The footing's outline as the section filling reads it; it carries no values of its own
+    /// (the sections go into the generation context).
+    /// </summary>
+    internal class FootingOutline
+    {
+    }
+
+    /// <summary>
+    /// Turns hook angles given in radians into whole degrees.
+    /// </summary>
+    internal static class PointConverter
+    {
+        public static int ToDegrees(double radians)
+        {
+            return (int)Math.Round(radians * 180.0 / Math.PI);
+        }
+    }
+
+    /// <summary>
+    /// The footing and column as the calculation takes them: kinds, sizes, sections and outlines
+    /// (x y z triples), base point and the generation switches.
+    /// </summary>
+    internal struct GenerationContext
+    {
+        public int ElementIndex;
+        public FootingKind Footing;
+        public FootingKind FootingType;
+        public FootingKind Kind;
+        public ColumnKind Column;
+        public ColumnKind ColumnType;
+        public double AdditionalHeight;
+        public double BottomLevel;
+        public double ColumnHeight;
+        public double ColumnHalfWidth;
+        public double ColumnRadius;
+        public double ColumnSize;
+        public double Radius;
+        public double TopThickness;
+        public double DimensionOffset;
+        public bool BottomOrientation;
+        public bool TopOrientation;
+        public bool ColumnOrientation;
+        public double[] BottomSection;
+        public double[] TopSection;
+        public double[] ColumnSection;
+        public double[] BottomOutline;
+        public double[] TopOutline;
+        public double[] ColumnOutline;
+        public bool HasBottomOutline;
+        public bool HasTopOutline;
+        public bool HasColumnOutline;
+        public double[] BasePoint;
+        public double[] BasePoints;
+        public double[] TopPoints;
+        public double[] ColumnPoints;
+        public bool DrawSteelColumn;
+        public string SteelSection;
+        public bool FormworkOnly;
+        public bool OnlyGeometry;
+        public bool IsFormwork;
+    }
+
+    /// <summary>
+    /// The bottom and top bar layers: covers, edges, spacing, bar lengths and the bar definitions
+    /// (indexes into the catalogue, ids of the created bars).
+    /// </summary>
+    internal struct BarParameters
+    {
+        public bool BottomEnabled;
+        public bool IsTrapezoid;
+        public int FirstIndex;
+        public int SecondIndex;
+
+        public int BottomBarId;
+        public int BottomSecondaryBarId;
+        public int BottomBarIndex;
+        public int BottomSecondaryIndex;
+        public int BottomLayerCount;
+        public int BottomDirection;
+        public double BottomCover;
+        public double BottomEdgeX;
+        public double BottomEdgeY;
+        public double BottomLength;
+        public double BottomSpacing;
+
+        public int TopBarId;
+        public int TopSecondaryBarId;
+        public int TopBarIndex;
+        public int TopSecondaryIndex;
+        public int TopLayerCount;
+        public int TopDirection;
+        public double TopCover;
+        public double TopEdgeX;
+        public double TopEdgeY;
+        public double TopLength;
+        public double TopSpacing;
+    }
+
+    /// <summary>
+    /// The dowels: their shape, number, spacing count, cover limit and length limits.
+    /// </summary>
+    internal struct DowelParameters
+    {
+        public bool IsEnabled;
+        public bool IsStandard;
+        public ShapeKind Shape;
+        public int BarId;
+        public int BarIndex;
+        public int BarCount;
+        public int CountValue;
+        public int SpacingCount;
+        public double CoverLimit;
+        public double MinLength;
+        public double MaxLength;
+    }
+
+    /// <summary>
+    /// What the reinforcement calculation gives: the bars of each kind (geometries or records),
+    /// with their distributions, directions and counts.
+    /// </summary>
+    internal struct CalculationResult
+    {
+        public BarGeometry[] MainBars;
+        public CurveSegment[][] MainBarDistributions;
+        public double[][] MainBarDirections;
+        public double[] MainBarSpacings;
+        public CurveSegment[] MainDistribution;
+        public int MainBarCount;
+        public int BarCount;
+        public int RebarBarCount;
+
+        public BarGeometry[] SecondaryBars;
+        public BarGeometry[] PedestalBars;
+        public CurveSegment[][] PedestalDistributions;
+        public BarGeometry[] Anchors;
+        public int AnchorCount;
+
+        public BarGeometry[] Dowels;
+        public BarGeometry[] DowelBars;
+        public double[] DowelLine;
+        public double DowelSpacing;
+        public int DowelNumber;
+        public int DowelCount;
+
+        public HookParametersRecord Stirrup;
+        public HookParametersRecord StirrupData;
+        public HookParametersRecord BarSource;
+        public CurveSegment[] StirrupDistribution;
+        public CurveSegment[][] StirrupDistributions;
+        public double[] StirrupDirection;
+        public int StirrupCount;
+
+        public CurveSegment[] ColumnOutline;
+        public CurveSegment[][] ColumnCurves;
+        public CurveSegment[][] ExtraCurves;
+        public CurveSegment[][] FirstCurves;
+        public CurveSegment[][] SecondCurves;
+        public CurveSegment[] SingleCurve;
+
+        public double[][] Directions;
+        public double[][] LowerBarOffsets;
+        public double[] UpperBarOffsets;
+        public double[] LayoutOffsets;
+    }
+}

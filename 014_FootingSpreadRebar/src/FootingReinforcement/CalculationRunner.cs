@@ -1,0 +1,177 @@
+using System;
+using System.Collections.Generic;
+
+using DrawingOptions;
+
+namespace FootingReinforcement
+{
+    /// <summary>
+    /// The reinforcement calculation of a spread footing: from the footing and column sections
+    /// (x y z triples, base units) and the bar choices it lays out the bottom mat in both
+    /// directions, the top mat when the top bars are enabled, the dowels at the column corners and
+    /// the pier stirrups, each with its distribution.
+    /// </summary>
+    internal class CalculationRunner
+    {
+        private readonly GenerationContext context;
+        private readonly PointGeometryData steel;
+        private readonly BarParameters bars;
+        private readonly DowelParameters dowels;
+        private readonly DrawingOptionsValues stirrups;
+
+        public CalculationRunner(GenerationContext context, PointGeometryData steel, BarParameters bars, DowelParameters dowels, DrawingOptionsValues stirrups)
+        {
+            this.context = context;
+            this.steel = steel;
+            this.bars = bars;
+            this.dowels = dowels;
+            this.stirrups = stirrups;
+        }
+
+        private static double[] Box(double[] points)
+        {
+            double[] box = { double.MaxValue, double.MaxValue, double.MaxValue, double.MinValue, double.MinValue, double.MinValue };
+            if (points == null) return new double[6];
+            for (int i = 0; i + 2 < points.Length; i += 3)
+                for (int k = 0; k < 3; k++)
+                {
+                    box[k] = Math.Min(box[k], points[i + k]);
+                    box[k + 3] = Math.Max(box[k + 3], points[i + k]);
+                }
+            return box;
+        }
+
+        private double Diameter(int index)
+        {
+            return steel.Segments != null && index >= 0 && index < steel.Segments.Length ? steel.Segments[index].Diameter : 0.0;
+        }
+
+        private static BarGeometry Straight(double[] a, double[] b, int barIndex, double diameter, string name)
+        {
+            BarGeometry g = new BarGeometry();
+            g.Points = new double[] { a[0], a[1], a[2], b[0], b[1], b[2] };
+            g.PointCount = 2;
+            g.InitialPointCount = 2;
+            g.InitialPoints = (double[])g.Points.Clone();
+            g.BarIndex = barIndex;
+            g.SegmentIndex = barIndex;
+            g.Diameter = diameter;
+            g.Name = name;
+            g.Origin = new double[] { a[0], a[1], a[2] };
+            return g;
+        }
+
+        private static CurveSegment[] Distribution(double length, double spacing)
+        {
+            CurveSegment s = new CurveSegment();
+            int count = spacing > 0 ? (int)Math.Floor(length / spacing + 1e-9) + 1 : 1;
+            s.Initialize(0.0, spacing * (count - 1), spacing, count);
+            return new CurveSegment[] { s };
+        }
+
+        /// <summary>
+        /// One mat: a bar in X distributed along Y and a bar in Y distributed along X, at the level.
+        /// </summary>
+        private void AddMat(List<BarGeometry> main, List<CurveSegment[]> distributions, List<double[]> directions, List<double> spacings,
+            double[] box, double cover, double edgeX, double edgeY, double level, double spacing, int barIndex, int secondIndex)
+        {
+            double x0 = box[0] + cover + edgeX, x1 = box[3] - cover - edgeX;
+            double y0 = box[1] + cover + edgeY, y1 = box[4] - cover - edgeY;
+            if (x1 <= x0 || y1 <= y0) return;
+            main.Add(Straight(new[] { x0, y0, level }, new[] { x1, y0, level }, barIndex, Diameter(barIndex), "X"));
+            distributions.Add(Distribution(y1 - y0, spacing));
+            directions.Add(new double[] { 0.0, 1.0, 0.0 });
+            spacings.Add(spacing);
+            double up = level + Diameter(barIndex);
+            main.Add(Straight(new[] { x0, y0, up }, new[] { x0, y1, up }, secondIndex, Diameter(secondIndex), "Y"));
+            distributions.Add(Distribution(x1 - x0, spacing));
+            directions.Add(new double[] { 1.0, 0.0, 0.0 });
+            spacings.Add(spacing);
+        }
+
+        public CalculationResult Run()
+        {
+            CalculationResult result = new CalculationResult();
+            double[] footing = Box(context.BottomSection ?? context.BottomOutline);
+            double bottom = footing[2];
+            double top = footing[2] + Math.Max(context.AdditionalHeight, footing[5] - footing[2]);
+
+            List<BarGeometry> main = new List<BarGeometry>();
+            List<CurveSegment[]> distributions = new List<CurveSegment[]>();
+            List<double[]> directions = new List<double[]>();
+            List<double> spacings = new List<double>();
+            if (bars.BottomSpacing > 0)
+                AddMat(main, distributions, directions, spacings, footing, bars.BottomCover, bars.BottomEdgeX, bars.BottomEdgeY,
+                    bottom + bars.BottomCover, bars.BottomSpacing, bars.BottomBarIndex, bars.BottomSecondaryIndex);
+            if (bars.BottomEnabled && bars.TopSpacing > 0)
+                AddMat(main, distributions, directions, spacings, footing, bars.TopCover, bars.TopEdgeX, bars.TopEdgeY,
+                    top - bars.TopCover, bars.TopSpacing, bars.TopBarIndex, bars.TopSecondaryIndex);
+            result.MainBars = main.ToArray();
+            result.MainBarDistributions = distributions.ToArray();
+            result.MainBarDirections = directions.ToArray();
+            result.MainBarSpacings = spacings.ToArray();
+            result.MainBarCount = main.Count;
+            result.MainDistribution = distributions.Count > 0 ? distributions[0] : null;
+            result.LayoutOffsets = new double[main.Count];
+
+            // dowels at the column's corners, from the bottom mat to the top of the pier
+            double[] column = Box(context.ColumnSection ?? context.ColumnOutline);
+            List<BarGeometry> dowelBars = new List<BarGeometry>();
+            if (dowels.IsEnabled && column[3] > column[0])
+            {
+                double c = Math.Max(dowels.CoverLimit, 0.0);
+                double zBottom = bottom + bars.BottomCover;
+                double zTop = Math.Max(top + context.ColumnHeight, zBottom + dowels.MinLength);
+                if (dowels.MaxLength > 0) zTop = Math.Min(zTop, zBottom + dowels.MaxLength);
+                double[][] corners =
+                {
+                    new[] { column[0] + c, column[1] + c }, new[] { column[3] - c, column[1] + c },
+                    new[] { column[3] - c, column[4] - c }, new[] { column[0] + c, column[4] - c }
+                };
+                foreach (double[] p in corners)
+                    dowelBars.Add(Straight(new[] { p[0], p[1], zBottom }, new[] { p[0], p[1], zTop }, dowels.BarIndex, Diameter(dowels.BarIndex), "D"));
+                result.DowelLine = new double[] { column[0] + c, column[1] + c, zBottom, column[3] - c, column[1] + c, zBottom };
+                result.DowelSpacing = column[3] - column[0] - 2 * c;
+                result.DowelNumber = Math.Max(2, dowels.BarCount);
+            }
+            result.Dowels = dowelBars.ToArray();
+            result.DowelBars = result.Dowels;
+            result.DowelCount = dowelBars.Count;
+
+            // pier stirrups: closed ties around the column inside the footing's top part
+            if (stirrups.IsEnabled && column[3] > column[0])
+            {
+                double c = Math.Max(stirrups.Tolerance, 0.0);
+                HookParametersRecord tie = new HookParametersRecord();
+                double z = top - bars.TopCover;
+                tie.Points = new double[]
+                {
+                    column[0] + c, column[1] + c, z, column[3] - c, column[1] + c, z,
+                    column[3] - c, column[4] - c, z, column[0] + c, column[4] - c, z, column[0] + c, column[1] + c, z
+                };
+                tie.PointCount = 5;
+                tie.InitialPointCount = 5;
+                tie.InitialPoints = (double[])tie.Points.Clone();
+                tie.IsClosed = true;
+                tie.Name = "S";
+                tie.Normal = new double[] { 0.0, 0.0, 1.0 };
+                double spacing = stirrups.Scale > 0 ? stirrups.Scale : (top - bottom) / 2;
+                result.Stirrup = tie;
+                result.StirrupData = tie;
+                result.BarSource = tie;
+                result.StirrupDistribution = Distribution(Math.Max(0.0, top - bottom - 2 * bars.BottomCover), spacing);
+                result.StirrupDistributions = new CurveSegment[][] { result.StirrupDistribution };
+                result.StirrupDirection = new double[] { 0.0, 0.0, -1.0 };
+                result.StirrupCount = 1;
+                result.RebarBarCount = 1;
+            }
+
+            result.BarCount = result.MainBarCount + result.DowelCount + result.StirrupCount;
+            result.PedestalBars = new BarGeometry[0];
+            result.PedestalDistributions = new CurveSegment[0][];
+            result.SecondaryBars = new BarGeometry[0];
+            result.Anchors = new BarGeometry[0];
+            return result;
+        }
+    }
+}

@@ -1,0 +1,282 @@
+using System;
+using System.Collections.Generic;
+
+using Autodesk.Revit.DB;
+using Autodesk.Revit.DB.Structure;
+using Autodesk.Revit.UI;
+
+using REX.Common;
+using REX.Common.Revit.Geometry;
+using Measurement;
+
+namespace FootingReinforcement
+{
+    /// <summary>
+    /// Which host model the element counter reads its sections from.
+    /// </summary>
+    internal enum ModelSourceKind
+    {
+        FLOOR
+    }
+
+    /// <summary>
+    /// How strictly the selection is checked: HostAlert also records a message for each element
+    /// that cannot carry the reinforcement.
+    /// </summary>
+    internal enum CheckLevel
+    {
+        Silent,
+        HostAlert
+    }
+
+    /// <summary>
+    /// Keys of the element settings the reinforcement reads (cover type names).
+    /// </summary>
+    internal enum RebarSettingKey
+    {
+        BottomCover,
+        LateralCover,
+        TopCover
+    }
+
+    /// <summary>
+    /// Settings of one element: cover type names by key.
+    /// </summary>
+    internal class ElementSettings
+    {
+        public readonly Dictionary<RebarSettingKey, string> Values = new Dictionary<RebarSettingKey, string>();
+    }
+
+    /// <summary>
+    /// Strength of the footing's concrete, in the units system it was read in.
+    /// </summary>
+    internal class ConcreteStrength
+    {
+        public double Value;
+        public bool IsMetric = true;
+    }
+
+    /// <summary>
+    /// The column (pier) sections of one footing, by index, as the host's section analysis gives
+    /// them.
+    /// </summary>
+    internal class ColumnSectionProvider
+    {
+        private readonly List<REXElement> sections = new List<REXElement>();
+
+        public void Add(REXElement section)
+        {
+            sections.Add(section);
+        }
+
+        public int Count()
+        {
+            return sections.Count;
+        }
+
+        public REXElement GetSection(int index)
+        {
+            return index < sections.Count ? sections[index] : null;
+        }
+
+        /// <summary>
+        /// The section of the given cut of the index-th column; an empty section when there is none.
+        /// </summary>
+        public ParamSection GetParamSection(int index, REXSectionTypeCut cut)
+        {
+            REXElement element = GetSection(index);
+            ParamSection section = element == null ? null : ElementContext.SectionOf(element, cut);
+            return section ?? new ParamSection();
+        }
+    }
+
+    /// <summary>
+    /// The footings the command works on: the selected host elements, their section analysis, the
+    /// covers and distances that go with them and the messages of the selection check.
+    /// </summary>
+    internal class ElementContext
+    {
+        private readonly REXExtension extension;
+        private readonly ModelSourceKind source;
+        private readonly List<Element> elements = new List<Element>();
+        private readonly List<REXElement> analysed = new List<REXElement>();
+        private readonly ColumnSectionProvider columns = new ColumnSectionProvider();
+        private readonly List<NamedDistance> distances = new List<NamedDistance>();
+        private readonly List<Element> additionalItems = new List<Element>();
+        private readonly Dictionary<int, ElementSettings> settingsByIndex = new Dictionary<int, ElementSettings>();
+        private readonly ElementSettings settings = new ElementSettings();
+        private readonly ConcreteStrength concrete = new ConcreteStrength();
+        private readonly List<string> errors = new List<string>();
+        private NamedDistance[] covers = new NamedDistance[5];
+        private NamedDistance[] jointLengths = new NamedDistance[5];
+        private int nextIndex;
+
+        public string LayoutName = "";
+        public string BarName = "";
+        public string BarLabel = "";
+        public double Diameter;
+        public bool IsCurved;
+        public bool IsHooked;
+
+        public ElementContext(REXExtension Extension, ModelSourceKind kind)
+        {
+            extension = Extension;
+            source = kind;
+        }
+
+        internal static ParamSection SectionOf(REXElement element, REXSectionTypeCut cut)
+        {
+            switch (cut)
+            {
+                case REXSectionTypeCut.BASE: return element.sectionBase;
+                case REXSectionTypeCut.TOP: return element.sectionTop;
+                case REXSectionTypeCut.ALONG: return element.sectionLong;
+                case REXSectionTypeCut.WIDTH: return element.sectionWidth;
+                default: return null;
+            }
+        }
+
+        /// <summary>
+        /// Adds a footing: the element and its section analysis.
+        /// </summary>
+        public void AddComponent(Element element)
+        {
+            if (element == null) return;
+            elements.Add(element);
+            ExternalCommandData commandData = extension.Revit.CommandData();
+            REXElement rexElement = new REXElement(element, commandData);
+            analysed.Add(rexElement);
+            columns.Add(rexElement);
+        }
+
+        public void Clear()
+        {
+            elements.Clear();
+            analysed.Clear();
+            distances.Clear();
+            additionalItems.Clear();
+            errors.Clear();
+            nextIndex = 0;
+        }
+
+        public int Count() { return elements.Count; }
+        public int ElementCount() { return elements.Count; }
+        public int GetCount() { return elements.Count; }
+        public Element GetElement(int index) { return elements[index]; }
+
+        /// <summary>
+        /// The main footing's section analysis (with its transformation).
+        /// </summary>
+        public REXElement GetElement() { return GetMainElement(); }
+
+        public int NextIndex()
+        {
+            return nextIndex++;
+        }
+
+        public REXElement GetMainElement()
+        {
+            return analysed.Count > 0 ? analysed[0] : null;
+        }
+
+        public ColumnSectionProvider First() { return columns; }
+        public ColumnSectionProvider GetColumnSections() { return columns; }
+
+        /// <summary>
+        /// The section of the given cut of the main footing; an empty section when there is none.
+        /// </summary>
+        public ParamSection GetParamSection(REXSectionTypeCut cut)
+        {
+            REXElement main = GetMainElement();
+            ParamSection section = main == null ? null : SectionOf(main, cut);
+            return section ?? new ParamSection();
+        }
+
+        /// <summary>
+        /// True when footings are selected and each has a base section; with HostAlert a message is
+        /// kept for each one that has none.
+        /// </summary>
+        public bool CheckSelection(bool requireSections, CheckLevel level)
+        {
+            bool ok = elements.Count > 0;
+            for (int i = 0; i < analysed.Count; i++)
+            {
+                if (requireSections && analysed[i].sectionBase == null)
+                {
+                    ok = false;
+                    if (level == CheckLevel.HostAlert) errors.Add(elements[i].Name);
+                }
+            }
+            return ok;
+        }
+
+        public string ErrorReport()
+        {
+            return string.Join("\n", errors.ToArray());
+        }
+
+        public List<Element> GetAdditionalItems() { return additionalItems; }
+        /// <summary>
+        /// The concrete strength of the footings counted.
+        /// </summary>
+        public ConcreteStrength GetLayoutInfo() { return concrete; }
+
+        /// <summary>
+        /// The cover types of the host document.
+        /// </summary>
+        public System.Collections.ObjectModel.ReadOnlyCollection<RebarCoverType> GetListCoverType()
+        {
+            List<RebarCoverType> list = new List<RebarCoverType>();
+            Document document = extension.Revit.CommandData().Application.ActiveUIDocument.Document;
+            foreach (RebarCoverType coverType in document.RebarCoverTypes) list.Add(coverType);
+            return list.AsReadOnly();
+        }
+
+        public ElementSettings GetSettings() { return settings; }
+
+        public string GetSettingValue(ElementSettings from, RebarSettingKey key)
+        {
+            string value;
+            return from != null && from.Values.TryGetValue(key, out value) ? value : "";
+        }
+
+        public void ApplyTo(int index, ElementSettings value)
+        {
+            settingsByIndex[index] = value;
+        }
+
+        /// <summary>
+        /// Covers of the bottom, inner and lateral faces, and of the two pier faces when given.
+        /// </summary>
+        public void SetCovers(NamedDistance bottom, NamedDistance inner, NamedDistance lateral, NamedDistance pierX, NamedDistance pierY)
+        {
+            covers = new NamedDistance[] { bottom, inner, lateral, pierX, pierY };
+        }
+
+        public void SetJointLengths(NamedDistance bottom, NamedDistance inner, NamedDistance lateral, NamedDistance pierX, NamedDistance pierY)
+        {
+            jointLengths = new NamedDistance[] { bottom, inner, lateral, pierX, pierY };
+        }
+
+        public void AddDistance(NamedDistance distance)
+        {
+            distances.Add(distance);
+        }
+
+        /// <summary>
+        /// The indexes of the two points of the section (x y z triples) that lie lowest-left and
+        /// lowest-right: where the bottom bars start in each direction.
+        /// </summary>
+        public int[] GetCornerIndices(double[] points)
+        {
+            int n = points == null ? 0 : points.Length / 3;
+            int first = 0, second = 0;
+            for (int i = 1; i < n; i++)
+            {
+                if (points[3 * i] + points[3 * i + 1] < points[3 * first] + points[3 * first + 1]) first = i;
+                if (points[3 * i] - points[3 * i + 1] > points[3 * second] - points[3 * second + 1]) second = i;
+            }
+            return new int[] { first, second };
+        }
+    }
+}

@@ -1,0 +1,437 @@
+using System;
+using System.Collections.Generic;
+
+using RobotOM;
+using butl;
+using bsf;
+
+using Autodesk.REX.Common;
+using REX.Common.Geometry;
+using REX.Common.Robot.Reinforcement;
+using FootingReinforcement;
+
+namespace RobotFootingExport
+{
+    using BarGeometry = FootingReinforcement.BarGeometry;
+
+    /// <summary>
+    /// One bar (or set of equal bars) of the footing for the analysis program: its polyline
+    /// (x y z triples), diameter, type and subtype, and the positions it is copied to.
+    /// </summary>
+    internal class RobotBar
+    {
+        private readonly List<double[]> positions = new List<double[]>();
+        private IRCBarType barType = IRCBarType.I_RCBT_LONGITUDINAL;
+        private IRCBarSubType subType = IRCBarSubType.I_RCBST_NONE;
+        private int state;
+
+        public double[] Points = new double[0];
+        public double Diameter;
+        public string ShapeCode = "";
+        public double[] StartHook;
+        public double[] EndHook;
+
+        public RobotBar()
+        {
+            positions.Add(new double[3]);
+        }
+
+        public void SetBarType(IRCBarType type) { barType = type; }
+        public IRCBarType GetBarType() { return barType; }
+        public void SetSubType(IRCBarSubType type) { subType = type; }
+        public IRCBarSubType GetSubType() { return subType; }
+
+        /// <summary>
+        /// 1: the bar is to be created in the analysis program.
+        /// </summary>
+        public void SetState(int value) { state = value; }
+        public int GetState() { return state; }
+
+        /// <summary>
+        /// The offsets the bar is placed at; the first is its own place.
+        /// </summary>
+        public List<double[]> Positions() { return positions; }
+    }
+
+    /// <summary>
+    /// Turns the footing's bars (in the module's frame) into bars of the analysis program (in its
+    /// frame, by the given transformation) with the shape code of the active design code.
+    /// </summary>
+    internal class RobotBarBuilder
+    {
+        private readonly eRobotRnfShapeCode shapeCode;
+        private readonly TransformDbl transform;
+
+        public RobotBarBuilder(eRobotRnfShapeCode code, TransformDbl cor)
+        {
+            shapeCode = code;
+            transform = cor;
+        }
+
+        private RobotBar FromGeometry(BarGeometry geometry)
+        {
+            BarGeometry moved = new BarGeometry(geometry);
+            moved.Transform(transform);
+            RobotBar bar = new RobotBar();
+            bar.Points = moved.Points;
+            bar.Diameter = moved.Diameter;
+            bar.ShapeCode = shapeCode.ToString() + ":" + (moved.PointCount > 2 ? "21" : "00");
+            return bar;
+        }
+
+        public RobotBar CreateLinkBar(RebarElement entry)
+        {
+            return FromGeometry(entry.GetGeometry());
+        }
+
+        public RobotBar CreateStraightBar(RebarBar bar)
+        {
+            RobotBar result = FromGeometry(bar.GetRecord());
+            if (result.Points.Length > 6)
+                result.Points = new double[] { result.Points[0], result.Points[1], result.Points[2],
+                    result.Points[result.Points.Length - 3], result.Points[result.Points.Length - 2], result.Points[result.Points.Length - 1] };
+            return result;
+        }
+
+        /// <summary>
+        /// A dowel bent at its foot: the bar's first leg, then a horizontal leg of the given width
+        /// at the given height.
+        /// </summary>
+        public RobotBar CreateBentBar(RebarBar bar, double width, double height)
+        {
+            RobotBar result = CreateStraightBar(bar);
+            double[] p = result.Points;
+            if (p.Length >= 6)
+                result.Points = new double[] { p[0] + width, p[1], p[2] + height, p[0], p[1], p[2] + height, p[3], p[4], p[5] };
+            return result;
+        }
+
+        /// <summary>
+        /// Copies the bar along the direction: one position per spacing over the length of the
+        /// distribution line (its first two points).
+        /// </summary>
+        public void Distribute(BarGeometry line, RobotBar bar, double spacing, double[] direction)
+        {
+            if (spacing <= 0 || line.Points.Length < 6) return;
+            double dx = line.Points[3] - line.Points[0], dy = line.Points[4] - line.Points[1], dz = line.Points[5] - line.Points[2];
+            double length = Math.Sqrt(dx * dx + dy * dy + dz * dz);
+            double[] u = REXGeomUtilityBase.UnitVector(direction);
+            for (int i = 1; i * spacing <= length + 1e-9; i++)
+                bar.Positions().Add(new double[] { u[0] * i * spacing, u[1] * i * spacing, u[2] * i * spacing });
+        }
+
+        /// <summary>
+        /// Copies the dowel number times along the dowel line (x y z triples of its corners).
+        /// </summary>
+        public void DistributeDowels(double[] line, RobotBar dowel, double spacing, int number)
+        {
+            if (line == null || line.Length < 6) return;
+            double[] u = REXGeomUtilityBase.UnitVector(new double[] { line[3] - line[0], line[4] - line[1], line[5] - line[2] });
+            for (int i = 1; i < number; i++)
+                dowel.Positions().Add(new double[] { u[0] * i * spacing, u[1] * i * spacing, u[2] * i * spacing });
+        }
+
+        public void AddHooks(HookParametersRecord record, RobotBar bar, CurveSegment[] segments)
+        {
+            AddSegments(bar, segments, record.Normal);
+        }
+
+        public void AddLinkHooks(BarGeometry geometry, RobotBar bar, CurveSegment[] segments)
+        {
+            AddSegments(bar, segments, geometry.DistributionDirection ?? geometry.Normal);
+        }
+
+        private static void AddSegments(RobotBar bar, CurveSegment[] segments, double[] direction)
+        {
+            if (segments == null || direction == null) return;
+            double[] u = REXGeomUtilityBase.UnitVector(direction);
+            foreach (CurveSegment s in segments)
+                for (int i = 1; i < s.Count; i++)
+                {
+                    double d = s.Offset + i * s.Spacing;
+                    bar.Positions().Add(new double[] { u[0] * d, u[1] * d, u[2] * d });
+                }
+        }
+    }
+
+    /// <summary>
+    /// The footing in the analysis program: the selected RC footing, its geometry and concrete, the
+    /// active design code, and the creation of its bars.
+    /// </summary>
+    internal class RobotFootingBuilder
+    {
+        public enum BarGroup
+        {
+            Main,
+            Secondary
+        }
+
+        private readonly RobotApplication application;
+        private readonly object settings;
+        private string groupCommand = "";
+
+        public RobotFootingBuilder(RobotApplication app, object reinfSettings)
+        {
+            application = app;
+            settings = reinfSettings;
+        }
+
+        public string GetProgramName() { return "Robot " + application.ProgramVersion; }
+        public string GetDesignCode() { return application.Project.Preferences.GetActiveCode(IRobotCodeType.I_CT_RC_REAL_REINF); }
+        public string GetCodeName(int codeNumber) { return GetDesignCode() + " (" + codeNumber + ")"; }
+        public string GetBarDatabaseName() { return application.Project.Preferences.GetActiveCode(IRobotCodeType.I_CT_RC_REAL_REINF); }
+        public string GetShapeDatabaseName() { return GetShapeCode().ToString(); }
+
+        /// <summary>
+        /// The bar shape code of the active RC design code.
+        /// </summary>
+        public eRobotRnfShapeCode GetShapeCode()
+        {
+            string code = GetDesignCode().ToUpperInvariant();
+            if (code.StartsWith("BAEL") || code.StartsWith("B91")) return eRobotRnfShapeCode.NF;
+            if (code.StartsWith("BS") || code.StartsWith("CP") || code.StartsWith("IS")) return eRobotRnfShapeCode.BS;
+            if (code.StartsWith("NS")) return eRobotRnfShapeCode.NS;
+            if (code.StartsWith("STAS")) return eRobotRnfShapeCode.SABS;
+            return eRobotRnfShapeCode.ISO;
+        }
+
+        /// <summary>
+        /// Remembers the name under which the changes are grouped (the program takes them as one
+        /// command).
+        /// </summary>
+        public void BeginGroupCommand(string name)
+        {
+            groupCommand = name ?? "";
+        }
+
+        private IEnumerable<RCFoot> Footings()
+        {
+            RobotProjectComponentMngr manager = application.Project.ComponentMngr;
+            for (int level = 1; level <= manager.LevelCount; level++)
+            {
+                IRobotCollection components = manager.Get(IRobotProjectComponentType.I_PCT_RCFOOT, manager.GetLevelName(level));
+                for (int i = 1; i <= components.Count; i++)
+                {
+                    RobotProjectComponent component = components.Get(i) as RobotProjectComponent;
+                    RCFoot foot = component == null ? null : component.Data as RCFoot;
+                    if (foot != null) yield return foot;
+                }
+            }
+        }
+
+        public bool HasSelection()
+        {
+            return GetSelectedFooting() != null;
+        }
+
+        /// <summary>
+        /// The active RC footing; null when none is active.
+        /// </summary>
+        public RCFoot GetSelectedFooting()
+        {
+            foreach (RCFoot foot in Footings())
+                if (foot.IsActive) return foot;
+            return null;
+        }
+
+        public void GetConcreteStrength(double characteristicStrength, bool metric, out ConcreteStrength strength)
+        {
+            strength = new ConcreteStrength();
+            strength.Value = characteristicStrength;
+            strength.IsMetric = metric;
+        }
+
+        /// <summary>
+        /// Writes the footing's dimensions (see FootingReinforcementData.ComputeSectionOffsets) and
+        /// the concrete strength into the program's footing.
+        /// </summary>
+        public void ChangeFootingGeometry(ref RCFoot foot, bool trapezoid, double dx0, double dy0, double dyp, double Isk, double Ikn, double DofTopp,
+            double ct, double cb, double Hofp, double Int, double HofTopp, double dxp, ConcreteStrength strength)
+        {
+            IRCFootGeometry g = foot.Geometry;
+            g.Shape = Math.Abs(dx0 - dy0) < 1e-9 ? IRCFootShape.I_FST_SQUARE : IRCFootShape.I_FST_RECT;
+            g.set_Dim(IRCFootDimensionType.I_FDT_WIDTH, dx0);
+            g.set_Dim(IRCFootDimensionType.I_FDT_DEPTH, dy0);
+            g.set_Dim(IRCFootDimensionType.I_FDT_HEIGHT, ct);
+            g.set_Dim(IRCFootDimensionType.I_FDT_FOOT_THICK_B, trapezoid ? cb : ct);
+            g.set_Dim(IRCFootDimensionType.I_FDT_BC_PLINTH_WIDTH, dxp);
+            g.set_Dim(IRCFootDimensionType.I_FDT_BC_PLINTH_DEPTH, dyp);
+            g.set_Dim(IRCFootDimensionType.I_FDT_BC_RELATED_TO_MIDDLE_X, Isk);
+            g.set_Dim(IRCFootDimensionType.I_FDT_BC_RELATED_TO_MIDDLE_Y, Ikn);
+            g.set_Dim(IRCFootDimensionType.I_FDT_STR_WIDTH, DofTopp);
+            g.set_Dim(IRCFootDimensionType.I_FDT_STR_DEPTH, Int);
+            IRCConcrete concrete = foot.Concrete as IRCConcrete;
+            if (concrete != null && strength != null && strength.Value > 0) concrete.CharacteristicStrength = strength.Value;
+        }
+
+        /// <summary>
+        /// True when the program's footing has the given dimensions (within 1e-6).
+        /// </summary>
+        public bool ReadFootingGeometry(ref RCFoot foot, bool trapezoid, double dx0, double dy0, double dyp, double Isk, double Ikn, double DofTopp,
+            double ct, double cb, double Hofp, double Int, double HofTopp, double dxp, ConcreteStrength strength)
+        {
+            IRCFootGeometry g = foot.Geometry;
+            return Same(g.get_Dim(IRCFootDimensionType.I_FDT_WIDTH), dx0) && Same(g.get_Dim(IRCFootDimensionType.I_FDT_DEPTH), dy0)
+                && Same(g.get_Dim(IRCFootDimensionType.I_FDT_HEIGHT), ct)
+                && Same(g.get_Dim(IRCFootDimensionType.I_FDT_BC_PLINTH_WIDTH), dxp) && Same(g.get_Dim(IRCFootDimensionType.I_FDT_BC_PLINTH_DEPTH), dyp);
+        }
+
+        private static bool Same(double a, double b)
+        {
+            return Math.Abs(a - b) < 1e-6;
+        }
+
+        public static bool HasReinforcement(IRConcrReinforcement reinforcement)
+        {
+            return reinforcement != null && reinforcement.Bars.Count > 0;
+        }
+
+        /// <summary>
+        /// Creates the bars that are to be created (state 1) in the footing's reinforcement, one
+        /// program bar per position, and steps the progress once per bar.
+        /// </summary>
+        public void CreateBars(ref RCReinforcement reinforcement, ref RCSteel steel, ref List<RobotBar> first, ref List<RobotBar> second,
+            IREXProgress progress, BarGroup group)
+        {
+            foreach (List<RobotBar> list in new[] { first, second })
+                foreach (RobotBar bar in list)
+                {
+                    if (bar.GetState() != 1) continue;
+                    foreach (double[] position in bar.Positions())
+                    {
+                        RCReinforcingBar created = reinforcement.Bars.Add2(bar.ShapeCode, bar.GetBarType(), bar.GetSubType(), bar.Diameter);
+                        created.SetAttribute("X", position[0]);
+                        created.SetAttribute("Y", position[1]);
+                        created.SetAttribute("Z", position[2]);
+                        if (progress != null) progress.Step();
+                    }
+                }
+        }
+    }
+
+    /// <summary>
+    /// Reads the bars placed in the analysis program's footing.
+    /// </summary>
+    internal class RobotBarReader
+    {
+        public List<RobotBar> ReadBars(RCReinforcement reinforcement, RCReinforcingBars bars, IREXProgress progress)
+        {
+            List<RobotBar> result = new List<RobotBar>();
+            for (int i = 0; i < bars.Count; i++)
+            {
+                RCReinforcingBar source = bars[i];
+                RobotBar bar = new RobotBar();
+                bar.Diameter = source.Diameter;
+                bar.ShapeCode = source.ShapeCode;
+                bar.SetBarType(source.Type);
+                bar.SetSubType(source.SubType);
+                RCVector p = source.Position;
+                RCVector d = source.DirectionX;
+                double length = source.Shape == null ? 0.0 : source.Shape.Length;
+                bar.Points = new double[] { p.X, p.Y, p.Z, p.X + d.X * length, p.Y + d.Y * length, p.Z + d.Z * length };
+                result.Add(bar);
+                if (progress != null) progress.Step();
+            }
+            return result;
+        }
+    }
+
+    /// <summary>
+    /// Sorts the bars read from the analysis program into the module's sets, in the module's frame
+    /// (by the given transformation): longitudinal bars (with their distribution and the direction
+    /// it runs in, bars below mid-height first) and transverse bars (stirrups and ties).
+    /// </summary>
+    internal class BarClassifier
+    {
+        private readonly eRobotRnfShapeCode shapeCode;
+        private readonly object settings;
+        private readonly TransformDbl transform;
+
+        public BarClassifier(eRobotRnfShapeCode code, object reinfSettings, TransformDbl cor)
+        {
+            shapeCode = code;
+            settings = reinfSettings;
+            transform = cor;
+        }
+
+        private BarGeometry ToGeometry(RobotBar bar)
+        {
+            BarGeometry g = new BarGeometry();
+            g.Diameter = bar.Diameter;
+            g.Name = bar.ShapeCode;
+            g.Points = (double[])bar.Points.Clone();
+            g.PointCount = g.Points.Length / 3;
+            g.InitialPointCount = g.PointCount;
+            g.InitialPoints = (double[])g.Points.Clone();
+            g.Transform(transform);
+            return g;
+        }
+
+        /// <summary>
+        /// The distribution of a bar's copies: one segment, its count and (first) spacing.
+        /// </summary>
+        private static List<CurveSegment> Distribution(RobotBar bar, out double[] direction)
+        {
+            List<double[]> positions = bar.Positions();
+            direction = new double[3];
+            CurveSegment segment = new CurveSegment();
+            double spacing = 0.0;
+            if (positions.Count > 1)
+            {
+                double[] d = positions[1];
+                spacing = Math.Sqrt(d[0] * d[0] + d[1] * d[1] + d[2] * d[2]);
+                if (spacing > 0) direction = new double[] { d[0] / spacing, d[1] / spacing, d[2] / spacing };
+            }
+            segment.Initialize(0.0, spacing * (positions.Count - 1), spacing, positions.Count);
+            return new List<CurveSegment> { segment };
+        }
+
+        public void Classify(ref List<RobotBar> bars, out List<BarGeometry> lengthsZones, out List<List<CurveSegment>> innessZones,
+            out List<double[]> parametersUp, out List<HookParametersRecord> lengthAdditionalRods, out List<List<CurveSegment>> innessAdditionalRods,
+            out List<double[]> parametersDown, out List<BarEntry> textRods, out List<RebarBar> textRawAdditionalRods)
+        {
+            lengthsZones = new List<BarGeometry>();
+            innessZones = new List<List<CurveSegment>>();
+            parametersUp = new List<double[]>();
+            lengthAdditionalRods = new List<HookParametersRecord>();
+            innessAdditionalRods = new List<List<CurveSegment>>();
+            parametersDown = new List<double[]>();
+            textRods = new List<BarEntry>();
+            textRawAdditionalRods = new List<RebarBar>();
+
+            double zMin = double.MaxValue, zMax = double.MinValue;
+            foreach (RobotBar bar in bars)
+                for (int i = 2; i < bar.Points.Length; i += 3)
+                {
+                    zMin = Math.Min(zMin, bar.Points[i]);
+                    zMax = Math.Max(zMax, bar.Points[i]);
+                }
+            double middle = (zMin + zMax) / 2.0;
+
+            foreach (RobotBar bar in bars)
+            {
+                double[] direction;
+                List<CurveSegment> distribution = Distribution(bar, out direction);
+                BarGeometry geometry = ToGeometry(bar);
+                bool transverse = bar.GetBarType() == IRCBarType.I_RCBT_TRANSVERSAL || bar.GetBarType() == IRCBarType.RC_BARTYPE_STIRRUP;
+                if (transverse)
+                {
+                    HookParametersRecord record = new HookParametersRecord(geometry);
+                    record.IsClosed = true;
+                    lengthAdditionalRods.Add(record);
+                    innessAdditionalRods.Add(distribution);
+                    textRawAdditionalRods.Add(new RebarBar(record));
+                }
+                else
+                {
+                    lengthsZones.Add(geometry);
+                    innessZones.Add(distribution);
+                    textRods.Add(new BarEntry(geometry));
+                    bool lower = bar.Points.Length >= 3 && bar.Points[2] <= middle;
+                    if (lower) parametersDown.Add(direction);
+                    else parametersUp.Add(direction);
+                }
+            }
+        }
+    }
+}

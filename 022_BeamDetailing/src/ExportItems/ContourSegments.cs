@@ -1,0 +1,150 @@
+using System.IO;
+using BarGroups;
+
+namespace ExportItems
+{
+    /// <summary>
+    /// The distribution of bars or stirrups along one stretch of the beam, as a list of zones
+    /// (BarGroup) of equal spacing. The calculator builds it from the zone boundaries and their
+    /// spacings; the design data stores it and the drawers read its zones. RjVu2Cc5d and
+    /// jbspHMLw5 are the names the drawers use for GetGroups and GetCount; gsUE9OLJM and
+    /// xEx8nlQ3u are the design data's names for Write and Read.
+    /// </summary>
+    internal class ContourSegments
+    {
+        /// <summary>
+        /// Which end of a zone its bars start from: the zone start (LYKVC0rCp) or the zone end
+        /// (SkZqs7Jkb), so that a zone that does not hold a whole number of spacings leaves its
+        /// remainder at the other end.
+        /// </summary>
+        public enum ElementKind
+        {
+            SkZqs7Jkb = 0,
+            LYKVC0rCp = 1
+        }
+
+        private BarGroup[] groups;
+
+        public ContourSegments()
+        {
+            groups = new BarGroup[0];
+        }
+
+        public ContourSegments(BarGroup[] groups)
+        {
+            this.groups = groups ?? new BarGroup[0];
+        }
+
+        /// <summary>
+        /// One zone per pair of consecutive positions, anchored at the zone start.
+        /// </summary>
+        public ContourSegments(double[] positions, double[] spacings)
+            : this(positions, spacings, false, ElementKind.LYKVC0rCp)
+        {
+        }
+
+        /// <summary>
+        /// One zone per pair of consecutive positions: zone k runs from positions[k] to
+        /// positions[k + 1] with spacings[k] (the last spacing serves any further zone). The
+        /// count is the number of spacings that fit, at least one. centred places the bars in
+        /// the middle of the zone; otherwise kind picks the end they start from.
+        /// </summary>
+        public ContourSegments(double[] positions, double[] spacings, bool centred, ElementKind kind)
+        {
+            int zoneCount = positions == null ? 0 : System.Math.Max(0, positions.Length - 1);
+            groups = new BarGroup[zoneCount];
+            for (int k = 0; k < zoneCount; k++)
+            {
+                double zoneLength = positions[k + 1] - positions[k];
+                double spacing = spacings != null && spacings.Length > 0 ? spacings[System.Math.Min(k, spacings.Length - 1)] : 0.0;
+                int count = spacing > 0.0 ? System.Math.Max(1, (int)System.Math.Floor(zoneLength / spacing + 1E-9)) : 1;
+                double length = spacing > 0.0 ? count * spacing : zoneLength;
+                double offset = positions[k];
+                if (centred)
+                    offset += 0.5 * (zoneLength - length);
+                else if (kind == ElementKind.SkZqs7Jkb)
+                    offset += zoneLength - length;
+                BarGroup group = new BarGroup();
+                group.xdQAH0pTv(offset, length, spacing, count);
+                groups[k] = group;
+            }
+        }
+
+        public BarGroup[] GetGroups()
+        {
+            return groups;
+        }
+
+        public BarGroup[] GetBarGroups()
+        {
+            return groups;
+        }
+
+        public BarGroup[] GetDistribution()
+        {
+            return groups;
+        }
+
+        public BarGroup[] RjVu2Cc5d()
+        {
+            return groups;
+        }
+
+        public int GetCount()
+        {
+            return groups.Length;
+        }
+
+        public int jbspHMLw5()
+        {
+            return GetCount();
+        }
+
+        public void Write(ref BinaryWriter writer)
+        {
+            writer.Write(groups.Length);
+            foreach (BarGroup group in groups)
+            {
+                writer.Write(group.LYKVC0rCp);
+                writer.Write(group.SkZqs7Jkb);
+                writer.Write(group.UoYhPEtV5);
+                writer.Write(group.oieiDr9xW);
+                writer.Write(group.Weight);
+            }
+        }
+
+        public bool Read(ref BinaryReader reader)
+        {
+            try
+            {
+                int count = reader.ReadInt32();
+                groups = new BarGroup[count];
+                for (int i = 0; i < count; i++)
+                {
+                    BarGroup group = new BarGroup();
+                    group.LYKVC0rCp = reader.ReadDouble();
+                    group.SkZqs7Jkb = reader.ReadDouble();
+                    group.UoYhPEtV5 = reader.ReadDouble();
+                    group.oieiDr9xW = reader.ReadInt32();
+                    group.Weight = reader.ReadDouble();
+                    groups[i] = group;
+                }
+                return true;
+            }
+            catch (EndOfStreamException)
+            {
+                return false;
+            }
+        }
+
+        public void gsUE9OLJM(ref BinaryWriter writer)
+        {
+            Write(ref writer);
+        }
+
+        public void xEx8nlQ3u(ref BinaryReader reader)
+        {
+            Read(ref reader);
+        }
+    }
+}

@@ -1,0 +1,10 @@
+namespace PictureGrid
+{
+    internal partial class MultiPictureBox
+    {
+        /// <summary>
+        /// Raised with the id (PictureCell.DiOZMApeR) of the cell that was clicked.
+        /// </summary>
+        public delegate void SelectionHandler(int id);
+    }
+}
