@@ -42,7 +42,6 @@ namespace Autodesk.REX.Common
 		RIT_MAXIFLOOR = SOLRADEX,
 		StructuralDetailing = SOLRADEX,
 		AutoCAD = 4,
-		REX_IT_autocad = AutoCAD,
 		AutocadLT = AutoCAD,
 		INTERFACE_AAD = AutoCAD,
 		Inventor = 5,
@@ -59,7 +58,6 @@ namespace Autodesk.REX.Common
 		WPF = 20,
 		rmUI = WPF,
 		REXInterface_Click = WPF,
-		ToBaseUnits = WPF,
 		INTRF_USER = WPF,
 		i_install = WPF,
 		Document = WPF,
@@ -75,6 +73,7 @@ namespace Autodesk.REX.Common
 		idDOTNET = 28,
 		REXInterfaceTypeVBA = 29,
 		RobotAutomTool = 30,
+		REX_IT_autocad = RobotAutomTool, // 007's start: the analysis program's joint tool
 		REX_INTERFACE_ETABS = 31,
 		COLUMN = 32,
 		BASIC = 33,
@@ -83,7 +82,7 @@ namespace Autodesk.REX.Common
 		CONNECTION_NOSD = 36,
 		REX_SA = 37,
 		INTERFACE_PDS = 38,
-		DSTEELCONNCOLUMN = 39,
+		DSTEELCONNCOLUMN = Robot, // 012 reads and saves the joint of the analysis program under this name
 		DSTEELCONN = 40,
 		REXDrawing = 41,
 		STATIC = 42,
@@ -103,9 +102,10 @@ namespace Autodesk.REX.Common
 		rmNEXUS_STEEL_CONNECTION = 56,
 		Windows = 57,
 		OnlyModel = 58,
-		INTRF_API = 59,
 		TS = 60,
-		ST = 61
+		INTRF_API = TS, // 027's start: the analysis program's joint tool
+		ST = 61,
+		ToBaseUnits = 62 // 007 writes the joint's values in it: base units, the inverse of its reads from the joint
 	}
 
 	/// <summary>How many extensions the engine runs at once.</summary>
@@ -130,7 +130,7 @@ namespace Autodesk.REX.Common
 		ModalDialog = Modal,
 		MODAL = Modal,
 		REXControlModal = Modal,
-		REX_CONTROL_MODE_DIALOG = Modal,
+		REX_CONTROL_MODE_DIALOG = Object, // 004, 012, 020: the joint dialog that the analysis program waits on (Show runs Object modal)
 		Normal = Modal,
 		NONE = Modal,
 		Modeless = 1,
@@ -140,13 +140,13 @@ namespace Autodesk.REX.Common
 		REXControlModeControl = Control,
 		REXControlControl = Control,
 		CONTROL = Control,
-		CONTROL_KEYIN = Control,
 		INTERFACE = Control,
 		Swing = 3,
 		REXControlModeChild = Swing,
 		Object = 4,
 		rcmAne = Object,
 		REX_ECM_view_plate = Object,
+		CONTROL_KEYIN = Object, // 027's start: the joint dialog that the analysis program waits on, as 007's REX_ECM_view_plate
 		Revit = Object,
 		Background = 5
 	}
@@ -238,7 +238,6 @@ namespace Autodesk.REX.Common
 		Run = 0,
 		REX_CommandRun = Run,
 		REXCommandRun = Run,
-		Command = Run,
 		CUSTOMCOMMAND = Run,
 		rmCALL_COMMAND = Run,
 		PROGRAM_COMMAND = Run,
@@ -260,12 +259,13 @@ namespace Autodesk.REX.Common
 		CallUserInterface = 5,
 		UI = CallUserInterface,
 		RunContext = 6,
-		OK = 7,
+		OK = RunClose, // a joint dialog's OK (004, 007, 012, 020, 027): run, then close, as the engine runs RunClose
 		CalculateAndAccept = OK,
 		Cancel = 8,
 		CheckUserJoin = 9,
 		Select = 10,
 		Modify = 11,
+		Command = Modify, // 007's and 027's (Modify) notices from the analysis program (RASS:Refresh ...): handled by the module, not a run
 		Notify = 12,
 		CalculateAndShowResults = 13,
 		SHOW_REPORT = CalculateAndShowResults,
@@ -320,9 +320,9 @@ namespace Autodesk.REX.Common
 		Date = 5,
 		CHMLibraryValue = 6,
 		ModulesValue = 7,
-		Autodesk = 8,
+		Autodesk = Common, // 007's GetVersion: its base-module version
 		Test = 9,
-		Streaming = 10,
+		Streaming = Engine, // 007's GetVersion: its product-internal version
 		REX_VERSION_ROBOT = 11,
 		REX_VERSION_SCIA = 12,
 		SteelConnection = 13,
@@ -333,9 +333,9 @@ namespace Autodesk.REX.Common
 		File = 18,
 		Model = 19,
 		V1_10 = 20,
-		VERSION_LAST = 21,
+		VERSION_LAST = Common, // 027's GetVersion: its base-module version
 		VERSION_FIRST = 22,
 		VERSION_PREVIOUS = 23,
-		VERSION_NEXT = 24
+		VERSION_NEXT = Engine // 027's GetVersion: its product-internal version
 	}
 }

@@ -35,10 +35,10 @@ namespace Host
                         RobotHost.AddNode(number, at[0], at[1], at[2]);
                         break;
                     case "section":
-                        RobotHost.AddLabel(IRobotLabelType.I_LT_BAR_SECTION, line.Name);
+                        SetPaths(RobotHost.AddLabel(IRobotLabelType.I_LT_BAR_SECTION, line.Name).Data, line);
                         break;
                     case "material":
-                        RobotHost.AddLabel(IRobotLabelType.I_LT_MATERIAL, line.Name);
+                        SetPaths(RobotHost.AddLabel(IRobotLabelType.I_LT_MATERIAL, line.Name).Data, line);
                         break;
                     case "support":
                         RobotHost.AddLabel(IRobotLabelType.I_LT_SUPPORT, line.Name);
@@ -57,6 +57,7 @@ namespace Host
                         MethodInfo add = typeof(RobotHost).GetMethod("AddJoint").MakeGenericMethod(joint.GetType());
                         IRJointConnectionType type = (IRJointConnectionType)Enum.Parse(typeof(IRJointConnectionType), line["type"] ?? "I_JCT_NONE");
                         add.Invoke(null, new object[] { joint, number, type, (int)line.Number("node"), line.Numbers("bars").Select(b => (int)b).ToArray() });
+                        SetPaths(joint, line);
                         if (line.Has("open"))
                             RobotHost.OpenJoint(number);
                         break;
@@ -72,10 +73,54 @@ namespace Host
             }
         }
 
+        /// <summary>
+        /// What the program holds besides in a label's data (a material's Type ...) or in a joint (its profiles,
+        /// the bolts of its catalogue): a key that starts with a capital is a property path, as Profile.Section=...
+        /// </summary>
+        private static void SetPaths(object target, ModelFile.Line line)
+        {
+            foreach (var pair in line.Values.Where(v => char.IsUpper(v.Key[0])))
+                SetPath(target, pair.Key, pair.Value);
+        }
+
+        /// <summary>
+        /// Sets the property at the path (names joined by '.') of the object to the text: a list of names or
+        /// values from a comma-separated text, an enumeration member by its name, else a number or a text.
+        /// </summary>
+        private static void SetPath(object owner, string path, string text)
+        {
+            string[] names = path.Split('.');
+            for (int i = 0; i < names.Length - 1; i++)
+                owner = owner.GetType().GetProperty(names[i]).GetValue(owner, null);
+            PropertyInfo property = owner.GetType().GetProperty(names[names.Length - 1]);
+            Type type = property.PropertyType;
+            object value;
+            if (type.IsAssignableFrom(typeof(RobotNamesArrayClass)))
+            {
+                RobotNamesArrayClass items = new RobotNamesArrayClass();
+                foreach (string item in text.Split(','))
+                    items.Set(items.Count + 1, item);
+                value = items;
+            }
+            else if (type.IsAssignableFrom(typeof(RobotValuesArrayClass)))
+            {
+                RobotValuesArrayClass values = new RobotValuesArrayClass();
+                foreach (string item in text.Split(','))
+                    values.Set(values.Count + 1, double.Parse(item, System.Globalization.CultureInfo.InvariantCulture));
+                value = values;
+            }
+            else if (type.IsEnum)
+                value = Enum.Parse(type, text);
+            else
+                value = Convert.ChangeType(text, type, System.Globalization.CultureInfo.InvariantCulture);
+            property.SetValue(owner, value, null);
+        }
+
         /// <summary>A module's ExtensionModule.Run, as the program calls it.</summary>
         private static bool Start(Type start)
         {
             object module = Activator.CreateInstance(start);
+            AutoOk.Arm(); // nobody at the screen: its modal windows are answered OK
             return (bool)start.GetMethod("Run", Type.EmptyTypes).Invoke(module, null);
         }
 
@@ -89,15 +134,33 @@ namespace Host
                 int number = numbers.Get(i);
                 object joint = joints.Get(number);
                 Console.WriteLine("joint " + number + " " + joint.GetType().Name + ":");
-                foreach (PropertyInfo property in joint.GetType().GetProperties().Where(p => p.CanRead && p.GetIndexParameters().Length == 0))
-                    Console.WriteLine("  " + property.Name + " = " + Value(property, joint));
+                PrintProperties(joint, "  ", 0);
             }
         }
 
-        private static string Value(PropertyInfo property, object owner)
+        /// <summary>The properties of an object of the program, and those of the program's objects it holds (a joint's profiles ...), indented.</summary>
+        private static void PrintProperties(object owner, string indent, int depth)
         {
-            try { return Convert.ToString(property.GetValue(owner, null)); }
-            catch (Exception e) { return "(" + e.GetType().Name + ")"; }
+            foreach (PropertyInfo property in owner.GetType().GetProperties().Where(p => p.CanRead && p.GetIndexParameters().Length == 0))
+            {
+                object value;
+                try { value = property.GetValue(owner, null); }
+                catch (Exception e) { Console.WriteLine(indent + property.Name + " = (" + e.GetType().Name + ")"); continue; }
+                Type type = value == null ? null : value.GetType();
+                if (type != null && type.Namespace == "RobotOM" && type.GetProperty("Count") != null && type.GetMethod("Get") != null)
+                {
+                    int count = (int)type.GetProperty("Count").GetValue(value, null);
+                    MethodInfo get = type.GetMethod("Get");
+                    Console.WriteLine(indent + property.Name + " = [" + string.Join(", ", Enumerable.Range(1, count).Select(i => Convert.ToString(get.Invoke(value, new object[] { i }), System.Globalization.CultureInfo.InvariantCulture))) + "]");
+                }
+                else if (type != null && type.Namespace == "RobotOM" && type.IsClass && depth < 3)
+                {
+                    Console.WriteLine(indent + property.Name + ":");
+                    PrintProperties(value, indent + "  ", depth + 1);
+                }
+                else
+                    Console.WriteLine(indent + property.Name + " = " + Convert.ToString(value, System.Globalization.CultureInfo.InvariantCulture));
+            }
         }
     }
 }

@@ -243,8 +243,11 @@ namespace RobotOM
 
         public int SchemaCount { get { return schemas.Count; } }
 
+        /// <summary>The schema of the name: the one the project holds, else a new one.</summary>
         public RobotParamSchema Create(string name)
         {
+            var existing = GetByName(name);
+            if (existing != null) return existing;
             var s = new RobotParamSchemaClass();
             s.Def.Name = name;
             schemas.Add(s);

@@ -90,7 +90,7 @@ namespace REX.Common
             {
                 // Returns false instead of throwing when the ProgID is not registered or
                 // activation fails.
-                Type servermanType = Type.GetTypeFromProgID(ProgID);
+                Type servermanType = TypeFromProgID(ProgID);
                 if (servermanType != null)
                 {
                     comObject = Activator.CreateInstance(servermanType);
@@ -102,6 +102,36 @@ namespace REX.Common
                 comObject = null;
             }
             return false;
+        }
+
+        /// <summary>
+        /// The class registered under the ProgID. A runtime without unmanaged activation (Mono) has no
+        /// COM registry: there the loaded class that declares the ProgID (ProgIdAttribute) is the one.
+        /// </summary>
+        private static Type TypeFromProgID(string ProgID)
+        {
+            try
+            {
+                return Type.GetTypeFromProgID(ProgID);
+            }
+            catch (NotImplementedException)
+            {
+            }
+            foreach (Assembly assembly in AppDomain.CurrentDomain.GetAssemblies())
+            {
+                Type[] types;
+                try { types = assembly.GetTypes(); }
+                catch (ReflectionTypeLoadException e) { types = e.Types.Where(t => t != null).ToArray(); }
+                foreach (Type type in types)
+                {
+                    ProgIdAttribute progId;
+                    try { progId = (ProgIdAttribute)Attribute.GetCustomAttribute(type, typeof(ProgIdAttribute), false); }
+                    catch (Exception) { continue; }
+                    if (progId != null && progId.Value == ProgID)
+                        return type;
+                }
+            }
+            return null;
         }
 
         /// <summary>

@@ -328,6 +328,11 @@ namespace REX.Common
                 UI.SetupFormFromUserSettings(GetControl());
             }
 
+            // The main control (page toolbox, dialog container, menus) is shown in the form's
+            // MainPanel; a control the program hosts itself (Control mode) stays out of any form.
+            if (ThisContext.Control.ControlMode != REXControlMode.Control && UI.MainForm != null && UI.MainControl != null)
+                UI.AddToMainPanel(UI.MainControl);
+
             OnCreateLayout();
 
             SetupCommands();

@@ -1,0 +1,87 @@
+// The user at the screen, for runs without one (Xvfb): a module's screens are modal and the program waits
+// on them, so once a modal window has shown, it is closed as a user closes it after reading it, by
+// pressing its OK button (the button that answers OK or Yes, else the window's visible accept button).
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using System.Windows.Forms;
+
+namespace Host
+{
+    public static class AutoOk
+    {
+        private static Timer timer;
+        private static readonly HashSet<Form> pressed = new HashSet<Form>();
+
+        /// <summary>Starts watching for modal windows (call on the thread that shows them).</summary>
+        public static void Arm(int intervalMs = 500)
+        {
+            if (timer != null)
+                return;
+            timer = new Timer { Interval = intervalMs };
+            timer.Tick += OnTick;
+            timer.Start();
+        }
+
+        private static void OnTick(object sender, EventArgs e)
+        {
+            foreach (Form form in Application.OpenForms.Cast<Form>().ToList())
+            {
+                if (!form.Visible || !form.Modal || pressed.Contains(form))
+                    continue;
+                // the topmost modal window only: one a window opened over another is answered first
+                if (Application.OpenForms.Cast<Form>().Any(other => other != form && other.Visible && other.Modal && other.Owner == form))
+                    continue;
+                Button ok = OkButton(form);
+                if (ok == null)
+                    continue;
+                pressed.Add(form);
+                Console.WriteLine("OK pressed on " + form.GetType().Name);
+                Press(form, ok);
+                return;
+            }
+        }
+
+        /// <summary>
+        /// Presses the button in the order of the desktop framework: its click handlers run first, and only
+        /// then does its answer (DialogResult) close the window. (Mono's button hands the window its answer
+        /// before the handlers, and Mono closes a modal window at once, so the handlers found it closed.)
+        /// </summary>
+        private static void Press(Form form, Button ok)
+        {
+            DialogResult answer = ok.DialogResult;
+            ok.DialogResult = DialogResult.None;
+            try
+            {
+                ok.PerformClick();
+            }
+            finally
+            {
+                if (!ok.IsDisposed)
+                    ok.DialogResult = answer;
+            }
+            if (answer != DialogResult.None && !form.IsDisposed && form.Visible && form.Modal)
+                form.DialogResult = answer;
+        }
+
+        private static Button OkButton(Form form)
+        {
+            List<Button> buttons = Buttons(form).Where(b => b.Visible && b.Enabled).ToList();
+            Button accept = form.AcceptButton as Button;
+            return buttons.FirstOrDefault(b => b.DialogResult == DialogResult.OK)
+                ?? buttons.FirstOrDefault(b => b.DialogResult == DialogResult.Yes)
+                ?? (accept != null && accept.Visible ? accept : null);
+        }
+
+        private static IEnumerable<Button> Buttons(Control parent)
+        {
+            foreach (Control child in parent.Controls)
+            {
+                if (child is Button)
+                    yield return (Button)child;
+                foreach (Button inner in Buttons(child))
+                    yield return inner;
+            }
+        }
+    }
+}

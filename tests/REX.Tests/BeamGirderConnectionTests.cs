@@ -1,0 +1,45 @@
+using System.Collections.Generic;
+using System.Windows.Forms;
+using RobotOM;
+using Xunit;
+
+namespace REX.Tests
+{
+    // 020, beam-to-girder connection: started from the analysis program on an open beam-to-girder
+    // joint with stiffeners on both sides (long on the left, short on the right), its first page
+    // shows stiffeners, not symmetric; the user makes the joint symmetric and picks the first
+    // stiffener layout (short), and the joint read back is symmetric with short stiffeners on both sides.
+    public class BeamGirderConnectionTests
+    {
+        [Fact]
+        public void SymmetryAndLayoutChosenOnTheFirstPageAreSavedInTheJoint()
+        {
+            JointDialogUser.NewStructure("IPE500", "S235", new[] { 0.0, 0, 4 }, new[] { 6.0, 0, 4 }, new[] { 3.0, 0, 4 }, new[] { 3.0, 5, 4 });
+            RobotHost.AddLabel(IRobotLabelType.I_LT_BAR_SECTION, "IPE300");
+            RobotHost.AddBar(1, 1, 3, "IPE500", "S235");
+            RobotHost.AddBar(2, 3, 2, "IPE500", "S235");
+            RobotHost.AddBar(3, 3, 4, "IPE300", "S235");
+            RJointBeamGirderClass open = RobotHost.AddJoint(new RJointBeamGirderClass(), 1, IRJointConnectionType.I_JCT_NONE, 3, 1, 3);
+            open.ElementType = IRJointElementType.I_ET_4_STIFF_LONG_S_SHORT_S;
+            RobotHost.OpenJoint(1);
+
+            bool stiffenersShown = false, symmetricShown = true;
+            List<string> answered = new List<string>();
+            bool result = JointDialogUser.Run(() => new REX.DSteelConnB2G.ExtensionModule().Run(), form =>
+            {
+                stiffenersShown = JointDialogUser.Find<CheckBox>(form, "StiffenerCheckBox").Checked;
+                symmetricShown = JointDialogUser.Find<CheckBox>(form, "SymetricCheckBox").Checked;
+                JointDialogUser.Find<CheckBox>(form, "SymetricCheckBox").Checked = true;
+                JointDialogUser.Find<ComboBox>(form, "ElementsComboBoxImage").SelectedIndex = 0;
+            }, answered);
+
+            Assert.True(result);
+            Assert.Equal(new[] { "MainForm" }, answered);
+            Assert.True(stiffenersShown);
+            Assert.False(symmetricShown);
+            RJointBeamGirder joint = (RJointBeamGirder)JointDialogUser.Joint(1);
+            Assert.True(joint.IsSymetric);
+            Assert.Equal(IRJointElementType.I_ET_4_STIFF_SHORT_S, joint.ElementType);
+        }
+    }
+}

@@ -1,0 +1,56 @@
+using System.Collections.Generic;
+using System.Linq;
+using Autodesk.REX.Controls;
+using Autodesk.REX.Controls.CREXToolbox;
+using RobotOM;
+using Xunit;
+
+namespace REX.Tests
+{
+    // 012, column connection: started from the analysis program on an open column base joint, its
+    // screen lists the column, end plate and foot pages and shows the joint's values (lengths in mm);
+    // the column length typed on the column page and the base plate thickness typed on the end plate
+    // page are written back into the joint on OK, its column section stays.
+    public class ColumnConnectionTests
+    {
+        [Fact]
+        public void ValuesTypedOnTheColumnAndEndPlatePagesAreSavedInTheJoint()
+        {
+            JointDialogUser.NewStructure("HEA300", "S235", new[] { 0.0, 0, 0 }, new[] { 0.0, 0, 4 });
+            RobotHost.AddBar(1, 1, 2, "HEA300", "S235");
+            RJointFixedColumnBaseClass open = RobotHost.AddJoint(new RJointFixedColumnBaseClass(), 1, IRJointConnectionType.JointT_Column_FixedColumnBase, 1, 1);
+            open.Profile.BarNumber = 1;
+            open.Profile.Section = "HEA300";
+            open.Profile.Material = "S235";
+            open.ColumnLength = 4;
+            open.Base.Thick = 0.02;
+            RobotHost.OpenJoint(1);
+
+            int pages = 0;
+            string lengthShown = null, thicknessShown = null;
+            List<string> answered = new List<string>();
+            bool result = JointDialogUser.Run(() => new REX.DSteelConnColumnC.ExtensionModule().Run(), form =>
+            {
+                HostToolbox toolbox = JointDialogUser.Find<HostToolbox>(form, "Toolbox");
+                pages = toolbox.Items.Count + toolbox.Categories.Sum(c => c.Items.Count);
+                REXEditBox length = JointDialogUser.Find<REXEditBox>(form, "lcEditBox");
+                lengthShown = length.Text;
+                length.SetValue("3500");
+                toolbox.Items[1].Select(); // the end plate page
+                REXEditBox thickness = JointDialogUser.Find<REXEditBox>(form, "bpEditBox");
+                thicknessShown = thickness.Text;
+                thickness.SetValue("25");
+            }, answered);
+
+            Assert.True(result);
+            Assert.Equal(new[] { "MainForm" }, answered);
+            Assert.Equal(3, pages);
+            Assert.Equal("4000", lengthShown);
+            Assert.Equal("20", thicknessShown);
+            RJointFixedColumnBase joint = (RJointFixedColumnBase)JointDialogUser.Joint(1);
+            Assert.Equal(3.5, joint.ColumnLength, 6);
+            Assert.Equal(0.025, joint.Base.Thick, 6);
+            Assert.Equal("HEA300", joint.Profile.Section);
+        }
+    }
+}

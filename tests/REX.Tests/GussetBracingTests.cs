@@ -1,0 +1,107 @@
+using System;
+using System.Collections.Generic;
+using System.Linq;
+using Autodesk.REX.Common;
+using Autodesk.REX.Controls;
+using Autodesk.REX.Controls.CREXToolbox;
+using RobotOM;
+using Xunit;
+
+namespace REX.Tests
+{
+    // 007, gusset plate of crossed bracing: started from the analysis program on an open gusset-cross
+    // joint (four diagonals with their profiles, the program's bolt catalogue), its screen lists six
+    // pages and shows the joint's plate (lengths in mm). While it is open the program changes the plate
+    // and sends its notices (RASS:Refresh, UpdateParams, CodeChanged, MaterialsChanged, UnitsChanged,
+    // UpdateJointsNoName): the screen shows the new plate and the active code in its title. The plate
+    // thickness then typed on the plate page is written back into the joint on OK, with the first
+    // diameter of the catalogue for the bolts; the diagonals' profiles and the plate's material stay.
+    public class GussetBracingTests
+    {
+        [Fact]
+        public void PlateThicknessTypedOnThePlatePageIsSavedInTheJoint()
+        {
+            JointDialogUser.NewStructure("CAE100x10", "S235", new[] { 2.0, 0, 2 }, new[] { 0.0, 0, 0 }, new[] { 4.0, 0, 4 }, new[] { 0.0, 0, 4 }, new[] { 4.0, 0, 0 });
+            ((RobotMaterialData)RobotHost.Structure.Labels.Get(IRobotLabelType.I_LT_MATERIAL, "S235").Data).Type = IRobotMaterialType.I_MT_STEEL;
+            RobotHost.AddBar(1, 2, 1, "CAE100x10", "S235");
+            RobotHost.AddBar(2, 1, 3, "CAE100x10", "S235");
+            RobotHost.AddBar(3, 4, 1, "CAE100x10", "S235");
+            RobotHost.AddBar(4, 1, 5, "CAE100x10", "S235");
+            RJointGussetCrossClass open = RobotHost.AddJoint(new RJointGussetCrossClass(), 1, IRJointConnectionType.I_JCT_NONE, 1, 1, 2, 3, 4);
+            Diagonal(open.DiagLeftLower, -0.75 * Math.PI);
+            Diagonal(open.DiagLeftUpper, -0.25 * Math.PI);
+            Diagonal(open.DiagRightLower, 0.75 * Math.PI);
+            Diagonal(open.DiagRightUpper, 0.25 * Math.PI);
+            open.BoltsClassVector = Names("5.6", "8.8", "10.9");
+            open.BoltsDimensionNamesVector = Names("M12", "M16", "M20");
+            RobotValuesArrayClass diameters = new RobotValuesArrayClass(); // in the user's units (mm)
+            diameters.Set(1, 12);
+            diameters.Set(2, 16);
+            diameters.Set(3, 20);
+            open.BoltsDimensionsVector = diameters;
+            open.GussetPlate.Thick = 0.01;
+            open.GussetPlate.Material = "S235";
+            RobotHost.OpenJoint(1);
+
+            int pages = 0;
+            string shown = null, shownAfterRefresh = null, title = null;
+            List<string> answered = new List<string>();
+            bool result = JointDialogUser.Run(() => new REX.DSteelConnGussBracing.ExtensionModule().Run(), form =>
+            {
+                HostToolbox toolbox = JointDialogUser.Find<HostToolbox>(form, "Toolbox");
+                pages = toolbox.Items.Count + toolbox.Categories.Sum(c => c.Items.Count);
+                toolbox.Items[5].Select(); // the plate page
+                REXEditBox thickness = JointDialogUser.Find<REXEditBox>(form, "tpEditBox");
+                shown = thickness.Text;
+
+                // the program: the plate changed there, then its notices
+                ((RJointGussetCross)JointDialogUser.Joint(1)).GussetPlate.Thick = 0.014;
+                RobotHost.SetCode(IRobotCodeType.I_CT_GENERAL_TYPE, "EN 1993-1-8");
+                REX.Common.REXExtension module = ((REX.Common.REXExtensionForm)form).ThisExtension;
+                Notice(module, "RASS:Refresh");
+                shownAfterRefresh = thickness.Text;
+                foreach (string notice in new[] { "RASS:UpdateParams", "RASS:CodeChanged", "RASS:MaterialsChanged", "RASS:UnitsChanged", "RASS:UpdateJointsNoName" })
+                    Notice(module, notice);
+                title = form.Text;
+
+                thickness.SetValue("12");
+            }, answered);
+
+            Assert.True(result);
+            Assert.Equal(new[] { "MainForm" }, answered);
+            Assert.Equal(6, pages);
+            Assert.Equal("10", shown);
+            Assert.Equal("14", shownAfterRefresh);
+            Assert.EndsWith(" - EN 1993-1-8", title);
+            RJointGussetCross joint = (RJointGussetCross)JointDialogUser.Joint(1);
+            Assert.Equal(0.012, joint.GussetPlate.Thick, 6);
+            Assert.Equal("S235", joint.GussetPlate.Material);
+            Assert.Equal(0.012, joint.DiagRightUpper.BoltsDiag.Diameter, 6);
+            Assert.Equal("CAE100x10", joint.DiagRightUpper.Profile.Section);
+            Assert.Equal(0.25 * Math.PI, joint.DiagRightUpper.Profile.Angle, 6);
+        }
+
+        /// <summary>A notice of the program to the open module (a command with its text).</summary>
+        private static void Notice(REX.Common.REXExtension module, string text)
+        {
+            REXCommand command = new REXCommand(REXCommandType.Command, text);
+            module.Command(ref command);
+        }
+
+        private static void Diagonal(RJointGussetDiagonale diagonal, double angle)
+        {
+            diagonal.Exist = true;
+            diagonal.Profile.Section = "CAE100x10";
+            diagonal.Profile.Material = "S235";
+            diagonal.Profile.Angle = angle;
+        }
+
+        private static RobotNamesArrayClass Names(params string[] names)
+        {
+            RobotNamesArrayClass array = new RobotNamesArrayClass();
+            for (int i = 0; i < names.Length; i++)
+                array.Set(i + 1, names[i]);
+            return array;
+        }
+    }
+}
