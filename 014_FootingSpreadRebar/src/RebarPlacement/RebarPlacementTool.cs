@@ -572,7 +572,7 @@ namespace RebarPlacement
                 RCADPoint origin = system.Pref.Convert(PlacementHelper.GetOrigin(shp),
                     unit, modelUnit);
                 RCADVector[] basis = PlacementHelper.GetBasis(shp);
-                ro3dModel.GetTModelForRebarPlacement().Place(_Reinforcement, origin, basis);
+                ro3dModel.GetElementWriter().SetShapeCoordSystem(_Reinforcement, origin, basis);
                 // A distribution index of 0 means none was created, so the item stores -1.
                 _Reinforcement.DistributionIdx = distrIdx == 0 ? -1 : distrIdx;
             }
@@ -599,7 +599,7 @@ namespace RebarPlacement
                 }
                 RCADPoint origin = new RCADPoint(0d, 0d, 0d);
                 RCADVector[] basis = { new RCADVector(1d, 0d, 0d), new RCADVector(0d, 1d, 0d), new RCADVector(0d, 0d, 1d) };
-                ro3dModel.GetRebarFactory().CreateShape(mainElement, primitive.ShapeName, prims.Grade,
+                ro3dModel.GetRebarWriter().AddParameterBar(mainElement, primitive.ShapeName, prims.Grade,
                     system.Pref.Convert(prims.Diameter, unit, modelUnit), pars, origin, basis,
                     prims.StartHook, prims.EndHook,
                     system.Pref.Convert(prims.BendRadius, unit, modelUnit),
@@ -630,7 +630,7 @@ namespace RebarPlacement
                 }
                 RCADPoint origin = new RCADPoint(0d, 0d, 0d);
                 RCADVector[] basis = { new RCADVector(1d, 0d, 0d), new RCADVector(0d, 1d, 0d), new RCADVector(0d, 0d, 1d) };
-                ro3dModel.GetRebarFactory().CreateShape(mainElement, primitive.ShapeName, prims.Grade,
+                ro3dModel.GetRebarWriter().AddParameterBar(mainElement, primitive.ShapeName, prims.Grade,
                     system.Pref.Convert(prims.Diameter, unit, modelUnit), pars, origin, basis,
                     prims.StartHook, prims.EndHook,
                     system.Pref.Convert(prims.BendRadius, unit, modelUnit),
@@ -664,7 +664,7 @@ namespace RebarPlacement
                     angles[i] = RCADVector.Angle(axis, dir);
                 }
                 int distrIdx = 0;
-                ro3dModel.GetRebarFactory().CreateRadialPlacement(mainElement, offsets, angles, center, axis, out distrIdx);
+                ro3dModel.GetRebarWriter().AddFreeDistribution(mainElement, offsets, angles, center, axis, out distrIdx);
                 return distrIdx;
             }
             catch
@@ -693,7 +693,7 @@ namespace RebarPlacement
                     angles[i] = RCADVector.Angle(axis, dir);
                 }
                 int distrIdx = 0;
-                ro3dModel.GetRebarFactory().CreateRadialPlacement(mainElement, offsets, angles, center, new RCADVector(0d, 0d, 1d), out distrIdx);
+                ro3dModel.GetRebarWriter().AddFreeDistribution(mainElement, offsets, angles, center, new RCADVector(0d, 0d, 1d), out distrIdx);
                 return distrIdx;
             }
             catch
@@ -737,7 +737,7 @@ namespace RebarPlacement
                 int cmIt;
                 // The end point is the start point moved by length times the direction. So a
                 // direction that is not a unit vector scales the span.
-                ro3dModel.GetRebarFactory().CreateDiscretePlacement(mainElement, firstPoint, firstPoint + length * horizont, 0, zs, out cmIt);
+                ro3dModel.GetRebarWriter().AddZoneDistribution(mainElement, firstPoint, firstPoint + length * horizont, 0, zs, out cmIt);
                 return cmIt;
             }
             catch
@@ -764,7 +764,7 @@ namespace RebarPlacement
                 RCADPoint origin = system.Pref.Convert(PlacementHelper.GetOrigin(RebarPrimitive),
                     unit, modelUnit);
                 RCADVector[] basis = PlacementHelper.GetBasis(RebarPrimitive);
-                ro3dModel.GetTModelForRebarPlacement().Place(_Reinforcement, origin, basis);
+                ro3dModel.GetElementWriter().SetShapeCoordSystem(_Reinforcement, origin, basis);
                 _Reinforcement.DistributionIdx = distrIdx == 0 ? -1 : distrIdx;
             }
 
@@ -785,7 +785,7 @@ namespace RebarPlacement
                 RCADPoint origin = system.Pref.Convert(PlacementHelper.GetOrigin(RebarPrimitive),
                     unit, modelUnit);
                 RCADVector[] basis = PlacementHelper.GetBasis(RebarPrimitive);
-                ro3dModel.GetTModelForRebarPlacement().Place(_Reinforcement, origin, basis);
+                ro3dModel.GetElementWriter().SetShapeCoordSystem(_Reinforcement, origin, basis);
                 _Reinforcement.DistributionIdx = distrIdx == 0 ? -1 : distrIdx;
 
             }
@@ -828,7 +828,7 @@ namespace RebarPlacement
                 // were converted by CreateZones.
                 double[] lastPos = REXGeomUtilityBase.AddXYZ(backup, REXGeomUtilityBase.MultiplyVector(basis, currDistDirOffset));
 
-                ro3dModel.GetRebarFactory().CreateDiscretePlacement(mainElement,
+                ro3dModel.GetRebarWriter().AddZoneDistribution(mainElement,
                                                         new RCADPoint(backup),
                                                         new RCADPoint(lastPos), 0, rDist,
                                                         out distrIdx);
@@ -840,7 +840,7 @@ namespace RebarPlacement
                     _Reinforcement.ShapeIdx = shapeIdx;
                     RCADPoint origin = system.Pref.Convert(PlacementHelper.GetOrigin(RebarPrimitive), unit, modelUnit);
                     RCADVector[] basis2 = PlacementHelper.GetBasis(RebarPrimitive);
-                    ro3dModel.GetTModelForRebarPlacement().Place(_Reinforcement, origin, basis2);
+                    ro3dModel.GetElementWriter().SetShapeCoordSystem(_Reinforcement, origin, basis2);
                     _Reinforcement.DistributionIdx = distrIdx == 0 ? -1 : distrIdx;
 
                     return true;
@@ -883,7 +883,7 @@ namespace RebarPlacement
 
                 //Создать закономерность
                 backup = REXGeomUtilityBase.AddXYZ(backup, REXGeomUtilityBase.MultiplyVector(basis, -vlk[0].StartOffset));
-                ro3dModel.GetRebarFactory().CreateDiscretePlacement(mainElement,
+                ro3dModel.GetRebarWriter().AddZoneDistribution(mainElement,
                                                         new RCADPoint(backup),
                                                         new RCADPoint(lastPos), 0, rDist,
                                                         out distrIdx);
@@ -896,7 +896,7 @@ namespace RebarPlacement
                     RCADPoint origin = system.Pref.Convert(PlacementHelper.GetOrigin(primitive),
                                             unit, modelUnit);
                     RCADVector[] basis2 = PlacementHelper.GetBasis(primitive);
-                    ro3dModel.GetTModelForRebarPlacement().Place(_Reinforcement, origin, basis2);
+                    ro3dModel.GetElementWriter().SetShapeCoordSystem(_Reinforcement, origin, basis2);
                     _Reinforcement.DistributionIdx = distrIdx == 0 ? -1 : distrIdx;
 
                     return true;
@@ -929,7 +929,7 @@ namespace RebarPlacement
                 RCADPoint origin = system.Pref.Convert(PlacementHelper.GetOrigin(primitive),
                     unit, modelUnit);
                 RCADVector[] basis = PlacementHelper.GetBasis(primitive);
-                ro3dModel.GetTModelForRebarPlacement().Place(_Reinforcement, origin, basis);
+                ro3dModel.GetElementWriter().SetShapeCoordSystem(_Reinforcement, origin, basis);
                 // The distribution is created after Place, unlike in the other methods. The order
                 // has no effect, because only the index is stored.
                 int distrIdx = CreateRadialDistribution(primitive, new RebarElement[] { primitive });

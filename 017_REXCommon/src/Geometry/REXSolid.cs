@@ -225,6 +225,39 @@ namespace REX.Common.Geometry
             CurrentContour = contour;
         }
 
+        /// <summary>
+        /// Starts the current contour at Location in the plane of Normal, both given in the system
+        /// of the current contour of Relative (global when it has none).
+        /// </summary>
+        public void StartContour(REXxyz Location, REXSolid Relative, REXxyz Normal)
+        {
+            REXContour system = Relative == null ? null : Relative.CurrentContour;
+            StartContour(ToGlobalPoint(system, Location), ToGlobalDirection(system, Normal));
+        }
+
+        /// <summary>
+        /// Starts the current contour with its own axes, its location and axes given in the system
+        /// of the current contour of Relative (global when it has none); Start is the first point
+        /// (local).
+        /// </summary>
+        public void StartContour(REXxyz Location, REXxyz Start, REXSolid Relative, REXxyz DirX, REXxyz DirY, REXxyz Normal)
+        {
+            REXContour system = Relative == null ? null : Relative.CurrentContour;
+            StartContour(ToGlobalPoint(system, Location), Start, ToGlobalDirection(system, DirX), ToGlobalDirection(system, DirY), ToGlobalDirection(system, Normal));
+        }
+
+        private static REXxyz ToGlobalPoint(REXContour System, REXxyz Local)
+        {
+            return System == null ? new REXxyz(Local) : System.GetGlobalPoint(Local);
+        }
+
+        private static REXxyz ToGlobalDirection(REXContour System, REXxyz Local)
+        {
+            if (System == null)
+                return new REXxyz(Local);
+            return System.DirX * Local.x + System.DirY * Local.y + System.Normal * Local.z;
+        }
+
         private REXContour Contour
         {
             get

@@ -150,6 +150,14 @@ namespace REX.Common.Geometry
         }
 
         /// <summary>
+        /// The opposite vector.
+        /// </summary>
+        public static REXxyz operator -(REXxyz xyz1)
+        {
+            return new REXxyz(-xyz1.x, -xyz1.y, -xyz1.z);
+        }
+
+        /// <summary>
         /// Operators the multiply.
         /// </summary>
         /// <param name="xyz1">The XYZ1.</param>

@@ -239,7 +239,7 @@ namespace BeamReinforcement3
             ElementKey = IsAdvanceSteel ? DrawingData.Position : DrawingData.ElementName;
             // DrawingId stays null when the element cannot be found or created. Element is still
             // passed to later calls in that case.
-            if (Reinforcement.SkZqs7Jkb().xdQAH0pTv(EROElementType.Beam, DrawingData.ElementName, DrawingData.ElementQuantity, out Element))
+            if (Reinforcement.GetElementWriter().TryAppendElement(EROElementType.Beam, DrawingData.ElementName, DrawingData.ElementQuantity, out Element))
                 DrawingId = Element.ReturnId();
         }
 
@@ -250,7 +250,7 @@ namespace BeamReinforcement3
 
             // This needs BarIds and SupportBarIds, so AddSectionBodies and AddSupports must run
             // first. Both lists are created there.
-            Reinforcement.SkZqs7Jkb().SkZqs7Jkb(
+            Reinforcement.GetElementWriter().AppendSolidBodies(
                 Element,
                 BarIds.ToArray(),
                 SupportBarIds.ToArray());
@@ -295,7 +295,7 @@ namespace BeamReinforcement3
                 }
             }
 
-            Reinforcement.SkZqs7Jkb().UoYhPEtV5(
+            Reinforcement.GetElementWriter().AppendSolidSection(
                 Element,
                 vA2L1[0],
                 vA2L1[1],
@@ -359,7 +359,7 @@ namespace BeamReinforcement3
                 IROId uid = null;
                 RO3dBody rob = null;
 
-                Reinforcement.xdQAH0pTv().SkZqs7Jkb(v1, vAL1, out uid, ref rob);
+                Reinforcement.GetSolidBuilder().CreateSweepBody(v1, vAL1, out uid, ref rob);
                 nova = uid;
                 // rob is dereferenced without a null check. Only uid is checked before it is
                 // recorded.
@@ -412,7 +412,7 @@ namespace BeamReinforcement3
             }
 
             IROId suid;
-            Reinforcement.xdQAH0pTv().UoYhPEtV5(v1, v2, out suid);
+            Reinforcement.GetSolidBuilder().CreateBoxFromPoints(v1, v2, out suid);
             SupportBarIds.Add(suid);
             // ConnectedBoth adds a second block above the beam, from BeamHeight up to BeamHeight +
             // h12.
@@ -420,7 +420,7 @@ namespace BeamReinforcement3
             {
                 v1.Set(offs - 0.5 * bb, -0.5 * BeamWidth, BeamHeight);
                 v2.Set(offs + 0.5 * bb, 0.5 * BeamWidth, BeamHeight + h12);
-                Reinforcement.xdQAH0pTv().UoYhPEtV5(v1, v2, out suid);
+                Reinforcement.GetSolidBuilder().CreateBoxFromPoints(v1, v2, out suid);
                 SupportBarIds.Add(suid);
             }
         }
@@ -920,7 +920,7 @@ namespace BeamReinforcement3
 
                 dia = RcadSystem.Pref.Convert(dia, Unit, MassUnit); ; 
                 IRO3dReBar _newRebar;
-                Reinforcement.oieiDr9xW().LYKVC0rCp(Element, reShape, matName, dia, rotX, rotZ, _360,out npozicija,out _newRebar);
+                Reinforcement.GetRebarWriter().AddBarShapeSegments(Element, reShape, matName, dia, rotX, rotZ, _360,out npozicija,out _newRebar);
                 _newRebar.StirrupType = stType;
                 return npozicija;
             }
@@ -953,7 +953,7 @@ namespace BeamReinforcement3
                 }
 
                 int ndistr = 0;
-                Reinforcement.oieiDr9xW().oieiDr9xW(
+                Reinforcement.GetRebarWriter().AddFreeDistribution(
                      Element,
                      distrVecs,
                      angles,
@@ -988,7 +988,7 @@ namespace BeamReinforcement3
                 }
 
                 int ndistr = 0;
-                Reinforcement.oieiDr9xW().oieiDr9xW(
+                Reinforcement.GetRebarWriter().AddFreeDistribution(
                      Element,
                      distrVecs,
                      angles,
@@ -1154,7 +1154,7 @@ namespace BeamReinforcement3
                    Unit, MassUnit);
                 int ndistr;
 
-                Reinforcement.oieiDr9xW().mxwHl4KSY(Element, SectionOutline[0], SectionOutline[0] + new RCADVector(BeamLength, 0, 0), 0, rcZone, out ndistr);
+                Reinforcement.GetRebarWriter().AddZoneDistribution(Element, SectionOutline[0], SectionOutline[0] + new RCADVector(BeamLength, 0, 0), 0, rcZone, out ndistr);
                 return ndistr;
             }
             catch
@@ -1276,7 +1276,7 @@ namespace BeamReinforcement3
                     vsi += olas[i].SkZqs7Jkb;
                 double[] ptO1 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(ptO, REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(ptt, vsi));
                 ptO = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(ptO, REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(ptt, -olas[0].LYKVC0rCp));
-                Reinforcement.oieiDr9xW().mxwHl4KSY(Element, new RCADPoint(ptO), new RCADPoint(ptO1), 0, rcZone, out ndistr);
+                Reinforcement.GetRebarWriter().AddZoneDistribution(Element, new RCADPoint(ptO), new RCADPoint(ptO1), 0, rcZone, out ndistr);
                 return ndistr;
             }
             catch
@@ -1304,7 +1304,7 @@ namespace BeamReinforcement3
                 for (int i = 0; i < grp.Length; i++)
                     vsi += grp[i].SkZqs7Jkb;
                 double[] ptO1 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(ptO, REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(ptt, vsi));
-                Reinforcement.oieiDr9xW().mxwHl4KSY(Element, new RCADPoint(ptO), new RCADPoint(ptO1), 0, rcZone, out ndistr);
+                Reinforcement.GetRebarWriter().AddZoneDistribution(Element, new RCADPoint(ptO), new RCADPoint(ptO1), 0, rcZone, out ndistr);
 
                 RCADVector ptt2 = new RCADVector(ptt).Unitary;
                 RCADPoint rp1 = new RCADPoint(ptO) + rcZone[0].dOffsetBeg * ptt2;

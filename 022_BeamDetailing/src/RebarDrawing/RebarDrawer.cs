@@ -373,7 +373,7 @@ namespace RebarDrawing
 
 				Rcad.Common.RCADVector[] _vec = ShapePlacement.GetAxes(_sti);
 
-				Reinforcement.SkZqs7Jkb().oieiDr9xW(stitem[i], _pos, _vec);
+				Reinforcement.GetElementWriter().SetShapeCoordSystem(stitem[i], _pos, _vec);
 				// Distribution index 0 means none was created, and the item takes -1 for no
 				// distribution.
 				stitem[i].DistributionIdx = _distrIndex == 0 ? -1 : _distrIndex;
@@ -525,7 +525,7 @@ namespace RebarDrawing
 					Unit, MassUnit);
 				RCADVector[] _vec = ShapePlacement.GetAxes(_templtemp);
 
-				Reinforcement.SkZqs7Jkb().oieiDr9xW(_item, _pos, _vec);
+				Reinforcement.GetElementWriter().SetShapeCoordSystem(_item, _pos, _vec);
 				_item.DistributionIdx = _distrIndex == 0 ? -1 : _distrIndex;
 			}
 			return true;
@@ -564,7 +564,7 @@ namespace RebarDrawing
 				vec[1] = new Rcad.Common.RCADVector(0, 1, 0);
 				vec[2] = new Rcad.Common.RCADVector(0, 0, 1);
 
-				Reinforcement.oieiDr9xW().C0ZNNIVp3(Element, _templ.Cl6MNZXno
+				Reinforcement.GetRebarWriter().AddParameterBar(Element, _templ.Cl6MNZXno
 				   , _g.mxwHl4KSY, RcadSystem.Pref.Convert(_g.C0ZNNIVp3, Unit, MassUnit), _asl, from, vec,
 			 _g.rNLmb31dE, _g.Cl6MNZXno, RcadSystem.Pref.Convert(_g.RjVu2Cc5d, Unit,
 					MassUnit), RcadSystem.Pref.Convert(_g.gsUE9OLJM, Unit, MassUnit), true, out _shapeIndex);
@@ -599,7 +599,7 @@ namespace RebarDrawing
                 vec[1] = new Rcad.Common.RCADVector(0, 1, 0);
                 vec[2] = new Rcad.Common.RCADVector(0, 0, 1);
                 RO3dDataLib.IRO3dReBar strebar;
-                Reinforcement.oieiDr9xW().rNLmb31dE(Element, _sti.Cl6MNZXno, _g.gsUE9OLJM,
+                Reinforcement.GetRebarWriter().AddParameterBarDetailed(Element, _sti.Cl6MNZXno, _g.gsUE9OLJM,
                     RcadSystem.Pref.Convert(_g.xEx8nlQ3u, Unit, MassUnit), _asl, from, vec,
                     _g.jbspHMLw5, _g.EjqDPSdW5, RcadSystem.Pref.Convert(_g.QDMWQDanu, Unit,
                     MassUnit), RcadSystem.Pref.Convert(_g.GSYekgkro, Unit, MassUnit), false, out _shapeIndex, out strebar);
@@ -635,7 +635,7 @@ namespace RebarDrawing
                     _pangle[i] = 0;
                 }
                 int _indexangle = 0;
-                Reinforcement.oieiDr9xW().oieiDr9xW(Element, vecs, _pangle, pThis, new RCADVector(1, 0, 0), out _indexangle);
+                Reinforcement.GetRebarWriter().AddFreeDistribution(Element, vecs, _pangle, pThis, new RCADVector(1, 0, 0), out _indexangle);
                 return _indexangle;
             }
             catch
@@ -666,7 +666,7 @@ namespace RebarDrawing
                     _pangle[i] = RCADVector.Angle(vThis, vColl);
                 }
                 int _indexangle = 0;
-                Reinforcement.oieiDr9xW().oieiDr9xW(Element, vecs, _pangle, pThis, new RCADVector(1, 0, 0), out _indexangle);
+                Reinforcement.GetRebarWriter().AddFreeDistribution(Element, vecs, _pangle, pThis, new RCADVector(1, 0, 0), out _indexangle);
                 return _indexangle;
             }
             catch
@@ -692,7 +692,7 @@ namespace RebarDrawing
                 int _DistrIndex = 0;
                 // The zones run along the beam axis from the first reference point to a point
                 // BeamLength further along x.
-                Reinforcement.oieiDr9xW().mxwHl4KSY(Element, bTeLon8sj[0],
+                Reinforcement.GetRebarWriter().AddZoneDistribution(Element, bTeLon8sj[0],
                     bTeLon8sj[0] + new Rcad.Common.RCADVector(BeamLength, 0, 0), 0.0, _zne, out _DistrIndex);
                 return _DistrIndex;
             }
@@ -728,7 +728,7 @@ namespace RebarDrawing
 
                 RCADVector[] _vec = ShapePlacement.GetAxes(_sti);
 
-                Reinforcement.SkZqs7Jkb().oieiDr9xW(_stlst[0], _pos, _vec);
+                Reinforcement.GetElementWriter().SetShapeCoordSystem(_stlst[0], _pos, _vec);
                 _stlst[0].DistributionIdx = _distrIndex == 0 ? -1 : _distrIndex;
             }
         }
@@ -770,7 +770,7 @@ namespace RebarDrawing
                 }
                 double[] distrPt2 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(revbssoffset,
                     REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(stervdirx, _distrint));
-                Reinforcement.oieiDr9xW().mxwHl4KSY(Element, new Rcad.Common.RCADPoint(revbssoffset), new RCADPoint(distrPt2), 0.0, _zne, out _DistrIndex);
+                Reinforcement.GetRebarWriter().AddZoneDistribution(Element, new Rcad.Common.RCADPoint(revbssoffset), new RCADPoint(distrPt2), 0.0, _zne, out _DistrIndex);
                 RCADVector _lenvec = new RCADVector(stervdirx).Unitary;
                 // The span lookup uses the stretch that actually holds stirrups, with the leading
                 // offset and the last zone's end offset removed.
@@ -788,7 +788,7 @@ namespace RebarDrawing
 
                     RCADVector[] _vec = ShapePlacement.GetAxes(_sti);
 
-                    Reinforcement.SkZqs7Jkb().oieiDr9xW(_stlst, _pos, _vec);
+                    Reinforcement.GetElementWriter().SetShapeCoordSystem(_stlst, _pos, _vec);
                     _stlst.DistributionIdx = _DistrIndex == 0 ? -1 : _DistrIndex;
                     return true;
                 }
@@ -834,7 +834,7 @@ namespace RebarDrawing
                 }
                 double[] distrPt2 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(revbssoffset,
                     REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(stervdirx, _distrint));
-                Reinforcement.oieiDr9xW().mxwHl4KSY(Element, new Rcad.Common.RCADPoint(revbssoffset), new RCADPoint(distrPt2), 0.0, _zne, out _DistrIndex);
+                Reinforcement.GetRebarWriter().AddZoneDistribution(Element, new Rcad.Common.RCADPoint(revbssoffset), new RCADPoint(distrPt2), 0.0, _zne, out _DistrIndex);
                 int[] _indexs;
                 if (!ClassifyBarPosition(new RCADPointArray(_g.SkZqs7Jkb), out _indexs, out _erobp))
                     _indexs = new int[] { 1 };
@@ -847,7 +847,7 @@ namespace RebarDrawing
                      Unit, MassUnit);
                     RCADVector[] _vec = ShapePlacement.GetAxes(_templtemp);
 
-                    Reinforcement.SkZqs7Jkb().oieiDr9xW(_item, _pos, _vec);
+                    Reinforcement.GetElementWriter().SetShapeCoordSystem(_item, _pos, _vec);
                     _item.DistributionIdx = _DistrIndex == 0 ? -1 : _DistrIndex;
                     return true;
                 }
@@ -877,7 +877,7 @@ namespace RebarDrawing
                 RCADPoint _pos = RcadSystem.Pref.Convert(ShapePlacement.GetOrigin(_templtemp),
                  Unit, MassUnit);
                 RCADVector[] _vec = ShapePlacement.GetAxes(_templtemp);
-                Reinforcement.SkZqs7Jkb().oieiDr9xW(_item, _pos, _vec);
+                Reinforcement.GetElementWriter().SetShapeCoordSystem(_item, _pos, _vec);
                 int[] _indexs;
                 if (!ClassifyBarPosition(new RCADPointArray(_templtemp.xdQAH0pTv().SkZqs7Jkb), out _indexs, out _erobp))
                     _indexs = new int[] { 1 };

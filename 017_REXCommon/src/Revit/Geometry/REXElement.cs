@@ -71,7 +71,7 @@ namespace REX.Common.Revit.Geometry
             this.m_Box = null;
             this.m_EndPoint = new XYZ();
             this.m_StartPoint = new XYZ();
-            this.m_transform = null;
+            this.m_transform = new TransformRvt(); // filled in place by the analysis (CreateTransform)
             this.m_familyInst = familyInst;
             this.m_sectionTop = null;
             this.m_sectionBase = null;

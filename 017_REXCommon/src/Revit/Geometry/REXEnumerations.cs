@@ -13,7 +13,20 @@ namespace REX.Common.Revit.Geometry
     BACK_1,
     BACK_2,
     BOTTOM, 
-    TOP
+    TOP,
+    // 010's mounting parts name the faces of a rectangle, an L and a T by how they turn; each
+    // name stands for the face the section analysis gives at that place (REXElement.GetFaceType).
+    FaceCounterClockwisePlus90 = LEFT_1,
+    FaceCounterClockwisePlus45 = LEFT_2,
+    FaceDown = RIGHT_1,
+    FaceLeftDown = RIGHT_2,
+    FaceCounterClockwiseMinus90 = FRONT_1,
+    FaceFront = FRONT_2,
+    FaceCounterClockwiseMinus45 = FRONT_3,
+    FaceLeftUp = BACK_1,
+    FaceRightUp = BACK_2,
+    FaceUp = BOTTOM,
+    FaceRightDown = TOP
   }
 
   public enum REXSectionTypeCut
@@ -22,7 +35,32 @@ namespace REX.Common.Revit.Geometry
     BASE,
     TOP,
     ALONG,
-    WIDTH
+    WIDTH,
+    // 014's four distinct kinds of cut (it stores them as an index).
+    Horizontal,
+    Vertical,
+    Inclined,
+    Both,
+    // The callers' other spellings of the four cuts.
+    Base = BASE,
+    sBot = BASE,       // 014: a footing's and a column's bottom section
+    cutA = BASE,       // 014: a column's cross section
+    Top = TOP,
+    sTop = TOP,
+    Long = ALONG,
+    sFrame = ALONG,    // 014: a footing's vertical cut along it
+    cutC = ALONG,
+    Width = WIDTH,
+    sColumn = WIDTH,   // 014: a footing's vertical cut across it
+    cutD = WIDTH,
+    // 022: a beam's cross section (its face at the start), the only cut the analysis makes of a
+    // beam; XY is the same outline, which 022 turns into its own XY plane.
+    xc = BASE,
+    sectA = BASE,
+    MatrixSurf = BASE,
+    REXSectionCutRebarFace = BASE,
+    AShapeOfIBeam = BASE,
+    XY = BASE
   }
 
   public enum REXElementType
@@ -35,10 +73,18 @@ namespace REX.Common.Revit.Geometry
     WALL,
     OPENING,
     FLOOR,
+    BRACE,
+    BAR,
     None = NULL,
     Beam = BEAM,
     Column = COLUMN,
-    Floor = FLOOR
+    Floor = FLOOR,
+    Slab = FLOOR,
+    WallBase = WALL,
+    Section = BEAM,    // 010: a framing member with a cross section (a beam host)
+    Solid = OTHER,     // 010: a solid of no structural category
+    Brace = BRACE,
+    Bar = BAR
   }
 
   public enum REXCurveType
@@ -46,7 +92,12 @@ namespace REX.Common.Revit.Geometry
     NULL,
     IS_LINE,
     IS_ARC,
-    IS_OTHER
+    IS_OTHER,
+    Empty = NULL,
+    Line = IS_LINE,
+    Arc = IS_ARC,
+    ctArc = IS_ARC,
+    Surface = IS_OTHER  // floors and openings: no line or arc axis
   };
 
   /// <summary>
