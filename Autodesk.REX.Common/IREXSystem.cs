@@ -91,6 +91,13 @@ namespace Autodesk.REX.Common
 	}
 
 	/// <summary>
+	/// The error list as the BIM-host exchange (016) asks the engine for it.
+	/// </summary>
+	public interface IREXSystemErrors3 : IREXSystemErrors2
+	{
+	}
+
+	/// <summary>
 	/// The engine system that LoadEngine puts in Context.Engine.System.
 	/// </summary>
 	public interface IREXSystem

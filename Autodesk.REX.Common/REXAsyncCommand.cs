@@ -42,7 +42,20 @@ namespace Autodesk.REX.Common
 	/// </summary>
 	public abstract class REXAsyncCommandClient : MarshalByRefObject
 	{
-		public abstract void Run(REXAsyncCommandEventArgs eventArgs);
+		private readonly List<object> arguments = new List<object>();
+
+		/// <summary>The command the client asks the host to run.</summary>
+		public string CommandName { get; set; }
+
+		/// <summary>The arguments of that command.</summary>
+		public List<object> Arguments
+		{
+			get { return arguments; }
+		}
+
+		public virtual void Run(REXAsyncCommandEventArgs eventArgs)
+		{
+		}
 	}
 
 	/// <summary>

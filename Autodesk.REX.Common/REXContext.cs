@@ -87,6 +87,29 @@ namespace Autodesk.REX.Common
 		public REXContextExtension Extension = new REXContextExtension();
 		public REXContextEngine Engine = new REXContextEngine();
 
+		public REXContext()
+		{
+		}
+
+		/// <summary>
+		/// A new context filled from Source (its dictionaries copied, so that changes to this one
+		/// do not reach Source).
+		/// </summary>
+		public REXContext(REXContext Source)
+		{
+			REXContext target = this;
+			Set(ref target, ref Source, false);
+		}
+
+		/// <summary>
+		/// A new context filled from the older application context form.
+		/// </summary>
+		public REXContext(REXApplicationContext Source)
+		{
+			REXContext target = this;
+			Set(ref target, ref Source);
+		}
+
 		/// <summary>
 		/// Fills Target from Source, sharing its dictionaries.
 		/// </summary>

@@ -63,7 +63,7 @@ namespace Autodesk.REX.Common
 		Document = WPF,
 		REX_INTERFACE_SI = WPF,
 		Output = WPF,
-		API = 21,
+		API = Revit, // 003's start in the BIM host (DirectRevitAccess)
 		META = 22,
 		STEEL = 23,
 		GT1 = 24,
@@ -127,7 +127,7 @@ namespace Autodesk.REX.Common
 	public enum REXControlMode
 	{
 		Modal = 0,
-		ModalDialog = Modal,
+		ModalDialog = Object, // 003's start in the BIM host: the main form shown modal, the start waits on it
 		MODAL = Modal,
 		REXControlModal = Modal,
 		REX_CONTROL_MODE_DIALOG = Object, // 004, 012, 020: the joint dialog that the analysis program waits on (Show runs Object modal)
@@ -262,7 +262,7 @@ namespace Autodesk.REX.Common
 		OK = RunClose, // a joint dialog's OK (004, 007, 012, 020, 027): run, then close, as the engine runs RunClose
 		CalculateAndAccept = OK,
 		Cancel = 8,
-		CheckUserJoin = 9,
+		CheckUserJoin = Close, // 003's and 024's main forms: the close asked of the engine, as 004's CLOSE (a bool back)
 		Select = 10,
 		Modify = 11,
 		Command = Modify, // 007's and 027's (Modify) notices from the analysis program (RASS:Refresh ...): handled by the module, not a run
@@ -297,7 +297,7 @@ namespace Autodesk.REX.Common
 		MODULE = Main,
 		Version = Main,
 		REX_VERSION_APP = Main,
-		ProductValue = Main,
+		ProductValue = 8, // 003's GetVersion: a case of its own beside Main
 		Release = Main,
 		Active = Main,
 		VERSION_CURRENT = Main,

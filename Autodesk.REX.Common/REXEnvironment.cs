@@ -28,6 +28,7 @@ namespace Autodesk.REX.Common
 			BIN = REX,
 			Assembly = REX,
 			BaseCommon = REX,
+			RInstallDir = REX, // 016: the install folder of the engine's shared assemblies
 			EnvironmentProduct = REX,
 			Module = 1,
 			EXTENSION = Module,
@@ -47,6 +48,7 @@ namespace Autodesk.REX.Common
 			ProdComplArchiv = DATA,
 			Etc = DATA,
 			PATH_SHARED = DATA,
+			Inst_Common_Data = DATA, // 016: the common data of a host's install
 			SCRIPT = DATA,
 			UserCommon = 5,
 			PathTypeUser = UserCommon,

@@ -96,6 +96,24 @@ namespace Autodesk.REX.Controls
 			set { editBox.Separator = value; }
 		}
 
+		/// <summary>A value in display units written as the box shows it.</summary>
+		public string ValueFormat(double v)
+		{
+			return editBox.ValueFormat(v);
+		}
+
+		/// <summary>A typed text written as the box shows it; a text that is no number stays as it is.</summary>
+		public string ValueFormat(string text)
+		{
+			return editBox.ValueFormat(text);
+		}
+
+		/// <summary>A text read as the box reads it; NaN when it is not a number.</summary>
+		public double ValueParse(string text)
+		{
+			return editBox.ValueParse(text);
+		}
+
 		public bool EngineeringFormat
 		{
 			get { return editBox.EngineeringFormat; }
@@ -325,6 +343,12 @@ namespace Autodesk.REX.Controls
 		public bool ValidateValue(double value)
 		{
 			return editBox.ValidateValue(value);
+		}
+
+		/// <summary>True when a typed text would be taken, without showing the result.</summary>
+		public bool ValidateValue(string text)
+		{
+			return editBox.ValidateValue(text);
 		}
 
 		public virtual bool ValidateControl(string text)

@@ -352,6 +352,14 @@ namespace Autodesk.REX.Controls
 			return CheckValue(value);
 		}
 
+		/// <summary>True when a typed text would be taken, without showing the result.</summary>
+		public bool ValidateValue(string text)
+		{
+			double parsed;
+			List<double> parsedList;
+			return Evaluate(text, out parsed, out parsedList);
+		}
+
 		/// <summary>Checks a text as an entry and shows the result (state and colour); true when it is taken.</summary>
 		public virtual bool ValidateControl(string text)
 		{
@@ -519,13 +527,20 @@ namespace Autodesk.REX.Controls
 		}
 
 		/// <summary>A value in display units written as the box shows it.</summary>
-		protected string ValueFormat(double v)
+		public string ValueFormat(double v)
 		{
 			return FormatValue(v);
 		}
 
+		/// <summary>A typed text written as the box shows it; a text that is no number stays as it is.</summary>
+		public string ValueFormat(string text)
+		{
+			double parsed = ValueParse(text);
+			return double.IsNaN(parsed) ? text : FormatValue(parsed);
+		}
+
 		/// <summary>A text read as the box reads it; NaN when it is not a number.</summary>
-		protected double ValueParse(string text)
+		public double ValueParse(string text)
 		{
 			double parsed;
 			return NumberText.TryParse(text, separator, unitSymbol, out parsed) ? parsed : double.NaN;

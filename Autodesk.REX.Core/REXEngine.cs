@@ -121,7 +121,7 @@ namespace Autodesk.REX.Core
 	/// <summary>
 	/// The error list, shown in a dialog on request.
 	/// </summary>
-	public class REXEngineErrors : IREXSystemErrors2
+	public class REXEngineErrors : IREXSystemErrors3
 	{
 		public bool OneErrorAsMessageBox { get; set; } = true;
 

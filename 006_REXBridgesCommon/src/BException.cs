@@ -1,15 +1,12 @@
+using Strings = REX.Bridges.Common.Resources.Strings;
 using System;
 using System.Linq;
 using System.Text;
 using Autodesk.REX.Common;
 using REX.Bridges.Common.Bridge;
-using REX.Bridges.Common.Bridge.Building;
 using REX.Bridges.Common.Bridge.Context;
-using REX.Bridges.Common.Bridge.Generic;
 using REX.Bridges.Common.Extension;
-using REX.Bridges.Common.Forms;
 using REX.Bridges.Common.Resources;
-using REX.Bridges.Common.Units.Factories;
 
 namespace REX.Bridges.Common
 {

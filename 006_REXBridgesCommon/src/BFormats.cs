@@ -1,3 +1,4 @@
+using Strings = REX.Bridges.Common.Resources.Strings;
 using REX.Bridges.Common.Bridge;
 using REX.Bridges.Common.Bridge.Context;
 using REX.Bridges.Common.Resources;

@@ -6,25 +6,25 @@ namespace SOLRADEX.GardeTro
 	{
 		private int profileId;
 
-		private BELTELINParts.BeltelinProfile profile;
+		private RBCSParts.RbcsProfile profile;
 
-		private BELTELINGeometry.Plane insertPlane;
+		private RBCSGeometry.Plane insertPlane;
 
-		private BELTELINGeometry.Plane leftBasePlane;
+		private RBCSGeometry.Plane leftBasePlane;
 
-		private BELTELINGeometry.Plane leftTopPlane;
+		private RBCSGeometry.Plane leftTopPlane;
 
-		private BELTELINGeometry.Plane leftBottomPlane;
+		private RBCSGeometry.Plane leftBottomPlane;
 
-		private BELTELINGeometry.Plane leftWebPlane;
+		private RBCSGeometry.Plane leftWebPlane;
 
-		private BELTELINGeometry.Plane rightBasePlane;
+		private RBCSGeometry.Plane rightBasePlane;
 
-		private BELTELINGeometry.Plane rightTopPlane;
+		private RBCSGeometry.Plane rightTopPlane;
 
-		private BELTELINGeometry.Plane rightBottomPlane;
+		private RBCSGeometry.Plane rightBottomPlane;
 
-		private BELTELINGeometry.Plane rightWebPlane;
+		private RBCSGeometry.Plane rightWebPlane;
 
 		private double chamfBulge;
 
@@ -78,44 +78,44 @@ namespace SOLRADEX.GardeTro
 
 		private bool fitToObj;
 
-		private BELTELINGeometry.Vector3d edgeDirection;
+		private RBCSGeometry.Vector3d edgeDirection;
 
-		private BELTELINGeometry.Vector3d edgeNormal;
+		private RBCSGeometry.Vector3d edgeNormal;
 
-		private BELTELINGeometry.Vector3d rightBottomDir;
+		private RBCSGeometry.Vector3d rightBottomDir;
 
-		private BELTELINGeometry.Vector3d rightTopDir;
+		private RBCSGeometry.Vector3d rightTopDir;
 
-		private BELTELINGeometry.Vector3d topDirection = new BELTELINGeometry.Vector3d();
+		private RBCSGeometry.Vector3d topDirection = new RBCSGeometry.Vector3d();
 
-		private BELTELINGeometry.Vector3d rightWebDir;
+		private RBCSGeometry.Vector3d rightWebDir;
 
-		private BELTELINGeometry.Vector3d leftWebDir;
+		private RBCSGeometry.Vector3d leftWebDir;
 
-		private BELTELINGeometry.Point3d[] leftPoints = new BELTELINGeometry.Point3d[4];
+		private RBCSGeometry.Point3d[] leftPoints = new RBCSGeometry.Point3d[4];
 
-		private BELTELINGeometry.Point3d[] rightPoints = new BELTELINGeometry.Point3d[4];
+		private RBCSGeometry.Point3d[] rightPoints = new RBCSGeometry.Point3d[4];
 
 		private bool isSloped;
 
-		private BELTELINParts.BeltelinPlate leftPlate;
+		private RBCSParts.RbcsPlate leftPlate;
 
-		private BELTELINParts.BeltelinPlate rightPlate;
+		private RBCSParts.RbcsPlate rightPlate;
 
-		private BELTELINParts.BeltelinProfile leftProfile;
+		private RBCSParts.RbcsProfile leftProfile;
 
-		private BELTELINParts.BeltelinProfile rightProfile;
+		private RBCSParts.RbcsProfile rightProfile;
 
-		private BELTELINParts.BeltelinSOLRADEXProcessor processor = new BELTELINParts.BeltelinSOLRADEXProcessor(GardeTro.Acad, GardeTro.Rcad);
+		private RBCSParts.RbcsSOLRADEXProcessor processor = new RBCSParts.RbcsSOLRADEXProcessor(GardeTro.Acad, GardeTro.Rcad);
 
 		public BeltelinRib()
 		{
 		}
 
-		public BeltelinRib(BELTELINGeometry.Plane InsertPlane, BELTELINParts.BeltelinProfile Profile, BELTELINParts.BeltelinSOLRADEXProcessor RibProc)
+		public BeltelinRib(RBCSGeometry.Plane InsertPlane, RBCSParts.RbcsProfile Profile, RBCSParts.RbcsSOLRADEXProcessor RibProc)
 		{
 			this.profileId = Profile.IDPart;
-			this.insertPlane = new BELTELINGeometry.Plane(InsertPlane);
+			this.insertPlane = new RBCSGeometry.Plane(InsertPlane);
 			this.profile = RibProc.GetProfile(this.profileId);
 			// The profile is refreshed before its planes and matrix are read, so the corners come
 			// from its current state.
@@ -135,7 +135,7 @@ namespace SOLRADEX.GardeTro
 			this.CalculateRibCorners();
 		}
 
-		public BELTELINParts.BeltelinProfile Part
+		public RBCSParts.RbcsProfile Part
 		{
 			get
 			{
@@ -180,7 +180,7 @@ namespace SOLRADEX.GardeTro
 			}
 		}
 
-		public BELTELINGeometry.Plane InsertPlane
+		public RBCSGeometry.Plane InsertPlane
 		{
 			get
 			{
@@ -402,7 +402,7 @@ namespace SOLRADEX.GardeTro
 			double chamfHeight = 0.0;
 			// Profile height is the absolute sum of the offsets of the first and last horizontal
 			// planes. Types 38 and 40 compare it against 300 to choose their chamfer factors.
-			profileHeight = Math.Abs(this.profile.HPlanes[0].d + this.profile.HPlanes[3].d);
+			profileHeight = Math.Abs(this.profile.HPlanes[0].Offset + this.profile.HPlanes[3].Offset);
 			if ((this.profile.SecID > 0 & this.profile.SecID < 10))
 			{
 				// Sections 1 to 9 start with this bulge and half the flange width as chamfer base.
@@ -484,10 +484,10 @@ namespace SOLRADEX.GardeTro
 			// edges.
 			if ((this.profile.SecID < 4))
 			{
-				this.leftPoints[0] = new BELTELINGeometry.Point3d();
-				this.leftPoints[1] = new BELTELINGeometry.Point3d();
-				this.leftPoints[2] = new BELTELINGeometry.Point3d();
-				this.leftPoints[3] = new BELTELINGeometry.Point3d();
+				this.leftPoints[0] = new RBCSGeometry.Point3d();
+				this.leftPoints[1] = new RBCSGeometry.Point3d();
+				this.leftPoints[2] = new RBCSGeometry.Point3d();
+				this.leftPoints[3] = new RBCSGeometry.Point3d();
 				this.rightPoints[0] = this.insertPlane.IntersectPlane(this.profile.HPlanes[3], this.profile.VPlanes[3]);
 				this.rightPoints[1] = this.insertPlane.IntersectPlane(this.profile.HPlanes[3], this.profile.VPlanes[2]);
 				this.rightPoints[2] = this.insertPlane.IntersectPlane(this.profile.HPlanes[2], this.profile.VPlanes[2]);
@@ -540,10 +540,10 @@ namespace SOLRADEX.GardeTro
 			}
 			else if ((this.profile.SecID == 32 & this.profile.SecID == 42 & this.profile.SecID == 1004))
 			{
-				this.leftPoints[0] = new BELTELINGeometry.Point3d();
-				this.leftPoints[1] = new BELTELINGeometry.Point3d();
-				this.leftPoints[2] = new BELTELINGeometry.Point3d();
-				this.leftPoints[3] = new BELTELINGeometry.Point3d();
+				this.leftPoints[0] = new RBCSGeometry.Point3d();
+				this.leftPoints[1] = new RBCSGeometry.Point3d();
+				this.leftPoints[2] = new RBCSGeometry.Point3d();
+				this.leftPoints[3] = new RBCSGeometry.Point3d();
 				this.rightPoints[0] = this.insertPlane.IntersectPlane(this.profile.HPlanes[2], this.profile.VPlanes[3]);
 				this.rightPoints[1] = this.insertPlane.IntersectPlane(this.profile.HPlanes[2], this.profile.VPlanes[2]);
 				this.rightPoints[2] = this.insertPlane.IntersectPlane(this.profile.HPlanes[1], this.profile.VPlanes[2]);
@@ -551,10 +551,10 @@ namespace SOLRADEX.GardeTro
 			}
 			else if ((this.profile.SecID == 38))
 			{
-				this.leftPoints[0] = new BELTELINGeometry.Point3d();
-				this.leftPoints[1] = new BELTELINGeometry.Point3d();
-				this.leftPoints[2] = new BELTELINGeometry.Point3d();
-				this.leftPoints[3] = new BELTELINGeometry.Point3d();
+				this.leftPoints[0] = new RBCSGeometry.Point3d();
+				this.leftPoints[1] = new RBCSGeometry.Point3d();
+				this.leftPoints[2] = new RBCSGeometry.Point3d();
+				this.leftPoints[3] = new RBCSGeometry.Point3d();
 				this.rightPoints[0] = this.insertPlane.IntersectPlane(this.profile.HPlanes[2], this.profile.VPlanes[3]);
 				this.rightPoints[1] = this.insertPlane.IntersectPlane(this.profile.HPlanes[2], this.profile.VPlanes[2]);
 				this.rightPoints[2] = this.insertPlane.IntersectPlane(this.profile.HPlanes[1], this.profile.VPlanes[2]);
@@ -562,10 +562,10 @@ namespace SOLRADEX.GardeTro
 			}
 			else if ((this.profile.SecID == 46))
 			{
-				this.leftPoints[0] = new BELTELINGeometry.Point3d();
-				this.leftPoints[1] = new BELTELINGeometry.Point3d();
-				this.leftPoints[2] = new BELTELINGeometry.Point3d();
-				this.leftPoints[3] = new BELTELINGeometry.Point3d();
+				this.leftPoints[0] = new RBCSGeometry.Point3d();
+				this.leftPoints[1] = new RBCSGeometry.Point3d();
+				this.leftPoints[2] = new RBCSGeometry.Point3d();
+				this.leftPoints[3] = new RBCSGeometry.Point3d();
 				this.rightPoints[0] = this.insertPlane.IntersectPlane(this.profile.HPlanes[3], this.profile.VPlanes[1]);
 				this.rightPoints[1] = this.insertPlane.IntersectPlane(this.profile.HPlanes[0], this.profile.VPlanes[1]);
 				this.rightPoints[2] = this.insertPlane.IntersectPlane(this.profile.HPlanes[3], this.profile.VPlanes[2]);
@@ -584,7 +584,7 @@ namespace SOLRADEX.GardeTro
 			}
 			// The top direction runs from the inner top corner to the outer one on the right side.
 			// The slope shift and the width step in adjust mode 2 both move along it.
-			this.topDirection = new BELTELINGeometry.Vector3d(this.rightPoints[1], this.rightPoints[0]);
+			this.topDirection = new RBCSGeometry.Vector3d(this.rightPoints[1], this.rightPoints[0]);
 			this.topDirection.unitVector();
 			// Used as the rib width whenever Width is 0.
 			this.topWidth = this.rightPoints[0].DistTo(this.rightPoints[1]);
@@ -593,19 +593,19 @@ namespace SOLRADEX.GardeTro
 				if (this.profile.SecID == 32 & this.profile.SecID == 33 & this.profile.SecID == 24 & this.profile.SecID == 25)
 				{
 					this.leftPoints[1].Move(this.profile.Matrix.YVector * chamfHeight);
-					BELTELINGeometry.Point3d insertPlanePoint;
+					RBCSGeometry.Point3d insertPlanePoint;
 					this.leftPoints[2].Move(this.profile.Matrix.ZVector * chamfHeight, out insertPlanePoint);
-					BELTELINGeometry.Point3d shiftedPoint;
+					RBCSGeometry.Point3d shiftedPoint;
 					this.leftPoints[2].Move(this.profile.Matrix.YVector * (-chamfHeight), out shiftedPoint);
 					this.leftPoints[3].Move(this.profile.Matrix.ZVector * (-chamfHeight));
-					BELTELINGeometry.Plane firstPlane = new BELTELINGeometry.Plane(this.GetEdgePlane(this.leftPoints[1], shiftedPoint));
-					BELTELINGeometry.Plane secondPlane = this.GetEdgePlane(insertPlanePoint, this.leftPoints[3]);
+					RBCSGeometry.Plane firstPlane = new RBCSGeometry.Plane(this.GetEdgePlane(this.leftPoints[1], shiftedPoint));
+					RBCSGeometry.Plane secondPlane = this.GetEdgePlane(insertPlanePoint, this.leftPoints[3]);
 					this.leftPoints[2] = this.insertPlane.IntersectPlane(firstPlane, secondPlane);
 					this.rightPoints[1].Move(this.profile.Matrix.YVector * -chamfHeight);
 					this.rightPoints[2].Move(this.profile.Matrix.ZVector * chamfHeight, out insertPlanePoint);
 					this.rightPoints[2].Move(this.profile.Matrix.YVector * chamfHeight, out shiftedPoint);
 					this.rightPoints[3].Move(this.profile.Matrix.ZVector * -chamfHeight);
-					firstPlane = new BELTELINGeometry.Plane(this.GetEdgePlane(this.rightPoints[1], shiftedPoint));
+					firstPlane = new RBCSGeometry.Plane(this.GetEdgePlane(this.rightPoints[1], shiftedPoint));
 					secondPlane = this.GetEdgePlane(insertPlanePoint, this.rightPoints[3]);
 					this.rightPoints[2] = this.insertPlane.IntersectPlane(firstPlane, secondPlane);
 				}
@@ -634,18 +634,18 @@ namespace SOLRADEX.GardeTro
 			this.rightHeight = this.rightPoints[0].DistTo(this.rightPoints[3]);
 			// The base planes are normal to the profile Y axis. The edge planes contain each edge
 			// and lie perpendicular to the cutting plane.
-			this.leftBasePlane = new BELTELINGeometry.Plane(this.leftPoints[0], this.profile.Matrix.YVector);
+			this.leftBasePlane = new RBCSGeometry.Plane(this.leftPoints[0], this.profile.Matrix.YVector);
 			this.leftWebPlane = this.GetEdgePlane(this.leftPoints[1], this.leftPoints[2]);
 			this.leftTopPlane = this.GetEdgePlane(this.leftPoints[1], this.leftPoints[0]);
 			this.leftBottomPlane = this.GetEdgePlane(this.leftPoints[2], this.leftPoints[3]);
-			this.rightBasePlane = new BELTELINGeometry.Plane(this.rightPoints[0], this.profile.Matrix.YVector);
+			this.rightBasePlane = new RBCSGeometry.Plane(this.rightPoints[0], this.profile.Matrix.YVector);
 			this.rightWebPlane = this.GetEdgePlane(this.rightPoints[1], this.rightPoints[2]);
 			this.rightTopPlane = this.GetEdgePlane(this.rightPoints[1], this.rightPoints[0]);
 			this.rightBottomPlane = this.GetEdgePlane(this.rightPoints[2], this.rightPoints[3]);
-			this.leftWebDir = new BELTELINGeometry.Vector3d(this.leftPoints[2], this.leftPoints[1]);
-			this.rightWebDir = new BELTELINGeometry.Vector3d(this.rightPoints[2], this.rightPoints[1]);
-			this.rightBottomDir = new BELTELINGeometry.Vector3d(this.rightPoints[3], this.rightPoints[2]);
-			this.rightTopDir = new BELTELINGeometry.Vector3d(this.rightPoints[0], this.rightPoints[1]);
+			this.leftWebDir = new RBCSGeometry.Vector3d(this.leftPoints[2], this.leftPoints[1]);
+			this.rightWebDir = new RBCSGeometry.Vector3d(this.rightPoints[2], this.rightPoints[1]);
+			this.rightBottomDir = new RBCSGeometry.Vector3d(this.rightPoints[3], this.rightPoints[2]);
+			this.rightTopDir = new RBCSGeometry.Vector3d(this.rightPoints[0], this.rightPoints[1]);
 			// The angle between web and bottom edge on the right side is used as the corner angle.
 			this.cornerAngle = this.rightWebDir.AngleBy(this.rightBottomDir);
 			this.ApplyClearance();
@@ -670,7 +670,7 @@ namespace SOLRADEX.GardeTro
 			}
 			// The normal of the second vertical plane serves as the reference for how steeply the
 			// cut crosses the profile.
-			BELTELINGeometry.Vector3d normAngleVec = new BELTELINGeometry.Vector3d(this.profile.VPlanes[1].x, this.profile.VPlanes[1].y, this.profile.VPlanes[1].z);
+			RBCSGeometry.Vector3d normAngleVec = new RBCSGeometry.Vector3d(this.profile.VPlanes[1].X, this.profile.VPlanes[1].Y, this.profile.VPlanes[1].Z);
 			this.insertAngle = normAngleVec.AngleBy(this.insertPlane);
 			// An exact 90 degree result counts as square, so there is no shift. An angle over 90
 			// degrees is folded back into the range 0 to 90.
@@ -750,8 +750,8 @@ namespace SOLRADEX.GardeTro
 		/// </summary>
 		private void CreateRibPlates()
 		{
-			BELTELINGeometry.Point3d[] leftContour = new BELTELINGeometry.Point3d[7];
-			BELTELINGeometry.Point3d[] rightContour = new BELTELINGeometry.Point3d[7];
+			RBCSGeometry.Point3d[] leftContour = new RBCSGeometry.Point3d[7];
+			RBCSGeometry.Point3d[] rightContour = new RBCSGeometry.Point3d[7];
 			double[] leftBulges = new double[7];
 			double[] rightBulges = new double[7];
 			// The angle of the bottom edge against the third horizontal plane, measured from 180
@@ -800,7 +800,7 @@ namespace SOLRADEX.GardeTro
 				case 0L:
 					if (this.leftRib)
 					{
-						leftContour = new BELTELINGeometry.Point3d[7];
+						leftContour = new RBCSGeometry.Point3d[7];
 						leftBulges = new double[7];
 						leftContour[0] = this.leftPoints[0];
 						leftContour[0].Move(this.rightBottomDir * ((this.width - ribWidth) / Math.Cos(bottomAngle)));
@@ -827,7 +827,7 @@ namespace SOLRADEX.GardeTro
 					}
 					if (this.rightRib)
 					{
-						rightContour = new BELTELINGeometry.Point3d[7];
+						rightContour = new RBCSGeometry.Point3d[7];
 						rightBulges = new double[7];
 						rightContour[0] = this.rightPoints[0];
 						rightContour[0].Move(this.rightTopDir * (-(this.width - ribWidth) / Math.Cos(bottomAngle)));
@@ -854,7 +854,7 @@ namespace SOLRADEX.GardeTro
 				case 1L:
 					if (this.leftRib)
 					{
-						leftContour = new BELTELINGeometry.Point3d[6];
+						leftContour = new RBCSGeometry.Point3d[6];
 						leftBulges = new double[6];
 						leftContour[0] = this.leftPoints[0];
 						leftContour[0].Move(this.rightBottomDir * ((this.width - ribWidth) / Math.Cos(bottomAngle)));
@@ -878,7 +878,7 @@ namespace SOLRADEX.GardeTro
 					}
 					if (this.rightRib)
 					{
-						rightContour = new BELTELINGeometry.Point3d[6];
+						rightContour = new RBCSGeometry.Point3d[6];
 						rightBulges = new double[6];
 						rightContour[0] = this.rightPoints[0];
 						rightContour[0].Move(this.rightTopDir * (-(this.width - ribWidth) / Math.Cos(bottomAngle)));
@@ -902,7 +902,7 @@ namespace SOLRADEX.GardeTro
 				case 2L:
 					if (this.leftRib)
 					{
-						leftContour = new BELTELINGeometry.Point3d[6];
+						leftContour = new RBCSGeometry.Point3d[6];
 						leftBulges = new double[6];
 						leftContour[0] = this.leftPoints[0];
 						// In the bottom-based mode the top edge lies Height above the outer bottom
@@ -926,7 +926,7 @@ namespace SOLRADEX.GardeTro
 					}
 					if (this.rightRib)
 					{
-						rightContour = new BELTELINGeometry.Point3d[6];
+						rightContour = new RBCSGeometry.Point3d[6];
 						rightBulges = new double[6];
 						rightContour[0] = this.rightPoints[3];
 						rightContour[0].Move(this.profile.Matrix.ZVector * this.height);
@@ -994,7 +994,7 @@ namespace SOLRADEX.GardeTro
 			}
 			if (this.leftRib)
 			{
-				new BELTELINParts.BeltelinUserWeld
+				new RBCSParts.RbcsUserWeld
 				{
 					MasterPart = this.profile.IDPart,
 					SlavePart = this.leftPlate.IDPart
@@ -1005,8 +1005,8 @@ namespace SOLRADEX.GardeTro
 				{
 					case 0L:
 					{
-						BELTELINParts.BeltelinUserWeld upperWeld = new BELTELINParts.BeltelinUserWeld();
-						BELTELINParts.BeltelinUserWeld lowerWeld = new BELTELINParts.BeltelinUserWeld();
+						RBCSParts.RbcsUserWeld upperWeld = new RBCSParts.RbcsUserWeld();
+						RBCSParts.RbcsUserWeld lowerWeld = new RBCSParts.RbcsUserWeld();
 						upperWeld.MasterPart = this.profile.IDPart;
 						upperWeld.SlavePart = this.leftPlate.IDPart;
 						lowerWeld.MasterPart = this.profile.IDPart;
@@ -1015,14 +1015,14 @@ namespace SOLRADEX.GardeTro
 					}
 					case 1L:
 					{
-						BELTELINParts.BeltelinUserWeld upperWeld = new BELTELINParts.BeltelinUserWeld();
+						RBCSParts.RbcsUserWeld upperWeld = new RBCSParts.RbcsUserWeld();
 						upperWeld.MasterPart = this.profile.IDPart;
 						upperWeld.SlavePart = this.leftPlate.IDPart;
 						break;
 					}
 					case 2L:
 					{
-						BELTELINParts.BeltelinUserWeld lowerWeld = new BELTELINParts.BeltelinUserWeld();
+						RBCSParts.RbcsUserWeld lowerWeld = new RBCSParts.RbcsUserWeld();
 						lowerWeld.MasterPart = this.profile.IDPart;
 						lowerWeld.SlavePart = this.leftPlate.IDPart;
 						break;
@@ -1032,15 +1032,15 @@ namespace SOLRADEX.GardeTro
 			// The right rib always gets an extra edge weld in addition to the mode welds.
 			if (this.rightRib)
 			{
-				BELTELINParts.BeltelinUserWeld edgeWeld = new BELTELINParts.BeltelinUserWeld();
+				RBCSParts.RbcsUserWeld edgeWeld = new RBCSParts.RbcsUserWeld();
 				edgeWeld.MasterPart = this.profile.IDPart;
 				edgeWeld.SlavePart = this.rightPlate.IDPart;
 				switch (this.adjust)
 				{
 					case 0L:
 					{
-						BELTELINParts.BeltelinUserWeld upperWeld = new BELTELINParts.BeltelinUserWeld();
-						BELTELINParts.BeltelinUserWeld lowerWeld = new BELTELINParts.BeltelinUserWeld();
+						RBCSParts.RbcsUserWeld upperWeld = new RBCSParts.RbcsUserWeld();
+						RBCSParts.RbcsUserWeld lowerWeld = new RBCSParts.RbcsUserWeld();
 						upperWeld.MasterPart = this.profile.IDPart;
 						upperWeld.SlavePart = this.rightPlate.IDPart;
 						lowerWeld.MasterPart = this.profile.IDPart;
@@ -1049,14 +1049,14 @@ namespace SOLRADEX.GardeTro
 					}
 					case 1L:
 					{
-						BELTELINParts.BeltelinUserWeld upperWeld = new BELTELINParts.BeltelinUserWeld();
+						RBCSParts.RbcsUserWeld upperWeld = new RBCSParts.RbcsUserWeld();
 						upperWeld.MasterPart = this.profile.IDPart;
 						upperWeld.SlavePart = this.rightPlate.IDPart;
 						break;
 					}
 					case 2L:
 					{
-						BELTELINParts.BeltelinUserWeld lowerWeld = new BELTELINParts.BeltelinUserWeld();
+						RBCSParts.RbcsUserWeld lowerWeld = new RBCSParts.RbcsUserWeld();
 						lowerWeld.MasterPart = this.profile.IDPart;
 						lowerWeld.SlavePart = this.rightPlate.IDPart;
 						break;
@@ -1071,13 +1071,13 @@ namespace SOLRADEX.GardeTro
 		/// perpendicular to the cut. It also overwrites the shared edgeDirection and edgeNormal
 		/// fields on every call.
 		/// </summary>
-		private BELTELINGeometry.Plane GetEdgePlane(BELTELINGeometry.Point3d startPoint, BELTELINGeometry.Point3d endPoint)
+		private RBCSGeometry.Plane GetEdgePlane(RBCSGeometry.Point3d startPoint, RBCSGeometry.Point3d endPoint)
 		{
-			this.edgeDirection = new BELTELINGeometry.Vector3d(startPoint, endPoint);
+			this.edgeDirection = new RBCSGeometry.Vector3d(startPoint, endPoint);
 			this.edgeDirection.unitVector();
-			this.edgeNormal = new BELTELINGeometry.Vector3d();
-			this.edgeNormal = this.edgeDirection.ProdVector(new BELTELINGeometry.Vector3d(this.insertPlane.x, this.insertPlane.y, this.insertPlane.z));
-			return new BELTELINGeometry.Plane(startPoint, this.edgeNormal);
+			this.edgeNormal = new RBCSGeometry.Vector3d();
+			this.edgeNormal = this.edgeDirection.ProdVector(new RBCSGeometry.Vector3d(this.insertPlane.X, this.insertPlane.Y, this.insertPlane.Z));
+			return new RBCSGeometry.Plane(startPoint, this.edgeNormal);
 		}
 	}
 }

@@ -66,21 +66,30 @@ namespace SOLRADEX.GardeTro
 
         #endregion
 
+        /// <summary>
+        /// Looks up a text of the library's string resources by its name (command keywords and
+        /// prompts).
+        /// </summary>
+        public static string GetString(string name)
+        {
+            return RbcsRes.ResourceManager.GetString(name, RbcsRes.Culture);
+        }
+
         public static Icon SolradexIcon()
         {
-            return RbcsRes.trimCorner20;
+            return RbcsRes.SolradexIcon;
         }
         public static Bitmap HideImg()
         {
-            return RbcsRes.hideCursor;
+            return RbcsRes.HideBitmap;
         }
         public static Bitmap DefNewImg()
         {
-            return RbcsRes.CmdRbDetailDefault2;
+            return RbcsRes.DefNewBitmap;
         }
         public static Bitmap MatchPropImg()
         {
-            return RbcsRes.CmdRbDetailMatchPropDefault;
+            return RbcsRes.MatchPropBitmap;
         }
 
         public static RbcsTemplatCtr RbcsTemplate

@@ -47,7 +47,7 @@ namespace SOLRADEX.GardeTro
                 // creates the connection object.
                 if (ObjectID > 0)
                 {
-                    GardeTro.SOLRADEXProcessor.SetObjectOrigin(ObjectID, m_Origin);
+                    GardeTro.SOLRADEXProcessor.SetOriginPoint(ObjectID, m_Origin);
                 }
             }
         }
@@ -69,7 +69,7 @@ namespace SOLRADEX.GardeTro
                 // the connection object.
                 if (ObjectID > 0)
                 {
-                    GardeTro.SOLRADEXProcessor.SetObjectName(ObjectID, m_Name);
+                    GardeTro.SOLRADEXProcessor.SetConnectionType(ObjectID, m_Name);
                 }
             }
         }
@@ -103,7 +103,7 @@ namespace SOLRADEX.GardeTro
                     if (!m_TempCreatedCollection.Contains(CreatedCollection[i]))
                     {
                         // Every created item must be an RbcsBasePart, otherwise this cast throws.
-                        GardeTro.SOLRADEXProcessor.DeleteObject(((RbcsBasePart)CreatedCollection[i]).IDPart);
+                        GardeTro.SOLRADEXProcessor.EraseSteelObject(((RbcsBasePart)CreatedCollection[i]).IDPart);
                     }
                 }
                 CreatedCollection = new RbcsCollection<RbcsDataObject>(m_TempCreatedCollection);
@@ -129,7 +129,7 @@ namespace SOLRADEX.GardeTro
                         // Only deletes connectors that still exist in the CAD database.
                         if (Index > 0)
                         {
-                            GardeTro.SOLRADEXProcessor.DeleteObject(ConnectorCollection[i].IDConnector);
+                            GardeTro.SOLRADEXProcessor.EraseSteelObject(ConnectorCollection[i].IDConnector);
                         }
                     }
                 }
@@ -149,9 +149,9 @@ namespace SOLRADEX.GardeTro
             connectionId = ID;
             // connectionId is assigned first so that the Origin setter targets ID and does not
             // create a new connection object.
-            Origin = GardeTro.SOLRADEXProcessor.GetObjectOrigin(ID);
+            Origin = GardeTro.SOLRADEXProcessor.GetOriginPoint(ID);
 
-            RbcsCollection<int> str = GardeTro.SOLRADEXProcessor.GetConnectionParts(ID);
+            RbcsCollection<int> str = GardeTro.SOLRADEXProcessor.GetAssignedParts(ID);
             int i;
             BaseCollection = new RbcsCollection<RbcsProfile>();
             for (i = 0; i < str.Count; i++)
@@ -162,17 +162,17 @@ namespace SOLRADEX.GardeTro
                 BaseCollection.Add(prof);
             }
 
-            RbcsCollection<int> str2 = GardeTro.SOLRADEXProcessor.GetRbcsObjectList(ID);
+            RbcsCollection<int> str2 = GardeTro.SOLRADEXProcessor.GetCreatedParts(ID);
             CreatedCollection = new RbcsCollection<RbcsDataObject>();
             for (i = 0; i < str2.Count; i++)
             {
-                RbcsPart nd = GardeTro.SOLRADEXProcessor.GetRbcsObject(str2[i]);
+                RbcsPart nd = GardeTro.SOLRADEXProcessor.GetPart(str2[i]);
                 nd.IDConn = connectionId;
                 nd.Update(false);
                 CreatedCollection.Add(nd);
             }
 
-            RbcsCollection<int> str3 = GardeTro.SOLRADEXProcessor.GetConnectorList(ID);
+            RbcsCollection<int> str3 = GardeTro.SOLRADEXProcessor.GetConnectors(ID);
             ConnectorCollection = new RbcsCollection<RbcsConnector>();
             int j;
             for (j = 0; j < str3.Count; j++)
@@ -198,6 +198,15 @@ namespace SOLRADEX.GardeTro
             m_BoltCounter = 0;
             m_AWeldCounter = 0;
             m_UWeldCounter = 0;
+        }
+
+        /// <summary>
+        /// Number of parts the connection holds: the parts it created and its connectors (bolts
+        /// and welds).
+        /// </summary>
+        public int PartCount
+        {
+            get { return CreatedCollection.Count + ConnectorCollection.Count; }
         }
 
         /// <summary>
@@ -251,7 +260,7 @@ namespace SOLRADEX.GardeTro
                 ret = GardeTro.SOLRADEXProcessor.GetProfile();
                 if (ObjectID > 0)
                 {
-                    GardeTro.SOLRADEXProcessor.AddObjectToConnection(ObjectID, ret.IDPart);
+                    GardeTro.SOLRADEXProcessor.AddCreatedPart(ObjectID, ret.IDPart);
                 }
             }
             else
@@ -285,7 +294,7 @@ namespace SOLRADEX.GardeTro
                 ret.Update(false);
                 if (ObjectID > 0)
                 {
-                    GardeTro.SOLRADEXProcessor.AddObjectToConnection(ObjectID, ret.IDPart);
+                    GardeTro.SOLRADEXProcessor.AddCreatedPart(ObjectID, ret.IDPart);
                 }
             }
             else
@@ -316,7 +325,7 @@ namespace SOLRADEX.GardeTro
                 ret.Update(false);
                 if (ObjectID > 0)
                 {
-                    GardeTro.SOLRADEXProcessor.AddObjectToConnection(ObjectID, ret.IDPart);
+                    GardeTro.SOLRADEXProcessor.AddCreatedPart(ObjectID, ret.IDPart);
                 }
             }
             else
@@ -347,7 +356,7 @@ namespace SOLRADEX.GardeTro
                 ret.Update(false);
                 if (ObjectID > 0)
                 {
-                    GardeTro.SOLRADEXProcessor.AddObjectToConnection(ObjectID, ret.IDPart);
+                    GardeTro.SOLRADEXProcessor.AddCreatedPart(ObjectID, ret.IDPart);
                 }
             }
             else
@@ -378,7 +387,7 @@ namespace SOLRADEX.GardeTro
                 ret.Update(false);
                 if (ObjectID > 0)
                 {
-                    GardeTro.SOLRADEXProcessor.AddObjectToConnector(ObjectID, ret.IDConnector);
+                    GardeTro.SOLRADEXProcessor.AddConnector(ObjectID, ret.IDConnector);
                 }
             }
             else
@@ -411,7 +420,7 @@ namespace SOLRADEX.GardeTro
                 ret = GardeTro.SOLRADEXProcessor.GetAutoWeld();
                 if (ObjectID > 0)
                 {
-                    GardeTro.SOLRADEXProcessor.AddObjectToConnector(ObjectID, ret.IDConnector);
+                    GardeTro.SOLRADEXProcessor.AddConnector(ObjectID, ret.IDConnector);
                 }
             }
             else
@@ -441,7 +450,7 @@ namespace SOLRADEX.GardeTro
                 ret = GardeTro.SOLRADEXProcessor.GetUserWeld();
                 if (ObjectID > 0)
                 {
-                    GardeTro.SOLRADEXProcessor.AddObjectToConnector(ObjectID, ret.IDConnector);
+                    GardeTro.SOLRADEXProcessor.AddConnector(ObjectID, ret.IDConnector);
                 }
             }
             else
@@ -469,8 +478,8 @@ namespace SOLRADEX.GardeTro
             {
                 if (connectionId == 0)
                 {
-                    connectionId = GardeTro.SOLRADEXProcessor.CreateConnectionObject();
-                    GardeTro.SOLRADEXProcessor.SetObjectName(connectionId, m_Name);
+                    connectionId = GardeTro.SOLRADEXProcessor.CreateSteelObject();
+                    GardeTro.SOLRADEXProcessor.SetConnectionType(connectionId, m_Name);
                     int i;
                     for (i = 0; i < BaseCollection.Count; i++)
                     {
@@ -479,7 +488,7 @@ namespace SOLRADEX.GardeTro
                         if (BaseCollection[i].PartType < 2)
                         {
                             BaseCollection[i].IDConn = connectionId; 
-                            GardeTro.SOLRADEXProcessor.AddBasePartToConnection(connectionId, BaseCollection[i].IDPart); 
+                            GardeTro.SOLRADEXProcessor.AssignPart(connectionId, BaseCollection[i].IDPart); 
                         }
                         else
                         {
@@ -487,7 +496,7 @@ namespace SOLRADEX.GardeTro
                             for (j = 0; j < BaseCollection[i].Count(); j++)
                             {
                                 BaseCollection[i].Get(j).IDConn = connectionId;
-                                GardeTro.SOLRADEXProcessor.AddBasePartToConnection(connectionId, BaseCollection[i].Get(j).IDPart); 
+                                GardeTro.SOLRADEXProcessor.AssignPart(connectionId, BaseCollection[i].Get(j).IDPart); 
                             }
                         }
                     }
@@ -501,8 +510,8 @@ namespace SOLRADEX.GardeTro
                 connectionId = value;
                 // connectionId is already set at this point, so the Origin setter writes the
                 // loaded origin back to the same object and does not create a new one.
-                Origin = GardeTro.SOLRADEXProcessor.GetObjectOrigin(connectionId);
-                RbcsCollection<int> parts = GardeTro.SOLRADEXProcessor.GetConnectionParts(connectionId);
+                Origin = GardeTro.SOLRADEXProcessor.GetOriginPoint(connectionId);
+                RbcsCollection<int> parts = GardeTro.SOLRADEXProcessor.GetAssignedParts(connectionId);
                 int i;
                 RbcsProfile prof;
                 for (i = 0; i < parts.Count; i++)
@@ -526,17 +535,17 @@ namespace SOLRADEX.GardeTro
                     }
                 }
 
-                RbcsCollection<int> dataobjects = GardeTro.SOLRADEXProcessor.GetRbcsObjectList(connectionId);
+                RbcsCollection<int> dataobjects = GardeTro.SOLRADEXProcessor.GetCreatedParts(connectionId);
                 RbcsPart pt;
                 for (i = 0; i < dataobjects.Count; i++)
                 {
-                    pt = GardeTro.SOLRADEXProcessor.GetRbcsObject(dataobjects[i]);
+                    pt = GardeTro.SOLRADEXProcessor.GetPart(dataobjects[i]);
                     pt.IDConn = connectionId;
                     pt.Update(false);
                     CreatedCollection.Add(pt);
                 }
 
-                RbcsCollection<int> connectors = GardeTro.SOLRADEXProcessor.GetConnectorList(connectionId);
+                RbcsCollection<int> connectors = GardeTro.SOLRADEXProcessor.GetConnectors(connectionId);
                 for (i = 0; i < connectors.Count; i++)
                 {
                     RbcsConnector pt2 = GardeTro.SOLRADEXProcessor.GetConnector(connectors[i]);
@@ -556,7 +565,7 @@ namespace SOLRADEX.GardeTro
             // an object.
             if (connectionId > 0)
             {
-                GardeTro.SOLRADEXProcessor.SetObjectParameters(connectionId, ref Parameters);
+                GardeTro.SOLRADEXProcessor.SetParameters(connectionId, ref Parameters);
             }
         }
 
@@ -565,7 +574,7 @@ namespace SOLRADEX.GardeTro
         /// </summary>
         public void SaveParameters(int ID, RbcsCollection<RbcsParameter> Parameters)
         {            
-            GardeTro.SOLRADEXProcessor.SetObjectParameters(ID, ref Parameters);
+            GardeTro.SOLRADEXProcessor.SetParameters(ID, ref Parameters);
         }
 
         /// <summary>
@@ -575,13 +584,13 @@ namespace SOLRADEX.GardeTro
         {
             if (connectionId > 0)
             {
-                GardeTro.SOLRADEXProcessor.GetObjectParameters(connectionId, ref Parameters);
+                GardeTro.SOLRADEXProcessor.GetParameters(connectionId, ref Parameters);
             }
         }
 
         public void LoadParameters(int ID, ref RbcsCollection<RbcsParameter> Parameters)
         {            
-            GardeTro.SOLRADEXProcessor.GetObjectParameters(ID, ref Parameters);
+            GardeTro.SOLRADEXProcessor.GetParameters(ID, ref Parameters);
         }
         public string LoadStringData()
         {
@@ -589,25 +598,25 @@ namespace SOLRADEX.GardeTro
             string Data="";
             if (connectionId > 0)
             {
-                Data = GardeTro.SOLRADEXProcessor.GetObjectStringData(connectionId);
+                Data = GardeTro.SOLRADEXProcessor.GetText(connectionId);
             }
             return Data;
         }
         public string LoadStringData(int ID)
         {
-            return GardeTro.SOLRADEXProcessor.GetObjectStringData(ID);
+            return GardeTro.SOLRADEXProcessor.GetText(ID);
         }
 
         public void SaveStringData(string data)
         {
             if (connectionId > 0)
             {                
-                GardeTro.SOLRADEXProcessor.SetObjectStringData(connectionId, data);
+                GardeTro.SOLRADEXProcessor.SetText(connectionId, data);
             }
         }
         public void SaveStringData(int ID, string data)
         {
-            GardeTro.SOLRADEXProcessor.SetObjectStringData(ID, data);
+            GardeTro.SOLRADEXProcessor.SetText(ID, data);
         }
 
         /// <summary>
@@ -617,7 +626,7 @@ namespace SOLRADEX.GardeTro
         {
             if (connectionId > 0)
             {
-                GardeTro.SOLRADEXProcessor.SetValidConnection(connectionId);
+                GardeTro.SOLRADEXProcessor.MarkConnectionValid(connectionId);
             }
         }
 
@@ -634,7 +643,7 @@ namespace SOLRADEX.GardeTro
                 if (BaseCollection[i].PartType < 2)
                 {
                     BaseCollection[i].Machinings.Clear();
-                    GardeTro.SOLRADEXProcessor.ClearPartMachining(BaseCollection[i].IDPart, connectionId);
+                    GardeTro.SOLRADEXProcessor.RemoveMachining(BaseCollection[i].IDPart, connectionId);
                 }
                 else
                 {
@@ -643,7 +652,7 @@ namespace SOLRADEX.GardeTro
                     for (j = 0; j < BaseCollection[i].Count(); j++)
                     {
                          ((RbcsPart)BaseCollection[i].Get(j)).Machinings.Clear(); 
-                         GardeTro.SOLRADEXProcessor.ClearPartMachining(BaseCollection[i].Get(j).IDPart, connectionId);
+                         GardeTro.SOLRADEXProcessor.RemoveMachining(BaseCollection[i].Get(j).IDPart, connectionId);
                     }
                 }
             }
@@ -651,7 +660,7 @@ namespace SOLRADEX.GardeTro
             for (i = 0; i < CreatedCollection.Count; i++)
             {
                ((RbcsPart)CreatedCollection[i]).Machinings.Clear();
-               GardeTro.SOLRADEXProcessor.ClearPartMachining(((RbcsPart)CreatedCollection[i]).IDPart, connectionId);
+               GardeTro.SOLRADEXProcessor.RemoveMachining(((RbcsPart)CreatedCollection[i]).IDPart, connectionId);
             }
         }
 

@@ -5,6 +5,7 @@ using SOLRADEX.GardeTro.Resources.Strings;
 using Autodesk.SOLRADEX.Root;
 using Autodesk.SOLRADEX.Steel;
 using ComboStates;
+using ComboData;
 
 namespace SOLRADEX.GardeTro
 {
@@ -157,7 +158,7 @@ namespace SOLRADEX.GardeTro
                                 case RbcsParameterComboType.Family:
                                     FamilyComboEntry mFamily = new FamilyComboEntry();
                                     mFamily.Combo = (ComboBox)ctr;
-                                    mFamily.Category = mPrm.FamilyCattegory;
+                                    mFamily.Tag = mPrm.FamilyCattegory;
                                     str_FillFamily.Add(mFamily);
                                     GardeTro.SOLRADEXProcessor.FillFamily((ComboBox)ctr, mPrm.FamilyCattegory);   
                                     break;
@@ -313,7 +314,7 @@ namespace SOLRADEX.GardeTro
             rbCSDotConnectionCopyHolder = null;
 
             IRbctDotAcadSelectionSet rbCTDotAcadSelectionSet = GardeTro.Acad.ActiveDocument.SelectionSets.Add("MCopy");
-            GardeTro.Rcad.GetSteelTools().printString(RbcsRes.SelectPartsPrompt());
+            GardeTro.Rcad.GetSteelTools().printString(RbcsRes.MessageSelProfToWithConnIsToBeAppled);
             rbCTDotAcadSelectionSet.Clear();
             rbCTDotAcadSelectionSet.SelectOnScreen(System.Type.Missing, System.Type.Missing);
             if (rbCTDotAcadSelectionSet.Count > 0)
@@ -341,7 +342,7 @@ namespace SOLRADEX.GardeTro
                     int idx = 0;
                     // One bolt entry is read from the source connection for each bolt parameter
                     // set, so boltColection lines up with BoltParameters by position.
-                    boltColection.Add((RbcsBolt)conn.Item<RbcsBolt>(ref idx));
+                    boltColection.Add((RbcsBolt)conn.FindNextConnector<RbcsBolt>(ref idx));
                 }
                 // Copying is done only for connections with exactly two base profiles, and at
                 // least two matching profiles must have been selected.
@@ -445,7 +446,7 @@ namespace SOLRADEX.GardeTro
                                 str_Collection[j].Generate();
                                 str_Collection[j].Update(true);
                                 str_Collection[j].SaveParameters();
-                                GardeTro.SOLRADEXProcessor.UpdateConnection(str_Collection[j].ObjectID);
+                                GardeTro.SOLRADEXProcessor.MarkConnectionValid(str_Collection[j].ObjectID);
                             }
                             GardeTro.HideParameterEvents = false;
                         }
@@ -467,10 +468,10 @@ namespace SOLRADEX.GardeTro
             // coordinates into the first part's frame, so both boxes are compared in one system.
             SOLRADEX.GardeTro.RBCSGeometry.Point3d point3d = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(SCompPart2.MinBPoint);
             SOLRADEX.GardeTro.RBCSGeometry.Point3d point3d2 = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(SCompPart2.MaxBPoint);
-            point3d.y = 0.0;
-            point3d.z = 0.0;
-            point3d2.y = 0.0;
-            point3d2.z = 0.0;
+            point3d.Y = 0.0;
+            point3d.Z = 0.0;
+            point3d2.Y = 0.0;
+            point3d2.Z = 0.0;
             SCompPart2.Matrix.ToWCS(ref point3d);
             SCompPart2.Matrix.ToWCS(ref point3d2);
             SCompPart1.Matrix.FromWCS(ref point3d);
@@ -479,7 +480,7 @@ namespace SOLRADEX.GardeTro
             // part's box widened by its Depth. Example: with Min.x = 0, Max.x = 500 and Depth =
             // 20, an end at x = 510 counts as close and one at x = 530 does not. The second clause
             // checks the far end with a differently shaped bound.
-            return (point3d.x > SCompPart1.MinBPoint.x - SCompPart1.Depth && point3d.x < SCompPart1.MaxBPoint.x + SCompPart1.Depth && point3d.y > SCompPart1.MinBPoint.y - SCompPart1.Depth && point3d.y < SCompPart1.MaxBPoint.y + SCompPart1.Depth && point3d.z > SCompPart1.MinBPoint.z - SCompPart1.Depth && point3d.z < SCompPart1.MaxBPoint.z + SCompPart1.Depth) || (point3d2.x > SCompPart1.MinBPoint.x && point3d2.x - SCompPart1.Depth < SCompPart1.MaxBPoint.x + SCompPart1.Depth && point3d2.y > SCompPart1.MinBPoint.y && point3d2.y - SCompPart1.Depth < SCompPart1.MaxBPoint.y + SCompPart1.Depth && point3d2.z > SCompPart1.MinBPoint.z && point3d2.z - SCompPart1.Depth < SCompPart1.MaxBPoint.z + SCompPart1.Depth);
+            return (point3d.X > SCompPart1.MinBPoint.X - SCompPart1.Depth && point3d.X < SCompPart1.MaxBPoint.X + SCompPart1.Depth && point3d.Y > SCompPart1.MinBPoint.Y - SCompPart1.Depth && point3d.Y < SCompPart1.MaxBPoint.Y + SCompPart1.Depth && point3d.Z > SCompPart1.MinBPoint.Z - SCompPart1.Depth && point3d.Z < SCompPart1.MaxBPoint.Z + SCompPart1.Depth) || (point3d2.X > SCompPart1.MinBPoint.X && point3d2.X - SCompPart1.Depth < SCompPart1.MaxBPoint.X + SCompPart1.Depth && point3d2.Y > SCompPart1.MinBPoint.Y && point3d2.Y - SCompPart1.Depth < SCompPart1.MaxBPoint.Y + SCompPart1.Depth && point3d2.Z > SCompPart1.MinBPoint.Z && point3d2.Z - SCompPart1.Depth < SCompPart1.MaxBPoint.Z + SCompPart1.Depth);
         }
 
         private bool HaveNoCommonConnection(RbcsProfile SCompPart1, RbcsProfile SCompPart2)
@@ -586,7 +587,7 @@ namespace SOLRADEX.GardeTro
                     // already processed stay generated.
                     if (!str_Collection[i].Parameters[j].CheckValue())
                     {
-                        GardeTro.Rcad.GetSteelTools().printString(RbcsRes.InvalidParameterMessage());
+                        GardeTro.Rcad.GetSteelTools().printString(RbcsRes.MessageIncorrectData);
                         return false;
                     }
                 }
@@ -607,7 +608,7 @@ namespace SOLRADEX.GardeTro
             for (int i = 0; i < str_FillFamily.Count; i++)
             {
                 FamilyComboEntry familyRef = str_FillFamily[i];
-                GardeTro.SOLRADEXProcessor.FillFamily(familyRef.Combo, familyRef.Category);
+                GardeTro.SOLRADEXProcessor.FillFamily(familyRef.Combo, familyRef.Tag);
             }
         }
 
@@ -708,7 +709,7 @@ namespace SOLRADEX.GardeTro
             for (int i = 0; i < str_Collection[0].BoltParameters.Count; i++)
             {
                 int idx = 0;
-                tempCol.Add((RbcsBolt)conn.Item<RbcsBolt>(ref idx));
+                tempCol.Add((RbcsBolt)conn.FindNextConnector<RbcsBolt>(ref idx));
             }
             conn = null;
             str_Collection[0].LoadParameters(conId);

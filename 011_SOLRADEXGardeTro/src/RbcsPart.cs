@@ -21,6 +21,9 @@ namespace SOLRADEX.GardeTro
             internal bool isBasePart;
             // Обработки детали
             internal RbcsCollection<RbcsMachining> machinings = new RbcsCollection<RbcsMachining>();
+            // Минимальный и максимальный габарит детали (читаются из базы)
+            internal Point3d m_minB_Point;
+            internal Point3d m_maxB_Point;
             #endregion
 
             #region Инициализация детали

@@ -63,6 +63,18 @@ namespace SOLRADEX.GardeTro
             internal Vector3d spiralPath;
             internal Vector3d bentNormal;
             internal string finishSurface;
+            // Set by the processor when it reads built-up and segmented sections from the
+            // drawing: path end points in the first plate's frame, the plate thickness and
+            // outer radius, the second size, the weight and the angle.
+            internal Point3d Centroid;
+            internal Point3d pathEndPoint;
+            internal Point3d FirstPoint;
+            internal Point3d SecondPoint;
+            internal double thick;
+            internal double out_radius;
+            internal long size2;
+            internal double weight;
+            internal double Angle;
             // массивы сечений
             /// <summary>
             /// Контур профильной детали

@@ -15,7 +15,7 @@ namespace SOLRADEX.GardeTro
     {
         #region Variables
         /// <summary>
-        /// Model processor, AutoCAD application and Advance Steel application taken from GardeTro
+        /// Model processor, AutoCAD application and steel detailing host application taken from GardeTro
         /// when the command is constructed; later changes there are not seen by this instance.
         /// </summary>
         private RbcsSOLRADEXProcessor SOLRADEXProcessor;
@@ -128,7 +128,7 @@ namespace SOLRADEX.GardeTro
         /// <param name="CmdStr">string command for raise event insert</param>
         public void SendString(string CmdStr)
         {
-            // The string goes to the Advance Steel tools printString, as if typed, so a waiting
+            // The string goes to the steel detailing host tools printString, as if typed, so a waiting
             // command receives it.
             IRbcsDotTools iArtpMDSteelTools = iArtpApp.GetSteelTools();
             iArtpMDSteelTools.printString(CmdStr);
@@ -173,7 +173,7 @@ namespace SOLRADEX.GardeTro
                     tName = tName.Remove(0, 1);
                     if (tName == Name)
                     {
-                        // Unlike GetUpdate, this collects the Advance Steel DO id of the entity,
+                        // Unlike GetUpdate, this collects the steel detailing host DO id of the entity,
                         // not its AutoCAD ObjectID.
                         rcsColl.Add(GardeTro.Rcad.GetSteelTools().getDOId(oAcadEntity.ObjectID));
                     }
@@ -232,7 +232,7 @@ namespace SOLRADEX.GardeTro
         {
             //Return from a blank command to the Autodesk.AutoCAD -- To hide command-window
             int Input = 0;
-            // Keeps bringing the Advance Steel window forward and asking for the KWCURRENT
+            // Keeps bringing the steel detailing host window forward and asking for the KWCURRENT
             // keyword; the loop ends only when a prompt fails while Esc is registered.
             while (Input == 0)
             {

@@ -177,7 +177,7 @@ public abstract class RbcsStructure : ICloneable
 		int refIndex = 0;
 		for (int i = 0; i < mBoltParametersCol.Count; i++)
 		{
-			RBCSParts.RbcsBolt rbcsBolt = (RBCSParts.RbcsBolt)Conn().GetNextPart<RBCSParts.RbcsBolt>(ref refIndex);
+			RBCSParts.RbcsBolt rbcsBolt = (RBCSParts.RbcsBolt)Conn().FindNextConnector<RBCSParts.RbcsBolt>(ref refIndex);
 			if (rbcsBolt != null)
 			{
 				// Values are read from the bolt's connector and then saved straight back under the

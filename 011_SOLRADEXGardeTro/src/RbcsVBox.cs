@@ -166,7 +166,7 @@ public class RbcsVBox
 			vector3d.unitVector();
 			RBCSGeometry.Vector3d vector3d2 = new RBCSGeometry.Vector3d(secondX.Project(workPlane));
 			vector3d2.unitVector();
-			if ((vector3d2.x == 0.0 && vector3d2.y == 0.0 && vector3d2.z == 0.0) || (vector3d.x == 0.0 && vector3d.y == 0.0 && vector3d.z == 0.0))
+			if ((vector3d2.X == 0.0 && vector3d2.Y == 0.0 && vector3d2.Z == 0.0) || (vector3d.X == 0.0 && vector3d.Y == 0.0 && vector3d.Z == 0.0))
 			{
 				workPlane = new RBCSGeometry.Plane(mainProfile.SPathPoint, mainProfile.EPathPoint, secondProfile.SPathPoint);
 			}
@@ -193,7 +193,7 @@ public class RbcsVBox
 		RBCSGeometry.Plane plane = new RBCSGeometry.Plane(mainProfile.SPathPoint, mainZ);
 		RBCSGeometry.Vector3d vector3d = new RBCSGeometry.Vector3d(secondX.Project(plane));
 		vector3d.unitVector();
-		if (vector3d.x == 0.0 && vector3d.y == 0.0 && vector3d.z == 0.0)
+		if (vector3d.X == 0.0 && vector3d.Y == 0.0 && vector3d.Z == 0.0)
 		{
 			result = Math.PI / 2.0;
 		}
@@ -204,7 +204,7 @@ public class RbcsVBox
 			vector3d.unitVector();
 			RBCSGeometry.Vector3d vector3d2 = new RBCSGeometry.Vector3d(secondX.Project(workPlane));
 			vector3d2.unitVector();
-			if ((vector3d2.x == 0.0 && vector3d2.y == 0.0 && vector3d2.z == 0.0) || (vector3d.x == 0.0 && vector3d.y == 0.0 && vector3d.z == 0.0))
+			if ((vector3d2.X == 0.0 && vector3d2.Y == 0.0 && vector3d2.Z == 0.0) || (vector3d.X == 0.0 && vector3d.Y == 0.0 && vector3d.Z == 0.0))
 			{
 				result = 0.0;
 			}
@@ -231,7 +231,7 @@ public class RbcsVBox
 		RBCSGeometry.Plane plane = new RBCSGeometry.Plane(mainProfile.SPathPoint, mainY);
 		RBCSGeometry.Vector3d vector3d = new RBCSGeometry.Vector3d(secondX.Project(plane));
 		vector3d.unitVector();
-		if (vector3d.x == 0.0 && vector3d.y == 0.0 && vector3d.z == 0.0)
+		if (vector3d.X == 0.0 && vector3d.Y == 0.0 && vector3d.Z == 0.0)
 		{
 			result = Math.PI / 2.0;
 		}
@@ -242,7 +242,7 @@ public class RbcsVBox
 			vector3d.unitVector();
 			RBCSGeometry.Vector3d vector3d2 = new RBCSGeometry.Vector3d(secondX.Project(workPlane));
 			vector3d2.unitVector();
-			if ((vector3d2.x == 0.0 && vector3d2.y == 0.0 && vector3d2.z == 0.0) || (vector3d.x == 0.0 && vector3d.y == 0.0 && vector3d.z == 0.0))
+			if ((vector3d2.X == 0.0 && vector3d2.Y == 0.0 && vector3d2.Z == 0.0) || (vector3d.X == 0.0 && vector3d.Y == 0.0 && vector3d.Z == 0.0))
 			{
 				result = 0.0;
 			}
@@ -352,12 +352,12 @@ public class RbcsVBox
 		if (planeFound)
 		{
 			RBCSGeometry.Plane plane = new RBCSGeometry.Plane(mainProfile.SPathPoint, mainX);
-			RBCSGeometry.Vector3d vector3d = new RBCSGeometry.Vector3d(workPlane.x, workPlane.y, workPlane.z);
+			RBCSGeometry.Vector3d vector3d = new RBCSGeometry.Vector3d(workPlane.X, workPlane.Y, workPlane.Z);
 			RBCSGeometry.Vector3d vector3d2 = new RBCSGeometry.Vector3d(vector3d.Project(plane));
 			vector3d2.unitVector();
 			RBCSGeometry.Vector3d vector3d3 = new RBCSGeometry.Vector3d(secondY.Project(plane));
 			vector3d3.unitVector();
-			if ((vector3d3.x == 0.0 && vector3d3.y == 0.0 && vector3d3.z == 0.0) || (vector3d2.x == 0.0 && vector3d2.y == 0.0 && vector3d2.z == 0.0))
+			if ((vector3d3.X == 0.0 && vector3d3.Y == 0.0 && vector3d3.Z == 0.0) || (vector3d2.X == 0.0 && vector3d2.Y == 0.0 && vector3d2.Z == 0.0))
 			{
 				result = false;
 			}
@@ -412,12 +412,12 @@ public class RbcsVBox
 		if (planeFound)
 		{
 			RBCSGeometry.Plane plane = new RBCSGeometry.Plane(mainProfile.SPathPoint, mainX);
-			RBCSGeometry.Vector3d vector3d = new RBCSGeometry.Vector3d(workPlane.x, workPlane.y, workPlane.z);
+			RBCSGeometry.Vector3d vector3d = new RBCSGeometry.Vector3d(workPlane.X, workPlane.Y, workPlane.Z);
 			RBCSGeometry.Vector3d vector3d2 = new RBCSGeometry.Vector3d(vector3d.Project(plane));
 			vector3d2.unitVector();
 			RBCSGeometry.Vector3d vector3d3 = new RBCSGeometry.Vector3d(secondZ.Project(plane));
 			vector3d3.unitVector();
-			if ((vector3d3.x == 0.0 && vector3d3.y == 0.0 && vector3d3.z == 0.0) || (vector3d2.x == 0.0 && vector3d2.y == 0.0 && vector3d2.z == 0.0))
+			if ((vector3d3.X == 0.0 && vector3d3.Y == 0.0 && vector3d3.Z == 0.0) || (vector3d2.X == 0.0 && vector3d2.Y == 0.0 && vector3d2.Z == 0.0))
 			{
 				result = false;
 			}
@@ -437,7 +437,7 @@ public class RbcsVBox
 		double num = 0.0;
 		RBCSGeometry.Vector3d vector3d = new RBCSGeometry.Vector3d(mainZ);
 		RBCSGeometry.Vector3d vector = new RBCSGeometry.Vector3d(secondZ);
-		if ((vector.x == 0.0 && vector.y == 0.0 && vector.z == 0.0) || (vector3d.x == 0.0 && vector3d.y == 0.0 && vector3d.z == 0.0))
+		if ((vector.X == 0.0 && vector.Y == 0.0 && vector.Z == 0.0) || (vector3d.X == 0.0 && vector3d.Y == 0.0 && vector3d.Z == 0.0))
 		{
 			result = false;
 		}
@@ -455,7 +455,7 @@ public class RbcsVBox
 		double num = 0.0;
 		RBCSGeometry.Vector3d vector3d = new RBCSGeometry.Vector3d(mainY);
 		RBCSGeometry.Vector3d vector = new RBCSGeometry.Vector3d(secondY);
-		if ((vector.x == 0.0 && vector.y == 0.0 && vector.z == 0.0) || (vector3d.x == 0.0 && vector3d.y == 0.0 && vector3d.z == 0.0))
+		if ((vector.X == 0.0 && vector.Y == 0.0 && vector.Z == 0.0) || (vector3d.X == 0.0 && vector3d.Y == 0.0 && vector3d.Z == 0.0))
 		{
 			result = false;
 		}

@@ -1,9 +1,11 @@
 using System;
 using System.Runtime;
 using REX.ModelSynch.Model;
+using REX.ModelSynch.Rvt;
 using REX.ModelSynch.Data;
 using REX.ContentGenerator.Converters;
 using REX.ContentGenerator.Families;
+using Autodesk.REX.Common;
 using RBCTCOMSERVERLib;
 using SOLRADEX.GardeTro.RBCSGeometry;
 using SOLRADEX.RbcrCommon.Types;
@@ -122,12 +124,12 @@ namespace REX.ModelSynch.SolradexSteel
                        // The z is the level elevation plus offset, both converted to drawing
                        // units; for example, elevation 3000 and offset 200 in metric give z =
                        // 3200.
-                       startPoint.z = elevationTMP + offsetTMP;
+                       startPoint.Z = elevationTMP + offsetTMP;
 
                        endPoint = this.m_converter.ConvertToApi(((DataLocationPoint)column.location).Point);
                        elevationTMP = this.m_converter.ConvertToApi(column.topLevel.LevelRef.m_elevation);
                        offsetTMP = this.m_converter.ConvertToApi(column.topLevel.Offset);
-                       endPoint.z = elevationTMP + offsetTMP;
+                       endPoint.Z = elevationTMP + offsetTMP;
                    }
                    else
                    {
@@ -332,14 +334,14 @@ namespace REX.ModelSynch.SolradexSteel
                 Vs = new Vector3d(0, 0, 1);
                 Vs *= Vpz_app;
 
-                Vsy_app = Vp.y+ Vs.y;
-                Vsz_app = Vp.z + Vs.z;
+                Vsy_app = Vp.Y+ Vs.Y;
+                Vsz_app = Vp.Z + Vs.Z;
                 this.m_profileCreator.OffsetX((int)prof.id, Vsy_app);
                 if (prof.m_bend)
                 {
                     // For a bent profile whose bend normal lies in the horizontal plane, the
                     // vertical offset sign is reversed.
-                    if (Math.Abs(prof.m_bendNormal.z) < 0.001)
+                    if (Math.Abs(prof.m_bendNormal.Z) < 0.001)
                     {
                         Vsz_app = -Vsz_app;
                     }
@@ -387,9 +389,9 @@ namespace REX.ModelSynch.SolradexSteel
                 // When the bend normal has a vertical component it is made to point up; the bulge
                 // sign flips whenever exactly one of "normal was downward" and "not mirrored"
                 // holds, so the arc shape is kept.
-                if (Math.Abs(prof.m_bendNormal.z) > 0.001)
+                if (Math.Abs(prof.m_bendNormal.Z) > 0.001)
                 {
-                    if (prof.m_bendNormal.z < 0)
+                    if (prof.m_bendNormal.Z < 0)
                     {
                         prof.m_bendNormal.Invert();
                         if (!refBeam.isMirrored)
@@ -428,7 +430,7 @@ namespace REX.ModelSynch.SolradexSteel
                 m_profileCreator.Load(ref prof, (int)prof.id, false);
                 // For an arc in a vertical plane (normal z near 0), the section is turned an extra
                 // quarter turn.
-                if (Math.Abs(prof.m_bendNormal.z) < 0.001)//==0
+                if (Math.Abs(prof.m_bendNormal.Z) < 0.001)//==0
                   prof.m_rotate -= Math.PI/2;
 
                 // Rotate takes degrees, while m_rotate is held in radians.
@@ -458,7 +460,7 @@ namespace REX.ModelSynch.SolradexSteel
                 else if (refBeam.justV.justType == 3) /*Predefined*/
                     offsetOrig.Y = m_converter.ConvertToApi(refBeam.justV.dJust) - prof.m_Vz;
 
-                offsetOrig.Rotate(ERbcrAxis.kZAxis, prof.m_rotate);
+                offsetOrig.Rotate(ERbcrAxis.Z, prof.m_rotate);
 
                  m_profileCreator.OffsetX((int)prof.id, offsetOrig.X);
                  m_profileCreator.OffsetY((int)prof.id, offsetOrig.Y);

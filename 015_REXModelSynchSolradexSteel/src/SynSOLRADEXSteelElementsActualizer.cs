@@ -2,6 +2,8 @@ using System;
 using REX.ContentGenerator.Converters;
 using REX.ContentGenerator.Core;
 using REX.ModelSynch.Model;
+using REX.ModelSynch.Rvt;
+using Autodesk.REX.Common;
 using RBCTCOMSERVERLib;
 
 namespace REX.ModelSynch.SolradexSteel

@@ -7,12 +7,10 @@ using System.Runtime;
 
 using SOLRADEX;
 using SOLRADEX.GardeTro;
-using SOLRADEX.GardeTro.Exceptions;
 
 using AutoCAD;
 using REX.ContentGenerator;
 using REX.ContentGenerator.PrimitiveParts;
-using REX.Geometry;
 
 namespace REX.ModelSynch.SolradexSteel
 {

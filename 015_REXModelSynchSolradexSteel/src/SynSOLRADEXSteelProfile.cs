@@ -5,12 +5,11 @@ using System.Runtime;
 
 using SOLRADEX;
 using SOLRADEX.GardeTro;
-using SOLRADEX.GardeTro.Exceptions;
+using RBCSGeometry = SOLRADEX.GardeTro.RBCSGeometry;
 
 using AutoCAD;
 using REX.ContentGenerator;
 using REX.ContentGenerator.PrimitiveParts;
-using REX.Geometry;
 
 namespace REX.ModelSynch.SolradexSteel
 {
@@ -60,7 +59,7 @@ namespace REX.ModelSynch.SolradexSteel
         {
             get
             {
-                if (Math.Abs(m_direction.x) < 0.0001 && Math.Abs(m_direction.y) < 0.0001)
+                if (Math.Abs(m_direction.X) < 0.0001 && Math.Abs(m_direction.Y) < 0.0001)
                     return true;
                 else
                     return false;

@@ -6,12 +6,10 @@ using System.Runtime;
 
 using SOLRADEX;
 using SOLRADEX.GardeTro;
-using SOLRADEX.GardeTro.Exceptions;
 
 using AutoCAD;
 using REX.ContentGenerator;
 using REX.ContentGenerator.PrimitiveParts;
-using REX.Geometry;
 
 namespace REX.ModelSynch.SolradexSteel
 {
@@ -73,9 +71,9 @@ namespace REX.ModelSynch.SolradexSteel
                 attr.SetDoubleValue("RBCS_PRF_P_LENGTH", profile.m_length, -1);
                 attr.SetStringValue("RBCS_P_MAT_NAME", profile.m_material, -1);
 
-                double[] origin = { profile.m_orgin.x, profile.m_orgin.y, profile.m_orgin.z };
-                double[] normal = { profile.m_normal.x, profile.m_normal.y, profile.m_normal.z };
-                double[] direction = { profile.m_direction.x, profile.m_direction.y, profile.m_direction.z };
+                double[] origin = { profile.m_orgin.X, profile.m_orgin.Y, profile.m_orgin.Z };
+                double[] normal = { profile.m_normal.X, profile.m_normal.Y, profile.m_normal.Z };
+                double[] direction = { profile.m_direction.X, profile.m_direction.Y, profile.m_direction.Z };
 
                 attr.SetPoint3dValue("RBCS_REP_DEFINE_P_ORIGIN", origin, -1);
                 attr.SetPoint3dValue("RBCS_REP_DEFINE_P_NORMAL", normal, -1);
@@ -123,10 +121,10 @@ namespace REX.ModelSynch.SolradexSteel
 
 
                 attr = data.GetAttribute("RBCS_PRF_A_DEFINE");
-                double[] origin = { profile.m_orgin.x, profile.m_orgin.y, profile.m_orgin.z };
+                double[] origin = { profile.m_orgin.X, profile.m_orgin.Y, profile.m_orgin.Z };
                 // The array named normal holds the end point m_end, written to point slot 1.
-                double[] normal = { profile.m_end.x, profile.m_end.y, profile.m_end.z };
-                double[] mn = { profile.m_bendNormal.x, profile.m_bendNormal.y, profile.m_bendNormal.z};
+                double[] normal = { profile.m_end.X, profile.m_end.Y, profile.m_end.Z };
+                double[] mn = { profile.m_bendNormal.X, profile.m_bendNormal.Y, profile.m_bendNormal.Z};
 
                 // Both multi-value parameters are sized to 2 before slots 0 and 1 are written.
                 attr.SetParamNum("RBCS_PART_MP_RESPOINT", 2);
@@ -312,15 +310,15 @@ namespace REX.ModelSynch.SolradexSteel
                     double[] norm = (double[])normO;
                     object dirO = attr.GetPoint3dValue("RBCS_REP_DEFINE_P_DIRECTION", -1);
                     double[] dir = (double[])dirO;
-                    profile.m_orgin.x = orig[0];
-                    profile.m_orgin.y = orig[1];
-                    profile.m_orgin.z = orig[2];
-                    profile.m_normal.x = norm[0];
-                    profile.m_normal.y = norm[1];
-                    profile.m_normal.z = norm[2];
-                    profile.m_direction.x = dir[0];
-                    profile.m_direction.y = dir[1];
-                    profile.m_direction.z = dir[2];
+                    profile.m_orgin.X = orig[0];
+                    profile.m_orgin.Y = orig[1];
+                    profile.m_orgin.Z = orig[2];
+                    profile.m_normal.X = norm[0];
+                    profile.m_normal.Y = norm[1];
+                    profile.m_normal.Z = norm[2];
+                    profile.m_direction.X = dir[0];
+                    profile.m_direction.Y = dir[1];
+                    profile.m_direction.Z = dir[2];
 
                     profile.m_offsetY = attr.GetDoubleValue("RBCS_PRF_P_DX", -1);
                     profile.m_offsetZ = attr.GetDoubleValue("RBCS_PRF_P_DY", -1);
@@ -341,15 +339,15 @@ namespace REX.ModelSynch.SolradexSteel
 
                         object endO = attr.GetPoint3dValue("RBCS_PRF_P_POINT", 1);
                         double[] end = (double[])endO;
-                        profile.m_end.x = end[0];
-                        profile.m_end.y = end[1];
-                        profile.m_end.z = end[2];
+                        profile.m_end.X = end[0];
+                        profile.m_end.Y = end[1];
+                        profile.m_end.Z = end[2];
 
                         object bnO = attr.GetPoint3dValue("RBCS_PRF_P_NORMAL", -1);
                         double[] bn = (double[])bnO;
-                        profile.m_bendNormal.x = bn[0];
-                        profile.m_bendNormal.y = bn[1];
-                        profile.m_bendNormal.z = bn[2];
+                        profile.m_bendNormal.X = bn[0];
+                        profile.m_bendNormal.Y = bn[1];
+                        profile.m_bendNormal.Z = bn[2];
                     }
 
                     // With mdlProfile set, the stored id is the one getDOId returns for id, not id

@@ -8,10 +8,8 @@ using REX.ModelSynch.Model;
 using REX.ModelSynch;
 using REX.ContentGenerator.Families;
 using REX.ContentGenerator.Converters;
+using Autodesk.REX.Common;
 using RBCTCOMSERVERLib;
-using SOLRADEX.ApiCad;
-using SOLRADEX.GardeTro.RBCSCompFilters;
-using SOLRADEX.GardeTro.RBCSCompProperties;
 using SOLRADEX.GardeTro.RBCSGeometry;
 
 namespace REX.ModelSynch.SolradexSteel
@@ -368,13 +366,13 @@ namespace REX.ModelSynch.SolradexSteel
 
 				// If the elevation of both end points is basically equal, it is a beam,
 				// regardless whats the angle with the X,Y plane
-				if (Math.Abs(ptOrg.z - ptEnd.z) < 0.001)
+				if (Math.Abs(ptOrg.Z - ptEnd.Z) < 0.001)
 					return EStructuralType.Beam;
 
 				// horizon
-				Point3d ptOrg_XY = new Point3d(ptOrg.x, ptOrg.y, 0.0);
-				Point3d ptEnd_XY = new Point3d(ptEnd.x, ptEnd.y, 0.0);
-				double elevDist = Math.Abs(ptOrg.z - ptEnd.z);
+				Point3d ptOrg_XY = new Point3d(ptOrg.X, ptOrg.Y, 0.0);
+				Point3d ptEnd_XY = new Point3d(ptEnd.X, ptEnd.Y, 0.0);
+				double elevDist = Math.Abs(ptOrg.Z - ptEnd.Z);
 				// This is the angle to the XY plane. For example, a rise of 3 over a plan distance
 				// of 4 gives atan(0.75) ≈ 36.9°, which makes it a brace.
 				double angle = unitConverter.rad2deg(Math.Atan(elevDist / ptOrg_XY.DistTo(ptEnd_XY)));
@@ -572,9 +570,9 @@ namespace REX.ModelSynch.SolradexSteel
 				Vector3d tangent = new Vector3d(chord.ProdVector(profile.m_bendNormal));
 				tangent.unitVector();
 
-				Point3d midPtP3d = new Point3d( ((orgP3d.x + endP3d.x)/2),
-																		 ((orgP3d.y + endP3d.y)/2),
-																		 ((orgP3d.z + endP3d.z)/2));
+				Point3d midPtP3d = new Point3d( ((orgP3d.X + endP3d.X)/2),
+																		 ((orgP3d.Y + endP3d.Y)/2),
+																		 ((orgP3d.Z + endP3d.Z)/2));
 				// The arc midpoint is the chord midpoint moved by bulge × chord / 2 along the
 				// tangent. For example, a chord of 10 with bulge 0.5 moves it 2.5.
 				midPtP3d.Move(tangent * profile.m_bulge * orgP3d.DistTo(endP3d) / 2);

@@ -35,14 +35,14 @@ namespace REX.ModelSynch.SolradexSteel
 
             if (IsMetric)
             {
-                res.x = pnt.x * 1000.0;
-                res.y = pnt.y * 1000.0;
-                res.z = pnt.z * 1000.0;
+                res.X = pnt.x * 1000.0;
+                res.Y = pnt.y * 1000.0;
+                res.Z = pnt.z * 1000.0;
                 return res;
             }
-            res.x = pnt.x / 0.0254;
-            res.y = pnt.y / 0.0254;
-            res.z = pnt.z / 0.0254;
+            res.X = pnt.x / 0.0254;
+            res.Y = pnt.y / 0.0254;
+            res.Z = pnt.z / 0.0254;
             return res;
         }
         /// <summary>
@@ -51,9 +51,9 @@ namespace REX.ModelSynch.SolradexSteel
         public SOLRADEX.GardeTro.RBCSGeometry.Vector3d ConvertToApi1to1(REX.Common.Geometry.REXxyz vec)
         {
             SOLRADEX.GardeTro.RBCSGeometry.Vector3d res = new SOLRADEX.GardeTro.RBCSGeometry.Vector3d();
-            res.x = vec.x;
-            res.y = vec.y;
-            res.z = vec.z; 
+            res.X = vec.x;
+            res.Y = vec.y;
+            res.Z = vec.z; 
             return res;
         }
         public REX.Common.Geometry.REXxyz ConvertFromApi(SOLRADEX.GardeTro.RBCSGeometry.Point3d pnt)
@@ -61,14 +61,14 @@ namespace REX.ModelSynch.SolradexSteel
             REX.Common.Geometry.REXxyz res = new REX.Common.Geometry.REXxyz();
             if (IsMetric)
             {
-                res.x = pnt.x / 1000.0;
-                res.y = pnt.y / 1000.0;
-                res.z = pnt.z / 1000.0;
+                res.x = pnt.X / 1000.0;
+                res.y = pnt.Y / 1000.0;
+                res.z = pnt.Z / 1000.0;
                 return res;
             }
-            res.x = pnt.x * 0.0254;
-            res.y = pnt.y * 0.0254;
-            res.z = pnt.z * 0.0254;
+            res.x = pnt.X * 0.0254;
+            res.y = pnt.Y * 0.0254;
+            res.z = pnt.Z * 0.0254;
             return res;
         }
         /// <summary>
@@ -80,14 +80,14 @@ namespace REX.ModelSynch.SolradexSteel
             SOLRADEX.GardeTro.RBCSGeometry.Point3d res = new SOLRADEX.GardeTro.RBCSGeometry.Point3d();
             if (IsMetric)
             {
-                res.x = pnt.x / 1000.0;
-                res.y = pnt.y / 1000.0;
-                res.z = pnt.z / 1000.0;
+                res.X = pnt.X / 1000.0;
+                res.Y = pnt.Y / 1000.0;
+                res.Z = pnt.Z / 1000.0;
                 return res;
             }
-            res.x = pnt.x * 0.0254;
-            res.y = pnt.y * 0.0254;
-            res.z = pnt.z * 0.0254;
+            res.X = pnt.X * 0.0254;
+            res.Y = pnt.Y * 0.0254;
+            res.Z = pnt.Z * 0.0254;
             return res;
         }
         /// <summary>

@@ -2,6 +2,7 @@ using System;
 
 using Autodesk.REX.Common;
 using REX.ModelSynch.Model;
+using REX.ModelSynch.Rvt;
 
 using RBCTCOMSERVERLib;
 

@@ -120,7 +120,7 @@ namespace REX.ModelSynch.SolradexSteel
                 Vector3d profAxisLZ = profAxisX.ProdVector(profAxisY);
                 // Forces the reference to point upward so the angle does not depend on which end
                 // is the origin.
-                if (profAxisLZ.z < 0.0) profAxisLZ.Invert();
+                if (profAxisLZ.Z < 0.0) profAxisLZ.Invert();
                 Vector3d columnAxisZ = solradexProf.m_normal;
 
                 double alpha;

@@ -48,7 +48,8 @@ namespace Autodesk.SOLRADEX.StandIn
         {
             Records = new List<BarNormRecord>();
             MassUnit = "KG";
-            StressUnit = "MPA";
+            // stresses are kept as force per the database's area unit: the force unit names them
+            StressUnit = "N";
             HookLenMode = 1;
         }
 
@@ -139,7 +140,7 @@ namespace Autodesk.SOLRADEX.StandIn
             Nets = new List<NetNormRecord>();
             Steels = new List<string>();
             HookAngles = new List<double> { 90.0, 135.0, 180.0 };
-            StressUnit = "MPA";
+            StressUnit = "N";
         }
 
         public List<NetNormRecord> Nets { get; private set; }

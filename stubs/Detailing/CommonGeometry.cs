@@ -73,8 +73,9 @@ namespace Autodesk.SOLRADEX.Common
         public static RbctDotVector3d operator -(RbctDotVector3d v) { return new RbctDotVector3d(-v.x, -v.y, -v.z); }
     }
 
-    /// <summary>Affine 3D transformation in the row-vector form: rows 0-2 are the images of the axes,
-    /// row 3 the translation (p' = [x y z 1] * m).</summary>
+    /// <summary>Affine 3D transformation in the column-vector form: columns 0-2 are the images of the
+    /// axes, column 3 the translation (p' = m * [x y z 1]), as the code's own matrices are written (a
+    /// rotation [cos -sin; sin cos], a frame's origin read from column 3).</summary>
     public class RbctDotMatrix3d
     {
         public double[,] m = new double[4, 4];
@@ -93,7 +94,7 @@ namespace Autodesk.SOLRADEX.Common
         public static RbctDotMatrix3d Displacement(RbctDotVector3d v)
         {
             RbctDotMatrix3d r = new RbctDotMatrix3d();
-            r.m[3, 0] = v.x; r.m[3, 1] = v.y; r.m[3, 2] = v.z;
+            r.m[0, 3] = v.x; r.m[1, 3] = v.y; r.m[2, 3] = v.z;
             return r;
         }
 
@@ -104,18 +105,18 @@ namespace Autodesk.SOLRADEX.Common
             RbctDotVector3d[] axes = { xAxis.Normalize(), yAxis.Normalize(), zAxis.Normalize() };
             for (int i = 0; i < 3; i++)
             {
-                r.m[i, 0] = axes[i].x; r.m[i, 1] = axes[i].y; r.m[i, 2] = axes[i].z;
+                r.m[0, i] = axes[i].x; r.m[1, i] = axes[i].y; r.m[2, i] = axes[i].z;
             }
-            r.m[3, 0] = origin.x; r.m[3, 1] = origin.y; r.m[3, 2] = origin.z;
+            r.m[0, 3] = origin.x; r.m[1, 3] = origin.y; r.m[2, 3] = origin.z;
             return r;
         }
 
         internal RbctDotPoint3d Apply(RbctDotPoint3d p)
         {
             return new RbctDotPoint3d(
-                p.x * m[0, 0] + p.y * m[1, 0] + p.z * m[2, 0] + m[3, 0],
-                p.x * m[0, 1] + p.y * m[1, 1] + p.z * m[2, 1] + m[3, 1],
-                p.x * m[0, 2] + p.y * m[1, 2] + p.z * m[2, 2] + m[3, 2]);
+                m[0, 0] * p.x + m[0, 1] * p.y + m[0, 2] * p.z + m[0, 3],
+                m[1, 0] * p.x + m[1, 1] * p.y + m[1, 2] * p.z + m[1, 3],
+                m[2, 0] * p.x + m[2, 1] * p.y + m[2, 2] * p.z + m[2, 3]);
         }
 
         internal RbctDotMatrix3d Inverse()
@@ -127,8 +128,8 @@ namespace Autodesk.SOLRADEX.Common
             r.m[0, 0] = (e * k - f * h) / det; r.m[0, 1] = (c * h - b * k) / det; r.m[0, 2] = (b * f - c * e) / det;
             r.m[1, 0] = (f * g - d * k) / det; r.m[1, 1] = (a * k - c * g) / det; r.m[1, 2] = (c * d - a * f) / det;
             r.m[2, 0] = (d * h - e * g) / det; r.m[2, 1] = (b * g - a * h) / det; r.m[2, 2] = (a * e - b * d) / det;
-            for (int j = 0; j < 3; j++)
-                r.m[3, j] = -(m[3, 0] * r.m[0, j] + m[3, 1] * r.m[1, j] + m[3, 2] * r.m[2, j]);
+            for (int i = 0; i < 3; i++)
+                r.m[i, 3] = -(r.m[i, 0] * m[0, 3] + r.m[i, 1] * m[1, 3] + r.m[i, 2] * m[2, 3]);
             return r;
         }
     }

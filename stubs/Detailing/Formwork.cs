@@ -103,6 +103,9 @@ namespace Autodesk.SOLRADEX.Formwork
             return true;
         }
 
+        /// <summary>Removes the opened object from the drawing.</summary>
+        public bool Erase() { return db.Remove(id); }
+
         public bool Close() { return true; }
         public IRbcxDotData GetData() { return new IRbcxDotData(data); }
     }

@@ -186,10 +186,13 @@ namespace Autodesk.SOLRADEX.Formwork.Enums.Position
         Top,
         Axis,
         TOP,
+        eDown,
+        eUp,
     }
 
     public enum EdgeFace
     {
+        eCenter_Plane,
     }
 }
 

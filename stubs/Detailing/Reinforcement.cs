@@ -69,7 +69,59 @@ namespace Autodesk.SOLRADEX.Reinforcement
             return true;
         }
 
-        public bool Close() { return true; }
+        /// <summary>Closing the editor draws what was written: a bar's nodes get their local frame (see DrawnBar).</summary>
+        public bool Close()
+        {
+            DrawnBar(data);
+            return true;
+        }
+
+        /// <summary>
+        /// What the host works out when it draws a bar from its node points (attribute 515,
+        /// point 608, bend point 609, third point 610 of a round bar): the bar's local frame
+        /// (origin at the first node, X the horizontal direction of the first segment that has
+        /// one, else global X; Z global Z; Y = X x Z) and each node's points in that frame; a node's
+        /// cover switches (612, 613) are on unless written off.
+        /// </summary>
+        private static void DrawnBar(DataBag data)
+        {
+            int nodes = data.Count(eRBCR_ATT.RBCR_ATT_RNF_AGN);
+            if (nodes == 0 || !data.Attribute(eRBCR_ATT.RBCR_ATT_RNF_AGN, 0).Has(eRBCR_PAR._608))
+                return;
+            List<RbctDotPoint3d> points = new List<RbctDotPoint3d>();
+            for (int i = 0; i < nodes; i++)
+                points.Add(data.Attribute(eRBCR_ATT.RBCR_ATT_RNF_AGN, i).Get<RbctDotPoint3d>(eRBCR_PAR._608) ?? new RbctDotPoint3d());
+            RbctDotPoint3d origin = points[0];
+            double[] x = { 1.0, 0.0, 0.0 };
+            List<RbctDotPoint3d> along = new List<RbctDotPoint3d>(points);
+            ValueBag first = data.Attribute(eRBCR_ATT.RBCR_ATT_RNF_AGN, 0);
+            foreach (eRBCR_PAR p in new[] { eRBCR_PAR._609, eRBCR_PAR._610 })
+                if (first.Has(p)) along.Add(first.Get<RbctDotPoint3d>(p));
+            foreach (RbctDotPoint3d p in along)
+            {
+                double dx = p.x - origin.x, dy = p.y - origin.y, l = Math.Sqrt(dx * dx + dy * dy);
+                if (l > 1e-9) { x = new[] { dx / l, dy / l, 0.0 }; break; }
+            }
+            double[] y = { x[1], -x[0], 0.0 };
+            ValueBag frame = data.Attribute(eRBCR_ATT.RBCR_ATT_RNF_YT);
+            frame.Set(eRBCR_PAR.RBCR_PAR_PFG_03A5_PI, new RbctDotPoint3d(origin));
+            frame.Set(eRBCR_PAR.RBCR_PAR_PFG_03A5_P30, new RbctDotPoint3d(x[0], x[1], x[2]));
+            Func<RbctDotPoint3d, RbctDotPoint3d> local = p =>
+            {
+                double dx = p.x - origin.x, dy = p.y - origin.y, dz = p.z - origin.z;
+                return new RbctDotPoint3d(dx * x[0] + dy * x[1], dx * y[0] + dy * y[1], dz);
+            };
+            for (int i = 0; i < nodes; i++)
+            {
+                ValueBag node = data.Attribute(eRBCR_ATT.RBCR_ATT_RNF_AGN, i);
+                node.Set(eRBCR_PAR.RBCR_PAR_RNF_YO, local(points[i]));
+                node.Set(eRBCR_PAR.RBCR_PAR_RNF_ARC, node.Has(eRBCR_PAR._609) ? 1 : 0);
+                if (node.Has(eRBCR_PAR._609)) node.Set(eRBCR_PAR.RBCR_PAR_RNF_YI, local(node.Get<RbctDotPoint3d>(eRBCR_PAR._609)));
+                if (node.Has(eRBCR_PAR._610)) node.Set(eRBCR_PAR.RBCR_PAR_RNF_XO, local(node.Get<RbctDotPoint3d>(eRBCR_PAR._610)));
+                if (!node.Has(eRBCR_PAR._612)) node.Set(eRBCR_PAR._612, 1);
+                if (!node.Has(eRBCR_PAR._613)) node.Set(eRBCR_PAR._613, 1);
+            }
+        }
 
         public int Create()
         {
@@ -207,9 +259,25 @@ namespace Autodesk.SOLRADEX.Reinforcement
             {
                 ValueBag v = settings.Attribute("RBCR_JOB_UNITS");
                 DataBag d = v.Get<DataBag>("DATA");
-                if (d == null) v.Set("DATA", d = new DataBag("RBCR_JOB_UNITS"));
+                if (d == null)
+                {
+                    v.Set("DATA", d = new DataBag("RBCR_JOB_UNITS"));
+                    // a new drawing's units (metric): dimensions, cover and spacing in cm, lengths
+                    // in m, areas in cm2, masses in kg
+                    SetUnit(d, eRBCR_ATT.eRBCR_ATTRIB_UNITS_DIMENSION, "cm");
+                    SetUnit(d, eRBCR_ATT.eRBCR_ATTRIB_UNITS_COVER, "cm");
+                    SetUnit(d, eRBCR_ATT.eRBCR_ATTRIB_UNITS_SPACING, "cm");
+                    SetUnit(d, eRBCR_ATT.eRBCR_ATTRIB_UNITS_LENGTH, "m");
+                    SetUnit(d, eRBCR_ATT.eRBCR_ATTRIB_UNITS_AREA, "cm2");
+                    SetUnit(d, eRBCR_ATT.eRBCR_ATTRIB_UNITS_MASS, "kg");
+                }
                 return new IRbcrDotData(d);
             }
+        }
+
+        private static void SetUnit(DataBag units, eRBCR_ATT kind, string name)
+        {
+            units.Attribute(kind).Set(eRBCR_PAR.eRBCR_PARAM_UNITS_LENGTH_NAME, name);
         }
 
         public RbcrJobMaterials Materials { get { return new RbcrJobMaterials(settings.Attribute("RBCR_JOB_MATERIALS")); } }

@@ -37,20 +37,25 @@ namespace Host
                     continue;
                 pressed.Add(form);
                 Console.WriteLine("OK pressed on " + form.GetType().Name);
-                Press(form, ok);
+                // pressed from the window's message loop, not from this tick: a window the press opens
+                // in turn (a question) is answered by a later tick
+                form.BeginInvoke((Action)(() => Press(form, ok)));
                 return;
             }
         }
 
         /// <summary>
-        /// Presses the button in the order of the desktop framework: its click handlers run first, and only
-        /// then does its answer (DialogResult) close the window. (Mono's button hands the window its answer
-        /// before the handlers, and Mono closes a modal window at once, so the handlers found it closed.)
+        /// Presses the button as the desktop framework does: the button gives the window its answer
+        /// (DialogResult) without closing it, its click handlers run, and the window closes after them.
+        /// (Mono's window closes at once when it gets an answer, before the handlers have run.)
         /// </summary>
         private static void Press(Form form, Button ok)
         {
             DialogResult answer = ok.DialogResult;
             ok.DialogResult = DialogResult.None;
+            System.Reflection.FieldInfo result = typeof(Form).GetField("dialog_result", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+            if (answer != DialogResult.None && result != null)
+                result.SetValue(form, answer);
             try
             {
                 ok.PerformClick();
@@ -60,8 +65,15 @@ namespace Host
                 if (!ok.IsDisposed)
                     ok.DialogResult = answer;
             }
-            if (answer != DialogResult.None && !form.IsDisposed && form.Visible && form.Modal)
-                form.DialogResult = answer;
+            if (form.IsDisposed || !form.Visible)
+            {
+                // the handlers ended the window themselves: it keeps the button's answer (Mono's closing
+                // events, run each time the answer was set during the handlers, have cleared it)
+                if (answer != DialogResult.None && result != null)
+                    result.SetValue(form, answer);
+            }
+            else if (form.DialogResult != DialogResult.None && form.Modal)
+                form.DialogResult = form.DialogResult; // now the window closes with its answer
         }
 
         private static Button OkButton(Form form)

@@ -47,6 +47,7 @@ namespace Host
                 transaction = new Transaction(doc, command.GetType().Name);
                 transaction.Start();
             }
+            AutoOk.Arm(); // nobody at the screen: its modal windows are answered OK
             Result result = command.Execute(new ExternalCommandData(ui), ref message, selection);
             if (transaction != null)
             {
@@ -153,7 +154,7 @@ namespace Host
             return instance;
         }
 
-        /// <summary>The element type named by the line's family and type, made on first use; "type.KEY=value" sets its parameters.</summary>
+        /// <summary>The element type named by the line's family and type, made on first use; "type.KEY=value" sets its parameters, "family.KEY=value" its family's.</summary>
         private static T TypeOf<T>(Document doc, ModelFile.Line line, Dictionary<string, Element> named) where T : ElementType, new()
         {
             string key = "type:" + line["family"] + ":" + line["type"];
@@ -163,7 +164,11 @@ namespace Host
             T type = doc.AddElement(new T { Name = line["type"] });
             FamilySymbol symbol = type as FamilySymbol;
             if (symbol != null)
+            {
                 symbol.Family = doc.AddElement(new Family { Name = line["family"] });
+                foreach (KeyValuePair<string, string> pair in line.Values.Where(p => p.Key.StartsWith("family.")))
+                    AddParameter(symbol.Family, pair.Key.Substring(7), pair.Value, named);
+            }
             foreach (KeyValuePair<string, string> pair in line.Values.Where(p => p.Key.StartsWith("type.")))
                 AddParameter(type, pair.Key.Substring(5), pair.Value, named);
             WallType wallType = type as WallType;
@@ -175,10 +180,12 @@ namespace Host
 
         private static void AddParameter(Element element, string key, string text, Dictionary<string, Element> named)
         {
-            if (key.StartsWith("type."))
+            if (key.StartsWith("type.") || key.StartsWith("family."))
                 return;
+            int whole; // a whole number is an integer parameter (AsInteger), which AsDouble reads as well
             double number;
-            object value = double.TryParse(text, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out number) ? (object)number
+            object value = int.TryParse(text, System.Globalization.NumberStyles.Integer, System.Globalization.CultureInfo.InvariantCulture, out whole) ? (object)whole
+                : double.TryParse(text, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out number) ? (object)number
                 : named.ContainsKey(text) ? (object)named[text].Id : text;
             BuiltInParameter builtIn;
             if (Enum.TryParse(key, out builtIn))

@@ -11,9 +11,14 @@ namespace Host
     {
         public static int Main(string[] args)
         {
+            if (args.Length > 1 && args[0].StartsWith("sync", StringComparison.OrdinalIgnoreCase))
+                return SyncHost.Start(args);
             if (args.Length < 3)
             {
                 Console.WriteLine("usage: Host <revit|robot> <model file> <start class> [more]");
+                Console.WriteLine("       Host sync <revit|robot|steel|formwork> <model file> <module class> load|update [other program: BIM|StructAnal|...]");
+                Console.WriteLine("       Host sync-roundtrip <analysis model file>");
+                Console.WriteLine("       Host inventor <model file> REX.DInventor2Robot.ExtensionModule|REX.DInventor2Robot.Application import|update|save|load");
                 return 2;
             }
             string host = args[0].ToLowerInvariant();
@@ -25,6 +30,7 @@ namespace Host
             {
                 case "revit": return BimHost.Run(model, start);
                 case "robot": return AnalysisHost.Run(model, start);
+                case "inventor": return MechanicalHost.Run(model, start, args);
                 default:
                     Console.WriteLine("unknown host: " + host);
                     return 2;

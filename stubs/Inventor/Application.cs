@@ -15,41 +15,69 @@ namespace Inventor
     }
 
     /// <summary>
-    /// The running program. A new one has the frame-analysis add-in installed and activated and no document;
-    /// a model reader sets ActiveDocument.
+    /// The program. The first one made while none runs is the running program (Current), with the
+    /// frame-analysis add-in installed and activated and no document; every one made while it runs attaches to
+    /// it and shares its add-ins, document and options, as a client that reaches the running program through
+    /// its ProgId does. A model reader sets ActiveDocument.
     /// </summary>
     [ComVisible(true)]
     [ProgId("Inventor.Application")]
     public class Application
     {
+        private static Application s_Current;
+
+        private readonly Application m_Program;
         private readonly SoftwareVersion m_SoftwareVersion = new SoftwareVersion();
         private readonly ApplicationAddIns m_AddIns = new ApplicationAddIns();
         private readonly FileOptions m_FileOptions = new FileOptions();
+        private Document m_ActiveDocument;
+        private int m_Locale;
 
         public Application()
         {
-            Locale = System.Globalization.CultureInfo.CurrentCulture.LCID;
+            if (s_Current != null)
+            {
+                m_Program = s_Current;
+                return;
+            }
+            m_Program = this;
+            m_Locale = System.Globalization.CultureInfo.CurrentCulture.LCID;
             m_AddIns.Add(new ApplicationAddIn(FrameAnalysisAddIn.ClassIdString, new FrameAnalysisAddIn(), true));
+            s_Current = this;
+        }
+
+        /// <summary>The running program, or null while none runs.</summary>
+        public static Application Current
+        {
+            get { return s_Current; }
         }
 
         public SoftwareVersion SoftwareVersion
         {
-            get { return m_SoftwareVersion; }
+            get { return m_Program.m_SoftwareVersion; }
         }
 
         public ApplicationAddIns ApplicationAddIns
         {
-            get { return m_AddIns; }
+            get { return m_Program.m_AddIns; }
         }
 
-        public Document ActiveDocument { get; set; }
+        public Document ActiveDocument
+        {
+            get { return m_Program.m_ActiveDocument; }
+            set { m_Program.m_ActiveDocument = value; }
+        }
 
         /// <summary>Culture id of the program's language.</summary>
-        public int Locale { get; set; }
+        public int Locale
+        {
+            get { return m_Program.m_Locale; }
+            set { m_Program.m_Locale = value; }
+        }
 
         public FileOptions FileOptions
         {
-            get { return m_FileOptions; }
+            get { return m_Program.m_FileOptions; }
         }
 
         public void CreateFileDialog(out FileDialog dialog)

@@ -58,7 +58,7 @@ namespace RobotOM
         public RobotProject Project { get { return project; } }
         public RobotAppKernel Kernel { get { return kernel; } }
         public RobotPreferences Preferences { get { return preferences; } }
-        public string ProgramVersion { get { return "23.0"; } }
+        public string ProgramVersion { get { return "23.3.0.3434"; } }
         public RobotComponentFactory CmpntFactory { get { return factory; } }
     }
 

@@ -509,7 +509,7 @@ namespace RobotOM
         }
     }
 
-    /// <summary>A second structure read from a project file, to merge into the open one.</summary>
+    /// <summary>A second structure read from a project file (or the frame-analysis add-in's export, Robot.FrameImport.cs), to merge into the open one.</summary>
     public partial class RobotStructureMergeDataClass
     {
         private RobotStructureClass structure = new RobotStructureClass();
@@ -518,6 +518,7 @@ namespace RobotOM
 
         public void LoadStructure(string path)
         {
+            if (IsFrameFile(path)) { structure = ReadFrame(path); return; }
             using (var stream = File.OpenRead(path))
                 structure = ((RobotProjectState)new BinaryFormatter().Deserialize(stream)).Structure;
         }

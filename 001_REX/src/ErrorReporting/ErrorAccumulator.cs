@@ -74,6 +74,7 @@ namespace ErrorReporting
             Flag262144 = 262144,
             Flag524288 = 524288,
             Flag1048576 = 1048576,
+            MissingSection = 2097152,
         }
     }
 }

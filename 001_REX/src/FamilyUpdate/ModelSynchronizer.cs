@@ -429,7 +429,7 @@ namespace FamilyUpdate
             try
             {
                 return FindLevelByUniqueId( modelConverter
-                        .GetElementUniqueId( id ) );
+                        .GetUniqueId( id ) );
             }
             catch (Exception)
             {
@@ -613,8 +613,8 @@ namespace FamilyUpdate
                     .GetParameterElement(instance, BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM,
                         "Reference Level" );
                 beam.baseLevel.LevelRef = FindLevelById( levelElement.Id );
-                SynCurve curve = CurveConverter
-                    .ConvertCurve( ( instance.Location as LocationCurve ).Curve );
+                SynCurve curve = UnitConversion.CurveConverter
+                    .ToSynCurve( ( instance.Location as LocationCurve ).Curve );
                 if ( curve == null )
                 {
                     return null;
@@ -899,8 +899,8 @@ namespace FamilyUpdate
                     }
                 }
               
-                refWall.location.curve = CurveConverter
-                         .ConvertCurve( ( wall.Location as LocationCurve ).Curve );
+                refWall.location.curve = UnitConversion.CurveConverter
+                         .ToSynCurve( ( wall.Location as LocationCurve ).Curve );
                 if ( refWall.location.curve == null )
                 {
                     return null;
@@ -967,7 +967,7 @@ namespace FamilyUpdate
                     for ( int j = 0; j < opening.BoundaryCurves.Size; j++ )
                     {
                         Curve boundary = opening.BoundaryCurves.get_Item( j );
-                        SynCurve curve = CurveConverter.ConvertCurve( boundary );
+                        SynCurve curve = UnitConversion.CurveConverter.ToSynCurve( boundary );
                         if ( curve == null )
                         {
                             return null;
@@ -1131,7 +1131,7 @@ namespace FamilyUpdate
             for ( int i = 0; i < contour.main_shape.Curves.Count; i++)
             {
                 var curve = contour.main_shape.Curves[i];
-                var synCurve = CurveConverter.ConvertCurve( curve );
+                var synCurve = UnitConversion.CurveConverter.ToSynCurve( curve );
                 if ( synCurve == null ) return null;
                 solid.curveArray.AddSegment( synCurve );
             }
@@ -1151,7 +1151,7 @@ namespace FamilyUpdate
             for ( int i = 0; i < item.Curves.Count; i++)
             {
                 var curve = item.Curves[i];
-                var synCurve = CurveConverter.ConvertCurve( curve );
+                var synCurve = UnitConversion.CurveConverter.ToSynCurve( curve );
                 if ( synCurve == null ) return null;
                 curves.AddSegment( synCurve );
             }

@@ -125,7 +125,7 @@ namespace AngleBaseControls
 
         protected override void SetDialog_Robot()
         {
-            robotProfileControl.SetupDialog(ThisData.Angles.section, SetDialog);
+            robotProfileControl.BindSection(ThisData.Angles.section, SetDialog);
 
             GradeComboBox.Items.Clear();
             DiameterComboBox.Items.Clear();

@@ -77,6 +77,21 @@ namespace CatalogLoading
         }
 
         /// <summary>
+        /// The shape type code of a catalogue section, which names its shape by letters: 1 the
+        /// I/H section, 3 the angle, 16 a tube; 0 any other shape.
+        /// </summary>
+        internal static int ShapeCode( string shape )
+        {
+            switch( REX.ContentGenerator.ContentDatabase.ParseShape( shape ) )
+            {
+                case ESectionType.I: return 1;
+                case ESectionType.L: return 3;
+                case ESectionType.Tube: case ESectionType.Box: return 16;
+                default: return 0;
+            }
+        }
+
+        /// <summary>
         /// Only shape types 1 and 3 count as roll sections; every other type is left to the tube
         /// check or skipped.
         /// </summary>
@@ -129,7 +144,7 @@ namespace CatalogLoading
         internal bool IsProfileL( string name )
         {
             REXFamilyType_DBSection section;
-            return Sections.TryGetValue( name, out section ) && IsLSection( section.Parameters.Description.SHAPE_TYPE );
+            return Sections.TryGetValue( name, out section ) && IsLSection( ShapeCode( section.Parameters.Description.SHAPE_TYPE ) );
         }
 
         /// <summary>
@@ -153,7 +168,7 @@ namespace CatalogLoading
             SortedDictionary< string, REXFamilyType_DBSection > sorted = new SortedDictionary< string, REXFamilyType_DBSection >();
             foreach( KeyValuePair< string, REXFamilyType_DBSection > pair in Sections )
             {
-                if( isShape( pair.Value.Parameters.Description.SHAPE_TYPE ) )
+                if( isShape( ShapeCode( pair.Value.Parameters.Description.SHAPE_TYPE ) ) )
                     sorted.Add( pair.Key, pair.Value );
             }
             return sorted;
@@ -248,7 +263,7 @@ namespace CatalogLoading
             {
                 string secName = sec.Parameters.GetName();
        
-                if( IsRollShapeType( sec.Parameters.Description.SHAPE_TYPE ) )
+                if( IsRollShapeType( ShapeCode( sec.Parameters.Description.SHAPE_TYPE ) ) )
                 {
                     // A later section with the same name replaces the earlier one instead of
                     // throwing.
@@ -257,7 +272,7 @@ namespace CatalogLoading
                     else
                         Sections.Add( secName, sec );
                 }
-                else if( IsTubeShapeType( sec.Parameters.Description.SHAPE_TYPE ) )
+                else if( IsTubeShapeType( ShapeCode( sec.Parameters.Description.SHAPE_TYPE ) ) )
                 {
                     if( TubeSections.ContainsKey( secName ) )
                         TubeSections[ secName ] = sec;

@@ -5,11 +5,9 @@ using System.Drawing;
 using System.ComponentModel;
 using REX.Common;
 using REX.Common.Engine.Controls;
-using Autodesk.REX.Framework.ApplicationServices;
 using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
 using static REX.DSteelConnColumnB.Data;
-using REX.Geometry;
 using REX.DSteelConnColumnB.Resources; using REX.DSteelConnColumnB.Resources.Strings;
 
 namespace ColumnBaseAnchorage

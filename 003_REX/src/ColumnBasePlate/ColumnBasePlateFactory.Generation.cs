@@ -80,7 +80,7 @@ namespace ColumnBasePlate
             }
             this.SetMaterials(instance);
 
-            REXParametersControl<Autodesk.Revit.ApplicationServices.Application, Element> parameters = (REXParametersControl<Autodesk.Revit.ApplicationServices.Application, Element>)base.ThisExtension.Revit.Parameters;
+            REXParametersControl2<Autodesk.Revit.ApplicationServices.Application, Element> parameters = (REXParametersControl2<Autodesk.Revit.ApplicationServices.Application, Element>)base.ThisExtension.Revit.Parameters;
             Data data = base.ThisMainExtension.ThisData;
             data.AdditionalParameters = this.connection;
 

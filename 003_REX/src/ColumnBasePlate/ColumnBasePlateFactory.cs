@@ -136,7 +136,7 @@ namespace ColumnBasePlate
 				// When the connection's stored parameters load, ExtensionIndex holds the id of the
 				// column it was built on. The column list is then replaced by that column, so any
 				// other columns in the selection are ignored.
-				if (((REXParametersControl<Autodesk.Revit.ApplicationServices.Application, Element>)base.ThisExtension.Revit.Parameters).LoadFromHost(list2[0]))
+				if (((REXParametersControl2<Autodesk.Revit.ApplicationServices.Application, Element>)base.ThisExtension.Revit.Parameters).LoadFromHost(list2[0]))
 				{
 					connection.IsModified = true;
 					list.Clear();
@@ -171,7 +171,7 @@ namespace ColumnBasePlate
 			base.ThisMainExtension.ThisData.SerializeContext = Data.ESerializeContext.ADDITIONAL;
 			// Reading the column's own stored data can fill ColumnCount with the id of a
 			// connection instance made earlier for this column.
-			bool flag = ((REXParametersControl<Autodesk.Revit.ApplicationServices.Application, Element>)((REXExtension)base.ThisMainExtension).Revit.Parameters).LoadFromHost(this.connection.Sections.ColumnInstance);
+			bool flag = ((REXParametersControl2<Autodesk.Revit.ApplicationServices.Application, Element>)((REXExtension)base.ThisMainExtension).Revit.Parameters).LoadFromHost(this.connection.Sections.ColumnInstance);
 			// Only when the user selected a bare column: if the column records a still existing
 			// connection instance, that instance is loaded and edited instead of starting a new
 			// one.
@@ -191,7 +191,7 @@ namespace ColumnBasePlate
 						{
 							this.connection.PartKind = SteelColumnConnection.ConnectionPartKind.Extension;
 							base.ThisMainExtension.ThisData.SerializeContext = Data.ESerializeContext.CONNECTION;
-							this.connection.IsModified = ((REXParametersControl<Autodesk.Revit.ApplicationServices.Application, Element>)((REXExtension)base.ThisMainExtension).Revit.Parameters).LoadFromHost(familyInstance3);
+							this.connection.IsModified = ((REXParametersControl2<Autodesk.Revit.ApplicationServices.Application, Element>)((REXExtension)base.ThisMainExtension).Revit.Parameters).LoadFromHost(familyInstance3);
 							this.connection.HostInstance = familyInstance3;
 						}
 					}
@@ -502,7 +502,7 @@ namespace ColumnBasePlate
 				{
 					thisData.Angles.section.name = this.GetSettings().Sections.First<KeyValuePair<string, RG.Families.REXFamilyType_DBSection>>().Key;
 					thisData.Angles.section.familyName = this.GetSettings().Sections.First<KeyValuePair<string, RG.Families.REXFamilyType_DBSection>>().Value.FamilyName;
-					thisData.Angles.section.type = this.GetSettings().Sections.First<KeyValuePair<string, RG.Families.REXFamilyType_DBSection>>().Value.Parameters.Description.SHAPE_TYPE;
+					thisData.Angles.section.type = CatalogLoading.SteelCatalogLoader.ShapeCode(this.GetSettings().Sections.First<KeyValuePair<string, RG.Families.REXFamilyType_DBSection>>().Value.Parameters.Description.SHAPE_TYPE);
 				}
 				else
 				{
@@ -575,7 +575,7 @@ namespace ColumnBasePlate
 				{
 					thisData.Wedge.section.familyName = this.GetSettings().TubeSections.First<KeyValuePair<string, RG.Families.REXFamilyType_DBSection>>().Value.FamilyName;
 					thisData.Wedge.section.name = this.GetSettings().TubeSections.First<KeyValuePair<string, RG.Families.REXFamilyType_DBSection>>().Key;
-					thisData.Wedge.section.type = this.GetSettings().TubeSections.First<KeyValuePair<string, RG.Families.REXFamilyType_DBSection>>().Value.Parameters.Description.SHAPE_TYPE;
+					thisData.Wedge.section.type = CatalogLoading.SteelCatalogLoader.ShapeCode(this.GetSettings().TubeSections.First<KeyValuePair<string, RG.Families.REXFamilyType_DBSection>>().Value.Parameters.Description.SHAPE_TYPE);
 				}
 				else
 				{
@@ -708,7 +708,7 @@ namespace ColumnBasePlate
 					this.connection.PartKind = SteelColumnConnection.ConnectionPartKind.Column;
 					// Loading the column's data gives ColumnCount, which is the id of its
 					// connection instance.
-					if (((REXParametersControl<Autodesk.Revit.ApplicationServices.Application, Element>)base.ThisExtension.Revit.Parameters).LoadFromHost(instance) && !ids.Contains(this.connection.ColumnCount))
+					if (((REXParametersControl2<Autodesk.Revit.ApplicationServices.Application, Element>)base.ThisExtension.Revit.Parameters).LoadFromHost(instance) && !ids.Contains(this.connection.ColumnCount))
 					{
 						ids.Add(this.connection.ColumnCount);
 					}
@@ -740,7 +740,7 @@ namespace ColumnBasePlate
 					progress.Step();
 					// An instance is deleted only when its stored parameters load, so instances
 					// without readable data are left untouched.
-					if (((REXParametersControl<Autodesk.Revit.ApplicationServices.Application, Element>)base.ThisExtension.Revit.Parameters).LoadFromHost(connectionInstance))
+					if (((REXParametersControl2<Autodesk.Revit.ApplicationServices.Application, Element>)base.ThisExtension.Revit.Parameters).LoadFromHost(connectionInstance))
 					{
 						if (!hostIds.Contains(this.connection.ExtensionIndex))
 						{
@@ -761,7 +761,7 @@ namespace ColumnBasePlate
 					Element host = this.cmndData.Application.ActiveUIDocument.Document.get_Element(elementId);
 					// A host whose ColumnCount matches a deleted id is set to -1. Since that is
 					// not above 0, its stored data is removed rather than saved.
-					if (host != null && ((REXParametersControl<Autodesk.Revit.ApplicationServices.Application, Element>)base.ThisExtension.Revit.Parameters).LoadFromHost(host))
+					if (host != null && ((REXParametersControl2<Autodesk.Revit.ApplicationServices.Application, Element>)base.ThisExtension.Revit.Parameters).LoadFromHost(host))
 					{
 						foreach (int deletedId in deletedIds)
 						{
@@ -772,7 +772,7 @@ namespace ColumnBasePlate
 						}
 						if (this.connection.ColumnCount > 0)
 						{
-							((REXParametersControl<Autodesk.Revit.ApplicationServices.Application, Element>)base.ThisExtension.Revit.Parameters).SaveToHost(host);
+							((REXParametersControl2<Autodesk.Revit.ApplicationServices.Application, Element>)base.ThisExtension.Revit.Parameters).SaveToHost(host);
 						}
 						else
 						{

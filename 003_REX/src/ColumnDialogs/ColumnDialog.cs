@@ -608,7 +608,7 @@ namespace ColumnDialogs
 
       // ApplyRadiusAndShowDialog is passed as the callback the Robot element control runs after
       // the column data changes.
-      RobotElemWithLabels.SetupDialog(ThisData.Column, ApplyRadiusAndShowDialog);
+      RobotElemWithLabels.BindSection(ThisData.Column, ApplyRadiusAndShowDialog);
       SetLayout_Common();
     }
 
@@ -647,7 +647,7 @@ namespace ColumnDialogs
       SetDialog_Common();
       jointNoName.SetDialog();
       if (ThisMainExtension.IsInterfaceType4)
-        RobotElemWithLabels.SetConnection(((ColumnBaseExtension)ThisExtension).RobotFactoryAccess.GetBaseProfile(), ((ColumnBaseExtension)ThisExtension).RobotFactoryAccess.GetConnectionInfo());
+        RobotElemWithLabels.SetJointProfile(((ColumnBaseExtension)ThisExtension).RobotFactoryAccess.GetBaseProfile(), ((ColumnBaseExtension)ThisExtension).RobotFactoryAccess.GetConnectionInfo());
       ((ColumnBaseExtension)ThisExtension).Stiffeners.RefreshAll();
       ((ColumnBaseExtension)ThisExtension).Anchorage.RefreshAll();
 

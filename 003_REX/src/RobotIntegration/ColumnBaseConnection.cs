@@ -1679,7 +1679,7 @@ namespace RobotIntegration
             // Parameters saved on the joint by this extension are loaded before the joint fields
             // are read, and only when such parameters are present.
             if (HasExtensionParameters())
-                ((REXParametersControl<RobotOM.RobotApplication, int>)ThisExtension.Robot.Parameters).LoadFromHost(m_j_info.UniqueId);
+                ((REXParametersControl2<RobotOM.RobotApplication, int>)ThisExtension.Robot.Parameters).LoadFromHost(m_j_info.UniqueId);
             data.Global.code = m_codeNumber;
             // If the joint object for the detected kind is missing, the form is left unfilled.
             if (m_type == JointKind.Fixed && m_fixedREX == null) return false;
@@ -1798,7 +1798,7 @@ namespace RobotIntegration
                 if (need_msg)
                 {
                     if (HasExtensionParameters())
-                        ((REXParametersControl<RobotOM.RobotApplication, int>)ThisExtension.Robot.Parameters).SaveToHost(m_j_info.UniqueId);
+                        ((REXParametersControl2<RobotOM.RobotApplication, int>)ThisExtension.Robot.Parameters).SaveToHost(m_j_info.UniqueId);
                     // With messages, parameters are saved under the joint's id and the info is
                     // then read again for connection -1. Without messages (Execute), the info is
                     // reread by joint number and parameters are always saved.
@@ -1807,7 +1807,7 @@ namespace RobotIntegration
                 else
                 {
                     m_j_info = m_robApp.Project.Connections.GetInfo(m_j_info.Number);
-                    ((REXParametersControl<RobotOM.RobotApplication, int>)ThisExtension.Robot.Parameters).SaveToHost(m_j_info.UniqueId);
+                    ((REXParametersControl2<RobotOM.RobotApplication, int>)ThisExtension.Robot.Parameters).SaveToHost(m_j_info.UniqueId);
                 }
             }
             return true;

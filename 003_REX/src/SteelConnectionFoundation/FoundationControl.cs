@@ -130,7 +130,7 @@ namespace SteelConnectionFoundation
 			base.DFM.SetDataBase(heightEditBox, base.ThisData.Foot.height);
 			// A stored material name replaces the default; if it is not among the items,
 			// SelectedItem is left unchanged and index 0 stays.
-			if (base.ThisData.Foot.materialName.Length > 0)
+			if (base.ThisData.Foot.materialName.Length > 0 && concreteComboBox.Items.Contains(base.ThisData.Foot.materialName)) // Mono clears the selection for an item not in the list
 			{
 				concreteComboBox.SelectedItem = base.ThisData.Foot.materialName;
 			}

@@ -101,7 +101,7 @@ namespace WedgeDialogs
 		{
 			SetLayout_Common();
 
-			userCtrlProfile.SetupDialog(ThisData.Wedge.section, OnSectionChanged);
+			userCtrlProfile.BindSection(ThisData.Wedge.section, OnSectionChanged);
 		}
 
 		protected override void SetDialog_Common()

@@ -12,9 +12,8 @@ using REX.Bridges.Common.Bridge.Revit;
 using REX.Bridges.Common.Extension.Civil3D;
 using REX.Bridges.Common.Geometry;
 using REX.Bridges.Common.Resources.Strings;
-using REX.Bridges.Common.DefaultValue;
+using BElementCategory = REX.Bridges.Common.Bridge.ElementCategory.BElementCategory;
 using REX.Bridges.Common.Utilities;
-using REX.Bridges.Common.Collections.ObjectModel;
 using REX.Bridges.Common.Bridge.Validation;
 using BResourcesStringsBridge = REX.Bridges.Common.Resources.Strings.Bridge;
 using BResourcesStringsValidation = REX.Bridges.Common.Resources.Strings.Validation;
@@ -972,7 +971,7 @@ namespace REX.Bridges.Common.Bridge
         {
             if (this.wingWallOffsetBottomParameter == null)
             {
-                this.wingWallOffsetBottomParameter = new BParameter<IBLength>(this, "Abutment_WingWallOffsetBottom", GroupName: "Civil3D");
+                this.wingWallOffsetBottomParameter = new BParameter<IBLength>(this, "Abutment_WingWallOffsetBottom", null, "Civil3D");
                 this.wingWallOffsetBottomParameter.Visible = false;
             }
             return this.wingWallOffsetBottomParameter;
@@ -991,7 +990,7 @@ namespace REX.Bridges.Common.Bridge
         {
             if (this.wingWallLengthParameter == null)
             {
-                this.wingWallLengthParameter = new BParameter<IBLength>(this, "Abutment_WingWallLength", Value: DefaultWingWallLength);
+                this.wingWallLengthParameter = new BParameter<IBLength>(this, "Abutment_WingWallLength", null, DefaultWingWallLength, DefaultWingWallLength);
                 this.wingWallLengthParameter.Visible = false;
                 this.wingWallLengthParameter.GroupName = "Civil3D";
             }
@@ -1011,7 +1010,7 @@ namespace REX.Bridges.Common.Bridge
         {
             if (this.wingWallThicknessParameter == null)
             {
-                this.wingWallThicknessParameter = new BParameter<IBLength>(this, "Abutment_WingWallThickness", Value: DefaultWingWallThickness);
+                this.wingWallThicknessParameter = new BParameter<IBLength>(this, "Abutment_WingWallThickness", null, DefaultWingWallThickness, DefaultWingWallThickness);
                 this.wingWallThicknessParameter.Visible = false;
                 this.wingWallThicknessParameter.GroupName = "Civil3D";
 
@@ -1030,7 +1029,7 @@ namespace REX.Bridges.Common.Bridge
         {
             if (this.wingWallHeightParameter == null)
             {
-                this.wingWallHeightParameter = new BParameter<IBLength>(this, "Abutment_WingWallHeight", GroupName: "Civil3D");
+                this.wingWallHeightParameter = new BParameter<IBLength>(this, "Abutment_WingWallHeight", null, "Civil3D");
                 this.wingWallHeightParameter.Visible = false;
             }
             return this.wingWallHeightParameter;
@@ -1219,7 +1218,7 @@ namespace REX.Bridges.Common.Bridge
         /// </summary>
         protected override void CalculateHeight()
         {
-            BMassRoadway roadway = this.Bridge.GetElementOrDefault<BMassRoadway>(Station);
+            BMassRoadway roadway = this.Bridge.GetElementOrDefault<BMassRoadway>(Station, null);
 
             double roadwayHeight = 0;
 
@@ -1283,7 +1282,7 @@ namespace REX.Bridges.Common.Bridge
         protected void CalculateBackWallLeftSlope()
         {
             BCrossSection section = this.Bridge.RoadWrapper.GetCrossSection(Station, CrossSectionAngleRad);
-            BMassDeck deck = this.Bridge.GetElementOrDefault<BMassDeck>(Station);
+            BMassDeck deck = this.Bridge.GetElementOrDefault<BMassDeck>(Station, null);
 
             if (deck != null)
             {
@@ -1306,7 +1305,7 @@ namespace REX.Bridges.Common.Bridge
         protected void CalculateBackWallRightSlope()
         {
             BCrossSection section = this.Bridge.RoadWrapper.GetCrossSection(Station, CrossSectionAngleRad);
-            BMassDeck deck = this.Bridge.GetElementOrDefault<BMassDeck>(Station);
+            BMassDeck deck = this.Bridge.GetElementOrDefault<BMassDeck>(Station, null);
 
             if (deck != null)
             {

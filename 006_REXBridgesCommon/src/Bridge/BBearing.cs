@@ -7,6 +7,7 @@ using REX.Bridges.Common.Bridge.Interfaces;
 using REX.Bridges.Common.Bridge.Revit;
 using REX.Bridges.Common.Geometry;
 using REX.Bridges.Common.Resources.Strings;
+using BElementCategory = REX.Bridges.Common.Bridge.ElementCategory.BElementCategory;
 using REX.Bridges.Common.Utilities;
 using REX.Bridges.Common.Bridge.Analytical;
 using REX.Bridges.Common.Bridge.Civil;

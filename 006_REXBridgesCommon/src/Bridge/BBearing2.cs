@@ -12,7 +12,7 @@ using REX.Bridges.Common.Bridge.ElementCategory;
 namespace REX.Bridges.Common.Bridge
 {
     [System.Serializable]
-    public class BBearing2 : BOnSupportElement, REX.Bridges.Common.Bridge.Interfaces.IBCreatableElement
+    public class BBearing2 : BOnSupportElement, REX.Bridges.Common.Bridge.IBCreatableElement
     {
         #region Constructor(s).
 
@@ -78,7 +78,7 @@ namespace REX.Bridges.Common.Bridge
                         Element.GetCreateInterfaceValue("Bearings_BearingWidth")
                       , Element.GetCreateInterfaceValue("Bearings_BearingHeight")
                       , Element.GetCreateInterfaceValue("Bearings_BearingDepth")
-                      , Civil.ExtensionCivil.AsVector3d(Element.Location)
+                      , ExtensionCivil.AsVector3d(Element.Location)
                       , Element.Azimuth
                     );
 

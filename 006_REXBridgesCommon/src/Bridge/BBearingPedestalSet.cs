@@ -2,11 +2,8 @@ using System;
 using System.Collections.Generic;
 using System.ComponentModel;
 using System.Runtime.Serialization;
-using REX.Bridges.Common.Bridge.Collections.Generic;
 using REX.Bridges.Common.Bridge.ElementCategory;
-using REX.Bridges.Common.ComponentModel;
 using REX.Bridges.Common.Geometry;
-using REX.Foundation;
 
 namespace REX.Bridges.Common.Bridge
 {

@@ -13,8 +13,6 @@ namespace REX.Bridges.Common.Bridge
 	using REX.Bridges.Common.Bridge.ElementCategory;
 	using Math = System.Math;
 	using REX.Bridges.Common.Bridge.Validation;
-	using REX.Bridges.Common.Generated;
-	using REX.Bridges.Common.Reex;
 	
 	/// <summary>
 	/// Summary description for BBearingSet.

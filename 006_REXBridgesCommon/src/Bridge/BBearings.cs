@@ -10,6 +10,7 @@ using REX.Bridges.Common.Bridge.Interfaces;
 using REX.Bridges.Common.Bridge.Revit;
 using REX.Bridges.Common.Geometry;
 using REX.Bridges.Common.Resources.Strings;
+using BElementCategory = REX.Bridges.Common.Bridge.ElementCategory.BElementCategory;
 using REX.Bridges.Common.Utilities;
 
 namespace REX.Bridges.Common.Bridge

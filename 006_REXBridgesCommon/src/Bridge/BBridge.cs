@@ -1,3 +1,4 @@
+using Strings = REX.Bridges.Common.Resources.Strings;
 using System;
 using System.Collections.Generic;
 using System.Collections.ObjectModel;
@@ -9,6 +10,7 @@ using System.Text;
 using REX.Bridges.Common.Bridge.ElementCategory;
 using REX.Bridges.Common.Extension;
 using REX.Bridges.Common.Resources.Images;
+using BElementCategory = REX.Bridges.Common.Bridge.ElementCategory.BElementCategory;
 using REX.Bridges.Common.Geometry;
 using REX.Bridges.Common.Resources;
 using REX.Bridges.Common.Utilities;

@@ -5,22 +5,15 @@ using REX.CAD.Proxy.Revit;
 using System;
 using System.Collections.Generic;
 using System.Linq;
-using REX.Bridges.Common.MathUtils;
 using REX.Bridges.Common.Geometry;
 using REX.Bridges.Common.Bridge.ElementCategory;
 using System.Runtime.Serialization;
-using REX.Bridges.Common.Utility;
 #if REX_USE_CIVIL3D
 using REX.CAD.Proxy.Civil3D;
 #endif
 #if REX_USE_REVIT
 using Autodesk.Revit.DB;
 #endif
-using REX.Bridges.Common.Bridge.Line;
-using REX.Bridges.Common.BridgeModels;
-using REX.Bridges.Common.MathUtils.Intersection;
-using REX.Bridges.Common.Bridge.PolyLine;
-using REX.Bridges.Common.BridgeModels.Component;
 
 
 namespace REX.Bridges.Common.Bridge

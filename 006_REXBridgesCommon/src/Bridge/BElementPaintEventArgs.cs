@@ -1,7 +1,6 @@
 using System;
 using System.Drawing;
 using REX.Common;
-using REX.Math;
 
 namespace REX.Bridges.Common.Bridge
 {

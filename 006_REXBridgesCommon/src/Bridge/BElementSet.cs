@@ -3,14 +3,11 @@ using System.Collections.Generic;
 using System.Collections.ObjectModel;
 using System.ComponentModel;
 using System.Runtime.Serialization;
-using REX.Bridges.Common.Attribute;
 using REX.Bridges.Common.Bridge.ElementCategory;
 using REX.Bridges.Common.Collections;
 using REX.Bridges.Common.Geometry;
-using REX.Bridges.Common.Family;
 using REX.Bridges.Common.Utilities;
 using REX.Common;
-using REX.Math;
 using REX.Bridges.Common.Extension;
 using System.Collections;
 

@@ -130,7 +130,8 @@ namespace REX.Bridges.Common.Bridge
         /// <summary>
         /// Represents the plane vertical plane of a BElement.
         /// </summary>
-        PlaneVertical = Tangent | Vertical
+        PlaneVertical = Tangent | Vertical,
+        Both = Center
     }
     /// <summary>
     /// Represents the sides of a BElement.

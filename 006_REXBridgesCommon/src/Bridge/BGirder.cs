@@ -786,8 +786,8 @@ namespace REX.Bridges.Common.Bridge
                       topHeight, 0.0,
                       topHeight, 0.0,
                       0.0, 0.0,
-                      Element.FrontEndPoint.AsPoint3d(),
-                      Element.BackEndPoint.AsPoint3d());
+                      ExtensionCivil.AsPoint3d(Element.FrontEndPoint),
+                      ExtensionCivil.AsPoint3d(Element.BackEndPoint));
                 }
                 else if (Element.Categories.Contains(BElementCategory.Girder.SymmetryType.NonSymmetric))
                 {
@@ -799,8 +799,8 @@ namespace REX.Bridges.Common.Bridge
                       Element.GetCreateInterfaceValue("TopHeight"), 0.0,
                       Element.GetCreateInterfaceValue("BottomHeight"), 0.0,
                       0.0, 0.0,
-                      Element.FrontEndPoint.AsPoint3d(),
-                      Element.BackEndPoint.AsPoint3d());
+                      ExtensionCivil.AsPoint3d(Element.FrontEndPoint),
+                      ExtensionCivil.AsPoint3d(Element.BackEndPoint));
                 }
                 else if (Element.Categories.Contains(BElementCategory.Girder.Type.Concrete))
                 {
@@ -814,8 +814,8 @@ namespace REX.Bridges.Common.Bridge
                       Element.GetCreateInterfaceValue("BottomHeight"),
                       Element.GetCreateInterfaceValue("BottomSlopeHeight"),
                       0.0, 0.0,
-                      Element.FrontEndPoint.AsPoint3d(),
-                      Element.BackEndPoint.AsPoint3d());
+                      ExtensionCivil.AsPoint3d(Element.FrontEndPoint),
+                      ExtensionCivil.AsPoint3d(Element.BackEndPoint));
                 }
 
                 // The solid is coloured and added to the bridge entity only when one was made.

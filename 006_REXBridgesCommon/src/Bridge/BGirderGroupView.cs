@@ -7,8 +7,6 @@ using System.Text;
 using REX.Bridges.Common.Geometry;
 using System.ComponentModel;
 using REX.Bridges.Common.Resources.Strings;
-using REX.Bridges.Common.ChangeManagement;
-using REX.Bridges.Common.ChangeManagement.ChangePackages;
 
 namespace REX.Bridges.Common.Bridge
 {

@@ -4,8 +4,6 @@ using System.Linq;
 using REX.Bridges.Common.Bridge.ElementCategory;
 using REX.Bridges.Common.Geometry;
 using REX.Bridges.Common.Utilities;
-using REX.Bridges.Common.Utilities.Exceptions;
-using REX.Bridges.Common.Utilities.Extensions;
 using BString = REX.Bridges.Common.Resources.Strings.Bridge;
 
 namespace REX.Bridges.Common.Bridge {
@@ -141,9 +139,9 @@ namespace REX.Bridges.Common.Bridge {
     protected override BParameter<IBNumber> GetNOfElementsParameterCore() {
       var parameter = new BParameter<IBNumber>(
         element: this,
-        key: "NGirders",
-        text: REX.Bridges.Common.Resources.Strings.BParameterSymbol.NGirders,
-        categoryName: "Dimensions"
+        bridgeName: "NGirders",
+        symbol: REX.Bridges.Common.Resources.Strings.BParameterSymbol.NGirders,
+        groupName: "Dimensions"
       );
       return parameter;
     }
@@ -172,12 +170,12 @@ namespace REX.Bridges.Common.Bridge {
         if ( this.heightParameter == null ) {
           this.heightParameter = (new BParameter<IBLength>(
             element : (BElement) this,
-            key : "Height",
-            text : REX.Bridges.Common.Resources.Strings.BParameterSymbol.GirderHeight,
-            categoryName : "Dimensions"));
+            bridgeName: "Height",
+            symbol: REX.Bridges.Common.Resources.Strings.BParameterSymbol.GirderHeight,
+            groupName: "Dimensions"));
           this.heightParameter.Value = BDefaultValue.Bridge.BGirder.DefaultHeight;
-          this.heightParameter.AddValidationFunction(BParameter<IBLength>.Validations.Positive((IBParameter<IBLength>) this.heightParameter));
-          this.heightParameter.AddValidationFunction(BParameter<IBLength>.Validations.MaxLengthValue((IBParameter<IBLength>) this.heightParameter));
+          this.heightParameter.AddValidationFunction(BParameter<IBLength>.Validations.Positive(this.heightParameter));
+          this.heightParameter.AddValidationFunction(BParameter<IBLength>.Validations.MaxLengthValue(this.heightParameter));
         }
         return this.heightParameter;
       }
@@ -203,12 +201,12 @@ namespace REX.Bridges.Common.Bridge {
         if ( this.topHeightParameter == null ) {
           this.topHeightParameter = (new BParameter<IBLength>(
             element : (BElement) this,
-            key : "TopHeight",
-            text : REX.Bridges.Common.Resources.Strings.BParameterSymbol.GirderTopHeight,
-            categoryName : "Dimensions"));
+            bridgeName: "TopHeight",
+            symbol: REX.Bridges.Common.Resources.Strings.BParameterSymbol.GirderTopHeight,
+            groupName: "Dimensions"));
           this.topHeightParameter.Value = BDefaultValue.Bridge.BGirder.DefaultTopHeight;
-          this.topHeightParameter.AddValidationFunction(BParameter<IBLength>.Validations.Positive((IBParameter<IBLength>) this.topHeightParameter));
-          this.topHeightParameter.AddValidationFunction(BParameter<IBLength>.Validations.MaxLengthValue((IBParameter<IBLength>) this.topHeightParameter));
+          this.topHeightParameter.AddValidationFunction(BParameter<IBLength>.Validations.Positive(this.topHeightParameter));
+          this.topHeightParameter.AddValidationFunction(BParameter<IBLength>.Validations.MaxLengthValue(this.topHeightParameter));
         }
         return this.topHeightParameter;
       }
@@ -233,12 +231,12 @@ namespace REX.Bridges.Common.Bridge {
         if ( this.topSlopeHeightParameter == null ) {
           this.topSlopeHeightParameter = (new BParameter<IBLength>(
             element : (BElement) this,
-            key : "TopSlopeHeight",
-            text : REX.Bridges.Common.Resources.Strings.BParameterSymbol.GirderTopSlopeHeight,
-            categoryName : "Dimensions"));
+            bridgeName: "TopSlopeHeight",
+            symbol: REX.Bridges.Common.Resources.Strings.BParameterSymbol.GirderTopSlopeHeight,
+            groupName: "Dimensions"));
           this.topSlopeHeightParameter.Value = BDefaultValue.Bridge.BGirder.DefaultTopSlopeHeight;
-          this.topSlopeHeightParameter.AddValidationFunction(BParameter<IBLength>.Validations.Positive((IBParameter<IBLength>) this.topSlopeHeightParameter));
-          this.topSlopeHeightParameter.AddValidationFunction(BParameter<IBLength>.Validations.MaxLengthValue((IBParameter<IBLength>) this.topSlopeHeightParameter));
+          this.topSlopeHeightParameter.AddValidationFunction(BParameter<IBLength>.Validations.Positive(this.topSlopeHeightParameter));
+          this.topSlopeHeightParameter.AddValidationFunction(BParameter<IBLength>.Validations.MaxLengthValue(this.topSlopeHeightParameter));
         }
         return this.topSlopeHeightParameter;
       }
@@ -263,12 +261,12 @@ namespace REX.Bridges.Common.Bridge {
         if ( bottomSlopeHeightParameter == null ) {
           bottomSlopeHeightParameter = (new BParameter<IBLength>(
             element : (BElement) this,
-            key : "BottomSlopeHeight",
-            text : REX.Bridges.Common.Resources.Strings.BParameterSymbol.GirderBottomSlopeHeight,
-            categoryName : "Dimensions"));
+            bridgeName: "BottomSlopeHeight",
+            symbol: REX.Bridges.Common.Resources.Strings.BParameterSymbol.GirderBottomSlopeHeight,
+            groupName: "Dimensions"));
           bottomSlopeHeightParameter.Value = BDefaultValue.Bridge.BGirder.DefaultBottomSlopeHeight;
-          bottomSlopeHeightParameter.AddValidationFunction(BParameter<IBLength>.Validations.Positive((IBParameter<IBLength>) bottomSlopeHeightParameter));
-          bottomSlopeHeightParameter.AddValidationFunction(BParameter<IBLength>.Validations.MaxLengthValue((IBParameter<IBLength>) bottomSlopeHeightParameter));
+          bottomSlopeHeightParameter.AddValidationFunction(BParameter<IBLength>.Validations.Positive(bottomSlopeHeightParameter));
+          bottomSlopeHeightParameter.AddValidationFunction(BParameter<IBLength>.Validations.MaxLengthValue(bottomSlopeHeightParameter));
         }
         return bottomSlopeHeightParameter;
       }
@@ -293,12 +291,12 @@ namespace REX.Bridges.Common.Bridge {
         if ( this.bottomHeightParameter == null ) {
           this.bottomHeightParameter = (new BParameter<IBLength>(
             element : (BElement) this,
-            key : "BottomHeight",
-            text : REX.Bridges.Common.Resources.Strings.BParameterSymbol.GirderBottomHeight,
-            categoryName : "Dimensions"));
+            bridgeName: "BottomHeight",
+            symbol: REX.Bridges.Common.Resources.Strings.BParameterSymbol.GirderBottomHeight,
+            groupName: "Dimensions"));
           this.bottomHeightParameter.Value = BDefaultValue.Bridge.BGirder.DefaultBottomHeight;
-          this.bottomHeightParameter.AddValidationFunction(BParameter<IBLength>.Validations.Positive((IBParameter<IBLength>) this.bottomHeightParameter));
-          this.bottomHeightParameter.AddValidationFunction(BParameter<IBLength>.Validations.MaxLengthValue((IBParameter<IBLength>) this.bottomHeightParameter));
+          this.bottomHeightParameter.AddValidationFunction(BParameter<IBLength>.Validations.Positive(this.bottomHeightParameter));
+          this.bottomHeightParameter.AddValidationFunction(BParameter<IBLength>.Validations.MaxLengthValue(this.bottomHeightParameter));
         }
         return this.bottomHeightParameter;
       }
@@ -323,12 +321,12 @@ namespace REX.Bridges.Common.Bridge {
         if ( this.topWidthParameter == null ) {
           this.topWidthParameter = (new BParameter<IBLength>(
             element : (BElement) this,
-            key : "TopWidth",
-            text : REX.Bridges.Common.Resources.Strings.BParameterSymbol.GirderTopWidth,
-            categoryName : "Dimensions"));
+            bridgeName: "TopWidth",
+            symbol: REX.Bridges.Common.Resources.Strings.BParameterSymbol.GirderTopWidth,
+            groupName: "Dimensions"));
           this.topWidthParameter.Value = BDefaultValue.Bridge.BGirder.DefaultTopWidth;
-          this.topWidthParameter.AddValidationFunction(BParameter<IBLength>.Validations.Positive((IBParameter<IBLength>) this.topWidthParameter));
-          this.topWidthParameter.AddValidationFunction(BParameter<IBLength>.Validations.MaxLengthValue((IBParameter<IBLength>) this.topWidthParameter));
+          this.topWidthParameter.AddValidationFunction(BParameter<IBLength>.Validations.Positive(this.topWidthParameter));
+          this.topWidthParameter.AddValidationFunction(BParameter<IBLength>.Validations.MaxLengthValue(this.topWidthParameter));
         }
         return this.topWidthParameter;
       }
@@ -352,12 +350,12 @@ namespace REX.Bridges.Common.Bridge {
         if ( this.centerWidthParameter == null ) {
           this.centerWidthParameter = (new BParameter<IBLength>(
             element : (BElement) this,
-            key : "CenterWidth",
-            text : REX.Bridges.Common.Resources.Strings.BParameterSymbol.GirderCenterWidth,
-            categoryName : "Dimensions"));
+            bridgeName: "CenterWidth",
+            symbol: REX.Bridges.Common.Resources.Strings.BParameterSymbol.GirderCenterWidth,
+            groupName: "Dimensions"));
           this.centerWidthParameter.Value = BDefaultValue.Bridge.BGirder.DefaultCenterWidth;
-          this.centerWidthParameter.AddValidationFunction(BParameter<IBLength>.Validations.Positive((IBParameter<IBLength>) this.centerWidthParameter));
-          this.centerWidthParameter.AddValidationFunction(BParameter<IBLength>.Validations.MaxLengthValue((IBParameter<IBLength>) this.centerWidthParameter));
+          this.centerWidthParameter.AddValidationFunction(BParameter<IBLength>.Validations.Positive(this.centerWidthParameter));
+          this.centerWidthParameter.AddValidationFunction(BParameter<IBLength>.Validations.MaxLengthValue(this.centerWidthParameter));
         }
         return this.centerWidthParameter;
       }
@@ -384,12 +382,12 @@ namespace REX.Bridges.Common.Bridge {
         if ( this.bottomWidthParameter == null ) {
           this.bottomWidthParameter = (new BParameter<IBLength>(
             element : (BElement) this,
-            key : "BottomWidth",
-            text : REX.Bridges.Common.Resources.Strings.BParameterSymbol.GirderBottomWidth,
-            categoryName : "Dimensions"));
+            bridgeName: "BottomWidth",
+            symbol: REX.Bridges.Common.Resources.Strings.BParameterSymbol.GirderBottomWidth,
+            groupName: "Dimensions"));
           this.bottomWidthParameter.Value = BDefaultValue.Bridge.BGirder.DefautlBottomWidth;
-          this.bottomWidthParameter.AddValidationFunction(BParameter<IBLength>.Validations.Positive((IBParameter<IBLength>) this.bottomWidthParameter));
-          this.bottomWidthParameter.AddValidationFunction(BParameter<IBLength>.Validations.MaxLengthValue((IBParameter<IBLength>) this.bottomWidthParameter));
+          this.bottomWidthParameter.AddValidationFunction(BParameter<IBLength>.Validations.Positive(this.bottomWidthParameter));
+          this.bottomWidthParameter.AddValidationFunction(BParameter<IBLength>.Validations.MaxLengthValue(this.bottomWidthParameter));
         }
         return this.bottomWidthParameter;
       }

@@ -4,6 +4,7 @@ using REX.Bridges.Common.Bridge.ElementCategory;
 using REX.Bridges.Common.Bridge.Revit;
 using REX.Bridges.Common.Geometry;
 using REX.Bridges.Common.Resources.Strings;
+using BElementCategory = REX.Bridges.Common.Bridge.ElementCategory.BElementCategory;
 using REX.Bridges.Common.Utilities;
 using System.Linq;
 using System.ComponentModel;

@@ -27,6 +27,7 @@ using REX.Bridges.Common.Bridge.Revit;
 using REX.Bridges.Common.Bridge.ElementCategory;
 using REX.Bridges.Common.Bridge.Interfaces;
 using REX.Bridges.Common.Resources.Strings;
+using BElementCategory = REX.Bridges.Common.Bridge.ElementCategory.BElementCategory;
 
 using Autodesk.Revit.ApplicationServices;
 using Autodesk.Revit.Attributes;
@@ -438,7 +439,7 @@ namespace REX.Bridges.Common.Bridge
 
         protected override IBElementRevit NewRevit()
         {
-            IBElementRevit result = new BRevitElements.BHaunchRevit(this);
+            IBElementRevit result = new BHaunchRevitMass(this);
 
             return result;
         }
@@ -707,7 +708,7 @@ namespace REX.Bridges.Common.Bridge
                             evidentHaunchWidth, localheight, dposition,
                             0.0, 0.0,
                             offsetZTop, sideOffset,
-                            rotationPoint, crossSection.AlignmentPoint.AsVector3d());
+                            rotationPoint, ExtensionCivil.AsVector3d(crossSection.AlignmentPoint));
                     }
 
                     // Наклонные вуты
@@ -719,7 +720,7 @@ namespace REX.Bridges.Common.Bridge
                             evidentHaunchWidth, localheight, dposition,
                             haunchAngle, 0.0,
                             offsetZTop, sideOffset,
-                            rotationPoint, crossSection.AlignmentPoint.AsVector3d());
+                            rotationPoint, ExtensionCivil.AsVector3d(crossSection.AlignmentPoint));
                     }
 
                     // Прямолинейные с наклонной частью вуты
@@ -731,7 +732,7 @@ namespace REX.Bridges.Common.Bridge
                             evidentHaunchWidth, localheight, dposition,
                             0, haunchBottomAngle,
                             offsetZTop, sideOffset,
-                            rotationPoint, crossSection.AlignmentPoint.AsVector3d());
+                            rotationPoint, ExtensionCivil.AsVector3d(crossSection.AlignmentPoint));
                     }
 
                     // entity is declared outside the loop and never reset, so when no category

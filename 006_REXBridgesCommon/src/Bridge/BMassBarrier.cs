@@ -15,6 +15,7 @@ using REX.Bridges.Common.Extension;
 using REX.Bridges.Common.Extension.Civil3D;
 using REX.Bridges.Common.Geometry;
 using REX.Bridges.Common.Resources.Strings;
+using BElementCategory = REX.Bridges.Common.Bridge.ElementCategory.BElementCategory;
 using REX.Bridges.Common.Utilities;
 
 namespace REX.Bridges.Common.Bridge

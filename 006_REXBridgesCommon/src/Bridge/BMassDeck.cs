@@ -13,6 +13,7 @@ using REX.Bridges.Common.Bridge.Revit;
 using REX.Bridges.Common.Extension.Civil3D;
 using REX.Bridges.Common.Geometry;
 using REX.Bridges.Common.Resources.Strings;
+using BElementCategory = REX.Bridges.Common.Bridge.ElementCategory.BElementCategory;
 using REX.Bridges.Common.Utilities;
 
 namespace REX.Bridges.Common.Bridge
@@ -850,7 +851,7 @@ namespace REX.Bridges.Common.Bridge
                     {
                         cS = Factory.CreateCrossSectionForDeck(left_dist, slope_left,
                                                                right_dist, slope_right,
-                                                               height, top_offset, rotations, crossSection.AlignmentPoint.AsVector3d(), deck_type);
+                                                               height, top_offset, rotations, ExtensionCivil.AsVector3d(crossSection.AlignmentPoint), deck_type);
 
                     }
                     if (cS != null)

@@ -13,6 +13,7 @@ using REX.Bridges.Common.Bridge.Revit;
 using REX.Bridges.Common.Extension.Civil3D;
 using REX.Bridges.Common.Geometry;
 using REX.Bridges.Common.Resources.Strings;
+using BElementCategory = REX.Bridges.Common.Bridge.ElementCategory.BElementCategory;
 using REX.Bridges.Common.Utilities;
 using Vector3d = Autodesk.AutoCAD.Geometry.Vector3d;
 

@@ -8,12 +8,8 @@ namespace REX.Bridges.Common.Bridge
     using System.Windows.Forms;
 
     using REX.Bridges.Common;
-    using REX.Bridges.Common.Serialization;
     using REX.Bridges.Common.Geometry;
     using REX.Bridges.Common.Resources.Strings;
-    using REX.Bridges.Common.Annotations;
-    using REX.Bridges.Common.Expressions;
-    using REX.Bridges.Common.Loading;
     using REX.Bridges.Common.Utilities;
 	
     using Autodesk.AutoCAD.Geometry;

@@ -6,7 +6,6 @@ using System.Runtime.Serialization;
 using REX.Bridges.Common.Utilities;
 using REX.Bridges.Common.Resources.Strings;
 using REX.Bridges.Common.Bridge.Validation;
-using REX.Bridges.Common.Bridge.Database;
 
 namespace REX.Bridges.Common.Bridge
 {

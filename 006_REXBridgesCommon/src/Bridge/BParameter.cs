@@ -2,15 +2,15 @@ namespace REX.Bridges.Common.Bridge
 {
     using Autodesk.REX.Common;
     using Autodesk.REX.Controls.Common;
-    using Autodesk.REX.Math;
     using REX.Bridges.Common.Collections;
     using REX.Bridges.Common.Extension;
     using REX.Bridges.Common.Geometry;
     using REX.Bridges.Common.Resources.Dialogs.Common;
     using REX.Bridges.Common.Resources.Strings;
     using REX.Bridges.Common.Utilities;
+    using BException = REX.Bridges.Common.BException;
     using REX.Common;
-    using REX.Common.REXUnits;
+    using static REX.Common.REXUnits;
     using System;
     using System.Collections;
     using System.ComponentModel;

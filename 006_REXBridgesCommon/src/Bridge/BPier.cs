@@ -7,7 +7,6 @@ using System.Drawing.Drawing2D;
 using System.Linq;
 using System.Runtime.Serialization;
 using REX.Bridges.Common.Bridge.Civil;
-using REX.Bridges.Common.Bridge.DefaultValue;
 using REX.Bridges.Common.Bridge.ElementCategory;
 using REX.Bridges.Common.Bridge.Interfaces;
 using REX.Bridges.Common.Bridge.Revit;
@@ -15,6 +14,7 @@ using REX.Bridges.Common.Bridge.Validation;
 using REX.Bridges.Common.Extension.Civil3D;
 using REX.Bridges.Common.Geometry;
 using REX.Bridges.Common.Resources.Strings;
+using BElementCategory = REX.Bridges.Common.Bridge.ElementCategory.BElementCategory;
 using REX.Bridges.Common.Utilities;
 
 namespace REX.Bridges.Common.Bridge
@@ -28,7 +28,7 @@ namespace REX.Bridges.Common.Bridge
         /// </summary>
         public BPier(BBridge bridge, double station, bool createBearings) : base(bridge, createBearings)
         {
-            Debug.Assert(BasicBridge != null);
+            Debug.Assert(Bridge != null);
 
             // Keeps the flag set while the station, location and parameters are being assigned, so
             // the base class can tell setup apart from later user edits. It is cleared only after

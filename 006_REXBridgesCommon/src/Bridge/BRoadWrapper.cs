@@ -105,7 +105,7 @@ namespace REX.Bridges.Common.Bridge
         {
             // Stations are returned as stored, so anything not in metres is rejected instead of
             // converted.
-            if (this.m_pRoad.LinearUnit != LandXMLProject.Units.Meters)
+            if (this.m_pRoad.LinearUnit != LandXMLProject.Units.meter)
             {
                 BException.ThrowNotImplementedMethod_LinearUnitsAreNotInMeaters(System.Reflection.MethodBase.GetCurrentMethod().Name);
             }
@@ -121,7 +121,7 @@ namespace REX.Bridges.Common.Bridge
         {
             // The same metres-only rule as the start station, so start and end always share one
             // unit.
-            if (this.m_pRoad.LinearUnit != LandXMLProject.Units.Meters)
+            if (this.m_pRoad.LinearUnit != LandXMLProject.Units.meter)
             {
                 BException.ThrowNotImplementedMethod_LinearUnitsAreNotInMeaters(System.Reflection.MethodBase.GetCurrentMethod().Name);
             }
@@ -139,7 +139,7 @@ namespace REX.Bridges.Common.Bridge
         {
             // Only metres are accepted here, even though the azimuth is computed from the points
             // themselves.
-            if (this.m_pRoad.LinearUnit != LandXMLProject.Units.Meters)
+            if (this.m_pRoad.LinearUnit != LandXMLProject.Units.meter)
             {
                 BException.ThrowNotImplementedMethod_LinearUnitsAreNotInMeaters(System.Reflection.MethodBase.GetCurrentMethod().Name);
             }

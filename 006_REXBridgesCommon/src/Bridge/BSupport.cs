@@ -1,11 +1,10 @@
 using System;
 using System.Collections.Generic;
-using Autodesk.REX.Framework;
 using RoadDataModel.Common;
 using REX.Bridges.Common.Geometry;
-using REX.Bridges.Common.Resources.Dialogs.Base;
 using REX.Bridges.Common.Resources.Dialogs.Common;
 using REX.Bridges.Common.Resources.Strings;
+using BElementCategory = REX.Bridges.Common.Bridge.ElementCategory.BElementCategory;
 using REX.Bridges.Common.Bridge.Context;
 using REX.Bridges.Common.Bridge.ElementCategory;
 using System.Runtime.Serialization;
@@ -758,7 +757,7 @@ namespace REX.Bridges.Common.Bridge
 		/// </summary>
 		private bool StationParameterValidation(IBParameter parameter, double stationValue)
 		{
-			IBElement senderElement = parameter.Element;
+			BElement senderElement = parameter.Element;
 
 			//check if station within road bounds
 			if (stationValue > this.Bridge.RoadWrapper.GetRoadEndStation() || stationValue < this.Bridge.RoadWrapper.GetRoadStartStation())

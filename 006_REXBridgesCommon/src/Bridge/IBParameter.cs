@@ -3,16 +3,13 @@ using System.Windows.Forms;
 using System.ComponentModel;
 using Autodesk.REX.Core;
 using REX.Common;
-using REX.Common.Controls;
 using Autodesk.REX.Controls.Common;
 using REX.Bridges.Common.Geometry;
 using REX.Bridges.Common.Utilities;
 using REX.Bridges.Common.Resources;
 using REX.Bridges.Common.Bridge.Revit;
 using REX.Bridges.Common.Extension;
-using REX.Bridges.Common.Controls;
 using REX.Bridges.Common.Bridge.Context;
-using REX.Bridges.Common.Bridge.Revit.Parameters;
 
 namespace REX.Bridges.Common.Bridge
 {

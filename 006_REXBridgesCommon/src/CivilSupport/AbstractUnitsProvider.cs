@@ -1,4 +1,4 @@
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 using Autodesk.AutoCAD.DatabaseServices;
 using Autodesk.AutoCAD.Geometry;
 using Autodesk.AutoCAD.ApplicationServices;

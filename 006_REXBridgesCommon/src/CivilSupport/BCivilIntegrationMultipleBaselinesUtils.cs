@@ -5,7 +5,6 @@ namespace REX.Bridges.Common.CivilSupport
 	using Autodesk.AutoCAD.DatabaseServices;
 	using Autodesk.Civil.DatabaseServices;
 	using Autodesk.AutoCAD.ApplicationServices;
-	using REX.Bridges.Common.Loaders;
 	using REX.Bridges.Common.Extension;
 	using REX.Bridges.Common.Extension.Civil3D;
 	using REX.Bridges.Common.Resources.Strings;

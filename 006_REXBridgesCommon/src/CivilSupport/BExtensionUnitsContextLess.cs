@@ -2,7 +2,7 @@ using System;
 using REX.Bridges.Common.Extension;
 
 using RoadDataModel.Common;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 
 
 namespace REX.Bridges.Common.CivilSupport

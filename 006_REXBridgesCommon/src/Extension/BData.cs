@@ -14,7 +14,7 @@ namespace REX.Bridges.Common.Extension
   /// <summary>
   /// REX extension custom data class.
   /// </summary>
-  public class BData : REXData, IBData
+  public class BData : REXData, IBData, IBExtensionObject
   {
     #region Fields
 
@@ -284,6 +284,15 @@ namespace REX.Bridges.Common.Extension
       }
 
       return;
+    }
+
+    /// <summary>
+    /// Shows the data in the dialogs: those that follow the bridge read it again.
+    /// </summary>
+    public virtual void SetDialogs()
+    {
+      if (BridgeChanged != null)
+        BridgeChanged(this, EventArgs.Empty);
     }
 
     protected virtual void OnBridgeChanged()

@@ -5,6 +5,7 @@ using System.Runtime.Serialization;
 using System.Runtime.Serialization.Formatters.Binary;
 using REX.Bridges.Common.Utilities;
 using REX.Common;
+using REX.Bridges.Common.Bridge;
 
 namespace REX.Bridges.Common.Extension
 {

@@ -3,6 +3,7 @@ using System.Collections.Generic;
 using System.IO;
 using System.Reflection;
 using Autodesk.REX.Common;
+using REX.Common;
 
 namespace REX.Bridges.Common.Extension
 {

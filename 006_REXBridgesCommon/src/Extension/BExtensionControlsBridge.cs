@@ -3,20 +3,17 @@ using System.Windows.Forms;
 using System.Drawing;
 using Autodesk.REX.Common;
 using Autodesk.REX.Controls;
-using Autodesk.REX.ExtensionServerLib;
-using REX.FoundationImpl;
 using REX.Common;
-using REX.Common.Diagnostics;
-using REX.Media;
 
 using REX.Bridges.Common.Bridge;
 using REX.Bridges.Common.Resources.Dialogs;
 using REX.Bridges.Common.Resources.Dialogs.Bridge;
 using REX.Bridges.Common.Resources.Dialogs.Common;
 using REX.Bridges.Common.Resources.Images;
-using REX.Bridges.Common.Settings;
 using REX.Bridges.Common.Utilities;
 using REX.Bridges.Common.Resources.Strings;
+using BMessage = REX.Bridges.Common.Utilities.BMessage;
+using BElementCategory = REX.Bridges.Common.Bridge.ElementCategory.BElementCategory;
 
 
 namespace REX.Bridges.Common.Extension
@@ -85,7 +82,7 @@ public class BExtensionControlsBridge : BExtensionObject, IShowMoreParametersFor
 				if (m_BridgeLayoutControl != null && BaseAdds("Data"))
 				{
 					Extension.Layout.AddLayout(
-						new REXLayoutItem(REXLayoutItem.LayoutType.Item, "BridgeLayout", "Data", GetLayoutItemText("BridgeLayout"), 0, 
+						new REXLayoutItem(REXLayoutItem.LayoutType.Item, "BridgeLayout", "Data", GetLayoutItemText("BridgeLayout"), 0L, 
 						m_BridgeLayoutControl, null, 
 						GetLayoutItemImage("BridgeLayout") ));	
 				} 
@@ -104,21 +101,21 @@ public class BExtensionControlsBridge : BExtensionObject, IShowMoreParametersFor
 				if (m_DecksControl != null && BaseAdds("Decks"))
 				{
 					Extension.Layout.AddLayout(
-						new REXLayoutItem(REXLayoutItem.LayoutType.Item, "Decks", "Superstructure", GetLayoutItemText("Decks"), 0, 
+						new REXLayoutItem(REXLayoutItem.LayoutType.Item, "Decks", "Superstructure", GetLayoutItemText("Decks"), 0L, 
 						m_DecksControl, null, 
 						GetLayoutItemImage("Decks") ));	
 				}
 				if (m_RoadwaysControl != null && BaseAdds("Roadways"))
 				{
 					Extension.Layout.AddLayout(
-						new REXLayoutItem(REXLayoutItem.LayoutType.Item, "Roadways", "Superstructure", GetLayoutItemText("Roadways"), 0, 
+						new REXLayoutItem(REXLayoutItem.LayoutType.Item, "Roadways", "Superstructure", GetLayoutItemText("Roadways"), 0L, 
 						m_RoadwaysControl, null,
 						GetLayoutItemImage("Roadways") ));					
 				}
 				if (m_BarriersControl != null && BaseAdds("Barriers"))
 				{
 					Extension.Layout.AddLayout(
-						new REXLayoutItem(REXLayoutItem.LayoutType.Item, "Barriers", "Superstructure", GetLayoutItemText("Barriers"), 0, 
+						new REXLayoutItem(REXLayoutItem.LayoutType.Item, "Barriers", "Superstructure", GetLayoutItemText("Barriers"), 0L, 
 						m_BarriersControl, null, 
 						GetLayoutItemImage("Barriers") ));					
 				}
@@ -127,7 +124,7 @@ public class BExtensionControlsBridge : BExtensionObject, IShowMoreParametersFor
 				if (m_GirdersControl != null && BaseAdds("Girders"))
 				{
 					Extension.Layout.AddLayout(
-						new REXLayoutItem(REXLayoutItem.LayoutType.Item, "Girders", "Superstructure", GetLayoutItemText("Girders"), 0, 
+						new REXLayoutItem(REXLayoutItem.LayoutType.Item, "Girders", "Superstructure", GetLayoutItemText("Girders"), 0L, 
 						m_GirdersControl, null, 
 						GetLayoutItemImage("Girders") ));	
 				}
@@ -135,7 +132,7 @@ public class BExtensionControlsBridge : BExtensionObject, IShowMoreParametersFor
 				if (m_GirderTypeControl != null && BaseAdds("GirderType"))
 				{
 				    Extension.Layout.AddLayout(
-				        new REXLayoutItem(REXLayoutItem.LayoutType.Item, "GirderType", "Superstructure", GetLayoutItemText("GirderType"), 0, 
+				        new REXLayoutItem(REXLayoutItem.LayoutType.Item, "GirderType", "Superstructure", GetLayoutItemText("GirderType"), 0L, 
 						m_GirderTypeControl, null,
 						GetLayoutItemImage("GirderType") ));			
 				}
@@ -152,21 +149,21 @@ public class BExtensionControlsBridge : BExtensionObject, IShowMoreParametersFor
 				if (m_AbutmentsControl != null && BaseAdds("Abutments"))
 				{
 					Extension.Layout.AddLayout(
-						new REXLayoutItem(REXLayoutItem.LayoutType.Item, "Abutments", "Substructure", GetLayoutItemText("Abutments"), 0, 
+						new REXLayoutItem(REXLayoutItem.LayoutType.Item, "Abutments", "Substructure", GetLayoutItemText("Abutments"), 0L, 
 						m_AbutmentsControl, null, 
 						GetLayoutItemImage("Abutments") ));	
 				}			
 				if (m_PiersControl != null && BaseAdds("Piers"))
 				{
 					Extension.Layout.AddLayout(
-						new REXLayoutItem(REXLayoutItem.LayoutType.Item, "Piers", "Substructure", GetLayoutItemText("Piers"), 0, 
+						new REXLayoutItem(REXLayoutItem.LayoutType.Item, "Piers", "Substructure", GetLayoutItemText("Piers"), 0L, 
 						m_PiersControl, null, 
 						GetLayoutItemImage("Piers") ));	
 				}
 				if (m_BearingsControl != null && BaseAdds("Bearings"))
 				{
 					Extension.Layout.AddLayout(
-						new REXLayoutItem(REXLayoutItem.LayoutType.Item, "Bearings", "Substructure", GetLayoutItemText("Bearings"), 0, 
+						new REXLayoutItem(REXLayoutItem.LayoutType.Item, "Bearings", "Substructure", GetLayoutItemText("Bearings"), 0L, 
 						m_BearingsControl, null, 
 						GetLayoutItemImage("Bearings") ));	
 				}
@@ -269,7 +266,7 @@ public class BExtensionControlsBridge : BExtensionObject, IShowMoreParametersFor
         #region New methods - element controls
         protected virtual Image GetLayoutItemImage(string layoutItemName)
         {
-            Image image = LayouItem.ResourceManager.GetObject(layoutItemName) as Image;
+            Image image = LayoutItem.ResourceManager.GetObject(layoutItemName) as Image;
         		
             return image;
         }
@@ -379,7 +376,7 @@ public class BExtensionControlsBridge : BExtensionObject, IShowMoreParametersFor
         
         protected virtual BExtensionForm NewDebugExtensionForm()
         {
-            BExtensionForm form = new Resources.Dialogs.Common.BCommonForm(Extension);
+            var form = new Resources.Dialogs.Common.BCommonForm(Extension);
             
             BridgeTesterControl bridgeTester = new BridgeTesterControl(Extension);
             	

@@ -111,7 +111,8 @@ namespace REX.Bridges.Common.Extension
                     }
                 }
 
-                return items;
+                // An errors object that keeps no window list (the engine's own error list) gives an empty one.
+                return items ?? new List<object>();
             }
 
             #endregion  // Private Methods

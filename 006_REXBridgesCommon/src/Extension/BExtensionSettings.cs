@@ -1,11 +1,8 @@
 using System.Collections.Generic;
 
-using Autodesk.REX.Framework;
 
 using REX.Common;
-using REX.Common.XML;
 
-using REX.Bridges.Common.Debugging;
 
 using System.Xml;
 
@@ -71,7 +68,7 @@ namespace REX.Bridges.Common.Extension
                     {
                         if (Node.ChildNodes[i].Name == "type")
                         {
-                            string strName = REX.Common.XML.REXXML.GetAttributeAsString(Node.ChildNodes[i], "Name");
+                            string strName = Autodesk.REX.Common.REXXMLHelper.GetAttributeAsString(Node.ChildNodes[i], "Name");
 
                             XmlAttribute CNattr = Node.Attributes["CountryKit"];
                             Autodesk.REX.Common.REXRegional regional = base.ThisExtension.System.RegionalSettings.Regional;

@@ -1,16 +1,12 @@
 using System;
 
-using Autodesk.REX.Framework;
 
-using DSX;
 
 using REX.Common;
 
 using REX.Bridges.Common.Bridge;
-using REX.Bridges.Common.Element;
 using REX.Bridges.Common.Collections;
 using REX.Bridges.Common.Utilities;
-using REX.Bridges.Common.Debugging;
 
 namespace REX.Bridges.Common.Extension
 {

@@ -1,13 +1,11 @@
 using System;
 
-using Autodesk.REX.Framework;
 
 using REX.Common;
 
 using REX.Bridges.Common.Bridge;
 using REX.Bridges.Common.Collections;
 using REX.Bridges.Common.Geometry;
-using REX.Bridges.Common.Element;
 using REX.Bridges.Common.Utilities;
 
 namespace REX.Bridges.Common.Extension
@@ -312,7 +310,7 @@ namespace REX.Bridges.Common.Extension
 
         public virtual string FormatNumber(double value)
         {
-            string result = Autodesk.REX.Math.REXConversion.Format(value, 1.0, 2);
+            string result = Autodesk.REX.Controls.Common.NumberText.Format(value, Autodesk.REX.Controls.Common.EControlType.Double, 1.0, 0, false, null);
 
             return result;
         }
@@ -328,14 +326,14 @@ namespace REX.Bridges.Common.Extension
         public virtual string FormatSlope(double value)
         {
             double displayNumber = this.AsDisplaySlope(value);
-            string result = Autodesk.REX.Math.REXConversion.Format(displayNumber, this.PrecisionSlope, 2);
+            string result = Autodesk.REX.Controls.Common.NumberText.Format(displayNumber, Autodesk.REX.Controls.Common.EControlType.Double, this.PrecisionSlope, 0, false, null);
             return result;
         }
 
         public virtual string FormatStation(double value)
         {
             double displayNumber = this.AsDisplayStation(value);
-            string result = Autodesk.REX.Math.REXConversion.Format(displayNumber, this.PrecisionStation, 2);
+            string result = Autodesk.REX.Controls.Common.NumberText.Format(displayNumber, Autodesk.REX.Controls.Common.EControlType.Double, this.PrecisionStation, 0, false, null);
             result = result + " " + this.UnitDefinitionStation;
 
             return result;
@@ -356,12 +354,12 @@ namespace REX.Bridges.Common.Extension
         public virtual string Format(double value, BType<IBUnit> unitType)
         {
             string result = null;
-            if (unitType == typeof(IBAngle)) { result = this.FormatAngle(value); }
-            else if (unitType == typeof(IBLength)) { result = this.FormatLength(value); }
-            else if (unitType == typeof(IBStation)) { result = this.FormatStation(value); }
-            else if (unitType == typeof(IBNumber)) { result = this.FormatNumber(value); }
-            else if (unitType == typeof(IBPercent)) { result = this.FormatPercent(value); }
-            else if (unitType == typeof(IBSlope)) { result = this.FormatSlope(value); }
+            if (unitType.Type == typeof(IBAngle)) { result = this.FormatAngle(value); }
+            else if (unitType.Type == typeof(IBLength)) { result = this.FormatLength(value); }
+            else if (unitType.Type == typeof(IBStation)) { result = this.FormatStation(value); }
+            else if (unitType.Type == typeof(IBNumber)) { result = this.FormatNumber(value); }
+            else if (unitType.Type == typeof(IBPercent)) { result = this.FormatPercent(value); }
+            else if (unitType.Type == typeof(IBSlope)) { result = this.FormatSlope(value); }
 
             return result;
         }
@@ -369,12 +367,12 @@ namespace REX.Bridges.Common.Extension
         public virtual string Format(double value, BType<IBUnit> unitType, bool forceUnits)
         {
             string result = null;
-            if (unitType == typeof(IBAngle)) { result = this.FormatAngle(value, forceUnits); }
-            else if (unitType == typeof(IBLength)) { result = this.FormatLength(value, forceUnits); }
-            else if (unitType == typeof(IBStation)) { result = this.FormatStation(value); }
-            else if (unitType == typeof(IBNumber)) { result = this.FormatNumber(value); }
-            else if (unitType == typeof(IBPercent)) { result = this.FormatPercent(value); }
-            else if (unitType == typeof(IBSlope)) { result = this.FormatSlope(value); }
+            if (unitType.Type == typeof(IBAngle)) { result = this.FormatAngle(value, forceUnits); }
+            else if (unitType.Type == typeof(IBLength)) { result = this.FormatLength(value, forceUnits); }
+            else if (unitType.Type == typeof(IBStation)) { result = this.FormatStation(value); }
+            else if (unitType.Type == typeof(IBNumber)) { result = this.FormatNumber(value); }
+            else if (unitType.Type == typeof(IBPercent)) { result = this.FormatPercent(value); }
+            else if (unitType.Type == typeof(IBSlope)) { result = this.FormatSlope(value); }
 
             return result;
         }
@@ -412,12 +410,12 @@ namespace REX.Bridges.Common.Extension
         public virtual double FromDisplay(double value, BType<IBUnit> unitType)
         {
             double result = 0;
-            if (unitType == typeof(IBAngle)) { result = this.FromDisplayAngle(value); }
-            else if (unitType == typeof(IBLength)) { result = this.FromDisplayLength(value); }
-            else if (unitType == typeof(IBStation)) { result = this.FromDisplayStation(value); }
-            else if (unitType == typeof(IBNumber)) { result = value; }
-            else if (unitType == typeof(IBPercent)) { result = this.Extension.Units.Base(value, REXUnits.EnumUnits.PERCENT); }
-            else if (unitType == typeof(IBSlope)) { result = this.FromDisplaySlope(value); }
+            if (unitType.Type == typeof(IBAngle)) { result = this.FromDisplayAngle(value); }
+            else if (unitType.Type == typeof(IBLength)) { result = this.FromDisplayLength(value); }
+            else if (unitType.Type == typeof(IBStation)) { result = this.FromDisplayStation(value); }
+            else if (unitType.Type == typeof(IBNumber)) { result = value; }
+            else if (unitType.Type == typeof(IBPercent)) { result = this.Extension.Units.Base(value, REXUnits.EnumUnits.PERCENT); }
+            else if (unitType.Type == typeof(IBSlope)) { result = this.FromDisplaySlope(value); }
 
             return result;
         }
@@ -576,13 +574,13 @@ namespace REX.Bridges.Common.Extension
         public virtual REXDFM.DisplayDefinition GetDisplayDefinition(BType<IBUnit> unitType)
         {
             REXDFM.DisplayDefinition result = null;
-            if (unitType == typeof(IBAngle)) { result = this.GetDisplayDefinitionAngle(); }
-            else if (unitType == typeof(IBLength)) { result = this.GetDisplayDefinitionLength(); }
-            else if (unitType == typeof(IBStation)) { result = this.GetDisplayDefinitionStation(); }
-            else if (unitType == typeof(IBNumber)) { result = this.GetDisplayDefinitionNumber(); }
-            else if (unitType == typeof(IBPercent)) { result = this.GetDisplayDefinitionPercent(); }
-            else if (unitType == typeof(IBSlope)) { result = this.GetDisplayDefinitionSlope(); }
-            else if (unitType == typeof(IBText)) { result = this.GetDisplayDefinitionText(); }
+            if (unitType.Type == typeof(IBAngle)) { result = this.GetDisplayDefinitionAngle(); }
+            else if (unitType.Type == typeof(IBLength)) { result = this.GetDisplayDefinitionLength(); }
+            else if (unitType.Type == typeof(IBStation)) { result = this.GetDisplayDefinitionStation(); }
+            else if (unitType.Type == typeof(IBNumber)) { result = this.GetDisplayDefinitionNumber(); }
+            else if (unitType.Type == typeof(IBPercent)) { result = this.GetDisplayDefinitionPercent(); }
+            else if (unitType.Type == typeof(IBSlope)) { result = this.GetDisplayDefinitionSlope(); }
+            else if (unitType.Type == typeof(IBText)) { result = this.GetDisplayDefinitionText(); }
 
             return result;
         }

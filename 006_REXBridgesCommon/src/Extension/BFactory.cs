@@ -1,15 +1,8 @@
 using RoadDataModel.Road;
-using RoadDataModel.RoadParts.Model;
-using RoadDataModel.Tunnel;
 
-using REX.Bridges.Common.Plan;
 using REX.Bridges.Common.Bridge;
-using REX.Bridges.Common.Event;
-using REX.Bridges.Common.Element;
-using REX.Bridges.Common.RoadModel;
 
 using REX.Common;
-using REX.Common.XML;
 
 namespace REX.Bridges.Common.Extension
 {

@@ -1,13 +1,7 @@
-using Autodesk.REX.Framework;
 
 using REX.Common;
 
-using REX.Bridges.Common.Debugging;
-using Constants = REX.Bridges.Common.Debugging.Constants;
-using REX.Bridges.Common.Element;
-using REX.Bridges.Common.Command;
 using REX.Bridges.Common.Collections;
-using REX.Bridges.Common.Calculator;
 
 namespace REX.Bridges.Common.Extension
 {
@@ -15,7 +9,7 @@ namespace REX.Bridges.Common.Extension
     {
         static BFoundationApplication()
         {
-            BEnvironment instance = BEnvironment.ThisEnvironment;
+            var instance = BEnvironment.ThisEnvironment;
         }
 
         public BFoundationApplication()

@@ -2,7 +2,6 @@ using System;
 using System.IO;
 using System.Runtime.Serialization;
 
-using Autodesk.REX.Framework;
 
 using REX.Bridges.Common.Bridge;
 using REX.Common;

@@ -84,6 +84,21 @@ namespace REX.Bridges.Common.Geometry
             return spline;
         }
         
+        /// <summary>
+        /// Whether the line crosses the spline in plan, taking the spline through its points piece by piece.
+        /// </summary>
+        public override bool IntersectsHorizontal(BLine line)
+        {
+            for (int i = 1; i < this.Points.Count; i++)
+            {
+                if (new BLine(this.Points[i - 1], this.Points[i]).IntersectsHorizontal(line))
+                {
+                    return true;
+                }
+            }
+            return false;
+        }
+
         #region Properties
         public virtual ReadOnlyCollection<BXyz> Points
         {

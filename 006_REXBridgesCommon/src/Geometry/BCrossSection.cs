@@ -361,7 +361,7 @@ namespace REX.Bridges.Common.Geometry
                 var d1 = x1 * ((y2 * z3) - (y3 * z2)) + x2 * ((y3 * z1) - (y1 * z3)) +
                               x3 * ((y1 * z2) - (y2 * z1));
                 var d2 = (a1 * xyz.X) + (b1 * xyz.Y) + (c1 * xyz.Z);
-                var result = d1.EqualsLength(d2);
+                var result = BComparer.EqualsLength(d1, d2);
                 return result;
             }
 
@@ -483,7 +483,7 @@ namespace REX.Bridges.Common.Geometry
         public BXyz GetPointYZ(double sideOffset, double topOffset)
         {
             var point = BXyz.Zero;
-            if (!sideOffset.EqualsLength(0.0))
+            if (!BComparer.EqualsLength(sideOffset, 0.0))
             {
                 var slope = GetSlope(sideOffset);
                 if (sideOffset > 0)
@@ -508,7 +508,7 @@ namespace REX.Bridges.Common.Geometry
         public BXyz GetPointXY(double sideOffset, double topOffset)
         {
             var point = BXyz.Zero;
-            if (!sideOffset.EqualsLength(0.0))
+            if (!BComparer.EqualsLength(sideOffset, 0.0))
             {
                 var slope = GetSlope(sideOffset);
                 if (sideOffset > 0)
@@ -543,7 +543,7 @@ namespace REX.Bridges.Common.Geometry
         public double GetAngle(double sideOffset)
         {
             double result = AngleBottom;
-            if (!sideOffset.EqualsLength(0.0))
+            if (!BComparer.EqualsLength(sideOffset, 0.0))
             {
                 if (sideOffset > 0)
                     result = -AngleLeft;
@@ -560,7 +560,7 @@ namespace REX.Bridges.Common.Geometry
         public double GetSlope(double sideOffset)
         {
             var result = Math.Tan(AngleBottom);
-            if (!sideOffset.EqualsLength(0.0))
+            if (!BComparer.EqualsLength(sideOffset, 0.0))
             {
                 if (sideOffset > 0)
                     result = SlopeLeft;

@@ -1,3 +1,4 @@
+using Strings = REX.Bridges.Common.Resources.Strings;
 using System;
 using System.Windows.Forms;
 using REX.Bridges.Common.Resources;

@@ -28,7 +28,7 @@ namespace BarShapes
 		public BarShapeBuilder(RebarGeometry.PointPattern bar)
 		{
 			// Hook angles arrive in degrees and are stored in radians.
-			bool flag = !this.Initialize(bar.Points, bar.AxisVector, bar.StartDirection, bar.Radius, bar.Width, bar.JNISenq9Q, 3.1415926535897931 * bar.StartIndex / 180.0, bar.StartAngle, 3.1415926535897931 * bar.EndIndex / 180.0, bar.EndAngle);
+			bool flag = !this.Initialize(bar.Points, bar.AxisVector, bar.StartDirection, bar.Radius, bar.Width, bar.WebThickness, 3.1415926535897931 * bar.StartIndex / 180.0, bar.StartAngle, 3.1415926535897931 * bar.EndIndex / 180.0, bar.EndAngle);
 			if (flag)
 			{
 				throw new Exception(RCADTXT.BsS5SJPWG());
@@ -37,7 +37,7 @@ namespace BarShapes
 
 		public BarShapeBuilder(GeometryModel.GeometryState bar)
 		{
-			bool flag = !this.Initialize(bar.PrimaryCurve, bar.StartPoint, bar.StartTangents, bar.OriginX, bar.JNISenq9Q, bar.OriginZ, 3.1415926535897931 * bar.StartIndex / 180.0, bar.MinParameter, 3.1415926535897931 * bar.EndIndex / 180.0, bar.MaxParameter);
+			bool flag = !this.Initialize(bar.PrimaryCurve, bar.StartPoint, bar.StartTangents, bar.OriginX, bar.OriginY, bar.OriginZ, 3.1415926535897931 * bar.StartIndex / 180.0, bar.MinParameter, 3.1415926535897931 * bar.EndIndex / 180.0, bar.MaxParameter);
 			if (flag)
 			{
 				throw new Exception(RCADTXT.BsS5SJPWG());

@@ -63,7 +63,7 @@ namespace BaseControls
             ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
             // A data set that still has the INIT source is treated as coming from the analysis
             // model. OnDataLoaded and OnRun branch on this value.
-            if (extension.GetExtensionData().SourceProgram == REX.DReinfColumn.eSourceProgram.INIT)
+            if (extension.GetExtensionData().SourceProgram == REX.DReinfColumn.eSourceProgram.NotSet)
             {
                 extension.GetExtensionData().SourceProgram = REX.DReinfColumn.eSourceProgram.RSA;
             }
@@ -76,7 +76,7 @@ namespace BaseControls
             // required version and the installed one. Nothing else in the handler runs after that.
             if (!exporter.IsVersionAtLeast(minimalVersion))
             {
-                string message = String.Format(REX.DReinfColumn.Resources.Strings.Texts.RobotVersionInfo(), minimalVersion, exporter.RobotVersion());
+                string message = String.Format(REX.DReinfColumn.Resources.Strings.Texts.RobotVersionInfo(), minimalVersion, exporter.RobotVersion);
                 extension.SetCreateFail(message);
                 return;
             }
@@ -238,7 +238,7 @@ namespace BaseControls
                         // diameter names the bar-type family, and the first bar of each group can
                         // pick a different layout record.
                         barSet = layout.Segments[pattern.Variant].DefaultValue as RebarModel.BarSet;
-                        bend = data.SectionParams.MainSteel;
+                        bend = data.SectionParams.TopBarSelected;
 
                         description.Steel = bend.GetMaterial().GetName();
                         description.BarSize = barSet.GetValue();
@@ -255,7 +255,7 @@ namespace BaseControls
 
                     placer.PlaceRebarWithHooksAndTag(barFromHost, barType, startHook, endHook, prevLongName);
 
-                    data.AddedBars.LongitudinalBars().Add(barFromHost);
+                    data.AddedBars.Bars().Add(barFromHost);
                     prevLongName = barFromHost.Label;
                 }
             }
@@ -271,7 +271,7 @@ namespace BaseControls
                     if (i == 0)
                     {
                         barSet = layout.Segments[state.Kind].DefaultValue as RebarModel.BarSet;
-                        bend = data.BarLayout.TransverseSteel;
+                        bend = data.BarLayout.MainBar;
 
                         description.Steel = bend.GetMaterial().GetName();
                         description.BarSize = barSet.GetValue();
@@ -284,7 +284,7 @@ namespace BaseControls
 
                     placer.ConfigureStirrupHooks(stirrup, startHook, endHook);
                     // When StirrupType is 3, the tag flag is passed as false.
-                    placer.PlaceBarWithHooksAndTagFlag(stirrup, barType, startHook, endHook, prevLongName, !(extension.GetExtensionData().BarLayout.StirrupType == 3));
+                    placer.PlaceBarWithHooksAndTagFlag(stirrup, barType, startHook, endHook, prevLongName, !(extension.GetExtensionData().BarLayout.LayoutType == 3));
 
                     // A stirrup on a circular section that comes back with an empty mark is given
                     // the RoundStirrup mark. OnRun later searches for that mark to reposition the
@@ -294,7 +294,7 @@ namespace BaseControls
                     if (stirrup.Mark == "" && data.Geometry.SectType == (int)REXSectionType.CIRCLE)
                     {
                         stirrup.Mark = "RoundStirrup";
-                        stirrup.Dimensions.A = (data.Geometry.Rad - data.BarLayout.Cover) * 2 - reinforcement.Parts[i].OriginX;
+                        stirrup.Dimensions.A = (data.Geometry.Rad - data.BarLayout.EdgeDistance) * 2 - reinforcement.Parts[i].OriginX;
                         stirrup.Dimensions.B = 0.5;
                     }
 
@@ -316,7 +316,7 @@ namespace BaseControls
                     if (i == 0)
                     {
                         barSet = layout.Segments[pattern.Variant].DefaultValue as RebarModel.BarSet;
-                        bend = data.SectionParams.SecondarySteel;
+                        bend = data.SectionParams.BottomBarSelected;
 
                         description.Steel = bend.GetMaterial().GetName();
                         description.BarSize = barSet.GetValue();
@@ -331,7 +331,7 @@ namespace BaseControls
 
                     placer.PlaceRebarWithHooksAndTag(barFromHost, barType, startHook, endHook, prevLongName);
 
-                    data.AddedBars.SideBars().Add(barFromHost);
+                    data.AddedBars.ExtraBars().Add(barFromHost);
                     prevLongName = barFromHost.Label;
                 }
             }
@@ -440,8 +440,8 @@ namespace BaseControls
                     reinfSettings.ROBOTdiams.Add(barSet.Diameter());
                 }
 
-                reinfSettings.LongSteelName = data.SectionParams.MainSteel.GetMaterial().GetName();
-                reinfSettings.TranSteelName = data.BarLayout.TransverseSteel.GetMaterial().GetName();
+                reinfSettings.LongSteelName = data.SectionParams.TopBarSelected.GetMaterial().GetName();
+                reinfSettings.TranSteelName = data.BarLayout.MainBar.GetMaterial().GetName();
 
                 if (column != null)
                 {
@@ -477,7 +477,7 @@ namespace BaseControls
                         reinfSettings.IsLongSteelRibbed = bendCalculator.IsPlainSteel(reinfSettings.LongSteelName);
                         reinfSettings.IsTranSteelRibbed = bendCalculator.IsPlainSteel(reinfSettings.TranSteelName);
 
-                        SectionModels.SectionData result = null;
+                        SectionModels.SectionData result = default(SectionModels.SectionData);
 
                         // Get the physical sizes of column
                         this.SetSectionGeometry(ref sectionData);
@@ -557,7 +557,7 @@ namespace BaseControls
                             for (int i = 0; i < result.NodeCount; i++)
                             {
                                 // get new bar from the table
-                                RebarShapeLoad.RebarShape2 bar = shapeBuilder.CreateBeamBarShape(addedBars.LongitudinalBars()[i]);
+                                RebarShapeLoad.RebarShape2 bar = shapeBuilder.CreateBeamBarShape(addedBars.Bars()[i]);
 
                                 // add to the collection
                                 hostBars.Add(bar);
@@ -571,7 +571,7 @@ namespace BaseControls
                             for (int i = 0; i < result.EdgeCount; i++)
                             {
                                 // get new bar from the table
-                                RebarShapeLoad.RebarShape2 bar = shapeBuilder.CreateBeamBarShape(addedBars.SideBars()[i]);
+                                RebarShapeLoad.RebarShape2 bar = shapeBuilder.CreateBeamBarShape(addedBars.ExtraBars()[i]);
                                 // Side bars are given their own subtype code so the host can tell
                                 // them apart from main bars.
                                 bar.SetBarSubType((butl.IRCBarSubType)8192);
@@ -605,7 +605,7 @@ namespace BaseControls
                                     foreach (RobotGeometry.RobotPoint point in bar.Positions)
                                     {
                                         point.SetY(data.Geometry.Rad);
-                                        point.SetZ(2 * data.Geometry.Rad - data.BarLayout.Cover - bar.GetDiameter() * 0.5);
+                                        point.SetZ(2 * data.Geometry.Rad - data.BarLayout.EdgeDistance - bar.GetDiameter() * 0.5);
                                     }
                                 }
 
@@ -628,13 +628,13 @@ namespace BaseControls
                             ReinforcedColumn.ColumnReinforcementData.ReinforcementSet secondaryReinf = ((ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension).GetExtensionData().SecondaryReinf;
                             
                             //For all bars
-                            if (secondaryReinf.LongitudinalBars().Count > 0)
+                            if (secondaryReinf.Bars().Count > 0)
                             {
                                 //for each bar
-                                for (int i = 0; i < secondaryReinf.LongitudinalBars().Count; i++)
+                                for (int i = 0; i < secondaryReinf.Bars().Count; i++)
                                 {
                                     //get new bar from the table
-                                    RebarShapeLoad.RebarShape2 bar = shapeBuilder.CreateBeamBarShape(secondaryReinf.LongitudinalBars()[i]);
+                                    RebarShapeLoad.RebarShape2 bar = shapeBuilder.CreateBeamBarShape(secondaryReinf.Bars()[i]);
                                     //add to the collection
                                     bars.Add(bar);
                                 }
@@ -704,7 +704,7 @@ namespace BaseControls
             // options.
             if (!HostDataLoaded)
             {
-                data.BarLayout.Cover = column.CalculationOptions.Cover;
+                data.BarLayout.EdgeDistance = column.CalculationOptions.Cover;
             }
 
             ReinforcedColumn.ColumnReinforcementData.ElementLists elementLists = data.TopBarSet;
@@ -728,7 +728,7 @@ namespace BaseControls
             //Define values in textboxes
             data.SetDefaults();
 
-            extension.GetExtensionData().StateBlock.Refresh();
+            extension.GetExtensionData().StateBlock.Validate();
 
             extension.GetExtensionData().SectionParams.ApplyUnits(Autodesk.REX.Common.REXInterfaceType.COLUMN, ThisApplication.Context2.Engine.Units.UnitsSystem, column.Steel.get_SelectedName(RobotOM.IRConcrSteelType.I_CST_CC_LONGITUDINAL));
 
@@ -749,28 +749,28 @@ namespace BaseControls
         {
             ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
             ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
-            data.SectionParams.SecondarySteel.GetMaterial();
-            sectionData.Shape = (App.Roles.RoleKind)data.SectionParams.SecondaryBarsKind;
-            sectionData.Spacing = data.SectionParams.SecondarySpacing;
-            sectionData.Width = data.SectionParams.SecondaryWidth;
-            sectionData.Height = data.SectionParams.SecondaryHeight;
+            data.SectionParams.BottomBarSelected.GetMaterial();
+            sectionData.Shape = (App.Roles.RoleKind)data.SectionParams.BarShape;
+            sectionData.Spacing = data.SectionParams.SpacingStart;
+            sectionData.Width = data.SectionParams.SpacingEnd;
+            sectionData.Height = data.SectionParams.SpacingMiddle;
             if (sectionData.Shape == App.Roles.RoleKind.Familly || sectionData.Shape == App.Roles.RoleKind.Language)
             {
-                sectionData.CoverDepth = data.SectionParams.CoverFactor * data.SectionParams.MainBars.Diameter();
+                sectionData.CoverDepth = data.SectionParams.CoverEnd * data.SectionParams.TopDiameter.Diameter();
             }
             else
             {
-                sectionData.CoverDepth = data.SectionParams.CoverFactor * data.SectionParams.SecondaryBars.Diameter();
+                sectionData.CoverDepth = data.SectionParams.CoverEnd * data.SectionParams.BottomDiameter.Diameter();
             }
 
             ParameterValues.ParameterRecord[] records = layout.Segments;
-            records[1].LowerBound = data.SectionParams.SecondaryBars.Diameter();
-            records[1].Precision = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.SectionParams.SecondaryStartHook.GetAngle());
-            records[1].Order = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.SectionParams.SecondaryEndHook.GetAngle());
-            records[1].Name = data.SectionParams.SecondarySteel.GetMaterial().GetName();
-            records[1].DefaultValue = data.SectionParams.SecondaryBars;
-            records[1].CurrentValue = data.SectionParams.SecondaryStartHook;
-            records[1].LimitValue = data.SectionParams.SecondaryEndHook;
+            records[1].LowerBound = data.SectionParams.BottomDiameter.Diameter();
+            records[1].Precision = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.SectionParams.MountPreset.GetAngle());
+            records[1].Order = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.SectionParams.TiePreset.GetAngle());
+            records[1].Name = data.SectionParams.BottomBarSelected.GetMaterial().GetName();
+            records[1].DefaultValue = data.SectionParams.BottomDiameter;
+            records[1].CurrentValue = data.SectionParams.MountPreset;
+            records[1].LimitValue = data.SectionParams.TiePreset;
             records[1].UpperBound = calculator.GetBendLength(records[1].Name, ribbed, records[1].LowerBound, records[1].Precision);
             records[1].Tolerance = calculator.GetSimpleBendLength(records[1].Name, ribbed, records[1].LowerBound, records[1].Precision);
             records[1].Scale = calculator.GetHookLength(records[1].Name, ribbed, records[1].LowerBound, records[1].Precision);
@@ -786,26 +786,26 @@ namespace BaseControls
         {
             ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
             ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
-            data.BarLayout.TransverseSteel.GetMaterial();
-            sectionData.Orientation = (App.Steps.StepKind)data.BarLayout.StirrupType;
-            sectionData.Inertia = data.BarLayout.Cover;
-            sectionData.InertiaY = data.BarLayout.Cover;
-            sectionData.TorsionConstant = extension.GetExtensionData().BarLayout.Cover;
-            sectionData.ShearArea = data.BarLayout.ShearArea;
-            sectionData.Geometry = (App.SortOrders.SortOrder)data.BarLayout.SortMode;
-            sectionData.OffsetX = data.BarLayout.OffsetX;
-            sectionData.OffsetY = data.BarLayout.OffsetY;
-            sectionData.SpacingCount = data.BarLayout.SpacingCount;
-            sectionData.IsHollow = data.BarLayout.IsHollow;
-            sectionData.IsLocked = data.BarLayout.IsLocked;
+            data.BarLayout.MainBar.GetMaterial();
+            sectionData.Orientation = (App.Steps.StepKind)data.BarLayout.LayoutType;
+            sectionData.Inertia = data.BarLayout.EdgeDistance;
+            sectionData.InertiaY = data.BarLayout.EdgeDistance;
+            sectionData.TorsionConstant = extension.GetExtensionData().BarLayout.EdgeDistance;
+            sectionData.ShearArea = data.BarLayout.TieOffset;
+            sectionData.Geometry = (App.SortOrders.SortOrder)data.BarLayout.SurfaceType;
+            sectionData.OffsetX = data.BarLayout.RegularSpacing;
+            sectionData.OffsetY = data.BarLayout.DenseSpacing;
+            sectionData.OffsetZ = data.BarLayout.DenseZoneLength;
+            sectionData.IsHollow = data.BarLayout.UseBeamDepth;
+            sectionData.IsLocked = data.BarLayout.SecondaryOption;
             SetStirrupIndices(ref sectionData);
 
             ParameterValues.ParameterRecord[] records = layout.Segments;
-            records[2].LowerBound = data.BarLayout.StirrupBars.Diameter();
+            records[2].LowerBound = data.BarLayout.MainBarSet.Diameter();
             records[2].Precision = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.BarLayout.FirstStirrupHook.GetAngle());
             records[2].Order = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.BarLayout.SecondStirrupHook.GetAngle());
-            records[2].Name = data.BarLayout.TransverseSteel.GetMaterial().GetName();
-            records[2].DefaultValue = data.BarLayout.StirrupBars;
+            records[2].Name = data.BarLayout.MainBar.GetMaterial().GetName();
+            records[2].DefaultValue = data.BarLayout.MainBarSet;
             records[2].CurrentValue = data.BarLayout.GetFirstHook();
             records[2].LimitValue = data.BarLayout.GetSecondHook();
             records[2].UpperBound = calculator.GetStirrupBendLength(records[2].Name, ribbed, records[2].LowerBound, records[2].Precision);
@@ -825,27 +825,27 @@ namespace BaseControls
             ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
             sectionData.Orientation = App.Steps.StepKind.Basic;
             sectionData.Geometry = App.SortOrders.SortOrder.Ascending;
-            data.SectionParams.MainSteel.GetMaterial();
+            data.SectionParams.TopBarSelected.GetMaterial();
 
             if (sectionData.SectionType == REXSectionType.CIRCLE)
             {
-                sectionData.LayerIndices = new int[] { (int)extension.GetExtensionData().SectionParams.CircularBarCount };
+                sectionData.LayerIndices = new int[] { (int)extension.GetExtensionData().SectionParams.CoverBottom };
             }
             else
             {
-                int countB = Math.Max((int)extension.GetExtensionData().SectionParams.BarCountB, 2);
-                int countH = Math.Max((int)extension.GetExtensionData().SectionParams.BarCountH, 2);
+                int countB = Math.Max((int)extension.GetExtensionData().SectionParams.CoverTop, 2);
+                int countH = Math.Max((int)extension.GetExtensionData().SectionParams.CoverSide, 2);
                 sectionData.LayerIndices = new int[] { countH, countB, countH, countB };
             }
 
             ParameterValues.ParameterRecord[] records = layout.Segments;
-            records[0].LowerBound = data.SectionParams.MainBars.Diameter();
-            records[0].Precision = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.SectionParams.MainStartHook.GetAngle());
-            records[0].Order = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.SectionParams.MainEndHook.GetAngle());
-            records[0].Name = data.SectionParams.MainSteel.GetMaterial().GetName();
-            records[0].DefaultValue = data.SectionParams.MainBars;
-            records[0].CurrentValue = data.SectionParams.MainStartHook;
-            records[0].LimitValue = data.SectionParams.MainEndHook;
+            records[0].LowerBound = data.SectionParams.TopDiameter.Diameter();
+            records[0].Precision = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.SectionParams.TopBarPreset.GetAngle());
+            records[0].Order = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.SectionParams.StirrupPreset.GetAngle());
+            records[0].Name = data.SectionParams.TopBarSelected.GetMaterial().GetName();
+            records[0].DefaultValue = data.SectionParams.TopDiameter;
+            records[0].CurrentValue = data.SectionParams.TopBarPreset;
+            records[0].LimitValue = data.SectionParams.StirrupPreset;
             records[0].UpperBound = calculator.GetBendLength(records[0].Name, ribbed, records[0].LowerBound, records[0].Precision);
             records[0].Tolerance = calculator.GetSimpleBendLength(records[0].Name, ribbed, records[0].LowerBound, records[0].Precision);
             records[0].Scale = calculator.GetHookLength(records[0].Name, ribbed, records[0].LowerBound, records[0].Precision);
@@ -1002,9 +1002,9 @@ namespace BaseControls
 
             extension.ToggleArbitraryLayout(extension.HasArbitraryLayout());
 
-            data.StateBlock.Refresh();
-            data.SectionParams.Refresh();
-            data.BarLayout.Refresh();
+            data.StateBlock.Validate();
+            data.SectionParams.Validate();
+            data.BarLayout.Validate();
 
             // Read by OnRun. It makes OnRun clear the host reinforcement and rewrite the secondary
             // bars.

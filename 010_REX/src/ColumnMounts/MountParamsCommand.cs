@@ -29,7 +29,7 @@ namespace ColumnMounts
         /// </summary>
         internal override void SetParameterValue(string a, string b)
         {
-            RebarExport.ColumnRebarExtension c = GetExtensionContext().k8JD2pQmn() as RebarExport.ColumnRebarExtension;
+            RebarExport.ColumnRebarExtension c = GetExtensionContext().GetContextHandler() as RebarExport.ColumnRebarExtension;
             List<MountParam> d = c.GetMountParamsWithFilter(a, b);
             LoadParameters(d);
         }

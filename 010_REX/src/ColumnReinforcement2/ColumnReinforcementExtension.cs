@@ -205,7 +205,7 @@ namespace ColumnReinforcement2
         public List<string> Execute(Autodesk.Revit.DB.Element element, string templatePath)
                 {
             ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension;
-            if (this.IsOwner(element) && BarCatalog.Initialize())
+            if (this.IsOwner(element) && BarCatalog.Initialize(false))
             {
                 // BeginUpdate is matched by EndUpdate in FinishExecution, which is reached on
                 // every return path below.
@@ -228,7 +228,7 @@ namespace ColumnReinforcement2
                 }
                 // LoadState is reset before LoadFromFile so the template load starts from a known
                 // state.
-                extension.GetExtensionData().LoadState = 0;
+                extension.GetExtensionData().LoadCount = 0;
                 // An empty templatePath skips the template check and runs with the data already
                 // loaded. Otherwise the template must load and its status must be neither
                 // NewExtension nor ErrorData.
@@ -261,7 +261,7 @@ namespace ColumnReinforcement2
         public List<string> Execute(List<object> elements, string templatePath, bool option)
                 {
             ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension;
-            if (this.IsOwner(elements) && BarCatalog.Initialize())
+            if (this.IsOwner(elements) && BarCatalog.Initialize(false))
             {
                 ModelView.BeginUpdate();
                 for (int i = 0; i < elements.Count; i++)
@@ -283,7 +283,7 @@ namespace ColumnReinforcement2
                     // Unlike the single-element version, this reset happens after each element.
                     // This keeps LoadFromHost calls from carrying state from one element to the
                     // next.
-                    extension.GetExtensionData().LoadState = 0;
+                    extension.GetExtensionData().LoadCount = 0;
                 }
                 if ((extension.System.LoadFromFile(templatePath)
                     && extension.GetExtensionData().Status != REX.Common.REXExtensionData.OperationStatus.OperationStatusNewExtension
@@ -311,7 +311,7 @@ namespace ColumnReinforcement2
         public bool IsValidTemplate(REX.API.REXElementData data, string templatePath)
                 {
             ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension;
-            extension.GetExtensionData().LoadState = 0;
+            extension.GetExtensionData().LoadCount = 0;
             if (extension.System.LoadFromFile(templatePath))
             {
                 if (extension.GetExtensionData().Status == REX.Common.REXExtensionData.OperationStatus.OperationStatusOK)
@@ -343,7 +343,7 @@ namespace ColumnReinforcement2
         {
             ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension;
             // Data with no known source is marked as RST, so later code never sees Unknown.
-            if (extension.GetExtensionData().SourceProgram == eSourceProgram.Unknown)
+            if (extension.GetExtensionData().SourceProgram == eSourceProgram.NotSet)
             {
                 extension.GetExtensionData().SourceProgram = eSourceProgram.RST;
             }
@@ -366,22 +366,22 @@ namespace ColumnReinforcement2
                 extension.GetGeometry().HeightSlab = extension.GetExtensionData().Geometry.H_slab;
                 // Bar counts are kept as non-integers in the design data and are truncated toward
                 // zero here, so 3.9 becomes 3.
-                extension.GetBars().NumberBarWidth = (int)extension.GetExtensionData().Bars.NumberBarWidth;
-                extension.GetBars().NumberBarHeight = (int)extension.GetExtensionData().Bars.NumberBarHeight;
-                extension.GetBars().NumberBarCircular = (int)extension.GetExtensionData().Bars.NumberBarCircular;
-                extension.GetBars().LengthDowel = extension.GetExtensionData().Bars.LengthDowel;
-                extension.GetBars().Dimension1Dowel = extension.GetExtensionData().Bars.Dimension1Dowel;
-                extension.GetBars().Dimension2Dowel = extension.GetExtensionData().Bars.Dimension2Dowel;
-                extension.GetBars().Dimension3Dowel = extension.GetExtensionData().Bars.Dimension3Dowel;
-                extension.GetBars().BarDowel = this.ToApiRebar(extension.GetExtensionData().Bars.DowelBarSet, extension.GetExtensionData().Bars.DowelBend);
-                extension.GetBars().BarLongitudinal = this.ToApiRebar(extension.GetExtensionData().Bars.LongitudinalBarSet, extension.GetExtensionData().Bars.LongitudinalBend);
-                extension.GetBars().HookDowelBottom = this.ToApiHook(extension.GetExtensionData().Bars.HookDowelBottom);
-                extension.GetBars().HookDowelTop = this.ToApiHook(extension.GetExtensionData().Bars.HookDowelTop);
-                extension.GetBars().HookLongitudinalBottom = this.ToApiHook(extension.GetExtensionData().Bars.HookLongitudinalBottom);
-                extension.GetBars().HookLongitudinalTop = this.ToApiHook(extension.GetExtensionData().Bars.HookLongitudinalTop);
+                extension.GetBars().NumberBarWidth = (int)extension.GetExtensionData().SectionParams.CoverTop;
+                extension.GetBars().NumberBarHeight = (int)extension.GetExtensionData().SectionParams.CoverSide;
+                extension.GetBars().NumberBarCircular = (int)extension.GetExtensionData().SectionParams.CoverBottom;
+                extension.GetBars().LengthDowel = extension.GetExtensionData().SectionParams.CoverEnd;
+                extension.GetBars().Dimension1Dowel = extension.GetExtensionData().SectionParams.SpacingStart;
+                extension.GetBars().Dimension2Dowel = extension.GetExtensionData().SectionParams.SpacingEnd;
+                extension.GetBars().Dimension3Dowel = extension.GetExtensionData().SectionParams.SpacingMiddle;
+                extension.GetBars().BarDowel = this.ToApiRebar(extension.GetExtensionData().SectionParams.BottomDiameter, extension.GetExtensionData().SectionParams.BottomBarSelected);
+                extension.GetBars().BarLongitudinal = this.ToApiRebar(extension.GetExtensionData().SectionParams.TopDiameter, extension.GetExtensionData().SectionParams.TopBarSelected);
+                extension.GetBars().HookDowelBottom = this.ToApiHook(extension.GetExtensionData().SectionParams.MountPreset);
+                extension.GetBars().HookDowelTop = this.ToApiHook(extension.GetExtensionData().SectionParams.TiePreset);
+                extension.GetBars().HookLongitudinalBottom = this.ToApiHook(extension.GetExtensionData().SectionParams.TopBarPreset);
+                extension.GetBars().HookLongitudinalTop = this.ToApiHook(extension.GetExtensionData().SectionParams.StirrupPreset);
                 // Codes map to dowel types as 1 None, 2 Rectangular, 3 Round, 4 SplitRound,
                 // matching OnRun. Any other code leaves Type unchanged.
-                int type = extension.GetExtensionData().Bars.DowelTypeCode;
+                int type = extension.GetExtensionData().SectionParams.BarShape;
                 switch (type)
                 {
                     case 3:
@@ -397,19 +397,19 @@ namespace ColumnReinforcement2
                         extension.GetBars().Type = DowelType.SplitRound;
                         break;
                 }
-                extension.GetStirrup().DistanceNZone = extension.GetExtensionData().Stirrup.DistanceNZone;
-                extension.GetStirrup().DistanceTZone = extension.GetExtensionData().Stirrup.DistanceTZone;
-                extension.GetStirrup().LapSplice = extension.GetExtensionData().Stirrup.LapSplice;
-                extension.GetStirrup().LengthTZone = extension.GetExtensionData().Stirrup.LengthTZone;
-                extension.GetStirrup().Bar = this.ToApiRebar(extension.GetExtensionData().Stirrup.StirrupBarSet, extension.GetExtensionData().Stirrup.StirrupBend);
-                extension.GetStirrup().HookStart = this.ToApiHook(extension.GetExtensionData().Stirrup.GetHookStart());
-                extension.GetStirrup().HookEnd = this.ToApiHook(extension.GetExtensionData().Stirrup.GetHookEnd());
-                extension.GetStirrup().Cover = this.ToApiCover(extension.GetExtensionData().Stirrup.Cover);
-                extension.GetStirrup().ChosenStirrupDistributionToBeam = extension.GetExtensionData().Stirrup.ChosenStirrupDistributionToBeam;
-                extension.GetStirrup().Spiral = extension.GetExtensionData().Stirrup.Spiral;
+                extension.GetStirrup().DistanceNZone = extension.GetExtensionData().BarLayout.RegularSpacing;
+                extension.GetStirrup().DistanceTZone = extension.GetExtensionData().BarLayout.DenseSpacing;
+                extension.GetStirrup().LapSplice = extension.GetExtensionData().BarLayout.TieOffset;
+                extension.GetStirrup().LengthTZone = extension.GetExtensionData().BarLayout.DenseZoneLength;
+                extension.GetStirrup().Bar = this.ToApiRebar(extension.GetExtensionData().BarLayout.MainBarSet, extension.GetExtensionData().BarLayout.MainBar);
+                extension.GetStirrup().HookStart = this.ToApiHook(extension.GetExtensionData().BarLayout.GetFirstHook());
+                extension.GetStirrup().HookEnd = this.ToApiHook(extension.GetExtensionData().BarLayout.GetSecondHook());
+                extension.GetStirrup().Cover = this.ToApiCover(extension.GetExtensionData().BarLayout.Cover);
+                extension.GetStirrup().ChosenStirrupDistributionToBeam = extension.GetExtensionData().BarLayout.UseBeamDepth;
+                extension.GetStirrup().Spiral = extension.GetExtensionData().BarLayout.SecondaryOption;
                 // Codes map to shapes as 1 Rectangular, 2 Polygonal, 3 Truss, 4 Circular, matching
                 // OnRun. An unknown code leaves the shape unchanged.
-                int type2 = extension.GetExtensionData().Stirrup.ShapeCode;
+                int type2 = extension.GetExtensionData().BarLayout.LayoutType;
                 switch (type2)
                 {
                     case 1:
@@ -426,7 +426,7 @@ namespace ColumnReinforcement2
                         break;
                 }
                 // Codes map to distributions as 1 None, 2 Rectangular, 3 Circular, matching OnRun.
-                int type3 = extension.GetExtensionData().Stirrup.DistributionCode;
+                int type3 = extension.GetExtensionData().BarLayout.SurfaceType;
                 switch (type3)
                 {
                     case 3:
@@ -440,11 +440,11 @@ namespace ColumnReinforcement2
                         break;
                 }
                 List<REX.API.Reinforcement.Column.ReinfAreaColumn> list = new List<REX.API.Reinforcement.Column.ReinfAreaColumn>();
-                for (int i = 0; i < extension.GetExtensionData().ReinfAreas.GetCount(); i++)
+                for (int i = 0; i < extension.GetExtensionData().AreaList.Count(); i++)
                 {
                     // This cast assumes every stored area is a ReinfAreaColumn; any other type
                     // throws InvalidCastException.
-                    REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaColumn reinfAreaColumn = (REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaColumn)extension.GetExtensionData().ReinfAreas.Areas[i];
+                    REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaColumn reinfAreaColumn = (REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaColumn)extension.GetExtensionData().AreaList.Areas[i];
                     REX.API.Reinforcement.Column.ReinfAreaColumn reinfAreaColumn2 = new REX.API.Reinforcement.Column.ReinfAreaColumn();
                     reinfAreaColumn2.Position = reinfAreaColumn.Position;
                     reinfAreaColumn2.AreaAlongB = reinfAreaColumn.ReinfAlongB;
@@ -463,69 +463,69 @@ namespace ColumnReinforcement2
         public override void OnRun()
         {
             ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension;
-            extension.GetExtensionData().Bars.NumberBarWidth = extension.GetBars().NumberBarWidth;
-            extension.GetExtensionData().Bars.NumberBarHeight = extension.GetBars().NumberBarHeight;
-            extension.GetExtensionData().Bars.NumberBarCircular = extension.GetBars().NumberBarCircular;
-            extension.GetExtensionData().Bars.LengthDowel = extension.GetBars().LengthDowel;
-            extension.GetExtensionData().Bars.Dimension1Dowel = extension.GetBars().Dimension1Dowel;
-            extension.GetExtensionData().Bars.Dimension2Dowel = extension.GetBars().Dimension2Dowel;
-            extension.GetExtensionData().Bars.Dimension3Dowel = extension.GetBars().Dimension3Dowel;
+            extension.GetExtensionData().SectionParams.CoverTop = extension.GetBars().NumberBarWidth;
+            extension.GetExtensionData().SectionParams.CoverSide = extension.GetBars().NumberBarHeight;
+            extension.GetExtensionData().SectionParams.CoverBottom = extension.GetBars().NumberBarCircular;
+            extension.GetExtensionData().SectionParams.CoverEnd = extension.GetBars().LengthDowel;
+            extension.GetExtensionData().SectionParams.SpacingStart = extension.GetBars().Dimension1Dowel;
+            extension.GetExtensionData().SectionParams.SpacingEnd = extension.GetBars().Dimension2Dowel;
+            extension.GetExtensionData().SectionParams.SpacingMiddle = extension.GetBars().Dimension3Dowel;
             DowelType type = extension.GetBars().Type;
             switch (type)
             {
                 case DowelType.None:
-                    extension.GetExtensionData().Bars.DowelTypeCode = 1;
+                    extension.GetExtensionData().SectionParams.BarShape = 1;
                     break;
                 case DowelType.Rectangular:
-                    extension.GetExtensionData().Bars.DowelTypeCode = 2;
+                    extension.GetExtensionData().SectionParams.BarShape = 2;
                     break;
                 case DowelType.Round:
-                    extension.GetExtensionData().Bars.DowelTypeCode = 3;
+                    extension.GetExtensionData().SectionParams.BarShape = 3;
                     break;
                 case DowelType.SplitRound:
-                    extension.GetExtensionData().Bars.DowelTypeCode = 4;
+                    extension.GetExtensionData().SectionParams.BarShape = 4;
                     break;
             }
-            extension.GetExtensionData().Stirrup.DistanceNZone = extension.GetStirrup().DistanceNZone;
-            extension.GetExtensionData().Stirrup.DistanceTZone = extension.GetStirrup().DistanceTZone;
-            extension.GetExtensionData().Stirrup.LapSplice = extension.GetStirrup().LapSplice;
-            extension.GetExtensionData().Stirrup.LengthTZone = extension.GetStirrup().LengthTZone;
-            extension.GetExtensionData().Stirrup.ChosenStirrupDistributionToBeam = extension.GetStirrup().ChosenStirrupDistributionToBeam;
-            extension.GetExtensionData().Stirrup.Spiral = extension.GetStirrup().Spiral;
+            extension.GetExtensionData().BarLayout.RegularSpacing = extension.GetStirrup().DistanceNZone;
+            extension.GetExtensionData().BarLayout.DenseSpacing = extension.GetStirrup().DistanceTZone;
+            extension.GetExtensionData().BarLayout.TieOffset = extension.GetStirrup().LapSplice;
+            extension.GetExtensionData().BarLayout.DenseZoneLength = extension.GetStirrup().LengthTZone;
+            extension.GetExtensionData().BarLayout.UseBeamDepth = extension.GetStirrup().ChosenStirrupDistributionToBeam;
+            extension.GetExtensionData().BarLayout.SecondaryOption = extension.GetStirrup().Spiral;
             StirrupShape typeShape = extension.GetStirrup().TypeShape;
             switch (typeShape)
             {
                 case StirrupShape.Polygonal:
-                    extension.GetExtensionData().Stirrup.ShapeCode = 2;
+                    extension.GetExtensionData().BarLayout.LayoutType = 2;
                     break;
                 case StirrupShape.Rectangular:
-                    extension.GetExtensionData().Stirrup.ShapeCode = 1;
+                    extension.GetExtensionData().BarLayout.LayoutType = 1;
                     break;
                 case StirrupShape.Circular:
-                    extension.GetExtensionData().Stirrup.ShapeCode = 4;
+                    extension.GetExtensionData().BarLayout.LayoutType = 4;
                     break;
                 case StirrupShape.Truss:
-                    extension.GetExtensionData().Stirrup.ShapeCode = 3;
+                    extension.GetExtensionData().BarLayout.LayoutType = 3;
                     break;
             }
             DistributionType typeDistance = extension.GetStirrup().TypeDistance;
             switch (typeDistance)
             {
                 case DistributionType.None:
-                    extension.GetExtensionData().Stirrup.DistributionCode = 1;
+                    extension.GetExtensionData().BarLayout.SurfaceType = 1;
                     break;
                 case DistributionType.Rectangular:
-                    extension.GetExtensionData().Stirrup.DistributionCode = 2;
+                    extension.GetExtensionData().BarLayout.SurfaceType = 2;
                     break;
                 case DistributionType.Circular:
-                    extension.GetExtensionData().Stirrup.DistributionCode = 3;
+                    extension.GetExtensionData().BarLayout.SurfaceType = 3;
                     break;
             }
             List<REX.API.Reinforcement.Column.ReinfAreaColumn> list = new List<REX.API.Reinforcement.Column.ReinfAreaColumn>();
             list.AddRange(extension.GetReinforcementAreas().GetRequiredReinforcement());
             // The stored areas are fully replaced, so areas removed on the API side do not
             // survive.
-            extension.GetExtensionData().ReinfAreas.Areas.Clear();
+            extension.GetExtensionData().AreaList.Areas.Clear();
             for (int i = 0; i < list.Count; i++)
             {
                 // The constructor values are overwritten at once by the three assignments below.
@@ -533,32 +533,32 @@ namespace ColumnReinforcement2
                 reinfAreaColumn.Position = list[i].Position;
                 reinfAreaColumn.ReinfAlongB = list[i].AreaAlongB;
                 reinfAreaColumn.ReinfAlongH = list[i].AreaAlongH;
-                extension.GetExtensionData().ReinfAreas.Areas.Add(reinfAreaColumn);
+                extension.GetExtensionData().AreaList.Areas.Add(reinfAreaColumn);
             }
             // When a rebar is null, or the catalog returns an empty name, the existing bar name is
             // kept, but the material name is always reset to empty first.
-            this.StoreBarData(extension.GetBars().BarLongitudinal, ref extension.GetExtensionData().Bars.LongitudinalBarName, ref extension.GetExtensionData().Bars.LongitudinalMaterialName);
-            this.StoreBarData(extension.GetBars().BarDowel, ref extension.GetExtensionData().Bars.DowelBarName, ref extension.GetExtensionData().Bars.DowelMaterialName);
-            this.StoreBarData(extension.GetStirrup().Bar, ref extension.GetExtensionData().Stirrup.BarName, ref extension.GetExtensionData().Stirrup.MaterialName);
-            this.StoreHookData(extension.GetBars().HookDowelBottom, ref extension.GetExtensionData().Bars.HookDowelBottomName);
-            this.StoreHookData(extension.GetBars().HookDowelTop, ref extension.GetExtensionData().Bars.HookDowelTopName);
-            this.StoreHookData(extension.GetBars().HookLongitudinalBottom, ref extension.GetExtensionData().Bars.HookLongitudinalBottomName);
-            this.StoreHookData(extension.GetBars().HookLongitudinalTop, ref extension.GetExtensionData().Bars.HookLongitudinalTopName);
+            this.StoreBarData(extension.GetBars().BarLongitudinal, ref extension.GetExtensionData().SectionParams.TopDiameterName, ref extension.GetExtensionData().SectionParams.TopDiameterSelection);
+            this.StoreBarData(extension.GetBars().BarDowel, ref extension.GetExtensionData().SectionParams.BottomDiameterName, ref extension.GetExtensionData().SectionParams.BottomDiameterSelection);
+            this.StoreBarData(extension.GetStirrup().Bar, ref extension.GetExtensionData().BarLayout.MainBarSetName, ref extension.GetExtensionData().BarLayout.MainBarName);
+            this.StoreHookData(extension.GetBars().HookDowelBottom, ref extension.GetExtensionData().SectionParams.BottomBarName);
+            this.StoreHookData(extension.GetBars().HookDowelTop, ref extension.GetExtensionData().SectionParams.MountName);
+            this.StoreHookData(extension.GetBars().HookLongitudinalBottom, ref extension.GetExtensionData().SectionParams.TopBarName);
+            this.StoreHookData(extension.GetBars().HookLongitudinalTop, ref extension.GetExtensionData().SectionParams.StirrupName);
             // Truss stirrups keep their hooks under separate truss names and skip the angle filter
             // that StoreStirrupHookData applies to other shapes.
             if (extension.GetStirrup().TypeShape == StirrupShape.Truss)
             {
-                this.StoreHookData(extension.GetStirrup().HookStart, ref extension.GetExtensionData().Stirrup.TrussHookStartName);
-                this.StoreHookData(extension.GetStirrup().HookEnd, ref extension.GetExtensionData().Stirrup.TrussHookEndName);
+                this.StoreHookData(extension.GetStirrup().HookStart, ref extension.GetExtensionData().BarLayout.FirstTieName);
+                this.StoreHookData(extension.GetStirrup().HookEnd, ref extension.GetExtensionData().BarLayout.SecondTieName);
             }
             else
             {
-                this.StoreStirrupHookData(extension.GetStirrup().HookStart, ref extension.GetExtensionData().Stirrup.HookStartName);
-                this.StoreStirrupHookData(extension.GetStirrup().HookEnd, ref extension.GetExtensionData().Stirrup.HookEndName);
+                this.StoreStirrupHookData(extension.GetStirrup().HookStart, ref extension.GetExtensionData().BarLayout.FirstStirrupName);
+                this.StoreStirrupHookData(extension.GetStirrup().HookEnd, ref extension.GetExtensionData().BarLayout.SecondStirrupName);
             }
-            this.StoreCoverData(extension.GetStirrup().Cover, ref extension.GetExtensionData().Stirrup.Cover, ref extension.GetExtensionData().Stirrup.CoverValue, ref extension.GetExtensionData().Stirrup.CoverName, ref extension.GetExtensionData().Stirrup.CoverIndex);
+            this.StoreCoverData(extension.GetStirrup().Cover, ref extension.GetExtensionData().BarLayout.Cover, ref extension.GetExtensionData().BarLayout.EdgeDistance, ref extension.GetExtensionData().BarLayout.CoverName, ref extension.GetExtensionData().BarLayout.CoverIndex);
             // Data already stored on the host is restored; otherwise fresh data is built.
-            if (extension.GetExtensionData().HasStoredReinforcement())
+            if (extension.GetExtensionData().IsExtended())
             {
                 this.RestoreReinforcementData();
             }
@@ -566,10 +566,10 @@ namespace ColumnReinforcement2
             {
                 this.PopulateReinforcementData();
             }
-            extension.GetExtensionData().Settings.Update();
-            extension.GetExtensionData().Bars.Update();
-            extension.GetExtensionData().Stirrup.Update();
-            extension.GetExtensionData().ReinfAreas.Update();
+            extension.GetExtensionData().StateBlock.Validate();
+            extension.GetExtensionData().SectionParams.Validate();
+            extension.GetExtensionData().BarLayout.Validate();
+            extension.GetExtensionData().AreaList.Validate();
             // Progress is shown only while the base run is active; it is not reset if the run
             // throws.
             this.ShowProgress = true;
@@ -608,7 +608,7 @@ namespace ColumnReinforcement2
             this.createdRebarCount++;
             // Uses == rather than >=, so the counter must start at zero. If RebarsPerStep is zero
             // or less, no step is ever taken, and CorrectProgress makes up the whole amount.
-            if (this.createdRebarCount == this.RebarsPerStep)
+            if (this.createdRebarCount == this.ProcessedCount)
             {
                 this.createdRebarCount = 0;
                 this.progressStepCount++;
@@ -684,7 +684,7 @@ namespace ColumnReinforcement2
                     // Both error lists are reported even on success, so warnings still reach the
                     // user. Because of the && short-circuit, the catalog is initialized only if
                     // validation passes.
-                    bool result = ColumnModel.Validate(false, level) && BarCatalog.Initialize();
+                    bool result = ColumnModel.Validate(false, level) && BarCatalog.Initialize(false);
                     ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).ReportErrors(ColumnModel.GetProblems());
                     ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).ReportErrors(BarCatalog.Errors);
                     return result;
@@ -800,7 +800,7 @@ namespace ColumnReinforcement2
                 }
                 RebarBend bend = new RebarBend(rebar.BendDiameter, rebar.BendDiameter, rebar.BendDiameter, steelMaterial);
                 BarSet barSet = new BarSet(rebar.Name, rebar.Diameter, bend);
-                BarSet storedBarSet = Helpers.RebarMaterialHelper.ReadRebarBarDataWithMaterial(this.ActiveDocument, BarCatalog.GetBarType(barSet));
+                BarSet storedBarSet = Helpers.RebarMaterialHelper.ReadRebarBarDataWithMaterial(this.ActiveDocument, BarCatalog.FindBarType(barSet));
                 if (storedBarSet.Count() > 0)
                 {
                     RebarBend storedBend = storedBarSet.GetBar(0);
@@ -824,7 +824,7 @@ namespace ColumnReinforcement2
             if (hook != null)
             {
                 RebarHook rebarHook = new RebarHook(hook.Name, hook.Angle, hook.LengthFactory);
-                RebarHook storedHook = Helpers.RebarMaterialHelper.ReadRebarHookData(BarCatalog.GetHookType(rebarHook, Autodesk.Revit.DB.Structure.RebarStyle.Standard));
+                RebarHook storedHook = Helpers.RebarMaterialHelper.ReadRebarHookData(BarCatalog.FindHookType(rebarHook, Autodesk.Revit.DB.Structure.RebarStyle.Standard));
                 if (storedHook.GetValue() != "")
                 {
                     hookName = storedHook.GetValue();
@@ -847,7 +847,7 @@ namespace ColumnReinforcement2
 				if(num < hook.Angle && hook.Angle < num2 || (Math.Abs (num - hook.Angle) < 1E-05 || Math.Abs (num2 - hook.Angle) < 1E-05))
 				{
 					RebarHook rebarHook = new RebarHook(hook.Name, hook.Angle, hook.LengthFactory);
-					RebarHook storedHook = Helpers.RebarMaterialHelper.ReadRebarHookData(BarCatalog.GetHookType(rebarHook, Autodesk.Revit.DB.Structure.RebarStyle.Standard));
+					RebarHook storedHook = Helpers.RebarMaterialHelper.ReadRebarHookData(BarCatalog.FindHookType(rebarHook, Autodesk.Revit.DB.Structure.RebarStyle.Standard));
 					if(storedHook.GetValue() != "")
 					{
 						hookName = storedHook.GetValue();
@@ -866,13 +866,13 @@ namespace ColumnReinforcement2
                 // A cover found by name takes its distance and index from the catalog entry.
                 // Otherwise only the raw distance is kept, with an empty name and index -1. A null
                 // cover leaves all four outputs unchanged.
-                CoverModel.CoverDistance storedCover = ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).GetExtensionData().FindCover(cover.Name, -1);
+                CoverModel.CoverDistance storedCover = ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).GetExtensionData().FindMountingPart(cover.Name, -1);
                 if (null != storedCover)
                 {
                     coverDistance = storedCover;
                     distance = storedCover.Distance;
                     name = storedCover.GetValue();
-                    index = ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).GetExtensionData().GetCoverIndex(storedCover.GetValue());
+                    index = ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).GetExtensionData().IndexOfMountingPart(storedCover.GetValue());
                 }
                 else
                 {

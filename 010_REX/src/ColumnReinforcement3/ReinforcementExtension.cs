@@ -130,8 +130,8 @@ namespace ColumnReinforcement3
             // There are three parameter slots. Slot 0 holds the top bars (RowCount), slot 1 the
             // bottom bars (ColumnCount) and slot 2 the stirrups (Priority). These index fields
             // double as slot numbers, so they must stay 0, 1 and 2.
-            bpar.ParameterCount = 3;
-            bpar.Segments = new ParameterRecord[bpar.ParameterCount];
+            bpar.Index = 3;
+            bpar.Segments = new ParameterRecord[bpar.Index];
             //data retrieval
             bar.Step(Texts.ListType1());
             transferUIdataToDbase(ref spar, myExt);
@@ -180,7 +180,7 @@ namespace ColumnReinforcement3
             rcad_input_data_const.Add("COLPARAM", spar);
             rcad_input_data_const.Add("REINFORCEMENT", r_a);
             rcad_input_data_const.Add("DRAWINGDATA", db);
-            rcad_input_data_const.Add("BARPARAM", BarZoneHelper.GetBarTypes(bpar.Segments));
+            rcad_input_data_const.Add("BARPARAM", BarZoneHelper.ToDatabaseBars(bpar.Segments));
             ProgressReporter rcad_main_data = null;
             if (isSolradexCreate3d)
                 rcad_main_data = new ColumnDrawer3d(rcadSystem, rcad_input_data_const, Rcad.Common.EUnit.M, Rcad.Common.EUnit.KG, (REXExtensionObject)this);
@@ -215,7 +215,7 @@ namespace ColumnReinforcement3
         public bool AddElementToSystem()
         {
             ColumnReinforcementData data = (ThisExtension as ColumnReinforcementExtension).GetExtensionData();
-            return DrawingHelper.EditTypeAndMark(
+            return DrawingHelper.ConfirmClose(
 				ThisExtension, rcadSystem, data.IdentData.AddElement, data.IdentData.Name,
 				RCADTXT.ElementMark(), ThisApplication.GetExtension().GetForm().Text);
         }
@@ -298,7 +298,7 @@ namespace ColumnReinforcement3
                             RebarBend par = new RebarBend(0.0, 0.0, 0.0, strmaterial);
                             mat.AddBar(par);
                         }
-                        a_data.TopBarSet.AddBarSet(mat);
+                        a_data.TopBarSet.AddSection(mat);
                     }
                 }
             }
@@ -514,21 +514,21 @@ namespace ColumnReinforcement3
             a_data.Priority = 2;
             // The final argument is true only for the stirrup record. Both bar records pass false.
             bpar.Segments[a_data.Priority] = BarZoneHelper.CreateBarResult(
-				rcadSystem, br.StirrupBar.GetMaterial().GetName(), //material type
-				br.EdgeDistance,
+				rcadSystem, br.MainBar.GetMaterial().GetName(), //material type
+				br.MainBarSet,
 				br.GetFirstHook(),
 				br.GetSecondHook(),
 				true);
             //
-            a_data.Orientation = (StepKind)exData.GetExtensionData().BarLayout.StirrupKind;
+            a_data.Orientation = (StepKind)exData.GetExtensionData().BarLayout.LayoutType;
             // This must run after Orientation is set, because the index pair depends on it.
             SetTypeSkarForSection(ref a_data);
             //
-            a_data.Inertia = exData.GetExtensionData().BarLayout.RegularSpacing;
-            a_data.InertiaY = exData.GetExtensionData().BarLayout.RegularSpacing;
-            a_data.TorsionConstant = exData.GetExtensionData().BarLayout.RegularSpacing;
-            a_data.ShearArea = exData.GetExtensionData().BarLayout.EndSpacing;
-            a_data.IsLocked = exData.GetExtensionData().BarLayout.EndZoneLength;
+            a_data.Inertia = exData.GetExtensionData().BarLayout.EdgeDistance;
+            a_data.InertiaY = exData.GetExtensionData().BarLayout.EdgeDistance;
+            a_data.TorsionConstant = exData.GetExtensionData().BarLayout.EdgeDistance;
+            a_data.ShearArea = exData.GetExtensionData().BarLayout.TieOffset;
+            a_data.IsLocked = exData.GetExtensionData().BarLayout.SecondaryOption;
             StirrupsSettings(ref a_data, exData);
         }
         private void SetTypeSkarForSection(ref Sections.SectionData a_data)
@@ -573,12 +573,12 @@ namespace ColumnReinforcement3
         private void StirrupsSettings(ref Sections.SectionData aData,
             ColumnReinforcementExtension exData)
         {
-            aData.Geometry = (SortOrder)exData.GetExtensionData().BarLayout.SortMode;
-            aData.OffsetX = exData.GetExtensionData().BarLayout.OffsetStart;
-            aData.OffsetY = exData.GetExtensionData().BarLayout.OffsetEnd;
-            aData.OffsetZ = exData.GetExtensionData().BarLayout.OffsetMiddle;
-            aData.IsHollow = exData.GetExtensionData().BarLayout.IsClosed;
-            aData.IsLocked = exData.GetExtensionData().BarLayout.EndZoneLength;
+            aData.Geometry = (SortOrder)exData.GetExtensionData().BarLayout.SurfaceType;
+            aData.OffsetX = exData.GetExtensionData().BarLayout.RegularSpacing;
+            aData.OffsetY = exData.GetExtensionData().BarLayout.DenseSpacing;
+            aData.OffsetZ = exData.GetExtensionData().BarLayout.DenseZoneLength;
+            aData.IsHollow = exData.GetExtensionData().BarLayout.UseBeamDepth;
+            aData.IsLocked = exData.GetExtensionData().BarLayout.SecondaryOption;
         }
         #endregion
 		//
@@ -682,7 +682,7 @@ namespace ColumnReinforcement3
                         // The stirrup group reads its slot from the geometry state's Kind and
                         // takes steel from the stirrup bar setting.
                         mat = bpar.Segments[state.Kind].DefaultValue as BarSet;
-                        par = gen.BarLayout.StirrupBar;
+                        par = gen.BarLayout.MainBar;
                         desc1.Steel = par.GetMaterial().GetName(); //material type
                         desc1.BarSize = mat.GetValue();
                         REXFamilyType family = converter.GetFamily(desc1,
@@ -695,7 +695,7 @@ namespace ColumnReinforcement3
                     }
                     placer.ConfigureStirrupHooks(stirrup, hook1, hook2);
                     placer.PlaceBarWithHooksAndTagFlag(stirrup, type1, hook1, hook2, tag,
-                        gen.BarLayout.StirrupKind != 3);
+                        gen.BarLayout.LayoutType != 3);
                     gen.AddedBars.Stirrups().Add(stirrup);
                     tag = stirrup.Mark;
                 }

@@ -121,7 +121,7 @@ namespace RebarExport {
          // read, or created in the user path if it does not exist yet.
          REX.ContentGenerator.Converters.REXFamilyConverter converter = new REX.ContentGenerator.Converters.REXFamilyConverter();
          converter.Settings.DatabaseAccess = REX.ContentGenerator.Converters.EDBAccess.IfNotExistsTryReadAndCreateInUserPath;
-         REX.ContentGenerator.Families.REXRebarBarTypeDescription description = new REX.ContentGenerator.Families.REXRebarBarTypeDescription(BarCatalog.DatabaseName());
+         REX.ContentGenerator.Families.REXRebarBarTypeDescription description = new REX.ContentGenerator.Families.REXRebarBarTypeDescription(BarCatalog.DatabaseName);
          description.Directory = BarCatalog.HookAngles();
          description.Steel = bend.GetMaterial().GetName();
          description.BarSize = barSet.GetValue();
@@ -145,7 +145,7 @@ namespace RebarExport {
       }
       private bool WriteLayout(SectionModels.SectionData section, RebarData3.BarLayout layout)
       {
-         return WriteLayoutNamed(section, layout, BarCatalog.BarLibraryName());
+         return WriteLayoutNamed(section, layout, BarCatalog.BarLibraryName);
       }
       /// <summary>
       /// Main bars, stirrups and extra bars each take their type and hooks from the layout record
@@ -221,7 +221,7 @@ namespace RebarExport {
          if (section.Cells != null) {
             for (int k = 0; k < section.Cells.Length; k++) {
                App.Zoning.ZoneLayout zone = new App.Zoning.ZoneLayout(section.Cells[k]);
-               data.AddedBars.GetZoneLayouts().Add(zone);
+               data.AddedBars.Zones().Add(zone);
             }
          }
          // The placer is released only after every group has been placed.
@@ -240,7 +240,7 @@ namespace RebarExport {
          RebarPlacement.RebarPlacer placer = new RebarPlacement.RebarPlacer(libraryName, BarCatalog.HookAngles());
          REX.ContentGenerator.Converters.REXFamilyConverter converter = new REX.ContentGenerator.Converters.REXFamilyConverter();
          converter.Settings.DatabaseAccess = REX.ContentGenerator.Converters.EDBAccess.IfNotExistsTryReadAndCreateInUserPath;
-         REX.ContentGenerator.Families.REXRebarBarTypeDescription description = new REX.ContentGenerator.Families.REXRebarBarTypeDescription(BarCatalog.DatabaseName());
+         REX.ContentGenerator.Families.REXRebarBarTypeDescription description = new REX.ContentGenerator.Families.REXRebarBarTypeDescription(BarCatalog.DatabaseName);
          description.Directory = BarCatalog.HookAngles();
          REX.ContentGenerator.Families.REXFamilyType_RebarBarType barFamily = null;
          REX.ContentGenerator.Families.REXFamilyType_RebarHook startHookFamily = null;
@@ -256,7 +256,7 @@ namespace RebarExport {
                   barSet = (layout.Segments[pattern.Variant].DefaultValue as RebarModel.BarSet);
                   // The bend comes from the section parameters for main bars and extra bars, and
                   // from the bar layout for stirrups.
-                  bend = data.SectionParams.MainBarBend;
+                  bend = data.SectionParams.TopBarSelected;
                   description.Steel = bend.GetMaterial().GetName();
                   description.BarSize = barSet.GetValue();
                   REX.ContentGenerator.Families.REXFamilyType family = converter.GetFamily(description, REX.ContentGenerator.Families.EElementType.Undefined, REX.ContentGenerator.Families.EMaterial.Undefined, REX.ContentGenerator.Families.ECategoryType.Api_Category_ReinforcingBars);
@@ -280,7 +280,7 @@ namespace RebarExport {
                GeometryModel.GeometryState geometry = stirrup.GetGeometryState();
                if (k == 0) {
                   barSet = (layout.Segments[geometry.Kind].DefaultValue as RebarModel.BarSet);
-                  bend = data.BarLayout.StirrupBend;
+                  bend = data.BarLayout.MainBar;
                   description.Steel = bend.GetMaterial().GetName();
                   description.BarSize = barSet.GetValue();
                   REX.ContentGenerator.Families.REXFamilyType family = converter.GetFamily(description, REX.ContentGenerator.Families.EElementType.Undefined, REX.ContentGenerator.Families.EMaterial.Undefined, REX.ContentGenerator.Families.ECategoryType.Api_Category_ReinforcingBars);
@@ -301,7 +301,7 @@ namespace RebarExport {
                RebarGeometry.PointPattern pattern = edgeBar.GetShapeData();
                if (k == 0) {
                   barSet = (layout.Segments[pattern.Variant].DefaultValue as RebarModel.BarSet);
-                  bend = data.SectionParams.AdditionalBarBend;
+                  bend = data.SectionParams.BottomBarSelected;
                   description.Steel = bend.GetMaterial().GetName();
                   description.BarSize = barSet.GetValue();
                   REX.ContentGenerator.Families.REXFamilyType family = converter.GetFamily(description, REX.ContentGenerator.Families.EElementType.Undefined, REX.ContentGenerator.Families.EMaterial.Undefined, REX.ContentGenerator.Families.ECategoryType.Api_Category_ReinforcingBars);
@@ -318,7 +318,7 @@ namespace RebarExport {
          if (section.Cells != null) {
             for (int k = 0; k < section.Cells.Length; k++) {
                App.Zoning.ZoneLayout zone = new App.Zoning.ZoneLayout(section.Cells[k]);
-               data.AddedBars.GetZoneLayouts().Add(zone);
+               data.AddedBars.Zones().Add(zone);
             }
          }
          // The converter opened at the start is closed once all groups are written.
@@ -327,7 +327,7 @@ namespace RebarExport {
       }
       private bool UpdateLayout(RebarData3.BarLayout layout)
       {
-         return UpdateLayoutNamed(layout, BarCatalog.BarLibraryName());
+         return UpdateLayoutNamed(layout, BarCatalog.BarLibraryName);
       }
       /// <summary>
       /// Places the secondary reinforcement again. In extended mode, each bar first tries to match
@@ -341,7 +341,7 @@ namespace RebarExport {
          RebarPlacement.RebarPlacer placer = new RebarPlacement.RebarPlacer(libraryName, BarCatalog.HookAngles());
          REX.ContentGenerator.Converters.REXFamilyConverter converter = new REX.ContentGenerator.Converters.REXFamilyConverter();
          converter.Settings.DatabaseAccess = REX.ContentGenerator.Converters.EDBAccess.IfNotExistsTryReadAndCreateInUserPath;
-         REX.ContentGenerator.Families.REXRebarBarTypeDescription description = new REX.ContentGenerator.Families.REXRebarBarTypeDescription(BarCatalog.DatabaseName());
+         REX.ContentGenerator.Families.REXRebarBarTypeDescription description = new REX.ContentGenerator.Families.REXRebarBarTypeDescription(BarCatalog.DatabaseName);
          description.Directory = BarCatalog.HookAngles();
          REX.ContentGenerator.Families.REXFamilyType_RebarBarType barFamily = null;
          REX.ContentGenerator.Families.REXFamilyType_RebarHook startHookFamily = null;

@@ -150,7 +150,7 @@ namespace Drawing
             bool isDeveloperMode, string drawingName, string message, string caption)
         {
             // Developer mode saving...
-            if (isDeveloperMode && rcad.Tool.OT9IdqmDM.AHpVCo2sA(drawingName))
+            if (isDeveloperMode && rcad.Tool.steelDraw.ElementNameExists(drawingName))
             {
                 // Closing is blocked only when developer mode is on and the check on drawingName
                 // succeeds; in every other case the extension may close.

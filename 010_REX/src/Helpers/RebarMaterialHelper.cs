@@ -290,7 +290,7 @@ namespace Helpers
 
                 Autodesk.Revit.DB.Parameter para = barType.get_Parameter(BarDiameterParameter);
                 if (null != para)
-                    data.Diameter = para.AsDouble();
+                    data.Diameter(para.AsDouble());
 
                 // The style defaults to StirrupTie. It becomes Standard only when the style
                 // parameter holds the id -2009000. The bar style parameter is read without a null
@@ -337,7 +337,7 @@ namespace Helpers
 
                 Autodesk.Revit.DB.Parameter para = barType.get_Parameter(BarDiameterParameter);
                 if (null != para)
-                    data.Diameter = para.AsDouble();
+                    data.Diameter(para.AsDouble());
 
                 RebarStyle rebar_style = RebarStyle.StirrupTie;
                 para = barType.get_Parameter(BarStyleParameter);
@@ -501,7 +501,7 @@ namespace Helpers
         {
             if ((null != barType) && (null != bar) && (null != bend))
             {
-                if ((bar.GetValue() != "") && (bar.Diameter != 0))
+                if ((bar.GetValue() != "") && (bar.Diameter() != 0))
                 {
                     try
                     {
@@ -516,14 +516,14 @@ namespace Helpers
                         // A bend diameter smaller than the bar diameter is raised to 1.5 times the
                         // bar diameter. For example, a bar of 0.04 with a bend of 0.03 gets a bend
                         // of 0.06. The bend object passed in is changed too.
-                        if (bend.GetBendDiameter() < bar.Diameter)
+                        if (bend.GetBendDiameter() < bar.Diameter())
                         {
-                            bend.SetBendDiameter(bar.Diameter * 1.5);
+                            bend.SetBendDiameter(bar.Diameter() * 1.5);
                         }
 
-                        if (bend.GetBendHookDiameter() < bar.Diameter)
+                        if (bend.GetBendHookDiameter() < bar.Diameter())
                         {
-                            bend.SetBendHookDiameter(bar.Diameter * 1.5);
+                            bend.SetBendHookDiameter(bar.Diameter() * 1.5);
                         }
 
                         // The write order depends on whether the diameter grows. When it grows,
@@ -531,15 +531,15 @@ namespace Helpers
                         // not, the bar diameter is written first. Keep this order, because each
                         // write is separate and a rejected write only shows up as a false return,
                         // which is ignored here.
-                        if (diameter_old < bar.Diameter)
+                        if (diameter_old < bar.Diameter())
                         {
                             setDoubleParam(rebar_duplicate, BendDiameterParameter, bend.GetBendDiameter());
                             setDoubleParam(rebar_duplicate, HookBendDiameterParameter, bend.GetBendHookDiameter());
-                            setDoubleParam(rebar_duplicate, BarDiameterParameter, bar.Diameter);
+                            setDoubleParam(rebar_duplicate, BarDiameterParameter, bar.Diameter());
                         }
                         else
                         {
-                            setDoubleParam(rebar_duplicate, BarDiameterParameter, bar.Diameter);
+                            setDoubleParam(rebar_duplicate, BarDiameterParameter, bar.Diameter());
                             setDoubleParam(rebar_duplicate, BendDiameterParameter, bend.GetBendDiameter());
                             setDoubleParam(rebar_duplicate, HookBendDiameterParameter, bend.GetBendHookDiameter());
                         }

@@ -106,11 +106,11 @@ namespace ColumnReinforcement
 
             // The reinforcement set is cleared before it is filled, so a column without bars
             // leaves it empty and flagged false.
-            reinforcement.Twe0Pv0RXt();
+            reinforcement.Reset();
 
             if ((bars != null) && (bars.Count > 0))
             {
-                reinforcement.XHLj07iZ2(true);
+                reinforcement.SetEnabled(true);
 
                 REX.Common.Geometry.TransformDbl placement = new REX.Common.Geometry.TransformDbl();
 
@@ -166,36 +166,36 @@ namespace ColumnReinforcement
                 // index-aligned.
                 foreach (RebarBars.RebarBar rexBar in slave)
                 {
-                    reinforcement.rFgtJ4mV2().Add(rexBar);
-                    reinforcement.ik().Add(new App.Zoning.ZoneLayout());
+                    reinforcement.Bars().Add(rexBar);
+                    reinforcement.BarZones().Add(new App.Zoning.ZoneLayout());
                 }
 
                 foreach (Stirrups.StirrupShape rexEccentricitySlave in eccentricitySlave)
                 {
-                    reinforcement.VNZHsSfrl().Add(rexEccentricitySlave);
+                    reinforcement.Stirrups().Add(rexEccentricitySlave);
                 }
 
                 foreach (List<Primitives.ProfilePoint> tmp in origEndsAndSlaves)
                 {
                     App.Zoning.ZoneLayout tmpParam = new App.Zoning.ZoneLayout(tmp.ToArray());
 
-                    reinforcement.pU9c7rqOh().Add(tmpParam);
+                    reinforcement.Zones().Add(tmpParam);
                 }
 
                 // Shape data is applied by index only when the two lists have the same length.
                 // Otherwise no bar receives shape data.
-                if (reinforcement.rFgtJ4mV2().Count == uuid.Count)
+                if (reinforcement.Bars().Count == uuid.Count)
                 {
                     for (int counter = 0; counter < uuid.Count; counter++)
                     {
                         RebarGeometry.PointPattern uu = uuid[counter];
 
-                        reinforcement.rFgtJ4mV2()[counter].SetShapeData(uu);
+                        reinforcement.Bars()[counter].SetShapeData(uu);
                     }
                 }
 
                 // As with bars, stirrup data is applied only when the counts match one for one.
-                if (reinforcement.VNZHsSfrl().Count == eccentricity.Count)
+                if (reinforcement.Stirrups().Count == eccentricity.Count)
                 {
                     for (int counter = 0; counter < eccentricity.Count; counter++)
                     {
@@ -204,13 +204,13 @@ namespace ColumnReinforcement
                         // (0, 0, 1) before it is applied.
                         eccentricityData.ControlPolygon = new double[3] { 0, 0, 1 };
 
-                        reinforcement.VNZHsSfrl()[counter].ato(eccentricityData);
+                        reinforcement.Stirrups()[counter].SetGeometryState(eccentricityData);
                     }
                 }
             }
             else
             {
-                reinforcement.XHLj07iZ2(false);
+                reinforcement.SetEnabled(false);
             }
 
             // The result is true on both paths, including when no bars were found.
@@ -437,10 +437,10 @@ namespace ColumnReinforcement
             {
                 ReinforcedColumn.ColumnReinforcementData.ExtendedSection tmp = new ReinforcedColumn.ColumnReinforcementData.ExtendedSection();
 
-                tmp.bIhBngdcm(lists);
-                tmp.e3Jek7rpT = column.Name;
-                tmp.XHLj07iZ2 = column.Geometry.SectionName;
-                tmp.ib = column.NumberOfElements;
+                tmp.CopyFrom(lists);
+                tmp.ColumnName = column.Name;
+                tmp.SectionName = column.Geometry.SectionName;
+                tmp.Number = column.NumberOfElements;
                 // The caller's list reference is replaced by an extended section that wraps the
                 // filled lists and adds the column name, section name and element count. This is
                 // why lists is passed by ref.

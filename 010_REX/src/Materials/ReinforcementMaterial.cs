@@ -25,7 +25,7 @@ namespace Materials
 		public ReinforcementMaterial()
 		{
 			Reset();
-			MaterialType = App.Families.FamilyKind.Item3;
+			MaterialType = App.Families.FamilyKind.Language;
 			Damping = 0.0;
 			Viscosity = 0.0;
 			Conductivity = 0.0;

@@ -313,18 +313,18 @@ namespace MountingPartsUI
 				ColumnReinforcementData.ExtendedSection dRebar = data.TopBarSet as ColumnReinforcementData.ExtendedSection;
 				if (dRebar != null)
 				{
-					if (dRebar.CmyvBVhr5 != null)
+					if (dRebar.SymbolCache != null)
 					{
 						// Seeds the family list on row 0, the new-row placeholder when the grid
 						// starts empty. Later rows get their list from RowsAdded.
 						GridComboCell familyCell = GetComboCell(1, 0) as GridComboCell;
-						SetComboItems(dRebar.CmyvBVhr5.qs(), familyCell);
+						SetComboItems(dRebar.SymbolCache.GetFamilyNames(), familyCell);
 
 						List<REX.Common.Revit.Concrete.MountingPart> tMountParts = data.MountingList.Parts;
 
 						for (int i = 0; i <= tMountParts.Count - 1; i++)
 						{
-							var types = dRebar.CmyvBVhr5.qt(tMountParts[i].FamilyName);
+							var types = dRebar.SymbolCache.GetTypeNames(tMountParts[i].FamilyName);
 							if (types != null && types.Count != 0)
 							{
 								int row = dgvMountParts.Rows.Add();
@@ -594,12 +594,12 @@ namespace MountingPartsUI
 						ColumnReinforcementData.ExtendedSection rDRebar = data.TopBarSet as ColumnReinforcementData.ExtendedSection;
 						if (rDRebar != null)
 						{
-							if (rDRebar.CmyvBVhr5 != null)
+							if (rDRebar.SymbolCache != null)
 							{
 								string temp = _cell.EditedFormattedValue.ToString();
 								GridComboCell type = GetComboCell(2, _cell.RowIndex) as GridComboCell;
 
-								var _types = rDRebar.CmyvBVhr5.qt(temp);
+								var _types = rDRebar.SymbolCache.GetTypeNames(temp);
 								SetComboItems(_types, type);
 
 								if (type != null && type.Items.Count > 0)
@@ -631,10 +631,10 @@ namespace MountingPartsUI
 				ColumnReinforcementData.ExtendedSection rDRebar = data.TopBarSet as ColumnReinforcementData.ExtendedSection;
 				if (rDRebar != null)
 				{
-					if (rDRebar.CmyvBVhr5 != null)
+					if (rDRebar.SymbolCache != null)
 					{
 						GridComboCell cell = GetComboCell(1, e.RowIndex) as GridComboCell;
-						SetComboItems(rDRebar.CmyvBVhr5.qs(), cell);
+						SetComboItems(rDRebar.SymbolCache.GetFamilyNames(), cell);
 					}
 				}
 			}

@@ -157,11 +157,12 @@ namespace PlatformUtilities
 					num = context.Control.Parent.Handle;
 				}
 			}
-			// A stale or unknown handle becomes zero, so the returned wrapper never holds a handle
-			// that IsWindow rejects.
+			// A stale or unknown handle counts as none: no window gives no owner (null), as every
+			// Show, ShowDialog and MessageBox takes it, so the wrapper never holds a handle that
+			// IsWindow rejects.
 			if (num == System.IntPtr.Zero || !User32.IsWindow(num))
 			{
-				num = System.IntPtr.Zero;
+				return null;
 			}
 			return new WindowHandles.WindowHandle(num);
 		}

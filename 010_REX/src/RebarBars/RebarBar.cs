@@ -394,7 +394,7 @@ namespace RebarBars
 				a.Write(kp.Radius);
 				a.Write(kp.Label);
 				a.Write(kp.Width);
-				a.Write(kp.JNISenq9Q);
+				a.Write(kp.WebThickness);
 				a.Write(kp.Height);
 				a.Write(kp.Variant);
 
@@ -537,7 +537,7 @@ namespace RebarBars
 				kp.Radius = a.ReadDouble();
 				kp.Label = a.ReadString();
 				kp.Width = a.ReadDouble();
-				kp.JNISenq9Q = a.ReadDouble();
+				kp.WebThickness = a.ReadDouble();
 				kp.Height = a.ReadDouble();
 				kp.Variant = a.ReadInt32();
 

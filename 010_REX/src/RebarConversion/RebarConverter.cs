@@ -113,14 +113,14 @@ namespace RebarConversion
                 item.EndDirection = REXGeomUtilityBase.UnitVector(TransformVector(bar.EndHook.GetOrientation().ToArray()));
                 double[] axis = bar.ReadDirectionX().ToArray();
                 item.AxisVector = TransformVector(axis);
-                item.StartIndex = (int)bar.StartHook.GetHookType();
-                item.StartAngle = bar.StartHook.GetX();
-                item.EndIndex = (int)bar.EndHook.GetHookType();
-                item.EndAngle = bar.EndHook.GetX();
-                item.BendRadius = bar.GetBendRadius();
+                item.StartIndex = (int)bar.StartHook.GetX();
+                item.StartAngle = bar.StartHook.GetY();
+                item.EndIndex = (int)bar.EndHook.GetX();
+                item.EndAngle = bar.EndHook.GetY();
+                item.Width = bar.GetBendRadius();
                 // Width duplicates the bend radius, and TypeIndex duplicates the point count of
                 // the group.
-                item.Width = item.BendRadius;
+                item.Width = item.Width;
                 item.StyleIndex = bar.GetPointGroup(i).Count;
                 item.Points = TransformPoints(bar.GetCoordinates(i));
                 item.TypeIndex = item.StyleIndex;
@@ -183,12 +183,12 @@ namespace RebarConversion
                 item.EndDirection = REXGeomUtilityBase.UnitVector(TransformVector(bar.EndHook.GetOrientation().ToArray()));
                 double[] axis = bar.ReadDirectionX().ToArray();
                 item.AxisVector = REXGeomUtilityBase.UnitVector(TransformVector(axis));
-                item.StartIndex = (int)bar.StartHook.GetHookType();
-                item.StartAngle = bar.StartHook.GetX();
-                item.EndIndex = (int)bar.EndHook.GetHookType();
-                item.EndAngle = bar.EndHook.GetX();
-                item.BendRadius = bar.GetBendRadius();
-                item.Width = item.BendRadius;
+                item.StartIndex = (int)bar.StartHook.GetX();
+                item.StartAngle = bar.StartHook.GetY();
+                item.EndIndex = (int)bar.EndHook.GetX();
+                item.EndAngle = bar.EndHook.GetY();
+                item.Width = bar.GetBendRadius();
+                item.Width = item.Width;
                 item.StyleIndex = bar.GetPointGroup(i).Count;
                 item.Points = TransformPoints(bar.GetCoordinates(i));
                 item.TypeIndex = item.StyleIndex;
@@ -219,12 +219,12 @@ namespace RebarConversion
             result.EndDirection = REXGeomUtilityBase.UnitVector(TransformVector(bar.EndHook.GetOrientation().ToArray()));
             double[] directionX = bar.ReadDirectionX().ToArray();
             result.AxisVector = REXGeomUtilityBase.UnitVector(TransformVector(directionX));
-            result.StartIndex = (int)bar.StartHook.GetHookType();
-            result.StartAngle = bar.StartHook.GetX();
-            result.EndIndex = (int)bar.EndHook.GetHookType();
-            result.EndAngle = bar.EndHook.GetX();
-            result.BendRadius = bar.GetBendRadius();
-            result.Width = result.BendRadius;
+            result.StartIndex = (int)bar.StartHook.GetX();
+            result.StartAngle = bar.StartHook.GetY();
+            result.EndIndex = (int)bar.EndHook.GetX();
+            result.EndAngle = bar.EndHook.GetY();
+            result.Width = bar.GetBendRadius();
+            result.Width = result.Width;
             result.StyleIndex = bar.GetPointGroup(0).Count;
             result.Points = TransformPoints(bar.GetCoordinates(0));
             result.TypeIndex = result.StyleIndex;
@@ -293,10 +293,10 @@ namespace RebarConversion
             result.ControlPolygon = REXGeomUtilityBase.UnitVector(TransformVector(bar.ReadDirectionX().ToArray()));
             double[] directionX = REXGeomUtilityBase.UnitVector(bar.ReadDirectionX().ToArray());
             result.StartPoint = TransformVector(directionX);
-            result.StartIndex = (int)bar.StartHook.GetHookType();
-            result.MinParameter = bar.StartHook.GetX();
-            result.EndIndex = (int)bar.EndHook.GetHookType();
-            result.MaxParameter = bar.EndHook.GetX();
+            result.StartIndex = (int)bar.StartHook.GetX();
+            result.MinParameter = bar.StartHook.GetY();
+            result.EndIndex = (int)bar.EndHook.GetX();
+            result.MaxParameter = bar.EndHook.GetY();
             result.OriginZ = bar.GetBendRadius();
             result.OriginY = result.OriginZ;
             // A group counts as closed only when its first and last points are equal and the shape

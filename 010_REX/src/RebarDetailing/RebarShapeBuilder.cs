@@ -269,15 +269,15 @@ namespace RebarDetailing
 
             _NewRebar.SetSteelType(butl.IRCSteelType.I_RCST_LONGITUDINAL);
             _NewRebar.SetBendRadius(_Bar.Width);
-            _NewRebar.SetClearance(_Bar.Clearance);
+            _NewRebar.SetClearance(_Bar.WebThickness);
             _NewRebar.SetDiameter(_Bar.Radius);
 
             _NewRebar.StartHook.SetX(_Bar.StartIndex);
-            _NewRebar.StartHook.SetZ(_Bar.Clearance);
+            _NewRebar.StartHook.SetZ(_Bar.WebThickness);
             _NewRebar.StartHook.SetY(_Bar.StartAngle);
 
             _NewRebar.EndHook.SetX(_Bar.EndIndex);
-            _NewRebar.EndHook.SetZ(_Bar.Clearance);
+            _NewRebar.EndHook.SetZ(_Bar.WebThickness);
             _NewRebar.EndHook.SetY(_Bar.EndAngle);
 
             //Find the rebar dimensions

@@ -89,8 +89,8 @@ namespace RebarExport
                 var robotExporter = new RobotRebarExporter((RobotOM.RobotApplication)ThisExtension.Robot.RobotApplication,
                     RobotSettings);
 
-                BarCatalog.DatabaseName(robotExporter.GetDatabaseName());
-                BarCatalog.BarLibraryName(robotExporter.GetShapeLibraryName());
+                BarCatalog.DatabaseName = robotExporter.GetDatabaseName();
+                BarCatalog.BarLibraryName = robotExporter.GetShapeLibraryName();
             }
 
             // Settings are reread from the application context when Robot data is present but not
@@ -170,8 +170,8 @@ namespace RebarExport
 
                     extension.GetExtensionData().SetExtended(true);
 
-                    BarCatalog.DatabaseName(RobotSettings.BarDbName);
-                    BarCatalog.BarLibraryName(RobotSettings.ShapeDbName);
+                    BarCatalog.DatabaseName = RobotSettings.BarDbName;
+                    BarCatalog.BarLibraryName = RobotSettings.ShapeDbName;
                 }
                 else
                 {
@@ -330,13 +330,13 @@ namespace RebarExport
                                     // la conexión se puede haber definido en RST en la ultima conexión
                                     if (addedBars.IsEnabled())
                                     {
-                                        extension.GetExtensionData().SectionParams.Clear();
+                                        extension.GetExtensionData().SectionParams.Reset();
                                         // Takes the first steel material, so this path expects
                                         // TryBuildReinforcement to return at least one steel
                                         // entry.
                                         extension.GetExtensionData().SectionParams.Steel.Assign(steelMaterials[0]);
 
-                                        extension.GetExtensionData().BarLayout.Clear();
+                                        extension.GetExtensionData().BarLayout.Reset();
 
                                         ProcessBarLists(ref patterns, ref geometryStates, ref steelMaterials, ref layout, ref bars);
                                     }
@@ -541,14 +541,14 @@ namespace RebarExport
                 extension.GetExtensionData().SecondaryReinf.Stirrups().Count > 0)) ||
                 (fromRCad || ForceExport))
             {
-                extension.GetExtensionData().SourceName = BarCatalog.BarLibraryName();
+                extension.GetExtensionData().SourceName = BarCatalog.BarLibraryName;
 
                 if (extension.GetExtensionData().SourceProgram == REX.DReinfColumn.eSourceProgram.RST &&
                     extension.GetExtensionData().IsExtended())
                 {
                     // The cast shows that BarCatalog is expected to be a RebarContentGenerator on
                     // this path.
-                    extension.GetExtensionData().SectionName = ((RebarContentGenerator)BarCatalog).DatabaseName();
+                    extension.GetExtensionData().SectionName = ((RebarContentGenerator)BarCatalog).DatabaseName;
                 }
 
                 if (ShowProgress)
@@ -681,10 +681,10 @@ namespace RebarExport
 
             // Clears the stored data before copying the face contour of the first section, so no
             // old layout survives the reload.
-            extension.GetExtensionData().StateBlock.Clear();
-            extension.GetExtensionData().SectionParams.Clear();
-            extension.GetExtensionData().BarLayout.Clear();
-            extension.GetExtensionData().AreaList.Clear();
+            extension.GetExtensionData().StateBlock.Reset();
+            extension.GetExtensionData().SectionParams.Reset();
+            extension.GetExtensionData().BarLayout.Reset();
+            extension.GetExtensionData().AreaList.Reset();
 
             ParamSection section =
                 ColumnModel.GetFirstSection((REXSectionTypeCut)1);
@@ -957,7 +957,7 @@ namespace RebarExport
             geometry.B = section.Dimens.b;
             geometry.H = section.Dimens.h;
             geometry.Rad = section.Dimens.rad;
-            geometry.Height = ColumnModel.GetHeight();
+            geometry.Height = ColumnModel.GetCommonValue();
             geometry.Section = section.dblContourFaceCoord;
 
             switch (geometry.SectType)

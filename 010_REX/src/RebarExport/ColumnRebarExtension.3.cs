@@ -67,7 +67,7 @@ namespace RebarExport
             // "none" entry.
             for (int i = 1; i <= hookTypes.Count; i++)
             {
-                hook = new PlainUnitModel.RebarHook(hookTypes[i - 1].Name, this.BarCatalog.c07Ds6CAQ(hookTypes[i - 1]), this.BarCatalog.JNISenq9Q(hookTypes[i - 1]));
+                hook = new PlainUnitModel.RebarHook(hookTypes[i - 1].Name, this.BarCatalog.GetHookAngle(hookTypes[i - 1]), this.BarCatalog.GetHookMultiplier(hookTypes[i - 1]));
                 REXExtension.GetExtensionData().TopBarSet.AddPoint(hook);
             }
 
@@ -105,7 +105,7 @@ namespace RebarExport
             ColumnReinforcementExtension REXExtension = (ColumnReinforcementExtension)ThisExtension;
 
             ReadOnlyCollection<RebarModel.BarSet> barSets = this.BarCatalog.BarSizes;
-            ReadOnlyCollection<PlainUnitModel.RebarHook> hooks = this.BarCatalog.HookAngles();
+            ReadOnlyCollection<PlainUnitModel.RebarHook> hooks = this.BarCatalog.HookAngles;
             ReadOnlyCollection<Autodesk.Revit.DB.Structure.RebarCoverType> coverTypes = ColumnModel.GetCoverTypes();
 
             REXExtension.GetExtensionData().TopBarSet.ClearSections();
@@ -180,7 +180,7 @@ namespace RebarExport
 
             try
             {
-                this.D4SBLoxorm = CountBars(reinforcement);
+                this.ProcessedCount = CountBars(reinforcement);
 
                 if (this.ShowProgress)
                 {
@@ -188,7 +188,7 @@ namespace RebarExport
 
                     // The step total is the per-column count times the number of entries, so 15
                     // bars over 4 entries give 60 steps.
-                    int steps = this.D4SBLoxorm * this.ColumnModel.GetEntryCount();
+                    int steps = this.ProcessedCount * this.ColumnModel.GetEntryCount();
 
 
                     extension.System.SystemBase.Tools.Prograss.Show(steps);
@@ -636,7 +636,7 @@ namespace RebarExport
                 SortedList parameters = new SortedList();
                 // The symmetric flag is overwritten from the formwork-only setting before the
                 // parameters are passed on.
-                sectionParams.IsSymmetric = RobotReinfSettings.FormworkOnly;
+                sectionParams.IsSymmetric = RobotSettings.FormworkOnly;
 
                 // The keys COLPARAM, REINFORCEMENT and BARPARAM are the names the dialog launcher
                 // receives the data under.

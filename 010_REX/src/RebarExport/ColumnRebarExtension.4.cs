@@ -18,7 +18,7 @@ namespace RebarExport
 
             // This is the default cover, named from the plain Cover distance. It is replaced below
             // when an explicit cover value exists.
-            CoverModel.CoverDistance defMat = new CoverModel.CoverDistance(this.BuildCoverName(str.BarLayout.Cover), str.BarLayout.Cover);
+            CoverModel.CoverDistance defMat = new CoverModel.CoverDistance(this.BuildCoverName(str.BarLayout.EdgeDistance), str.BarLayout.EdgeDistance);
 
             if (str.BarLayout.Cover != null)
             {
@@ -185,9 +185,9 @@ namespace RebarExport
             // Standard. The catalog is consulted only for the plain case.
             if (oef.IsExtended() == false)
             {
-                barType = this.BarCatalog.GetBarType(cs.TopDiameter);
-                startHook = this.BarCatalog.GetHookType(cs.StirrupPreset, Autodesk.Revit.DB.Structure.RebarStyle.Standard);
-                endHook = this.BarCatalog.GetHookType(cs.TopBarPreset, Autodesk.Revit.DB.Structure.RebarStyle.Standard);
+                barType = this.BarCatalog.FindBarType(cs.TopDiameter);
+                startHook = this.BarCatalog.FindHookType(cs.StirrupPreset, Autodesk.Revit.DB.Structure.RebarStyle.Standard);
+                endHook = this.BarCatalog.FindHookType(cs.TopBarPreset, Autodesk.Revit.DB.Structure.RebarStyle.Standard);
                 // The style comes from the end hook. When that hook is null, the start hook's
                 // style is used instead.
                 rebEnd = this.BarCatalog.GetHookStyle(endHook);
@@ -327,25 +327,25 @@ namespace RebarExport
 
             ReinforcedColumn.ColumnReinforcementData.BarLayoutParams csgeom = oef.BarLayout;
 
-            tPar.Orientation = (App.Steps.StepKind)csgeom.StepType;
+            tPar.Orientation = (App.Steps.StepKind)csgeom.LayoutType;
 
-            tPar.Inertia = csgeom.Cover;
-            tPar.InertiaY = csgeom.Cover;
-            tPar.TorsionConstant = column.GetExtensionData().BarLayout.Cover;
-            tPar.ShearArea = csgeom.SideCover;
+            tPar.Inertia = csgeom.EdgeDistance;
+            tPar.InertiaY = csgeom.EdgeDistance;
+            tPar.TorsionConstant = column.GetExtensionData().BarLayout.EdgeDistance;
+            tPar.ShearArea = csgeom.TieOffset;
 
             // Тип площади сжатия
-            tPar.Geometry = (App.SortOrders.SortOrder)csgeom.SortType;
+            tPar.Geometry = (App.SortOrders.SortOrder)csgeom.SurfaceType;
 
             // Тип контура бетонирования
-            tPar.OffsetX = csgeom.ContourType;
+            tPar.OffsetX = csgeom.RegularSpacing;
 
-            tPar.OffsetY = csgeom.LayerOffset;
+            tPar.OffsetY = csgeom.DenseSpacing;
 
-            tPar.FlangeStep = csgeom.FlangeStep;
+            tPar.OffsetZ = csgeom.DenseZoneLength;
 
-            tPar.IsHollow = column.GetExtensionData().BarLayout.Hollow;
-            tPar.IsLocked = column.GetExtensionData().BarLayout.Locked;
+            tPar.IsHollow = column.GetExtensionData().BarLayout.UseBeamDepth;
+            tPar.IsLocked = column.GetExtensionData().BarLayout.SecondaryOption;
 
             int[] indices = null;
 
@@ -460,11 +460,11 @@ namespace RebarExport
 
             ReinforcedColumn.ColumnReinforcementData.ColumnBarParams cs = oef.SectionParams;
 
-            Autodesk.Revit.DB.Structure.RebarBarType mainBarType = this.BarCatalog.GetBarType(cs.BottomDiameter);
-            Autodesk.Revit.DB.Structure.RebarBarType barType = this.BarCatalog.GetBarType(cs.TopDiameter);
+            Autodesk.Revit.DB.Structure.RebarBarType mainBarType = this.BarCatalog.FindBarType(cs.BottomDiameter);
+            Autodesk.Revit.DB.Structure.RebarBarType barType = this.BarCatalog.FindBarType(cs.TopDiameter);
 
-            Autodesk.Revit.DB.Structure.RebarHookType startHook = this.BarCatalog.GetHookType(cs.TiePreset, Autodesk.Revit.DB.Structure.RebarStyle.Standard);
-            Autodesk.Revit.DB.Structure.RebarHookType endHook = this.BarCatalog.GetHookType(cs.MountPreset, Autodesk.Revit.DB.Structure.RebarStyle.Standard);
+            Autodesk.Revit.DB.Structure.RebarHookType startHook = this.BarCatalog.FindHookType(cs.TiePreset, Autodesk.Revit.DB.Structure.RebarStyle.Standard);
+            Autodesk.Revit.DB.Structure.RebarHookType endHook = this.BarCatalog.FindHookType(cs.MountPreset, Autodesk.Revit.DB.Structure.RebarStyle.Standard);
 
             Autodesk.Revit.DB.Structure.RebarStyle rebEnd = this.BarCatalog.GetHookStyle(endHook);
 
@@ -504,10 +504,10 @@ namespace RebarExport
 
             ReinforcedColumn.ColumnReinforcementData.BarLayoutParams cs = oef.BarLayout;
 
-            Autodesk.Revit.DB.Structure.RebarBarType mainBarType = this.BarCatalog.GetBarType(cs.MainBarSet);
+            Autodesk.Revit.DB.Structure.RebarBarType mainBarType = this.BarCatalog.FindBarType(cs.MainBarSet);
 
-            Autodesk.Revit.DB.Structure.RebarHookType startHook = this.BarCatalog.GetHookType(cs.GetFirstHook(), Autodesk.Revit.DB.Structure.RebarStyle.Standard);
-            Autodesk.Revit.DB.Structure.RebarHookType endHook = this.BarCatalog.GetHookType(cs.GetSecondHook(), Autodesk.Revit.DB.Structure.RebarStyle.Standard);
+            Autodesk.Revit.DB.Structure.RebarHookType startHook = this.BarCatalog.FindHookType(cs.GetFirstHook(), Autodesk.Revit.DB.Structure.RebarStyle.Standard);
+            Autodesk.Revit.DB.Structure.RebarHookType endHook = this.BarCatalog.FindHookType(cs.GetSecondHook(), Autodesk.Revit.DB.Structure.RebarStyle.Standard);
 
             Autodesk.Revit.DB.Structure.RebarStyle rebEnd = this.BarCatalog.GetHookStyle(startHook);
 
@@ -518,25 +518,25 @@ namespace RebarExport
 
             Materials2.Material2 nd = cs.MainBar.GetMaterial();
 
-            tPar.Orientation = (App.Steps.StepKind)cs.StepType;
+            tPar.Orientation = (App.Steps.StepKind)cs.LayoutType;
 
-            tPar.Inertia = cs.Cover;
-            tPar.InertiaY = cs.Cover;
-            tPar.TorsionConstant = column.GetExtensionData().BarLayout.Cover;
-            tPar.ShearArea = cs.SideCover;
+            tPar.Inertia = cs.EdgeDistance;
+            tPar.InertiaY = cs.EdgeDistance;
+            tPar.TorsionConstant = column.GetExtensionData().BarLayout.EdgeDistance;
+            tPar.ShearArea = cs.TieOffset;
 
             // Тип площади сжатия
-            tPar.Geometry = (App.SortOrders.SortOrder)cs.SortType;
+            tPar.Geometry = (App.SortOrders.SortOrder)cs.SurfaceType;
 
             // Тип контура бетонирования
-            tPar.OffsetX = cs.ContourType;
+            tPar.OffsetX = cs.RegularSpacing;
 
-            tPar.OffsetY = cs.LayerOffset;
+            tPar.OffsetY = cs.DenseSpacing;
 
-            tPar.FlangeStep = cs.FlangeStep;
+            tPar.OffsetZ = cs.DenseZoneLength;
 
-            tPar.IsHollow = column.GetExtensionData().BarLayout.Hollow;
-            tPar.IsLocked = column.GetExtensionData().BarLayout.Locked;
+            tPar.IsHollow = column.GetExtensionData().BarLayout.UseBeamDepth;
+            tPar.IsLocked = column.GetExtensionData().BarLayout.SecondaryOption;
 
             int[] indices = null;
 
@@ -651,7 +651,7 @@ namespace RebarExport
 
                 var layerStyle = this.FindItemByName(cp, layer);
 
-                GroupedUnitModel.RebarBend param = new GroupedUnitModel.RebarBend(item.Width, item.Width, item.Width, (Materials2.Material2)layerStyle);
+                GroupedUnitModel.RebarBend param = new GroupedUnitModel.RebarBend(item.OriginY, item.OriginY, item.OriginY, (Materials2.Material2)layerStyle);
 
                 string layerName = this.GetLocalizedDescription(item.OriginX, layer);
 
@@ -728,7 +728,7 @@ namespace RebarExport
             }
 
             double diam = this.BarCatalog.GetBarDiameter(barType);
-            double diamContainer = this.BarCatalog.GetBendDiameter(barType, rebEnd);
+            double diamContainer = this.BarCatalog.GetBendDiameterByStyle(barType, rebEnd);
 
             double diamRebar = diamContainer;
             // Hook angles are turned from radians into whole degrees. For example, π/2 gives 90.
@@ -789,12 +789,12 @@ namespace RebarExport
                 {
                     // The hook length is the bar diameter times the hook's length factor. For
                     // example, 12 × 10 gives 120. A null hook leaves its length at the default.
-                    rt[leng].Scale = diam * this.BarCatalog.GetHookLengthFactor(startHook);
+                    rt[leng].Scale = diam * this.BarCatalog.GetHookMultiplier(startHook);
                 }
 
                 if (endHook != null)
                 {
-                    rt[leng].Weight = diam * this.BarCatalog.GetHookLengthFactor(endHook);
+                    rt[leng].Weight = diam * this.BarCatalog.GetHookMultiplier(endHook);
                 }
 
                 // Bar dimensions use the start hook, or the end hook when there is no start hook.
@@ -811,7 +811,7 @@ namespace RebarExport
                 // follows the new length.
                 rinf = rinfn;
                 dv.Segments = rt;
-                dv.RecordCount = rt.Length;
+                dv.Index = rt.Length;
             }
 
             return lenStr;

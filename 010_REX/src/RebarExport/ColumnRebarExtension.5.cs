@@ -36,7 +36,7 @@ namespace RebarExport
             // With no rebars the set is marked as empty and the caller gets false.
             if (ManagedRebars.Count == 0)
             {
-                reinData.SetListExists(false);
+                reinData.SetEnabled(false);
                 return false;
             }
 
@@ -110,22 +110,22 @@ namespace RebarExport
                     stirrupInfo.IsValid = false;
                     stirrupInfo.Scale = 0.0;
                     stirrupInfo.OriginX =
-                        BarCatalog.GetBarCodeDiameter(barType);
+                        BarCatalog.GetBendDiameter(barType);
                     stirrupInfo.OriginZ =
                         stirrupInfo.OriginX;
                     // The start hook feeds EndIndex and MaxParameter and the end hook feeds
                     // StartIndex and MinParameter; the crossover is kept consistently in both
                     // branches.
                     stirrupInfo.EndIndex = (int)Math.Round(
-                        BarCatalog.GetAngle(hookStart) * 180 / Math.PI);
+                        BarCatalog.GetHookAngle(hookStart) * 180 / Math.PI);
                     // Hook extension is a multiplier of the bar diameter; for example a multiplier
                     // of 6 on a 0.012 diameter gives 0.072.
                     stirrupInfo.MaxParameter =
-                        BarCatalog.GetMultiplier(hookStart) * stirrupInfo.OriginX;
+                        BarCatalog.GetHookMultiplier(hookStart) * stirrupInfo.OriginX;
                     stirrupInfo.StartIndex = (int)Math.Round(
-                        BarCatalog.GetAngle(hookEnd) * 180 / Math.PI);
+                        BarCatalog.GetHookAngle(hookEnd) * 180 / Math.PI);
                     stirrupInfo.MinParameter =
-                        BarCatalog.GetMultiplier(hookEnd) * stirrupInfo.OriginX;
+                        BarCatalog.GetHookMultiplier(hookEnd) * stirrupInfo.OriginX;
 
                     if (normalVec != null)
                         stirrupInfo.StartPoint = normalVec.getDblArray();
@@ -135,7 +135,7 @@ namespace RebarExport
                     else if (normalVec != null)
                         stirrupInfo.ControlPolygon = REX.Common.Geometry.REXGeomUtilityBase
                             .UnitVector(normalVec.getDblArray());
-                    stirrupInfo.Label = BarCatalog.GetBarName(barType);
+                    stirrupInfo.Label = BarCatalog.GetBarMaterialName(barType);
 
                     // Bar no
                     stirrupInfo.Kind = FindOrAddBarEntry(ref layout, ref barno_arr
@@ -229,18 +229,18 @@ namespace RebarExport
                     PointPattern barInfo = new PointPattern();
                     barInfo.Radius = BarCatalog.GetBarDiameter(barType);
                     barInfo.Width =
-                        BarCatalog.GetBarCodeDiameter(barType);
-                    barInfo.Depth =
+                        BarCatalog.GetBendDiameter(barType);
+                    barInfo.WebThickness =
                         barInfo.Width;
                     barInfo.Height = 0.0;
                     barInfo.EndIndex = (int)Math.Round(
-                        BarCatalog.GetAngle(hookStart) * 180 / Math.PI);
+                        BarCatalog.GetHookAngle(hookStart) * 180 / Math.PI);
                     barInfo.EndAngle =
-                        BarCatalog.GetMultiplier(hookStart) * barInfo.Radius;
+                        BarCatalog.GetHookMultiplier(hookStart) * barInfo.Radius;
                     barInfo.StartIndex = (int)Math.Round(
-                        BarCatalog.GetAngle(hookEnd) * 180 / Math.PI);
+                        BarCatalog.GetHookAngle(hookEnd) * 180 / Math.PI);
                     barInfo.StartAngle =
-                        BarCatalog.GetMultiplier(hookEnd) * barInfo.Radius;
+                        BarCatalog.GetHookMultiplier(hookEnd) * barInfo.Radius;
 
                     if (normalVec != null)
                         barInfo.AxisVector = normalVec.getDblArray();
@@ -250,7 +250,7 @@ namespace RebarExport
                     else if (normalVec != null)
                         barInfo.NormalVector = REX.Common.Geometry.REXGeomUtilityBase
                             .UnitVector(normalVec.getDblArray());
-                    barInfo.Label = BarCatalog.GetBarName(barType);
+                    barInfo.Label = BarCatalog.GetBarMaterialName(barType);
 
                     // Bar no
                     barInfo.Variant = FindOrAddBarEntry(
@@ -290,7 +290,7 @@ namespace RebarExport
                     RebarBar bar
                         = new RebarBar(barInfo);
                     // Add the created bar to the reinforcement set
-                    reinData.GetListBars().Add(bar);
+                    reinData.Bars().Add(bar);
 
                     // Group information
                     if (groupSize > 1)
@@ -323,18 +323,18 @@ namespace RebarExport
                         ProfilePoint[] barPoints = new ProfilePoint[1];
                         barPoints[0] = barPoint;
                         ZoneLayout barZones = new ZoneLayout(barPoints);
-                        reinData.GetListBarGroups().Add(barZones);
+                        reinData.BarZones().Add(barZones);
                     }
                     else
                     {
                         // An empty zone keeps the bar group list aligned one-to-one with the bar
                         // list.
-                        reinData.GetListBarGroups().Add(new ZoneLayout());
+                        reinData.BarZones().Add(new ZoneLayout());
                     }
                 }
             }
             // Update
-            reinData.SetListExists(true);
+            reinData.SetEnabled(true);
             return true;
         }
 
@@ -397,21 +397,21 @@ namespace RebarExport
             //if the angle between 2 bar is 180 degree
             if (hook != null)
             {
-                dAng = BarCatalog.GetAngle(hook);
+                dAng = BarCatalog.GetHookAngle(hook);
                 if (Math.Abs(dAng - EpsAng) < Tolerance)
                 {
-                    return BarCatalog.GetHookMultiplier(barType, hook) * barDia; //Multiple of Diameter
+                    return BarCatalog.GetHookLengthFactor(barType, hook) * barDia; //Multiple of Diameter
                 }
             }
 
             //if the angle is diferent
             foreach (Autodesk.Revit.DB.Structure.RebarHookType item
-                in BarCatalog.GetHookTypePredefined())
+                in BarCatalog.StandardHookTypes)
             {
-                dAng = BarCatalog.GetAngle(item);
+                dAng = BarCatalog.GetHookAngle(item);
                 if (Math.Abs(dAng - EpsAng) < Tolerance)
                 {
-                    return BarCatalog.GetHookMultiplier(barType, item) * barDia;
+                    return BarCatalog.GetHookLengthFactor(barType, item) * barDia;
                 }
             }
             return 0.0;
@@ -427,33 +427,33 @@ namespace RebarExport
             if (hook != null)
             {
                 EpsAng = 45 * Math.PI / 180;
-                dAng = BarCatalog.GetAngle(hook);
+                dAng = BarCatalog.GetHookAngle(hook);
                 if (Math.Abs(dAng - EpsAng) < Tolerance)
                 {
-                    return BarCatalog.GetHookMultiplier(barType, hook) * barDia;
+                    return BarCatalog.GetHookLengthFactor(barType, hook) * barDia;
                 }
                 // Both 45 and 135 degree hooks are accepted as diagonal hooks.
                 EpsAng += Math.PI / 2;
                 if (Math.Abs(dAng - EpsAng) < Tolerance)
                 {
-                    return BarCatalog.GetHookMultiplier(barType, hook) * barDia;
+                    return BarCatalog.GetHookLengthFactor(barType, hook) * barDia;
                 }
             }
 
             //if angle is differnet
             foreach (Autodesk.Revit.DB.Structure.RebarHookType item
-                in BarCatalog.GetHookTypePredefined())
+                in BarCatalog.StandardHookTypes)
             {
                 EpsAng = 45 * Math.PI / 180;
-                dAng = BarCatalog.GetAngle(item);
+                dAng = BarCatalog.GetHookAngle(item);
                 if (Math.Abs(dAng - EpsAng) < Tolerance)
                 {
-                    return BarCatalog.GetHookMultiplier(barType, item) * barDia;
+                    return BarCatalog.GetHookLengthFactor(barType, item) * barDia;
                 }
                 EpsAng += Math.PI / 2;
                 if (Math.Abs(dAng - EpsAng) < Tolerance)
                 {
-                    return BarCatalog.GetHookMultiplier(barType, item) * barDia;
+                    return BarCatalog.GetHookLengthFactor(barType, item) * barDia;
                 }
             }
             return 0.0;
@@ -469,33 +469,33 @@ namespace RebarExport
             if (hook != null)
             {
                 EpsAng = 90 * Math.PI / 180;
-                dAng = BarCatalog.GetAngle(hook);
+                dAng = BarCatalog.GetHookAngle(hook);
                 if (Math.Abs(dAng - EpsAng) < Tolerance)
                 {
-                    return BarCatalog.GetHookMultiplier(barType, hook) * barDia;
+                    return BarCatalog.GetHookLengthFactor(barType, hook) * barDia;
                 }
                 // Both 90 and 270 degree hooks are accepted as right-angle hooks.
                 EpsAng += Math.PI;
                 if (Math.Abs(dAng - EpsAng) < Tolerance)
                 {
-                    return BarCatalog.GetHookMultiplier(barType, hook) * barDia;
+                    return BarCatalog.GetHookLengthFactor(barType, hook) * barDia;
                 }
             }
 
             //if the angle is differnet
             foreach (Autodesk.Revit.DB.Structure.RebarHookType item
-                in BarCatalog.GetHookTypePredefined())
+                in BarCatalog.StandardHookTypes)
             {
                 EpsAng = 90 * Math.PI / 180;
-                dAng = BarCatalog.GetAngle(item);
+                dAng = BarCatalog.GetHookAngle(item);
                 if (Math.Abs(dAng - EpsAng) < Tolerance)
                 {
-                    return BarCatalog.GetHookMultiplier(barType, item) * barDia;
+                    return BarCatalog.GetHookLengthFactor(barType, item) * barDia;
                 }
                 EpsAng += Math.PI;
                 if (Math.Abs(dAng - EpsAng) < Tolerance)
                 {
-                    return BarCatalog.GetHookMultiplier(barType, item) * barDia;
+                    return BarCatalog.GetHookLengthFactor(barType, item) * barDia;
                 }
             }
             return 0.0;
@@ -519,7 +519,7 @@ namespace RebarExport
             }
 
             foreach (RebarHook item
-                in BarCatalog.HookAngles())
+                in BarCatalog.HookAngles)
             {
                 dAng = item.GetAngle();
                 if (Math.Abs(dAng - EpsAng) < Tolerance)
@@ -551,7 +551,7 @@ namespace RebarExport
             }
 
             foreach (RebarHook item
-                in BarCatalog.HookAngles())
+                in BarCatalog.HookAngles)
             {
                 EpsAng = 45 * Math.PI / 180;
                 dAng = item.GetAngle();
@@ -588,7 +588,7 @@ namespace RebarExport
                 }
             }
 
-            foreach (RebarHook item in BarCatalog.HookAngles())
+            foreach (RebarHook item in BarCatalog.HookAngles)
             {
                 EpsAng = 90 * Math.PI / 180;
                 dAng = item.GetAngle();

@@ -39,7 +39,7 @@ namespace RebarExport
 		/// </summary>
 		private RebarHook FindHookByAngle(int angle)
 		{
-			ReadOnlyCollection<RebarHook> readOnlyCollection = BarCatalog.HookAngles();
+			ReadOnlyCollection<RebarHook> readOnlyCollection = BarCatalog.HookAngles;
 			foreach (RebarHook rebarHook in readOnlyCollection)
 			{
 				// GetAngle is in radians; 57.29577951308232 is 180/pi, so it is compared in
@@ -153,22 +153,22 @@ namespace RebarExport
 		{
 			// Variant is an index into layout.Rows. An index outside 0..RowCount-1 leaves the
 			// pattern unchanged and returns false.
-			if (pattern.Variant < 0 || pattern.Variant > layout.RowCount - 1)
+			if (pattern.Variant < 0 || pattern.Variant > layout.Index - 1)
 			{
 				return false;
 			}
 			ParameterRecord record = layout.Segments[pattern.Variant];
 			pattern.Width = record.Tolerance;
 			pattern.Radius = record.LowerBound;
-			pattern.UpperValue = record.UpperBound;
+			pattern.WebThickness = record.UpperBound;
 			RDStructure.RebarHookType rebarHookType = record.CurrentValue as RDStructure.RebarHookType;
 			// Both end values scale the row's LowerBound by the hook length factor: the current
 			// hook gives the start value and the limit hook gives the end value. A factor of 10
 			// with LowerBound 0.012 gives 0.12.
-			double num = BarCatalog.GetHookLengthFactor(rebarHookType);
+			double num = BarCatalog.GetHookMultiplier(rebarHookType);
 			pattern.StartAngle = num * record.LowerBound;
 			RDStructure.RebarHookType rebarHookType2 = record.LimitValue as RDStructure.RebarHookType;
-			num = BarCatalog.GetHookLengthFactor(rebarHookType2);
+			num = BarCatalog.GetHookMultiplier(rebarHookType2);
 			pattern.EndAngle = num * record.LowerBound;
 			return true;
 		}
@@ -179,19 +179,19 @@ namespace RebarExport
 		/// </summary>
 		private bool ApplyHookRowDataCompact(ref GeometryState state, BarLayout layout)
 		{
-			if (state.Kind < 0 || state.Kind > layout.RowCount - 1)
+			if (state.Kind < 0 || state.Kind > layout.Index - 1)
 			{
 				return false;
 			}
 			ParameterRecord record = layout.Segments[state.Kind];
-			state.BaseValue = record.Tolerance;
+			state.OriginY = record.Tolerance;
 			state.OriginX = record.LowerBound;
 			state.OriginZ = record.UpperBound;
 			RDStructure.RebarHookType rebarHookType = record.CurrentValue as RDStructure.RebarHookType;
-			double num = BarCatalog.GetHookLengthFactor(rebarHookType);
+			double num = BarCatalog.GetHookMultiplier(rebarHookType);
 			state.MinParameter = num * record.LowerBound;
 			RDStructure.RebarHookType rebarHookType2 = record.LimitValue as RDStructure.RebarHookType;
-			num = BarCatalog.GetHookLengthFactor(rebarHookType2);
+			num = BarCatalog.GetHookMultiplier(rebarHookType2);
 			state.MaxParameter = num * record.LowerBound;
 			return true;
 		}
@@ -202,14 +202,14 @@ namespace RebarExport
 		/// </summary>
 		private bool ApplyShapeRowData(ref PointPattern pattern, BarLayout layout)
 		{
-			if (pattern.Variant < 0 || pattern.Variant > layout.RowCount - 1)
+			if (pattern.Variant < 0 || pattern.Variant > layout.Index - 1)
 			{
 				return false;
 			}
 			ParameterRecord record = layout.Segments[pattern.Variant];
 			pattern.Width = record.Tolerance;
 			pattern.Radius = record.LowerBound;
-			pattern.UpperValue = record.UpperBound;
+			pattern.WebThickness = record.UpperBound;
 			RebarHook rebarHook = record.CurrentValue as RebarHook;
 			pattern.StartAngle = rebarHook.GetLengthFactor() * record.LowerBound;
 			RebarHook rebarHook2 = record.LimitValue as RebarHook;
@@ -219,12 +219,12 @@ namespace RebarExport
 
 		private bool ApplyShapeRowDataCompact(ref GeometryState state, BarLayout layout)
 		{
-			if (state.Kind < 0 || state.Kind > layout.RowCount - 1)
+			if (state.Kind < 0 || state.Kind > layout.Index - 1)
 			{
 				return false;
 			}
 			ParameterRecord record = layout.Segments[state.Kind];
-			state.BaseValue = record.Tolerance;
+			state.OriginY = record.Tolerance;
 			state.OriginX = record.LowerBound;
 			state.OriginZ = record.UpperBound;
 			RebarHook rebarHook = record.CurrentValue as RebarHook;
@@ -283,11 +283,11 @@ namespace RebarExport
 			data.TopBarSet = extendedSection;
 			// Derived lists are cleared so that results from an earlier selection cannot mix with
 			// the reload that follows.
-			data.StateBlock.Clear();
-			data.SectionParams.Clear();
-			data.BarLayout.Clear();
-			data.AreaList.Clear();
-			data.MountingList.Clear();
+			data.StateBlock.Reset();
+			data.SectionParams.Reset();
+			data.BarLayout.Reset();
+			data.AreaList.Reset();
+			data.MountingList.Reset();
 			if (data.SourceProgram != eSourceProgram.RST && data.SecondaryReinf.IsEnabled())
 			{
 				data.LoadResultsTables(Texts.StandardBar(), Texts.StirrupTie());
@@ -398,7 +398,7 @@ namespace RebarExport
 			// levels are used, and extended data reinitializes the catalog.
 			if (sourceName == "Robot")
 			{
-				LevelFlags levelFlags = LevelFlags.All;
+				LevelFlags levelFlags = LevelFlags.Low | LevelFlags.Medium | LevelFlags.High;
 				if (this.ColumnModel.GetEntryCount() == 0)
 				{
 					((ColumnReinforcementExtension)ThisExtension).ReportError(Texts.ErrorElement(), REXErrorLevel.rst_el_Error);
@@ -708,7 +708,7 @@ namespace RebarExport
 			}
 			// With no added bars, the section model stays at its default and only the stored areas
 			// and cover go into the calculation.
-			areas = calculator.ComputeReinfAreas(sectionModel, section, extension.GetExtensionData().AreaList.Areas, extension.GetExtensionData().GetCover());
+			areas = calculator.ComputeReinfAreas(sectionModel, section, extension.GetExtensionData().AreaList.Areas, extension.GetExtensionData().GetRatio());
 		}
 
 		public List<MountParam> GetMountParams(string familyName, string typeName)

@@ -737,7 +737,7 @@ namespace RebarExport
 				{
 					bar.Transform(transform);
 				}
-				foreach (RebarBars.RebarBar bar in addedBars.GetSecondaryBars())
+				foreach (RebarBars.RebarBar bar in addedBars.ExtraBars())
 				{
 					bar.Transform(transform);
 				}

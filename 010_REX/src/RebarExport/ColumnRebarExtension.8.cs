@@ -179,7 +179,7 @@ namespace RebarExport
 					flangeWidth, flangeThickness, material);
 			
 			bcl.IRCColumnCalcOptions options = (bcl.IRCColumnCalcOptions)((bcl.IRCColumn)column).CalculationOptions;
-			options.Cover = extension.GetExtensionData().BarLayout.Concrete.Cover;
+			options.Cover = extension.GetExtensionData().BarLayout.EdgeDistance;
 			
 			
 			if (writeReinforcement)
@@ -278,8 +278,8 @@ namespace RebarExport
 							shape.SetBarType(butl.IRCBarType.RBT_TRANSVERSAL);
 							shape.SetBarSubType(butl.IRCBarSubType.RBST_NO);
 							
-							if (secondaryReinf.GetStirrupDistributions()[index].GetSegmentCount() > 0)
-								builder.AddSegmentPointsAlongS(stirrupShape.GetGeometryState(), shape, secondaryReinf.GetStirrupDistributions()[index].GetSegments());
+							if (secondaryReinf.Zones()[index].GetZoneCount() > 0)
+								builder.AddSegmentPointsAlongS(stirrupShape.GetGeometryState(), shape, secondaryReinf.Zones()[index].GetZones());
 							
 							secondaryTransversal.Add(shape);
 							index++;
@@ -295,8 +295,8 @@ namespace RebarExport
 							shape.SetBarType(butl.IRCBarType.RBT_LONGITUDINAL);
 							shape.SetBarSubType(butl.IRCBarSubType.RBST_NO);
 	
-							if (secondaryReinf.GetBarDistributions()[index].GetSegmentCount() > 0)
-								builder.AddSegmentPointsAlongX(bar.GetShapeData(), shape, secondaryReinf.GetBarDistributions()[index].GetSegments());
+							if (secondaryReinf.BarZones()[index].GetZoneCount() > 0)
+								builder.AddSegmentPointsAlongX(bar.GetShapeData(), shape, secondaryReinf.BarZones()[index].GetZones());
 							
 							secondaryLongitudinal.Add(shape);
 							index++;
@@ -746,7 +746,7 @@ namespace RebarExport
 				
 		string BuildTypeName(string shapeName, string label)
 		{
-			string dbName = ((RebarContentGenerator)(this.BarCatalog)).DatabaseName();
+			string dbName = ((RebarContentGenerator)(this.BarCatalog)).DatabaseName;
 			
 			// The first four characters of the database name are dropped only when it is longer
 			// than four characters. Shorter names are kept whole.
@@ -761,7 +761,7 @@ namespace RebarExport
 		/// </summary>
 		string BuildAlternateTypeName(string shapeName, string label)
 		{
-			string dbName = ((RebarContentGenerator)(this.BarCatalog)).DatabaseName();
+			string dbName = ((RebarContentGenerator)(this.BarCatalog)).DatabaseName;
 			
 			return REXGeomUtilityBase.ConnectString(dbName, "-", label, "-", shapeName);
 		}

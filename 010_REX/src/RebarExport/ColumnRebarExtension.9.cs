@@ -45,7 +45,7 @@ namespace RebarExport
             // be empty or this throws before any group is processed.
             BarSet defaultBarSize = BarCatalog.BarSizes[0];             
             RebarBend defaultBar = BarCatalog.BarSizes[0].GetBar(0);             
-            RebarHook defaultHook = BarCatalog.HookAngles()[0];
+            RebarHook defaultHook = BarCatalog.HookAngles[0];
 
             ColumnReinforcementData.ColumnBarParams ycb = ((ColumnReinforcementExtension)this.ThisExtension).GetExtensionData().SectionParams;
 
@@ -80,7 +80,7 @@ namespace RebarExport
                     ycb.TopDiameter = FindShapeByName(longDiam, longBarSteel, out ycb.TopBarSelected);
                     ycb.TopBarPreset = FindHookByAngle(addedBars.Bars()[0].GetShapeData().StartIndex);
                     ycb.StirrupPreset = FindHookByAngle(addedBars.Bars()[0].GetShapeData().EndIndex);
-                    ycb.TopBarSteel = longBarSteel;
+                    ycb.TopDiameterSelection = longBarSteel;
                     ycb.TopDiameterName = longDiam;
                     // The cast drops any fraction, so a hook index of 135.0 is stored as "135";
                     // the sign is kept here, while the lookup switches use its absolute value.
@@ -95,7 +95,7 @@ namespace RebarExport
                     ycb.TopBarSelected = defaultBar;
                     ycb.TopBarPreset = defaultHook;
                     ycb.StirrupPreset = defaultHook;
-                    ycb.TopBarSteel = defaultBar.GetMaterial().GetName();
+                    ycb.TopDiameterSelection = defaultBar.GetMaterial().GetName();
                     ycb.TopDiameterName = defaultBarSize.GetValue();
                     ycb.TopBarName = defaultHook.GetValue();
                     ycb.StirrupName = defaultHook.GetValue();
@@ -113,27 +113,27 @@ namespace RebarExport
 
             if (!skipAddedBars)
             {
-                if (addedBars.GetOppositeBars().Count > 0 && longDiams.Count > condition && longSteels.Count > condition)
+                if (addedBars.ExtraBars().Count > 0 && longDiams.Count > condition && longSteels.Count > condition)
                 {
                     longDiam = longDiams[condition];
                     longBarSteel = longSteels[condition];
 
                     if (topLayer)
                     {
-                        for (int index = 0; index < addedBars.GetOppositeBars().Count; index++)
+                        for (int index = 0; index < addedBars.ExtraBars().Count; index++)
                         {
-                            PointPattern _3431StudsRight = addedBars.GetOppositeBars()[index].GetPattern();
+                            PointPattern _3431StudsRight = addedBars.ExtraBars()[index].GetShapeData();
                             if (ApplyRebarBarFamily(familyConverter, desc, ref _3431StudsRight, longDiam, longBarSteel))
-                                addedBars.GetOppositeBars()[index].SetPattern(_3431StudsRight);
+                                addedBars.ExtraBars()[index].SetShapeData(_3431StudsRight);
                         }
                     }
 
                     ycb.BottomDiameter = FindShapeByName(longDiam, longBarSteel, out ycb.BottomBarSelected);
-                    ycb.MountPreset = FindHookByAngle(addedBars.GetOppositeBars()[0].GetPattern().StartIndex);
-                    ycb.TiePreset = FindHookByAngle(addedBars.GetOppositeBars()[0].GetPattern().EndIndex);
+                    ycb.MountPreset = FindHookByAngle(addedBars.ExtraBars()[0].GetShapeData().StartIndex);
+                    ycb.TiePreset = FindHookByAngle(addedBars.ExtraBars()[0].GetShapeData().EndIndex);
                     ycb.BottomDiameterSelection = longBarSteel; ycb.BottomDiameterName = longDiam;
-                    ycb.BottomBarName = ((int)addedBars.GetOppositeBars()[0].GetPattern().StartIndex).ToString();
-                    ycb.MountName = ((int)addedBars.GetOppositeBars()[0].GetPattern().EndIndex).ToString();
+                    ycb.BottomBarName = ((int)addedBars.ExtraBars()[0].GetShapeData().StartIndex).ToString();
+                    ycb.MountName = ((int)addedBars.ExtraBars()[0].GetShapeData().EndIndex).ToString();
                     condition++;
                 }
                 else
@@ -150,7 +150,7 @@ namespace RebarExport
             }
             else
             {
-                if (addedBars.GetOppositeBars().Count > 0)
+                if (addedBars.ExtraBars().Count > 0)
                 {
                     condition++;
                 }
@@ -194,7 +194,7 @@ namespace RebarExport
                         }
                     }
 
-                    ycs.StirrupBarSize = FindShapeByName(longDiam, longBarSteel, out ycs.StirrupBar);
+                    ycs.MainBarSet = FindShapeByName(longDiam, longBarSteel, out ycs.MainBar);
                     ycs.FirstStirrupHook = FindHookByAngle(addedBars.Stirrups()[0].GetGeometryState().StartIndex);
                     ycs.SecondStirrupHook = FindHookByAngle(addedBars.Stirrups()[0].GetGeometryState().EndIndex);
                     // With a single stirrup the second hook pair copies the first, so the second
@@ -209,7 +209,7 @@ namespace RebarExport
                         ycs.FirstTieHook = ycs.FirstStirrupHook;
                         ycs.SecondTieHook = ycs.SecondStirrupHook;
                     }
-                    ycs.StirrupSteel = longBarSteel ; ycs.StirrupBarSizeName = longDiam;
+                    ycs.MainBarName = longBarSteel ; ycs.MainBarSetName = longDiam;
                     ycs.FirstStirrupName = ((int)addedBars.Stirrups()[0].GetGeometryState().StartIndex).ToString();
                     ycs.SecondStirrupName = ((int)addedBars.Stirrups()[0].GetGeometryState().EndIndex).ToString();
                     if (addedBars.Stirrups().Count > 1)
@@ -226,24 +226,24 @@ namespace RebarExport
                 }
                 else
                 {
-                    ycs.StirrupBarSize = defaultBarSize;
-                    ycs.StirrupBar = defaultBar;
+                    ycs.MainBarSet = defaultBarSize;
+                    ycs.MainBar = defaultBar;
 
                     // Default stirrup hooks use the third catalog hook angle, not the first as
                     // longitudinal bars do, so HookAngles() needs at least three entries here.
-                    ycs.FirstStirrupHook = ycs.SecondStirrupHook = ycs.FirstTieHook = ycs.SecondTieHook= BarCatalog.HookAngles()[2];
+                    ycs.FirstStirrupHook = ycs.SecondStirrupHook = ycs.FirstTieHook = ycs.SecondTieHook= BarCatalog.HookAngles[2];
 
-                    ycs.StirrupSteel = defaultBar.GetMaterial().GetName();
-                    ycs.StirrupBarSizeName = defaultBarSize.GetValue();
-                    ycs.FirstStirrupName = BarCatalog.HookAngles()[2].GetValue();
-                    ycs.SecondStirrupName = BarCatalog.HookAngles()[2].GetValue();
+                    ycs.MainBarName = defaultBar.GetMaterial().GetName();
+                    ycs.MainBarSetName = defaultBarSize.GetValue();
+                    ycs.FirstStirrupName = BarCatalog.HookAngles[2].GetValue();
+                    ycs.SecondStirrupName = BarCatalog.HookAngles[2].GetValue();
 
                     // Both branches give the same value, because the second names match the first
                     // names either way.
                     if (addedBars.Stirrups().Count > 1)
                     {
-                        ycs.FirstTieName = BarCatalog.HookAngles()[2].GetValue();
-                        ycs.SecondTieName = BarCatalog.HookAngles()[2].GetValue();
+                        ycs.FirstTieName = BarCatalog.HookAngles[2].GetValue();
+                        ycs.SecondTieName = BarCatalog.HookAngles[2].GetValue();
                     }
                     else
                     {
@@ -301,7 +301,7 @@ namespace RebarExport
                 REXFamilyType_RebarBarType family1 = family as REXFamilyType_RebarBarType;
                 pattern.Radius = family1.Parameters.BarDiameter;
                 pattern.Width = family1.Parameters.StandardBendDiamBar;
-                pattern.HookBendDiameter = family1.Parameters.StandardBendDiamHook;
+                pattern.WebThickness = family1.Parameters.StandardBendDiamHook;
                 pattern.Label = BarSteel;
 
                 // The absolute value makes -90 and 90 pick the same hook; any value other than 90,
@@ -359,7 +359,7 @@ namespace RebarExport
             {
                 REXFamilyType_RebarBarType family1 = family as REXFamilyType_RebarBarType;
                 state.OriginX = family1.Parameters.BarDiameter;                
-                state.BendDiameter = family1.Parameters.StirrupBendDiamBar;
+                state.OriginY = family1.Parameters.StirrupBendDiamBar;
                 state.OriginZ = family1.Parameters.StirrupBendDiamHook;
                 state.Label = BarSteel;
 

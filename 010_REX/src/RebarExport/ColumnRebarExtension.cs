@@ -2,8 +2,6 @@
 using Autodesk.REX.Common;
 
 using REX.Common.Robot;
-using REX.Common.Robot.REX;
-using REX.Common.Robot.REX.Setting3D;
 using REX.ContentGenerator.Converters;
 using REX.ContentGenerator.Sketch;
 using REX.DReinfColumn;
@@ -122,7 +120,7 @@ namespace RebarExport
 
             HostedElements.Clear();
 
-            if (rexext.GetExtensionData().SourceProgram == REX.DReinfColumn.eSourceProgram.Unknown)
+            if (rexext.GetExtensionData().SourceProgram == REX.DReinfColumn.eSourceProgram.NotSet)
             {
                 rexext.GetExtensionData().SourceProgram = eSourceProgram.RST;
             }
@@ -260,13 +258,13 @@ namespace RebarExport
                         // Without a stored bar database the default library is used. When a
                         // database flag is set but the name is empty, the library already selected
                         // is left as it is.
-                        if (!rexext.GetExtensionData().IsBarDatabaseDefined())
+                        if (!rexext.GetExtensionData().IsExtended())
                         {
                             BarCatalog.SelectDefaultBarLibrary();
                         }
-                        else if (rexext.GetExtensionData().BarDbName.Length > 0)
+                        else if (rexext.GetExtensionData().SectionName.Length > 0)
                         {
-                            BarCatalog.SelectBarLibrary(rexext.GetExtensionData().BarDbName);
+                            BarCatalog.SelectBarLibrary(rexext.GetExtensionData().SectionName);
                             BarCatalog.Initialize(false);
                         }
 
@@ -276,7 +274,7 @@ namespace RebarExport
                         if ((rexext.GetExtensionData().SourceProgram == REX.DReinfColumn.eSourceProgram.RSA) ||
                             rexext.GetExtensionData().SourceProgram == REX.DReinfColumn.eSourceProgram.SOLRADEX)
                         {
-                            if (rexext.GetExtensionData().ArbitraryReinforcement.IsDefined())
+                            if (rexext.GetExtensionData().SecondaryReinf.IsEnabled())
                             {
                                 rexext.SetHasArbitraryLayout(true);
                             }
@@ -352,16 +350,16 @@ namespace RebarExport
                     // Bar type ids are collected only when there is an arbitrary layout or area
                     // reinforcement with longitudinal bars. Otherwise the ids read from the
                     // context are written back unchanged.
-                    if (rexext.GetExtensionData().ArbitraryReinforcement.IsDefined() || (rexext.GetExtensionData().AreaReinforcement.IsDefined() && (rexext.GetExtensionData().AreaReinforcement.GetLongitudinalBars().Count > 0)))
+                    if (rexext.GetExtensionData().SecondaryReinf.IsEnabled() || (rexext.GetExtensionData().AddedBars.IsEnabled() && (rexext.GetExtensionData().AddedBars.Bars().Count > 0)))
                     {
 
                         RobotSettings.RstBarRebarBarFamilyId = CollectNonParallelBarTypeIds(RobotSettings.BarFuncDesc); 
                         RobotSettings.RstStirRebarBarFamilyId = CollectParallelBarTypeIds(RobotSettings.StirFuncDesc); 
 
                     }
-                    RobotSettings.BarDbName = rexext.GetExtensionData().BarDbName;
-                    RobotSettings.ShapeDbName = rexext.GetExtensionData().ShapeDbName;
-                    RobotSettings.ReinfCode = rexext.GetExtensionData().ReinfCode;
+                    RobotSettings.BarDbName = rexext.GetExtensionData().SectionName;
+                    RobotSettings.ShapeDbName = rexext.GetExtensionData().SourceName;
+                    RobotSettings.ReinfCode = rexext.GetExtensionData().MaterialName;
                     RobotSettings.CultureInfoName = useresettings_culturename;
 
                     if (ExistingRebars.Count > 0 || useLegacyLoad==true)
@@ -410,20 +408,20 @@ namespace RebarExport
             // stop-level error and returns false.
             if (loaded && EnsureGeometryValid(rexext.GetExtensionData()))
             {
-                if (rexext.GetExtensionData().IsBarDatabaseDefined())
+                if (rexext.GetExtensionData().IsExtended())
                 {
-                    BarCatalog.SelectBarLibrary(rexext.GetExtensionData().BarDbName);
+                    BarCatalog.SelectBarLibrary(rexext.GetExtensionData().SectionName);
                     BarCatalog.Initialize(false);
                 }
 
                 // The sub-objects are refreshed after the bar library is selected, so that
                 // bar-dependent values resolve against the loaded library.
                 rexext.GetExtensionData().Geometry.Update();
-                rexext.GetExtensionData().Materials.Update();
-                rexext.GetExtensionData().LongitudinalBars.Update();
-                rexext.GetExtensionData().Stirrups.Update();
+                rexext.GetExtensionData().StateBlock.Validate();
+                rexext.GetExtensionData().SectionParams.Validate();
+                rexext.GetExtensionData().BarLayout.Validate();
 
-                if (rexext.GetExtensionData().IsBarDatabaseDefined())
+                if (rexext.GetExtensionData().IsExtended())
                 {
                     OnSetDialogs();
                 }
@@ -432,19 +430,19 @@ namespace RebarExport
                 // bar descriptions reset to the two defaults whenever an arbitrary layout exists.
                 if (rexext.GetExtensionData().SourceProgram != eSourceProgram.RST)
                 {
-                    if (rexext.GetExtensionData().ArbitraryReinforcement.IsDefined())
+                    if (rexext.GetExtensionData().SecondaryReinf.IsEnabled())
                     {
-                        rexext.GetExtensionData().BarDescriptions.Items.Clear();
-                        rexext.GetExtensionData().AddDefaultDescriptions(Texts.StandardBar(), Texts.StirrupTie());
+                        rexext.GetExtensionData().ResultSet.Rows.Clear();
+                        rexext.GetExtensionData().LoadResultsTables(Texts.StandardBar(), Texts.StirrupTie());
                         rexext.SetHasArbitraryLayout(true);
                         rexext.ToggleArbitraryLayout(rexext.HasArbitraryLayout());
                     }
                     // An area reinforcement with neither longitudinal nor transversal bars is
                     // marked undefined. The cleared flag records that it was dropped rather than
                     // never set.
-                    if (rexext.GetExtensionData().AreaReinforcement.GetLongitudinalBars().Count == 0 && rexext.GetExtensionData().AreaReinforcement.GetTransversalBars().Count == 0)
+                    if (rexext.GetExtensionData().AddedBars.Bars().Count == 0 && rexext.GetExtensionData().AddedBars.Stirrups().Count == 0)
                     {
-                        rexext.GetExtensionData().AreaReinforcement.SetDefined(false);
+                        rexext.GetExtensionData().AddedBars.SetEnabled(false);
                         rexext.GetExtensionData().AreaReinforcementCleared = true;
                     }
                     

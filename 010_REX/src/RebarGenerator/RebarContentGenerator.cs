@@ -50,6 +50,12 @@ namespace RebarGenerator
     private List<RebarBarData> m_aGeomRoundBars;
     private List<RebarBarData> m_aGeomAreaBars;
 
+    // Bars and hosts of the last committed generation; ClearRebarLists empties them
+    private List<RebarBarData> m_aCommittedRoundBars;
+    private List<RebarBarData> m_aCommittedTrussBars;
+    private List<Element> m_aCommittedElements;
+    private List<Element> m_aCommittedHosts;
+
     /// <summary>
     /// Constructor
     /// </summary>
@@ -237,7 +243,7 @@ namespace RebarGenerator
     /// </summary>
     public double CalculateBendLength(BarSet barUsed, RebarHook hookUsed)
     {
-      double diameter = barUsed.Diameter;
+      double diameter = barUsed.Diameter();
       // This is the full circumference of the bend, π·D. A bend diameter of 0.1 gives about 0.314,
       // of which a quarter (≈ 0.0785) is subtracted.
       double bend = 2.0 * Math.PI * barUsed.GetBar(0).GetBendDiameter() / 2.0;
@@ -1074,7 +1080,7 @@ namespace RebarGenerator
       CurveArray arcs = new CurveArray();
       Element hostObj = barItem.HostElement;
 
-      double lsB = barItem.Segments[0].Diameter;
+      double lsB = barItem.Segments[0].Diameter();
       double d1 = barItem.Layouts[0].GetBendDiameter();
 
       List<REXxyz> list = new List<REXxyz>();
@@ -1352,7 +1358,7 @@ namespace RebarGenerator
 
       bool vert_orient = IsVertOrientation(barItem.Points);
 
-      double lsB = barItem.Segments[0].Diameter;
+      double lsB = barItem.Segments[0].Diameter();
 
       // The toggle picks the side of the shift: Off places the copies in the negative direction,
       // any other value in the positive direction.
@@ -1500,7 +1506,7 @@ namespace RebarGenerator
     {
       CurveArray arcs = new CurveArray();
       Element hostObj = barItem.HostElement;
-      double lsB = barItem.Segments[0].Diameter;
+      double lsB = barItem.Segments[0].Diameter();
       double d1 = barItem.Layouts[0].GetBendDiameter();
 
       List<REXxyz> list = new List<REXxyz>();
@@ -1915,13 +1921,13 @@ namespace RebarGenerator
         {
           foreach (BarSet tstBarShape in m_BarDescriptionShapeList)
           {
-            if (Math.Abs(tstBarShape.Diameter - barShape.Diameter) < 0.001)
+            if (Math.Abs(tstBarShape.Diameter() - barShape.Diameter()) < 0.001)
             {
               RebarBend tmpsteel = new RebarBend(standardBendDiamBar,
                                         standardBendDiamHook,
                                         standardBendDiamStirrup,
                                         steel);
-              if (!tstBarShape.Bars.Contains(tmpsteel))
+              if (!tstBarShape.Bars().Contains(tmpsteel))
               {
                 tstBarShape.AddBar(tmpsteel);
               }

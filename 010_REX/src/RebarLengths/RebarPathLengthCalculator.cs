@@ -68,7 +68,7 @@ namespace RebarLengths
 
         public new REX.ContentGenerator.Converters.RVTFamilyConverter GetFamilyConverter()
         {
-            return FamilyConverter;
+            return mRVTFamilyConverter;
         }
         /// <summary>
         /// Emptying both group lists invalidates every index returned by the Add methods, so the
@@ -219,7 +219,7 @@ namespace RebarLengths
         /// <summary>
         /// Same calculation as CalculateStandardBarLength, but the diameters come from the bar set
         /// and bend model. The useStirrupDiameter flag picks the stirrup bend diameter instead of
-        /// the normal one. Hooks use CalculateHookAllowance. ElementSource must be set.
+        /// the normal one. Hooks use GetSegmentLength. ElementSource must be set.
         /// </summary>
         public double CalculateCustomBarLength(double[] points, RebarModel.BarSet barSet, GroupedUnitModel.RebarBend bend, PlainUnitModel.RebarHook hookStart, PlainUnitModel.RebarHook hookEnd, bool useStirrupDiameter)
         {
@@ -321,8 +321,8 @@ namespace RebarLengths
                     }
                     total = sweep * arcRadius;
                 }
-                total += CalculateHookAllowance(hookStart, bendDiameter, barDiameter);
-                total += CalculateHookAllowance(hookEnd, bendDiameter, barDiameter);
+                total += GetSegmentLength(hookStart, bendDiameter, barDiameter);
+                total += GetSegmentLength(hookEnd, bendDiameter, barDiameter);
             }
             return total;
         }
@@ -1463,7 +1463,7 @@ namespace RebarLengths
                 {
                     progress.Step();
                 }
-                if (!base.AddAreaRebar(familyInst, globalPoints, globalNormal, firstSpacing, secondSpacing, majorBarType, minorBarType, majorHook, minorHook, layout))
+                if (!base.CreateAreaReinforcement(familyInst, globalPoints, globalNormal, firstSpacing, secondSpacing, majorBarType, minorBarType, majorHook, minorHook, layout))
                 {
                     return false;
                 }
@@ -1495,7 +1495,7 @@ namespace RebarLengths
                 {
                     progress.Step();
                 }
-                if (!base.AddAreaRebar(familyInst, globalPoints, globalNormal, firstSpacing, secondSpacing, majorBarType, minorBarType, majorHook, minorHook, layout))
+                if (!base.CreateAreaReinforcement(familyInst, globalPoints, globalNormal, firstSpacing, secondSpacing, majorBarType, minorBarType, majorHook, minorHook, layout))
                 {
                     return false;
                 }
@@ -1598,7 +1598,7 @@ namespace RebarLengths
                 // factors cancel, so it equals angle × bendDiameter / 2. A π/2 hook on a 0.2 bend
                 // diameter adds 0.157.
                 length += angle * 2.0 * Math.PI * (bendDiameter / 2.0) / 6.283185307179586;
-                length += GetHookLengthFactor(hook) * barDiameter;
+                length += GetHookMultiplier(hook) * barDiameter;
                 length += barDiameter / 2.0;
             }
             return length;

@@ -68,7 +68,7 @@ namespace RebarShapes
             shapeData.Radius = _Diam;
             shapeData.Label = _Steel;
             shapeData.Width = _Bend;
-            shapeData.HookBend = _HookBend;
+            shapeData.WebThickness = _HookBend;
             // Height is always zero for a newly built shape; only the copy constructors carry over
             // a nonzero value.
             shapeData.Height = 0.0;
@@ -146,12 +146,12 @@ namespace RebarShapes
             shapeData.Radius = sourceData.Radius;
             shapeData.Label = sourceData.Label;
             shapeData.Width = sourceData.Width;
-            shapeData.HookBend = sourceData.HookBend;
+            shapeData.WebThickness = sourceData.WebThickness;
             shapeData.Height = sourceData.Height;
             shapeData.Variant = sourceData.Variant;
             shapeData.StartAngle = sourceData.StartAngle;
             shapeData.EndAngle = sourceData.EndAngle;
-            shapeData.HookBend = sourceData.HookBend;
+            shapeData.WebThickness = sourceData.WebThickness;
             shapeData.Thickness = sourceData.Thickness;
         }
 
@@ -209,12 +209,12 @@ namespace RebarShapes
             shapeData.Radius = Source.Radius;
             shapeData.Label = Source.Label;
             shapeData.Width = Source.Width;
-            shapeData.HookBend = Source.HookBend;
+            shapeData.WebThickness = Source.WebThickness;
             shapeData.Height = Source.Height;
             shapeData.Variant = Source.Variant;
             shapeData.StartAngle = Source.StartAngle;
             shapeData.EndAngle = Source.EndAngle;
-            shapeData.HookBend = Source.HookBend;
+            shapeData.WebThickness = Source.WebThickness;
             shapeData.Thickness = Source.Thickness;
         }
 

@@ -231,8 +231,8 @@ namespace RebarStirrupDesign
 			// The handler is attached only after all initial SetDataBase calls above, so loading
 			// the values does not run the boundary logic.
 			pUnitManagerOfExt.AfterResetData += new DimensionManager.ValueChangedHandler(ChangeLocalFactoryData);
-			chkSpiral.Checked = pControlDataModel.BarLayout.IsSpiral;
-			if (pControlDataModel.BarLayout.UpToBeam)
+			chkSpiral.Checked = pControlDataModel.BarLayout.SecondaryOption;
+			if (pControlDataModel.BarLayout.UseBeamDepth)
 			{
 				this.rdoTiesUpToBeam.Checked = true;
 			}
@@ -280,22 +280,22 @@ namespace RebarStirrupDesign
 				aLayout.RegularSpacing = pUnitManagerOfExt.GetDataBase(ItemSpacing);
 				aLayout.DenseSpacing = pUnitManagerOfExt.GetDataBase(ItemZoneSpacing);
 				aLayout.DenseZoneLength = pUnitManagerOfExt.GetDataBase(ItemZoneLength);
-				aLayout.TieLegKind = (int)GetTieLegCount();
-				aLayout.ArrangementKind = (int)GetArrangementKind();
+				aLayout.LayoutType = (int)GetTieLegCount();
+				aLayout.SurfaceType = (int)GetArrangementKind();
 				aLayout.MainBarSet = pBarSet;
 				aLayout.MainBar = pBarBend;
 				aLayout.FirstStirrupHook = pDiametersOfStirrup;
 				aLayout.FirstTieHook = pDNominal_stirrups;
 				aLayout.SecondStirrupHook = pDiaAnchor_stirrups;
 				aLayout.SecondTieHook = pBarExposure_stirrups;
-				aLayout.BarSetName = pBarSet.GetValue();
-				aLayout.BendMaterialName = pBarBend.GetMaterial().GetName();
+				aLayout.MainBarSetName = pBarSet.GetValue();
+				aLayout.MainBarName = pBarBend.GetMaterial().GetName();
 				aLayout.FirstStirrupName = pDiametersOfStirrup.GetValue();
 				aLayout.FirstTieName = pDNominal_stirrups.GetValue();
 				aLayout.SecondStirrupName = pDiaAnchor_stirrups.GetValue();
 				aLayout.SecondTieName = pBarExposure_stirrups.GetValue();
-				aLayout.UpToBeam = rdoTiesUpToBeam.Checked;
-				aLayout.IsSpiral = chkSpiral.Checked;
+				aLayout.UseBeamDepth = rdoTiesUpToBeam.Checked;
+				aLayout.SecondaryOption = chkSpiral.Checked;
 				aLayout.Cover = pActualKK1;
 				aLayout.CoverIndex = GetCoverIndex();
 				// A cover name is stored only for list-based entries. In spiral mode pActualKK1 is
@@ -354,7 +354,7 @@ namespace RebarStirrupDesign
 
 		int GetBarSetIndex()
 		{
-			return pControlDataModel.TopBarSet.IndexOfBarSet(pBarSet);
+			return pControlDataModel.TopBarSet.IndexOfSection(pBarSet);
 		}
 
 		int GetDiametersOfStirrupIndex()
@@ -379,7 +379,7 @@ namespace RebarStirrupDesign
 
 		int GetCoverIndex()
 		{
-			return pControlDataModel.TopBarSet.IndexOfCover(pActualKK1);
+			return pControlDataModel.TopBarSet.IndexOfArea(pActualKK1);
 		}
 
 		/// <summary>
@@ -423,9 +423,9 @@ namespace RebarStirrupDesign
 			{
 				availableHeightBelow = pControlDataModel.Geometry.Height - pControlDataModel.Geometry.H_slab;
 			}
-			if (aExt.GetReinfDetailsControl().GetRole() == RoleKind.Language)
+			if (aExt.GetReinfDetailsControl().GetPictureKind() == RoleKind.Language)
 			{
-				availableHeightAbove = aExt.GetReinfDetailsControl().GetClearHeight();
+				availableHeightAbove = aExt.GetReinfDetailsControl().ComputeSpacingHeight();
 			}
 			if(availableHeightBelow < vSectionDimensionHeight)
 			{
@@ -481,9 +481,9 @@ namespace RebarStirrupDesign
 			{
 				availableHeightBelow = pControlDataModel.Geometry.Height - pControlDataModel.Geometry.H_slab;
 			}
-			if (aExt.GetReinfDetailsControl().GetRole() == RoleKind.Language)
+			if (aExt.GetReinfDetailsControl().GetPictureKind() == RoleKind.Language)
 			{
-				availableHeightAbove = aExt.GetReinfDetailsControl().GetClearHeight();
+				availableHeightAbove = aExt.GetReinfDetailsControl().ComputeSpacingHeight();
 			}
 			if(availableHeightBelow < vSectionDimensionHeight)
 			{
@@ -736,7 +736,7 @@ namespace RebarStirrupDesign
 				label8.ForeColor = SystemColors.ControlDark;
 			}
 			ColumnReinforcementExtension aExt = (ColumnReinforcementExtension)ThisExtension;
-			aExt.GetReinfDetailsControl().RefreshView();
+			aExt.GetReinfDetailsControl().RefreshIfInitialized();
 			UpdateStirrupImage();
 			UpdateCombosLongigBarsDiam();
 		}
@@ -993,9 +993,9 @@ namespace RebarStirrupDesign
 				vSectionDimensionHeight = pControlDataModel.Geometry.Height - pControlDataModel.Geometry.H_slab;
 			}
 			ColumnReinforcementExtension aExt = (ColumnReinforcementExtension)ThisExtension;
-			if (aExt.GetReinfDetailsControl().GetRole() == RoleKind.Language)
+			if (aExt.GetReinfDetailsControl().GetPictureKind() == RoleKind.Language)
 			{
-				double aheight = aExt.GetReinfDetailsControl().GetClearHeight();
+				double aheight = aExt.GetReinfDetailsControl().ComputeSpacingHeight();
 				if (aheight < vSectionDimensionHeight)
 				{
 					vSectionDimensionHeight = aheight;

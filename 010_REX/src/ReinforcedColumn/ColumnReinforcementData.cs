@@ -27,7 +27,7 @@ namespace ReinforcedColumn
 	/// <summary>
 	/// Reinforcement data of a column.
 	/// </summary>
-	internal class ColumnReinforcementData : REX.Common.REXData
+	internal partial class ColumnReinforcementData : REX.Common.REXData
 	{
 		/// <summary>
 		/// Returned by GetRatio.
@@ -149,12 +149,11 @@ namespace ReinforcedColumn
 
 		public void ApplyInterfaceType(REXInterfaceType interfaceType, REXUnitsSystemType unitsSystem)
 		{
-			switch (interfaceType)
+			// The two add-in kinds may share one value, so they are tested with == rather than as
+			// two case labels.
+			if (interfaceType == REXInterfaceType.Revit2010Addin || interfaceType == REXInterfaceType.Revit2011Addin)
 			{
-				case REXInterfaceType.Revit2010Addin:
-				case REXInterfaceType.Revit2011Addin:
-					extended = true;
-					break;
+				extended = true;
 			}
 		}
 
@@ -962,14 +961,14 @@ namespace ReinforcedColumn
 						BarRecord record = new BarRecord();
 						record.RowSource = bar.Label;
 						record.RowId = barSource;
-						record.RowDiameter = bar.GetShapeData().Diameter;
+						record.RowDiameter = bar.GetShapeData().Radius;
 						// The default row name is the diameter times 1000, for example 0.012
 						// becomes "12". A top bar set with a diameter within 0.001 and a bar of
 						// the same material replaces it with the set name.
-						double value = bar.GetShapeData().Diameter * 1000d;
+						double value = bar.GetShapeData().Radius * 1000d;
 						record.RowName = value.ToString();
 						string material = bar.GetShapeData().Label;
-						value = bar.GetShapeData().Diameter;
+						value = bar.GetShapeData().Radius;
 						foreach (BarSet barSet in TopBarSet.Sections())
 						{
 							if (Math.Abs(barSet.Diameter() - value) < 0.001)
@@ -1015,11 +1014,11 @@ namespace ReinforcedColumn
 						BarRecord record = new BarRecord();
 						record.RowSource = stirrup.Mark;
 						record.RowId = stirrupSource;
-						record.RowDiameter = stirrup.GetShapeData().Diameter;
-						double value = stirrup.GetShapeData().Diameter * 1000d;
+						record.RowDiameter = stirrup.GetGeometryState().OriginX;
+						double value = stirrup.GetGeometryState().OriginX * 1000d;
 						record.RowName = value.ToString();
-						string material = stirrup.GetShapeData().MaterialName;
-						value = stirrup.GetShapeData().Diameter;
+						string material = stirrup.GetGeometryState().Label;
+						value = stirrup.GetGeometryState().OriginX;
 						foreach (BarSet barSet in TopBarSet.Sections())
 						{
 							if (Math.Abs(barSet.Diameter() - value) < 0.001)
@@ -2094,7 +2093,7 @@ namespace ReinforcedColumn
 		#endregion
 
 		#region AddedReinforcement
-		public class AddedReinforcement
+		public partial class AddedReinforcement
 		{
 			protected bool enabled;
 			protected List<StirrupShape> stirrups;
@@ -2312,7 +2311,7 @@ namespace ReinforcedColumn
 		#endregion
 
 		#region ExtendedSection
-		public class ExtendedSection : ColumnReinforcementData.ElementLists
+		public partial class ExtendedSection : ColumnReinforcementData.ElementLists
 		{
 			public int Number;
 			public string ClassName;
@@ -2398,7 +2397,7 @@ namespace ReinforcedColumn
 		#endregion
 
 		#region ReinforcementSet
-		public class ReinforcementSet
+		public partial class ReinforcementSet
 		{
 			protected bool enabled;
 			protected List<StirrupShape> stirrups;
@@ -2536,7 +2535,7 @@ namespace ReinforcedColumn
 		#endregion
 
 		#region ElementLists
-		public class ElementLists
+		public partial class ElementLists
 		{
 			public bool IsClosed;
 			private List<BarSet> sections;

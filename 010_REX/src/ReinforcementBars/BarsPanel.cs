@@ -898,7 +898,7 @@ namespace ReinforcementBars
             }
 
             // fill other combo boxes
-            System.Collections.ObjectModel.ReadOnlyCollection<RebarHook> m_col = Rudsection.TopBarSet.hFJrDd5TC();
+            System.Collections.ObjectModel.ReadOnlyCollection<RebarHook> m_col = Rudsection.TopBarSet.Points();
             // All four preset combos share one catalogue collection.
             uc_CMB_Type.SetPlainUnitRecords(m_col);
             uc_CMB_Bar_Ties.SetPlainUnitRecords(m_col);

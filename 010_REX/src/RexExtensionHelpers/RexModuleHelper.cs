@@ -259,14 +259,22 @@ namespace RexExtensionHelpers
 		/// assemblies are always checked against the product version. With no references at all,
 		/// the result is true.
 		/// </summary>
+		/// <summary>
+		/// The version a module gives for a kind; a module that gives none (an empty text) asks for
+		/// no least version of that kind.
+		/// </summary>
+		private static Version ModuleVersion (string text) {
+			return string.IsNullOrEmpty(text) ? new Version(0, 0) : new Version(text);
+		}
+
 		public static bool CheckVersionCompatibility (REX.Common.REXApplication application, REXContext context, ref List<string> failedAssemblies, bool showMessage) {
 			AssemblyName[] referencedAssemblies = application.GetType().Assembly.GetReferencedAssemblies();
 			if (referencedAssemblies != null && referencedAssemblies.Length > 0)
 			{
-				Version version = new Version(application.GetVersion(REXVersionType.VER_BASEMODULE_INTERNAL));
-				Version version2 = new Version(application.GetVersion(REXVersionType.VER_CONTROLMODULE));
-				Version version3 = new Version(application.GetVersion(REXVersionType.VER_MATHMODULE));
-				Version version4 = new Version(application.GetVersion(REXVersionType.VER_PRODUCT_INTERNAL));
+				Version version = ModuleVersion(application.GetVersion(REXVersionType.VER_BASEMODULE_INTERNAL));
+				Version version2 = ModuleVersion(application.GetVersion(REXVersionType.VER_CONTROLMODULE));
+				Version version3 = ModuleVersion(application.GetVersion(REXVersionType.VER_MATHMODULE));
+				Version version4 = ModuleVersion(application.GetVersion(REXVersionType.VER_PRODUCT_INTERNAL));
 				bool flag = true;
 				foreach (AssemblyName item in referencedAssemblies)
 				{

@@ -176,7 +176,7 @@ namespace RexGridControls {
                 return "";
             }
 
-            return extension.Units.DisplayTextFromBase((double)value, unit, GetDecimalPlaces(), sufixPresent: true);
+            return extension.Units.DisplayTextFromBase((double)value, unit, GetDecimalPlaces(), Unit: true);
         }
 
         /// <summary>
@@ -211,11 +211,11 @@ namespace RexGridControls {
 
             extension.DFM.AddUnitObject(editBox, key, unit, GetDecimalPlaces());
             if (GetHasMinValue()) {
-                extension.DFM.SetBaseMinValue(key, exclusive: true, GetMinValue());
+                extension.DFM.SetBaseMinValue(key, CheckVal: true, GetMinValue());
             }
 
             if (GetHasMaxValue()) {
-                extension.DFM.SetBaseMaxValue(key, exclusive: true, GetMaxValue());
+                extension.DFM.SetBaseMaxValue(key, CheckVal: true, GetMaxValue());
             }
 
             extension.DFM.SetUserValidFunction(key, ValidateUserValue);

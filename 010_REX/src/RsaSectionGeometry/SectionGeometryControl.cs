@@ -168,7 +168,7 @@ namespace RsaSectionGeometry
             data.Geometry.H_slab = ThisExtension.DFM.GetDataBase(editHeightSlab);
             data.Geometry.h2 = ThisExtension.DFM.GetDataBase(editSectionH2);
             // The value is truncated to an int on save.
-            data.Geometry.n = (int)editSectionN.GetValue();
+            data.Geometry.BarCount = (int)editSectionN.GetValue();
         }
 
         /// <summary>
@@ -287,7 +287,7 @@ namespace RsaSectionGeometry
             ThisExtension.DFM.SetDataBase(editSectionH2, data.Geometry.h2);
             // The number of parts for CircularHollow has a minimum of 5.
             ThisExtension.DFM.SetBaseMinValue(editSectionN, true, 5.0);
-            ThisExtension.DFM.SetDataBase(editSectionN, data.Geometry.n);
+            ThisExtension.DFM.SetDataBase(editSectionN, data.Geometry.BarCount);
         }
 
         /// <summary>
@@ -517,12 +517,12 @@ namespace RsaSectionGeometry
                 data.Geometry.SectType = (int)sectionType;
                 if (extension.GetBarsControl() != null)
                 {
-                    extension.GetBarsControl().asi();
+                    extension.GetBarsControl().ResetArrangement();
                 }
 
                 if (extension.GetReinfDetailsControl() != null)
                 {
-                    extension.GetReinfDetailsControl().awh();
+                    extension.GetReinfDetailsControl().UpdateMinimums();
                 }
             }
         }
@@ -540,7 +540,7 @@ namespace RsaSectionGeometry
                 data.Geometry.H_slab = ThisExtension.DFM.GetDataBase(editHeightSlab);
                 if (extension.GetBarsControl() != null)
                 {
-                    extension.GetBarsControl().rFgtJ4mV2();
+                    extension.GetBarsControl().UpdateDesignValue();
                 }
             }
         }

@@ -454,17 +454,17 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			{
 				// The clear length removes the top, the bottom, the zone start and one tie
 				// diameter. Hollow sections use Thickness where solid ones use Area.
-				length = this.section.ShearModulus - this.section.Thickness - this.section.InertiaY - this.section.TorsionConstant - this.barLayout.Bars[this.section.Priority].Diameter;
+				length = this.section.ShearModulus - this.section.Thickness - this.section.InertiaY - this.section.TorsionConstant - this.barLayout.Segments[this.section.Priority].LowerBound;
 			}
 			else
 			{
-				length = this.section.ShearModulus - this.section.Area - this.section.InertiaY - this.section.TorsionConstant - this.barLayout.Bars[this.section.Priority].Diameter;
+				length = this.section.ShearModulus - this.section.Area - this.section.InertiaY - this.section.TorsionConstant - this.barLayout.Segments[this.section.Priority].LowerBound;
 			}
 			if (this.section.Shape == RoleKind.Language)
 			{
 				// The Language shape also limits the length to below its kink level (Width from
 				// the top).
-				double reduced = this.section.ShearModulus - this.section.InertiaY - this.section.TorsionConstant - this.barLayout.Bars[this.section.Priority].Diameter - this.section.Width;
+				double reduced = this.section.ShearModulus - this.section.InertiaY - this.section.TorsionConstant - this.barLayout.Segments[this.section.Priority].LowerBound - this.section.Width;
 				if (reduced < length)
 				{
 					length = reduced;
@@ -473,24 +473,24 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			// Every layout except Single has two tie layers and loses one more tie diameter.
 			if (this.section.Orientation != StepKind.Single)
 			{
-				length -= this.barLayout.Bars[this.section.Priority].Diameter;
+				length -= this.barLayout.Segments[this.section.Priority].LowerBound;
 			}
 			double hookOffset = 0.0;
 			// A start hook shifts the zones up by half the hook length and shortens them by the
 			// same amount.
-			if (this.barLayout.Bars[this.section.RowCount].StartHook != 0)
+			if (this.barLayout.Segments[this.section.RowCount].Precision != 0)
 			{
-				hookOffset = (double)this.barLayout.Bars[this.section.RowCount].HookLength * 0.5;
-				length -= (double)this.barLayout.Bars[this.section.RowCount].HookLength * 0.5;
+				hookOffset = (double)this.barLayout.Segments[this.section.RowCount].UpperBound * 0.5;
+				length -= (double)this.barLayout.Segments[this.section.RowCount].UpperBound * 0.5;
 			}
-			if (this.barLayout.Bars[this.section.RowCount].EndHook != 0 && this.section.Shape == RoleKind.Families)
+			if (this.barLayout.Segments[this.section.RowCount].Order != 0 && this.section.Shape == RoleKind.Families)
 			{
-				length -= (double)this.barLayout.Bars[this.section.RowCount].HookLength * 0.5;
+				length -= (double)this.barLayout.Segments[this.section.RowCount].UpperBound * 0.5;
 			}
 			this.result.Cells = new ProfilePoint[this.result.PartCount][];
 			for (int i = 0; i < this.result.PartCount; i++)
 			{
-				this.zoneLayout = new ZoneLayout(length, this.section.OffsetX, this.section.CenterOffset, this.section.OffsetY, (int)this.section.Geometry, this.section.TorsionConstant + hookOffset + ((double)i + 0.5) * (double)this.barLayout.Bars[this.section.Priority].Diameter);
+				this.zoneLayout = new ZoneLayout(length, this.section.OffsetX, this.section.OffsetZ, this.section.OffsetY, (int)this.section.Geometry, this.section.TorsionConstant + hookOffset + ((double)i + 0.5) * (double)this.barLayout.Segments[this.section.Priority].LowerBound);
 				this.result.Cells[i] = this.zoneLayout.GetZones();
 			}
 			this.result.CellCount = (int)this.section.Geometry;
@@ -559,7 +559,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			double[] axis = new double[3];
 			axis[1] = 1.0;
 			double[] values = axis;
-			int count = solver.PlaceCircular(out coordinates, out directions, this.section.ThermalExpansion, values, this.section.ElasticModulus, this.result.Parts[0].Scale + this.result.Parts[0].OriginX, this.section.LayerIndices[0], (double)this.barLayout.Bars[this.section.RowCount].Diameter, true);
+			int count = solver.PlaceCircular(out coordinates, out directions, this.section.ThermalExpansion, values, this.section.ElasticModulus, this.result.Parts[0].Scale + this.result.Parts[0].OriginX, this.section.LayerIndices[0], (double)this.barLayout.Segments[this.section.RowCount].LowerBound, true);
 			this.CreateLongitudinalBars(coordinates, directions, count);
 		}
 
@@ -571,13 +571,13 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			switch (this.section.Orientation)
 			{
 			case StepKind.Single:
-				count = solver.PlaceClosed(out coordinates, out directions, this.result.Parts[0], this.section.LayerIndices, (double)this.barLayout.Bars[this.section.RowCount].Diameter);
+				count = solver.PlaceClosed(out coordinates, out directions, this.result.Parts[0], this.section.LayerIndices, (double)this.barLayout.Segments[this.section.RowCount].LowerBound);
 				break;
 			case StepKind.Lapped:
-				count = solver.PlaceOpen(out coordinates, out directions, this.result.Parts[0], this.section.LayerIndices, (double)this.barLayout.Bars[this.section.RowCount].Diameter, true);
+				count = solver.PlaceOpen(out coordinates, out directions, this.result.Parts[0], this.section.LayerIndices, (double)this.barLayout.Segments[this.section.RowCount].LowerBound, true);
 				break;
 			default:
-				count = solver.PlaceGeneral(out coordinates, out directions, this.result.Parts, this.section.Orientation, this.section.LayerIndices, this.section.Indices, (double)this.barLayout.Bars[this.section.RowCount].Diameter);
+				count = solver.PlaceGeneral(out coordinates, out directions, this.result.Parts, this.section.Orientation, this.section.LayerIndices, this.section.Indices, (double)this.barLayout.Segments[this.section.RowCount].LowerBound);
 				break;
 			}
 			this.CreateLongitudinalBars(coordinates, directions, count);
@@ -590,9 +590,9 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			List<RCADVector> directions = new List<RCADVector>();
 			List<RCADPoint> barPoints = new List<RCADPoint>();
 			int barCount = 0;
-			double diameter = (double)this.barLayout.Bars[this.section.RowCount].Diameter;
+			double diameter = (double)this.barLayout.Segments[this.section.RowCount].LowerBound;
 			double tieDiameter = this.result.Parts[0].OriginX;
-			double mandrel = this.result.Parts[0].MandrelDiameter;
+			double mandrel = this.result.Parts[0].OriginY;
 			switch (this.section.Orientation)
 			{
 			case StepKind.Single:
@@ -799,9 +799,9 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			List<RCADVector> directions = new List<RCADVector>();
 			List<RCADPoint> barPoints = new List<RCADPoint>();
 			int barCount = 0;
-			double diameter = (double)this.barLayout.Bars[this.section.RowCount].Diameter;
+			double diameter = (double)this.barLayout.Segments[this.section.RowCount].LowerBound;
 			double tieDiameter = this.result.Parts[0].OriginX;
-			double mandrel = this.result.Parts[0].MandrelDiameter;
+			double mandrel = this.result.Parts[0].OriginY;
 			switch (this.section.Orientation)
 			{
 			case StepKind.Single:
@@ -1037,16 +1037,16 @@ namespace iYV6FZjyGcvQI8I5Lf1
 				{
 					vectorOps.SetPoint(shapePoints, 2, vectorOps.GetX(coordinates, i + 1), vectorOps.GetY(coordinates, i + 1), topLevel);
 				}
-				RebarShape2 shape = new RebarShape2(shapePoints, normal.ToArray(), direction.ToArray(), direction.ToArray(), pointCount, this.barLayout.Bars[this.section.RowCount].StartHook, this.barLayout.Bars[this.section.RowCount].EndHook, (double)this.barLayout.Bars[this.section.RowCount].Diameter, (double)this.barLayout.Bars[this.section.RowCount].Mass, this.barLayout.Bars[this.section.RowCount].BendDiameter, (double)this.barLayout.Bars[this.section.RowCount].HookLength, this.section.RowCount, this.barLayout.Bars[this.section.RowCount].Name, this.barLayout.Bars[this.section.RowCount].Code);
+				RebarShape2 shape = new RebarShape2(shapePoints, normal.ToArray(), direction.ToArray(), direction.ToArray(), pointCount, this.barLayout.Segments[this.section.RowCount].Precision, this.barLayout.Segments[this.section.RowCount].Order, (double)this.barLayout.Segments[this.section.RowCount].LowerBound, this.barLayout.Segments[this.section.RowCount].Name, this.barLayout.Segments[this.section.RowCount].Tolerance, (double)this.barLayout.Segments[this.section.RowCount].UpperBound, this.section.RowCount, this.barLayout.Segments[this.section.RowCount].Scale, this.barLayout.Segments[this.section.RowCount].Weight);
 				this.result.Nodes[i] = shape.GetShapeData();
 				if (hasSplices)
 				{
 					// The splice bar sits beside the main bar, along its direction, at half the
 					// sum of the two bar diameters, so the bars touch.
-					splicePoint = angleMath.Add(vectorOps.GetPoint(shapePoints, 1), angleMath.Scale(direction.ToArray(), 0.5 * ((double)this.barLayout.Bars[this.section.RowCount].Diameter + (double)this.barLayout.Bars[this.section.ColumnCount].Diameter)));
+					splicePoint = angleMath.Add(vectorOps.GetPoint(shapePoints, 1), angleMath.Scale(direction.ToArray(), 0.5 * ((double)this.barLayout.Segments[this.section.RowCount].LowerBound + (double)this.barLayout.Segments[this.section.ColumnCount].LowerBound)));
 					vectorOps.SetPoint(shapePoints, 1, vectorOps.GetX(splicePoint, 1), vectorOps.GetY(splicePoint, 1), spliceBottom);
 					vectorOps.SetPoint(shapePoints, 2, vectorOps.GetX(splicePoint, 1), vectorOps.GetY(splicePoint, 1), spliceTop);
-					shape = new RebarShape2(shapePoints, normal.ToArray(), direction.ToArray(), direction.ToArray(), 2, this.barLayout.Bars[this.section.ColumnCount].StartHook, this.barLayout.Bars[this.section.ColumnCount].EndHook, (double)this.barLayout.Bars[this.section.ColumnCount].Diameter, (double)this.barLayout.Bars[this.section.ColumnCount].Mass, this.barLayout.Bars[this.section.ColumnCount].BendDiameter, (double)this.barLayout.Bars[this.section.ColumnCount].HookLength, this.section.ColumnCount, this.barLayout.Bars[this.section.ColumnCount].Name, this.barLayout.Bars[this.section.ColumnCount].Code);
+					shape = new RebarShape2(shapePoints, normal.ToArray(), direction.ToArray(), direction.ToArray(), 2, this.barLayout.Segments[this.section.ColumnCount].Precision, this.barLayout.Segments[this.section.ColumnCount].Order, (double)this.barLayout.Segments[this.section.ColumnCount].LowerBound, this.barLayout.Segments[this.section.ColumnCount].Name, this.barLayout.Segments[this.section.ColumnCount].Tolerance, (double)this.barLayout.Segments[this.section.ColumnCount].UpperBound, this.section.ColumnCount, this.barLayout.Segments[this.section.ColumnCount].Scale, this.barLayout.Segments[this.section.ColumnCount].Weight);
 					this.result.Edges[i] = shape.GetShapeData();
 				}
 			}
@@ -1091,8 +1091,8 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			sz = REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(sz, mult);
 			pt2 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(pt2, sz);
 			vectorOps.SetPoint(points, pointCount, pt2[0], pt2[1], pt2[2]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.TieBuilder(points, pointCount, false, (double)this.barLayout.Bars[this.section.Priority].Diameter, (double)this.barLayout.Bars[this.section.Priority].Mass, this.section.Inertia, this.barLayout.Bars[this.section.Priority].BendDiameter, this.barLayout.Bars[this.section.Priority].HookLength, this.barLayout.Bars[this.section.Priority].StartHook, this.barLayout.Bars[this.section.Priority].EndHook, this.section.Priority, this.barLayout.Bars[this.section.Priority].Name, this.barLayout.Bars[this.section.Priority].Code);
-			this.result.Parts[0] = this.tieBuilder.Build();
+			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(points, pointCount, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.result.Parts[0] = this.tieBuilder.GetData();
 			// The tie is given a +Z start direction.
 			this.result.Parts[0].StartPoint = new double[]
 			{
@@ -1111,8 +1111,8 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			{
 				vectorOps.SetPoint(points, i + 1, vectorOps.GetX(this.section.StrainValues, i + 1), vectorOps.GetY(this.section.StrainValues, i + 1), vectorOps.GetZ(this.section.StrainValues, i + 1));
 			}
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.TieBuilder(points, this.section.StrainValues.Length / 3, true, (double)this.barLayout.Bars[this.section.Priority].Diameter, (double)this.barLayout.Bars[this.section.Priority].Mass, this.section.Inertia, this.barLayout.Bars[this.section.Priority].BendDiameter, this.barLayout.Bars[this.section.Priority].HookLength, this.barLayout.Bars[this.section.Priority].StartHook, this.barLayout.Bars[this.section.Priority].EndHook, this.section.Priority, this.barLayout.Bars[this.section.Priority].Name, this.barLayout.Bars[this.section.Priority].Code);
-			this.result.Parts[0] = this.tieBuilder.Build();
+			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(points, this.section.StrainValues.Length / 3, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.result.Parts[0] = this.tieBuilder.GetData();
 		}
 
 		/// <summary>
@@ -1134,8 +1134,8 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			{
 				vectorOps.SetPoint(points, position++, vectorOps.GetX(this.section.StrainValues, i + 1), vectorOps.GetY(this.section.StrainValues, i + 1), vectorOps.GetZ(this.section.StrainValues, i + 1));
 			}
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.TieBuilder(points, this.section.StrainValues.Length / 3 + 2, false, (double)this.barLayout.Bars[this.section.Priority].Diameter, (double)this.barLayout.Bars[this.section.Priority].Mass, this.section.Inertia, this.barLayout.Bars[this.section.Priority].BendDiameter, this.barLayout.Bars[this.section.Priority].HookLength, this.barLayout.Bars[this.section.Priority].StartHook, this.barLayout.Bars[this.section.Priority].EndHook, this.section.Priority, this.barLayout.Bars[this.section.Priority].Name, this.barLayout.Bars[this.section.Priority].Code);
-			this.result.Parts[0] = this.tieBuilder.Build();
+			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(points, this.section.StrainValues.Length / 3 + 2, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.result.Parts[0] = this.tieBuilder.GetData();
 		}
 
 		/// <summary>
@@ -1168,8 +1168,8 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			tiePoints.Add(item2);
 			index = this.WrapIndex(this.StartIndex, 3, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.TieBuilder(tiePoints.ToArray(), 4, true, (double)this.barLayout.Bars[this.section.Priority].Diameter, (double)this.barLayout.Bars[this.section.Priority].Mass, this.section.Inertia, this.barLayout.Bars[this.section.Priority].BendDiameter, this.barLayout.Bars[this.section.Priority].HookLength, this.barLayout.Bars[this.section.Priority].StartHook, this.barLayout.Bars[this.section.Priority].EndHook, this.section.Priority, this.barLayout.Bars[this.section.Priority].Name, this.barLayout.Bars[this.section.Priority].Code);
-			this.result.Parts[0] = this.tieBuilder.Build();
+			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints.ToArray(), 4, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.result.Parts[0] = this.tieBuilder.GetData();
 			tiePoints = new RCADPointArray();
 			tiePoints.Add(outline[this.StartIndex]);
 			index = this.WrapIndex(this.StartIndex, 1, outline.Count);
@@ -1179,8 +1179,8 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			index = this.WrapIndex(this.StartIndex, 7, outline.Count);
 			tiePoints.Add(outline[index]);
 			tiePoints.Add(outline[this.StartIndex]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.TieBuilder(tiePoints.ToArray(), 4, true, (double)this.barLayout.Bars[this.section.Priority].Diameter, (double)this.barLayout.Bars[this.section.Priority].Mass, this.section.Inertia, this.barLayout.Bars[this.section.Priority].BendDiameter, this.barLayout.Bars[this.section.Priority].HookLength, this.barLayout.Bars[this.section.Priority].StartHook, this.barLayout.Bars[this.section.Priority].EndHook, this.section.Priority, this.barLayout.Bars[this.section.Priority].Name, this.barLayout.Bars[this.section.Priority].Code);
-			this.result.Parts[1] = this.tieBuilder.Build();
+			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints.ToArray(), 4, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.result.Parts[1] = this.tieBuilder.GetData();
 		}
 
 		/// <summary>
@@ -1210,8 +1210,8 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			tiePoints.Add(outline[index]);
 			index = this.WrapIndex(this.StartIndex, 4, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.TieBuilder(tiePoints.ToArray(), 6, false, (double)this.barLayout.Bars[this.section.Priority].Diameter, (double)this.barLayout.Bars[this.section.Priority].Mass, this.section.Inertia, this.barLayout.Bars[this.section.Priority].BendDiameter, this.barLayout.Bars[this.section.Priority].HookLength, this.barLayout.Bars[this.section.Priority].StartHook, this.barLayout.Bars[this.section.Priority].EndHook, this.section.Priority, this.barLayout.Bars[this.section.Priority].Name, this.barLayout.Bars[this.section.Priority].Code);
-			this.result.Parts[0] = this.tieBuilder.Build();
+			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints.ToArray(), 6, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.result.Parts[0] = this.tieBuilder.GetData();
 			tiePoints = new RCADPointArray();
 			tiePoints.Add(outline[this.StartIndex]);
 			index = this.WrapIndex(this.StartIndex, 1, outline.Count);
@@ -1223,8 +1223,8 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			tiePoints.Add(outline[this.StartIndex]);
 			index = this.WrapIndex(this.StartIndex, 1, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.TieBuilder(tiePoints.ToArray(), 6, false, (double)this.barLayout.Bars[this.section.Priority].Diameter, (double)this.barLayout.Bars[this.section.Priority].Mass, this.section.Inertia, this.barLayout.Bars[this.section.Priority].BendDiameter, this.barLayout.Bars[this.section.Priority].HookLength, this.barLayout.Bars[this.section.Priority].StartHook, this.barLayout.Bars[this.section.Priority].EndHook, this.section.Priority, this.barLayout.Bars[this.section.Priority].Name, this.barLayout.Bars[this.section.Priority].Code);
-			this.result.Parts[1] = this.tieBuilder.Build();
+			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints.ToArray(), 6, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.result.Parts[1] = this.tieBuilder.GetData();
 		}
 
 		/// <summary>
@@ -1251,8 +1251,8 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			tiePoints.Add(outline[this.StartIndex]);
 			index = this.WrapIndex(this.StartIndex, 1, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.TieBuilder(tiePoints.ToArray(), 4, true, (double)this.barLayout.Bars[this.section.Priority].Diameter, (double)this.barLayout.Bars[this.section.Priority].Mass, this.section.Inertia, this.barLayout.Bars[this.section.Priority].BendDiameter, this.barLayout.Bars[this.section.Priority].HookLength, this.barLayout.Bars[this.section.Priority].StartHook, this.barLayout.Bars[this.section.Priority].EndHook, this.section.Priority, this.barLayout.Bars[this.section.Priority].Name, this.barLayout.Bars[this.section.Priority].Code);
-			this.result.Parts[0] = this.tieBuilder.Build();
+			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints.ToArray(), 4, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.result.Parts[0] = this.tieBuilder.GetData();
 			tiePoints = new RCADPointArray();
 			index = this.WrapIndex(this.StartIndex, 5, outline.Count);
 			tiePoints.Add(outline[index]);
@@ -1265,8 +1265,8 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			tiePoints.Add(outline[index]);
 			index = this.WrapIndex(this.StartIndex, 5, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.TieBuilder(tiePoints.ToArray(), 4, true, (double)this.barLayout.Bars[this.section.Priority].Diameter, (double)this.barLayout.Bars[this.section.Priority].Mass, this.section.Inertia, this.barLayout.Bars[this.section.Priority].BendDiameter, this.barLayout.Bars[this.section.Priority].HookLength, this.barLayout.Bars[this.section.Priority].StartHook, this.barLayout.Bars[this.section.Priority].EndHook, this.section.Priority, this.barLayout.Bars[this.section.Priority].Name, this.barLayout.Bars[this.section.Priority].Code);
-			this.result.Parts[1] = this.tieBuilder.Build();
+			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints.ToArray(), 4, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.result.Parts[1] = this.tieBuilder.GetData();
 		}
 
 		/// <summary>
@@ -1293,8 +1293,8 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			tiePoints.Add(outline[index]);
 			index = this.WrapIndex(this.StartIndex, 2, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.TieBuilder(tiePoints.ToArray(), 6, false, (double)this.barLayout.Bars[this.section.Priority].Diameter, (double)this.barLayout.Bars[this.section.Priority].Mass, this.section.Inertia, this.barLayout.Bars[this.section.Priority].BendDiameter, this.barLayout.Bars[this.section.Priority].HookLength, this.barLayout.Bars[this.section.Priority].StartHook, this.barLayout.Bars[this.section.Priority].EndHook, this.section.Priority, this.barLayout.Bars[this.section.Priority].Name, this.barLayout.Bars[this.section.Priority].Code);
-			this.result.Parts[0] = this.tieBuilder.Build();
+			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints.ToArray(), 6, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.result.Parts[0] = this.tieBuilder.GetData();
 			tiePoints = new RCADPointArray();
 			index = this.WrapIndex(this.StartIndex, 4, outline.Count);
 			tiePoints.Add(outline[index]);
@@ -1309,8 +1309,8 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			tiePoints.Add(outline[index]);
 			index = this.WrapIndex(this.StartIndex, 5, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.TieBuilder(tiePoints.ToArray(), 6, false, (double)this.barLayout.Bars[this.section.Priority].Diameter, (double)this.barLayout.Bars[this.section.Priority].Mass, this.section.Inertia, this.barLayout.Bars[this.section.Priority].BendDiameter, this.barLayout.Bars[this.section.Priority].HookLength, this.barLayout.Bars[this.section.Priority].StartHook, this.barLayout.Bars[this.section.Priority].EndHook, this.section.Priority, this.barLayout.Bars[this.section.Priority].Name, this.barLayout.Bars[this.section.Priority].Code);
-			this.result.Parts[1] = this.tieBuilder.Build();
+			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints.ToArray(), 6, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.result.Parts[1] = this.tieBuilder.GetData();
 		}
 
 		/// <summary>
@@ -1403,7 +1403,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			this.PrepareDoubleTies(ref midpoints, ref edges, ref normals, ref vertexIndices, ref cornerSlots, count);
 			// Each tie stops short of the split line by half of ShearArea plus half a tie diameter
 			// plus Inertia.
-			double offset = 0.5 * this.section.ShearArea + 0.5 * (double)this.barLayout.Bars[this.section.Priority].Diameter + this.section.Inertia;
+			double offset = 0.5 * this.section.ShearArea + 0.5 * (double)this.barLayout.Segments[this.section.Priority].LowerBound + this.section.Inertia;
 			for (int i = 0; i < 2; i++)
 			{
 				double level = 0.0;
@@ -1424,8 +1424,8 @@ namespace iYV6FZjyGcvQI8I5Lf1
 						vectorOps.SetPoint(tiePoints, cornerSlots[i][j], vectorOps.GetX(corner, 1), vectorOps.GetY(corner, 1), level);
 					}
 				}
-				this.tieBuilder = new w57puLBpp8Z7kKECh7Y.TieBuilder(tiePoints, tiePoints.Length / 3, this.section.Orientation == StepKind.DoubleClosed, (double)this.barLayout.Bars[this.section.Priority].Diameter, (double)this.barLayout.Bars[this.section.Priority].Mass, this.section.Inertia, this.barLayout.Bars[this.section.Priority].BendDiameter, this.barLayout.Bars[this.section.Priority].HookLength, this.barLayout.Bars[this.section.Priority].StartHook, this.barLayout.Bars[this.section.Priority].EndHook, this.section.Priority, this.barLayout.Bars[this.section.Priority].Name, this.barLayout.Bars[this.section.Priority].Code);
-				this.result.Parts[i] = this.tieBuilder.Build();
+				this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints, tiePoints.Length / 3, this.section.Orientation == StepKind.DoubleClosed, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+				this.result.Parts[i] = this.tieBuilder.GetData();
 			}
 		}
 
@@ -1643,9 +1643,9 @@ namespace iYV6FZjyGcvQI8I5Lf1
 
 		private static Geometry.AngleMath angleMath = new Geometry.AngleMath();
 
-		private static Vg5gRGBP2EN779IKkIU.SectionSolver solver = new Vg5gRGBP2EN779IKkIU.SectionSolver();
+		private static SectionSolving.SectionSolver solver = new SectionSolving.SectionSolver();
 
-		private w57puLBpp8Z7kKECh7Y.TieBuilder tieBuilder;
+		private w57puLBpp8Z7kKECh7Y.DeformedBar tieBuilder;
 
 		private ZoneLayout zoneLayout;
 

@@ -121,7 +121,7 @@ namespace SOLRADEX.GardeTro.RBCSParts {
         public WeldAutoWay GetWay() {
             // The processor is called on every request before the field is returned, so SetProcess
             // must come first.
-            Process.qHb7FDext(this);
+            Process.ReadAutoWeld(this);
             return AutoWay;
         }
     }
@@ -720,7 +720,7 @@ namespace SOLRADEX.GardeTro.RBCSParts {
                     for(int segment = 0; segment < profile.NumOfSegments; segment++) {
                         RbcsCollection<SOLRADEX.GardeTro.RBCSGeometry.Plane> hPlanes = new RbcsCollection<SOLRADEX.GardeTro.RBCSGeometry.Plane>();
                         RbcsCollection<SOLRADEX.GardeTro.RBCSGeometry.Plane> vPlanes = new RbcsCollection<SOLRADEX.GardeTro.RBCSGeometry.Plane>();
-                        if(!(bool)jgDCWVTXtU[0]) {
+                        if(!(bool)FlagList[0]) {
                             RbcsPlate plate = new RbcsPlate();
                             plate = (RbcsPlate) profile.Get(segment);
                             SOLRADEX.GardeTro.RBCSGeometry.Point3d firstPoint = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(plate.Matrix.mPoint);
@@ -740,7 +740,7 @@ namespace SOLRADEX.GardeTro.RBCSParts {
                             hPlanes.Add(profile.HPlanes[0]);
                             hPlanes.Add(profile.HPlanes[1]);
                         }
-                        if(!(bool)jgDCWVTXtU[1]) {
+                        if(!(bool)FlagList[1]) {
                             RbcsPlate plate = new RbcsPlate();
                             plate = (RbcsPlate) profile.Get((int)profile.NumOfSegments + segment);
                             SOLRADEX.GardeTro.RBCSGeometry.Point3d firstPoint = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(plate.Matrix.mPoint);
@@ -765,7 +765,7 @@ namespace SOLRADEX.GardeTro.RBCSParts {
                         // differs from VPlanes.
                         vPlanes.Add(profile.VPlanes[0]);
                         vPlanes.Add(profile.VPlanes[3]);
-                        if(!(bool)jgDCWVTXtU[2]) {
+                        if(!(bool)FlagList[2]) {
                             RbcsPlate plate = new RbcsPlate();
                             plate = (RbcsPlate) profile.Get((int)profile.NumOfSegments + segment);
                             SOLRADEX.GardeTro.RBCSGeometry.Point3d firstPoint = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(plate.Matrix.mPoint);
@@ -868,7 +868,7 @@ namespace SOLRADEX.GardeTro.RBCSParts {
                     // Each pass reopens the editor to read one connection id. It closes the editor
                     // before ReadConnectionType runs, because both use the shared SteelEditor
                     // field.
-                    if(!d4JColEhfP) {
+                    if(!stateFlag) {
                         for(int index = 0; index < connectionCount; index++) {
                             SteelEditor = ServiceT.CreateSteelEditor(eRBCS_OBJ.OBJ_PROF_3D, eRBCS_EDITOR.RBCS_ST_BASE);
                             SteelEditor.SetId(partId);
@@ -925,7 +925,7 @@ namespace SOLRADEX.GardeTro.RBCSParts {
                     connectionCount = SteelAttribute.GetParamNum("RBCS_PRF_P_CONN_ID");
                     SteelEditor.Close();
                     ((IDisposable)SteelEditor).Dispose();
-                    if(!d4JColEhfP) {
+                    if(!stateFlag) {
                         for(int index = 0; index < connectionCount; index++) {
                             SteelEditor = ServiceT.CreateSteelEditor(eRBCS_OBJ.OBJ_PLATE_3D, eRBCS_EDITOR.RBCS_ST_BASE);
                             SteelEditor.SetId(partId);

@@ -837,7 +837,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     RBCSGeometry.Vector3d Vector = new RBCSGeometry.Vector3d(pVect.x, pVect.y, pVect.z);
                     pVect = null;
                     double dDist = iBodyInfo.GetDoubleValue("RBCS_PART_P_FACE_DIST", -1);
-                    RBCSGeometry.Plane AuxPlane = new RBCSGeometry.Plane(Vector.x, Vector.y, Vector.z, dDist);
+                    RBCSGeometry.Plane AuxPlane = new RBCSGeometry.Plane(Vector.X, Vector.Y, Vector.Z, dDist);
                     myLists.Add(AuxPlane);
                     AuxPlane = null;
                     lngFace = iBodyInfo.GetLongValue("RBCS_PART_P_FACE_NEXT", -1);

@@ -57,18 +57,18 @@ namespace SOLRADEX.GardeTro.RBCSParts
                         // Row 0 receives the X axis, row 1 the Y axis, row 2 the Z axis, and row 3
                         // the origin point. The axes and origin therefore sit in rows, not
                         // columns, so the reader must use the same layout.
-                        ocsMatrix.m[0, 0] = Profile.Matrix.XVector.x;
-                        ocsMatrix.m[0, 1] = Profile.Matrix.XVector.y;
-                        ocsMatrix.m[0, 2] = Profile.Matrix.XVector.z;
-                        ocsMatrix.m[1, 0] = Profile.Matrix.YVector.x;
-                        ocsMatrix.m[1, 1] = Profile.Matrix.YVector.y;
-                        ocsMatrix.m[1, 2] = Profile.Matrix.YVector.z;
-                        ocsMatrix.m[2, 0] = Profile.Matrix.ZVector.x;
-                        ocsMatrix.m[2, 1] = Profile.Matrix.ZVector.y;
-                        ocsMatrix.m[2, 2] = Profile.Matrix.ZVector.z;
-                        ocsMatrix.m[3, 0] = Profile.Matrix.mPoint.x;
-                        ocsMatrix.m[3, 1] = Profile.Matrix.mPoint.y;
-                        ocsMatrix.m[3, 2] = Profile.Matrix.mPoint.z;
+                        ocsMatrix.m[0, 0] = Profile.Matrix.XVector.X;
+                        ocsMatrix.m[0, 1] = Profile.Matrix.XVector.Y;
+                        ocsMatrix.m[0, 2] = Profile.Matrix.XVector.Z;
+                        ocsMatrix.m[1, 0] = Profile.Matrix.YVector.X;
+                        ocsMatrix.m[1, 1] = Profile.Matrix.YVector.Y;
+                        ocsMatrix.m[1, 2] = Profile.Matrix.YVector.Z;
+                        ocsMatrix.m[2, 0] = Profile.Matrix.ZVector.X;
+                        ocsMatrix.m[2, 1] = Profile.Matrix.ZVector.Y;
+                        ocsMatrix.m[2, 2] = Profile.Matrix.ZVector.Z;
+                        ocsMatrix.m[3, 0] = Profile.Matrix.mPoint.X;
+                        ocsMatrix.m[3, 1] = Profile.Matrix.mPoint.Y;
+                        ocsMatrix.m[3, 2] = Profile.Matrix.mPoint.Z;
                         // Once the straight-profile block ends, SteelAttribute is set to null, so
                         // a later section can only use it after fetching its own attribute.
                         SteelAttribute = pData.GetAttribute("RBCS_REP_A_DEFINE");
@@ -520,7 +520,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                             pData.SetAttributeNumber("RBCS_FITPLINE_MA_DEFINE", (Int16)oMach.StartPoint.Count);
 
                             //aggiusta le distanze
-                            FitPLineAdjustBulge(ref oMach);
+                            AlignPolylineDirection(ref oMach);
 
                             for (var p = 0; p < oMach.StartPoint.Count; p++)
                             {
@@ -528,8 +528,8 @@ namespace SOLRADEX.GardeTro.RBCSParts
                                 // instance it is also written at element index p.
                                 SteelAttribute = pData.GetAttribute("RBCS_FITPLINE_MA_DEFINE", (Int16)p);
                                 RbctDotPoint2d dtpoint = new RbctDotPoint2d();
-                                dtpoint.x = oMach.StartPoint[p].x;
-                                dtpoint.y = oMach.StartPoint[p].y;
+                                dtpoint.x = oMach.StartPoint[p].X;
+                                dtpoint.y = oMach.StartPoint[p].Y;
 
                                 SteelAttribute.SetPoint2dValue("RBCS_FITPLINE_P_SPOINT", dtpoint, p);
                                 // Bulge must have at least as many entries as StartPoint,
@@ -592,7 +592,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 }
 
                 //accept della modifica
-                Profile.acceptResult = SteelEditor.Accept();
+                Profile.PartId = SteelEditor.Accept();
                 ((IDisposable)SteelEditor).Dispose();
             }
             //*******************  acquisizione del profilo ********************************** 
@@ -619,7 +619,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 // The section scale is read first because the A_DEFINE dimensions below are
                 // multiplied by it. For example, B equal to 100 with a scale of 1.5 gives
                 // flangeWidth 150.
-                Profile.secScale = SteelAttribute.GetDoubleValue("RBCS_PRF_P_SEC_SCALE");
+                Profile.ScaleFactorValue = SteelAttribute.GetDoubleValue("RBCS_PRF_P_SEC_SCALE");
                 Profile.gap = SteelAttribute.GetDoubleValue("RBCS_PRF_P_GAP");
                 Profile.massCentr = SteelAttribute.GetDoubleValue("RBCS_PRF_P_MASS");
                 Profile.surface = SteelAttribute.GetDoubleValue("RBCS_PRF_P_SURF");
@@ -668,20 +668,20 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 SteelAttribute = pData.GetAttribute("RBCS_PRF_A_DEFINE");
                 // Gamma, length, the points and the rotation are stored as they are. Only the
                 // section dimensions are scaled.
-                Profile.flangeWidth = SteelAttribute.GetDoubleValue("RBCS_PRF_P_B") * Profile.secScale;
-                Profile.depth = SteelAttribute.GetDoubleValue("RBCS_PRF_P_H") * Profile.secScale;
-                Profile.rootRadius = SteelAttribute.GetDoubleValue("RBCS_PRF_P_RA") * Profile.secScale;
-                Profile.toeRadius = SteelAttribute.GetDoubleValue("RBCS_PRF_P_RS") * Profile.secScale;
-                Profile.flangeThickness = SteelAttribute.GetDoubleValue("RBCS_PRF_P_ES") * Profile.secScale;
-                Profile.webThickness = SteelAttribute.GetDoubleValue("RBCS_PRF_P_EA") * Profile.secScale;
-                Profile.shearCenterY = SteelAttribute.GetDoubleValue("RBCS_PRF_P_VPY") * Profile.secScale;
-                Profile.shearCenterZ = SteelAttribute.GetDoubleValue("RBCS_PRF_P_VPZ") * Profile.secScale;
-                Profile.centroidY = SteelAttribute.GetDoubleValue("RBCS_PRF_P_VY") * Profile.secScale;
-                Profile.centroidZ = SteelAttribute.GetDoubleValue("RBCS_PRF_P_VZ") * Profile.secScale;
-                Profile.gamma = SteelAttribute.GetDoubleValue("RBCS_PRF_P_GAMMA");
+                Profile.flangeWidth = SteelAttribute.GetDoubleValue("RBCS_PRF_P_B") * Profile.ScaleFactorValue;
+                Profile.depth = SteelAttribute.GetDoubleValue("RBCS_PRF_P_H") * Profile.ScaleFactorValue;
+                Profile.rootRadius = SteelAttribute.GetDoubleValue("RBCS_PRF_P_RA") * Profile.ScaleFactorValue;
+                Profile.toeRadius = SteelAttribute.GetDoubleValue("RBCS_PRF_P_RS") * Profile.ScaleFactorValue;
+                Profile.flangeThickness = SteelAttribute.GetDoubleValue("RBCS_PRF_P_ES") * Profile.ScaleFactorValue;
+                Profile.webThickness = SteelAttribute.GetDoubleValue("RBCS_PRF_P_EA") * Profile.ScaleFactorValue;
+                Profile.shearCenterY = SteelAttribute.GetDoubleValue("RBCS_PRF_P_VPY") * Profile.ScaleFactorValue;
+                Profile.shearCenterZ = SteelAttribute.GetDoubleValue("RBCS_PRF_P_VPZ") * Profile.ScaleFactorValue;
+                Profile.centroidY = SteelAttribute.GetDoubleValue("RBCS_PRF_P_VY") * Profile.ScaleFactorValue;
+                Profile.centroidZ = SteelAttribute.GetDoubleValue("RBCS_PRF_P_VZ") * Profile.ScaleFactorValue;
+                Profile.alfa = SteelAttribute.GetDoubleValue("RBCS_PRF_P_GAMMA");
                 Profile.length = SteelAttribute.GetDoubleValue("RBCS_PRF_P_LENGTH");
-                Profile.minPoint = new Point3d(SteelAttribute.GetPoint3dValue("RBCS_PRF_P_MIN"));
-                Profile.maxPoint = new Point3d(SteelAttribute.GetPoint3dValue("RBCS_PRF_P_MAX"));
+                Profile.m_minB_Point = new Point3d(SteelAttribute.GetPoint3dValue("RBCS_PRF_P_MIN"));
+                Profile.m_maxB_Point = new Point3d(SteelAttribute.GetPoint3dValue("RBCS_PRF_P_MAX"));
                 Profile.SPoint = new Point3d(SteelAttribute.GetPoint3dValue("RBCS_PRF_P_SPOINT"));
                 Profile.EPoint = new Point3d(SteelAttribute.GetPoint3dValue("RBCS_PRF_P_EPOINT"));
                 Profile.RotateAngle = SteelAttribute.GetDoubleValue("RBCS_PRF_P_ROTATE");
@@ -744,7 +744,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 // This uses SPathPoint and EPathPoint, which are set only when path points exist.
                 Profile.MiddlePoint = Profile.SPathPoint.MiddlePoint(Profile.EPathPoint);
                 // The body length is the X extent of the bounding box: max X minus min X.
-                Profile.BodyLength = Profile.maxPoint[0] - Profile.minPoint[0];
+                Profile.BodyLength = Profile.m_maxB_Point[0] - Profile.m_minB_Point[0];
                 SteelAttribute = null;
 
                 //A_GEN
@@ -821,7 +821,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     }
                 }
 
-                Profile.acceptResult = SteelEditor.Accept();
+                Profile.PartId = SteelEditor.Accept();
                 ((IDisposable)SteelEditor).Dispose();
             }
 

@@ -142,7 +142,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                         this.SteelAttribute.SetParamNum("RBCS_PLT_P_SPOINT", this.paramCount);
                         for (i5 = 0; i5 < this.paramCount; i5++)
                         {
-                            this.inletPoint = new RbctDotPoint2d(p.StartSegPoint[i5].x, p.StartSegPoint[i5].y);
+                            this.inletPoint = new RbctDotPoint2d(p.StartSegPoint[i5].X, p.StartSegPoint[i5].Y);
                             this.SteelAttribute.SetPoint2dValue("RBCS_PLT_P_SPOINT", this.inletPoint, i5);
                         }
 
@@ -158,18 +158,18 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     // One point object is reused for the origin, then the normal (the Z vector),
                     // then the direction (the X vector). Each SetPoint3dValue therefore has to run
                     // before the fields are overwritten for the next one.
-                    RbctDotPoint3d origin = new RbctDotPoint3d(p.Matrix.mPoint.x, p.Matrix.mPoint.y, p.Matrix.mPoint.z);
+                    RbctDotPoint3d origin = new RbctDotPoint3d(p.Matrix.mPoint.X, p.Matrix.mPoint.Y, p.Matrix.mPoint.Z);
                     this.SteelAttribute = this.pData.GetAttribute("RBCS_PLT_A_DEFINE", -1);
                     this.SteelAttribute.SetPoint3dValue("RBCS_PLT_P_ORIGIN", origin, -1);
 
-                    origin.x = p.Matrix.ZVector.x;
-                    origin.y = p.Matrix.ZVector.y;
-                    origin.z = p.Matrix.ZVector.z;
+                    origin.x = p.Matrix.ZVector.X;
+                    origin.y = p.Matrix.ZVector.Y;
+                    origin.z = p.Matrix.ZVector.Z;
                     this.SteelAttribute.SetPoint3dValue("RBCS_PLT_P_NORMAL", origin, -1);
 
-                    origin.x = p.Matrix.XVector.x;
-                    origin.y = p.Matrix.XVector.y;
-                    origin.z = p.Matrix.XVector.z;
+                    origin.x = p.Matrix.XVector.X;
+                    origin.y = p.Matrix.XVector.Y;
+                    origin.z = p.Matrix.XVector.Z;
                     this.SteelAttribute.SetPoint3dValue("RBCS_PLT_P_DIRECT", origin, -1);
                     // The Y vector is never stored. The reader rebuilds the matrix from only the
                     // origin, the X vector and the Z vector.
@@ -393,14 +393,14 @@ namespace SOLRADEX.GardeTro.RBCSParts
                             this.SteelAttribute.SetPoint3dValue("RBCS_FITPLINE_P_NORMAL", MachiningFitPLine.Normal.DotNet3DVector, -1);
                             this.SteelAttribute.SetPoint3dValue("RBCS_FITPLINE_P_DIRECT", MachiningFitPLine.Direction.DotNet3DVector, -1);
                             // The number of polyline define entries is set from the StartPoint
-                            // count before orientation. This assumes OrientTheCurve does not
+                            // count before orientation. This assumes AlignPolylineDirection does not
                             // change that count.
                             this.pData.SetAttributeNumber("RBCS_FITPLINE_MA_DEFINE", (short)MachiningFitPLine.StartPoint.Count);
 
                             // The curve is oriented before its points and bulges are written, so
-                            // the stored polyline already follows the orientation OrientTheCurve
+                            // the stored polyline already follows the orientation AlignPolylineDirection
                             // applies.
-                            OrientTheCurve(ref  MachiningFitPLine);
+                            AlignPolylineDirection(ref  MachiningFitPLine);
 
                             // Point i and bulge i are written together into the i-th define
                             // attribute. Bulge must therefore have at least as many entries as
@@ -409,8 +409,8 @@ namespace SOLRADEX.GardeTro.RBCSParts
                             {
                                 this.SteelAttribute = this.pData.GetAttribute("RBCS_FITPLINE_MA_DEFINE", (short)i9);
                                 RbctDotPoint2d point2d = new RbctDotPoint2d();
-                                point2d.x = MachiningFitPLine.StartPoint[i9].x;
-                                point2d.y = MachiningFitPLine.StartPoint[i9].y;
+                                point2d.x = MachiningFitPLine.StartPoint[i9].X;
+                                point2d.y = MachiningFitPLine.StartPoint[i9].Y;
                                 this.SteelAttribute.SetPoint2dValue("RBCS_FITPLINE_P_SPOINT", point2d, i9);
                                 this.SteelAttribute.SetDoubleValue("RBCS_FITPLINE_P_BULGE", MachiningFitPLine.Bulge[i9], i9);
                             }
@@ -462,7 +462,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
                 // Accept commits all the queued edits and returns the result stored in p.dm. The
                 // editor is disposed only after that, so it is not released when Accept throws.
-                p.dm = this.SteelEditor.Accept();
+                p.PartId = this.SteelEditor.Accept();
                 this.SteelEditor.Dispose();
             }
             else
@@ -559,12 +559,12 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
                 this.SteelAttribute = this.pData.GetAttribute("RBCS_PART_A_GENERAL", -1);
 
-                // The part's bounding box is read into dp (minimum corner) and dy (maximum
+                // The part's bounding box is read into m_minB_Point (minimum corner) and m_maxB_Point (maximum
                 // corner). The write path never sets these values.
                 this.minPoint = this.SteelAttribute.GetPoint3dValue("RBCS_P_MIN", -1);
                 this.maxPoint = this.SteelAttribute.GetPoint3dValue("RBCS_P_MAX", -1);
-                p.dp = new Point3d(this.minPoint.x, this.minPoint.y, this.minPoint.z);
-                p.dy = new Point3d(this.maxPoint.x, this.maxPoint.y, this.maxPoint.z);
+                p.m_minB_Point = new Point3d(this.minPoint.x, this.minPoint.y, this.minPoint.z);
+                p.m_maxB_Point = new Point3d(this.maxPoint.x, this.maxPoint.y, this.maxPoint.z);
                 p.isSubPart = this.SteelAttribute.GetLongValue("RBCS_PART_P_SUBPART", -1);
                 this.SteelAttribute = null;
 
@@ -591,7 +591,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
                 // The read path also calls Accept, so p.dm receives the editor's result here as
                 // well.
-                p.dm = this.SteelEditor.Accept();
+                p.PartId = this.SteelEditor.Accept();
 
                 this.SteelEditor.Dispose();
             }

@@ -90,11 +90,11 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     // gPoint is built once and then reused for the origin, the normal (Z axis) and
                     // the direction (X axis). Each value is set before the next overwrite, so this
                     // order must stay the same.
-                    gPoint = new RbctDotPoint3d(gPart.Matrix.mPoint.x, gPart.Matrix.mPoint.y, gPart.Matrix.mPoint.z);
+                    gPoint = new RbctDotPoint3d(gPart.Matrix.mPoint.X, gPart.Matrix.mPoint.Y, gPart.Matrix.mPoint.Z);
                     SteelAttribute.SetPoint3dValue("RBCS_PLT_P_ORIGIN", gPoint);
-                    gPoint.x = gPart.Matrix.ZVector.x; gPoint.y = gPart.Matrix.ZVector.y; gPoint.z = gPart.Matrix.ZVector.z;
+                    gPoint.x = gPart.Matrix.ZVector.X; gPoint.y = gPart.Matrix.ZVector.Y; gPoint.z = gPart.Matrix.ZVector.Z;
                     SteelAttribute.SetPoint3dValue("RBCS_PLT_P_NORMAL", gPoint);
-                    gPoint.x = gPart.Matrix.XVector.x; gPoint.y = gPart.Matrix.XVector.y; gPoint.z = gPart.Matrix.XVector.z;
+                    gPoint.x = gPart.Matrix.XVector.X; gPoint.y = gPart.Matrix.XVector.Y; gPoint.z = gPart.Matrix.XVector.Z;
                     SteelAttribute.SetPoint3dValue("RBCS_PLT_P_DIRECT", gPoint);
                     SteelAttribute = null;
                     //Shape
@@ -151,7 +151,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                         SteelAttribute.SetParamNum("RBCS_PLT_P_SPOINT", paramCount);
                         for (k = 0; k < paramCount; k++)
                         {
-                            inletPoint = new RbctDotPoint2d(gPart.StartSegPoint[k].x, gPart.StartSegPoint[k].y);
+                            inletPoint = new RbctDotPoint2d(gPart.StartSegPoint[k].X, gPart.StartSegPoint[k].Y);
                             SteelAttribute.SetPoint2dValue("RBCS_PLT_P_SPOINT", inletPoint, k);
                         }
                         paramCount = gPart.Bulge.Count;
@@ -354,8 +354,8 @@ namespace SOLRADEX.GardeTro.RBCSParts
                             for (ll = 0; ll < tmpPLine.StartPoint.Count; ll++)
                             {
                                 tmpPt = new RbctDotPoint2d();
-                                tmpPt.x = tmpPLine.StartPoint[ll].x;
-                                tmpPt.y = tmpPLine.StartPoint[ll].y;
+                                tmpPt.x = tmpPLine.StartPoint[ll].X;
+                                tmpPt.y = tmpPLine.StartPoint[ll].Y;
                                 SteelAttribute.SetPoint2dValue("RBCS_FITLINE_P_SPOINT", tmpPt, ll);
                                 SteelAttribute.SetDoubleValue("RBCS_FITLINE_P_BULGE", tmpPLine.Bulge[ll], ll);
                             }
@@ -399,7 +399,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 }
                 // Accept commits every change above, and its result is kept in gPart.dm. The
                 // editor is then disposed, so it must not be used afterwards.
-                gPart.dm = SteelEditor.Accept();
+                gPart.PartId = SteelEditor.Accept();
                 SteelEditor.Dispose();
 
             }
@@ -424,8 +424,8 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 // converted into the program's own Point3d type.
                 minPoint = SteelAttribute.GetPoint3dValue("RBCS_P_MIN");
                 maxPoint = SteelAttribute.GetPoint3dValue("RBCS_P_MAX");
-                gPart.dp = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(minPoint.x, minPoint.y, minPoint.z);
-                gPart.dp2 = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(maxPoint.x, maxPoint.y, maxPoint.z);
+                gPart.m_minB_Point = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(minPoint.x, minPoint.y, minPoint.z);
+                gPart.m_maxB_Point = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(maxPoint.x, maxPoint.y, maxPoint.z);
                 gPart.isSubPart = SteelAttribute.GetLongValue("RBCS_PART_P_SUBPART", -1);
                 SteelAttribute = null;
                 //plate Parameters
@@ -541,7 +541,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     }
                 }
                 // Accept is called on the read path as well, and its result replaces gPart.dm.
-                gPart.dm = SteelEditor.Accept();
+                gPart.PartId = SteelEditor.Accept();
                 SteelEditor.Dispose();
             }
             return true;

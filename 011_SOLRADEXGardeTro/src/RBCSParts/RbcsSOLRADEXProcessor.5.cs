@@ -67,16 +67,16 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 // The origin, X direction and Z normal are copied one vector at a time into the
                 // same point object. Each SetPoint3dValue call must come before the next overwrite
                 // of x, y and z.
-                RbctDotPoint3d point = new RbctDotPoint3d(part.Matrix.mPoint.x, part.Matrix.mPoint.y, part.Matrix.mPoint.z);
+                RbctDotPoint3d point = new RbctDotPoint3d(part.Matrix.mPoint.X, part.Matrix.mPoint.Y, part.Matrix.mPoint.Z);
                 SteelAttribute = pData.GetAttribute("RBCS_REP_A_DEFINE");         
                 SteelAttribute.SetPoint3dValue("RBCS_REP_DEFINE_P_ORIGIN",point, -1);
-                point.x = part.Matrix.XVector.x;         
-                point.y = part.Matrix.XVector.y;           
-                point.z = part.Matrix.XVector.z;         
+                point.x = part.Matrix.XVector.X;         
+                point.y = part.Matrix.XVector.Y;           
+                point.z = part.Matrix.XVector.Z;         
                 SteelAttribute.SetPoint3dValue("RBCS_REP_DEFINE_P_DIRECTION",point, -1);
-                point.x = part.Matrix.ZVector.x;         
-                point.y = part.Matrix.ZVector.y;         
-                point.z = part.Matrix.ZVector.z;         
+                point.x = part.Matrix.ZVector.X;         
+                point.y = part.Matrix.ZVector.Y;         
+                point.z = part.Matrix.ZVector.Z;         
                 SteelAttribute.SetPoint3dValue("RBCS_REP_DEFINE_P_NORMAL",point, -1);
                 // Each attribute reference is cleared before the next GetAttribute. As the comment
                 // above says, one attribute must not be held twice while the editor is open.
@@ -147,7 +147,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 rbcs = null;
 
                 // Accept the editor
-                part.dm = SteelEditor.Accept();
+                part.PartId = SteelEditor.Accept();
                 SteelEditor.Dispose();
             }
             else
@@ -212,7 +212,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
                 SteelAttribute = null;
                 
-                part.dm = SteelEditor.Accept();
+                part.PartId = SteelEditor.Accept();
                 SteelEditor.Dispose();                                
             }   	
             // Every path returns true. Failure is not reported through the return value.

@@ -187,12 +187,12 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 SteelAttribute = null;
                 //
                 // write final to database
-                b.eb = SteelEditor.Accept();
+                b.ConnectorNumber = SteelEditor.Accept();
 
-                // After Accept the new object id in b.eb is handed to the steel tools, which save
+                // After Accept the new object id in b.ConnectorNumber is handed to the steel tools, which save
                 // that object as the registry defaults.
                 Autodesk.SOLRADEX.Steel.IRbcsDotTools st = GardeTro.Rcad.GetSteelTools();
-                st.saveDOToRegistryDefaults(b.eb);
+                st.saveDOToRegistryDefaults(b.ConnectorNumber);
                 SteelEditor.Dispose();
             }
             else
@@ -243,10 +243,10 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 b.Direction = new Vector3d(SteelAttribute.GetPoint3dValue("RBCS_BOLT_P_DIRECT"));
                 // The inlet point, drill length and the rs and rt lengths are only read here and
                 // are never written by the write branch.
-                b.inletPoint = new Point3d(SteelAttribute.GetPoint3dValue("RBCS_BOLT_PINLET"));
-                b.drillLength = SteelAttribute.GetDoubleValue("RBCS_BOLT_P_DRILLLEN");
-                b.rsLength = SteelAttribute.GetDoubleValue("RBCS_BOLT_P_RSLEN");
-                b.rtLength = SteelAttribute.GetDoubleValue("RBCS_BOLT_P_RTLEN");
+                b.InletPointValue = new Point3d(SteelAttribute.GetPoint3dValue("RBCS_BOLT_PINLET"));
+                b.DrillLengthValue = SteelAttribute.GetDoubleValue("RBCS_BOLT_P_DRILLLEN");
+                b.ReqChunkLengthValue = SteelAttribute.GetDoubleValue("RBCS_BOLT_P_RSLEN");
+                b.ReqTreadLengthValue = SteelAttribute.GetDoubleValue("RBCS_BOLT_P_RTLEN");
                 SteelAttribute = null;
 
                 // attached parts
@@ -258,7 +258,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 paramCount = SteelAttribute.GetParamNum("RBCS_BOLT_MP_PARTS");
                 for (int i = 0; i < paramCount; i++) b.BoltedParts.Add(SteelAttribute.GetObjectIdValue("RBCS_BOLT_MP_PARTS", i));
                 // The status is read back from the parts group. The write branch does not set it.
-                b.status = SteelAttribute.GetLongValue("RBCS_BOLT_P_STATUS");
+                b.BoltStatusValue = SteelAttribute.GetLongValue("RBCS_BOLT_P_STATUS");
                 SteelAttribute = null;
 
                 // read bolt lists
@@ -304,7 +304,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 b.MapCols = SteelAttribute.GetLongValue("RBCS_DRILL_P_COL");
                 b.MapDistRow = SteelAttribute.GetDoubleValue("RBCS_DRILL_P_DROW");
                 b.MapDistCol = SteelAttribute.GetDoubleValue("RBCS_DRILL_P_DCOL");
-                b.mapNum = SteelAttribute.GetLongValue("RBCS_DRILL_P_NUM");
+                b.MapNumValue = SteelAttribute.GetLongValue("RBCS_DRILL_P_NUM");
                 b.MapRadius = SteelAttribute.GetDoubleValue("RBCS_DRILL_P_RAD");
                 b.MapAngle = SteelAttribute.GetDoubleValue("RBCS_DRILL_P_ANGLE");
                 b.MapAutofill = SteelAttribute.GetLongValue("RBCS_DRILL_P_AUTO");
@@ -324,7 +324,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
             
                 // Accept is also called after reading, so b.eb receives the object id even when
                 // nothing was changed.
-                b.eb = SteelEditor.Accept(); SteelEditor.Dispose(); 
+                b.ConnectorNumber = SteelEditor.Accept(); SteelEditor.Dispose(); 
             }
             return true;
         }
@@ -367,28 +367,28 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     RbcsAutoWeld ra = (RbcsAutoWeld)b;
 
                     // erase if empty
-                    if (ra.dl.Count > 0 && ra.dl.NumberFrags == 0)
+                    if (ra.AutoWay.Count > 0 && ra.AutoWay.NumberFrags == 0)
                     {
                         // The object is erased when segments exist but hold no fragments at all.
                         // An eb of 0 and a status of -1 then mark the weld as having no drawing
                         // object.
                         SteelEditor.Erase(); flag = true;
                         SteelEditor.Dispose();
-                        ra.eb = 0;
+                        ra.ConnectorNumber = 0;
                         ra.status = -1;
                     }
                     else
                     {
                         // The number of fragment attributes is set before they are filled, so
                         // every index used below must be less than NumberFrags.
-                        pData.SetAttributeNumber("RBCS_WELD_MA_FRAGS", ra.dl.NumberFrags);
+                        pData.SetAttributeNumber("RBCS_WELD_MA_FRAGS", ra.AutoWay.NumberFrags);
                         // The index i runs across all segments, so fragments are stored as one
                         // flat list. For example, segments with 2 and 3 fragments give indices 0
                         // to 4, with segment values 0, 0, 1, 1, 1.
                         short i = 0;
-                        for (int z = 0; z < ra.dl.fj.Count; z++)
+                        for (int z = 0; z < ra.AutoWay.segments.Count; z++)
                         {
-                            WeldSegment wld = ra.dl.fj[z];
+                            WeldSegment wld = ra.AutoWay.segments[z];
                             for (short x = 0; x < wld.frags.Count; x++, i++)
                             {
                                 SteelAttribute = pData.GetAttribute("RBCS_WELD_MA_FRAGS", i);
@@ -409,7 +409,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     pData.SetAttributeNumber("RBCS_WELD_MA_WAY", (short)ru.way.Count());
                     for (short i = 0; i < ru.way.Count(); i++)
                     {
-                        WeldUserSegment us = ru.way.fl[i];
+                        WeldUserSegment us = ru.way.segments[i];
                         SteelAttribute = pData.GetAttribute("RBCS_WELD_MA_WAY", i);
                         // The master and slave vector parameters are sized by the point count, not
                         // by the number of vectors written.
@@ -451,7 +451,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 // An erased object must not be accepted or disposed a second time.
                 if (SteelEditor != null && !flag)
                 {
-                    b.eb = SteelEditor.Accept(); 
+                    b.ConnectorNumber = SteelEditor.Accept(); 
                     SteelEditor.Dispose();
                 }
             }
@@ -515,7 +515,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
             {
                 // The segment list is cleared and then rebuilt from the stored way points, so it
                 // holds only what the drawing has.
-                b.dl.fj.Clear();
+                b.AutoWay.segments.Clear();
                 // The number of way attributes is the number of segments. With a count of zero the
                 // segment list stays empty.
                 int frgQty = pData.GetAttributeNumber("RBCS_WELD_MA_WAY");
@@ -532,12 +532,12 @@ namespace SOLRADEX.GardeTro.RBCSParts
                         Point3d pp = new Point3d(pnt);
                         wld.points.Add(pp);
                     }
-                    b.dl.fj.Add(wld);
+                    b.AutoWay.segments.Add(wld);
                 }
             }
             // Accept stores the written values and sets b.eb. Close and Dispose then release the
             // editor.
-            b.eb = SteelEditor.Accept(); 
+            b.ConnectorNumber = SteelEditor.Accept(); 
             SteelEditor.Close();
             SteelEditor.Dispose();
         }

@@ -65,16 +65,16 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     num2 = this.SteelAttribute.GetObjectIdValue("RBCS_CONNECTION_P_CREATED", i);
                     this.SteelEditor.Close();
                     ((IDisposable)this.SteelEditor).Dispose();
-                    // Ids for which gBm0LTmpV returns true are skipped. Skipped members take no
+                    // Ids that IsValidId rejects are skipped. Skipped members take no
                     // part in the planes, section values or machinings below.
-                    if (!this.gBm0LTmpV(num2))
+                    if (this.IsValidId(num2))
                     {
                         list.Add(num2);
                     }
                 }
-                // d4JColEhfP stays true only while member profiles are loaded and added, and is
+                // stateFlag stays true only while member profiles are loaded and added, and is
                 // reset directly after.
-                this.d4JColEhfP = true;
+                this.stateFlag = true;
                 for (int j = 0; j < list.Count; j++)
                 {
                     profile = this.GetProfile((int)list[j]);
@@ -85,7 +85,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     b.AddPart(profile);
                     profile = null;
                 }
-                this.d4JColEhfP = false;
+                this.stateFlag = false;
                 // This reuses the editor disposed at the end of the first loop, on the compound
                 // part's own id, to read attribute 0x65.
                 this.SteelEditor.SetId(b.IDPart);
@@ -104,15 +104,15 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 // are unit length and perpendicular.
                 vectord2 = vectord.ProdVector(vectord3);
                 b.Matrix = new Matrix();
-                b.Matrix[0, 0] = vectord.x;
-                b.Matrix[1, 0] = vectord.y;
-                b.Matrix[2, 0] = vectord.z;
-                b.Matrix[0, 1] = vectord3.x;
-                b.Matrix[1, 1] = vectord3.y;
-                b.Matrix[2, 1] = vectord3.z;
-                b.Matrix[0, 2] = vectord2.x;
-                b.Matrix[1, 2] = vectord2.y;
-                b.Matrix[2, 2] = vectord2.z;
+                b.Matrix[0, 0] = vectord.X;
+                b.Matrix[1, 0] = vectord.Y;
+                b.Matrix[2, 0] = vectord.Z;
+                b.Matrix[0, 1] = vectord3.X;
+                b.Matrix[1, 1] = vectord3.Y;
+                b.Matrix[2, 1] = vectord3.Z;
+                b.Matrix[0, 2] = vectord2.X;
+                b.Matrix[1, 2] = vectord2.Y;
+                b.Matrix[2, 2] = vectord2.Z;
                 vectord = null;
                 vectord3 = null;
                 vectord2 = null;
@@ -125,15 +125,15 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 profile = (RbcsProfile)b.Get(0);
                 point.TransformBy(profile.Matrix);
                 profile = null;
-                b.Matrix[0, 3] = point.x;
-                b.Matrix[1, 3] = point.y;
-                b.Matrix[2, 3] = point.z;
+                b.Matrix[0, 3] = point.X;
+                b.Matrix[1, 3] = point.Y;
+                b.Matrix[2, 3] = point.Z;
                 point = null;
                 // Row 3 is only given its last entry. Entries 3,0 to 3,2 keep whatever new
                 // Matrix() sets.
                 b.Matrix[3, 3] = 1.0;
-                b.Factor = 1.0;
-                b.RotX = 0.0;
+                b.ScaleFactorValue = 1.0;
+                b.rotateAngle = 0.0;
                 b.gap = 0.0;
                 b.surface = 0.0;
                 b.secArea = 0.0;
@@ -261,8 +261,8 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 // Both lines write flangeWidth, and the second one, from horizontal planes 0 and
                 // 3, is the value that is kept. The sum of offsets gives the width because slots 0
                 // and 3 hold opposite outer planes. For example, d values -50 and 150 give 100.
-                b.flangeWidth = Math.Abs((double)(b.VPlanes[0].d + b.VPlanes[3].d));
-                b.flangeWidth = Math.Abs((double)(b.HPlanes[0].d + b.HPlanes[3].d));
+                b.flangeWidth = Math.Abs((double)(b.VPlanes[0].Offset + b.VPlanes[3].Offset));
+                b.flangeWidth = Math.Abs((double)(b.HPlanes[0].Offset + b.HPlanes[3].Offset));
                 // Root and toe radius and flange and web thickness are copied from the first
                 // member only.
                 this.SteelEditor.SetId(profile.IDPart);
@@ -486,8 +486,8 @@ namespace SOLRADEX.GardeTro.RBCSParts
                                     // Each 2D point is copied into a new platform point type for
                                     // every index.
                                     Autodesk.SOLRADEX.Common.RbctDotPoint2d point3 = new Autodesk.SOLRADEX.Common.RbctDotPoint2d();
-                                    point3.x = machining4.StartPoint[num3].x;
-                                    point3.y = machining4.StartPoint[num3].y;
+                                    point3.x = machining4.StartPoint[num3].X;
+                                    point3.y = machining4.StartPoint[num3].Y;
                                     this.SteelAttribute.SetPoint2dValue("RBCS_FITLINE_P_SPOINT", point3, num3);
                                     this.SteelAttribute.SetDoubleValue("RBCS_FITLINE_P_BULGE", machining4.Bulge[num3], num3);
                                 }

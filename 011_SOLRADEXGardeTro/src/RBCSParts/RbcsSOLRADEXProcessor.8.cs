@@ -114,7 +114,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     // Invalid ids are skipped, so positions in SegList need not match the
                     // attribute index cis. Later code pairs SegList[n] with b.Get(n), which keeps
                     // the same order because parts are added in SegList order.
-                    if (!IsInvalidId(Sg))
+                    if (IsValidId(Sg))
 
                     {
 
@@ -129,7 +129,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 // This field is true only while the segment profiles are loaded through GetProfile
                 // and is reset straight after, so those calls can tell they run inside this
                 // rebuild.
-                d4JColEhfP = true;
+                stateFlag = true;
 
                 int nSP;
 
@@ -149,7 +149,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
 
 
-                d4JColEhfP = false;
+                stateFlag = false;
 
                  
 
@@ -277,23 +277,23 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
                 b.Matrix = new Matrix();
 
-                b.Matrix[0, 0] = DBentnormal.x;
+                b.Matrix[0, 0] = DBentnormal.X;
 
-                b.Matrix[1, 0] = DBentnormal.y;
+                b.Matrix[1, 0] = DBentnormal.Y;
 
-                b.Matrix[2, 0] = DBentnormal.z;
+                b.Matrix[2, 0] = DBentnormal.Z;
 
-                b.Matrix[0, 1] = DBsbendnormal.x;
+                b.Matrix[0, 1] = DBsbendnormal.X;
 
-                b.Matrix[1, 1] = DBsbendnormal.y;
+                b.Matrix[1, 1] = DBsbendnormal.Y;
 
-                b.Matrix[2, 1] = DBsbendnormal.z;
+                b.Matrix[2, 1] = DBsbendnormal.Z;
 
-                b.Matrix[0, 2] = DBendnormal.x;
+                b.Matrix[0, 2] = DBendnormal.X;
 
-                b.Matrix[1, 2] = DBendnormal.y;
+                b.Matrix[1, 2] = DBendnormal.Y;
 
-                b.Matrix[2, 2] = DBendnormal.z;
+                b.Matrix[2, 2] = DBendnormal.Z;
 
                 DBentnormal = null;
 
@@ -318,11 +318,11 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
                 P = null;
 
-                b.Matrix[0, 3] = PStart.x;
+                b.Matrix[0, 3] = PStart.X;
 
-                b.Matrix[1, 3] = PStart.y;
+                b.Matrix[1, 3] = PStart.Y;
 
-                b.Matrix[2, 3] = PStart.z;
+                b.Matrix[2, 3] = PStart.Z;
 
                 PStart = null;
 
@@ -497,11 +497,11 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
 
 
-                b.flangeWidth = Math.Abs(b.VPlanes[0].d + b.VPlanes[3].d);
+                b.flangeWidth = Math.Abs(b.VPlanes[0].Offset + b.VPlanes[3].Offset);
 
 
 
-                b.flangeWidth = Math.Abs(b.HPlanes[0].d + b.HPlanes[3].d);
+                b.flangeWidth = Math.Abs(b.HPlanes[0].Offset + b.HPlanes[3].Offset);
 
 
 
@@ -707,7 +707,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
                     // A single & evaluates all three comparisons. For bools this gives the same
                     // result as &&.
-                    if (Pmi.x <= PmMM.x & Pmi.y <= PmMM.y & Pmi.z <= PmMM.z)
+                    if (Pmi.X <= PmMM.X & Pmi.Y <= PmMM.Y & Pmi.Z <= PmMM.Z)
 
                     {
 
@@ -721,7 +721,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
 
 
-                b.MaxPoint = new Point3d(PMaM);
+                b.m_maxB_Point = new Point3d(PMaM);
 
 
 
@@ -750,7 +750,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
                     PmMM.Set((Point3d)PL[cp]);
 
-                    if (Pmi.x >= PmMM.x & Pmi.y >= PmMM.y & Pmi.z >= PmMM.z)
+                    if (Pmi.X >= PmMM.X & Pmi.Y >= PmMM.Y & Pmi.Z >= PmMM.Z)
 
                     {
 
@@ -764,7 +764,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
 
 
-                b.MinPoint = new Point3d(PMaM);
+                b.m_minB_Point = new Point3d(PMaM);
 
 
 
@@ -1172,9 +1172,9 @@ namespace SOLRADEX.GardeTro.RBCSParts
                             // dropped when the point is written as 2D.
                             RbctDotPoint2d SP=new RbctDotPoint2d();
 
-                            SP.x=RF.StartPoint[k].x;
+                            SP.x=RF.StartPoint[k].X;
 
-                            SP.y=RF.StartPoint[k].y;
+                            SP.y=RF.StartPoint[k].Y;
 
                             SteelAttribute.SetPoint2dValue("RBCS_FITLINE_P_SPOINT",SP,k);
 

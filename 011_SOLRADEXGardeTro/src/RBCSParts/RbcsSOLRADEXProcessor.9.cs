@@ -22,9 +22,9 @@ namespace SOLRADEX.GardeTro.RBCSParts
             bool hasCut = false;
             try
             {
-                GardeTro.RBCSGeometry.Vector3d xAxis, zAxis, yAxis, dir;
-                GardeTro.RBCSGeometry.Point3d p1, p2, pt;
-                GardeTro.RBCSGeometry.Plane plane, n1, n2, n3;
+                RBCSGeometry.Vector3d xAxis, zAxis, yAxis, dir;
+                RBCSGeometry.Point3d p1, p2, pt;
+                RBCSGeometry.Plane plane, n1, n2, n3;
                 string str;
                 RbcsPlate plate;
                 if (!updateMachinings)
@@ -118,7 +118,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     pData = null;
                     // This flag is set only while the plates are loaded and cleared right after.
                     // It changes how GetPlate or Update behave during this load.
-                    d4JColEhfP = true;
+                    stateFlag = true;
                     for (int k = 0; k < partIds.Length; k++)
                     {
                         // Plates are added in partIds order. Every profile.Get(n) below indexes
@@ -130,7 +130,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                         profile.AddPart(plate);
                         plate = null;
                     }
-                    d4JColEhfP = false;
+                    stateFlag = false;
                     SteelEditor = ServiceT.CreateSteelEditor(eRBCS_OBJ.eRBCS_OBJ_CONNECTION, eRBCS_EDITOR.eRBCS_EDITOR_DEFAULT);
                     SteelEditor.SetId(profile.IDPart);
                     pData = SteelEditor.GetData();
@@ -184,15 +184,15 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     yAxis = zAxis.ProdVector(xAxis);
                     //Matrix
                     profile.Matrix = new RBCSGeometry.Matrix();
-                    profile.Matrix[0, 0] = xAxis.x;
-                    profile.Matrix[1, 0] = xAxis.y;
-                    profile.Matrix[2, 0] = xAxis.z;
-                    profile.Matrix[0, 1] = yAxis.x;
-                    profile.Matrix[1, 1] = yAxis.y;
-                    profile.Matrix[2, 1] = yAxis.z;
-                    profile.Matrix[0, 2] = zAxis.x;
-                    profile.Matrix[1, 2] = zAxis.y;
-                    profile.Matrix[2, 2] = zAxis.z;
+                    profile.Matrix[0, 0] = xAxis.X;
+                    profile.Matrix[1, 0] = xAxis.Y;
+                    profile.Matrix[2, 0] = xAxis.Z;
+                    profile.Matrix[0, 1] = yAxis.X;
+                    profile.Matrix[1, 1] = yAxis.Y;
+                    profile.Matrix[2, 1] = yAxis.Z;
+                    profile.Matrix[0, 2] = zAxis.X;
+                    profile.Matrix[1, 2] = zAxis.Y;
+                    profile.Matrix[2, 2] = zAxis.Z;
                     xAxis = null;
                     yAxis = null;
                     zAxis = null;
@@ -201,15 +201,15 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     // Otherwise it is the last plate's origin.
                     if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_Z || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_S)
                     {
-                        pt = new GardeTro.RBCSGeometry.Point3d(profile.SPoint);
+                        pt = new RBCSGeometry.Point3d(profile.SPoint);
                         plate = null;
                         plate = new RbcsPlate();
                         plate = (RbcsPlate)profile.Get(0);
                         pt.TransformBy(plate.Matrix);
                         plate = null;
-                        profile.Matrix[0, 3] = pt.x;
-                        profile.Matrix[1, 3] = pt.y;
-                        profile.Matrix[2, 3] = pt.z;
+                        profile.Matrix[0, 3] = pt.X;
+                        profile.Matrix[1, 3] = pt.Y;
+                        profile.Matrix[2, 3] = pt.Z;
                         pt = null;
                     }
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_V_WELDED_H || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_H_WELDED_V)
@@ -264,10 +264,10 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     plate = null;
                     plate = new RbcsPlate();
                     plate = (RbcsPlate)profile.Get(i);
-                    pt = new GardeTro.RBCSGeometry.Point3d(plate.Matrix.mPoint);
-                    dir = new GardeTro.RBCSGeometry.Vector3d(plate.Matrix.ZVector);
+                    pt = new RBCSGeometry.Point3d(plate.Matrix.mPoint);
+                    dir = new RBCSGeometry.Vector3d(plate.Matrix.ZVector);
                     plate = null;
-                    GardeTro.RBCSGeometry.Point3d offsetPt = new GardeTro.RBCSGeometry.Point3d(pt);
+                    RBCSGeometry.Point3d offsetPt = new RBCSGeometry.Point3d(pt);
                     plate = null;
                     plate = new RbcsPlate();
                     plate = (RbcsPlate)profile.Get(0);
@@ -275,31 +275,31 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     // center, on each side. The inner planes lie half of plate i's thickness away.
                     // Example: width 200 and thickness 10 put them at +/-100 and +/-5.
                     offsetPt.Move(dir * (plate.With / 2d), out p1);
-                    plane = new GardeTro.RBCSGeometry.Plane(p1, dir);
+                    plane = new RBCSGeometry.Plane(p1, dir);
                     plate = null;
-                    offsetPt = new GardeTro.RBCSGeometry.Point3d(pt);
+                    offsetPt = new RBCSGeometry.Point3d(pt);
                     plate = null;
                     plate = new RbcsPlate();
                     plate = (RbcsPlate)profile.Get(i);
                     offsetPt.Move(dir * (plate.Thick / 2d), out p1);
-                    n1 = new GardeTro.RBCSGeometry.Plane(p1, dir);
+                    n1 = new RBCSGeometry.Plane(p1, dir);
                     plate = null;
-                    offsetPt = new GardeTro.RBCSGeometry.Point3d(pt);
+                    offsetPt = new RBCSGeometry.Point3d(pt);
                     plate = null;
                     plate = new RbcsPlate();
                     plate = (RbcsPlate)profile.Get(i);
                     offsetPt.Move(-dir * (plate.Thick / 2d), out p1);
-                    n2 = new GardeTro.RBCSGeometry.Plane(p1, dir);
+                    n2 = new RBCSGeometry.Plane(p1, dir);
                     // Planes on the negative side are inverted so that every bounding plane's
                     // normal points outward.
                     n2.Invert();
                     plate = null;
-                    offsetPt = new GardeTro.RBCSGeometry.Point3d(pt);
+                    offsetPt = new RBCSGeometry.Point3d(pt);
                     plate = null;
                     plate = new RbcsPlate();
                     plate = (RbcsPlate)profile.Get(0);
                     offsetPt.Move(-dir * (plate.With / 2d), out p1);
-                    n3 = new GardeTro.RBCSGeometry.Plane(p1, dir);
+                    n3 = new RBCSGeometry.Plane(p1, dir);
                     n3.Invert();
                     plate = null;
                     // The order must stay as outer-negative, inner-negative, inner-positive,
@@ -318,20 +318,20 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     plate = null;
                     plate = new RbcsPlate();
                     plate = (RbcsPlate)profile.Get(0);
-                    pt = new GardeTro.RBCSGeometry.Point3d(plate.Matrix.mPoint);
-                    dir = new GardeTro.RBCSGeometry.Vector3d(plate.Matrix.ZVector);
+                    pt = new RBCSGeometry.Point3d(plate.Matrix.mPoint);
+                    dir = new RBCSGeometry.Vector3d(plate.Matrix.ZVector);
                     // The first horizontal plane is the first plate's mid-plane, inverted so its
                     // normal points outward on the bottom side.
-                    plane = new GardeTro.RBCSGeometry.Plane(pt, dir);
+                    plane = new RBCSGeometry.Plane(pt, dir);
                     plane.Invert();
                     if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_L_WELDED || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_U_WELDED)
                     {
                         pt.Move(dir * (double)plate.Thick);
-                        n1 = new GardeTro.RBCSGeometry.Plane(pt, dir);
+                        n1 = new RBCSGeometry.Plane(pt, dir);
                     }
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_Z_ANGLE || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_S_ANGLE)
                     {
-                        n1 = new GardeTro.RBCSGeometry.Plane(plane);
+                        n1 = new RBCSGeometry.Plane(plane);
                         n1.Invert();
                     }
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_S || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_Z)
@@ -340,16 +340,16 @@ namespace SOLRADEX.GardeTro.RBCSParts
                         // pair of planes, half a thickness on each side of its center.
                         p1.Set(pt);
                         pt.Move(dir * ((double)plate.Thick / 2));
-                        n1 = new GardeTro.RBCSGeometry.Plane(pt, dir);
+                        n1 = new RBCSGeometry.Plane(pt, dir);
                         p1.Move(dir * (-(double)plate.Thick / 2));
                         plane = null;
-                        plane = new GardeTro.RBCSGeometry.Plane(p1, dir);
+                        plane = new RBCSGeometry.Plane(p1, dir);
                         plane.Invert();
                         p1 = null;
                     }
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_V_WELDED_H || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_H_WELDED_V)
                     {
-                        n1 = new GardeTro.RBCSGeometry.Plane(pt, dir);
+                        n1 = new RBCSGeometry.Plane(pt, dir);
                     }
                     dir = null;
                     pt = null;
@@ -368,38 +368,38 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     plate = null;
                     plate = new RbcsPlate();
                     plate = (RbcsPlate)profile.Get(i);
-                    pt = new GardeTro.RBCSGeometry.Point3d(plate.Matrix.mPoint);
-                    dir = new GardeTro.RBCSGeometry.Vector3d(plate.Matrix.ZVector);
+                    pt = new RBCSGeometry.Point3d(plate.Matrix.mPoint);
+                    dir = new RBCSGeometry.Vector3d(plate.Matrix.ZVector);
                     if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_Z_ANGLE || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_S_ANGLE)
                     {
-                        n3 = new GardeTro.RBCSGeometry.Plane(pt, dir);
+                        n3 = new RBCSGeometry.Plane(pt, dir);
                         // For angle types, the opposite face comes from the actual faces of the
                         // second part, found nearest along dir, not from a thickness offset.
                         ComputeNearestFacePlane(partIds[1], dir, out n2);
                     }
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_L_WELDED || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_U_WELDED)
                     {
-                        n2 = new GardeTro.RBCSGeometry.Plane(pt, dir);
+                        n2 = new RBCSGeometry.Plane(pt, dir);
                         pt.Move(dir * (-(double)plate.Thick));
-                        n3 = new GardeTro.RBCSGeometry.Plane(pt, dir);
+                        n3 = new RBCSGeometry.Plane(pt, dir);
                         n3.Invert();
                     }
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_S || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_Z)
                     {
-                        p1 = new GardeTro.RBCSGeometry.Point3d(pt);
+                        p1 = new RBCSGeometry.Point3d(pt);
                         pt.Move(dir * (double)((double)plate.Thick / 2));
-                        n3 = new GardeTro.RBCSGeometry.Plane(pt, dir);
+                        n3 = new RBCSGeometry.Plane(pt, dir);
                         n3.Invert();
                         p1.Move(dir * (-(double)plate.Thick / 2));
-                        n2 = new GardeTro.RBCSGeometry.Plane(p1, dir);
+                        n2 = new RBCSGeometry.Plane(p1, dir);
                         p1 = null;
                     }
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_V_WELDED_H || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_H_WELDED_V)
                     {
                         pt.Move(dir * (double)plate.Thick);
-                        n3 = new GardeTro.RBCSGeometry.Plane(pt, dir);
+                        n3 = new RBCSGeometry.Plane(pt, dir);
                         n3.Invert();
-                        n2 = new GardeTro.RBCSGeometry.Plane(pt, dir);
+                        n2 = new RBCSGeometry.Plane(pt, dir);
                     }
                     // The order must stay as bottom outer, bottom inner, top outer, top inner.
                     // HPlanes[0] and [3] are read by index below.
@@ -414,24 +414,24 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     dir = null;
                     pt = null;
                     i = 0;
-                    // Calculate_BasePlane reads the vPlanes and hPlanes already filled in, so it
+                    // BuildSegmentPlanes reads the vPlanes and hPlanes already filled in, so it
                     // has to run after both lists are complete.
-                    Calculate_BasePlane(ref profile);
+                    BuildSegmentPlanes(ref profile);
                     if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_Z_ANGLE || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_S_ANGLE)
                     {
                         plate = new RbcsPlate();
                         plate = (RbcsPlate)profile.Get(0);
-                        p1 = new GardeTro.RBCSGeometry.Point3d(plate.Matrix[0, 3], plate.Matrix[1, 3], plate.Matrix[2, 3]);
-                        dir = new GardeTro.RBCSGeometry.Vector3d(plate.Matrix[0, 0], plate.Matrix[1, 0], plate.Matrix[2, 0]);
-                        plane = new GardeTro.RBCSGeometry.Plane(p1, dir);
+                        p1 = new RBCSGeometry.Point3d(plate.Matrix[0, 3], plate.Matrix[1, 3], plate.Matrix[2, 3]);
+                        dir = new RBCSGeometry.Vector3d(plate.Matrix[0, 0], plate.Matrix[1, 0], plate.Matrix[2, 0]);
+                        plane = new RBCSGeometry.Plane(p1, dir);
                         dir = null;
                         p1 = null;
                         // For angle types, the flange width is measured where a cross plane
                         // through the first plate meets the two outer vertical planes at the
                         // bottom horizontal plane.
-                        p1 = new GardeTro.RBCSGeometry.Point3d(plane.IntersectPlane(profile.VPlanes[0], profile.HPlanes[0]));
+                        p1 = new RBCSGeometry.Point3d(plane.IntersectPlane(profile.VPlanes[0], profile.HPlanes[0]));
                         plate = null;
-                        p2 = new GardeTro.RBCSGeometry.Point3d(plane.IntersectPlane(profile.VPlanes[3], profile.HPlanes[0]));
+                        p2 = new RBCSGeometry.Point3d(plane.IntersectPlane(profile.VPlanes[3], profile.HPlanes[0]));
                         plane = null;
                         profile.flangeWidth = p1.DistTo(p2);
                         p1 = null;
@@ -486,22 +486,22 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     // is moved by the plate thickness, or by half of it, depending on the type.
                     plate = new RbcsPlate();
                     plate = (RbcsPlate)profile.Get(0);
-                    p1 = new GardeTro.RBCSGeometry.Point3d(plate.Matrix.mPoint);
+                    p1 = new RBCSGeometry.Point3d(plate.Matrix.mPoint);
                     if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_Z || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_S)
                     {
-                        dir = new GardeTro.RBCSGeometry.Vector3d(plate.Matrix.ZVector);
+                        dir = new RBCSGeometry.Vector3d(plate.Matrix.ZVector);
                         p1.Move(dir * (double)((double)plate.Thick / 2));
                         dir = null;
                     }
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_Z_ANGLE || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_S_ANGLE)
                     {
-                        dir = new GardeTro.RBCSGeometry.Vector3d(plate.Matrix.XVector);
-                        plane = new GardeTro.RBCSGeometry.Plane(p1, dir);
+                        dir = new RBCSGeometry.Vector3d(plate.Matrix.XVector);
+                        plane = new RBCSGeometry.Plane(p1, dir);
                         dir = null;
                         p1 = null;
                         // For angle types, plane keeps its value from here and is used again when
                         // p2 is computed. Nothing may reset it in between.
-                        p1 = new GardeTro.RBCSGeometry.Point3d(plane.IntersectPlane(profile.VPlanes[1], profile.HPlanes[0]));
+                        p1 = new RBCSGeometry.Point3d(plane.IntersectPlane(profile.VPlanes[1], profile.HPlanes[0]));
                     }
                     plate = null;
                     if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_Z || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_S)
@@ -515,23 +515,23 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     plate = null;
                     plate = new RbcsPlate();
                     plate = (RbcsPlate)profile.Get(i);
-                    p2 = new GardeTro.RBCSGeometry.Point3d(plate.Matrix.mPoint);
+                    p2 = new RBCSGeometry.Point3d(plate.Matrix.mPoint);
                     if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_Z || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_S)
                     {
-                        dir = new GardeTro.RBCSGeometry.Vector3d(plate.Matrix.ZVector);
+                        dir = new RBCSGeometry.Vector3d(plate.Matrix.ZVector);
                         p2.Move(dir * (double)((double)plate.Thick / 2));
                         dir = null;
                     }
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_V_WELDED_H || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_H_WELDED_V)
                     {
-                        dir = new GardeTro.RBCSGeometry.Vector3d(plate.Matrix.ZVector);
+                        dir = new RBCSGeometry.Vector3d(plate.Matrix.ZVector);
                         p2.Move(dir * (double)plate.Thick);
                         dir = null;
                     }
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_Z_ANGLE || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_S_ANGLE)
                     {
                         p2 = null;
-                        p2 = new GardeTro.RBCSGeometry.Point3d(plane.IntersectPlane(profile.VPlanes[1], profile.HPlanes[3]));
+                        p2 = new RBCSGeometry.Point3d(plane.IntersectPlane(profile.VPlanes[1], profile.HPlanes[3]));
                         plane = null;
                     }
                     profile.depth = p1.DistTo(p2);
@@ -571,7 +571,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     profile.length = profile.SPoint.DistTo(profile.EPoint);
                     plate = new RbcsPlate();
                     plate = (RbcsPlate)profile.Get(0);
-                    pt = new GardeTro.RBCSGeometry.Point3d(profile.SPoint);
+                    pt = new RBCSGeometry.Point3d(profile.SPoint);
                     pt.TransformBy(plate.Matrix);
                     // Plate i is the web-side plate whose box corners give the path offset. For
                     // segmented types it is NumOfSegments+1, for welded V/H it is plate 2,
@@ -585,54 +585,54 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     plate = null;
                     plate = new RbcsPlate();
                     plate = (RbcsPlate)profile.Get(i);
-                    GardeTro.RBCSGeometry.Point3d po = new GardeTro.RBCSGeometry.Point3d(plate.MinBPoint);
+                    RBCSGeometry.Point3d po = new RBCSGeometry.Point3d(plate.MinBPoint);
                     po.TransformBy(plate.Matrix);
-                    GardeTro.RBCSGeometry.Point3d pc = new GardeTro.RBCSGeometry.Point3d(plate.MaxBPoint);
+                    RBCSGeometry.Point3d pc = new RBCSGeometry.Point3d(plate.MaxBPoint);
                     pc.TransformBy(plate.Matrix);
                     // Of the two box corners, the one nearer the start point is kept. It is
                     // projected onto the plane through the start point along Y, and the path point
                     // is the midpoint.
                     if (pt.DistTo(po) > pt.DistTo(pc))
-                        po = new GardeTro.RBCSGeometry.Point3d(pc);
-                    dir = new GardeTro.RBCSGeometry.Vector3d(profile.Matrix[0, 1], profile.Matrix[1, 1], profile.Matrix[2, 1]);
-                    GardeTro.RBCSGeometry.Plane pl = new GardeTro.RBCSGeometry.Plane(pt, dir);
+                        po = new RBCSGeometry.Point3d(pc);
+                    dir = new RBCSGeometry.Vector3d(profile.Matrix[0, 1], profile.Matrix[1, 1], profile.Matrix[2, 1]);
+                    RBCSGeometry.Plane pl = new RBCSGeometry.Plane(pt, dir);
                     po = po.Project(pl);
                     pt = pt.MiddlePoint(po);
-                    profile.sPathPoint = new GardeTro.RBCSGeometry.Point3d(pt);
+                    profile.sPathPoint = new RBCSGeometry.Point3d(pt);
                     pt = null;
                     plate = new RbcsPlate();
                     plate = (RbcsPlate)profile.Get(0);
-                    pt = new GardeTro.RBCSGeometry.Point3d(profile.EPoint);
+                    pt = new RBCSGeometry.Point3d(profile.EPoint);
                     pt.TransformBy(plate.Matrix);
                     plate = null;
                     plate = new RbcsPlate();
                     plate = (RbcsPlate)profile.Get(i);
                     // For the end, the corners are taken in the opposite order from the start, but
                     // the nearer one is still kept.
-                    po = new GardeTro.RBCSGeometry.Point3d(plate.MaxBPoint);
+                    po = new RBCSGeometry.Point3d(plate.MaxBPoint);
                     po.TransformBy(plate.Matrix);
-                    pc = new GardeTro.RBCSGeometry.Point3d(plate.MinBPoint);
+                    pc = new RBCSGeometry.Point3d(plate.MinBPoint);
                     pc.TransformBy(plate.Matrix);
                     if (pt.DistTo(po) > pt.DistTo(pc))
-                        po = new GardeTro.RBCSGeometry.Point3d(pc);
-                    dir = new GardeTro.RBCSGeometry.Vector3d(profile.Matrix[0, 1], profile.Matrix[1, 1], profile.Matrix[2, 1]);
-                    pl = new GardeTro.RBCSGeometry.Plane(pt, dir);
+                        po = new RBCSGeometry.Point3d(pc);
+                    dir = new RBCSGeometry.Vector3d(profile.Matrix[0, 1], profile.Matrix[1, 1], profile.Matrix[2, 1]);
+                    pl = new RBCSGeometry.Plane(pt, dir);
                     po = po.Project(pl);
                     pt = pt.MiddlePoint(po);
-                    profile.ePathPoint = new GardeTro.RBCSGeometry.Point3d(pt);
+                    profile.ePathPoint = new RBCSGeometry.Point3d(pt);
                     pt = null;
                     plate = null;
                     plate = new RbcsPlate();
                     plate = (RbcsPlate)profile.Get(0);
-                    pt = new GardeTro.RBCSGeometry.Point3d(profile.SPoint);
+                    pt = new RBCSGeometry.Point3d(profile.SPoint);
                     pt.TransformBy(plate.Matrix);
                     // The first and second points are the start and end points moved into the
                     // first plate's frame, the same way the path points were.
-                    profile.FirstPoint = new GardeTro.RBCSGeometry.Point3d(pt);
+                    profile.FirstPoint = new RBCSGeometry.Point3d(pt);
                     pt = null;
-                    pt = new GardeTro.RBCSGeometry.Point3d(profile.EPoint);
+                    pt = new RBCSGeometry.Point3d(profile.EPoint);
                     pt.TransformBy(plate.Matrix);
-                    profile.SecondPoint = new GardeTro.RBCSGeometry.Point3d(pt);
+                    profile.SecondPoint = new RBCSGeometry.Point3d(pt);
                     pt = null;
                     plate = null;
 
@@ -698,20 +698,20 @@ namespace SOLRADEX.GardeTro.RBCSParts
         /// The origin is read from the fitting's define attribute. The editor is closed without
         /// Accept, so nothing is written.
         /// </summary>
-        internal GardeTro.RBCSGeometry.Point3d GetOriginPoint(int id)
+        internal RBCSGeometry.Point3d GetOriginPoint(int id)
         {
             SteelEditor = ServiceT.CreateSteelEditor(eRBCS_OBJ.eRBCS_OBJ_FITTING, eRBCS_EDITOR.eRBCS_EDITOR_DEFAULT);
             SteelEditor.SetId(id);
             pData = SteelEditor.GetData();
             SteelAttribute = pData.GetAttribute("RBCS_CONNECTION_A_DEFINE", (short)(-1));
-            GardeTro.RBCSGeometry.Point3d o = new GardeTro.RBCSGeometry.Point3d(
+            RBCSGeometry.Point3d o = new RBCSGeometry.Point3d(
             SteelAttribute.GetPoint3dValue("RBCS_CONNECTION_P_ORIGIN", -1));
             SteelEditor.Close();
             SteelEditor.Dispose();
             return o;
         }
 
-        internal void SetOriginPoint(int id, GardeTro.RBCSGeometry.Point3d origin)
+        internal void SetOriginPoint(int id, RBCSGeometry.Point3d origin)
         {
             try
             {

@@ -69,7 +69,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
         public RbcsGrate GetGrate(int Idx)
         {
             RbcsGrate nGrate = new RbcsGrate(Idx);
-            nGrate.dm = Idx;
+            nGrate.PartId = Idx;
             nGrate.SetProcess(this);
             return nGrate;
         }
@@ -106,7 +106,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
         public RbcsBolt GetBolt(int Idx)
         {
             RbcsBolt newBolt = new RbcsBolt(Idx);
-            newBolt.eb = Idx;
+            newBolt.ConnectorNumber = Idx;
             // Any bolted parts the bolt constructor filled are cleared; the caller must add them
             // again before the bolt is updated.
             newBolt.BoltedParts.Clear();
@@ -123,7 +123,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
         {
             RbcsAutoWeld nWeld = new RbcsAutoWeld();
             nWeld.SetProcess(this);
-            nWeld.eb = RunEditorAccept(nWeld.IDConnector);
+            nWeld.ConnectorNumber = RunEditorAccept(nWeld.IDConnector);
             return nWeld;
         }
         /// <summary>
@@ -167,7 +167,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
         public RbcsAutoWeld GetAutoWeld(int Idx)
         {
             RbcsAutoWeld nWeld = new RbcsAutoWeld(Idx);
-            nWeld.eb = Idx;
+            nWeld.ConnectorNumber = Idx;
             nWeld.SetProcess(this);
             return nWeld;
         }
@@ -177,13 +177,13 @@ namespace SOLRADEX.GardeTro.RBCSParts
         {
             RbcsUserWeld nWeld = new RbcsUserWeld();
             nWeld.SetProcess(this);
-            nWeld.eb = RunEditorAccept(nWeld.IDConnector);
+            nWeld.ConnectorNumber = RunEditorAccept(nWeld.IDConnector);
             return nWeld;
         }
         public RbcsUserWeld GetUserWeld(int Idx)
         {
             RbcsUserWeld nWeld = new RbcsUserWeld(Idx);
-            nWeld.eb = Idx;
+            nWeld.ConnectorNumber = Idx;
             nWeld.SetProcess(this);
             return nWeld;
         }
@@ -192,14 +192,14 @@ namespace SOLRADEX.GardeTro.RBCSParts
         public RbcsProfile GetProfile()
         {
             RbcsProfile nProfile = new RbcsProfile();
-            nProfile.dm = AcceptNewEditor();
+            nProfile.PartId = AcceptNewEditor();
             nProfile.SetProcess(this);
             return nProfile;
         }
         public RbcsProfile GetProfile(int Idx)
         {
             RbcsProfile nProfile = new RbcsProfile(Idx);
-            nProfile.dm = Idx;
+            nProfile.PartId = Idx;
             nProfile.SetProcess(this);
             return nProfile;
         }
@@ -247,7 +247,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 {
                     // The state is stored before the connector editor is opened, so the
                     // type-specific rebuild below sees the stored values.
-                    StoreProfileState(ref obj);
+                    DetectPartType(ref obj);
                     //Set the part to update
                     if (profile.PartType > 1)
                     {
@@ -264,7 +264,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                         }
                         else if (profile.PartType == 28 || profile.PartType == 29)
                         {
-                            RebuildProfileSection(ref profile);
+                            ReadDoubleProfile(ref profile);
                         }
                         else if (profile.PartType > 5 || profile.PartType < 24)
                         {
@@ -278,7 +278,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 }
                 else
                 {
-                    StoreProfileState(ref obj);
+                    DetectPartType(ref obj);
                     //Set the part to update
                     if (profile.PartType > 1)
                     {
@@ -293,7 +293,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                         }
                         else if (profile.PartType == 28 || profile.PartType == 29)
                         {
-                            RebuildProfileSection(ref profile);
+                            ReadDoubleProfile(ref profile);
                         }
                         else if (profile.PartType > 5 || profile.PartType < 24)
                         {

@@ -3,7 +3,7 @@ namespace TemplateManager
     using SOLRADEX.GardeTro;
     using DatabaseListEvents;
     using DatabaseTemplates;
-    using TemplateEvents;
+    using ListViewEvents;
     using TemplateSaveEvents;
     using TemplateSaving;
     using TemplateViewer;
@@ -301,7 +301,7 @@ namespace TemplateManager
                     // columns.
                     for (int k = 0; k < this.structure.BoltParameters.Count; k++)
                     {
-                        for (int p = 0; p < this.structure.BoltParameters[k].GetValues().Count; p++)
+                        for (int p = 0; p < this.structure.BoltParameters[k].BoltAttributes.Count; p++)
                         {
                             table.Columns.Add("bolt_" + k.ToString() + "_" + p.ToString(), Type.GetType("System.String"));
                             table.Columns["bolt_" + k.ToString() + "_" + p.ToString()].AllowDBNull = true;
@@ -323,9 +323,9 @@ namespace TemplateManager
                     }
                     for (int m = 0; m < this.structure.BoltParameters.Count; m++)
                     {
-                        for (int n = 0; n < this.structure.BoltParameters[m].GetValues().Count; n++)
+                        for (int n = 0; n < this.structure.BoltParameters[m].BoltAttributes.Count; n++)
                         {
-                            row2["bolt_" + m.ToString() + "_" + n.ToString()] = this.structure.BoltParameters[m].GetValues()[n].ToString();
+                            row2["bolt_" + m.ToString() + "_" + n.ToString()] = this.structure.BoltParameters[m].BoltAttributes[n].ToString();
                         }
                     }
                     row2["Discription"] = defaultDiscription;
@@ -361,9 +361,9 @@ namespace TemplateManager
                         }
                         for (int s = 0; s < this.structure.BoltParameters.Count; s++)
                         {
-                            for (int u = 0; u < this.structure.BoltParameters[s].GetValues().Count; u++)
+                            for (int u = 0; u < this.structure.BoltParameters[s].BoltAttributes.Count; u++)
                             {
-                                row2["bolt_" + s.ToString() + "_" + u.ToString()] = this.structure.BoltParameters[s].GetValues()[u].ToString();
+                                row2["bolt_" + s.ToString() + "_" + u.ToString()] = this.structure.BoltParameters[s].BoltAttributes[u].ToString();
                             }
                         }
                         row2["Discription"] = defaultDiscription;
@@ -372,7 +372,7 @@ namespace TemplateManager
                     else
                     {
                         MessageBoxButtons buttons = MessageBoxButtons.YesNoCancel;
-                        DialogResult answer = MessageBox.Show(SOLRADEX.GardeTro.Resources.Strings.RbcsRes.GetOverwriteQuestion(), SOLRADEX.GardeTro.Resources.Strings.RbcsRes.GetOverwriteQuestion(), buttons, MessageBoxIcon.Question);
+                        DialogResult answer = MessageBox.Show(SOLRADEX.GardeTro.Resources.Strings.RbcsRes.MessageTextQuestion, SOLRADEX.GardeTro.Resources.Strings.RbcsRes.MessageTextQuestion, buttons, MessageBoxIcon.Question);
                         DialogResult result = answer;
                         switch (result)
                         {
@@ -391,9 +391,9 @@ namespace TemplateManager
                                 }
                                 for (int y = 0; y < this.structure.BoltParameters.Count; y++)
                                 {
-                                    for (int z = 0; z < this.structure.BoltParameters[y].GetValues().Count; z++)
+                                    for (int z = 0; z < this.structure.BoltParameters[y].BoltAttributes.Count; z++)
                                     {
-                                        row3["bolt_" + y.ToString() + "_" + z.ToString()] = this.structure.BoltParameters[y].GetValues()[z].ToString();
+                                        row3["bolt_" + y.ToString() + "_" + z.ToString()] = this.structure.BoltParameters[y].BoltAttributes[z].ToString();
                                     }
                                 }
                                 row3["Discription"] = defaultDiscription;
@@ -434,10 +434,10 @@ namespace TemplateManager
         /// </summary>
         private void OnDataRequested(object sender, TemplateEventArgs e)
         {
-            e.SetResult(this.LoadDatabases());
-            e.SetDatabases(this.databaseList);
-            e.SetTemplates(this.templateList);
-            e.SetDefaultDatabase(this.defaultDatabase);
+            e.SetHandled(this.LoadDatabases());
+            e.SetListView(this.databaseList);
+            e.SetOtherListView(this.templateList);
+            e.SetName(this.defaultDatabase);
         }
 
         /// <summary>
@@ -493,26 +493,26 @@ namespace TemplateManager
         private void OnAddRequested(object sender, TemplateEventArgs e)
         {
             this.databaseList = new ListView();
-            this.databaseList = e.GetDatabases();
-            this.nameFixed = e.GetNameFixed();
+            this.databaseList = e.GetListView();
+            this.nameFixed = e.GetChecked();
             DatabaseTemplateAddForm form = new DatabaseTemplateAddForm();
             form.DataRequested += new EventHandler<DatabaseListEventArgs>(this.OnDatabaseDataRequested);
             form.Confirmed += new EventHandler<DatabaseListEventArgs>(this.OnDatabaseConfirmed);
             form.ShowDialog();
             // The registry is reloaded after the dialog so the viewer shows what was actually
             // written.
-            e.SetResult(this.LoadDatabases());
-            e.SetDatabases(this.databaseList);
-            e.SetTemplates(this.templateList);
-            e.SetDefaultDatabase(this.defaultDatabase);
+            e.SetHandled(this.LoadDatabases());
+            e.SetListView(this.databaseList);
+            e.SetOtherListView(this.templateList);
+            e.SetName(this.defaultDatabase);
         }
 
         private void OnTemplateSelected(object sender, TemplateEventArgs e)
         {
             this.templateList = new ListView();
             this.defaultDatabase = "";
-            e.SetResult(this.LoadTemplates(e.GetSelectedDatabase()));
-            e.SetTemplates(this.templateList);
+            e.SetHandled(this.LoadTemplates(e.GetName()));
+            e.SetOtherListView(this.templateList);
         }
 
         /// <summary>
@@ -545,10 +545,10 @@ namespace TemplateManager
 
         private void OnRemoveRequested(object sender, TemplateEventArgs e)
         {
-            this.databaseList = e.GetDatabases();
-            e.SetResult(this.RemoveDatabase());
-            e.SetDatabases(this.databaseList);
-            e.SetTemplates(this.templateList);
+            this.databaseList = e.GetListView();
+            e.SetHandled(this.RemoveDatabase());
+            e.SetListView(this.databaseList);
+            e.SetOtherListView(this.templateList);
         }
 
         /// <summary>
@@ -577,7 +577,7 @@ namespace TemplateManager
                     else
                     {
                         MessageBoxButtons buttons = MessageBoxButtons.YesNoCancel;
-                        DialogResult answer = MessageBox.Show(SOLRADEX.GardeTro.Resources.Strings.RbcsRes.GetRemoveDefaultQuestion(), SOLRADEX.GardeTro.Resources.Strings.RbcsRes.GetRemoveDefaultQuestion(), buttons, MessageBoxIcon.Question);
+                        DialogResult answer = MessageBox.Show(SOLRADEX.GardeTro.Resources.Strings.RbcsRes.MessageTextRemQuestion, SOLRADEX.GardeTro.Resources.Strings.RbcsRes.MessageTextRemQuestion, buttons, MessageBoxIcon.Question);
                         DialogResult result = answer;
                         switch (result)
                         {
@@ -632,10 +632,10 @@ namespace TemplateManager
 
         private void OnSetDefaultRequested(object sender, TemplateEventArgs e)
         {
-            this.databaseList = e.GetDatabases();
-            e.SetResult(this.SetDefaultDatabase());
-            e.SetDatabases(this.databaseList);
-            e.SetTemplates(this.templateList);
+            this.databaseList = e.GetListView();
+            e.SetHandled(this.SetDefaultDatabase());
+            e.SetListView(this.databaseList);
+            e.SetOtherListView(this.templateList);
         }
 
         /// <summary>
@@ -821,7 +821,7 @@ namespace TemplateManager
             if (isTheSameName)
             {
                 MessageBoxButtons buttons = MessageBoxButtons.YesNoCancel;
-                DialogResult answer = MessageBox.Show(SOLRADEX.GardeTro.Resources.Strings.RbcsRes.GetOverwriteQuestion(), SOLRADEX.GardeTro.Resources.Strings.RbcsRes.GetOverwriteQuestion(), buttons, MessageBoxIcon.Question);
+                DialogResult answer = MessageBox.Show(SOLRADEX.GardeTro.Resources.Strings.RbcsRes.MessageTextQuestion, SOLRADEX.GardeTro.Resources.Strings.RbcsRes.MessageTextQuestion, buttons, MessageBoxIcon.Question);
                 DialogResult result = answer;
                 switch (result)
                 {
@@ -988,7 +988,7 @@ namespace TemplateManager
                                         }
                                         else
                                         {
-                                            this.structure.BoltParameters[j].GetValues().Add(boltValues);
+                                            this.structure.BoltParameters[j].BoltAttributes.Add(boltValues);
                                             j++;
                                         }
                                     }

@@ -3,6 +3,7 @@ using System.Windows.Forms;
 using System.ComponentModel;
 using System.Drawing;
 using SOLRADEX.GardeTro.Resources.Strings;
+using ListViewEvents;
 
 
 namespace TemplateViewer
@@ -75,7 +76,7 @@ namespace TemplateViewer
             this.m_gboxDataBase.Size = new System.Drawing.Size(445, 200);
             this.m_gboxDataBase.TabIndex = 0;
             this.m_gboxDataBase.TabStop = false;
-            this.m_gboxDataBase.Text = RbcsRes.rbcs4900;
+            this.m_gboxDataBase.Text = RbcsRes.DataBaseGroupTitle;
             // 
             // m_lstDataBase
             // 
@@ -95,7 +96,7 @@ namespace TemplateViewer
             this.m_btnSetDef.Name = "btnSetDef";
             this.m_btnSetDef.Size = new System.Drawing.Size(94, 25);
             this.m_btnSetDef.TabIndex = 7;
-            this.m_btnSetDef.Text = RbcsRes.rbcs3900;
+            this.m_btnSetDef.Text = RbcsRes.ButtonSetDefault;
             this.m_btnSetDef.UseVisualStyleBackColor = true;
             this.m_btnSetDef.Click += new EventHandler(m_btnSetDef_Click);
             // 
@@ -106,7 +107,7 @@ namespace TemplateViewer
             this.m_btnAdd.Name = "btnAdd";
             this.m_btnAdd.Size = new System.Drawing.Size(94, 25);
             this.m_btnAdd.TabIndex = 6;
-            this.m_btnAdd.Text = RbcsRes.rbcs3901;
+            this.m_btnAdd.Text = RbcsRes.ButtonAdd;
             this.m_btnAdd.UseVisualStyleBackColor = true;
             this.m_btnAdd.Click += new EventHandler(m_btnAdd_Click);
             // 
@@ -117,7 +118,7 @@ namespace TemplateViewer
             this.m_btnCreate.Name = "btnCreate";
             this.m_btnCreate.Size = new System.Drawing.Size(94, 25);
             this.m_btnCreate.TabIndex = 5;
-            this.m_btnCreate.Text = RbcsRes.rbcs4403;
+            this.m_btnCreate.Text = RbcsRes.ButtonCreate;
             this.m_btnCreate.UseVisualStyleBackColor = true;
             this.m_btnCreate.Click += new EventHandler(m_btnCreate_Click);
             // 
@@ -128,7 +129,7 @@ namespace TemplateViewer
             this.m_btnRemove.Name = "btnRemove";
             this.m_btnRemove.Size = new System.Drawing.Size(94, 25);
             this.m_btnRemove.TabIndex = 4;
-            this.m_btnRemove.Text = RbcsRes.rbcs3902;
+            this.m_btnRemove.Text = RbcsRes.ButtonRemove;
             this.m_btnRemove.UseVisualStyleBackColor = true;
             this.m_btnRemove.Click += new EventHandler(m_btnRemove_Click);
             // 
@@ -141,7 +142,7 @@ namespace TemplateViewer
             this.m_gboxTemplate.Size = new System.Drawing.Size(445, 220);
             this.m_gboxTemplate.TabIndex = 1;
             this.m_gboxTemplate.TabStop = false;
-            this.m_gboxTemplate.Text = RbcsRes.rbcs39012;
+            this.m_gboxTemplate.Text = RbcsRes.TemplateGroupTitle;
             // 
             // m_lstTemplate
             // 
@@ -160,7 +161,7 @@ namespace TemplateViewer
             this.m_btnClose.Name = "btnClose";
             this.m_btnClose.Size = new System.Drawing.Size(120, 25);
             this.m_btnClose.TabIndex = 3;
-            this.m_btnClose.Text = RbcsRes.rbcs3903;
+            this.m_btnClose.Text = RbcsRes.ButtonClose;
             this.m_btnClose.UseVisualStyleBackColor = true;
             this.m_btnClose.Click += new EventHandler(m_btnClose_Click);
             // 
@@ -175,13 +176,13 @@ namespace TemplateViewer
             // A fixed border and disabled maximize keep the hard-coded positions valid; the
             // controls have no anchoring to follow a resize.
             this.FormBorderStyle = FormBorderStyle.FixedSingle;
-            this.Icon = RbcsRes.DataBase01Icon;
+            this.Icon = RbcsRes.SolradexIcon;
             this.Name = "frmTmplView";
             this.MaximizeBox = false;
             this.MinimizeBox = false;
             this.ShowInTaskbar = false;
             this.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
-            this.Text = RbcsRes.rbcs4201;
+            this.Text = RbcsRes.TemplateViewFormTitle;
             this.Load += new System.EventHandler(m_frmTmplView_InitForm);
             this.m_gboxDataBase.ResumeLayout(false);
             this.m_gboxTemplate.ResumeLayout(false);
@@ -217,18 +218,18 @@ namespace TemplateViewer
             m_lstDataBase.View = View.Details;
             // Each of the three columns gets a third of the list width at load time, so with the
             // designer width of 432 each column starts at 144 pixels.
-            m_lstDataBase.Columns.Add(RbcsRes.rbcs9500 , m_lstDataBase.Width / 3, HorizontalAlignment.Left);
-            m_lstDataBase.Columns.Add(RbcsRes.rbcs9501 , m_lstDataBase.Width / 3, HorizontalAlignment.Left);
-            m_lstDataBase.Columns.Add(RbcsRes.rbcs9502 , m_lstDataBase.Width / 3, HorizontalAlignment.Left);
+            m_lstDataBase.Columns.Add(RbcsRes.LabelDataBase , m_lstDataBase.Width / 3, HorizontalAlignment.Left);
+            m_lstDataBase.Columns.Add(RbcsRes.LabelName , m_lstDataBase.Width / 3, HorizontalAlignment.Left);
+            m_lstDataBase.Columns.Add(RbcsRes.LabelDescription , m_lstDataBase.Width / 3, HorizontalAlignment.Left);
             m_lstDataBase.FullRowSelect = true;
 
             m_lstTemplate.View = View.Details;
             // Four columns share the width, so at a width of 432 each template column starts at
             // 108 pixels.
-            m_lstTemplate.Columns.Add(RbcsRes.rbcs9501 , m_lstTemplate.Width / 4, HorizontalAlignment.Left);
-            m_lstTemplate.Columns.Add(RbcsRes.rbcs9503 , m_lstTemplate.Width / 4, HorizontalAlignment.Left);
-            m_lstTemplate.Columns.Add(RbcsRes.rbcs9504 , m_lstTemplate.Width / 4, HorizontalAlignment.Left);
-            m_lstTemplate.Columns.Add(RbcsRes.rbcs9505 , m_lstTemplate.Width / 4, HorizontalAlignment.Left);
+            m_lstTemplate.Columns.Add(RbcsRes.LabelName , m_lstTemplate.Width / 4, HorizontalAlignment.Left);
+            m_lstTemplate.Columns.Add(RbcsRes.LabelN , m_lstTemplate.Width / 4, HorizontalAlignment.Left);
+            m_lstTemplate.Columns.Add(RbcsRes.LabelQ , m_lstTemplate.Width / 4, HorizontalAlignment.Left);
+            m_lstTemplate.Columns.Add(RbcsRes.LabelM , m_lstTemplate.Width / 4, HorizontalAlignment.Left);
             m_lstTemplate.FullRowSelect = true;
 
             TemplateEventArgs e1 = new TemplateEventArgs();
@@ -280,12 +281,12 @@ namespace TemplateViewer
             // Column 1 holds the name that identifies the library to the host.
             TemplateEventArgs e1 = new TemplateEventArgs(m_lstDataBase.Items[m_lstDataBase.SelectedIndices[0]].SubItems[1].Text);
             TemplateSelected(sender,e1);
-            if (e1.IsSuccess())
+            if (e1.GetHandled())
             {
                 m_lstTemplate.Items.Clear();
                 // Each returned template row must carry at least four subitems, matching the four
                 // columns added on load; fewer makes SubItems[3] throw.
-                foreach (ListViewItem item in e1.GetTemplates().Items)
+                foreach (ListViewItem item in e1.GetOtherListView().Items)
                 {
                     // Rows are rebuilt here instead of reusing the host's items, because a
                     // ListViewItem can belong to only one ListView at a time.
@@ -358,12 +359,12 @@ namespace TemplateViewer
             // Both lists are refreshed only when the host reports success. On failure both lists
             // keep their previous contents, unlike a failed library click, which clears the
             // template list.
-            if (e1.IsSuccess())
+            if (e1.GetHandled())
             {
                 m_lstDataBase.Items.Clear();
                 // Each library row must carry at least three subitems, matching the three columns
                 // added on load.
-                foreach (ListViewItem item in e1.GetDataBases().Items)
+                foreach (ListViewItem item in e1.GetListView().Items)
                 {
                     ListViewItem original = new ListViewItem();
                     original.SubItems[0].Text = item.SubItems[0].Text;
@@ -380,9 +381,9 @@ namespace TemplateViewer
                 // An empty name means no row is preselected. FindItemWithText matches the start of
                 // the first column, so the name must appear there, and an unmatched name leaves
                 // listViewItem null and makes the next assignment throw.
-                if (e1.GetDataBaseName() != "")
+                if (e1.GetName() != "")
                 {
-                    ListViewItem listViewItem = m_lstDataBase.FindItemWithText(e1.GetDataBaseName());
+                    ListViewItem listViewItem = m_lstDataBase.FindItemWithText(e1.GetName());
                     // Clearing first keeps exactly one row selected, even though the list allows
                     // multiple selection.
                     m_lstDataBase.SelectedItems.Clear();
@@ -392,7 +393,7 @@ namespace TemplateViewer
                 // The template list is replaced together with the library list, so the templates
                 // shown always come from the same host reply.
                 m_lstTemplate.Items.Clear();
-                foreach (ListViewItem item in e1.GetTemplates().Items)
+                foreach (ListViewItem item in e1.GetOtherListView().Items)
                 {
                     ListViewItem original = new ListViewItem();
                     original.SubItems[0].Text = item.SubItems[0].Text;

@@ -10,6 +10,14 @@ namespace SOLRADEX.RbcrCommon.Main
     /// </summary>
     public static class RbcrData
     {
+        /// <summary>
+        /// Loads the bar and the wire-fabric norm tables; false when either cannot be loaded.
+        /// </summary>
+        internal static bool InitTables()
+        {
+            return Bars.Create() && WireFabrics.Create();
+        }
+
         #region Public static
         /// <summary>
         /// Bars Labels.

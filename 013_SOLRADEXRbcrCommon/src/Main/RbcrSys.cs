@@ -49,15 +49,15 @@ namespace SOLRADEX.RbcrCommon.Main {
       serviceRebarElement = Solradex.GetReinforcementElEditService();
       if (!RbcrPref.Initialize())
         return false;
-      if (!RbcrConvert.InitDecimals())
+      if (!RbcrConvert.Init())
         return false;
-      if (!RbcrBin.Activate("Default"))
+      if (!RbcrBin.Init("Default"))
         return false;
       if (!RbcrData.InitTables())
         return false;
-      if (!SOLRADEX.RbcrCommon.Structures.RbcrBaseEntity.InitPreferences())
+      if (!SOLRADEX.RbcrCommon.Structures.RbcrBaseEntity.Prepare())
         return false;
-      if (!SOLRADEX.RbcrCommon.Structures.RbcrBaseEntity.InitPreferences())
+      if (!SOLRADEX.RbcrCommon.Structures.RbcrBaseEntity.Prepare())
         return false;
       isInit = true;
       return true;

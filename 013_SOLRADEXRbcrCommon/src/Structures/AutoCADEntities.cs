@@ -632,10 +632,10 @@ namespace SOLRADEX.RbcrCommon.Structures
 				// The object is registered under its AutoCAD type when one is set. Otherwise its
 				// internal type is used, unless that type is still the enum default, in which case
 				// nothing is registered.
-				if (ObjAcad != ERbcrAcadObject.None)
-					RbcrBin.Add(Id, ObjAcad, Area);
+				if (ObjAcad != ERbcrAcadObject.Nothing)
+					RbcrBin.addId(Id, ObjAcad, Area);
 				else if (ObjType != default(eRBCT_OBJ))
-					RbcrBin.Add(Id, ObjType, Area);
+					RbcrBin.addId(Id, ObjType, Area);
 
 				Update();
 				ObjIsDrawn = true;

@@ -82,7 +82,7 @@ namespace SOLRADEX.RbcrCommon.Structures
                 //tablet
                 pobjData = pobjComnEd.GetEntityData();
                 // TextPlacementIndex maps the side to 3, -1 or 1.
-                bRes &= ED_SetDescriptionTablet(pobjData, ObjDescriptionData.TextPlacementIndex, ObjDescriptionData.TabletAngle);
+                bRes &= ED_SetDescriptionTabletPosition(pobjData, ObjDescriptionData.TextPlacementIndex, ObjDescriptionData.TabletAngle);
                 bRes &= pobjComnEd.RefreshEntity();
 
                 // The description's editor is closed before ModifyShapeBar opens the shape in a

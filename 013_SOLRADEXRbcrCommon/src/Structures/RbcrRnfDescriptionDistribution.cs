@@ -98,7 +98,7 @@ namespace SOLRADEX.RbcrCommon.Structures
                 pobjComnEd.RefreshObject();
                 //tablet
                 pobjData = pobjComnEd.GetEntityData();
-                bRes &= ED_SetDescriptionTablet(pobjData, ObjDescriptionData.TextPlacementIndex, ObjDescriptionData.TabletAngle);
+                bRes &= ED_SetDescriptionTabletPosition(pobjData, ObjDescriptionData.TextPlacementIndex, ObjDescriptionData.TabletAngle);
                 bRes &= pobjComnEd.RefreshEntity();
 
                 // The description's editor is closed before Finalize runs.

@@ -42,7 +42,7 @@ namespace SOLRADEX.RbcrCommon.Structures
             // exception so the cause survives.
             if (!this.Create(barid, line, zones))
             {
-                throw new Main.RbcrException(MethodInfo.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), Main.RbcrError.Code);
+                throw new Main.RbcrException(MethodInfo.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), Main.RbcrError.Code);
             }
         }
         #endregion
@@ -83,7 +83,7 @@ namespace SOLRADEX.RbcrCommon.Structures
             {
                 this.ObjViewType = value;
                 // Evaluate vector.
-                if (ERbcrDistributionView.I_VIEW == this.ObjViewType)
+                if (ERbcrDistributionView.I_VIEW_X == this.ObjViewType)
                 {
                     // Only I_VIEW and I_VIEW_Y set a fixed vector; for any other type the previous
                     // ObjViewVector is kept.

@@ -45,7 +45,7 @@ namespace SOLRADEX.RbcrCommon.Structures
             // into the exception.
             if (!Read(idval))
             {
-                throw new Main.RbcrException(MethodInfo.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), Main.RbcrError.Code);
+                throw new Main.RbcrException(MethodInfo.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), Main.RbcrError.Code);
             }
         }
         #endregion

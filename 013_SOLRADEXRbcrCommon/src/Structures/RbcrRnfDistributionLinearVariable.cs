@@ -30,7 +30,7 @@ namespace SOLRADEX.RbcrCommon.Structures
             // variable-border type.
             if (!this.Create())
             {
-                throw new Main.RbcrException(MethodInfo.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), Main.RbcrError.Code);
+                throw new Main.RbcrException(MethodInfo.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), Main.RbcrError.Code);
             }
         }
         #endregion

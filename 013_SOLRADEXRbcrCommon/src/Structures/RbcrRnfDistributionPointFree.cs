@@ -47,7 +47,7 @@ namespace SOLRADEX.RbcrCommon.Structures
             // new bar assembly.
             if (!this.Create(steel, diam, len))
             {
-                throw new Main.RbcrException(MethodInfo.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), Main.RbcrError.Code);
+                throw new Main.RbcrException(MethodInfo.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), Main.RbcrError.Code);
             }
         }
         #endregion

@@ -19,7 +19,7 @@ namespace SOLRADEX.RbcrCommon.Structures
         {
             if (!this.Create(barid, pts))
             {
-                throw new Main.RbcrException(MethodInfo.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), Main.RbcrError.Code);
+                throw new Main.RbcrException(MethodInfo.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), Main.RbcrError.Code);
             }
         }
 

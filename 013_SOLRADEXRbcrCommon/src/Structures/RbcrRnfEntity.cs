@@ -141,7 +141,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 				// The area is passed on before Update, so the update sees the current area. The
 				// object is marked as drawn before the boundary is set, so a failed SetBoundary
 				// still leaves ObjIsDrawn true.
-				CAD.Main.RbcrBin.UpdateObjectArea(this.Id, this.ObjRnfType, this.Area);
+				CAD.Main.RbcrBin.addId(this.Id, this.ObjRnfType, this.Area);
 				Update();
 				ObjIsDrawn = true;
 				return SetBoundary();

@@ -25,7 +25,7 @@ namespace SOLRADEX.RbcrCommon.Structures
         public RbcrRnfPullBar(Int32 barid, Int32 pos)
             : base(barid)
         {
-            if (!InitializeProperties(pos)) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), RbcrError.Code); }
+            if (!InitializeProperties(pos)) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), RbcrError.Code); }
         }
         private Boolean InitializeProperties(Int32 pos)
         {

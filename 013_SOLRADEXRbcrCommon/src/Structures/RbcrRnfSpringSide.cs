@@ -17,7 +17,7 @@ namespace SOLRADEX.RbcrCommon.Structures
         public RbcrRnfSpringSide(Int32 topid, RbcrPointArray border, RbcrDistributionZone[] zones)
             : base(topid, border, zones)
         {
-            if (!InitializeProperties()) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), RbcrError.Code); }
+            if (!InitializeProperties()) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), RbcrError.Code); }
         }
 
         private Boolean InitializeProperties()

@@ -13,7 +13,7 @@ namespace SOLRADEX.RbcrCommon.Structures
         public RbcrRnfSpringTop(String steel, String diam, RbcrPoint pt, Double rad)
             : base(steel, diam, pt, rad)
         {
-            if (!InitializeProperties()) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), RbcrError.Code); }
+            if (!InitializeProperties()) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), RbcrError.Code); }
         }
 
         private Boolean InitializeProperties()

@@ -11,7 +11,7 @@ namespace SOLRADEX.RbcrCommon.Structures
         public RbcrRnfStirrupRectangular(String steel, String diam, RbcrPoint pt, Double width, Double height)
             : base(steel, diam, new RbcrPointArray())
         {
-            if (!InitializeProperties(pt, width, height)) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), RbcrError.Code); }
+            if (!InitializeProperties(pt, width, height)) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), RbcrError.Code); }
         }
         static RbcrRnfStirrupRectangular() { }
         private Boolean InitializeProperties(RbcrPoint pt, Double width, Double height)

@@ -13,7 +13,7 @@ namespace SOLRADEX.RbcrCommon.Structures
         public RbcrRnfStirrupRound(String steel, String diam, RbcrPoint pt, Double rad)
             : base(steel, diam, new RbcrPointArray())
         {
-            if (!InitializeProperties(pt, rad)) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), RbcrError.Code); }
+            if (!InitializeProperties(pt, rad)) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), RbcrError.Code); }
         }
         static RbcrRnfStirrupRound() { }
         /// <summary>

@@ -14,7 +14,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 
         public RbcrRnfTable(RbcrPoint pt)
         {
-            if (!InitializeProperties(pt)) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), RbcrError.Code); }
+            if (!InitializeProperties(pt)) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), RbcrError.Code); }
         }
         private Boolean InitializeProperties(RbcrPoint pt)
         {

@@ -17,7 +17,7 @@ namespace SOLRADEX.RbcrCommon.Structures
         public RbcrRnfTableBar(RbcrPoint pt)
             : base(pt)
         {
-            if (!InitializeProperties(0, 0, true)) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), RbcrError.Code); }
+            if (!InitializeProperties(0, 0, true)) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), RbcrError.Code); }
         }
         /// <summary>
         /// Initializes a new instance of the <see cref="RbcrRnfTableBar"/> class ask for a new view
@@ -28,7 +28,7 @@ namespace SOLRADEX.RbcrCommon.Structures
         public RbcrRnfTableBar(RbcrPoint pt, Int32 start, Int32 end)
             : base(pt)
         {
-            if (!InitializeProperties(start, end, false)) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), RbcrError.Code); }
+            if (!InitializeProperties(start, end, false)) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), RbcrError.Code); }
         }
         static RbcrRnfTableBar() { }
         private Boolean InitializeProperties(Int32 start, Int32 end, Boolean refreshall)

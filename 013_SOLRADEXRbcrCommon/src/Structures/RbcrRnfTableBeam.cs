@@ -19,7 +19,7 @@ namespace SOLRADEX.RbcrCommon.Structures
         public RbcrRnfTableBeam(RbcrPoint pt, Int32[] ids)
             : base(pt, ids)
         {
-            if (!InitializeProperties()) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), RbcrError.Code); }
+            if (!InitializeProperties()) { throw new RbcrException(System.Reflection.MethodBase.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), RbcrError.Code); }
         }
         static RbcrRnfTableBeam() { }
         private Boolean InitializeProperties()

@@ -19,8 +19,8 @@ namespace SOLRADEX.RbcrCommon.Structures
 		private RbcrPoint InsertPt;
 		private string SecName;
 
-		private SOLRADEX.RbcrCommon.Structures.RbcrSymbolSectionMark SectionMark;
-		private SOLRADEX.RbcrCommon.Structures.RbcrSymbolSectionLabel SectionLabel;
+		private SOLRADEX.RbcrCommon.Drawing.SectionPolyline SectionMark;
+		private SOLRADEX.RbcrCommon.Drawing.SectionMark SectionLabel;
 
 		private List<RbcrEntity> Cpt;
 
@@ -180,13 +180,13 @@ namespace SOLRADEX.RbcrCommon.Structures
 				// Children are rebuilt on every Draw, so the boundary covers only the newest mark
 				// and label.
 				Cpt = new List<RbcrEntity>();
-				SectionMark = new RbcrSymbolSectionMark(Pts, SecName);
+				SectionMark = new SOLRADEX.RbcrCommon.Drawing.SectionPolyline(Pts, SecName);
 				SectionMark.Area = markArea;
 				bool ret = SectionMark.Draw();
 				Cpt.Add(SectionMark);
 				// The label is created from the mark's id, so the mark must be drawn first to have
 				// a valid Id.
-				SectionLabel = new RbcrSymbolSectionLabel(SectionMark.Id, InsertPt, SecName);
+				SectionLabel = new SOLRADEX.RbcrCommon.Drawing.SectionMark(SectionMark.Id, InsertPt, SecName);
 				SectionLabel.Area = labelArea;
 				ret &= SectionLabel.Draw();
 				Cpt.Add(SectionLabel);

@@ -22,7 +22,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 			if (!setlc(seg, thick))
 				throw new Main.RbcrException(
 					System.Reflection.MethodInfo.GetCurrentMethod(),
-					RbcrTxt.S6MyWdC3U(),
+					RbcrTxt.CouldNotBeInitialized(),
 					Main.RbcrError.Code);
 		}
 
@@ -276,7 +276,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 			if (!setup(start, end))
 				throw new Main.RbcrException(
 					System.Reflection.MethodInfo.GetCurrentMethod(),
-					RbcrTxt.S6MyWdC3U(),
+					RbcrTxt.CouldNotBeInitialized(),
 					Main.RbcrError.Code);
 
 			ObjAcad = ERbcrAcadObject.Line;
@@ -384,7 +384,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 			if (!setup(pts))
 				throw new Main.RbcrException(
 					System.Reflection.MethodInfo.GetCurrentMethod(),
-					RbcrTxt.S6MyWdC3U(),
+					RbcrTxt.CouldNotBeInitialized(),
 					Main.RbcrError.Code);
 
 			ObjAcad = ERbcrAcadObject.Polyline;
@@ -476,7 +476,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 			if (!setup(lowerleft, upperright))
 				throw new Main.RbcrException(
 					System.Reflection.MethodInfo.GetCurrentMethod(),
-					RbcrTxt.S6MyWdC3U(),
+					RbcrTxt.CouldNotBeInitialized(),
 					Main.RbcrError.Code);
 		}
 
@@ -535,7 +535,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 			if (!setText(text, insertpoint))
 				throw new Main.RbcrException(
 					System.Reflection.MethodInfo.GetCurrentMethod(),
-					RbcrTxt.S6MyWdC3U(),
+					RbcrTxt.CouldNotBeInitialized(),
 					Main.RbcrError.Code);
 
 			Layer = Autodesk.SOLRADEX.Root.eRBCT_RCADLAYER.rcTEXT;
@@ -747,7 +747,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 			if (!set(text))
 				throw new Main.RbcrException(
 					System.Reflection.MethodInfo.GetCurrentMethod(),
-					RbcrTxt.S6MyWdC3U(),
+					RbcrTxt.CouldNotBeInitialized(),
 					Main.RbcrError.Code);
 		}
 
@@ -947,7 +947,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 			if (null == Main.RbcrSys.AutoCAD)
 				throw new Main.RbcrException(
 					System.Reflection.MethodInfo.GetCurrentMethod(),
-					RbcrTxt.ayxsuQPXs(),
+					RbcrTxt.ErrAcadNull,
 					Main.RbcrError.Code);
 
 			for (int i = 0; i < Main.RbcrSys.AutoCAD.ActiveDocument.LineTypes.Count; i++)

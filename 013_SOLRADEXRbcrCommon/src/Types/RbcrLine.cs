@@ -25,12 +25,12 @@ namespace SOLRADEX.RbcrCommon.Types
 		public RbcrLine( RbcrPoint point, RbcrVector vector )
 		{
 			if ( null == point || null == vector )
-				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.dE5JS8WN0(), ERbcrErrorCode.ParameterNull );
+				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.ParameterIsNull(), ERbcrErrorCode.ParameterNull );
 
 			// Set records the reason for a failure in RbcrError.Code, and that code is passed into
 			// the exception.
 			if ( !Set( point, vector ) )
-				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), RbcrError.Code );
+				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), RbcrError.Code );
 		}
 
 		/// <summary>
@@ -41,12 +41,12 @@ namespace SOLRADEX.RbcrCommon.Types
 		public RbcrLine( RbcrPoint point1, RbcrPoint point2 )
 		{
 			if ( null == point1 || null == point2 )
-				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.dE5JS8WN0(), ERbcrErrorCode.ParameterNull );
+				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.ParameterIsNull(), ERbcrErrorCode.ParameterNull );
 
 			// Two coinciding points give a zero direction vector, which Set rejects with
 			// ParameterZero.
 			if ( !Set( point1, point2 ) )
-				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), RbcrError.Code );
+				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), RbcrError.Code );
 		}
 
 		/// <summary>
@@ -105,7 +105,7 @@ namespace SOLRADEX.RbcrCommon.Types
 		public bool MoveTo( RbcrPoint point )
 		{
 			if ( null == point )
-				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.dE5JS8WN0(), ERbcrErrorCode.ParameterNull );
+				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.ParameterIsNull(), ERbcrErrorCode.ParameterNull );
 
 			// Only the base point changes; the direction is passed back into Set and copied again.
 			return Set( point, Vector );

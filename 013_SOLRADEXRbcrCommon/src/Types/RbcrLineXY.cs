@@ -27,7 +27,7 @@ namespace SOLRADEX.RbcrCommon.Types
 		public RbcrLineXY( RbcrPoint pt1, RbcrPoint pt2 )
 		{
 			if ( null == pt1 || null == pt2 )
-				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.dE5JS8WN0(), ERbcrErrorCode.ParameterNull );
+				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.ParameterIsNull(), ERbcrErrorCode.ParameterNull );
 
 			objPoint = new RbcrPoint( pt1 );
 			objVector = new RbcrVector( pt1, pt2 );
@@ -46,7 +46,7 @@ namespace SOLRADEX.RbcrCommon.Types
 				MoveTo( objPoint );
 			}
 			else
-				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), RbcrError.Code );
+				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), RbcrError.Code );
 		}
 
 		/// <summary>

@@ -33,7 +33,7 @@ namespace SOLRADEX.RbcrCommon.Types
 			// A size below 1 in either dimension makes SetMatrix fail with ParameterZero, so the
 			// constructor throws.
 			if ( !SetMatrix( row, column ) )
-				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), RbcrError.Code );
+				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), RbcrError.Code );
 		}
 
 		/// <summary>
@@ -43,12 +43,12 @@ namespace SOLRADEX.RbcrCommon.Types
 		public RbcrMatrix( RbcrMatrix source )
 		{
 			if ( null == source )
-				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.dE5JS8WN0(), ERbcrErrorCode.ParameterNull );
+				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.ParameterIsNull(), ERbcrErrorCode.ParameterNull );
 
 			// The copy gets the source's dimensions and its own storage array, so later edits do
 			// not affect the source.
 			if ( !SetMatrix( source.DimRows, source.DimColumns ) )
-				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.S6MyWdC3U(), RbcrError.Code );
+				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.CouldNotBeInitialized(), RbcrError.Code );
 
 			for ( int m = 0; m < DimRows; m++ )
 				for ( int n = 0; n < DimColumns; n++ )
@@ -167,7 +167,7 @@ namespace SOLRADEX.RbcrCommon.Types
 		{
 			// A null argument throws here, unlike the arithmetic operators, which return null.
 			if ( null == matrix1 || null == matrix2 )
-				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.dE5JS8WN0(), ERbcrErrorCode.ParameterNull );
+				throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.ParameterIsNull(), ERbcrErrorCode.ParameterNull );
 
 			return matrix1.DimRows == matrix2.DimRows && matrix1.DimColumns == matrix2.DimColumns;
 		}
@@ -302,14 +302,14 @@ namespace SOLRADEX.RbcrCommon.Types
 				// Indices are zero-based. Out-of-range access throws instead of returning a
 				// sentinel.
 				if ( row < 0 || row > DimRows - 1 || column < 0 || column > DimColumns - 1 )
-					throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.uZhq7Njpp(), ERbcrErrorCode.IndexOutOfRange );
+					throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.OutOfRange(), ERbcrErrorCode.IndexOutOfRange );
 
 				return ObjMatrix[row, column];
 			}
 			set
 			{
 				if ( row < 0 || row > DimRows - 1 || column < 0 || column > DimColumns - 1 )
-					throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.uZhq7Njpp(), ERbcrErrorCode.IndexOutOfRange );
+					throw new RbcrException( MethodBase.GetCurrentMethod(), RbcrTxt.OutOfRange(), ERbcrErrorCode.IndexOutOfRange );
 
 				ObjMatrix[row, column] = value;
 			}

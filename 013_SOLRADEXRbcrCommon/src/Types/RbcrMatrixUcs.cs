@@ -45,10 +45,10 @@ namespace SOLRADEX.RbcrCommon.Types
 				// If anything in this block throws, the error is only logged. The object is still
 				// created, and its elements keep the values written so far, which are all zero if
 				// nothing was copied.
-				Autodesk.SOLRADEX.Common.RbctDotMatrix3d ret = Autodesk.SOLRADEX.Common.RbctDotMatrix3d.AlignCoordinateSystem( origin.ToAsa(),
-																													 versorX.ToAsa(),
-																													 versorY.ToAsa(),
-																													 versorZ.ToAsa() );
+				Autodesk.SOLRADEX.Common.RbctDotMatrix3d ret = Autodesk.SOLRADEX.Common.RbctDotMatrix3d.AlignCoordinateSystem( origin.dg(),
+																													 versorX.asRbctDotVector3d(),
+																													 versorY.asRbctDotVector3d(),
+																													 versorZ.asRbctDotVector3d() );
 				for ( int m = 0; m < UcsSize; m++ )
 					for ( int n = 0; n < UcsSize; n++ )
 						this.ObjMatrix[m, n] = ret[m, n];
@@ -59,7 +59,12 @@ namespace SOLRADEX.RbcrCommon.Types
 			}
 			catch ( System.Exception exception )
 			{
+#if RBCR_HIDDEN_TEXTS
+				// Out of the build: the two texts are hidden and nothing readable stands for them.
 				RbcrError.Info( exception, RbcrTxt.tqNw0Ovti() + RbcrTxt.bb() + " " + GetType().FullName + "." + MethodBase.GetCurrentMethod().Name );
+#else
+				RbcrError.Info( exception, GetType().FullName + "." + MethodBase.GetCurrentMethod().Name );
+#endif
 			}
 		}
 

@@ -62,7 +62,8 @@ namespace RoadDataModel.Common
         {
             LandXML,
             Civil3D,
-            None
+            None,
+            ClipBoard
         }
         #endregion
 

@@ -41,7 +41,7 @@ namespace RoadDataModel.Common
 
         public enum ParamType
         {
-            Length, Angle, String, Station
+            Length, Angle, String, Station, File
         }
     }
 }

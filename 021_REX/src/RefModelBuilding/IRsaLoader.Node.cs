@@ -26,9 +26,9 @@ namespace RefModelBuilding
         private readonly RobotStructure m_structure;
 
         private readonly MaterialConversion.MaterialResolver m_materialResolver;
-        private readonly SectionHelper m_sectionHelper;
+        private readonly App.SectionLoading.SectionHelper m_sectionHelper;
         private readonly ReferenceLevels.ReferenceLevelProvider m_levelProvider;
-        private readonly FamilyInstanceFactory m_familyInstanceFactory;
+        private readonly App.ColumnSynchronization.FamilyInstanceFactory m_familyInstanceFactory;
 
         #endregion Member variables...
 
@@ -36,7 +36,7 @@ namespace RefModelBuilding
 
         internal RefModelBuilder(RsaErrorStatus A_ES, RobotApplication A_RApplication, RobotProject A_RProject, RobotStructure A_RStructure,
                     ReferenceModel A_RefModel, MaterialConversion.MaterialResolver A_MU,
-                    SectionHelper A_SU, ReferenceLevels.ReferenceLevelProvider A_TU)
+                    App.SectionLoading.SectionHelper A_SU, ReferenceLevels.ReferenceLevelProvider A_TU)
         {
             m_errorStatus = A_ES;
             m_application = A_RApplication;
@@ -49,7 +49,7 @@ namespace RefModelBuilding
             m_levelProvider = A_TU;
 
             // The factory shares this builder's error status and helpers.
-            m_familyInstanceFactory = new FamilyInstanceFactory(m_errorStatus, m_application, m_materialResolver, m_sectionHelper, m_levelProvider);
+            m_familyInstanceFactory = new App.ColumnSynchronization.FamilyInstanceFactory(m_errorStatus, m_application, m_materialResolver, m_sectionHelper, m_levelProvider);
         }
 
         #endregion Constructors & Destructor...
@@ -224,7 +224,7 @@ namespace RefModelBuilding
         /// </summary>
         internal bool AddFamilyInstance(Dictionary<long, NodeData> A_NodeMap, List<RefLevel> A_LevelLst, IRobotBar A_Bar)
         {
-            RefFamilyInstance rfi = m_familyInstanceFactory.CreateFamilyInstance(A_NodeMap, A_LevelLst, A_Bar);
+            RefFamilyInstance rfi = m_familyInstanceFactory.CreateFromBar(A_NodeMap, A_LevelLst, A_Bar);
             if (rfi == null)
                 return false;
             else if (rfi is RefColumn)

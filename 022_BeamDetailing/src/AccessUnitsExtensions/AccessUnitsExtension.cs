@@ -2,9 +2,7 @@ using System.Windows.Forms;
 
 using REX.Common;
 
-using REX.Geometry;
 
-using REX.ProductDistribution;
 
 
 

@@ -103,8 +103,8 @@ namespace AssemblyResolution
             }
             // Reaching this point means no candidate loaded. Returning null lets the runtime raise
             // its normal load failure.
-            Logging.ErrorLog.Log("Engine");
-            Logging.ErrorLog.HandleExceptionSeverity(Logging.ErrorLog.LogCategory.Error, "Referenced assembly not found!:" + evt.Name);
+            Logging.Logger.SetSource("Engine");
+            Logging.Logger.Write(Logging.Logger.LogSeverity.Error, "Referenced assembly not found!:" + evt.Name);
             return null;
         }
 

@@ -889,7 +889,7 @@ namespace BeamDesign
             public bool IsSelected;
             public bool IsEnabled;
             public double Offset;
-            public SettingsData Settings;
+            public FamilyCache.FamilySymbolCache Settings;
 
             public SectionSnapshot()
             {
@@ -946,11 +946,11 @@ namespace BeamDesign
                 IsFlagged = source.IsFlagged;
             }
 
-            public void SetSettings(SettingsData a)
+            public void SetSettings(FamilyCache.FamilySymbolCache a)
             {
                 // The new object is replaced at once; Settings ends up referring to the passed
                 // instance, which may be null.
-                Settings = new SettingsData();
+                Settings = new FamilyCache.FamilySymbolCache();
                 Settings = a;
             }
         }

@@ -8,12 +8,12 @@ using REX.Common;
 using Autodesk.REX.Common;
 using REX.Common.Robot.Design;
 using REX.Common.Revit.Geometry;
-using REX.Common.REXParameter;
-using REX.Common.REXSystem;
+using static REX.Common.REXParameter;
+using static REX.Common.REXSystem;
 using REX.Common.Revit.Concrete;
 using REX.Reinforcement.ReinfAreas.CalculationPoints;
 using Rcad.Common;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 using System.Windows.Forms;
 using REX.Common.Geometry;
 using REX.DReinfBeam;
@@ -239,7 +239,7 @@ namespace BeamDetailing
       {
         if (Math.Abs(BarLookup.jbspHMLw5(barType) - diameter) < 0.001)
         {
-          MaterialSteel material = BarLookup.xEx8nlQ3u(barType);
+          MaterialSteel material = BarLookup.GetSteel(barType);
           if (material != null && ((Element)material).Name == materialName)
           {
             return barType;
@@ -333,7 +333,7 @@ namespace BeamDetailing
     private bool CheckRebarExistence()
     {
       // An empty selection reports a user error and stops before any hosts are collected.
-      if (iDwVNgEGhg.Size == 0)
+      if (SelectedElements.Size == 0)
       {
         ((BeamReinforcementExtension)ThisExtension).ReportError(Texts.ErrorSelect(), REXErrorLevel.RE_USER_ERROR);
         return false;
@@ -373,7 +373,7 @@ namespace BeamDetailing
       SwapPoints(ref points);
 
       double usedDiamAsNoZero = BarLookup.jbspHMLw5(barType);
-      double barMinBendingR = BarLookup.EjqDPSdW5(barType);
+      double barMinBendingR = BarLookup.GetMinBendRadius(barType);
       double[] p1 = new double[3];
       double[] p2 = new double[3];
       // Each step reads a point and the one after it, then moves the second point along their
@@ -477,24 +477,24 @@ namespace BeamDetailing
         thisExt.System.SystemBase.Tools.Prograss.Steps = count;
       }
 
-      for (int i = 0; i < nz.Count; i++)
+      for (int i = 0; i < MainRebars.Count; i++)
       {
         if (ShowProgress)
           ThisExtension.System.SystemBase.Tools.Prograss.Step();
-        ActiveDocument.Delete(nz[i]);
+        ActiveDocument.Delete(MainRebars[i]);
       }
 
-      for (int i = 0; i < Z3FV8cUMUQ.Count; i++)
+      for (int i = 0; i < ProcessedRebars.Count; i++)
       {
         if (ShowProgress)
           ThisExtension.System.SystemBase.Tools.Prograss.Step();
-        ActiveDocument.Delete(Z3FV8cUMUQ[i]);
+        ActiveDocument.Delete(ProcessedRebars[i]);
       }
 
       // The lists are emptied only after every delete, so the loops above see stable counts and a
       // repeated call deletes nothing.
-      nz.Clear();
-      Z3FV8cUMUQ.Clear();
+      MainRebars.Clear();
+      ProcessedRebars.Clear();
     }
 
 
@@ -554,24 +554,24 @@ namespace BeamDetailing
 
     private void Delete_detailItem(BeamReinforcementExtension thisExt)
     {
-      for (int i = 0; i < ypAVBa3Tba.Count; i++)
+      for (int i = 0; i < ElementsToProcess.Count; i++)
       {
         if (ShowProgress)
           ThisExtension.System.SystemBase.Tools.Prograss.Step();
-        ActiveDocument.Delete(ypAVBa3Tba[i]);
+        ActiveDocument.Delete(ElementsToProcess[i]);
       }
 
-      ypAVBa3Tba.Clear();
+      ElementsToProcess.Clear();
     }
 
     private int RelationCount
     {
-      get { return nz.Count + Z3FV8cUMUQ.Count; }
+      get { return MainRebars.Count + ProcessedRebars.Count; }
     }
 
     private int DetailItemCount
     {
-      get { return ypAVBa3Tba.Count; }
+      get { return ElementsToProcess.Count; }
     }
 
     /// <summary>
@@ -581,8 +581,8 @@ namespace BeamDetailing
     private void SavePluginData(BeamReinforcementExtension thisExt)
     {
       BeamDesignData.DesignResults results = thisExt.GetBeamData().Results;
-      ReadOnlyCollection<Rebar> rebars = BarLookup.I2KAq70u7q();
-      ReadOnlyCollection<Element> hostedElements = GeometryBuilder.QDMWQDanu();
+      ReadOnlyCollection<Rebar> rebars = BarLookup.GetCreatedRebars();
+      ReadOnlyCollection<Element> hostedElements = GeometryBuilder.GetPlacedElements();
 
       for (int i = 0; i < BarCollection.ERPAzigK8m(); i++)
       {
@@ -657,19 +657,19 @@ namespace BeamDetailing
 
     public string GetFaceName(int index)
     {
-      return GeometryBuilder.mxwHl4KSY(index);
+      return GeometryBuilder.GetElementName(index);
     }
 
     public List<PatternFace> GetPatternFaces()
     {
-      return GeometryBuilder.xEx8nlQ3u().rNLmb31dE().faces;
+      return GeometryBuilder.GetSource().GetHostElement().faces;
     }
 
 
     public double[] GetFaceCoordinates(REXFaceType face)
     {
 
-      return GeometryBuilder.C0ZNNIVp3(face);
+      return GeometryBuilder.GetFaceOffsets(face);
     }
 
     private bool PrepareRebarNodesForMounting(ParameterState[] parameters, BeamReinforcementExtension thisExt)
@@ -677,8 +677,8 @@ namespace BeamDetailing
       // Rewinds the shared enumerator and empties both lists, so the pass starts from the first
       // rebar with nothing left over from an earlier run.
       RebarEnumerator.Reset();
-      nz.Clear();
-      Z3FV8cUMUQ.Clear();
+      MainRebars.Clear();
+      ProcessedRebars.Clear();
       //pokud byly vyplneny jiz parametry na neasocitovanych prutech, zeptam se jestli je chce uživatel i tak smazat.
       if (thisExt.GetBeamData().Results.IsFlagged == true && thisExt.ExtensionContext.Control.RunContext != "Revit" && thisExt.ExtensionContext.Control.RunContext != "RCad")
       {
@@ -715,7 +715,7 @@ namespace BeamDetailing
           if (rebar != null)
           {
 
-            x0hHpooSn(rebar, parameters);
+            SortRebarByState(rebar, parameters);
           }
         }
 
@@ -830,7 +830,7 @@ namespace BeamDetailing
 
       // An empty selection returns before BarCollection and ElementSource are cleared, so they
       // keep their previous contents.
-      if (iDwVNgEGhg.Size == 0)
+      if (SelectedElements.Size == 0)
       {
         return fi;
       }
@@ -842,7 +842,7 @@ namespace BeamDetailing
       // Each selected object is tested against every kind below, not in an else chain. It reaches
       // bObOudlt4 only through a structural beam: itself, a group member, a rebar host or a stored
       // host id.
-      System.Collections.IEnumerator e = iDwVNgEGhg.GetEnumerator();
+      System.Collections.IEnumerator e = SelectedElements.GetEnumerator();
       while (e.MoveNext())
       {
         object o = e.Current;
@@ -946,7 +946,7 @@ namespace BeamDetailing
           break;
         }
       }
-      if (Z3FV8cUMUQ.Count != 0 && state == default(ParameterState))
+      if (ProcessedRebars.Count != 0 && state == default(ParameterState))
       {
         result = MessageBox.Show(ThisExtension.ThisApplication.Context2.Control.Parent, Texts.ErrorReinforcementInfo(), Texts.RexModuleDescription(), MessageBoxButtons.YesNo);
       }

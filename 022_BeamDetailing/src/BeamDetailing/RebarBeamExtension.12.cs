@@ -554,7 +554,7 @@ namespace BeamDetailing
 				partGlTr.BasisX.CopyTo(partGlTrVert.BasisZ, 0);
 				// The origin is moved along X by half the first support width and by the position
 				// of the section cut face.
-				partGlTrVert.Origin[0] -= 0.5 * ((BeamReinforcement.BeamReinforcementExtension)ThisExtension).GetBeamData().SpanGeometry.GeomSupp[0] - BarCollection.GetCutSolidLocation((REXSectionTypeCut)1).transformFace.Origin.X;
+				partGlTrVert.Origin[0] -= 0.5 * ((BeamReinforcement.BeamReinforcementExtension)ThisExtension).GetBeamData().SpanGeometry.GeomSupp[0] - BarCollection.GetSection((REXSectionTypeCut)1).transformFace.Origin.X;
 
 				RVTFamilyConverter irvt = BarLookup.GetConverter();
 

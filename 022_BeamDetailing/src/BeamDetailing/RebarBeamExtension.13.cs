@@ -165,7 +165,7 @@ namespace BeamDetailing
 
             if (transverseRebars.Count > 0)
             {
-                REXElement sectionXY = BarCollection.GetSectionXY();
+                REXElement sectionXY = BarCollection.GetHostElement();
                 TransformDbl sectionTransform = new TransformDbl(sectionXY.rvtTransform.GetTransformDbl());
                 // The rotated frame cycles the axes: old Y becomes X, old Z becomes Y and old X
                 // becomes Z. Its Z axis is the direction used below to pick out bars lying in the
@@ -176,7 +176,7 @@ namespace BeamDetailing
                 sectionTransform.BasisX.CopyTo(rotatedTransform.BasisZ, 0);
                 // Shifts the origin back by half the first support value and adds the section A
                 // face origin X. This places the frame relative to the cut.
-                rotatedTransform.Origin[0] -= 0.5 * (ThisExtension as BeamReinforcementExtension).GetBeamData().SpanGeometry.GeomSupp[0] - BarCollection.GetSectionYZ(REXSectionTypeCut.sectA).transformFace.Origin.X;
+                rotatedTransform.Origin[0] -= 0.5 * (ThisExtension as BeamReinforcementExtension).GetBeamData().SpanGeometry.GeomSupp[0] - BarCollection.GetSection(REXSectionTypeCut.sectA).transformFace.Origin.X;
 
 
                 RVTFamilyConverter familyConverter = BarLookup.GetPreloaderAdapter();

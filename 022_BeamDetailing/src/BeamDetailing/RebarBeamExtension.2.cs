@@ -210,7 +210,7 @@ namespace BeamDetailing
             BeamReinforcement.BeamReinforcementExtension ext = (BeamReinforcement.BeamReinforcementExtension)ThisExtension;
             // Deleted rebars are stored only when UpdateFromStates reports success.
             // ReapplyParameterStates skips this storing step.
-            if (UpdateFromStates(state, ext))
+            if (PrepareRebarNodesForMounting(state, ext))
             {
                 // Tady do pole smazane vyztuze
                 StoreDeletedRebars(state);
@@ -220,7 +220,7 @@ namespace BeamDetailing
         protected void ReapplyParameterStates(REX.Common.REXParameter.ParameterState[] state)
         {
             BeamReinforcement.BeamReinforcementExtension ext = (BeamReinforcement.BeamReinforcementExtension)ThisExtension;
-            UpdateFromStates(state, ext);
+            PrepareRebarNodesForMounting(state, ext);
         }
 
         /// <summary>
@@ -290,9 +290,9 @@ namespace BeamDetailing
                     }
 
                     // Kontrola pro poly konstrukci a vyztuze - jestli maji stejny beton - podle pevnosti!
-                    bool result = !BarCollection.CheckMaterials(true, MaterialCheckMode.Strength) ? false : bMaterialOK;
+                    bool result = !BarCollection.CheckMaterials(true, SourceModes.MaterialCheckMode.Strength) ? false : bMaterialOK;
 
-                    HasPendingChanges = ElementSource.CheckMaterials(true, MaterialCheckMode.Class);
+                    HasPendingChanges = ElementSource.CheckMaterials(true, SourceModes.MaterialCheckMode.Class);
 
                     ((BeamReinforcement.BeamReinforcementExtension)ThisExtension).SetCalculationEnabled(GeometryBuilder.IsValid());
                     ((BeamReinforcement.BeamReinforcementExtension)ThisExtension).ReportErrors(BarCollection.GetErrors());
@@ -529,8 +529,8 @@ namespace BeamDetailing
                         }
                         catch (Exception exc)
                         {
-                            Logging.ErrorLog.Write("");
-                            Logging.ErrorLog.WriteException(Logging.ErrorLog.LogCategory.Error, "Reinforcement import exception!: ", exc);
+                            Logging.Logger.Write("");
+                            Logging.Logger.WriteException(Logging.Logger.LogSeverity.Error, "Reinforcement import exception!: ", exc);
 
                             if (ShowProgress)
                             {
@@ -722,8 +722,8 @@ namespace BeamDetailing
                     }
                     catch (Exception exc)
                     {
-                        Logging.ErrorLog.Write("");
-                        Logging.ErrorLog.WriteException(Logging.ErrorLog.LogCategory.Error, "Reinforcement export exception!: ", exc);
+                        Logging.Logger.Write("");
+                        Logging.Logger.WriteException(Logging.Logger.LogSeverity.Error, "Reinforcement export exception!: ", exc);
                     }
                 }
                 if (!hasBeam)
@@ -925,7 +925,7 @@ namespace BeamDetailing
             // Schranka bednici Konstrukce
             if (GeometryBuilder != null)
             {
-                GeometryBuilder.Release();
+                GeometryBuilder.ResetCache();
             }
 
             // Schranka beton. Konstrukce

@@ -34,7 +34,7 @@ namespace BeamDetailing
             DataGeometry geom = new DataGeometry();
             BeamDataProvider rcbSpan = BarCollection.GetRcBeam() as BeamDataProvider;
 
-            Geometry.ParamSection section = BarCollection.GetParamSection(Geometry.REXSectionTypeCut.MatrixSurf);
+            Geometry.ParamSection section = BarCollection.GetSection(Geometry.REXSectionTypeCut.MatrixSurf);
             geom.GeomBBeam = section.Dimens.b;
             geom.GeomHBeam = section.Dimens.h;
             geom.GeomLength = BarCollection.GetLength();
@@ -418,7 +418,7 @@ namespace BeamDetailing
             DataM.Number = BarCollection.GetSpanNumber();
             DataM.Spacing = BarCollection.GetSpacing();
             DataM.Angle = BarCollection.GetAngle();
-            DataM.SetSettings(GeometryBuilder.GetSettings());
+            DataM.SetSettings(GeometryBuilder.GetSymbolCache());
             beamData.Results = DataM;
             #endregion
             // All design sections are reset after Results is replaced, so earlier design data

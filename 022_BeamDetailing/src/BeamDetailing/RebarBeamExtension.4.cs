@@ -19,7 +19,6 @@ using ExportItems;
 using ExportModels;
 using ExtensionCommands;
 using HostSets;
-using RebarEnds;
 using RebarHooks;
 using RebarMaterials;
 using PlacementModels;
@@ -126,19 +125,19 @@ namespace BeamDetailing
           {
             var hangerItem = armNet.GetRecords()[i1];
             var hanger = hangerItem.GetPlacement();
-            hanger.Transform(tr);
+            hanger.LYKVC0rCp(tr);
 
             #region stirrupsPosition
             if (mp.GetBeamData().GetLocked())
             {
               // A shape with no matching bar item is skipped without clearing the flag, so it
               // produces no warning.
-              barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+              barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.xEx8nlQ3u, hanger.SteelName), hanger.SteelName, out material);
               if (barItem == null)
                 continue;
 
-              hookBottom = SetStayPadType(hanger.BottomFigure);
-              hookTop = SetStayPadType(hanger.TopFigure);
+              hookBottom = SetStayPadType(hanger.EjqDPSdW5);
+              hookTop = SetStayPadType(hanger.jbspHMLw5);
             }
             else
             {
@@ -153,13 +152,13 @@ namespace BeamDetailing
             #region rebarShape geometry
             // dblSide refers to the same array that ConvertUnits receives by reference. The
             // converted values are what the create calls receive.
-            dblSide = hanger.Sides;
-            ConvertUnits(ref dblSide);
+            dblSide = hanger.Cl6MNZXno;
+            SwapPoints(ref dblSide);
 
             if (mp.GetBeamData().GetLocked())
-            { AdjustPoints(ref hanger.Points, barItem); }
+            { SmoothLineByBarTypeNonTensiled(ref hanger.SkZqs7Jkb, barItem); }
             else
-            { AdjustPointsForBarType(ref hanger.Points, revitBarType); }
+            { SmoothLineByBarTypeTensiled(ref hanger.SkZqs7Jkb, revitBarType); }
 
             // Stirrups take their end conditions from the supports, while longitudinal bars use
             // GetEndSigns.
@@ -173,20 +172,20 @@ namespace BeamDetailing
             {
               if (mp.GetBeamData().GetLocked())
               {
-                resultRebar = BarLookup.CreateShapedStirrups(ApplyShapeOffset(hanger.Points, barItem), dblSide, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement);
+                resultRebar = BarLookup.CreateShapedStirrups(ApplyShapeOffset(hanger.SkZqs7Jkb, barItem), dblSide, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement);
               }
               else
               {
-                resultRebar = BarLookup.CreateStirrups(ApplyBarTypeOffset(hanger.Points, revitBarType), dblSide, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el);
+                resultRebar = BarLookup.CreateStirrups(ApplyRebarTypeOffset(hanger.SkZqs7Jkb, revitBarType), dblSide, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el);
               }
             }
             else if (mp.GetBeamData().GetLocked())
             {
-              resultRebar = BarLookup.CreateShapedStirrups(hanger.Points, dblSide, barItem, hookBottom, hookTop, er, el, material, dblSide, hangerItem.Arrangement);
+              resultRebar = BarLookup.CreateShapedStirrups(hanger.SkZqs7Jkb, dblSide, barItem, hookBottom, hookTop, er, el, material, dblSide, hangerItem.Arrangement);
             }
             else
             {
-              resultRebar = BarLookup.CreateStirrups(hanger.Points, dblSide, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el);
+              resultRebar = BarLookup.CreateStirrups(hanger.SkZqs7Jkb, dblSide, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el);
             }
 
             // Grids are matched to records by the same index, so grid i1 spreads the stirrup
@@ -238,17 +237,17 @@ namespace BeamDetailing
           {
             var hangerItem = armNet.GetExtraRecords()[i1];
             var hanger = hangerItem.GetPlacement();
-            hanger.Transform(tr);
+            hanger.LYKVC0rCp(tr);
 
             #region stirrupsPosition
             if (mp.GetBeamData().GetLocked())
             {
-              barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+              barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.xEx8nlQ3u, hanger.SteelName), hanger.SteelName, out material);
               if (barItem == null)
                 continue;
 
-              hookBottom = SetStayPadType(hanger.BottomFigure);
-              hookTop = SetStayPadType(hanger.TopFigure);
+              hookBottom = SetStayPadType(hanger.EjqDPSdW5);
+              hookTop = SetStayPadType(hanger.jbspHMLw5);
             }
             else
             {
@@ -259,26 +258,26 @@ namespace BeamDetailing
             #endregion
 
             #region rebarShape geometry
-            dblSide = hanger.Sides;
-            ConvertUnits(ref dblSide);
+            dblSide = hanger.Cl6MNZXno;
+            SwapPoints(ref dblSide);
             // Extra stirrups use a fixed top direction along X.
             dblTop = new double[] { 1, 0, 0 };
 
             if (mp.GetBeamData().GetLocked())
-            { ConvertUnits(ref hanger.Points); }
+            { SwapPoints(ref hanger.SkZqs7Jkb); }
             else
-            { AdjustPointsForBarType(ref hanger.Points, revitBarType); }
+            { SmoothLineByBarTypeTensiled(ref hanger.SkZqs7Jkb, revitBarType); }
 
             GetSupportSigns(hanger, out er, out el);
             #endregion
 
             if (mp.GetBeamData().GetLocked())
             {
-              resultRebar = BarLookup.CreateShapedStirrups(hanger.Points, dblSide, barItem, hookBottom, hookTop, er, el, material, dblTop, hangerItem.Arrangement);
+              resultRebar = BarLookup.CreateShapedStirrups(hanger.SkZqs7Jkb, dblSide, barItem, hookBottom, hookTop, er, el, material, dblTop, hangerItem.Arrangement);
             }
             else
             {
-              resultRebar = BarLookup.CreateStirrups(hanger.Points, dblSide, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el, dblTop);
+              resultRebar = BarLookup.CreateStirrups(hanger.SkZqs7Jkb, dblSide, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el, dblTop);
             }
 
             if (armNet.GetExtraGrids() != null && armNet.GetExtraGrids().Count > i1 && armNet.GetExtraGrids()[i1] != null)
@@ -328,18 +327,18 @@ namespace BeamDetailing
             for (i2 = 0; i2 < armNet.GetGroups()[i1].Count; i2++)
             {
               var hangerItem = armNet.GetGroups()[i1][i2];
-              var hanger = hangerItem.GetGeometry();
-              hanger.Transform(tr);
+              var hanger = hangerItem.GetBarData();
+              hanger.LYKVC0rCp(tr);
 
               #region stirrupsPosition
               if (mp.GetBeamData().GetLocked())
               {
-                barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+                barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.C0ZNNIVp3, hanger.SteelName), hanger.SteelName, out material);
                 if (barItem == null)
                   continue;
 
-                hookBottom = SetStayPadType(hanger.BottomFigure);
-                hookTop = SetStayPadType(hanger.TopFigure);
+                hookBottom = SetStayPadType(hanger.Cl6MNZXno);
+                hookTop = SetStayPadType(hanger.rNLmb31dE);
               }
               else
               {
@@ -352,13 +351,13 @@ namespace BeamDetailing
               #region rebarShape geometry
               // Here dblSide is read before hanger.Sides is converted. Both names refer to the
               // same array, so the create calls still get converted values.
-              dblSide = hanger.Sides;
-              ConvertUnits(ref hanger.Sides);
+              dblSide = hanger.QDMWQDanu;
+              SwapPoints(ref hanger.QDMWQDanu);
 
               if (mp.GetBeamData().GetLocked())
-              { AdjustPoints(ref hanger.Points, barItem); }
+              { SmoothLineByBarTypeNonTensiled(ref hanger.SkZqs7Jkb, barItem); }
               else
-              { AdjustPointsForBarType(ref hanger.Points, revitBarType); }
+              { SmoothLineByBarTypeTensiled(ref hanger.SkZqs7Jkb, revitBarType); }
 
               GetEndSigns(hanger, out er, out el);
               #endregion
@@ -367,12 +366,12 @@ namespace BeamDetailing
               {
                 // Longitudinal bars are created directly with an offset of 0. A false return marks
                 // the category as failed.
-                if (!BarLookup.CreateShapedBars(hanger.Points, dblSide, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
+                if (!BarLookup.CreateShapedBars(hanger.SkZqs7Jkb, dblSide, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
                   isExceptionNotNull = false;
               }
               else
               {
-                if (!BarLookup.CreateBars(hanger.Points, dblSide, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
+                if (!BarLookup.CreateBars(hanger.SkZqs7Jkb, dblSide, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
                   isExceptionNotNull = false;
               }
             }
@@ -394,18 +393,18 @@ namespace BeamDetailing
             for (i2 = 0; i2 < armNet.GetSecondaryGroups()[i1].Count; i2++)
             {
               var hangerItem = armNet.GetSecondaryGroups()[i1][i2];
-              var hanger = hangerItem.GetGeometry();
-              hanger.Transform(tr);
+              var hanger = hangerItem.GetBarData();
+              hanger.LYKVC0rCp(tr);
 
               #region stirrupsPosition
               if (mp.GetBeamData().GetLocked())
               {
-                barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+                barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.C0ZNNIVp3, hanger.SteelName), hanger.SteelName, out material);
                 if (barItem == null)
                   continue;
 
-                hookBottom = SetStayPadType(hanger.BottomFigure);
-                hookTop = SetStayPadType(hanger.TopFigure);
+                hookBottom = SetStayPadType(hanger.Cl6MNZXno);
+                hookTop = SetStayPadType(hanger.rNLmb31dE);
               }
               else
               {
@@ -416,25 +415,25 @@ namespace BeamDetailing
               #endregion
 
               #region rebarShape geometry
-              dblSide = hanger.Sides;
-              ConvertUnits(ref hanger.Sides);
+              dblSide = hanger.QDMWQDanu;
+              SwapPoints(ref hanger.QDMWQDanu);
 
               if (mp.GetBeamData().GetLocked())
-              { AdjustPoints(ref hanger.Points, barItem); }
+              { SmoothLineByBarTypeNonTensiled(ref hanger.SkZqs7Jkb, barItem); }
               else
-              { AdjustPointsForBarType(ref hanger.Points, revitBarType); }
+              { SmoothLineByBarTypeTensiled(ref hanger.SkZqs7Jkb, revitBarType); }
 
               GetEndSigns(hanger, out er, out el);
               #endregion
 
               if (mp.GetBeamData().GetLocked())
               {
-                if (!BarLookup.CreateShapedBars(hanger.Points, dblSide, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
+                if (!BarLookup.CreateShapedBars(hanger.SkZqs7Jkb, dblSide, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
                   isExceptionNotNull = false;
               }
               else
               {
-                if (!BarLookup.CreateBars(hanger.Points, dblSide, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
+                if (!BarLookup.CreateBars(hanger.SkZqs7Jkb, dblSide, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
                   isExceptionNotNull = false;
               }
             }
@@ -457,18 +456,18 @@ namespace BeamDetailing
               for (i2 = 0; i2 < armNet.GetRows()[i1].Count; i2++)
               {
                 var hangerItem = armNet.GetRows()[i1][i2];
-                var hanger = hangerItem.GetGeometry();
-                hanger.Transform(tr);
+                var hanger = hangerItem.GetBarData();
+                hanger.LYKVC0rCp(tr);
 
                 #region stirrupsPosition
                 if (mp.GetBeamData().GetLocked())
                 {
-                  barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+                  barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.C0ZNNIVp3, hanger.SteelName), hanger.SteelName, out material);
                   if (barItem == null)
                     continue;
 
-                  hookBottom = SetStayPadType(hanger.BottomFigure);
-                  hookTop = SetStayPadType(hanger.TopFigure);
+                  hookBottom = SetStayPadType(hanger.Cl6MNZXno);
+                  hookTop = SetStayPadType(hanger.rNLmb31dE);
                 }
                 else
                 {
@@ -479,25 +478,25 @@ namespace BeamDetailing
                 #endregion
 
                 #region rebarShape geometry
-                dblSide = hanger.Sides;
-                ConvertUnits(ref hanger.Sides);
+                dblSide = hanger.QDMWQDanu;
+                SwapPoints(ref hanger.QDMWQDanu);
 
                 if (mp.GetBeamData().GetLocked())
-                { AdjustPoints(ref hanger.Points, barItem); }
+                { SmoothLineByBarTypeNonTensiled(ref hanger.SkZqs7Jkb, barItem); }
                 else
-                { AdjustPointsForBarType(ref hanger.Points, revitBarType); }
+                { SmoothLineByBarTypeTensiled(ref hanger.SkZqs7Jkb, revitBarType); }
 
                 GetEndSigns(hanger, out er, out el);
                 #endregion
 
                 if (mp.GetBeamData().GetLocked())
                 {
-                  if (!BarLookup.CreateShapedBars(hanger.Points, dblSide, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
+                  if (!BarLookup.CreateShapedBars(hanger.SkZqs7Jkb, dblSide, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
                     isExceptionNotNull = false;
                 }
                 else
                 {
-                  if (!BarLookup.CreateBars(hanger.Points, dblSide, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
+                  if (!BarLookup.CreateBars(hanger.SkZqs7Jkb, dblSide, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
                     isExceptionNotNull = false;
                 }
               }
@@ -521,18 +520,18 @@ namespace BeamDetailing
               for (i2 = 0; i2 < armNet.GetColumns()[i1].Count; i2++)
               {
                 var hangerItem = armNet.GetColumns()[i1][i2];
-                var hanger = hangerItem.GetGeometry();
-                hanger.Transform(tr);
+                var hanger = hangerItem.GetBarData();
+                hanger.LYKVC0rCp(tr);
 
                 #region stirrupsPosition
                 if (mp.GetBeamData().GetLocked())
                 {
-                  barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+                  barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.C0ZNNIVp3, hanger.SteelName), hanger.SteelName, out material);
                   if (barItem == null)
                     continue;
 
-                  hookBottom = SetStayPadType(hanger.BottomFigure);
-                  hookTop = SetStayPadType(hanger.TopFigure);
+                  hookBottom = SetStayPadType(hanger.Cl6MNZXno);
+                  hookTop = SetStayPadType(hanger.rNLmb31dE);
                 }
                 else
                 {
@@ -543,25 +542,25 @@ namespace BeamDetailing
                 #endregion
 
                 #region rebarShape geometry
-                dblSide = hanger.Sides;
-                ConvertUnits(ref hanger.Sides);
+                dblSide = hanger.QDMWQDanu;
+                SwapPoints(ref hanger.QDMWQDanu);
 
                 if (mp.GetBeamData().GetLocked())
-                { AdjustPoints(ref hanger.Points, barItem); }
+                { SmoothLineByBarTypeNonTensiled(ref hanger.SkZqs7Jkb, barItem); }
                 else
-                { AdjustPointsForBarType(ref hanger.Points, revitBarType); }
+                { SmoothLineByBarTypeTensiled(ref hanger.SkZqs7Jkb, revitBarType); }
 
                 GetEndSigns(hanger, out er, out el);
                 #endregion
 
                 if (mp.GetBeamData().GetLocked())
                 {
-                  if (!BarLookup.CreateShapedBars(hanger.Points, dblSide, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
+                  if (!BarLookup.CreateShapedBars(hanger.SkZqs7Jkb, dblSide, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
                     isExceptionNotNull = false;
                 }
                 else
                 {
-                  if (!BarLookup.CreateBars(hanger.Points, dblSide, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
+                  if (!BarLookup.CreateBars(hanger.SkZqs7Jkb, dblSide, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
                     isExceptionNotNull = false;
                 }
               }
@@ -582,18 +581,18 @@ namespace BeamDetailing
           for (i1 = 0; i1 < armNet.GetSingles().Count; i1++)
           {
             var hangerItem = armNet.GetSingles()[i1];
-            var hanger = hangerItem.GetGeometry();
-            hanger.Transform(tr);
+            var hanger = hangerItem.GetBarData();
+            hanger.LYKVC0rCp(tr);
 
             #region stirrupsPosition
             if (mp.GetBeamData().GetLocked())
             {
-              barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+              barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.C0ZNNIVp3, hanger.SteelName), hanger.SteelName, out material);
               if (barItem == null)
                 continue;
 
-              hookBottom = SetStayPadType(hanger.BottomFigure);
-              hookTop = SetStayPadType(hanger.TopFigure);
+              hookBottom = SetStayPadType(hanger.Cl6MNZXno);
+              hookTop = SetStayPadType(hanger.rNLmb31dE);
             }
             else
             {
@@ -604,23 +603,23 @@ namespace BeamDetailing
             #endregion
 
             #region rebarShape geometry
-            ConvertUnits(ref hanger.Sides);
+            SwapPoints(ref hanger.QDMWQDanu);
 
             if (mp.GetBeamData().GetLocked())
-            { AdjustPoints(ref hanger.Points, barItem); }
+            { SmoothLineByBarTypeNonTensiled(ref hanger.SkZqs7Jkb, barItem); }
             else
-            { AdjustPointsForBarType(ref hanger.Points, revitBarType); }
+            { SmoothLineByBarTypeTensiled(ref hanger.SkZqs7Jkb, revitBarType); }
 
             GetEndSigns(hanger, out er, out el);
             #endregion
 
             if (mp.GetBeamData().GetLocked())
             {
-              BarLookup.CreateShapedBars(hanger.Points, hanger.Sides, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement);
+              BarLookup.CreateShapedBars(hanger.SkZqs7Jkb, hanger.QDMWQDanu, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement);
             }
             else
             {
-              BarLookup.CreateBars(hanger.Points, hanger.Sides, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el);
+              BarLookup.CreateBars(hanger.SkZqs7Jkb, hanger.QDMWQDanu, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el);
             }
           }
           #endregion
@@ -636,18 +635,18 @@ namespace BeamDetailing
           for (i1 = 0; i1 < anchorage.GetLoads().Count; i1++)
           {
             var hangerItem = anchorage.GetLoads()[i1];
-            var hanger = hangerItem.GetGeometry();
-            hanger.Transform(tr);
+            var hanger = hangerItem.GetBarData();
+            hanger.LYKVC0rCp(tr);
 
             #region stirrupsPosition
             if (mp.GetBeamData().GetLocked())
             {
-              barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+              barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.C0ZNNIVp3, hanger.SteelName), hanger.SteelName, out material);
               if (barItem == null)
                 continue;
 
-              hookBottom = SetStayPadType(hanger.BottomFigure);
-              hookTop = SetStayPadType(hanger.TopFigure);
+              hookBottom = SetStayPadType(hanger.Cl6MNZXno);
+              hookTop = SetStayPadType(hanger.rNLmb31dE);
             }
             else
             {
@@ -658,24 +657,24 @@ namespace BeamDetailing
             #endregion
 
             #region rebarShape geometry
-            ConvertUnits(ref hanger.Sides);
+            SwapPoints(ref hanger.QDMWQDanu);
 
             if (mp.GetBeamData().GetLocked())
-            { AdjustPoints(ref hanger.Points, barItem); }
+            { SmoothLineByBarTypeNonTensiled(ref hanger.SkZqs7Jkb, barItem); }
             else
-            { AdjustPointsForBarType(ref hanger.Points, revitBarType); }
+            { SmoothLineByBarTypeTensiled(ref hanger.SkZqs7Jkb, revitBarType); }
 
             GetEndSigns(hanger, out er, out el);
             #endregion
 
             if (mp.GetBeamData().GetLocked())
             {
-              if (!BarLookup.CreateShapedBars(hanger.Points, hanger.Sides, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
+              if (!BarLookup.CreateShapedBars(hanger.SkZqs7Jkb, hanger.QDMWQDanu, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
                 isExceptionNotNull = false;
             }
             else
             {
-              if (!BarLookup.CreateBars(hanger.Points, hanger.Sides, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
+              if (!BarLookup.CreateBars(hanger.SkZqs7Jkb, hanger.QDMWQDanu, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
                 isExceptionNotNull = false;
             }
           }
@@ -694,17 +693,17 @@ namespace BeamDetailing
           {
             var hangerItem = anchorage.GetNodes()[i1];
             var hanger = hangerItem.GetPlacement();
-            hanger.Transform(tr);
+            hanger.LYKVC0rCp(tr);
 
             #region stirrupsPosition
             if (mp.GetBeamData().GetLocked())
             {
-              barItem = GetRebarShapeByDir(GetDirection(hanger.StartPoint, hanger.EndPoint), hanger.EndPoint, out material);
+              barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.xEx8nlQ3u, hanger.SteelName), hanger.SteelName, out material);
               if (barItem == null)
                 continue;
 
-              hookBottom = SetStayPadType(hanger.BottomFigure);
-              hookTop = SetStayPadType(hanger.TopFigure);
+              hookBottom = SetStayPadType(hanger.EjqDPSdW5);
+              hookTop = SetStayPadType(hanger.jbspHMLw5);
             }
             else
             {
@@ -717,20 +716,20 @@ namespace BeamDetailing
             #region rebarShape geometry
             // Anchorage stirrups convert their sides, points and top vector explicitly, because
             // they are not adjusted for a bar type.
-            ConvertUnits(ref hanger.Sides);
-            ConvertUnits(ref hanger.Points);
-            ConvertUnits(ref hanger.Tops);
+            SwapPoints(ref hanger.Cl6MNZXno);
+            SwapPoints(ref hanger.SkZqs7Jkb);
+            SwapPoints(ref hanger.RjVu2Cc5d);
 
             GetSupportSigns(hanger, out er, out el);
             #endregion
 
             if (mp.GetBeamData().GetLocked())
             {
-              resultRebar = BarLookup.CreateShapedStirrups(hanger.Points, hanger.Sides, barItem, hookBottom, hookTop, er, el, material, hanger.Tops, hangerItem.Arrangement);
+              resultRebar = BarLookup.CreateShapedStirrups(hanger.SkZqs7Jkb, hanger.Cl6MNZXno, barItem, hookBottom, hookTop, er, el, material, hanger.RjVu2Cc5d, hangerItem.Arrangement);
             }
             else
             {
-              resultRebar = BarLookup.CreateStirrups(hanger.Points, hanger.Sides, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el, hanger.Tops);
+              resultRebar = BarLookup.CreateStirrups(hanger.SkZqs7Jkb, hanger.Cl6MNZXno, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el, hanger.RjVu2Cc5d);
             }
 
             // Elements and nodes are paired by index, so GetElements must hold at least as many

@@ -43,13 +43,13 @@ namespace BeamDetailing
             BeamDesignData REXDocumentData = rexExtension.GetBeamData();
 
             // utility class for reinforcement editing
-            RebarFamilyBuilder tsk = new RebarFamilyBuilder(GUID, ((global::SourceAdapters.IOperationGuard)BarLookup).LZwvkyNhs());
+            RebarFamilyBuilder tsk = new RebarFamilyBuilder(GUID, ((global::SourceAdapters.IOperationGuard)BarLookup).GetDatabaseDirectory());
 
             // REX family converter
             REXFamilyConverter converter = new REXFamilyConverter();
             converter.Settings.DatabaseAccess = EDBAccess.Full;
-            REXRebarBarTypeDescription desc = new REXRebarBarTypeDescription(((ProgramSource)BarLookup).nwnIcXHny());
-            desc.Directory = ((global::SourceAdapters.IOperationGuard)BarLookup).LZwvkyNhs();
+            REXRebarBarTypeDescription desc = new REXRebarBarTypeDescription(((ProgramSource)BarLookup).GetRebarDatabase());
+            desc.Directory = ((global::SourceAdapters.IOperationGuard)BarLookup).GetDatabaseDirectory();
             REXFamilyType_RebarBarType family = null;
             REXFamilyType_RebarHook hookStart = null;
             REXFamilyType_RebarHook hookEnd = null;
@@ -103,12 +103,12 @@ namespace BeamDetailing
                         hookEnd = new REXFamilyType_RebarHook();
                     }
 
-                    tsk.QDMWQDanu(MyBarIn, hookStart, hookEnd);
+                    tsk.ApplyStirrupHooks(MyBarIn, hookStart, hookEnd);
 
                     // Only this group passes a flag, which is true whenever the design mode is
                     // anything other than DesignMode.Default2. The second group uses UoYhPEtV5
                     // with no such flag.
-                    tsk.oieiDr9xW(MyBarIn, family, hookStart, hookEnd, FSUP, (rexExtension.GetBeamData().Concrete.LayoutKind != DesignMode.Default2));
+                    tsk.BuildStirrup(MyBarIn, family, hookStart, hookEnd, FSUP, (rexExtension.GetBeamData().Concrete.LayoutKind != DesignMode.Default2));
                     // Bars are recorded in the design data only after the builder has processed
                     // them. The recorded object therefore carries the identifier (Cl6MNZXno) that
                     // the builder assigned.
@@ -145,9 +145,9 @@ namespace BeamDetailing
                         hookEnd = new REXFamilyType_RebarHook();
                     }
 
-                    tsk.QDMWQDanu(MyBarIn, hookStart, hookEnd);
+                    tsk.ApplyStirrupHooks(MyBarIn, hookStart, hookEnd);
 
-                    tsk.UoYhPEtV5(MyBarIn, family, hookStart, hookEnd, FSUN);
+                    tsk.BuildLink(MyBarIn, family, hookStart, hookEnd, FSUN);
                     REXDocumentData.LoadCases.GetExtraRecords().Add(MyBarIn);
                     FSUN = MyBarIn.Cl6MNZXno;
                 }
@@ -187,9 +187,9 @@ namespace BeamDetailing
                             hookEnd = new REXFamilyType_RebarHook();
                         }
 
-                        tsk.EjqDPSdW5(MyBarIn, hookStart, hookEnd);
+                        tsk.ApplyBarHooks(MyBarIn, hookStart, hookEnd);
 
-                        tsk.Cl6MNZXno(MyBarIn, family, hookStart, hookEnd, ID);
+                        tsk.BuildBar(MyBarIn, family, hookStart, hookEnd, ID);
                         barLayer.Add(MyBarIn);
                         ID = MyBarIn.Cl6MNZXno;
                     }
@@ -229,9 +229,9 @@ namespace BeamDetailing
                             hookEnd = new REXFamilyType_RebarHook();
                         }
 
-                        tsk.EjqDPSdW5(MyBarIn, hookStart, hookEnd);
+                        tsk.ApplyBarHooks(MyBarIn, hookStart, hookEnd);
 
-                        tsk.Cl6MNZXno(MyBarIn, family, hookStart, hookEnd, ID);
+                        tsk.BuildBar(MyBarIn, family, hookStart, hookEnd, ID);
                         barLayer.Add(MyBarIn);
                         ID = MyBarIn.Cl6MNZXno;
                     }
@@ -275,9 +275,9 @@ namespace BeamDetailing
                             hookEnd = new REXFamilyType_RebarHook();
                         }
 
-                        tsk.EjqDPSdW5(MyBarIn, hookStart, hookEnd);
+                        tsk.ApplyBarHooks(MyBarIn, hookStart, hookEnd);
 
-                        tsk.Cl6MNZXno(MyBarIn, family, hookStart, hookEnd, ID);
+                        tsk.BuildBar(MyBarIn, family, hookStart, hookEnd, ID);
                         barLayer.Add(MyBarIn);
                         ID = MyBarIn.Cl6MNZXno;
                     }
@@ -316,9 +316,9 @@ namespace BeamDetailing
                             hookEnd = new REXFamilyType_RebarHook();
                         }
 
-                        tsk.EjqDPSdW5(MyBarIn, hookStart, hookEnd);
+                        tsk.ApplyBarHooks(MyBarIn, hookStart, hookEnd);
 
-                        tsk.Cl6MNZXno(MyBarIn, family, hookStart, hookEnd, ID);
+                        tsk.BuildBar(MyBarIn, family, hookStart, hookEnd, ID);
                         barLayer.Add(MyBarIn);
                         ID = MyBarIn.Cl6MNZXno;
                     }
@@ -354,9 +354,9 @@ namespace BeamDetailing
                         hookEnd = new REXFamilyType_RebarHook();
                     }
 
-                    tsk.EjqDPSdW5(MyBarIn, hookStart, hookEnd);
+                    tsk.ApplyBarHooks(MyBarIn, hookStart, hookEnd);
 
-                    tsk.Cl6MNZXno(MyBarIn, family, hookStart, hookEnd, ID);
+                    tsk.BuildBar(MyBarIn, family, hookStart, hookEnd, ID);
                     REXDocumentData.LoadCases.GetSingles().Add(MyBarIn);
                     ID = MyBarIn.Cl6MNZXno;
                 }
@@ -417,7 +417,7 @@ namespace BeamDetailing
 
             // This final builder call runs once after all groups, including when every group array
             // is null. The method returns true whatever the family lookups produced.
-            tsk.xdQAH0pTv();
+            tsk.Finish();
             return true;
         }
 
@@ -428,7 +428,7 @@ namespace BeamDetailing
         private Boolean ExportRebarFamilies(SteelParameters REXReinfBeamLayout)
         {
             // This overload uses the GUID supplied by BarLookup.wi().
-            return ExportRebarFamiliesTo(REXReinfBeamLayout, BarLookup.wi());
+            return ExportRebarFamiliesTo(REXReinfBeamLayout, BarLookup.GetTemplateName());
         }
         
         /// <summary>
@@ -445,13 +445,13 @@ namespace BeamDetailing
             BeamDesignData REXDocumentData = rexExtension.GetBeamData();
 
             // utility class for reinforcement editing
-            RebarFamilyBuilder tsk = new RebarFamilyBuilder(GUID, ((global::SourceAdapters.IOperationGuard)BarLookup).LZwvkyNhs());
+            RebarFamilyBuilder tsk = new RebarFamilyBuilder(GUID, ((global::SourceAdapters.IOperationGuard)BarLookup).GetDatabaseDirectory());
 
             // REX family converter
             REXFamilyConverter converter = new REXFamilyConverter();
             converter.Settings.DatabaseAccess = EDBAccess.Full;
-            REXRebarBarTypeDescription desc = new REXRebarBarTypeDescription(((ProgramSource)BarLookup).nwnIcXHny());
-            desc.Directory = ((global::SourceAdapters.IOperationGuard)BarLookup).LZwvkyNhs();
+            REXRebarBarTypeDescription desc = new REXRebarBarTypeDescription(((ProgramSource)BarLookup).GetRebarDatabase());
+            desc.Directory = ((global::SourceAdapters.IOperationGuard)BarLookup).GetDatabaseDirectory();
             REXFamilyType_RebarBarType family = null;
             REXFamilyType_RebarHook hookStart = null;
             REXFamilyType_RebarHook hookEnd = null;
@@ -512,7 +512,7 @@ namespace BeamDetailing
                             barShapeEnd = REXReinfBeamLayout.xJZV3yy27[MyBarIn.FsuY0qLRk].RjVu2Cc5d as Autodesk.Revit.DB.Structure.RebarHookType;
                             
                             // get REX families
-                            BarLookup.aer(
+                            BarLookup.GetFamilyTypes(
                                 barType,
                                 barShapeStart,
                                 barShapeEnd,
@@ -524,9 +524,9 @@ namespace BeamDetailing
                         // When the locked path is taken, the hooks are new objects for this bar.
                         // When the fallback is taken, they are whatever aer returned. In both
                         // cases the builder sets them before creating the bar.
-                        tsk.EjqDPSdW5(barIn, hookStart, hookEnd);
+                        tsk.ApplyBarHooks(barIn, hookStart, hookEnd);
 
-                        tsk.rNLmb31dE(barIn, family, hookStart, hookEnd);
+                        tsk.BuildBar(barIn, family, hookStart, hookEnd);
                     }
                 }
 
@@ -569,7 +569,7 @@ namespace BeamDetailing
                             barShapeEnd = REXReinfBeamLayout.xJZV3yy27[MyBarIn.mjGxX9gfX].RjVu2Cc5d as Autodesk.Revit.DB.Structure.RebarHookType;
 
                             // get REX families
-                            BarLookup.aer(
+                            BarLookup.GetFamilyTypes(
                                 barType, 
                                 barShapeStart, 
                                 barShapeEnd,
@@ -581,15 +581,15 @@ namespace BeamDetailing
                         // Placement bars go through QDMWQDanu and SkZqs7Jkb, the same hook step
                         // used for the first two groups of ExportRebarSchedule. Curved shapes use
                         // EjqDPSdW5 and rNLmb31dE instead.
-                        tsk.QDMWQDanu(barIn, hookStart, hookEnd);
+                        tsk.ApplyStirrupHooks(barIn, hookStart, hookEnd);
 
-                        tsk.SkZqs7Jkb(barIn, family, hookStart, hookEnd);
+                        tsk.BuildStirrup(barIn, family, hookStart, hookEnd);
                     }
                 }
             }
 
             // This final call runs even when the anchorage data is null and no bar was created.
-            tsk.xdQAH0pTv();
+            tsk.Finish();
 
             return true;
         }

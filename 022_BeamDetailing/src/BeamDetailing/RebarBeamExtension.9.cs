@@ -54,7 +54,7 @@ namespace BeamDetailing
                 return false;
             }
 
-            REXElement rexElement = BarCollection.rNLmb31dE();
+            REXElement rexElement = BarCollection.GetHostElement();
             // The box array holds min x, y, z at indices 0..2 and max x, y, z at 3..5.
             double[] xyzMinMax = REXGeomUtilityBase.GetBoundaryBox(extBeam.GetBeamData().SpanGeometry.OutlineContur);
             // The max z is replaced by the span length, so offsets measured from the z max in the
@@ -70,7 +70,7 @@ namespace BeamDetailing
             barTransform.BasisX.CopyTo(insertTransform.BasisZ, 0);
             // The section's face origin is read here because the z shift of rebarTransform below
             // depends on it.
-            ParamSection paramSectionBeam = BarCollection.EjqDPSdW5(REXSectionTypeCut.REXSectionCutRebarFace);
+            ParamSection paramSectionBeam = BarCollection.GetSection(REXSectionTypeCut.REXSectionCutRebarFace);
             var rebarTransform = new TransformDbl();
             // Only z is shifted: the face origin X minus half of the first support's GeomSupp[0].
             // For example, an origin X of 2.0 and a support of 0.4 give a z offset of 1.8.
@@ -80,7 +80,7 @@ namespace BeamDetailing
                     paramSectionBeam.transformFace.Origin.X - 0.5 * extBeam.GetBeamData().SpanGeometry.GeomSupp[0] };
             // If the shared lookup returns no converter, a new RVTFamilyConverter is built from
             // the command data, so the loop always has one to use.
-            var converter = BarLookup.xdQAH0pTv();
+            var converter = BarLookup.GetConverter();
             if (converter == null)
             {
                 converter = new RVTFamilyConverter(CommandData, true);
@@ -144,7 +144,7 @@ namespace BeamDetailing
                     crnr.xEx8nlQ3u = BarLookup.jbspHMLw5(rebarType);
                     crnr.oieiDr9xW = false;
                     crnr.ispStMuOT = 0;
-                    crnr.jX05R5X9y = BarLookup.EjqDPSdW5(rebarType);
+                    crnr.jX05R5X9y = BarLookup.GetMinBendRadius(rebarType);
                     crnr.FyUy9rSRq = crnr.jX05R5X9y;
                     // The hook angle is turned from radians into whole degrees. For example, π/2
                     // gives 90 and 3π/4 gives 135.
@@ -278,7 +278,7 @@ namespace BeamDetailing
                 {
                     var crnr = new BarHookData();
                     crnr.C0ZNNIVp3 = BarLookup.jbspHMLw5(rebarType);
-                    crnr.ispStMuOT = BarLookup.EjqDPSdW5(rebarType);
+                    crnr.ispStMuOT = BarLookup.GetMinBendRadius(rebarType);
                     crnr.jX05R5X9y = crnr.ispStMuOT;
                     // For this kind of bar GSYekgkro is always zero, unlike the other branch.
                     crnr.GSYekgkro = 0;

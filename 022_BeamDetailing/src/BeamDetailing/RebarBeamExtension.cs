@@ -141,7 +141,7 @@ namespace BeamDetailing
         {
             BeamReinforcement.BeamReinforcementExtension extension = (BeamReinforcement.BeamReinforcementExtension)ThisExtension;
             extension.ExtensionContext.Control.ShowErrorsDialog = false;
-            if (!HasValidSelection())
+            if (!CheckRebarExistence())
             {
                 extension.System.SystemBase.Errors.AddError("", "", null);
             }
@@ -211,7 +211,7 @@ namespace BeamDetailing
 
                                     ElementSource.Reset();                                        
 
-                                    GeometryBuilder.Initialize();
+                                    GeometryBuilder.ResetCache();
                                     SelectedElements.Insert(element);
                                     BarCollection.AddElement(element);
                                     ElementSource.AddElement(element);
@@ -254,7 +254,7 @@ namespace BeamDetailing
             #region Zakladni nacti atributu
 
 
-            if (!skipToExport && HasValidSelection())
+            if (!skipToExport && CheckRebarExistence())
             {
                 // One state per host is captured before anything is loaded from the host, so the
                 // original parameter states can be restored or applied after loading.

@@ -4,12 +4,10 @@ using static REX.DReinfBeam.Resources.Strings.Texts;
 using Autodesk.REX.Common;
 using Autodesk.REX.Controls;
 using CREXEditbox = Autodesk.REX.Controls.CREXEditbox;
-using REX.Geometry;
 using REX.API;
 using BeamReinforcement;
 using BeamDesign;
 using BeamParameters;
-using ExtensionSupport;
 using ExtensionLaunching;
 
 namespace BeamGeometry

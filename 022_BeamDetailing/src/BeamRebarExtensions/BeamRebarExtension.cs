@@ -108,7 +108,7 @@ namespace BeamRebarExtensions
             // Both conditions must hold, and the collection is cleared again on failure. On
             // failure no beam remains registered; on success the collection holds this element.
             if ( BarCollection.IsRCBeam(element) == true &&
-                 BarCollection.Analytical( true, ZuD2EIV1eDFrUSyf7nW.AnalysisSource.Rst) == true)
+                 BarCollection.Analytical( true, SourceModes.AnalysisSource.Rst) == true)
                 return true;
             BarCollection.Clear();
             return false;
@@ -126,7 +126,7 @@ namespace BeamRebarExtensions
                 // A null entry, or an entry that is not an Element, is passed here as null.
                 BarCollection.IsRCBeam(element);
             }
-            if (BarCollection.CountAnalytical() > 0 && BarCollection.Analytical(true, ZuD2EIV1eDFrUSyf7nW.AnalysisSource.Rst))
+            if (BarCollection.CountAnalytical() > 0 && BarCollection.Analytical(true, SourceModes.AnalysisSource.Rst))
                 return true;
             BarCollection.Clear();
             return false;
@@ -145,7 +145,7 @@ namespace BeamRebarExtensions
             {
                 // Builder state and the error code are reset before loading, so a result from an
                 // earlier element cannot leak into this run.
-                GeometryBuilder.Clear();
+                GeometryBuilder.ResetCache();
                 ext.GetBeamData().ErrorCode = 0;
                 // Zjišťuji, jestli element obsahuje data této extenze
                 List<Element> categorys = new List<Element>();
@@ -197,7 +197,7 @@ namespace BeamRebarExtensions
             BeamReinforcementExtension ext = (BeamReinforcementExtension)ThisExtension;
             if (IsOwner(elements) == true && ((SourceAdapters.IOperationGuard)BarLookup).CanRun() == true)
             {
-                GeometryBuilder.Clear();
+                GeometryBuilder.ResetCache();
                 ext.GetBeamData().ErrorCode = 0;
                 for (int i = 0; i < elements.Count; i++)
                 {
@@ -485,9 +485,9 @@ namespace BeamRebarExtensions
                 // throws.
                 List <REX.API.Reinforcement.Beam.ReinfAreaBeam> tempReqReinf = new List<REX.API.Reinforcement.Beam.ReinfAreaBeam>() ;
 
-                for (int i = 0; i < ext.GetBeamData().Areas.GetCount(); i++)
+                for (int i = 0; i < ext.GetBeamData().ExtraSpans.AreaCount(); i++)
                 {
-                    REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaBeam buf = ext.GetBeamData().Areas.Items[i] as REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaBeam;
+                    REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaBeam buf = ext.GetBeamData().ExtraSpans.ReinfAreas[i] as REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaBeam;
                     REX.API.Reinforcement.Beam.ReinfAreaBeam ReqParam = new REX.API.Reinforcement.Beam.ReinfAreaBeam();
                     ReqParam.Position = buf.Position;
                     ReqParam.TopArea = buf.ReinfAlongTop;
@@ -708,14 +708,14 @@ namespace BeamRebarExtensions
 
             // Stored areas are rebuilt from scratch. Each new item starts with NaN values, and all
             // three fields are then overwritten.
-            ext.GetBeamData().Areas.Items.Clear();
+            ext.GetBeamData().ExtraSpans.ReinfAreas.Clear();
             for (int i = 0; i < tmpReinf.Count; i++)
             {
                 REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaBeam buf = new REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaBeam(0, double.NaN, double.NaN);
                 buf.Position = tmpReinf[i].Position;
                 buf.ReinfAlongBottom = tmpReinf[i].BottomArea;
                 buf.ReinfAlongTop = tmpReinf[i].TopArea;
-                ext.GetBeamData().Areas.Items.Add(buf);
+                ext.GetBeamData().ExtraSpans.ReinfAreas.Add(buf);
             }
             
             StoreBar(ext.GetBarsMain().BarBottom, ref ext.GetBeamData().Shear.BottomMaterial,       ref ext.GetBeamData().Shear.BottomBarSize);
@@ -799,7 +799,7 @@ namespace BeamRebarExtensions
             SolveProgressEnd();
             BarLookup.Release();
             BarCollection.Clear();
-            GeometryBuilder.Release();
+            GeometryBuilder.ResetCache();
             ClearRebarLists();
          }
         /// <summary>

@@ -87,8 +87,8 @@ namespace BeamReinforcement2
 			unit = _unit;
 			outUnit = EUnit.MM;
 			rcad.Pref.Unit.User = outUnit;
-			rcad.Database.umsVsepTj().iCd90JU1k = _unit;
-			rcad.Database.umsVsepTj().o1GccCMDE = _massunit;
+			rcad.Database.GetBarDatabase().LengthUnit = _unit;
+			rcad.Database.GetBarDatabase().MassUnit = _massunit;
 			//
 			arParGeom = (GeometryModels.GeometryParams)_param["GEOMPARAM"];		// geometrical parameters
 			arParStirr = (StirrupParameters)_param["STIRPARAM"];						// stirup parameters
@@ -203,12 +203,12 @@ namespace BeamReinforcement2
 			{
 				if (_mmInsert == true)
 				{
-					txt = rcad.Tool.mxwHl4KSY.rgsuaXreq(txt);
+					txt = rcad.Tool.steelDraw.UniqueElementName(txt);
 					itemNumber = txt;
 				}
 				else if (_createSelected == true)
 				{
-					txt = rcad.Tool.mxwHl4KSY.HweQcKaYM(txt2, "B");
+					txt = rcad.Tool.steelDraw.UniqueElementNameWithSuffix(txt2, "B");
 					itemNumber = txt;
 				}
 			}
@@ -313,7 +313,7 @@ namespace BeamReinforcement2
 			else arBarParam.Add("HOOKANGLES", new int[] {arBarBar.rNLmb31dE, arBarBar.Cl6MNZXno});
 			//
 			RCADRnfBar bar = rcad.Rcad.Bar(arBarParam, "SECT");
-			bar.U2AI9cLx51();
+			bar.Draw();
 			return bar;
 		}
 		/// <summary>
@@ -388,11 +388,11 @@ namespace BeamReinforcement2
 						shift = rcad.Pref.Convert(0.5 * (rcad.Rcad.RealPtDiameter(arRnfBarTop[i].Diameter) - arRnfBarTop[i].Diameter), outUnit, unit);
 						for (first = 0; first < sectionCutPoints.Count; first++)
 						{
-							if (arRnfBarTop[i].wp().Min.X < sectionCutPoints[first].X) break;
+							if (arRnfBarTop[i].GetBoundary().Min.X < sectionCutPoints[first].X) break;
 						}
 						for (last = first; last < sectionCutPoints.Count; last++)
 						{
-							if (arRnfBarTop[i].wp().Max.X < sectionCutPoints[last].X) break;
+							if (arRnfBarTop[i].GetBoundary().Max.X < sectionCutPoints[last].X) break;
 						}
 						// Both scans stop at the first cut point to the right of the bar end.
 						// Stepping back one makes last the final cut point still covered by the
@@ -413,11 +413,11 @@ namespace BeamReinforcement2
 						shift = rcad.Pref.Convert(0.5 * (rcad.Rcad.RealPtDiameter(arRnfBarBot[i].Diameter) - arRnfBarBot[i].Diameter), outUnit, unit);
 						for (first = 0; first < sectionCutPoints.Count; first++)
 						{
-							if (arRnfBarBot[i].wp().Min.X < sectionCutPoints[first].X) break;
+							if (arRnfBarBot[i].GetBoundary().Min.X < sectionCutPoints[first].X) break;
 						}
 						for (last = first; last < sectionCutPoints.Count; last++)
 						{
-							if (arRnfBarBot[i].wp().Max.X < sectionCutPoints[last].X) break;
+							if (arRnfBarBot[i].GetBoundary().Max.X < sectionCutPoints[last].X) break;
 						}
 						if (first < last) last--;
 						bottomBarPoints[i] = BarPointDistributed(prRebarData.U2ANcLx51[i], 2, first, last, arRnfBarBot[i].ID, shift);
@@ -439,11 +439,11 @@ namespace BeamReinforcement2
 						shift = rcad.Pref.Convert(0.5 * (rcad.Rcad.RealPtDiameter(arParAdditionalRebarTop[i].Diameter) - arParAdditionalRebarTop[i].Diameter), outUnit, unit);
 						for (first = 0; first < sectionCutPoints.Count; first++)
 						{
-							if (arParAdditionalRebarTop[i].wp().Min.X < sectionCutPoints[first].X) break;
+							if (arParAdditionalRebarTop[i].GetBoundary().Min.X < sectionCutPoints[first].X) break;
 						}
 						for (last = first; last < sectionCutPoints.Count; last++)
 						{
-							if (arParAdditionalRebarTop[i].wp().Max.X < sectionCutPoints[last].X) break;
+							if (arParAdditionalRebarTop[i].GetBoundary().Max.X < sectionCutPoints[last].X) break;
 						}
 						if (first < last) last--;
 						addTopBarPoints[i] = BarPointDistributed(prRebarData.xqS5aOyWg[i], 2, first, last, arParAdditionalRebarTop[i].ID, shift);
@@ -460,11 +460,11 @@ namespace BeamReinforcement2
 						shift = rcad.Pref.Convert(0.5 * (rcad.Rcad.RealPtDiameter(arParAdditionalRebarBot[i].Diameter) - arParAdditionalRebarBot[i].Diameter), outUnit, unit);
 						for (first = 0; first < sectionCutPoints.Count; first++)
 						{
-							if (arParAdditionalRebarBot[i].wp().Min.X < sectionCutPoints[first].X) break;
+							if (arParAdditionalRebarBot[i].GetBoundary().Min.X < sectionCutPoints[first].X) break;
 						}
 						for (last = first; last < sectionCutPoints.Count; last++)
 						{
-							if (arParAdditionalRebarBot[i].wp().Max.X < sectionCutPoints[last].X) break;
+							if (arParAdditionalRebarBot[i].GetBoundary().Max.X < sectionCutPoints[last].X) break;
 						}
 						if (first < last) last--;
 						addBottomBarPoints[i] = BarPointDistributed(prRebarData.bObOudlt4[i], 2, first, last, arParAdditionalRebarBot[i].ID, shift);
@@ -484,8 +484,8 @@ namespace BeamReinforcement2
 		{
 			SortedList arBarParam = new SortedList();									// parameter_array
 			TPA pt_array = new TPA(arLocation);
-			pt_array.AddVal(new TPT((sections[arPointDynamic].wp().Min.X + 0.5 * sections[arPointDynamic].wp().LenX),
-				(sections[arPointDynamic].wp().Min.Y + sections[arPointDynamic].wp().LenY), 0));
+			pt_array.AddVal(new TPT((sections[arPointDynamic].GetBoundary().Min.X + 0.5 * sections[arPointDynamic].GetBoundary().LenX),
+				(sections[arPointDynamic].GetBoundary().Min.Y + sections[arPointDynamic].GetBoundary().LenY), 0));
 			pt_array.Z = 0;																// all points to be at Z = 0
 			arBarParam.Add("POINTS", pt_array);
 			arBarParam.Add("BARID", arBarDef);
@@ -527,7 +527,7 @@ namespace BeamReinforcement2
 				if (sections[part_cPoint] != null)
 				{
 					arRelRnf[partIndex] = GetBarPointDistributedAsPath(temppt, part_cPoint, arBarDef);
-					arRelRnf[partIndex].U2AI9cLx51();
+					arRelRnf[partIndex].Draw();
 				}
 				part_cPoint += 1; partIndex += 1;
 			}
@@ -563,8 +563,8 @@ namespace BeamReinforcement2
 				if (sections[i] != null)
 				{
 					TPA temppt = new TPA(pt);
-					temppt = temppt + new TPT(sections[i].wp().Min.X + 0.5 * sections[i].wp().LenX,
-						(sections[i].wp().Min.Y + sections[i].wp().LenY), 0);
+					temppt = temppt + new TPT(sections[i].GetBoundary().Min.X + 0.5 * sections[i].GetBoundary().LenX,
+						(sections[i].GetBoundary().Min.Y + sections[i].GetBoundary().LenY), 0);
 					temppt.Z = 0;
 					arStirrupParam.Add("POINTS", temppt);
 					if (atype == false)
@@ -573,7 +573,7 @@ namespace BeamReinforcement2
 						// one is returned, and it stands for the set.
 						str_out = (stirrupMode == DesignMode.Default2 || stirrupMode == DesignMode.UoYhPEtV5) ? rcad.Rcad.Stirrup(arStirrupParam, "SECT" + i.ToString()) :
 							rcad.Rcad.StirrupRectangular(arStirrupParam, "SECT" + i.ToString());
-						str_out.U2AI9cLx51();
+						str_out.Draw();
 						atype = true;
 					}
 					else
@@ -581,7 +581,7 @@ namespace BeamReinforcement2
 						RCADRnfStir temp_str = (stirrupMode == DesignMode.Default2 ||
 							stirrupMode == DesignMode.UoYhPEtV5) ? rcad.Rcad.Stirrup(arStirrupParam, "SECT" + i.ToString()) :
 							rcad.Rcad.StirrupRectangular(arStirrupParam, "SECT" + i.ToString());
-						temp_str.U2AI9cLx51();
+						temp_str.Draw();
 					}
 					arStirrupParam.Remove("POINTS");
 				}
@@ -622,7 +622,7 @@ namespace BeamReinforcement2
 				TPA hathpoint = new TPA();
 				long stirId = arRnfStrMain[i].ID;
 				TPT anotherPT = new TPT(ptStart.X, ptStart.Y, ptStart.Z);
-				anotherPT.AddVal(0, arRnfStrMain[i].wp().Max.Y + rcad.Pref.Convert(arParStirr.AF1qHs1K3, unit, outUnit), 0);
+				anotherPT.AddVal(0, arRnfStrMain[i].GetBoundary().Max.Y + rcad.Pref.Convert(arParStirr.AF1qHs1K3, unit, outUnit), 0);
 				hathpoint.Add(new TPT(anotherPT));
 				anotherPT.AddVal(arMlLen, 0d, 0d);
 				hathpoint.Add(new TPT(anotherPT));
@@ -638,7 +638,7 @@ namespace BeamReinforcement2
 				RCADDistrZone[] zonArray = reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.BuildDistrZonesFromGroups(zoneGroups, rcad, startX, unit, outUnit);
 				arStirrupParam.Add("ZONE", zonArray);
 				stirrupZones[i] = rcad.Rcad.DistrLinearZone(arStirrupParam, "VIEW");
-				stirrupZones[i].U2AI9cLx51();
+				stirrupZones[i].Draw();
 			}
 			for (int i = 0; i < arParGeom.sVxyBULnK; i++)
 			{
@@ -661,7 +661,7 @@ namespace BeamReinforcement2
 		{
 			SortedList arBarParam = new SortedList();
 			RCADRnfPullBar pull = null;
-			RCADBoundary border = rcad.Tool.Boundary(rcad.Trash.EjqDPSdW5("VIEW"));
+			RCADBoundary border = rcad.Tool.Boundary(rcad.Trash.GetIdsByName("VIEW"));
 			for (int i = 0; i < arRnfBarTop.Length; i++)
 			{
 				if (arRnfBarTop[i] != null)
@@ -677,10 +677,10 @@ namespace BeamReinforcement2
 					arBarParam.Add("HAVENUMBER", true);
 					arBarParam.Add("BARCOUNT", topBarCount);
 					pull = rcad.Rcad.PullBar(arBarParam, "VIEW");
-					pull.U2AI9cLx51();
+					pull.Draw();
 					// Each pulled bar becomes the border for the next one, so they stack in this
 					// fixed order: top, additional top, shrinkage, additional bottom, bottom.
-					border = pull.wp();
+					border = pull.GetBoundary();
 				}
 			}
 			for (int i = 0; i < arParAdditionalRebarTop.Length; i++)
@@ -698,8 +698,8 @@ namespace BeamReinforcement2
 					arBarParam.Add("HAVENUMBER", true);
 					arBarParam.Add("BARCOUNT", addTopBarCounts[i]);
 					pull = rcad.Rcad.PullBar(arBarParam, "VIEW");
-					pull.U2AI9cLx51();
-					border = pull.wp();
+					pull.Draw();
+					border = pull.GetBoundary();
 				}
 			}
 			if (shrinkBar != null)
@@ -715,8 +715,8 @@ namespace BeamReinforcement2
 				arBarParam.Add("HAVENUMBER", true);
 				arBarParam.Add("BARCOUNT", shrinkBarCount);
 				pull = rcad.Rcad.PullBar(arBarParam, "VIEW");
-				pull.U2AI9cLx51();
-				border = pull.wp();
+				pull.Draw();
+				border = pull.GetBoundary();
 			}
 			for (int i = 0; i < arParAdditionalRebarBot.Length; i++)
 			{
@@ -733,8 +733,8 @@ namespace BeamReinforcement2
 					arBarParam.Add("HAVENUMBER", true);
 					arBarParam.Add("BARCOUNT", addBottomBarCounts[i]);
 					pull = rcad.Rcad.PullBar(arBarParam, "VIEW");
-					pull.U2AI9cLx51();
-					border = pull.wp();
+					pull.Draw();
+					border = pull.GetBoundary();
 				}
 			}
 			for (int i = 0; i < arRnfBarBot.Length; i++)
@@ -752,8 +752,8 @@ namespace BeamReinforcement2
 					arBarParam.Add("HAVENUMBER", true);
 					arBarParam.Add("BARCOUNT", bottomBarCount);
 					pull = rcad.Rcad.PullBar(arBarParam, "VIEW");
-					pull.U2AI9cLx51();
-					border = pull.wp();
+					pull.Draw();
+					border = pull.GetBoundary();
 				}
 			}
 		}
@@ -761,7 +761,7 @@ namespace BeamReinforcement2
 		private void PullStirrups(SortedList param, double distance)
 		{
 			SortedList arBarParam = new SortedList();
-			RCADBoundary border = rcad.Tool.Boundary(rcad.Trash.EjqDPSdW5("SECT" + mainSectionIndex.ToString()));
+			RCADBoundary border = rcad.Tool.Boundary(rcad.Trash.GetIdsByName("SECT" + mainSectionIndex.ToString()));
 			for (int i = 0; i < arRnfStrMain.Length; i++)
 			{
 				arBarParam.Clear();
@@ -784,18 +784,18 @@ namespace BeamReinforcement2
 					else if (i == 1)
 					{
 						arBarParam["BYSIDE"] = false;
-						arBarParam.Add("OFFSET", new TPT(arParStirr.iMPAwmTou == DesignMode.Default2 ? 0.25 * arRnfStrMain[i].UHpq26DMC() : 0d,
-							-(arRnfStrMain[i].wp().Min.Y - border.Min.Y + 0.5 * arRnfStrMain[i].eQ2iAFS7R()), 0d));
+						arBarParam.Add("OFFSET", new TPT(arParStirr.iMPAwmTou == DesignMode.Default2 ? 0.25 * arRnfStrMain[i].GetWidth() : 0d,
+							-(arRnfStrMain[i].GetBoundary().Min.Y - border.Min.Y + 0.5 * arRnfStrMain[i].GetHeight()), 0d));
 						// The second stirrup is pulled without side alignment and is counted
 						// twice.
 						arBarParam["BARCOUNT"] = 2 * (int)arBarParam["BARCOUNT"];
 					}
 				}
 				RCADRnfPullBar pull = rcad.Rcad.PullBar(arBarParam, "SECT" + mainSectionIndex.ToString());
-				pull.U2AI9cLx51();
+				pull.Draw();
 				// Each pulled stirrup is placed clear of the previous one by using its boundary as
 				// the next border.
-				border = new RCADBoundary(pull.wp().Min, pull.wp().Max);
+				border = new RCADBoundary(pull.GetBoundary().Min, pull.GetBoundary().Max);
 			}
 		}
 		#endregion
@@ -820,7 +820,7 @@ namespace BeamReinforcement2
 			CreateFormwork(out formwork, ptStart);
 			double gap = rcad.Tool.OnScreenLen(15);
 			double symbolSize = rcad.Tool.OnScreenLen(2.5 * rcad.Pref.Convert(rcad.Pref.Symbol.SectTxtSize, rcad.Pref.Unit.Work, outUnit));
-			CreateSectionPolylines(out sections, new TPT(formwork.wq().Max.X + gap, 0, 0), 5 * gap, symbolSize);
+			CreateSectionPolylines(out sections, new TPT(formwork.GetBoundary().Max.X + gap, 0, 0), 5 * gap, symbolSize);
 		}
 
 		public static void BuildFlangedOutline(ref TPA outline, double rightWidth, double leftWidth, double flangeHeight)
@@ -863,7 +863,7 @@ namespace BeamReinforcement2
 				if (IsSectionVisible(i))
 				{
 					polylines[i] = rcad.Acad.Polyline(outline, "SECT" + i.ToString());
-					polylines[i].U2AI9cLx51();
+					polylines[i].Draw();
 					// The next outline moves only after a visible section is placed, so hidden
 					// sections leave no gaps.
 					outline += step;
@@ -930,14 +930,14 @@ namespace BeamReinforcement2
 			// Reversing the points flips the direction the section symbol faces.
 			if (last == true) pt_array.Reverse();
 			arStirrupParam.Add("SECTIONPOINTS", pt_array);
-			RCADBoundary sec_bnd = rcad.Tool.Boundary(rcad.Trash.EjqDPSdW5("SECT" + sectionIndex.ToString()));
-			TPT p1 = new TPT(arrern.wp().Max.X - 0.5 * arrern.UHpq26DMC(), sec_bnd.Max.Y + offset, sec_bnd.Max.Z);
+			RCADBoundary sec_bnd = rcad.Tool.Boundary(rcad.Trash.GetIdsByName("SECT" + sectionIndex.ToString()));
+			TPT p1 = new TPT(arrern.GetBoundary().Max.X - 0.5 * arrern.GetWidth(), sec_bnd.Max.Y + offset, sec_bnd.Max.Z);
 			arStirrupParam.Add("DESCRIPTIONPOINT", p1);															// starting point for a text
 			// Labels run A to Y for indices below 25. After that the scheme becomes "A" plus a
 			// number starting at 0.
 			arStirrupParam.Add("LABEL", (labelIndex < 25) ? ((char)(65 + labelIndex)).ToString() : ("A" + (labelIndex - 25).ToString()));	// label
 			RCADSymbolSection section = rcad.Rcad.Section(arStirrupParam, "VIEW", "SECT" + sectionIndex.ToString());
-			section.U2AI9cLx51();
+			section.Draw();
 			return section;
 		}
 
@@ -985,14 +985,14 @@ namespace BeamReinforcement2
 			edge.Add(ptEnd);
 			edge.Add(ptEnd + new TPT(0, height, 0));
 			fw.AddPolyline(edge);
-			fw.U2AI9cLx51();
+			fw.Draw();
 			AddSupportAxes(fw, supportAxes + start, supportWidths);
-			fw.U2AI9cLx51();
+			fw.Draw();
 		}
 
 		private void AddSupportAxes(RCADFormwork fw, TPA axes, double[] widths)
 		{
-			RCADBoundary viewBound = rcad.Tool.Boundary(rcad.Trash.EjqDPSdW5("VIEW"));
+			RCADBoundary viewBound = rcad.Tool.Boundary(rcad.Trash.GetIdsByName("VIEW"));
 			double overhang = rcad.Tool.OnScreenLen(2.5);
 			for (int i = 0; i < axes.Count; i++)
 			{
@@ -1106,28 +1106,28 @@ namespace BeamReinforcement2
 				if (sections[kk] != null)
 				{
 					arBarParam.Clear();
-					fw_bnd = rcad.Tool.Boundary(rcad.Trash.EjqDPSdW5("SECT" + kk.ToString()));
-					ddd = new RCADVector(fw_bnd.Min, new TPT(sections[kk].wp().Max.X, fw_bnd.Min.Y, fw_bnd.Min.Z));
+					fw_bnd = rcad.Tool.Boundary(rcad.Trash.GetIdsByName("SECT" + kk.ToString()));
+					ddd = new RCADVector(fw_bnd.Min, new TPT(sections[kk].GetBoundary().Max.X, fw_bnd.Min.Y, fw_bnd.Min.Z));
 					arBarParam.Add("VECTOR", ddd);
 					dimension = rcad.Acad.Dimension(arBarParam, "SECT" + kk.ToString());					// create a dimension object
 					if (flanged == true)
 					{
 						if (flangeWidthLeft > 0)
 						{
-							dimension.Add(sections[kk].wp().Min); dimension.Add(sections[kk].wp().Min + new TPT(flangeWidthLeft, 0, 0));
+							dimension.Add(sections[kk].GetBoundary().Min); dimension.Add(sections[kk].GetBoundary().Min + new TPT(flangeWidthLeft, 0, 0));
 						}
 						//
 						if (flangeWidthRight > 0)
 						{
 							if (flangeWidthLeft > 0) dimension.Add(EDimCtrl.SPACE);
-							dimension.Add(sections[kk].wp().Max - new TPT(flangeWidthRight, 0, 0));
-							dimension.Add(sections[kk].wp().Max);
+							dimension.Add(sections[kk].GetBoundary().Max - new TPT(flangeWidthRight, 0, 0));
+							dimension.Add(sections[kk].GetBoundary().Max);
 						}
 						dimension.Add(EDimCtrl.NEWLINE);
 					}
-					dimension.Add(sections[kk].wp().Min + new TPT(flanged == true ? flangeWidthLeft : 0, 0, 0));
-					dimension.Add(sections[kk].wp().Max - new TPT(flanged == true ? flangeWidthRight : 0, 0, 0));
-					dimension.U2AI9cLx51();
+					dimension.Add(sections[kk].GetBoundary().Min + new TPT(flanged == true ? flangeWidthLeft : 0, 0, 0));
+					dimension.Add(sections[kk].GetBoundary().Max - new TPT(flanged == true ? flangeWidthRight : 0, 0, 0));
+					dimension.Draw();
 				}
 			}
 		}
@@ -1164,7 +1164,7 @@ namespace BeamReinforcement2
 			{
 				dimension.Add(supportAxes[x]);
 			}
-			dimension.U2AI9cLx51();
+			dimension.Draw();
 		}
 
 		/// <summary>
@@ -1177,7 +1177,7 @@ namespace BeamReinforcement2
 				if (sections[i] != null)
 				{
 					SortedList arBarParam = new SortedList();										// array parameter
-					RCADBoundary sec_bnd = sections[i].wp();
+					RCADBoundary sec_bnd = sections[i].GetBoundary();
 					RCADVector ddd = new RCADVector(new TPT(sec_bnd.Max.X, sec_bnd.Min.Y, sec_bnd.Min.Z), sec_bnd.Max);
 					arBarParam.Add("VECTOR", ddd);
 
@@ -1190,7 +1190,7 @@ namespace BeamReinforcement2
 					}
 					dimension.Add(sec_bnd.Min);
 					dimension.Add(sec_bnd.Max);
-					dimension.U2AI9cLx51();
+					dimension.Draw();
 				}
 			}
 		}
@@ -1206,8 +1206,8 @@ namespace BeamReinforcement2
 		{
 			RCADSymbolSection sec_temp = CreateSectionSymbol(
 				sectionCutPoints[mainSectionIndex], sections[mainSectionIndex], 0, 0,
-				sections[mainSectionIndex].eQ2iAFS7R(), a, false);
-			RCADBoundary viewBound = rcad.Tool.Boundary(rcad.Trash.EjqDPSdW5("VIEW"));
+				sections[mainSectionIndex].GetHeight(), a, false);
+			RCADBoundary viewBound = rcad.Tool.Boundary(rcad.Trash.GetIdsByName("VIEW"));
 			// The temporary symbol exists only to measure the view extent including its height,
 			// and is removed right after.
 			rcad.Trash.oieiDr9xW(sec_temp.ID);
@@ -1231,7 +1231,7 @@ namespace BeamReinforcement2
 			arBarParam.Add("STEEL", DbBars[0].Steel);											// steel
 			//
 			RCADRnfBar rnf_str = rcad.Rcad.Bar(arBarParam);			// create rebar object
-			rnf_str.U2AI9cLx51();
+			rnf_str.Draw();
 			arBarParam.Clear();																	// clear arBarParam not to mix
 			pt_array = new TPA();
 			pt_array.Add(new TPT(1000, 100, 0));
@@ -1247,10 +1247,10 @@ namespace BeamReinforcement2
 			arBarParam.Add("BARNUM", 10);
 			arBarParam.Add("STEELHAVE", true);													// steel_class
 			RCADRnfBarDescription po_temp = rcad.Rcad.BarDescription(arBarParam);
-			po_temp.U2AI9cLx51();
-			double arMlLen = po_temp.wp().LenX;													// fixing X-dimension of the description
-			rcad.Trash.xx(po_temp.ID);															// deleting actual description
-			rcad.Trash.xx(rnf_str.ID);															// delete actual bar
+			po_temp.Draw();
+			double arMlLen = po_temp.GetBoundary().LenX;													// fixing X-dimension of the description
+			rcad.Trash.Delete(po_temp.ID);															// deleting actual description
+			rcad.Trash.Delete(rnf_str.ID);															// delete actual bar
 			return arMlLen;																		// возвращаем размер описания
 		}
 		/// <summary>
@@ -1266,7 +1266,7 @@ namespace BeamReinforcement2
 			for (int i = 0; i < arValStatis.Length; i++)
 			{
 				arBarParam.Clear();
-				fw_bnd = rcad.Tool.Boundary(rcad.Trash.EjqDPSdW5("SECT" + i.ToString()));
+				fw_bnd = rcad.Tool.Boundary(rcad.Trash.GetIdsByName("SECT" + i.ToString()));
 				arBarParam.Add("SCALE", rcad.Pref.Scale);
 				arBarParam.Add("TABLETSPACING", arMlLen);
 				arBarParam.Add("TABLETSHIFT", temp_e);
@@ -1279,7 +1279,7 @@ namespace BeamReinforcement2
 				arValStatis[i] = rcad.Rcad.DescriptionManager(arBarParam, "SECT" + i.ToString());
 			}
 			double temp_a = 2 * MeasureBarDescriptionWidth();
-			fw_bnd = rcad.Tool.Boundary(rcad.Trash.EjqDPSdW5("VIEW"));
+			fw_bnd = rcad.Tool.Boundary(rcad.Trash.GetIdsByName("VIEW"));
 			double pak = fw_bnd.LenX;																	// length of the view
 			//
 			int managerCount = Math.Max((int)(pak / temp_a), 1);
@@ -1363,7 +1363,7 @@ namespace BeamReinforcement2
 		private void CreateStirrupZoneDescriptions(SortedList param)
 		{
 			SortedList arBarParam = new SortedList();
-			RCADBoundary viewBound = rcad.Tool.Boundary(rcad.Trash.EjqDPSdW5("VIEW"));
+			RCADBoundary viewBound = rcad.Tool.Boundary(rcad.Trash.GetIdsByName("VIEW"));
 			double shift = 0.5 * n_valStatis[0].GetDist("DISTRIBUTION", 0);
 			for (int i = 0; i < stirrupZones.Length; i++)
 			{
@@ -1403,9 +1403,9 @@ namespace BeamReinforcement2
 			// suffix makes int.Parse throw.
 			sectionIndex = int.Parse(group.Substring("SECT".Length, group.Length - "SECT".Length));
 			if (side == ESide.TOP_LEFT || side == ESide.TOP_RIGHT)
-				arBarParam.Add("STARTPOINT", new TPT(bar.Points[0].X + shiftX, sections[sectionIndex].wp().Max.Y, sections[sectionIndex].wp().Max.Z));
+				arBarParam.Add("STARTPOINT", new TPT(bar.Points[0].X + shiftX, sections[sectionIndex].GetBoundary().Max.Y, sections[sectionIndex].GetBoundary().Max.Z));
 			else
-				arBarParam.Add("STARTPOINT", new TPT(bar.Points[0].X + shiftX, sections[sectionIndex].wp().Min.Y, sections[sectionIndex].wp().Min.Z));
+				arBarParam.Add("STARTPOINT", new TPT(bar.Points[0].X + shiftX, sections[sectionIndex].GetBoundary().Min.Y, sections[sectionIndex].GetBoundary().Min.Z));
 			arBarParam.Add("POSITIONCOUNT", false);
 			arBarParam.Add("POSITIONNUMBER", position);
 			arBarParam.Add("TEXTPOSITION", RCADDescriptionManager.TablePosition(side));
@@ -1757,8 +1757,8 @@ namespace BeamReinforcement2
 				if (DrawingData.Position.Length > 0)         arBarParam.Add(DrawingData.Position);
 				if (DrawingData.ElementQuantity > 0)     arBarParam.Add((DrawingData.ElementQuantity).ToString());
 			}
-			RCADBoundary viewBound = rcad.Tool.Boundary(rcad.Trash.EjqDPSdW5("VIEW"));
-			TPT p2 = new TPT(formwork.wq().Min.X + 0.5 * formwork.UHpq26DMC(), viewBound.Max.Y + 37.5 + tTxtSize, viewBound.Max.Z);
+			RCADBoundary viewBound = rcad.Tool.Boundary(rcad.Trash.GetIdsByName("VIEW"));
+			TPT p2 = new TPT(formwork.GetBoundary().Min.X + 0.5 * formwork.GetWidth(), viewBound.Max.Y + 37.5 + tTxtSize, viewBound.Max.Z);
 			SortedList arStirrupParam = new SortedList();										// parameter_array
 			arStirrupParam.Add("TEXT", (string[])arBarParam.ToArray(typeof(string)));	// names
 			arStirrupParam.Add("POINT", p2);									// starting point
@@ -1766,7 +1766,7 @@ namespace BeamReinforcement2
 			arStirrupParam.Add("FONT", "Arial"); // font
 			arStirrupParam.Add("COLOR", (RBCTCOMSERVERLib.ERbctAcadColor)1);									// color
 			headerText = rcad.Acad.Text(arStirrupParam, "VIEW");
-			headerText.U2AI9cLx51();
+			headerText.Draw();
 		}
 		/// <summary>
 		/// Задача спецификации элемента
@@ -1803,7 +1803,7 @@ namespace BeamReinforcement2
 				arBarParam.Add("REFRESH", !rcad.Pref.RBCR.LocalTable);											// refresh
 			}
 			rnfTable = rcad.Rcad.Table(arBarParam);
-			rnfTable.U2AI9cLx51();
+			rnfTable.Draw();
 		}
 
 		/// <summary>
@@ -1813,13 +1813,13 @@ namespace BeamReinforcement2
 		/// <param name="b"></param>
 		private void PlaceElement(double a, out TPT b)
 		{
-			RCADBoundary sec_bnd = rcad.Tool.Boundary(rcad.Trash.EjqDPSdW5("VIEW"));
+			RCADBoundary sec_bnd = rcad.Tool.Boundary(rcad.Trash.GetIdsByName("VIEW"));
 			b = new TPT();
 			for (int i = 0; i < sections.Length; i++)
 			{
 				if (sections[i] != null)
 				{
-					long[] sectionObjects = rcad.Trash.EjqDPSdW5("SECT" + i.ToString());
+					long[] sectionObjects = rcad.Trash.GetIdsByName("SECT" + i.ToString());
 					RCADBoundary fw_bnd_1 = rcad.Tool.Boundary(sectionObjects);
 					// Places each visible section to the right of the previous boundary, with a
 					// gap of a. The running boundary then grows to the moved section.
@@ -1839,7 +1839,7 @@ namespace BeamReinforcement2
 		/// <returns></returns>
 		private int CreateElementDesignate(string txt1, string txt2)
 		{
-			int elementId = rcad.Tool.mxwHl4KSY.fxffkflOk(txt1, DrawingData.ElementQuantity);
+			int elementId = rcad.Tool.steelDraw.CreateElementWithMultiplier(txt1, DrawingData.ElementQuantity);
 			// A zero ID means registration failed. Callers treat 0 as "no element", which also
 			// decides the table type.
 			if (elementId == 0) return elementId;
@@ -1854,11 +1854,11 @@ namespace BeamReinforcement2
 			elementParam.Add("ADD_DATA", arParBeam);
 			if (_drawReinforcement == true)
 			{
-				rcad.Tool.mxwHl4KSY.eQ2iAFS7R(elementId, elementParam);
+				rcad.Tool.steelDraw.WriteTableData(elementId, elementParam);
 			}
-			rcad.Tool.mxwHl4KSY.w8fsre4eu(new int[] { elementId });
+			rcad.Tool.steelDraw.AddElementsToActiveGroup(new int[] { elementId });
 			// Links the objects of this drawing to the registered element.
-			rcad.Tool.mxwHl4KSY.t5vOR8nf5(elementId, rcad.Trash.xEx8nlQ3u());
+			rcad.Tool.steelDraw.AddMembers(elementId, rcad.Trash.GetIds());
 			return elementId;
 		}
 		#endregion

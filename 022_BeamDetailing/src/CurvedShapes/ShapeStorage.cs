@@ -59,7 +59,7 @@ namespace CurvedShapes
             writer.Write(data.EndHook);
             writer.Write(data.EndHookLength);
             writer.Write(data.Grade);
-            WriteArray(writer, data.ispStMuOT);
+            writer.Write(data.ispStMuOT);
             writer.Write(data.StartHook);
             writer.Write(data.StartHookLength);
             writer.Write(data.Steel ?? "");
@@ -111,7 +111,7 @@ namespace CurvedShapes
             data.EndHook = reader.ReadInt32();
             data.EndHookLength = reader.ReadDouble();
             data.Grade = reader.ReadDouble();
-            data.ispStMuOT = ReadArray(reader);
+            data.ispStMuOT = reader.ReadDouble();
             data.StartHook = reader.ReadInt32();
             data.StartHookLength = reader.ReadDouble();
             data.Steel = reader.ReadString();

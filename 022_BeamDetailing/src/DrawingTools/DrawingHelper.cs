@@ -161,7 +161,7 @@ namespace DrawingTools
 
       // Prüfe ob vorhandene Achsen zulässig sind
 
-      if (doMyAxisToCAD && rcad.Tool.mxwHl4KSY.umsVsepTj(axisName))
+      if (doMyAxisToCAD && rcad.Tool.steelDraw.ElementNameExists(axisName))
 
       {
 

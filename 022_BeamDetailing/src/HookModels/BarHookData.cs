@@ -30,7 +30,7 @@ namespace HookModels
         public int EndHook;
         public double EndHookLength;
         public double Grade;
-        public double[] ispStMuOT;
+        public double ispStMuOT;
         public int StartHook;
         public double StartHookLength;
         public string Steel;

@@ -9,7 +9,7 @@ namespace HostSets
     /// ispStMuOT are the names the generation code uses for GetCount and GetElement;
     /// xdQAH0pTv is its name for Clear.
     /// </summary>
-    internal class BeamSourceService
+    internal partial class BeamSourceService
     {
         private readonly REX.Common.REXExtension extension;
         private readonly SourceModes.RebarSourceMode mode;
@@ -71,6 +71,7 @@ namespace HostSets
             elements.Clear();
             errors.Clear();
             noAnalyticalErrors.Clear();
+            hostElement = null;
         }
 
         public void Reset()

@@ -66,8 +66,8 @@ namespace RcadDrawingExport
             }
             catch(Exception exc)
             {
-                Logging.ErrorLog.egFNv0XmE("");
-                Logging.ErrorLog.iYdFrlLoU(Logging.ErrorLog.LogCategory.pddVWRpbL, Rcad.Common.RCADTXT.nypaolslB(), exc);
+                Logging.Logger.Write("");
+                Logging.Logger.Log(Logging.Logger.LogSeverity.Error, Rcad.Common.RCADTXT.GetErrorText(), exc);
             }
         }
 	#endregion	

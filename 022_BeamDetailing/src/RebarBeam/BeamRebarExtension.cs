@@ -714,8 +714,8 @@ namespace RebarBeam
                     leftHookType = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
                     rightHookType = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
 
-                    translator.TranslateShapeRecord(bar, leftHookType, rightHookType);
-                    translator.RetranslateShapeBarType(bar, family, leftHookType, rightHookType);
+                    translator.ApplyBarHooks(bar, leftHookType, rightHookType);
+                    translator.BuildBar(bar, family, leftHookType, rightHookType);
                 }
             }
 
@@ -746,13 +746,13 @@ namespace RebarBeam
                     leftHookType = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
                     rightHookType = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
 
-                    translator.TranslateDbShapeRecord(bar, leftHookType, rightHookType);
-                    translator.RetranslateRebarBarType(bar, family, leftHookType, rightHookType);
+                    translator.ApplyStirrupHooks(bar, leftHookType, rightHookType);
+                    translator.BuildStirrup(bar, family, leftHookType, rightHookType);
                 }
             }
 
             // The rebar database is saved once, after all translations, not per bar.
-            translator.SaveDatabase();
+            translator.Finish();
             return true;
         }
 
@@ -810,9 +810,9 @@ namespace RebarBeam
                         rightHookType = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
                     }
 
-                    translator.TranslateDbShapeRecord(bar, leftHookType, rightHookType);
+                    translator.ApplyStirrupHooks(bar, leftHookType, rightHookType);
                     // The last argument is true for every mode except Default2.
-                    translator.TranslateRebarBarType(bar, family, leftHookType, rightHookType, lastName, !(data.Concrete.LayoutKind == DesignModes.DesignMode.Default2));
+                    translator.BuildStirrup(bar, family, leftHookType, rightHookType, lastName, !(data.Concrete.LayoutKind == DesignModes.DesignMode.Default2));
                     data.LoadCases.GetRecords().Add(bar);
 
                     lastName = bar.TypeName;
@@ -842,8 +842,8 @@ namespace RebarBeam
                         rightHookType = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
                     }
 
-                    translator.TranslateDbShapeRecord(bar, leftHookType, rightHookType);
-                    translator.TranslateAdditionalBarType(bar, family, leftHookType, rightHookType, lastName);
+                    translator.ApplyStirrupHooks(bar, leftHookType, rightHookType);
+                    translator.BuildLink(bar, family, leftHookType, rightHookType, lastName);
                     data.LoadCases.GetExtraRecords().Add(bar);
 
                     lastName = bar.TypeName;
@@ -879,8 +879,8 @@ namespace RebarBeam
                             rightHookType = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
                         }
 
-                        translator.TranslateShapeRecord(bar, leftHookType, rightHookType);
-                        translator.TranslateShapeBarType(bar, family, leftHookType, rightHookType, lastName);
+                        translator.ApplyBarHooks(bar, leftHookType, rightHookType);
+                        translator.BuildBar(bar, family, leftHookType, rightHookType, lastName);
 
                         line.Add(bar);
 
@@ -917,8 +917,8 @@ namespace RebarBeam
                             rightHookType = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
                         }
 
-                        translator.TranslateShapeRecord(bar, leftHookType, rightHookType);
-                        translator.TranslateShapeBarType(bar, family, leftHookType, rightHookType, lastName);
+                        translator.ApplyBarHooks(bar, leftHookType, rightHookType);
+                        translator.BuildBar(bar, family, leftHookType, rightHookType, lastName);
 
                         line.Add(bar);
 
@@ -956,8 +956,8 @@ namespace RebarBeam
                             rightHookType = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
                         }
 
-                        translator.TranslateShapeRecord(bar, leftHookType, rightHookType);
-                        translator.TranslateShapeBarType(bar, family, leftHookType, rightHookType, lastName);
+                        translator.ApplyBarHooks(bar, leftHookType, rightHookType);
+                        translator.BuildBar(bar, family, leftHookType, rightHookType, lastName);
 
                         line.Add(bar);
 
@@ -993,8 +993,8 @@ namespace RebarBeam
                             rightHookType = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
                         }
 
-                        translator.TranslateShapeRecord(bar, leftHookType, rightHookType);
-                        translator.TranslateShapeBarType(bar, family, leftHookType, rightHookType, lastName);
+                        translator.ApplyBarHooks(bar, leftHookType, rightHookType);
+                        translator.BuildBar(bar, family, leftHookType, rightHookType, lastName);
 
                         line.Add(bar);
 
@@ -1027,8 +1027,8 @@ namespace RebarBeam
                         rightHookType = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
                     }
 
-                    translator.TranslateShapeRecord(bar, leftHookType, rightHookType);
-                    translator.TranslateShapeBarType(bar, family, leftHookType, rightHookType, lastName);
+                    translator.ApplyBarHooks(bar, leftHookType, rightHookType);
+                    translator.BuildBar(bar, family, leftHookType, rightHookType, lastName);
                     data.LoadCases.GetSingles().Add(bar);
                     lastName = bar.TypeName;
                 }
@@ -1074,7 +1074,7 @@ namespace RebarBeam
                 }
             }
 
-            translator.SaveDatabase();
+            translator.Finish();
             return true;
         }
         #endregion

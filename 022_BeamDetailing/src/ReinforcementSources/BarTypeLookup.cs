@@ -20,7 +20,7 @@ namespace ReinforcementSources
     /// mjGxX9gfX (bar key), ispStMuOT (hook angle in radians), FyUy9rSRq and wh (hook length for
     /// a host bar type and for a bar item).
     /// </summary>
-    internal class BarTypeLookup
+    internal partial class BarTypeLookup : ProgramSources.ProgramSource, SourceAdapters.IOperationGuard
     {
         /// <summary>
         /// Raised for each bar the generation creates in the host.

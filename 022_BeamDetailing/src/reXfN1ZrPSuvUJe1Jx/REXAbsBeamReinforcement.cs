@@ -117,7 +117,7 @@ namespace reXfN1ZrPSuvUJe1Jx
             // The database is queried in the working unit, while the result lengths are stored
             // back in metres.
             double workLength =   rcadSystem.Pref.Convert( zoneDiam.Length() , Rcad.Common.EUnit.M, rcadSystem.Pref.Unit.Work); 
-            RBCTCOMSERVERLib.IRbcrBarNormRecordData data = rcadSystem.Database.GetBarNormDbManager().GetBarParameters(steel, workLength);
+            RBCTCOMSERVERLib.IRbcrBarNormRecordData data = rcadSystem.Database.GetBarDatabase().GetBarRecord(steel, workLength);
             // If the database has no record for this steel and diameter, the result carries
             // nothing, not even the steel name.
             if (null == data) return zone;
@@ -136,8 +136,8 @@ namespace reXfN1ZrPSuvUJe1Jx
                 zone.nAngleEnd = (int)System.Math.Round((180 * keyEnd.FdtRtohsGetValue() / System.Math.PI));
             }
 
-            zone.dHookLenBeg = rcadSystem.Pref.Convert(rcadSystem.Database.GetBarNormDbManager().GetHookLength(GetBarHook(data, zone.nAngleBeg, IsStirrup, IsSeis), steel, workLength, IsStirrup, zone.nAngleBeg), rcadSystem.Pref.Unit.Work, EUnit.M);
-            zone.dHookLenEnd = rcadSystem.Pref.Convert(rcadSystem.Database.GetBarNormDbManager().GetHookLength(GetBarHook(data, zone.nAngleEnd, IsStirrup, IsSeis), steel, workLength, IsStirrup, zone.nAngleEnd), rcadSystem.Pref.Unit.Work, EUnit.M);
+            zone.dHookLenBeg = rcadSystem.Pref.Convert(rcadSystem.Database.GetBarDatabase().GetHookLength(GetBarHook(data, zone.nAngleBeg, IsStirrup, IsSeis), steel, workLength, IsStirrup, zone.nAngleBeg), rcadSystem.Pref.Unit.Work, EUnit.M);
+            zone.dHookLenEnd = rcadSystem.Pref.Convert(rcadSystem.Database.GetBarDatabase().GetHookLength(GetBarHook(data, zone.nAngleEnd, IsStirrup, IsSeis), steel, workLength, IsStirrup, zone.nAngleEnd), rcadSystem.Pref.Unit.Work, EUnit.M);
 
             // Stirrups and bars take their bend diameters from separate database columns.
             if (IsStirrup)

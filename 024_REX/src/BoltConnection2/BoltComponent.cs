@@ -55,7 +55,7 @@ namespace BoltConnection2
         private REXFamilyType_Bolt GetFamilyBolt(string TypeSymbol)
         {
             // Returns the first type whose Symbol matches, or null when none does.
-            foreach (REXFamilyType_Bolt d in this.Connection.RevitData.BoltParamsList)
+            foreach (REXFamilyType_Bolt d in this.Connection.RevitData.bolts)
             {
                 if (d.Parameters.Symbol == TypeSymbol)
                     return d;
@@ -103,7 +103,7 @@ namespace BoltConnection2
 
             #region Если горизонтальная накладка
             if (bGor)
-                result_ += Connection.ConnectorBuilder.BltFirstRowOffset(true);
+                result_ += Connection.ConnectorBuilder.GetBoltPosition(true);
 
             if (tt)
                 return result_;
@@ -133,7 +133,7 @@ namespace BoltConnection2
 
             // x is the vertical position of the row. It starts at the same first-row offset as
             // GetTotalHeight with bGor true.
-            double dVerSpac = BoltParameters.dist_h1 + Connection.ConnectorBuilder.BltFirstRowOffset(true);
+            double dVerSpac = BoltParameters.dist_h1 + Connection.ConnectorBuilder.GetBoltPosition(true);
 
             for (int i = 0; i < BoltParameters.rows; i++)
             {
@@ -228,7 +228,7 @@ namespace BoltConnection2
                 {
                     // Each hole goes through the connector plate thickness, with a diameter equal
                     // to the bolt diameter and no clearance added.
-                    REXExtrusion myRex = new REXExtrusion(Connection.ConnectorBuilder.GetPlate().Params.Dimens.thick, true);
+                    REXExtrusion myRex = new REXExtrusion(Connection.ConnectorBuilder.FrontPlate.Params.Dimens.thick, true);
 
                     myRex.StartContour(p, xyzCentr, new REXxyz(0, 0, 1));
                     myRex.Circle(Diameter / 2);
@@ -258,20 +258,20 @@ namespace BoltConnection2
                     // The head length adds twice the head height to the clamped thickness, while
                     // the nut length covers only the clamped thickness. For example, plate 20,
                     // flange 15 and head 10 give 55 and 35.
-                    double dLenHead_p = Connection.ConnectorBuilder.GetPlate().Params.Dimens.thick + Connection.FrontPlateBuilder.ColumnSection.Dimens.tf + 2 * HeadHeight;
-                    double dLenNut_p = Connection.ConnectorBuilder.GetPlate().Params.Dimens.thick + Connection.FrontPlateBuilder.ColumnSection.Dimens.tf;
+                    double dLenHead_p = Connection.ConnectorBuilder.FrontPlate.Params.Dimens.thick + Connection.FrontPlateBuilder.ColumnSection.Dimens.tf + 2 * HeadHeight;
+                    double dLenNut_p = Connection.ConnectorBuilder.FrontPlate.Params.Dimens.thick + Connection.FrontPlateBuilder.ColumnSection.Dimens.tf;
 
                     // A bolt gets at most one extra plate. The lower plate is checked first, by
                     // the bolt's vertical position.
-                    if (Connection.LowerPlateBuilder.IsMyPoint(p.x))
+                    if (Connection.LowerPlateBuilder.IsPointInPlateRange(p.x))
                     {
-                        dLenHead_p += Connection.LowerPlateBuilder.GetPlate().Params.Dimens.thick;
-                        dLenNut_p += Connection.LowerPlateBuilder.GetPlate().Params.Dimens.thick;
+                        dLenHead_p += Connection.LowerPlateBuilder.CurrentPlate.Params.Dimens.thick;
+                        dLenNut_p += Connection.LowerPlateBuilder.CurrentPlate.Params.Dimens.thick;
                     }
-                    else if (Connection.UpperPlateBuilder.IsMyPoint(p.x))
+                    else if (Connection.UpperPlateBuilder.IsPointInPlateRange(p.x))
                     {
-                        dLenHead_p += Connection.UpperPlateBuilder.GetPlate().Params.Dimens.thick;
-                        dLenNut_p += Connection.UpperPlateBuilder.GetPlate().Params.Dimens.thick;
+                        dLenHead_p += Connection.UpperPlateBuilder.CurrentPlate.Params.Dimens.thick;
+                        dLenNut_p += Connection.UpperPlateBuilder.CurrentPlate.Params.Dimens.thick;
                     }
 
                     // The bolt starts on the far face of the connector plate, at z equal to its
@@ -279,8 +279,8 @@ namespace BoltConnection2
                     Bolt aBolt = new Bolt(
                             HeadDiag, HeadHeight, Diameter,
                             dLenHead_p, Diameter, HeadHeight,
-                            dLenNut_p, new REXxyz(p.x, p.y, Connection.ConnectorBuilder.GetPlate().Params.Dimens.thick),
-                            new REXxyz(0, 0, 1), EBoltAlign.Up);
+                            dLenNut_p, new REXxyz(p.x, p.y, Connection.ConnectorBuilder.FrontPlate.Params.Dimens.thick),
+                            new REXxyz(0, 0, 1), EBoltAlign.Top);
 
                     cBoltSolid.AddSolid(aBolt.GetSolid());
                 }

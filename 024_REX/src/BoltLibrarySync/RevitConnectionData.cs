@@ -31,7 +31,7 @@ namespace BoltLibrarySync
         /// </summary>
         public override void SetDatabasesToData(bool ToFirst)
         {
-            ExtensionInterfaces.SteelConnectionExtension ext = (ExtensionInterfaces.SteelConnectionExtension)ThisExtension;
+            ExtensionAccessor.SteelConnectionExtension ext = (ExtensionAccessor.SteelConnectionExtension)ThisExtension;
             REX.DSteelConnB2CEP.Data dat = ext.ThisData;
 
             if (ToFirst)
@@ -68,7 +68,7 @@ namespace BoltLibrarySync
         /// </summary>
         public override bool OnRegionalSettingsChanged()
         {
-            ExtensionInterfaces.SteelConnectionExtension ext = (ExtensionInterfaces.SteelConnectionExtension)ThisExtension;
+            ExtensionAccessor.SteelConnectionExtension ext = (ExtensionAccessor.SteelConnectionExtension)ThisExtension;
             REX.DSteelConnB2CEP.Data dat = ext.ThisData;
             List<REXFamilyType> boltList = GetFamilyList(ECategoryType.HOLE);
             AddDb2Map(EContentType.Holes);

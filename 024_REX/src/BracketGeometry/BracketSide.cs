@@ -38,7 +38,7 @@ namespace BracketGeometry
         /// </summary>
         public double GetHorizontalOffset()
         {
-            double radAngle = Math.PI / 2 - Connection.StiffenerBuilder.RadAngle();
+            double radAngle = Math.PI / 2 - Connection.StiffenerBuilder.GetBeamAngle();
             double XDispl = -Math.Cos(radAngle) * SelectBracket().length;
             return XDispl;
         }
@@ -61,15 +61,15 @@ namespace BracketGeometry
         /// </summary>
         public double GetEdgeOffset(bool vs_, bool max)
         {
-            double result = Connection.StiffenerBuilder.XFlangePosition(Upper) + Connection.ConnectorBuilder.FlangeWebLeft();
+            double result = Connection.StiffenerBuilder.GetFlangeFace(Upper) + Connection.ConnectorBuilder.CalcThicknessOffset();
 
-            if (SelectBracket().type == REX.DSteelConnB2CEP.Data.BracketParams.Type.no)
+            if (SelectBracket().type == REX.DSteelConnB2CEP.Data.BracketParams.Type.none)
                 return result;
 
             if (!max)
                 result += GetHorizontalOffset();
 
-            if (vs_ && SelectBracket().type != REX.DSteelConnB2CEP.Data.BracketParams.Type.no)
+            if (vs_ && SelectBracket().type != REX.DSteelConnB2CEP.Data.BracketParams.Type.none)
             {
                 if (max || (SelectBracket().type != REX.DSteelConnB2CEP.Data.BracketParams.Type.vstiff))
                     result += BracketDir() * SelectBracket().height;
@@ -84,8 +84,8 @@ namespace BracketGeometry
         /// </summary>
         public double GetEdgeLevel(bool max)
         {
-            double z = Connection.ConnectorBuilder.Z();
-            if ((SelectBracket().type == REX.DSteelConnB2CEP.Data.BracketParams.Type.no) || max) return z;
+            double z = Connection.ConnectorBuilder.GetBoltedThickness();
+            if ((SelectBracket().type == REX.DSteelConnB2CEP.Data.BracketParams.Type.none) || max) return z;
 
             z += GetVerticalOffset();
             return z;
@@ -108,7 +108,7 @@ namespace BracketGeometry
             {
                 double h = SelectBracket().height;
                 double l = SelectBracket().length;
-                double radAngle = Math.PI / 2 - Connection.StiffenerBuilder.RadAngle();
+                double radAngle = Math.PI / 2 - Connection.StiffenerBuilder.GetBeamAngle();
                 // Third side of the triangle with sides h and l by the law of cosines. With h = l
                 // and radAngle = pi/2 it is h * sqrt(2), and alpha and beta are both 45 degrees.
                 double length = Math.Sqrt(h * h + l * l - (Math.Cos(radAngle)) * (2 * l) * h);
@@ -123,8 +123,8 @@ namespace BracketGeometry
                 double z = SelectBracket().flange / Math.Sin(beta);
                 double x1 = BracketDir() * x;
                 // Turns the shift z by the stiffener angle so it follows the slanted edge.
-                double x2 = z * Math.Sin(-Connection.StiffenerBuilder.RadAngle());
-                double z2 = z * Math.Cos(-Connection.StiffenerBuilder.RadAngle());
+                double x2 = z * Math.Sin(-Connection.StiffenerBuilder.GetBeamAngle());
+                double z2 = z * Math.Cos(-Connection.StiffenerBuilder.GetBeamAngle());
 
 
                 if (VSOrEndPlate)
@@ -207,7 +207,7 @@ namespace BracketGeometry
             double zWeb = GetEdgeLevel(false);
 
             REXCompoundSolid CompSolid = new REXCompoundSolid();
-            if (SelectBracket().type == REX.DSteelConnB2CEP.Data.BracketParams.Type.no)
+            if (SelectBracket().type == REX.DSteelConnB2CEP.Data.BracketParams.Type.none)
                 return CompSolid;
 
             REXxyz A = new REXxyz(xWeb, SelectBracket().web / 2, zVS);

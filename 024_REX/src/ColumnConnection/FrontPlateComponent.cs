@@ -78,8 +78,8 @@ namespace ColumnConnection
         public double GetClearance(bool bRight)
         {
             // Both sides use the size of the first-row offset, whatever its sign.
-            double iR = System.Math.Abs(Connection.ConnectorBuilder.BltFirstRowOffset(true));
-            double iL = System.Math.Abs(Connection.ConnectorBuilder.BltFirstRowOffset(false));
+            double iR = System.Math.Abs(Connection.ConnectorBuilder.GetBoltPosition(true));
+            double iL = System.Math.Abs(Connection.ConnectorBuilder.GetBoltPosition(false));
 
             if (bRight)
                 return iR - OffsetX;
@@ -94,8 +94,8 @@ namespace ColumnConnection
         /// </summary>
         public override REXSolid GetSolid()
         {
-            double iR = Connection.ConnectorBuilder.BltFirstRowOffset(true);
-            double iL = Connection.ConnectorBuilder.BltFirstRowOffset(false);
+            double iR = Connection.ConnectorBuilder.GetBoltPosition(true);
+            double iL = Connection.ConnectorBuilder.GetBoltPosition(false);
 
             // The length along the right side. Only a clearly negative value builds a plate. A
             // positive value or one within Epsilon of zero returns an empty extrusion.

@@ -1,6 +1,6 @@
 using REX.Common.Geometry;
 using REX.Common.Revit.Steel.Connections;
-using REX.DSteelConnB2CEP.Data;
+using static REX.DSteelConnB2CEP.Data;
 using ComponentModels;
 using ConnectionContracts;
 
@@ -31,7 +31,7 @@ namespace ColumnPlates
         {
             if (!CurrentPlate.exist)
                 return false;
-            var refZ = Connection.BoltBuilder.getProjectedEdge(true, isUpper);
+            var refZ = Connection.BoltBuilder.GetTotalHeight(true, isUpper);
             var sign = isUpper ? 1 : -1;
             // The plate reaches from the projected edge by its height less the pos offset, upward
             // for the upper plate and downward for the lower one. With refZ 100, dimY 300 and pos
@@ -72,7 +72,7 @@ namespace ColumnPlates
             var vec = new REXxyz(
                 x - (sign * CurrentPlate.pos),
                 isNearBF * y,
-                -Connection.FrontPlateBuilder.getSortamentParams().Dimens.tf - CurrentPlate.Params.Dimens.thick);
+                -Connection.FrontPlateBuilder.ColumnSection.Dimens.tf - CurrentPlate.Params.Dimens.thick);
             var repl = new RectanglePlate(ver, vex, vel, vec, CurrentPlate.Params.Dimens.dimX, CurrentPlate.Params.Dimens.dimY, CurrentPlate.Params.Dimens.thick);
             repl.Material = GetMaterial(true);
             solid.AddSolid(repl.GetSolid());
@@ -87,9 +87,9 @@ namespace ColumnPlates
         public override REXSolid GetSolid()
         {
             // Centres the plate width dimX on the projected edge point for the usable height.
-            var y = Connection.BoltBuilder.projectedEdgePoint(GetAvailableHeight(), isUpper) - CurrentPlate.Params.Dimens.dimX / 2;
+            var y = Connection.BoltBuilder.GetEdgeDistance(GetAvailableHeight(), isUpper) - CurrentPlate.Params.Dimens.dimX / 2;
 
-            var x = Connection.BoltBuilder.getProjectedEdge(true, isUpper);
+            var x = Connection.BoltBuilder.GetTotalHeight(true, isUpper);
 
             var solid = new REXCompoundSolid();
             // An absent plate yields an empty compound solid rather than null.

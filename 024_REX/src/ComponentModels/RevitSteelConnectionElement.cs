@@ -1,12 +1,11 @@
 using Autodesk.Revit.DB;
-using REX.Geometry;
 
 namespace ComponentModels
 {
     /// <summary>
     /// Binds the end-plate connection data and extension types to the model's connection element.
     /// </summary>
-    internal abstract class RevitSteelConnectionElement : REX.Common.Revit.Steel.Connections.REXRvtConnectionElement<REX.DSteelConnB2CEP.Data, RevitConnectionData, ConnectionContracts.StiffenedConnection, ExtensionInterfaces.SteelConnectionExtension> 
+    internal abstract class RevitSteelConnectionElement : REX.Common.Revit.Steel.Connections.REXRvtConnectionElement<REX.DSteelConnB2CEP.Data, BoltLibrarySync.RevitConnectionData, ConnectionContracts.StiffenedConnection, ExtensionAccessor.SteelConnectionExtension> 
     {
 
         public RevitSteelConnectionElement(ConnectionContracts.StiffenedConnection conn) :

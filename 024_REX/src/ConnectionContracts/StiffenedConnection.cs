@@ -16,27 +16,27 @@ namespace ConnectionContracts
     /// must be set before any call to GetSolidList.
     /// </summary>
     internal class StiffenedConnection : REX.Common.Revit.Steel.Connections.REXRvtSteelConnection<REX.DSteelConnB2CEP.Data,
-                                        QPwsSvv6VjEB9B4lS97.RevitConnectionData, StiffenedConnection, ExtensionInterfaces.SteelConnectionExtension>
+                                        BoltLibrarySync.RevitConnectionData, StiffenedConnection, ExtensionAccessor.SteelConnectionExtension>
     {
         #region Construction
         public StiffenedConnection(SteelConnections.BeamColumnConnectionFactory fact)
             : base((REX.Common.Revit.Steel.Connections.REXConnectionBaseFactory_RVT<REX.DSteelConnB2CEP.Data,
-                   QPwsSvv6VjEB9B4lS97.RevitConnectionData, StiffenedConnection, ExtensionInterfaces.SteelConnectionExtension>)fact)
+                   BoltLibrarySync.RevitConnectionData, StiffenedConnection, ExtensionAccessor.SteelConnectionExtension>)fact)
         {
             // Every builder receives this connection so it can read its data; none of them is null
             // after construction.
             StiffenerBuilder      = new SteelConnectionModels.BeamConnectionPart(this);
-            FrontPlateBuilder     = new ANnyHYL78u1d4bg8PL.FrontPlateComponent(this);
-            ConnectorBuilder      = new UrVgXkvskuCeAxkJVJB.ConnectorComponent(this);
+            FrontPlateBuilder     = new ColumnConnection.FrontPlateComponent(this);
+            ConnectorBuilder      = new ConnectionPlates2.ConnectorComponent(this);
             LowerPlateBuilder     = new ColumnPlates.ColumnPlateComponent(this, false);
             UpperPlateBuilder     = new ColumnPlates.ColumnPlateComponent(this, true);
-            UpperFlangeBuilder    = new pycBtVZwta50TIuMrs.BracketSide(this, true);
+            UpperFlangeBuilder    = new BracketGeometry.BracketSide(this, true);
             UpperWebBuilder       = new TensionPlates.TensionPlateComponent(this, true);
-            LowerFlangeBuilder    = new pycBtVZwta50TIuMrs.BracketSide(this, false);
+            LowerFlangeBuilder    = new BracketGeometry.BracketSide(this, false);
             LowerWebBuilder       = new TensionPlates.TensionPlateComponent(this, false);
-            BoltBuilder           = new AClnPkf1kM4QXyQvw9.BoltComponent(this);
+            BoltBuilder           = new BoltConnection2.BoltComponent(this);
             ColumnBuilder         = new StiffenerSolids.ColumnStiffenerSolid(this);
-            BeamBuilder           = new w808BSdcCc3UG3DYkF.BeamComponent(this);
+            BeamBuilder           = new ConnectionStiffeners.BeamComponent(this);
             EndPlateBuilder       = new StiffenerComponents.WebStiffenerComponent(this);
 
             // Kind selects which block OnLoad and OnSave handle, so it starts on the two integer
@@ -58,19 +58,19 @@ namespace ConnectionContracts
 
         #region Properties
         public SteelConnectionModels.BeamConnectionPart StiffenerBuilder;
-        public ANnyHYL78u1d4bg8PL.FrontPlateComponent FrontPlateBuilder;
+        public ColumnConnection.FrontPlateComponent FrontPlateBuilder;
         public Autodesk.Revit.DB.FamilyInstance ConnectionInstance;
-        public UrVgXkvskuCeAxkJVJB.ConnectorComponent ConnectorBuilder;
+        public ConnectionPlates2.ConnectorComponent ConnectorBuilder;
         public ColumnPlates.ColumnPlateComponent UpperPlateBuilder;
         public ColumnPlates.ColumnPlateComponent LowerPlateBuilder;
-        public pycBtVZwta50TIuMrs.BracketSide UpperFlangeBuilder;
-        public pycBtVZwta50TIuMrs.BracketSide LowerFlangeBuilder;
+        public BracketGeometry.BracketSide UpperFlangeBuilder;
+        public BracketGeometry.BracketSide LowerFlangeBuilder;
         public TensionPlates.TensionPlateComponent UpperWebBuilder;
         public TensionPlates.TensionPlateComponent LowerWebBuilder;
         public StiffenerSolids.ColumnStiffenerSolid ColumnBuilder;
-        public w808BSdcCc3UG3DYkF.BeamComponent BeamBuilder;
+        public ConnectionStiffeners.BeamComponent BeamBuilder;
         public StiffenerComponents.WebStiffenerComponent EndPlateBuilder;
-        public AClnPkf1kM4QXyQvw9.BoltComponent BoltBuilder;
+        public BoltConnection2.BoltComponent BoltBuilder;
         public Autodesk.Revit.DB.Face ContactFace;
         public REXxyz Origin;
 
@@ -80,6 +80,11 @@ namespace ConnectionContracts
         public string ColumnMaterial, BeamMaterial;
         public bool UseLegacyLayout;
         public bool HasStiffener, HasFrontPlate;
+        /// <summary>
+        /// Set when the beam could not be coped and extended to the column; the connection is still
+        /// created.
+        /// </summary>
+        public bool CopeFailed;
         #endregion
 
         #region Data members
@@ -189,7 +194,7 @@ namespace ConnectionContracts
                 REX.Common.Geometry.REXSolid connectorSolid = ConnectorBuilder.GetSolid();
                 // The connector-bolt solid is derived from the connector solid, so the connector
                 // is built first.
-                REX.Common.Geometry.REXSolid connectorBoltSolid = BoltBuilder.fxtOeBktd(connectorSolid);
+                REX.Common.Geometry.REXSolid connectorBoltSolid = BoltBuilder.CreateBolts(connectorSolid);
                 REX.Common.Geometry.REXSolid boltSolid = BoltBuilder.GetSolid();
 
                 solids.Add(connectorSolid);

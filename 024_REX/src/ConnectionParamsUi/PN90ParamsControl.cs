@@ -3,7 +3,7 @@ using System.ComponentModel;
 using System.Windows.Forms;
 using System.Drawing;
 
-using ExtensionInterfaces;
+using ExtensionAccessor;
 using REXExtension = REX.Common.REXExtension;
 using EnumUnits = REX.Common.REXUnits.EnumUnits;
 
@@ -16,7 +16,7 @@ namespace ConnectionParamsUi
     /// </summary>
     internal class PN90ParamsControl : ExtensionControls.ExtensionControlBase
     {
-        private ConnectionDialogs.ConnectionDialog connectionDialog;
+        private UnitBindings.UnitBindingManager connectionDialog;
 
         private IContainer components;
         private GroupBox LoadDistribiuteGroupBox;
@@ -264,7 +264,7 @@ namespace ConnectionParamsUi
             // A new dialog object is created and assigned every time the panel is loaded from the
             // data.
             connectionDialog =
-                new ConnectionDialogs.ConnectionDialog((SteelConnectionExtension)ThisExtension,
+                new UnitBindings.UnitBindingManager((SteelConnectionExtension)ThisExtension,
                     4, Autodesk.REX.Common.REXInterfaceType.Region);
 
             // The numbers are loaded before the combo and check boxes. The handlers those controls

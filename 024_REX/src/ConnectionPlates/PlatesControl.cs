@@ -6,13 +6,13 @@ using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
 using REX.Common;
 using REX.Common.Engine.Controls;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 using REX.Common.Steel.Connections;
-using REX.DSteelConnB2CEP.Data;
+using static REX.DSteelConnB2CEP.Data;
 using REX.DSteelConnB2CEP.Properties;
 using FormControls;
 using LayoutSupport;
-using Sfu6davwIhWvFXpEJoI;
+using ExtensionControls;
 
 namespace ConnectionPlates
 {
@@ -683,7 +683,7 @@ namespace ConnectionPlates
 		/// </summary>
 		internal void UpdateGroupVisibility(JointCodeNumber codeNumber)
 		{
-			bool visible = codeNumber == JointCodeNumber.Style_523 || codeNumber == JointCodeNumber.Style_524 || codeNumber == JointCodeNumber.Style_526 || codeNumber == JointCodeNumber.Style_527;
+			bool visible = codeNumber == JointCodeNumber.EURO2004 || codeNumber == JointCodeNumber.EURO2004_POL || codeNumber == JointCodeNumber.EURO2004_FRA || codeNumber == JointCodeNumber.UNKNOWN;
 			this.colDownBracketParamsGroup.Visible = visible;
 			this.colUpBracketParamsGroup.Visible = visible;
 		}

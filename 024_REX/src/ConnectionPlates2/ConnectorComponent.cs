@@ -2,10 +2,8 @@ using System;
 using System.Linq;
 using REX.Common.Geometry;
 using REX.Common.Revit.Steel.Connections;
-using REX.Foundation;
-using REX.Common.Revit.Forms;
-using REX.DSteelConnB2CEP.Data.PlatesParams;
-using REX.DSteelConnB2CEP.Data;
+using static REX.DSteelConnB2CEP.Data.PlatesParams;
+using static REX.DSteelConnB2CEP.Data;
 using ComponentModels;
 using ConnectionContracts;
 
@@ -33,7 +31,7 @@ namespace ConnectionPlates2
             // offset is thickness times tan(-angle): thickness 20 and angle -0.1 rad give about 20
             // * 0.1003 ≈ 2.0.
             if (IsBolted)
-                return FrontPlate.Params.Dimens.thick * Math.Tan(-Connection.StiffenerBuilder.Angle());
+                return FrontPlate.Params.Dimens.thick * Math.Tan(-Connection.StiffenerBuilder.GetBeamAngle());
             else
                 return 0;
         }
@@ -48,12 +46,12 @@ namespace ConnectionPlates2
             // change made there.
             if (isBottom)
             {
-                z = Connection.UpperFlangeBuilder.PlateOffsetZ(true);
+                z = Connection.UpperFlangeBuilder.GetAnchorX(true);
                 z -= FrontPlate.posUp;
             }
             else
             {
-                z = Connection.LowerFlangeBuilder.PlateOffsetZ(true);
+                z = Connection.LowerFlangeBuilder.GetAnchorX(true);
                 z += FrontPlate.posDown;
             }
             return z;

@@ -1,7 +1,7 @@
 using System;
 using REX.Common.Geometry;
-using REX.DSteelConnB2CEP.Data.StiffenersParams;
-using REX.DSteelConnB2CEP.Data;
+using static REX.DSteelConnB2CEP.Data.StiffenersParams;
+using static REX.DSteelConnB2CEP.Data;
 using ComponentModels;
 using ConnectionContracts;
 
@@ -29,7 +29,7 @@ namespace ConnectionStiffeners
         private void CreateOneSectionStiffener(bool isLeft, REXxyz col, REXxyz myXOrt, REXxyz Ort21, REXxyz normal, double h,
             REXCompoundSolid solid)
         {
-            REXSectionDimens iBeamDimension = Connection.StiffenerBuilder.FrontIBeam().Section.Dimens;
+            REXSectionDimens iBeamDimension = Connection.StiffenerBuilder.Beam.Section.Dimens;
             // This is the flange outstand beyond the web on one side: bf 200 and tw 10 give 95.
             double offsetStiffHozFlange = (iBeamDimension.bf - iBeamDimension.tw) / 2.0;
 
@@ -85,13 +85,13 @@ namespace ConnectionStiffeners
             // Without a vertical stiffener, an empty compound solid is returned.
             if (VerticalStiffener.exist)
             {
-                double offsetFPX = Connection.UpperFlangeBuilder.PlateOffsetZ(false);
-                double offsetBPX = Connection.LowerFlangeBuilder.PlateOffsetZ(false);
-                double offsetFPZ = Connection.UpperFlangeBuilder.EndsOffsetZ(false);
-                double offsetBPZ = Connection.LowerFlangeBuilder.EndsOffsetZ(false);
-                REXxyz normal = Connection.StiffenerBuilder.GetNormalToPlate();
+                double offsetFPX = Connection.UpperFlangeBuilder.GetAnchorX(false);
+                double offsetBPX = Connection.LowerFlangeBuilder.GetAnchorX(false);
+                double offsetFPZ = Connection.UpperFlangeBuilder.GetAnchorZ(false);
+                double offsetBPZ = Connection.LowerFlangeBuilder.GetAnchorZ(false);
+                REXxyz normal = Connection.StiffenerBuilder.LocalYAxis();
                 REXxyz myXOrt = new REXxyz(0, 1, 0);
-                REXxyz Ort21 = Connection.StiffenerBuilder.OrtX();
+                REXxyz Ort21 = Connection.StiffenerBuilder.LocalXAxis();
 
                 // The start point is moved back along the plate normal by the stiffener thickness.
                 // That same thickness is passed as the extrusion height.
@@ -100,13 +100,13 @@ namespace ConnectionStiffeners
                 REXxyz colDn = new REXxyz(offsetBPX - normal.x * VerticalStiffener.downThick,
                     0, offsetBPZ - normal.z * VerticalStiffener.downThick);
 
-                if (Connection.LowerFlangeBuilder.GetGT().type == BracketParams.Type.bracket)
+                if (Connection.LowerFlangeBuilder.SelectBracket().type == BracketParams.Type.bracket)
                 {
                     CreateOneSectionStiffener(true, colDn, myXOrt, Ort21, normal, VerticalStiffener.downThick, myCompSolid);
                     CreateOneSectionStiffener(false, colDn, myXOrt, Ort21, normal, VerticalStiffener.downThick, myCompSolid);
                 }
 
-                if (Connection.UpperFlangeBuilder.GetGT().type == BracketParams.Type.bracket)
+                if (Connection.UpperFlangeBuilder.SelectBracket().type == BracketParams.Type.bracket)
                 {
                     // The upper pair is built with the reversed direction, so its contour runs
                     // opposite to the lower pair's. Negating a new instance leaves the vector from

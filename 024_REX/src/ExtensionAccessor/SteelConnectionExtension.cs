@@ -18,7 +18,7 @@ namespace ExtensionAccessor
     /// </summary>
     internal sealed class SteelConnectionExtension : ConnectionExtension<Data, SteelConnectionExtension>
 	{
-		AgtjFev0XhVnLRoJuDC.ResultsStore resultsStore;
+		ResultsStorage.ResultsStore resultsStore;
 		Dialogs.MainForm mainForm;
 		Dialogs.MainControl mainControl;
         public JointGeometryDialogs.KneeGeometryControl GeneralControl;
@@ -36,7 +36,7 @@ namespace ExtensionAccessor
             : base(App)
         {
             // The results store is created with the extension, so GetResults never returns null.
-            this.resultsStore = new AgtjFev0XhVnLRoJuDC.ResultsStore(this);
+            this.resultsStore = new ResultsStorage.ResultsStore(this);
         }
 
         /// <summary>
@@ -240,7 +240,7 @@ namespace ExtensionAccessor
                 }
                 else
                 {
-                    text = Texts.Qf2bAMKeg.GetString(key);
+                    text = Texts.ResourceManager.GetString(key);
                 }
             }
             return text;
@@ -322,7 +322,7 @@ namespace ExtensionAccessor
             base.CurrentFactory.OnRegionalSettingsChanged();
             return;
         }
-        internal AgtjFev0XhVnLRoJuDC.ResultsStore GetResultsStore()
+        internal ResultsStorage.ResultsStore GetResultsStore()
         {
             return this.resultsStore;
         }
@@ -559,7 +559,7 @@ namespace ExtensionAccessor
             {
                 return;
             }
-            if (base.ThisData.Global.kneeType == Data.GlobalData.KneeType.Left)
+            if (base.ThisData.Global.kneeType == Data.GlobalParams.Type.beam2column)
             {
                 this.mainForm.Text = Texts.Z4uvWc6Y2j();
             }

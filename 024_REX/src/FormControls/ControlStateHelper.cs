@@ -51,7 +51,7 @@ namespace FormControls
             {
                 if (ctrl is Autodesk.REX.Controls.REXEditBox) { ((Autodesk.REX.Controls.REXEditBox)ctrl).Enabled = enabled; }
                 if (ctrl is Label) { ((Label)ctrl).ForeColor = enabled ? SystemColors.ControlText : SystemColors.ControlDark; }
-                if (ctrl is aZwPCDsnSBOePBpso3.ImageComboBox) { ((aZwPCDsnSBOePBpso3.ImageComboBox)ctrl).Enabled = enabled; }
+                if (ctrl is ImageComboControls.ImageComboBox) { ((ImageComboControls.ImageComboBox)ctrl).Enabled = enabled; }
                 if (ctrl is CheckBox) { ((CheckBox)ctrl).Enabled = enabled; ((CheckBox)ctrl).ForeColor = enabled ? SystemColors.ControlText : SystemColors.ControlDark; }
                 // Group boxes are disabled whatever enabled is passed, while their children are
                 // still set from enabled by the recursion below.

@@ -7,11 +7,11 @@ using Autodesk.REX.Controls.Common;
 using REX.Common;
 using REX.Common.Engine.Controls;
 using REX.DSteelConnB2CEP.Resources.Dialogs;
-using REX.DSteelConnB2CEP.Data;
+using static REX.DSteelConnB2CEP.Data;
 using REX.Common.Robot.Components;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 using ExtensionControls;
-using ExtensionInterfaces;
+using ExtensionAccessor;
 using KneeConnection;
 
 namespace JointGeometryDialogs
@@ -735,8 +735,8 @@ namespace JointGeometryDialogs
         /// </summary>
         private void UC_SectionButton_Click(object sender, EventArgs e)
         {
-            ((SteelConnectionExtension)ThisExtension).GetLoads().OnSectionChanged();
-            ((SteelConnectionExtension)ThisExtension).GetBolts().OnSectionChanged();
+            ((SteelConnectionExtension)ThisExtension).GetLoads().SyncBracketWidths();
+            ((SteelConnectionExtension)ThisExtension).GetBolts().UpdateFrontWidth();
         }
 
         /// <summary>
@@ -838,9 +838,9 @@ namespace JointGeometryDialogs
             setDefaults_enable();
             if (ThisData.Global.isDefComponentMaterialSet)
             {
-                ((SteelConnectionExtension)ThisExtension).GetBolts().SetDefaultMaterial(elemsMaterCombo.SelectedIndex);
-                ((SteelConnectionExtension)ThisExtension).GetLoads().SetDefaultMaterial(elemsMaterCombo.SelectedIndex);
-                ((SteelConnectionExtension)ThisExtension).GetWelds().SetDefaultMaterial(elemsMaterCombo.SelectedIndex);
+                ((SteelConnectionExtension)ThisExtension).GetBolts().SelectMaterialIndex(elemsMaterCombo.SelectedIndex);
+                ((SteelConnectionExtension)ThisExtension).GetLoads().SetComboIndex(elemsMaterCombo.SelectedIndex);
+                ((SteelConnectionExtension)ThisExtension).GetWelds().SelectComboIndices(elemsMaterCombo.SelectedIndex);
             }
         }
 
@@ -875,10 +875,10 @@ namespace JointGeometryDialogs
                     break;
             }
 
-            ((SteelConnectionExtension)ThisExtension).GetLoads().UpdateKneeDependants();
-            ((SteelConnectionExtension)ThisExtension).GetNotes().UpdateKneeDependants();
-            ((SteelConnectionExtension)ThisExtension).GetBolts().UpdateKneeDependants();
-            ((SteelConnectionExtension)ThisExtension).GetWelds().UpdateKneeDependants();
+            ((SteelConnectionExtension)ThisExtension).GetLoads().UpdateBracketImage();
+            ((SteelConnectionExtension)ThisExtension).GetNotes().DrawConnectionImage();
+            ((SteelConnectionExtension)ThisExtension).GetBolts().UpdatePreviewImage();
+            ((SteelConnectionExtension)ThisExtension).GetWelds().UpdatePreviewImage();
         }
 
         /// <summary>
@@ -1050,14 +1050,14 @@ namespace JointGeometryDialogs
 
             KneeConnectionFactory factory = CurrentFactory as KneeConnectionFactory;
 
-            UC_MainElem_Robot.SetDialog(((RobotOM.IRJointKnee)factory.GetKnee()).Column, factory.GetConnectionInfo());
+            UC_MainElem_Robot.SetJointProfile(((RobotOM.IRJointKnee)factory.GetKnee()).Column, factory.GetConnectionInfo());
             // For a continuous beam-to-column knee, each picker is also given the other member's
             // section and host element.
             if (ThisData.Global.kneeType == GlobalParams.Type.beam2column_continue)
             {
                 UC_MainElem_Robot.SetSecondProfile(ThisData.Beam.Section, ((RobotOM.IRJointKnee)factory.GetKnee()).Beam, factory.Application, ThisExtension.Units);
             }
-            UC_SecondElem_Robot.SetDialog(((RobotOM.IRJointKnee)factory.GetKnee()).Beam, factory.GetConnectionInfo());
+            UC_SecondElem_Robot.SetJointProfile(((RobotOM.IRJointKnee)factory.GetKnee()).Beam, factory.GetConnectionInfo());
             if (ThisData.Global.kneeType == GlobalParams.Type.beam2column_continue)
             {
                 UC_SecondElem_Robot.SetSecondProfile(ThisData.Column, ((RobotOM.IRJointKnee)factory.GetKnee()).Column, factory.Application, ThisExtension.Units);
@@ -1109,8 +1109,8 @@ namespace JointGeometryDialogs
         protected override void SetLayout_Robot()
         {
             JointNoNameControl.SetLayout();
-            UC_MainElem_Robot.SetLayout(ThisData.Column, SetDialog);
-            UC_SecondElem_Robot.SetLayout(ThisData.Beam.Section, SetDialog);
+            UC_MainElem_Robot.BindSection(ThisData.Column, SetDialog);
+            UC_SecondElem_Robot.BindSection(ThisData.Beam.Section, SetDialog);
 
             UC_MainElem_Robot.usrCtrlProfileLabels.sectionButton.Click += new EventHandler(UC_SectionButton_Click);
             UC_SecondElem_Robot.usrCtrlProfileLabels.sectionButton.Click += new EventHandler(UC_SectionButton_Click);

@@ -11,16 +11,10 @@ using EnumUnits = REX.Common.REXUnits.EnumUnits;
 
 using REX.Common;
 using REX.Common.Parameters;
-using REX.Common.Layout;
-using REX.Common.Control;
-using REX.Common.Emulator;
-using REX.Common.Global;
-using REX.Common.Libraries;
-using REX.Common.Setup;
 using REX.Common.Robot.Tools;
 using REX.Common.Robot.Layout;
 
-using ExtensionInterfaces;
+using ExtensionAccessor;
 
 namespace KneeConnection
 {
@@ -139,8 +133,8 @@ namespace KneeConnection
             Data mainData = mainExtension.ThisData;
 
             // Обновление размеров
-            ((SteelConnectionExtension)ThisExtension).GetLoads().UpdateBracket(ref mainData.BracketUpper, mainData.Beam.angle, true);
-            ((SteelConnectionExtension)ThisExtension).GetLoads().UpdateBracket(ref mainData.BracketLower, mainData.Beam.angle, false);
+            ((SteelConnectionExtension)ThisExtension).GetLoads().ComputeBracketAngle(ref mainData.BracketUpper, mainData.Beam.angle, true);
+            ((SteelConnectionExtension)ThisExtension).GetLoads().ComputeBracketAngle(ref mainData.BracketLower, mainData.Beam.angle, false);
 
             UpdatePlatePosition(ref mainData.Plates);
         }
@@ -401,7 +395,7 @@ namespace KneeConnection
         /// <param name="vs_type">Тип усиления</param>
         private void ReadBracket(ref Data.BracketParams mainData, RJointKneeBracket bracket, RJointPlate plate, IRJointKneeReinfType vs_type)
         {
-            mainData.type = vs_type;
+            mainData.type = (REX.DSteelConnB2CEP.Data.BracketParams.Type)vs_type;
 
             // Если исходные данные не корректны - ставим другой тип
             // Уголки
@@ -475,8 +469,8 @@ namespace KneeConnection
             code_params_ec32.CoeffKsi = mainExtensionUnits.Interface(mainData.Ks, gamma_units, 1, REXInterfaceType.rmUI);
             code_params_ec32.CoeffMi = mainExtensionUnits.Interface(mainData.Mi, gamma_units, 1, REXInterfaceType.rmUI);
 
-            code_params_ec32.FrameType = mainData.FrameType;
-            code_params_ec32.GloblalAnalysisType = mainData.GlobAnalType;
+            code_params_ec32.FrameType = (int)mainData.FrameType;
+            code_params_ec32.GloblalAnalysisType = (int)mainData.GlobAnalType;
             code_params_ec32.RealBeamLength = mainExtensionUnits.Interface(mainData.Length, ltb_units, 1, REXInterfaceType.rmUI);
         }
 
@@ -501,8 +495,8 @@ namespace KneeConnection
             mainData.Ks = mainExtensionUnits.Base(code_params_ec32.CoeffKsi, gamma_units, 1.0, REXInterfaceType.rmUI);
             mainData.Mi = mainExtensionUnits.Base(code_params_ec32.CoeffMi, gamma_units, 1.0, REXInterfaceType.rmUI);
 
-            mainData.FrameType = code_params_ec32.FrameType;
-            mainData.GlobAnalType = code_params_ec32.GloblalAnalysisType;
+            mainData.FrameType = (REX.DSteelConnB2CEP.Data.ParamEC32.JointFrameType)code_params_ec32.FrameType;
+            mainData.GlobAnalType = (REX.DSteelConnB2CEP.Data.ParamEC32.GlobalAnalysisType)code_params_ec32.GloblalAnalysisType;
             mainData.Length = mainExtensionUnits.Base(code_params_ec32.RealBeamLength, ltb_units, 1.0, REXInterfaceType.rmUI);
         }
 
@@ -668,10 +662,10 @@ namespace KneeConnection
             mainData.VerBeam.upThick = mainExtensionUnits.Base(knee.WebBeamStiffenerVUpper.Thick, UnitSystem, 1.0, REXInterfaceType.rmUI);
             mainData.VerBeam.downThick = mainExtensionUnits.Base(knee.WebBeamStiffenerVLower.Thick, UnitSystem, 1.0, REXInterfaceType.rmUI);
 
-            mainData.AddClmnWeb.type = knee.WebStiffType;
+            mainData.AddClmnWeb.type = (REX.DSteelConnB2CEP.Data.StiffenersParams.AdditionalOnColumn.Type)knee.WebStiffType;
 
             // Диагональные
-            mainData.AddClmnWeb.Diagonal.type = knee.StiffDiag.Type;
+            mainData.AddClmnWeb.Diagonal.type = (REX.DSteelConnB2CEP.Data.StiffenersParams.AdditionalOnColumn.DiagonalOnWeb.Type)knee.StiffDiag.Type;
             mainData.AddClmnWeb.Diagonal.thick = mainExtensionUnits.Base(knee.StiffDiag.Thick, UnitSystem, 1.0, REXInterfaceType.rmUI);
             mainData.AddClmnWeb.Diagonal.materialName = knee.StiffDiag.Material;
 
@@ -729,8 +723,8 @@ namespace KneeConnection
             knee.WebBeamStiffenerVLower.Width = mainExtensionUnits.Interface(knee.WebBeamStiffenerVUpper.Width, UnitSystem, 1, REXInterfaceType.rmUI);
 
             // Диагональные
-            knee.StiffDiag.Type = mainData.AddClmnWeb.Diagonal.type;
-            knee.WebStiffType = mainData.AddClmnWeb.type;
+            knee.StiffDiag.Type = (int)mainData.AddClmnWeb.Diagonal.type;
+            knee.WebStiffType = (int)mainData.AddClmnWeb.type;
             knee.StiffDiag.Thick = mainExtensionUnits.Interface(mainData.AddClmnWeb.Diagonal.thick, UnitSystem, 1, REXInterfaceType.rmUI);
             knee.StiffDiag.Material = mainData.AddClmnWeb.Diagonal.materialName;
 
@@ -835,7 +829,7 @@ namespace KneeConnection
 
             // GetBoltsHeight must already reflect the current bolt layout, which is why
             // UpdateBracketPositions calls this after the brackets are updated.
-            mainData.Front.posDown = mainData.Front.Params.Dimens.dimY - mainData.Front.posUp - mainExtension.GetBolts().GetBoltsHeight();
+            mainData.Front.posDown = mainData.Front.Params.Dimens.dimY - mainData.Front.posUp - mainExtension.GetBolts().GetTotalHeight();
         }
         #endregion
 
@@ -931,17 +925,17 @@ namespace KneeConnection
             // Код расчета
             switch (this.code_number)
             {
-                case JointCodeNumber.EUROPE_CODE32:
-                case JointCodeNumber.EUROPE_CODE32_NEW:
-                case JointCodeNumber.EUROPE_CODE32_2005:
+                case JointCodeNumber.EURO2004:
+                case JointCodeNumber.EURO2004_POL:
+                case JointCodeNumber.EURO2004_FRA:
                     WriteEC32Params(mainData.EC32Params, knee.CodeParamsEC32);
                     WriteEC32Extra(ref knee);
                     break;
-                case JointCodeNumber.POLAND:
+                case JointCodeNumber.CM66:
                     WriteCM66Params(mainData.CM66Params, knee.CodeParamsCM66);
                     WriteCM66Extra(ref knee);
                     break;
-                case JointCodeNumber.POLAND90:
+                case JointCodeNumber.PN03200:
                     WritePN90Params(mainData.PN90Params, knee.CodeParamsPN90);
                     WritePN90Extra(ref knee);
                     break;
@@ -956,8 +950,8 @@ namespace KneeConnection
                 {
                     // The template's JointInfo replaces the connection info only when the selected
                     // template was changed, so an unchanged template keeps the current numbering.
-                    if (mainExtension.Templates.Selected.WasChanged)
-                        RJCinfo = mainExtension.Templates.Selected.JointInfo;
+                    if (mainExtension.GetGeneral().JointNoNameControl.WasChanged)
+                        RJCinfo = mainExtension.GetGeneral().JointNoNameControl.JointInfo;
                 }
 
                 // The flag must be cleared again after SetToRobot. If SetToRobot throws,
@@ -1039,17 +1033,17 @@ namespace KneeConnection
             // Параметры расчета
             switch (this.code_number)
             {
-                case JointCodeNumber.EUROPE_CODE32:
-                case JointCodeNumber.EUROPE_CODE32_NEW:
-                case JointCodeNumber.EUROPE_CODE32_2005:
+                case JointCodeNumber.EURO2004:
+                case JointCodeNumber.EURO2004_POL:
+                case JointCodeNumber.EURO2004_FRA:
                     ReadEC32Params(ref mainData.EC32Params, knee.CodeParamsEC32);
                     ReadEC32Extra(ref knee);
                     break;
-                case JointCodeNumber.POLAND:
+                case JointCodeNumber.CM66:
                     ReadCM66Params(ref mainData.CM66Params, knee.CodeParamsCM66);
                     ReadCM66Extra(ref knee);
                     break;
-                case JointCodeNumber.POLAND90:
+                case JointCodeNumber.PN03200:
                     ReadPN90Params(ref mainData.PN90Params, knee.CodeParamsPN90);
                     ReadPN90Extra(ref knee);
                     break;
@@ -1467,22 +1461,22 @@ namespace KneeConnection
                 {
                     // Считывание данных из коннекции
                     ReloadKneeData();
-                    // Panels are rebuilt for the listed codes. EUROPE keeps the current panels,
+                    // Panels are rebuilt for the listed codes. EURO keeps the current panels,
                     // and any other code makes the command return false.
                     switch (ThisMainExtension.CodeNumber)
                     {
-                        case JointCodeNumber.POLAND90:
+                        case JointCodeNumber.PN03200:
                         case JointCodeNumber.FRANCE:
-                        case JointCodeNumber.POLAND:
-                        case JointCodeNumber.EUROPE_CODE32:
-                        case JointCodeNumber.EUROPE_CODE32_NEW:
-                        case JointCodeNumber.EUROPE_CODE32_2005:
+                        case JointCodeNumber.CM66:
+                        case JointCodeNumber.EURO2004:
+                        case JointCodeNumber.EURO2004_POL:
+                        case JointCodeNumber.EURO2004_FRA:
                             ThisMainExtension.CreateJointPanels();
                             ThisMainExtension.UpdateFormTitle();
                             ThisMainExtension.SetJointData();
                             ThisMainExtension.AddJointLayout();
                             break;
-                        case JointCodeNumber.EUROPE:
+                        case JointCodeNumber.EURO:
                             break;
                         default:
                             return false;
@@ -1502,7 +1496,7 @@ namespace KneeConnection
                 }
                 else if ((string)command.CommandObject == "RASS:UpdateJointsNoName")
                 {
-                    ThisMainExtension.GetGeneral().JointList.UpdateJointsNoName();
+                    ThisMainExtension.GetGeneral().JointNoNameControl.UpdateJointsNoName();
                 }
             }
             return false;

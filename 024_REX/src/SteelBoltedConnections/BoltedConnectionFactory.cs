@@ -3,8 +3,6 @@ namespace SteelBoltedConnections
   using Autodesk.SOLRADEX.Root;
   using Autodesk.SOLRADEX.Steel;
   using Autodesk.REX.Common;
-  using Autodesk.REX.Common.Misc;
-  using Autodesk.REX.Controls.Misc;
   using SOLRADEX.GardeTro;
   using SOLRADEX.GardeTro.RBCSGeometry;
   using SOLRADEX.GardeTro.RBCSParts;
@@ -12,7 +10,6 @@ namespace SteelBoltedConnections
   using REX;
   using REX.DSteelConnB2CEP;
   using REX.Common;
-  using REX.Common.Misc;
   using REX.Common.Robot;
   using REX.Common.Robot.Tools;
   using REX.Common.Steel.Connections;
@@ -28,7 +25,7 @@ namespace SteelBoltedConnections
   /// Creates, modifies, copies and updates a bolted end plate connection
   /// between a column and a beam.
   /// </summary>
-  class BoltedConnectionFactory : REXConnectionBaseFactory<Data, ExtensionInterfaces.SteelConnectionExtension>
+  class BoltedConnectionFactory : REXConnectionBaseFactory<Data, ExtensionAccessor.SteelConnectionExtension>
   {
     private const int ICreate = 1;
     private const int ICreateDetail = 0;    
@@ -73,7 +70,7 @@ namespace SteelBoltedConnections
 		/// <returns></returns>
 		public bool RunCreate()
 		{
-			ExtensionInterfaces.SteelConnectionExtension	connExtension=(ExtensionInterfaces.SteelConnectionExtension)this.ThisExtension;
+			ExtensionAccessor.SteelConnectionExtension	connExtension=(ExtensionAccessor.SteelConnectionExtension)this.ThisExtension;
 
 			createSuccess=true;
 
@@ -96,7 +93,7 @@ namespace SteelBoltedConnections
 		/// <returns></returns>
 		public bool RunModify()
 		{
-			ExtensionInterfaces.SteelConnectionExtension	connExtension=(ExtensionInterfaces.SteelConnectionExtension)this.ThisExtension;
+			ExtensionAccessor.SteelConnectionExtension	connExtension=(ExtensionAccessor.SteelConnectionExtension)this.ThisExtension;
 
 			RbcsCollection<int> connectionIDs=GardeTro.SOLRADEXCommand.GetModify(connId);
 
@@ -121,7 +118,7 @@ namespace SteelBoltedConnections
 		/// </summary>
 		public bool RunMcopy()
 		{			
-			ExtensionInterfaces.SteelConnectionExtension	connExtension=(ExtensionInterfaces.SteelConnectionExtension)this.ThisExtension;			
+			ExtensionAccessor.SteelConnectionExtension	connExtension=(ExtensionAccessor.SteelConnectionExtension)this.ThisExtension;			
 
 			IRbCSDotConnectionCopyHolder copyConnection = GardeTro.Rcad.GetSteelConnectionCopyHolder();
       int connectionID = copyConnection.OldConnection;
@@ -248,7 +245,7 @@ namespace SteelBoltedConnections
 		/// <returns></returns>
 		public bool RunUpdate()
 		{		
-			ExtensionInterfaces.SteelConnectionExtension	connExtension=(ExtensionInterfaces.SteelConnectionExtension)this.ThisExtension;
+			ExtensionAccessor.SteelConnectionExtension	connExtension=(ExtensionAccessor.SteelConnectionExtension)this.ThisExtension;
 
 			IRbCSDotConnectionCopyHolder copyConnection = GardeTro.Rcad.GetSteelConnectionCopyHolder();
 			int connectionID = copyConnection.OldConnection;
@@ -274,7 +271,7 @@ namespace SteelBoltedConnections
 		/// </summary>
     public void RefreshData()
     { 
-      ExtensionInterfaces.SteelConnectionExtension dataExtension = (ExtensionInterfaces.SteelConnectionExtension)this.ThisExtension;      
+      ExtensionAccessor.SteelConnectionExtension dataExtension = (ExtensionAccessor.SteelConnectionExtension)this.ThisExtension;      
       Data connData = dataExtension.ThisData;
     }
 
@@ -288,7 +285,7 @@ namespace SteelBoltedConnections
 
 			RbcsProfile m_Profile = connection.BaseCollection[0];//column
 			RbcsProfile m_Profile1 = connection.BaseCollection[1];//beam
-			Data connData = ((ExtensionInterfaces.SteelConnectionExtension)this.ThisExtension).ThisData;
+			Data connData = ((ExtensionAccessor.SteelConnectionExtension)this.ThisExtension).ThisData;
 
 			#region Set matir parameters
 			IRbCSDotMaterialDictionary matrDict = GardeTro.Rcad.GetSteelMaterialDictionary();
@@ -306,22 +303,22 @@ namespace SteelBoltedConnections
 			connData.Column.materialName=m_Profile.Material;
 			connData.Column.name=m_Profile.SecType;
 			connData.Column.shapeType=m_Profile.SecID;
-			connData.Column.Dimens.h = ToDataUnits(m_Profile.d);
-			connData.Column.Dimens.b = ToDataUnits(m_Profile.bf);
-			connData.Column.Dimens.tw = ToDataUnits(m_Profile.tw);
-			connData.Column.Dimens.tf = ToDataUnits(m_Profile.tf);
-			connData.Column.Dimens.r = ToDataUnits(m_Profile.ra);
+			connData.Column.Dimens.h = ToDataUnits(m_Profile.Depth);
+			connData.Column.Dimens.b = ToDataUnits(m_Profile.FlangeWidth);
+			connData.Column.Dimens.tw = ToDataUnits(m_Profile.WebThickness);
+			connData.Column.Dimens.tf = ToDataUnits(m_Profile.FlangeThickness);
+			connData.Column.Dimens.r = ToDataUnits(m_Profile.RootRadius);
 			#endregion
 
 			#region Beam
 			connData.Beam.Section.materialName=m_Profile1.Material;
 			connData.Beam.Section.name=m_Profile1.SecType;
 			connData.Beam.Section.shapeType=m_Profile1.SecID;
-			connData.Beam.Section.Dimens.h=ToDataUnits(m_Profile1.d);
-			connData.Beam.Section.Dimens.b = ToDataUnits(m_Profile1.bf);
-			connData.Beam.Section.Dimens.tw=ToDataUnits(m_Profile1.tw);
-			connData.Beam.Section.Dimens.tf=ToDataUnits(m_Profile1.tf);
-			connData.Beam.Section.Dimens.r = ToDataUnits(m_Profile1.ra);
+			connData.Beam.Section.Dimens.h=ToDataUnits(m_Profile1.Depth);
+			connData.Beam.Section.Dimens.b = ToDataUnits(m_Profile1.FlangeWidth);
+			connData.Beam.Section.Dimens.tw=ToDataUnits(m_Profile1.WebThickness);
+			connData.Beam.Section.Dimens.tf=ToDataUnits(m_Profile1.FlangeThickness);
+			connData.Beam.Section.Dimens.r = ToDataUnits(m_Profile1.RootRadius);
 			connData.Beam.angle=m_Profile.Matrix.XVector.AngleBy(m_Profile1.Matrix.XVector);
 			#endregion
 
@@ -354,16 +351,16 @@ namespace SteelBoltedConnections
 
 			if(oldData!=null) return;//data alredy exists
 			
-			connData=((ExtensionInterfaces.SteelConnectionExtension)this.ThisExtension).ThisData;
+			connData=((ExtensionAccessor.SteelConnectionExtension)this.ThisExtension).ThisData;
 			
 			connData.Global.isBolted=true;
 			connData.Global.defComponentMaterialName=GardeTro.DfPlMat;
 			
 			#region Plates
-			connData.Plates.Front.Params.Dimens.thick=ToDataUnits(pr1.tf);
+			connData.Plates.Front.Params.Dimens.thick=ToDataUnits(pr1.FlangeThickness);
 			// The default plate is as wide as the narrower of the two flanges and as thick as the
 			// column flange.
-			connData.Plates.Front.Params.Dimens.dimX=ToDataUnits(Math.Min(pr1.bf,pr2.bf));
+			connData.Plates.Front.Params.Dimens.dimX=ToDataUnits(Math.Min(pr1.FlangeWidth,pr2.FlangeWidth));
 			connData.Plates.Front.Params.Dimens.materialName=GardeTro.DfPlMat;
 			connData.Plates.Front.posUp=0;
 			connData.Plates.Front.posDown=0;
@@ -429,11 +426,11 @@ namespace SteelBoltedConnections
 
     private string saveConnection()
     {
-      Data data = ((ExtensionInterfaces.SteelConnectionExtension)this.ThisExtension).ThisData;
+      Data data = ((ExtensionAccessor.SteelConnectionExtension)this.ThisExtension).ThisData;
 
       System.IO.Stream stream = new System.IO.MemoryStream();
       System.IO.BinaryWriter writer = new System.IO.BinaryWriter(stream);
-      data.Save(ref writer);
+      data.Save(ref writer, REXExtensionData.DataMode.ModeObject);
 
       stream.Flush();
       stream.Position = 0;
@@ -453,11 +450,11 @@ namespace SteelBoltedConnections
 
 		private string saveSelConnection(int connectionid)
 		{
-			Data data = ((ExtensionInterfaces.SteelConnectionExtension)this.ThisExtension).ThisData;
+			Data data = ((ExtensionAccessor.SteelConnectionExtension)this.ThisExtension).ThisData;
 
 			System.IO.Stream stream=new System.IO.MemoryStream();
 			System.IO.BinaryWriter writer=new System.IO.BinaryWriter(stream);
-			data.Save(ref writer);
+			data.Save(ref writer, REXExtensionData.DataMode.ModeObject);
 
 			stream.Flush();
 			stream.Position=0;
@@ -496,8 +493,8 @@ namespace SteelBoltedConnections
       stream.Flush();
       stream.Position = 0;
 
-      Data data = ((ExtensionInterfaces.SteelConnectionExtension)this.ThisExtension).ThisData;
-      data.Load(ref reader);  
+      Data data = ((ExtensionAccessor.SteelConnectionExtension)this.ThisExtension).ThisData;
+      data.Load(ref reader, REXExtensionData.DataMode.ModeObject);  
 			
       return data;
     }
@@ -521,8 +518,8 @@ namespace SteelBoltedConnections
       stream.Flush();
       stream.Position = 0;
 
-      Data data = ((ExtensionInterfaces.SteelConnectionExtension)this.ThisExtension).ThisData;
-      data.Load(ref reader);  
+      Data data = ((ExtensionAccessor.SteelConnectionExtension)this.ThisExtension).ThisData;
+      data.Load(ref reader, REXExtensionData.DataMode.ModeObject);  
 			
       return data;
     }
@@ -553,8 +550,8 @@ namespace SteelBoltedConnections
 			Point3d pr1p1=new Point3d(pr2.MinBPoint);
 			Point3d pr1p2=new Point3d(pr2.MaxBPoint);
 
-			pr1p1.y=pr1p1.z=0;
-			pr1p2.y=pr1p2.z=0;
+			pr1p1.Y=pr1p1.Z=0;
+			pr1p2.Y=pr1p2.Z=0;
 
 			pr2.Matrix.ToWCS(ref pr1p1);
 			pr2.Matrix.ToWCS(ref pr1p2);
@@ -565,16 +562,16 @@ namespace SteelBoltedConnections
 			// One end of pr2's axis, taken at local y and z 0 and moved into pr1's frame, is
 			// tested against pr1's bounding box widened by pr1's depth d on every side, so a beam
 			// ending just short of the column still counts as touching.
-			if(pr1p1.x>pr1.MinBPoint.x-pr1.d && pr1p1.x<pr1.MaxBPoint.x+pr1.d && 
-				pr1p1.y>pr1.MinBPoint.y-pr1.d && pr1p1.y<pr1.MaxBPoint.y+pr1.d && 
-				pr1p1.z>pr1.MinBPoint.z-pr1.d && pr1p1.z<pr1.MaxBPoint.z+pr1.d)
+			if(pr1p1.X>pr1.MinBPoint.X-pr1.Depth && pr1p1.X<pr1.MaxBPoint.X+pr1.Depth && 
+				pr1p1.Y>pr1.MinBPoint.Y-pr1.Depth && pr1p1.Y<pr1.MaxBPoint.Y+pr1.Depth && 
+				pr1p1.Z>pr1.MinBPoint.Z-pr1.Depth && pr1p1.Z<pr1.MaxBPoint.Z+pr1.Depth)
 				return true;
 
 			// The second end is tested against a box whose lower bounds are not widened and whose
 			// upper bounds allow 2*d.
-			if(pr1p2.x>pr1.MinBPoint.x && pr1p2.x-pr1.d<pr1.MaxBPoint.x+pr1.d && 
-				pr1p2.y>pr1.MinBPoint.y && pr1p2.y-pr1.d<pr1.MaxBPoint.y+pr1.d && 
-				pr1p2.z>pr1.MinBPoint.z && pr1p2.z-pr1.d<pr1.MaxBPoint.z+pr1.d)
+			if(pr1p2.X>pr1.MinBPoint.X && pr1p2.X-pr1.Depth<pr1.MaxBPoint.X+pr1.Depth && 
+				pr1p2.Y>pr1.MinBPoint.Y && pr1p2.Y-pr1.Depth<pr1.MaxBPoint.Y+pr1.Depth && 
+				pr1p2.Z>pr1.MinBPoint.Z && pr1p2.Z-pr1.Depth<pr1.MaxBPoint.Z+pr1.Depth)
 				return true;
 
 			return false;
@@ -725,8 +722,8 @@ namespace SteelBoltedConnections
     /// </summary>
     private object procPart()
     {
-      ExtensionInterfaces.SteelConnectionExtension connExtension =
-        (ExtensionInterfaces.SteelConnectionExtension)this.ThisExtension;
+      ExtensionAccessor.SteelConnectionExtension connExtension =
+        (ExtensionAccessor.SteelConnectionExtension)this.ThisExtension;
       Data connData = connExtension.ThisData;
 			
       // create connection
@@ -749,7 +746,7 @@ namespace SteelBoltedConnections
 			Plane plane2=new Plane(pr1.SPathPoint.MiddlePoint(pr1.EPathPoint),norm);
 			// The normal is flipped when the beam's mid-plane lies farther along it than the
 			// column's, so it always points from the column side toward the beam.
-			if(plane1.d > plane2.d)norm.Invert();
+			if(plane1.Offset > plane2.Offset)norm.Invert();
 			
 			Plane outPlane=pr1.HPlanes[0];
 			// HPlanes[0] and HPlanes[3] are taken as the two outer flange faces of the column; the
@@ -762,7 +759,7 @@ namespace SteelBoltedConnections
 				Plane plane=new Plane(outPlane);
 				// The cut plane for the beam is moved back from the column face by the plate
 				// thickness, so the trimmed beam end leaves exactly enough room for the end plate.
-				plane.d=plane.d-ToModelUnits(connData.Plates.Front.Params.Dimens.thick);
+				plane.Offset=plane.Offset-ToModelUnits(connData.Plates.Front.Params.Dimens.thick);
 
 				// The plate origin is the midpoint of where the cut plane meets the beam's two
 				// opposite corner edges (HPlanes and VPlanes 0 and 3), which centres the plate on
@@ -802,10 +799,10 @@ namespace SteelBoltedConnections
 
 				Vector3d wayDir;
 				double t;
-				if(pr2.tf<pr2.tw)
-					t=pr2.tw;
+				if(pr2.FlangeThickness<pr2.WebThickness)
+					t=pr2.WebThickness;
 				else
-					t=pr2.tf;
+					t=pr2.FlangeThickness;
 				// Segments no longer than twice the thicker of the beam flange and web are skipped
 				// by SetWeldFrags, so short edges such as flange tips and fillets get no weld.
 				t=2*t;
@@ -905,10 +902,10 @@ namespace SteelBoltedConnections
 
 				Vector3d wayDir;
 				double t;
-				if(pr2.tf<pr2.tw)
-					t=pr2.tw;
+				if(pr2.FlangeThickness<pr2.WebThickness)
+					t=pr2.WebThickness;
 				else
-					t=pr2.tf;
+					t=pr2.FlangeThickness;
 				t=2*t;
 
 				wel.SlavePart=pr1.IDPart;
@@ -1000,7 +997,7 @@ namespace SteelBoltedConnections
 			Plane plane=m_Profile.HPlanes[0];
 			// The column's outer face plane is moved by half the column depth, which puts it on
 			// the column centre plane; the connection origin is found there.
-			plane.d=plane.d+m_Profile.d/2;
+			plane.Offset=plane.Offset+m_Profile.Depth/2;
 
 			Point3d planePoint1=plane.IntersectPlane(m_Profile1.HPlanes[0],m_Profile1.VPlanes[0]);
 			Point3d planePoint2=plane.IntersectPlane(m_Profile1.HPlanes[3],m_Profile1.VPlanes[3]);
@@ -1120,8 +1117,8 @@ namespace SteelBoltedConnections
         }
         else if ((string)command.CommandObject == "RASS:UpdateJointsNoName")
         {
-          // QMfCfaBkd is used as it stands.
-          this.ThisMainExtension.GetGeneral().QMfCfaBkd.UpdateJointsNoName();
+          // The joint list of the general page is refreshed.
+          this.ThisMainExtension.GetGeneral().JointNoNameControl.UpdateJointsNoName();
         }
       }
       #endregion
@@ -1228,7 +1225,7 @@ namespace SteelBoltedConnections
     public override void RemoveConnection()
     {      
 			bool ret = false;
-			OnClear(ref ret);
+			OnClear(out ret);
     }
     /// <summary>
     /// Calls a REXConnection-specific query

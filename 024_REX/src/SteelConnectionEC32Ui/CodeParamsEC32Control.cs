@@ -7,12 +7,13 @@ using System.Drawing;
 using System.Windows.Forms;
 using REX.Common;
 using REX.Common.Engine.Controls;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
-using REX.DSteelConnB2CEP.Data;
-using ExtensionInterfaces;
+using static REX.DSteelConnB2CEP.Data;
+using ExtensionAccessor;
 using LayoutSupport;
+using ExtensionControls;
 
 internal class CodeParamsEC32Control : ExtensionControlBase
 {

@@ -2,7 +2,7 @@ using System;
 using System.Collections.Generic;
 using REX.Common.Geometry;
 
-using REX.DSteelConnB2CEP.Data;
+using static REX.DSteelConnB2CEP.Data;
 using Autodesk.Revit.DB;
 using ComponentModels;
 using ConnectionContracts;
@@ -15,6 +15,11 @@ namespace SteelConnectionModels
 		public List<REXxyz> ContourPoints;
 		public double Thickness;
 		public bool IsSecondary, IsMirrored;
+		/// <summary>
+		/// Whether the analysis rejects a beam end too far from the column; the factory turns it
+		/// off before it measures the gap.
+		/// </summary>
+		public bool CheckLength;
 
 		public BeamConnectionPart(StiffenedConnection conn) : base(conn) { }
 
@@ -47,9 +52,9 @@ namespace SteelConnectionModels
 			double height = EffectiveHeight();
 
 			if (front)
-				return Connection.FrontPlateBuilder.sectionHeight() - height / 2;	// left, front
+				return Connection.FrontPlateBuilder.GetBaseOffset() - height / 2;	// left, front
 			
-			return Connection.FrontPlateBuilder.sectionHeight() + height / 2;		// right, back
+			return Connection.FrontPlateBuilder.GetBaseOffset() + height / 2;		// right, back
 		}
 
 		/// <summary>

@@ -7,8 +7,9 @@ using Autodesk.Revit.UI;
 using Autodesk.Revit.DB;
 using REX.Common;
 using REX.Common.Revit;
-using REX.Common.REXUnits;
+using static REX.Common.REXUnits;
 using REX.Common.Steel.Connections;
+using ExtensionControls;
 using M = Autodesk.REX.Controls.Common;
 
 namespace SteelConnectionStiffeners
@@ -388,7 +389,7 @@ namespace SteelConnectionStiffeners
 
         public void LoadPictureBackground()
         {
-            pictureBox.BackgroundImage = REX.DSteelConnB2CEP.Properties.Resources.StiffDet;
+            pictureBox.BackgroundImage = REX.DSteelConnB2CEP.Properties.Resources.StiffDet();
         }
 
         public void UpdateEnabledStates()
@@ -427,7 +428,7 @@ namespace SteelConnectionStiffeners
             this.LoadPictureBackground();
 
             // This cast throws if the extension is of another type.
-            var ext = (ExtensionInterfaces.SteelConnectionExtension)this.ThisExtension;
+            var ext = (ExtensionAccessor.SteelConnectionExtension)this.ThisExtension;
             var U = REXUnits.EnumUnits.SectionDimension;
 
             // Registering the edits with the section dimension unit makes GetDataBase and
@@ -477,7 +478,7 @@ namespace SteelConnectionStiffeners
 
         protected override void SetLayout_Common()
         {
-            LayoutSupport.ControlStateUpdater.SetUserControlTexts((ExtensionInterfaces.SteelConnectionExtension)this.ThisExtension, this);
+            LayoutSupport.ControlStateUpdater.SetUserControlTexts((ExtensionAccessor.SteelConnectionExtension)this.ThisExtension, this);
         }
         #endregion
 

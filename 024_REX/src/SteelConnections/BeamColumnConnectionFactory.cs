@@ -13,14 +13,14 @@ using REX.DSteelConnB2CEP.Resources.Strings;
 using Autodesk.Revit.DB;
 using Autodesk.Revit.DB.Structure;
 using ConnectionContracts;
-using ExtensionInterfaces;
+using ExtensionAccessor;
 
 namespace SteelConnections
 {
 	/// <summary>
 	/// Class represents REX extension object. It creates connection B2CEP. It is inherited from the class REXConnectionBaseFactory_RVT.
 	/// </summary>
-	internal class BeamColumnConnectionFactory : REXConnectionBaseFactory_RVT<Data, QPwsSvv6VjEB9B4lS97.RevitConnectionData, StiffenedConnection, SteelConnectionExtension>
+	internal class BeamColumnConnectionFactory : REXConnectionBaseFactory_RVT<Data, BoltLibrarySync.RevitConnectionData, StiffenedConnection, SteelConnectionExtension>
     {
         /// <summary>
         /// Category id of structural connections.
@@ -64,7 +64,7 @@ namespace SteelConnections
         /// Returns additional data of connection.
         /// </summary>
         /// <returns>Additional data.</returns>
-        private QPwsSvv6VjEB9B4lS97.RevitConnectionData GetRevitData()
+        private BoltLibrarySync.RevitConnectionData GetRevitData()
         {
             return base.RevitData;
         }
@@ -336,7 +336,7 @@ namespace SteelConnections
             // is still found, and ExtendColumnIfNeeded can then offer to extend the column.
             REXxyz upperPoint = ThisMainExtension.ThisData.Beam.Section.Dimens.h * axisZ + columnEnd;
             REXxyz lowerPoint = columnStart - ThisMainExtension.ThisData.Beam.Section.Dimens.h / 2.0 * axisZ;
-            GetConnection().StiffenerBuilder.IsReversed = reversed;
+            GetConnection().StiffenerBuilder.IsMirrored = reversed;
 
             if (reversed)
             {
@@ -359,7 +359,7 @@ namespace SteelConnections
             ConnectionAnalyzer.GetCenterBoxLine(beamElement, ref boxStart, ref boxEnd, RexRevitConnectionAnalyzer.ELCS.GCS);
             ConnectionAnalyzer.OrderLineDueToLine(ref boxStart, ref boxEnd, beamStart, beamEnd);
             // distance is the gap from the beam box end to the column axis crossing, and it
-            // becomes StiffenerBuilder.Distance in base units.
+            // becomes StiffenerBuilder.Thickness in base units.
             double distance = boxStart.SubstractVector(intersection).GetLength();
             GetConnection().StiffenerBuilder.CheckLength = false;
 
@@ -385,7 +385,7 @@ namespace SteelConnections
                 throw new ConnectionGenerationException(Texts.MembersNotConnected());
             }
 
-            GetConnection().StiffenerBuilder.Distance = ThisExtension.Units.Base(distance, REXUnits.EnumUnits.ut_Length, REXInterfaceType.i_install);
+            GetConnection().StiffenerBuilder.Thickness = ThisExtension.Units.Base(distance, REXUnits.EnumUnits.ut_Length, REXInterfaceType.i_install);
             // Offset is measured from the column's upper end to the intersection, and it becomes
             // negative when the intersection lies outside the column segment.
             distance = columnEnd.SubstractVector(intersection).GetLength();
@@ -395,11 +395,11 @@ namespace SteelConnections
                 distance *= -1.0;
             }
 
-            GetConnection().FrontPlateBuilder.Offset = ThisExtension.Units.Base(distance, REXUnits.EnumUnits.ut_Length, REXInterfaceType.i_install);
+            GetConnection().FrontPlateBuilder.OffsetX = ThisExtension.Units.Base(distance, REXUnits.EnumUnits.ut_Length, REXInterfaceType.i_install);
             // Position is measured from the column's lower end to the intersection, so it is
             // always positive.
             distance = intersection.SubstractVector(columnStart).GetLength();
-            GetConnection().FrontPlateBuilder.Position = ThisExtension.Units.Base(distance, REXUnits.EnumUnits.ut_Length, REXInterfaceType.i_install);
+            GetConnection().FrontPlateBuilder.OffsetY = ThisExtension.Units.Base(distance, REXUnits.EnumUnits.ut_Length, REXInterfaceType.i_install);
 
             REXxyz normal = new REXxyz(ConnectionAnalyzer.TransformObj.BasisY);
             // The axis points passed here are those after reorientation and trimming. Earlier
@@ -444,20 +444,20 @@ namespace SteelConnections
                 throw new ConnectionGenerationException(Texts.InvalidBeamPosition());
             }
 
-            GetConnection().StiffenerBuilder.Profile = ConnectionAnalyzer.GetProfileInLocalConnection(beamStart, beamEnd, beamElement, false);
+            GetConnection().StiffenerBuilder.ContourPoints = ConnectionAnalyzer.GetProfileInLocalConnection(beamStart, beamEnd, beamElement, false);
             // The column profile is taken between columnStart and beamEnd, not between the
             // column's own end points, so it is oriented towards the beam.
-            GetConnection().FrontPlateBuilder.Profile = ConnectionAnalyzer.GetProfileInLocalConnection(columnStart, beamEnd, columnElement, false);
+            GetConnection().FrontPlateBuilder.Outline = ConnectionAnalyzer.GetProfileInLocalConnection(columnStart, beamEnd, columnElement, false);
             // Both profiles are converted to base units after they are built, which matches the
             // Units.Base conversions used for the distances.
-            base.Recalculate2Base(GetConnection().StiffenerBuilder.Profile);
-            base.Recalculate2Base(GetConnection().FrontPlateBuilder.Profile);
+            base.Recalculate2Base(GetConnection().StiffenerBuilder.ContourPoints);
+            base.Recalculate2Base(GetConnection().FrontPlateBuilder.Outline);
         }
 
         /// <summary>
         /// Creates connection.
         /// </summary>
-        public override REXRvtSteelConnection<Data, QPwsSvv6VjEB9B4lS97.RevitConnectionData, StiffenedConnection, SteelConnectionExtension> CreateConnectionObject()
+        public override REXRvtSteelConnection<Data, BoltLibrarySync.RevitConnectionData, StiffenedConnection, SteelConnectionExtension> CreateConnectionObject()
         {
             return new StiffenedConnection(this);
         }
@@ -467,7 +467,7 @@ namespace SteelConnections
         /// </summary>
         public override REXRevitData CreateRevitDataObject()
         {
-            return new QPwsSvv6VjEB9B4lS97.RevitConnectionData(base.ThisExtension);
+            return new BoltLibrarySync.RevitConnectionData(base.ThisExtension);
         }
 
         /// <summary>
@@ -506,101 +506,101 @@ namespace SteelConnections
                 // and in many places below.
                 data.Global.defComponentMaterialName= RevitData.MaterialSteelNames[0];
 
-                GetConnection().ConnectorBuilder.GetEndPlate().Params.Dimens.dimX = GetConnection().FrontPlateBuilder.GetColumn().Dimens.b;
-                GetConnection().ConnectorBuilder.GetEndPlate().Params.Dimens.dimY = GetConnection().StiffenerBuilder.GetBeam().Section.Dimens.h;
-                GetConnection().ConnectorBuilder.GetEndPlate().Params.Dimens.thick = GetConnection().FrontPlateBuilder.GetColumn().Dimens.tf;
-                GetConnection().ConnectorBuilder.GetEndPlate().Params.Dimens.materialName = RevitData.MaterialSteelNames[0];
+                GetConnection().ConnectorBuilder.FrontPlate.Params.Dimens.dimX = GetConnection().FrontPlateBuilder.ColumnSection.Dimens.b;
+                GetConnection().ConnectorBuilder.FrontPlate.Params.Dimens.dimY = GetConnection().StiffenerBuilder.Beam.Section.Dimens.h;
+                GetConnection().ConnectorBuilder.FrontPlate.Params.Dimens.thick = GetConnection().FrontPlateBuilder.ColumnSection.Dimens.tf;
+                GetConnection().ConnectorBuilder.FrontPlate.Params.Dimens.materialName = RevitData.MaterialSteelNames[0];
 
                 // The single horizontal bolt spacing is 70% of the end plate width. For example, a
                 // column flange width of 0.2 gives a spacing of 0.14.
-                double dis = GetConnection().ConnectorBuilder.GetEndPlate().Params.Dimens.dimX * 0.7;
-                GetConnection().BoltBuilder.GetBolts().horSpac = new List<double>(new double[] { dis });
-                GetConnection().BoltBuilder.GetBolts().verSpac.Clear();
+                double dis = GetConnection().ConnectorBuilder.FrontPlate.Params.Dimens.dimX * 0.7;
+                GetConnection().BoltBuilder.BoltParameters.horSpac = new List<double>(new double[] { dis });
+                GetConnection().BoltBuilder.BoltParameters.verSpac.Clear();
                 // The vertical spacing spreads rows - 1 gaps evenly over the plate height less
                 // 0.1. For example, h = 0.5 with 5 rows gives (0.5 - 0.1) / 4 = 0.1. With one row
                 // this divides by zero and gives infinity, and the loop below adds nothing.
-                dis = (GetConnection().ConnectorBuilder.GetEndPlate().Params.Dimens.dimY - 0.1) / (GetConnection().BoltBuilder.GetBolts().rows - 1);
+                dis = (GetConnection().ConnectorBuilder.FrontPlate.Params.Dimens.dimY - 0.1) / (GetConnection().BoltBuilder.BoltParameters.rows - 1);
 
-                for (int i = 0; i < GetConnection().BoltBuilder.GetBolts().rows - 1; i++)
+                for (int i = 0; i < GetConnection().BoltBuilder.BoltParameters.rows - 1; i++)
                 {
-                    GetConnection().BoltBuilder.GetBolts().verSpac.Add(dis);
+                    GetConnection().BoltBuilder.BoltParameters.verSpac.Add(dis);
                 }
 
-                GetConnection().UpperPlateBuilder.GetStiffener().Params.Dimens.dimY = GetConnection().StiffenerBuilder.GetBeam().Section.Dimens.h / 2;
+                GetConnection().UpperPlateBuilder.CurrentPlate.Params.Dimens.dimY = GetConnection().StiffenerBuilder.Beam.Section.Dimens.h / 2;
                 // Both stiffener positions use half of the vertical bolt spacing, so this step
                 // must run after dis has been computed above and before it is reused for the
                 // bracket sizes.
-                GetConnection().UpperPlateBuilder.GetStiffener().pos = dis / 2;
+                GetConnection().UpperPlateBuilder.CurrentPlate.pos = dis / 2;
                 // The stiffener width is half the column flange width minus the web thickness,
                 // which fills one side of the column between the flange edge and the web.
-                GetConnection().UpperPlateBuilder.GetStiffener().Params.Dimens.dimX = GetConnection().FrontPlateBuilder.GetColumn().Dimens.b / 2 - GetConnection().FrontPlateBuilder.GetColumn().Dimens.tw;
-                GetConnection().UpperPlateBuilder.GetStiffener().Params.Dimens.materialName = RevitData.MaterialSteelNames[0];
-                GetConnection().UpperPlateBuilder.GetStiffener().Params.Dimens.thick = GetConnection().FrontPlateBuilder.GetColumn().Dimens.tf;
+                GetConnection().UpperPlateBuilder.CurrentPlate.Params.Dimens.dimX = GetConnection().FrontPlateBuilder.ColumnSection.Dimens.b / 2 - GetConnection().FrontPlateBuilder.ColumnSection.Dimens.tw;
+                GetConnection().UpperPlateBuilder.CurrentPlate.Params.Dimens.materialName = RevitData.MaterialSteelNames[0];
+                GetConnection().UpperPlateBuilder.CurrentPlate.Params.Dimens.thick = GetConnection().FrontPlateBuilder.ColumnSection.Dimens.tf;
                 // Stiffener sizes are prepared even though the stiffeners start switched off, so
                 // enabling one in the dialog already gives a sensible size.
-                GetConnection().UpperPlateBuilder.GetStiffener().exist = false;
+                GetConnection().UpperPlateBuilder.CurrentPlate.exist = false;
 
-                GetConnection().LowerPlateBuilder.GetStiffener().Params.Dimens.dimY = GetConnection().UpperPlateBuilder.GetStiffener().Params.Dimens.dimY;
-                GetConnection().LowerPlateBuilder.GetStiffener().pos = dis / 2;
-                GetConnection().LowerPlateBuilder.GetStiffener().Params.Dimens.dimX = GetConnection().UpperPlateBuilder.GetStiffener().Params.Dimens.dimX;
-                GetConnection().LowerPlateBuilder.GetStiffener().Params.Dimens.materialName = RevitData.MaterialSteelNames[0];
-                GetConnection().LowerPlateBuilder.GetStiffener().Params.Dimens.thick = GetConnection().FrontPlateBuilder.GetColumn().Dimens.tf;
-                GetConnection().LowerPlateBuilder.GetStiffener().exist = false;
+                GetConnection().LowerPlateBuilder.CurrentPlate.Params.Dimens.dimY = GetConnection().UpperPlateBuilder.CurrentPlate.Params.Dimens.dimY;
+                GetConnection().LowerPlateBuilder.CurrentPlate.pos = dis / 2;
+                GetConnection().LowerPlateBuilder.CurrentPlate.Params.Dimens.dimX = GetConnection().UpperPlateBuilder.CurrentPlate.Params.Dimens.dimX;
+                GetConnection().LowerPlateBuilder.CurrentPlate.Params.Dimens.materialName = RevitData.MaterialSteelNames[0];
+                GetConnection().LowerPlateBuilder.CurrentPlate.Params.Dimens.thick = GetConnection().FrontPlateBuilder.ColumnSection.Dimens.tf;
+                GetConnection().LowerPlateBuilder.CurrentPlate.exist = false;
 
-                GetConnection().LowerFlangeBuilder.GetBracket().materialName = RevitData.MaterialSteelNames[0];
-                GetConnection().UpperFlangeBuilder.GetBracket().materialName = RevitData.MaterialSteelNames[0];
+                GetConnection().LowerFlangeBuilder.SelectBracket().materialName = RevitData.MaterialSteelNames[0];
+                GetConnection().UpperFlangeBuilder.SelectBracket().materialName = RevitData.MaterialSteelNames[0];
 
-                dis = GetConnection().StiffenerBuilder.GetBeam().Section.Dimens.h;
-                GetConnection().LowerFlangeBuilder.GetBracket().height = dis;
-                GetConnection().UpperFlangeBuilder.GetBracket().height = dis;
+                dis = GetConnection().StiffenerBuilder.Beam.Section.Dimens.h;
+                GetConnection().LowerFlangeBuilder.SelectBracket().height = dis;
+                GetConnection().UpperFlangeBuilder.SelectBracket().height = dis;
                 // The bracket length is 1.2 times the beam depth. For example, h = 0.4 gives 0.48.
                 dis = 1.2 * dis;
-                GetConnection().LowerFlangeBuilder.GetBracket().length = dis;
-                GetConnection().UpperFlangeBuilder.GetBracket().length = dis;
+                GetConnection().LowerFlangeBuilder.SelectBracket().length = dis;
+                GetConnection().UpperFlangeBuilder.SelectBracket().length = dis;
 
-                dis = GetConnection().StiffenerBuilder.GetBeam().Section.Dimens.tf;
-                GetConnection().LowerFlangeBuilder.GetBracket().flange =dis;
-                GetConnection().UpperFlangeBuilder.GetBracket().flange = dis;
+                dis = GetConnection().StiffenerBuilder.Beam.Section.Dimens.tf;
+                GetConnection().LowerFlangeBuilder.SelectBracket().flange =dis;
+                GetConnection().UpperFlangeBuilder.SelectBracket().flange = dis;
 
-                dis = GetConnection().StiffenerBuilder.GetBeam().Section.Dimens.tw;
-                GetConnection().LowerFlangeBuilder.GetBracket().web = dis;
-                GetConnection().UpperFlangeBuilder.GetBracket().web = dis;
+                dis = GetConnection().StiffenerBuilder.Beam.Section.Dimens.tw;
+                GetConnection().LowerFlangeBuilder.SelectBracket().web = dis;
+                GetConnection().UpperFlangeBuilder.SelectBracket().web = dis;
 
-                dis = GetConnection().StiffenerBuilder.GetBeam().Section.Dimens.b;
-                GetConnection().LowerFlangeBuilder.GetBracket().width = dis;
-                GetConnection().UpperFlangeBuilder.GetBracket().width = dis;
+                dis = GetConnection().StiffenerBuilder.Beam.Section.Dimens.b;
+                GetConnection().LowerFlangeBuilder.SelectBracket().width = dis;
+                GetConnection().UpperFlangeBuilder.SelectBracket().width = dis;
 
-                GetConnection().LowerFlangeBuilder.GetBracket().type = Data.BracketParams.Type.bracket;
+                GetConnection().LowerFlangeBuilder.SelectBracket().type = Data.BracketParams.Type.bracket;
                 // Only the lower haunch bracket is created by default, and the upper flange
                 // bracket type is none.
-                GetConnection().UpperFlangeBuilder.GetBracket().type = Data.BracketParams.Type.none;
+                GetConnection().UpperFlangeBuilder.SelectBracket().type = Data.BracketParams.Type.none;
 
-                GetConnection().BeamBuilder.GetBeamStiffeners().exist = true;
-                GetConnection().BeamBuilder.GetBeamStiffeners().materialName = RevitData.MaterialSteelNames[0];
-                dis = GetConnection().StiffenerBuilder.GetBeam().Section.Dimens.tw;
-                GetConnection().BeamBuilder.GetBeamStiffeners().upThick = dis;
-                GetConnection().BeamBuilder.GetBeamStiffeners().downThick = dis;
+                GetConnection().BeamBuilder.VerticalStiffener.exist = true;
+                GetConnection().BeamBuilder.VerticalStiffener.materialName = RevitData.MaterialSteelNames[0];
+                dis = GetConnection().StiffenerBuilder.Beam.Section.Dimens.tw;
+                GetConnection().BeamBuilder.VerticalStiffener.upThick = dis;
+                GetConnection().BeamBuilder.VerticalStiffener.downThick = dis;
 
-                GetConnection().ColumnBuilder.GetColumnStiffeners().exist = true;
-                GetConnection().ColumnBuilder.GetColumnStiffeners().materialName = RevitData.MaterialSteelNames[0];
+                GetConnection().ColumnBuilder.HorizontalStiffener.exist = true;
+                GetConnection().ColumnBuilder.HorizontalStiffener.materialName = RevitData.MaterialSteelNames[0];
                 // dis now holds the column web thickness, which is reused below for the diagonal
                 // and plate web stiffeners.
-                dis = GetConnection().FrontPlateBuilder.GetColumn().Dimens.tw;
-                GetConnection().ColumnBuilder.GetColumnStiffeners().upThick = dis;
-                GetConnection().ColumnBuilder.GetColumnStiffeners().downThick = dis;
+                dis = GetConnection().FrontPlateBuilder.ColumnSection.Dimens.tw;
+                GetConnection().ColumnBuilder.HorizontalStiffener.upThick = dis;
+                GetConnection().ColumnBuilder.HorizontalStiffener.downThick = dis;
 
-                GetConnection().EndPlateBuilder.GetAdditionalStiffeners().Diagonal.materialName = RevitData.MaterialSteelNames[0];
-                GetConnection().EndPlateBuilder.GetAdditionalStiffeners().Diagonal.thick = dis;
-                GetConnection().EndPlateBuilder.GetAdditionalStiffeners().Diagonal.type = Data.StiffenersParams.AdditionalOnColumn.DiagonalOnWeb.Type.dbl;
+                GetConnection().EndPlateBuilder.WebStiffener.Diagonal.materialName = RevitData.MaterialSteelNames[0];
+                GetConnection().EndPlateBuilder.WebStiffener.Diagonal.thick = dis;
+                GetConnection().EndPlateBuilder.WebStiffener.Diagonal.type = Data.StiffenersParams.AdditionalOnColumn.DiagonalOnWeb.Type.dbl;
 
-                GetConnection().EndPlateBuilder.GetAdditionalStiffeners().Plate.Dimens.thick = dis;
-                GetConnection().EndPlateBuilder.GetAdditionalStiffeners().Plate.bilateral = false;
+                GetConnection().EndPlateBuilder.WebStiffener.Plate.Dimens.thick = dis;
+                GetConnection().EndPlateBuilder.WebStiffener.Plate.bilateral = false;
                 // The web plate side is 70% of the clear web depth between the column flanges. For
                 // example, h = 0.3 and tf = 0.02 give 0.7 × 0.26 = 0.182.
-                dis = 0.7 * (GetConnection().FrontPlateBuilder.GetColumn().Dimens.h - 2 * GetConnection().FrontPlateBuilder.GetColumn().Dimens.tf);
-                GetConnection().EndPlateBuilder.GetAdditionalStiffeners().Plate.Dimens.dimX = dis;
-                GetConnection().EndPlateBuilder.GetAdditionalStiffeners().Plate.Dimens.dimY = dis;
-                GetConnection().EndPlateBuilder.GetAdditionalStiffeners().Plate.Dimens.materialName = RevitData.MaterialSteelNames[0];
+                dis = 0.7 * (GetConnection().FrontPlateBuilder.ColumnSection.Dimens.h - 2 * GetConnection().FrontPlateBuilder.ColumnSection.Dimens.tf);
+                GetConnection().EndPlateBuilder.WebStiffener.Plate.Dimens.dimX = dis;
+                GetConnection().EndPlateBuilder.WebStiffener.Plate.Dimens.dimY = dis;
+                GetConnection().EndPlateBuilder.WebStiffener.Plate.Dimens.materialName = RevitData.MaterialSteelNames[0];
 
                 // Every weld size starts at 0.001.
                 data.Welds.BracketUp.flange = .001;
@@ -617,49 +617,49 @@ namespace SteelConnections
             {
                 // A stored material name that is missing from the current database is replaced by
                 // the first steel name, so the dialog never shows a material that does not exist.
-                if (!RevitData.MaterialSteelNames.Contains(GetConnection().ConnectorBuilder.GetEndPlate().Params.Dimens.materialName))
+                if (!RevitData.MaterialSteelNames.Contains(GetConnection().ConnectorBuilder.FrontPlate.Params.Dimens.materialName))
                 {
-                    GetConnection().ConnectorBuilder.GetEndPlate().Params.Dimens.materialName = RevitData.MaterialSteelNames[0];
+                    GetConnection().ConnectorBuilder.FrontPlate.Params.Dimens.materialName = RevitData.MaterialSteelNames[0];
                 }
 
-                if (!RevitData.MaterialSteelNames.Contains(GetConnection().UpperPlateBuilder.GetStiffener().Params.Dimens.materialName))
+                if (!RevitData.MaterialSteelNames.Contains(GetConnection().UpperPlateBuilder.CurrentPlate.Params.Dimens.materialName))
                 {
-                    GetConnection().UpperPlateBuilder.GetStiffener().Params.Dimens.materialName = RevitData.MaterialSteelNames[0];
+                    GetConnection().UpperPlateBuilder.CurrentPlate.Params.Dimens.materialName = RevitData.MaterialSteelNames[0];
                 }
 
-                if (!RevitData.MaterialSteelNames.Contains(GetConnection().LowerPlateBuilder.GetStiffener().Params.Dimens.materialName))
+                if (!RevitData.MaterialSteelNames.Contains(GetConnection().LowerPlateBuilder.CurrentPlate.Params.Dimens.materialName))
                 {
-                    GetConnection().LowerPlateBuilder.GetStiffener().Params.Dimens.materialName = RevitData.MaterialSteelNames[0];
+                    GetConnection().LowerPlateBuilder.CurrentPlate.Params.Dimens.materialName = RevitData.MaterialSteelNames[0];
                 }
 
-                if (!RevitData.MaterialSteelNames.Contains(GetConnection().LowerFlangeBuilder.GetBracket().materialName))
+                if (!RevitData.MaterialSteelNames.Contains(GetConnection().LowerFlangeBuilder.SelectBracket().materialName))
                 {
-                    GetConnection().LowerFlangeBuilder.GetBracket().materialName = RevitData.MaterialSteelNames[0];
+                    GetConnection().LowerFlangeBuilder.SelectBracket().materialName = RevitData.MaterialSteelNames[0];
                 }
 
-                if (!RevitData.MaterialSteelNames.Contains(GetConnection().UpperFlangeBuilder.GetBracket().materialName))
+                if (!RevitData.MaterialSteelNames.Contains(GetConnection().UpperFlangeBuilder.SelectBracket().materialName))
                 {
-                    GetConnection().UpperFlangeBuilder.GetBracket().materialName = RevitData.MaterialSteelNames[0];
+                    GetConnection().UpperFlangeBuilder.SelectBracket().materialName = RevitData.MaterialSteelNames[0];
                 }
 
-                if (!RevitData.MaterialSteelNames.Contains(GetConnection().BeamBuilder.GetBeamStiffeners().materialName))
+                if (!RevitData.MaterialSteelNames.Contains(GetConnection().BeamBuilder.VerticalStiffener.materialName))
                 {
-                    GetConnection().BeamBuilder.GetBeamStiffeners().materialName = RevitData.MaterialSteelNames[0];
+                    GetConnection().BeamBuilder.VerticalStiffener.materialName = RevitData.MaterialSteelNames[0];
                 }
 
-                if (!RevitData.MaterialSteelNames.Contains(GetConnection().ColumnBuilder.GetColumnStiffeners().materialName))
+                if (!RevitData.MaterialSteelNames.Contains(GetConnection().ColumnBuilder.HorizontalStiffener.materialName))
                 {
-                    GetConnection().ColumnBuilder.GetColumnStiffeners().materialName = RevitData.MaterialSteelNames[0];
+                    GetConnection().ColumnBuilder.HorizontalStiffener.materialName = RevitData.MaterialSteelNames[0];
                 }
 
-                if (!RevitData.MaterialSteelNames.Contains(GetConnection().EndPlateBuilder.GetAdditionalStiffeners().Diagonal.materialName))
+                if (!RevitData.MaterialSteelNames.Contains(GetConnection().EndPlateBuilder.WebStiffener.Diagonal.materialName))
                 {
-                    GetConnection().EndPlateBuilder.GetAdditionalStiffeners().Diagonal.materialName = RevitData.MaterialSteelNames[0];
+                    GetConnection().EndPlateBuilder.WebStiffener.Diagonal.materialName = RevitData.MaterialSteelNames[0];
                 }
 
-                if (!RevitData.MaterialSteelNames.Contains(GetConnection().EndPlateBuilder.GetAdditionalStiffeners().Plate.Dimens.materialName))
+                if (!RevitData.MaterialSteelNames.Contains(GetConnection().EndPlateBuilder.WebStiffener.Plate.Dimens.materialName))
                 {
-                    GetConnection().EndPlateBuilder.GetAdditionalStiffeners().Plate.Dimens.materialName = RevitData.MaterialSteelNames[0];
+                    GetConnection().EndPlateBuilder.WebStiffener.Plate.Dimens.materialName = RevitData.MaterialSteelNames[0];
                 }
             }
         }
@@ -681,10 +681,10 @@ namespace SteelConnections
             List<FamilyInstance> list=GetSelectedMembers();
             List<FamilyInstance> acceptedElements = new List<FamilyInstance>();
             List<int> connectionsIds = new List<int>();
-            // The Element context with the connection object attached is needed for the member
+            // The Additional context with the connection object attached is needed for the member
             // record loads below. It is switched to Connection before the connection elements
             // themselves are read.
-            ThisMainExtension.ThisData.SerializeContext = ESerializeContext.Element;
+            ThisMainExtension.ThisData.SerializeContext = ESerializeContext.Additional;
             ThisMainExtension.ThisData.AdditionalParameters = GetConnection();
                 
             foreach (FamilyInstance b2 in list)
@@ -792,7 +792,7 @@ namespace SteelConnections
 
                 // The member records are read in the Element context, the same context in which
                 // they were saved.
-                ThisMainExtension.ThisData.SerializeContext = ESerializeContext.Element;
+                ThisMainExtension.ThisData.SerializeContext = ESerializeContext.Additional;
                 /// Now, for the first members, remove the connections from their records. If no more records remain, the parameters are removed too.
                 foreach (int id in ColumnsIds)
                 {
@@ -973,11 +973,11 @@ namespace SteelConnections
                 // The beam is loaded as FrontPlateIdList and the column as StiffenerIdList. This
                 // fills both id lists on the connection object and mirrors the way they are saved.
                 GetConnection().Kind = StiffenedConnection.DataKind.FrontPlateIdList;
-                ThisMainExtension.ThisData.SerializeContext = ESerializeContext.Element;
+                ThisMainExtension.ThisData.SerializeContext = ESerializeContext.Additional;
 
                 bool loadBeam = ThisExtension.Revit.Parameters.LoadFromHost(GetConnection().StiffenerBuilder.BeamInstance);
                 GetConnection().Kind = StiffenedConnection.DataKind.StiffenerIdList;
-                ThisMainExtension.ThisData.SerializeContext = ESerializeContext.Element;
+                ThisMainExtension.ThisData.SerializeContext = ESerializeContext.Additional;
 
                 bool loadColumn = ThisExtension.Revit.Parameters.LoadFromHost(GetConnection().FrontPlateBuilder.ColumnInstance);
 
@@ -1177,11 +1177,11 @@ namespace SteelConnections
             {
                 ExtendColumnIfNeeded();
 
-                double restLength = ThisExtension.Units.Interface(GetConnection().StiffenerBuilder.GetRestLength(), REXUnits.EnumUnits.ut_Length,
+                double restLength = ThisExtension.Units.Interface(GetConnection().StiffenerBuilder.GetFlangeOffset(), REXUnits.EnumUnits.ut_Length,
                                                                   REXInterfaceType.i_install);
-                // The cope direction is the inverse of IsReversed as set by AnalyzeGeometry, and a
+                // The cope direction is the inverse of IsMirrored as set by AnalyzeGeometry, and a
                 // failed cope only sets CopeFailed; it does not stop the creation.
-                bool motio = ConnectionAnalyzer.CopeAndExtendBeam(!GetConnection().StiffenerBuilder.IsReversed, restLength, GetConnection().StiffenerBuilder.BeamInstance, GetConnection().FrontPlateBuilder.ColumnInstance);
+                bool motio = ConnectionAnalyzer.CopeAndExtendBeam(!GetConnection().StiffenerBuilder.IsMirrored, restLength, GetConnection().StiffenerBuilder.BeamInstance, GetConnection().FrontPlateBuilder.ColumnInstance);
                 GetConnection().CopeFailed = !motio;
                 GetConnection().HasFrontPlate = false;
             }
@@ -1233,7 +1233,7 @@ namespace SteelConnections
 
                     /// For the beam...
                     ThisMainExtension.ThisData.AdditionalParameters = GetConnection();
-                    ThisMainExtension.ThisData.SerializeContext = ESerializeContext.Element;
+                    ThisMainExtension.ThisData.SerializeContext = ESerializeContext.Additional;
                     GetConnection().Kind = StiffenedConnection.DataKind.FrontPlateIdList;
 
                     // The beam record is saved as FrontPlateIdList and the column record as
@@ -1276,10 +1276,10 @@ namespace SteelConnections
         private void ExtendColumnIfNeeded()
         {
             /// In the case the column does not reach the beam, it is possible to extend it to the intersection point with beam.
-            double a = GetConnection().FrontPlateBuilder.GetExtensionLength(true);
+            double a = GetConnection().FrontPlateBuilder.GetClearance(true);
             // true and false select the two ends of the column. Either end can be extended on its
             // own, and only after the user answers Yes.
-            double b = GetConnection().FrontPlateBuilder.GetExtensionLength(false);
+            double b = GetConnection().FrontPlateBuilder.GetClearance(false);
 
             if (a > REXGeomUtilityBase.Epsilon || b > REXGeomUtilityBase.Epsilon)
             {

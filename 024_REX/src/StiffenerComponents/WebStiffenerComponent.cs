@@ -1,7 +1,7 @@
 using System;
 using REX.Common.Geometry;
 using REX.Common.Revit.Steel.Connections;
-using REX.DSteelConnB2CEP.Data;
+using static REX.DSteelConnB2CEP.Data;
 using ComponentModels;
 using ConnectionContracts;
 
@@ -58,7 +58,7 @@ namespace StiffenerComponents
             var pNorm = new REXxyz(plateNorm[0],plateNorm[1],plateNorm[2]);
 
             // The strip fills the outstand from the web face to the flange tip, (bf - tw)/2.
-            var recLength = (Connection.FrontPlateBuilder.getSortamentParams().Dimens.bf - Connection.FrontPlateBuilder.getSortamentParams().Dimens.tw) / 2;
+            var recLength = (Connection.FrontPlateBuilder.ColumnSection.Dimens.bf - Connection.FrontPlateBuilder.ColumnSection.Dimens.tw) / 2;
 
             // Trimmed length between the corners. If 2 * offset exceeds len this goes negative.
             var recHeight = len - 2 * offset;
@@ -78,9 +78,9 @@ namespace StiffenerComponents
         {
             var cs = new REXCompoundSolid();
             // An empty compound solid is returned when no web stiffener is set.
-            if (WebStiffener.type == StiffenersParams.AdditionalOnColumn.Type.null_t) return cs;
+            if (WebStiffener.type == StiffenersParams.AdditionalOnColumn.Type.none) return cs;
 
-            var dimens = Connection.FrontPlateBuilder.getSortamentParams().Dimens;
+            var dimens = Connection.FrontPlateBuilder.ColumnSection.Dimens;
             var tw = dimens.tw;
             var halfWidth = (dimens.bf - dimens.tw) / 2;
             // This is a quarter of the flange outstand, used only to keep the diagonal ends off
@@ -88,10 +88,10 @@ namespace StiffenerComponents
             var thick = halfWidth / 4;
             // Xmin and Xmax are the inner faces of the two flanges, each moved inward by that
             // margin.
-            var Xmin = (-Connection.FrontPlateBuilder.getSortamentParams().Dimens.tf - thick);
-            var Xmax = (-Connection.FrontPlateBuilder.getSortamentParams().Dimens.h + Connection.FrontPlateBuilder.getSortamentParams().Dimens.tf + thick);
-            var lX1 = Connection.ColumnBuilder.getExtBeamWidth(true);
-            var lX2 = Connection.ColumnBuilder.getExtBeamWidth(false);
+            var Xmin = (-Connection.FrontPlateBuilder.ColumnSection.Dimens.tf - thick);
+            var Xmax = (-Connection.FrontPlateBuilder.ColumnSection.Dimens.h + Connection.FrontPlateBuilder.ColumnSection.Dimens.tf + thick);
+            var lX1 = Connection.ColumnBuilder.GetPlateLevel(true);
+            var lX2 = Connection.ColumnBuilder.GetPlateLevel(false);
             // lZ is the midpoint between the two beam extents, where the crossed diagonals meet.
             var lZ = (lX2 + lX1) / 2;
 

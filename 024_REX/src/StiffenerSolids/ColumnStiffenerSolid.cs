@@ -1,6 +1,5 @@
 using REX.Common;
 using REX.Common.Geometry;
-using REX.Common.Units;
 using ComponentModels;
 using ConnectionContracts;
 
@@ -23,8 +22,8 @@ namespace StiffenerSolids
 
         public double GetPlateLevel(bool b)
         {
-            double upperLevel = Connection.UpperFlangeBuilder.Rlps3HmgF(true);
-            double lowerLevel = Connection.LowerFlangeBuilder.Rlps3HmgF(true);
+            double upperLevel = Connection.UpperFlangeBuilder.GetEdgeLevel(true);
+            double lowerLevel = Connection.LowerFlangeBuilder.GetEdgeLevel(true);
 
             // Without stiffeners, both levels are returned unchanged.
             if (HorizontalStiffener.exist)
@@ -43,7 +42,7 @@ namespace StiffenerSolids
 
         private void AddStiffener(bool negativeSide, double level, double thickness, REXCompoundSolid compound)
         {
-            REXSectionDimens m = Connection.FrontPlateBuilder.cYnJQUbFh().Dimens;
+            REXSectionDimens m = Connection.FrontPlateBuilder.ColumnSection.Dimens;
 
             double r = (m.bf - m.tw) / 2.0;
 
@@ -81,7 +80,7 @@ namespace StiffenerSolids
         {
             if (b)
             {
-                return Connection.iOQUbbuVj;
+                return Connection.HorizontalStiffenerMaterial;
             }
 
             return HorizontalStiffener.materialName;
@@ -93,10 +92,10 @@ namespace StiffenerSolids
 
             if (HorizontalStiffener.exist)
             {
-                double upperLevel = Connection.UpperFlangeBuilder.Rlps3HmgF(true);
+                double upperLevel = Connection.UpperFlangeBuilder.GetEdgeLevel(true);
                 // The lower plate starts one thickness below its level so its extrusion ends at
                 // that level. The upper plate starts at its level and extrudes upward.
-                double lowerLevel = Connection.LowerFlangeBuilder.Rlps3HmgF(true) - HorizontalStiffener.downThick;
+                double lowerLevel = Connection.LowerFlangeBuilder.GetEdgeLevel(true) - HorizontalStiffener.downThick;
 
                 // Each level gets one plate on each side of the web.
                 AddStiffener(true, upperLevel, HorizontalStiffener.upThick, solid);

@@ -4,7 +4,7 @@ using System.ComponentModel;
 using System.Drawing;
 using System.Windows.Forms;
 
-using REX.DSteelConnB2CEP.Data;
+using static REX.DSteelConnB2CEP.Data;
 using REX.DSteelConnB2CEP.Properties;
 
 using REX.Common;
@@ -14,9 +14,11 @@ using REX.Common.Engine.Controls;
 using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
 
-using ExtensionInterfaces;
+using ExtensionAccessor;
 using FormControls;
 using LayoutSupport;
+using ExtensionControls;
+using ImageComboControls;
 
 namespace StiffenersUi
 {
@@ -788,7 +790,7 @@ namespace StiffenersUi
         pictureBox.Image = bitmap;
         #endregion
       }
-      ( (SteelConnectionExtension)this.ThisExtension ).GetNotes().UpdateSelectedIndices();
+      ( (SteelConnectionExtension)this.ThisExtension ).GetNotes().UpdateStiffenerEnabled();
     }
 
     /// <summary>
@@ -802,13 +804,13 @@ namespace StiffenersUi
     }
 
     /// <summary>
-    /// Only joint codes J523, J524, J526 and J527 show the vertical beam-stiffener group. For every
+    /// Only joint codes 523, 524, 526 and 527 (EURO2004, EURO2004_POL, EURO2004_FRA, UNKNOWN) show the vertical beam-stiffener group. For every
     /// other code the group is hidden.
     /// </summary>
     private void UC_FormVisibility( JointCodeNumber number )
     {
-      bool isVisible = number == JointCodeNumber.J523 || number == JointCodeNumber.J524 ||
-                       number == JointCodeNumber.J526 || number == JointCodeNumber.J527;
+      bool isVisible = number == JointCodeNumber.EURO2004 || number == JointCodeNumber.EURO2004_POL ||
+                       number == JointCodeNumber.EURO2004_FRA || number == JointCodeNumber.UNKNOWN;
       groupBox3.Visible = isVisible;
     }
 
@@ -869,11 +871,11 @@ namespace StiffenersUi
       comboBoxAddStiff.Items.Add( new ImageComboItem( 1 ) );
       comboBoxAddStiff.Items.Add( new ImageComboItem( 2 ) );
       comboBoxAddStiff.Items.Add( new ImageComboItem( 3 ) );
-      // The plate item (index 4) is added only for codes J515, J523, J524, J526 and J527. For
+      // The plate item (index 4) is added only for codes 515, 523, 524, 526 and 527. For
       // other codes the combo offers only none and the diagonal types.
-      if( number == JointCodeNumber.J515 || number == JointCodeNumber.J523 ||
-          number == JointCodeNumber.J524 || number == JointCodeNumber.J526 ||
-          number == JointCodeNumber.J527 )
+      if( number == JointCodeNumber.CM66 || number == JointCodeNumber.EURO2004 ||
+          number == JointCodeNumber.EURO2004_POL || number == JointCodeNumber.EURO2004_FRA ||
+          number == JointCodeNumber.UNKNOWN )
       {
         comboBoxAddStiff.Items.Add( new ImageComboItem( 4 ) );
       }
@@ -958,7 +960,7 @@ namespace StiffenersUi
       editBox30.OnDisableAction = editEnable;
       editBox4.OnDisableAction = vstiffEnable;
 
-      ( (SteelConnectionExtension)this.ThisExtension ).GetSummary().UpdateInterface();
+      ( (SteelConnectionExtension)this.ThisExtension ).GetSummary().UpdateEnabledStates();
     }
 
     /// <summary>
@@ -1663,7 +1665,7 @@ namespace StiffenersUi
         UpdatePreviewImage();
       }
       UC_FormBehaviorMaterials();
-      ( (SteelConnectionExtension)this.ThisExtension ).GetSummary().UpdateInterface();
+      ( (SteelConnectionExtension)this.ThisExtension ).GetSummary().UpdateEnabledStates();
     }
 
     /// <summary>
@@ -1703,7 +1705,7 @@ namespace StiffenersUi
         UpdatePreviewImage();
       }
       UC_FormBehaviorMaterials();
-      ( (SteelConnectionExtension)this.ThisExtension ).GetSummary().UpdateInterface();
+      ( (SteelConnectionExtension)this.ThisExtension ).GetSummary().UpdateEnabledStates();
     }
 
     /// <summary>

@@ -1,9 +1,10 @@
 using System;
 using REX.Common.Geometry;
 using REX.Common.Revit.Steel.Connections;
-using REX.DSteelConnB2CEP.Data;
+using static REX.DSteelConnB2CEP.Data;
 using ComponentModels;
 using ConnectionContracts;
+using BracketGeometry;
 
 namespace TensionPlates
 {
@@ -41,15 +42,15 @@ namespace TensionPlates
         {
             // A vstiff bracket type gets no tension plate, and neither does a missing plate; both
             // return an empty compound solid, never null.
-            if (getPlate().exist && getBracket().GetBracketParams().type != BracketParams.Type.vstiff)
+            if (getPlate().exist && getBracket().SelectBracket().type != BracketParams.Type.vstiff)
             {
                 REXxyz plateX, plateY, plateZ, plateOrigin;
-                if (getBracket().GetBracketParams().type == BracketParams.Type.bracket)
+                if (getBracket().SelectBracket().type == BracketParams.Type.bracket)
                 {
-                    var xStart = getBracket().GetEdgeX(true);
-                    var xEnd = getBracket().GetEdgeX(false);
-                    var zStart = getBracket().GetEdgeZ(true);
-                    var zEnd = getBracket().GetEdgeZ(false);
+                    var xStart = getBracket().GetAnchorX(true);
+                    var xEnd = getBracket().GetAnchorX(false);
+                    var zStart = getBracket().GetAnchorZ(true);
+                    var zEnd = getBracket().GetAnchorZ(false);
                     // Along a bracket the plate runs from the start edge to the end edge in the XZ
                     // plane, and its normal is the cross product of that direction and Y.
                     var dir = REXGeomUtilityBase.UnitVector(new double[] { xEnd - xStart, 0, zEnd - zStart });
@@ -65,15 +66,15 @@ namespace TensionPlates
                     // Otherwise the direction comes from the stiffener angle and the normal from a
                     // further quarter turn. The flat results are read as (Z, X), hence the swapped
                     // indices below.
-                    var dir = REXGeomUtilityBase.TransofrmSinglePtFlat2Local(new double[] { 1, 0, 0 }, Connection.StiffenerBuilder.GetAngle());
+                    var dir = REXGeomUtilityBase.TransofrmSinglePtFlat2Local(new double[] { 1, 0, 0 }, Connection.StiffenerBuilder.GetBeamAngle());
                     var norm = REXGeomUtilityBase.TransofrmSinglePtFlat2Local(dir, Math.PI / 2);
                     plateX = new REXxyz(dir[1], 0, dir[0]);
                     plateY = new REXxyz(0, 1, 0);
                     plateZ = new REXxyz(norm[1], 0, norm[0]);
                     plateOrigin = new REXxyz(
-                        Connection.StiffenerBuilder.GetOffsetX(isUp) + Connection.ConnectorBuilder.GetOffset(),
+                        Connection.StiffenerBuilder.GetFlangeFace(isUp) + Connection.ConnectorBuilder.CalcThicknessOffset(),
                         -getPlate().dimX / 2,
-                        Connection.ConnectorBuilder.GetLevel());
+                        Connection.ConnectorBuilder.GetBoltedThickness());
                 }
                 // The lower plate flips its normal so its thickness grows the opposite way from
                 // the upper plate.

@@ -5,7 +5,6 @@ using System.Drawing;
 using Autodesk.REX.Common;
 using REX.Common;
 using Localization;
-using YCT0Rv6pOd2i0C9xPU;
 
 namespace TextBoxBinding
 {
@@ -98,7 +97,7 @@ namespace TextBoxBinding
 
             // The UI culture's decimal separator is used both by ComaToPoint and by
             // double.TryParse in TestBox.
-            nfi = CultureResources.GetSystemUiCulture().NumberFormat;
+            nfi = Localization.CultureResources.GetSystemUiCulture().NumberFormat;
         }
 
 //-------------------------- Свойства --------------------------------------------

@@ -42,8 +42,8 @@ namespace XmlTreeStorage
 					{
 						// Detaching the parent makes the single real element the root of the
 						// returned tree.
-						RootNode.ChildAt(0).Parent = null;
-						RootNode = RootNode.ChildAt(0);
+						RootNode.GetChildAt(0).Parent = null;
+						RootNode = RootNode.GetChildAt(0);
 					}
 					else
 						RootNode = null;

@@ -5,7 +5,7 @@ namespace DataPersistence
     internal class RobotData : REX.Common.REXData
     {
         // data
-        internal Persistence.PersistedState state;
+        internal DataModel.PersistedState state;
 
         ///<summary>
         /// Main data class constructor
@@ -16,14 +16,14 @@ namespace DataPersistence
             // Compared against VersionLoaded on load; raise it when the stored format changes.
             this.VersionCurrent = 1;
 
-            this.state = new Persistence.PersistedState();
+            this.state = new DataModel.PersistedState();
         }
 
         ///<summary>
         /// Class properties.
         ///<summary>
-        public Robot.RobotExtension ThisExtension {
-            get { return (Robot.RobotExtension)base.ThisExtension; }
+        public Extension.RobotExtension ThisExtension {
+            get { return (Extension.RobotExtension)base.ThisExtension; }
         }
 
         // Methods
@@ -47,7 +47,7 @@ namespace DataPersistence
         {
             // Nothing is written in the binary format in any mode; state is persisted only through
             // the stream and formatter overload.
-            if (this.Mode == MODE_SKEL || this.Mode == MODE_FULL || this.Mode == MODE_BASIC)
+            if (this.Mode == DataMode.ModeObject || this.Mode == DataMode.ModeFile || this.Mode == DataMode.ModeProject)
             {
                 return true;
             }
@@ -61,7 +61,7 @@ namespace DataPersistence
         ///<summary>
         protected override Boolean OnLoad(ref System.IO.BinaryReader s)
         {
-            if (this.Mode == MODE_SKEL || this.Mode == MODE_FULL || this.Mode == MODE_BASIC)
+            if (this.Mode == DataMode.ModeObject || this.Mode == DataMode.ModeFile || this.Mode == DataMode.ModeProject)
             {
                 // Data older than version 1 is accepted without reading anything.
                 if (this.VersionLoaded < 1)
@@ -100,7 +100,7 @@ namespace DataPersistence
         {
 
             // Replaces the state wholesale; the cast throws if the stream holds a different type.
-            this.state = (Persistence.PersistedState)f.Deserialize(s);
+            this.state = (DataModel.PersistedState)f.Deserialize(s);
             return true;
         }
     }

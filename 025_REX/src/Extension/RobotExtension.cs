@@ -98,7 +98,7 @@ namespace Extension
 			this.Layout.ConstOptions = 14336;
 			this.Layout.ConstOptions |= 2;
 
-			this.Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Results, "Layout", "", "Layout", 0,
+			this.Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Results, "Layout", "", "Layout", 0L,
 				 null,
 				 null,
 				  REX.DInventor2Robot.Properties.Resources.GetLogo()));
@@ -328,13 +328,13 @@ namespace Extension
 					// simulated mode.
 					if (this.ThisApplication.Context2.Product.Type == ADWS.REXInterfaceType.Inventor)
 					{
-						RobotInterface.setExtMode(this.mForm.radioButton1.Checked ? extMode.extModeLocal : extMode.extModeRemote);					
+						RobotInterface.setExtMode(this.mForm.radioButton1.Checked ? extMode.IMPORT_FROM_IFA : extMode.SAVE_RTD);					
 					}
 					else
 					{
-						RobotInterface.setExtMode(this.mForm.radioButton1.Checked ? extMode.extModeLocal : extMode.extModeSim);
+						RobotInterface.setExtMode(this.mForm.radioButton1.Checked ? extMode.IMPORT_FROM_IFA : extMode.LOAD_RTD);
 					}
-					RobotInterface.setImpMode(this.mForm.radioButton3.Checked ? impMode.impModeClosed : impMode.impModeOpen);
+					RobotInterface.setImpMode(this.mForm.radioButton3.Checked ? impMode.CREATE_NEW : impMode.UPDATE);
 
 					bool success = RobotInterface.execute();
 					// References are released whether or not the transfer succeeded.

@@ -15,9 +15,9 @@ namespace ExtensionSettings
         ///<summary>
         /// This class' extension property.
         ///</summary>
-        internal Robot.RobotExtension ThisExtension
+        internal Extension.RobotExtension ThisExtension
         {
-            get { return (Robot.RobotExtension)base.ThisExtension; }
+            get { return (Extension.RobotExtension)base.ThisExtension; }
         }
 
         ///<summary>

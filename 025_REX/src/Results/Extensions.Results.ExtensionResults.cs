@@ -42,11 +42,11 @@ namespace Results
 		{
 			switch (this.Mode)
 			{
-				case REX.Common.REXDatabaseMode.DB:
+				case REX.Common.REXExtensionData.DataMode.ModeProject:
 					break;
-				case REX.Common.REXDatabaseMode.File:
+				case REX.Common.REXExtensionData.DataMode.ModeFile:
 					break;
-				case REX.Common.REXDatabaseMode.Report:
+				case REX.Common.REXExtensionData.DataMode.ModeObject:
 					break;
 			}
 			return true;
@@ -56,11 +56,11 @@ namespace Results
 		{
 			switch (this.Mode)
 			{
-				case REX.Common.REXDatabaseMode.DB:
+				case REX.Common.REXExtensionData.DataMode.ModeProject:
 					break;
-				case REX.Common.REXDatabaseMode.File:
+				case REX.Common.REXExtensionData.DataMode.ModeFile:
 					break;
-				case REX.Common.REXDatabaseMode.Report:
+				case REX.Common.REXExtensionData.DataMode.ModeObject:
 					break;
 			}
 			switch (this.VersionLoaded)

@@ -17,6 +17,7 @@ using REX.ContentGenerator.Families;
 using REX.ModelSynch;
 using REX.ModelSynch.SolradexFrm.Main;
 using REX.ModelSynch.SolradexFrm.Main.Element;
+using ElementFlags;
 using REX.ModelSynch.Data;
 using REX.ModelSynch.Model;
 using SectionSynchronization;
@@ -360,7 +361,7 @@ namespace BeamSynchronization
 			}
 			//
 			double _beamBaseZModel = this.iCoordTranslator.ToInternal(offset);
-			double sectRotationInModelCoords = this.iCoordTranslator.PassThroughValueInverse(sectRotation);
+			double sectRotationInModelCoords = this.iCoordTranslator.PassThrough(sectRotation);
 
 			int sectJustificationEnum = 0;
 			SynCurve finalAxisInModelCoords = ContourSync.SegmentToCurve(this.iCoordTranslator, uCurveSolradex);

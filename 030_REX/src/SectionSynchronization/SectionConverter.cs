@@ -10,7 +10,6 @@ using Autodesk.SOLRADEX.Formwork.Objects;
 using Autodesk.SOLRADEX.Formwork.Geometry;
 using Autodesk.SOLRADEX.Formwork.Enums.Profile;
 using Autodesk.SOLRADEX.Formwork.Enums;
-using bOkayZjcoJIp5vplSh;
 
 namespace SectionSynchronization
 {

@@ -6,6 +6,7 @@ using System;
 using System.Collections.Generic;
 using System.Drawing;
 using Autodesk.SOLRADEX.Formwork;
+using Autodesk.REX.Common;
 using Main = REX.ModelSynch.SolradexFrm.Main;
 using Model = REX.ModelSynch.Model;
 using Data = REX.ModelSynch.Data;

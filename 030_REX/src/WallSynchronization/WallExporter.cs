@@ -13,10 +13,8 @@ namespace WallSynchronization
     using REX.ModelSynch.SolradexFrm.Main;
     using REX.ModelSynch.SolradexFrm.Main.Element;
     using REX.Common.Geometry;
-    using REX.Geometry;
     using REX.ContentGenerator.Families;
     using Identity.Mapping;
-    using Units;
     using LevelPlanes;
     using MaterialManagement;
     using SectionSynchronization;
@@ -580,7 +578,7 @@ namespace WallSynchronization
         {
             IRbcxDotIDataEditor wallDataEditor = dbEditService.CreateIDataEditor(eRBCX_OBJ.RBCX_WALL, eRBCX_EDITOR.SET);
 
-            UniqueId elementRefUid = b.UnId;
+            REX.ModelSynch.UniqueId elementRefUid = b.UnId;
             double width, a, b2;
             REXFamilyType_Material mat;
             // Without a structural layer or a material there is nothing to sync, so false is

@@ -11,7 +11,7 @@ namespace REX.Common
   /// <summary>
   /// Helpfull functions for REX RUN mode
   /// </summary>
-  static internal class REXController
+  static public class REXController
   {
     /// <summary>
     /// Cached after the first successful lookup in GetREXLocalCommon and shared by every caller for

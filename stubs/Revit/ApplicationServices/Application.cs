@@ -52,6 +52,9 @@ namespace Autodesk.Revit.ApplicationServices
         public Document OpenDocumentFile(string path)
         {
             Document d = FindDocument(path);
+            // a family file on disk that no document was kept under (a copy of a family template): an empty family
+            if (d == null && path != null && path.EndsWith(".rfa", StringComparison.OrdinalIgnoreCase) && System.IO.File.Exists(path))
+                StoreDocument(path, d = NewFamilyDocument(path));
             if (d == null) throw new Autodesk.Revit.Exceptions.ArgumentException("No document at " + path + ".");
             Documents.Insert(d);
             return d;

@@ -161,7 +161,7 @@ namespace Autodesk.Revit.Creation
         private Floor NewFloor(CurveArray profile, FloorType floorType, Level level, bool structural)
         {
             Floor floor = new Floor { Profile = profile, FloorType = floorType, Level = level, Category = Category(BuiltInCategory.OST_Floors) };
-            floor.StructuralUsage = structural ? StructuralFloorUsage.Structural : StructuralFloorUsage.NonStructural;
+            floor.StructuralUsage = structural ? SlabFoundationType.Structural : SlabFoundationType.NonStructural;
             return Document.AddElement(floor);
         }
 
@@ -177,7 +177,7 @@ namespace Autodesk.Revit.Creation
         public Floor NewFoundationSlab(CurveArray profile, FloorType floorType, Level level, bool structural, XYZ normal)
         {
             Floor floor = NewFloor(profile, floorType, level, structural);
-            floor.StructuralUsage = StructuralFloorUsage.Foundation;
+            floor.StructuralUsage = SlabFoundationType.Slab;
             return floor;
         }
 

@@ -2,7 +2,7 @@
 // element, which the host computes itself. Each kind of element is a prism built from the element's
 // location and the section parameters that a model file gives it:
 //   beam or brace (FamilyInstance on a LocationCurve): type parameters "b" (width) and "h" (height), the
-//     section centred on the location line;
+//     section centred on the location line (an I where the type gives "tf" and "tw" as well, also for a column);
 //   column (FamilyInstance, StructuralType.Column, on a LocationPoint): type parameters "b" (along X) and
 //     "h" (along Y) turned by the point's rotation, from the base level + FAMILY_BASE_LEVEL_OFFSET_PARAM up
 //     to the top level + FAMILY_TOP_LEVEL_OFFSET_PARAM (levels by FAMILY_BASE_LEVEL_PARAM and
@@ -125,6 +125,24 @@ namespace Autodesk.Revit.DB
             return result;
         }
 
+        /// <summary>
+        /// The section of a beam, brace or column around its axis: an I (flanges "b" wide, "h" deep) where
+        /// the type gives flange and web thicknesses "tf" and "tw", the b x h rectangle otherwise.
+        /// </summary>
+        private static List<XYZ> Profile(Element instance, XYZ u, XYZ v, double width, double height)
+        {
+            double? tf = Value(instance, BuiltInParameter.INVALID, "tf");
+            double? tw = Value(instance, BuiltInParameter.INVALID, "tw");
+            if (tf == null || tw == null || tw.Value <= 0 || tw.Value >= width || tf.Value <= 0 || 2 * tf.Value >= height)
+                return Rectangle(XYZ.Zero, u, v, width, height);
+            double x = width / 2, y = height / 2, w = tw.Value / 2, f = y - tf.Value;
+            double[] corners = { -x, -y, x, -y, x, -f, w, -f, w, f, x, f, x, y, -x, y, -x, f, -w, f, -w, -f, -x, -f };
+            List<XYZ> points = new List<XYZ>();
+            for (int i = 0; i < corners.Length; i += 2)
+                points.Add(u * corners[i] + v * corners[i + 1]);
+            return points;
+        }
+
         private static List<XYZ> Rectangle(XYZ center, XYZ u, XYZ v, double width, double height)
         {
             XYZ a = u * (width / 2), b = v * (height / 2);
@@ -160,7 +178,7 @@ namespace Autodesk.Revit.DB
             return new Prism
             {
                 Placement = Frame(line.get_EndPoint(0), x, y),
-                Section = Rectangle(XYZ.Zero, XYZ.BasisY, XYZ.BasisZ, b.Value, h.Value),
+                Section = Profile(instance, XYZ.BasisY, XYZ.BasisZ, b.Value, h.Value),
                 Path = new XYZ(line.Length, 0, 0),
                 AxisStart = XYZ.Zero,
                 AxisEnd = new XYZ(line.Length, 0, 0)
@@ -179,7 +197,7 @@ namespace Autodesk.Revit.DB
             return new Prism
             {
                 Placement = Frame(new XYZ(point.Point.X, point.Point.Y, bottom), x, XYZ.BasisZ.CrossProduct(x)),
-                Section = Rectangle(XYZ.Zero, XYZ.BasisX, XYZ.BasisY, b.Value, h.Value),
+                Section = Profile(instance, XYZ.BasisX, XYZ.BasisY, b.Value, h.Value),
                 Path = new XYZ(0, 0, top - bottom),
                 AxisStart = XYZ.Zero,
                 AxisEnd = new XYZ(0, 0, top - bottom)

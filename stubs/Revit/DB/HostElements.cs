@@ -107,7 +107,8 @@ namespace Autodesk.Revit.DB
         public bool IsFoundationSlab { get; set; }
     }
 
-    public enum StructuralFloorUsage { NonStructural, Structural, Foundation }
+    /// <summary>What a floor bears: nothing, a bearing slab, or a foundation (isolated, strip or slab).</summary>
+    public enum SlabFoundationType { NonStructural, Structural, Isolated, Strip, Slab }
 
     public class Floor : HostObject
     {
@@ -120,7 +121,7 @@ namespace Autodesk.Revit.DB
         /// <summary>The boundary the floor was made from.</summary>
         public CurveArray Profile { get; set; }
 
-        public StructuralFloorUsage StructuralUsage { get; set; }
+        public SlabFoundationType StructuralUsage { get; set; }
 
         /// <summary>The slope arrow and angle of a sloped floor, or null and 0.</summary>
         public Line SlopeArrow { get; set; }

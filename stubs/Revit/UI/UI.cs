@@ -50,10 +50,14 @@ namespace Autodesk.Revit.UI
 
     public class UIDocument
     {
+        // one selection a document: every UI document of it shows the user's one selection
+        private static readonly System.Runtime.CompilerServices.ConditionalWeakTable<Document, Autodesk.Revit.UI.Selection.Selection> selections =
+            new System.Runtime.CompilerServices.ConditionalWeakTable<Document, Autodesk.Revit.UI.Selection.Selection>();
+
         public UIDocument(Document document)
         {
             Document = document;
-            Selection = new Autodesk.Revit.UI.Selection.Selection();
+            Selection = document == null ? new Autodesk.Revit.UI.Selection.Selection() : selections.GetValue(document, d => new Autodesk.Revit.UI.Selection.Selection());
         }
 
         public Document Document { get; private set; }

@@ -11,9 +11,6 @@ using Autodesk.Revit.UI;
 using REX.Common.Revit.Geometry;
 using REX.ModelSynch.Model;
 using REX.ModelSynch.Rvt;
-using REX.ModelSynch.Rvt.Setting;
-using REX.Geometry.Planar;
-using REX.Geometry.Solid;
 
 namespace App.Conversion
 {

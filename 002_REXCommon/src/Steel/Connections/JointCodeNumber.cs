@@ -31,5 +31,12 @@ namespace REX.Common.Steel.Connections
         EURO2004_POL = 524,
         EURO2004_FRA = 526,
         UNKNOWN = 527,
+        EU3 = EURO, // 024's default code: Eurocode 3
+        FRANCE = 528, // 024's knee: a case of its own beside CM66 and EURO2004_FRA
+        // 024's bolted connection: four cases of one switch, so four values
+        STEEL_JOINT_BASE_FLANGE_2T1 = 529,
+        STEEL_JOINT_HALF_BASE_FLANGE_2T1 = 530,
+        STEEL_JOINT_HALF_1T = 531,
+        STEEL_JOINT_CROSS_2T = 532,
     }
 }

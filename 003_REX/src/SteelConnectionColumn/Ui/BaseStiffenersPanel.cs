@@ -75,6 +75,14 @@ namespace SteelConnectionColumn.Ui
 			CheckBox1.Checked = ThisData.BaseStiffTypes.isUpperPlate;
 		}
 
+		/// <summary>
+		/// The buttons' handlers write the stiffener type and the upper plate into the data as the
+		/// user changes them, so nothing is left to read back.
+		/// </summary>
+		protected override void SetData_Common()
+		{
+		}
+
     public void Model_BaseTypes_Common_Frm_init()
     {
     }

@@ -13,7 +13,7 @@ namespace REX.Bridges.Common.Bridge.Analytical
         private readonly BCurve _curve;
         private readonly object _analyticalData;
 
-        public BAnalyticalCurve(BElement element, BCurve curve, object analyticalData):
+        public BAnalyticalCurve(BElement element, BCurve curve, object analyticalData = null):
             base(element)
         {
             _curve = curve;

@@ -26,7 +26,7 @@ namespace REX.Bridges.Common.Bridge.Analytical
         /// <param name="analyticalData">
         /// Analytical data
         /// </param>
-        public BAnalyticalPoint(BElement element, BXyz point, BElementSide side, object analyticalData)
+        public BAnalyticalPoint(BElement element, BXyz point, BElementSide side, object analyticalData = null)
             : base(element)
         {
             _point = point;

@@ -2,10 +2,8 @@ using System;
 using System.Collections.Generic;
 using Autodesk.REX.Common;
 using REX.Bridges.Common.Bridge.Context;
-using REX.Bridges.Common.Diagnostics;
 using REX.Bridges.Common.Extension;
 using REX.Bridges.Common.Extension.Civil3D;
-using REX.Foundation.ComponentModel;
 using REX.Bridges.Common.Resources;
 using AcadDb = Autodesk.AutoCAD.DatabaseServices;
 

@@ -1,7 +1,6 @@
 using System;
 using Autodesk.REX.Common;
 using REX.Bridges.Common.Extension;
-using REX.Foundation.ComponentModel;
 
 namespace REX.Bridges.Common.Bridge.Context
 {

@@ -2,7 +2,6 @@ using System;
 using System.Dynamic;
 using System.Windows.Forms;
 using REX.Common;
-using REX.Common.Controls;
 using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
 using REX.Bridges.Common.Geometry;

@@ -15,6 +15,8 @@ using REX.Bridges.Common.Utilities;
 using REX.Bridges.Common.Extension.Civil3D;
 using REX.Bridges.Common.Resources.Dialogs.Bridge;
 using REX.Bridges.Common.Resources.Strings;
+using BMessage = REX.Bridges.Common.Resources.Strings.BMessage;
+using BCivilRoadDefinitionForm = REX.Bridges.Common.Resources.Dialogs.Bridge.BCivilRoadDefinitionForm;
 
 namespace REX.Bridges.Common.Extension.Civil3D
 {

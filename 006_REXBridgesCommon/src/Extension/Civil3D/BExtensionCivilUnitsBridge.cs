@@ -3,11 +3,9 @@ using ACadDBObjs = Autodesk.AutoCAD.DatabaseServices;
 using ACadGeom = Autodesk.AutoCAD.Geometry;
 using ACadGraph = Autodesk.AutoCAD.GraphicsInterface;
 using ACadNet = Autodesk.AutoCAD.Runtime;
-using REX.Common.GeometryDefinitions;
 using REX.Bridges.Common.Utilities;
 using REX.Bridges.Common.CivilSupport;
 using Autodesk.REX.Common;
-using Autodesk.REX.Math;
 
 namespace REX.Bridges.Common.Extension.Civil3D
 {
@@ -74,7 +72,7 @@ namespace REX.Bridges.Common.Extension.Civil3D
         /// </summary>
         public override double AsDisplayStation(double value)
         {
-            return REXCalculator.Rounding.RoundDecimal(this.AsStation(value), 0.0001);
+            return Autodesk.REX.Controls.Common.NumberText.Round(this.AsStation(value), Autodesk.REX.Controls.Common.EControlType.Double, 0.0001, 0);
         }
 
         public override double FromDisplayStation(double value)

@@ -104,7 +104,7 @@ namespace REX.Bridges.Common.Extension.Civil3D
             proj.Source = LandXMLProject.Sources.ClipBoard; //for passing the data between 2 apps must be kind of clipboard
             proj.LoadTopography = false;
             proj.LoadSelectedRoads = true;
-            proj.LinearUnit = LandXMLProject.Units.Meter;
+            proj.LinearUnit = LandXMLProject.Units.meter;
             RoadDefinition road = new RoadDefinition(proj);
             road.Name = corridorName;
             proj.Roads.Add(road);
@@ -318,7 +318,7 @@ namespace REX.Bridges.Common.Extension.Civil3D
                 switch (pvi.PVIType)
                 {
                     case ProfileEntityType.Arc:
-                        pv.Type = PVI.PVIType.CircularCurve;
+                        pv.Type = PVI.PVIType.CircCurve;
                         pv.Length = unitsBridge.FromInterfaceLength(pvi.VerticalCurve.Length);
                         // Radius is set only when the curve really is a ProfileCircular; otherwise
                         // only the curve length is kept.
@@ -329,11 +329,11 @@ namespace REX.Bridges.Common.Extension.Civil3D
                         }
                         break;
                     case ProfileEntityType.Parabola:
-                        pv.Type = PVI.PVIType.Parabola;
+                        pv.Type = PVI.PVIType.ParaCurve;
                         pv.Length = unitsBridge.FromInterfaceLength(pvi.VerticalCurve.Length);
                         break;
                     default:
-                        pv.Type = PVI.PVIType.StraigthLine;
+                        pv.Type = PVI.PVIType.line;
                         break;
                 }
                 p.PVIPoits.Add(pv);

@@ -4,11 +4,7 @@ using System.Runtime.Serialization;
 using Autodesk.REX.Controls;
 using Autodesk.Revit.DB;
 using Autodesk.Revit.DB.Architecture;
-using REX.Bridges.Common.Curves;
-using REX.Bridges.Common.Curves.Revit;
 using REX.Bridges.Common.Utilities;
-using REX.Bridges.Common.Utilities.Revit;
-using REX.Bridges.Common.Coordinates;
 
 namespace REX.Bridges.Common.Extension.Revit
 {

@@ -448,6 +448,8 @@ namespace REX.Common
       ModeObject,
       ModeProject,
       ModeJournaling,
+      Local,   // 003: a copy of the data within the program (connection block only)
+      Preview, // 002: a preview of the connection (connection block only)
     }
 
     public bool LoadHeader(ref System.IO.BinaryReader Data, DataMode DataModeSet) {

@@ -127,7 +127,7 @@ namespace SOLRADEX.GardeTro.Resources.Dialogs
             this.nmHoleDiam = new TextBox();
             this.nmColumn.BeginInit();
             this.nmRow.BeginInit();
-            this.picBox.BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.picBox)).BeginInit();
             this.gpbBolt.SuspendLayout();
             base.SuspendLayout();
             this.txtLeft.BorderStyle = BorderStyle.FixedSingle;
@@ -177,7 +177,7 @@ namespace SOLRADEX.GardeTro.Resources.Dialogs
             numArray4[0] = 1;
             nmRow2.Value = new decimal(numArray4);
             this.nmRow.ValueChanged += new EventHandler(this.nmRow_ValueChanged);
-            this.picBox.Image = RbcsRes.BoltsImage();
+            this.picBox.Image = RbcsRes.BoltsBitmap;
             resources.ApplyResources(this.picBox, "picBox");
             this.picBox.Name = "picBox";
             this.picBox.TabStop = false;
@@ -192,7 +192,7 @@ namespace SOLRADEX.GardeTro.Resources.Dialogs
             this.gpbBolt.TabStop = false;
             resources.ApplyResources(this.btnSettings, "btnSettings");
             this.btnSettings.Name = "btnSettings";
-            this.btnSettings.Text = RbcsRes.SettingsText();
+            this.btnSettings.Text = RbcsRes.ButtonSettings;
             this.btnSettings.UseVisualStyleBackColor = true;
             this.btnSettings.Click += new EventHandler(this.btnSettings_Click);
             resources.ApplyResources(this.lblGrade, "lblGrade");
@@ -235,7 +235,7 @@ namespace SOLRADEX.GardeTro.Resources.Dialogs
             resources.ApplyResources(this, "$this");
             this.nmColumn.EndInit();
             this.nmRow.EndInit();
-            this.picBox.EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.picBox)).EndInit();
             this.gpbBolt.ResumeLayout(false);
             this.gpbBolt.PerformLayout();
             base.ResumeLayout(false);

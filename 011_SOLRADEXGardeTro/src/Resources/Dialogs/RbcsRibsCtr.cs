@@ -369,7 +369,7 @@ namespace SOLRADEX.GardeTro.Resources.Dialogs
             this.cboSecFlat = new ComboBox();
             this.chkFitToObj = new CheckBox();
             this.gpRibs = new GroupBox();
-            this.picRibTipe.BeginInit();
+            ((System.ComponentModel.ISupportInitialize)(this.picRibTipe)).BeginInit();
             this.gpRibs.SuspendLayout();
             base.SuspendLayout();
             resources.ApplyResources(this.lblb2, "lblb2");
@@ -398,7 +398,7 @@ namespace SOLRADEX.GardeTro.Resources.Dialogs
             resources.ApplyResources(this.lblChamferDimSet, "lblChamferDimSet");
             this.lblChamferDimSet.Name = "lblChamferDimSet";
             this.picRibTipe.ErrorImage = null;
-            this.picRibTipe.Image = RbcsRes.RibTypeImage();
+            this.picRibTipe.Image = RbcsRes.RibBitmap;
             resources.ApplyResources(this.picRibTipe, "picRibTipe");
             this.picRibTipe.Name = "picRibTipe";
             this.picRibTipe.TabStop = false;
@@ -418,7 +418,7 @@ namespace SOLRADEX.GardeTro.Resources.Dialogs
             this.btnFlat.Click += new EventHandler(this.btnFlat_Click);
             resources.ApplyResources(this.chkFlat, "chkFlat");
             this.chkFlat.Name = "chkFlat";
-            this.chkFlat.Text = RbcsRes.FlatText();
+            this.chkFlat.Text = RbcsRes.CheckFlat;
             this.chkFlat.UseVisualStyleBackColor = true;
             this.chkFlat.CheckedChanged += new EventHandler(this.chkFlat_CheckedChanged);
             this.cboSecFlat.DropDownStyle = ComboBoxStyle.DropDownList;
@@ -428,7 +428,7 @@ namespace SOLRADEX.GardeTro.Resources.Dialogs
             this.cboSecFlat.SelectedIndexChanged += new EventHandler(this.cboSecFlat_SelectedIndexChanged);
             resources.ApplyResources(this.chkFitToObj, "chkFitToObj");
             this.chkFitToObj.Name = "chkFitToObj";
-            this.chkFitToObj.Text = RbcsRes.FitToObjectText();
+            this.chkFitToObj.Text = RbcsRes.CheckFitToObject;
             this.chkFitToObj.UseVisualStyleBackColor = true;
             this.chkFitToObj.CheckedChanged += new EventHandler(this.chkFitToObj_CheckedChanged);
             this.gpRibs.Controls.Add(this.lblb2);
@@ -454,7 +454,7 @@ namespace SOLRADEX.GardeTro.Resources.Dialogs
             base.Controls.Add(this.gpRibs);
             base.Name = "RbcsRibsCtr";
             resources.ApplyResources(this, "$this");
-            this.picRibTipe.EndInit();
+            ((System.ComponentModel.ISupportInitialize)(this.picRibTipe)).EndInit();
             this.gpRibs.ResumeLayout(false);
             this.gpRibs.PerformLayout();
             base.ResumeLayout(false);

@@ -58,11 +58,11 @@ namespace SOLRADEX.GardeTro.Resources.Dialogs
             this.cmbTmpl.Name = "cmbTmpl";
             resources.ApplyResources(this.btnDB, "btnDB");
             this.btnDB.Name = "btnDB";
-            this.btnDB.Text = RbcsRes.DatabaseText();
+            this.btnDB.Text = RbcsRes.ButtonDb;
             this.btnDB.UseVisualStyleBackColor = true;
             resources.ApplyResources(this.btnSaveAsTmpl, "btnSaveAsTmpl");
             this.btnSaveAsTmpl.Name = "btnSaveAsTmpl";
-            this.btnSaveAsTmpl.Text = RbcsRes.SaveAsTemplateText();
+            this.btnSaveAsTmpl.Text = RbcsRes.ButtonSaveAsTemplate;
             this.btnSaveAsTmpl.UseVisualStyleBackColor = true;
             this.gpTemplate.Controls.Add(this.lblTmpl);
             this.gpTemplate.Controls.Add(this.cmbTmpl);

@@ -1,4 +1,4 @@
-using App.Versioning;
+using Zo6qg5yGS3JMC2SvhU;
 using App.SectionLoading;
 using MaterialConversion;
 using ReferenceLevels;
@@ -541,6 +541,8 @@ namespace App.Thresholds
 
 namespace App.Localization
 {
+	using AResourcesControl = Autodesk.Common.AResourcesControl;
+
 	/// <summary>
 	/// All members share one cached culture manager. The LCID and name methods overwrite each
 	/// other's result.

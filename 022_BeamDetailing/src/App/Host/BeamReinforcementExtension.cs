@@ -251,14 +251,14 @@ namespace App.Host
                 0
             };
 
-            short spanCount = geometry.GeomNumberSpan = beam.Geometry.SpanNumber;
+            short spanCount = (short)(geometry.GeomNumberSpan = beam.Geometry.SpanNumber);
             geometry.GeomSpan = new double[geometry.GeomNumberSpan];
             geometry.GeomSpanSupp = new double[geometry.GeomNumberSpan];
             bool leftCantilever = beam.Geometry.LeftCantilever;
             bool rightCantilever = beam.Geometry.RightCantilever;
             // There is always one more support than there are spans. A cantilever end still takes
             // a support slot, with zero width and a NULL connection.
-            short supportCount = geometry.GeomNumberSupp = (short)(spanCount + 1);
+            short supportCount = (short)(geometry.GeomNumberSupp = spanCount + 1);
             geometry.GeomSupp = new double[supportCount];
             geometry.GeomSuppConnect = new TypeSupportConnect[supportCount];
             geometry.GeomLength = 0;
@@ -911,8 +911,8 @@ namespace App.Host
                                     endHook = new REXFamilyType_RebarHook();
                                 }
 
-                                familyBuilder.EjqDPSdW5(shape, startHook, endHook);
-                                familyBuilder.Cl6MNZXno(shape, barType, startHook, endHook, previousName);
+                                familyBuilder.ApplyBarHooks(shape, startHook, endHook);
+                                familyBuilder.BuildBar(shape, barType, startHook, endHook, previousName);
                                 groups[row].Add(shape);
                                 // Each shape is named with reference to the previous shape, so the
                                 // creation order within a row matters.
@@ -985,8 +985,8 @@ namespace App.Host
                             endHook = new REXFamilyType_RebarHook();
                         }
 
-                        familyBuilder.QDMWQDanu(detail, startHook, endHook);
-                        familyBuilder.oieiDr9xW(detail, barType, startHook, endHook, previousName, extension.GetBeamData().Concrete.LayoutKind != DesignModes.DesignMode.Default2 && stage == ReinforcementStage.Stirrups);
+                        familyBuilder.ApplyStirrupHooks(detail, startHook, endHook);
+                        familyBuilder.BuildStirrup(detail, barType, startHook, endHook, previousName, extension.GetBeamData().Concrete.LayoutKind != DesignModes.DesignMode.Default2 && stage == ReinforcementStage.Stirrups);
                         details.Add(detail);
                         previousName = detail.Cl6MNZXno;
                     }

@@ -913,7 +913,7 @@ namespace BarPlacement.Ui
 				RefreshSpanView();
 				BeamReinforcementExtension thisExtension = (BeamReinforcementExtension)ThisExtension;
 				SectionDrawPanel mainDlg = thisExtension.GetLayoutHost();
-				thisExtension.GetSpanBarsControl().SelectSpan(m_iCurrentSpan - 1);
+				thisExtension.GetBarsControl().SelectSpan(m_iCurrentSpan - 1);
 				thisExtension.GetSpanSectionControl().SetCurrentSpan(m_iCurrentSpan - 1);
 				// The layout host is told about the span only when the current layout is named
 				// "L5".

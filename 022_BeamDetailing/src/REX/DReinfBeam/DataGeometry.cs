@@ -5,11 +5,6 @@ using Autodesk.Revit.DB;
 using Autodesk.REX.Common;
 using REX.API;
 using REX.Common;
-using REX.Common.Components;
-using REX.Controls;
-using REX.Interfaces.Objects;
-using REX.Interfaces.References;
-using REX.Reinforcement.GenericItems;
 
 namespace REX.DReinfBeam
 {

@@ -7,12 +7,7 @@ using Autodesk.Revit.UI;
 using Autodesk.REX.Common;
 using REX.API;
 using REX.Common;
-using REX.Common.Components;
-using REX.Controls;
 using REX.DReinfBeam.Resources.Strings;
-using REX.Interfaces.Objects;
-using REX.Interfaces.References;
-using REX.Reinforcement.GenericItems;
 
 namespace REX.DReinfBeam
 {

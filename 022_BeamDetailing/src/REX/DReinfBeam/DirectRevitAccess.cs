@@ -79,7 +79,7 @@ namespace REX.DReinfBeam
             {
                 // Every exception is logged and turned into Failed with its message, so nothing
                 // propagates out to Revit.
-                Logging.ErrorLog.Write(Logging.ErrorLog.LogCategory.Error, e.Message);
+                Logging.Logger.Write(Logging.Logger.LogSeverity.Error, e.Message);
                 
                 message = e.Message;
                 return Autodesk.Revit.UI.Result.Failed;

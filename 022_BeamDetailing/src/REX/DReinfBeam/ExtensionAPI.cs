@@ -7,7 +7,6 @@ using Autodesk.Revit.DB;
 using REX.API;
 using REX.API.Common;
 using REX.API.Interfaces;
-using REX.Common.Components;
 
 namespace REX.DReinfBeam
 {

@@ -7,6 +7,7 @@ using System.Threading;
 
 using REX.Common;
 using REX.Common.Steel.Connections;
+using ExtensionControls;
 
 using Autodesk.REX.Controls.Common;
 using System.Drawing;
@@ -74,14 +75,14 @@ namespace BoltConnection.Controls
 
 			if (ThisData.Bolts.symmetry)
 			{
-				if (ThisConnectionExtension.CodeNumber == REX.Common.Steel.Connections.JointCodeNumber.JointCodeNumber508)
+				if (ThisConnectionExtension.CodeNumber == REX.Common.Steel.Connections.JointCodeNumber.PN03200)
 					boltsPicture.BackgroundImage = REX.DSteelConnB2CEP.Properties.Resources.PictureBoltsPn90Symetric();
 				else
 					boltsPicture.BackgroundImage = REX.DSteelConnB2CEP.Properties.Resources.PictureBoltsSymetric();
 			}
 			else
 			{
-				if (ThisConnectionExtension.CodeNumber == REX.Common.Steel.Connections.JointCodeNumber.JointCodeNumber508)
+				if (ThisConnectionExtension.CodeNumber == REX.Common.Steel.Connections.JointCodeNumber.PN03200)
 					boltsPicture.BackgroundImage = REX.DSteelConnB2CEP.Properties.Resources.PictureBoltsPn90();
 				else
 					boltsPicture.BackgroundImage = REX.DSteelConnB2CEP.Properties.Resources.PictureBolts();
@@ -125,8 +126,8 @@ namespace BoltConnection.Controls
 		/// </summary>
 		internal void UpdateForJointCode(REX.Common.Steel.Connections.JointCodeNumber jointCode)
 		{
-			bool bVisible = (jointCode == REX.Common.Steel.Connections.JointCodeNumber.JointCodeNumber508) ||
-					 (jointCode == REX.Common.Steel.Connections.JointCodeNumber.JointCodeNumber527);
+			bool bVisible = (jointCode == REX.Common.Steel.Connections.JointCodeNumber.PN03200) ||
+					 (jointCode == REX.Common.Steel.Connections.JointCodeNumber.UNKNOWN);
 			columnsEdit.Enabled = bVisible;
 
 			eIndexLabel.Text = bVisible ? "(e{1}; e{2}...) =" : "e =";
@@ -210,7 +211,7 @@ namespace BoltConnection.Controls
 		/// </summary>
 		private bool HorSpacingComplexEditValidate(System.Collections.Generic.List<double> list, Autodesk.REX.Controls.Common.IUnitObject unit)
 		{
-			bool bGroovedJoint = ThisConnectionExtension.CodeNumber == REX.Common.Steel.Connections.JointCodeNumber.JointCodeNumber508 || ThisConnectionExtension.CodeNumber == REX.Common.Steel.Connections.JointCodeNumber.JointCodeNumber527;
+			bool bGroovedJoint = ThisConnectionExtension.CodeNumber == REX.Common.Steel.Connections.JointCodeNumber.PN03200 || ThisConnectionExtension.CodeNumber == REX.Common.Steel.Connections.JointCodeNumber.UNKNOWN;
 			double sum = 0;
 			int ind = 0;
 			double _h1Value;
@@ -612,7 +613,7 @@ namespace BoltConnection.Controls
 
 		protected override void SetLayout_Common()
 		{
-			LayoutSupport.ControlStateUpdater.SetUserControlTexts((ExtensionInterfaces.SteelConnectionExtension)ThisExtension, this);
+			LayoutSupport.ControlStateUpdater.SetUserControlTexts((ExtensionAccessor.SteelConnectionExtension)ThisExtension, this);
 		}
 
 		protected override void Dispose(bool disposing)

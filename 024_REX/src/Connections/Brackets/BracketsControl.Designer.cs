@@ -3,6 +3,7 @@ using System.Windows.Forms;
 using System.Drawing;
 using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
+using ImageComboControls;
 
 namespace Connections.Brackets
 {

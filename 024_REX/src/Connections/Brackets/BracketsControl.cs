@@ -3,13 +3,15 @@ using System.Collections.Generic;
 using REX.Common;
 using REX.Common.Engine;
 using Autodesk.REX.Controls.Common;
-using REX.DSteelConnB2CEP.Data;
+using static REX.DSteelConnB2CEP.Data;
 using System.Drawing;
 using REX.Common.Engine.Controls;
 using System.Windows.Forms;
-using ExtensionInterfaces;
+using ExtensionAccessor;
 using FormControls;
 using LayoutSupport;
+using ExtensionControls;
+using ImageComboControls;
 using Properties = REX.DSteelConnB2CEP.Properties;
 
 
@@ -395,7 +397,7 @@ namespace Connections.Brackets
                     downBracketMaterialLabel.Show();
                     break;
             }
-            ((SteelConnectionExtension)ThisExtension).GetSummary().UpdateImage();
+            ((SteelConnectionExtension)ThisExtension).GetSummary().LoadPictureBackground();
         }
 
         private void Un_UpBracket(bool b)
@@ -549,13 +551,13 @@ namespace Connections.Brackets
         private void UpdateBoltsPanel()
         {
             SteelConnectionExtension ext = (SteelConnectionExtension)ThisExtension;
-            ext.GetBolts().UpdateImage();
+            ext.GetBolts().UpdatePreviewImage();
         }
 
         private void UpdateDetailsPanel()
         {
             SteelConnectionExtension ext = (SteelConnectionExtension)ThisExtension;
-            ext.GetDetails().UpdateImage();
+            ext.GetDetails().RefreshBoltLayout();
         }
 
         /// <summary>
@@ -894,9 +896,9 @@ namespace Connections.Brackets
                 UpdateBoltsPanel();
                 UpdateDetailsPanel();
             }
-            ((SteelConnectionExtension)ThisExtension).GetNotes().UpdateNotes();
-            ((SteelConnectionExtension)ThisExtension).GetBolts().UpdateEnable();
-            ((SteelConnectionExtension)ThisExtension).GetWelds().UpdateWelds();
+            ((SteelConnectionExtension)ThisExtension).GetNotes().DrawConnectionImage();
+            ((SteelConnectionExtension)ThisExtension).GetBolts().UpdateFrontHeight();
+            ((SteelConnectionExtension)ThisExtension).GetWelds().UpdatePreviewImage();
         }
 
         private void DownTypeChanged(object sender, System.EventArgs e)
@@ -949,9 +951,9 @@ namespace Connections.Brackets
                 UpdateBoltsPanel();
                 UpdateDetailsPanel();
             }
-            ((SteelConnectionExtension)ThisExtension).GetNotes().UpdateNotes();
-            ((SteelConnectionExtension)ThisExtension).GetBolts().UpdateEnable();
-            ((SteelConnectionExtension)ThisExtension).GetWelds().UpdateWelds();
+            ((SteelConnectionExtension)ThisExtension).GetNotes().DrawConnectionImage();
+            ((SteelConnectionExtension)ThisExtension).GetBolts().UpdateFrontHeight();
+            ((SteelConnectionExtension)ThisExtension).GetWelds().UpdatePreviewImage();
         }
 
         /// <summary>

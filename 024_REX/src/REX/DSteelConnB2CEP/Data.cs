@@ -2,16 +2,13 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using Autodesk.REX.Common;
-using Autodesk.REX.Framework;
-using Autodesk.REX.Framework.ApplicationServices;
-using Autodesk.REX.Framework.DocumentModel.Geometry;
 using REX.Common;
 using REX.API;
 using REX.API.Steel;
 using REX.Common.Geometry;
 using REX.Common.Robot.Tools;
 using REX.Common.Steel.Connections;
-using ExtensionInterfaces;
+using ExtensionAccessor;
 
 namespace REX.DSteelConnB2CEP
 {
@@ -1305,7 +1302,7 @@ namespace REX.DSteelConnB2CEP
             // when the loaded version is above 1 or 2, so files from versions 1 and 2 still load,
             // and any new member must be gated behind a higher number.
             VersionCurrent = 3;
-            SerializeContext = ESerializeContext.Full;
+            SerializeContext = ESerializeContext.Connection | ESerializeContext.Additional;
             SourceContext = ((SteelConnectionExtension)ThisExtension).GetCurrentContext();
 
             Global = new GlobalParams();

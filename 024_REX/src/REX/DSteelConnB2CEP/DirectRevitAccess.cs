@@ -4,10 +4,8 @@ using Autodesk.Revit.Attributes;
 using Autodesk.Revit.DB;
 using Autodesk.Revit.UI;
 using Autodesk.REX.Common;
-using ExtensionInterfaces;
-using REX.Geometry;
+using ExtensionAccessor;
 using REX.Common;
-using REX.SteelConnection;
 
 
 namespace REX.DSteelConnB2CEP

@@ -1,4 +1,4 @@
-using ExtensionInterfaces;
+using ExtensionAccessor;
 using REX.Common;
 
 namespace REX.DSteelConnB2CEP

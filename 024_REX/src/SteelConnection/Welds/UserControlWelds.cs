@@ -1,9 +1,10 @@
 using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
-using ExtensionInterfaces;
+using ExtensionAccessor;
 using LayoutSupport;
+using ExtensionControls;
 using REX.DSteelConnB2CEP;
-using REX.DSteelConnB2CEP.Data;
+using static REX.DSteelConnB2CEP.Data;
 using System;
 using System.ComponentModel;
 using System.Drawing;

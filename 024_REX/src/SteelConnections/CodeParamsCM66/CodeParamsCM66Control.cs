@@ -2,7 +2,7 @@ using System;
 using System.ComponentModel;
 using System.Windows.Forms;
 using System.Drawing;
-using Sfu6davwIhWvFXpEJoI;
+using ExtensionControls;
 
 namespace SteelConnections.CodeParamsCM66
 {
@@ -102,7 +102,7 @@ namespace SteelConnections.CodeParamsCM66
         /// </summary>
         protected override void SetLayout_Common()
         {
-            LayoutSupport.ControlStateUpdater.SetUserControlTexts((ExtensionInterfaces.SteelConnectionExtension)ThisExtension, this);
+            LayoutSupport.ControlStateUpdater.SetUserControlTexts((ExtensionAccessor.SteelConnectionExtension)ThisExtension, this);
         }
 
         /// <summary>

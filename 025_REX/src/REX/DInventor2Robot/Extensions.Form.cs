@@ -39,13 +39,14 @@ namespace REX.DInventor2Robot
     }
 
     /// <summary>
-    /// Engine, file and model versions all report 1.0; V1_10 and Active report 2.3; any other kind
-    /// gives an empty string.
+    /// The base module (whose version the engine's start check parses), engine, file and model
+    /// versions all report 1.0; V1_10 and Active report 2.3; any other kind gives an empty string.
     /// </summary>
     public override string GetVersion(ADWS.REXVersionType Version)
     {
       switch (Version)
       {
+        case ADWS.REXVersionType.VER_BASEMODULE_INTERNAL:
         case ADWS.REXVersionType.Engine:
         case ADWS.REXVersionType.File:
         case ADWS.REXVersionType.Model:

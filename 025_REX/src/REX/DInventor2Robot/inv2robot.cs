@@ -9,7 +9,6 @@ using System.Globalization;
 using Autodesk.REX.Common;
 using Autodesk.REX.Controls;
 
-using AResources.Forms;
 
 using System.IO;
 
@@ -18,7 +17,6 @@ using RobotOM;
 using System.Diagnostics;
 
 using inv = Inventor;
-using Autodesk.REX.Common.Forms;
 namespace REX.DInventor2Robot
 {
     public class inv2robot
@@ -159,7 +157,7 @@ namespace REX.DInventor2Robot
             {
                 if (m_robotApp == null)
                 {
-                    Type robotapp = Type.GetTypeFromProgID("Robot.Application");
+                    Type robotapp = GetTypeFromProgID("Robot.Application");
                     if (robotapp != null)
                     {
                         ret = true;
@@ -437,7 +435,7 @@ namespace REX.DInventor2Robot
             {
                 try
                 {
-                    m_inventorApp = Marshal.GetActiveObject("Inventor.Application");
+                    m_inventorApp = GetActiveObject("Inventor.Application");
                 }
                 catch
                 { }
@@ -450,7 +448,7 @@ namespace REX.DInventor2Robot
                         REXErrorLevel.REX_MESSAGE_INFO);
                     }
 
-                    if (Type.GetTypeFromProgID("Inventor.Application") == null)
+                    if (GetTypeFromProgID("Inventor.Application") == null)
                     {
                         if (add2log)
                         {
@@ -583,7 +581,7 @@ namespace REX.DInventor2Robot
                                         l_msgVal1 = l_val.Substring(0, 2);
                                         l_msgVal2 = l_val.Substring(2, 2);
 
-                                        l_msg = String.Format(REX.DInventor2Robot.Resources.Strings.Texts.AxisCorrectedInfo(), l_msgVal1, l_msgVal2);
+                                        l_msg = String.Format(REX.DInventor2Robot.Resources.Strings.Texts.ZAxisRotatedInfo(), l_msgVal1, l_msgVal2);
                                         Add2Log(l_msg, REXErrorLevel.REX_MESSAGE_INFO);
                                         break;
 
@@ -654,7 +652,7 @@ namespace REX.DInventor2Robot
 
                     try
                     {
-                        Inventorapp = (Inventor.Application) Marshal.GetActiveObject("Inventor.Application");
+                        Inventorapp = (Inventor.Application) GetActiveObject("Inventor.Application");
                     }
                     catch
                     {
@@ -664,7 +662,7 @@ namespace REX.DInventor2Robot
                     // If no Inventor is running, a new instance is started through its ProgID.
                     if (Inventorapp == null)
                     {
-                        Type inventorapp = Type.GetTypeFromProgID("Inventor.Application");
+                        Type inventorapp = GetTypeFromProgID("Inventor.Application");
                         Inventorapp = (Inventor.Application) Activator.CreateInstance(inventorapp);
 
                         if (add2log)
@@ -1015,7 +1013,7 @@ namespace REX.DInventor2Robot
             Inventor.Application Inventorapp = null;
             try
             {
-                Inventorapp = (Inventor.Application)Marshal.GetActiveObject("Inventor.Application");
+                Inventorapp = (Inventor.Application)GetActiveObject("Inventor.Application");
                 if (Inventorapp != null)
                 {
                     PName = System.IO.Path.GetDirectoryName(Inventorapp.ActiveDocument.FullFileName);
@@ -1669,6 +1667,27 @@ namespace REX.DInventor2Robot
         {
             bool ret = true;
             return ret;
+        }
+
+        /// <summary>
+        /// Marshal.GetActiveObject; where the platform has no table of running programs
+        /// (NotImplementedException), the class registered under the ProgId, which attaches to the
+        /// running program.
+        /// </summary>
+        private static object GetActiveObject(string progId)
+        {
+            try { return Marshal.GetActiveObject(progId); }
+            catch (NotImplementedException) { return Microsoft.VisualBasic.Interaction.CreateObject(progId); }
+        }
+
+        /// <summary>
+        /// Type.GetTypeFromProgID; where the platform has no registry of ProgIds
+        /// (NotImplementedException), the type of the class registered under the ProgId (throws when none is).
+        /// </summary>
+        private static Type GetTypeFromProgID(string progId)
+        {
+            try { return Type.GetTypeFromProgID(progId); }
+            catch (NotImplementedException) { return Microsoft.VisualBasic.Interaction.CreateObject(progId).GetType(); }
         }
 
         public inv.Application getInventorApp() { return m_inventorApp as Inventor.Application; }

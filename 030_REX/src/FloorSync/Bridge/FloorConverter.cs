@@ -10,6 +10,7 @@ using Autodesk.SOLRADEX.Root;
 using Autodesk.SOLRADEX.Formwork;
 using Autodesk.SOLRADEX.Formwork.Objects;
 using Autodesk.SOLRADEX.Formwork.Enums;
+using Position = Autodesk.SOLRADEX.Formwork.Enums.Position;
 using Autodesk.SOLRADEX.Formwork.Geometry;
 using Autodesk.SOLRADEX.Common;
 using REX.ModelSynch.SolradexFrm.Main;
@@ -27,7 +28,7 @@ namespace FloorSync.Bridge
         private readonly IRbctDotRcad _rbctRcad;
         private readonly IRbcxDotService _rbcxService;
         private readonly UniqueIdMapper _uniqueId;
-        private readonly bOkayZjcoJIp5vplSh.UnitConverter _unitConvetor;
+        private readonly UnitConverter _unitConvetor;
         private readonly LevelPlanes.LevelPlaneResolver _levelResolver;
         private readonly MaterialManager _convertMaterial;
         private readonly SectionConverter _convertSection;
@@ -38,7 +39,7 @@ namespace FloorSync.Bridge
         private readonly IRbcxDotContourService _contourService;
 
         public FloorConverter(SolradexErrorStatus A_ES, IRbctDotRcad A_Solradex, IRbcxDotService A_Rbcx, UniqueIdMapper A_IdU,
-            bOkayZjcoJIp5vplSh.UnitConverter A_UU, LevelPlanes.LevelPlaneResolver A_LU, MaterialManager A_MU,
+            UnitConverter A_UU, LevelPlanes.LevelPlaneResolver A_LU, MaterialManager A_MU,
             SectionConverter A_SU, LevelSynchronizer A_TU, OpeningExporter A_OU)
         {
             _errorStatus = A_ES;
@@ -179,9 +180,9 @@ namespace FloorSync.Bridge
             bRes &= dataSet.SetEnumValue(eRBCX_ATT.eRBCX_ATT_SLAB_FACE, eRBCX_PAR.eRBCX_PAR_SLAB_FACE__ENUM, solradexFace);
 
             if (A_Surface.structuralUsage == RefFloor.StructuralUsage.Foundation)
-                bRes &= dataSet.SetLongValue(eRBCX_ATT.eRBCX_ATT_SLAB_TYPE, eRBCX_PAR.eRBCX_PAR_SLAB_TYPE__FORMWORKSLABTYPE_ENUM, UPHjj1dJHDKvNS3Ibh.ElementFlagsProvider.GetFoundationType());
+                bRes &= dataSet.SetLongValue(eRBCX_ATT.eRBCX_ATT_SLAB_TYPE, eRBCX_PAR.eRBCX_PAR_SLAB_TYPE__FORMWORKSLABTYPE_ENUM, ElementFlags.ElementFlagsProvider.GetFoundationType());
             else
-                bRes &= dataSet.SetLongValue(eRBCX_ATT.eRBCX_ATT_SLAB_TYPE, eRBCX_PAR.eRBCX_PAR_SLAB_TYPE__FORMWORKSLABTYPE_ENUM, UPHjj1dJHDKvNS3Ibh.ElementFlagsProvider.GetSlabType());
+                bRes &= dataSet.SetLongValue(eRBCX_ATT.eRBCX_ATT_SLAB_TYPE, eRBCX_PAR.eRBCX_PAR_SLAB_TYPE__FORMWORKSLABTYPE_ENUM, ElementFlags.ElementFlagsProvider.GetSlabType());
 
             if (!bRes)
                 _errorStatus.AddError(SolradexErrorStatus.ErrorCodes.RcIData_ValueImproperlySet);

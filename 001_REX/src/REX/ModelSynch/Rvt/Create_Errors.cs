@@ -6,8 +6,9 @@ namespace REX.ModelSynch.Rvt
     /// </summary>
     public enum Create_Errors
     {
-        Ok,
-        eNOT_CREATED
+        eOK,
+        eNOT_CREATED,
+        eNOT_CREATED_SECTION
     }
     #endregion
 }

@@ -38,7 +38,7 @@ namespace REX.ModelSynch.Rvt
 
         private Assembly OnAssemblyResolve(object sender, ResolveEventArgs args)
         {
-            Assembly assembly = REXAssemblies.Resolve(sender, args, AssemblyPaths.ResolverPaths.aw(), Assembly.GetExecutingAssembly());
+            Assembly assembly = REXAssemblies.Resolve(sender, args, Versioning.VersionInfo.GetVersionName(), Assembly.GetExecutingAssembly());
             if (assembly != null) return assembly;
             return null;
         }
@@ -93,14 +93,14 @@ namespace REX.ModelSynch.Rvt
         public bool LoadRefModel(ref ReferenceModel model, ISynchronizationProgress SynchProgress, EnumSynchAppType otherAppType)
         {
             ErrorAccumulator soap_fault_err = new ErrorAccumulator();
-            ModelSynchronization.ContentUpdater.N0CM1eRv0(ref soap_fault_err);
+            ModelSynchronization.ContentUpdater.SetReporter(ref soap_fault_err);
             try
             {
                 Autodesk.Revit.ApplicationServices.Application _app = (Autodesk.Revit.ApplicationServices.Application)m_genericApp;
                 // A null or non-Revit application object gives false or an exception that is
                 // caught, so SetApplicationObject must be called first.
                 if (_app == null) return false;
-                ModelSynchronization.ContentUpdater.DdWrd57wh(ref model, SynchProgress, otherAppType, synchMode);
+                ModelSynchronization.ContentUpdater.SynchronizeModel(ref model, SynchProgress, otherAppType, synchMode);
             }
             catch (Exception e)
             {

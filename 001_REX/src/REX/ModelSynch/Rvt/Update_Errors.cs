@@ -5,7 +5,7 @@ namespace REX.ModelSynch.Rvt
     /// </summary>
     public enum Update_Errors
     {
-        Ok,
+        eOK,
         eNOT_UPDATED,
         eNOT_UPDATED_SECTION
     }

@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Linq;
 using Autodesk.Revit.Attributes;
 using REX.Common.Revit.Geometry;
-using Autodesk.REX.Framework;
 using Autodesk.REX.Common;
 using Autodesk.Revit.UI;
 using Autodesk.Revit.DB;

@@ -2,7 +2,6 @@ using Autodesk.Revit.DB;
 using Autodesk.Revit.UI;
 
 using REX.Common;
-using REX.Geometry;
 
 namespace REX.DSteelConnColumnB.Main
 {

@@ -1,7 +1,6 @@
 using System.Windows.Forms;
 using REX.Bridges.Common.Bridge;
 using REX.Bridges.Common.Bridge.Interfaces;
-using REX.Bridges.Common.Calc;
 using REX.Bridges.Common.Collections;
 using REX.Bridges.Common.Extension;
 using REX.Bridges.Common.Native;

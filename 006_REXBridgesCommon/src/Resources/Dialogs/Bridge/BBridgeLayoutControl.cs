@@ -9,6 +9,8 @@ using REX.Bridges.Common.Geometry;
 using REX.Bridges.Common.Resources.Dialogs.Road;
 using REX.Bridges.Common.Resources.Dialogs.Common;
 using REX.Bridges.Common.Resources.Strings;
+using BElementCategory = REX.Bridges.Common.Bridge.ElementCategory.BElementCategory;
+using BViewRoad = REX.Bridges.Common.Resources.Dialogs.Road.BViewRoad;
 using REX.Bridges.Common.Utilities;
 
 namespace REX.Bridges.Common.Resources.Dialogs.Bridge {

@@ -13,6 +13,7 @@ using REX.Bridges.Common.Extension;
 using REX.Bridges.Common.Extension.Civil3D;
 using REX.Bridges.Common.Resources.Dialogs.Common;
 using REX.Bridges.Common.Resources.Strings;
+using BElementCategory = REX.Bridges.Common.Bridge.ElementCategory.BElementCategory;
 using RoadDataModel;
 using RoadDataModel.Common;
 using RoadDataModel.Road;
@@ -476,9 +477,9 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
                     if (baseLine != null)
                     {
 
-                        Alignment alignmentObject =
+                        Autodesk.Civil.Land.DatabaseServices.Alignment alignmentObject =
                             trans.GetObject(baseLine.AlignmentId,
-                                             OpenMode.ForRead) as Alignment;
+                                             OpenMode.ForRead) as Autodesk.Civil.Land.DatabaseServices.Alignment;
 
                         Profile profileObject = null;
                         // A baseline may have no usable profile. Opening its ProfileId can throw,

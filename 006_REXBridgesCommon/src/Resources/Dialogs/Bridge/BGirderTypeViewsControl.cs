@@ -19,7 +19,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
 
     protected override IBElementControl<BGirdersTypeView> NewElementControl(BGirdersTypeView element)
     {
-      BGirderTypeViewControl result = new BGirderTypeViewControl();
+      BGirdersTypeElementControl result = new BGirdersTypeElementControl();
 
       result.Element = element;
 

@@ -12,6 +12,7 @@ using REX.Bridges.Common.Bridge.ElementCategory;
 using REX.Bridges.Common.Bridge.Interfaces;
 using REX.Bridges.Common.Utilities;
 using REX.Bridges.Common.Resources.Strings;
+using BElementCategory = REX.Bridges.Common.Bridge.ElementCategory.BElementCategory;
 using REX.Bridges.Common.Geometry;
 
 namespace REX.Bridges.Common.Resources.Dialogs.Bridge

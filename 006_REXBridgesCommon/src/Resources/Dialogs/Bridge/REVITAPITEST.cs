@@ -4,7 +4,6 @@ using Rx = Autodesk.Revit.DB;
 using REX.Bridges.Common.Bridge;
 using REX.Bridges.Common.Extension.Revit;
 using REX.Bridges.Common.Geometry;
-using REX.Bridges.Common.Resources.Dialogs.Revit;
 using REX.Bridges.Common.Utilities;
 using Road = RoadDataModel.Road;
 

@@ -9,7 +9,7 @@ using Autodesk.REX.Controls.Common;
 using REX.Bridges.Common.Extension;
 using REX.Bridges.Common.Geometry;
 using REX.Bridges.Common.Utilities;
-using REX.Common.REXDFM;
+using DisplayDefinition = REX.Common.REXDFM.DisplayDefinition;
 
 /// <summary>
 /// Represents a <see cref="DataGridViewComboBoxCell" /> whose display and editing behavior is
@@ -627,27 +627,27 @@ public class BDataGridViewComboBoxCell : BDataGridViewCell
             {
                 // The editor type is cached. UnitType clears the cache when it changes. Slope uses
                 // the percent editor, and every type not listed uses the text editor.
-                if ((BType<IBUnit>)this.UnitType == typeof(IBAngle))
+                if (((BType<IBUnit>)this.UnitType).Type == typeof(IBAngle))
                 {
                     this._editType = typeof(BDataGridViewComboBoxEditingControl<IBAngle>);
                 }
-                else if ((BType<IBUnit>)this.UnitType == typeof(IBLength))
+                else if (((BType<IBUnit>)this.UnitType).Type == typeof(IBLength))
                 {
                     this._editType = typeof(BDataGridViewComboBoxEditingControl<IBLength>);
                 }
-                else if ((BType<IBUnit>)this.UnitType == typeof(IBStation))
+                else if (((BType<IBUnit>)this.UnitType).Type == typeof(IBStation))
                 {
                     this._editType = typeof(BDataGridViewComboBoxEditingControl<IBStation>);
                 }
-                else if ((BType<IBUnit>)this.UnitType == typeof(IBNumber))
+                else if (((BType<IBUnit>)this.UnitType).Type == typeof(IBNumber))
                 {
                     this._editType = typeof(BDataGridViewComboBoxEditingControl<IBNumber>);
                 }
-                else if ((BType<IBUnit>)this.UnitType == typeof(IBPercent))
+                else if (((BType<IBUnit>)this.UnitType).Type == typeof(IBPercent))
                 {
                     this._editType = typeof(BDataGridViewComboBoxEditingControl<IBPercent>);
                 }
-                else if ((BType<IBUnit>)this.UnitType == typeof(IBSlope))
+                else if (((BType<IBUnit>)this.UnitType).Type == typeof(IBSlope))
                 {
                     this._editType = typeof(BDataGridViewComboBoxEditingControl<IBPercent>);
                 }
@@ -733,7 +733,7 @@ public class BDataGridViewComboBoxCell : BDataGridViewCell
         get
         {
             // Only Text units hold strings; every other unit type is held as a double.
-            if ((BType<IBUnit>)this.UnitType == typeof(IBText))
+            if (((BType<IBUnit>)this.UnitType).Type == typeof(IBText))
             {
                 return typeof(string);
             }

@@ -6,7 +6,7 @@ using System.Windows.Forms;
 using Autodesk.REX.Controls.Common;
 using REX.Bridges.Common.Geometry;
 using REX.Bridges.Common.Utilities;
-using REX.Common.REXDFM;
+using DisplayDefinition = REX.Common.REXDFM.DisplayDefinition;
 
 /// <summary>
 /// Represents a <see cref="DataGridViewComboBoxColumn" /> prepared with number, length, slope, direction and angles.

@@ -311,7 +311,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Common
                     // A null or empty value resets the box instead of setting empty text.
                     Reset();
                 }
-                RefreshValidationStatus();
+                ValidateControl2(false);
             }
         }
 

@@ -7,7 +7,7 @@ using Autodesk.REX.Controls.Common;
 using REX.Bridges.Common.Extension;
 using REX.Bridges.Common.Utilities;
 using REX.Bridges.Common.Geometry;
-using REX.Common.REXDFM;
+using DisplayDefinition = REX.Common.REXDFM.DisplayDefinition;
 
 namespace REX.Bridges.Common.Resources.Dialogs.Common
 {

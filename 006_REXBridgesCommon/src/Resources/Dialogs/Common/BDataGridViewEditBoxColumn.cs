@@ -3,8 +3,7 @@
 using System;
 using System.Windows.Forms;
 using Autodesk.REX.Controls.Common;
-using REX.Common.REXDFM;
-using Autodesk.REX.Controls.Attributes;
+using DisplayDefinition = REX.Common.REXDFM.DisplayDefinition;
 using System.Drawing;
 using REX.Bridges.Common.Geometry;
 

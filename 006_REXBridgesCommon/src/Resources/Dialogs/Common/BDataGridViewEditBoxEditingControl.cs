@@ -2,10 +2,8 @@
 
 using Autodesk.REX.Controls.Common;
 using REX.Bridges.Common.Extension;
-using REX.Bridges.Common.UI;
 using System;
 using System.Windows.Forms;
-using Autodesk.REX.Controls.Attributes;
 using REX.Bridges.Common.Geometry;
 
 #endregion

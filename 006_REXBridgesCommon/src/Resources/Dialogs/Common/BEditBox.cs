@@ -6,8 +6,8 @@ using Autodesk.REX.Common;
 using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
 
-using REX.Common.REXDFM;
-using REX.Common.REXUnits;
+using DisplayDefinition = REX.Common.REXDFM.DisplayDefinition;
+using static REX.Common.REXUnits;
 using REX.Bridges.Common.Extension;
 using REX.Bridges.Common.Geometry;
 using REX.Bridges.Common.Utilities;

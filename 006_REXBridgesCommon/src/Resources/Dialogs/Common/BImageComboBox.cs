@@ -35,7 +35,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Common
     /// finds its BExtension from the control tree when first asked.
     /// </summary>
     public class BImageComboBox<T>
-        : REXImageComboBox, IBExtensionChildObject
+        : REXImageComboBox, IBExtensionChildObject, IBExtensionControl
     {
         #region Properties
 

@@ -2,7 +2,6 @@ using System;
 using System.Drawing;
 using System.Windows.Forms;
 using REX.Bridges.Common.Extension;
-using REX.Bridges.Common.Guid;
 using REX.Bridges.Common.Native;
 
 namespace REX.Bridges.Common.Resources.Dialogs.Common

@@ -41,7 +41,7 @@ namespace REX.ModelSynch.Rsa
 
 		private Assembly OnAssemblyResolve(object sender, ResolveEventArgs args)
 		{
-            return REXAssemblies.Resolve(sender, args, AssemblySearchPaths.GetModuleName(), Assembly.GetExecutingAssembly());
+            return REXAssemblies.Resolve(sender, args, App.Constants.AssemblySearchPaths.GetServiceIdentifier(), Assembly.GetExecutingAssembly());
 		}
 
 		/// <summary>
@@ -109,10 +109,10 @@ namespace REX.ModelSynch.Rsa
                 // &= does not short-circuit, so Load and Generate still run after a failed Init.
                 bool v = true;
 
-                ModelLoader actualizer = new ModelLoader(ref rsaErrorStatus, ref a, ref RefModel);
-                v &= actualizer.Init();
-                v &= actualizer.Load(SynchProgress);
-                v &= actualizer.Generate();
+                App.Synchronization.ModelLoader actualizer = new App.Synchronization.ModelLoader(ref rsaErrorStatus, ref a, ref RefModel);
+                v &= actualizer.LoadLevels();
+                v &= actualizer.Synchronize(SynchProgress);
+                v &= actualizer.CloseConverter();
 
                 if (!v) 
                     rsaErrorStatus.AddError(Main.RsaErrorStatus.ErrorCodes.ActualizerError);

@@ -1,7 +1,5 @@
 using Autodesk.Revit.DB;
 using REX.Common;
-using REX.Geometry;
-using REX.SteelConnection;
 
 namespace REX.DSteelConnB2CEP.Main
 {

@@ -6,6 +6,7 @@ using Autodesk.SOLRADEX.Formwork;
 
 using REX.ModelSynch.Model;
 using REX.ModelSynch.SolradexFrm.Main;
+using Autodesk.REX.Common;
 
 using Identity.Mapping;
 using UnitConversion;

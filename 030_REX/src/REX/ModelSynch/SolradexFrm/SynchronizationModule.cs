@@ -27,7 +27,7 @@ namespace REX.ModelSynch.SolradexFrm
 
         private Assembly ModuleAssemblyResolve(object sender, ResolveEventArgs args)
         {
-            return REXAssemblies.Resolve(sender, args, RexConstants.GetSecondaryProgId(), Assembly.GetExecutingAssembly());
+            return REXAssemblies.Resolve(sender, args, RexConstants.GetServiceName(), Assembly.GetExecutingAssembly());
         }
 
         public void SetApplicationObject(object app, object cd, object rc)

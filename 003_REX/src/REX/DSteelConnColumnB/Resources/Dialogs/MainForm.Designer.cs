@@ -138,9 +138,9 @@ namespace REX.DSteelConnColumnB.Resources.Dialogs
     }
 
     private void ButtonOK_Click(object sender, EventArgs e) {
-      DialogResult = DialogResult.OK;
       var command = new REXCommand(REXCommandType.CalculateAndAccept);
       ThisExtension.Command(ref command);
+      DialogResult = DialogResult.OK; // after the command: Mono closes a modal form as soon as its DialogResult is set
     }
 
     private void ButtonClose_Click(object sender, EventArgs e) {

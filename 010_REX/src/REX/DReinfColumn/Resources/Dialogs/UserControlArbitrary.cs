@@ -69,10 +69,10 @@ namespace REX.DReinfColumn.Resources.Dialogs
 
             // Clearing first keeps repeated calls from stacking duplicate rows.
             dgvArbitrary.Rows.Clear();
-            for (int i = 0; i < m_options.ResultSet.BarDefinitions.Count; i++)
+            for (int i = 0; i < m_options.ResultSet.Rows.Count; i++)
             {
-                double spac = m_options.ResultSet.BarDefinitions[i].Spacing;
-                double dim = m_options.ResultSet.BarDefinitions[i].Dimension;
+                double spac = m_options.ResultSet.Rows[i].RowDiameter;
+                double dim = m_options.ResultSet.Rows[i].RowLength;
 
                 // With AllowUserToAddRows false there is no placeholder row, so the row just added
                 // is always at index i.
@@ -80,19 +80,19 @@ namespace REX.DReinfColumn.Resources.Dialogs
                 // Cells are addressed by column position in AddRange order: 0 type, 1 style, 2
                 // material, 3 shape, 4 diameter, 5 quantity, 6 spacing. Reordering columns shifts
                 // every value.
-                dgvArbitrary.Rows[i].Cells[0].Value = m_options.ResultSet.BarDefinitions[i].ReinfType;
-                dgvArbitrary.Rows[i].Cells[1].Value = m_options.ResultSet.BarDefinitions[i].Style;
-                dgvArbitrary.Rows[i].Cells[2].Value = m_options.ResultSet.BarDefinitions[i].Material;
-                dgvArbitrary.Rows[i].Cells[3].Value = m_options.ResultSet.BarDefinitions[i].Type;
+                dgvArbitrary.Rows[i].Cells[0].Value = m_options.ResultSet.Rows[i].RowId;
+                dgvArbitrary.Rows[i].Cells[1].Value = m_options.ResultSet.Rows[i].RowSource;
+                dgvArbitrary.Rows[i].Cells[2].Value = m_options.ResultSet.Rows[i].RowGroup;
+                dgvArbitrary.Rows[i].Cells[3].Value = m_options.ResultSet.Rows[i].RowName;
                 // Converts the base-unit value to display text in section-diameter units.
                 dgvArbitrary.Rows[i].Cells[4].Value = x.Units.DisplayTextFromBase(spac, REXUnits.EnumUnits.Dimensions_SectionDiam, true);
 
                 dgvArbitrary.Rows[i].Cells[5].Value
-                    = m_options.ResultSet.BarDefinitions[i].Quantity.ToString();               
+                    = m_options.ResultSet.Rows[i].RowCount.ToString();               
 
                 // Cell 6 is filled only for more than one bar, so a quantity of 0 or 1 leaves it
                 // empty.
-                if (m_options.ResultSet.BarDefinitions[i].Quantity > 1)
+                if (m_options.ResultSet.Rows[i].RowCount > 1)
                 {
                     dgvArbitrary.Rows[i].Cells[6].Value
                         = x.Units.DisplayTextFromBase(dim, REXUnits.EnumUnits.Dimensions_SectionDim, true);

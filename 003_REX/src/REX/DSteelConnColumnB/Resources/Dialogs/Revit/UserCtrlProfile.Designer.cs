@@ -189,12 +189,12 @@ namespace REX.DSteelConnColumnB.Resources.Dialogs.Revit {
         if (item != null) {
           section.name = item.Parameters.GetName();
           section.familyName = item.FamilyName;
-          section.shapeType = item.Parameters.Description.SHAPE_TYPE;
-          section.type = item.Parameters.Description.SHAPE_TYPE;
-          if (GetColumnExtension().RevitFactoryAccess.GetSettings().IsHSection(item.Parameters.Description.SHAPE_TYPE)) {
+          section.shapeType = CatalogLoading.SteelCatalogLoader.ShapeCode(item.Parameters.Description.SHAPE_TYPE);
+          section.type = CatalogLoading.SteelCatalogLoader.ShapeCode(item.Parameters.Description.SHAPE_TYPE);
+          if (GetColumnExtension().RevitFactoryAccess.GetSettings().IsHSection(CatalogLoading.SteelCatalogLoader.ShapeCode(item.Parameters.Description.SHAPE_TYPE))) {
             section.Dimens.b = item.Parameters.Dimensions.B;
             section.Dimens.h = item.Parameters.Dimensions.H;
-          } else if (GetColumnExtension().RevitFactoryAccess.GetSettings().IsLSection(item.Parameters.Description.SHAPE_TYPE)) {
+          } else if (GetColumnExtension().RevitFactoryAccess.GetSettings().IsLSection(CatalogLoading.SteelCatalogLoader.ShapeCode(item.Parameters.Description.SHAPE_TYPE))) {
             section.Dimens.bf = item.Parameters.Dimensions.VPY;
             section.Dimens.bf2 = item.Parameters.Dimensions.VY;
             section.Dimens.b = section.Dimens.bf + section.Dimens.bf2;

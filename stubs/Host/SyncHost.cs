@@ -1,0 +1,342 @@
+// The synchronization part of the start: a host's model file read into that host's stand-in, one
+// synchronization module (REX.ModelSynch.ISynchronizationModule) handed the host as that host hands
+// it, and the module asked to read the host model into a reference model (load) or to write the
+// reference model into the host (update); the reference model or the host model printed after. The
+// round trip reads the analysis program's model with its module and writes it into an empty BIM-host
+// document with the BIM host's module.
+using System;
+using System.Collections;
+using System.Collections.Generic;
+using System.Globalization;
+using System.Linq;
+using System.Reflection;
+using Autodesk.REX.Common;
+using Autodesk.Revit.UI;
+using Autodesk.SOLRADEX.StandIn;
+using REX.ModelSynch;
+using REX.ModelSynch.Model;
+
+namespace Host
+{
+    public static class SyncHost
+    {
+        /// <summary>Host sync &lt;host&gt; &lt;model&gt; &lt;module class&gt; load|update, or Host sync-roundtrip &lt;analysis model&gt;.</summary>
+        public static int Start(string[] args)
+        {
+            AutoOk.Arm(); // nobody at the screen: a module's messages are answered OK
+            if (args[0].ToLowerInvariant() == "sync-roundtrip")
+                return RoundTrip(ModelFile.Read(args[1]));
+            if (args.Length < 5)
+            {
+                Console.WriteLine("usage: Host sync <revit|robot|steel|formwork> <model file> <module class> load|update [BIM|StructAnal|SteelDetailing|FormworkDetailing]");
+                return 2;
+            }
+            Type moduleType = Program.FindType(args[3]);
+            if (moduleType == null)
+                Console.WriteLine("module class not in the build: " + args[3]);
+            EnumSynchAppType other = args.Length > 5 ? (EnumSynchAppType)Enum.Parse(typeof(EnumSynchAppType), args[5], true) : EnumSynchAppType.BIM;
+            return Run(args[1].ToLowerInvariant(), ModelFile.Read(args[2]), moduleType, args[4].ToLowerInvariant(), other);
+        }
+
+        /// <summary>One job of a module on one host; other is the kind of program on the other side.</summary>
+        public static int Run(string host, ModelFile model, Type moduleType, string job, EnumSynchAppType other)
+        {
+            if (moduleType == null)
+                return 2;
+            ISynchronizationModule module = Attach(host, model, (ISynchronizationModule)Activator.CreateInstance(moduleType));
+            ReferenceModel refModel = new ReferenceModel();
+            Progress progress = new Progress();
+            bool result;
+            if (job == "update")
+            {
+                // what the host holds now is read first and written back as it is
+                result = module.LoadRefModel(ref refModel, progress, other);
+                progress.Done();
+                Console.WriteLine("load: " + result);
+                result = module.UpdateRefModel(ref refModel, progress);
+                progress.Done();
+                Console.WriteLine("update: " + result);
+                PrintHost(host);
+            }
+            else
+            {
+                result = module.LoadRefModel(ref refModel, progress, other);
+                progress.Done();
+                Console.WriteLine("load: " + result);
+                Console.Write(Describe(refModel));
+            }
+            module.Close();
+            return result ? 0 : 1;
+        }
+
+        /// <summary>Host sync-roundtrip &lt;analysis model&gt;: the analysis program's model read by its module and written by the BIM host's module into an empty document.</summary>
+        public static int RoundTrip(ModelFile robotModel)
+        {
+            ISynchronizationModule robot = Attach("robot", robotModel, (ISynchronizationModule)Activator.CreateInstance(Program.FindType("REX.ModelSynch.Rsa.SynchronizationModule")));
+            ReferenceModel refModel = new ReferenceModel();
+            Progress progress = new Progress();
+            bool loaded = robot.LoadRefModel(ref refModel, progress, EnumSynchAppType.BIM);
+            progress.Done();
+            Console.WriteLine("load from the analysis program: " + loaded);
+            Console.Write(Describe(refModel));
+            MarkForCreate(refModel);
+
+            ISynchronizationModule bim = Attach("revit", new ModelFile(), (ISynchronizationModule)Activator.CreateInstance(Program.FindType("REX.ModelSynch.Rvt.SynchronizationModule")));
+            bool updated = bim.UpdateRefModel(ref refModel, progress);
+            progress.Done();
+            Console.WriteLine("update of the BIM host: " + updated);
+            PrintHost("revit");
+            return loaded && updated ? 0 : 1;
+        }
+
+        /// <summary>The host's stand-in with the model in it, handed to the module as that host hands it.</summary>
+        public static ISynchronizationModule Attach(string host, ModelFile model, ISynchronizationModule module)
+        {
+            switch (host)
+            {
+                case "revit":
+                    bimApp = BimHost.Load(model);
+                    REXContext context = new REXContext();
+                    context.Control.UserInterface = false;
+                    module.SetSynchronizationMode(EnumSynchronizationMode.Transfer);
+                    module.SetApplicationObject(bimApp.Application, new ExternalCommandData(bimApp), context);
+                    break;
+                case "robot":
+                    AnalysisHost.Load(model);
+                    // a section line names a section of the program's database: its data carries that name
+                    foreach (ModelFile.Line line in model.Lines.Where(l => l.Kind == "section"))
+                        ((RobotOM.IRobotBarSectionData)RobotOM.RobotHost.Structure.Labels.Get(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, line.Name).Data).Name = line.Name;
+                    module.SetApplicationObject(RobotOM.RobotHost.Application, null, null);
+                    break;
+                case "steel":
+                case "formwork":
+                    DetailingHost h = LoadDrawing(host == "steel" ? "RBCS" : "RBCX", model);
+                    if (host == "steel")
+                        module.SetApplicationObject(new CadObjProxy(h.ComAutoCAD, h.ComRcad), null, null);
+                    else
+                        module.SetApplicationObject(new CadObjProxy(h.DotAutoCAD, h.DotRcad), null, null);
+                    // the drawing the model names is the one opened in the host
+                    AnswerArexCommands(h);
+                    if (!module.ActivateUserDocument(h.Database.FullName))
+                        Console.WriteLine("document not activated: " + h.Database.FullName);
+                    break;
+                default:
+                    throw new ArgumentException("unknown host: " + host);
+            }
+            return module;
+        }
+
+        private static UIApplication bimApp;
+        private static System.Windows.Forms.Timer arexTimer;
+
+        /// <summary>
+        /// The detailing host's part in a module's document command: a command the module asks for
+        /// with RunArexCmd (the stand-in notes it in the drawing's log as "AREX") is run by the host
+        /// when its message loop next turns, and the clients registered with the command server are
+        /// told it is done.
+        /// </summary>
+        private static void AnswerArexCommands(DetailingHost h)
+        {
+            if (arexTimer != null)
+                arexTimer.Dispose();
+            int answered = h.Database.Log.Count(l => l == "AREX");
+            arexTimer = new System.Windows.Forms.Timer { Interval = 100 };
+            arexTimer.Tick += (sender, e) =>
+            {
+                int asked = h.Database.Log.Count(l => l == "AREX");
+                for (; answered < asked; answered++)
+                    REXAsyncCommandClientServer.ServerSOLRADEXObject().Post("AREX", null);
+            };
+            arexTimer.Start();
+        }
+
+        /// <summary>
+        /// A drawing of the detailing host: "drawing NAME" names its file, "section NAME db=DATABASE"
+        /// and "material NAME db=DATABASE" are entries of its catalogues, every other line is an
+        /// object of the drawing: "KIND NAME object=CLASS attr.key=value ... key=value", the kind an
+        /// eRBC*_OBJ member name or a kind of the drawing's tables (STOREY, PLANE ...), in capitals;
+        /// "attr.key" a value of the object's attribute attr (both named as the host's attribute and
+        /// parameter enumerations name them, or as the code names them), ';' parting the values of
+        /// one parameter; "points" its points (x,y,z,...); any other key a plain value. A value that
+        /// names an object above stands for its id; x,y or x,y,z is a point (the COM server's
+        /// points are arrays).
+        /// </summary>
+        public static DetailingHost LoadDrawing(string drawingModule, ModelFile model)
+        {
+            ModelFile.Line drawing = model.Lines.FirstOrDefault(l => l.Kind == "drawing");
+            DetailingHost h = DetailingHost.Start(drawingModule, drawing != null ? drawing.Name : "Drawing1.dwg");
+            bool com = drawingModule == "RBCS";
+            Dictionary<string, int> named = new Dictionary<string, int>();
+            foreach (ModelFile.Line line in model.Lines.Where(l => l.Kind != "drawing"))
+            {
+                // the sections and materials of the drawing's catalogues: "section NAME db=DATABASE"
+                if (line.Kind == "section" || line.Kind == "material")
+                {
+                    (line.Kind == "section" ? h.Database.Sections : h.Database.Materials).Add(new[] { line["db"] ?? "", line.Name, line["type"] ?? "" });
+                    continue;
+                }
+                DrawingEntity e = h.Database.Add(line.Kind.ToUpperInvariant(), line["object"]);
+                named[line.Name] = e.Id;
+                e.Text = line["text"] ?? line.Name;
+                e.Values["Name"] = line.Name;
+                foreach (KeyValuePair<string, string> pair in line.Values)
+                {
+                    int dot = pair.Key.IndexOf('.');
+                    if (pair.Key == "object" || pair.Key == "text")
+                        continue;
+                    if (pair.Key == "points")
+                    {
+                        double[] xyz = line.Numbers("points");
+                        for (int i = 0; i + 2 < xyz.Length; i += 3)
+                            e.Points.Add(new[] { xyz[i], xyz[i + 1], xyz[i + 2] });
+                    }
+                    else if (dot > 0)
+                    {
+                        object attribute = Member(drawingModule, "_ATT", pair.Key.Substring(0, dot)), parameter = Member(drawingModule, "_PAR", pair.Key.Substring(dot + 1));
+                        string[] values = pair.Value.Split(';');
+                        for (int i = 0; i < values.Length; i++)
+                            e.Data.Attribute(attribute).Set(parameter, named.ContainsKey(values[i]) ? named[values[i]] : Value(values[i], com), i);
+                    }
+                    else
+                        e.Values[pair.Key] = named.ContainsKey(pair.Value) ? named[pair.Value] : Value(pair.Value, com);
+                }
+            }
+            return h;
+        }
+
+        /// <summary>The member of the host's enumeration (…_ATT or …_PAR, the drawing module's first) of that name, else the name.</summary>
+        private static object Member(string drawingModule, string suffix, string name)
+        {
+            IEnumerable<Type> enums = typeof(DetailingHost).Assembly.GetTypes().Where(t => t.IsEnum && t.Name.EndsWith(suffix) && Enum.IsDefined(t, name));
+            Type found = enums.OrderBy(t => t.Name.IndexOf(drawingModule, StringComparison.OrdinalIgnoreCase) >= 0 ? 0 : 1).FirstOrDefault();
+            return found != null ? Enum.Parse(found, name) : (object)name;
+        }
+
+        private static object Value(string text, bool com)
+        {
+            double number;
+            string[] xyz = text.Split(',');
+            if (xyz.Length >= 2 && xyz.Length <= 3 && xyz.All(v => double.TryParse(v, NumberStyles.Float, CultureInfo.InvariantCulture, out number)))
+            {
+                double[] p = xyz.Select(v => double.Parse(v, CultureInfo.InvariantCulture)).ToArray();
+                if (com)
+                    return p;
+                return p.Length == 2 ? (object)new Autodesk.SOLRADEX.Common.RbctDotPoint2d(p[0], p[1]) : new Autodesk.SOLRADEX.Common.RbctDotPoint3d(p[0], p[1], p[2]);
+            }
+            return double.TryParse(text, NumberStyles.Float, CultureInfo.InvariantCulture, out number) ? (object)number : text;
+        }
+
+        /// <summary>Every element of the reference model is new to the host it is written into.</summary>
+        private static void MarkForCreate(ReferenceModel refModel)
+        {
+            foreach (RefElementBase element in Elements(refModel))
+                element.Mark4Create = true;
+        }
+
+        private static IEnumerable<RefElementBase> Elements(ReferenceModel m)
+        {
+            for (int i = 0; i < m.SizeLevel(); i++) yield return m.GetLevel(i);
+            for (int i = 0; i < m.SizeFamInst(); i++) yield return m.GetFamInstance(i);
+            for (int i = 0; i < m.SizeFloor(); i++) yield return m.GetFloor(i);
+            for (int i = 0; i < m.SizeWall(); i++) yield return m.GetWall(i);
+            for (int i = 0; i < m.SizeOpenings(); i++) yield return m.GetOpening(i);
+            for (int i = 0; i < m.SizeGroups(); i++) yield return m.GetGroup(i);
+        }
+
+        /// <summary>The reference model as printed: its levels and elements, each with its fields.</summary>
+        public static string Describe(ReferenceModel m)
+        {
+            System.Text.StringBuilder text = new System.Text.StringBuilder();
+            text.AppendLine("reference model: " + m.SizeLevel() + " levels, " + m.SizeFamInst() + " members, " + m.SizeFloor() + " floors, " + m.SizeWall() + " walls, " + m.SizeOpenings() + " openings");
+            foreach (RefElementBase element in Elements(m))
+                text.AppendLine("  " + element.GetType().Name + " " + (element.UnId != null ? element.UnId.AsString() : "-") + Fields(element, 0));
+            return text.ToString();
+        }
+
+        private static string Fields(object owner, int depth)
+        {
+            string text = "";
+            foreach (FieldInfo field in owner.GetType().GetFields(BindingFlags.Public | BindingFlags.Instance).Where(f => f.Name != "UnId"))
+                text += " " + field.Name + "=" + Show(field.GetValue(owner), depth);
+            // the data classes of the reference model keep some values in properties
+            if (owner.GetType().Namespace == "REX.ModelSynch.Data")
+                foreach (PropertyInfo property in owner.GetType().GetProperties(BindingFlags.Public | BindingFlags.Instance).Where(p => p.CanRead && p.GetIndexParameters().Length == 0))
+                    text += " " + property.Name + "=" + Show(property.GetValue(owner, null), depth);
+            return text;
+        }
+
+        private static string Show(object value, int depth)
+        {
+            if (value == null)
+                return "-";
+            if (value is string || value.GetType().IsPrimitive || value.GetType().IsEnum)
+                return Convert.ToString(value, CultureInfo.InvariantCulture);
+            if (value is REX.Common.Geometry.REXxyz)
+            {
+                REX.Common.Geometry.REXxyz p = (REX.Common.Geometry.REXxyz)value;
+                return string.Format(CultureInfo.InvariantCulture, "({0:0.###},{1:0.###},{2:0.###})", p.x, p.y, p.z);
+            }
+            if (value.GetType().Namespace == "REX.ContentGenerator.Families")
+            {
+                // a family type: its family and type names
+                FieldInfo family = value.GetType().GetField("FamilyName"), type = value.GetType().GetField("TypeName");
+                if (family != null && type != null)
+                    return "'" + family.GetValue(value) + ":" + type.GetValue(value) + "'";
+            }
+            if (value is IEnumerable)
+                return "[" + string.Join(" ", ((IEnumerable)value).Cast<object>().Select(v => Show(v, depth + 1))) + "]";
+            if (value is REX.ModelSynch.Data.SynCurve)
+                return Show(((REX.ModelSynch.Data.SynCurve)value).EndPoint, depth);
+            if (depth >= 2)
+                return value.GetType().Name;
+            string fields = Fields(value, depth + 1);
+            return fields.Length == 0 ? value.GetType().Name : "{" + fields.Trim() + "}";
+        }
+
+        private static void PrintHost(string host)
+        {
+            switch (host)
+            {
+                case "revit":
+                    foreach (Autodesk.Revit.DB.Element element in bimApp.ActiveUIDocument.Document.AllElements)
+                        Console.WriteLine("  " + BimHost.Describe(element));
+                    break;
+                case "robot":
+                    Console.WriteLine(RobotOM.RobotHost.Describe());
+                    break;
+                default:
+                    foreach (DrawingEntity e in DetailingHost.Current.Database.Entities)
+                        Console.WriteLine("  " + e.Id + " " + e.Kind + " '" + (e.Values.ContainsKey("Name") ? e.Values["Name"] : "") + "' " + string.Join(" ", e.Points.Select(p => "(" + string.Join(",", p.Select(v => v.ToString("0.###", CultureInfo.InvariantCulture))) + ")")));
+                    break;
+            }
+        }
+
+        /// <summary>Progress of a run as the host shows it: each stage printed, with its steps counted.</summary>
+        private class Progress : ISynchronizationProgress
+        {
+            private EnumProgressStage stage;
+            private int steps;
+
+            public void SetStage(EnumProgressStage stage, int stepCount = 0)
+            {
+                End();
+                this.stage = stage;
+                Console.WriteLine("stage " + stage + (stepCount > 0 ? " (" + stepCount + " steps)" : ""));
+            }
+
+            public void Step() { steps++; }
+
+            /// <summary>Prints the steps of the last stage.</summary>
+            public void Done() { End(); }
+            public void Hide() { }
+            public void Show() { }
+
+            private void End()
+            {
+                if (steps > 0)
+                    Console.WriteLine("stage " + stage + " done: " + steps + " steps");
+                steps = 0;
+            }
+        }
+    }
+}

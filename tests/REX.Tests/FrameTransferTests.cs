@@ -1,0 +1,118 @@
+using System;
+using System.IO;
+using System.Linq;
+using Host;
+using RobotOM;
+using Xunit;
+
+namespace REX.Tests
+{
+    // 025, the frame of the mechanical CAD host's document taken to the analysis program: started as the hosts
+    // start it (ExtensionModule.Run; for the save, the application with the mechanical CAD host's context)
+    // through stubs/Host's "inventor" mode, which plays the user: the job chosen on the main window, Apply,
+    // both corrections ticked in the options and OK, the file picked, the log closed, the main window closed.
+    // A portal frame: two HEA200 columns, an IPE300 beam turned by 90 degrees, a fixed and a pinned support.
+    public class FrameTransferTests
+    {
+        private static readonly string[] Portal =
+        {
+            "material S235 E=210000e6 G=81000e6 density=78.5e3",
+            "section HEA200 A=53.8e-4 Iy=3692e-8 Iz=1336e-8 J=21e-8",
+            "section IPE300 A=53.8e-4 Iy=8356e-8 Iz=604e-8 J=20e-8",
+            "node 1 at=0,0,0",
+            "node 2 at=0,0,4",
+            "node 3 at=6,0,4",
+            "node 4 at=6,0,0",
+            "member 1 nodes=1,2 section=HEA200 material=S235",
+            "member 2 nodes=2,3 section=IPE300 material=S235 rotation=90",
+            "member 3 nodes=3,4 section=HEA200 material=S235",
+            "support 1 fixed=111111",
+            "support 4 fixed=111000",
+            "case DEAD",
+            "load DEAD member=2 q=0,0,-5000",
+            "load DEAD node=2 f=10000,0,0,0,0,0",
+            // the analysis program's open model before the run
+            "robot.node 1 at=0,0,0",
+            "robot.node 2 at=0,0,3",
+            "robot.section OLD",
+            "robot.bar 1 nodes=1,2 section=OLD",
+        };
+
+        [Fact]
+        public void ImportSendsTheFrameToTheAnalysisProgramAsANewModel()
+        {
+            Assert.Equal(0, Run(typeof(REX.DInventor2Robot.ExtensionModule), "import", "portal-import"));
+
+            // the open model replaced by the frame
+            Assert.Equal(new[] { "1:1-2 HEA200 S235", "2:2-3 IPE300 S235", "3:3-4 HEA200 S235" }, Bars());
+            Assert.Equal(Math.PI / 2, ((RobotBarClass)RobotHost.Structure.Bars.Get(2)).Gamma, 6);
+            RobotNodeClass top = (RobotNodeClass)RobotHost.Structure.Nodes.Get(3);
+            Assert.Equal(new[] { 6.0, 0, 4 }, new[] { top.X, top.Y, top.Z });
+            Assert.Contains("111111", ((RobotNodeClass)RobotHost.Structure.Nodes.Get(1)).GetLabelName(IRobotLabelType.I_LT_SUPPORT));
+            Assert.Contains("111000", ((RobotNodeClass)RobotHost.Structure.Nodes.Get(4)).GetLabelName(IRobotLabelType.I_LT_SUPPORT));
+            Assert.Equal("", ((RobotNodeClass)RobotHost.Structure.Nodes.Get(2)).GetLabelName(IRobotLabelType.I_LT_SUPPORT));
+        }
+
+        [Fact]
+        public void SaveWritesTheFrameToTheAnalysisProgramsFile()
+        {
+            Assert.Equal(0, Run(typeof(REX.DInventor2Robot.Application), "save", "portal-save"));
+
+            // the file beside the document holds the frame; the analysis program's model is untouched
+            string[] lines = File.ReadAllLines(MechanicalHost.TransferFile);
+            Assert.Equal("portal-save.rtd", Path.GetFileName(MechanicalHost.TransferFile));
+            Assert.Equal("FRAME;1", lines[0]);
+            Assert.Contains("MEMBER;2;2;3;IPE300;S235;90", lines);
+            Assert.Contains("SUPPORT;4;111000", lines);
+            Assert.Contains("MEMBERLOAD;DEAD;2;0;0;-5000", lines);
+            Assert.Equal(new[] { "1:1-2 OLD " }, Bars());
+        }
+
+        [Fact]
+        public void LoadReadsTheFileIntoTheAnalysisProgram()
+        {
+            // the file as the mechanical CAD host's add-in writes it for a save
+            MechanicalHost.Load(Model(Portal.Where(l => !l.StartsWith("robot.")).ToArray()), "portal-load");
+            new Inventor.FrameAnalysisAddIn().ExportData(new Inventor.Application().ActiveDocument, MechanicalHost.TransferFile);
+
+            Assert.Equal(0, Run(typeof(REX.DInventor2Robot.ExtensionModule), "load", "portal-load"));
+
+            Assert.Equal(new[] { "1:1-2 HEA200 S235", "2:2-3 IPE300 S235", "3:3-4 HEA200 S235" }, Bars());
+            Assert.Equal(Math.PI / 2, ((RobotBarClass)RobotHost.Structure.Bars.Get(2)).Gamma, 6);
+            Assert.Contains("111111", ((RobotNodeClass)RobotHost.Structure.Nodes.Get(1)).GetLabelName(IRobotLabelType.I_LT_SUPPORT));
+        }
+
+        [Fact]
+        public void UpdateMergesTheFrameIntoTheOpenModel()
+        {
+            Assert.Equal(0, Run(typeof(REX.DInventor2Robot.ExtensionModule), "update", "portal-update"));
+
+            // the bar that was there stays; the frame's come after it, on nodes of their own
+            Assert.Equal(new[] { "1:1-2 OLD ", "2:3-4 HEA200 S235", "3:4-5 IPE300 S235", "4:5-6 HEA200 S235" }, Bars());
+            Assert.Contains("111111", ((RobotNodeClass)RobotHost.Structure.Nodes.Get(3)).GetLabelName(IRobotLabelType.I_LT_SUPPORT));
+        }
+
+        private static int Run(Type start, string job, string name)
+        {
+            RobotApplicationClass.StopRunning(); // a new analysis program for each test
+            return MechanicalHost.Run(Model(Portal), start, job, name);
+        }
+
+        private static ModelFile Model(string[] lines)
+        {
+            string path = Path.GetTempFileName();
+            File.WriteAllLines(path, lines);
+            try { return ModelFile.Read(path); }
+            finally { File.Delete(path); }
+        }
+
+        /// <summary>The analysis program's bars: "number:start-end section material".</summary>
+        private static string[] Bars()
+        {
+            IRobotCollection bars = RobotHost.Structure.Bars.GetAll();
+            return Enumerable.Range(1, bars.Count).Select(i => (RobotBarClass)bars.Get(i))
+                .Select(b => b.Number + ":" + b.StartNode + "-" + b.EndNode + " " + b.GetLabelName(IRobotLabelType.I_LT_BAR_SECTION) + " " + b.GetLabelName(IRobotLabelType.I_LT_MATERIAL))
+                .ToArray();
+        }
+    }
+}
