@@ -8,7 +8,7 @@ runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net472/xunit.cons
 passed=0; failed=0
 for dll in tests/*/bin/Debug/*.Tests.dll; do
   xml=$(mktemp)
-  xvfb-run -a mono "$runner" "$dll" -noshadow -parallel none -xml "$xml"
+  timeout 1800 xvfb-run -a mono "$runner" "$dll" -noshadow -parallel none -xml "$xml"
   p=$(grep -o 'passed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9); f=$(grep -o ' failed="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
   e=$(grep -o ' errors="[0-9]*"' "$xml" | head -1 | tr -dc 0-9)
   passed=$((passed + ${p:-0})); failed=$((failed + ${f:-1} + ${e:-0}))
