@@ -23,6 +23,7 @@ namespace Host
 
         public static void Load(ModelFile model)
         {
+            RobotApplicationClass.StopRunning(); // the model is read into a newly started program
             RobotHost.Start();
             foreach (ModelFile.Line line in model.Lines)
             {

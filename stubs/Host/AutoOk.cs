@@ -23,6 +23,16 @@ namespace Host
             timer.Start();
         }
 
+        /// <summary>Stops watching: for a caller that answers the windows itself.</summary>
+        public static void Disarm()
+        {
+            if (timer == null)
+                return;
+            timer.Stop();
+            timer.Dispose();
+            timer = null;
+        }
+
         private static void OnTick(object sender, EventArgs e)
         {
             foreach (Form form in Application.OpenForms.Cast<Form>().ToList())

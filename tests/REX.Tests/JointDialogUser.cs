@@ -33,6 +33,7 @@ namespace REX.Tests
         /// </summary>
         public static bool Run(Func<bool> start, Action<Form> fill, List<string> answered)
         {
+            Host.AutoOk.Disarm(); // this user answers the windows, not the Host's
             HashSet<Form> seen = new HashSet<Form>();
             Exception failed = null;
             bool result;

@@ -51,6 +51,7 @@ namespace REX.Tests
         /// <summary>Two columns of the analysis program, read by its module.</summary>
         private static ReferenceModel LoadFromAnalysisProgram()
         {
+            RobotApplicationClass.StopRunning(); // a newly started program
             RobotHost.Start();
             RobotHost.AddNode(1, 0, 0, 0);
             RobotHost.AddNode(2, 0, 0, 3.5);

@@ -1,0 +1,213 @@
+using System;
+using System.IO;
+using System.Linq;
+using Autodesk.REX.Common;
+using Autodesk.Revit.DB;
+using Autodesk.Revit.UI;
+using Host;
+using RobotOM;
+using SOLRADEX.GardeTro;
+using SOLRADEX.GardeTro.Resources.Dialogs;
+using Xunit;
+
+namespace REX.Tests
+{
+    // 002/003/024/011, the steel connections of issue 12, started as their hosts start them (stubs/Host):
+    // each module's screen is answered OK by the Host's auto-OK, then the host model is read back.
+    public class SteelConnectionHostTests
+    {
+        private static ModelFile Sample(string name)
+        {
+            string dir = Path.GetDirectoryName(typeof(SteelConnectionHostTests).Assembly.Location);
+            return ModelFile.Read(Path.Combine(dir, "..", "..", "..", "..", "stubs", "Host", "samples", name));
+        }
+
+        /// <summary>
+        /// A module started as the analysis program starts a joint's module: a user-mode dialog on the
+        /// open joint, with no parent window; its screen is answered OK.
+        /// </summary>
+        private static bool StartInTheAnalysisProgram(REX.Common.REXFoundationApplication application)
+        {
+            REXContext context = new REXContext();
+            context.Control.Mode = REXMode.REX_MODE_USER;
+            context.Control.ControlMode = REXControlMode.REX_CONTROL_MODE_DIALOG;
+            context.Product.Type = REXInterfaceType.REX_INTERFACE_ROBOT;
+            context.Control.Parent = null;
+            if (!new REXEnvironment(EngineLocator.GetEngineVersionName()).LoadEngine(ref context) || !application.Create(ref context))
+                return false;
+            AutoOk.Arm();
+            return application.Show();
+        }
+
+        // (a) 003, column base, in the BIM host: on the selected column its main form opens; OK
+        // generates the connection's family and places one instance of it at the column's base.
+        [Fact]
+        public void ColumnBaseInTheBimHostPlacesTheConnectionOnTheColumn()
+        {
+            UIApplication ui = BimHost.Load(Sample("columnbase.model"));
+            Document doc = ui.ActiveUIDocument.Document;
+            FamilyInstance column = doc.AllElements.OfType<FamilyInstance>().Single(e => e.Name == "C1");
+            string message = "";
+
+            Result result = BimHost.Execute(new REX.DSteelConnColumnB.DirectRevitAccess(), ui, ref message);
+
+            Assert.Equal(Result.Succeeded, result);
+            FamilyInstance connection = doc.AllElements.OfType<FamilyInstance>().Single(e => e != column);
+            Assert.NotNull(connection.Symbol);
+            Assert.Contains(doc.AllElements.OfType<Family>(), f => f == connection.Symbol.Family && f.Name != "HEA");
+            // placed at the column's base (level 0), on its footprint (b 0.984 x h 0.951 ft around 0,0)
+            XYZ at = ((LocationPoint)connection.Location).Point;
+            Assert.Equal(0.0, at.Z, 6);
+            Assert.InRange(Math.Abs(at.X), 0.0, 0.984 / 2 + 1e-6);
+            Assert.InRange(Math.Abs(at.Y), 0.0, 0.951 / 2 + 1e-6);
+        }
+
+        // (c) 024, end plate, in the BIM host: on the selected steel column and beam (I sections) the
+        // beam-to-column factory analyses the two members and, on OK (and Yes to extending the column),
+        // generates the end-plate connection's family and places one instance of it.
+        [Fact]
+        public void EndPlateInTheBimHostPlacesTheConnectionOfBeamAndColumn()
+        {
+            UIApplication ui = BimHost.Load(Sample("endplate.model"));
+            Document doc = ui.ActiveUIDocument.Document;
+            FamilyInstance[] members = doc.AllElements.OfType<FamilyInstance>().ToArray();
+            string message = "";
+
+            Result result = BimHost.Execute(new REX.DSteelConnB2CEP.DirectRevitAccess(), ui, ref message);
+
+            Assert.Equal(Result.Succeeded, result);
+            FamilyInstance connection = doc.AllElements.OfType<FamilyInstance>().Single(e => !members.Contains(e));
+            Assert.NotNull(connection.Symbol);
+            Family family = connection.Symbol.Family;
+            Assert.DoesNotContain(family.Name, new[] { "HEA", "IPE" });
+            Assert.Contains(family, doc.AllElements.OfType<Family>());
+        }
+
+        // (b) 003, column base, in the analysis program: on the open fixed column-base joint (HEA300 on
+        // node 1, a 20 mm base plate, the program's anchor bolt classes) the module reads the joint,
+        // shows it, and on OK writes it back: the base plate and the column section as read, and the
+        // stiffeners and foot plate of its data.
+        [Fact]
+        public void ColumnBaseInTheAnalysisProgramWritesTheFixedJointBack()
+        {
+            JointDialogUser.NewStructure("HEA300", "S235", new[] { 0.0, 0, 0 }, new[] { 0.0, 0, 4 });
+            RobotHost.AddBar(1, 1, 2, "HEA300", "S235");
+            RJointFixedColumnBaseClass open = RobotHost.AddJoint(new RJointFixedColumnBaseClass(), 1, IRJointConnectionType.JointT_Column_FixedColumnBase, 1, 1);
+            open.Profile.BarNumber = 1;
+            open.Profile.Section = "HEA300";
+            open.Profile.Material = "S235";
+            open.ColumnLength = 4;
+            open.Base.Thick = 0.02;
+            RobotNamesArray classes = open.BoltsClassVector(0);
+            classes.Set(1, "4.6");
+            classes.Set(2, "8.8");
+            RobotNamesArray diameters = open.BoltsDimensionNamesVector(0);
+            diameters.Set(1, "M16");
+            diameters.Set(2, "M20");
+            RobotValuesArray sizes = open.BoltsDimensionsVector(0);
+            sizes.Set(1, 0.016);
+            sizes.Set(2, 0.02);
+            RobotHost.OpenJoint(1);
+            Assert.NotEqual(IRJointFixedColumnBaseStiffType.FixedColumnBase_SimpleStiff, open.StiffType);
+
+            bool result = StartInTheAnalysisProgram(new REX.DSteelConnColumnB.Application());
+
+            Assert.True(result);
+            RJointFixedColumnBase joint = (RJointFixedColumnBase)JointDialogUser.Joint(1);
+            Assert.Equal(0.02, joint.Base.Thick, 6);
+            Assert.Equal("HEA300", joint.Profile.Section);
+            Assert.Equal(IRJointFixedColumnBaseStiffType.FixedColumnBase_SimpleStiff, joint.StiffType);
+            Assert.Equal(IRJointFootPlateType.FootPlate_TypeWeld, joint.FootPlate.Type);
+        }
+
+        // (d) 024, end plate, in the analysis program: on the open knee joint of stubs/Host/samples/
+        // knee.model (column bar 1, beam bar 2 at node 2) the knee factory reads the joint, shows it,
+        // and on OK writes it back with its bolt rows.
+        [Fact]
+        public void KneeInTheAnalysisProgramWritesTheKneeJointBack()
+        {
+            RobotApplicationClass.StopRunning();
+            AnalysisHost.Load(Sample("knee.model"));
+            RJointKnee open = (RJointKnee)JointDialogUser.Joint(1);
+            Assert.Equal(0, open.Bolts.Rows);
+
+            bool result = StartInTheAnalysisProgram(new REX.DSteelConnB2CEP.Application());
+
+            Assert.True(result);
+            RJointKnee joint = (RJointKnee)JointDialogUser.Joint(1);
+            Assert.Equal(1, joint.Bolts.Rows);
+        }
+
+        // A connection's parameter set as a detailing-host connection declares it: a plate thickness,
+        // a bolt count and a weld flag.
+        private class EndPlateParameters : RbcsStructure
+        {
+            public override string Name() { return "EndPlate"; }
+
+            public override void InitParameters()
+            {
+                Parameters.Add(new RbcsParameter(0, RbcsParameterType.Numeric));
+                Parameters.Add(new RbcsParameter(1, RbcsParameterType.Numeric));
+                Parameters.Add(new RbcsParameter(2, RbcsParameterType.Bool));
+            }
+        }
+
+        // (g) 011, templates, in the detailing host: the template control saves the parameter set
+        // under a name typed in its save window (in the user's data folder of the host), and choosing
+        // that template again brings the saved values back after they were changed.
+        [Fact]
+        public void ConnectionParametersSavedAsATemplateAreLoadedBack()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "rt4-templates-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            Autodesk.SOLRADEX.StandIn.DetailingHost host = Autodesk.SOLRADEX.StandIn.DetailingHost.Start("RBCS");
+            host.Database.DataPath = folder;
+            GardeTro.Init(host.DotAutoCAD, host.DotRcad);
+            GardeTro.HideParameterEvents = false;
+            RbcsStructure parameters = new EndPlateParameters();
+            parameters.Parameters[0].TextValue = "20";
+            parameters.Parameters[1].TextValue = "4";
+            parameters.Parameters[2].TextValue = "True";
+            RbcsTemplatCtr templates = new RbcsTemplatCtr();
+            templates.InitTemplate(ref parameters);
+            System.Windows.Forms.Form page = new System.Windows.Forms.Form(); // the connection's window the control sits on
+            page.Controls.Add(templates);
+            page.Show();
+
+            // the user at the save window: types the template's name and presses its OK (the window's accept button)
+            var answered = new System.Collections.Generic.List<string>();
+            using (System.Windows.Forms.Timer user = new System.Windows.Forms.Timer { Interval = 300 })
+            {
+                user.Tick += delegate
+                {
+                    System.Windows.Forms.Form form = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>()
+                        .FirstOrDefault(f => f.Visible && f.Modal && !answered.Contains(f.Name));
+                    if (form == null)
+                        return;
+                    answered.Add(form.Name);
+                    JointDialogUser.Find<System.Windows.Forms.TextBox>(form, "m_txt0").Text = "T20";
+                    form.BeginInvoke((Action)(() => ((System.Windows.Forms.Button)form.AcceptButton).PerformClick()));
+                };
+                user.Start();
+                templates.btnSaveAsTmpl.PerformClick();
+            }
+            parameters.Parameters[0].TextValue = "12";
+            parameters.Parameters[1].TextValue = "2";
+            parameters.Parameters[2].TextValue = "False";
+            // the user picks the saved template in the list; the desktop framework's list-only combo box
+            // raises TextChanged on a new selection, Mono's does not: raised here as the framework does
+            templates.cmbTmpl.SelectedIndex = -1;
+            templates.cmbTmpl.SelectedItem = "T20";
+            typeof(System.Windows.Forms.Control).GetMethod("OnTextChanged", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
+                .Invoke(templates.cmbTmpl, new object[] { EventArgs.Empty });
+
+            Assert.Equal(new[] { "TemplateSaveForm" }, answered);
+            Assert.Contains("T20", templates.cmbTmpl.Items.Cast<object>().Select(i => i.ToString()));
+            Assert.Equal(20.0, parameters.Parameters[0].NumericValue, 6);
+            Assert.Equal(4.0, parameters.Parameters[1].NumericValue, 6);
+            Assert.Equal("True", parameters.Parameters[2].TextValue);
+            page.Close();
+            Directory.Delete(folder, true);
+        }
+    }
+}
