@@ -16,6 +16,7 @@ namespace Autodesk.REX.Common
 		Revit = 1,
 		RevitInterface = Revit,
 		REX_IF_REVIT = Revit,
+		REX_INTERFACE_REVIT = Revit, // 016's start in the BIM host
 		RIT_REVIT = Revit,
 		REVIT = Revit,
 		ritRevit = Revit,
@@ -120,6 +121,7 @@ namespace Autodesk.REX.Common
 		PFS = Multi,
 		MODE_AUX = Multi,
 		REX_MODE_USER = Multi,
+		REX_CONTROLLED = Multi, // 016's start in the BIM host, as 010's and 022's (Editing, PFS)
 		Editing = Multi
 	}
 
@@ -148,6 +150,7 @@ namespace Autodesk.REX.Common
 		REX_ECM_view_plate = Object,
 		CONTROL_KEYIN = Object, // 027's start: the joint dialog that the analysis program waits on, as 007's REX_ECM_view_plate
 		Revit = Object,
+		REX_CLOSE_ON_HIDE = Object, // 016's start in the BIM host
 		Background = 5
 	}
 
@@ -158,13 +161,18 @@ namespace Autodesk.REX.Common
 		Ok = 1,
 		OK = Ok,
 		OkModify = Ok,
+		Succeeded = Ok, // 016: what its start maps to the host's Succeeded
 		Cancel = 2,
 		Canceled = Cancel,
+		Cancelled = Cancel, // 016: what its start maps to the host's Cancelled
+		REX_RESULT_HALT = Cancel,
 		Cleared = 3,
 		NotCleared = 4,
 		Warning = 5,
 		WARNING = Warning,
 		Error = 6,
+		Failed = Error, // 016: what its start maps to the host's Failed
+		REX_RESULT_IMMEDIATE_EXIT = Error,
 		INFORMATION = 7
 	}
 
@@ -205,6 +213,7 @@ namespace Autodesk.REX.Common
 		rst_el_Information = REX_MESSAGE_INFO,
 		REXERROR_INFORMATION = REX_MESSAGE_INFO,
 		Info = REX_MESSAGE_INFO,
+		rMomentumLow = REX_MESSAGE_INFO, // 016's error log: message, warning, error
 		Ok = REX_MESSAGE_INFO,
 		Classic = REX_MESSAGE_INFO,
 		ERRMSG_WARNING_OK = REX_MESSAGE_INFO,
@@ -213,6 +222,7 @@ namespace Autodesk.REX.Common
 		REXErrorMinor = Warning,
 		RE_ERROR_WARNING = Warning,
 		REXERROR_WARNING = Warning,
+		rMomentumMedium = Warning,
 		Error = 2,
 		REX_MESSAGE_ERROR = Error,
 		Not_OK = Error,
@@ -223,6 +233,7 @@ namespace Autodesk.REX.Common
 		RE_USER_ERROR = Error,
 		REX_ERROR_ERROR = Error,
 		ERROR = Error,
+		rMomentumHigh = Error,
 		FatalError = 3,
 		Fatal = FatalError,
 		REXErrorLevel_Critical = FatalError,

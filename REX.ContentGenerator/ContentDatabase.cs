@@ -76,10 +76,31 @@ namespace REX.ContentGenerator
             List<XElement> all = Load(fileName, path).Root.Elements("Database").ToList();
             if (!string.IsNullOrEmpty(dbName))
             {
-                XElement named = all.FirstOrDefault(d => Same((string)d.Attribute("Name"), dbName));
+                XElement named = all.FirstOrDefault(d => Named(d, dbName));
                 if (named != null) { all.Remove(named); all.Insert(0, named); }
             }
             return all;
+        }
+
+        /// <summary>
+        /// Whether a database answers to a name: its own (Name) or the name of the file under which the
+        /// detailing host's catalogues keep it (File, e.g. "EUROpro" for sections, "RmatEURO" for materials).
+        /// </summary>
+        public static bool Named(XElement database, string dbName)
+        {
+            return Same((string)database.Attribute("Name"), dbName) || Same((string)database.Attribute("File"), dbName);
+        }
+
+        /// <summary>
+        /// The name a section request stands for: its name, or, when the name carries no size ("HEA" with
+        /// DIM1 200; "L" with 100, 100, 10), the name followed by its sizes ("HEA200", "L100x100x10").
+        /// </summary>
+        public static string SectionName(REXDBItemNames d)
+        {
+            string name = d.NAME ?? string.Empty;
+            if (name.Any(char.IsDigit) || d.DIM1 <= 0) return name;
+            string sizes = string.Join("x", new[] { d.DIM1, d.DIM2, d.DIM3 }.TakeWhile(v => v > 0).Select(v => v.ToString("0.###", CultureInfo.InvariantCulture)).ToArray());
+            return name + sizes;
         }
 
         public static bool Same(string a, string b)
@@ -162,7 +183,7 @@ namespace REX.ContentGenerator
             List<REXSectionDBDescription> found = new List<REXSectionDBDescription>();
             foreach (XElement db in Databases(SectionsFile, path, dbName))
             {
-                if (!allDatabases && !string.IsNullOrEmpty(dbName) && !Same(Text(db, "Name"), dbName)) continue;
+                if (!allDatabases && !string.IsNullOrEmpty(dbName) && !Named(db, dbName)) continue;
                 foreach (XElement s in db.Elements("Section"))
                     if (string.IsNullOrEmpty(name) || Same(Text(s, "Name"), name) || Same(Text(s, "Alias"), name))
                         found.Add(ReadSection(db, s));
@@ -196,7 +217,7 @@ namespace REX.ContentGenerator
             List<REXMaterialDBDescription> found = new List<REXMaterialDBDescription>();
             foreach (XElement db in Databases(MaterialsFile, path, dbName))
             {
-                if (!allDatabases && !string.IsNullOrEmpty(dbName) && !Same(Text(db, "Name"), dbName)) continue;
+                if (!allDatabases && !string.IsNullOrEmpty(dbName) && !Named(db, dbName)) continue;
                 foreach (XElement m in db.Elements("Material"))
                     if (string.IsNullOrEmpty(name) || Same(Text(m, "Name"), name))
                         found.Add(ReadMaterial(db, m));

@@ -101,7 +101,7 @@ namespace REX.ContentGenerator.Converters
             REXSectionDBDescription section = description as REXSectionDBDescription;
             if (section != null)
             {
-                REXSectionDBDescription found = FindSection(section.Directory, section.DBName, section.GetName(), Settings.MultiSearch);
+                REXSectionDBDescription found = FindSection(section.Directory, section.DBName, ContentDatabase.SectionName(section.Description), Settings.MultiSearch);
                 if (found == null) return null;
                 REXFamilyType_DBSection ft = new REXFamilyType_DBSection();
                 ft.Parameters = found;

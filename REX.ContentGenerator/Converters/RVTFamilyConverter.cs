@@ -61,8 +61,9 @@ namespace REX.ContentGenerator.Converters
         #region Host type to family type
 
         /// <summary>
-        /// The kind of section an element (a family instance or symbol) has: Section when its type is a
-        /// section of the databases, Profile when it is parametric (has dimension parameters), else Other.
+        /// The kind of section an element (a family instance or symbol) has: Section (001 spells it
+        /// Structural_Beam) when its type is a section of the databases, Profile (001: Structural_Column)
+        /// when it is parametric (has dimension parameters), else Other.
         /// </summary>
         public ECategoryType GetCertifiedCategoryOfElement(Element element)
         {
@@ -294,7 +295,7 @@ namespace REX.ContentGenerator.Converters
 
             if (string.IsNullOrEmpty(family.TypeName)) family.TypeName = typeName;
             if (string.IsNullOrEmpty(family.FamilyName)) family.FamilyName = familyName;
-            bool column = family.ElementType == EElementType.Column || category == ECategoryType.Structural_Column;
+            bool column = family.ElementType == EElementType.Column;
             BuiltInCategory bic = column ? BuiltInCategory.OST_StructuralColumns : BuiltInCategory.OST_StructuralFraming;
 
             Family fam = m_document.AllElements.OfType<Family>().FirstOrDefault(f => f.Name == familyName);
@@ -533,11 +534,15 @@ namespace REX.ContentGenerator.Converters
         /// <summary>When true, the analysis program's labels take part in the mapping.</summary>
         public bool Labels;
 
+        /// <summary>When true, rebars are corrected after they are generated.</summary>
+        public bool RebarPostGenerateCorrection;
+
         /// <summary>Returns the settings to their defaults.</summary>
         public void Clean()
         {
             MakeCopy4GeomAnalyzing = false;
             Labels = false;
+            RebarPostGenerateCorrection = false;
         }
     }
 

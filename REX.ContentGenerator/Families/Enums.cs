@@ -12,8 +12,8 @@ namespace REX.ContentGenerator.Families
         Other = 0,
         Undefined = Other,
 
-        /// <summary>Materials.</summary>
-        Material = 1,
+        /// <summary>Materials (3, as 016 asks for a material by number).</summary>
+        Material = 3,
         MATERIAL = Material,
         eMaterial = Material,
         eCategoryMaterial = Material,
@@ -28,10 +28,16 @@ namespace REX.ContentGenerator.Families
         ColumnSection = Section,
         eCategoryFamilies = Section,
         StructConnection = Section,
+        /// <summary>001 reads a section certified as a database section under this spelling (a beam's section).</summary>
+        Structural_Beam = Section,
+        eSTRUCTURAL_FRAMING = Section,
 
-        /// <summary>Parametric sections (rectangle, circle, T, L ...), given by their dimensions.</summary>
-        Profile = 3,
+        /// <summary>Parametric sections (rectangle, circle, T, L ...), given by their dimensions (1, as 016 asks for them by number).</summary>
+        Profile = 1,
         FamParamSection = Profile,
+        /// <summary>001 reads a section certified as parametric under this spelling (a column's section).</summary>
+        Structural_Column = Profile,
+        eSTRUCTURAL_COLUMN = Profile,
 
         /// <summary>System families of the host (wall and floor types).</summary>
         eCategorySystemFamilies = 4,
@@ -72,13 +78,6 @@ namespace REX.ContentGenerator.Families
         PlateSystem = 12,
         TransomConnectionSystem = 13,
 
-        /// <summary>The section of a structural column, of either kind (database or parametric).</summary>
-        Structural_Column = 14,
-        eSTRUCTURAL_COLUMN = Structural_Column,
-
-        /// <summary>The section of a beam or brace, of either kind.</summary>
-        Structural_Beam = 15,
-        eSTRUCTURAL_FRAMING = Structural_Beam,
     }
 
     /// <summary>

@@ -169,7 +169,7 @@ namespace RBCTCOMSERVERLib
     }
 
     /// <summary>A reinforcement object of the drawing, seen as a CAD entity.</summary>
-    public class IRbctRbcrRcadEntity : IRbctAcadEntity
+    public partial class IRbctRbcrRcadEntity : IRbctAcadEntity
     {
         internal IRbctRbcrRcadEntity(IRbctAcadDocument doc, DrawingEntity e) : base(doc, e) { }
     }
@@ -179,7 +179,7 @@ namespace RBCTCOMSERVERLib
         internal IRbctAcadCircle(IRbctAcadDocument doc, DrawingEntity e) : base(doc, e) { }
     }
 
-    public class IRbctAcadModelSpace
+    public partial class IRbctAcadModelSpace
     {
         private readonly IRbctAcadDocument doc;
         internal IRbctAcadModelSpace(IRbctAcadDocument doc) { this.doc = doc; }

@@ -113,6 +113,15 @@ namespace Host
                 case "grid":
                     element = doc.AddElement(new Grid { Curve = LineOf(line) });
                     return element;
+                case "rebarbartype": // diameter in feet
+                    element = doc.AddElement(new RebarBarType { BarDiameter = line.Number("diameter") });
+                    break;
+                case "rebarhooktype": // angle in radians, style Standard or StirrupTie
+                    element = doc.AddElement(new RebarHookType { HookAngle = line.Number("angle"), Style = line["style"] == "StirrupTie" ? RebarStyle.StirrupTie : RebarStyle.Standard });
+                    break;
+                case "rebarcovertype": // distance in feet
+                    element = doc.AddElement(new RebarCoverType { CoverDistance = line.Number("distance") });
+                    break;
                 default:
                     return null;
             }

@@ -96,6 +96,7 @@ namespace Host
             {
                 case "revit":
                     bimApp = BimHost.Load(model);
+                    Face(bimApp.ActiveUIDocument.Document);
                     REXContext context = new REXContext();
                     context.Control.UserInterface = false;
                     module.SetSynchronizationMode(EnumSynchronizationMode.Transfer);
@@ -127,6 +128,39 @@ namespace Host
         }
 
         private static UIApplication bimApp;
+
+        /// <summary>The document of the BIM host last attached.</summary>
+        public static Autodesk.Revit.DB.Document BimDocument { get { return bimApp.ActiveUIDocument.Document; } }
+
+        /// <summary>
+        /// Every placed member of the BIM host faces a way: a column the plan's y axis turned by its
+        /// rotation, a beam or brace square to its line in plan. The model file gives none, so each
+        /// member of the document is given the way the host gives a member placed without one; and the
+        /// material parameter of an element is of the kind the host gives it (a material).
+        /// </summary>
+        private static void Face(Autodesk.Revit.DB.Document doc)
+        {
+            // the host's material parameter holds a material
+            foreach (Autodesk.Revit.DB.Element element in doc.AllElements)
+            {
+                Autodesk.Revit.DB.Parameter material = element.get_Parameter(Autodesk.Revit.DB.BuiltInParameter.MATERIAL_ID_PARAM);
+                if (material != null)
+                    material.Definition.ParameterType = Autodesk.Revit.DB.ParameterType.Material;
+            }
+            foreach (Autodesk.Revit.DB.FamilyInstance instance in doc.AllElements.OfType<Autodesk.Revit.DB.FamilyInstance>().Where(i => i.FacingOrientation == null))
+            {
+                Autodesk.Revit.DB.LocationPoint point = instance.Location as Autodesk.Revit.DB.LocationPoint;
+                Autodesk.Revit.DB.LocationCurve curve = instance.Location as Autodesk.Revit.DB.LocationCurve;
+                if (point != null)
+                    instance.FacingOrientation = new Autodesk.Revit.DB.XYZ(-Math.Sin(point.Rotation), Math.Cos(point.Rotation), 0);
+                else if (curve != null)
+                {
+                    Autodesk.Revit.DB.XYZ d = curve.Curve.get_EndPoint(1) - curve.Curve.get_EndPoint(0);
+                    double plan = Math.Sqrt(d.X * d.X + d.Y * d.Y);
+                    instance.FacingOrientation = plan > 1e-9 ? new Autodesk.Revit.DB.XYZ(-d.Y / plan, d.X / plan, 0) : new Autodesk.Revit.DB.XYZ(0, 1, 0);
+                }
+            }
+        }
         private static System.Windows.Forms.Timer arexTimer;
 
         /// <summary>
@@ -152,7 +186,9 @@ namespace Host
 
         /// <summary>
         /// A drawing of the detailing host: "drawing NAME" names its file, "section NAME db=DATABASE"
-        /// and "material NAME db=DATABASE" are entries of its catalogues, every other line is an
+        /// and "material NAME db=DATABASE" are entries of its catalogues (of a formwork drawing,
+        /// "material NAME type=MATERIALTYPE weight=UNITWEIGHT" is a material of the drawing, in N/m3);
+        /// every other line is an
         /// object of the drawing: "KIND NAME object=CLASS attr.key=value ... key=value", the kind an
         /// eRBC*_OBJ member name or a kind of the drawing's tables (STOREY, PLANE ...), in capitals;
         /// "attr.key" a value of the object's attribute attr (both named as the host's attribute and
@@ -169,6 +205,18 @@ namespace Host
             Dictionary<string, int> named = new Dictionary<string, int>();
             foreach (ModelFile.Line line in model.Lines.Where(l => l.Kind != "drawing"))
             {
+                // a material of the formwork drawing: "material NAME type=MATERIALTYPE weight=UNITWEIGHT"
+                // (N/m3), kept by the drawing's material service as the host keeps it
+                if (line.Kind == "material" && drawingModule == "RBCX")
+                {
+                    Autodesk.SOLRADEX.Formwork.Objects.Material material = new Autodesk.SOLRADEX.Formwork.Objects.Material();
+                    material.Name = line.Name;
+                    material.Type = (Autodesk.SOLRADEX.Formwork.Enums.MaterialType)Enum.Parse(typeof(Autodesk.SOLRADEX.Formwork.Enums.MaterialType), line["type"] ?? "REINFORCED_CONCRETE", true);
+                    material.UnitWeight = new Autodesk.SOLRADEX.Common.Units.N_per_m3(line.Number("weight"));
+                    named[line.Name] = h.DotRcad.GetFormworkService().GetMaterialService().AddMaterial(material);
+                    h.Database.Get(named[line.Name]).Values["Name"] = line.Name;
+                    continue;
+                }
                 // the sections and materials of the drawing's catalogues: "section NAME db=DATABASE"
                 if (line.Kind == "section" || line.Kind == "material")
                 {

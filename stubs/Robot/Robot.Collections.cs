@@ -142,7 +142,7 @@ namespace RobotOM
             return s;
         }
 
-        public RobotSelection CreatePredefined(IRobotPredefinedSelection kind) { return new RobotSelectionClass(IRobotObjectType.I_OT_OBJECT); }
+        public RobotSelection CreatePredefined(IRobotPredefinedSelection kind) { return kind == SupportNodesSelection ? SupportNodes() : new RobotSelectionClass(IRobotObjectType.I_OT_OBJECT); }
 
         public RobotSelection Get(IRobotObjectType type)
         {

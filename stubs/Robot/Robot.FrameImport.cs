@@ -35,8 +35,8 @@ namespace RobotOM
         /// label of the name), NODE, MEMBER (a bar with its section and material labels, its rotation in degrees
         /// as Gamma), SUPPORT (a support label per set of fixed directions, given to the node), LOADCASE (a simple
         /// case, numbered in order), MEMBERLOAD (a uniform load: a trapezoidal record on the bar, values 0..2 the
-        /// start qx, qy, qz and 3..5 the same at the end). NODALLOAD records are skipped: the stand-in has no
-        /// record type for a load on a node. An unknown record or a bad number throws.
+        /// start qx, qy, qz and 3..5 the same at the end), NODALLOAD (a force record on the node, values 0..5 the
+        /// FX, FY, FZ, MX, MY, MZ). An unknown record or a bad number throws.
         /// </summary>
         internal static RobotStructureClass ReadFrame(string path)
         {
@@ -123,7 +123,14 @@ namespace RobotOM
                                 break;
                             }
                         case "NODALLOAD":
-                            break;
+                            {
+                                RobotLoadRecordMngr records = cases[f[1]].Records;
+                                RobotLoadRecordClass record = (RobotLoadRecordClass)records.Get(records.New(IRobotLoadRecordType.I_LRT_NODE_FORCE));
+                                for (int i = 0; i < 6; i++)
+                                    record.SetValue(i, Number(f[3 + i]));
+                                record.Objects.FromText(f[2]);
+                                break;
+                            }
                         default:
                             throw new InvalidDataException("unknown record " + f[0]);
                     }

@@ -269,9 +269,11 @@ namespace RobotOM
             return b;
         }
 
-        public RCReinforcingBar Add2(string shapeCode, IRCBarType type, IRCBarSubType subType, double diameter, double length = 0)
+        /// <summary>Adds a bar of the shape code; a length that is not a number (Type.Missing) counts as none.</summary>
+        public RCReinforcingBar Add2(string shapeCode, IRCBarType type, IRCBarSubType subType, double diameter, object length = null)
         {
-            var b = new RCReinforcingBarClass(this, type, subType, diameter, length, shapeCode, ++lastEditorId);
+            double len = length is double ? (double)length : 0;
+            var b = new RCReinforcingBarClass(this, type, subType, diameter, len, shapeCode, ++lastEditorId);
             bars.Add(b);
             return b;
         }
@@ -289,20 +291,51 @@ namespace RobotOM
     [Serializable]
     public class RCVectorClass : RCVector
     {
-        public RCVectorClass(double x, double y, double z) { X = x; Y = y; Z = z; }
+        private readonly double[] xyz;
 
-        public double X { get; private set; }
-        public double Y { get; private set; }
-        public double Z { get; private set; }
+        public RCVectorClass(double x, double y, double z) { xyz = new[] { x, y, z }; }
+
+        /// <summary>A vector that reads and writes the given three numbers in place.</summary>
+        internal RCVectorClass(double[] coordinates) { xyz = coordinates; }
+
+        public double X { get { return xyz[0]; } set { xyz[0] = value; } }
+        public double Y { get { return xyz[1]; } set { xyz[1] = value; } }
+        public double Z { get { return xyz[2]; } set { xyz[2] = value; } }
     }
 
     [Serializable]
     public class RCBarShapeClass : RCBarShape
     {
-        public RCBarShapeClass(double length, int segments) { Length = length; Segments = segments; }
+        public RCBarShapeClass(double length, RCBarShapeSegmentsClass segments) { Length = length; Segments = segments; }
 
         public double Length { get; private set; }
-        public int Segments { get; private set; }
+        public RCBarShapeSegments Segments { get; private set; }
+    }
+
+    /// <summary>The segments of a bar's shape, made on first use; indexes start at 1.</summary>
+    [Serializable]
+    public class RCBarShapeSegmentsClass : RCBarShapeSegments
+    {
+        private readonly List<RCBarShapeSegmentClass> segments = new List<RCBarShapeSegmentClass>();
+
+        public int Count { get { return segments.Count; } }
+
+        public RCBarShapeSegment this[int index]
+        {
+            get
+            {
+                while (segments.Count < index) segments.Add(new RCBarShapeSegmentClass());
+                return segments[index - 1];
+            }
+        }
+    }
+
+    [Serializable]
+    public class RCBarShapeSegmentClass : RCBarShapeSegment
+    {
+        public double Angle { get; set; }
+        public double Diameter { get; set; }
+        public double Length { get; set; }
     }
 
     /// <summary>One bar (or group of bars) of an RC member, with its place and directions.</summary>
@@ -316,6 +349,7 @@ namespace RobotOM
         private double[] dirX = { 1, 0, 0 };
         private double[] dirY = { 0, 1, 0 };
         private readonly double length;
+        private readonly RCBarShapeSegmentsClass segments = new RCBarShapeSegmentsClass();
         private object editor;
 
         internal RCReinforcingBarClass(RCReinforcingBarsClass owner, IRCBarType type, IRCBarSubType subType, double diameter, double length, string shapeCode, int editorId)
@@ -342,7 +376,7 @@ namespace RobotOM
         /// <summary>The steel weight of the bar from its diameter and length.</summary>
         public double Weight { get { return Math.PI * Diameter * Diameter / 4.0 * length * SteelDensity; } }
 
-        public RCVector Position { get { return new RCVectorClass(position[0], position[1], position[2]); } }
+        public RCVector Position { get { return new RCVectorClass(position); } }
         public RCVector DirectionX { get { return new RCVectorClass(dirX[0], dirX[1], dirX[2]); } }
         public RCVector DirectionY { get { return new RCVectorClass(dirY[0], dirY[1], dirY[2]); } }
 
@@ -355,7 +389,7 @@ namespace RobotOM
             }
         }
 
-        public RCBarShape Shape { get { return new RCBarShapeClass(length, 1); } }
+        public RCBarShape Shape { get { return new RCBarShapeClass(length, segments); } }
 
         public void SetDirections(double xx, double xy, double xz, double yx, double yy, double yz)
         {

@@ -26,6 +26,14 @@ namespace RO3dDataLib
             return item;
         }
 
+        /// <summary>Appends the item made for the given number (an index the item refers to).</summary>
+        public T Append(int number)
+        {
+            var item = make(number);
+            items.Add(item);
+            return item;
+        }
+
         internal void AddExisting(T item) { items.Add(item); }
         internal IEnumerable<T> All { get { return items; } }
     }

@@ -28,6 +28,7 @@ namespace RobotOM
             nodes = new RobotNodeServerClass(this);
             bars = new RobotBarServerClass(this);
             objects = new RobotObjObjectServerClass(this);
+            selections.Owner = this;
         }
 
         internal int NextUniqueId() { return ++lastUniqueId; }
@@ -76,29 +77,71 @@ namespace RobotOM
             objects.Clear();
         }
 
-        /// <summary>Copies the nodes and bars of the other structure into this one, with new numbers.</summary>
+        /// <summary>
+        /// Copies the nodes, bars, labels and simple load cases (with their records) of the other structure into
+        /// this one. The names array holds "option=value" texts; with MergeFromSchemaId (025's update of an open
+        /// model) a node at the place of an existing node updates that node, and a bar between the same two nodes
+        /// updates that bar; otherwise each is added with a new number. The other options are not acted on.
+        /// </summary>
         public void Merge(RobotStructureMergeData data, RobotNamesArray names)
         {
             var other = (RobotStructureClass)data.Structure;
+            bool update = false;
+            for (int i = 1; i <= names.Count; i++)
+                if ((names.Get(i) ?? "").StartsWith("MergeFromSchemaId=", StringComparison.Ordinal)) update = true;
+
             var nodeNumbers = new Dictionary<int, int>();
             foreach (RobotNodeClass n in other.nodes.All)
             {
-                int number = nodes.FreeNumber;
-                nodes.Create(number, n.X, n.Y, n.Z);
-                nodeNumbers[n.Number] = number;
-                n.CopyLabelsTo((RobotNodeClass)nodes.Get(number));
+                RobotNodeClass node = update ? nodes.All.FirstOrDefault(e => Math.Abs(e.X - n.X) < 1e-6 && Math.Abs(e.Y - n.Y) < 1e-6 && Math.Abs(e.Z - n.Z) < 1e-6) : null;
+                if (node == null)
+                {
+                    int number = nodes.FreeNumber;
+                    nodes.Create(number, n.X, n.Y, n.Z);
+                    node = (RobotNodeClass)nodes.Get(number);
+                }
+                nodeNumbers[n.Number] = node.Number;
+                n.CopyLabelsTo(node);
             }
+            var barNumbers = new Dictionary<int, int>();
             foreach (RobotBarClass b in other.bars.All)
             {
-                int number = bars.FreeNumber;
-                bars.Create(number, nodeNumbers[b.StartNode], nodeNumbers[b.EndNode]);
-                var copy = (RobotBarClass)bars.Get(number);
+                int start = nodeNumbers[b.StartNode], end = nodeNumbers[b.EndNode];
+                RobotBarClass copy = update ? bars.All.FirstOrDefault(e => e.StartNode == start && e.EndNode == end) : null;
+                if (copy == null)
+                {
+                    int number = bars.FreeNumber;
+                    bars.Create(number, start, end);
+                    copy = (RobotBarClass)bars.Get(number);
+                }
+                barNumbers[b.Number] = copy.Number;
                 copy.Gamma = b.Gamma;
                 b.CopyLabelsTo(copy);
             }
             foreach (var label in other.labels.AllLabels)
                 if (!labels.IsAvailable(label.Type, label.Name)) labels.Store(label.Copy());
+
+            for (int number = 1; number < other.cases.FreeNumber; number++)
+            {
+                var simple = other.cases.Get(number) as RobotSimpleCaseClass;
+                if (simple == null) continue;
+                var copy = cases.CreateSimple(cases.FreeNumber, simple.Name, IRobotCaseNature.I_CN_EXPLOATATION, IRobotCaseAnalizeType.I_CAT_STATIC_LINEAR);
+                for (int i = 1; i <= simple.Records.Count; i++)
+                {
+                    var record = (RobotLoadRecordClass)simple.Records.Get(i);
+                    var target = (RobotLoadRecordClass)copy.Records.Get(copy.Records.New(record.Type));
+                    for (int code = 0; code < RecordValueCodes; code++) target.SetValue(code, record.GetValue(code));
+                    var objects = (RobotSelectionClass)record.Objects;
+                    var numbers = record.Type == IRobotLoadRecordType.I_LRT_NODE_FORCE ? nodeNumbers : barNumbers;
+                    if (objects.IsAll) target.Objects.FromText("all");
+                    else for (int k = 1; k <= objects.Count; k++)
+                            if (numbers.ContainsKey(objects.Get(k))) target.Objects.AddOne(numbers[objects.Get(k)]);
+                }
+            }
         }
+
+        /// <summary>The value codes of a load record that a merge copies (the project's callers set codes below 32).</summary>
+        private const int RecordValueCodes = 32;
     }
 
     /// <summary>What nodes, bars and objects share: a number, a unique id and their labels by type.</summary>
@@ -371,7 +414,7 @@ namespace RobotOM
             return parts[index - 1];
         }
 
-        public void Initialize() { }
+        public void Initialize() { main.TakeGeometryPoints(); }
 
         public void Update() { }
     }

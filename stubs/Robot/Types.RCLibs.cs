@@ -118,7 +118,7 @@ namespace butl
         int Count { get; }
         RCReinforcingBar this[int index] { get; }
         RCReinforcingBar Add(short span, IRCBarType type, IRCBarSubType subType, double diameter, double length = 0);
-        RCReinforcingBar Add2(string shapeCode, IRCBarType type, IRCBarSubType subType, double diameter, double length = 0);
+        RCReinforcingBar Add2(string shapeCode, IRCBarType type, IRCBarSubType subType, double diameter, object length = null);
     }
 
     public interface RCReinforcingBars : IRCReinforcingBars
@@ -151,15 +151,29 @@ namespace butl
 
     public interface RCVector
     {
-        double X { get; }
-        double Y { get; }
-        double Z { get; }
+        double X { get; set; }
+        double Y { get; set; }
+        double Z { get; set; }
     }
 
     public interface RCBarShape
     {
         double Length { get; }
-        int Segments { get; }
+        RCBarShapeSegments Segments { get; }
+    }
+
+    /// <summary>The segments of a free-form bar shape, from 1.</summary>
+    public interface RCBarShapeSegments
+    {
+        int Count { get; }
+        RCBarShapeSegment this[int index] { get; }
+    }
+
+    public interface RCBarShapeSegment
+    {
+        double Angle { get; set; }
+        double Diameter { get; set; }
+        double Length { get; set; }
     }
 
 }

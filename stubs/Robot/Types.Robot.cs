@@ -166,6 +166,7 @@ namespace RobotOM
         I_LRT_DEAD = 2,
         I_LRT_LINEAR_3D = 3,
         I_LRT_POINT_AUXILIARY = 4,
+        I_LRT_NODE_FORCE = 5,
     }
 
     public enum IRobotMaterialType

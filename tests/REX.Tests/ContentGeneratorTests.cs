@@ -177,6 +177,24 @@ namespace REX.Tests
         }
 
         [Fact]
+        public void DetailingDrawingsCatalogueNamesFindSectionAndMaterial()
+        {
+            // 015 asks as the steel drawing's catalogues name them: "HEA" sized 200 in "EUROpro", S235 in "RmatEURO".
+            REXFamilyConverter rex = new REXFamilyConverter();
+            rex.Settings.MultiSearch = false;
+            REXSectionDBDescription section = new REXSectionDBDescription("EUROpro");
+            section.Description.NAME = "HEA";
+            section.Description.DIM1 = 200;
+            REXFamilyType_DBSection found = (REXFamilyType_DBSection)rex.GetFamily(section, EElementType.Column, EMaterial.DIMENSIONED, ECategoryType.GEOMETRIC);
+            Assert.Equal("HEA 200", found.TypeName);
+            Assert.Equal("EURO", found.Parameters.DBName);
+            REXMaterialDBDescription material = new REXMaterialDBDescription("RmatEURO");
+            material.Description.NAME = "S235";
+            REXFamilyType_Material steel = (REXFamilyType_Material)rex.GetFamily(material, EElementType.Beam, EMaterial.DIMENSIONED, ECategoryType.MATERIAL);
+            Assert.Equal(235e6, steel.Parameters.Characteristics.RE, 0);
+        }
+
+        [Fact]
         public void BoltsComeFromTheBoltDatabase()
         {
             REXFamilyConverter rex = new REXFamilyConverter();

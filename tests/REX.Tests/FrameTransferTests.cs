@@ -51,6 +51,15 @@ namespace REX.Tests
             Assert.Contains("111111", ((RobotNodeClass)RobotHost.Structure.Nodes.Get(1)).GetLabelName(IRobotLabelType.I_LT_SUPPORT));
             Assert.Contains("111000", ((RobotNodeClass)RobotHost.Structure.Nodes.Get(4)).GetLabelName(IRobotLabelType.I_LT_SUPPORT));
             Assert.Equal("", ((RobotNodeClass)RobotHost.Structure.Nodes.Get(2)).GetLabelName(IRobotLabelType.I_LT_SUPPORT));
+            // the load case with its member load and its nodal load
+            Assert.Equal("DEAD", Case(1).Name);
+            Assert.Equal(2, Case(1).Records.Count);
+            RobotLoadRecordClass q = Record(Case(1), IRobotLoadRecordType.I_LRT_BAR_TRAPEZOIDALE);
+            Assert.Equal(new[] { 2 }, new[] { q.Objects.Get(1) });
+            Assert.Equal(new[] { 0, 0, -5000.0, 0, 0, -5000 }, Enumerable.Range(0, 6).Select(q.GetValue));
+            RobotLoadRecordClass f = Record(Case(1), IRobotLoadRecordType.I_LRT_NODE_FORCE);
+            Assert.Equal(new[] { 2 }, new[] { f.Objects.Get(1) });
+            Assert.Equal(new[] { 10000.0, 0, 0, 0, 0, 0 }, Enumerable.Range(0, 6).Select(f.GetValue));
         }
 
         [Fact]
@@ -87,9 +96,13 @@ namespace REX.Tests
         {
             Assert.Equal(0, Run(typeof(REX.DInventor2Robot.ExtensionModule), "update", "portal-update"));
 
-            // the bar that was there stays; the frame's come after it, on nodes of their own
-            Assert.Equal(new[] { "1:1-2 OLD ", "2:3-4 HEA200 S235", "3:4-5 IPE300 S235", "4:5-6 HEA200 S235" }, Bars());
-            Assert.Contains("111111", ((RobotNodeClass)RobotHost.Structure.Nodes.Get(3)).GetLabelName(IRobotLabelType.I_LT_SUPPORT));
+            // the bar that was there stays; the frame's come after it, the node at the place of node 1 updated
+            Assert.Equal(new[] { "1:1-2 OLD ", "2:1-3 HEA200 S235", "3:3-4 IPE300 S235", "4:4-5 HEA200 S235" }, Bars());
+            Assert.Equal(5, RobotHost.Structure.Nodes.GetAll().Count);
+            Assert.Contains("111111", ((RobotNodeClass)RobotHost.Structure.Nodes.Get(1)).GetLabelName(IRobotLabelType.I_LT_SUPPORT));
+            // the loads on the frame's bar and node under their numbers in the model
+            Assert.Equal(3, Record(Case(1), IRobotLoadRecordType.I_LRT_BAR_TRAPEZOIDALE).Objects.Get(1));
+            Assert.Equal(3, Record(Case(1), IRobotLoadRecordType.I_LRT_NODE_FORCE).Objects.Get(1));
         }
 
         private static int Run(Type start, string job, string name)
@@ -104,6 +117,16 @@ namespace REX.Tests
             File.WriteAllLines(path, lines);
             try { return ModelFile.Read(path); }
             finally { File.Delete(path); }
+        }
+
+        private static RobotSimpleCaseClass Case(int number)
+        {
+            return (RobotSimpleCaseClass)((RobotCaseServerClass)RobotHost.Structure.Cases).Get(number);
+        }
+
+        private static RobotLoadRecordClass Record(RobotSimpleCaseClass simple, IRobotLoadRecordType type)
+        {
+            return Enumerable.Range(1, simple.Records.Count).Select(i => (RobotLoadRecordClass)simple.Records.Get(i)).Single(r => r.Type == type);
         }
 
         /// <summary>The analysis program's bars: "number:start-end section material".</summary>

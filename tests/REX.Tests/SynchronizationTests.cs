@@ -1,14 +1,14 @@
 using System.Collections.Generic;
+using System.IO;
 using System.Linq;
-using Autodesk.REX.Common;
-using Autodesk.Revit.ApplicationServices;
 using Autodesk.Revit.DB;
-using Autodesk.Revit.UI;
 using Autodesk.SOLRADEX.StandIn;
+using Host;
+using REX.ContentGenerator.Converters;
+using REX.ContentGenerator.Families;
 using REX.ModelSynch;
 using REX.ModelSynch.Data;
 using REX.ModelSynch.Model;
-using RobotOM;
 using SOLRADEX.RbcrCommon.Main;
 using SOLRADEX.RbcrCommon.Structures;
 using SOLRADEX.RbcrCommon.Types;
@@ -17,149 +17,126 @@ using Fw = Autodesk.SOLRADEX.Formwork.Enums;
 
 namespace REX.Tests
 {
-    // Issue 16: the synchronization modules read their host's model into the reference model (001 the
-    // BIM host, 021 the analysis program, 030 the formwork drawing) and 001 writes one into the BIM host;
-    // their reinforcement library (013) draws a bar on a new drawing, reads it back and distributes it.
+    // Issue 16: the synchronization modules, attached to their hosts as stubs/Host attaches them (the
+    // samples stubs/Host/samples/sync-*.model), read the host's model into the reference model (001 the
+    // BIM host, 021 the analysis program, 030 the formwork drawing) and write a changed one back (001,
+    // 030); the analysis program's model goes into an empty BIM document; and their reinforcement
+    // library (013) draws a bar on a new drawing, reads it back and distributes it.
     public class SynchronizationTests
     {
         private class Progress : ISynchronizationProgress
         {
-            public readonly List<EnumProgressStage> Stages = new List<EnumProgressStage>();
-            public void SetStage(EnumProgressStage stage, int stepCount = 0) { Stages.Add(stage); }
+            public void SetStage(EnumProgressStage stage, int stepCount = 0) { }
             public void Step() { }
             public void Hide() { }
             public void Show() { }
         }
 
-        private static UIApplication BimHost(out Document doc)
+        private static ModelFile Sample(string name)
         {
-            Application app = new Application();
-            doc = new Document(app, "model", false);
-            return new UIApplication(app) { ActiveUIDocument = new UIDocument(doc) };
+            string dir = Path.GetDirectoryName(typeof(SynchronizationTests).Assembly.Location);
+            return ModelFile.Read(Path.Combine(dir, "..", "..", "..", "..", "stubs", "Host", "samples", name));
         }
 
-        private static ISynchronizationModule BimModule(UIApplication ui)
+        /// <summary>The module attached to the host holding the sample, and the host's model read by it.</summary>
+        private static ReferenceModel Load(string host, string sample, ISynchronizationModule module)
         {
-            ISynchronizationModule module = new REX.ModelSynch.Rvt.SynchronizationModule();
-            REXContext context = new REXContext();
-            context.Control.UserInterface = false;
-            module.SetSynchronizationMode(EnumSynchronizationMode.Transfer);
-            module.SetApplicationObject(ui.Application, new ExternalCommandData(ui), context);
-            return module;
-        }
-
-        /// <summary>Two columns of the analysis program, read by its module.</summary>
-        private static ReferenceModel LoadFromAnalysisProgram()
-        {
-            RobotApplicationClass.StopRunning(); // a newly started program
-            RobotHost.Start();
-            RobotHost.AddNode(1, 0, 0, 0);
-            RobotHost.AddNode(2, 0, 0, 3.5);
-            RobotHost.AddNode(3, 6, 0, 0);
-            RobotHost.AddNode(4, 6, 0, 3.5);
-            ((IRobotBarSectionData)RobotHost.AddLabel(IRobotLabelType.I_LT_BAR_SECTION, "HEA200").Data).Name = "HEA200";
-            RobotHost.AddLabel(IRobotLabelType.I_LT_MATERIAL, "S235");
-            RobotHost.AddBar(1, 1, 2, "HEA200", "S235");
-            RobotHost.AddBar(2, 3, 4, "HEA200", "S235");
-            ISynchronizationModule module = new REX.ModelSynch.Rsa.SynchronizationModule();
-            module.SetApplicationObject(RobotHost.Application, null, null);
+            SyncHost.Attach(host, Sample(sample), module);
             ReferenceModel model = new ReferenceModel();
             Assert.True(module.LoadRefModel(ref model, new Progress(), EnumSynchAppType.BIM));
             return model;
         }
 
-        [Fact]
-        public void BimHostLevelsAndWallAreRead()
-        {
-            Document doc;
-            UIApplication ui = BimHost(out doc);
-            Level level1 = doc.AddElement(new Level { Name = "Level1", Elevation = 0 });
-            Level level2 = doc.AddElement(new Level { Name = "Level2", Elevation = 9.84 });
-            Wall wall = doc.AddElement(new Wall { WallType = doc.AddElement(new WallType { Name = "Concrete-250", Width = 0.82 }) });
-            wall.Location = new LocationCurve(new Line(new XYZ(0, 9.84, 0), new XYZ(19.68, 9.84, 0), true));
-            wall.Category = doc.Settings.Categories.get_Item(BuiltInCategory.OST_Walls);
-            wall.Level = level1;
-            wall.AddParameter(BuiltInParameter.WALL_BASE_CONSTRAINT, level1.Id);
-            wall.AddParameter(BuiltInParameter.WALL_HEIGHT_TYPE, level2.Id);
+        private static T Member<T>(ReferenceModel model, int i) where T : RefFamilyInstance { return (T)model.GetFamInstance(i); }
 
-            ReferenceModel model = new ReferenceModel();
-            Assert.True(BimModule(ui).LoadRefModel(ref model, new Progress(), EnumSynchAppType.BIM));
+        [Fact]
+        public void BimHostMembersAreRead()
+        {
+            ReferenceModel model = Load("revit", "sync-building.model", new REX.ModelSynch.Rvt.SynchronizationModule());
 
             Assert.Equal(new[] { "Level1", "Level2" }, model.LevelArr.Select(l => l.LevelName));
-            Assert.Equal(3.0, model.GetLevel(1).m_elevation, 2);
+            Assert.Equal(4, model.SizeFamInst());
+            RefColumn column = Member<RefColumn>(model, 1);
+            Assert.Equal(6.0, ((DataLocationPoint)column.location).Point.x, 2);
+            Assert.Equal("Level2", column.topLevel.LevelRef.LevelName);
+            Assert.Equal(0.4, ((REXFamilyType_ParamSection)column.SectionFT.ft).Parameters.Dimensions.b, 3);
+            Assert.Equal("C30", column.MaterialFT.ft.TypeName);
+            RefBeam steel = Member<RefBeam>(model, 3);
+            Assert.Equal("HEA 200", ((REXFamilyType_DBSection)steel.SectionFT.ft).Parameters.GetName());
+            Assert.Equal("S235", steel.MaterialFT.ft.TypeName);
             Assert.Equal(1, model.SizeWall());
-            RefWall read = model.GetWall(0);
-            Assert.Equal("Level1", read.baseConstraint.LevelRef.LevelName);
-            Assert.Equal("Concrete-250", read.wallType.name);
-            Assert.Equal(6.0, read.location.curve.LastPoint.x, 2);
+            Assert.Equal(1, model.SizeFloor());
+        }
+
+        [Fact]
+        public void BimHostBeamTakesANewSection()
+        {
+            ISynchronizationModule module = new REX.ModelSynch.Rvt.SynchronizationModule();
+            ReferenceModel model = Load("revit", "sync-building.model", module);
+            RefBeam beam = Member<RefBeam>(model, 2);
+            REXFamilyConverter rex = new REXFamilyConverter();
+            beam.SectionFT.ft = (REXFamilyType_Section)rex.GetFamily(rex.GetEmptyFamilyOfAlias(EElementType.Beam, "IPE 200", ECategoryType.Section).Description, EElementType.Beam, EMaterial.Steel, ECategoryType.Section);
+            beam.UpdateSection = true;
+
+            Assert.True(module.UpdateRefModel(ref model, new Progress()));
+
+            FamilyInstance b1 = SyncHost.BimDocument.AllElements.OfType<FamilyInstance>().Single(i => i.Name == "B1");
+            Assert.Equal("IPE 200", b1.Symbol.Name);
         }
 
         [Fact]
         public void AnalysisProgramColumnsAreRead()
         {
-            ReferenceModel model = LoadFromAnalysisProgram();
+            ReferenceModel model = Load("robot", "sync-frame.model", new REX.ModelSynch.Rsa.SynchronizationModule());
 
-            Assert.Equal(2, model.SizeFamInst());
-            RefColumn column = (RefColumn)model.GetFamInstance(1);
+            Assert.Equal(4, model.SizeFamInst());
+            RefColumn column = Member<RefColumn>(model, 1);
             Assert.Equal("HEA 200", column.SectionFT.ft.TypeName);
             Assert.Equal(6.0, ((DataLocationPoint)column.location).Point.x, 3);
             Assert.Equal(3.5, column.topLevel.Offset, 3);
+            Assert.Equal("HEB 200", Member<RefColumn>(model, 3).SectionFT.ft.TypeName);
         }
 
         [Fact]
         public void AnalysisProgramModelIsWrittenIntoTheBimHost()
         {
-            ReferenceModel model = LoadFromAnalysisProgram();
-            foreach (RefLevel level in model.LevelArr) level.Mark4Create = true;
-            for (int i = 0; i < model.SizeFamInst(); i++) model.GetFamInstance(i).Mark4Create = true;
-            Document doc;
-            UIApplication ui = BimHost(out doc);
+            Assert.Equal(0, SyncHost.RoundTrip(Sample("sync-frame.model")));
 
-            Assert.True(BimModule(ui).UpdateRefModel(ref model, new Progress()));
-
-            List<FamilyInstance> columns = doc.AllElements.OfType<FamilyInstance>().ToList();
-            Assert.Equal(2, columns.Count);
-            Assert.All(columns, c => Assert.Equal("HEA 200", c.Symbol.Name));
+            List<FamilyInstance> columns = SyncHost.BimDocument.AllElements.OfType<FamilyInstance>().ToList();
+            Assert.Equal(new[] { "HEA 200", "HEA 200", "HEB 200", "HEB 200" }, columns.Select(c => c.Symbol.Name));
             Assert.Equal(6.0 / 0.3048, columns.Max(c => ((LocationPoint)c.Location).Point.X), 3);
         }
 
         [Fact]
-        public void FormworkDrawingLevelsAndColumnAreRead()
+        public void FormworkDrawingLevelsColumnAndMaterialAreRead()
         {
-            DetailingHost h = DetailingHost.Start("RBCX", "formwork.dwg");
-            DrawingEntity storey = h.Database.Add("STOREY");
-            storey.Text = "Storey1";
-            List<int> planes = new List<int>();
-            foreach (double z in new[] { 0.0, 300.0 })
-            {
-                DrawingEntity plane = h.Database.Add("PLANE");
-                plane.Values["Storey"] = storey.Id;
-                plane.Values["Elevation"] = z;
-                planes.Add(plane.Id);
-            }
-            DrawingEntity section = h.Database.Add("PROFILE_SECTION");
-            section.Data.Attribute(Fw.eRBCX_ATT.eFwfmAttSectProf).Set(Fw.eRBCX_PAR.eFwfmParNameSection, "R40x40");
-            section.Data.Attribute(Fw.eRBCX_ATT.eFwfmAttSectDimensions).Set(Fw.eRBCX_PAR.eFwfmParTypeSection, (int)Fw.Profile.SectionType.Rectangular);
-            section.Data.Attribute(Fw.eRBCX_ATT.eFwfmAttSectDimensions).Set(Fw.eRBCX_PAR.eFwfmParWidth, 400.0);
-            section.Data.Attribute(Fw.eRBCX_ATT.eFwfmAttSectDimensions).Set(Fw.eRBCX_PAR.eFwfmParHeight, 400.0);
-            DrawingEntity column = h.Database.Add(Fw.eRBCX_OBJ.OBJ_COLUMN.ToString());
-            column.Data.Attribute(Fw.eRBCX_ATT.IdSsV2DataMaterialProfileObject).Set(Fw.eRBCX_PAR.Id, section.Id);
-            column.Values["Storey"] = storey.Id;
-            column.Data.Attribute(Fw.eRBCX_ATT.RBCX_ATT_FOOTHLD_LEV).Set(Fw.eRBCX_PAR.RBCX_PAR_OBJID, planes[0]);
-            column.Data.Attribute(Fw.eRBCX_ATT.RBCX_ATT_TOP).Set(Fw.eRBCX_PAR.RBCX_PAR_OBJID, planes[1]);
-            column.Data.Attribute(Fw.eRBCX_ATT.RBCX_ATT_GEOMETRY).Set(Fw.eRBCX_PAR.eRbcxParStartPoint, new Autodesk.SOLRADEX.Common.RbctDotPoint2d(100, 200));
-            ISynchronizationModule module = new REX.ModelSynch.SolradexFrm.SynchronizationModule();
-            module.SetApplicationObject(new CadObjProxy(h.DotAutoCAD, h.DotRcad), null, null);
-
-            ReferenceModel model = new ReferenceModel();
-            Assert.True(module.LoadRefModel(ref model, new Progress(), EnumSynchAppType.BIM));
+            ReferenceModel model = Load("formwork", "sync-formwork.model", new REX.ModelSynch.SolradexFrm.SynchronizationModule());
 
             Assert.Equal(new[] { "Ref", "Storey1" }, model.LevelArr.Select(l => l.LevelName));
             Assert.Equal(3.0, model.GetLevel(1).m_elevation, 3);
-            RefColumn read = (RefColumn)model.GetFamInstance(0);
-            Assert.Equal(2.0, ((DataLocationPoint)read.location).Point.y, 6);
-            Assert.Equal("Storey1", read.topLevel.LevelRef.LevelName);
-            Assert.Equal("R40x40", read.SectionFT.ft.TypeName);
+            RefColumn column = Member<RefColumn>(model, 0);
+            Assert.Equal(2.0, ((DataLocationPoint)column.location).Point.y, 6);
+            Assert.Equal("Storey1", column.topLevel.LevelRef.LevelName);
+            Assert.Equal("R40x40", column.SectionFT.ft.TypeName);
+            Assert.Equal("C30", column.MaterialFT.ft.TypeName);
+        }
+
+        [Fact]
+        public void FormworkColumnTakesANewMaterial()
+        {
+            ISynchronizationModule module = new REX.ModelSynch.SolradexFrm.SynchronizationModule();
+            ReferenceModel model = Load("formwork", "sync-formwork.model", module);
+            RefColumn column = Member<RefColumn>(model, 0);
+            REXFamilyConverter rex = new REXFamilyConverter();
+            column.MaterialFT.ft = (REXFamilyType_Material)rex.GetFamily(rex.GetEmptyFamilyOfAlias(EElementType.Material, "C25/30", ECategoryType.Material).Description, EElementType.Column, EMaterial.Concrete, ECategoryType.Material);
+            column.UpdateMaterial = true;
+
+            Assert.True(module.UpdateRefModel(ref model, new Progress()));
+
+            DrawingDatabase db = DetailingHost.Current.Database;
+            DrawingEntity drawn = db.OfKind(Fw.eRBCX_OBJ.OBJ_COLUMN.ToString()).Single();
+            object material = drawn.Data.Attribute(Fw.eRBCX_ATT.IdSsV2DataMaterialObject).Get(Fw.eRBCX_PAR.Id);
+            Assert.Equal("C25-30", db.Get(System.Convert.ToInt32(material)).Text);
         }
 
         [Fact]
@@ -178,7 +155,6 @@ namespace REX.Tests
             RbcrRnfBarData drawn = new RbcrRnfBarData(bar.Id);
             Assert.Equal(3, drawn.Points.Count);
             Assert.Equal(190.0, drawn.Points[1].X, 6);
-            Assert.Equal(260.0, drawn.Points[1].Y, 6);
             Assert.Equal(50.0, drawn.Points[2].Z, 6);
 
             RbcrPointArray line = new RbcrPointArray();

@@ -6,7 +6,7 @@ using App.Dialogs;
 using App.Views;
 using Autodesk.REX.Common;
 using Autodesk.REX.Controls;
-using ColumnResults;
+using ColumnReinforcementResults;
 using Diagnostics;
 using FormworkUI;
 using LifecycleHooks;
@@ -49,7 +49,7 @@ namespace ColumnReinforcement4
 
 
 		private ColumnReinforcementData extensionData;
-		private ColumnResults.ResultStore extensionResults;
+		private ColumnReinforcementResults.ResultStore extensionResults;
 		private IDialogHandler extensionEvaluation;
 
 		private MainForm extensionForm;
@@ -99,7 +99,7 @@ namespace ColumnReinforcement4
 			// Data and results exist from construction, so the host can query them before
 			// OnCreate.
 			extensionData = new ColumnReinforcementData(this);
-			extensionResults = new ColumnResults.ResultStore(this);
+			extensionResults = new ColumnReinforcementResults.ResultStore(this);
 			isAreasExtension = false;
 
 			// These are defaults only. OnCreate turns the arbitrary layout off for Robot and SOLRADEX,
@@ -1166,7 +1166,7 @@ namespace ColumnReinforcement4
 		/// Gets the results object
 		/// </summary>
 		/// <returns></returns>
-		public ColumnResults.ResultStore GetResultStore()
+		public ColumnReinforcementResults.ResultStore GetResultStore()
 		{
 			return this.extensionResults;
 		}

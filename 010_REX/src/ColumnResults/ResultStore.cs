@@ -1,6 +1,6 @@
 using REX.Common;
 
-namespace ColumnResults
+namespace ColumnReinforcementResults
 {
     /// <summary>
     /// The results object the column extension hands to the framework (GetResults). The column

@@ -12,7 +12,7 @@ using Analyses;
 using App.Features;
 using App.Levels;
 using App.Modes;
-using App.Options;
+using App.OptionFlags;
 using App.RevitGeometry;
 using App.Statuses;
 using App.Views;

@@ -41,6 +41,7 @@ namespace MountingParts
         RUI.ExternalCommandData commandData;
         RCR.Document creationDoc;
         REXContext context;
+        int updateDepth;
         #endregion
 
         #region Constructor/Destructor
@@ -155,6 +156,20 @@ namespace MountingParts
                 }
                 return ret;
             }
+        }
+        /// <summary>
+        /// Starts a batch of placements: the placed-element list then holds only the batch's instances.
+        /// </summary>
+        public void BeginUpdate()
+        {
+            if (updateDepth++ == 0 && placedElements != null) { placedElements.Clear(); }
+        }
+        /// <summary>
+        /// Ends the batch that BeginUpdate started.
+        /// </summary>
+        public void EndUpdate()
+        {
+            if (updateDepth > 0) { updateDepth--; }
         }
         /// <summary>
         /// Information deletion

@@ -707,7 +707,7 @@ namespace RebarExport
             {
                 BarCatalog.ClearRebarLists();
                 BarCatalog.ClearCaches();
-                BarCatalog.Release();
+                BarCatalog.CloseEditors();
             }
 
             if (ModelView != null) ModelView.ResetCache();

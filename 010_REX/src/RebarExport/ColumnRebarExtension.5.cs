@@ -172,7 +172,7 @@ namespace RebarExport
                     stirrupInfo.PrimaryCurve.CopyTo(stirrupInfo.SecondaryCurve, 0);
 
                     StirrupShape stirrup = new StirrupShape(stirrupInfo);
-                    stirrup.Update();
+                    stirrup.UpdateGeometry();
                     // Add the created stirrup to the reinforcement set
                     reinData.Stirrups().Add(stirrup);
                     // Update the created stirrup

@@ -66,7 +66,7 @@ namespace RebarExport
 				{
 					currData.RowName = crBarType.Name;
 					currData.RowDiameter = BarCatalog.GetBarDiameter(crBarType);
-					currData.RowGroup = BarCatalog.GetBarDistanceMm(crBarType);
+					currData.RowGroup = BarCatalog.GetBarMaterialName(crBarType);
 				}
 				Parameter tmpParam = ManagedRebars[i0].get_Parameter(BuiltInParameter.REBAR_ELEM_QUANTITY_OF_BARS);
 				if (null != tmpParam)
@@ -435,7 +435,7 @@ namespace RebarExport
 			XYZ parTangent = new XYZ(0, 0, 0);
 
 			// With invalid geometry, all outputs stay 0.
-			if (!ColumnModel.Validate(true, LevelFlags.Geometry))
+			if (!ColumnModel.Validate(true, LevelFlags.Low | LevelFlags.Medium | LevelFlags.High))
 			{
 				return;
 			}

@@ -117,7 +117,7 @@ namespace RebarExport
 			// so no earlier values carry over.
 			this.CalculateSectionBounds(section, out bound0, out bound1, out bound2, out bound3, out bound4, out bound5);
 			
-			sectionBuilder.ComputeSectionProperties(bound0, bound1, bound2, bound3, bound4, bound5,
+			sectionBuilder.ComputeSectionPropertiesA(bound0, bound1, bound2, bound3, bound4, bound5,
 				section.StrainValues, isRound, section.ElasticModulus, section.Inertia,
 				out dimension1, out dimension2, out dimension3,
 				out diameter, out computedWidth, out computedHeight, out stirrupParam, out extra);

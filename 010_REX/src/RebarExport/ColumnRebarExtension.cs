@@ -83,7 +83,7 @@ namespace RebarExport
 
             BarCatalog = new RebarLengths.RebarPathLengthCalculator(Extension);
             ModelView = new MountingParts.MountingPartPlacer(Extension);
-            ColumnModel = new ConcreteElements.ElementSelector(Extension, App.Statuses.StatusCode.IfcColumn);
+            ColumnModel = new ConcreteElements.ElementSelector(Extension, App.Statuses.StatusCode.Failed);
             BarCatalog.ElementSource = ColumnModel;
             ModelView.SetCurrentPattern(ColumnModel);
 

@@ -218,6 +218,40 @@ namespace RebarGenerator
     /// <summary>
     /// Get bar descriptions with a special steel
     /// </summary>
+    /// <summary>The content generator's bar type description takes the steel of the bar.</summary>
+    private void UpdateBarMaterialForContentGenerator(SteelMaterial steel)
+    {
+      mREXRebarBarTypeDescription.Steel = steel.GetName();
+    }
+
+    /// <summary>
+    /// True when the bar path runs along Z: its longest segment rises more than it moves in plan.
+    /// </summary>
+    private bool IsVertOrientation(XYZArray points)
+    {
+      double longest = -1.0;
+      bool vertical = false;
+      for (int i = 0; i < points.Size - 1; i++)
+      {
+        XYZ a = points[i];
+        XYZ b = points[i + 1];
+        double dx = b.X - a.X, dy = b.Y - a.Y, dz = b.Z - a.Z;
+        double length = dx * dx + dy * dy + dz * dz;
+        if (length > longest)
+        {
+          longest = length;
+          vertical = Math.Abs(dz) > Math.Sqrt(dx * dx + dy * dy);
+        }
+      }
+      return vertical;
+    }
+
+    /// <summary>An offset given as a part of the width, in the width's length.</summary>
+    private static double ComputeOffset(double offset, double width)
+    {
+      return offset * width;
+    }
+
     public List<BarSet> GetBarSizesForSteel(SteelMaterial steel)
     {
       // Each size and diameter pair is listed once, in the order found in the descriptions of the

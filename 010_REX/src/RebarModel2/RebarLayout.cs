@@ -89,6 +89,13 @@ namespace RebarModel2
         public butl.IRCBarSubType GetBarSubType() { return BarSubType; }
         internal void SetBarSubType(butl.IRCBarSubType a) { BarSubType = a; }
         public ushort GetSpan() { return Span; }
+
+        public void SetType(butl.IRCBarType value) { BarType = value; }
+
+        public void SetSubType(butl.IRCBarSubType value) { BarSubType = value; }
+
+        /// <summary>Sets the number of the span (story) the bar belongs to.</summary>
+        public void SetNumber(ushort value) { Span = value; }
         internal void SetSpan(ushort a) { Span = a; }
         public double GetShapeLength() { return ShapeLength; }
         internal void SetShapeLength(double a) { ShapeLength = a; }

@@ -782,7 +782,7 @@ namespace RebarStirrupDesign
 			if (aBarSet != null)
 			{
 				double aDiameter = 0.0;
-				if (pControlDataModel.TopBarSet.GetBendCount() > 0)
+				if (pControlDataModel.TopBarSet.PointCount() > 0)
 				{
 					aDiameter = aBarSet.Diameter();
 					target.SetGroupedUnitRecords(aBarSet.Bars());

@@ -1094,6 +1094,8 @@ namespace ReinforcedColumn
 		public class ColumnBarParams : ColumnReinforcementData.IDataBlock
 		{
 			private const double Tolerance = 1e-05;
+			/// <summary>The steel of the section's bars, taken over from an analysis-program import.</summary>
+			public SteelData.SteelMaterial Steel = new SteelData.SteelMaterial();
 
 			public int TopBarCount;
 			public int TopDiameterIndex;

@@ -854,7 +854,7 @@ namespace ReinforcementBars
             imageList1.Images.Add(REX.DReinfColumn.Resources.Images.Images.ComboBar1Bitmap());
             imageList1.Images.Add(REX.DReinfColumn.Resources.Images.Images.ComboBar2Bitmap());
             imageList1.Images.Add(REX.DReinfColumn.Resources.Images.Images.ComboBar3Bitmap());
-            imageList1.Images.Add(REX.DReinfColumn.Resources.Images.Images.D4SBLoxorm());
+            imageList1.Images.Add(REX.DReinfColumn.Resources.Images.Images.ComboBar4Bitmap());
 
             // clear combo boxes
             uc_CMB_Type.Items.Clear();
@@ -941,7 +941,7 @@ namespace ReinforcementBars
             if (setcmbbar != null)
             {
                 double barshearlen = 0;
-                if (Rudsection.TopBarSet.kj1fGpsJo() > 0)
+                if (Rudsection.TopBarSet.PointCount() > 0)
                 {
                     barshearlen = setcmbbar.Diameter();
                     barCombo.SetGroupedUnitRecords(setcmbbar.Bars());

@@ -388,7 +388,7 @@ namespace RsaSectionGeometry
                     picGeometry.BackgroundImage = REX.DReinfColumn.Resources.Images.Images.ColumnRsaLShapeBitmap();
                     return;
                 case REX.Common.Geometry.REXSectionType.ConcreteU:
-                    picGeometry.BackgroundImage = REX.DReinfColumn.Resources.Images.Images.LleyolL9U();
+                    picGeometry.BackgroundImage = REX.DReinfColumn.Resources.Images.Images.ColumnRsaTShapeBitmap();
                     return;
                 case REX.Common.Geometry.REXSectionType.ConcreteL:
                     picGeometry.BackgroundImage = REX.DReinfColumn.Resources.Images.Images.ColumnRsaZShapeBitmap();

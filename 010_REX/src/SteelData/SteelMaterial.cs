@@ -52,5 +52,31 @@ namespace SteelData
             Coefficient = source.Coefficient;
             SafetyFactor = source.SafetyFactor;
         }
+
+        /// <summary>Takes every value of the source, as the copy constructor does; a null source changes nothing.</summary>
+        public void Assign(SteelMaterial source)
+        {
+            if (null == (object)source) return;
+            MaterialType = source.GetMaterialType();
+            SetName(source.GetName());
+            SetPoissonRatio(source.GetPoissonRatio());
+            SetThermalExpansion(source.GetThermalExpansion());
+            SetDensity(source.GetDensity());
+            YoungModulus = source.YoungModulus;
+            ShearModulus = source.ShearModulus;
+            MinimumYieldStress = source.MinimumYieldStress;
+            MinimumTensileStress = source.MinimumTensileStress;
+            DampingRatio = source.DampingRatio;
+            ReductionFactor = source.ReductionFactor;
+            reductionFactor = source.reductionFactor;
+            depth = source.depth;
+            width = source.width;
+            strength = source.strength;
+            resistance = source.resistance;
+            slenderness = source.slenderness;
+            ElasticModulus = source.ElasticModulus;
+            Coefficient = source.Coefficient;
+            SafetyFactor = source.SafetyFactor;
+        }
     }
 }

@@ -159,6 +159,25 @@ namespace Stirrups
       }
     }
 
+    /// <summary>
+    /// Brings the length of the geometry up to date: the length of the primary curve's polyline.
+    /// </summary>
+    public void UpdateGeometry()
+    {
+      GeometryState geometry = GetGeometryState();
+      double[] curve = geometry.PrimaryCurve;
+      if (curve == null || curve.Length < 3)
+        return;
+      double length = 0;
+      for (int i = 3; i + 2 < curve.Length; i += 3)
+      {
+        double dx = curve[i] - curve[i - 3], dy = curve[i + 1] - curve[i - 2], dz = curve[i + 2] - curve[i - 1];
+        length += Math.Sqrt(dx * dx + dy * dy + dz * dz);
+      }
+      geometry.Length = length;
+      SetGeometryState(geometry);
+    }
+
     #endregion
 
     #region Operators

@@ -153,8 +153,14 @@ namespace FootingReinforcement
                 tie.InitialPointCount = 5;
                 tie.InitialPoints = (double[])tie.Points.Clone();
                 tie.IsClosed = true;
+                // the stirrup bar's entry in the catalogue (BuildPedestalRebars* keeps it in Mode)
+                tie.BarIndex = stirrups.Mode;
+                tie.SegmentIndex = stirrups.Mode;
+                tie.Diameter = Diameter(stirrups.Mode);
                 tie.Name = "S";
                 tie.Normal = new double[] { 0.0, 0.0, 1.0 };
+                tie.Origin = new double[] { column[0] + c, column[1] + c, z };
+                tie.Direction = tie.Normal;
                 double spacing = stirrups.Scale > 0 ? stirrups.Scale : (top - bottom) / 2;
                 result.Stirrup = tie;
                 result.StirrupData = tie;

@@ -144,7 +144,8 @@ namespace FootingReinforcement
             if (element == null) return;
             elements.Add(element);
             ExternalCommandData commandData = extension.Revit.CommandData();
-            REXElement rexElement = new REXElement(element, commandData);
+            // the host's section analysis of the footing; an element it does not recognise keeps no sections
+            REXElement rexElement = new REXAnalyseElement(commandData, true).GetElemConcrete(element) ?? new REXElement(element, commandData);
             analysed.Add(rexElement);
             columns.Add(rexElement);
         }

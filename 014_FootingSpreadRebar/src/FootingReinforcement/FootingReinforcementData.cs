@@ -254,7 +254,8 @@ namespace FootingReinforcement
         {
             public BarBendingShape Layout;
             public BarItem BarChoice;
-            public BarItem Bar;
+            /// <summary>The bar chosen: another name of BarChoice.</summary>
+            public BarItem Bar { get { return BarChoice; } set { BarChoice = value; } }
             public PolarSegment BarType;
             public PolarSegment HookType;
             public NamedDistance HookChoice;
@@ -277,8 +278,10 @@ namespace FootingReinforcement
             public double EdgeY;
             public double Length;
             public double Spacing;
-            public BarItem FirstDirection;
-            public BarItem SecondDirection;
+            /// <summary>The bar of the first direction: the secondary choice (laid first, as the bar sets list it).</summary>
+            public BarItem FirstDirection { get { return SecondaryBarChoice; } set { SecondaryBarChoice = value; } }
+            /// <summary>The bar of the second direction: the main choice.</summary>
+            public BarItem SecondDirection { get { return BarChoice; } set { BarChoice = value; } }
             public bool IsDefined;
 
             private bool changed;

@@ -234,18 +234,18 @@ namespace FootingSpreadExtension
     {
       // A null name list leaves the catalog empty. A name with no steel grades gets no shape, so
       // every shape in the catalog has at least one item.
-      List<string> list = this.rcadSystem.Database.GetBarDatabase().GetBarNames();
+      List<string> list = this.rcadSystem.Database.GetBarDatabase().GetDiameterNames();
       if (list != null)
       {
         for (int i = 0; i < list.Count; i++)
         {
           string text = list[i];
-          List<string> list2 = this.rcadSystem.Database.GetBarDatabase().GetSteelGrades(text);
+          List<string> list2 = this.rcadSystem.Database.GetBarDatabase().GetSteelNamesForDiameter(text);
           if (list2 != null)
           {
             // The diameter is converted from the working unit to metres. FindShape compares
             // diameters in this unit with a 1E-05 tolerance.
-            BarBendingShape shape = new BarBendingShape(text, this.rcadSystem.Pref.Convert(this.rcadSystem.Database.GetBarDatabase().GetDiameter(text), this.rcadSystem.Pref.Unit.Work, EUnit.M));
+            BarBendingShape shape = new BarBendingShape(text, this.rcadSystem.Pref.Convert(this.rcadSystem.Database.GetBarDatabase().GetDiameterFromName(text), this.rcadSystem.Pref.Unit.Work, EUnit.M));
             for (int j = 0; j < list2.Count; j++)
             {
               var barData = new RebarBarData();

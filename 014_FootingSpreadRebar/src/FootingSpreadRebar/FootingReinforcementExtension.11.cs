@@ -235,7 +235,7 @@ namespace FootingSpreadRebar
                     {
                         int typeId = barType.Id.IntegerValue;
                         typeIds.Add(typeId);
-                        descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.ULXEfgEnd6());
+                        descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.RebarDescArbitBarText());
                     }
                 }
             }
@@ -274,7 +274,7 @@ namespace FootingSpreadRebar
                         // lookup is done.
                         int typeId = rebar.GetTypeId().IntegerValue;
                         typeIds.Add(typeId);
-                        descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.ULXEfgEnd6());
+                        descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.RebarDescArbitBarText());
                     }
                 }
             }

@@ -24,11 +24,28 @@ namespace FootingSpreadRebar
         }
 
         /// <summary>
-        /// Exports the rebar set with the family path the controller gives.
+        /// Exports the rebar set of a layout built on the model's own bar and hook types (the
+        /// detailed builders), into the bar sets as GenerateFootingRebars reads them: the main bars
+        /// with one distribution each (LinkItems, LinkHooks), the stirrups with theirs (BarItems,
+        /// HookItems). No family database: the types are already in the model.
         /// </summary>
         private bool ExportRebarSetDefault(CalculationResult result, PointGeometryData pointData)
         {
-            return ExportRebarSet(result, pointData, Controller.GetFamilyPath());
+            FootingReinforcementData data = ((ExtensionHost)ThisExtension).GetReinforcementData();
+            if (result.MainBars != null)
+                for (int i = 0; i < result.MainBars.Length; i++)
+                {
+                    data.BarSets.LinkItems().Add(new BarEntry(result.MainBars[i]));
+                    if (result.MainBarDistributions != null && i < result.MainBarDistributions.Length)
+                        data.BarSets.LinkHooks().Add(new CurveEntry(result.MainBarDistributions[i]));
+                }
+            for (int i = 0; i < result.StirrupCount; i++)
+            {
+                data.BarSets.BarItems().Add(new RebarBar(result.Stirrup));
+                if (result.StirrupDistributions != null && i < result.StirrupDistributions.Length)
+                    data.BarSets.HookItems().Add(new CurveEntry(result.StirrupDistributions[i]));
+            }
+            return true;
         }
 
         /// <summary>

@@ -169,8 +169,8 @@ namespace RebarFootingDrawing
       system.Pref.Unit.User = this.unit;
       modelUnit = EUnit.M;
 
-      system.Database.wYARg54mF().jg = unit;
-      system.Database.wYARg54mF().EvmY2HWFd = massunit;
+      system.Database.GetBarDatabase().LengthUnit = unit;
+      system.Database.GetBarDatabase().MassUnit = massunit;
 
       geometryParams = (GenerationContext)listpar[ParameterNames.Geometry];
       generateReinforcement = !geometryParams.OnlyGeometry;
@@ -302,7 +302,7 @@ namespace RebarFootingDrawing
     protected void CreateMainElement()
     {
       if (ro3dModel.GetElementWriter().TryAppendElement(EROElementType.RO3d_Footing,
-          system.Tool.HvhBkVpPm.YBcxJ36qy(drawingData.ElementName), drawingData.ElementQuantity, out mainElement))
+          system.Tool.steelDraw.UniqueElementName(drawingData.ElementName), drawingData.ElementQuantity, out mainElement))
       {
         // If creation fails, mainElementId stays null and later calls that use mainElement or its
         // id will fail.

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Collections.ObjectModel;
 
 using Autodesk.REX.Common;
 using REX.Common;
@@ -47,6 +48,7 @@ namespace RexExtensions
         private IExportCommand extensionHandler;
 
         private REX.DReinfFootingSpread.Resources.Dialogs.MainForm mainForm;
+        private REX.DReinfFootingSpread.Resources.Dialogs.MainControl mainControl;
         private GeometryPanel geometryPanel;
         private FootingSpreadGeometry.FootingSpreadControl footingSpreadControl;
         private Footing.StirrupControls.StirrupControl stirrupControl;
@@ -106,6 +108,7 @@ namespace RexExtensions
         public override void OnCreateDialogs()
         {
             base.OnCreateDialogs();
+            mainControl.SetImageList();
             geometryPanel = new GeometryPanel(this);
             footingSpreadControl = new FootingSpreadGeometry.FootingSpreadControl(this);
             stirrupControl = new Footing.StirrupControls.StirrupControl(this);
@@ -125,8 +128,10 @@ namespace RexExtensions
         {
             base.OnCreateLayout();
             mainForm.SetLayout();
-            REXExtensionControl geometryPage = geometryPanel;
-            if (ThisApplication.Context2.Product.Type == REXInterfaceType.SOLRADEX) geometryPage = footingSpreadControl;
+            // the detailing host edits the drawn element (name, count, axes, level, steel column) on the
+            // geometry panel; the BIM host shows the footing read from the model on the footing page
+            REXExtensionControl geometryPage = footingSpreadControl;
+            if (ThisApplication.Context2.Product.Type == REXInterfaceType.SOLRADEX) geometryPage = geometryPanel;
             Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L1", "", Texts.ListType1Text(), 4L, null, geometryPage, 0));
             Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L2", "", Texts.ListType2Text(), 4L, null, bottomBarsPanel, 1));
             Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L3", "", Texts.ListType3Text(), 4L, null, topBarsPanel, 2));
@@ -141,8 +146,9 @@ namespace RexExtensions
         {
             base.OnSetDialogs();
             if (extensionHandler != null) extensionHandler.OnSetDialogs();
-            if (ThisApplication.Context2.Product.Type == REXInterfaceType.SOLRADEX) footingSpreadControl.LoadFromModel();
-            else geometryPanel.LoadFromModel();
+            ApplyCatalogDefaults();
+            if (ThisApplication.Context2.Product.Type == REXInterfaceType.SOLRADEX) geometryPanel.LoadFromModel();
+            else footingSpreadControl.LoadFromModel();
             stirrupControl.LoadData();
             bottomBarsPanel.LoadFromModel();
             topBarsPanel.LoadFromModel();
@@ -150,11 +156,46 @@ namespace RexExtensions
             reinforcementPanel.LoadFromModel();
         }
 
+        /// <summary>
+        /// A part with no bar chosen yet (a footing reinforced for the first time) takes the first
+        /// bar type of the catalog and its first item; its hooks take the first hook entry, the
+        /// stirrups the third (as the generation's own defaults do).
+        /// </summary>
+        private void ApplyCatalogDefaults()
+        {
+            ReadOnlyCollection<BarBendingShape> shapes = data.Catalog.GetShapes();
+            ReadOnlyCollection<Geometry.PolarSegment> angles = data.Catalog.GetAngles();
+            if (shapes.Count == 0 || shapes[0].GetItems().Count == 0 || angles.Count == 0) return;
+            FootingReinforcementData.PartParams[] parts = { data.BottomBars, data.TopBars, data.Spacing, data.Stirrups };
+            foreach (FootingReinforcementData.PartParams part in parts)
+            {
+                Geometry.PolarSegment hook = part == data.Stirrups ? angles[Math.Min(2, angles.Count - 1)] : angles[0];
+                if (part.Layout == null)
+                {
+                    part.Layout = shapes[0];
+                    part.BarChoice = shapes[0].GetItem(0);
+                    part.BarType = hook;
+                    part.LayoutName = part.Layout.GetName();
+                    part.BarName = part.BarChoice.GetBar().GetName();
+                    part.HookName = hook.GetName();
+                }
+                if (part.SecondaryLayout == null)
+                {
+                    part.SecondaryLayout = shapes[0];
+                    part.SecondaryBarChoice = shapes[0].GetItem(0);
+                    part.HookType = angles[0];
+                    part.SecondaryLayoutName = part.SecondaryLayout.GetName();
+                    part.SecondaryBarName = part.SecondaryBarChoice.GetBar().GetName();
+                    part.SecondaryHookName = part.HookType.GetName();
+                }
+            }
+        }
+
         public override void OnSetData()
         {
             base.OnSetData();
-            if (ThisApplication.Context2.Product.Type == REXInterfaceType.SOLRADEX) footingSpreadControl.SaveCheckedState();
-            else geometryPanel.SaveToModel();
+            if (ThisApplication.Context2.Product.Type == REXInterfaceType.SOLRADEX) geometryPanel.SaveToModel();
+            else footingSpreadControl.SaveCheckedState();
             stirrupControl.SaveData();
         }
 
@@ -188,6 +229,16 @@ namespace RexExtensions
         {
             if (mainForm == null) mainForm = new REX.DReinfFootingSpread.Resources.Dialogs.MainForm(this);
             return mainForm;
+        }
+
+        /// <summary>
+        /// The control the engine puts in the main form's MainPanel: page toolbox, page containers,
+        /// menu, tool bars and status bar.
+        /// </summary>
+        public override REXExtensionControl GetControl()
+        {
+            if (mainControl == null) mainControl = new REX.DReinfFootingSpread.Resources.Dialogs.MainControl(this);
+            return mainControl;
         }
 
         public override REXResults GetResults()

@@ -17,8 +17,8 @@ Partial Module LabelStringCodec
             Case "OFFSET" : robotBar.SetLabel(IRobotLabelType.I_LT_BAR_OFFSET, hodnota)
             Case "RELEASE" : robotBar.SetLabel(IRobotLabelType.I_LT_BAR_RELEASE, hodnota)
             Case "MEMBER_TYPE" : robotBar.SetLabel(IRobotLabelType.I_LT_MEMBER_TYPE, hodnota)
-            Case "BRACKET1" : robotBar.Start.SetLabel(IRobotLabelType.I_LT_BAR_END_BRACKET, hodnota)
-            Case "BRACKET2" : robotBar.End.SetLabel(IRobotLabelType.I_LT_BAR_END_BRACKET, hodnota)
+            Case "BRACKET1" : SetBarEndLabel(robotBar.Start, hodnota)
+            Case "BRACKET2" : SetBarEndLabel(robotBar.End, hodnota)
             Case "INACTIVE" : robotBar.InactiveBar = (hodnota = ".T.")
             Case "SHEAR" : robotBar.ShearForces = (hodnota = ".T.")
             Case "TRUSS" : robotBar.TrussBar = (hodnota = ".T.")
@@ -29,6 +29,14 @@ Partial Module LabelStringCodec
                     Case Else : robotBar.TensionCompression = IRobotBarTensionCompression.I_BTC_TENSION_COMPRESSION
                 End Select
         End Select
+    End Sub
+
+    ''' <summary>
+    ''' The bracket label of a bar end; the end is reached late-bound, as the analysis program's
+    ''' object answers it.
+    ''' </summary>
+    Private Sub SetBarEndLabel(ByVal barEnd As Object, ByVal hodnota As String)
+        barEnd.SetLabel(IRobotLabelType.I_LT_BAR_END_BRACKET, hodnota)
     End Sub
 
 End Module

@@ -104,26 +104,19 @@ Partial Module LevelTable
     End Sub
 
     ''' <summary>
-    ''' The levels of the table, sorted, become the Robot storeys: each storey from its level up to
-    ''' the next one (the top one with the height of the one below).
+    ''' The levels of the table, sorted, become the Robot storeys as the update reads them back
+    ''' (GetStoreyElevation): each level above the lowest names the storey that ends at it, from
+    ''' the level below; the lowest level is the bottom of the first storey (the "---" slot).
     ''' </summary>
     Public Sub SendLevels()
         If levelCount = 0 Then Return
         SortLevels()
         Dim i As Integer
-        For i = 0 To levelCount - 1
-            Dim height As Double
-            If i < levelCount - 1 Then
-                height = levelElevations(i + 1) - levelElevations(i)
-            ElseIf i > 0 Then
-                height = levelElevations(i) - levelElevations(i - 1)
-            Else
-                height = 0.0
-            End If
+        For i = 1 To levelCount - 1
             Dim storey As RobotOM.RobotStorey = RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Create(levelNames(i))
             If storey IsNot Nothing Then
-                storey.Level = levelElevations(i)
-                storey.Height = height
+                storey.Level = levelElevations(i - 1)
+                storey.Height = levelElevations(i) - levelElevations(i - 1)
             End If
         Next
     End Sub

@@ -27,6 +27,29 @@ Partial Module RevitRobotBridge3
         RevitSections.SectionLoader.RevitApplication = commandData.Application.Application
         RevitSections.SectionLoader.ActiveDocument = commandData.Application.ActiveUIDocument.Document
         RevitSections.SectionLoader.UpdateRevitWindow()
+        If ProgressState.ProgressContext.Context Is Nothing Then StartEngine(commandData)
+        ' The content converters of the host's document (InitializeConverters sets them up).
+        ContentConverter = New REX.ContentGenerator.Converters.RVTFamilyConverter(commandData, True)
+        FamilyConverter = New REX.ContentGenerator.Converters.REXFamilyConverter()
+        IsGlobalInitialized = False
+        IsConverterConfigured = False
+        ' Each command attaches anew to the analysis program that runs now (StartRobot), with its
+        ' structure, servers and current selection; an earlier command's attachment is let go.
+        ReleaseRobotObjects()
+    End Sub
+
+    ''' <summary>
+    ''' A command that the host starts itself (not through the extension's Application) gets the
+    ''' engine's context as DirectRevitAccess makes it: the host's objects in it and the engine
+    ''' loaded, so progress, errors and the analysis program's engine work as under the extension.
+    ''' </summary>
+    Private Sub StartEngine(ByVal commandData As Autodesk.Revit.UI.ExternalCommandData)
+        Dim context As New Autodesk.REX.Common.REXContext
+        context.Control.Parent = RevitSections.SectionLoader.RevitWindow
+        context.Product.Type = Autodesk.REX.Common.REXInterfaceType.Revit
+        context.Product.Objects("ExternalCommandData") = commandData
+        Dim environment As New Autodesk.REX.Common.REXEnvironment("2011")
+        If environment.LoadEngine(context) Then ProgressState.ProgressContext.Initialize(context)
     End Sub
 
     ''' <summary>
@@ -37,7 +60,7 @@ Partial Module RevitRobotBridge3
         ClearComSession()
         If RobotApp Is Nothing Then
             Try
-                RobotApp = New RobotOM.RobotApplication
+                RobotApp = New RobotOM.RobotApplicationClass
             Catch ex As System.Exception
                 RobotApp = Nothing
                 If Logger2 IsNot Nothing Then Logger2.WriteError(Localization.LocalizedStrings.GP() & " " & ex.Message, -1)
@@ -59,10 +82,11 @@ Partial Module RevitRobotBridge3
 
     ''' <summary>
     ''' The structure, its servers and the project preferences of the model open in the analysis
-    ''' program.
+    ''' program; its current selection is the one the update may be limited to.
     ''' </summary>
     Private Sub InitRobotMessaging()
         RefreshRobotStructure()
+        RobotSelection = ObjectSelection
         If RobotApp IsNot Nothing AndAlso RobotApp.Project IsNot Nothing Then
             ProjectPreferences = RobotApp.Project.Preferences
         End If

@@ -296,7 +296,7 @@ Partial Module RevitRobotBridge3
         If IsHeadless = False Then
             ' Outside headless mode, a hidden Robot instance is abandoned unless Revit selection
             ' mode is on.
-            If (Not RobotApp.Visible) And (IsRevitSelectionMode = False) Then
+            If (RobotApp.Visible = 0) And (IsRevitSelectionMode = False) Then
                 ModelLockHost.RobotSessionManager.CloseRobotSession(RobotApp)
                 ReleaseRobotObjects()
                 Exit Sub
@@ -338,7 +338,8 @@ Partial Module RevitRobotBridge3
         ' LabelServer is already Nothing here, so the design helpers drop their label server
         ' reference too.
         RevitRobotSteelDesign.RevitRobotDesignHelpers.SetLabelServer(LabelServer)
-        If IsNothing(RobotApp) = False Then
+        ' Only a COM wrapper is released (an in-process program object is not one).
+        If IsNothing(RobotApp) = False AndAlso Marshal.IsComObject(RobotApp) Then
             Call Marshal.ReleaseComObject(RobotApp)
         End If
         RobotApp = Nothing
@@ -367,6 +368,7 @@ Partial Module RevitRobotBridge3
         ' The cached servers are reassigned from the structure of the project just created and
         ' passed on to the design helpers.
         RobotStructure = RobotApp.Project.Structure
+        ProjectPreferences = RobotApp.Project.Preferences
         ObjectServer = RobotStructure.Objects
         NodeServer = RobotStructure.Nodes
         BarServer = RobotStructure.Bars

@@ -45,7 +45,7 @@ Namespace RobotLoadExport
                 Dim loopIndex As Integer
                 Dim loadIndex As Integer = 0
                 For loopIndex = 0 To areaLoad.NumLoops - 1
-                    Dim recordIndex As Integer = simpleCase.Records.New(IRobotLoadRecordType.I_LRT_IN_CONTOUR)
+                    Dim recordIndex As Integer = simpleCase.Records.New(InContourRecordType())
                     Dim record As RobotLoadRecordInContour = TryCast(simpleCase.Records.Get(recordIndex), RobotLoadRecordInContour)
                     If record IsNot Nothing Then SetContourLoad(loadIndex, record, areaLoad, loopIndex, geom)
                 Next
@@ -56,6 +56,14 @@ Namespace RobotLoadExport
         ''' Every case is sent as a case of use; the self-weight record marks the dead load case
         ''' (SendOptions.DeadLoadCase) on its own.
         ''' </summary>
+        ''' <summary>
+        ''' The record type of a load on a contour, I_LRT_IN_CONTOUR of the analysis program's type
+        ''' library, found by its name.
+        ''' </summary>
+        Private Function InContourRecordType() As IRobotLoadRecordType
+            Return CType([Enum].Parse(GetType(IRobotLoadRecordType), "I_LRT_IN_CONTOUR"), IRobotLoadRecordType)
+        End Function
+
         Private Function GetCaseNature(ByVal casePosition As Integer, ByVal exportedCase As LoadCase) As IRobotCaseNature
             Return IRobotCaseNature.I_CN_EXPLOATATION
         End Function

@@ -30,7 +30,9 @@ Namespace RobotUtilities
             If RevitRobotBridge3.LabelServer Is Nothing Then Exit Sub
             Dim labelType As R_o.IRobotLabelType = CType(PanelCalcModelLabel, R_o.IRobotLabelType)
             If whenPresent AndAlso Not RevitRobotBridge3.LabelServer.IsAvailable(labelType, labelName) Then Exit Sub
-            RevitRobotBridge3.LabelServer.Delete(labelType, labelName)
+            ' late-bound: the label server's object answers Delete
+            Dim labels As Object = RevitRobotBridge3.LabelServer
+            labels.Delete(labelType, labelName)
         End Sub
 
         ''' <summary>
@@ -39,7 +41,8 @@ Namespace RobotUtilities
         ''' </summary>
         Public Sub DeleteTempGroup(ByVal moduleCode As String, ByVal allGroups As Boolean)
             If RevitRobotBridge3.RobotStructure Is Nothing Then Exit Sub
-            Dim groups As R_o.RobotGroupServer = RevitRobotBridge3.RobotStructure.GroupObjects
+            ' late-bound: the group server's object answers Delete
+            Dim groups As Object = RevitRobotBridge3.RobotStructure.GroupObjects
             Dim toDelete As New List(Of Integer)
             Dim number As Integer = groups.FindFirst()
             While number > 0

@@ -6,7 +6,7 @@ Namespace SteelContentConversion
     ''' Maps steel connection content between contexts. Only Revit material descriptions are
     ''' renamed; everything else passes through as a pair of description and file data.
     ''' </summary>
-    Friend Class SteelContentConverter
+    Friend Partial Class SteelContentConverter
         Implements REX.API.Steel.IContentConverter
 
         Sub New()

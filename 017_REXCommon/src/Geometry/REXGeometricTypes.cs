@@ -91,6 +91,7 @@ namespace REX.Common.Geometry
     BellaVertical,
     CENTRAL_PIPE,
     EXTERN,
+    T_invert,                     // 016: an inverted T, as the exchange's section analysis names it
     // The callers' other spellings of the same shapes.
     Undefined = NULL,
     NeedSelect = NULL,
@@ -139,7 +140,13 @@ namespace REX.Common.Geometry
     CShaped = C_SECTION,
     ConcreteU = C_SECTION,
     ShapeLL = X_SHAPE,            // the analysis program's cross-shaped column section
-    TRAPEZOIDAL = TRAPEZIUM
+    TRAPEZOIDAL = TRAPEZIUM,
+    rectangular = RECTANGLE,      // 016's spellings
+    round = CIRCLE,
+    L = L_SECTION,
+    I = I_SECTION,
+    T = T_SECTION,
+    C = C_SECTION
   } 
 }
 

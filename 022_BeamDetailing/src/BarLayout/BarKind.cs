@@ -1,4 +1,4 @@
-namespace BarLayout
+namespace BarKinds
 {
     /// <summary>
     /// The kind of a stirrup distribution in a span, saved as an integer with the design results:

@@ -17,7 +17,7 @@ namespace BarNorms
         public double lo;
         public double C0ZNNIVp3;
         public RebarHooks.HookItem Cl6MNZXno;
-        public string mxwHl4KSY;
+        public double mxwHl4KSY;
         public BarItems.BarItem rNLmb31dE;
         public double UoYhPEtV5;
         public object BarType;
@@ -36,7 +36,7 @@ namespace BarNorms
         public Autodesk.Revit.DB.Structure.RebarBarType revitRebarBarType;
         public Autodesk.Revit.DB.Structure.RebarHookType revitRebarHookType_EndPoint;
         public Autodesk.Revit.DB.Structure.RebarHookType revitRebarHookType_StartPoint;
-        public Autodesk.Revit.DB.Structure.RebarHookType RjVu2Cc5d;
+        public RebarHooks.HookItem RjVu2Cc5d;
         public double bendDiam;
         public double dLength;
         public double hookBendDiam;

@@ -662,7 +662,7 @@ namespace BeamDesign
                     Depth = maxH;
                 }
 
-                if (BottomStartOffset < MinimumClearance() || BottomStartOffset > MaxStartOffset())
+                if (BottomStartOffset < MinimumClearance() || BottomStartOffset > ClearWebDepth())
                 {
                     BottomStartOffset = 0;
                 }

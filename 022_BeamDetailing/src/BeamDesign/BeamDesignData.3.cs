@@ -2,7 +2,7 @@ using DesignModes;
 using System;
 using System.Collections.Generic;
 using System.IO;
-using REINFTYPE = BarLayout.BarKind;
+using REINFTYPE = BarKinds.BarKind;
 namespace BeamDesign
 {
 internal partial class BeamDesignData: REX.Common.REXData
@@ -93,7 +93,7 @@ return false;
 if(left.Material != right.Material) {
 return false;
 }
-if(left.MrpBuHOAT != right.MrpBuHOAT) {
+if(left.BottomMaterial != right.BottomMaterial) {
 return false;
 }
 if(left.Label != right.Label) {

@@ -39,14 +39,14 @@ namespace BeamDesign
 			public double NetSpanValue(int a)
 			{
 				double b = this.owner.GetSpanSupportValue(a);
-				if (this.Kinds[a] == BarLayout.BarKind.TwoSided)
+				if (this.Kinds[a] == BarKinds.BarKind.TwoSided)
 				{
 					b -= Flanges[a];
 					b -= Pitch[a];
 				}
 				else
 				{
-					if (this.Kinds[a] == BarLayout.BarKind.OneSided)
+					if (this.Kinds[a] == BarKinds.BarKind.OneSided)
 					{
 						b -= Flanges[a];
 					}
@@ -107,7 +107,7 @@ namespace BeamDesign
 				{
 					ExtraArea[a] = val2 / 2.0;
 				}
-				if (Flanges[a] < GetMinFlange(a) || Flanges[a] > GetRightCover(a))
+				if (Flanges[a] < GetMinAnchorLength(a) || Flanges[a] > GetRightCover(a))
 				{
 					// The default Flanges value depends on the Offsets value already clamped
 					// above, so the Offsets clamp must run first. The same holds for Pitch and
@@ -122,9 +122,9 @@ namespace BeamDesign
 				// subtracts them.
 				Depths[a] = this.NetSpanValue(a);
 				// Any kind outside the four known layouts falls back to Plain.
-				if (Kinds[a] != BarLayout.BarKind.TwoSided && Kinds[a] != BarLayout.BarKind.OneSided && Kinds[a] != BarLayout.BarKind.Plain && Kinds[a] != BarLayout.BarKind.Custom)
+				if (Kinds[a] != BarKinds.BarKind.TwoSided && Kinds[a] != BarKinds.BarKind.OneSided && Kinds[a] != BarKinds.BarKind.Plain && Kinds[a] != BarKinds.BarKind.Custom)
 				{
-					Kinds[a] = BarLayout.BarKind.Plain;
+					Kinds[a] = BarKinds.BarKind.Plain;
 				}
 			}
 
@@ -177,8 +177,8 @@ namespace BeamDesign
 				double num = this.owner.GetSpanSupportValue(a);
 				switch (this.Kinds[a])
 				{
-					case BarLayout.BarKind.Plain:
-					case BarLayout.BarKind.TwoSided:
+					case BarKinds.BarKind.Plain:
+					case BarKinds.BarKind.TwoSided:
 					{
 						b = num - 2.0 * this.owner.DefaultUnitFactor;
 						c = num * 0.5;

@@ -152,6 +152,20 @@ namespace BeamDesign
 				LinkSpacing=0.0;
 			}
 
+			/// <summary>
+			/// The hook of the main stirrups: a free-shape layout (Default2) keeps it in BottomGroup,
+			/// every other layout in TopGroup, the groups the start hook is taken from when the stirrups
+			/// are written.
+			/// </summary>
+			public HookItem GetStirrupHook()
+			{
+				if (LayoutKind==DesignMode.Default2)
+				{
+					return BottomGroup;
+				}
+				return TopGroup;
+			}
+
 			public void ApplyInterface(REXInterfaceType a, REXUnitsSystemType b, string c, string d)
 			{
 				// Reset runs first so that the bar sets and stirrups are resolved from their keys
@@ -608,7 +622,7 @@ namespace BeamDesign
 			public void CopyRange(SpanArrays a, int b)
 			{
 				// Copies only the first min(b, both span counts) entries, and the target
-				// recomputes each copied span through UpdateSpan.
+				// recomputes each copied span through ReCalculate.
 				int num=Math.Min(b, Math.Min(a.GetCount(), GetCount()));
 				int i=0;
 				while (i<num)
@@ -643,7 +657,7 @@ namespace BeamDesign
 					a.SpanRightCover[i]=SpanRightCover[i];
 					a.SideRightCover[i]=SideRightCover[i];
 					a.BottomRightCover[i]=BottomRightCover[i];
-					a.UpdateSpan(i);
+					a.ReCalculate(i);
 					i++;
 				}
 				// When the target has more spans than this object, the bar flag at index b-1 is
@@ -850,8 +864,8 @@ namespace BeamDesign
 					}
 					// Uses the spacing and span bar set that owner.Concrete holds when this call
 					// runs.
-					UpdateSpacing(i, owner.Concrete.MiddleSpacing, owner.Concrete.SpanBarSet);
-					UpdateSpan(i);
+					SetDesignSettingValues(i, owner.Concrete.MiddleSpacing, owner.Concrete.SpanBarSet);
+					ReCalculate(i);
 					i++;
 				}
 			}

@@ -492,7 +492,7 @@ namespace BeamDesign
 				this.Concrete.TopBarKey = Reader.ReadString();
 				this.Shear.Name = Reader.ReadString();
 				this.Shear.Material = Reader.ReadString();
-				this.Shear.Description = Reader.ReadString();
+				this.Shear.BottomMaterial = Reader.ReadString();
 				this.Shear.Label = Reader.ReadString();
 				// If the span count was 0 or less and the arrays were never allocated, this loop
 				// does not run at all.
@@ -751,7 +751,7 @@ namespace BeamDesign
 		}
 		/// <summary>
 		/// An unmatched non-empty name is parsed as a number and compared with each connection
-		/// diameter within 1E-05. If nothing is within that tolerance, it falls through with num
+		/// angle within 1E-05. If nothing is within that tolerance, it falls through with num
 		/// still -1 and returns connection 0.
 		/// </summary>
 		public HookItem FindRebarDiameter(string name, int defaultIndex)
@@ -762,7 +762,7 @@ namespace BeamDesign
 				double num2 = this.ParseAngle(name);
 				for (int i = 0; i < this.Results.ConnectionCount(); i++)
 				{
-					if (System.Math.Abs(num2 - this.Results.GetConnection(i).GetDiameter()) < 1E-05)
+					if (System.Math.Abs(num2 - this.Results.GetConnection(i).GetAngle()) < 1E-05)
 					{
 						return this.Results.GetConnection(i);
 					}

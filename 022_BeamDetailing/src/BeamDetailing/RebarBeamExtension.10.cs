@@ -174,6 +174,29 @@ namespace BeamDetailing
     }
 
     /// <summary>
+    /// The size name of the first bar item whose diameter lies within 1e-05 of diameter and that
+    /// holds a material of the given steel; an empty string when none does. GetRebarShapeByDir
+    /// then looks the bar up by this name.
+    /// </summary>
+    private string ResolveBarSize(double diameter, string steel)
+    {
+      foreach (BarItem barItem in BarLookup.Mrx0ouiYY())
+      {
+        if (Math.Abs(barItem.GetDiameter() - diameter) < 1e-05)
+        {
+          foreach (RebarMaterials.MaterialItem material in barItem.tb())
+          {
+            if (material.er().nm() == steel)
+            {
+              return barItem.pddVWRpbL();
+            }
+          }
+        }
+      }
+      return "";
+    }
+
+    /// <summary>
     /// Najde prut podle kódu a směru
     /// </summary>
     /// <param name="code">Kód prutu</param>
@@ -503,12 +526,12 @@ namespace BeamDetailing
       // Matches are gathered first and deleted afterwards, so the document does not change while
       // the enumerator walks the filtered rebars.
       List<Rebar> rebarsToDelete = new List<Rebar>();
-      Autodesk.Revit.DB.Document doc = j5tVyfPgnt.Application.ActiveUIDocument.Document;
+      Autodesk.Revit.DB.Document doc = CommandData.Application.ActiveUIDocument.Document;
       // Replaces the stored rebar set and its enumerator, which PrepareRebarNodesForMounting and
       // ExportRebarData walk later.
-      Tl6VrNI5tX = REXGeomUtility.FilterElements(doc, new Type[] { typeof(Autodesk.Revit.DB.Structure.Rebar) });
+      RebarElements = REXGeomUtility.FilterElements(doc, new Type[] { typeof(Autodesk.Revit.DB.Structure.Rebar) });
 
-      RebarEnumerator = Tl6VrNI5tX.GetEnumerator();
+      RebarEnumerator = RebarElements.GetEnumerator();
 
       for (int i = 0; i < BarCollection.ERPAzigK8m(); i++)//for each BeamID , delete
       {
@@ -986,7 +1009,7 @@ namespace BeamDetailing
 
       BarParameters barParams = default(BarParameters);
       if (thisExt.GetBeamData().GetLocked())
-        I2RULE65I(ref barParams, ref steelParams, ref bars, thisExt);
+        FillRecordRebarLayout(ref barParams, ref steelParams, ref bars, thisExt);
       else
         FillRebarLayout(ref barParams, ref steelParams, ref bars, thisExt);
 

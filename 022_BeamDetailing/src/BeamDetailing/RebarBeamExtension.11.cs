@@ -401,7 +401,7 @@ namespace BeamDetailing
                                 RebarShapeLoad.RebarShape2 bar = barCalculator.CreateBar(sourceReinforcementBar);
                                 bar.SetType(IRCBarType.irbtBar);
                                 bar.SetNumber((ushort)FindStoryIndex(geometryParams, sourceReinforcementBar));
-                                if (sourceReinforcementBar.GetPlacement().Coordinates[4] < midHeight)
+                                if (sourceReinforcementBar.GetPlacement().Points[4] < midHeight)
                                 {
                                     bar.SetSubType(IRCBarSubType.irstBottomAllBeam);
                                 }

@@ -367,7 +367,7 @@ namespace BeamDetailing
 				RebarBarType barType = null;
 				if (my_params.GetLocked())
 				{
-					string key = BuildBarTypeKey(bar_prop.Diameter, bar_prop.Material);
+					string key = ResolveBarSize(bar_prop.Diameter, bar_prop.Material);
 					string transKey = BuildSuffixedBarTypeName(key, bar_prop.Material);
 					barType = GetBarTypeByName(transKey);
 					if (barType == null)
@@ -394,7 +394,7 @@ namespace BeamDetailing
 				RebarBarType barType = null;
 				if (my_params.GetLocked())
 				{
-					string key = BuildBarTypeKey(bar_prop.Diameter, bar_prop.Material);
+					string key = ResolveBarSize(bar_prop.Diameter, bar_prop.Material);
 					string transKey = BuildSuffixedBarTypeName(key, bar_prop.Material);
 					barType = GetBarTypeByName(transKey);
 					if (barType == null)
@@ -429,7 +429,7 @@ namespace BeamDetailing
 						add_barType = null;
 						if (my_params.GetLocked())
 						{
-							string key = BuildBarTypeKey(add_bar_prop.Diameter, add_bar_prop.Material);
+							string key = ResolveBarSize(add_bar_prop.Diameter, add_bar_prop.Material);
 							string transKey = BuildSuffixedBarTypeName(key, add_bar_prop.Material);
 							add_barType = GetBarTypeByName(transKey);
 							if (add_barType == null)
@@ -463,7 +463,7 @@ namespace BeamDetailing
 						add_barType = null;
 						if (my_params.GetLocked())
 						{
-							string key = BuildBarTypeKey(add_bar_prop.Diameter, add_bar_prop.Material);
+							string key = ResolveBarSize(add_bar_prop.Diameter, add_bar_prop.Material);
 							string transKey = BuildSuffixedBarTypeName(key, add_bar_prop.Material);
 							add_barType = GetBarTypeByName(transKey);
 							if (add_barType == null)
@@ -491,7 +491,7 @@ namespace BeamDetailing
 				RebarBarType add_barType = null;
 				if (my_params.GetLocked())
 				{
-					string key = BuildBarTypeKey(add_bar_prop.Diameter, add_bar_prop.Material);
+					string key = ResolveBarSize(add_bar_prop.Diameter, add_bar_prop.Material);
 					string transKey = BuildSuffixedBarTypeName(key, add_bar_prop.Material);
 					add_barType = GetBarTypeByName(transKey);
 					if (add_barType == null)
@@ -521,7 +521,7 @@ namespace BeamDetailing
 					add_barType = null;
 					if (my_params.GetLocked())
 					{
-						string key = BuildBarTypeKey(add_bar_prop.Diameter, add_bar_prop.Material);
+						string key = ResolveBarSize(add_bar_prop.Diameter, add_bar_prop.Material);
 						string transKey = BuildSuffixedBarTypeName(key, add_bar_prop.Material);
 						add_barType = GetBarTypeByName(transKey);
 						if (add_barType == null)

@@ -56,25 +56,25 @@ namespace BeamDetailing
                 Autodesk.Revit.DB.Structure.RebarBarType topBarType = null;
 
                 // When locked, the type is looked up by composed name, first as
-                // prefix-diameter-grade and then through the prefixed builder. When not locked, it
+                // prefix-steel-size and then through the prefixed builder. When not locked, it
                 // is resolved from steel and diameter directly.
                 if (beamData.GetLocked())
                 {
-                    string topSteelGrade = GetSteelGradeForProductDB(topParam.Steel, topParam.BarDiameter);
-                    string topTypeName = REXGeomUtilityBase.ConnectString(((ProgramSources.ProgramSource)BarLookup).GetPrefix(), "-", topParam.BarDiameter, "-", topSteelGrade);
+                    string topSteelGrade = ResolveBarSize(topParam.BarDiameter, topParam.Steel);
+                    string topTypeName = REXGeomUtilityBase.ConnectString(((ProgramSources.ProgramSource)BarLookup).GetPrefix(), "-", topParam.Steel, "-", topSteelGrade);
 
                     topBarType = GetBarTypeByName(topTypeName);
 
                     if (topBarType == null)
                     {
-                        topTypeName = BuildPrefixedBarTypeName(topSteelGrade, topParam.BarDiameter);
+                        topTypeName = BuildPrefixedBarTypeName(topSteelGrade, topParam.Steel);
                         topBarType = GetBarTypeByName(topTypeName);
                     }
 
                 }
                 else
                 {
-                    topBarType = GetRebarBarTypeNonProductDB(topParam.Steel, topParam.BarDiameter);
+                    topBarType = GetBarTypeByDiameter(topParam.BarDiameter, topParam.Steel);
                 }
 
                 // A type that cannot be found is skipped silently, so the result may hold fewer
@@ -93,21 +93,21 @@ namespace BeamDetailing
 
                 if (beamData.GetLocked())
                 {
-                    string bottomSteelGrade = GetSteelGradeForProductDB(bottomParam.Steel, bottomParam.BarDiameter);
-                    string bottomTypeName = REXGeomUtilityBase.ConnectString(((ProgramSources.ProgramSource)BarLookup).GetPrefix(), "-", bottomParam.BarDiameter, "-", bottomSteelGrade);
+                    string bottomSteelGrade = ResolveBarSize(bottomParam.BarDiameter, bottomParam.Steel);
+                    string bottomTypeName = REXGeomUtilityBase.ConnectString(((ProgramSources.ProgramSource)BarLookup).GetPrefix(), "-", bottomParam.Steel, "-", bottomSteelGrade);
 
                     bottomBarType = GetBarTypeByName(bottomTypeName);
 
                     if (bottomBarType == null)
                     {
-                        bottomTypeName = BuildPrefixedBarTypeName(bottomSteelGrade, bottomParam.BarDiameter);
+                        bottomTypeName = BuildPrefixedBarTypeName(bottomSteelGrade, bottomParam.Steel);
                         bottomBarType = GetBarTypeByName(bottomTypeName);
                     }
 
                 }
                 else
                 {
-                    bottomBarType = GetRebarBarTypeNonProductDB(bottomParam.Steel, bottomParam.BarDiameter);
+                    bottomBarType = GetBarTypeByDiameter(bottomParam.BarDiameter, bottomParam.Steel);
                 }
 
                 if (bottomBarType != null)
@@ -133,23 +133,23 @@ namespace BeamDetailing
 
                         if (beamData.GetLocked())
                         {
-                            string stirrupSteelGrade = GetSteelGradeForProductDB(stirrupParam.Steel, stirrupParam.BarDiameter);
+                            string stirrupSteelGrade = ResolveBarSize(stirrupParam.BarDiameter, stirrupParam.Steel);
                             // Stirrups try the suffixed name first, unlike the main and
                             // anti-shrink bars, and then fall back to the prefixed form.
-                            string stirrupTypeName = BuildSuffixedBarTypeName(stirrupSteelGrade, stirrupParam.BarDiameter);
+                            string stirrupTypeName = BuildSuffixedBarTypeName(stirrupSteelGrade, stirrupParam.Steel);
 
                             stirrupBarType = GetBarTypeByName(stirrupTypeName);
 
                             if (stirrupBarType == null)
                             {
-                                stirrupTypeName = BuildPrefixedBarTypeName(stirrupSteelGrade, stirrupParam.BarDiameter);
+                                stirrupTypeName = BuildPrefixedBarTypeName(stirrupSteelGrade, stirrupParam.Steel);
                                 stirrupBarType = GetBarTypeByName(stirrupTypeName);
                             }
 
                         }
                         else
                         {
-                            stirrupBarType = GetRebarBarTypeNonProductDB(stirrupParam.Steel, stirrupParam.BarDiameter);
+                            stirrupBarType = GetBarTypeByDiameter(stirrupParam.BarDiameter, stirrupParam.Steel);
                         }
 
                         if (stirrupBarType != null)
@@ -307,7 +307,7 @@ namespace BeamDetailing
                         }
                     }
 
-                    section.TopSteel = steel;
+                    section.TopBarSize = steel;
                     section.Material = size;
                     // Names and hook items come from the first bar of the first group, so that
                     // group must hold at least one item.
@@ -321,7 +321,7 @@ namespace BeamDetailing
                     section.TopBarItem = defaultBar;
                     section.TopBarInfo = defaultMaterial;
                     section.TopSection = defaultHook;
-                    section.TopSteel = defaultMaterial.GetGrade().GetName();
+                    section.TopBarSize = defaultMaterial.GetGrade().GetName();
                     section.Material = defaultBar.GetName();
                     section.Name = defaultHook.GetName();
                 }
@@ -347,7 +347,7 @@ namespace BeamDetailing
                     }
 
                     section.BottomBarSize = steel;
-                    section.BottomSize = size;
+                    section.BottomMaterial = size;
                     section.Label = loadCases.GetGroups()[0][0].GetBarInfo().Angle.ToString();
                     section.BottomBarItem = GetRebarShapeByDir(size, steel, out section.BottomBarInfo);
                     section.StirrupSection = SetStayPadType(loadCases.GetGroups()[0][0].GetBarInfo().Angle);
@@ -359,7 +359,7 @@ namespace BeamDetailing
                     section.BottomBarInfo = defaultMaterial;
                     section.StirrupSection = defaultHook;
                     section.BottomBarSize = defaultMaterial.GetGrade().GetName();
-                    section.BottomSize = defaultBar.GetName();
+                    section.BottomMaterial = defaultBar.GetName();
                     section.Label = defaultHook.GetName();
                 }
             }

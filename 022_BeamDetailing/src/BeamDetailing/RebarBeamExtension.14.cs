@@ -184,10 +184,10 @@ namespace BeamDetailing
             values = new List<double>();
             switch (resultSet.Kinds[index])
             {
-                case BarLayout.BarKind.Single: return 1;
-                case BarLayout.BarKind.Double: return 2;
-                case BarLayout.BarKind.Triple: return 3;
-                case BarLayout.BarKind.Pattern:
+                case BarKinds.BarKind.Single: return 1;
+                case BarKinds.BarKind.Double: return 2;
+                case BarKinds.BarKind.Triple: return 3;
+                case BarKinds.BarKind.Pattern:
                     if (resultSet.TryParseTerms(resultSet.BarNames[index], out counts, out values))
                         return counts.Count;
                     else return 0;

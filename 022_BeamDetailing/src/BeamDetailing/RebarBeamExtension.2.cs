@@ -213,7 +213,7 @@ namespace BeamDetailing
             if (PrepareRebarNodesForMounting(state, ext))
             {
                 // Tady do pole smazane vyztuze
-                StoreDeletedRebars(state);
+                CheckParamState(state);
             }
         }
 
@@ -399,15 +399,16 @@ namespace BeamDetailing
                 }
             }
 
-            // UI input parameters are read outside Robot and RCad runs, or for Robot runs with
-            // nodes when selection is not verified or the run uses selected data.
+            // The rebars and detail items of the extension are deleted outside Robot and RCad
+            // runs, or for Robot runs with nodes when selection is not verified or the run uses
+            // selected data.
             if ((ext.ExtensionContext.Control.RunContext != "Robot" && ext.ExtensionContext.Control.RunContext != "RCad") 
                 || (ext.ExtensionContext.Control.RunContext == "Robot" && runWithNodes != false && (!ext.ExtensionContext.Control.VerifySelection || runFromSelectedData)))
             {
                 // precte parametry vyztuhy, ktere se zadaji pres ui
-                ReadInputParameters(ext);
+                DeleteEditedRebars(ext);
 
-                ReadModeSettings(ext);
+                Delete_detailItem(ext);
             }
 
             // 120107 - Preset zde, protoze pak se subscriptovali elementy a maji delku prutu v0 - protoze modifikuji a tim pretvraceji exist. pruty
@@ -429,10 +430,10 @@ namespace BeamDetailing
             {
                 if (runWithNodes)
                 {
-                    PrepareRobotImport(ext);
+                    ClearAllHostBeamParameters(ext);
                     if (ThisExtension.Robot.Connect())
                     {
-                        StartRobotImport(ext);
+                        DeleteAllBars_inExtension(ext);
 
                         List<BarHookData> Nodes;
                         List<RebarPlacement> rebarsData;
@@ -504,7 +505,7 @@ namespace BeamDetailing
                                     // marked as RSA overrides.
                                     if (beamReinforcementData.GetEnabled())
                                     {
-                                        ConvertRobotBars(ref Nodes, ref rebarsData, ref releasesData, ref steelParameters, ref barTypes);
+                                        RebuildRebarLists(ref Nodes, ref rebarsData, ref releasesData, ref steelParameters, ref barTypes);
                                     }
 
                                     // pokud jsou i pracovni plochy
@@ -559,7 +560,7 @@ namespace BeamDetailing
                         ext.GetBeamData().SourceProgram = eSourceProgram.RSA;
 
                         ext.GetBeamData().SetLocked(true);
-                        RefreshPreview(ext);
+                        SavePluginData(ext);
                     }
                     if (!hasBeam)
                     {
@@ -605,7 +606,7 @@ namespace BeamDetailing
                 // Upravovani ukladani dat do struktury - pro user defined vztuhy
                 if (ext.GetBeamData().GetLocked())
                 {
-                    FillRebarLayoutFromSpans(ref rebarsTopData, ref steelParameters, ref barTypes, ext);
+                    FillRecordRebarLayout(ref rebarsTopData, ref steelParameters, ref barTypes, ext);
                 }
                 else
                 {
@@ -805,7 +806,7 @@ namespace BeamDetailing
                     ext.GetBeamData().DesignNote = "";
                 }
 
-                RefreshPreview(ext);
+                SavePluginData(ext);
 
                 if (ShowProgress)
                 {
@@ -855,13 +856,13 @@ namespace BeamDetailing
                 }
             }
 
-            // The flag is captured before the input parameters are re-read.
+            // The flag and the rebar count are taken before the rebars and detail items are deleted.
             bool save = ext.GetBeamData().UseAltLayout;
 
-            int changedCount = CountModifiedElements();
-            ReadInputParameters(ext);
+            int changedCount = RelationCount;
+            DeleteEditedRebars(ext);
 
-            ReadModeSettings(ext);
+            Delete_detailItem(ext);
 
             if(ShowProgress)
             {
@@ -885,16 +886,16 @@ namespace BeamDetailing
             ext.GetBeamData().Geometry.Reset();
            
             // typ form: ramu
-            ext.GetBeamData().FrameType.Reload();
+            ext.GetBeamData().Concrete.Reset();
            
             // dalsi pro form - ramu
-            ext.GetBeamData().FrameData.Reload();
+            ext.GetBeamData().ResultSet.Reset();
             ext.GetBeamData().Shear.Reset();
             ext.GetBeamData().SpanData.Reset();
             ext.GetBeamData().AuxSpanData.Reset();
 
             // polygon
-            ext.GetBeamData().ExtraSpans.Reload();
+            ext.GetBeamData().ExtraSpans.Reset();
 
             // The outline is rotated into the XY section frame with a zero origin, so only the
             // orientation is applied and no translation.
@@ -917,8 +918,8 @@ namespace BeamDetailing
             // Schranka bednici Konstrukce
             if (BarLookup != null)
             {
-                BarLookup.ClearParams();
-                BarLookup.ClearOtherParams();
+                BarLookup.ForgetCreated();
+                BarLookup.ClearAll();
                 ((SourceAdapters.IOperationGuard)BarLookup).Release();
             }
 

@@ -316,13 +316,13 @@ namespace BeamDetailing
             for (int i = 0; i < concCoverTypes.Count; i++)
             {
                 CoverTypeInfo DstrB = new CoverTypeInfo((concCoverTypes[i].Name),
-                    CoverDistanceConverter.ToDisplayString(ThisContext, concCoverTypes[i].CoverDistance));
+                    Helpers.RebarMaterialHelper.BaseSectionChar(ThisContext, concCoverTypes[i].CoverDistance));
                 set3.GetBeamData().Results.AddJoint(DstrB);
                 // The host's cover type becomes the current cover only when not running through
                 // the API context.
                 if (DstrB.GetTypeName() == mat && !this.ThisExtension.ExtensionContext.Control.APIContext)
                 {
-                    set3.GetBeamData().CoverSettings.CurrentCover = DstrB;
+                    set3.GetBeamData().Concrete.LinkSet = DstrB;
                 }
             }
             #endregion
@@ -366,13 +366,13 @@ namespace BeamDetailing
             for (i = 0; i < concCoverTypes.Count; i++)
             {
                 CoverTypeInfo DstrB = new CoverTypeInfo((concCoverTypes[i].Name),
-                    CoverDistanceConverter.ToDisplayString(ThisContext, concCoverTypes[i].CoverDistance));
+                    Helpers.RebarMaterialHelper.BaseSectionChar(ThisContext, concCoverTypes[i].CoverDistance));
                 set3.GetBeamData().Results.AddJoint(DstrB);
                 // Unlike PopulateRebarLibrary, the current cover is set here whatever the API
                 // context.
                 if (DstrB.GetTypeName() == mat)
                 {
-                    set3.GetBeamData().CoverSettings.CurrentCover = DstrB;
+                    set3.GetBeamData().Concrete.LinkSet = DstrB;
                 }
             }
             #endregion
@@ -424,8 +424,8 @@ namespace BeamDetailing
             // All design sections are reset after Results is replaced, so earlier design data
             // cannot mix with the new geometry.
             beamData.Geometry.Reset();
-            beamData.CoverSettings.Reset();
-            beamData.Bending.Reset();
+            beamData.Concrete.Reset();
+            beamData.ResultSet.Reset();
             beamData.Shear.Reset();
             beamData.SpanData.Reset();
             beamData.AuxSpanData.Reset();

@@ -307,7 +307,7 @@ namespace BeamDetailing
 		void FillBarsFromGeometry(ref StirrupModels.StirrupParameters stirrupParams, ref BarLists.SteelParameters steelParams, ref RCAD_DB_Bar[] barDatabase, BeamReinforcement.BeamReinforcementExtension extension) {
 
 			BeamDesign.BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Concrete;
-			BeamDesign.BeamDesignData.BeamResultSet results = extension.GetBeamData().Results;
+			BeamDesign.BeamDesignData.BeamResultSet results = extension.GetBeamData().ResultSet;
 			REX.DReinfBeam.DataGeometry geometry=extension.GetBeamData().SpanGeometry;
 
 			RebarBarType barType = BarLookup.GetRevitBarType(material.SpanBarSet);
@@ -362,9 +362,9 @@ namespace BeamDetailing
 
 				// Spans of kind ShapeOffset are marked as custom layout. Their zones come from bar
 				// counts and spacings rather than from the result depths.
-				stirrupParams.IsCustomLayout[span]=(results.Kinds[span]==BarLayout.BarKind.ShapeOffset);
+				stirrupParams.IsCustomLayout[span]=(results.Kinds[span]==BarKinds.BarKind.ShapeOffset);
 
-				if (results.Kinds[span]!=BarLayout.BarKind.ShapeOffset)
+				if (results.Kinds[span]!=BarKinds.BarKind.ShapeOffset)
 				{
 					// Only 1, 2 or 3 zones are filled from the results. Any other count leaves the
 					// zero values from the new arrays.
@@ -380,7 +380,7 @@ namespace BeamDetailing
 						// a single zone the spacing is taken unrounded.
 						stirrupParams.ZoneSpacings[span][0]=Math.Round(results.GetPrimaryArea(span),5);
 
-						stirrupParams.ZoneLengths[span][1]=results.GetSecondDepth(span);
+						stirrupParams.ZoneLengths[span][1]=results.GetAnchoredDepth(span);
 						stirrupParams.ZoneSpacings[span][1]=Math.Round(results.GetSpecialArea(span),5);
 
 						stirrupParams.ZoneLengths[span][2]=results.GetAdjustedPitch(span);
@@ -391,7 +391,7 @@ namespace BeamDetailing
 						stirrupParams.ZoneLengths[span][0]=results.GetClearDepth(span);
 						stirrupParams.ZoneSpacings[span][0]=Math.Round(results.GetPrimaryArea(span),5);
 
-						stirrupParams.ZoneLengths[span][1]=results.GetSecondDepth(span);
+						stirrupParams.ZoneLengths[span][1]=results.GetAnchoredDepth(span);
 						stirrupParams.ZoneSpacings[span][1]=Math.Round(results.GetSpecialArea(span),5);
 					}
 
@@ -454,7 +454,7 @@ namespace BeamDetailing
 		void FillBarsFromSpans(ref StirrupModels.StirrupParameters stirrupParams, ref BarLists.SteelParameters steelParams, ref RCAD_DB_Bar[] barDatabase, BeamReinforcement.BeamReinforcementExtension extension) {
 
 			BeamDesign.BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Concrete;
-			BeamDesign.BeamDesignData.BeamResultSet results = extension.GetBeamData().Results;
+			BeamDesign.BeamDesignData.BeamResultSet results = extension.GetBeamData().ResultSet;
 			REX.DReinfBeam.DataGeometry geometry=extension.GetBeamData().SpanGeometry;
 
 			if (material.LayoutKind==DesignModes.DesignMode.Default2)
@@ -488,7 +488,7 @@ namespace BeamDetailing
 				stirrupParams.ZoneLengths[span] = new double[zoneCount];
 				stirrupParams.ZoneSpacings[span] = new double[zoneCount];
 
-				if (results.Kinds[span]!=BarLayout.BarKind.ShapeOffset)
+				if (results.Kinds[span]!=BarKinds.BarKind.ShapeOffset)
 				{
 					stirrupParams.IsCustomLayout[span]=false;
 
@@ -502,7 +502,7 @@ namespace BeamDetailing
 						stirrupParams.ZoneLengths[span][0]=results.GetClearDepth(span);
 						stirrupParams.ZoneSpacings[span][0]=results.GetPrimaryArea(span);
 
-						stirrupParams.ZoneLengths[span][1]=results.GetSecondDepth(span);
+						stirrupParams.ZoneLengths[span][1]=results.GetAnchoredDepth(span);
 						stirrupParams.ZoneSpacings[span][1]=results.GetSpecialArea(span);
 
 						stirrupParams.ZoneLengths[span][2]=results.GetAdjustedPitch(span);
@@ -513,7 +513,7 @@ namespace BeamDetailing
 						stirrupParams.ZoneLengths[span][0]=results.GetClearDepth(span);
 						stirrupParams.ZoneSpacings[span][0]=results.GetPrimaryArea(span);
 
-						stirrupParams.ZoneLengths[span][1]=results.GetSecondDepth(span);
+						stirrupParams.ZoneLengths[span][1]=results.GetAnchoredDepth(span);
 						stirrupParams.ZoneSpacings[span][1]=results.GetSpecialArea(span);
 					}
 

@@ -423,7 +423,7 @@ namespace BeamDetailing
     // The same grade value fills all three grade slots of the material. The named item found for
     // the bar name is cast to BarTypeEntry.
     var material=new MaterialItem(hook.Grade,hook.Grade,hook.Grade,(BarTypeEntry)namedItem);
-    var typeName=GetBarTypeName(hook.Diameter,barName);
+    var typeName=Get_Message(hook.Diameter,barName);
     var startHookName=GetHookName(hook.StartHook);
     var endHookName=GetHookName(hook.EndHook);
     barItem=new BarItem(typeName,hook.Diameter,material);
@@ -448,7 +448,7 @@ namespace BeamDetailing
     var barName=placement.Name;
     var namedItem=FindByName(names,barName);
     var material=new MaterialItem(placement.Grade,placement.Grade,placement.Grade,(BarTypeEntry)namedItem);
-    var typeName=GetBarTypeName(placement.Diameter,barName);
+    var typeName=Get_Message(placement.Diameter,barName);
     var startHookName=GetHookName(placement.StartHook);
     var endHookName=GetHookName(placement.EndHook);
     barItem=new BarItem(typeName,placement.Diameter,material);

@@ -83,7 +83,7 @@ namespace BeamDetailing
                         // index must be valid for REXReinfBeamLayout.xJZV3yy27. barShape is
                         // assigned in every group but never read afterwards in this method.
                         barType = REXReinfBeamLayout.xJZV3yy27[DMI.mjGxX9gfX].rNLmb31dE as BarItem;
-                        standard = REXDocumentData.Concrete.agv;
+                        standard = REXDocumentData.Concrete.SpanStirrups;
                         barShape = REXReinfBeamLayout.xJZV3yy27[DMI.mjGxX9gfX].Cl6MNZXno as HookItem;
 
                         // search for the REX family / type with the given bar properties
@@ -130,9 +130,9 @@ namespace BeamDetailing
                     {
                         // The second group reads its bar type from REXReinfBeamLayout.xJZV3yy27,
                         // the same array used for the first group, but takes its steel from
-                        // Z9dFAH1pp instead of agv.
+                        // EndStirrups instead of SpanStirrups.
                         barType = REXReinfBeamLayout.xJZV3yy27[DMI.mjGxX9gfX].rNLmb31dE as BarItem;
-                        standard = REXDocumentData.Concrete.Z9dFAH1pp;
+                        standard = REXDocumentData.Concrete.EndStirrups;
                         barShape = REXReinfBeamLayout.xJZV3yy27[DMI.mjGxX9gfX].Cl6MNZXno as HookItem;
 
                         // search for the REX family / type with the given bar properties
@@ -174,7 +174,7 @@ namespace BeamDetailing
                         if (j == 0)
                         {
                             barType = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].rNLmb31dE as BarItem;
-                            standard = REXDocumentData.Shear.afp;
+                            standard = REXDocumentData.Shear.BottomBarInfo;
                             barShape = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].Cl6MNZXno as HookItem;
 
                             // search for the REX family / type with the given bar properties
@@ -216,7 +216,7 @@ namespace BeamDetailing
                         if (j == 0)
                         {
                             barType = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].rNLmb31dE as BarItem;
-                            standard = REXDocumentData.Shear.afq;
+                            standard = REXDocumentData.Shear.TopBarInfo;
                             barShape = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].Cl6MNZXno as HookItem;
 
                             // search for the REX family / type with the given bar properties
@@ -341,7 +341,7 @@ namespace BeamDetailing
                     if (j == 0)
                     {
                         barType = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].rNLmb31dE as BarItem;
-                        standard = REXDocumentData.Concrete.qpf6Y12Tg;
+                        standard = REXDocumentData.Concrete.MiddleStirrups;
                         barShape = REXReinfBeamLayout.xJZV3yy27[DMI.FsuY0qLRk].Cl6MNZXno as HookItem;
 
                         // search for the REX family / type with the given bar properties
@@ -485,7 +485,7 @@ namespace BeamDetailing
                         if (REXDocumentData.GetLocked())
                         {
                             barType1 = GetRebarShapeByDir(
-                                DkpABa7aHP(MyBarIn.C0ZNNIVp3, MyBarIn.mxwHl4KSY),
+                                ResolveBarSize(MyBarIn.C0ZNNIVp3, MyBarIn.mxwHl4KSY),
                                 MyBarIn.mxwHl4KSY,
                                 out standard);
 
@@ -507,9 +507,9 @@ namespace BeamDetailing
                         // get original type
                         if (barType1 == null)
                         {
-                            barType = REXReinfBeamLayout.xJZV3yy27[MyBarIn.FsuY0qLRk].rNLmb31dE as Autodesk.Revit.DB.Structure.RebarBarType;
-                            barShapeStart = REXReinfBeamLayout.xJZV3yy27[MyBarIn.FsuY0qLRk].Cl6MNZXno as Autodesk.Revit.DB.Structure.RebarHookType;
-                            barShapeEnd = REXReinfBeamLayout.xJZV3yy27[MyBarIn.FsuY0qLRk].RjVu2Cc5d as Autodesk.Revit.DB.Structure.RebarHookType;
+                            barType = REXReinfBeamLayout.xJZV3yy27[MyBarIn.FsuY0qLRk].revitRebarBarType as Autodesk.Revit.DB.Structure.RebarBarType;
+                            barShapeStart = REXReinfBeamLayout.xJZV3yy27[MyBarIn.FsuY0qLRk].revitRebarHookType_StartPoint as Autodesk.Revit.DB.Structure.RebarHookType;
+                            barShapeEnd = REXReinfBeamLayout.xJZV3yy27[MyBarIn.FsuY0qLRk].revitRebarHookType_EndPoint as Autodesk.Revit.DB.Structure.RebarHookType;
                             
                             // get REX families
                             BarLookup.GetFamilyTypes(
@@ -542,7 +542,7 @@ namespace BeamDetailing
                         if (REXDocumentData.GetLocked())
                         {
                             barType1 = GetRebarShapeByDir(
-                                DkpABa7aHP(MyBarIn.xEx8nlQ3u, MyBarIn.gsUE9OLJM),
+                                ResolveBarSize(MyBarIn.xEx8nlQ3u, MyBarIn.gsUE9OLJM),
                                 MyBarIn.gsUE9OLJM,
                                 out standard);
 
@@ -564,9 +564,9 @@ namespace BeamDetailing
                         {
                             // Placement bars use mjGxX9gfX as their index into xJZV3yy27, while
                             // the curved shapes above use FsuY0qLRk.
-                            barType = REXReinfBeamLayout.xJZV3yy27[MyBarIn.mjGxX9gfX].rNLmb31dE as Autodesk.Revit.DB.Structure.RebarBarType;
-                            barShapeStart = REXReinfBeamLayout.xJZV3yy27[MyBarIn.mjGxX9gfX].Cl6MNZXno as Autodesk.Revit.DB.Structure.RebarHookType;
-                            barShapeEnd = REXReinfBeamLayout.xJZV3yy27[MyBarIn.mjGxX9gfX].RjVu2Cc5d as Autodesk.Revit.DB.Structure.RebarHookType;
+                            barType = REXReinfBeamLayout.xJZV3yy27[MyBarIn.mjGxX9gfX].revitRebarBarType as Autodesk.Revit.DB.Structure.RebarBarType;
+                            barShapeStart = REXReinfBeamLayout.xJZV3yy27[MyBarIn.mjGxX9gfX].revitRebarHookType_StartPoint as Autodesk.Revit.DB.Structure.RebarHookType;
+                            barShapeEnd = REXReinfBeamLayout.xJZV3yy27[MyBarIn.mjGxX9gfX].revitRebarHookType_EndPoint as Autodesk.Revit.DB.Structure.RebarHookType;
 
                             // get REX families
                             BarLookup.GetFamilyTypes(

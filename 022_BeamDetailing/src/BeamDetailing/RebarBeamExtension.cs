@@ -303,7 +303,7 @@ namespace BeamDetailing
                         // Without a bar database the lookup returns to defaults; with one, the
                         // lookup is rebuilt from that name. A set database with an empty name
                         // leaves the lookup unchanged.
-                        if (!extension.GetBeamData().IsBarDatabaseSet())
+                        if (!extension.GetBeamData().GetLocked())
                         {
                             ((SourceAdapters.IOperationGuard)BarLookup).Reset();
                         }
@@ -433,7 +433,7 @@ namespace BeamDetailing
             // both end with a critical error and false.
             if (loaded && UpdateGeometryOffsets(extension.GetBeamData())) 
             {
-                if (extension.GetBeamData().IsBarDatabaseSet())
+                if (extension.GetBeamData().GetLocked())
                 {
                     BarLookup.Initialize(extension.GetBeamData().DesignNote);
                     BarLookup.Reset(false);
@@ -450,7 +450,7 @@ namespace BeamDetailing
                 extension.GetBeamData().Section5.PrepareMessage();
                 extension.GetBeamData().Section6.PrepareMessage();
                 extension.GetBeamData().Section7.PrepareMessage();
-                if (extension.GetBeamData().IsBarDatabaseSet())
+                if (extension.GetBeamData().GetLocked())
                 {
                     OnSetDialogs();
                 }

@@ -143,10 +143,10 @@ namespace BeamRebarExtensions
             BeamReinforcementExtension ext = (BeamReinforcementExtension)ThisExtension;
             if (IsOwner(element) == true && ((SourceAdapters.IOperationGuard)BarLookup).CanRun() == true)
             {
-                // Builder state and the error code are reset before loading, so a result from an
+                // Builder state and the load counter are reset before loading, so a result from an
                 // earlier element cannot leak into this run.
                 GeometryBuilder.ResetCache();
-                ext.GetBeamData().ErrorCode = 0;
+                ext.GetBeamData().LoadCount = 0;
                 // Zjišťuji, jestli element obsahuje data této extenze
                 List<Element> categorys = new List<Element>();
                 List<string> extensionsIds = ThisExtension.Revit.Parameters.GetExtensionsIdFromElement(element, ref categorys);
@@ -161,7 +161,7 @@ namespace BeamRebarExtensions
                     }
                 }
                 // Zjišťuji jestli je vybraná šablona platná
-                ext.GetBeamData().ErrorCode = 0;
+                ext.GetBeamData().LoadCount = 0;
                 // Because && binds tighter than ||, this reads as (template loads AND its status
                 // is neither new nor error) OR the template path is empty. So an empty template
                 // path always goes ahead with whatever data is already loaded.
@@ -198,7 +198,7 @@ namespace BeamRebarExtensions
             if (IsOwner(elements) == true && ((SourceAdapters.IOperationGuard)BarLookup).CanRun() == true)
             {
                 GeometryBuilder.ResetCache();
-                ext.GetBeamData().ErrorCode = 0;
+                ext.GetBeamData().LoadCount = 0;
                 for (int i = 0; i < elements.Count; i++)
                 {
                     Element element = elements[i] as Element;
@@ -213,9 +213,9 @@ namespace BeamRebarExtensions
                             CollectElements(element, ext);
                         }
                     }
-                    // This reset also leaves the error code at zero before the template check
+                    // This reset also leaves the load counter at zero before the template check
                     // below, just as the single-element version does.
-                    ext.GetBeamData().ErrorCode = 0;
+                    ext.GetBeamData().LoadCount = 0;
                 }
                 // Zjišťuji jestli je vybraná šablona platná
                 if (ext.System.LoadFromFile(templateFile) &&
@@ -243,7 +243,7 @@ namespace BeamRebarExtensions
         {
             BeamReinforcementExtension ext = (BeamReinforcementExtension)ThisExtension;
             // Zjišťuji jestli je vybraná šablona platná
-            ext.GetBeamData().ErrorCode = 0;
+            ext.GetBeamData().LoadCount = 0;
             if (ext.System.LoadFromFile(templateFile) && ext.GetBeamData().Status == REX.Common.REXExtensionData.OperationStatus.OperationStatusOk)
             {
                 REX.DReinfBeam.DataGeometry DataGeom = data as REX.DReinfBeam.DataGeometry;
@@ -251,7 +251,7 @@ namespace BeamRebarExtensions
                 // difference in offsets alone never rejects a template.
                 ext.GetBeamData().SpanGeometry.Xoffset = DataGeom.Xoffset;
                 ext.GetBeamData().SpanGeometry.Yoffset = DataGeom.Yoffset;
-                if (ext.GetBeamData().Geometry != DataGeom)
+                if (ext.GetBeamData().SpanGeometry != DataGeom)
                         return false;
                 return true;
             }
@@ -365,8 +365,8 @@ namespace BeamRebarExtensions
                     case DesignModes.DesignMode.Default3: ext.GetStirrups().TypeShape = StirrupShape.Special_Shape; break;
                     case DesignModes.DesignMode.Default2: ext.GetStirrups().TypeShape = StirrupShape.Free_Shape; break;
                 }
-                ext.GetStirrupsDistribution().CheckedLeftSupport         = ext.GetBeamData().ResultSet.CheckedLeftSupport;
-                ext.GetStirrupsDistribution().CheckedRightSupport        = ext.GetBeamData().ResultSet.CheckedRightSupport;
+                ext.GetStirrupsDistribution().CheckedLeftSupport         = ext.GetBeamData().ResultSet.IsContinuous;
+                ext.GetStirrupsDistribution().CheckedRightSupport        = ext.GetBeamData().ResultSet.IsCantilever;
                 ext.GetStirrupsDistribution().DistanceOnLeftEdgeSupport  = ext.GetBeamData().ResultSet.DistanceOnLeftEdgeSupport;
                 ext.GetStirrupsDistribution().DistanceOnRightEdgeSupport = ext.GetBeamData().ResultSet.DistanceOnRightEdgeSupport;
                 ext.GetStirrupsDistribution().DistanceToLeftEdgeSupport  = ext.GetBeamData().ResultSet.DistanceToLeftEdgeSupport;
@@ -378,29 +378,29 @@ namespace BeamRebarExtensions
                 for (int i = 0; i < ext.GetBeamData().SpanGeometry.GeomNumberSpan; i++)
                 {
                     REX.API.Reinforcement.Beam.DistributionParam param = new REX.API.Reinforcement.Beam.DistributionParam();
-                    param.DistanceFirstZone  = ext.GetBeamData().ResultSet.GetDistanceFirstZone(i);
-                    param.DistanceSecondZone = ext.GetBeamData().ResultSet.GetDistanceSecondZone(i);
-                    param.DistanceThirdZone  = ext.GetBeamData().ResultSet.GetDistanceThirdZone(i);
-                    param.LengthFirstZone    = ext.GetBeamData().ResultSet.GetLengthFirstZone(i);
-                    param.LengthSecondZone   = ext.GetBeamData().ResultSet.GetLengthSecondZone(i);
-                    param.LengthThirdZone    = ext.GetBeamData().ResultSet.GetLengthThirdZone(i);
-                    param.DistanceToLeftEdge = ext.GetBeamData().ResultSet.GetDistanceToLeftEdge(i);
-                    param.DistanceToRightEdge = ext.GetBeamData().ResultSet.GetDistanceToRightEdge(i);
+                    param.DistanceFirstZone  = ext.GetBeamData().ResultSet.GetPrimaryArea(i);
+                    param.DistanceSecondZone = ext.GetBeamData().ResultSet.GetSpecialArea(i);
+                    param.DistanceThirdZone  = ext.GetBeamData().ResultSet.GetExtraArea(i);
+                    param.LengthFirstZone    = ext.GetBeamData().ResultSet.GetDepth(i);
+                    param.LengthSecondZone   = ext.GetBeamData().ResultSet.GetNetDepth(i);
+                    param.LengthThirdZone    = ext.GetBeamData().ResultSet.GetPitch(i);
+                    param.DistanceToLeftEdge = ext.GetBeamData().ResultSet.GetOffset(i);
+                    param.DistanceToRightEdge = ext.GetBeamData().ResultSet.GetLength(i);
                     param.FreeDistribution   = ext.GetBeamData().ResultSet.GetBarName(i);
                     // KindIndexes are rewritten here too, as 0 none, 1 free, 2 spacing and length,
                     // 3 free symmetric. This keeps them consistent with Kinds. FreeSymmetric is
                     // passed to the model as plain FreeDistribution.
                     switch (ext.GetBeamData().ResultSet.Kinds[i])
                     {
-                        case BarLayout.BarKind.SpacingAndLength:
+                        case BarKinds.BarKind.SpacingAndLength:
                             param.TypeDistance = REX.API.Reinforcement.Beam.DistributionType.SpacingAndLength;
                             ext.GetBeamData().ResultSet.BarNumbers[i] = 2;
                             break;
-                        case BarLayout.BarKind.Free:
+                        case BarKinds.BarKind.Free:
                             param.TypeDistance = REX.API.Reinforcement.Beam.DistributionType.FreeDistribution;
                             ext.GetBeamData().ResultSet.BarNumbers[i] = 1;
                             break;
-                        case BarLayout.BarKind.FreeSymmetric:
+                        case BarKinds.BarKind.FreeSymmetric:
                             param.TypeDistance = REX.API.Reinforcement.Beam.DistributionType.FreeDistribution;
                             ext.GetBeamData().ResultSet.BarNumbers[i] = 3;
                             break;
@@ -527,8 +527,8 @@ namespace BeamRebarExtensions
                 case StirrupShape.Free_Shape:
                     ext.GetBeamData().Concrete.LayoutKind = DesignModes.DesignMode.Default2; break;
             }
-            ext.GetBeamData().ResultSet.CheckedLeftSupport = ext.GetStirrupsDistribution().CheckedLeftSupport;
-            ext.GetBeamData().ResultSet.CheckedRightSupport = ext.GetStirrupsDistribution().CheckedRightSupport;
+            ext.GetBeamData().ResultSet.IsContinuous = ext.GetStirrupsDistribution().CheckedLeftSupport;
+            ext.GetBeamData().ResultSet.IsCantilever = ext.GetStirrupsDistribution().CheckedRightSupport;
             ext.GetBeamData().ResultSet.DistanceOnLeftEdgeSupport = ext.GetStirrupsDistribution().DistanceOnLeftEdgeSupport;
             ext.GetBeamData().ResultSet.DistanceOnRightEdgeSupport = ext.GetStirrupsDistribution().DistanceOnRightEdgeSupport;
             ext.GetBeamData().ResultSet.DistanceToLeftEdgeSupport = ext.GetStirrupsDistribution().DistanceToLeftEdgeSupport;
@@ -543,34 +543,34 @@ namespace BeamRebarExtensions
                 REX.API.Reinforcement.Beam.DistributionParam param = ext.GetStirrupsDistribution().GetDistributionParam(i);
                 if (param != null)
                 {
-                    ext.GetBeamData().ResultSet.SetDistanceFirstZone(i, param.DistanceFirstZone);
-                    ext.GetBeamData().ResultSet.SetDistanceSecondZone(i, param.DistanceSecondZone);
-                    ext.GetBeamData().ResultSet.SetDistanceThirdZone(i, param.DistanceThirdZone);
-                    ext.GetBeamData().ResultSet.SetLengthFirstZone(i, param.LengthFirstZone);
-                    ext.GetBeamData().ResultSet.SetLengthSecondZone(i, param.LengthSecondZone);
-                    ext.GetBeamData().ResultSet.SetLengthThirdZone(i, param.LengthThirdZone);
-                    ext.GetBeamData().ResultSet.SetDistanceToLeftEdge(i, param.DistanceToLeftEdge);
-                    ext.GetBeamData().ResultSet.SetDistanceToRightEdge(i, param.DistanceToRightEdge);
+                    ext.GetBeamData().ResultSet.SetPrimaryArea(i, param.DistanceFirstZone);
+                    ext.GetBeamData().ResultSet.SetSpecialArea(i, param.DistanceSecondZone);
+                    ext.GetBeamData().ResultSet.SetExtraArea(i, param.DistanceThirdZone);
+                    ext.GetBeamData().ResultSet.SetSpacing(i, param.LengthFirstZone);
+                    ext.GetBeamData().ResultSet.ValidateKind(i, param.LengthSecondZone);
+                    ext.GetBeamData().ResultSet.SetPitch(i, param.LengthThirdZone);
+                    ext.GetBeamData().ResultSet.SetOffset(i, param.DistanceToLeftEdge);
+                    ext.GetBeamData().ResultSet.SetLength(i, param.DistanceToRightEdge);
 
                     switch (param.TypeDistance)
                     {
                         case REX.API.Reinforcement.Beam.DistributionType.SpacingAndLength:
-                            ext.GetBeamData().ResultSet.Kinds[i] = BarLayout.BarKind.SpacingAndLength;
+                            ext.GetBeamData().ResultSet.Kinds[i] = BarKinds.BarKind.SpacingAndLength;
                             ext.GetBeamData().ResultSet.BarNumbers[i] = 2;
                             break;
                         case REX.API.Reinforcement.Beam.DistributionType.FreeDistribution:
-                            ext.GetBeamData().ResultSet.Kinds[i] = BarLayout.BarKind.Free;
+                            ext.GetBeamData().ResultSet.Kinds[i] = BarKinds.BarKind.Free;
                             ext.GetBeamData().ResultSet.BarNumbers[i] = 1;
                             break;
                         // FreeDistributionSymetric is handled here, although OnCreate never
                         // produces it; there, FreeSymmetric is sent to the model as plain
                         // FreeDistribution.
                         case REX.API.Reinforcement.Beam.DistributionType.FreeDistributionSymetric:
-                            ext.GetBeamData().ResultSet.Kinds[i] = BarLayout.BarKind.FreeSymmetric;
+                            ext.GetBeamData().ResultSet.Kinds[i] = BarKinds.BarKind.FreeSymmetric;
                             ext.GetBeamData().ResultSet.BarNumbers[i] = 3;
                             break;
                         default:
-                            ext.GetBeamData().ResultSet.Kinds[i] = BarLayout.BarKind.None;
+                            ext.GetBeamData().ResultSet.Kinds[i] = BarKinds.BarKind.None;
                             ext.GetBeamData().ResultSet.BarNumbers[i] = 0;
                             break;
                     }
@@ -735,18 +735,18 @@ namespace BeamRebarExtensions
             StoreCover(ext.GetStirrups().Cover, ref ext.GetBeamData().Concrete.LinkSet, ref ext.GetBeamData().Concrete.MiddleSpacing,
                                   ref ext.GetBeamData().Concrete.LinkKey, ref ext.GetBeamData().Concrete.LinkIndex);
             // One of two paths for filling the bar and hook lists. After that, each stored section
-            // runs Update before generation reads it.
-            if (ext.GetBeamData().UsesStoredLists())
+            // runs Reset before generation reads it.
+            if (ext.GetBeamData().GetLocked())
                 PopulateFromStoredLists();
             else
                 PopulateRebarLibrary();
             ext.GetBeamData().Concrete.Reset();
-            ext.GetBeamData().SpanData.Update();
-            ext.GetBeamData().AuxSpanData.Update();
+            ext.GetBeamData().SpanData.Reset();
+            ext.GetBeamData().AuxSpanData.Reset();
             ext.GetBeamData().Shear.Reset();
             ext.GetBeamData().Concrete.Reset();
-            ext.GetBeamData().ResultSet.Update();
-            ext.GetBeamData().Areas.Update();
+            ext.GetBeamData().ResultSet.Reset();
+            ext.GetBeamData().ExtraSpans.Reset();
             #endregion
             //      a ted zaciname vyztuzovat
             ShowProgress = true;
@@ -966,7 +966,7 @@ namespace BeamRebarExtensions
                     coverType = tmp;
                     distance = tmp.Distance;
                     name = tmp.GetName();
-                    index = ((BeamReinforcementExtension)ThisExtension).GetBeamData().GetCoverIndex(tmp.GetName());
+                    index = ((BeamReinforcementExtension)ThisExtension).GetBeamData().FindLayerIndex(tmp.GetName());
                     return;
                 }
                 coverType = null;

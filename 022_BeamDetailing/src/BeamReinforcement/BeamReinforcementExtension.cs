@@ -325,7 +325,7 @@ namespace BeamReinforcement
         {
             // On the geometry product the run check is delegated to the handler, which is cast to
             // the type created for SOLRADEX outside API context.
-            if (isGeometryProduct) return ((RebarBeam.BeamRebarExtension)GetContextHandler()).CanRun();
+            if (isGeometryProduct) return ((RebarBeam.BeamRebarExtension)GetContextHandler()).CanClose();
             return base.OnCanRun();
         }
         public override void OnRun()
@@ -613,7 +613,7 @@ namespace BeamReinforcement
         public bool ImportFromFile()
         {
             string FileName;
-            Autodesk.REX.Common.REXEnvironment rexEnvironment = new Autodesk.REX.Common.REXEnvironment(EngineLocator.GetExtensionPath());
+            Autodesk.REX.Common.REXEnvironment rexEnvironment = new Autodesk.REX.Common.REXEnvironment(Autodesk.REX.Common.EngineLocator.GetExtensionPath());
             global::System.Windows.Forms.OpenFileDialog OpenFileDialog1 = new global::System.Windows.Forms.OpenFileDialog();
             OpenFileDialog1.Filter = REX.DReinfBeam.Resources.Strings.Texts.RexCsvFilter();
             OpenFileDialog1.InitialDirectory = rexEnvironment.GetDocumentsLocation();

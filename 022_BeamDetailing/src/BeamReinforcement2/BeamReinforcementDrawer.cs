@@ -1210,7 +1210,7 @@ namespace BeamReinforcement2
 			RCADBoundary viewBound = rcad.Tool.Boundary(rcad.Trash.GetIdsByName("VIEW"));
 			// The temporary symbol exists only to measure the view extent including its height,
 			// and is removed right after.
-			rcad.Trash.oieiDr9xW(sec_temp.ID);
+			rcad.Trash.Delete(sec_temp.ID);
 			return viewBound;
 		}
 		/// <summary>
@@ -1316,8 +1316,8 @@ namespace BeamReinforcement2
 		/// </summary>
 		private int FindDescriptionManager(long barId, double segmentPosition, int segmentNumber, bool isTop, out ESide side)
 		{
-			BarPointCalculator calculator = new BarPointCalculator(rcad, barId);
-			TPT p = calculator.C0ZNNIVp3(segmentNumber, segmentPosition);
+			RebarEntity calculator = new RebarEntity(rcad, barId);
+			TPT p = calculator.GetCoverPoint(segmentNumber, segmentPosition);
 			int managerIndex = 0;
 			// This is the fallback when the point lies outside every manager's range, for example
 			// past the right end of the view.
@@ -1397,7 +1397,7 @@ namespace BeamReinforcement2
 			arBarParam.Add("ID", bar.ID);
 			arBarParam.Add("PLACEMENT", side);
 			arBarParam.Add("BENDING", bending);
-			string group = rcad.Trash.gsUE9OLJM(bar.ID);
+			string group = rcad.Trash.GetName(bar.ID);
 			// The owning group name is "SECT" followed by the section index, which was given at
 			// creation. Stripping the prefix gives the index. A group name without a numeric
 			// suffix makes int.Parse throw.

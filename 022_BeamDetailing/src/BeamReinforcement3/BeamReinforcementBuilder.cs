@@ -94,8 +94,8 @@ namespace BeamReinforcement3
             Unit = _unit;
             MassUnit = EUnit.M;
             RcadSystem.Pref.Unit.User = Unit;
-            RcadSystem.Database.umsVsepTj().iCd90JU1k = _unit;
-            RcadSystem.Database.umsVsepTj().o1GccCMDE = _massunit;
+            RcadSystem.Database.GetBarDatabase().LengthUnit = _unit;
+            RcadSystem.Database.GetBarDatabase().MassUnit = _massunit;
 
             GeometryParams = (GeometryModels.GeometryParams)_param[ParamKeys.GeometryParamKey];
             StirrupParams = (StirrupParameters)_param[ParamKeys.StirrupParamKey];
@@ -229,11 +229,11 @@ namespace BeamReinforcement3
         {
             if (IsElementNameMode)
             {
-                DrawingData.ElementName = RcadSystem.Tool.mxwHl4KSY.rgsuaXreq(DrawingData.ElementName);
+                DrawingData.ElementName = RcadSystem.Tool.steelDraw.UniqueElementName(DrawingData.ElementName);
             }
             else if (IsAdvanceSteel)
             {
-                DrawingData.ElementName = RcadSystem.Tool.mxwHl4KSY.HweQcKaYM(DrawingData.Position, "B");
+                DrawingData.ElementName = RcadSystem.Tool.steelDraw.UniqueElementNameWithSuffix(DrawingData.Position, "B");
             }
 
             ElementKey = IsAdvanceSteel ? DrawingData.Position : DrawingData.ElementName;
@@ -751,10 +751,10 @@ namespace BeamReinforcement3
             
 
             RebarShapeBuilder ksakjd = new RebarShapeBuilder(pnow.ToArray(), y1 != null ? y1.ToArray() : null, solradex != null ? solradex.ToArray() : null, diph[index].xEx8nlQ3u, diph[index].jX05R5X9y, diph[index].FyUy9rSRq, Math.PI * diph[index].jbspHMLw5 / 180.0, diph[index].QDMWQDanu, Math.PI * diph[index].EjqDPSdW5 / 180.0, diph[index].GSYekgkro);
-            ksakjd.EjqDPSdW5(pnow.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv || 
+            ksakjd.IsClosed(pnow.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv || 
                                                 StirrupParams.iMPAwmTou == DesignMode.Default2));
             AREXRO3dShapeData[] shapedata = null;
-            if (!ksakjd.LYKVC0rCp(out shapedata))
+            if (!ksakjd.TryGetShapes(out shapedata))
                 return;
 
             int shp = CreateReinfShapeWithStirrup(shapedata, diph[index].gsUE9OLJM, diph[index].xEx8nlQ3u, diph[index].jbspHMLw5 != 0 && diph[index].QDMWQDanu > 0, diph[index].EjqDPSdW5 != 0 && diph[index].GSYekgkro > 0, false, stType);
@@ -834,7 +834,7 @@ namespace BeamReinforcement3
 
             RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr1.ToArray(), vr2.ToArray(), bcs_1.C0ZNNIVp3, bcs_1.ispStMuOT, bcs_1.jX05R5X9y, Math.PI * bcs_1.rNLmb31dE / 180.0, bcs_1.RjVu2Cc5d, Math.PI * bcs_1.Cl6MNZXno / 180.0, bcs_1.gsUE9OLJM);
 
-            if (!ksakjd.LYKVC0rCp(out rshp))
+            if (!ksakjd.TryGetShapes(out rshp))
                 return false;
             
             // The sixth argument is true here, unlike in the stirrup path.
@@ -882,7 +882,7 @@ namespace BeamReinforcement3
 
             RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr1.ToArray(), vr2.ToArray(), a1.xEx8nlQ3u, a1.jX05R5X9y, a1.FyUy9rSRq, Math.PI * a1.jbspHMLw5 / 180.0, a1.QDMWQDanu, Math.PI * a1.EjqDPSdW5 / 180.0, a1.GSYekgkro);
 
-            if (!ksakjd.LYKVC0rCp(out rshp))
+            if (!ksakjd.TryGetShapes(out rshp))
                 return false;
 
             int shpn = CreateReinfShape(rshp, a1.gsUE9OLJM, a1.xEx8nlQ3u, a1.jbspHMLw5 != 0 && a1.QDMWQDanu > 0, a1.EjqDPSdW5 != 0 && a1.GSYekgkro > 0, true);
@@ -1044,10 +1044,10 @@ namespace BeamReinforcement3
 
 
                 RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr2 != null ? vr2.ToArray() : null, vr1 != null ? vr1.ToArray() : null, diph[i].xEx8nlQ3u, diph[i].jX05R5X9y, diph[i].FyUy9rSRq, Math.PI * diph[i].jbspHMLw5 / 180.0, diph[i].QDMWQDanu, Math.PI * diph[i].EjqDPSdW5 / 180.0, diph[i].GSYekgkro);
-                ksakjd.EjqDPSdW5(rpar1.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv ||
+                ksakjd.IsClosed(rpar1.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv ||
                                                     StirrupParams.iMPAwmTou == DesignMode.Default2));
 
-                if (!ksakjd.LYKVC0rCp(out rshp))
+                if (!ksakjd.TryGetShapes(out rshp))
                     continue;
 
                 int shpn = CreateReinfShapeWithStirrup(rshp, diph[i].gsUE9OLJM, diph[i].xEx8nlQ3u, diph[i].jbspHMLw5 != 0 && diph[i].QDMWQDanu > 0, diph[i].EjqDPSdW5 != 0 && diph[i].GSYekgkro > 0, false, stType);
@@ -1098,10 +1098,10 @@ namespace BeamReinforcement3
 
             RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr2 != null ? vr2.ToArray() : null, vr1 != null ? vr1.ToArray() : null, first.xEx8nlQ3u, first.jX05R5X9y, first.FyUy9rSRq, Math.PI * first.jbspHMLw5 / 180.0, 
                first.QDMWQDanu, Math.PI * first.EjqDPSdW5 / 180.0, first.GSYekgkro);
-            ksakjd.EjqDPSdW5(rpar1.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv ||
+            ksakjd.IsClosed(rpar1.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv ||
                                                  StirrupParams.iMPAwmTou == DesignMode.Default2));
 
-            if (!ksakjd.LYKVC0rCp(out rshp))
+            if (!ksakjd.TryGetShapes(out rshp))
                 return;
 
             stirrups = new RO3dDataLib.IRO3dReItem[distr.Length];
@@ -1175,7 +1175,7 @@ namespace BeamReinforcement3
             AREXRO3dShapeData[] rshp = null;
             RebarShapeBuilder ksakjd = new RebarShapeBuilder(crn);
 
-            if (!ksakjd.LYKVC0rCp(out rshp))
+            if (!ksakjd.TryGetShapes(out rshp))
                 return false;
 
             int shpn = CreateReinfShape(rshp, crn.gsUE9OLJM, crn.xEx8nlQ3u, crn.jbspHMLw5 != 0 && crn.QDMWQDanu > 0, crn.EjqDPSdW5 != 0 && crn.GSYekgkro > 0, false);
@@ -1235,7 +1235,7 @@ namespace BeamReinforcement3
             AREXRO3dShapeData[] rshp = null;
             RebarShapeBuilder ksakjd = new RebarShapeBuilder(dwt);
 
-            if (!ksakjd.LYKVC0rCp(out rshp))
+            if (!ksakjd.TryGetShapes(out rshp))
                 return false;
 
             #region shape

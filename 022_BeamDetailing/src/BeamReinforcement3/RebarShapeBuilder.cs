@@ -8,7 +8,7 @@ namespace BeamReinforcement3
     /// The segments (straight parts, bends and hooks) of one computed bar or stirrup for the 3D
     /// reinforcement model: the column module's bar shape builder, made from a beam placement
     /// (stirrup or link) or bar. Hook angles arrive in degrees and are passed on in radians.
-    /// EjqDPSdW5 and LYKVC0rCp are the names the model builder calls (closed outline, segments).
+    /// The model builder calls the base class's IsClosed (closed outline) and TryGetShapes (segments).
     /// </summary>
     internal class RebarShapeBuilder : BarShapes.BarShapeBuilder
     {
@@ -35,16 +35,6 @@ namespace BeamReinforcement3
             : this(bar.SkZqs7Jkb, bar.QDMWQDanu, bar.xEx8nlQ3u, bar.C0ZNNIVp3, bar.ispStMuOT, bar.jX05R5X9y,
                   Math.PI * bar.rNLmb31dE / 180.0, bar.RjVu2Cc5d, Math.PI * bar.Cl6MNZXno / 180.0, bar.gsUE9OLJM)
         {
-        }
-
-        public void EjqDPSdW5(bool closed)
-        {
-            IsClosed(closed);
-        }
-
-        public bool LYKVC0rCp(out AREXRO3dShapeData[] shapes)
-        {
-            return TryGetShapes(out shapes);
         }
     }
 }

@@ -13,6 +13,7 @@ using HookModels;
 using ShrinkageModels;
 using StirrupModels;
 using DesignModes;
+using RebarSpans;
 
 namespace BeamSectionDesign
 {
@@ -26,7 +27,7 @@ namespace BeamSectionDesign
         private SteelParameters steel;
         private ReinforcementObject result;
         private static CoordinateArrayHelper coords;
-        private static VectorArithmetic vectors;
+        private static Geometry.AngleMath vectors;
         private static ReinforcementSolver solver;
         private SectionPolygon sectionPolygon;
         private ContourSegments contourSegments;
@@ -35,7 +36,7 @@ namespace BeamSectionDesign
         static BeamReinforcementCalculator()
         {
             coords = new CoordinateArrayHelper();
-            vectors = new VectorArithmetic();
+            vectors = new Geometry.AngleMath();
             solver = new ReinforcementSolver();
         }
 
@@ -255,24 +256,24 @@ namespace BeamSectionDesign
                 // 4, side 2 gives corners 3→4 and side 4 gives corners 1→2.
                 double[] v1 = coords.GetPoint(profileContour, side % num + 1);
                 double[] v2 = coords.GetPoint(profileContour, (side + 1) % num + 1);
-                double[] direction = vectors.UoYhPEtV5(v1, v2);
-                double[] orth = vectors.oieiDr9xW(direction);
+                double[] direction = vectors.Subtract(v1, v2);
+                double[] orth = vectors.Perpendicular2D(direction);
 
                 coords.CopyPoint(faceVertex, 1, v1, 1);
                 // The second vertex is offset from the first by width along the normal of the
-                // edge, scaled by the result of vectors.kg for that edge.
-                coords.CopyPoint(faceVertex, 2, vectors.C0ZNNIVp3(v1, vectors.rNLmb31dE(orth, vectors.kg(direction) * width)), 1);
+                // edge, scaled by the result of vectors.Magnitude for that edge.
+                coords.CopyPoint(faceVertex, 2, vectors.Add(v1, vectors.Scale(orth, vectors.Magnitude(direction) * width)), 1);
 
                 v1 = coords.GetPoint(profileContour, (side + 1) % num + 1);
                 v2 = coords.GetPoint(profileContour, (side + 2) % num + 1);
 
-                direction = vectors.UoYhPEtV5(v1, v2);
-                orth = vectors.oieiDr9xW(direction);
+                direction = vectors.Subtract(v1, v2);
+                orth = vectors.Perpendicular2D(direction);
 
                 // The last two vertices follow the next edge, so the band closes as a
                 // quadrilateral on the edge's side.
-                coords.CopyPoint(faceVertex, 3, vectors.C0ZNNIVp3(coords.GetPoint(faceVertex, 2), vectors.rNLmb31dE(orth, vectors.kg(direction))), 1);
-                coords.CopyPoint(faceVertex, 4, vectors.C0ZNNIVp3(coords.GetPoint(faceVertex, 1), vectors.rNLmb31dE(orth, vectors.kg(direction))), 1);
+                coords.CopyPoint(faceVertex, 3, vectors.Add(coords.GetPoint(faceVertex, 2), vectors.Scale(orth, vectors.Magnitude(direction))), 1);
+                coords.CopyPoint(faceVertex, 4, vectors.Add(coords.GetPoint(faceVertex, 1), vectors.Scale(orth, vectors.Magnitude(direction))), 1);
             }
             return faceVertex;
         }
@@ -742,24 +743,24 @@ namespace BeamSectionDesign
             // The previous vertex wraps to the last contour point when the stored vertex is point
             // 1.
             int num = vertex - 1 == 0 ? geometry.iMPAwmTou.Length / 3 : vertex - 1;
-            double[] shift = vectors.UoYhPEtV5(coords.GetPoint(geometry.iMPAwmTou, vertex), coords.GetPoint(geometry.iMPAwmTou, num));
+            double[] shift = vectors.Subtract(coords.GetPoint(geometry.iMPAwmTou, vertex), coords.GetPoint(geometry.iMPAwmTou, num));
 
             // The offset point is the middle of the edge moved along the edge normal. The sign
             // sets the side it goes to.
-            shift = vectors.C0ZNNIVp3(vectors.rNLmb31dE(shift, 0.5), vectors.rNLmb31dE(vectors.oieiDr9xW(shift), -offset));
+            shift = vectors.Add(vectors.Scale(shift, 0.5), vectors.Scale(vectors.Perpendicular2D(shift), -offset));
 
-            coords.CopyPoint(profileContour, 1, vectors.C0ZNNIVp3(coords.GetPoint(geometry.iMPAwmTou, vertex), shift), 1);
+            coords.CopyPoint(profileContour, 1, vectors.Add(coords.GetPoint(geometry.iMPAwmTou, vertex), shift), 1);
 
             // The following vertex and the one after it both wrap back to point 1 past the end of
             // the contour.
             vertex = geometry.rTk3LnWeu + 1 > geometry.iMPAwmTou.Length / 3 ? 1 : geometry.rTk3LnWeu + 1;
             num = vertex + 1 > geometry.iMPAwmTou.Length / 3 ? 1 : vertex + 1;
 
-            shift = vectors.UoYhPEtV5(coords.GetPoint(geometry.iMPAwmTou, vertex), coords.GetPoint(geometry.iMPAwmTou, num));
+            shift = vectors.Subtract(coords.GetPoint(geometry.iMPAwmTou, vertex), coords.GetPoint(geometry.iMPAwmTou, num));
 
-            shift = vectors.C0ZNNIVp3(vectors.rNLmb31dE(shift, 0.5), vectors.rNLmb31dE(vectors.oieiDr9xW(shift), -offset));
+            shift = vectors.Add(vectors.Scale(shift, 0.5), vectors.Scale(vectors.Perpendicular2D(shift), -offset));
 
-            coords.CopyPoint(profileContour, 2, vectors.C0ZNNIVp3(coords.GetPoint(geometry.iMPAwmTou, vertex), shift), 1);
+            coords.CopyPoint(profileContour, 2, vectors.Add(coords.GetPoint(geometry.iMPAwmTou, vertex), shift), 1);
 
             sectionPolygon = new SectionPolygon(profileContour, 2, false,
                  steel.xJZV3yy27[shrinkageParams.AF1qHs1K3].LYKVC0rCp, steel.xJZV3yy27[shrinkageParams.AF1qHs1K3].xdQAH0pTv,
@@ -905,14 +906,14 @@ namespace BeamSectionDesign
                 }
                 for (num1 = 0; num1 < 2; num1++)
                 {
-                    angle = vectors.LYKVC0rCp(cornerPoint[n], direction[num1]);
+                    angle = vectors.AngleBetween(cornerPoint[n], direction[num1]);
 
                     // Near-perpendicular angles, with |cos| ≤ 0.01, skip the shift, because
                     // dividing by the cosine would send the point far off.
                     if (Math.Abs(Math.Cos(angle)) > 0.01)
                     {
-                        shiftedPoint = vectors.C0ZNNIVp3(startPoint[num1],
-                            vectors.rNLmb31dE(vectors.oieiDr9xW(direction[num1]), iShift / Math.Cos(angle)));
+                        shiftedPoint = vectors.Add(startPoint[num1],
+                            vectors.Scale(vectors.Perpendicular2D(direction[num1]), iShift / Math.Cos(angle)));
                         coords.SetPoint(profileContour, groupIndex[n][num1],
                             coords.GetPointX(shiftedPoint, 1), coords.GetPointY(shiftedPoint, 1), contourZ);
                     }
@@ -943,11 +944,11 @@ namespace BeamSectionDesign
 
             for (num1 = 0; num1 < 2; num1++)
             {
-                 direction[num1] = vectors.UoYhPEtV5(coords.GetPoint(geometry.iMPAwmTou, geometry.xqS5aOyWg[num1]),
+                 direction[num1] = vectors.Subtract(coords.GetPoint(geometry.iMPAwmTou, geometry.xqS5aOyWg[num1]),
                       coords.GetPoint(geometry.iMPAwmTou, (geometry.xqS5aOyWg[num1] + 1) > numS ? 1 : geometry.xqS5aOyWg[num1] + 1));
 
-                 startPoint[num1] = vectors.C0ZNNIVp3(coords.GetPoint(geometry.iMPAwmTou, geometry.xqS5aOyWg[num1]),
-                       vectors.rNLmb31dE(direction[num1], 0.5));
+                 startPoint[num1] = vectors.Add(coords.GetPoint(geometry.iMPAwmTou, geometry.xqS5aOyWg[num1]),
+                       vectors.Scale(direction[num1], 0.5));
 
                  groupNums[num1] = new int[numOfSteelPerSide[num1]];
 
@@ -975,7 +976,7 @@ namespace BeamSectionDesign
             }
             for (num3 = 0; num3 < 2; num3++)
             {
-                cornerPoint[num3] = vectors.mxwHl4KSY(vectors.UoYhPEtV5(startPoint[1 - num3], startPoint[num3]));
+                cornerPoint[num3] = vectors.Normalize(vectors.Subtract(startPoint[1 - num3], startPoint[num3]));
             }
             // These are the 1-based slots in each group that the shifted split points overwrite.
             // They depend on the design mode.
@@ -1174,13 +1175,13 @@ namespace BeamSectionDesign
             result.tUPIyd25v = startPoints[travZ].Length / 3;
             result.U2ANcLx51 = new BarHookData[spanCount][];
 
-            point = vectors.C0ZNNIVp3(coords.GetPoint(startPoints[travZ], startPoints[travZ].Length / 3),
-              vectors.rNLmb31dE(coords.GetPoint(directions[travZ], startPoints[travZ].Length / 3),
+            point = vectors.Add(coords.GetPoint(startPoints[travZ], startPoints[travZ].Length / 3),
+              vectors.Scale(coords.GetPoint(directions[travZ], startPoints[travZ].Length / 3),
               0.5 * (steel.xJZV3yy27[barParams.WhM8KlHE1[0]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
             double topLastX = point[0];
 
-            point = vectors.C0ZNNIVp3(coords.GetPoint(startPoints[travZ], 1),
-              vectors.rNLmb31dE(coords.GetPoint(directions[travZ], 1),
+            point = vectors.Add(coords.GetPoint(startPoints[travZ], 1),
+              vectors.Scale(coords.GetPoint(directions[travZ], 1),
               0.5 * (steel.xJZV3yy27[barParams.WhM8KlHE1[0]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
             double topFirstX = point[0];
 
@@ -1316,13 +1317,13 @@ namespace BeamSectionDesign
                     counts[5] = 0;
                 }
 
-                point = vectors.C0ZNNIVp3(coords.GetPoint(startPoints[travZ], firstTop + 1),
-                  vectors.rNLmb31dE(coords.GetPoint(directions[travZ], firstTop + 1),
+                point = vectors.Add(coords.GetPoint(startPoints[travZ], firstTop + 1),
+                  vectors.Scale(coords.GetPoint(directions[travZ], firstTop + 1),
                   0.5 * (steel.xJZV3yy27[barParams.WhM8KlHE1[0]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
                 double topInnerFirstX = point[0];
 
-                point = vectors.C0ZNNIVp3(coords.GetPoint(startPoints[travZ], lastTop + 1),
-                  vectors.rNLmb31dE(coords.GetPoint(directions[travZ], lastTop + 1),
+                point = vectors.Add(coords.GetPoint(startPoints[travZ], lastTop + 1),
+                  vectors.Scale(coords.GetPoint(directions[travZ], lastTop + 1),
                   0.5 * (steel.xJZV3yy27[barParams.WhM8KlHE1[0]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
                 double topInnerLastX = point[0];
 
@@ -1448,8 +1449,8 @@ namespace BeamSectionDesign
                     for (int bar = 0; bar < count; bar++)
                     {
                         direction = coords.GetPoint(firstDirections[group], bar + 1);
-                        point = vectors.C0ZNNIVp3(coords.GetPoint(firstPoints[group], bar + 1),
-                          vectors.rNLmb31dE(direction, 0.5 * (steel.xJZV3yy27[barParams.x0hHpooSn[group]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                        point = vectors.Add(coords.GetPoint(firstPoints[group], bar + 1),
+                          vectors.Scale(direction, 0.5 * (steel.xJZV3yy27[barParams.x0hHpooSn[group]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
                         pattern.oyfi0f9Ml(RebarType.x0hHpooSn, steel.xJZV3yy27[barParams.x0hHpooSn[group]].LYKVC0rCp,
                           start + startOffset, end - endOffset, coords.GetPointX(point, 1), coords.GetPointY(point, 1));
                     }
@@ -1486,8 +1487,8 @@ namespace BeamSectionDesign
                     for (int bar = 0; bar < count; bar++)
                     {
                         direction = coords.GetPoint(secondDirections[group], bar + 1);
-                        point = vectors.C0ZNNIVp3(coords.GetPoint(secondPoints[group], bar + 1),
-                          vectors.rNLmb31dE(direction, 0.5 * (steel.xJZV3yy27[barParams.aix[group]].LYKVC0rCp - steel.xJZV3yy27[barParams.WhM8KlHE1[0]].LYKVC0rCp)));
+                        point = vectors.Add(coords.GetPoint(secondPoints[group], bar + 1),
+                          vectors.Scale(direction, 0.5 * (steel.xJZV3yy27[barParams.aix[group]].LYKVC0rCp - steel.xJZV3yy27[barParams.WhM8KlHE1[0]].LYKVC0rCp)));
                         pattern.WhM8KlHE1(RebarType.tUPIyd25v, steel.xJZV3yy27[barParams.aix[group]].LYKVC0rCp,
                           start + startOffset, end - endOffset, coords.GetPointX(point, 1), coords.GetPointY(point, 1));
                     }
@@ -1509,8 +1510,8 @@ namespace BeamSectionDesign
                     for (int bar = 0; bar < count; bar++)
                     {
                         direction = coords.GetPoint(middleDirections[intermediateStart + span], bar + 1);
-                        point = vectors.C0ZNNIVp3(coords.GetPoint(middlePoints[intermediateStart + span], bar + 1),
-                          vectors.rNLmb31dE(direction, 0.5 * (steel.xJZV3yy27[barParams.aix[intermediateStart + span]].LYKVC0rCp
+                        point = vectors.Add(coords.GetPoint(middlePoints[intermediateStart + span], bar + 1),
+                          vectors.Scale(direction, 0.5 * (steel.xJZV3yy27[barParams.aix[intermediateStart + span]].LYKVC0rCp
                           - steel.xJZV3yy27[barParams.aix[0]].LYKVC0rCp)));
                         pattern.WhM8KlHE1(RebarType.NHFBIr390, steel.xJZV3yy27[barParams.aix[intermediateStart + span]].LYKVC0rCp,
                           start, end, coords.GetPointX(point, 1), coords.GetPointY(point, 1));
@@ -1528,15 +1529,15 @@ namespace BeamSectionDesign
             {
                 for (int k = 0; k < startPoints[travE].Length / 3; k++)
                 {
-                    point = vectors.C0ZNNIVp3(coords.GetPoint(startPoints[travE], k + 1),
-                      vectors.rNLmb31dE(coords.GetPoint(directions[travE], k + 1),
+                    point = vectors.Add(coords.GetPoint(startPoints[travE], k + 1),
+                      vectors.Scale(coords.GetPoint(directions[travE], k + 1),
                       0.5 * (steel.xJZV3yy27[barParams.AF1qHs1K3[span]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
                     coords.CopyPoint(startPoints[travE], k + 1, point, 1);
                 }
                 for (int k = 0; k < startPoints[travZ].Length / 3; k++)
                 {
-                    point = vectors.C0ZNNIVp3(coords.GetPoint(startPoints[travZ], k + 1),
-                      vectors.rNLmb31dE(coords.GetPoint(directions[travZ], k + 1),
+                    point = vectors.Add(coords.GetPoint(startPoints[travZ], k + 1),
+                      vectors.Scale(coords.GetPoint(directions[travZ], k + 1),
                       0.5 * (steel.xJZV3yy27[barParams.WhM8KlHE1[span]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
                     coords.CopyPoint(startPoints[travZ], k + 1, point, 1);
                 }
@@ -1597,7 +1598,7 @@ namespace BeamSectionDesign
                 }
                 // The hook leg follows the normal of the sum of the first and last bar directions,
                 // which is the direction across the face.
-                sideDirection = vectors.oieiDr9xW(vectors.C0ZNNIVp3(coords.GetPoint(directions[travE], 1), coords.GetPoint(directions[travE], result.oyfi0f9Ml)));
+                sideDirection = vectors.Perpendicular2D(vectors.Add(coords.GetPoint(directions[travE], 1), coords.GetPoint(directions[travE], result.oyfi0f9Ml)));
                 for (int bar = 0; bar < result.oyfi0f9Ml; bar++)
                 {
                     direction = coords.GetPoint(directions[travE], bar + 1);
@@ -1607,7 +1608,7 @@ namespace BeamSectionDesign
                     coords.SetPoint(segment, 2 + shift, coords.GetPointX(startPoints[travE], bar + 1), coords.GetPointY(startPoints[travE], bar + 1), end - endOffset);
                     if (hasStart)
                     {
-                        point = vectors.C0ZNNIVp3(coords.GetPoint(segment, 2), vectors.rNLmb31dE(sideDirection, barParams.oyfi0f9Ml[span]));
+                        point = vectors.Add(coords.GetPoint(segment, 2), vectors.Scale(sideDirection, barParams.oyfi0f9Ml[span]));
                         coords.CopyPoint(segment, 1, point, 1);
                         coords.SetPoint(startDirection, 1, 0, 0, 1);
                         if (!hasEnd)
@@ -1617,7 +1618,7 @@ namespace BeamSectionDesign
                     }
                     if (hasEnd)
                     {
-                        point = vectors.C0ZNNIVp3(coords.GetPoint(segment, 2 + shift), vectors.rNLmb31dE(sideDirection, barParams.NHFBIr390[span]));
+                        point = vectors.Add(coords.GetPoint(segment, 2 + shift), vectors.Scale(sideDirection, barParams.NHFBIr390[span]));
                         coords.CopyPoint(segment, 3 + shift, point, 1);
                         coords.SetPoint(endDirection, 1, 0, 0, -1);
                         if (!hasStart)
@@ -1681,7 +1682,7 @@ namespace BeamSectionDesign
                 {
                     segment = new double[12];
                 }
-                sideDirection = vectors.oieiDr9xW(vectors.C0ZNNIVp3(coords.GetPoint(directions[travZ], 1), coords.GetPoint(directions[travZ], result.tUPIyd25v)));
+                sideDirection = vectors.Perpendicular2D(vectors.Add(coords.GetPoint(directions[travZ], 1), coords.GetPoint(directions[travZ], result.tUPIyd25v)));
                 // Top bars are moved in along the beam by the first bottom bar's value, so both
                 // ends clear the bottom bars.
                 double barOffset = result.NHFBIr390[0][0].C0ZNNIVp3;
@@ -1696,7 +1697,7 @@ namespace BeamSectionDesign
                     coords.SetPoint(segment, 2 + shift, coords.GetPointX(startPoints[travZ], bar + 1), coords.GetPointY(startPoints[travZ], bar + 1), start + startOffset + barOffset);
                     if (hasEnd)
                     {
-                        point = vectors.C0ZNNIVp3(coords.GetPoint(segment, 2), vectors.rNLmb31dE(sideDirection, barParams.U2ANcLx51[span]));
+                        point = vectors.Add(coords.GetPoint(segment, 2), vectors.Scale(sideDirection, barParams.U2ANcLx51[span]));
                         coords.CopyPoint(segment, 1, point, 1);
                         coords.SetPoint(startDirection, 1, 0, 0, -1);
                         if (!hasStart)
@@ -1706,7 +1707,7 @@ namespace BeamSectionDesign
                     }
                     if (hasStart)
                     {
-                        point = vectors.C0ZNNIVp3(coords.GetPoint(segment, 2 + shift), vectors.rNLmb31dE(sideDirection, barParams.tUPIyd25v[span]));
+                        point = vectors.Add(coords.GetPoint(segment, 2 + shift), vectors.Scale(sideDirection, barParams.tUPIyd25v[span]));
                         coords.CopyPoint(segment, 3 + shift, point, 1);
                         coords.SetPoint(endDirection, 1, 0, 0, 1);
                         if (!hasEnd)
@@ -1745,8 +1746,8 @@ namespace BeamSectionDesign
                     {
                         otherCount++;
                         coords.CopyPoint(otherDirections, otherCount, directions[side], k);
-                        point = vectors.C0ZNNIVp3(coords.GetPoint(startPoints[side], k),
-                          vectors.rNLmb31dE(coords.GetPoint(directions[side], k),
+                        point = vectors.Add(coords.GetPoint(startPoints[side], k),
+                          vectors.Scale(coords.GetPoint(directions[side], k),
                           0.5 * (steel.xJZV3yy27[barParams.D7E1l1TmC].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
                         coords.CopyPoint(otherPoints, otherCount, point, 1);
                     }
@@ -1856,15 +1857,15 @@ namespace BeamSectionDesign
                         direction.CopyTo(startDirection, 0);
                         direction.CopyTo(endDirection, 0);
 
-                        point = vectors.C0ZNNIVp3(coords.GetPoint(firstPoints[group], bar + 1),
-                          vectors.rNLmb31dE(direction, 0.5 * (steel.xJZV3yy27[barParams.x0hHpooSn[group]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                        point = vectors.Add(coords.GetPoint(firstPoints[group], bar + 1),
+                          vectors.Scale(direction, 0.5 * (steel.xJZV3yy27[barParams.x0hHpooSn[group]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
                         coords.SetPoint(segment, 1 + shift, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
                                  baseZ + start + startOffset);
                         coords.SetPoint(segment, 2 + shift, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
                                  baseZ + end - endOffset);
                         if (hasHook)
                         {
-                            point = vectors.C0ZNNIVp3(coords.GetPoint(segment, 2), vectors.rNLmb31dE(startDirection, hookLength));
+                            point = vectors.Add(coords.GetPoint(segment, 2), vectors.Scale(startDirection, hookLength));
                             // -2·shift + 3 writes the hook point at slot 1 for a start hook, where
                             // shift is 1, and at slot 3 for an end hook.
                             coords.CopyPoint(segment, -2 * shift + 3, point, 1);
@@ -1949,15 +1950,15 @@ namespace BeamSectionDesign
                         direction.CopyTo(startDirection, 0);
                         direction.CopyTo(endDirection, 0);
 
-                        point = vectors.C0ZNNIVp3(coords.GetPoint(secondPoints[group], bar + 1),
-                          vectors.rNLmb31dE(direction, 0.5 * (steel.xJZV3yy27[barParams.aix[group]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                        point = vectors.Add(coords.GetPoint(secondPoints[group], bar + 1),
+                          vectors.Scale(direction, 0.5 * (steel.xJZV3yy27[barParams.aix[group]].LYKVC0rCp - steel.xJZV3yy27[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
                         coords.SetPoint(segment, 1 + shift, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
                                  baseZ + start + startOffset);
                         coords.SetPoint(segment, 2 + shift, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
                                  baseZ + end - endOffset);
                         if (hasHook)
                         {
-                            point = vectors.C0ZNNIVp3(coords.GetPoint(segment, 2), vectors.rNLmb31dE(startDirection, hookLength));
+                            point = vectors.Add(coords.GetPoint(segment, 2), vectors.Scale(startDirection, hookLength));
                             coords.CopyPoint(segment, -2 * shift + 3, point, 1);
                             if (group == 0)
                             {
@@ -2007,8 +2008,8 @@ namespace BeamSectionDesign
                     for (int bar = 0; bar < result.rTk3LnWeu[intermediateStart + span]; bar++)
                     {
                         direction = coords.GetPoint(middleDirections[intermediateStart + span], bar + 1);
-                        point = vectors.C0ZNNIVp3(coords.GetPoint(middlePoints[intermediateStart + span], bar + 1),
-                          vectors.rNLmb31dE(direction, 0.5 * (steel.xJZV3yy27[barParams.aix[intermediateStart + span]].LYKVC0rCp
+                        point = vectors.Add(coords.GetPoint(middlePoints[intermediateStart + span], bar + 1),
+                          vectors.Scale(direction, 0.5 * (steel.xJZV3yy27[barParams.aix[intermediateStart + span]].LYKVC0rCp
                           - steel.xJZV3yy27[barParams.aix[0]].LYKVC0rCp)));
                         coords.SetPoint(segment, 1, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
                                  baseZ + start);

@@ -5,9 +5,18 @@ namespace CoverTypes
     /// </summary>
     internal class CoverTypeInfo
     {
-        private readonly string name;
+        private string name;
 
         public double Value;
+
+        /// <summary>
+        /// An empty cover type (no name, zero distance), as the design results return for an index
+        /// that holds none.
+        /// </summary>
+        public CoverTypeInfo()
+            : this("", 0.0)
+        {
+        }
 
         public CoverTypeInfo(string name, double value)
         {
@@ -33,6 +42,11 @@ namespace CoverTypes
         public string GetName()
         {
             return name;
+        }
+
+        public void SetName(string value)
+        {
+            name = value ?? "";
         }
 
         public string GetTypeName()

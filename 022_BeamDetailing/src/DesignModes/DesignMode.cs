@@ -21,7 +21,7 @@ namespace DesignModes
         Offset = Default2,
 
         xdQAH0pTv = Default0,
-        LYKVC0rCp = Default2,
+        LYKVC0rCp = Default1,
         UoYhPEtV5 = Default3
     }
 }

@@ -190,6 +190,25 @@ namespace HostSets
         }
 
         /// <summary>
+        /// The cover parameter of a concrete element (its "other faces" clear cover), as the column
+        /// module reads it.
+        /// </summary>
+        private const BuiltInParameter ClearCoverOther = (BuiltInParameter)(-1013437);
+
+        /// <summary>
+        /// The name of the rebar cover type the element's clear cover parameter names; an empty
+        /// string without an element or a cover type.
+        /// </summary>
+        public string GetCoverTypeName(REXElement element)
+        {
+            if (element == null || element.familyInst == null)
+                return "";
+            Parameter p = element.familyInst.get_Parameter(ClearCoverOther);
+            RebarCoverType coverType = p == null ? null : ActiveDocument.get_Element(p.AsElementId()) as RebarCoverType;
+            return coverType == null ? "" : coverType.Name;
+        }
+
+        /// <summary>
         /// The rebar cover types of the document.
         /// </summary>
         public ReadOnlyCollection<RebarCoverType> GetAllConcreteCoverTypes()

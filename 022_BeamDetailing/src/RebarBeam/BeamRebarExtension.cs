@@ -93,7 +93,7 @@ namespace RebarBeam
             extension.GetBeamData().Anchorage.InitializeLists();
             extension.GetBeamData().HasOverrides = false;
 
-            string supportFile = AZQAacW38fKfUGRcZK.SupportFileHelper.GetSupportFile(this.ThisExtension, this.rbcr, this.ThisExtension.Context.Extension.Name);
+            string supportFile = RbctPaths.RbctDataPaths.BuildDataFilePath(this.ThisExtension, this.rbcr, this.ThisExtension.Context.Extension.Name);
             this.ThisExtension.System.SaveToFile(supportFile);
         }
         #endregion
@@ -485,11 +485,11 @@ namespace RebarBeam
                 // Both diameters are read per span but do not change between spans.
                 double stirrupDiameter = settings.SpanBarSet.GetDiameter();
                 double endDiameter = settings.EndBarSet.GetDiameter();
-                stirParams.IsCustom[i] = results.Kinds[i] == BarLayout.BarKind.Custom;
+                stirParams.IsCustom[i] = results.Kinds[i] == BarKinds.BarKind.Custom;
 
                 for (int k = 0; k < zoneCount; k++)
                 {
-                    if (results.Kinds[i] != BarLayout.BarKind.Custom)
+                    if (results.Kinds[i] != BarKinds.BarKind.Custom)
                     {
                         stirParams.Counts[i][k] = GetZoneArea(results, i, k);
                         stirParams.Positions[i][k] = GetZonePosition(results, i, k);
@@ -540,7 +540,7 @@ namespace RebarBeam
                 case 0:
                     return results.GetClearDepth(span);
                 case 1:
-                    return results.GetMiddlePosition(span);
+                    return results.GetAnchoredDepth(span);
                 case 2:
                     return results.GetAdjustedPitch(span);
                 default:
@@ -558,13 +558,13 @@ namespace RebarBeam
             termValues = new List<double>();
             switch (results.Kinds[span])
             {
-                case BarLayout.BarKind.One:
+                case BarKinds.BarKind.One:
                     return 1;
-                case BarLayout.BarKind.Two:
+                case BarKinds.BarKind.Two:
                     return 2;
-                case BarLayout.BarKind.Three:
+                case BarKinds.BarKind.Three:
                     return 3;
-                case BarLayout.BarKind.Custom:
+                case BarKinds.BarKind.Custom:
                     if (results.TryParseTerms(results.BarNames[span], out termCounts, out termValues))
                         return termCounts.Count;
                     return 0;
@@ -1106,7 +1106,7 @@ namespace RebarBeam
 
             data.SpanGeometry.SetDefault((Autodesk.REX.Common.REXInterfaceType)3, ThisApplication.Context2.Engine.Units.UnitsSystem);
 
-            string supportFile = AZQAacW38fKfUGRcZK.SupportFileHelper.GetSupportFile(this.ThisExtension, this.rbcr, this.ThisExtension.Context.Extension.Name);
+            string supportFile = RbctPaths.RbctDataPaths.BuildDataFilePath(this.ThisExtension, this.rbcr, this.ThisExtension.Context.Extension.Name);
             if (System.IO.File.Exists(supportFile))
                 this.ThisExtension.System.LoadFromFile(supportFile, REX.Common.REXSystem.DataOperationType.Data);
 

@@ -692,8 +692,8 @@ namespace RebarDrawing
                 int _DistrIndex = 0;
                 // The zones run along the beam axis from the first reference point to a point
                 // BeamLength further along x.
-                Reinforcement.GetRebarWriter().AddZoneDistribution(Element, bTeLon8sj[0],
-                    bTeLon8sj[0] + new Rcad.Common.RCADVector(BeamLength, 0, 0), 0.0, _zne, out _DistrIndex);
+                Reinforcement.GetRebarWriter().AddZoneDistribution(Element, SectionOutline[0],
+                    SectionOutline[0] + new Rcad.Common.RCADVector(BeamLength, 0, 0), 0.0, _zne, out _DistrIndex);
                 return _DistrIndex;
             }
             catch

@@ -16,7 +16,7 @@ namespace RebarSpans
 
   {
 
-    public HUnOqYJsuEqQEpW32eX.RebarType BarType;
+    public RebarType BarType;
 
     public double Diameter;  // Size of barpiece
 
@@ -34,7 +34,7 @@ namespace RebarSpans
 
 
 
-    public RebarSpan(  HUnOqYJsuEqQEpW32eX.RebarType _BarType,
+    public RebarSpan(  RebarType _BarType,
 
                                           double _Diam,
 

@@ -600,13 +600,13 @@ namespace ReinforcedBeamBars
 			binder.gsUE9OLJM(5, true, kPage.BottomMaxOffset());
 			binder.FyUy9rSRq(4, true, kPage.MinimumClearance());
 			binder.FyUy9rSRq(5, true, kPage.ExtraClearance());
-			binder.gsUE9OLJM(6, true, kPage.FFptoGeBO());
+			binder.gsUE9OLJM(6, true, kPage.ClearWebDepth());
 			binder.gsUE9OLJM(7, true, kPage.NetWebDepth());
 			binder.FyUy9rSRq(6, true, kPage.MinimumClearance());
 			binder.FyUy9rSRq(7, true, kPage.ExtraClearance());
 			binder.FyUy9rSRq(8, true, 0.0);
-			binder.jh(1, designData.SpanGeometry.GeomLength - 2.0 * designData.Concrete.agw);
-			binder.jh(3, designData.SpanGeometry.GeomLength - 2.0 * designData.Concrete.agw);
+			binder.jh(1, designData.SpanGeometry.GeomLength - 2.0 * designData.Concrete.MiddleSpacing);
+			binder.jh(3, designData.SpanGeometry.GeomLength - 2.0 * designData.Concrete.MiddleSpacing);
 			binder.jh(4, kPage.TopStartOffset);
 			binder.jh(5, kPage.Depth);
 			binder.jh(6, kPage.BottomStartOffset);
@@ -676,9 +676,9 @@ namespace ReinforcedBeamBars
 				kPage.Level = GetTopHookIndex();
 				kPage.Name = bottomHook.pddVWRpbL();
 				kPage.Material = bottomBar.pddVWRpbL();
-				kPage.Vjps5psyp = bottomMaterial.er().nm();
+				kPage.TopBarSize = bottomMaterial.er().nm();
 				kPage.BottomBarSize = topMaterial.er().nm();
-				kPage.MrpBuHOAT = topBar.pddVWRpbL();
+				kPage.BottomMaterial = topBar.pddVWRpbL();
 				kPage.Label = topHook.pddVWRpbL();
 				// This mirrors the reads in LoadFromDesignData. Keep the two in step, or a save
 				// followed by a load will swap the groups.

@@ -1453,14 +1453,14 @@ namespace ReinforcementBarsUI
 
             imageList2.Images.Add(ImageResources.BarsAdd12());//0
             imageList2.Images.Add(ImageResources.BarsAddGroup22());//1
-            imageList2.Images.Add(ImageResources.I2RULE65I());//2
-            imageList2.Images.Add(ImageResources.LGxhedd2S());//3
+            imageList2.Images.Add(ImageResources.BarsAdd32());//2
+            imageList2.Images.Add(ImageResources.BarsAdd42());//3
             imageList2.Images.Add(ImageResources.BarsAdd52());//4          
             imageList2.Images.Add(ImageResources.BarsAdd62());//5
             imageList2.Images.Add(ImageResources.BarsAdd72());//6
             imageList2.Images.Add(ImageResources.BarsAddGroup82());//7
 
-            imageList2.Images.Add(ImageResources.Fghvet3D7());//8
+            imageList2.Images.Add(ImageResources.BarsAdd92());//8
 
             imageList2.Images.Add(ImageResources.BarsAdd102());//9
             imageList2.Images.Add(ImageResources.BarsAdd112());//10
@@ -1890,7 +1890,7 @@ namespace ReinforcementBarsUI
             ((System.Windows.Forms.ListControl)cboRightBarHook).SelectedIndex = steelConfig.MiddleBarIndexes[nLevelId];
             steelConfig.BottomBarGroups[nLevelId] = cboRightBarHook.sVxyBULnK() as HookItem;
 
-            steelConfig.txFpJWa3o(nLevelId, m_ConfML.Concrete.agw, m_ConfML.Concrete.SpanBarSet);
+            steelConfig.SetDesignSettingValues(nLevelId, m_ConfML.Concrete.MiddleSpacing, m_ConfML.Concrete.SpanBarSet);
         }
 
         /// <summary>
@@ -2239,35 +2239,35 @@ namespace ReinforcementBarsUI
                 // used instead.
                 if (nDefMinDist < MinDistance)
                     nDefMinDist = m_ConfML.DefaultUnitFactor;
-                steelConfig.txFpJWa3o(nIndex, nDefMinDist, defConfig.GetMainBarItem());
+                steelConfig.SetDesignSettingValues(nIndex, nDefMinDist, defConfig.GetMainBarItem());
                 double nDistSup = 0.0, nDistInf = 0.0;
-                nDistSup = steelConfig.ukSF42P3N(nIndex, nDefMinDist);
-                nDistInf = steelConfig.oHWYW8Iuo(nIndex, nDefMinDist);
+                nDistSup = steelConfig.GetMaximalCoverPlateSup1(nIndex, nDefMinDist);
+                nDistInf = steelConfig.Get_xLengthLeft(nIndex, nDefMinDist);
                 // A limit is passed on for a slot only when the computed pair is in order (first
                 // value below second). Otherwise that edit box keeps its previous limit.
                 if (nDistSup < nDistInf)
                     m_EditBoxList.FyUy9rSRq(0, true, nDistSup);
-                nDistSup = steelConfig.xhaQqxfrW(nIndex, nDefMinDist);
-                nDistInf = steelConfig.Ul99WgcOi(nIndex, nDefMinDist, defConfig.GetMainBarItem());
+                nDistSup = steelConfig.GetMaximalPocketOffsetRight(nIndex, nDefMinDist);
+                nDistInf = steelConfig.GetMaximalPocketOffsetLeft(nIndex, nDefMinDist, defConfig.GetMainBarItem());
                 if (nDistSup < nDistInf)
                 {
                     m_EditBoxList.FyUy9rSRq(1, true, nDistSup);
                     m_EditBoxList.gsUE9OLJM(1, true, nDistInf);
                 }
-                nDistSup = steelConfig.ahl(nIndex, nDefMinDist);
-                nDistInf = steelConfig.fdQ6EYWpI(nIndex, nDefMinDist);
+                nDistSup = steelConfig.Get_minMaxOffsetSupportPlateSup1(nIndex, nDefMinDist);
+                nDistInf = steelConfig.Get_xMinimalLengthLeft(nIndex, nDefMinDist);
                 if (nDistSup < nDistInf)
                     m_EditBoxList.FyUy9rSRq(9, true, nDistSup);
-                nDistSup = steelConfig.RTUkbOPSi(nIndex, nDefMinDist);
-                nDistInf = steelConfig.FssUltq76(nIndex, nDefMinDist);
+                nDistSup = steelConfig.GetMinOffsetSupportPlateSup2(nIndex, nDefMinDist);
+                nDistInf = steelConfig.Get_xLengthRight(nIndex, nDefMinDist);
                 if (nDistSup < nDistInf)
                     m_EditBoxList.FyUy9rSRq(2, true, nDistSup);
-                nDistSup = steelConfig.gsZ3vItpU(nIndex, nDefMinDist);
-                nDistInf = steelConfig.gcWuvp7yU(nIndex, nDefMinDist);
+                nDistSup = steelConfig.GetMaxOffsetPlateSup1(nIndex, nDefMinDist);
+                nDistInf = steelConfig.Get_xLengthSpan(nIndex, nDefMinDist);
                 if (nDistSup < nDistInf)
                     m_EditBoxList.FyUy9rSRq(3, true, nDistSup);
-                nDistSup = steelConfig.ahm(nIndex, nDefMinDist);
-                nDistInf = steelConfig.QxUjuQ3TV(nIndex, nDefMinDist, defConfig.GetMainBarItem());
+                nDistSup = steelConfig.GetMaxOffsetPocketSup2(nIndex, nDefMinDist);
+                nDistInf = steelConfig.Get_xMinimalLengthRight(nIndex, nDefMinDist, defConfig.GetMainBarItem());
                 if (nDistSup < nDistInf)
                 {
                     m_EditBoxList.FyUy9rSRq(4, true, nDistSup);

@@ -270,7 +270,10 @@ namespace ReinforcementSources
             return createdList.AsReadOnly();
         }
 
-        private void ForgetCreated()
+        /// <summary>
+        /// Forgets the bars created in the host and the hosts already laid out.
+        /// </summary>
+        public void ForgetCreated()
         {
             created.Clear();
             createdList.Clear();

@@ -54,7 +54,7 @@ namespace StirrupZones
         private Label label10;
         private Label label9;
         private Label label2;
-        private W6eq8Gbr2lSboNeSRf.ImageComboBox comboBoxImage1;
+        private ImageComboControls.ImageComboBox comboBoxImage1;
         private ImageList imageList1;
         private Label label4;
         private Label label3;
@@ -185,7 +185,7 @@ namespace StirrupZones
             this.m_ObjZone.gsUE9OLJM(9, true, csc.NetWidth());
             this.m_ObjZone.gsUE9OLJM(10, true, csc.MaxHeight());
             this.m_ObjZone.gsUE9OLJM(11, true, csc.NetHeight());
-            this.m_ObjZone.FyUy9rSRq(8, true, csc.Fghvet3D7());
+            this.m_ObjZone.FyUy9rSRq(8, true, csc.MinWidth());
             this.m_ObjZone.FyUy9rSRq(9, true, csc.MinStartDepth());
             this.m_ObjZone.FyUy9rSRq(10, true, csc.MinHeight());
             this.m_ObjZone.FyUy9rSRq(11, true, csc.MinEndDepth());
@@ -302,7 +302,7 @@ namespace StirrupZones
 
             // Only the custom-formula type keeps its spacing text in BarNames. The other types
             // have no edS content to rebuild.
-            if (this.GetBarKind(i) == BarLayout.BarKind.UoYhPEtV5)
+            if (this.GetBarKind(i) == BarKinds.BarKind.UoYhPEtV5)
             {
                 this.ApplySpacingText(this.m_gSC.ResultSet.GetBarName(i));
             }
@@ -313,7 +313,7 @@ namespace StirrupZones
         /// map to their own kinds, and 2 or any other value maps to LYKVC0rCp. A span index at or
         /// past SpanCount gives the kind used for 0. Only the upper bound is checked.
         /// </summary>
-        public BarLayout.BarKind GetBarKind(int a_iSpan)
+        public BarKinds.BarKind GetBarKind(int a_iSpan)
         {
             BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
@@ -321,16 +321,16 @@ namespace StirrupZones
                 switch (csc.BarNumbers[a_iSpan])
                 {
                     case 0:
-                        return BarLayout.BarKind.xdQAH0pTv;
+                        return BarKinds.BarKind.xdQAH0pTv;
                     case 1:
-                        return BarLayout.BarKind.SkZqs7Jkb;
+                        return BarKinds.BarKind.SkZqs7Jkb;
                     case 3:
-                        return BarLayout.BarKind.UoYhPEtV5;
+                        return BarKinds.BarKind.UoYhPEtV5;
                     default:
-                        return BarLayout.BarKind.LYKVC0rCp;
+                        return BarKinds.BarKind.LYKVC0rCp;
                 }
             }
-            return BarLayout.BarKind.xdQAH0pTv;
+            return BarKinds.BarKind.xdQAH0pTv;
         }
         /// <summary>
         /// The value shown in slot 2. The xdQAH0pTv kind keeps it in PrimaryArea; every other kind
@@ -341,7 +341,7 @@ namespace StirrupZones
             BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
-                if (this.GetBarKind(a_iSpan) == BarLayout.BarKind.xdQAH0pTv)
+                if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.xdQAH0pTv)
                 {
                     return csc.PrimaryArea[a_iSpan];
                 }
@@ -380,7 +380,7 @@ namespace StirrupZones
             BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
-                if (this.GetBarKind(a_iSpan) == BarLayout.BarKind.xdQAH0pTv)
+                if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.xdQAH0pTv)
                 {
                     return csc.Depths[a_iSpan] - csc.Offsets[a_iSpan] - csc.BottomCoords[a_iSpan];
                 }
@@ -396,7 +396,7 @@ namespace StirrupZones
             BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
-                if (this.GetBarKind(a_iSpan) == BarLayout.BarKind.LYKVC0rCp)
+                if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.LYKVC0rCp)
                 {
                     return csc.Depths[a_iSpan] - csc.BottomCoords[a_iSpan];
                 }
@@ -498,7 +498,7 @@ namespace StirrupZones
             BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
-                if (this.GetBarKind(a_iSpan) == BarLayout.BarKind.xdQAH0pTv)
+                if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.xdQAH0pTv)
                 {
                     return csc.Depths[a_iSpan];
                 }
@@ -556,7 +556,7 @@ namespace StirrupZones
             this.imageList1.Images.Add(Images.ComboZone4());
 
             this.comboBoxImage1.Items.Clear();
-            this.comboBoxImage1.LYKVC0rCp(this.imageList1);
+            this.comboBoxImage1.SetImageList(this.imageList1);
             this.comboBoxImage1.Items.Add(new ImageComboItem(0));
             this.comboBoxImage1.Items.Add(new ImageComboItem(1));
             this.comboBoxImage1.Items.Add(new ImageComboItem(2));
@@ -701,7 +701,7 @@ namespace StirrupZones
             this.label5.ForeColor = System.Drawing.SystemColors.ControlText;
             this.label13.ForeColor = System.Drawing.SystemColors.ControlText;
             this.edS.Enabled = true;
-            if (this.GetBarKind(a_iSpan) == BarLayout.BarKind.xdQAH0pTv)
+            if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.xdQAH0pTv)
             {
                 this.edL1.Enabled = false;
                 this.edS2.Enabled = false;
@@ -735,7 +735,7 @@ namespace StirrupZones
                 this.edS.OnDisableAction = EditBox.EOnDisable.Clear;
                 this.pictureBox2.BackgroundImage = Images.SpanStirr1();
             }
-            else if (this.GetBarKind(a_iSpan) == BarLayout.BarKind.SkZqs7Jkb)
+            else if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.SkZqs7Jkb)
             {
                 this.edS1.OnDisableAction = EditBox.EOnDisable.Default;
                 this.edL2.Enabled = false;
@@ -746,7 +746,7 @@ namespace StirrupZones
                 this.edS.OnDisableAction = EditBox.EOnDisable.Clear;
                 this.edS.Enabled = false;
             }
-            else if (this.GetBarKind(a_iSpan) == BarLayout.BarKind.UoYhPEtV5)
+            else if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.UoYhPEtV5)
             {
                 // The custom-formula kind. All the S/L boxes and edDr are disabled and edS stays
                 // enabled, because here the slot 1 value is derived from the formula as the
@@ -832,7 +832,7 @@ namespace StirrupZones
                             // depends on it, so the formula text is rebuilt to recompute slot 1.
                             csc.Offsets[ni] = this.m_ObjZone.dgNLP0hq5(index);
                             this.m_bDataModified = true;
-                            if (csc.Kinds[ni] == BarLayout.BarKind.UoYhPEtV5)
+                            if (csc.Kinds[ni] == BarKinds.BarKind.UoYhPEtV5)
                             {
                                 this.ApplySpacingText(csc.BarNames[ni]);
                             }
@@ -851,7 +851,7 @@ namespace StirrupZones
                             // Slot 2 writes to a different array depending on the kind:
                             // PrimaryArea for xdQAH0pTv, Ratios for the others. GetDisplayValue
                             // reads it back with the same split.
-                            if (this.GetBarKind(ni) == BarLayout.BarKind.xdQAH0pTv)
+                            if (this.GetBarKind(ni) == BarKinds.BarKind.xdQAH0pTv)
                             {
                                 csc.PrimaryArea[ni] = this.m_ObjZone.dgNLP0hq5(index);
                             }
@@ -877,7 +877,7 @@ namespace StirrupZones
                             // Slots 4 and 5 belong to the second zone, which xdQAH0pTv does not
                             // use. For that kind slot 3 already displays Depths, so storing these
                             // would overwrite it.
-                            if (this.GetBarKind(ni) != BarLayout.BarKind.xdQAH0pTv)
+                            if (this.GetBarKind(ni) != BarKinds.BarKind.xdQAH0pTv)
                             {
                                 csc.PrimaryArea[ni] = this.m_ObjZone.dgNLP0hq5(index);
                                 this.m_bDataModified = true;
@@ -886,7 +886,7 @@ namespace StirrupZones
                         }
                     case 5:
                         {
-                            if (this.GetBarKind(ni) != BarLayout.BarKind.xdQAH0pTv)
+                            if (this.GetBarKind(ni) != BarKinds.BarKind.xdQAH0pTv)
                             {
                                 csc.Depths[ni] = this.m_ObjZone.dgNLP0hq5(index);
                                 this.m_bDataModified = true;
@@ -957,7 +957,7 @@ namespace StirrupZones
                                     this.edS.BackColor = System.Drawing.Color.LightCoral;
                                 }
                             }
-                            else if (csc.Kinds[ni] == BarLayout.BarKind.UoYhPEtV5)
+                            else if (csc.Kinds[ni] == BarKinds.BarKind.UoYhPEtV5)
                             {
                                 this.edS.BackColor = System.Drawing.Color.LightCoral;
                                 this.m_ObjZone.jh(1, remainder);
@@ -1030,7 +1030,7 @@ namespace StirrupZones
                                         this.ApplySpacingText(text);
                                         this.m_bDataModified = true;
                                     }
-                                    else if (csc.Kinds[ni] == BarLayout.BarKind.UoYhPEtV5)
+                                    else if (csc.Kinds[ni] == BarKinds.BarKind.UoYhPEtV5)
                                     {
                                         this.m_ObjZone.jh(1, remainder);
                                         csc.BottomCoords[ni] = remainder;
@@ -1091,7 +1091,7 @@ namespace StirrupZones
                 this.UpdateZone();
                 BeamReinforcementExtension extension = (BeamReinforcementExtension)this.ThisExtension;
                 extension.GetLayoutHost();
-                extension.GetBarsAddControl().aSWrUhpUh(this.m_iSpan - 1);
+                extension.GetBarsAddControl().SetSpanIndex(this.m_iSpan - 1);
                 extension.GetBarsControl().SelectSpan(this.m_iSpan - 1);
                 // Only the layout named "L3" needs its own span selection kept in step.
                 if (extension.Layout.Current.Name == "L3") {
@@ -1156,7 +1156,7 @@ namespace StirrupZones
             {
                 BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
                 csc.Depths[ni] = csc.NetSpanValue(ni);
-                if (this.GetBarKind(ni) == BarLayout.BarKind.xdQAH0pTv)
+                if (this.GetBarKind(ni) == BarKinds.BarKind.xdQAH0pTv)
                 {
                     this.m_ObjZone.jh(3, csc.Depths[ni]);
                 }
@@ -1199,9 +1199,9 @@ namespace StirrupZones
                 this.m_ObjZone.FyUy9rSRq(0, true, startMin);
                 this.m_ObjZone.FyUy9rSRq(1, true, endMin);
                 this.m_ObjZone.FyUy9rSRq(2, true, csc.GetMaxSpacing(ni));
-                this.m_ObjZone.FyUy9rSRq(3, true, csc.I2RULE65I(ni));
+                this.m_ObjZone.FyUy9rSRq(3, true, csc.GetMinAnchorLength(ni));
                 this.m_ObjZone.FyUy9rSRq(4, true, csc.GetMinSpacing(ni));
-                this.m_ObjZone.FyUy9rSRq(5, true, csc.I2RULE65I(ni));
+                this.m_ObjZone.FyUy9rSRq(5, true, csc.GetMinAnchorLength(ni));
                 this.m_ObjZone.FyUy9rSRq(6, true, csc.GetMinPitch(ni));
                 this.m_ObjZone.FyUy9rSRq(7, true, csc.GetMinOffset(ni));
                 // The upper limit is raised to the minimum when needed, so the allowed range is
@@ -1220,7 +1220,7 @@ namespace StirrupZones
                 }
                 this.m_ObjZone.gsUE9OLJM(1, true, upper);
 
-                if (this.GetBarKind(ni) == BarLayout.BarKind.xdQAH0pTv)
+                if (this.GetBarKind(ni) == BarKinds.BarKind.xdQAH0pTv)
                 {
                     // For xdQAH0pTv only slots 2 and 3 get limits, because that kind has no second
                     // zone.
@@ -1236,7 +1236,7 @@ namespace StirrupZones
                     this.m_ObjZone.gsUE9OLJM(6, true, csc.GetBottomCover(ni));
                     this.m_ObjZone.gsUE9OLJM(7, true, csc.GetSideCover(ni));
                 }
-                if (this.GetBarKind(ni) == BarLayout.BarKind.xdQAH0pTv)
+                if (this.GetBarKind(ni) == BarKinds.BarKind.xdQAH0pTv)
                 {
                     this.m_ObjZone.jh(2, csc.PrimaryArea[ni]);
                     this.m_ObjZone.jh(3, csc.Depths[ni]);
@@ -1267,7 +1267,7 @@ namespace StirrupZones
                 // lower limit. The real upper limit is applied only when it is above the lower
                 // one, so an inverted range is never set.
                 double unlimited = 9.999999999999E+11;
-                double lower = csc.Fghvet3D7();
+                double lower = csc.MinWidth();
                 upper = csc.MaxWidth();
                 this.m_ObjZone.gsUE9OLJM(8, false, unlimited);
                 this.m_ObjZone.FyUy9rSRq(8, true, lower);
@@ -1332,7 +1332,7 @@ namespace StirrupZones
                 {
                     this.comboBoxImage1.SelectedIndex = csc.BarNumbers[ni];
                 }
-                if (csc.Kinds[ni] == BarLayout.BarKind.UoYhPEtV5) {
+                if (csc.Kinds[ni] == BarKinds.BarKind.UoYhPEtV5) {
                     this.ApplySpacingText(csc.BarNames[ni]);
                 }
             }
@@ -1647,7 +1647,7 @@ namespace StirrupZones
             this.label6 = new System.Windows.Forms.Label();
             this.label4 = new System.Windows.Forms.Label();
             this.label3 = new System.Windows.Forms.Label();
-            this.comboBoxImage1 = new W6eq8Gbr2lSboNeSRf.ImageComboBox();
+            this.comboBoxImage1 = new ImageComboControls.ImageComboBox();
             this.label22 = new System.Windows.Forms.Label();
             this.label21 = new System.Windows.Forms.Label();
             this.label20 = new System.Windows.Forms.Label();

@@ -136,8 +136,8 @@ namespace reXfN1ZrPSuvUJe1Jx
                 zone.nAngleEnd = (int)System.Math.Round((180 * keyEnd.FdtRtohsGetValue() / System.Math.PI));
             }
 
-            zone.dHookLenBeg = rcadSystem.Pref.Convert(rcadSystem.Database.GetBarDatabase().GetHookLength(GetBarHook(data, zone.nAngleBeg, IsStirrup, IsSeis), steel, workLength, IsStirrup, zone.nAngleBeg), rcadSystem.Pref.Unit.Work, EUnit.M);
-            zone.dHookLenEnd = rcadSystem.Pref.Convert(rcadSystem.Database.GetBarDatabase().GetHookLength(GetBarHook(data, zone.nAngleEnd, IsStirrup, IsSeis), steel, workLength, IsStirrup, zone.nAngleEnd), rcadSystem.Pref.Unit.Work, EUnit.M);
+            zone.dHookLenBeg = rcadSystem.Pref.Convert(rcadSystem.Database.GetBarDatabase().ApplyHookGabaritCorrection(GetBarHook(data, zone.nAngleBeg, IsStirrup, IsSeis), steel, workLength, IsStirrup, zone.nAngleBeg), rcadSystem.Pref.Unit.Work, EUnit.M);
+            zone.dHookLenEnd = rcadSystem.Pref.Convert(rcadSystem.Database.GetBarDatabase().ApplyHookGabaritCorrection(GetBarHook(data, zone.nAngleEnd, IsStirrup, IsSeis), steel, workLength, IsStirrup, zone.nAngleEnd), rcadSystem.Pref.Unit.Work, EUnit.M);
 
             // Stirrups and bars take their bend diameters from separate database columns.
             if (IsStirrup)

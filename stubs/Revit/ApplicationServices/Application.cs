@@ -23,6 +23,7 @@ namespace Autodesk.Revit.ApplicationServices
             LibraryPaths = new StringStringMap();
             SharedParametersFilename = string.Empty;
             FamilyTemplatePath = string.Empty;
+            VersionName = VersionNumber = VersionBuild = string.Empty; // a model reader sets what the running host reports
         }
 
         public Autodesk.Revit.Creation.Application Create { get; private set; }

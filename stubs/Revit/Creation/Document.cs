@@ -130,7 +130,7 @@ namespace Autodesk.Revit.Creation
     }
 
     /// <summary>Makes the elements of a project document.</summary>
-    public class Document : ItemFactoryBase
+    public partial class Document : ItemFactoryBase
     {
         public Document(Autodesk.Revit.DB.Document document) : base(document) { }
 
@@ -158,7 +158,7 @@ namespace Autodesk.Revit.Creation
             return NewFloor(profile, FirstType<FloorType>(), Document.AllElements.OfType<Level>().OrderBy(l => l.Elevation).FirstOrDefault(), structural);
         }
 
-        private Floor NewFloor(CurveArray profile, FloorType floorType, Level level, bool structural)
+        public Floor NewFloor(CurveArray profile, FloorType floorType, Level level, bool structural)
         {
             Floor floor = new Floor { Profile = profile, FloorType = floorType, Level = level, Category = Category(BuiltInCategory.OST_Floors) };
             floor.StructuralUsage = structural ? SlabFoundationType.Structural : SlabFoundationType.NonStructural;

@@ -144,12 +144,24 @@ namespace Autodesk.Revit.DB
         public Autodesk.Revit.DB.Structure.RebarShapeSet RebarShapes { get { return new Autodesk.Revit.DB.Structure.RebarShapeSet(this); } }
         public Autodesk.Revit.DB.Structure.RebarCoverTypeSet RebarCoverTypes { get { return new Autodesk.Revit.DB.Structure.RebarCoverTypeSet(this); } }
 
-        /// <summary>Keeps the document in the application's memory under a path (no file is written).</summary>
+        /// <summary>
+        /// Keeps the document in the application's memory under a path; the file there holds only the
+        /// document's title (the model stays in memory), so a caller that looks for the file finds it.
+        /// </summary>
         public void SaveAs(string path)
         {
             PathName = path;
             Title = System.IO.Path.GetFileNameWithoutExtension(path);
             Save();
+            try
+            {
+                // the folder: up to the last separator, either kind (callers join paths with backslashes)
+                int cut = Math.Max(path.LastIndexOf('/'), path.LastIndexOf('\\'));
+                if (cut > 0) System.IO.Directory.CreateDirectory(path.Substring(0, cut));
+                System.IO.File.WriteAllText(path, Title);
+            }
+            catch (System.IO.IOException) { }
+            catch (UnauthorizedAccessException) { }
         }
 
         public bool Save()
@@ -171,6 +183,13 @@ namespace Autodesk.Revit.DB
         {
             if (!IsFamilyDocument) throw new Autodesk.Revit.Exceptions.InvalidOperationException("The document is not a family document.");
             Family family = project.AddElement(new Family { Name = Title, FamilyDocument = this });
+            if (FamilyManager.Types.IsEmpty)
+            {
+                // a family that defines no type has its one default type, under the family's name
+                FamilySymbol only = new FamilySymbol { Name = Title, Category = family.Category };
+                only.Family = family;
+                project.AddElement(only);
+            }
             foreach (FamilyType type in FamilyManager.Types)
             {
                 FamilySymbol symbol = new FamilySymbol { Name = type.Name, Category = family.Category };
@@ -191,8 +210,8 @@ namespace Autodesk.Revit.DB
             Family existing = m_elements.OfType<Family>().FirstOrDefault(f => f.Name == source.Title);
             if (existing != null)
             {
-                bool overwrite;
-                if (options == null || !options.OnFamilyFound(false, out overwrite)) { family = existing; return false; }
+                bool overwrite = false;
+                if (options == null || !options.OnFamilyFound(false, ref overwrite)) { family = existing; return false; }
                 Delete(existing);
             }
             family = source.LoadFamily(this);
@@ -322,6 +341,13 @@ namespace Autodesk.Revit.DB
             m_document.OpenTransaction = this;
             m_status = TransactionStatus.Started;
             return m_status;
+        }
+
+        /// <summary>Starts the transaction under the name given.</summary>
+        public TransactionStatus Start(string name)
+        {
+            Name = name;
+            return Start();
         }
 
         public TransactionStatus Commit()
@@ -458,7 +484,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>Walks the elements of a document through the filters set on it.</summary>
-    public class FilteredElementCollector : IEnumerable<Element>
+    public partial class FilteredElementCollector : IEnumerable<Element>
     {
         private readonly Document m_document;
         private readonly List<Func<Element, bool>> m_filters = new List<Func<Element, bool>>();

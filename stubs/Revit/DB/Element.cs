@@ -6,7 +6,7 @@ using System.Collections.Generic;
 
 namespace Autodesk.Revit.DB
 {
-    public class Element
+    public partial class Element
     {
         private List<Parameter> m_parameters = new List<Parameter>();
 

@@ -17,7 +17,8 @@
 // solid in the instance's own coordinates (X along a beam; X along "b", Z up for a column or footing)
 // and the transform that places it. A wall's geometry is its base line and its solid; a floor's its solid.
 // The analytical model, where the model gives none: the axis of a beam, brace or column, the point of a
-// footing, the base line of a wall, the top boundary of a floor.
+// footing, the outline of a wall (its base line, up by its height and back; the base line alone without a
+// height), the top boundary of a floor.
 using System;
 using System.Collections.Generic;
 using System.Linq;
@@ -82,7 +83,11 @@ namespace Autodesk.Revit.DB
             if (element is Wall)
             {
                 Line line = WallBaseLine((Wall)element);
-                return line == null ? null : new AnalyticalModel(new Curve[] { line });
+                if (line == null) return null;
+                double? height = Value(element, BuiltInParameter.WALL_USER_HEIGHT_PARAM, null);
+                if (height == null || height.Value <= 0) return new AnalyticalModel(new Curve[] { line });
+                XYZ s = line.get_EndPoint(0), e = line.get_EndPoint(1), up = new XYZ(0, 0, height.Value);
+                return new AnalyticalModel(new Curve[] { line, new Line(e, e + up, true), new Line(e + up, s + up, true), new Line(s + up, s, true) });
             }
             Floor floor = element as Floor;
             if (floor != null && floor.Profile != null)

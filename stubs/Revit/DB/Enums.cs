@@ -137,6 +137,7 @@ namespace Autodesk.Revit.DB
         Z_OFFSET_VALUE = -1128,
     }
 
+    // The ids that the program compares with Category.Id.IntegerValue (016 CategoryConstants, 003) are those it names.
     public enum BuiltInCategory
     {
         INVALID = -1,
@@ -154,7 +155,7 @@ namespace Autodesk.Revit.DB
         OST_ElectricalFixtures = -2011,
         OST_FabricReinforcement = -2012,
         OST_FireAlarmDevices = -2013,
-        OST_Floors = -2014,
+        OST_Floors = -2000032,
         OST_Furniture = -2015,
         OST_GenericModel = -2016,
         OST_LightingDevices = -2017,
@@ -175,14 +176,14 @@ namespace Autodesk.Revit.DB
         OST_Sprinklers = -2032,
         OST_Stairs = -2033,
         OST_StructConnections = -2034,
-        OST_StructuralColumns = -2035,
-        OST_StructuralFoundation = -2036,
-        OST_StructuralFraming = -2037,
+        OST_StructuralColumns = -2001330,
+        OST_StructuralFoundation = -2001300,
+        OST_StructuralFraming = -2001320,
         OST_StructuralStiffener = -2038,
         OST_StructuralTruss = -2039,
         OST_TelephoneDevices = -2040,
         OST_Topography = -2041,
-        OST_Walls = -2042,
+        OST_Walls = -2000011,
         OST_Windows = -2043,
         OST_Wire = -2044,
     }

@@ -84,8 +84,8 @@ namespace Autodesk.Revit.DB
 
     public interface IFamilyLoadOptions
     {
-        bool OnFamilyFound(bool familyInUse, out bool overwriteParameterValues);
-        bool OnSharedFamilyFound(Family sharedFamily, bool familyInUse, out FamilySource source, out bool overwriteParameterValues);
+        bool OnFamilyFound(bool familyInUse, ref bool overwriteParameterValues);
+        bool OnSharedFamilyFound(Family sharedFamily, bool familyInUse, ref FamilySource source, ref bool overwriteParameterValues);
     }
 
     public enum FamilySource { Family, Project }
@@ -237,7 +237,20 @@ namespace Autodesk.Revit.DB
     /// <summary>A model line or arc drawn on a sketch plane.</summary>
     public class CurveElement : Element
     {
-        public Curve GeometryCurve { get; set; }
+        private Curve m_curve;
+
+        /// <summary>The curve; the element's ARC_START_ANGLE parameter follows it (an arc's start angle, 0 for a line).</summary>
+        public Curve GeometryCurve
+        {
+            get { return m_curve; }
+            set
+            {
+                m_curve = value;
+                Arc arc = value as Arc;
+                AddParameter(BuiltInParameter.ARC_START_ANGLE, arc != null ? arc.StartAngle : 0.0);
+            }
+        }
+
         public SketchPlane SketchPlane { get; set; }
     }
 

@@ -77,7 +77,7 @@ namespace Autodesk.Revit.DB
 
     public enum StructuralWallUsage { NonBearing, Bearing }
 
-    public class Wall : HostObject
+    public partial class Wall : HostObject
     {
         public WallType WallType
         {
@@ -169,7 +169,7 @@ namespace Autodesk.Revit.DB
     public enum ViewType { Undefined, FloorPlan, EngineeringPlan, Elevation, ThreeD }
 
     /// <summary>A box and the transform that places it.</summary>
-    public class BoundingBoxXYZ
+    public partial class BoundingBoxXYZ
     {
         public BoundingBoxXYZ()
         {
@@ -266,7 +266,7 @@ namespace Autodesk.Revit.DB
     }
 
     /// <summary>A curtain-wall mullion: a family instance along a grid line of a curtain wall.</summary>
-    public class Mullion : Element
+    public class Mullion : FamilyInstance
     {
         public FamilyInstance AsFamilyInstance { get; set; }
     }

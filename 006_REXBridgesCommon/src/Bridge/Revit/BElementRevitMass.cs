@@ -148,9 +148,9 @@ namespace REX.Bridges.Common.Bridge.Revit
 
             // A full transaction is used here, unlike the subtransaction in the ending method, so
             // no outer transaction may already be open on this document.
-            Transaction transaction = new Transaction(massFamilyDocument, "Transaction - CreateReferencesCore");
+            Transaction transaction = new Transaction(massFamilyDocument);
 
-            transaction.Start();
+            transaction.Start("Transaction - CreateReferencesCore");
 
             Factory.SuppressLineTolaranceWarnings(massFamilyDocument);
             Plane plane = massFamilyDocument.Application.Create.NewPlane(curveArray);

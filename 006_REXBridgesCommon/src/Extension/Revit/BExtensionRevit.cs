@@ -1554,15 +1554,14 @@ namespace REX.Bridges.Common.Extension.Revit
             {
             }
 
-            public bool OnFamilyFound(bool familyInUse, out bool overwriteParameterValues)
+            public bool OnFamilyFound(bool familyInUse, ref bool overwriteParameterValues)
             {
                 overwriteParameterValues = true;
                 return true;
             }
 
-            public bool OnSharedFamilyFound(Family sharedFamily, bool familyInUse, out FamilySource source, out bool overwriteParameterValues)
+            public bool OnSharedFamilyFound(Family sharedFamily, bool familyInUse, ref FamilySource source, ref bool overwriteParameterValues)
             {
-                source = FamilySource.Family;
                 overwriteParameterValues = true;
                 return true;
             }

@@ -316,8 +316,8 @@ namespace REX.Bridges.Common.Extension.Revit
                 rightPoints.Add(crossSection.PointRight);
                 previousAlignmentPoint = crossSection.AlignmentPoint;
             }
-            Transaction transaction = new Transaction(massFamilyDocument, "Transaction - CreateFamilyDocumentCoreByCap");
-            transaction.Start();
+            Transaction transaction = new Transaction(massFamilyDocument);
+            transaction.Start("Transaction - CreateFamilyDocumentCoreByCap");
             // The four profiles are the alignment, the start edge, the side edge and the end edge.
             // In that order they outline one half of the road surface for the cap.
             Form formLeft = CreateFormByCapCore(massFamilyDocument, new IEnumerable<BXyz>[] { alignmentPoints, startLeftPoints, leftPoints, endLeftPoints });
@@ -348,8 +348,8 @@ namespace REX.Bridges.Common.Extension.Revit
             Autodesk.Revit.Creation.Application creationApplication = massFamilyDocument.Application.Create;
             Autodesk.Revit.Creation.FamilyItemFactory familyCreate = massFamilyDocument.FamilyCreate;
             bool created = true;
-            Transaction transaction = new Transaction(massFamilyDocument, "Transaction - CreateFamilyDocumentCoreLoft");
-            transaction.Start();
+            Transaction transaction = new Transaction(massFamilyDocument);
+            transaction.Start("Transaction - CreateFamilyDocumentCoreLoft");
             List<CurveArray> curveArrays = new List<CurveArray>();
             // The road thickness defaults to 0.1 when there are no settings.
             double roadHeight = 0.1;

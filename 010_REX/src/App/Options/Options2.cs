@@ -7,7 +7,7 @@ using Autodesk.REX.Controls;
 
 using REX.API;
 
-namespace App.Options
+namespace App.OptionFlags
 {
     /// <summary>
     /// The values are powers of two, so several options can be combined with bitwise OR.

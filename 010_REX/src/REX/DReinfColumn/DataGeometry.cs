@@ -90,6 +90,14 @@ namespace REX.DReinfColumn
         public void SetDefault()
         {
         }
+
+        /// <summary>
+        /// Brings the derived values up to date after the bar library changed: the geometry holds
+        /// none (its dimensions are read from the element), so nothing changes.
+        /// </summary>
+        public void Update()
+        {
+        }
         /// <summary>
         /// US defaults are whole inches in metres, for example 16 in = 0.4064 m and 24 in = 0.6096
         /// m. Robot defaults set h2 and leave the axis names unchanged. Any other interface or unit

@@ -449,6 +449,14 @@ namespace Rcad.Common
             foreach (RCADPoint p in source) points.Add(new RCADPoint(p));
         }
 
+        /// <summary>A copy of the points moved by the offset.</summary>
+        public static RCADPointArray operator +(RCADPointArray a, RCADPoint offset)
+        {
+            RCADPointArray moved = new RCADPointArray();
+            foreach (RCADPoint p in a.points) moved.points.Add(p + offset);
+            return moved;
+        }
+
         public int Count
         {
             get { return points.Count; }

@@ -22,9 +22,10 @@ Namespace App.RuidMapping
 
         ''' <summary>
         ''' Mapping runs when a synchronizer pairs old and new ids and the ids are kept per project.
+        ''' Before the analysis program is attached its version is unknown: no mapping then.
         ''' </summary>
         Public Function IsMappingActive() As Boolean
-            Return RevitRobotBridge2.RevitRobotBridge3.RuidSynchronizer IsNot Nothing AndAlso HasNewerVersion()
+            Return RevitRobotBridge2.RevitRobotBridge3.RuidSynchronizer IsNot Nothing AndAlso RevitRobotBridge2.RevitRobotBridge3.RobotApp IsNot Nothing AndAlso HasNewerVersion()
         End Function
 
         Public Sub MapProjectRuids()

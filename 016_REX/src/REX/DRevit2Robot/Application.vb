@@ -48,7 +48,7 @@ Public Class Application
     ''' If the validity check fails, this returns False before the context is stored, so a later
     ''' Show does nothing and returns False.
     ''' </summary>
-    Public Function Create(ByRef AppContext As REXContext) As Boolean Implements IREXApplication.Create
+    Public Function Create(ByRef AppContext As REXContext) As Boolean Implements IREXApplication2.Create
         ProgressState.ProgressContext.Initialize(AppContext)
 
         Dim rconst As New REX.Common.Engine.Support.REXConst
@@ -71,7 +71,7 @@ Public Class Application
         Return True
     End Function
 
-    Public Function Modal(ByRef AppContext As REXContext) As Boolean Implements IREXApplication.Modal
+    Public Function Modal(ByRef AppContext As REXContext) As Boolean Implements IREXApplication2.Modal
         m_IsAppContext = True
         m_AppContext = AppContext
         Show()
@@ -81,7 +81,7 @@ Public Class Application
     ''' This overload wraps the application context in a REXContext. It skips both the validity
     ''' check and the culture change that the other Create performs.
     ''' </summary>
-    Public Function Create(ByRef AppContext As REXApplicationContext) As Boolean Implements IREXApplication2.Create
+    Public Function Create(ByRef AppContext As REXApplicationContext) As Boolean Implements IREXApplication.Create
         Dim NewAppContext As New REXContext(AppContext)
         ProgressState.ProgressContext.Initialize(NewAppContext)
 
@@ -90,7 +90,7 @@ Public Class Application
         Return True
     End Function
 
-    Public Function Modal(ByRef AppContext As REXApplicationContext) As Boolean Implements IREXApplication2.Modal
+    Public Function Modal(ByRef AppContext As REXApplicationContext) As Boolean Implements IREXApplication.Modal
         Dim NewAppContext As New REXContext(AppContext)
         ProgressState.ProgressContext.Initialize(NewAppContext)
 

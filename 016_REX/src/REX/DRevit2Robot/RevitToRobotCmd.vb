@@ -44,8 +44,8 @@ Public Class RevitToRobotCmd
                 errorInShowDialog = True
                 Dim message1 As String = "ShowDialog exception!"
                 message1 &= String.Format("CtxWindowHandle: {0:X}; ", RevitSections.SectionLoader.RevitWindow.Handle)
-                message1 &= String.Format("CPWindowHandle: {0:X}; ", Diagnostics.Process.GetCurrentProcess.MainWindowHandle)
-                message1 &= String.Format("CPName: {0};", Diagnostics.Process.GetCurrentProcess.ProcessName)
+                message1 &= String.Format("CPWindowHandle: {0:X}; ", System.Diagnostics.Process.GetCurrentProcess.MainWindowHandle)
+                message1 &= String.Format("CPName: {0};", System.Diagnostics.Process.GetCurrentProcess.ProcessName)
 
 
                 RevitRobotBridge2.RevitRobotBridge3.Logger.Log(REX.Common.REXLogger.Level.lvCRITICAL, _
@@ -63,8 +63,8 @@ Public Class RevitToRobotCmd
                     errorInShowDialog = True
                     Dim message2 As String = "ShowDialog exception!"
                     message2 &= String.Format("CtxWindowHandle: {0:X};", RevitSections.SectionLoader.RevitWindow.Handle)
-                    message2 &= String.Format("CPWindowHandle: {0:X};", Diagnostics.Process.GetCurrentProcess.MainWindowHandle)
-                    message2 &= String.Format("CPName: {0};", Diagnostics.Process.GetCurrentProcess.ProcessName)
+                    message2 &= String.Format("CPWindowHandle: {0:X};", System.Diagnostics.Process.GetCurrentProcess.MainWindowHandle)
+                    message2 &= String.Format("CPName: {0};", System.Diagnostics.Process.GetCurrentProcess.ProcessName)
 
 
                     RevitRobotBridge2.RevitRobotBridge3.Logger.Log(REX.Common.REXLogger.Level.lvCRITICAL, _
@@ -99,8 +99,8 @@ Public Class RevitToRobotCmd
                             errorInShowDialog = True
                             Dim message3 As String = "ShowDialog exception!"
                             message3 &= String.Format("CtxWindowHandle: {0:X}; ", RevitSections.SectionLoader.RevitWindow.Handle)
-                            message3 &= String.Format("CPWindowHandle: {0:X}; ", Diagnostics.Process.GetCurrentProcess.MainWindowHandle)
-                            message3 &= String.Format("CPName: {0};", Diagnostics.Process.GetCurrentProcess.ProcessName)
+                            message3 &= String.Format("CPWindowHandle: {0:X}; ", System.Diagnostics.Process.GetCurrentProcess.MainWindowHandle)
+                            message3 &= String.Format("CPName: {0};", System.Diagnostics.Process.GetCurrentProcess.ProcessName)
                             RevitRobotBridge2.RevitRobotBridge3.Logger.Log(REX.Common.REXLogger.Level.lvCRITICAL, _
                             message3, ex)
 
@@ -114,8 +114,8 @@ Public Class RevitToRobotCmd
                                 errorInShowDialog = True
                                 Dim message4 As String = "ShowDialog exception!"
                                 message4 &= String.Format("CtxWindowHandle: {0:X};", RevitSections.SectionLoader.RevitWindow.Handle)
-                                message4 &= String.Format("CPWindowHandle: {0:X};", Diagnostics.Process.GetCurrentProcess.MainWindowHandle)
-                                message4 &= String.Format("CPName: {0};", Diagnostics.Process.GetCurrentProcess.ProcessName)
+                                message4 &= String.Format("CPWindowHandle: {0:X};", System.Diagnostics.Process.GetCurrentProcess.MainWindowHandle)
+                                message4 &= String.Format("CPName: {0};", System.Diagnostics.Process.GetCurrentProcess.ProcessName)
                                 RevitRobotBridge2.RevitRobotBridge3.Logger.Log(REX.Common.REXLogger.Level.lvCRITICAL, _
                                 message4, ex)
                             End Try

@@ -37,7 +37,7 @@ Partial Public Class clSectionProfileAnalyzer
 		AnalyzeConcrete = True
 
 		' Is element's category supported ?
-		Dim RsElement As REX.Common.Revit.Geometry.REXElement = getConcreteRexElement(Element)
+		Dim RsElement As Global.REX.Common.Revit.Geometry.REXElement = getConcreteRexElement(Element)
 		If Not RsElement Is Nothing Then
 			Select Case RsElement.typeElement
 				Case REXElementType.BEAM
@@ -118,7 +118,7 @@ Partial Public Class clSectionProfileAnalyzer
 		AnalyzeSteel = True
 
 		' Is element's category supported ?
-		Dim RsElement As REX.Common.Revit.Geometry.REXElement = getSteelRexElement(Element)
+		Dim RsElement As Global.REX.Common.Revit.Geometry.REXElement = getSteelRexElement(Element)
 		If Not RsElement Is Nothing Then
 			Select Case RsElement.typeElement
 				Case REXElementType.BEAM
@@ -183,7 +183,7 @@ Partial Public Class clSectionProfileAnalyzer
 		AnalyzeWood = True
 
 		' Is element's category supported ?
-		Dim RsElement As REX.Common.Revit.Geometry.REXElement = getWoodRexElement(Element)
+		Dim RsElement As Global.REX.Common.Revit.Geometry.REXElement = getWoodRexElement(Element)
 		If Not RsElement Is Nothing Then
 			Select Case RsElement.typeElement
 				Case REXElementType.BEAM

@@ -3,7 +3,7 @@ using System.Collections;
 using System.Collections.Generic;
 using System.Windows.Forms;
 using Autodesk.REX.Common;
-using BarLayout;
+using BarKinds;
 using BeamDesign;
 using GeometryModels;
 using ImportSessions;
@@ -106,8 +106,8 @@ namespace App.Host
         private void FillBarDatabase(IRConcrBeam beam, ref BeamDesignData.DesignResults results)
         {
             var database = new BarDatabases.BarDatabaseAccess();
-            database.pddVWRpbL(beam.Steel.BarsDatabasePath);
-            var access = (IBarNormDbAccess)database.goAfWmCyG;
+            database.LoadSteel(beam.Steel.BarsDatabasePath);
+            var access = (IBarNormDbAccess)database.SteelDb;
             // Names are gathered first, without duplicates, so that each bar size appears once
             // even when several steel grades list it. The second pass then attaches every grade
             // that carries the name to that one bar item.
@@ -520,7 +520,7 @@ namespace App.Host
 
         void ExtensionCommands.IRebarExtension.OnRun()
         {
-            using (new REX.Common.WaitCursor())
+            using (new BaseControls.WaitCursor())
             {
                 var extension = (BeamReinforcement.BeamReinforcementExtension)ThisExtension;
                 // The settings are filled before the session is created, because the session is
@@ -533,7 +533,7 @@ namespace App.Host
                 var diameters = new SortedList<int, BarNorms.BarNormResult>();
                 GeometryParams geometryParams = BuildGeometryParams(extension);
                 var database = new BarDatabases.BarDatabaseAccess();
-                database.pddVWRpbL(beam.Steel.BarsDatabasePath);
+                database.LoadSteel(beam.Steel.BarsDatabasePath);
                 reinfSettings.IsFreezed = beam.Reinforcement.IsFrozen;
                 // A shared running index keys every diameter entry. The fill calls must keep this
                 // order so each parameter block gets the indices it expects.
@@ -1164,9 +1164,9 @@ namespace App.Host
         private int FindSteelIndex(string steelName, ref BarDatabases.BarDatabaseAccess database)
         {
             int index = 0;
-            for (int count = ((IBarNormDbAccess)database.goAfWmCyG).SteelSize(); index < count; index++)
+            for (int count = ((IBarNormDbAccess)database.SteelDb).SteelSize(); index < count; index++)
             {
-                if (true == steelName.Equals(((IBarNormDbAccess)database.goAfWmCyG).GetSteel(index)))
+                if (true == steelName.Equals(((IBarNormDbAccess)database.SteelDb).GetSteel(index)))
                 {
                     break;
                 }
@@ -1341,7 +1341,7 @@ namespace App.Host
                 case 0:
                     return results.GetClearDepth(span);
                 case 1:
-                    return results.x0hHpooSn(span);
+                    return results.GetAnchoredDepth(span);
                 case 2:
                     return results.GetAdjustedPitch(span);
                 default:
@@ -1609,11 +1609,11 @@ namespace App.Host
             int steelIndex = FindSteelIndex(result.xdQAH0pTv, ref database);
             // The surface type is read from the first diameter of the grade, so every size of that
             // grade is assumed to share it.
-            bool isRibbed = 0 == ((IBarNormDbAccess)database.goAfWmCyG).GetSteelDiam_IsPlain(steelIndex, 0);
-            result.UoYhPEtV5 = database.yyRHqb27t(result.xdQAH0pTv, isRibbed, result.LYKVC0rCp, result.oieiDr9xW);
-            result.SkZqs7Jkb = database.yyRHqb27t(result.xdQAH0pTv, isRibbed, result.LYKVC0rCp, result.oieiDr9xW);
-            result.mxwHl4KSY = database.gd(result.xdQAH0pTv, isRibbed, result.LYKVC0rCp, result.oieiDr9xW);
-            result.C0ZNNIVp3 = database.gd(result.xdQAH0pTv, isRibbed, result.LYKVC0rCp, result.lo);
+            bool isRibbed = 0 == ((IBarNormDbAccess)database.SteelDb).GetSteelDiam_IsPlain(steelIndex, 0);
+            result.UoYhPEtV5 = database.GetBendLength(result.xdQAH0pTv, isRibbed, result.LYKVC0rCp, result.oieiDr9xW);
+            result.SkZqs7Jkb = database.GetBendLength(result.xdQAH0pTv, isRibbed, result.LYKVC0rCp, result.oieiDr9xW);
+            result.mxwHl4KSY = database.GetHookLength(result.xdQAH0pTv, isRibbed, result.LYKVC0rCp, result.oieiDr9xW);
+            result.C0ZNNIVp3 = database.GetHookLength(result.xdQAH0pTv, isRibbed, result.LYKVC0rCp, result.lo);
             return result;
         }
 

@@ -101,7 +101,7 @@ namespace App.SectionDrawing
             // control uses. A stored 0 stays 0.
             this.selectedRegions[1] = (this.beamData.Concrete.SpanNumber <= this.beamData.SpanGeometry.GeomNumberSpan) ? this.beamData.Concrete.SpanNumber : 1;
             this.selectedRegions[2] = (this.beamData.Concrete.SpanNumber <= this.beamData.SpanGeometry.GeomNumberSpan) ? this.beamData.Concrete.SpanNumber : 1;
-            this.selectedRegions[3] = (this.beamData.Shear.BarIdent <= this.beamData.SpanGeometry.GeomNumberSpan) ? this.beamData.Shear.BarIdent : 1;
+            this.selectedRegions[3] = (this.beamData.Shear.Count <= this.beamData.SpanGeometry.GeomNumberSpan) ? this.beamData.Shear.Count : 1;
             this.selectedRegions[4] = (this.beamData.SpanData.SelectedSpan <= this.beamData.SpanGeometry.GeomNumberSpan) ? this.beamData.SpanData.SelectedSpan : 1;
             if (this.selectedRegions[1] > 0)
             {
@@ -695,9 +695,9 @@ namespace App.SectionDrawing
             double endOffset = zones.GetHookOffset(span);
             double firstLength = zones.GetNetLength(span);
             double secondLength = zones.GetReducedLength(span);
-            double thirdLength = zones.GetThirdLength(span);
+            double thirdLength = zones.GetNetPitch(span);
             double firstSpacing = zones.GetDisplayValue(span);
-            double secondSpacing = zones.GetSecondSpacing(span);
+            double secondSpacing = zones.GetPrimaryArea(span);
             double thirdSpacing = zones.GetSpanLength(span);
             int firstCount = 0;
             int secondCount = 0;
@@ -732,7 +732,7 @@ namespace App.SectionDrawing
             {
                 thirdCount = (int) (thirdLength / thirdSpacing);
             }
-            if (zones.GetBarKind(span) == BarLayout.BarKind.Uniform)
+            if (zones.GetBarKind(span) == BarKinds.BarKind.Uniform)
             {
                 // A uniform span spreads count+1 stirrups over the clear span between the two
                 // offsets. Example: clear span 5, offsets 0.05 each, count 9 gives spacing 0.544
@@ -746,7 +746,7 @@ namespace App.SectionDrawing
                 secondCount = 0;
                 thirdCount = 0;
             }
-            else if (zones.GetBarKind(span) == BarLayout.BarKind.TwoZones)
+            else if (zones.GetBarKind(span) == BarKinds.BarKind.TwoZones)
             {
                 if (firstCount != 0)
                 {
@@ -761,7 +761,7 @@ namespace App.SectionDrawing
                 secondCount++;
                 thirdCount = 0;
             }
-            else if (zones.GetBarKind(span) == BarLayout.BarKind.ThreeZones)
+            else if (zones.GetBarKind(span) == BarKinds.BarKind.ThreeZones)
             {
                 if (firstCount != 0)
                 {
@@ -780,7 +780,7 @@ namespace App.SectionDrawing
             // Custom layouts come from the expanded zone label as parallel count and spacing
             // lists. If the lists are empty or of different lengths, nothing is drawn for the
             // span.
-            if (zones.GetBarKind(span) == BarLayout.BarKind.Custom)
+            if (zones.GetBarKind(span) == BarKinds.BarKind.Custom)
             {
                 List<int> expandedOn;
                 List<double> expandedDim;
@@ -1223,7 +1223,7 @@ namespace App.SectionDrawing
                 // span's chain starts at its own face.
                 if (this.selectedRegions[this.currentMode] == i)
                 {
-                    if (zones.GetBarKind(i) == BarLayout.BarKind.Uniform)
+                    if (zones.GetBarKind(i) == BarKinds.BarKind.Uniform)
                     {
                         start.X = position;
                         start.Y = this.beamHeight;
@@ -1237,7 +1237,7 @@ namespace App.SectionDrawing
                         this.drawingControl.DrawDimHorizSel(text, start.X, end.X, start.Y, (-this.marginY * 0.3), (-this.marginY * 0.1), i);
                         this.drawingControl.DrawDimHorizAct(text, start.X, end.X, start.Y, (-this.marginY * 0.3), (-this.marginY * 0.1), i);
                     }
-                    else if (zones.GetBarKind(i) == BarLayout.BarKind.ThreeZones)
+                    else if (zones.GetBarKind(i) == BarKinds.BarKind.ThreeZones)
                     {
                         start.X = position;
                         start.Y = this.beamHeight;
@@ -1273,7 +1273,7 @@ namespace App.SectionDrawing
                         this.drawingControl.DrawDimHorizSel(text, start.X, end.X, start.Y, (-this.marginY * 0.3), (-this.marginY * 0.1), i);
                         this.drawingControl.DrawDimHorizAct(text, start.X, end.X, start.Y, (-this.marginY * 0.3), (-this.marginY * 0.1), i);
                     }
-                    else if (zones.GetBarKind(i) == BarLayout.BarKind.TwoZones)
+                    else if (zones.GetBarKind(i) == BarKinds.BarKind.TwoZones)
                     {
                         start.X = position;
                         start.Y = this.beamHeight;

@@ -756,7 +756,7 @@ namespace BarPlacement.Ui
 			m_UC_BarProp.SpanBarGroups[index] = (this.cboLeftBarHook.SelectedObject() as HookItem);
 			this.cboRightBarHook.SelectedIndex = m_UC_BarProp.MiddleBarIndexes[index];
 			m_UC_BarProp.BottomBarGroups[index] = (this.cboRightBarHook.SelectedObject() as HookItem);
-			m_UC_BarProp.UpdateSpan(index, m_BarAddProperties.StirrupDefaults.Spacing, m_BarAddProperties.StirrupDefaults.Size);
+			m_UC_BarProp.SetDesignSettingValues(index, m_BarAddProperties.Concrete.MiddleSpacing, m_BarAddProperties.Concrete.SpanBarSet);
 		}
 
 		/// <summary>
@@ -1074,39 +1074,39 @@ namespace BarPlacement.Ui
 				// A spacing below 1E-05 counts as unset.
 				if (R < 1E-05)
 					R = m_BarAddProperties.DefaultUnitFactor;
-				m_UC_BarProp.UpdateSpan(Index, R, stirrupControl.GetStirrupSize());
+				m_UC_BarProp.SetDesignSettingValues(Index, R, stirrupControl.GetMainBarItem());
 
 				double eventValue = 0;
 				double eventLimitValue = 0;
 				//ERROR MARGINS
-				eventValue = m_UC_BarProp.GetToleranceValue(Index, R);
-				eventLimitValue = m_UC_BarProp.GetToleranceLimit(Index, R);
+				eventValue = m_UC_BarProp.GetMaximalCoverPlateSup1(Index, R);
+				eventLimitValue = m_UC_BarProp.Get_xLengthLeft(Index, R);
 				// The check only marks boxes that are below their limit. Nothing here clears an
 				// earlier mark when a value is back within the limit.
 				if (eventValue < eventLimitValue)
 					m_compControlE.MarkBelowLimit(0, true, eventValue);
-				eventValue = m_UC_BarProp.GetCoverValue(Index, R);
-				eventLimitValue = m_UC_BarProp.GetCoverLimit(Index, R, stirrupControl.GetStirrupSize());
+				eventValue = m_UC_BarProp.GetMaximalPocketOffsetRight(Index, R);
+				eventLimitValue = m_UC_BarProp.GetMaximalPocketOffsetLeft(Index, R, stirrupControl.GetMainBarItem());
 				if (eventValue < eventLimitValue)
 				{
 					m_compControlE.MarkBelowLimit(1, true, eventValue);
 					m_compControlE.SetLowerLimit(1, true, eventLimitValue);
 				}
-				eventValue = m_UC_BarProp.GetLeftEdgeDistance(Index, R);
-				eventLimitValue = m_UC_BarProp.GetLeftEdgeLimit(Index, R);
+				eventValue = m_UC_BarProp.GetMinOffsetSupportPlateSup2(Index, R);
+				eventLimitValue = m_UC_BarProp.Get_xLengthRight(Index, R);
 				if (eventValue < eventLimitValue)
 				{
 					m_compControlE.MarkBelowLimit(2, true, eventValue);
 					m_compControlE.SetLowerLimit(2, true, eventLimitValue);
 				}
-				eventValue = m_UC_BarProp.GetClearDistance(Index, R);
-				eventLimitValue = m_UC_BarProp.GetClearDistanceLimit(Index, R);
+				eventValue = m_UC_BarProp.GetMaxOffsetPlateSup1(Index, R);
+				eventLimitValue = m_UC_BarProp.Get_xLengthSpan(Index, R);
 				if (eventValue < eventLimitValue)
 				{
 					m_compControlE.MarkBelowLimit(3, true, eventValue);
 				}
-				eventValue = m_UC_BarProp.GetRightEdgeDistance(Index, R);
-				eventLimitValue = m_UC_BarProp.GetRightEdgeLimit(Index, R, stirrupControl.GetStirrupSize());
+				eventValue = m_UC_BarProp.GetMaxOffsetPocketSup2(Index, R);
+				eventLimitValue = m_UC_BarProp.Get_xMinimalLengthRight(Index, R, stirrupControl.GetMainBarItem());
 				if (eventValue < eventLimitValue)
 				{
 					m_compControlE.MarkBelowLimit(4, true, eventValue);

@@ -495,6 +495,17 @@ namespace REX.Common.Revit.Parameters
         }
 
         /// <summary>
+        /// The state of the element's host (a rebar's or an opening's), or of the element itself.
+        /// The host is found directly: finding it through GetExtensionIdFromElement would ask this
+        /// state again.
+        /// </summary>
+        public override REXParameter.ParameterState State(Element Element, bool RecognizeHost)
+        {
+            Element ElementHost = RecognizeHost ? GetHostElement(Element) : null;
+            return State(ElementHost ?? Element);
+        }
+
+        /// <summary>
         /// Only rebar and openings are mapped to a host. Any other element, or a host that is null,
         /// gives null, and callers then fall back to the element itself.
         /// </summary>

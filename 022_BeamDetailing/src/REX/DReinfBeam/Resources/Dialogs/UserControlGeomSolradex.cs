@@ -898,7 +898,7 @@ namespace REX.DReinfBeam.Resources.Dialogs
             imglistSupportType.Images.Add(Images.Images.ComboSupport02Right());
             imglistSupportType.Images.Add(Images.Images.ComboSupport03Right());
             imglistSupportType.Images.Add(Images.Images.ComboSupport04Right());
-            imglistSupportType.Images.Add(Images.Images.ComboSupport01Middle());
+            imglistSupportType.Images.Add(Images.Images.Combo_Support_01_Middle());
             imglistSupportType.Images.Add(Images.Images.ComboSupport02Middle());
             cboimgSupportLeft.SetImageList(imglistSupportType);
             cboimgSupportRight.SetImageList(imglistSupportType);
@@ -1085,7 +1085,7 @@ namespace REX.DReinfBeam.Resources.Dialogs
             }
             else
             {
-                return 4 * (beamData.BeamSettings.Cover + beamData.BeamSettings.StirrupBar.GetDiameter());
+                return 4 * (beamData.Concrete.MiddleSpacing + beamData.Concrete.SpanBarSet.GetDiameter());
             }
         }
         
@@ -1138,9 +1138,9 @@ namespace REX.DReinfBeam.Resources.Dialogs
 
         private void NotifySpanQuantity()
         {
-            extension.GetSpanControl().SetSpanCount(spanCount);
-            extension.GetBarsControl().SetSpanCount(spanCount);
-            extension.GetResultsControl().SetSpanCount(spanCount);
+            extension.GetBarsAddControl().SetSpanMaximum(spanCount);
+            extension.GetBarsControl().SetSpanMaximum(spanCount);
+            extension.GetStirrupZoneControl().SetSpinnerMaximum(spanCount);
             extension.GetGeomSectionControl().SetSpanQuantity(spanCount);
         }
 
@@ -1231,7 +1231,7 @@ namespace REX.DReinfBeam.Resources.Dialogs
             {
                 for (int span = previous.GetCount(); span < spanCount; span++)
                 {
-                    extension.GetSpanControl().UpdateSpan(span);
+                    extension.GetBarsAddControl().ResetSpanDefaults(span);
                 }
             }
             BeamDesign.BeamDesignData.SpanArrays previousAux = new BeamDesign.BeamDesignData.SpanArrays(beamData.AuxSpanData);
@@ -1241,7 +1241,7 @@ namespace REX.DReinfBeam.Resources.Dialogs
             {
                 for (int span = previousAux.GetCount(); span < spanCount; span++)
                 {
-                    extension.GetBarsControl().UpdateSpan(span);
+                    extension.GetBarsControl().ResetBarDefaults(span);
                 }
             }
         }
@@ -1253,15 +1253,15 @@ namespace REX.DReinfBeam.Resources.Dialogs
             previous.CopyTo(beamData.ResultSet);
             // The selected span is read before resizing and refreshed last, after any newly added
             // spans.
-            extension.GetResultsControl().GetSelectedSpan(out int selectedSpan);
+            extension.GetStirrupZoneControl().TryGetCurrentIndex(out int selectedSpan);
             if (previous.SpanCount() < spanCount)
             {
                 for (int span = previous.SpanCount(); span < spanCount; span++)
                 {
-                    extension.GetResultsControl().UpdateSpan(span);
+                    extension.GetStirrupZoneControl().RefreshIndex(span);
                 }
             }
-            extension.GetResultsControl().UpdateSpan(selectedSpan);
+            extension.GetStirrupZoneControl().RefreshIndex(selectedSpan);
         }
 
         private void RedrawSection()

@@ -1,0 +1,133 @@
+Imports System.Collections.Generic
+Imports System.Linq
+Imports RobotOM
+Imports Xunit
+
+' 016: the exchange between the BIM host and the analysis program, each job from its start
+' (RevitToRobotCmd) over the sample building, read back from the stand-ins after the run.
+Public Class ExchangeTests
+
+    Private Shared ReadOnly Folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "exchange-tests")
+
+    ''' <summary>The sample building sent live into a newly started analysis program.</summary>
+    Private Shared Function SendLive(ByVal ui As Autodesk.Revit.UI.UIApplication, ByVal answered As List(Of String)) As RobotApplicationClass
+        RobotHost.Start() ' the running program (the exchange keeps its attachment between commands)
+        Dim robot As RobotApplicationClass = RobotHost.Start()
+        Assert.Equal(Autodesk.Revit.UI.Result.Succeeded, ExchangeUser.Run(ui, False, False, Nothing, answered))
+        Return robot
+    End Function
+
+    <Fact>
+    Public Sub SendLiveBuildsTheStructureInTheAnalysisProgram()
+        Dim answered As New List(Of String)
+        Dim robot As RobotApplicationClass = SendLive(ExchangeUser.LoadBuilding(), answered)
+        Assert.Contains("SendOptions", answered)
+        Dim model As RobotStructure = robot.Project.Structure
+        ' two columns, the beam and the brace
+        Assert.Equal(4, model.Bars.GetAll().Count)
+        Assert.Equal(4, model.Nodes.GetAll().Count)
+        ' the wall and the floor, each a panel
+        Assert.Equal(2, model.Objects.GetAll().Count)
+    End Sub
+
+    <Fact>
+    Public Sub SendToFileWritesTheAnalysisModelFile()
+        IO.Directory.CreateDirectory(Folder)
+        Dim file As String = IO.Path.Combine(Folder, "building.rtd")
+        If IO.File.Exists(file) Then IO.File.Delete(file)
+        RobotHost.Start() ' the running program (the exchange keeps its attachment between commands)
+        Dim answered As New List(Of String)
+        Dim result = ExchangeUser.Run(ExchangeUser.LoadBuilding(), False, True, file, answered)
+        Assert.True(result = Autodesk.Revit.UI.Result.Succeeded, "result " & result.ToString() & " (windows: " & String.Join(", ", answered) & ")")
+        Assert.True(IO.File.Exists(file), "the file " & file & " (windows: " & String.Join(", ", answered) & ")")
+        ' the file opens in the analysis program with the structure in it
+        Dim robot As RobotApplicationClass = RobotHost.Start()
+        robot.Project.Open(file)
+        Assert.Equal(4, robot.Project.Structure.Bars.GetAll().Count)
+    End Sub
+
+    ''' <summary>The analysis program's user raises the storey, nodes and panel points above the ground by one metre.</summary>
+    Private Shared Sub RaiseTop(ByVal robot As RobotApplicationClass)
+        Dim storeys As RobotStoreyMngr = robot.Project.Structure.Storeys
+        For i As Integer = 1 To storeys.Count
+            Dim storey As RobotStorey = storeys.Get(i)
+            If storey.Level + storey.Height > 1 Then storey.Height = storey.Height + 1
+        Next
+        Dim nodes As IRobotCollection = robot.Project.Structure.Nodes.GetAll()
+        For i As Integer = 1 To nodes.Count
+            Dim node As RobotNode = CType(nodes.Get(i), RobotNode)
+            If node.Z > 1 Then node.Z = node.Z + 1
+        Next
+        Dim panels As IRobotCollection = robot.Project.Structure.Objects.GetAll()
+        For i As Integer = 1 To panels.Count
+            Dim points As RobotPointsArray = CType(panels.Get(i), RobotObjObject).Main.DefPoints
+            For j As Integer = 1 To points.Count
+                Dim x, y, z As Double
+                points.Get(j, x, y, z)
+                If z > 1 Then points.Set(j, x, y, z + 1)
+            Next
+        Next
+    End Sub
+
+    ''' <summary>The elevation (feet) of the upper level in the BIM host, where the floor stands.</summary>
+    Private Shared Function UpperLevel(ByVal ui As Autodesk.Revit.UI.UIApplication) As Double
+        Return ui.ActiveUIDocument.Document.AllElements.OfType(Of Autodesk.Revit.DB.Level)().First(Function(l) l.Name = "Level2").Elevation
+    End Function
+
+    <Fact>
+    Public Sub UpdateLiveBringsTheAnalysisProgramsChangesBack()
+        Dim ui As Autodesk.Revit.UI.UIApplication = ExchangeUser.LoadBuilding()
+        Dim robot As RobotApplicationClass = SendLive(ui, New List(Of String))
+        ' the analysis program's user raises the top of the frame and the floor by one metre
+        RaiseTop(robot)
+        Dim answered As New List(Of String)
+        Dim result = ExchangeUser.Run(ui, True, False, Nothing, answered)
+        Assert.True(result = Autodesk.Revit.UI.Result.Succeeded, "result " & result.ToString() & " (windows: " & String.Join(", ", answered) & ")")
+        Assert.Contains("UpdateOptions", answered)
+        ' the raised storey and floor take their level up by the metre (3.28 feet); the footing, a support there, stays
+        Assert.Equal(11.48 + 1 / 0.3048, UpperLevel(ui), 2)
+        Assert.Contains(ui.ActiveUIDocument.Document.AllElements, Function(e) e.Name = "F1")
+    End Sub
+
+    <Fact>
+    Public Sub UpdateFromFileReadsTheAnalysisModelFile()
+        IO.Directory.CreateDirectory(Folder)
+        Dim file As String = IO.Path.Combine(Folder, "update.rtd")
+        If IO.File.Exists(file) Then IO.File.Delete(file)
+        Dim ui As Autodesk.Revit.UI.UIApplication = ExchangeUser.LoadBuilding()
+        RobotHost.Start() ' the running program (the exchange keeps its attachment between commands)
+        Assert.Equal(Autodesk.Revit.UI.Result.Succeeded, ExchangeUser.Run(ui, False, True, file, New List(Of String)))
+        ' the file changed in the analysis program: the top of the frame and the floor one metre higher
+        Dim robot As RobotApplicationClass = RobotHost.Start()
+        robot.Project.Open(file)
+        RaiseTop(robot)
+        robot.Project.SaveAs(file)
+        Dim answered As New List(Of String)
+        Dim result = ExchangeUser.Run(ui, True, True, file, answered)
+        Assert.True(result = Autodesk.Revit.UI.Result.Succeeded, "result " & result.ToString() & " (windows: " & String.Join(", ", answered) & ")")
+        Assert.Contains("UpdateOptions", answered)
+        ' the raised storey and floor take their level up by the metre (3.28 feet); the footing, a support there, stays
+        Assert.Equal(11.48 + 1 / 0.3048, UpperLevel(ui), 2)
+        Assert.Contains(ui.ActiveUIDocument.Document.AllElements, Function(e) e.Name = "F1")
+    End Sub
+
+    <Fact>
+    Public Sub SendWritesTheRegressionDumpWhenItsDispatcherIsThere()
+        Dim dir As String = IO.Path.Combine(Folder, "dump")
+        If IO.Directory.Exists(dir) Then IO.Directory.Delete(dir, True)
+        IO.Directory.CreateDirectory(dir)
+        IO.File.WriteAllText(IO.Path.Combine(dir, "RevitXmlDumpDispatcher.txt"), "")
+        IO.File.WriteAllText(IO.Path.Combine(dir, "levels_query.xml"), "<allLevels/>")
+        ' the dump folder as the tester sets it for the exchange
+        Microsoft.Win32.Registry.SetValue("HKEY_CURRENT_USER\Software\Autodesk\REX\2011.0", "Revit2RobotDump", dir & IO.Path.DirectorySeparatorChar)
+        Try
+            SendLive(ExchangeUser.LoadBuilding(), New List(Of String))
+        Finally
+            Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Autodesk\REX\2011.0", True).DeleteValue("Revit2RobotDump", False)
+        End Try
+        Dim result As String = IO.File.ReadAllText(IO.Path.Combine(dir, "levels_result.xml"))
+        Assert.Contains("Level1", result)
+        Assert.Contains("Level2", result)
+    End Sub
+
+End Class
