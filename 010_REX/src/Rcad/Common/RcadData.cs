@@ -58,6 +58,9 @@ namespace REX.Drawing
         public string AxisHorizontal = "";
         public string AxisVertical = "";
         public bool UserPositioning = true;
+        public string SOLRADEXType = "";
+        public string SOLRADEXTemplate = "";
+        public string SOLRADEXVersion = "";
 
         /// <summary>
         /// Takes the values that the extension's context carries among its references (under the
@@ -78,6 +81,9 @@ namespace REX.Drawing
             if (refs.TryGetValue("AxisHorizontal", out value) && value != null) AxisHorizontal = value.ToString();
             if (refs.TryGetValue("AxisVertical", out value) && value != null) AxisVertical = value.ToString();
             if (refs.TryGetValue("UserPositioning", out value) && value != null) UserPositioning = Convert.ToBoolean(value);
+            if (refs.TryGetValue("SOLRADEXType", out value) && value != null) SOLRADEXType = value.ToString();
+            if (refs.TryGetValue("SOLRADEXTemplate", out value) && value != null) SOLRADEXTemplate = value.ToString();
+            if (refs.TryGetValue("SOLRADEXVersion", out value) && value != null) SOLRADEXVersion = value.ToString();
         }
     }
 }
