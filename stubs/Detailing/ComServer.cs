@@ -1,7 +1,8 @@
 // Stand-in for the COM server library of the detailing host (RBCTCOMSERVERLib: the application objects
 // RbctRcad/RbctAutoCAD, documents, entities, groups, selection sets, object editors and data of the steel and
 // reinforcement modules, element editors, iterators, units and paths). The COM interfaces are plain classes
-// here; COM booleans are ints (1 = true), as the callers compare them.
+// here (but the steel object editor, a COM object: Sync2.cs); COM booleans are ints (1 = true), as the
+// callers compare them.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -365,32 +366,21 @@ namespace RBCTCOMSERVERLib
         public new IRbcrAttribute GetAttribute(string attribute, int index = -1) { return new IRbcrAttribute(Bag.Attribute(attribute, index)); }
     }
 
-    /// <summary>Opens (SetId) or starts (Create) a steel object; Accept keeps it and gives its id.</summary>
-    public class IRbCSDbEditor
+    /// <summary>
+    /// Opens (SetId) or starts (Create) a steel object; Accept keeps it and gives its id. A COM interface:
+    /// the server hands out COM objects (RbCSDbEditor in Sync2.cs), which the callers release.
+    /// </summary>
+    [System.Runtime.InteropServices.ComImport, System.Runtime.InteropServices.Guid("0d56364f-8748-4142-ac15-fc5c3a698d82")]
+    [System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)]
+    public interface IRbCSDbEditor
     {
-        private readonly DrawingDatabase db;
-        private readonly eRbCSObjectType type;
-        private DrawingEntity entity;
-        internal IRbCSDbEditor(DrawingDatabase db, eRbCSObjectType type) { this.db = db; this.type = type; }
-
-        public void SetId(int id) { entity = db.Get(id); }
-
-        public void Create()
-        {
-            string n = type.ToString().ToUpperInvariant();
-            entity = db.Add(type.ToString(), n.Contains("PROFILE") ? "RbCSMdlProfile" : n.Contains("PLATE") ? "RbCSMdlPlate" : "RbCSMdl" + type);
-            entity.Data.Name = type.ToString();
-        }
-
-        public IRbCSData GetData()
-        {
-            if (entity == null) throw new System.Runtime.InteropServices.COMException("No steel object is open");
-            return new IRbCSData(entity.Data);
-        }
-
-        public int Accept() { return entity == null ? 0 : entity.Id; }
-        public void Erase() { if (entity != null) db.Remove(entity.Id); }
-        public void Close() { }
+        void SetId(int id);
+        void Create();
+        [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.IUnknown)]
+        IRbCSData GetData();
+        int Accept();
+        void Erase();
+        void Close();
     }
 
     /// <summary>Opens (SetId + Open) or creates a reinforcement object (COM).</summary>
@@ -423,7 +413,7 @@ namespace RBCTCOMSERVERLib
         private readonly DetailingHost host;
         internal IRbctDbEditService(DetailingHost host) { this.host = host; }
 
-        public IRbCSDbEditor CreateSteelEditor(eRbCSObjectType type, eRbCSEditorType editor) { return new IRbCSDbEditor(host.Database, type); }
+        public IRbCSDbEditor CreateSteelEditor(eRbCSObjectType type, eRbCSEditorType editor) { return new RbCSDbEditor(host.Database, type).ToCom(); }
         public IRbcrDbEditor CreateReinforcementEditor(ERbcrObjectType type, ERbcrEditorType editor) { return new IRbcrDbEditor(host.Database, type.ToString()); }
 
         public IRbctSymbolStyleIterator CreateSymbolStyleIterator(string style)

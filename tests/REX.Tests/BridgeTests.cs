@@ -138,6 +138,12 @@ namespace REX.Tests
             pier.Station = 500;
             Assert.Equal(station, pier.Station);
             Assert.True(bridge.ValidateBridge());
+            // a pier on the front abutment fails the order rule of the supports, and the rule lists its message
+            pier.Station = bridge.Abutments[0].Station;
+            Assert.False(bridge.ValidateBridge());
+            Assert.Contains(bridge.ElementMessages.Messages, m => m.Element == pier && m.Message.Contains("should be greater than"));
+            pier.Station = station;
+            Assert.True(bridge.ValidateBridge());
         }
 
         [Fact]
@@ -217,6 +223,62 @@ namespace REX.Tests
             Assert.Equal(12, Math.Abs(section.RightPoint.Y - section.LeftPoint.Y), 3);
         }
 
+        [Fact]
+        public void C_InTheBimHostTheRoadAndTheBridgeMassesAreCreated()
+        {
+            // the BIM host with an empty project open
+            Autodesk.Revit.ApplicationServices.Application host = new Autodesk.Revit.ApplicationServices.Application { VersionBuild = "20110309_2315" };
+            Autodesk.Revit.DB.Document project = new Autodesk.Revit.DB.Document(host, "Project", false);
+            Autodesk.Revit.UI.UIApplication ui = new Autodesk.Revit.UI.UIApplication(host) { ActiveUIDocument = new Autodesk.Revit.UI.UIDocument(project) };
+
+            // the tool started in the host, in the transaction the host opens for a command: the model holds no
+            // road yet, so its road is the LandXML one
+            Autodesk.Revit.DB.Transaction command = new Autodesk.Revit.DB.Transaction(project, "Bridge");
+            command.Start();
+            TestBridgeApplication app;
+            TestBridgeExtension extension = TestBridgeApplication.Start(REXInterfaceType.Revit, out app, ui);
+            TestBridge bridge = (TestBridge)extension.Bridge;
+            Assert.NotNull(bridge);
+            Assert.NotNull(extension.ExtensionRevit);
+
+            // the profile families of the mass elements
+            foreach (BElement element in new BElement[] { bridge.Decks[0], bridge.Roadways[0], bridge.Barriers[0] })
+                ((TestBridgeExtensionRevit)extension.ExtensionRevit).AddProfileFamily(element.Revit.FamilyFilePath, 10, 1);
+
+            // the road: a mass family of the road surface (type parameter BrinoZas = Road), placed in the project
+            Assert.True(extension.Factory.Create(extension.Road), "road created");
+            Autodesk.Revit.DB.FamilyInstance road = extension.ExtensionRevit.Data.Road;
+            Assert.NotNull(road);
+            Assert.True(extension.ExtensionRevit.IsRoadInstance(road), "road instance");
+            Assert.Equal("Road", road.Symbol.get_Parameter("BrinoZas").AsString());
+
+            // the run (OK on the tool): the bridge is calculated, validated, created and its data stored
+            Host.AutoOk.Arm(); // nobody at the screen: a message the run shows is answered OK
+            Assert.True(app.Show(), "run: " + string.Join("; ", bridge.ElementMessages.Messages.Select(m => m.Element.Name + ": " + m.Message)));
+            Host.AutoOk.Disarm();
+            List<REXError> errors = ((Autodesk.REX.Core.REXEngineErrors)extension.System.Errors).Items;
+            Assert.True(errors.Count == 0, "errors: " + string.Join("; ", errors.Select(e => e.Level + " " + e.Name + ": " + e.Message)));
+            List<Autodesk.Revit.DB.FamilyInstance> instances = new List<Autodesk.Revit.DB.FamilyInstance>(project.AllElements.OfType<Autodesk.Revit.DB.FamilyInstance>());
+            // the mass elements: deck, roadway and both barriers, each placed from a mass family
+            foreach (BElement element in new BElement[] { bridge.Decks[0], bridge.Roadways[0], bridge.Barriers[0], bridge.Barriers[1] })
+            {
+                Assert.True(element.RevitId > 0, element.GetType().Name);
+                Autodesk.Revit.DB.FamilyInstance instance = instances.Single(i => i.Id.IntegerValue == element.RevitId);
+                // its mass family: a loft form through the element's profile at its cross-sections
+                Assert.Single(instance.Symbol.Family.FamilyDocument.AllElements.OfType<Autodesk.Revit.DB.Form>());
+            }
+            Assert.Equal(bridge.GetElements().Count(e => e.RevitId > 0), bridge.RevitIds.Count(id => id > 0));
+            command.Commit();
+
+            // started again on the same model: the road instance is found in the host by its road type parameter
+            // (the bridge data is not asserted: the engine's host parameters are not bound in this host, see the report)
+            TestBridgeApplication again;
+            Host.AutoOk.Arm();
+            TestBridgeExtension reopened = TestBridgeApplication.Start(REXInterfaceType.Revit, out again, ui, false);
+            Host.AutoOk.Disarm();
+            Assert.Same(road, reopened.ExtensionRevit.Data.Road);
+        }
+
         private static T FindControl<T>(System.Windows.Forms.Control parent) where T : System.Windows.Forms.Control
         {
             foreach (System.Windows.Forms.Control control in parent.Controls)
@@ -276,11 +338,20 @@ namespace REX.Tests
 
         public static TestBridgeExtension Start(REXInterfaceType product, bool created = true)
         {
-            TestBridgeApplication app = new TestBridgeApplication();
+            TestBridgeApplication app;
+            return Start(product, out app, null, created);
+        }
+
+        /// <summary>Started as a host starts it; in the BIM host with the command data of the host's UI application.</summary>
+        public static TestBridgeExtension Start(REXInterfaceType product, out TestBridgeApplication app, Autodesk.Revit.UI.UIApplication ui, bool created = true)
+        {
+            app = new TestBridgeApplication();
             REXContext context = new REXContext();
             context.Extension.Name = "TestBridge";
             context.Control.UserInterface = false;
             context.Product.Type = product;
+            if (ui != null)
+                context.Product.Objects["ExternalCommandData"] = new Autodesk.Revit.UI.ExternalCommandData(ui);
             new REXEnvironment(EngineLocator.GetEngineVersionName()).LoadEngine(ref context);
             bool result = app.Create(ref context);
             if (created)
@@ -299,6 +370,9 @@ namespace REX.Tests
             BData data = new BData(this);
             if (ProductType == REXInterfaceType.TDASBridge)
                 return data;
+            // in the BIM host the road of a model that has one is read from its road instance
+            if (ProductType == REXInterfaceType.Revit && ExtensionRevit.GetAllRoadInstances().Count > 0)
+                return data;
             LandXMLProject project;
             data.Road = BridgeTests.ReadRoad(this, out project, new List<UserMessage>());
             return data;
@@ -308,6 +382,8 @@ namespace REX.Tests
         {
             if (ProductType == REXInterfaceType.TDASBridge)
                 return new REX.Bridges.Common.Extension.Civil3D.BFactoryCivil3D(this);
+            if (ProductType == REXInterfaceType.Revit)
+                return new REX.Bridges.Common.Extension.Revit.BFactoryRevit(this);
             return null;
         }
 
@@ -315,6 +391,8 @@ namespace REX.Tests
         {
             if (ProductType == REXInterfaceType.TDASBridge)
                 return new REX.Bridges.Common.Extension.Civil3D.BExtensionCivil3D(this);
+            if (ProductType == REXInterfaceType.Revit)
+                return new TestBridgeExtensionRevit(this);
             return new BExtensionCommon(this);
         }
 
@@ -327,7 +405,39 @@ namespace REX.Tests
 
         public override BBridge NewBridge(bool notifyParameterValueChanged) { return new TestBridge(this, notifyParameterValueChanged); }
 
+        private REX.Bridges.Common.Resources.Dialogs.BExtensionForm form;
+
+        /// <summary>The tool's window (the run hides it before the host works).</summary>
+        public override REXExtensionForm GetForm() { return form ?? (form = new REX.Bridges.Common.Resources.Dialogs.BExtensionForm(this)); }
+
         public override Type BridgeType { get { return typeof(TestBridge); } }
+    }
+
+    /// <summary>The BIM-host side of the test bridge extension.</summary>
+    public class TestBridgeExtensionRevit : REX.Bridges.Common.Extension.Revit.BExtensionRevit
+    {
+        public TestBridgeExtensionRevit(BExtension extension) : base(extension) { }
+
+        /// <summary>
+        /// The profile family of a mass element (the install's family library is not here): a family document
+        /// under the library file's name holding one closed loop of model lines, open in the extension.
+        /// </summary>
+        public void AddProfileFamily(string familyFilePath, double width, double height)
+        {
+            Autodesk.Revit.DB.Document profile = Application.NewFamilyDocument(familyFilePath);
+            profile.PathName = familyFilePath;
+            Autodesk.Revit.DB.XYZ[] corners =
+            {
+                new Autodesk.Revit.DB.XYZ(-width / 2, 0, 0), new Autodesk.Revit.DB.XYZ(width / 2, 0, 0),
+                new Autodesk.Revit.DB.XYZ(width / 2, -height, 0), new Autodesk.Revit.DB.XYZ(-width / 2, -height, 0)
+            };
+            Autodesk.Revit.DB.CurveArray loop = new Autodesk.Revit.DB.CurveArray();
+            for (int i = 0; i < corners.Length; i++)
+                loop.Append(Application.Create.NewLineBound(corners[i], corners[(i + 1) % corners.Length]));
+            Autodesk.Revit.DB.SketchPlane plane = profile.FamilyCreate.NewSketchPlane(Application.Create.NewPlane(Autodesk.Revit.DB.XYZ.BasisZ, Autodesk.Revit.DB.XYZ.Zero));
+            profile.FamilyCreate.NewModelCurveArray(loop, plane);
+            DocumentsCore.Add(profile);
+        }
     }
 
     /// <summary>A bridge of two abutments, a pier, a deck, a roadway and a barrier on each side.</summary>

@@ -24,7 +24,6 @@ namespace REX.Tests
         public void ColumnInTheBimHostGetsItsRebars()
         {
             UIApplication ui = BimHost.Load(Sample("building.model"));
-            ui.Application.VersionName = ""; // the host names its version; the stand-in leaves it unset
             Document doc = ui.ActiveUIDocument.Document;
             FamilyInstance column = doc.AllElements.OfType<FamilyInstance>().Single(e => e.Name == "C1");
             string message = "";

@@ -19,9 +19,9 @@ namespace REX.Tests
 {
     // Issue 16: the synchronization modules, attached to their hosts as stubs/Host attaches them (the
     // samples stubs/Host/samples/sync-*.model), read the host's model into the reference model (001 the
-    // BIM host, 021 the analysis program, 030 the formwork drawing) and write a changed one back (001,
-    // 030); the analysis program's model goes into an empty BIM document; and their reinforcement
-    // library (013) draws a bar on a new drawing, reads it back and distributes it.
+    // BIM host, 021 the analysis program, 015 the steel drawing, 030 the formwork drawing) and write a
+    // changed one back (001, 030); the analysis program's model goes into an empty BIM document; and
+    // their reinforcement library (013) draws a bar on a new drawing, reads it back and distributes it.
     public class SynchronizationTests
     {
         private class Progress : ISynchronizationProgress
@@ -105,6 +105,19 @@ namespace REX.Tests
             List<FamilyInstance> columns = SyncHost.BimDocument.AllElements.OfType<FamilyInstance>().ToList();
             Assert.Equal(new[] { "HEA 200", "HEA 200", "HEB 200", "HEB 200" }, columns.Select(c => c.Symbol.Name));
             Assert.Equal(6.0 / 0.3048, columns.Max(c => ((LocationPoint)c.Location).Point.X), 3);
+        }
+
+        [Fact]
+        public void SteelDrawingProfilesAreRead()
+        {
+            ReferenceModel model = Load("steel", "sync-steel.model", new REX.ModelSynch.SolradexSteel.SynchronizationModule());
+
+            Assert.Equal(2, model.SizeFamInst());
+            RefColumn column = Member<RefColumn>(model, 0);
+            Assert.Equal(3.5, column.topLevel.Offset, 6);
+            Assert.Equal("HEA 200", column.SectionFT.ft.TypeName);
+            Assert.Equal("S235", column.MaterialFT.ft.TypeName);
+            Assert.Equal("IPE 200", Member<RefBeam>(model, 1).SectionFT.ft.TypeName);
         }
 
         [Fact]

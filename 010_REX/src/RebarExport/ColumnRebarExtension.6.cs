@@ -288,6 +288,12 @@ namespace RebarExport
 			data.BarLayout.Reset();
 			data.AreaList.Reset();
 			data.MountingList.Reset();
+			// The cleared blocks take their defaults and resolve their bars and hooks against the
+			// lists filled above, as the API-context handler does after it fills its lists.
+			data.StateBlock.Validate();
+			data.SectionParams.Validate();
+			data.BarLayout.Validate();
+			data.AreaList.Validate();
 			if (data.SourceProgram != eSourceProgram.RST && data.SecondaryReinf.IsEnabled())
 			{
 				data.LoadResultsTables(Texts.StandardBar(), Texts.StirrupTie());

@@ -169,6 +169,7 @@ namespace FootingReinforcement
         public double[][] MainBarDirections;
         public double[] MainBarSpacings;
         public CurveSegment[] MainDistribution;
+        public CurveSegment[][] MainBarSegments;
         public int MainBarCount;
         public int BarCount;
         public int RebarBarCount;
@@ -191,6 +192,7 @@ namespace FootingReinforcement
         public HookParametersRecord BarSource;
         public CurveSegment[] StirrupDistribution;
         public CurveSegment[][] StirrupDistributions;
+        public CurveSegment[][] StirrupSegments;
         public double[] StirrupDirection;
         public int StirrupCount;
 

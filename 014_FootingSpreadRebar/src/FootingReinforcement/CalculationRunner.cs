@@ -70,6 +70,27 @@ namespace FootingReinforcement
         }
 
         /// <summary>
+        /// The legs of a bar's polyline from the given point on, each from its start point to its end
+        /// point (straight legs: no radius), as the host's rebar creation adds them to a bar; none for
+        /// a bar that ends there.
+        /// </summary>
+        private static CurveSegment[] Legs(BarGeometry bar, int firstPoint)
+        {
+            List<CurveSegment> legs = new List<CurveSegment>();
+            double[] p = bar.Points;
+            for (int i = 3 * firstPoint; i + 5 < p.Length; i += 3)
+            {
+                CurveSegment leg = new CurveSegment();
+                leg.StartPoint = new double[] { p[i], p[i + 1], p[i + 2] };
+                leg.EndPoint = new double[] { p[i + 3], p[i + 4], p[i + 5] };
+                double dx = p[i + 3] - p[i], dy = p[i + 4] - p[i + 1], dz = p[i + 5] - p[i + 2];
+                leg.Initialize(0.0, Math.Sqrt(dx * dx + dy * dy + dz * dz), 0.0, 1);
+                legs.Add(leg);
+            }
+            return legs.ToArray();
+        }
+
+        /// <summary>
         /// One mat: a bar in X distributed along Y and a bar in Y distributed along X, at the level.
         /// </summary>
         private void AddMat(List<BarGeometry> main, List<CurveSegment[]> distributions, List<double[]> directions, List<double> spacings,
@@ -110,6 +131,9 @@ namespace FootingReinforcement
             result.MainBarDistributions = distributions.ToArray();
             result.MainBarDirections = directions.ToArray();
             result.MainBarSpacings = spacings.ToArray();
+            // a main bar is created from its first to its last point: its further legs (none for a
+            // straight bar) are added to it
+            result.MainBarSegments = main.ConvertAll(b => Legs(b, b.Points.Length / 3 - 1)).ToArray();
             result.MainBarCount = main.Count;
             result.MainDistribution = distributions.Count > 0 ? distributions[0] : null;
             result.LayoutOffsets = new double[main.Count];
@@ -167,6 +191,8 @@ namespace FootingReinforcement
                 result.BarSource = tie;
                 result.StirrupDistribution = Distribution(Math.Max(0.0, top - bottom - 2 * bars.BottomCover), spacing);
                 result.StirrupDistributions = new CurveSegment[][] { result.StirrupDistribution };
+                // the tie is created at its origin and its outline is added to it leg by leg
+                result.StirrupSegments = new CurveSegment[][] { Legs(tie, 0) };
                 result.StirrupDirection = new double[] { 0.0, 0.0, -1.0 };
                 result.StirrupCount = 1;
                 result.RebarBarCount = 1;

@@ -58,6 +58,7 @@ namespace FootingReinforcement
         private readonly RebarPlugin plugin = new RebarPlugin();
         private readonly Dictionary<int, Rebar> created = new Dictionary<int, Rebar>();
         private readonly Dictionary<int, List<Curve>> pendingCurves = new Dictionary<int, List<Curve>>();
+        private readonly HashSet<int> seeded = new HashSet<int>();
         private readonly List<string> errors = new List<string>();
         private ElementContext elements;
         private string barDatabase = "";
@@ -93,6 +94,7 @@ namespace FootingReinforcement
         {
             created.Clear();
             pendingCurves.Clear();
+            seeded.Clear();
             if (!keepErrors) errors.Clear();
         }
 
@@ -521,7 +523,8 @@ namespace FootingReinforcement
 
         /// <summary>
         /// Creates a stirrup or tie at the origin, in the plane normal to the direction; its
-        /// outline comes from the segments added to it afterwards.
+        /// outline comes from the segments added to it afterwards (the first one replaces the
+        /// stand-in leg along the reference axis it is created with).
         /// </summary>
         public int CreateStirrup(double[] origin, double[] direction, RebarBarType barType, RebarHookType startHook, RebarHookType endHook,
             BarDirection startDirection, BarDirection endDirection, double[] referenceAxis)
@@ -530,7 +533,9 @@ namespace FootingReinforcement
             XYZ axis = referenceAxis != null ? Point(referenceAxis) : XYZ.BasisX;
             List<Curve> seed = new List<Curve> { new Line(o, o + axis, true) };
             XYZ normal = direction != null ? Point(direction) : XYZ.BasisZ;
-            return Create(RebarStyle.StirrupTie, barType, startHook, endHook, seed, normal, 1, 0);
+            int id = Create(RebarStyle.StirrupTie, barType, startHook, endHook, seed, normal, 1, 0);
+            if (id >= 0) seeded.Add(id);
+            return id;
         }
 
         public int CreateStirrupFromShape(double[] origin, double[] direction, BarBendingShape shape, PolarSegment startHook, PolarSegment endHook,
@@ -545,7 +550,8 @@ namespace FootingReinforcement
         public bool AddSegment(int id, double[] start, double[] end, double radius)
         {
             Rebar rebar;
-            if (!created.TryGetValue(id, out rebar)) return false;
+            if (!created.TryGetValue(id, out rebar) || start == null || end == null) return false;
+            if (seeded.Remove(id)) rebar.Curves.Clear();
             rebar.Curves.Add(new Line(Point(start), Point(end), true));
             return true;
         }

@@ -26,8 +26,9 @@ namespace FootingSpreadRebar
         /// <summary>
         /// Exports the rebar set of a layout built on the model's own bar and hook types (the
         /// detailed builders), into the bar sets as GenerateFootingRebars reads them: the main bars
-        /// with one distribution each (LinkItems, LinkHooks), the stirrups with theirs (BarItems,
-        /// HookItems). No family database: the types are already in the model.
+        /// with the legs added to each (LinkItems, LinkHooks), the dowels (AnchorItems) and the
+        /// stirrups with their outlines (BarItems, HookItems). No family database: the types are
+        /// already in the model.
         /// </summary>
         private bool ExportRebarSetDefault(CalculationResult result, PointGeometryData pointData)
         {
@@ -36,14 +37,15 @@ namespace FootingSpreadRebar
                 for (int i = 0; i < result.MainBars.Length; i++)
                 {
                     data.BarSets.LinkItems().Add(new BarEntry(result.MainBars[i]));
-                    if (result.MainBarDistributions != null && i < result.MainBarDistributions.Length)
-                        data.BarSets.LinkHooks().Add(new CurveEntry(result.MainBarDistributions[i]));
+                    data.BarSets.LinkHooks().Add(new CurveEntry(result.MainBarSegments != null && i < result.MainBarSegments.Length ? result.MainBarSegments[i] : null));
                 }
+            if (result.Dowels != null)
+                foreach (FootingReinforcement.BarGeometry dowel in result.Dowels)
+                    data.BarSets.AnchorItems().Add(new BarEntry(dowel));
             for (int i = 0; i < result.StirrupCount; i++)
             {
                 data.BarSets.BarItems().Add(new RebarBar(result.Stirrup));
-                if (result.StirrupDistributions != null && i < result.StirrupDistributions.Length)
-                    data.BarSets.HookItems().Add(new CurveEntry(result.StirrupDistributions[i]));
+                data.BarSets.HookItems().Add(new CurveEntry(result.StirrupSegments != null && i < result.StirrupSegments.Length ? result.StirrupSegments[i] : null));
             }
             return true;
         }
