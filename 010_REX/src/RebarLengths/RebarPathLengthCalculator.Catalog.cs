@@ -27,10 +27,14 @@ namespace RebarLengths
             return SelectBarLibrary(name) && Initialize(false);
         }
 
-        /// <summary>Loads the bar and hook list of the selected bar library.</summary>
+        /// <summary>
+        /// Reads the document's bar, hook and shape types and steel materials (recording an error
+        /// when the document lacks bar or standard hook types, which the caller reads from Errors),
+        /// then loads the bar and hook list of the selected bar library.
+        /// </summary>
         public bool LoadBarTypes()
         {
-            return Initialize(false);
+            return CheckAll() && Initialize(false);
         }
 
         /// <summary>Remembers the selected bar library so that UndoWork can return to it.</summary>

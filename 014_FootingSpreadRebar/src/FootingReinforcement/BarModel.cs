@@ -500,9 +500,11 @@ namespace FootingReinforcement
     }
 
     /// <summary>
-    /// One stretch of a distribution: from Offset, Count bars Spacing apart over Length.
+    /// One stretch of a distribution: from Offset, Count bars Spacing apart over Length; as a leg of
+    /// a bar's path, from StartPoint to EndPoint. A value (the placement fills the entries of a new
+    /// array in place).
     /// </summary>
-    internal class CurveSegment
+    internal struct CurveSegment
     {
         public double Offset;
         public double Length;

@@ -46,6 +46,15 @@ namespace FootingReinforcement
             return steel.Segments != null && index >= 0 && index < steel.Segments.Length ? steel.Segments[index].Diameter : 0.0;
         }
 
+        /// <summary>
+        /// The catalogue entry of a bar: its index where the bar-shape builders set one, else the
+        /// id the model's bar-type builders set.
+        /// </summary>
+        private static int Entry(int index, int id)
+        {
+            return index != 0 ? index : id;
+        }
+
         private static BarGeometry Straight(double[] a, double[] b, int barIndex, double diameter, string name)
         {
             BarGeometry g = new BarGeometry();
@@ -116,17 +125,23 @@ namespace FootingReinforcement
             double[] footing = Box(context.BottomSection ?? context.BottomOutline);
             double bottom = footing[2];
             double top = footing[2] + Math.Max(context.AdditionalHeight, footing[5] - footing[2]);
+            // the footing's top face: its top section where the geometry gives one
+            if (context.TopSection != null && context.TopSection.Length >= 3)
+                top = Math.Max(top, Box(context.TopSection)[5]);
 
             List<BarGeometry> main = new List<BarGeometry>();
             List<CurveSegment[]> distributions = new List<CurveSegment[]>();
             List<double[]> directions = new List<double[]>();
             List<double> spacings = new List<double>();
-            if (bars.BottomSpacing > 0)
+            // as the builders fill the layers: the bottom mat only when it is enabled, the top mat
+            // always; a layer without a spacing has one bar in each direction. The bars are the
+            // catalogue entries the builders give: by index (the bar shapes) or by id (the model's
+            // bar types).
+            if (bars.BottomEnabled)
                 AddMat(main, distributions, directions, spacings, footing, bars.BottomCover, bars.BottomEdgeX, bars.BottomEdgeY,
-                    bottom + bars.BottomCover, bars.BottomSpacing, bars.BottomBarIndex, bars.BottomSecondaryIndex);
-            if (bars.BottomEnabled && bars.TopSpacing > 0)
-                AddMat(main, distributions, directions, spacings, footing, bars.TopCover, bars.TopEdgeX, bars.TopEdgeY,
-                    top - bars.TopCover, bars.TopSpacing, bars.TopBarIndex, bars.TopSecondaryIndex);
+                    bottom + bars.BottomCover, bars.BottomSpacing, Entry(bars.BottomBarIndex, bars.BottomBarId), Entry(bars.BottomSecondaryIndex, bars.BottomSecondaryBarId));
+            AddMat(main, distributions, directions, spacings, footing, bars.TopCover, bars.TopEdgeX, bars.TopEdgeY,
+                top - bars.TopCover, bars.TopSpacing, Entry(bars.TopBarIndex, bars.TopBarId), Entry(bars.TopSecondaryIndex, bars.TopSecondaryBarId));
             result.MainBars = main.ToArray();
             result.MainBarDistributions = distributions.ToArray();
             result.MainBarDirections = directions.ToArray();
@@ -153,7 +168,7 @@ namespace FootingReinforcement
                     new[] { column[3] - c, column[4] - c }, new[] { column[0] + c, column[4] - c }
                 };
                 foreach (double[] p in corners)
-                    dowelBars.Add(Straight(new[] { p[0], p[1], zBottom }, new[] { p[0], p[1], zTop }, dowels.BarIndex, Diameter(dowels.BarIndex), "D"));
+                    dowelBars.Add(Straight(new[] { p[0], p[1], zBottom }, new[] { p[0], p[1], zTop }, Entry(dowels.BarIndex, dowels.BarId), Diameter(Entry(dowels.BarIndex, dowels.BarId)), "D"));
                 result.DowelLine = new double[] { column[0] + c, column[1] + c, zBottom, column[3] - c, column[1] + c, zBottom };
                 result.DowelSpacing = column[3] - column[0] - 2 * c;
                 result.DowelNumber = Math.Max(2, dowels.BarCount);

@@ -345,8 +345,9 @@ namespace FootingReinforcement
         }
 
         /// <summary>
-        /// The hook type of the style whose angle is nearest the hook segment's (within one
-        /// degree); null for no hook segment or a straight end.
+        /// The hook type of the hook segment's angle (within one degree): the one of its name, else
+        /// one of the style, else any (the caller takes the rebar's style from the hook it gets);
+        /// null for no hook segment or a straight end.
         /// </summary>
         public RebarHookType GetHookType(PolarSegment segment, RebarStyle style)
         {
@@ -354,9 +355,9 @@ namespace FootingReinforcement
             RebarHookType best = null;
             foreach (RebarHookType h in GetHookTypes())
             {
-                if (h.Style != style) continue;
-                if (Math.Abs(h.HookAngle - segment.GetAngle()) < Math.PI / 180.0 &&
-                    (best == null || h.Name == segment.GetName())) best = h;
+                if (Math.Abs(h.HookAngle - segment.GetAngle()) >= Math.PI / 180.0) continue;
+                if (h.Name == segment.GetName()) return h;
+                if (best == null || (best.Style != style && h.Style == style)) best = h;
             }
             return best;
         }
@@ -482,9 +483,6 @@ namespace FootingReinforcement
             return Create(RebarStyle.Standard, barType, Hook(startHook, startDirection), Hook(endHook, endDirection), Straight(start, end), Normal(start, end), 1, 0);
         }
 
-        /// <summary>
-        /// As CreateRebar, laid out as a set: one bar per offset, spaced by the first offset's length.
-        /// </summary>
         /// <summary>
         /// As CreateRebar, moved by the offset along the bar's normal.
         /// </summary>

@@ -116,7 +116,7 @@ namespace REX.Common.Geometry
     RectangularCylinder = CIRCLE, // 010's Revit stirrups: a round column, whose stirrup is a circle
     RingSection = CircularHollow,
     eREX_ST_RectangularHole = RectangularHollow,
-    Polygonal = Polygon,
+    Polygonal = RECTANGLE,       // 010's column builder: its outline-walking case, taken for the rectangular column (type 2)
     AngleSection = L_SECTION,
     LSection = L_SECTION,
     LShape = L_SECTION,

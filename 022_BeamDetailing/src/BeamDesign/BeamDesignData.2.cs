@@ -889,6 +889,10 @@ namespace BeamDesign
             public bool IsSelected;
             public bool IsEnabled;
             public double Offset;
+            public string Arrangement;
+            public double Angle;
+            public double EndSpacing;
+            public bool SpacingEnabled;
             public FamilyCache.FamilySymbolCache Settings;
 
             public SectionSnapshot()
@@ -911,6 +915,10 @@ namespace BeamDesign
                 Elevation = 0;
                 IsSelected = false;
                 IsEnabled = false;
+                Arrangement = "";
+                Angle = 0;
+                EndSpacing = 0;
+                SpacingEnabled = true;
             }
 
             public void CopyFrom(DesignResults source)

@@ -165,6 +165,11 @@ public double EndDepth;
 public double CoverAdjust;
 public bool IsContinuous;
 public bool IsCantilever;
+// The stirrup distribution's distances from and to the support edges (the stirrup page reads and writes them).
+public double DistanceOnLeftEdgeSupport;
+public double DistanceOnRightEdgeSupport;
+public double DistanceToLeftEdgeSupport;
+public double DistanceToRightEdgeSupport;
 public const string MultiplyOperator="*";
 public const string AddOperator="+";
 private const double ValueTolerance = 1e-05;
@@ -215,6 +220,10 @@ a.EndDepth = EndDepth;
 a.CoverAdjust = CoverAdjust;
 a.IsContinuous = IsContinuous;
 a.IsCantilever = IsCantilever;
+a.DistanceOnLeftEdgeSupport = DistanceOnLeftEdgeSupport;
+a.DistanceOnRightEdgeSupport = DistanceOnRightEdgeSupport;
+a.DistanceToLeftEdgeSupport = DistanceToLeftEdgeSupport;
+a.DistanceToRightEdgeSupport = DistanceToRightEdgeSupport;
 }
 /// <summary>
 /// Allocates every per-span array with b entries and applies defaults. StartDepth and EndDepth

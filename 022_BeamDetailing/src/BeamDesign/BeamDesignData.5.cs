@@ -409,6 +409,40 @@ namespace BeamDesign
 			}
 
 			/// <summary>
+			/// Splits a stirrup zone label into its groups: "3*0.10+5*0.20" gives the counts 3, 5 and
+			/// the spacings 0.10, 0.20; a group without a count ("0.15") counts once. A label that
+			/// does not read gives empty lists.
+			/// </summary>
+			public void ExpandSpacing(string label, out System.Collections.Generic.List<int> counts, out System.Collections.Generic.List<double> spacings)
+			{
+				counts = new System.Collections.Generic.List<int>();
+				spacings = new System.Collections.Generic.List<double>();
+				if (string.IsNullOrEmpty(label))
+					return;
+				foreach (string group in label.Split(new string[] { BeamResultSet.AddOperator }, StringSplitOptions.RemoveEmptyEntries))
+				{
+					string[] parts = group.Split(new string[] { BeamResultSet.MultiplyOperator }, StringSplitOptions.None);
+					int count = 1;
+					double spacing;
+					if (parts.Length > 2 || (parts.Length == 2 && !int.TryParse(parts[0].Trim(), out count)) || !ReadNumber(parts[parts.Length - 1], out spacing))
+					{
+						counts.Clear();
+						spacings.Clear();
+						return;
+					}
+					counts.Add(count);
+					spacings.Add(spacing);
+				}
+			}
+
+			private static bool ReadNumber(string text, out double value)
+			{
+				text = text.Trim();
+				return double.TryParse(text, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, out value)
+					|| double.TryParse(text, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.CurrentCulture, out value);
+			}
+
+			/// <summary>
 			/// The Default2 layout works on the bottom group, and every other layout works on the
 			/// top group. SetActiveGroup follows the same rule.
 			/// </summary>

@@ -21,5 +21,27 @@ namespace BeamDesign
         /// Set when loaded additional bars had neither top nor bottom groups and were switched off.
         /// </summary>
         public bool AdditionalBarsDisabled;
+
+        /// <summary>
+        /// The message of one of the seven sections of the design; the handler prepares each one
+        /// (drops the text left from the last run) before the dialogs are refreshed.
+        /// </summary>
+        public class SectionMessage
+        {
+            public string Message = "";
+
+            public void PrepareMessage()
+            {
+                Message = "";
+            }
+        }
+
+        public readonly SectionMessage Section1 = new SectionMessage();
+        public readonly SectionMessage Section2 = new SectionMessage();
+        public readonly SectionMessage Section3 = new SectionMessage();
+        public readonly SectionMessage Section4 = new SectionMessage();
+        public readonly SectionMessage Section5 = new SectionMessage();
+        public readonly SectionMessage Section6 = new SectionMessage();
+        public readonly SectionMessage Section7 = new SectionMessage();
     }
 }

@@ -91,7 +91,7 @@ namespace BeamDetailing
           // Imperial values are scaled by 100 / 0.3048 and metric values by 1000, then rounded to
           // whole numbers, so 0.025 gives 25 in the metric branch. Math.Round uses banker's
           // rounding, so an exact .5 goes to the even neighbour.
-          if (ySdVtGJVy0 == true)
+          if (ThisExtension.ThisApplication.Context2.Engine.Units.UnitsSystem == Autodesk.REX.Common.REXUnitsSystemType.Imperial)
           {
             value = (value * 100) / 0.3048;
             message = Description.Imperial;
@@ -447,7 +447,7 @@ namespace BeamDetailing
       // item instead of a Revit bar type.
       SwapPoints(ref points);
       double usedDiamAsNoZero = barType.TwHO7XO0H();
-      double barMinBendingR = barType.pddVWRpbL(0).es();
+      double barMinBendingR = 0.5 * barType.GetMaterial(0).GetBendDiameter();
 
       double[] p1 = new double[3];
       double[] p2 = new double[3];
@@ -670,12 +670,12 @@ namespace BeamDetailing
 
     public List<MountParam> GetMountParamsByName(string first, string second)
     {
-      return GeometryBuilder.oieiDr9xW(first, second);
+      return GeometryBuilder.ReadInstanceParams(first, second);
     }
 
     public List<MountParam> GetMountParamsByKey(string first, string second)
     {
-      return GeometryBuilder.nl(first, second);
+      return GeometryBuilder.ReadSymbolParams(first, second);
     }
 
     public string GetFaceName(int index)
@@ -780,7 +780,7 @@ namespace BeamDetailing
       // GetLocked, so the locked state must not change in between.
       if (thisExt.GetBeamData().GetLocked())
       {
-        ((IOperationGuard)BarLookup).xdQAH0pTv();
+        ((IOperationGuard)BarLookup).Reset();
       }
       // Reading continues from the enumerator's current position without a Reset. Callers must
       // rewind it first, or earlier rebars are skipped.
@@ -826,7 +826,7 @@ namespace BeamDetailing
 
       if (thisExt.GetBeamData().GetLocked())
       {
-        BarLookup.xdQAH0pTv(false);
+        BarLookup.Reset(false);
       }
 
 

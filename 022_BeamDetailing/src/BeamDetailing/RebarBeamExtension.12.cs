@@ -302,7 +302,7 @@ namespace BeamDetailing
 			for (int i = 0; i < group.AsReadOnlyPositions().Count; i++)
 			{
 				double[] pnt_Z;
-				pnt_Z = group.AsReadOnlyPositions()[i].GetCoordinates();
+				pnt_Z = group.AsReadOnlyPositions()[i].ToArray();
 				pnt_Z = REXGeomUtilityBase.TransformSinglePt2Global(pnt_Z, transformGl);
 				for (int j = 0; j < geometry.LevelCount; j++)
 				{

@@ -777,7 +777,7 @@ namespace BeamDetailing
       {
         List<MountingPart> mpList = mp.GetBeamData().Supports.MountingParts;
         for (int i1 = 0; i1 < mpList.Count; i1++)
-          GeometryBuilder.DeleteBarsAsMountingPart(mpList[i1]);
+          GeometryBuilder.PlaceMountingPart(mpList[i1]);
       }
       catch (Exception ex)
       {

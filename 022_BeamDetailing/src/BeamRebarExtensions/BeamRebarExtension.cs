@@ -886,7 +886,7 @@ namespace BeamRebarExtensions
             if (bar != null)
             {
                 REX.API.MaterialSteel steel = bar.MaterialBar as REX.API.MaterialSteel;
-                NamedItem material = new NamedItem();
+                BarTypeEntry material = new BarTypeEntry();
                 // A bar whose material is not steel is looked up without a material.
                 if (steel != null)
                 {

@@ -497,7 +497,7 @@ namespace BeamReinforcement
             useAreasName = true;
             if (ThisApplication.Context2.Product.Type == Autodesk.REX.Common.REXInterfaceType.Revit)
                 if (null != extensionHandler)
-                    ((BeamDetailing.RebarBeamExtension)extensionHandler).ExportReinforcementAreas(this);
+                    ((BeamDetailing.RebarBeamExtension)extensionHandler).RemoveParametersFromHosts(this);
             useAreasName = false;
             SetBusy(false);
         }

@@ -33,6 +33,7 @@ namespace ImportSessions
 
         private readonly RobotRebarExport.RobotRebarExporter exporter;
         private readonly RobotReinfSettings settings;
+        private readonly RobotApplication application;
         private string beamName = "";
 
         public ImportSession()
@@ -44,6 +45,7 @@ namespace ImportSessions
         {
             exporter = new RobotRebarExport.RobotRebarExporter(application, settings);
             this.settings = settings;
+            this.application = application;
         }
 
         /// <summary>
@@ -83,6 +85,15 @@ namespace ImportSessions
         public RCBeam CreateBeam()
         {
             return exporter.GetOrCreateBeam(beamName);
+        }
+
+        /// <summary>
+        /// The name the exported bar schedule and bar families are filed under: the name of the
+        /// program's open project; empty without one.
+        /// </summary>
+        public string GetExportFolder()
+        {
+            return application == null || application.Project == null ? "" : application.Project.Name;
         }
 
         public REX.Common.Robot.Reinforcement.eRobotRnfShapeCode GetShapeCode()

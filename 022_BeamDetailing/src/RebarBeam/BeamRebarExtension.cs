@@ -587,10 +587,10 @@ namespace RebarBeam
             {
                 geomParams.FlangeHeight = data.SpanGeometry.GeomH1;
                 geomParams.LeftFlange = data.SpanGeometry.GeomL1;
-                if (geomParams.LeftFlange < extension.GetGeomControl().Eps)
+                if (geomParams.LeftFlange < extension.GetGeomControl().Tolerance)
                     geomParams.Section = REX.DReinfBeam.eBeamSection.LshapeLeft;
                 geomParams.RightFlange = data.SpanGeometry.GeomL2;
-                if (geomParams.RightFlange < extension.GetGeomControl().Eps)
+                if (geomParams.RightFlange < extension.GetGeomControl().Tolerance)
                     geomParams.Section = REX.DReinfBeam.eBeamSection.LshapeRight;
             }
 
@@ -1152,13 +1152,13 @@ namespace RebarBeam
 
         private void InitDiameterString(BeamDesign.BeamDesignData Data)
         {
-            List<string> steelNames = this.rbcr.Database.GetBarDatabase().GetSteelNames();
+            List<string> steelNames = this.rbcr.Database.GetBarDatabase().GetBarNormDbCtrl();
             if (steelNames != null)
             {
                 for (int i = 0; i < steelNames.Count; i++)
                 {
                     string steelName = steelNames[i];
-                    List<string> barNames = this.rbcr.Database.GetBarDatabase().GetBarNames(steelName);
+                    List<string> barNames = this.rbcr.Database.GetBarDatabase().GetDiameterNamesForSteel(steelName);
                     if (barNames != null)
                     {
                         // One bar item per steel name, with its diameter converted from work units

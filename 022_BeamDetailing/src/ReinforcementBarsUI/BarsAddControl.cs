@@ -2167,7 +2167,7 @@ namespace ReinforcementBarsUI
 
                 // The other panels are told about the new span using a 0-based index.
                 thisECExtension.GetBarsControl().SelectSpan(m_nLevel - 1);
-                thisECExtension.I2RULE65I().NHFBIr390(m_nLevel - 1);
+                thisECExtension.GetGeomSectionControl().SetCurrentSpanOnViewer(m_nLevel - 1);
 
                 // The section region is refreshed only while the reinforcement page is the one
                 // showing.

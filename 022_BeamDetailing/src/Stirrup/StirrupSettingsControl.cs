@@ -539,7 +539,7 @@ namespace Stirrup
 			{
 				extension.GetLayoutHost().RebuildDrawing();
 				extension.GetBarsAddControl().NormalizeSpanValues();
-				extension.GetBarsControl().UpdateBars();
+				extension.GetBarsControl().RefreshIncrements();
 			}
 		}
 		/// <summary>
@@ -796,7 +796,7 @@ namespace Stirrup
 		{
 			if (coverChanged)
 			{
-				((BeamReinforcementExtension) ThisExtension).GetLayoutHost().RefreshPage(1);
+				((BeamReinforcementExtension) ThisExtension).GetLayoutHost().SelectRegion(1);
 			}
 			coverChanged = false;
 		}

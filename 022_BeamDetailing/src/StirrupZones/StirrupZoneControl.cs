@@ -1175,7 +1175,7 @@ namespace StirrupZones
             if (this.TryGetCurrentIndex(out ni))
             {
                 BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
-                csc.LGxhedd2S(ni);
+                csc.ValidateSpan(ni);
 
                 // The lower limit for an end length at an outer support of zero position:
                 // h0y2gXgwf plus half of bTeLon8sj().TwHO7XO0H(), less 5E-06. For example, 0.05 +

@@ -316,7 +316,7 @@ namespace App.Host
             double endValue = 0;
             double startValue = 0;
             double[] origin = { 0, 0, 0 };
-            var calculator = new q.BeamGeometryCalculator(session.GetShapeCode(), origin, 0d, 0d);
+            var calculator = new BeamGeometryCalculator(session.GetShapeCode(), origin, 0d, 0d);
             double[] positions = new double[geometry.GeomNumberSupp];
             List<ImportSession.FreeEnd> supportKinds = new List<ImportSession.FreeEnd>();
             int support;
@@ -359,7 +359,7 @@ namespace App.Host
             }
 
             ProgressTracking.ProgressTracker progress = null;
-            calculator.QPev8T8AY(geometry.GeomNumberSpan, geometryParams.iMPAwmTou, positions, geometry.GeomSupp, geometryParams.rTk3LnWeu, geometryParams.bObOudlt4, out startValue, out endValue, out startPositions, out endPositions);
+            calculator.ComputeContour(geometry.GeomNumberSpan, geometryParams.iMPAwmTou, positions, geometry.GeomSupp, geometryParams.rTk3LnWeu, geometryParams.bObOudlt4, out startValue, out endValue, out startPositions, out endPositions);
             session.BuildBeamGeometry(ref beam, startPositions, endPositions, supportKinds, startValue, endValue, progress);
         }
 
@@ -393,7 +393,7 @@ namespace App.Host
                 // saved with.
                 if (eSourceProgram.RST != data.SourceProgram && barDbName != data.DesignNote)
                 {
-                    extension.ReportError(string.Format(Texts.I2RULE65I(), data.DesignNote), REXErrorLevel.I_ERR);
+                    extension.ReportError(string.Format(Texts.ErrorBarNormMismatched(), data.DesignNote), REXErrorLevel.I_ERR);
                     return false;
                 }
 
@@ -604,7 +604,7 @@ namespace App.Host
                 transform.BasisY = new double[] { 1, 0, 0 };
                 transform.BasisZ = new double[] { 0, 1, 0 };
                 transform.Origin = origin;
-                var barCalculator = new q.BeamGeometryCalculator(session.GetShapeCode(), transform);
+                var barCalculator = new BeamGeometryCalculator(session.GetShapeCode(), transform);
 
                 // long bars
                 if (reinforcement.tUPIyd25v > 0)
@@ -613,7 +613,7 @@ namespace App.Host
                     {
                         for (int item = 0; item < reinforcement.tUPIyd25v; item++)
                         {
-                            var bar = barCalculator.mIQqAVAaW(store.GetSecondaryGroups()[group][item]);
+                            var bar = barCalculator.CreateBar(store.GetSecondaryGroups()[group][item]);
                             bar.ek(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
                             bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_FROM_TO);
                             bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, store.GetSecondaryGroups()[group][item]));
@@ -629,7 +629,7 @@ namespace App.Host
                     {
                         for (int item = 0; item < reinforcement.oyfi0f9Ml; item++)
                         {
-                            var bar = barCalculator.mIQqAVAaW(store.GetGroups()[group][item]);
+                            var bar = barCalculator.CreateBar(store.GetGroups()[group][item]);
                             bar.ek(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
                             bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_OVER_SUPPORT);
                             bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, store.GetGroups()[group][item]));
@@ -644,7 +644,7 @@ namespace App.Host
                     {
                         for (int item = 0; item < reinforcement.rTk3LnWeu[column]; item++)
                         {
-                            var bar = barCalculator.mIQqAVAaW(store.GetColumns()[column][item]);
+                            var bar = barCalculator.CreateBar(store.GetColumns()[column][item]);
                             bar.ek(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
                             bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_FROM_TO);
                             bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, store.GetColumns()[column][item]));
@@ -659,7 +659,7 @@ namespace App.Host
                     {
                         for (int item = 0; item < reinforcement.ln[row]; item++)
                         {
-                            var bar = barCalculator.mIQqAVAaW(store.GetRows()[row][item]);
+                            var bar = barCalculator.CreateBar(store.GetRows()[row][item]);
                             bar.ek(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
                             bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_OVER_SUPPORT);
                             bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, store.GetRows()[row][item]));
@@ -672,7 +672,7 @@ namespace App.Host
                 {
                     for (int item = 0; item < reinforcement.D7E1l1TmC.GetLength(0); item++)
                     {
-                        var bar = barCalculator.mIQqAVAaW(store.GetSingles()[item]);
+                        var bar = barCalculator.CreateBar(store.GetSingles()[item]);
                         bar.ek(butl.IRCBarType.I_BT_L_USER);
                         bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_DEFAULT);
                         bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, store.GetSingles()[item]));
@@ -685,10 +685,10 @@ namespace App.Host
                 {
                     for (int item = 0; item < reinforcement.xJZV3yy27.GetLength(0); item++)
                     {
-                        var bar = barCalculator.pddVWRpbL(store.GetRecords()[item]);
+                        var bar = barCalculator.CreateStirrup(store.GetRecords()[item]);
                         bar.ek(butl.IRCBarType.I_BT_TRANSVERSAL);
                         bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_DEFAULT);
-                        barCalculator.egFNv0XmE(bar, reinforcement.WhM8KlHE1[item], false);
+                        barCalculator.UpdateBar(bar, reinforcement.WhM8KlHE1[item], false);
                         transverseBars.Add(bar);
                     }
                 }
@@ -698,11 +698,11 @@ namespace App.Host
                 {
                     for (int item = 0; item < reinforcement.QsCcUMqw8.GetLength(0); item++)
                     {
-                        var bar = barCalculator.pddVWRpbL(store.GetExtraRecords()[item]);
+                        var bar = barCalculator.CreateStirrup(store.GetExtraRecords()[item]);
                         bar.iYdFrlLoU(1);
                         bar.ek(butl.IRCBarType.I_BT_STIRRUP);
                         bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_DEFAULT);
-                        barCalculator.egFNv0XmE(bar, reinforcement.P3DD2xq4W[item], false);
+                        barCalculator.UpdateBar(bar, reinforcement.P3DD2xq4W[item], false);
                         transverseBars.Add(bar);
                     }
                 }
@@ -747,7 +747,7 @@ namespace App.Host
                     {
                         for (int item = 0; item < anchorage.GetLoads().Count; item++)
                         {
-                            var bar = barCalculator.mIQqAVAaW(anchorage.GetLoads()[item]);
+                            var bar = barCalculator.CreateBar(anchorage.GetLoads()[item]);
                             bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, anchorage.GetLoads()[item]));
                             userLongitudinal.Add(bar);
                         }
@@ -758,8 +758,8 @@ namespace App.Host
                         int item = 0;
                         foreach (DetailModels.DetailInfo detail in anchorage.GetNodes())
                         {
-                            var bar = barCalculator.pddVWRpbL(detail);
-                            barCalculator.BIjLjQ2fZ(detail.SkZqs7Jkb(), bar, anchorage.GetElements()[item].RjVu2Cc5d());
+                            var bar = barCalculator.CreateStirrup(detail);
+                            barCalculator.ApplySpatialSpacing(detail.SkZqs7Jkb(), bar, anchorage.GetElements()[item].RjVu2Cc5d());
                             userTransverse.Add(bar);
                             item++;
                         }
@@ -1180,7 +1180,7 @@ namespace App.Host
             BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Concrete;
             stirrupParams.iMPAwmTou = material.LayoutKind;
             stirrupParams.AF1qHs1K3 = material.MiddleSpacing;
-            stirrupParams.WhM8KlHE1 = material.bTeLon8sj;
+            stirrupParams.WhM8KlHE1 = material.LinkSpacing;
             stirrupParams.xJZV3yy27 = index++;
             BeamDesignData data = extension.GetBeamData();
             BarNorms.BarNormResult diameter;
@@ -1289,7 +1289,7 @@ namespace App.Host
             List<short> spans = new List<short>();
             for (int item = 0; item < bar.AsReadOnlyPositions().Count; item++)
             {
-                double[] point = bar.AsReadOnlyPositions()[item].uc();
+                double[] point = bar.AsReadOnlyPositions()[item].ToArray();
                 point = REXGeomUtilityBase.TransformSinglePt2Global(point, transform);
                 for (int span = 0; span < geometryParams.sVxyBULnK; span++)
                 {
@@ -1689,9 +1689,9 @@ namespace App.Host
                 var groupBuilder = new RebarGrouping.RebarGroupBuilder();
                 List<RebarShapeLoad.RebarShape2> rebarGroups = groupBuilder.BuildGroups(beamReinforcement, (IRConcrReinforcingBars)bars);
                 REX.Common.Robot.Reinforcement.eRobotRnfShapeCode shapeCode = session.GetShapeCode();
-                var reader = new JH6gXwfFRKgL4h45QlT.l7R9HyfNxUQQKjBRIK2(shapeCode, settings, transform);
+                var reader = new RebarShapeConverter(shapeCode, settings, transform);
 
-                reader.MjXE6UGtY(ref rebarGroups, out hooks, out placements, out groups, out shapes, out details);
+                reader.Convert(ref rebarGroups, out hooks, out placements, out groups, out shapes, out details);
 
                 extension.System.SystemBase.Tools.Prograss.Step();
             }
@@ -1737,7 +1737,7 @@ namespace App.Host
                     for (int item = 0; item < hooks.Count; item++)
                     {
                         HookModels.BarHookData hook = hooks[item];
-                        anchorage.GetLoads()[item].LYKVC0rCp(hook);
+                        anchorage.GetLoads()[item].SetBarInfo(hook);
                     }
                 }
 

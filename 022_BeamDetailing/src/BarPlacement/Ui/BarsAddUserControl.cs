@@ -914,7 +914,7 @@ namespace BarPlacement.Ui
 				BeamReinforcementExtension thisExtension = (BeamReinforcementExtension)ThisExtension;
 				SectionDrawPanel mainDlg = thisExtension.GetLayoutHost();
 				thisExtension.GetBarsControl().SelectSpan(m_iCurrentSpan - 1);
-				thisExtension.GetSpanSectionControl().SetCurrentSpan(m_iCurrentSpan - 1);
+				thisExtension.GetGeomSectionControl().SetCurrentSpanOnViewer(m_iCurrentSpan - 1);
 				// The layout host is told about the span only when the current layout is named
 				// "L5".
 				if (thisExtension.Layout.Current.Name == "L5")
