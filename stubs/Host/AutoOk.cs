@@ -66,12 +66,20 @@ namespace Host
             System.Reflection.FieldInfo result = typeof(Form).GetField("dialog_result", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
             if (answer != DialogResult.None && result != null)
                 result.SetValue(form, answer);
+            // an answer the handlers give the window (this.DialogResult = ...) does not close it
+            // while they run either: Mono closes a modal window at once when it gets one
+            System.Reflection.FieldInfo modal = typeof(Form).GetField("is_modal", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+            bool wasModal = form.Modal;
+            if (modal != null)
+                modal.SetValue(form, false);
             try
             {
                 ok.PerformClick();
             }
             finally
             {
+                if (modal != null && !form.IsDisposed)
+                    modal.SetValue(form, wasModal);
                 if (!ok.IsDisposed)
                     ok.DialogResult = answer;
             }

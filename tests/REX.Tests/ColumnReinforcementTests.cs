@@ -20,7 +20,7 @@ namespace REX.Tests
 
         // (a) in the BIM host: on the selected concrete column its main form opens; OK creates the
         // column's Rebar elements, hosted by the column.
-        [Fact(Skip = "the stirrup page's constructor cuts its group caption at a '/' that comes from its layout set, which the first commit lacks (see the 010 report)")]
+        [Fact]
         public void ColumnInTheBimHostGetsItsRebars()
         {
             UIApplication ui = BimHost.Load(Sample("building.model"));
