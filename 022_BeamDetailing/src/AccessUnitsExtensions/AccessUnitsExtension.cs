@@ -47,7 +47,7 @@ namespace AccessUnitsExtensions
       {
 
         // Only created when the host system is reached through COM.
-        accessUnitsControl = new App.Rex.UnitsAccessControl(this);
+        accessUnitsControl = new App.RexUnits.UnitsAccessControl(this);
 
       }
 

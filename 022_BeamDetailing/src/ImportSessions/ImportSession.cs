@@ -148,5 +148,31 @@ namespace ImportSessions
                 : RobotRebarExport.RobotRebarExporter.ExportMode.Alternate;
             exporter.ApplyReinforcementMode(ref reinforcement, ref steel, ref longitudinal, ref transverse, progress, mode);
         }
+
+        /// <summary>
+        /// A tracker for the import carrying the concrete material of this characteristic
+        /// strength (Eurocode classes unless imperial), which BuildBeamGeometry writes to the beam.
+        /// </summary>
+        public bool CreateTracker(double strength, bool imperial, out ProgressTracking.ProgressTracker tracker)
+        {
+            Materials3.MaterialData material;
+            bool created = exporter.CreateConcreteMaterial(strength, !imperial, out material);
+            tracker = new ProgressTracking.ProgressTracker();
+            tracker.Material = material;
+            return created;
+        }
+
+        /// <summary>
+        /// Writes the spans, support widths (one more than spans), support kinds and section to
+        /// the beam, with the concrete material the tracker carries (none when it is null).
+        /// </summary>
+        public bool BuildBeamGeometry(ref RCBeam beam, List<double> spans, List<double> supports, List<FreeEnd> ends, double width, double height, ProgressTracking.ProgressTracker tracker)
+        {
+            List<RobotRebarExport.RobotRebarExporter.SupportKind> kinds = new List<RobotRebarExport.RobotRebarExporter.SupportKind>();
+            // A support free on both sides of the beam holds it without restraint: pinned.
+            foreach (FreeEnd end in ends)
+                kinds.Add(RobotRebarExport.RobotRebarExporter.SupportKind.Pinned);
+            return exporter.SetBeamGeometry(ref beam, spans, supports, kinds, width, height, tracker == null ? null : tracker.Material);
+        }
     }
 }

@@ -6,5 +6,9 @@ namespace ProgressTracking
     /// </summary>
     internal class ProgressTracker
     {
+        /// <summary>
+        /// The concrete material of the import (ImportSession.CreateTracker); null without one.
+        /// </summary>
+        public Materials3.MaterialData Material;
     }
 }

@@ -1163,7 +1163,7 @@ namespace RebarBeam
                     {
                         // One bar item per steel name, with its diameter converted from work units
                         // to metres. Each bar name becomes a material with zero values.
-                        BarItems.BarItem barItem = new BarItems.BarItem(steelName, this.rbcr.Pref.Convert(this.rbcr.Database.GetBarDatabase().GetDiameter(steelName), this.rbcr.Pref.Unit.Work, Rcad.Common.EUnit.M));
+                        BarItems.BarItem barItem = new BarItems.BarItem(steelName, this.rbcr.Pref.Convert(this.GetSteelDiameter(steelName), this.rbcr.Pref.Unit.Work, Rcad.Common.EUnit.M));
                         for (int k = 0; k < barNames.Count; k++)
                         {
                             BarTypes.BarTypeEntry barTypeEntry = new BarTypes.BarTypeEntry();
@@ -1175,6 +1175,16 @@ namespace RebarBeam
                     }
                 }
             }
+        }
+
+        /// <summary>
+        /// The diameter a steel's bar item starts with: the smallest diameter the bar database
+        /// holds for that steel, in work units; 0 when it holds none.
+        /// </summary>
+        private double GetSteelDiameter(string steelName)
+        {
+            List<double> diameters = this.rbcr.Database.GetBarDatabase().GetDiametersForSteel(steelName);
+            return diameters != null && diameters.Count > 0 ? diameters[0] : 0d;
         }
 
         private void InitUpOffset(BeamDesign.BeamDesignData Data)

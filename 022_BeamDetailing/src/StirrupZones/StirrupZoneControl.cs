@@ -203,7 +203,7 @@ namespace StirrupZones
             this.m_ObjZone.mLsApq1jWy += new ParameterBinder.CellValueChangedHandler(this.OnValueChanged);
             this.m_ObjZone.M8nASJCXSP += new ParameterBinder.CellEditedHandler(this.OnValueEdited);
 
-            ((BeamReinforcementExtension)this.ThisExtension).I2RULE65I().tUPIyd25v();
+            ((BeamReinforcementExtension)this.ThisExtension).GetLayoutHost().RebuildDrawing();
 
             this.m_bIsSetting = true;
         }

@@ -614,9 +614,9 @@ namespace App.Host
                         for (int item = 0; item < reinforcement.tUPIyd25v; item++)
                         {
                             var bar = barCalculator.CreateBar(store.GetSecondaryGroups()[group][item]);
-                            bar.ek(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
-                            bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_FROM_TO);
-                            bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, store.GetSecondaryGroups()[group][item]));
+                            bar.SetType(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
+                            bar.SetSubType(butl.IRCBarSubType.I_BST_FROM_TO);
+                            bar.SetNumber((ushort)GetSpanIndex(geometryParams, store.GetSecondaryGroups()[group][item]));
                             longitudinalBars.Add(bar);
                         }
                     }
@@ -630,9 +630,9 @@ namespace App.Host
                         for (int item = 0; item < reinforcement.oyfi0f9Ml; item++)
                         {
                             var bar = barCalculator.CreateBar(store.GetGroups()[group][item]);
-                            bar.ek(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
-                            bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_OVER_SUPPORT);
-                            bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, store.GetGroups()[group][item]));
+                            bar.SetType(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
+                            bar.SetSubType(butl.IRCBarSubType.I_BST_OVER_SUPPORT);
+                            bar.SetNumber((ushort)GetSpanIndex(geometryParams, store.GetGroups()[group][item]));
                             longitudinalBars.Add(bar);
                         }
                     }
@@ -645,9 +645,9 @@ namespace App.Host
                         for (int item = 0; item < reinforcement.rTk3LnWeu[column]; item++)
                         {
                             var bar = barCalculator.CreateBar(store.GetColumns()[column][item]);
-                            bar.ek(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
-                            bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_FROM_TO);
-                            bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, store.GetColumns()[column][item]));
+                            bar.SetType(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
+                            bar.SetSubType(butl.IRCBarSubType.I_BST_FROM_TO);
+                            bar.SetNumber((ushort)GetSpanIndex(geometryParams, store.GetColumns()[column][item]));
                             longitudinalBars.Add(bar);
                         }
                     }
@@ -660,9 +660,9 @@ namespace App.Host
                         for (int item = 0; item < reinforcement.ln[row]; item++)
                         {
                             var bar = barCalculator.CreateBar(store.GetRows()[row][item]);
-                            bar.ek(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
-                            bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_OVER_SUPPORT);
-                            bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, store.GetRows()[row][item]));
+                            bar.SetType(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
+                            bar.SetSubType(butl.IRCBarSubType.I_BST_OVER_SUPPORT);
+                            bar.SetNumber((ushort)GetSpanIndex(geometryParams, store.GetRows()[row][item]));
                             longitudinalBars.Add(bar);
                         }
                     }
@@ -673,9 +673,9 @@ namespace App.Host
                     for (int item = 0; item < reinforcement.D7E1l1TmC.GetLength(0); item++)
                     {
                         var bar = barCalculator.CreateBar(store.GetSingles()[item]);
-                        bar.ek(butl.IRCBarType.I_BT_L_USER);
-                        bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_DEFAULT);
-                        bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, store.GetSingles()[item]));
+                        bar.SetType(butl.IRCBarType.I_BT_L_USER);
+                        bar.SetSubType(butl.IRCBarSubType.I_BST_DEFAULT);
+                        bar.SetNumber((ushort)GetSpanIndex(geometryParams, store.GetSingles()[item]));
                         longitudinalBars.Add(bar);
                     }
                 }
@@ -686,8 +686,8 @@ namespace App.Host
                     for (int item = 0; item < reinforcement.xJZV3yy27.GetLength(0); item++)
                     {
                         var bar = barCalculator.CreateStirrup(store.GetRecords()[item]);
-                        bar.ek(butl.IRCBarType.I_BT_TRANSVERSAL);
-                        bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_DEFAULT);
+                        bar.SetType(butl.IRCBarType.I_BT_TRANSVERSAL);
+                        bar.SetSubType(butl.IRCBarSubType.I_BST_DEFAULT);
                         barCalculator.UpdateBar(bar, reinforcement.WhM8KlHE1[item], false);
                         transverseBars.Add(bar);
                     }
@@ -699,9 +699,9 @@ namespace App.Host
                     for (int item = 0; item < reinforcement.QsCcUMqw8.GetLength(0); item++)
                     {
                         var bar = barCalculator.CreateStirrup(store.GetExtraRecords()[item]);
-                        bar.iYdFrlLoU(1);
-                        bar.ek(butl.IRCBarType.I_BT_STIRRUP);
-                        bar.HAsYF8CiO(butl.IRCBarSubType.I_BST_DEFAULT);
+                        bar.SetNumber(1);
+                        bar.SetType(butl.IRCBarType.I_BT_STIRRUP);
+                        bar.SetSubType(butl.IRCBarSubType.I_BST_DEFAULT);
                         barCalculator.UpdateBar(bar, reinforcement.P3DD2xq4W[item], false);
                         transverseBars.Add(bar);
                     }
@@ -748,7 +748,7 @@ namespace App.Host
                         for (int item = 0; item < anchorage.GetLoads().Count; item++)
                         {
                             var bar = barCalculator.CreateBar(anchorage.GetLoads()[item]);
-                            bar.iYdFrlLoU((ushort)GetSpanIndex(geometryParams, anchorage.GetLoads()[item]));
+                            bar.SetNumber((ushort)GetSpanIndex(geometryParams, anchorage.GetLoads()[item]));
                             userLongitudinal.Add(bar);
                         }
                     }

@@ -1,4 +1,4 @@
-namespace App.Rex
+namespace App.RexUnits // not App.Rex: the Visual Basic part (016) reads App.Rex as its REX namespace
 {
     internal class UnitsAccessControl : REX.Common.IREXExtensionAccessUnitsControl
 	{
