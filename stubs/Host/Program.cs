@@ -19,6 +19,7 @@ namespace Host
                 Console.WriteLine("       Host sync <revit|robot|steel|formwork> <model file> <module class> load|update [other program: BIM|StructAnal|...]");
                 Console.WriteLine("       Host sync-roundtrip <analysis model file>");
                 Console.WriteLine("       Host inventor <model file> REX.DInventor2Robot.ExtensionModule|REX.DInventor2Robot.Application import|update|save|load");
+                Console.WriteLine("       Host civil <corridor model file> REX.Bridges.Common.Extension.Civil3D.CivilRoadBuilder");
                 return 2;
             }
             string host = args[0].ToLowerInvariant();
@@ -31,6 +32,7 @@ namespace Host
                 case "revit": return BimHost.Run(model, start);
                 case "robot": return AnalysisHost.Run(model, start);
                 case "inventor": return MechanicalHost.Run(model, start, args);
+                case "civil": return CivilHost.Run(model, start, args);
                 default:
                     Console.WriteLine("unknown host: " + host);
                     return 2;
