@@ -142,7 +142,7 @@ namespace Autodesk.REX.Common
 		REXControlModeControl = Control,
 		REXControlControl = Control,
 		CONTROL = Control,
-		INTERFACE = Control,
+		INTERFACE = Object, // 022's start in the BIM host: the main form shown modal, as 010's (Revit)
 		Swing = 3,
 		REXControlModeChild = Swing,
 		Object = 4,

@@ -7,7 +7,7 @@ namespace BarLists
     /// host and detailing-host handlers; where two names stand for the same value they are still
     /// separate fields.
     /// </summary>
-    internal class SteelParameters
+    internal struct SteelParameters // a value: its callers start it as default(SteelParameters) and fill it through ref
     {
         public BarNorms.BarNormResult[] xJZV3yy27;
         public BarNorms.BarNormResult[] Records;

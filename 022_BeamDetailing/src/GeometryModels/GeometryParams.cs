@@ -7,7 +7,7 @@ namespace GeometryModels
     /// the analysis-program handler, the readable ones from the BIM-host and detailing-host
     /// handlers; where two names stand for the same value they are still separate fields.
     /// </summary>
-    internal class GeometryParams
+    internal struct GeometryParams // a value: its callers start it as default(GeometryParams) and fill it through ref
     {
         public int sVxyBULnK;
         public double[] iMPAwmTou;

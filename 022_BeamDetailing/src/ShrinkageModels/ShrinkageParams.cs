@@ -6,7 +6,7 @@ namespace ShrinkageModels
     /// and the analysis-program handler, the readable ones from the BIM-host and detailing-host
     /// handlers; where two names stand for the same value they are still separate fields.
     /// </summary>
-    internal class ShrinkageParams
+    internal struct ShrinkageParams // a value: its callers start it as default(ShrinkageParams) and fill it through ref
     {
         public int AF1qHs1K3;
         public bool iMPAwmTou;

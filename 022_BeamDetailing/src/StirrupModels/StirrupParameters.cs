@@ -7,7 +7,7 @@ namespace StirrupModels
     /// from the BIM-host and detailing-host handlers; where two names stand for the same value they
     /// are still separate fields.
     /// </summary>
-    internal class StirrupParameters
+    internal struct StirrupParameters // a value: its callers start it as default(StirrupParameters) and fill it through ref
     {
         public int xJZV3yy27;
         public DesignModes.DesignMode iMPAwmTou;

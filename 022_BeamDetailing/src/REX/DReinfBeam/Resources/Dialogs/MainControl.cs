@@ -1,27 +1,26 @@
-using System.Windows.Forms;
-
 using REX.Common;
 
 namespace REX.DReinfBeam.Resources.Dialogs
 {
     /// <summary>
-    /// The control form of the extension, used where the host embeds the extension instead of
-    /// opening MainForm: the framework puts the input pages into its MainPanel.
+    /// The main control of the beam reinforcement module: the engine's shared frame (REXModuleMainControl)
+    /// with this module's pages.
     /// </summary>
-    public class MainControl : REXExtensionControl
+    public class MainControl : REXModuleMainControl
     {
-        private Panel MainPanel;
+        /// <summary>Pages of the extension (L1 to L10, image indexes 0 to 9); their image index is their position.</summary>
+        private const int PageCount = 10;
+
+        public MainControl()
+            : base(PageCount)
+        {
+            SetImageList();
+        }
 
         public MainControl(REXExtension Ext)
-            : base(Ext)
+            : base(Ext, PageCount)
         {
-            MainPanel = new Panel();
-            MainPanel.Name = "MainPanel";
-            MainPanel.Dock = DockStyle.Fill;
-            SuspendLayout();
-            Controls.Add(MainPanel);
-            Name = "MainControl";
-            ResumeLayout(false);
+            SetImageList();
         }
     }
 }
