@@ -76,6 +76,14 @@ namespace Host
             {
                 ok.PerformClick();
             }
+            catch (Exception ex)
+            {
+                // what the desktop shows in its error window; then the window is closed, so that the run ends
+                Console.Error.WriteLine("Exception on OK of " + form.GetType().Name + ": " + ex);
+                answer = DialogResult.Abort;
+                if (result != null)
+                    result.SetValue(form, answer);
+            }
             finally
             {
                 if (modal != null && !form.IsDisposed)
