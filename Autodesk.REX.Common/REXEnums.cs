@@ -101,7 +101,7 @@ namespace Autodesk.REX.Common
 		ID_RELEASE = 54,
 		Region = 55,
 		rmNEXUS_STEEL_CONNECTION = 56,
-		Windows = 57,
+		Windows = SOLRADEX, // 024's detailing-host factory: the host's own (Windows) program, as against RASS
 		OnlyModel = 58,
 		TS = 60,
 		INTRF_API = TS, // 027's start: the analysis program's joint tool

@@ -92,15 +92,29 @@ namespace REX.ContentGenerator
         }
 
         /// <summary>
-        /// The name a section request stands for: its name, or, when the name carries no size ("HEA" with
-        /// DIM1 200; "L" with 100, 100, 10), the name followed by its sizes ("HEA200", "L100x100x10").
+        /// The name that the items of a database carry as their DBName: the name of its file in the
+        /// catalogues (File, "EUROpro", "RmatEURO"), its own name when it has no file.
+        /// </summary>
+        public static string DBName(XElement database)
+        {
+            string file = Text(database, "File");
+            return file.Length > 0 ? file : Text(database, "Name");
+        }
+
+        /// <summary>
+        /// The name a section stands for: its name, or, when the name carries no size (a series: "HEA" with
+        /// DIM1 200; "L" with 100, 100, 10), the series followed by its sizes ("HEA 200", "L 100x100x10").
         /// </summary>
         public static string SectionName(REXDBItemNames d)
         {
             string name = d.NAME ?? string.Empty;
             if (name.Any(char.IsDigit) || d.DIM1 <= 0) return name;
-            string sizes = string.Join("x", new[] { d.DIM1, d.DIM2, d.DIM3 }.TakeWhile(v => v > 0).Select(v => v.ToString("0.###", CultureInfo.InvariantCulture)).ToArray());
-            return name + sizes;
+            return name + " " + Sizes(d);
+        }
+
+        private static string Sizes(REXDBItemNames d)
+        {
+            return string.Join("x", new[] { d.DIM1, d.DIM2, d.DIM3 }.TakeWhile(v => v > 0).Select(v => v.ToString("0.###", CultureInfo.InvariantCulture)).ToArray());
         }
 
         public static bool Same(string a, string b)
@@ -153,7 +167,7 @@ namespace REX.ContentGenerator
 
         public static REXSectionDBDescription ReadSection(XElement database, XElement section)
         {
-            REXSectionDBDescription d = new REXSectionDBDescription(Text(database, "Name"));
+            REXSectionDBDescription d = new REXSectionDBDescription(DBName(database));
             d.Description.NAME = Text(section, "Name");
             d.Description.NAME1 = Text(section, "Alias");
             d.Description.SHAPE_TYPE = Text(section, "Shape");
@@ -163,6 +177,10 @@ namespace REX.ContentGenerator
             d.Description.DIM1 = numbers.Length > 0 ? numbers[0] : 0.0;
             d.Description.DIM2 = numbers.Length > 1 ? numbers[1] : 0.0;
             d.Description.DIM3 = numbers.Length > 2 ? numbers[2] : 0.0;
+            // a name of a series and its sizes ("HEA 200") is kept as the series ("HEA"), sized by DIM1 ...
+            string series = new string(d.Description.NAME.TakeWhile(c => !char.IsDigit(c)).ToArray()).Trim();
+            if (series.Length > 0 && d.DIM1 > 0 && series + " " + Sizes(d.Description) == d.Description.NAME)
+                d.Description.NAME = series;
             REXSectionParamDimensions dims = new REXSectionParamDimensions
             {
                 h = Num(section, "h"), b = Num(section, "b"), d = Num(section, "d"),
@@ -195,7 +213,7 @@ namespace REX.ContentGenerator
 
         public static REXMaterialDBDescription ReadMaterial(XElement database, XElement material)
         {
-            REXMaterialDBDescription d = new REXMaterialDBDescription(Text(database, "Name"));
+            REXMaterialDBDescription d = new REXMaterialDBDescription(DBName(database));
             d.Description.NAME = Text(material, "Name");
             d.MaterialType = ParseMaterial(Text(material, "Type"));
             REXMaterialCharacteristics c = d.Characteristics;

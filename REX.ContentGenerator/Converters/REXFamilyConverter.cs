@@ -252,7 +252,7 @@ namespace REX.ContentGenerator.Converters
             if (s != null)
             {
                 ft.Parameters.DBName = s.DBName;
-                ft.Parameters.Description.NAME = s.Description.NAME;
+                ft.Parameters.Description = s.Description;
                 ft.FamilyName = SectionFamilyName(s);
             }
             return ft;
@@ -262,7 +262,7 @@ namespace REX.ContentGenerator.Converters
         public string GetNameForAlias(string alias, ECategoryType category)
         {
             REXSectionDBDescription s = ContentDatabase.FindSections(null, null, alias, true).FirstOrDefault();
-            return s == null ? alias : s.Description.NAME;
+            return s == null ? alias : s.GetName();
         }
 
         /// <summary>An empty family type of a kind, for the caller to fill: a parametric section, a section, a material.</summary>

@@ -46,7 +46,7 @@ namespace REX.ContentGenerator.Families
 
         public REXDBDescription(string dbName) { DBName = dbName ?? string.Empty; }
 
-        /// <summary>The database (catalogue) name, e.g. "EURO".</summary>
+        /// <summary>The database name, as its file is named in the catalogues, e.g. "EUROpro".</summary>
         public string DBName = string.Empty;
 
         /// <summary>The folder or file the database is read from; empty for the database shipped with the program.</summary>
@@ -177,7 +177,8 @@ namespace REX.ContentGenerator.Families
         public double DIM2 { get { return Description.DIM2; } set { Description.DIM2 = value; } }
         public double DIM3 { get { return Description.DIM3; } set { Description.DIM3 = value; } }
 
-        public override string GetName() { return Description.NAME; }
+        /// <summary>The section's full name: its name, or its series and sizes ("HEA 200").</summary>
+        public override string GetName() { return ContentDatabase.SectionName(Description); }
     }
 
     /// <summary>

@@ -383,14 +383,30 @@ namespace RBCTCOMSERVERLib
         void Close();
     }
 
-    /// <summary>Opens (SetId + Open) or creates a reinforcement object (COM).</summary>
-    public class IRbcrDbEditor
+    /// <summary>
+    /// Opens (SetId + Open) or creates a reinforcement object. A COM interface: the server hands out COM
+    /// objects (RbcrDbEditor, through ComObjects.cs), which the callers release.
+    /// </summary>
+    [System.Runtime.InteropServices.ComImport, System.Runtime.InteropServices.Guid("8dec8bb8-d03f-4153-a157-5135cb413dee")]
+    [System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)]
+    public interface IRbcrDbEditor
+    {
+        void SetId(int id);
+        int Open(int mode);
+        int Open(ERbcrDbOpenMode mode);
+        int Create();
+        int Erase();
+        void Close();
+        [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.IUnknown)] IRbcrData GetData();
+    }
+
+    internal class RbcrDbEditor : IRbcrDbEditor
     {
         private readonly DrawingDatabase db;
         private readonly string kind;
         private DataBag data;
         private int id;
-        internal IRbcrDbEditor(DrawingDatabase db, string kind) { this.db = db; this.kind = kind; data = new DataBag(kind); }
+        internal RbcrDbEditor(DrawingDatabase db, string kind) { this.db = db; this.kind = kind; data = new DataBag(kind); }
 
         public void SetId(int id) { this.id = id; }
         public int Open(int mode) { DrawingEntity e = db.Get(id); if (e == null) return 0; data = e.Data; return 1; }
@@ -401,10 +417,18 @@ namespace RBCTCOMSERVERLib
         public IRbcrData GetData() { return new IRbcrData(data); }
     }
 
-    public class IRbctSymbolStyleIterator
+    /// <summary>A symbol style (COM interface: the server hands out COM objects, ComObjects.cs).</summary>
+    [System.Runtime.InteropServices.ComImport, System.Runtime.InteropServices.Guid("df544e2e-794f-48aa-ae86-53cf4626bd01")]
+    [System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)]
+    public interface IRbctSymbolStyleIterator
+    {
+        [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.IUnknown)] IRbctData GetDefaultData();
+    }
+
+    internal class RbctSymbolStyleIterator : IRbctSymbolStyleIterator
     {
         private readonly DataBag style;
-        internal IRbctSymbolStyleIterator(DataBag style) { this.style = style; }
+        internal RbctSymbolStyleIterator(DataBag style) { this.style = style; }
         public IRbctData GetDefaultData() { return new IRbctData(style); }
     }
 
@@ -414,24 +438,36 @@ namespace RBCTCOMSERVERLib
         internal IRbctDbEditService(DetailingHost host) { this.host = host; }
 
         public IRbCSDbEditor CreateSteelEditor(eRbCSObjectType type, eRbCSEditorType editor) { return new RbCSDbEditor(host.Database, type).ToCom(); }
-        public IRbcrDbEditor CreateReinforcementEditor(ERbcrObjectType type, ERbcrEditorType editor) { return new IRbcrDbEditor(host.Database, type.ToString()); }
+        public IRbcrDbEditor CreateReinforcementEditor(ERbcrObjectType type, ERbcrEditorType editor) { return ComObjects.Wrap<IRbcrDbEditor>(new RbcrDbEditor(host.Database, type.ToString())); }
 
         public IRbctSymbolStyleIterator CreateSymbolStyleIterator(string style)
         {
             ValueBag v = host.Database.Settings.Attribute("SYMBOLSTYLE:" + style);
             DataBag d = v.Get<DataBag>("DATA");
             if (d == null) v.Set("DATA", d = new DataBag(style));
-            return new IRbctSymbolStyleIterator(d);
+            return ComObjects.Wrap<IRbctSymbolStyleIterator>(new RbctSymbolStyleIterator(d));
         }
 
         public string GetLayerName(ERbctRCADLayerType layer) { return layer.ToString(); }
     }
 
-    public class IRbcrDescriptionStyleIterator
+    /// <summary>The description styles of a family (COM interface: the server hands out COM objects, ComObjects.cs).</summary>
+    [System.Runtime.InteropServices.ComImport, System.Runtime.InteropServices.Guid("2f5dbbe7-b5cc-49fb-a6be-b5a0d61a3e64")]
+    [System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)]
+    public interface IRbcrDescriptionStyleIterator
+    {
+        void Reset();
+        int IsEnd();
+        void Next();
+        string name { [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.BStr)] get; }
+        [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.IUnknown)] IRbctData GetData();
+    }
+
+    internal class RbcrDescriptionStyleIterator : IRbcrDescriptionStyleIterator
     {
         private readonly List<DrawingEntity> styles;
         private int pos;
-        internal IRbcrDescriptionStyleIterator(List<DrawingEntity> styles) { this.styles = styles; }
+        internal RbcrDescriptionStyleIterator(List<DrawingEntity> styles) { this.styles = styles; }
         public void Reset() { pos = 0; }
         public int IsEnd() { return pos >= styles.Count ? 1 : 0; }
         public void Next() { pos++; }
@@ -457,7 +493,7 @@ namespace RBCTCOMSERVERLib
 
         public IRbcrDescriptionStyleIterator CreateDescriptionStyleIterator(string family)
         {
-            return new IRbcrDescriptionStyleIterator(host.Database.OfKind("DESCRIPTION_STYLE").FindAll(e => e.Data.Name == family));
+            return ComObjects.Wrap<IRbcrDescriptionStyleIterator>(new RbcrDescriptionStyleIterator(host.Database.OfKind("DESCRIPTION_STYLE").FindAll(e => e.Data.Name == family)));
         }
 
         /// <summary>The bar shape database file, without its extension.</summary>
@@ -465,14 +501,42 @@ namespace RBCTCOMSERVERLib
         public string GetDbPathAndFile(string database) { return System.IO.Path.Combine(host.Database.DataPath, database); }
     }
 
-    /// <summary>Element (COM) editor: a concrete member with its reinforcement members.</summary>
-    public class IRbcrElEditor
+    /// <summary>
+    /// Element editor: a concrete member with its reinforcement members. A COM interface: the server hands
+    /// out COM objects (RbcrElEditor, through ComObjects.cs), which the callers release.
+    /// </summary>
+    [System.Runtime.InteropServices.ComImport, System.Runtime.InteropServices.Guid("a325f024-0284-4aa1-b7cd-9c81ec207c77")]
+    [System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)]
+    public interface IRbcrElEditor
+    {
+        void SetId(int id);
+        int Open(int mode);
+        int Create();
+        void Close();
+        [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.IUnknown)] IRbcrData GetData();
+        int AddMember(int member);
+    }
+
+    /// <summary>Group editor (COM interface, as IRbcrElEditor).</summary>
+    [System.Runtime.InteropServices.ComImport, System.Runtime.InteropServices.Guid("894c42f0-a504-4a6f-8f3f-81f7efecfad3")]
+    [System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)]
+    public interface IRbcrElGroupEditor
+    {
+        void SetId(int id);
+        int Open(int mode);
+        int Create();
+        void Close();
+        [return: System.Runtime.InteropServices.MarshalAs(System.Runtime.InteropServices.UnmanagedType.IUnknown)] IRbcrData GetData();
+        int AddMember(int member);
+    }
+
+    internal class RbcrElEditor : IRbcrElEditor
     {
         private readonly DrawingDatabase db;
         private readonly string kind;
         private DataBag data;
         private int id;
-        internal IRbcrElEditor(DrawingDatabase db, string kind) { this.db = db; this.kind = kind; data = new DataBag(kind); }
+        internal RbcrElEditor(DrawingDatabase db, string kind) { this.db = db; this.kind = kind; data = new DataBag(kind); }
 
         public void SetId(int id) { this.id = id; }
         public int Open(int mode) { DrawingEntity e = db.Get(id); if (e == null) return 0; data = e.Data; return 1; }
@@ -489,16 +553,27 @@ namespace RBCTCOMSERVERLib
         }
     }
 
-    public class IRbcrElGroupEditor : IRbcrElEditor
+    internal class RbcrElGroupEditor : RbcrElEditor, IRbcrElGroupEditor
     {
-        internal IRbcrElGroupEditor(DrawingDatabase db) : base(db, "ELEMENT_GROUP") { }
+        internal RbcrElGroupEditor(DrawingDatabase db) : base(db, "ELEMENT_GROUP") { }
     }
 
-    public class IRbctIterator
+    /// <summary>Ids of the drawing's objects of a kind (COM interface: the server hands out COM objects, ComObjects.cs).</summary>
+    [System.Runtime.InteropServices.ComImport, System.Runtime.InteropServices.Guid("1815d82a-6b1f-4cd0-b02e-378dbe08cfde")]
+    [System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)]
+    public interface IRbctIterator
+    {
+        void Reset();
+        int IsEnd();
+        void Next();
+        int Get();
+    }
+
+    internal class RbctIterator : IRbctIterator
     {
         private readonly List<int> ids;
         private int pos;
-        internal IRbctIterator(List<int> ids) { this.ids = ids; }
+        internal RbctIterator(List<int> ids) { this.ids = ids; }
         public void Reset() { pos = 0; }
         public int IsEnd() { return pos >= ids.Count ? 1 : 0; }
         public void Next() { pos++; }
@@ -510,9 +585,9 @@ namespace RBCTCOMSERVERLib
         private readonly DrawingDatabase db;
         internal IRbcrElEditService(DrawingDatabase db) { this.db = db; }
 
-        public IRbcrElEditor CreateElementEditor(ERbcrElEditorType type) { return new IRbcrElEditor(db, "ELEMENT"); }
-        public IRbcrElGroupEditor CreateGroupEditor(ERbcrElEditorType type) { return new IRbcrElGroupEditor(db); }
-        public IRbctIterator CreateElementIterator() { return new IRbctIterator(db.OfKind("ELEMENT").ConvertAll(e => e.Id)); }
+        public IRbcrElEditor CreateElementEditor(ERbcrElEditorType type) { return ComObjects.Wrap<IRbcrElEditor>(new RbcrElEditor(db, "ELEMENT")); }
+        public IRbcrElGroupEditor CreateGroupEditor(ERbcrElEditorType type) { return ComObjects.Wrap<IRbcrElGroupEditor>(new RbcrElGroupEditor(db)); }
+        public IRbctIterator CreateElementIterator() { return ComObjects.Wrap<IRbctIterator>(new RbctIterator(db.OfKind("ELEMENT").ConvertAll(e => e.Id))); }
 
         public int GetActiveGroup()
         {
@@ -692,11 +767,14 @@ namespace RBCTCOMSERVERLib
         public string GetSection(int index) { return db.Sections[index][1]; }
         public string GetSectionDBName(int index) { return db.Sections[index][0]; }
 
-        /// <summary>Adds a section of a catalogue; returns its 1-based index (0: not added).</summary>
+        /// <summary>
+        /// Adds a section of a catalogue, named by its series and sizes ("HEA" and "200": "HEA 200");
+        /// returns its 1-based index (0: not added).
+        /// </summary>
         public int AddSection(ref string database, ref string name, ref string dimensions)
         {
             if (string.IsNullOrEmpty(name)) return 0;
-            db.Sections.Add(new[] { database, name, "0" });
+            db.Sections.Add(new[] { database, string.IsNullOrEmpty(dimensions) ? name : name + " " + dimensions, "0" });
             return db.Sections.Count;
         }
     }

@@ -63,7 +63,10 @@ namespace Host
                             RobotHost.OpenJoint(number);
                         break;
                     case "rcmember":
-                        RobotHost.AddRCMember((IRobotProjectComponentType)Enum.Parse(typeof(IRobotProjectComponentType), line["type"]), line.Name, line["bars"]);
+                        object member = RobotHost.AddRCMember((IRobotProjectComponentType)Enum.Parse(typeof(IRobotProjectComponentType), line["type"]), line.Name, line["bars"]);
+                        SetPaths(member, line);
+                        if (member is IRConcrColumn)
+                            SetColumn((IRConcrColumn)member, line, model);
                         break;
                     case "select":
                         RobotHost.Select((IRobotObjectType)Enum.Parse(typeof(IRobotObjectType), line.Name), line["list"]);
@@ -72,6 +75,29 @@ namespace Host
                         throw new FormatException("unknown kind of line: " + line.Kind);
                 }
             }
+        }
+
+        /// <summary>
+        /// An RC column's section (shape = its section type, dims = NAME:value,...), its steels (steel =
+        /// longitudinal,transversal) and its bar standard file (norm, beside the model file).
+        /// </summary>
+        private static void SetColumn(IRConcrColumn column, ModelFile.Line line, ModelFile model)
+        {
+            if (line["shape"] != null)
+                column.Geometry.Section = (IRConcrColumnSectionType)Enum.Parse(typeof(IRConcrColumnSectionType), line["shape"]);
+            foreach (string dim in (line["dims"] ?? "").Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries))
+            {
+                string[] pair = dim.Split(':');
+                column.Geometry.set_Dim((IRConcrColumnDimensionType)Enum.Parse(typeof(IRConcrColumnDimensionType), pair[0]), double.Parse(pair[1], System.Globalization.CultureInfo.InvariantCulture));
+            }
+            if (line["steel"] != null)
+            {
+                string[] steels = line["steel"].Split(',');
+                ((butl.IRCSteel)column.Steel).set_SelectedName(butl.IRCSteelType.I_RCST_LONGITUDINAL, steels[0]);
+                ((butl.IRCSteel)column.Steel).set_SelectedName(butl.IRCSteelType.I_RCST_TRANSVERSAL, steels[steels.Length - 1]);
+            }
+            if (line["norm"] != null)
+                column.Steel.BarsDatabasePath = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(model.FileName), line["norm"]);
         }
 
         /// <summary>
@@ -137,6 +163,24 @@ namespace Host
                 Console.WriteLine("joint " + number + " " + joint.GetType().Name + ":");
                 PrintProperties(joint, "  ", 0);
             }
+            IRobotProjectComponentMngr components = RobotHost.Application.Project.ComponentMngr;
+            for (int level = 1; level <= components.LevelCount; level++)
+                foreach (IRobotProjectComponentType type in new[] { IRobotProjectComponentType.I_PCT_RCBEAM, IRobotProjectComponentType.I_PCT_RCCOLUMN, IRobotProjectComponentType.I_PCT_RCFOOT })
+                {
+                    IRobotCollection members = components.Get(type, components.GetLevelName(level));
+                    for (int i = 1; i <= members.Count; i++)
+                        PrintMember((RCMemberBase)((IRobotProjectComponent)members.Get(i)).Data);
+                }
+        }
+
+        /// <summary>An RC member and its bars: kind, shape code, diameter, position.</summary>
+        private static void PrintMember(RCMemberBase member)
+        {
+            RCReinforcingBarsClass bars = (RCReinforcingBarsClass)((RCReinforcementClass)member.Reinforcement).Bars;
+            Console.WriteLine("rc member " + member.Name + " " + member.GetType().Name + ": " + bars.Count + " bars");
+            foreach (RCReinforcingBarClass bar in bars)
+                Console.WriteLine(string.Format(System.Globalization.CultureInfo.InvariantCulture, "  {0} {1} shape '{2}' d={3} at ({4:0.###},{5:0.###},{6:0.###})",
+                    bar.Type, bar.SubType, bar.ShapeCode, bar.Diameter, bar.Position.X, bar.Position.Y, bar.Position.Z));
         }
 
         /// <summary>The properties of an object of the program, and those of the program's objects it holds (a joint's profiles ...), indented.</summary>

@@ -20,6 +20,7 @@ namespace Host
                 Console.WriteLine("       Host sync-roundtrip <analysis model file>");
                 Console.WriteLine("       Host inventor <model file> REX.DInventor2Robot.ExtensionModule|REX.DInventor2Robot.Application import|update|save|load");
                 Console.WriteLine("       Host civil <corridor model file> REX.Bridges.Common.Extension.Civil3D.CivilRoadBuilder");
+                Console.WriteLine("       Host detailing <drawing model file> <module Application class> [run context: SOLRADEXCreate|SOLRADEXCreate3d|...]");
                 return 2;
             }
             string host = args[0].ToLowerInvariant();
@@ -33,6 +34,7 @@ namespace Host
                 case "robot": return AnalysisHost.Run(model, start);
                 case "inventor": return MechanicalHost.Run(model, start, args);
                 case "civil": return CivilHost.Run(model, start, args);
+                case "detailing": return DetailingStart.Run(model, start, args);
                 default:
                     Console.WriteLine("unknown host: " + host);
                     return 2;
@@ -83,9 +85,12 @@ namespace Host
 
         public List<Line> Lines = new List<Line>();
 
+        /// <summary>The file read, for the files it names beside it.</summary>
+        public string FileName;
+
         public static ModelFile Read(string path)
         {
-            ModelFile model = new ModelFile();
+            ModelFile model = new ModelFile { FileName = Path.GetFullPath(path) };
             foreach (string raw in File.ReadAllLines(path))
             {
                 string text = raw.Split('#')[0].Trim();

@@ -195,13 +195,15 @@ namespace Host
         /// parameter enumerations name them, or as the code names them), ';' parting the values of
         /// one parameter; "points" its points (x,y,z,...); any other key a plain value. A value that
         /// names an object above stands for its id; x,y or x,y,z is a point (the COM server's
-        /// points are arrays).
+        /// points are arrays); 16 numbers a matrix, row by row (.NET API only). "drawing NAME api=net"
+        /// reads a steel drawing's values as its .NET API holds them (else as its COM server).
         /// </summary>
         public static DetailingHost LoadDrawing(string drawingModule, ModelFile model)
         {
             ModelFile.Line drawing = model.Lines.FirstOrDefault(l => l.Kind == "drawing");
             DetailingHost h = DetailingHost.Start(drawingModule, drawing != null ? drawing.Name : "Drawing1.dwg");
-            bool com = drawingModule == "RBCS";
+            // a steel drawing is read through the COM server, unless the model says its .NET API (api=net)
+            bool com = drawingModule == "RBCS" && (drawing == null || drawing["api"] != "net");
             Dictionary<string, int> named = new Dictionary<string, int>();
             foreach (ModelFile.Line line in model.Lines.Where(l => l.Kind != "drawing"))
             {
@@ -270,6 +272,14 @@ namespace Host
                 if (com)
                     return p;
                 return p.Length == 2 ? (object)new Autodesk.SOLRADEX.Common.RbctDotPoint2d(p[0], p[1]) : new Autodesk.SOLRADEX.Common.RbctDotPoint3d(p[0], p[1], p[2]);
+            }
+            // 16 numbers: a matrix of the .NET API, row by row
+            if (xyz.Length == 16 && !com && xyz.All(v => double.TryParse(v, NumberStyles.Float, CultureInfo.InvariantCulture, out number)))
+            {
+                Autodesk.SOLRADEX.Common.RbctDotMatrix3d m = new Autodesk.SOLRADEX.Common.RbctDotMatrix3d();
+                for (int i = 0; i < 16; i++)
+                    m.m[i / 4, i % 4] = double.Parse(xyz[i], CultureInfo.InvariantCulture);
+                return m;
             }
             return double.TryParse(text, NumberStyles.Float, CultureInfo.InvariantCulture, out number) ? (object)number : text;
         }

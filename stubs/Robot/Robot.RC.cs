@@ -193,7 +193,7 @@ namespace RobotOM
         public void set_SelectedName(IRCSteelType type, string name) { names[(int)type] = name; }
 
         /// <summary>The program's view: its longitudinal/transversal kinds are the library's first and second.</summary>
-        public string get_SelectedName(IRConcrSteelType type) { return Name((int)type); }
+        public string get_SelectedName(IRConcrSteelType type) { return Name((int)type % 2); }
 
         private string Name(int code)
         {
@@ -280,8 +280,8 @@ namespace RobotOM
 
         public IRConcrReinforcingBar get_item(int index) { return bars[index - 1]; }
 
-        /// <summary>The bar at the index, from 0.</summary>
-        public RCReinforcingBar this[int index] { get { return bars[index]; } }
+        /// <summary>The bar at the index, from 1.</summary>
+        public RCReinforcingBar this[int index] { get { return bars[index - 1]; } }
 
         internal int NextEditorId() { return ++lastEditorId; }
 
@@ -399,10 +399,10 @@ namespace RobotOM
 
         public void SetAttribute(string name, double value) { attributes[name] = value; }
 
-        /// <summary>The bar-shape editor of the bar, made on request.</summary>
+        /// <summary>The bar-shape editor of the bar: every bar has one, made on first use.</summary>
         public object GetROBarEditor(bool create)
         {
-            if (editor == null && create) editor = new ROBarShapeDbLib.ROBarEditorClass();
+            if (editor == null) editor = new ROBarShapeDbLib.ROBarEditorClass();
             return editor;
         }
 

@@ -384,7 +384,7 @@ namespace ROBarNormDbLib
     ///   metric;0|1
     ///   steel;NAME
     ///   diam;value;name;plain(0|1);bend;hookBend;hookLength1;hookLength2...
-    /// (diam lines belong to the steel above them). Indexes start at 1.
+    /// (diam lines belong to the steel above them). Indexes start at 0.
     /// </summary>
     public partial class BarNormDbAccessClass
     {
@@ -410,10 +410,10 @@ namespace ROBarNormDbLib
         private int lengthMode;
         private int seismic, stirrup;
 
-        /// <summary>Reads the standard file; 1 when it was read, 0 when it is missing or unreadable.</summary>
+        /// <summary>Reads the standard file; 1 when it was read, -1 when it is missing or unreadable.</summary>
         public int Load(string path)
         {
-            if (string.IsNullOrEmpty(path) || !System.IO.File.Exists(path)) return 0;
+            if (string.IsNullOrEmpty(path) || !System.IO.File.Exists(path)) return -1;
             steels.Clear();
             hookAngles.Clear();
             var inv = CultureInfo.InvariantCulture;
@@ -438,25 +438,25 @@ namespace ROBarNormDbLib
             }
             catch (Exception e) when (e is FormatException || e is ArgumentOutOfRangeException || e is IndexOutOfRangeException)
             {
-                return 0;
+                return -1;
             }
             return 1;
         }
 
-        private NormDiameter D(int steel, int diam) { return steels[steel - 1].Diameters[diam - 1]; }
+        private NormDiameter D(int steel, int diam) { return steels[steel].Diameters[diam]; }
 
         public int IsMetric() { return metric; }
         public int SteelSize() { return steels.Count; }
-        public string GetSteel(int index) { return steels[index - 1].Name; }
-        public int Steel_DiamSize(int steel) { return steels[steel - 1].Diameters.Count; }
+        public string GetSteel(int index) { return steels[index].Name; }
+        public int Steel_DiamSize(int steel) { return steels[steel].Diameters.Count; }
         public double GetSteelDiam(int steel, int diam) { return D(steel, diam).Value; }
         public string GetSteelDiam_Name(int steel, int diam) { return D(steel, diam).Name; }
         public int GetSteelDiam_IsPlain(int steel, int diam) { return D(steel, diam).Plain; }
         public double GetSteelDiam_BendDiam(int steel, int diam) { return D(steel, diam).Bend; }
         public double GetSteelDiam_HookBendDiam(int steel, int diam) { return D(steel, diam).HookBend; }
-        public double GetSteelDiam_HookLength(int steel, int diam, int hook) { return D(steel, diam).HookLengths[hook - 1]; }
+        public double GetSteelDiam_HookLength(int steel, int diam, int hook) { return D(steel, diam).HookLengths[hook]; }
         public int HookAngleSize() { return hookAngles.Count; }
-        public double GetHookAngle(int index) { return hookAngles[index - 1]; }
+        public double GetHookAngle(int index) { return hookAngles[index]; }
         public int GetHookLenMode() { return lengthMode; }
         public void SetIsSeismic(int value) { seismic = value; }
         public void SetIsStirrup(int value) { stirrup = value; }

@@ -33,13 +33,13 @@ namespace butl
     {
         AnchorFixing = 0,
         BaseRebar = 1,
-        BoundaryRebar = 2,
+        BoundaryRebar = 8,
         I_BT_LONGITUDINAL_STRAIGHT = 3,
         I_BT_L_USER = 4,
         I_BT_STIRRUP = 5,
         I_BT_TRANSVERSAL = 6,
         I_RCBT_LONGITUDINAL = 7,
-        I_RCBT_TRANSVERSAL = 8,
+        I_RCBT_TRANSVERSAL = 2, // 010 writes its stirrups as (IRCBarType)2
         Mesh = 9,
         RBT_LONGITUDINAL = 10,
         RBT_TRANSVERSAL = 11,

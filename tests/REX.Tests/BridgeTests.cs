@@ -97,6 +97,9 @@ namespace REX.Tests
             Assert.Equal(2.4, section.CenterPoint.Z.Value - start.Z.Value, 4);
             Assert.True(section.LeftPoint != null && section.RightPoint != null, "cross-section edges");
             Assert.Equal(12, Math.Abs(section.RightPoint.Y - section.LeftPoint.Y), 3);
+            // its edges 0.02 below the axis, as the file's cross-section points have them
+            Assert.Equal(-0.02, section.LeftPoint.Z.Value - section.CenterPoint.Z.Value, 3);
+            Assert.Equal(-0.02, section.RightPoint.Z.Value - section.CenterPoint.Z.Value, 3);
         }
     
         [Fact]
@@ -221,6 +224,14 @@ namespace REX.Tests
             Assert.Equal(2, middle.Z.Value - start.Z.Value, 3);
             CrossSection section = road.GetCorssSection(100);
             Assert.Equal(12, Math.Abs(section.RightPoint.Y - section.LeftPoint.Y), 3);
+            // the edges where the corridor has them: 0.12 below the axis (the section stands normal to the 2 % grade,
+            // so a point below the axis lies that much ahead of it: 0.12 * 0.02)
+            foreach (SpaceXYZ edge in new[] { section.LeftPoint, section.RightPoint })
+            {
+                Assert.Equal(-0.12, edge.Z.Value - middle.Z.Value, 3);
+                Assert.Equal(0.0024, edge.X - middle.X, 4);
+            }
+            Assert.Equal(6, section.LeftPoint.Y - middle.Y, 3);
         }
 
         [Fact]

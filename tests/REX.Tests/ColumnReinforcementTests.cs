@@ -1,9 +1,11 @@
+using System;
 using System.IO;
 using System.Linq;
 using Autodesk.Revit.DB;
 using Autodesk.Revit.DB.Structure;
 using Autodesk.Revit.UI;
 using Host;
+using RobotOM;
 using Xunit;
 
 namespace REX.Tests
@@ -34,6 +36,25 @@ namespace REX.Tests
             Rebar[] rebars = doc.AllElements.OfType<Rebar>().ToArray();
             Assert.NotEmpty(rebars);
             Assert.All(rebars, r => Assert.Same(column, r.Host));
+        }
+
+        // (b) in the analysis program: on the RC column open in its RC column module (40x40 cm, its
+        // steels and bar standard) the main form opens; OK writes the bars into the column: the four
+        // corner bars and the stirrups, of the standard's diameters.
+        [Fact]
+        public void RcColumnInTheAnalysisProgramGetsItsBars()
+        {
+            AnalysisHost.Load(Sample("rccolumn.model"));
+            IRobotProjectComponentMngr components = RobotHost.Application.Project.ComponentMngr;
+            IRConcrColumn column = (IRConcrColumn)((IRobotProjectComponent)components.Get(IRobotProjectComponentType.I_PCT_RCCOLUMN, components.StdLevelName).Get(1)).Data;
+
+            AutoOk.Arm();
+            Assert.True(new REX.DReinfColumn.ExtensionModule().Run());
+
+            var bars = column.Reinforcement.Bars.Cast<butl.RCReinforcingBar>().ToArray();
+            Assert.Equal(4, bars.Count(b => b.Type == butl.IRCBarType.I_RCBT_LONGITUDINAL));
+            Assert.NotEmpty(bars.Where(b => b.Type == butl.IRCBarType.I_RCBT_TRANSVERSAL));
+            Assert.All(bars, b => Assert.Contains(Math.Round(b.Diameter * 1000, 6), new[] { 8.0, 10, 12, 16, 20, 25 }));
         }
     }
 }

@@ -35,7 +35,7 @@ namespace REX.Tests
 
             // The module asks for "HEB 100" (016's TestFamilyConversion path).
             REXFamilyType_DBSection alias = (REXFamilyType_DBSection)rex.GetEmptyFamilyOfAlias(EElementType.Beam, "HE100B", ECategoryType.Section);
-            Assert.Equal("EURO", alias.Parameters.DBName);
+            Assert.Equal("EUROpro", alias.Parameters.DBName);
             REXFamilyType_DBSection section = (REXFamilyType_DBSection)rex.GetFamily(alias.Description, EElementType.Beam, EMaterial.Steel, ECategoryType.Section);
             Assert.Equal("HEB 100", section.TypeName);
             Assert.Equal(0.100, section.Parameters.Dimensions.H, 6);
@@ -45,7 +45,7 @@ namespace REX.Tests
             Assert.NotNull(symbol);
             Assert.Same(doc, symbol.Document);
             Assert.Equal("HEB 100", symbol.Name);
-            Assert.Equal("EURO I", symbol.Family.Name);
+            Assert.Equal("EUROpro I", symbol.Family.Name);
             Assert.Equal(0.100 / 0.3048, symbol.get_Parameter("h").AsDouble(), 9);
             // A second request finds the same type instead of creating one.
             Assert.Same(symbol, rvt.GetElement(section, ECategoryType.Section));
@@ -55,7 +55,7 @@ namespace REX.Tests
             Assert.Equal(ECategoryType.Section, rvt.GetCertifiedCategoryOfElement(beam));
             REXFamilyType_DBSection back = (REXFamilyType_DBSection)rvt.GetFamily(beam, ECategoryType.Section);
             Assert.Equal("HEB 100", back.Parameters.GetName());
-            Assert.Equal("EURO", back.Parameters.DBName);
+            Assert.Equal("EUROpro", back.Parameters.DBName);
             Assert.Equal(EElementType.Beam, back.ElementType);
             Assert.Null(rvt.GetFamily(beam, ECategoryType.Profile));
             Assert.Equal(0, back.CompareTo(section));
@@ -187,7 +187,7 @@ namespace REX.Tests
             section.Description.DIM1 = 200;
             REXFamilyType_DBSection found = (REXFamilyType_DBSection)rex.GetFamily(section, EElementType.Column, EMaterial.DIMENSIONED, ECategoryType.GEOMETRIC);
             Assert.Equal("HEA 200", found.TypeName);
-            Assert.Equal("EURO", found.Parameters.DBName);
+            Assert.Equal("EUROpro", found.Parameters.DBName);
             REXMaterialDBDescription material = new REXMaterialDBDescription("RmatEURO");
             material.Description.NAME = "S235";
             REXFamilyType_Material steel = (REXFamilyType_Material)rex.GetFamily(material, EElementType.Beam, EMaterial.DIMENSIONED, ECategoryType.MATERIAL);

@@ -138,6 +138,39 @@ namespace REX.Tests
             Assert.Equal(1, joint.Bolts.Rows);
         }
 
+        // (e) 024, end plate, in the detailing host: the create command of stubs/Host/samples/
+        // endplate-drawing.model picks the column HEA300 (face at x 145 mm) and the beam IPE300 (at
+        // z 3500), its screen is answered OK, and the bolted connection is built in the drawing: an end
+        // plate as thick as the column flange and as wide as the beam flange against the column's face,
+        // the beam cut back by it, two welds of the beam to the plate and a bolt group through it.
+        [Fact]
+        public void EndPlateInTheDetailingHostBuildsTheConnectionInTheDrawing()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
+            Func<string, Autodesk.SOLRADEX.StandIn.DrawingEntity> named = name => h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, name));
+            int beam = named("B1").Id;
+
+            bool result = DetailingStart.Start(typeof(REX.DSteelConnB2CEP.Application), DetailingStart.Context(h, "SOLRADEXCreate", true));
+
+            Assert.True(result);
+            var plate = h.Database.Entities.Single(e => e.Data.Count("RBCS_PLT_A_SHAPE") > 0);
+            var shape = plate.Data.Attribute("RBCS_PLT_A_SHAPE");
+            Assert.Equal(14.0, shape.Get<double>("RBCS_PLT_P_THICKN"), 6);
+            Assert.Equal(150.0, shape.Get<double>("RBCS_PLT_P_WIDTH"), 6);
+            Assert.InRange(shape.Get<double>("RBCS_PLT_P_LENGTH"), 300.0, 600.0); // the beam's depth and the plate's overhangs
+            var at = plate.Data.Attribute("RBCS_PLT_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_PLT_P_ORIGIN");
+            Assert.Equal(145.0 + 14, at.x, 6);
+            Assert.Equal(0.0, at.y, 6);
+            Assert.Equal(3500.0, at.z, 6);
+            Assert.Equal("RBCS_FITLINE_OBJ", named("B1").Data.Attribute("RBCS_PART_A_MACH").Get<string>("RBCS_MACH_P_APPEND"));
+            Assert.Equal(2, h.Database.Entities.Count(e => e.Data.Count("RBCS_WELD_A_DEFINE") > 0
+                && e.Data.Attribute("RBCS_WELD_A_DEFINE").Get<int>("RBCS_WELD_P_MASTER") == beam
+                && e.Data.Attribute("RBCS_WELD_A_DEFINE").Get<int>("RBCS_WELD_P_SLAVE") == plate.Id));
+            // the bolt group: rows and columns of bolts, set out on the plate's face
+            var bolts = h.Database.Entities.Single(e => e.Data.Count("RBCS_DRILL_A_DRMAP") > 0 && e.Data.Attribute("RBCS_DRILL_A_DRMAP").Get<int>("RBCS_DRILL_P_ROW") > 0).Data;
+            Assert.Equal(145.0 + 14, bolts.Attribute("RBCS_BOLT_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_BOLT_P_ORIGIN").x, 6);
+        }
+
         // A connection's parameter set as a detailing-host connection declares it: a plate thickness,
         // a bolt count and a weld flag.
         private class EndPlateParameters : RbcsStructure

@@ -20,7 +20,7 @@ namespace REX.Tests
     // Issue 16: the synchronization modules, attached to their hosts as stubs/Host attaches them (the
     // samples stubs/Host/samples/sync-*.model), read the host's model into the reference model (001 the
     // BIM host, 021 the analysis program, 015 the steel drawing, 030 the formwork drawing) and write a
-    // changed one back (001, 030); the analysis program's model goes into an empty BIM document; and
+    // changed one back (001, 015, 030); the analysis program's model goes into an empty BIM document; and
     // their reinforcement library (013) draws a bar on a new drawing, reads it back and distributes it.
     public class SynchronizationTests
     {
@@ -118,6 +118,32 @@ namespace REX.Tests
             Assert.Equal("HEA 200", column.SectionFT.ft.TypeName);
             Assert.Equal("S235", column.MaterialFT.ft.TypeName);
             Assert.Equal("IPE 200", Member<RefBeam>(model, 1).SectionFT.ft.TypeName);
+        }
+
+        [Fact]
+        public void SteelDrawingMembersAreCreatedUpdatedAndErased()
+        {
+            ISynchronizationModule module = new REX.ModelSynch.SolradexSteel.SynchronizationModule();
+            ReferenceModel model = Load("steel", "sync-steel.model", module);
+            RefColumn column = Member<RefColumn>(model, 0);
+            REXFamilyConverter rex = new REXFamilyConverter();
+            column.SectionFT.ft = (REXFamilyType_Section)rex.GetFamily(rex.GetEmptyFamilyOfAlias(EElementType.Column, "HEB 200", ECategoryType.Section).Description, EElementType.Column, EMaterial.Steel, ECategoryType.Section);
+            column.UpdateSection = true;
+            Member<RefBeam>(model, 1).Mark4Delete = true;
+            // a second column, 6 m along x, as the other side gives a new member
+            ReferenceModel other = new ReferenceModel();
+            module.LoadRefModel(ref other, new Progress(), EnumSynchAppType.BIM);
+            RefColumn added = Member<RefColumn>(other, 0);
+            ((DataLocationPoint)added.location).Point.x = 6.0;
+            added.Mark4Create = true;
+            model.Add(added);
+
+            Assert.True(module.UpdateRefModel(ref model, new Progress()));
+
+            List<DrawingEntity> profiles = DetailingHost.Current.Database.Entities.Where(e => e.ObjectName == "RbCSMdlProfile").ToList();
+            Assert.Equal(2, profiles.Count);
+            Assert.Equal("HEB 200", profiles[0].Data.Attribute("RBCS_PRF_A_SEC").Get("RBCS_PRF_P_SEC_TYPE"));
+            Assert.Equal(6000.0, ((double[])profiles[1].Data.Attribute("RBCS_PRF_A_DEFINE").Get("RBCS_REP_DEFINE_P_ORIGIN"))[0], 3);
         }
 
         [Fact]

@@ -63,23 +63,27 @@ namespace FootingReinforcement
     /// <summary>
     /// The footing and column as the calculation takes them: kinds, sizes, sections and outlines
     /// (x y z triples), base point and the generation switches.
+    /// The handlers and the drawing builders name one value in several ways (the BIM handler's
+    /// sections, the detailing handler's outlines, the builders' points): each such name stands for
+    /// the one value.
     /// </summary>
     internal struct GenerationContext
     {
         public int ElementIndex;
-        public FootingKind Footing;
         public FootingKind FootingType;
-        public FootingKind Kind;
-        public ColumnKind Column;
+        public FootingKind Footing { get { return FootingType; } set { FootingType = value; } }
+        public FootingKind Kind { get { return FootingType; } set { FootingType = value; } }
         public ColumnKind ColumnType;
+        public ColumnKind Column { get { return ColumnType; } set { ColumnType = value; } }
+        /// <summary>Height of the footing's straight part: the slab under a stepped or tapered top.</summary>
         public double AdditionalHeight;
+        public double TopThickness { get { return AdditionalHeight; } set { AdditionalHeight = value; } }
         public double BottomLevel;
         public double ColumnHeight;
         public double ColumnHalfWidth;
         public double ColumnRadius;
-        public double ColumnSize;
-        public double Radius;
-        public double TopThickness;
+        public double Radius { get { return ColumnRadius; } set { ColumnRadius = value; } }
+        public double ColumnSize { get { return ColumnRadius; } set { ColumnRadius = value; } }
         public double DimensionOffset;
         public bool BottomOrientation;
         public bool TopOrientation;
@@ -87,21 +91,22 @@ namespace FootingReinforcement
         public double[] BottomSection;
         public double[] TopSection;
         public double[] ColumnSection;
-        public double[] BottomOutline;
-        public double[] TopOutline;
-        public double[] ColumnOutline;
+        public double[] BottomOutline { get { return BottomSection; } set { BottomSection = value; } }
+        public double[] TopOutline { get { return TopSection; } set { TopSection = value; } }
+        public double[] ColumnOutline { get { return ColumnSection; } set { ColumnSection = value; } }
+        public double[] BasePoints { get { return BottomSection; } set { BottomSection = value; } }
+        public double[] TopPoints { get { return TopSection; } set { TopSection = value; } }
+        public double[] ColumnPoints { get { return ColumnSection; } set { ColumnSection = value; } }
         public bool HasBottomOutline;
         public bool HasTopOutline;
         public bool HasColumnOutline;
         public double[] BasePoint;
-        public double[] BasePoints;
-        public double[] TopPoints;
-        public double[] ColumnPoints;
         public bool DrawSteelColumn;
         public string SteelSection;
-        public bool FormworkOnly;
-        public bool OnlyGeometry;
+        /// <summary>Only the formwork (the concrete bodies) is drawn, no bars.</summary>
         public bool IsFormwork;
+        public bool FormworkOnly { get { return IsFormwork; } set { IsFormwork = value; } }
+        public bool OnlyGeometry { get { return IsFormwork; } set { IsFormwork = value; } }
     }
 
     /// <summary>

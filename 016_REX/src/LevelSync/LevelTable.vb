@@ -695,9 +695,9 @@ Partial Module LevelTable
             For i = 0 To levelCount - 1
                 Dim elevation As Double
                 elevation = levelElevations(i)
-                ' The value read as point.Z(2) is taken in feet and converted to meters before
+                ' The point's Z, point(2), is taken in feet and converted to meters before
                 ' comparing.
-                distance = System.Math.Abs(elevation - (point.Z(2) * FeetToMeters))
+                distance = System.Math.Abs(elevation - (point(2) * FeetToMeters))
                 ' The first level seeds the best distance, and ties keep the earlier index. The
                 ' result is Nothing when the table is empty.
                 If (i = 0) Or (distance < bestDistance) Then

@@ -870,6 +870,7 @@ Namespace RevitRobotMaterials
                             _materials_structuralmaterialotypes__revit__map__elementids.Add(CStr(material_id.IntegerValue), same_ids)
                         End If
 
+                        result = CType(RevitSections.SectionLoader.GetElementById(material_id), Material)
                         found = True
                         Exit For
                     End If

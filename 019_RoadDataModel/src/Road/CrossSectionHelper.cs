@@ -255,10 +255,9 @@ namespace RoadDataModel.Road
 
 				float[,] rm = Matrix3x3((float)rotationRad.X, (float)rotationRad.Y, 0);
 
-				// Here a positive slope raises the edge, which is the opposite sign to the tangent
-				// overload.
-				Point3Df rotatedLeftPointf = new Point3Df(0, (float)w1, (float)(w1 * s1) * 0.01f);
-				Point3Df rotatedRightPointf = new Point3Df(0, -(float)w2, (float)(w2 * s2) * 0.01f);
+				// As in the tangent overload, a positive slope lowers the edge.
+				Point3Df rotatedLeftPointf = new Point3Df(0, (float)w1, -(float)(w1 * s1) * 0.01f);
+				Point3Df rotatedRightPointf = new Point3Df(0, -(float)w2, -(float)(w2 * s2) * 0.01f);
 				Point3Df rotatedBottomPointf = new Point3Df(0, 0, -1);
 
 				Point3Df rLPf = Multiply(rotatedLeftPointf, rm);

@@ -503,8 +503,8 @@ namespace RoadDataModel.Road
                 newCrossSection.RightOffset = GeomUtility.GetLength(centerTemp, rightTemp);
 
                 //calculate back slope
-                double leftDeltaZ = (newCrossSection.LeftPoint.Z ?? 0) - (newCrossSection.CenterPoint.Z ?? 0);
-                double rightDeltaZ = (newCrossSection.RightPoint.Z ?? 0) - (newCrossSection.CenterPoint.Z ?? 0);
+                double leftDeltaZ = (newCrossSection.CenterPoint.Z ?? 0) - (newCrossSection.LeftPoint.Z ?? 0);
+                double rightDeltaZ = (newCrossSection.CenterPoint.Z ?? 0) - (newCrossSection.RightPoint.Z ?? 0);
 
                 newCrossSection.LeftSlope = leftDeltaZ / newCrossSection.LeftOffset * 100;
                 newCrossSection.RightSlope = rightDeltaZ / newCrossSection.RightOffset * 100;

@@ -4,17 +4,18 @@ namespace BarLists
     /// The bar records (bar norm results) the calculator and the export build their bar lists from.
     /// The fields carry the names their callers use: the short generated names come from the
     /// calculator, the drawers and the analysis-program handler, the readable ones from the BIM-
-    /// host and detailing-host handlers; where two names stand for the same value they are still
-    /// separate fields.
+    /// host and detailing-host handlers; where two names stand for the same value
+    /// (the two writers fill the one the calculator reads), the readable name is a property over the
+    /// generated field.
     /// </summary>
     internal struct SteelParameters // a value: its callers start it as default(SteelParameters) and fill it through ref
     {
         public BarNorms.BarNormResult[] xJZV3yy27;
-        public BarNorms.BarNormResult[] Records;
-        public BarNorms.BarNormResult[] Bars;
-        public BarNorms.BarNormResult[] m_ArrayDistinctiveBarType;
+        public BarNorms.BarNormResult[] Records { get { return xJZV3yy27; } set { xJZV3yy27 = value; } }
+        public BarNorms.BarNormResult[] Bars { get { return xJZV3yy27; } set { xJZV3yy27 = value; } }
+        public BarNorms.BarNormResult[] m_ArrayDistinctiveBarType { get { return xJZV3yy27; } set { xJZV3yy27 = value; } }
         public int iMPAwmTou;
-        public int m_DistinctiveBarTypeCnt;
-        public int RecordCount;
+        public int m_DistinctiveBarTypeCnt { get { return iMPAwmTou; } set { iMPAwmTou = value; } }
+        public int RecordCount { get { return iMPAwmTou; } set { iMPAwmTou = value; } }
     }
 }

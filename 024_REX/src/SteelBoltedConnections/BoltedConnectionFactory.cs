@@ -319,7 +319,8 @@ namespace SteelBoltedConnections
 			connData.Beam.Section.Dimens.tw=ToDataUnits(m_Profile1.WebThickness);
 			connData.Beam.Section.Dimens.tf=ToDataUnits(m_Profile1.FlangeThickness);
 			connData.Beam.Section.Dimens.r = ToDataUnits(m_Profile1.RootRadius);
-			connData.Beam.angle=m_Profile.Matrix.XVector.AngleBy(m_Profile1.Matrix.XVector);
+			// the beam's slope: 0 for a beam square to the column, as the data reads it
+			connData.Beam.angle=Math.PI/2-m_Profile.Matrix.XVector.AngleBy(m_Profile1.Matrix.XVector);
 			#endregion
 
 			string[] boltDiam=new string[boltParams.DiameterList.Length];
@@ -827,7 +828,7 @@ namespace SteelBoltedConnections
 				wel1.WeldThick=connData.Welds.Plate.ver*1000;
 
 				wayDir=new Vector3d(flplate.Matrix.YVector);
-				WeldAutoWay wa1=wel.GetWay();
+				WeldAutoWay wa1=wel1.GetWay();
 				SetWeldFrags(ref wa1,wayDir,t);
 				wel1.Update(true);
 
@@ -926,7 +927,7 @@ namespace SteelBoltedConnections
 				wel1.WeldThick=connData.Welds.Plate.ver*1000;
 
 				wayDir=new Vector3d(pr1.Matrix.YVector);
-				WeldAutoWay wa1=wel.GetWay();
+				WeldAutoWay wa1=wel1.GetWay();
 				SetWeldFrags(ref wa1,wayDir,t);
 				wel1.Update(true);
       }
@@ -994,7 +995,7 @@ namespace SteelBoltedConnections
 			// The two Y axes must be parallel, so the column and beam webs lie in one plane.
 			if(!m_Profile.Matrix.YVector.IsParallel(m_Profile1.Matrix.YVector))return false;
 
-			Plane plane=m_Profile.HPlanes[0];
+			Plane plane=new Plane(m_Profile.HPlanes[0]);
 			// The column's outer face plane is moved by half the column depth, which puts it on
 			// the column centre plane; the connection origin is found there.
 			plane.Offset=plane.Offset+m_Profile.Depth/2;

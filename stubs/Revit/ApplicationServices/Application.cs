@@ -61,9 +61,11 @@ namespace Autodesk.Revit.ApplicationServices
             return d;
         }
 
+        /// <summary>A family document from a template: of the category of the template kept under the path, if one is.</summary>
         public Document NewFamilyDocument(string templatePath)
         {
-            return new Document(this, System.IO.Path.GetFileNameWithoutExtension(templatePath), true);
+            Document template = FindDocument(templatePath);
+            return new Document(this, System.IO.Path.GetFileNameWithoutExtension(templatePath), true) { FamilyCategory = template == null ? null : template.FamilyCategory };
         }
 
         public Document NewProjectDocument(string templatePath)
@@ -71,7 +73,7 @@ namespace Autodesk.Revit.ApplicationServices
             return new Document(this, System.IO.Path.GetFileNameWithoutExtension(templatePath), false);
         }
 
-        /// <summary>The shared-parameter file named by SharedParametersFilename, or null where no name is set.</summary>
+        /// <summary>The shared-parameter file named by SharedParametersFilename (what the file on disk holds), or null where no name is set.</summary>
         public DefinitionFile OpenSharedParameterFile()
         {
             if (string.IsNullOrEmpty(SharedParametersFilename)) return null;
@@ -79,6 +81,7 @@ namespace Autodesk.Revit.ApplicationServices
             if (!m_parameterFiles.TryGetValue(SharedParametersFilename, out file))
             {
                 file = new DefinitionFile(SharedParametersFilename);
+                if (System.IO.File.Exists(SharedParametersFilename)) file.Read();
                 m_parameterFiles[SharedParametersFilename] = file;
             }
             return file;

@@ -40,6 +40,9 @@ namespace Autodesk.Revit.DB
         public Settings Settings { get; private set; }
         public BindingMap ParameterBindings { get; private set; }
 
+        /// <summary>The category of the family a family document defines (what its template gives it), or null.</summary>
+        public BuiltInCategory? FamilyCategory { get; set; }
+
         /// <summary>The transaction now open on the document, or null.</summary>
         internal Transaction OpenTransaction { get; set; }
 
@@ -183,6 +186,7 @@ namespace Autodesk.Revit.DB
         {
             if (!IsFamilyDocument) throw new Autodesk.Revit.Exceptions.InvalidOperationException("The document is not a family document.");
             Family family = project.AddElement(new Family { Name = Title, FamilyDocument = this });
+            if (FamilyCategory.HasValue) family.Category = project.Settings.Categories.get_Item(FamilyCategory.Value);
             if (FamilyManager.Types.IsEmpty)
             {
                 // a family that defines no type has its one default type, under the family's name

@@ -39,7 +39,13 @@ namespace Autodesk.Revit.DB
         [System.Runtime.CompilerServices.IndexerName("Items")]
         public Category this[BuiltInCategory category] { get { return get_Item(category); } }
 
-        public IEnumerator GetEnumerator() { return m_items.Values.GetEnumerator(); }
+        /// <summary>Every category the host knows.</summary>
+        public IEnumerator GetEnumerator()
+        {
+            foreach (BuiltInCategory category in Enum.GetValues(typeof(BuiltInCategory)))
+                if (category != BuiltInCategory.INVALID) get_Item(category);
+            return new List<Category>(m_items.Values).GetEnumerator();
+        }
     }
 
     public class CategorySet : IEnumerable
@@ -126,6 +132,37 @@ namespace Autodesk.Revit.DB
 
         public string Filename { get; private set; }
         public DefinitionGroups Groups { get; private set; }
+
+        /// <summary>
+        /// The groups and definitions the file on disk holds: tab-separated lines "GROUP id name" and
+        /// "PARAM guid name datatype datacategory groupid visible" (other lines are headers or comments).
+        /// </summary>
+        internal void Read()
+        {
+            Dictionary<string, DefinitionGroup> groups = new Dictionary<string, DefinitionGroup>();
+            foreach (string line in System.IO.File.ReadAllLines(Filename))
+            {
+                string[] f = line.Split('\t');
+                if (f[0] == "GROUP" && f.Length > 2)
+                    groups[f[1]] = Groups.Create(f[2]);
+                else if (f[0] == "PARAM" && f.Length > 5 && groups.ContainsKey(f[5]))
+                    groups[f[5]].Definitions.Add(new ExternalDefinition(f[2], TypeOf(f[3]), new Guid(f[1])));
+            }
+        }
+
+        private static ParameterType TypeOf(string dataType)
+        {
+            switch (dataType)
+            {
+                case "TEXT": return ParameterType.Text;
+                case "INTEGER": return ParameterType.Integer;
+                case "NUMBER": return ParameterType.Number;
+                case "LENGTH": return ParameterType.Length;
+                case "ANGLE": return ParameterType.Angle;
+                case "MATERIAL": return ParameterType.Material;
+            }
+            return ParameterType.Invalid;
+        }
     }
 
     public class DefinitionGroups : IEnumerable
@@ -179,6 +216,8 @@ namespace Autodesk.Revit.DB
             m_items.Add(d);
             return d;
         }
+
+        internal void Add(ExternalDefinition definition) { m_items.Add(definition); }
 
         public IEnumerator GetEnumerator() { return m_items.GetEnumerator(); }
     }

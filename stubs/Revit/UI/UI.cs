@@ -35,8 +35,17 @@ namespace Autodesk.Revit.UI
 
         public Autodesk.Revit.ApplicationServices.Application Application { get; private set; }
 
+        // one active document a running host: every UI application of it shows the same one
+        private static readonly System.Runtime.CompilerServices.ConditionalWeakTable<Autodesk.Revit.ApplicationServices.Application, UIDocument[]> activeDocuments =
+            new System.Runtime.CompilerServices.ConditionalWeakTable<Autodesk.Revit.ApplicationServices.Application, UIDocument[]>();
+        private UIDocument m_activeUIDocument;
+
         /// <summary>The active document (set by the host).</summary>
-        public UIDocument ActiveUIDocument { get; set; }
+        public UIDocument ActiveUIDocument
+        {
+            get { return Application == null ? m_activeUIDocument : activeDocuments.GetValue(Application, a => new UIDocument[1])[0]; }
+            set { if (Application == null) m_activeUIDocument = value; else activeDocuments.GetValue(Application, a => new UIDocument[1])[0] = value; }
+        }
 
         public event EventHandler<DialogBoxShowingEventArgs> DialogBoxShowing;
 

@@ -28,10 +28,47 @@ Public Class clChangesCollector
 
     End Sub
 
+    ''' <summary>
+    ''' Compares the ends of the instance's analytical line with the ends of its bar (given in
+    ''' Revit coordinates) and registers the difference under the instance id. Both sides are
+    ''' kept in metres, the unit of the dialog's ranges. An instance without a single analytical
+    ''' line, or with the same ends, registers nothing.
+    ''' </summary>
     Public Sub CompareElementsAndRegisterBarChanges(FamilyInstance As FamilyInstance, _
                                                     RSABarNumber As Integer, RSAStorey As String, RSAStartPoint() As Double, RSAEndPoint() As Double)
 
+        Dim mCurve As Curve = RevitFamilyTools.RevitFamilyUtils.GetAnalyticalCurve(RevitFamilyTools.RevitFamilyUtils.GetAnalyticalModel(FamilyInstance))
+        If mCurve Is Nothing Then Exit Sub
+
+        Dim Change As New clBarChangeItem
+        Change.RSAId = RSABarNumber
+        Change.RSAStorey = RSAStorey
+        Change.RSTId = FamilyInstance.Id.IntegerValue
+        Change.RSTTypeId = FamilyInstance.Category.Id.IntegerValue
+        Change.RSTIsSlantedColumn = FamilyInstance.IsSlantedColumn
+        If Not FamilyInstance.Symbol Is Nothing Then
+            Change.RSTType = FamilyInstance.Symbol.Name
+            If Not FamilyInstance.Symbol.Family Is Nothing Then Change.RSTFamily = FamilyInstance.Symbol.Family.Name
+        End If
+
+        clTransform.Instance.PointRST2RSA(mCurve.EndPoint(0), Change.RSTPoint1(0), Change.RSTPoint1(1), Change.RSTPoint1(2))
+        clTransform.Instance.PointRST2RSA(mCurve.EndPoint(1), Change.RSTPoint2(0), Change.RSTPoint2(1), Change.RSTPoint2(2))
+        clTransform.Instance.PointRST2RSA(RSAStartPoint(0), RSAStartPoint(1), RSAStartPoint(2), Change.RSAPoint1(0), Change.RSAPoint1(1), Change.RSAPoint1(2))
+        clTransform.Instance.PointRST2RSA(RSAEndPoint(0), RSAEndPoint(1), RSAEndPoint(2), Change.RSAPoint2(0), Change.RSAPoint2(1), Change.RSAPoint2(2))
+
+        Change.CompareModelElements()
+
+        If Change.CMPType <> clChangeItem.CMPTypes.CMPNoChange Then dChanges(Change.RSTId) = Change
+
     End Sub
+
+    ''' <summary>
+    ''' A change of a bar (two ends, nPoints 0), made here because clChangeItem's constructor is
+    ''' protected.
+    ''' </summary>
+    Private Class clBarChangeItem
+        Inherits clChangeItem
+    End Class
 
     Public Sub CompareElementsAndRegisterPanelChanges(Element As Element, RSAObject As RobotObjObject, RSAStorey As String)
 
@@ -65,7 +102,20 @@ Public Class clChangesCollector
 
     End Function
 
+    ''' <summary>
+    ''' Applies every change with the action chosen in the dialog: a bar change (nPoints 0) moves
+    ''' its element to the bar's ends, a panel change only looks its element up, since the panels'
+    ''' levels and heights were taken over while the elements were synchronized.
+    ''' </summary>
     Public Sub ApplyModelChanges()
+
+        For Each ChangeEntry As KeyValuePair(Of Integer, clChangeItem) In dChanges
+            If ChangeEntry.Value.nPoints = 0 Then
+                RevitDelete(ChangeEntry.Key, ChangeEntry.Value)
+            Else
+                RevitNew(ChangeEntry.Key, ChangeEntry.Value)
+            End If
+        Next
 
     End Sub
 

@@ -11,10 +11,11 @@ Public Class clRBCT_Geom
     Private Const ZeroLength As Double = 0.000000001
 
     ''' <summary>
-    ''' Puts x, y, z into the point, making the array first when it is missing or too short.
+    ''' Puts x, y, z into the point, making the array first when it is missing or too short (an
+    ''' array of another element type, as Object, is kept and filled).
     ''' </summary>
     Public Sub InitPoint(ByRef p As Object, ByVal x As Double, ByVal y As Double, ByVal z As Double)
-        If p Is Nothing OrElse Not TypeOf p Is Double() OrElse CType(p, Double()).Length < 3 Then
+        If p Is Nothing OrElse Not TypeOf p Is Array OrElse CType(p, Array).Length < 3 Then
             p = New Double(3) {}
         End If
         p(0) = x

@@ -71,8 +71,8 @@ namespace REX.DReinfBeam.Resources.Dialogs
 
         private void MainForm_Closing(object sender, FormClosingEventArgs e)
         {
-            // The Close command's result decides whether the form may close.
-            DialogResult = DialogResult.Cancel;
+            // The Close command's result decides whether the form may close. The answer the form
+            // closes with stays (OK after a run): the start counts only OK as done.
             REXCommand com = new REXCommand(REXCommandType.Close);
             com.CommandObject = true;
             object result = ThisExtension.Command(ref com);
