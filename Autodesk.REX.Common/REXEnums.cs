@@ -62,7 +62,7 @@ namespace Autodesk.REX.Common
 		INTRF_USER = WPF,
 		i_install = WPF,
 		Document = WPF,
-		REX_INTERFACE_SI = WPF,
+		REX_INTERFACE_SI = Revit, // 010's detailing-host handler: its data take the SI (metric) defaults they have for the BIM host
 		Output = WPF,
 		API = Revit, // 003's start in the BIM host (DirectRevitAccess)
 		META = 22,
@@ -283,7 +283,7 @@ namespace Autodesk.REX.Common
 		Transfer = 14,
 		Open = 15,
 		Integration = 16,
-		DirectInterface = 17,
+		DirectInterface = Query, // 002's steel-connection manager asks a module for its API ("APIInterface")
 		Customization = 18,
 		Control = 19,
 		CanRunCommand = 20,

@@ -67,6 +67,8 @@ namespace Host
                         SetPaths(member, line);
                         if (member is IRConcrColumn)
                             SetColumn((IRConcrColumn)member, line, model);
+                        if (member is bbm.RCBeamClass)
+                            SetBeam((bbm.RCBeamClass)member, line, model);
                         break;
                     case "select":
                         RobotHost.Select((IRobotObjectType)Enum.Parse(typeof(IRobotObjectType), line.Name), line["list"]);
@@ -98,6 +100,38 @@ namespace Host
             }
             if (line["norm"] != null)
                 column.Steel.BarsDatabasePath = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(model.FileName), line["norm"]);
+        }
+
+        /// <summary>
+        /// An RC beam's spans (spans = their clear lengths), its supports (supports = their widths, one
+        /// more than the spans), the section of every span (dims = NAME:value,...), its steels (steel =
+        /// longitudinal,transversal) and its bar standard file (norm, beside the model file).
+        /// </summary>
+        private static void SetBeam(bbm.RCBeamClass beam, ModelFile.Line line, ModelFile model)
+        {
+            double[] spans = line.Numbers("spans");
+            double[] supports = line.Numbers("supports");
+            beam.Geometry.SpanNumber = spans.Length;
+            for (int i = 0; i < spans.Length; i++)
+            {
+                bbm.RCBeamSpanClass span = (bbm.RCBeamSpanClass)beam.Geometry.get_Span(i + 1);
+                span.Length = spans[i];
+                ((bbm.RCBeamSupportClass)span.LeftSupport).Width = supports[i];
+                ((bbm.RCBeamSupportClass)span.RightSupport).Width = supports[i + 1];
+                foreach (string dim in (line["dims"] ?? "").Split(new[] { ',' }, StringSplitOptions.RemoveEmptyEntries))
+                {
+                    string[] pair = dim.Split(':');
+                    ((bbm.RCBeamSegmentClass)span.get_Segment(1)).set_Dim((IRConcrBeamSectionDimType)Enum.Parse(typeof(IRConcrBeamSectionDimType), pair[0]), double.Parse(pair[1], System.Globalization.CultureInfo.InvariantCulture));
+                }
+            }
+            if (line["steel"] != null)
+            {
+                string[] steels = line["steel"].Split(',');
+                ((butl.IRCSteel)beam.Steel).set_SelectedName(butl.IRCSteelType.I_RCST_LONGITUDINAL, steels[0]);
+                ((butl.IRCSteel)beam.Steel).set_SelectedName(butl.IRCSteelType.I_RCST_TRANSVERSAL, steels[steels.Length - 1]);
+            }
+            if (line["norm"] != null)
+                ((IRConcrBeam)beam).Steel.BarsDatabasePath = System.IO.Path.Combine(System.IO.Path.GetDirectoryName(model.FileName), line["norm"]);
         }
 
         /// <summary>

@@ -13,6 +13,9 @@ namespace Host
         private static Timer timer;
         private static readonly HashSet<Form> pressed = new HashSet<Form>();
 
+        /// <summary>What the user fills in a window before pressing its OK (a choice, a file name), or null.</summary>
+        public static Action<Form> Answer;
+
         /// <summary>Starts watching for modal windows (call on the thread that shows them).</summary>
         public static void Arm(int intervalMs = 500)
         {
@@ -42,6 +45,8 @@ namespace Host
                 // the topmost modal window only: one a window opened over another is answered first
                 if (Application.OpenForms.Cast<Form>().Any(other => other != form && other.Visible && other.Modal && other.Owner == form))
                     continue;
+                if (Answer != null)
+                    Answer(form);
                 Button ok = OkButton(form);
                 if (ok == null)
                     continue;

@@ -9,6 +9,7 @@ using Autodesk.Revit.Attributes;
 using Autodesk.Revit.DB;
 using Autodesk.Revit.DB.Structure;
 using Autodesk.Revit.UI;
+using Autodesk.REX.Common;
 
 namespace Host
 {
@@ -57,6 +58,70 @@ namespace Host
                 transaction.Dispose();
             }
             return result;
+        }
+
+        /// <summary>
+        /// A module's automation called as a program that scripts the BIM host calls it: Execute of the
+        /// module's API on the selected elements with the template file; the error list and the elements
+        /// printed after it.
+        /// </summary>
+        public static int RunApi(ModelFile model, Type start, string template)
+        {
+            UIApplication ui = Load(model);
+            Document doc = ui.ActiveUIDocument.Document;
+            Dictionary<Element, string> before = doc.AllElements.ToDictionary(e => e, Describe);
+            List<string> errors = start == null ? null : ExecuteApi((REX.Common.REXApplication)Activator.CreateInstance(start), ui, template);
+            Console.WriteLine(errors == null ? "no automation" : "errors: " + errors.Count);
+            foreach (string error in errors ?? new List<string>())
+                Console.WriteLine("  " + error);
+            foreach (Element element in doc.AllElements)
+            {
+                string now = Describe(element), was;
+                Console.WriteLine((!before.TryGetValue(element, out was) ? "added:   " : was != now ? "changed: " : "         ") + now);
+            }
+            return errors == null || errors.Count > 0 ? 1 : 0;
+        }
+
+        /// <summary>
+        /// Execute of the module's API on the host's selection with the template file, in a transaction;
+        /// the error list, or null when the module gives no API. A template not there yet is first saved
+        /// from the module (its data on the selection), as the user saves one from the module.
+        /// </summary>
+        public static List<string> ExecuteApi(REX.Common.REXApplication application, UIApplication ui, string template)
+        {
+            using (Transaction transaction = new Transaction(ui.ActiveUIDocument.Document, "automation"))
+            {
+                transaction.Start();
+                REX.API.IExtensionAPI api = CreateApi(application, ui);
+                if (api == null)
+                    return null;
+                if (template != "" && !System.IO.File.Exists(template))
+                    Console.WriteLine("template " + template + (application.GetExtension().System.SaveToFile(template) ? " saved" : " not saved"));
+                List<string> errors = api.Automation.Execute(ui.ActiveUIDocument.Selection.Elements.Cast<object>().ToList(), template, false);
+                transaction.Commit();
+                return errors;
+            }
+        }
+
+        /// <summary>
+        /// The module created on the host's selection without its window, in the host's API context, and
+        /// the API object it hands out.
+        /// </summary>
+        public static REX.API.IExtensionAPI CreateApi(REX.Common.REXApplication application, UIApplication ui)
+        {
+            REXContext context = new REXContext();
+            context.Control.Mode = REXMode.Editing;
+            context.Control.ControlMode = REXControlMode.Revit;
+            ExternalCommandData data = new ExternalCommandData(ui);
+            ElementSet elements = ui.ActiveUIDocument.Selection.Elements;
+            string message = "";
+            new REX.Common.REXDirectRevitAccess().PresetContext(ref data, ref message, ref elements, ref context);
+            REX.Common.REXController.SetAPIRunContext(ref context);
+            context.Extension.References["REX_NoUI"] = true;
+            if (!new REXEnvironment(context.Control.EngineVersion).LoadEngine(ref context) || !application.Create(ref context))
+                return null;
+            REXCommand command = new REXCommand(REXCommandType.GetInformation, "APIInterface");
+            return application.GetExtension().Command(ref command) as REX.API.IExtensionAPI;
         }
 
         /// <summary>The host with the model file's elements in its active document and its selection.</summary>
@@ -128,7 +193,7 @@ namespace Host
             if (line.Has("level"))
                 element.Level = (Level)named[line["level"]];
             if (line.Has("material"))
-                element.AddParameter(BuiltInParameter.MATERIAL_ID_PARAM, named[line["material"]].Id);
+                element.AddParameter(BuiltInParameter.MATERIAL_ID_PARAM, named[line["material"]].Id).Definition.ParameterType = ParameterType.Material; // the host's material parameter is of the material type
             foreach (KeyValuePair<string, string> pair in line.Values.Where(p => !Known.Contains(p.Key)))
                 AddParameter(element, pair.Key, pair.Value, named);
             return element;

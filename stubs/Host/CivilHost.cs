@@ -205,5 +205,10 @@ namespace Host
         protected override IBDataExtension NewExtension() { return new BExtensionCivil3D(this); }
 
         protected override BExtensionUnitsBridge NewUnitsBridge() { return new BExtensionCivilUnitsBridge(this); }
+
+        private REX.Bridges.Common.Resources.Dialogs.BExtensionForm form;
+
+        /// <summary>The extension's window (its run and close hide it).</summary>
+        public override REXExtensionForm GetForm() { return form ?? (form = new REX.Bridges.Common.Resources.Dialogs.BExtensionForm(this)); }
     }
 }

@@ -39,15 +39,19 @@ namespace Host
         {
             DetailingHost h = Load(model);
             bool result = false;
+            REXResultType outcome = REXResultType.Unknown;
             if (start != null)
             {
                 ModelFile.Line drawing = model.Lines.FirstOrDefault(l => l.Kind == "drawing");
                 REXContext context = Context(h, args.Length > 3 ? args[3] : "SOLRADEXCreate", drawing != null && drawing["api"] == "net");
                 result = Start(start, context);
-                Console.WriteLine("result: " + result + " (" + context.Extension.Result + ")");
+                outcome = context.Extension.Result;
+                Console.WriteLine("result: " + result + " (" + outcome + ")");
             }
             Print();
-            return result ? 0 : 1;
+            // a main form that closes with Cancel after its OK has run the module (as 010's and 014's) ends
+            // the command well, as the BIM host's starts take it
+            return result || outcome == REXResultType.Ok || outcome == REXResultType.Cancel ? 0 : 1;
         }
 
         /// <summary>The running host with the model's drawing open; "select NAME" lines pick objects first.</summary>
@@ -105,6 +109,9 @@ namespace Host
         public static bool Start(Type start, REXContext context)
         {
             IREXApplication2 application = (IREXApplication2)Activator.CreateInstance(start);
+            // the module by its name (in the product, its assembly's: the Application's namespace)
+            if (string.IsNullOrEmpty(context.Extension.Name))
+                context.Extension.Name = start.Namespace;
             AutoOk.Arm(); // nobody at the screen: its modal windows are answered OK
             if (!new REXEnvironment(context.Control.EngineVersion).LoadEngine(ref context))
                 return false;

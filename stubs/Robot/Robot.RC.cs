@@ -478,8 +478,9 @@ namespace bbm
         public double get_Dim(IRCBeamSectionDim dim) { return dims.Get((int)dim); }
         public void set_Dim(IRCBeamSectionDim dim, double value) { dims.Set((int)dim, value); }
 
-        RobotOM.IRConcrBeamSectionType RobotOM.IRConcrBeamSegment.SectionType { get { return (RobotOM.IRConcrBeamSectionType)(int)SectionType; } }
+        RobotOM.IRConcrBeamSectionType RobotOM.IRConcrBeamSegment.SectionType { get { return SectionType == IRCBeamSectionType.I_HST_RECTANGLE ? RobotOM.IRConcrBeamSectionType.I_BST_RECTANGLE : (RobotOM.IRConcrBeamSectionType)(int)SectionType; } }
         public double get_Dim(RobotOM.IRConcrBeamSectionDimType dim) { return dims.Get(1000 + (int)dim); }
+        public void set_Dim(RobotOM.IRConcrBeamSectionDimType dim, double value) { dims.Set(1000 + (int)dim, value); }
     }
 
     [Serializable]

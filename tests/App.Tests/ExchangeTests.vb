@@ -69,6 +69,46 @@ Public Class ExchangeTests
         Next
     End Sub
 
+    ''' <summary>
+    ''' The analysis program's user moves the nodes of the second column half a metre along X and gives
+    ''' the beam (the bar between the two upper nodes) the steel section and material of the brace.
+    ''' </summary>
+    Private Shared Sub ChangeFrame(ByVal robot As RobotApplicationClass)
+        Dim model As RobotStructure = robot.Project.Structure
+        Dim nodes As IRobotCollection = model.Nodes.GetAll()
+        For i As Integer = 1 To nodes.Count
+            Dim node As RobotNode = CType(nodes.Get(i), RobotNode)
+            If node.X > 1 Then node.X = node.X + 0.5
+        Next
+        model.Labels.Store(model.Labels.Create(IRobotLabelType.I_LT_BAR_SECTION, "HEA200"))
+        Dim material As RobotLabel = model.Labels.Create(IRobotLabelType.I_LT_MATERIAL, "S235")
+        CType(material.Data, RobotMaterialData).Name = "S235"
+        model.Labels.Store(material)
+        Dim bars As IRobotCollection = model.Bars.GetAll()
+        For i As Integer = 1 To bars.Count
+            Dim bar As RobotBar = CType(bars.Get(i), RobotBar)
+            If CType(model.Nodes.Get(bar.StartNode), RobotNode).Z > 1 AndAlso CType(model.Nodes.Get(bar.EndNode), RobotNode).Z > 1 Then
+                bar.SetLabel(IRobotLabelType.I_LT_BAR_SECTION, "HEA200")
+                bar.SetLabel(IRobotLabelType.I_LT_MATERIAL, "S235")
+            End If
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The changes of ChangeFrame in the BIM host, after the changes dialog was answered: the second
+    ''' column and the beam's end moved by the half metre (1.64 feet), the beam of the new type and material.
+    ''' </summary>
+    Private Shared Sub AssertFrameChanged(ByVal ui As Autodesk.Revit.UI.UIApplication, ByVal answered As List(Of String))
+        Assert.Contains("clChangesSynchronizerDialog", answered)
+        Dim doc As Autodesk.Revit.DB.Document = ui.ActiveUIDocument.Document
+        Dim column As Autodesk.Revit.DB.FamilyInstance = doc.AllElements.OfType(Of Autodesk.Revit.DB.FamilyInstance)().First(Function(e) e.Name = "C2")
+        Assert.Equal(19.68 + 0.5 / 0.3048, CType(column.Location, Autodesk.Revit.DB.LocationPoint).Point.X, 2)
+        Dim beam As Autodesk.Revit.DB.FamilyInstance = doc.AllElements.OfType(Of Autodesk.Revit.DB.FamilyInstance)().First(Function(e) e.Name = "B1")
+        Assert.Equal(19.68 + 0.5 / 0.3048, CType(beam.Location, Autodesk.Revit.DB.LocationCurve).Curve.EndPoint(1).X, 2)
+        Assert.Equal("HEA200", beam.Symbol.Name)
+        Assert.Equal("S235", doc.Element(beam.Parameter(Autodesk.Revit.DB.BuiltInParameter.MATERIAL_ID_PARAM).AsElementId()).Name)
+    End Sub
+
     ''' <summary>The elevation (feet) of the upper level in the BIM host, where the floor stands.</summary>
     Private Shared Function UpperLevel(ByVal ui As Autodesk.Revit.UI.UIApplication) As Double
         Return ui.ActiveUIDocument.Document.AllElements.OfType(Of Autodesk.Revit.DB.Level)().First(Function(l) l.Name = "Level2").Elevation
@@ -78,8 +118,9 @@ Public Class ExchangeTests
     Public Sub UpdateLiveBringsTheAnalysisProgramsChangesBack()
         Dim ui As Autodesk.Revit.UI.UIApplication = ExchangeUser.LoadBuilding()
         Dim robot As RobotApplicationClass = SendLive(ui, New List(Of String))
-        ' the analysis program's user raises the top of the frame and the floor by one metre
+        ' the analysis program's user raises the top of the frame and the floor by one metre, moves the second column, changes the beam
         RaiseTop(robot)
+        ChangeFrame(robot)
         Dim answered As New List(Of String)
         Dim result = ExchangeUser.Run(ui, True, False, Nothing, answered)
         Assert.True(result = Autodesk.Revit.UI.Result.Succeeded, "result " & result.ToString() & " (windows: " & String.Join(", ", answered) & ")")
@@ -87,6 +128,7 @@ Public Class ExchangeTests
         ' the raised storey and floor take their level up by the metre (3.28 feet); the footing, a support there, stays
         Assert.Equal(11.48 + 1 / 0.3048, UpperLevel(ui), 2)
         Assert.Contains(ui.ActiveUIDocument.Document.AllElements, Function(e) e.Name = "F1")
+        AssertFrameChanged(ui, answered)
     End Sub
 
     <Fact>
@@ -97,10 +139,11 @@ Public Class ExchangeTests
         Dim ui As Autodesk.Revit.UI.UIApplication = ExchangeUser.LoadBuilding()
         RobotHost.Start() ' the running program (the exchange keeps its attachment between commands)
         Assert.Equal(Autodesk.Revit.UI.Result.Succeeded, ExchangeUser.Run(ui, False, True, file, New List(Of String)))
-        ' the file changed in the analysis program: the top of the frame and the floor one metre higher
+        ' the file changed in the analysis program: the top of the frame and the floor one metre higher, the second column moved, the beam changed
         Dim robot As RobotApplicationClass = RobotHost.Start()
         robot.Project.Open(file)
         RaiseTop(robot)
+        ChangeFrame(robot)
         robot.Project.SaveAs(file)
         Dim answered As New List(Of String)
         Dim result = ExchangeUser.Run(ui, True, True, file, answered)
@@ -109,6 +152,7 @@ Public Class ExchangeTests
         ' the raised storey and floor take their level up by the metre (3.28 feet); the footing, a support there, stays
         Assert.Equal(11.48 + 1 / 0.3048, UpperLevel(ui), 2)
         Assert.Contains(ui.ActiveUIDocument.Document.AllElements, Function(e) e.Name = "F1")
+        AssertFrameChanged(ui, answered)
     End Sub
 
     <Fact>

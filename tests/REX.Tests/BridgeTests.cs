@@ -252,7 +252,9 @@ namespace REX.Tests
             Assert.NotNull(bridge);
             Assert.NotNull(extension.ExtensionRevit);
 
-            // the profile families of the mass elements
+            // the install's mass family template (its families are of the Mass category) and the profile families of the mass elements
+            host.StoreDocument(REX.Bridges.Common.Bridge.Revit.BDefaultPathsRevit.Mass.GetFamilyTemplate(extension),
+                new Autodesk.Revit.DB.Document(null, "Mass", true) { FamilyCategory = Autodesk.Revit.DB.BuiltInCategory.OST_Mass });
             foreach (BElement element in new BElement[] { bridge.Decks[0], bridge.Roadways[0], bridge.Barriers[0] })
                 ((TestBridgeExtensionRevit)extension.ExtensionRevit).AddProfileFamily(element.Revit.FamilyFilePath, 10, 1);
 
@@ -281,13 +283,18 @@ namespace REX.Tests
             Assert.Equal(bridge.GetElements().Count(e => e.RevitId > 0), bridge.RevitIds.Count(id => id > 0));
             command.Commit();
 
-            // started again on the same model: the road instance is found in the host by its road type parameter
-            // (the bridge data is not asserted: the engine's host parameters are not bound in this host, see the report)
+            // started again on the same model: the road instance is found in the host by its road type parameter,
+            // and the road and the bridge are read back from the data stored on it
             TestBridgeApplication again;
             Host.AutoOk.Arm();
             TestBridgeExtension reopened = TestBridgeApplication.Start(REXInterfaceType.Revit, out again, ui, false);
             Host.AutoOk.Disarm();
             Assert.Same(road, reopened.ExtensionRevit.Data.Road);
+            Assert.NotSame(extension.Road, reopened.Road);
+            Assert.Equal(extension.Road.GetRoadCenterPoint(120).Z.Value, reopened.Road.GetRoadCenterPoint(120).Z.Value, 6);
+            TestBridge readBack = Assert.IsType<TestBridge>(reopened.Bridge);
+            Assert.Equal(bridge.GetElements().Select(e => e.GetType().Name + "@" + e.Station), readBack.GetElements().Select(e => e.GetType().Name + "@" + e.Station));
+            Assert.Equal(3, readBack.Bearings.Count);
         }
 
         private static T FindControl<T>(System.Windows.Forms.Control parent) where T : System.Windows.Forms.Control
@@ -477,6 +484,28 @@ namespace REX.Tests
             right.Side = BElementSide.Right;
             Barriers.Add(left);
             Barriers.Add(right);
+        }
+
+        /// <summary>Read back from the host: the elements as GetObjectData wrote them; the bearings are the supports'.</summary>
+        protected TestBridge(SerializationInfo info, StreamingContext context) : base(info, context)
+        {
+            BEx.Deserialize(info, context, "Abutments", Abutments);
+            BEx.Deserialize(info, context, "Piers", Piers);
+            BEx.Deserialize(info, context, "Decks", Decks);
+            BEx.Deserialize(info, context, "Roadways", Roadways);
+            BEx.Deserialize(info, context, "Barriers", Barriers);
+            foreach (BSupportWithBearings support in GetSupports())
+                Bearings.Add(support.GetBearings());
+        }
+
+        public override void GetObjectData(SerializationInfo info, StreamingContext context)
+        {
+            base.GetObjectData(info, context);
+            BEx.Serialize(info, context, "Abutments", Abutments);
+            BEx.Serialize(info, context, "Piers", Piers);
+            BEx.Serialize(info, context, "Decks", Decks);
+            BEx.Serialize(info, context, "Roadways", Roadways);
+            BEx.Serialize(info, context, "Barriers", Barriers);
         }
 
         public override void SerializeTemplate(SerializationInfo info, StreamingContext context) { }

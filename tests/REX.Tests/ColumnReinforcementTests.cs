@@ -1,4 +1,5 @@
 using System;
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using Autodesk.Revit.DB;
@@ -36,6 +37,31 @@ namespace REX.Tests
             Rebar[] rebars = doc.AllElements.OfType<Rebar>().ToArray();
             Assert.NotEmpty(rebars);
             Assert.All(rebars, r => Assert.Same(column, r.Host));
+        }
+
+        // (d) automation: a program that scripts the BIM host takes the module's API and executes it on
+        // the selected column with a template file (saved from the module first): the column gets its
+        // rebars, the error list is empty; a file that is no template gives the error list and no rebar.
+        [Fact]
+        public void AutomationGivesTheColumnItsRebarsFromATemplate()
+        {
+            UIApplication ui = BimHost.Load(Sample("building.model"));
+            Document doc = ui.ActiveUIDocument.Document;
+            FamilyInstance column = doc.AllElements.OfType<FamilyInstance>().Single(e => e.Name == "C1");
+            string template = Path.Combine(Path.GetTempPath(), "column-" + Guid.NewGuid().ToString("N") + ".rex");
+            string other = Path.GetTempFileName();
+            File.WriteAllText(other, "no template");
+
+            List<string> errors = BimHost.ExecuteApi(new REX.DReinfColumn.Application(), ui, template);
+
+            Assert.Empty(errors);
+            Rebar[] rebars = doc.AllElements.OfType<Rebar>().ToArray();
+            Assert.NotEmpty(rebars);
+            Assert.All(rebars, r => Assert.Same(column, r.Host));
+            Assert.NotEmpty(BimHost.ExecuteApi(new REX.DReinfColumn.Application(), ui, other));
+            Assert.Equal(rebars.Length, doc.AllElements.OfType<Rebar>().Count());
+            File.Delete(template);
+            File.Delete(other);
         }
 
         // (b) in the analysis program: on the RC column open in its RC column module (40x40 cm, its

@@ -9,7 +9,7 @@ using Xunit;
 
 namespace REX.Tests
 {
-    // 014, spread-footing reinforcement (issue 11), started as the BIM host starts it (stubs/Host).
+    // 014, spread-footing reinforcement (issue 11), started as the BIM host and the detailing host start it (stubs/Host).
     public class FootingTests
     {
         private static ModelFile Sample(string name)
@@ -78,6 +78,64 @@ namespace REX.Tests
             Assert.Equal(2, bars.Count(r => !IsVertical(r.Curves.Single())));
             // straight bars: the pages' first hook entry for the mat and the dowels is no hook
             Assert.All(bars, r => Assert.Null(r.StartHook));
+        }
+
+        // (a) Run for the analysis program ("Robot" run context, as the BIM host's link to it runs the
+        // module, the analysis program running): after OK the footing selected in the BIM model
+        // (2000x2000x500 mm) is exported into the RC footing open in the analysis program, its
+        // dimensions written there. (Its bars go with it only for a footing the module has already
+        // reinforced: the module tells the caller so in the context, IsReinfObject.)
+        [Fact]
+        public void SpreadFootingRunForTheAnalysisProgramExportsTheFooting()
+        {
+            AnalysisHost.Load(Sample("footing-robot.model"));
+            UIApplication ui = BimHost.Load(Sample("footing.model"));
+            ExternalCommandData commandData = new ExternalCommandData(ui);
+            ElementSet elements = ui.ActiveUIDocument.Selection.Elements;
+            string message = "";
+            REX.DReinfFootingSpread.Application application = new REX.DReinfFootingSpread.Application();
+            REXContext context = new REXContext();
+            context.Control.Mode = REXMode.Editing;
+            context.Control.ControlMode = REXControlMode.Revit;
+            new REX.Common.REXDirectRevitAccess().PresetContext(ref commandData, ref message, ref elements, ref context);
+            REX.Common.REXController.SetRunContext(ref context, "Robot");
+            Assert.True(new REXEnvironment(EngineLocator.GetEngineVersionName()).LoadEngine(ref context));
+            AutoOk.Arm();
+
+            Assert.True(application.Create(ref context));
+            application.Show();
+
+            RobotOM.RobotProjectComponentMngr components = RobotOM.RobotHost.Application.Project.ComponentMngr;
+            bsf.RCFoot foot = (bsf.RCFoot)((RobotOM.RobotProjectComponent)components.Get(RobotOM.IRobotProjectComponentType.I_PCT_RCFOOT, components.StdLevelName).Get(1)).Data;
+            Assert.Equal(2.0, foot.Geometry.get_Dim(bsf.IRCFootDimensionType.I_FDT_WIDTH), 2);
+            Assert.Equal(2.0, foot.Geometry.get_Dim(bsf.IRCFootDimensionType.I_FDT_DEPTH), 2);
+            Assert.Equal(0.5, foot.Geometry.get_Dim(bsf.IRCFootDimensionType.I_FDT_HEIGHT), 2);
+        }
+
+        // (b) The detailing host's command SOLRADEXCreate on a reinforcement drawing (the Host's detailing
+        // mode): the module opens with a new footing (a 2 m square footing under a 0.4 m square column),
+        // OK runs the calculation with the drawing's bar norm, registers the bar families and draws the
+        // footing: an element of the drawing's 3D reinforcement model with the footing's and the
+        // column's bodies, the two bar layers of the mat and the pier stirrup, and the drawings generated
+        // for that element.
+        [Fact]
+        public void SpreadFootingInTheDetailingHostDrawsTheFootingWithItsBars()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("footing-drawing.model"));
+            REXContext context = DetailingStart.Context(h, "SOLRADEXCreate");
+
+            DetailingStart.Start(typeof(REX.DReinfFootingSpread.Application), context);
+
+            Assert.Equal(REXResultType.Cancel, context.Extension.Result); // the main form's close after OK
+            RO3dDataLib.RO3dMngr model = (RO3dDataLib.RO3dMngr)h.Database.Settings.Attribute("RO3D").Get("MANAGER");
+            RO3dDataLib.IRO3dElement footing = Assert.Single(Enumerable.Range(1, model.Elements.Count).Select(model.Elements.Get));
+            Assert.Equal(RO3dDataLib.EROElementType.RO3d_Footing, footing.ElementType);
+            Assert.Equal(1, footing.Solid.MainBodies.Count);
+            Assert.Equal(1, footing.Solid.AdjoiningBodies.Count);
+            Assert.Equal(3, footing.Reinforcement.Items.Count);
+            Autodesk.SOLRADEX.StandIn.DrawingEntity drawing = Assert.Single(h.Database.Entities);
+            Assert.Equal("DRAWING", drawing.Kind);
+            Assert.Equal(footing.ReturnId().String, drawing.Text);
         }
 
         private static bool IsVertical(Curve c)

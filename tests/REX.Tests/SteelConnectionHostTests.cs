@@ -171,6 +171,83 @@ namespace REX.Tests
             Assert.Equal(145.0 + 14, bolts.Attribute("RBCS_BOLT_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_BOLT_P_ORIGIN").x, 6);
         }
 
+        // The example's content converter: a material, bolt diameter or class keeps its name from one program to the other.
+        private class SameNames : REX.API.Steel.IContentConverter
+        {
+            public void AddConversionInfo(int level, string message) { }
+            public object ConvertContextToGeneral(REX.API.Steel.ESteelConnectionContext context, REX.API.Steel.EContentType type, string description, string fileData) { return description; }
+            public string ConvertGeneralToContext(REX.API.Steel.ESteelConnectionContext context, REX.API.Steel.EContentType type, object content, ref string dbName) { return content as string; }
+        }
+
+        // The example's element mapper: the analysis program's bars, by number, onto the BIM host's members.
+        private class BarsToMembers : REX.Common.Steel.Connections.IElementMapper
+        {
+            public System.Collections.Generic.Dictionary<int, Element> Members = new System.Collections.Generic.Dictionary<int, Element>();
+            public object[] MapElements(REX.API.Steel.ESteelConnectionContext source, REX.API.Steel.ESteelConnectionContext dest, object[] elements)
+            {
+                return elements.Select(bar => (object)Members[Convert.ToInt32(bar)]).ToArray();
+            }
+        }
+
+        // (f) 002 as a library, a short example: a program in the BIM host exports the knee joint of the
+        // analysis program (knee.model: column bar 1, beam bar 2; 3 rows of 2 bolts set here) into its
+        // document (endplate.model: column C1, beam B1). The manager loads the end-plate module from its
+        // module folder (the engine root's Modules/DSteelConnB2CEP/DSteelConnB2CEP.dll, set up here as an
+        // installation has it), reads the joint through the module's API, maps the bars onto the members,
+        // and creates the connection on them with the joint's data.
+        [Fact]
+        public void SteelConnectionManagerExportsTheKneeJointIntoTheBimHost()
+        {
+            RobotApplicationClass.StopRunning();
+            AnalysisHost.Load(Sample("knee.model"));
+            RJointKnee knee = (RJointKnee)JointDialogUser.Joint(1);
+            knee.Bolts.Rows = 3;
+            knee.Bolts.Cols = 2;
+            UIApplication ui = BimHost.Load(Sample("endplate.model"));
+            Document doc = ui.ActiveUIDocument.Document;
+            Element[] before = doc.AllElements.ToArray();
+            string modules = Path.Combine(REXEnvironment.Root, "Modules");
+            Directory.CreateDirectory(Path.Combine(modules, "Shared"));
+            Directory.CreateDirectory(Path.Combine(modules, "DSteelConnB2CEP"));
+            File.Copy(typeof(REX.DSteelConnB2CEP.Application).Assembly.Location, Path.Combine(modules, "DSteelConnB2CEP", "DSteelConnB2CEP.dll"), true);
+            try
+            {
+                // the program's context in the BIM host, the engine's current one (as its module's Create sets it)
+                REXContext context = new REXContext();
+                context.Control.Mode = REXMode.Editing;
+                context.Control.ControlMode = REXControlMode.Revit;
+                ExternalCommandData data = new ExternalCommandData(ui);
+                ElementSet selection = ui.ActiveUIDocument.Selection.Elements;
+                string message = "";
+                new REX.Common.REXDirectRevitAccess().PresetContext(ref data, ref message, ref selection, ref context);
+                Assert.True(new REXEnvironment(context.Control.EngineVersion).LoadEngine(ref context));
+                REX.Common.REXController.m_Context = context;
+                BarsToMembers mapper = new BarsToMembers();
+                mapper.Members[1] = doc.AllElements.Single(e => e.Name == "C1");
+                mapper.Members[2] = doc.AllElements.Single(e => e.Name == "B1");
+                var manager = new REX.Common.Steel.Connections.REXSteelConnectionManager(context, new SameNames(), mapper);
+                manager.SetSourceContext(REX.API.Steel.ESteelConnectionContext.Robot, RobotHost.Application);
+                manager.SetDestContext(REX.API.Steel.ESteelConnectionContext.Revit, data);
+                REX.Common.Steel.Connections.EConnectionExportResult result;
+
+                object made = manager.Export(1, out result);
+
+                Assert.Equal(REX.Common.Steel.Connections.EConnectionExportResult.Ok, result);
+                FamilyInstance connection = doc.AllElements.OfType<FamilyInstance>().Single(e => !before.Contains(e));
+                Assert.Same(connection, made);
+                // at the column's face (h 0.951 ft) at the beam's level
+                XYZ at = ((LocationPoint)connection.Location).Point;
+                Assert.Equal(0.951 / 2, at.X, 6);
+                Assert.Equal(11.48, at.Z, 6);
+                REX.DSteelConnB2CEP.Data exported = (REX.DSteelConnB2CEP.Data)manager.GetAPI("DSteelConnB2CEP").GetConnectionData();
+                Assert.Equal(3, exported.Bolts.rows);
+            }
+            finally
+            {
+                Directory.Delete(modules, true);
+            }
+        }
+
         // A connection's parameter set as a detailing-host connection declares it: a plate thickness,
         // a bolt count and a weld flag.
         private class EndPlateParameters : RbcsStructure

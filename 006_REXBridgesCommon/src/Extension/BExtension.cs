@@ -1049,9 +1049,9 @@ namespace REX.Bridges.Common.Extension
 
         public override string OnGetExtensionName(REXExtensionNameContext nameContext)
         {
-            // Licensing uses the shared common name when the data serialization type includes
-            // CommonName.
-            if (nameContext == REXExtensionNameContext.RegisteredLicense && BEx.Contains(this.Data.DataSerializationType, BDataSerializationTypes.CommonName))
+            // Data of a serialization type that includes CommonName is kept under the shared
+            // common name.
+            if (nameContext == REXExtensionNameContext.DataSerialization && BEx.Contains(this.Data.DataSerializationType, BDataSerializationTypes.CommonName))
             {
                 return "REX.Bridges.Common";
             }

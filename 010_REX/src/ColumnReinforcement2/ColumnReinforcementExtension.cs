@@ -205,7 +205,7 @@ namespace ColumnReinforcement2
         public List<string> Execute(Autodesk.Revit.DB.Element element, string templatePath)
                 {
             ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension;
-            if (this.IsOwner(element) && BarCatalog.Initialize(false))
+            if (this.IsOwner(element) && BarCatalog.LoadBarTypes())
             {
                 // BeginUpdate is matched by EndUpdate in FinishExecution, which is reached on
                 // every return path below.
@@ -261,7 +261,7 @@ namespace ColumnReinforcement2
         public List<string> Execute(List<object> elements, string templatePath, bool option)
                 {
             ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension;
-            if (this.IsOwner(elements) && BarCatalog.Initialize(false))
+            if (this.IsOwner(elements) && BarCatalog.LoadBarTypes())
             {
                 ModelView.BeginUpdate();
                 for (int i = 0; i < elements.Count; i++)

@@ -588,8 +588,6 @@ namespace FootingReinforcement
         protected readonly List<BarEntry> linkItems = new List<BarEntry>();
         protected readonly List<RebarElement> anchorItems = new List<RebarElement>();
         protected readonly List<BarEntry> mainBars = new List<BarEntry>();
-        protected readonly List<BarEntry> mainItems = new List<BarEntry>();
-        protected readonly List<BarEntry> dowelItems = new List<BarEntry>();
         protected readonly List<BarEntry> pedestalBars = new List<BarEntry>();
         protected readonly List<BarEntry> secondaryBarEntries = new List<BarEntry>();
         protected readonly List<CurveEntry> hookItems = new List<CurveEntry>();
@@ -605,13 +603,13 @@ namespace FootingReinforcement
 
         public bool HasBars()
         {
-            return barItems.Count > 0 || linkItems.Count > 0 || mainBars.Count > 0 || mainItems.Count > 0 || dowelItems.Count > 0 || pedestalBars.Count > 0;
+            return barItems.Count > 0 || linkItems.Count > 0 || mainBars.Count > 0 || anchorItems.Count > 0 || pedestalBars.Count > 0;
         }
 
         public void Reset()
         {
-            barItems.Clear(); linkItems.Clear(); anchorItems.Clear(); mainBars.Clear(); mainItems.Clear();
-            dowelItems.Clear(); pedestalBars.Clear(); secondaryBarEntries.Clear();
+            barItems.Clear(); linkItems.Clear(); anchorItems.Clear(); mainBars.Clear();
+            pedestalBars.Clear(); secondaryBarEntries.Clear();
             hookItems.Clear(); linkHooks.Clear(); stirrupHooks.Clear(); curveItems.Clear();
             firstCurves.Clear(); secondCurves.Clear(); singleCurves.Clear();
         }
@@ -624,8 +622,10 @@ namespace FootingReinforcement
         public List<RebarElement> AnchorItems() { return anchorItems; }
         public List<BarEntry> MainBarsList() { return mainBars; }
         public List<BarEntry> GetMainBarEntries() { return mainBars; }
-        public List<BarEntry> MainItemsList() { return mainItems; }
-        public List<BarEntry> DowelItemsList() { return dowelItems; }
+        // the detailing handler's names of the computed main bars and dowels, which the bar placement
+        // reads as LinkItems and AnchorItems
+        public List<BarEntry> MainItemsList() { return linkItems; }
+        public List<RebarElement> DowelItemsList() { return anchorItems; }
         public List<BarEntry> PedestalBarsList() { return pedestalBars; }
         public List<BarEntry> GetSecondaryBarEntries() { return secondaryBarEntries; }
         public List<CurveEntry> HookItems() { return hookItems; }

@@ -165,7 +165,9 @@ namespace FootingReinforcement
 
     /// <summary>
     /// What the reinforcement calculation gives: the bars of each kind (geometries or records),
-    /// with their distributions, directions and counts.
+    /// with their distributions, directions and counts. The detailing handler and the bar placement
+    /// name the distributions and directions of the main bars and of the stirrup in their own way:
+    /// those names stand for the same values.
     /// </summary>
     internal struct CalculationResult
     {
@@ -201,16 +203,16 @@ namespace FootingReinforcement
         public double[] StirrupDirection;
         public int StirrupCount;
 
-        public CurveSegment[] ColumnOutline;
+        public CurveSegment[] ColumnOutline { get { return StirrupDistribution; } set { StirrupDistribution = value; } }
         public CurveSegment[][] ColumnCurves;
-        public CurveSegment[][] ExtraCurves;
+        public CurveSegment[][] ExtraCurves { get { return MainBarDistributions; } set { MainBarDistributions = value; } }
         public CurveSegment[][] FirstCurves;
         public CurveSegment[][] SecondCurves;
         public CurveSegment[] SingleCurve;
 
         public double[][] Directions;
-        public double[][] LowerBarOffsets;
-        public double[] UpperBarOffsets;
+        public double[][] LowerBarOffsets { get { return MainBarDirections; } set { MainBarDirections = value; } }
+        public double[] UpperBarOffsets { get { return StirrupDirection; } set { StirrupDirection = value; } }
         public double[] LayoutOffsets;
     }
 }

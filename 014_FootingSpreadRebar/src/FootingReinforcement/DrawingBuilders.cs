@@ -130,6 +130,9 @@ namespace FootingReinforcement
         public RebarLayout(REXExtension Ext)
             : base(Ext)
         {
+            // the computed bars are registered and drawn, unless a run turns them off (formwork
+            // only) or takes them from the analysis program's footing
+            BarSets.SetDataEnabled(true);
         }
     }
 

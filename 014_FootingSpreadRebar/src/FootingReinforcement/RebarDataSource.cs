@@ -207,11 +207,13 @@ namespace FootingReinforcement
         }
 
         /// <summary>
-        /// The hook types as hook segments (name, angle in radians, length factor).
+        /// The hook types as hook segments (name, angle in radians, length factor), after the entry
+        /// of no hook (angle 0) that the lists start with: the pages put their own in its place, the
+        /// defaults take it for straight bars and the third entry for stirrups.
         /// </summary>
         public ReadOnlyCollection<PolarSegment> GetHookSegments()
         {
-            List<PolarSegment> list = new List<PolarSegment>();
+            List<PolarSegment> list = new List<PolarSegment> { new PolarSegment(REX.DReinfFootingSpread.Resources.Strings.Texts.ComboNullText(), 0, 0d) };
             foreach (RebarHookType h in GetHookTypes())
                 list.Add(new PolarSegment(h.Name, h.HookAngle, GetHookLengthFactor(h)));
             return list.AsReadOnly();

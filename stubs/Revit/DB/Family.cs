@@ -69,7 +69,18 @@ namespace Autodesk.Revit.DB
 
         public StructuralInstanceUsage StructuralUsage { get; set; }
 
-        public StructuralMaterialType StructuralMaterialType { get; set; }
+        private StructuralMaterialType structuralMaterialType;
+
+        /// <summary>The structural material of the instance: as set, else the one its family states (FAMILY_STRUCT_MATERIAL_TYPE).</summary>
+        public StructuralMaterialType StructuralMaterialType
+        {
+            get
+            {
+                Parameter kind = structuralMaterialType != StructuralMaterialType.Undefined || Symbol == null || Symbol.Family == null ? null : Symbol.Family.get_Parameter(BuiltInParameter.FAMILY_STRUCT_MATERIAL_TYPE);
+                return kind != null ? (StructuralMaterialType)kind.AsInteger() : structuralMaterialType;
+            }
+            set { structuralMaterialType = value; }
+        }
 
         public bool IsSlantedColumn { get; set; }
 

@@ -204,6 +204,7 @@ namespace REX.Bridges.Common.Bridge.ElementCategory
                 }
             }
 
+            [Serializable]
             public struct BearingWallCrossSectionSlope : IBElementCategoryType
             {
                 public static readonly BElementCategory<BearingWallCrossSectionSlope> Flat;

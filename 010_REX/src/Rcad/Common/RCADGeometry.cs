@@ -473,15 +473,16 @@ namespace Rcad.Common
             points.Add(p);
         }
 
-        /// <summary>Adds a copy of the point.</summary>
+        /// <summary>Moves every point by the offset.</summary>
         public void AddVal(RCADPoint p)
         {
-            points.Add(new RCADPoint(p));
+            AddVal(p.X, p.Y, p.Z);
         }
 
-        public void AddVal(double x, double y, double z)
+        /// <summary>Moves every point by the offsets.</summary>
+        public void AddVal(double dx, double dy, double dz)
         {
-            points.Add(new RCADPoint(x, y, z));
+            foreach (RCADPoint p in points) p.AddVal(dx, dy, dz);
         }
 
         public void Insert(int index, RCADPoint p)

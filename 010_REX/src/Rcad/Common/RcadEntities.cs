@@ -116,7 +116,7 @@ namespace Rcad.Common.Acad
             RCADPointArray result = new RCADPointArray();
             for (int i = 0; i < points.Count; i++)
             {
-                result.AddVal(points[i]);
+                result.Add(new RCADPoint(points[i]));
                 if (i + 1 >= points.Count) break;
                 RCADVector v = new RCADVector(points[i], points[i + 1]);
                 if (v.Length <= 2.0 * zigLength) continue;
@@ -158,11 +158,11 @@ namespace Rcad.Common.Acad
         {
             RCADPoint min = points.Min, max = points.Max;
             RCADPointArray layer = new RCADPointArray();
-            layer.AddVal(min.X, min.Y - thickness, 0);
-            layer.AddVal(max.X, min.Y - thickness, 0);
-            layer.AddVal(max.X, min.Y, 0);
-            layer.AddVal(min.X, min.Y, 0);
-            layer.AddVal(min.X, min.Y - thickness, 0);
+            layer.Add(new RCADPoint(min.X, min.Y - thickness, 0));
+            layer.Add(new RCADPoint(max.X, min.Y - thickness, 0));
+            layer.Add(new RCADPoint(max.X, min.Y, 0));
+            layer.Add(new RCADPoint(min.X, min.Y, 0));
+            layer.Add(new RCADPoint(min.X, min.Y - thickness, 0));
             RCADHatch hatch = new RCADHatch(rcSys, sAreaName, layer, 0);
             objID = hatch.Draw();
             bIsDrawn = objID != 0;
@@ -225,7 +225,7 @@ namespace Rcad.Common.Acad
 
         public void Add(RCADPoint point)
         {
-            points.AddVal(point);
+            points.Add(new RCADPoint(point));
         }
 
         public void Add(EDimCtrl control)

@@ -54,11 +54,24 @@ namespace REX.DReinfFootingSpread
         }
 
         /// <summary>
-        /// As SetDefault(); the defaults do not depend on the host or units system.
+        /// As SetDefault(); but a footing that the detailing host draws from nothing (its geometry is
+        /// entered on the geometry page) starts as a rectangular footing under a rectangular column at
+        /// its centre, as the column module starts its column: 0.4 m square (16 in), on a 2 m square
+        /// footing 0.6 m high (72 in, 24 in).
         /// </summary>
         public void SetDefault(Autodesk.REX.Common.REXInterfaceType product, Autodesk.REX.Common.REXUnitsSystemType unitsSystem)
         {
             SetDefault();
+            if (product != Autodesk.REX.Common.REXInterfaceType.SOLRADEX) return;
+            bool metric = unitsSystem == Autodesk.REX.Common.REXUnitsSystemType.Metric;
+            typeFooting = TypeFooting.RECTANGLE;
+            typeColumn = TypeColumn.RECTANGLE;
+            L_Bottom = B_Bottom = metric ? 2.0 : 1.8288;
+            H = Hadd = metric ? 0.6 : 0.6096;
+            L_Column = B_Column = L_Top = B_Top = metric ? 0.4 : 0.4064;
+            Rad = 0.5 * L_Column;
+            Xt = 0.5 * (L_Bottom - L_Column);
+            Yt = 0.5 * (B_Bottom - B_Column);
         }
 
         /// <summary>

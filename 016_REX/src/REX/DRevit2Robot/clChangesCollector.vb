@@ -225,7 +225,13 @@ Public Class clChangesCollector
 
 #End Region
 
+    ''' <summary>
+    ''' The element a change was applied to joins the elements the update selects; Nothing (an
+    ''' analytical change) adds none.
+    ''' </summary>
     Private Sub UpdateSelection(FamInstWrapper As Element, Change As clChangeItem)
+
+        If Not FamInstWrapper Is Nothing Then RevitFamilyTools.RevitFamilyUtils.AddToSelection(FamInstWrapper)
 
     End Sub
 

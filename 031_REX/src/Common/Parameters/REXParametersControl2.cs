@@ -233,7 +233,8 @@ namespace REX.Common.Parameters
 
         /// <summary>
         /// Saves the extension's data on the element. With SetId the element's id is stored with
-        /// it, so that a copy of the element (another id) is recognised as copied.
+        /// it, so that a copy of the element (another id) is recognised as copied. The data of the
+        /// other extensions on the element stays: each has its slots in the module list.
         /// </summary>
         public virtual bool SaveToHost(TElement Element, REXSystem.DataOperationType OperationType, bool SetId)
         {
@@ -243,19 +244,40 @@ namespace REX.Common.Parameters
             if (!OnSaveToString(ref strings, OperationType, REXExtensionData.DataMode.ModeProject))
                 return false;
             string name = ExtensionName;
+            List<string> slots = new List<string>();
+            List<REXExtensionModule> modules = new List<REXExtensionModule>();
+            if (ValidParameter(Element, REXParameter.ParameterType.Extensions))
+            {
+                string[] stored = ReadStrings(Element);
+                foreach (REXExtensionModule module in GetExtensions(Element))
+                {
+                    if (string.Equals(module.Name, name, StringComparison.OrdinalIgnoreCase) || module.Start < 0 || module.Start + module.Size > stored.Length)
+                        continue;
+                    slots.AddRange(new ArraySegment<string>(stored, module.Start, module.Size));
+                    module.Start = slots.Count - module.Size;
+                    modules.Add(module);
+                }
+            }
+            // The module list: name, first data slot, number of slots and element id.
+            REXExtensionModule saved = new REXExtensionModule();
+            saved.Name = name;
+            saved.Start = slots.Count;
+            saved.Size = strings.Length;
+            saved.Id = GetElementId(Element);
+            modules.Add(saved);
+            slots.AddRange(strings);
             bool result = SetValue(Element, REXParameter.ParameterType.Extension, ref name);
             if (ValidParameter(Element, REXParameter.ParameterType.Extensions))
             {
-                // The module list: name, first data slot, number of slots and element id.
-                string modules = name + REXExtensionModule.TAG_DATA + "0" + REXExtensionModule.TAG_DATA + strings.Length + REXExtensionModule.TAG_DATA + GetElementId(Element);
-                result &= SetValue(Element, REXParameter.ParameterType.Extensions, ref modules);
+                string list = REXExtensionModule.BuildExtensions(ref modules);
+                result &= SetValue(Element, REXParameter.ParameterType.Extensions, ref list);
             }
             if (SetId && ValidParameter(Element, REXParameter.ParameterType.Id))
             {
                 string id = GetElementId(Element).ToString();
                 result &= SetValue(Element, REXParameter.ParameterType.Id, ref id);
             }
-            return result && WriteStrings(Element, strings);
+            return result && WriteStrings(Element, slots.ToArray());
         }
 
         public virtual bool LoadFromHost(TElement Element)
@@ -272,9 +294,15 @@ namespace REX.Common.Parameters
             if (Element == null || !IsExtensionsData(Element))
                 return false;
             string[] strings = ReadStrings(Element);
+            foreach (REXExtensionModule module in GetExtensions(Element))
+            {
+                if (string.Equals(module.Name, ExtensionName, StringComparison.OrdinalIgnoreCase) && module.Start >= 0 && module.Start + module.Size <= strings.Length)
+                {
+                    strings = new List<string>(new ArraySegment<string>(strings, module.Start, module.Size)).ToArray();
+                    break;
+                }
+            }
             if (strings.Length == 0)
-                return false;
-            if (!OnCheckExtensionModuleData(ref strings, OperationType, REXExtensionData.DataMode.ModeProject))
                 return false;
             return OnLoadFromString(ref strings, OperationType, REXExtensionData.DataMode.ModeProject);
         }
@@ -347,7 +375,9 @@ namespace REX.Common.Parameters
             if (Element == null || !ValidParameter(Element, REXParameter.ParameterType.Extension))
                 return false;
             string name = GetValue(Element, REXParameter.ParameterType.Extension);
-            return !string.IsNullOrEmpty(name) && string.Equals(name, ExtensionName, StringComparison.OrdinalIgnoreCase);
+            if (!string.IsNullOrEmpty(name) && string.Equals(name, ExtensionName, StringComparison.OrdinalIgnoreCase))
+                return true;
+            return GetExtensions(Element).Exists(module => string.Equals(module.Name, ExtensionName, StringComparison.OrdinalIgnoreCase));
         }
 
         /// <summary>

@@ -71,10 +71,11 @@ namespace REX.DReinfBeam.Resources.Dialogs
 
         private void MainForm_Closing(object sender, FormClosingEventArgs e)
         {
-            // The Close command's result decides whether the form may close. The answer the form
-            // closes with stays (OK after a run): the start counts only OK as done.
+            // The Close command's result decides whether the form may close. Sent without the
+            // keep-open flag, an allowed close lets the form end with the answer it has (OK after
+            // a run): the start counts only OK as done.
             REXCommand com = new REXCommand(REXCommandType.Close);
-            com.CommandObject = true;
+            com.CommandObject = false;
             object result = ThisExtension.Command(ref com);
             e.Cancel = !(result is bool && (bool)result);
         }

@@ -1,0 +1,92 @@
+using System.Collections.Generic;
+using System.IO;
+using System.Linq;
+using Autodesk.Revit.DB;
+using Autodesk.Revit.DB.Structure;
+using Autodesk.Revit.UI;
+using Host;
+using RobotOM;
+using Xunit;
+
+namespace REX.Tests
+{
+    // 022, beam reinforcement (issue 10), started as its hosts start it (stubs/Host): the main form
+    // is answered OK by the Host's auto-OK, then the host model is read back.
+    public class BeamReinforcementTests
+    {
+        private static ModelFile Sample(string name)
+        {
+            string dir = Path.GetDirectoryName(typeof(BeamReinforcementTests).Assembly.Location);
+            return ModelFile.Read(Path.Combine(dir, "..", "..", "..", "..", "stubs", "Host", "samples", name));
+        }
+
+        // (a) in the BIM host: on the selected concrete beam its main form opens; OK creates the
+        // beam's stirrups and longitudinal bars as Rebar elements hosted by the beam, of the
+        // document's bar types.
+        [Fact]
+        public void BeamInTheBimHostGetsItsRebars()
+        {
+            UIApplication ui = BimHost.Load(Sample("beam.model"));
+            Document doc = ui.ActiveUIDocument.Document;
+            FamilyInstance beam = doc.AllElements.OfType<FamilyInstance>().Single(e => e.Name == "B1");
+            string message = "";
+
+            Result result = BimHost.Execute(new REX.DReinfBeam.DirectRevitAccess(), ui, ref message);
+
+            Assert.Equal(Result.Succeeded, result);
+            Rebar[] rebars = doc.AllElements.OfType<Rebar>().ToArray();
+            Assert.All(rebars, r => Assert.Same(beam, r.Host));
+            Assert.All(rebars, r => Assert.Contains(r.BarType, doc.AllElements.OfType<RebarBarType>()));
+            Assert.Contains(rebars, r => r.Style == RebarStyle.StirrupTie);
+            Assert.Contains(rebars, r => r.Style == RebarStyle.Standard);
+        }
+
+        // (b) automation: a program that scripts the BIM host takes the module's API on the selected
+        // beam (no window) and has it generate the beam's rebars from a template (the module's data
+        // saved as one, as the user saves it from the module).
+        [Fact]
+        public void BeamRebarsFromATemplateThroughTheApi()
+        {
+            UIApplication ui = BimHost.Load(Sample("beam.model"));
+            Document doc = ui.ActiveUIDocument.Document;
+            FamilyInstance beam = doc.AllElements.OfType<FamilyInstance>().Single(e => e.Name == "B1");
+            string template = Path.Combine(Path.GetTempPath(), "rex-beam-" + System.Guid.NewGuid().ToString("N") + ".tpl");
+            List<string> errors;
+            using (Transaction transaction = new Transaction(doc, "automation"))
+            {
+                transaction.Start();
+                REX.DReinfBeam.Application application = new REX.DReinfBeam.Application();
+                REX.API.IExtensionAPI api = BimHost.CreateApi(application, ui);
+                Assert.True(application.GetExtension().System.SaveToFile(template));
+
+                errors = api.Automation.Execute(ui.ActiveUIDocument.Selection.Elements.Cast<object>().ToList(), template, false);
+                transaction.Commit();
+            }
+            File.Delete(template);
+
+            Assert.Empty(errors);
+            Rebar[] rebars = doc.AllElements.OfType<Rebar>().ToArray();
+            Assert.NotEmpty(rebars);
+            Assert.All(rebars, r => Assert.Same(beam, r.Host));
+        }
+
+        // (c) in the analysis program: on the RC beam open in its RC beam module (two spans, stubs/Host/
+        // samples/rcbeam.model) the main form opens; OK writes the designed bars back into the beam:
+        // its longitudinal bars and the transversal ones of both spans.
+        [Fact]
+        public void RcBeamInTheAnalysisProgramGetsItsBars()
+        {
+            AnalysisHost.Load(Sample("rcbeam.model"));
+            IRobotProjectComponentMngr components = RobotHost.Application.Project.ComponentMngr;
+            RCMemberBase beam = (RCMemberBase)((IRobotProjectComponent)components.Get(IRobotProjectComponentType.I_PCT_RCBEAM, components.GetLevelName(1)).Get(1)).Data;
+            AutoOk.Arm();
+
+            Assert.True(new REX.DReinfBeam.ExtensionModule().Run());
+
+            RCReinforcingBarClass[] bars = ((RCReinforcingBarsClass)((RCReinforcementClass)beam.Reinforcement).Bars).Cast<RCReinforcingBarClass>().ToArray();
+            Assert.Contains(bars, b => b.Type == butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
+            Assert.Contains(bars, b => b.Type == butl.IRCBarType.I_BT_TRANSVERSAL && b.Position.Z < 5.6);
+            Assert.Contains(bars, b => b.Type == butl.IRCBarType.I_BT_TRANSVERSAL && b.Position.Z > 6.0);
+        }
+    }
+}
