@@ -35,7 +35,8 @@ namespace Autodesk.SOLRADEX.Steel
         public bool SetDoubleValue(object parameter, double value, int index = -1) { return Values.Set(parameter, value, index); }
         public bool SetLongValue(object parameter, int value, int index = -1) { return Values.Set(parameter, value, index); }
         public bool SetStringValue(object parameter, string value, int index = -1) { return Values.Set(parameter, value, index); }
-        public bool SetObjectIdValue(object parameter, int value, int index = -1) { return Values.Set(parameter, value, index); }
+        /// <summary>Index -1 adds the id at the end of the parameter's list (a connection's parts and connectors, a bolt's parts).</summary>
+        public bool SetObjectIdValue(object parameter, int value, int index = -1) { return Values.Set(parameter, value, index < 0 ? Values.Count(parameter) : index); }
         public bool SetPoint3dValue(object parameter, RbctDotPoint3d value, int index = -1) { return Values.Set(parameter, new RbctDotPoint3d(value), index); }
         public bool SetPoint2dValue(object parameter, RbctDotPoint2d value, int index = -1) { return Values.Set(parameter, new RbctDotPoint2d(value), index); }
         public bool SetMatrix3dValue(object parameter, RbctDotMatrix3d value, int index = -1) { return Values.Set(parameter, value, index); }
@@ -55,7 +56,7 @@ namespace Autodesk.SOLRADEX.Steel
         {
             string n = type.ToString().ToUpperInvariant();
             if (n.Contains("PROF") || n.Contains("PRF")) return "RbCSMdlProfile";
-            if (n.Contains("PLATE")) return "RbCSMdlPlate";
+            if (n.Contains("PLATE") || type == eRBCS_OBJ.RBCS_OBJ_PART) return "RbCSMdlPlate"; // RBCS_OBJ_PART: the plate editor
             if (n.Contains("CONNECTION") || n.Contains("ASSEMBLY")) return "RbCSMdlConnection";
             if (n.Contains("BOLT")) return "RbCSMdlBolt";
             if (n.Contains("WELD")) return "RbCSMdlWeld";
@@ -67,8 +68,16 @@ namespace Autodesk.SOLRADEX.Steel
         public void Create()
         {
             entity = host.Database.Add(type.ToString(), ObjectNameOf(type));
-            entity.Data.Name = type.ToString();
+            string name;
+            entity.Data.Name = DataNames.TryGetValue(entity.ObjectName, out name) ? name : type.ToString();
         }
+
+        /// <summary>The name of a new object's data, by its class, as the steel module's readers know it.</summary>
+        private static readonly Dictionary<string, string> DataNames = new Dictionary<string, string>
+        {
+            { "RbCSMdlProfile", "RBCS_PRF_OBJ" }, { "RbCSMdlPlate", "RBCS_PLT_OBJ" }, { "RbCSMdlBolt", "RBCS_BOLT_OBJ" },
+            { "RbCSMdlWeld", "RBCS_WELD_OBJ" }, { "RbCSMdlConnection", "RBCS_CONNECTION_OBJ" },
+        };
 
         public IRbCSDotData GetData()
         {
@@ -249,12 +258,10 @@ namespace Autodesk.SOLRADEX.Steel
         private readonly DetailingHost host;
         internal IRbcsDotTools(DetailingHost host) { this.host = host; }
 
-        /// <summary>The default object of a connection (the DEFAULT_OBJECT the connection points to), or -1.</summary>
+        /// <summary>The data object of a drawing object (here one and the same: its id), or -1 when there is none.</summary>
         public int getDOId(int id)
         {
-            DrawingEntity e = host.Database.Get(id);
-            if (e == null || !e.Values.ContainsKey("DefaultObject")) return -1;
-            return Convert.ToInt32(e.Values["DefaultObject"]);
+            return host.Database.Get(id) == null ? -1 : id;
         }
 
         /// <summary>The representing (model) object of a part: the part itself unless it names another.</summary>

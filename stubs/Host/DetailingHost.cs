@@ -131,6 +131,7 @@ namespace Host
             foreach (DrawingEntity e in db.Entities)
                 Console.WriteLine("  " + e.Id + " " + e.Kind + (e.ObjectName != e.Kind ? " (" + e.ObjectName + ")" : "")
                     + (e.Values.ContainsKey("Name") ? " '" + e.Values["Name"] + "'" : string.IsNullOrEmpty(e.Text) ? "" : " '" + e.Text + "'")
+                    + (e.Data.AttributeKeys.Any() ? " [" + string.Join(",", e.Data.AttributeKeys) + "]" : "")
                     + " " + string.Join(" ", e.Points.Select(p => "(" + string.Join(",", p.Select(v => v.ToString("0.###", CultureInfo.InvariantCulture))) + ")")));
             RO3dDataLib.RO3dMngr model = db.Settings.Attribute("RO3D").Get("MANAGER") as RO3dDataLib.RO3dMngr;
             if (model == null)

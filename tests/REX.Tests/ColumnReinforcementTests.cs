@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using Autodesk.REX.Common;
 using Autodesk.Revit.DB;
 using Autodesk.Revit.DB.Structure;
 using Autodesk.Revit.UI;
@@ -62,6 +63,27 @@ namespace REX.Tests
             Assert.Equal(rebars.Length, doc.AllElements.OfType<Rebar>().Count());
             File.Delete(template);
             File.Delete(other);
+        }
+
+        // (c) in the detailing host, its section-drawing command: the main form opens on the column's
+        // defaults (40x60 cm); OK draws the section and the side view, the bars and the stirrup with
+        // their distributions and descriptions, and the column element.
+        [Fact]
+        public void ColumnInTheDetailingHostIsDrawnWithItsBars()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("column-drawing.model"));
+            REXContext context = DetailingStart.Context(h, "SOLRADEXCreate");
+
+            DetailingStart.Start(typeof(REX.DReinfColumn.Application), context);
+
+            List<string> kinds = h.Database.Entities.SelectMany(e => e.Data.AttributeKeys).ToList();
+            Assert.Equal(2, kinds.Count(k => k == "BAR"));
+            Assert.Contains("STIRRUPRECTANGULAR", kinds);
+            Assert.Contains("DISTRPTFREEBAR", kinds);
+            Assert.Contains("RBCR_ATT_COLUMN", kinds);
+            Autodesk.SOLRADEX.StandIn.DrawingEntity section = h.Database.Entities.First(e => e.Kind == "AcDbPolyline");
+            Assert.Equal(40, section.Points.Max(p => p[0]) - section.Points.Min(p => p[0]), 6);
+            Assert.Equal(60, section.Points.Max(p => p[1]) - section.Points.Min(p => p[1]), 6);
         }
 
         // (b) in the analysis program: on the RC column open in its RC column module (40x40 cm, its

@@ -116,8 +116,8 @@ namespace REX.Tests
         // mode): the module opens with a new footing (a 2 m square footing under a 0.4 m square column),
         // OK runs the calculation with the drawing's bar norm, registers the bar families and draws the
         // footing: an element of the drawing's 3D reinforcement model with the footing's and the
-        // column's bodies, the two bar layers of the mat and the pier stirrup, and the drawings generated
-        // for that element.
+        // column's bodies, the two bar layers of the mat, the dowels (one item) and the pier stirrup,
+        // and the drawings generated for that element.
         [Fact]
         public void SpreadFootingInTheDetailingHostDrawsTheFootingWithItsBars()
         {
@@ -132,7 +132,7 @@ namespace REX.Tests
             Assert.Equal(RO3dDataLib.EROElementType.RO3d_Footing, footing.ElementType);
             Assert.Equal(1, footing.Solid.MainBodies.Count);
             Assert.Equal(1, footing.Solid.AdjoiningBodies.Count);
-            Assert.Equal(3, footing.Reinforcement.Items.Count);
+            Assert.Equal(4, footing.Reinforcement.Items.Count);
             Autodesk.SOLRADEX.StandIn.DrawingEntity drawing = Assert.Single(h.Database.Entities);
             Assert.Equal("DRAWING", drawing.Kind);
             Assert.Equal(footing.ReturnId().String, drawing.Text);

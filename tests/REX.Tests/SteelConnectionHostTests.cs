@@ -169,6 +169,19 @@ namespace REX.Tests
             // the bolt group: rows and columns of bolts, set out on the plate's face
             var bolts = h.Database.Entities.Single(e => e.Data.Count("RBCS_DRILL_A_DRMAP") > 0 && e.Data.Attribute("RBCS_DRILL_A_DRMAP").Get<int>("RBCS_DRILL_P_ROW") > 0).Data;
             Assert.Equal(145.0 + 14, bolts.Attribute("RBCS_BOLT_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_BOLT_P_ORIGIN").x, 6);
+
+            // the modify command on the connection the user picks
+            var connection = h.Database.Entities.Single(e => e.ObjectName == "RbCSMdlConnection");
+            h.Database.PickFirst.Add(connection.Id);
+            int before = h.Database.Entities.Count;
+            Console.WriteLine("rows before: " + bolts.Attribute("RBCS_DRILL_A_DRMAP").Get<int>("RBCS_DRILL_P_ROW") + " plate " + shape.Get<double>("RBCS_PLT_P_LENGTH") + " x " + shape.Get<double>("RBCS_PLT_P_THICKN"));
+            AutoOk.Answer = form => { var rows = form.Controls.Find("rowsEdit", true).OfType<Autodesk.REX.Controls.REXEditBox>().FirstOrDefault(); Console.WriteLine("rows box: " + (rows == null ? "none" : rows.Text)); if (rows != null) rows.Text = "3"; };
+            bool modified = DetailingStart.Start(typeof(REX.DSteelConnB2CEP.Application), DetailingStart.Context(h, "SOLRADEXModify", true));
+            Console.WriteLine("modify: " + modified + " " + before + " -> " + h.Database.Entities.Count);
+            AutoOk.Answer = null;
+            DetailingStart.Print();
+            Console.WriteLine("rows after: " + bolts.Attribute("RBCS_DRILL_A_DRMAP").Get<int>("RBCS_DRILL_P_ROW") + " plate " + shape.Get<double>("RBCS_PLT_P_LENGTH") + " x " + shape.Get<double>("RBCS_PLT_P_THICKN"));
+            foreach (var k in connection.Data.AttributeKeys) foreach (var p in connection.Data.Attribute(k).Keys) Console.WriteLine("  conn " + k + "." + p + " x" + connection.Data.Attribute(k).Count(p) + " = " + connection.Data.Attribute(k).Get(p));
         }
 
         // The example's content converter: a material, bolt diameter or class keeps its name from one program to the other.

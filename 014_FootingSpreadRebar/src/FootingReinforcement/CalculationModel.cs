@@ -150,8 +150,9 @@ namespace FootingReinforcement
     /// </summary>
     internal struct DowelParameters
     {
+        /// <summary>The dowels are laid (the page's standard dowels): the BIM handler sets it as IsEnabled, the detailing handler as IsStandard.</summary>
         public bool IsEnabled;
-        public bool IsStandard;
+        public bool IsStandard { get { return IsEnabled; } set { IsEnabled = value; } }
         public ShapeKind Shape;
         public int BarId;
         public int BarIndex;

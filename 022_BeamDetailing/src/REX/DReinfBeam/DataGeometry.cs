@@ -193,8 +193,8 @@ namespace REX.DReinfBeam
         /// </summary>
         public void SetDefault(REXInterfaceType ItfType, REXUnitsSystemType UnitSystem)
         {
-            // in revit set default only
-            if (ItfType == REXInterfaceType.REVIT)
+            // defaults in the detailing host only (its handler is the one caller, with the host's type)
+            if (ItfType == REXInterfaceType.SOLRADEX)
             {
                 // concrete section type
                 Section = eBeamSection.Rectangular;

@@ -102,8 +102,8 @@ namespace REX.DReinfBeam
         /// <param name="UnitSystem">Units system to be set</param>
         public void SetDefault(REXInterfaceType ItfType, REXUnitsSystemType UnitSystem)
         {
-            // in revit set default only
-            if (ItfType == REXInterfaceType.REVIT)
+            // defaults in the detailing host only (its handler is the one caller, with the host's type)
+            if (ItfType == REXInterfaceType.SOLRADEX)
             {
                 // units
                 if (UnitSystem == REXUnitsSystemType.METRIC)
