@@ -438,6 +438,8 @@ namespace REX.ContentGenerator.Converters
             bar.Trans3D_2D.BasisX = new[] { x.x, x.y, x.z };
             bar.Trans3D_2D.BasisY = new[] { y.x, y.y, y.z };
             bar.Trans3D_2D.BasisZ = new[] { normal.x, normal.y, normal.z };
+            // the first point (centre) in the bar's own system, as the modules place it: Trans3D_Loc applied to Origin
+            bar.Origin = new REXxyz(0, 0, 0);
         }
 
         #endregion

@@ -432,7 +432,8 @@ namespace REX.ContentGenerator.Converters
                     double r = bar.Diameter / 2.0;
                     double angle = Math.Min(2 * Math.PI, bar.Length / r);
                     XYZ x = Axis(bar.Trans3D_Loc.BasisX), y = Axis(bar.Trans3D_Loc.BasisY);
-                    curves.Append(new Arc(Feet(bar.Origin, true), r / FootInMetres, 0.0, angle, x, y));
+                    double[] c = bar.Trans3D_Loc.Origin;
+                    curves.Append(new Arc(Feet(new REXxyz(c[0], c[1], c[2]), true), r / FootInMetres, 0.0, angle, x, y));
                     break;
                 }
                 case ERebarPath.Spiral:

@@ -136,7 +136,7 @@ namespace REX.ContentGenerator.Families
         /// <summary>The unit direction of the first segment; null for a bar of no length.</summary>
         public REXxyz Vector;
 
-        /// <summary>The first point of the bar (the centre of a circle or spiral).</summary>
+        /// <summary>The first point of the bar (the centre of a circle or spiral) in the bar's local system (Trans3D_Loc).</summary>
         public REXxyz Origin;
 
         /// <summary>The bar's local system: origin at the first point, X along the first segment, Z the normal.</summary>

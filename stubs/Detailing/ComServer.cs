@@ -139,7 +139,8 @@ namespace RBCTCOMSERVERLib
         {
             if (e.ObjectName == "AcDbCircle") return new IRbctAcadCircle(doc, e);
             if (e.ObjectName == "AcDbGroup") return new IRbctAcadGroup(doc, e);
-            if (e.ObjectName.StartsWith("Rbcr", StringComparison.Ordinal)) return new IRbctRbcrRcadEntity(doc, e);
+            // reinforcement objects: the host's Rbcr classes, and the objects its reinforcement editors make (eRbcrObj...)
+            if (e.ObjectName.StartsWith("Rbcr", StringComparison.Ordinal) || e.ObjectName.StartsWith("eRbcr", StringComparison.Ordinal)) return new IRbctRbcrRcadEntity(doc, e);
             return new IRbctAcadEntity(doc, e);
         }
 

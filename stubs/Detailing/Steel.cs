@@ -26,7 +26,8 @@ namespace Autodesk.SOLRADEX.Steel
         public double GetDoubleValue(object parameter, int index = -1) { return Values.Get<double>(parameter, index); }
         public int GetLongValue(object parameter, int index = -1) { return Values.Get<int>(parameter, index); }
         public string GetStringValue(object parameter, int index = -1) { return Values.Get<string>(parameter, index) ?? string.Empty; }
-        public int GetObjectIdValue(object parameter, int index = -1) { return Values.Get<int>(parameter, index); }
+        /// <summary>Index -1: the id written last (a single-valued parameter's value, such as a weld's parts, written anew on each update).</summary>
+        public int GetObjectIdValue(object parameter, int index = -1) { return Values.Get<int>(parameter, index < 0 ? Values.Count(parameter) - 1 : index); }
         public RbctDotPoint3d GetPoint3dValue(object parameter, int index = -1) { return Values.Get<RbctDotPoint3d>(parameter, index) ?? new RbctDotPoint3d(); }
         public RbctDotPoint2d GetPoint2dValue(object parameter, int index = -1) { return Values.Get<RbctDotPoint2d>(parameter, index) ?? new RbctDotPoint2d(); }
         public RbctDotMatrix3d GetMatrix3dValue(object parameter, int index = -1) { return Values.Get<RbctDotMatrix3d>(parameter, index) ?? new RbctDotMatrix3d(); }

@@ -136,7 +136,9 @@ namespace Host
                 Element element = Create(doc, line, named);
                 if (element == null)
                     throw new FormatException("unknown kind of element: " + line.Kind);
-                element.Name = line.Name;
+                // a family instance with a Mark keeps the name of its type, as the host names it; the line's name stays its name in the file
+                if (!(element is FamilyInstance) || element.get_Parameter(BuiltInParameter.ALL_MODEL_MARK) == null)
+                    element.Name = line.Name;
                 named[line.Name] = element;
                 if (line.Has("selected"))
                     ui.ActiveUIDocument.Selection.Elements.Insert(element);
@@ -265,7 +267,7 @@ namespace Host
             if (Enum.TryParse(key, out builtIn))
                 element.AddParameter(builtIn, value);
             else
-                element.AddParameter(key, value);
+                element.AddParameter(key.Replace('_', ' '), value); // a parameter named with spaces is written with underscores ("Shape_Type")
         }
 
         private static Line LineOf(ModelFile.Line line)

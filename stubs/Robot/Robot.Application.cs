@@ -234,6 +234,7 @@ namespace RobotOM
             Type = type;
             Structure = new RobotStructureClass();
             Preferences = new RobotProjectPreferencesClass();
+            Structure.LabelServer.Databases = (RobotSectionDatabaseListClass)Preferences.SectionsActive;
             Connections = new RJointConnectionServerClass();
             Components = new RobotProjectComponentMngrClass();
             CalcEngine = new RobotCalcEngineClass();

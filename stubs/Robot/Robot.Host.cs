@@ -60,6 +60,15 @@ namespace RobotOM
             return label;
         }
 
+        /// <summary>Adds a section to a database installed with the program (made once) and returns its data, filled by the caller.</summary>
+        public static RobotBarSectionData AddDatabaseSection(string database, string name)
+        {
+            var installed = RobotSectionDatabaseListClass.Installed;
+            var section = new RobotBarSectionDataClass();
+            ((RobotSectionDatabaseClass)installed.GetDatabase(installed.Add(database))).Sections[name] = section;
+            return section;
+        }
+
         /// <summary>Gives the label to the objects of the list text ("1to4 7").</summary>
         public static void SetLabel(IRobotObjectType objects, string list, IRobotLabelType type, string name)
         {

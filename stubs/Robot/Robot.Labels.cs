@@ -12,6 +12,9 @@ namespace RobotOM
         private readonly Dictionary<IRobotLabelType, SortedDictionary<string, RobotLabelClass>> stored =
             new Dictionary<IRobotLabelType, SortedDictionary<string, RobotLabelClass>>();
 
+        /// <summary>The project's active section databases, whose sections a new section label of their name takes.</summary>
+        internal RobotSectionDatabaseListClass Databases;
+
         internal IEnumerable<RobotLabelClass> AllLabels { get { return stored.Values.SelectMany(d => d.Values); } }
 
         private SortedDictionary<string, RobotLabelClass> OfType(IRobotLabelType type)
@@ -29,6 +32,8 @@ namespace RobotOM
         {
             RobotLabelClass stored;
             if (name != null && OfType(type).TryGetValue(name, out stored)) return stored.Copy();
+            RobotBarSectionDataClass section = type == IRobotLabelType.I_LT_BAR_SECTION && Databases != null ? Databases.FindSection(name) : null;
+            if (section != null) return new RobotLabelClass(type, name, section).Copy(); // a section of an active database: its data
             return new RobotLabelClass(type, name);
         }
 
@@ -88,7 +93,7 @@ namespace RobotOM
             data = NewData(type);
         }
 
-        private RobotLabelClass(IRobotLabelType type, string name, object data)
+        internal RobotLabelClass(IRobotLabelType type, string name, object data)
         {
             this.type = type;
             this.name = name;

@@ -13,13 +13,12 @@ namespace RobotOM
         private readonly RobotUnitServerClass units = new RobotUnitServerClass();
         private readonly RobotMaterialDatabaseClass materials = new RobotMaterialDatabaseClass();
         private readonly RobotSectionDatabaseListClass sectionsActive = new RobotSectionDatabaseListClass();
-        private readonly RobotSectionDatabaseListClass sectionsFound = new RobotSectionDatabaseListClass();
         private readonly RobotMeshParamsClass mesh = new RobotMeshParamsClass();
 
         public RobotUnitServer Units { get { return units; } }
         public RobotMaterialDatabase Materials { get { return materials; } }
         public RobotSectionDatabaseList SectionsActive { get { return sectionsActive; } }
-        public RobotSectionDatabaseList SectionsFound { get { return sectionsFound; } }
+        public RobotSectionDatabaseList SectionsFound { get { return RobotSectionDatabaseListClass.Installed; } }
         public RobotMeshParams MeshParams { get { return mesh; } }
 
         public string GetActiveCode(IRobotCodeType type)
@@ -133,15 +132,28 @@ namespace RobotOM
     {
         private readonly List<RobotSectionDatabaseClass> databases = new List<RobotSectionDatabaseClass>();
 
+        /// <summary>The databases installed with the program (SectionsFound), with their sections.</summary>
+        internal static readonly RobotSectionDatabaseListClass Installed = new RobotSectionDatabaseListClass();
+
         public int Count { get { return databases.Count; } }
 
-        /// <summary>Adds the database of the name (once) and returns its index.</summary>
+        /// <summary>Adds the database of the name (once), the installed one of the name where there is one, and returns its index.</summary>
         public int Add(string name)
         {
             int i = Find(name);
             if (i > 0) return i;
-            databases.Add(new RobotSectionDatabaseClass { Name = name, Description = name, FullName = name });
+            int installed = this == Installed ? 0 : Installed.Find(name);
+            databases.Add(installed > 0 ? Installed.databases[installed - 1] : new RobotSectionDatabaseClass { Name = name, Description = name, FullName = name });
             return databases.Count;
+        }
+
+        /// <summary>The section of the name in the first database of the list that holds it, or null.</summary>
+        internal RobotBarSectionDataClass FindSection(string name)
+        {
+            RobotBarSectionDataClass section = null;
+            foreach (RobotSectionDatabaseClass database in databases)
+                if (name != null && database.Sections.TryGetValue(name, out section)) return section;
+            return null;
         }
 
         /// <summary>Moves the database at one index to another.</summary>
@@ -165,6 +177,9 @@ namespace RobotOM
         public string Name { get; internal set; }
         public string Description { get; internal set; }
         public string FullName { get; internal set; }
+
+        /// <summary>The database's sections by name.</summary>
+        internal readonly Dictionary<string, RobotBarSectionDataClass> Sections = new Dictionary<string, RobotBarSectionDataClass>(StringComparer.OrdinalIgnoreCase);
     }
 
     /// <summary>Axis grids of the project, found by name.</summary>

@@ -23,9 +23,17 @@ Public Class ExchangeTests
         Dim robot As RobotApplicationClass = SendLive(ExchangeUser.LoadBuilding(), answered)
         Assert.Contains("SendOptions", answered)
         Dim model As RobotStructure = robot.Project.Structure
-        ' two columns, the beam and the brace
+        ' two columns, the beam and the brace, each with the section of its type: the concrete ones built from
+        ' the type's shape and sizes, the steel one taken from the program's section database
         Assert.Equal(4, model.Bars.GetAll().Count)
         Assert.Equal(4, model.Nodes.GetAll().Count)
+        Dim sections As String() = Enumerable.Range(1, 4).Select(Function(i) CType(model.Bars.Get(i), RobotBar).GetLabelName(IRobotLabelType.I_LT_BAR_SECTION)).ToArray()
+        Assert.Equal({"400x400", "400x400", "300x500", "HEA200"}, sections)
+        Assert.Equal(IRobotBarSectionShapeType.I_BSST_IPE, CType(model.Labels.Get(IRobotLabelType.I_LT_BAR_SECTION, "HEA200").Data, RobotBarSectionData).ShapeType)
+        ' the sections of the materials of the elements, which the send made in the program
+        Assert.Equal("C30", CType(model.Labels.Get(IRobotLabelType.I_LT_BAR_SECTION, "400x400").Data, RobotBarSectionData).MaterialName)
+        Assert.Equal("S235", CType(model.Labels.Get(IRobotLabelType.I_LT_BAR_SECTION, "HEA200").Data, RobotBarSectionData).MaterialName)
+        Assert.True(model.Labels.IsAvailable(IRobotLabelType.I_LT_MATERIAL, "C30") AndAlso model.Labels.IsAvailable(IRobotLabelType.I_LT_MATERIAL, "S235"))
         ' the wall and the floor, each a panel
         Assert.Equal(2, model.Objects.GetAll().Count)
     End Sub
@@ -44,6 +52,7 @@ Public Class ExchangeTests
         Dim robot As RobotApplicationClass = RobotHost.Start()
         robot.Project.Open(file)
         Assert.Equal(4, robot.Project.Structure.Bars.GetAll().Count)
+        Assert.Equal("HEA200", CType(robot.Project.Structure.Bars.Get(4), RobotBar).GetLabelName(IRobotLabelType.I_LT_BAR_SECTION))
     End Sub
 
     ''' <summary>The analysis program's user raises the storey, nodes and panel points above the ground by one metre.</summary>
@@ -71,7 +80,8 @@ Public Class ExchangeTests
 
     ''' <summary>
     ''' The analysis program's user moves the nodes of the second column half a metre along X and gives
-    ''' the beam (the bar between the two upper nodes) the steel section and material of the brace.
+    ''' the beam (the bar between the two upper nodes) the steel section and material of the brace,
+    ''' which the send put in the program.
     ''' </summary>
     Private Shared Sub ChangeFrame(ByVal robot As RobotApplicationClass)
         Dim model As RobotStructure = robot.Project.Structure
@@ -80,10 +90,6 @@ Public Class ExchangeTests
             Dim node As RobotNode = CType(nodes.Get(i), RobotNode)
             If node.X > 1 Then node.X = node.X + 0.5
         Next
-        model.Labels.Store(model.Labels.Create(IRobotLabelType.I_LT_BAR_SECTION, "HEA200"))
-        Dim material As RobotLabel = model.Labels.Create(IRobotLabelType.I_LT_MATERIAL, "S235")
-        CType(material.Data, RobotMaterialData).Name = "S235"
-        model.Labels.Store(material)
         Dim bars As IRobotCollection = model.Bars.GetAll()
         For i As Integer = 1 To bars.Count
             Dim bar As RobotBar = CType(bars.Get(i), RobotBar)
@@ -100,14 +106,21 @@ Public Class ExchangeTests
     ''' </summary>
     Private Shared Sub AssertFrameChanged(ByVal ui As Autodesk.Revit.UI.UIApplication, ByVal answered As List(Of String))
         Assert.Contains("clChangesSynchronizerDialog", answered)
+        ' the wall, whose top went up with the storey, listed among the changes by its type
+        Assert.Contains(answered, Function(a) a.StartsWith("row ") AndAlso a.Contains("Concrete-250"))
         Dim doc As Autodesk.Revit.DB.Document = ui.ActiveUIDocument.Document
-        Dim column As Autodesk.Revit.DB.FamilyInstance = doc.AllElements.OfType(Of Autodesk.Revit.DB.FamilyInstance)().First(Function(e) e.Name = "C2")
+        Dim column As Autodesk.Revit.DB.FamilyInstance = Marked(ui, "C2")
         Assert.Equal(19.68 + 0.5 / 0.3048, CType(column.Location, Autodesk.Revit.DB.LocationPoint).Point.X, 2)
-        Dim beam As Autodesk.Revit.DB.FamilyInstance = doc.AllElements.OfType(Of Autodesk.Revit.DB.FamilyInstance)().First(Function(e) e.Name = "B1")
+        Dim beam As Autodesk.Revit.DB.FamilyInstance = Marked(ui, "B1")
         Assert.Equal(19.68 + 0.5 / 0.3048, CType(beam.Location, Autodesk.Revit.DB.LocationCurve).Curve.EndPoint(1).X, 2)
         Assert.Equal("HEA200", beam.Symbol.Name)
         Assert.Equal("S235", doc.Element(beam.Parameter(Autodesk.Revit.DB.BuiltInParameter.MATERIAL_ID_PARAM).AsElementId()).Name)
     End Sub
+
+    ''' <summary>The family instance of the Mark (the sample's name of the instance) in the BIM host, or Nothing.</summary>
+    Private Shared Function Marked(ByVal ui As Autodesk.Revit.UI.UIApplication, ByVal mark As String) As Autodesk.Revit.DB.FamilyInstance
+        Return ui.ActiveUIDocument.Document.AllElements.OfType(Of Autodesk.Revit.DB.FamilyInstance)().FirstOrDefault(Function(e) e.Parameter(Autodesk.Revit.DB.BuiltInParameter.ALL_MODEL_MARK) IsNot Nothing AndAlso e.Parameter(Autodesk.Revit.DB.BuiltInParameter.ALL_MODEL_MARK).AsString() = mark)
+    End Function
 
     ''' <summary>The elevation (feet) of the upper level in the BIM host, where the floor stands.</summary>
     Private Shared Function UpperLevel(ByVal ui As Autodesk.Revit.UI.UIApplication) As Double
@@ -127,7 +140,7 @@ Public Class ExchangeTests
         Assert.Contains("UpdateOptions", answered)
         ' the raised storey and floor take their level up by the metre (3.28 feet); the footing, a support there, stays
         Assert.Equal(11.48 + 1 / 0.3048, UpperLevel(ui), 2)
-        Assert.Contains(ui.ActiveUIDocument.Document.AllElements, Function(e) e.Name = "F1")
+        Assert.NotNull(Marked(ui, "F1"))
         AssertFrameChanged(ui, answered)
     End Sub
 
@@ -151,7 +164,7 @@ Public Class ExchangeTests
         Assert.Contains("UpdateOptions", answered)
         ' the raised storey and floor take their level up by the metre (3.28 feet); the footing, a support there, stays
         Assert.Equal(11.48 + 1 / 0.3048, UpperLevel(ui), 2)
-        Assert.Contains(ui.ActiveUIDocument.Document.AllElements, Function(e) e.Name = "F1")
+        Assert.NotNull(Marked(ui, "F1"))
         AssertFrameChanged(ui, answered)
     End Sub
 

@@ -16,9 +16,10 @@ Public Module ExchangeUser
     ''' <summary>
     ''' Runs the exchange's start on the host's selection. update/toFile make the first window's
     ''' choice; fileName is typed into a file window. Returns the start's result; answered gets the
-    ''' type names of the windows answered.
+    ''' type names of the windows answered, each followed by the rows of its tables ("row " and the cells).
     ''' </summary>
     Public Function Run(ByVal ui As Autodesk.Revit.UI.UIApplication, ByVal update As Boolean, ByVal toFile As Boolean, ByVal fileName As String, ByVal answered As List(Of String)) As Autodesk.Revit.UI.Result
+        Host.ExchangeHost.InstallSections() ' the section databases installed with the analysis program
         Dim seen As New HashSet(Of Form)
         Dim failed As Exception = Nothing
         Dim message As String = ""
@@ -31,6 +32,11 @@ Public Module ExchangeUser
                                        If ok Is Nothing Then Return
                                        seen.Add(form)
                                        answered.Add(form.GetType().Name)
+                                       For Each grid As DataGridView In AllControls(form).OfType(Of DataGridView)()
+                                           For Each row As DataGridViewRow In grid.Rows
+                                               answered.Add("row " & String.Join(" ", row.Cells.Cast(Of DataGridViewCell)().Select(Function(c) Convert.ToString(c.Value))))
+                                           Next
+                                       Next
                                        Try
                                            Fill(form, update, toFile, fileName)
                                        Catch e As Exception

@@ -70,6 +70,24 @@ namespace REX.Tests
             Assert.All(rebars, r => Assert.Same(beam, r.Host));
         }
 
+        // (d) in the detailing host: the 3D-model command on an empty reinforcement drawing (stubs/Host/
+        // samples/beam-drawing.model) opens the main form on the module's default beam; OK builds the
+        // beam's element in the drawing's 3D reinforcement model: the beam's body and the bodies
+        // beside it (its supports).
+        [Fact]
+        public void BeamInTheDetailingHostBuildsItsModel()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("beam-drawing.model"));
+
+            Assert.True(DetailingStart.Start(typeof(REX.DReinfBeam.Application), DetailingStart.Context(h, "SOLRADEXCreate3d")));
+
+            RO3dDataLib.RO3dMngr model = (RO3dDataLib.RO3dMngr)h.Database.Settings.Attribute("RO3D").Get("MANAGER");
+            Assert.Equal(1, model.Elements.Count);
+            RO3dDataLib.IRO3dElement beam = model.Elements.Get(1);
+            Assert.Equal(1, beam.Solid.MainBodies.Count);
+            Assert.NotEqual(0, beam.Solid.AdjoiningBodies.Count);
+        }
+
         // (c) in the analysis program: on the RC beam open in its RC beam module (two spans, stubs/Host/
         // samples/rcbeam.model) the main form opens; OK writes the designed bars back into the beam:
         // its longitudinal bars and the transversal ones of both spans.

@@ -295,6 +295,13 @@ namespace REX.Tests
             TestBridge readBack = Assert.IsType<TestBridge>(reopened.Bridge);
             Assert.Equal(bridge.GetElements().Select(e => e.GetType().Name + "@" + e.Station), readBack.GetElements().Select(e => e.GetType().Name + "@" + e.Station));
             Assert.Equal(3, readBack.Bearings.Count);
+            Assert.Equal(bridge.RevitIds, readBack.RevitIds);
+
+            // the data stored on the deck's instance, read back: the id of the road instance
+            reopened.ExtensionRevit.Data.Host = instances.Single(i => i.Id.IntegerValue == bridge.Decks[0].RevitId);
+            reopened.Data.RoadHostId = "";
+            Assert.True(reopened.ExtensionRevit.Data.Deserialize(BDataSerializationType.BridgeElements));
+            Assert.Equal(road.Id.IntegerValue.ToString(), reopened.Data.RoadHostId);
         }
 
         private static T FindControl<T>(System.Windows.Forms.Control parent) where T : System.Windows.Forms.Control
@@ -313,7 +320,7 @@ namespace REX.Tests
         {
             TestBridgeExtension extension = TestBridgeApplication.Start(REXInterfaceType.Common);
             TestBridge bridge = (TestBridge)extension.Bridge;
-            using (System.Windows.Forms.Form window = new System.Windows.Forms.Form())
+            using (System.Windows.Forms.Form window = new REX.Bridges.Common.Resources.Dialogs.BExtensionForm(extension))
             {
                 window.Size = new Size(1000, 800);
                 var layout = new REX.Bridges.Common.Resources.Dialogs.Bridge.BBridgeLayoutControl(extension) { Dock = System.Windows.Forms.DockStyle.Top, Height = 350 };

@@ -88,7 +88,7 @@ namespace REX.Tests
 
         // (b) in the analysis program: on the RC column open in its RC column module (40x40 cm, its
         // steels and bar standard) the main form opens; OK writes the bars into the column: the four
-        // corner bars and the stirrups, of the standard's diameters.
+        // corner bars and the stirrups, of the standard's diameters, placed in the section.
         [Fact]
         public void RcColumnInTheAnalysisProgramGetsItsBars()
         {
@@ -103,6 +103,8 @@ namespace REX.Tests
             Assert.Equal(4, bars.Count(b => b.Type == butl.IRCBarType.I_RCBT_LONGITUDINAL));
             Assert.NotEmpty(bars.Where(b => b.Type == butl.IRCBarType.I_RCBT_TRANSVERSAL));
             Assert.All(bars, b => Assert.Contains(Math.Round(b.Diameter * 1000, 6), new[] { 8.0, 10, 12, 16, 20, 25 }));
+            Assert.All(bars, b => Assert.InRange(b.Position.Y, 0.0, 0.4)); // in the section, from its corner
+            Assert.All(bars, b => Assert.InRange(b.Position.Z, 0.0, 0.4));
         }
     }
 }

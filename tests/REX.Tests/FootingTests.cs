@@ -51,7 +51,8 @@ namespace REX.Tests
         // auto-OK), the calculation lays out the mat, the dowels and the pier stirrup, and the run
         // creates them as Rebar elements hosted by the selected footing, with the model's bar type
         // and, on the stirrup, the model's stirrup hook type; the run ends without errors and the
-        // window closes.
+        // window closes. The bars keep the data's default cover (5 cm) from the footing's faces:
+        // the mat above the footing's bottom and in from its sides, the stirrup under its top.
         [Fact]
         public void SpreadFootingRunAfterOkCreatesItsRebarsOnTheFooting()
         {
@@ -78,6 +79,14 @@ namespace REX.Tests
             Assert.Equal(2, bars.Count(r => !IsVertical(r.Curves.Single())));
             // straight bars: the pages' first hook entry for the mat and the dowels is no hook
             Assert.All(bars, r => Assert.Null(r.StartHook));
+            // the covers, in the model's feet: the footing 6.56 ft square about the origin, its
+            // bottom 1.64 ft under its top at 0
+            double cover = 0.05 / 0.3048;
+            Curve mat = bars.Where(r => !IsVertical(r.Curves.Single())).Select(r => r.Curves.Single()).OrderBy(c => c.GetEndPoint(0).Z).First();
+            Assert.Equal(-1.64 + cover, mat.GetEndPoint(0).Z, 6);
+            Assert.Equal(-3.28 + cover, System.Math.Min(mat.GetEndPoint(0).X, mat.GetEndPoint(1).X), 6);
+            Assert.Equal(3.28 - cover, System.Math.Max(mat.GetEndPoint(0).X, mat.GetEndPoint(1).X), 6);
+            Assert.Equal(-cover, tie.Curves[0].GetEndPoint(0).Z, 6);
         }
 
         // (a) Run for the analysis program ("Robot" run context, as the BIM host's link to it runs the

@@ -142,7 +142,8 @@ namespace REX.Tests
         // endplate-drawing.model picks the column HEA300 (face at x 145 mm) and the beam IPE300 (at
         // z 3500), its screen is answered OK, and the bolted connection is built in the drawing: an end
         // plate as thick as the column flange and as wide as the beam flange against the column's face,
-        // the beam cut back by it, two welds of the beam to the plate and a bolt group through it.
+        // the beam cut back by it, two welds of the beam to the plate and a bolt group through it. Then
+        // the modify command on that connection, made welded on its screen, rebuilds it in the drawing.
         [Fact]
         public void EndPlateInTheDetailingHostBuildsTheConnectionInTheDrawing()
         {
@@ -167,21 +168,28 @@ namespace REX.Tests
                 && e.Data.Attribute("RBCS_WELD_A_DEFINE").Get<int>("RBCS_WELD_P_MASTER") == beam
                 && e.Data.Attribute("RBCS_WELD_A_DEFINE").Get<int>("RBCS_WELD_P_SLAVE") == plate.Id));
             // the bolt group: rows and columns of bolts, set out on the plate's face
-            var bolts = h.Database.Entities.Single(e => e.Data.Count("RBCS_DRILL_A_DRMAP") > 0 && e.Data.Attribute("RBCS_DRILL_A_DRMAP").Get<int>("RBCS_DRILL_P_ROW") > 0).Data;
-            Assert.Equal(145.0 + 14, bolts.Attribute("RBCS_BOLT_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_BOLT_P_ORIGIN").x, 6);
+            var bolts = h.Database.Entities.Single(e => e.Data.Count("RBCS_DRILL_A_DRMAP") > 0 && e.Data.Attribute("RBCS_DRILL_A_DRMAP").Get<int>("RBCS_DRILL_P_ROW") > 0);
+            Assert.Equal(145.0 + 14, bolts.Data.Attribute("RBCS_BOLT_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_BOLT_P_ORIGIN").x, 6);
 
-            // the modify command on the connection the user picks
-            var connection = h.Database.Entities.Single(e => e.ObjectName == "RbCSMdlConnection");
-            h.Database.PickFirst.Add(connection.Id);
-            int before = h.Database.Entities.Count;
-            Console.WriteLine("rows before: " + bolts.Attribute("RBCS_DRILL_A_DRMAP").Get<int>("RBCS_DRILL_P_ROW") + " plate " + shape.Get<double>("RBCS_PLT_P_LENGTH") + " x " + shape.Get<double>("RBCS_PLT_P_THICKN"));
-            AutoOk.Answer = form => { var rows = form.Controls.Find("rowsEdit", true).OfType<Autodesk.REX.Controls.REXEditBox>().FirstOrDefault(); Console.WriteLine("rows box: " + (rows == null ? "none" : rows.Text)); if (rows != null) rows.Text = "3"; };
-            bool modified = DetailingStart.Start(typeof(REX.DSteelConnB2CEP.Application), DetailingStart.Context(h, "SOLRADEXModify", true));
-            Console.WriteLine("modify: " + modified + " " + before + " -> " + h.Database.Entities.Count);
-            AutoOk.Answer = null;
-            DetailingStart.Print();
-            Console.WriteLine("rows after: " + bolts.Attribute("RBCS_DRILL_A_DRMAP").Get<int>("RBCS_DRILL_P_ROW") + " plate " + shape.Get<double>("RBCS_PLT_P_LENGTH") + " x " + shape.Get<double>("RBCS_PLT_P_THICKN"));
-            foreach (var k in connection.Data.AttributeKeys) foreach (var p in connection.Data.Attribute(k).Keys) Console.WriteLine("  conn " + k + "." + p + " x" + connection.Data.Attribute(k).Count(p) + " = " + connection.Data.Attribute(k).Get(p));
+            // the modify command on the connection the user picks; on its screen the user chooses welded
+            h.Database.PickFirst.Add(h.Database.Entities.Single(e => e.ObjectName == "RbCSMdlConnection").Id);
+            AutoOk.Answer = form => form.Controls.Find("weldedRadio", true).OfType<System.Windows.Forms.RadioButton>().Single().Checked = true;
+            try
+            {
+                result = DetailingStart.Start(typeof(REX.DSteelConnB2CEP.Application), DetailingStart.Context(h, "SOLRADEXModify", true));
+            }
+            finally
+            {
+                AutoOk.Answer = null;
+            }
+
+            // the same connection rebuilt: no plate, no bolts, the beam cut at the column's face and welded to the column
+            Assert.True(result);
+            Assert.Null(h.Database.Get(plate.Id));
+            Assert.Null(h.Database.Get(bolts.Id));
+            Assert.Equal(0.0, named("B1").Data.Attribute("RBCS_FITLINE_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_FITLINE_P_ORIGIN").x, 6);
+            Assert.Equal(2, h.Database.Entities.Count(e => e.Data.Count("RBCS_WELD_A_DEFINE") > 0
+                && new Autodesk.SOLRADEX.Steel.IRbCSDotAttribute(e.Data.Attribute("RBCS_WELD_A_DEFINE")).GetObjectIdValue("RBCS_WELD_P_SLAVE") == named("C1").Id));
         }
 
         // The example's content converter: a material, bolt diameter or class keeps its name from one program to the other.

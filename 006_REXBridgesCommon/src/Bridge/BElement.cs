@@ -102,7 +102,8 @@ namespace REX.Bridges.Common.Bridge
                     Update(category);
                 }
             }
-            Dictionary<string, double> values = (Dictionary<string, double>)info.GetValue(PropertyNames.Parameters, typeof(Dictionary<string, double>));
+            // Kept as an array: a dictionary read here would still be empty (its entries are filled in after the whole stream is read).
+            Dictionary<string, double> values = ((KeyValuePair<string, double>[])info.GetValue(PropertyNames.Parameters, typeof(KeyValuePair<string, double>[]))).ToDictionary(v => v.Key, v => v.Value);
             foreach (IBParameter parameter in Parameters)
             {
                 double value;
@@ -142,11 +143,19 @@ namespace REX.Bridges.Common.Bridge
                     values.Add(parameter.BridgeName, parameter.Value);
                 }
             }
-            info.AddValue(PropertyNames.Parameters, values);
+            info.AddValue(PropertyNames.Parameters, values.ToArray());
         }
 
         public virtual void OnDeserialization(object sender)
         {
+        }
+
+        /// <summary>
+        /// A context for the element's children (a support's bearings): the element is their parent.
+        /// </summary>
+        public override StreamingContext NewStreamingContext()
+        {
+            return UpdateStreamingContext(base.NewStreamingContext(), this);
         }
 
         #endregion

@@ -281,19 +281,14 @@ namespace RebarExport
 			extendedSection.TopLevelElevation = extendedSection.LevelElevation + extendedSection.CommonSecondaryValue;
 			extendedSection.SetSymbolCache(this.ModelView.GetSymbolCache());
 			data.TopBarSet = extendedSection;
-			// Derived lists are cleared so that results from an earlier selection cannot mix with
-			// the reload that follows.
-			data.StateBlock.Reset();
-			data.SectionParams.Reset();
-			data.BarLayout.Reset();
-			data.AreaList.Reset();
-			data.MountingList.Reset();
-			// The cleared blocks take their defaults and resolve their bars and hooks against the
-			// lists filled above, as the API-context handler does after it fills its lists.
+			// The blocks resolve their bars and hooks against the lists filled above, keeping the
+			// values loaded (a template, the column's stored data) or set as defaults; fresh data
+			// was reset at the top.
 			data.StateBlock.Validate();
 			data.SectionParams.Validate();
 			data.BarLayout.Validate();
 			data.AreaList.Validate();
+			data.MountingList.Validate();
 			if (data.SourceProgram != eSourceProgram.RST && data.SecondaryReinf.IsEnabled())
 			{
 				data.LoadResultsTables(Texts.StandardBar(), Texts.StirrupTie());

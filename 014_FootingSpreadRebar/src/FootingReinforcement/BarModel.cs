@@ -587,7 +587,6 @@ namespace FootingReinforcement
         protected readonly List<RebarBar> barItems = new List<RebarBar>();
         protected readonly List<BarEntry> linkItems = new List<BarEntry>();
         protected readonly List<RebarElement> anchorItems = new List<RebarElement>();
-        protected readonly List<BarEntry> mainBars = new List<BarEntry>();
         protected readonly List<BarEntry> pedestalBars = new List<BarEntry>();
         protected readonly List<BarEntry> secondaryBarEntries = new List<BarEntry>();
         protected readonly List<CurveEntry> hookItems = new List<CurveEntry>();
@@ -603,12 +602,12 @@ namespace FootingReinforcement
 
         public bool HasBars()
         {
-            return barItems.Count > 0 || linkItems.Count > 0 || mainBars.Count > 0 || anchorItems.Count > 0 || pedestalBars.Count > 0;
+            return barItems.Count > 0 || linkItems.Count > 0 || anchorItems.Count > 0 || pedestalBars.Count > 0;
         }
 
         public void Reset()
         {
-            barItems.Clear(); linkItems.Clear(); anchorItems.Clear(); mainBars.Clear();
+            barItems.Clear(); linkItems.Clear(); anchorItems.Clear();
             pedestalBars.Clear(); secondaryBarEntries.Clear();
             hookItems.Clear(); linkHooks.Clear(); stirrupHooks.Clear(); curveItems.Clear();
             firstCurves.Clear(); secondCurves.Clear(); singleCurves.Clear();
@@ -620,10 +619,11 @@ namespace FootingReinforcement
         public List<BarEntry> LinkItems() { return linkItems; }
         public List<BarEntry> LinkItemsList() { return linkItems; }
         public List<RebarElement> AnchorItems() { return anchorItems; }
-        public List<BarEntry> MainBarsList() { return mainBars; }
-        public List<BarEntry> GetMainBarEntries() { return mainBars; }
-        // the detailing handler's names of the computed main bars and dowels, which the bar placement
-        // reads as LinkItems and AnchorItems
+        // the handlers' names of the computed main bars and dowels (one entry per bar of the
+        // calculation's main bars, in its order), which the generation, the export and the bar
+        // placement read as LinkItems and AnchorItems
+        public List<BarEntry> MainBarsList() { return linkItems; }
+        public List<BarEntry> GetMainBarEntries() { return linkItems; }
         public List<BarEntry> MainItemsList() { return linkItems; }
         public List<RebarElement> DowelItemsList() { return anchorItems; }
         public List<BarEntry> PedestalBarsList() { return pedestalBars; }

@@ -133,15 +133,17 @@ namespace FootingReinforcement
             List<CurveSegment[]> distributions = new List<CurveSegment[]>();
             List<double[]> directions = new List<double[]>();
             List<double> spacings = new List<double>();
-            // as the builders fill the layers: the bottom mat only when it is enabled, the top mat
-            // always; a layer without a spacing has one bar in each direction. The bars are the
-            // catalogue entries the builders give: by index (the bar shapes) or by id (the model's
-            // bar types).
+            // as the builders fill the layers: the mat they name Top* is laid always, on the
+            // footing's bottom (the export takes the first two main bars as the bottom bars and
+            // gives the analysis program its cover as the footing's), the one they name Bottom*
+            // only when it is enabled, under the top face; a layer without a spacing has one bar in
+            // each direction. The bars are the catalogue entries the builders give: by index (the
+            // bar shapes) or by id (the model's bar types).
+            AddMat(main, distributions, directions, spacings, footing, bars.TopCover, bars.TopEdgeX, bars.TopEdgeY,
+                bottom + bars.TopCover, bars.TopSpacing, Entry(bars.TopBarIndex, bars.TopBarId), Entry(bars.TopSecondaryIndex, bars.TopSecondaryBarId));
             if (bars.BottomEnabled)
                 AddMat(main, distributions, directions, spacings, footing, bars.BottomCover, bars.BottomEdgeX, bars.BottomEdgeY,
-                    bottom + bars.BottomCover, bars.BottomSpacing, Entry(bars.BottomBarIndex, bars.BottomBarId), Entry(bars.BottomSecondaryIndex, bars.BottomSecondaryBarId));
-            AddMat(main, distributions, directions, spacings, footing, bars.TopCover, bars.TopEdgeX, bars.TopEdgeY,
-                top - bars.TopCover, bars.TopSpacing, Entry(bars.TopBarIndex, bars.TopBarId), Entry(bars.TopSecondaryIndex, bars.TopSecondaryBarId));
+                    top - bars.BottomCover, bars.BottomSpacing, Entry(bars.BottomBarIndex, bars.BottomBarId), Entry(bars.BottomSecondaryIndex, bars.BottomSecondaryBarId));
             result.MainBars = main.ToArray();
             result.MainBarDistributions = distributions.ToArray();
             result.MainBarDirections = directions.ToArray();
@@ -159,7 +161,7 @@ namespace FootingReinforcement
             if (dowels.IsEnabled && column[3] > column[0])
             {
                 double c = Math.Max(dowels.CoverLimit, 0.0);
-                double zBottom = bottom + bars.BottomCover;
+                double zBottom = bottom + bars.TopCover;
                 double zTop = Math.Max(top + context.ColumnHeight, zBottom + dowels.MinLength);
                 if (dowels.MaxLength > 0) zTop = Math.Min(zTop, zBottom + dowels.MaxLength);
                 double[][] corners =
@@ -177,12 +179,13 @@ namespace FootingReinforcement
             result.DowelBars = result.Dowels;
             result.DowelCount = dowelBars.Count;
 
-            // pier stirrups: closed ties around the column inside the footing's top part
+            // pier stirrups: closed ties around the column inside the footing's top part, at the
+            // stirrups' cover (the builders keep it in Scale, the spacing in Tolerance)
             if (stirrups.IsEnabled && column[3] > column[0])
             {
-                double c = Math.Max(stirrups.Tolerance, 0.0);
+                double c = Math.Max(stirrups.Scale, 0.0);
                 HookParametersRecord tie = new HookParametersRecord();
-                double z = top - bars.TopCover;
+                double z = top - c;
                 tie.Points = new double[]
                 {
                     column[0] + c, column[1] + c, z, column[3] - c, column[1] + c, z,
@@ -200,11 +203,11 @@ namespace FootingReinforcement
                 tie.Normal = new double[] { 0.0, 0.0, 1.0 };
                 tie.Origin = new double[] { column[0] + c, column[1] + c, z };
                 tie.Direction = tie.Normal;
-                double spacing = stirrups.Scale > 0 ? stirrups.Scale : (top - bottom) / 2;
+                double spacing = stirrups.Tolerance > 0 ? stirrups.Tolerance : (top - bottom) / 2;
                 result.Stirrup = tie;
                 result.StirrupData = tie;
                 result.BarSource = tie;
-                result.StirrupDistribution = Distribution(Math.Max(0.0, top - bottom - 2 * bars.BottomCover), spacing);
+                result.StirrupDistribution = Distribution(Math.Max(0.0, top - bottom - 2 * c), spacing);
                 result.StirrupDistributions = new CurveSegment[][] { result.StirrupDistribution };
                 // the tie is created at its origin and its outline is added to it leg by leg
                 result.StirrupSegments = new CurveSegment[][] { Legs(tie, 0) };

@@ -55,6 +55,104 @@ namespace FootingReinforcement
         public FootingReinforcementData(REXExtension Ext)
             : base(Ext)
         {
+            VersionCurrent = (long)FileVersion;
+        }
+
+        /// <summary>
+        /// The bar parts' defaults, before any stored data is loaded (the engine sets them on
+        /// creation): a cover of 5 cm (2 in) on every face, mats and pier stirrups at 20 cm (8 in);
+        /// the dowels keep the cover from the column faces. A page or the stored data replaces them.
+        /// </summary>
+        protected override void OnSetDefaults(REXUnitsSystemType UnitsSystem)
+        {
+            bool metric = UnitsSystem == REXUnitsSystemType.Metric;
+            double cover = metric ? 0.05 : 0.0508;
+            double spacing = metric ? 0.2 : 0.2032;
+            BottomBars.Cover = TopBars.Cover = cover;
+            BottomBars.Spacing = TopBars.Spacing = spacing;
+            Spacing.Cover = Spacing.CoverLimit = cover;
+            Stirrups.Cover = Stirrups.MinSpacing = cover;
+            Stirrups.SpacingValue = spacing;
+        }
+
+        /// <summary>
+        /// What a later run reads back from the footing (BIM host) or the drawing file (detailing
+        /// host): where the data came from, the databases, the flags of the run, the parts' values
+        /// and the ids of the rebars created on the footing (the catalog's indexes). The bar
+        /// choices themselves are taken again from the catalog. OnLoad reads in this order.
+        /// </summary>
+        protected override bool OnSave(ref System.IO.BinaryWriter Data)
+        {
+            Data.Write((int)SourceProgram);
+            Data.Write(ProgramName);
+            Data.Write(DesignCode);
+            Data.Write(Comment);
+            Data.Write(BarDatabaseName);
+            Data.Write(ShapeDatabaseName);
+            Data.Write(PinSupports);
+            Data.Write(IsCustom);
+            Data.Write(IsManualOverride);
+            foreach (PartParams part in new PartParams[] { BottomBars, TopBars, Spacing, Stirrups })
+                foreach (double value in new double[] { part.Cover, part.EdgeX, part.EdgeY, part.Length, part.Spacing })
+                    Data.Write(value);
+            Data.Write(BottomBars.IsDoubleLayer);
+            Data.Write(BottomBars.IsTrapezoid);
+            Data.Write(Spacing.IsStandard);
+            Data.Write(Spacing.ModeIndex);
+            Data.Write(Spacing.BarCount);
+            Data.Write(Spacing.CountValue);
+            Data.Write(Spacing.SpacingCount);
+            Data.Write(Spacing.CoverLimit);
+            Data.Write(Spacing.MinLength);
+            Data.Write(Spacing.MaxLength);
+            Data.Write(Stirrups.IsAutoSpacing);
+            Data.Write(Stirrups.MinSpacing);
+            Data.Write(Stirrups.SpacingValue);
+            Data.Write(Catalog.IsEnabled);
+            Data.Write(Catalog.IndexCount());
+            foreach (int id in Catalog.GetIndexes())
+                Data.Write(id);
+            return true;
+        }
+
+        protected override bool OnLoad(ref System.IO.BinaryReader Data)
+        {
+            FileVersion = VersionLoaded;
+            SourceProgram = (eSourceProgram)Data.ReadInt32();
+            ProgramName = Data.ReadString();
+            DesignCode = Data.ReadString();
+            Comment = Data.ReadString();
+            BarDatabaseName = Data.ReadString();
+            ShapeDatabaseName = Data.ReadString();
+            PinSupports = Data.ReadBoolean();
+            IsCustom = Data.ReadBoolean();
+            IsManualOverride = Data.ReadBoolean();
+            foreach (PartParams part in new PartParams[] { BottomBars, TopBars, Spacing, Stirrups })
+            {
+                part.Cover = Data.ReadDouble();
+                part.EdgeX = Data.ReadDouble();
+                part.EdgeY = Data.ReadDouble();
+                part.Length = Data.ReadDouble();
+                part.Spacing = Data.ReadDouble();
+            }
+            BottomBars.IsDoubleLayer = Data.ReadBoolean();
+            BottomBars.IsTrapezoid = Data.ReadBoolean();
+            Spacing.IsStandard = Data.ReadBoolean();
+            Spacing.ModeIndex = Data.ReadInt32();
+            Spacing.BarCount = Data.ReadInt32();
+            Spacing.CountValue = Data.ReadInt32();
+            Spacing.SpacingCount = Data.ReadInt32();
+            Spacing.CoverLimit = Data.ReadDouble();
+            Spacing.MinLength = Data.ReadDouble();
+            Spacing.MaxLength = Data.ReadDouble();
+            Stirrups.IsAutoSpacing = Data.ReadBoolean();
+            Stirrups.MinSpacing = Data.ReadDouble();
+            Stirrups.SpacingValue = Data.ReadDouble();
+            Catalog.IsEnabled = Data.ReadBoolean();
+            Catalog.ClearIndexes();
+            for (int count = Data.ReadInt32(); count > 0; count--)
+                Catalog.AddIndex(Data.ReadInt32());
+            return true;
         }
 
         /// <summary>

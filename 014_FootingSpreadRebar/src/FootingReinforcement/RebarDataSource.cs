@@ -202,7 +202,7 @@ namespace FootingReinforcement
         {
             List<BarBendingShape> list = new List<BarBendingShape>();
             foreach (RebarBarType t in GetBarTypes())
-                list.Add(new BarBendingShape(t.Name, t.BarDiameter, new BarItem(0, 0, 0, GetClassRebarByKeyNote(t))));
+                list.Add(new BarBendingShape(t.Name, GetBarDiameter(t), new BarItem(0, 0, 0, GetClassRebarByKeyNote(t))));
             return list.AsReadOnly();
         }
 
@@ -223,7 +223,10 @@ namespace FootingReinforcement
 
         #region Bar types
 
-        public double GetBarDiameter(RebarBarType barType) { return barType == null ? 0.0 : barType.BarDiameter; }
+        /// <summary>
+        /// The bar type's diameter in base units (metres; the host gives feet).
+        /// </summary>
+        public double GetBarDiameter(RebarBarType barType) { return barType == null ? 0.0 : barType.BarDiameter * 0.3048; }
         public double GetTypeRebarBar(RebarBarType barType) { return GetBarDiameter(barType); }
         public string GetBarName(RebarBarType barType) { return barType == null ? "" : barType.Name; }
 
@@ -295,7 +298,7 @@ namespace FootingReinforcement
             foreach (RebarBarType t in GetBarTypes())
             {
                 if (t.Name == shape.GetName()) return t;
-                if (byDiameter == null && Math.Abs(t.BarDiameter - shape.GetDiameter()) < 1e-5) byDiameter = t;
+                if (byDiameter == null && Math.Abs(GetBarDiameter(t) - shape.GetDiameter()) < 1e-5) byDiameter = t;
             }
             return byDiameter;
         }
@@ -429,7 +432,10 @@ namespace FootingReinforcement
             return elements != null && elements.Count() > 0 ? elements.GetElement(0) : null;
         }
 
-        private static XYZ Point(double[] p) { return new XYZ(p[0], p[1], p[2]); }
+        /// <summary>
+        /// A point of the calculation (base units, metres) in the host's length unit (feet).
+        /// </summary>
+        private static XYZ Point(double[] p) { return new XYZ(p[0] / 0.3048, p[1] / 0.3048, p[2] / 0.3048); }
 
         /// <summary>
         /// Creates a rebar along the given curves on the current footing and keeps it by its id;
@@ -532,7 +538,7 @@ namespace FootingReinforcement
             XYZ o = Point(origin);
             XYZ axis = referenceAxis != null ? Point(referenceAxis) : XYZ.BasisX;
             List<Curve> seed = new List<Curve> { new Line(o, o + axis, true) };
-            XYZ normal = direction != null ? Point(direction) : XYZ.BasisZ;
+            XYZ normal = direction != null ? Point(direction).Normalize() : XYZ.BasisZ;
             int id = Create(RebarStyle.StirrupTie, barType, startHook, endHook, seed, normal, 1, 0);
             if (id >= 0) seeded.Add(id);
             return id;

@@ -300,9 +300,11 @@ namespace RobotFootingExport
                     foreach (double[] position in bar.Positions())
                     {
                         RCReinforcingBar created = reinforcement.Bars.Add2(bar.ShapeCode, bar.GetBarType(), bar.GetSubType(), bar.Diameter);
-                        created.SetAttribute("X", position[0]);
-                        created.SetAttribute("Y", position[1]);
-                        created.SetAttribute("Z", position[2]);
+                        // the bar's place: its first point, moved by the position (as ReadBars reads it back)
+                        RCVector place = created.Position;
+                        place.X = bar.Points[0] + position[0];
+                        place.Y = bar.Points[1] + position[1];
+                        place.Z = bar.Points[2] + position[2];
                         if (progress != null) progress.Step();
                     }
                 }
@@ -319,7 +321,7 @@ namespace RobotFootingExport
             List<RobotBar> result = new List<RobotBar>();
             for (int i = 0; i < bars.Count; i++)
             {
-                RCReinforcingBar source = bars[i];
+                RCReinforcingBar source = bars[i + 1];
                 RobotBar bar = new RobotBar();
                 bar.Diameter = source.Diameter;
                 bar.ShapeCode = source.ShapeCode;

@@ -5,7 +5,9 @@ namespace HookModels
     /// record it uses. A value type: callers copy it, change the copy and store it back. The fields
     /// carry the names their callers use: the short generated names come from the calculator, the
     /// drawers and the analysis-program handler, the readable ones from the BIM-host and detailing-
-    /// host handlers; where two names stand for the same value they are still separate fields.
+    /// host handlers; where two names stand for the same value
+    /// (the record index the calculator writes and the handlers and drawers read), the readable name is a
+    /// property over the generated field.
     /// </summary>
     internal struct BarHookData
     {
@@ -14,12 +16,12 @@ namespace HookModels
         public string Material;
         public double C0ZNNIVp3;
         public int FsuY0qLRk;
-        public int RecordIndex;
+        public int RecordIndex { get { return FsuY0qLRk; } set { FsuY0qLRk = value; } }
         public double[] EjqDPSdW5;
         public string mxwHl4KSY;
         public int Cl6MNZXno;
         public int rNLmb31dE;
-        public int HookTypeIndex;
+        public int HookTypeIndex { get { return FsuY0qLRk; } set { FsuY0qLRk = value; } }
         public double[] QDMWQDanu;
         public double gsUE9OLJM;
         public double RjVu2Cc5d;

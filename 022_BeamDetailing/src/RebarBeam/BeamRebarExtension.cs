@@ -1152,18 +1152,18 @@ namespace RebarBeam
 
         private void InitDiameterString(BeamDesign.BeamDesignData Data)
         {
-            List<string> steelNames = this.rbcr.Database.GetBarDatabase().GetBarNormDbCtrl();
+            List<string> steelNames = this.rbcr.Database.GetBarDatabase().GetDiameterNames();
             if (steelNames != null)
             {
                 for (int i = 0; i < steelNames.Count; i++)
                 {
                     string steelName = steelNames[i];
-                    List<string> barNames = this.rbcr.Database.GetBarDatabase().GetDiameterNamesForSteel(steelName);
+                    List<string> barNames = this.rbcr.Database.GetBarDatabase().GetSteelNamesForDiameter(steelName);
                     if (barNames != null)
                     {
-                        // One bar item per steel name, with its diameter converted from work units
-                        // to metres. Each bar name becomes a material with zero values.
-                        BarItems.BarItem barItem = new BarItems.BarItem(steelName, this.rbcr.Pref.Convert(this.GetSteelDiameter(steelName), this.rbcr.Pref.Unit.Work, Rcad.Common.EUnit.M));
+                        // One bar item per diameter name, with its diameter converted from work
+                        // units to metres. Each steel holding it becomes a material with zero values.
+                        BarItems.BarItem barItem = new BarItems.BarItem(steelName, this.rbcr.Pref.Convert(this.GetNamedDiameter(steelName), this.rbcr.Pref.Unit.Work, Rcad.Common.EUnit.M));
                         for (int k = 0; k < barNames.Count; k++)
                         {
                             BarTypes.BarTypeEntry barTypeEntry = new BarTypes.BarTypeEntry();
@@ -1178,13 +1178,14 @@ namespace RebarBeam
         }
 
         /// <summary>
-        /// The diameter a steel's bar item starts with: the smallest diameter the bar database
-        /// holds for that steel, in work units; 0 when it holds none.
+        /// The diameter of the bar database's diameter name, in work units (the names and the
+        /// diameters are listed in the same order); 0 when the database does not hold the name.
         /// </summary>
-        private double GetSteelDiameter(string steelName)
+        private double GetNamedDiameter(string diameterName)
         {
-            List<double> diameters = this.rbcr.Database.GetBarDatabase().GetDiametersForSteel(steelName);
-            return diameters != null && diameters.Count > 0 ? diameters[0] : 0d;
+            int index = this.rbcr.Database.GetBarDatabase().GetDiameterNames().IndexOf(diameterName);
+            List<double> diameters = this.rbcr.Database.GetBarDatabase().GetDiameters();
+            return index >= 0 && index < diameters.Count ? diameters[index] : 0d;
         }
 
         private void InitUpOffset(BeamDesign.BeamDesignData Data)

@@ -227,8 +227,10 @@ namespace ReinforcementSources
         }
 
         /// <summary>
-        /// The host hook type of a hook item with the given style (the type whose name is the
-        /// item's name), or null for the empty hook or when there is none.
+        /// The host hook type of a hook item (the type whose name is the item's name), or null for
+        /// the empty hook or when there is none. The style is the one a hook type made for the
+        /// item would get (as the column module's lookup takes it); a found type keeps its own,
+        /// which the bar's style then follows.
         /// </summary>
         public RebarHookType GetHookType(HookItem hook, RebarStyle style)
         {
@@ -236,7 +238,7 @@ namespace ReinforcementSources
                 return null;
             foreach (RebarHookType hookType in GetRebarHookTypes())
             {
-                if (hookType.Name == hook.GetName() && hookType.Style == style)
+                if (hookType.Name == hook.GetName())
                     return hookType;
             }
             return null;

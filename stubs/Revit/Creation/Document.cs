@@ -101,7 +101,6 @@ namespace Autodesk.Revit.Creation
             instance.Symbol = symbol;
             instance.Level = level;
             instance.StructuralType = type;
-            instance.Name = symbol == null ? null : symbol.Name;
             instance.Category = symbol == null ? null : symbol.Category;
             return Document.AddElement(instance);
         }

@@ -57,6 +57,13 @@ namespace Autodesk.Revit.DB
 
     public class FamilyInstance : Element
     {
+        /// <summary>The instance's name: the name of its type, as the host names an instance, unless a name was given to the instance.</summary>
+        public override string Name
+        {
+            get { return base.Name ?? (Symbol == null ? null : Symbol.Name); }
+            set { base.Name = value; }
+        }
+
         public FamilySymbol Symbol
         {
             get { return ObjectType as FamilySymbol; }

@@ -133,6 +133,9 @@ namespace Autodesk.Revit.DB.Structure
             BarSpacing = spacing;
             ArrayLength = spacing * Math.Max(0, numberOfBars - 1);
             BarsOnNormalSide = barsOnNormalSide;
+            // the set's quantity and spacing, as the modules read them back from a rebar
+            AddParameter(BuiltInParameter.REBAR_ELEM_QUANTITY_OF_BARS, numberOfBars);
+            AddParameter(BuiltInParameter.REBAR_ELEM_BAR_SPACING, spacing);
         }
     }
 

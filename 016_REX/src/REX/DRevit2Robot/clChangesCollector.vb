@@ -70,9 +70,54 @@ Public Class clChangesCollector
         Inherits clChangeItem
     End Class
 
+    ''' <summary>
+    ''' Compares the vertices of the element's analytical contour (the curves' start points, in the
+    ''' order the send wrote the panel) with the panel's defining points and registers the
+    ''' difference under the element id, both sides in metres as for bars. An element without a
+    ''' contour, with another number of vertices than its panel, or with the same vertices,
+    ''' registers nothing.
+    ''' </summary>
     Public Sub CompareElementsAndRegisterPanelChanges(Element As Element, RSAObject As RobotObjObject, RSAStorey As String)
 
+        Dim mModel As Autodesk.Revit.DB.Structure.AnalyticalModel = RevitFamilyTools.RevitFamilyUtils.GetAnalyticalModel(Element)
+        If mModel Is Nothing Then Exit Sub
+        Dim mCurves As CurveArray = RevitFamilyTools.RevitFamilyUtils.GetAnalyticalCurveArray(mModel, CType(3, Autodesk.Revit.DB.Structure.AnalyticalCurveType))
+        Dim mPoints As IRobotCollection = RSAObject.Main.DefPoints
+        If mCurves Is Nothing OrElse mCurves.Size = 0 OrElse mCurves.Size <> mPoints.Count Then Exit Sub
+
+        Dim Change As New clPanelChangeItem
+        Change.RSAId = RSAObject.Number
+        Change.RSAStorey = RSAStorey
+        Change.RSTId = Element.Id.IntegerValue
+        Change.RSTTypeId = Element.Category.Id.IntegerValue
+        If TypeOf Element Is Wall Then Change.RSTType = CType(Element, Wall).WallType.Name
+        If TypeOf Element Is Floor Then Change.RSTType = CType(Element, Floor).FloorType.Name
+
+        Change.nPoints = mCurves.Size
+        For i As Integer = 0 To 2
+            Change.RSAPoints(i) = New Double(Change.nPoints - 1) {}
+            Change.RSTPoints(i) = New Double(Change.nPoints - 1) {}
+        Next
+        For i As Integer = 0 To Change.nPoints - 1
+            Dim mPoint As RobotGeoPoint3D = mPoints.Get(i + 1)
+            Change.RSAPoints(0)(i) = mPoint.X
+            Change.RSAPoints(1)(i) = mPoint.Y
+            Change.RSAPoints(2)(i) = mPoint.Z
+            clTransform.Instance.PointRST2RSA(mCurves.Item(i).EndPoint(0), Change.RSTPoints(0)(i), Change.RSTPoints(1)(i), Change.RSTPoints(2)(i))
+        Next
+
+        Change.CompareModelElements()
+
+        If Change.CMPType <> clChangeItem.CMPTypes.CMPNoChange Then dChanges(Change.RSTId) = Change
+
     End Sub
+
+    ''' <summary>
+    ''' A change of a panel (nPoints vertices).
+    ''' </summary>
+    Private Class clPanelChangeItem
+        Inherits clChangeItem
+    End Class
 
     ''' <summary>
     ''' Returns False for an empty collection and stops at the first physical or analytical change.
