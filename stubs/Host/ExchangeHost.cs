@@ -68,7 +68,7 @@ namespace Host
                 }
         }
 
-        /// <summary>The structure in the analysis program: its nodes, its bars with their section and material, its panels.</summary>
+        /// <summary>The structure in the analysis program: its nodes, its bars with their section (and the section's material) and material, its panels.</summary>
         private static void PrintAnalysisModel(RobotOM.RobotStructure structure)
         {
             RobotOM.IRobotCollection nodes = structure.Nodes.GetAll();
@@ -81,7 +81,9 @@ namespace Host
             for (int i = 1; i <= bars.Count; i++)
             {
                 RobotOM.RobotBar bar = (RobotOM.RobotBar)bars.Get(i);
-                Console.WriteLine("analysis bar " + bar.Number + " " + bar.StartNode + "-" + bar.EndNode + " section '" + bar.GetLabelName(RobotOM.IRobotLabelType.I_LT_BAR_SECTION) + "' material '" + bar.GetLabelName(RobotOM.IRobotLabelType.I_LT_MATERIAL) + "'");
+                RobotOM.RobotLabel section = structure.Labels.Get(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, bar.GetLabelName(RobotOM.IRobotLabelType.I_LT_BAR_SECTION));
+                Console.WriteLine("analysis bar " + bar.Number + " " + bar.StartNode + "-" + bar.EndNode + " section '" + bar.GetLabelName(RobotOM.IRobotLabelType.I_LT_BAR_SECTION) + "'"
+                    + (section == null ? "" : " of '" + ((RobotOM.RobotBarSectionData)section.Data).MaterialName + "'") + " material '" + bar.GetLabelName(RobotOM.IRobotLabelType.I_LT_MATERIAL) + "'");
             }
             Console.WriteLine("analysis panels " + structure.Objects.GetAll().Count);
         }

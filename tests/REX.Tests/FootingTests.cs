@@ -90,28 +90,38 @@ namespace REX.Tests
         }
 
         // (a) Run for the analysis program ("Robot" run context, as the BIM host's link to it runs the
-        // module, the analysis program running): after OK the footing selected in the BIM model
-        // (2000x2000x500 mm) is exported into the RC footing open in the analysis program, its
-        // dimensions written there. (Its bars go with it only for a footing the module has already
-        // reinforced: the module tells the caller so in the context, IsReinfObject.)
+        // module, the analysis program running, the caller asking for the bars: its export option,
+        // IsFreezed): the footing selected in the BIM model (2000x2000x500 mm) was reinforced by the
+        // module in an earlier run, which stored its data and its rebars' ids on the footing; the
+        // module reads them back, tells the caller the footing is reinforced (IsReinfObject), and
+        // after OK exports the footing into the RC footing open in the analysis program: its
+        // dimensions, its cover and its bars (the mat's two directions, 12 mm bars 20 cm apart, and
+        // the dowels).
         [Fact]
         public void SpreadFootingRunForTheAnalysisProgramExportsTheFooting()
         {
             AnalysisHost.Load(Sample("footing-robot.model"));
             UIApplication ui = BimHost.Load(Sample("footing.model"));
+            string message = "";
+            Assert.Equal(Result.Succeeded, BimHost.Execute(new REX.DReinfFootingSpread.DirectRevitAccess(), ui, ref message));
             ExternalCommandData commandData = new ExternalCommandData(ui);
             ElementSet elements = ui.ActiveUIDocument.Selection.Elements;
-            string message = "";
             REX.DReinfFootingSpread.Application application = new REX.DReinfFootingSpread.Application();
             REXContext context = new REXContext();
             context.Control.Mode = REXMode.Editing;
             context.Control.ControlMode = REXControlMode.Revit;
             new REX.Common.REXDirectRevitAccess().PresetContext(ref commandData, ref message, ref elements, ref context);
             REX.Common.REXController.SetRunContext(ref context, "Robot");
+            REX.Common.Robot.RobotReinfSettings caller = new REX.Common.Robot.RobotReinfSettings();
+            caller.IsFreezed = true;
+            caller.Write(ref context);
             Assert.True(new REXEnvironment(EngineLocator.GetEngineVersionName()).LoadEngine(ref context));
             AutoOk.Arm();
 
             Assert.True(application.Create(ref context));
+            REX.Common.Robot.RobotReinfSettings told = new REX.Common.Robot.RobotReinfSettings();
+            told.Read(ref context);
+            Assert.True(told.IsReinfObject);
             application.Show();
 
             RobotOM.RobotProjectComponentMngr components = RobotOM.RobotHost.Application.Project.ComponentMngr;
@@ -119,6 +129,21 @@ namespace REX.Tests
             Assert.Equal(2.0, foot.Geometry.get_Dim(bsf.IRCFootDimensionType.I_FDT_WIDTH), 2);
             Assert.Equal(2.0, foot.Geometry.get_Dim(bsf.IRCFootDimensionType.I_FDT_DEPTH), 2);
             Assert.Equal(0.5, foot.Geometry.get_Dim(bsf.IRCFootDimensionType.I_FDT_HEIGHT), 2);
+            Assert.Equal(0.05, foot.CalculationOptions.Cover, 6);
+            butl.RCReinforcingBars bars = ((butl.RCReinforcement)foot.Reinforcement).Bars;
+            butl.RCReinforcingBar[] placed = Enumerable.Range(1, bars.Count).Select(i => bars[i]).ToArray();
+            butl.RCReinforcingBar[] mat = placed.Where(b => b.Type == butl.IRCBarType.I_RCBT_LONGITUDINAL).ToArray();
+            // (2.0 m - 2 x 5 cm) / 20 cm: 10 bars a direction
+            Assert.Equal(20, mat.Length);
+            Assert.All(mat, b => Assert.Equal(0.012, b.Diameter, 4));
+            Assert.Equal(0.2, Distance(mat[0].Position, mat[1].Position), 6);
+            Assert.Equal(0.2, Distance(mat[10].Position, mat[11].Position), 6);
+            Assert.Contains(placed, b => b.Type == butl.IRCBarType.I_RCBT_TRANSVERSAL);
+        }
+
+        private static double Distance(butl.RCVector a, butl.RCVector b)
+        {
+            return System.Math.Sqrt((a.X - b.X) * (a.X - b.X) + (a.Y - b.Y) * (a.Y - b.Y) + (a.Z - b.Z) * (a.Z - b.Z));
         }
 
         // (b) The detailing host's command SOLRADEXCreate on a reinforcement drawing (the Host's detailing

@@ -43,7 +43,6 @@ namespace REX.Common
         /// Kod reprezentuje schopnost získat jméno rozšíření pro program účely (Description).
         /// </summary>
         Description,
-        RegisteredLicense,
     }
 
     /// <summary>
