@@ -118,6 +118,9 @@ namespace FootingReinforcement
         protected override bool OnLoad(ref System.IO.BinaryReader Data)
         {
             FileVersion = VersionLoaded;
+            // data stored before version 8 holds only the header: the defaults stay
+            if (VersionLoaded < 8L)
+                return true;
             SourceProgram = (eSourceProgram)Data.ReadInt32();
             ProgramName = Data.ReadString();
             DesignCode = Data.ReadString();
