@@ -95,8 +95,8 @@ namespace Autodesk.REX.Common
 		kREXInterfaceTypeLong = 48,
 		kREXInterfaceTypeTrans = 49,
 		kREXInterfaceTypeAnchages = 50,
-		REX_RBV_INTERFACE_TYPE_BEGIN = 51,
-		REX_RBV_INTERFACE_TYPE_END = 52,
+		REX_RBV_INTERFACE_TYPE_BEGIN = SOLRADEX, // 022's steel settings: the hosts whose own steels they take (its sibling check compares 3 and 4)
+		REX_RBV_INTERFACE_TYPE_END = AutoCAD,
 		ID_ICE = 53,
 		ID_RELEASE = 54,
 		Region = 55,

@@ -327,8 +327,8 @@ namespace RBCTCOMSERVERLib
         public int GetLongValue(string parameter, int index = -1) { return Values.Get<int>(parameter, index); }
         public string GetStringValue(string parameter, int index = -1) { return Values.Get<string>(parameter, index) ?? string.Empty; }
         public int GetObjectIdValue(string parameter, int index = -1) { return Values.Get<int>(parameter, index); }
-        /// <summary>A point as double[3].</summary>
-        public object GetPoint3dValue(string parameter, int index = -1) { return Values.Get<double[]>(parameter, index) ?? new double[3]; }
+        /// <summary>A point as double[3] (a matrix set by SetMatrix3dValue as it was set, double[4,4]).</summary>
+        public object GetPoint3dValue(string parameter, int index = -1) { return Values.Get(parameter, index) as Array ?? new double[3]; }
         public int GetParamNum(string parameter) { return Values.Count(parameter); }
         public IRbctData GetDataPointerValue(string parameter, int index = -1)
         {
@@ -342,6 +342,7 @@ namespace RBCTCOMSERVERLib
         public int SetStringValue(string parameter, string value, int index = -1) { return Values.Set(parameter, value, index) ? 1 : 0; }
         public int SetObjectIdValue(string parameter, int value, int index = -1) { return Values.Set(parameter, value, index) ? 1 : 0; }
         public int SetPoint3dValue(string parameter, object value, int index = -1) { return Values.Set(parameter, ((double[])value).Clone(), index) ? 1 : 0; }
+        public int SetMatrix3dValue(string parameter, object value, int index = -1) { return Values.Set(parameter, ((double[,])value).Clone(), index) ? 1 : 0; }
         public int SetParamNum(string parameter, int number) { return Values.SetCount(parameter, number) ? 1 : 0; }
     }
 

@@ -192,6 +192,7 @@ namespace Host
         /// </summary>
         private static bool Start(Type start)
         {
+            AutoOk.Disarm(); // this user answers the windows, not the Host's auto-OK of another start
             timer = new Timer { Interval = 200 };
             timer.Tick += OnTick;
             timer.Start();

@@ -470,8 +470,8 @@ namespace ROBarShapeDbLib
     {
         private readonly RbctDataClass data = new RbctDataClass();
 
-        public IRbctData GetData() { return data; }
-        public void RefreshObject() { }
+        public IRbctData GetData() { return bar ?? data; }
+        public int RefreshObject() { BuildRealGeometry(); return 1; }
         public void Close() { }
     }
 
@@ -496,13 +496,14 @@ namespace ROBarShapeDbLib
             return list[index];
         }
 
-        public int GetAttributeNumber(string name) { return Of(name).Count; }
+        public short GetAttributeNumber(string name) { return (short)Of(name).Count; }
 
-        public void SetAttributeNumber(string name, int count)
+        public int SetAttributeNumber(string name, int count)
         {
             var list = Of(name);
             while (list.Count < count) list.Add(new RbctAttributeClass());
             if (list.Count > count) list.RemoveRange(count, list.Count - count);
+            return 1;
         }
     }
 
@@ -529,10 +530,10 @@ namespace ROBarShapeDbLib
         public int GetLongValue(string name, int index) { return Get<int>(name, index); }
         public string GetStringValue(string name, int index) { return Get<string>(name, index) ?? ""; }
         public object GetPoint3dValue(string name, int index) { return Get<double[]>(name, index) ?? new double[3]; }
-        public void SetDoubleValue(string name, double value, int index) { values[Key(name, index)] = value; }
-        public void SetLongValue(string name, int value, int index) { values[Key(name, index)] = value; }
-        public void SetPoint3dValue(string name, double[] value, int index) { values[Key(name, index)] = (double[])value.Clone(); }
-        public void SetMatrix3dValue(string name, double[,] value, int index) { values[Key(name, index)] = (double[,])value.Clone(); }
+        public int SetDoubleValue(string name, double value, int index) { values[Key(name, index)] = value; return 1; }
+        public int SetLongValue(string name, int value, int index) { values[Key(name, index)] = value; return 1; }
+        public int SetPoint3dValue(string name, double[] value, int index) { values[Key(name, index)] = (double[])value.Clone(); return 1; }
+        public int SetMatrix3dValue(string name, double[,] value, int index) { values[Key(name, index)] = (double[,])value.Clone(); return 1; }
     }
 }
 

@@ -9,17 +9,20 @@ using System.Collections.Generic;
 
 namespace butl
 {
+    // 014 combines the footing's subtypes as flags (a direction | a layer, none = 0); 010 writes
+    // (IRCBarSubType)0 and 8192 (side bars): the flags stay clear of the other values and of 8192
+    [Flags]
     public enum IRCBarSubType
     {
         I_BST_DEFAULT = 0,
         I_BST_FROM_TO = 1,
         I_BST_OVER_SUPPORT = 2,
-        I_RCBST_BOTTOM = 3,
-        I_RCBST_DIR_X = 4,
-        I_RCBST_DIR_Y = 5,
-        I_RCBST_DOWEL = 6,
-        I_RCBST_NONE = 7,
-        I_RCBST_TOP = 8,
+        I_RCBST_NONE = 0,
+        I_RCBST_BOTTOM = 16,
+        I_RCBST_TOP = 32,
+        I_RCBST_DIR_X = 64,
+        I_RCBST_DIR_Y = 128,
+        I_RCBST_DOWEL = 256,
         RBST_NO = 9,
         RBST_SPIRAL = 10,
         irstBottomAllBeam = 11,
@@ -1060,7 +1063,7 @@ namespace ROBarShapeDbLib
     public interface IROBarEditor
     {
         IRbctData GetData();
-        void RefreshObject();
+        int RefreshObject();
         void Close();
     }
 
@@ -1076,8 +1079,8 @@ namespace ROBarShapeDbLib
     public interface IRbctData
     {
         IRbctAttribute GetAttribute(string name, int index);
-        int GetAttributeNumber(string name);
-        void SetAttributeNumber(string name, int count);
+        short GetAttributeNumber(string name);
+        int SetAttributeNumber(string name, int count);
     }
 
     public interface RbctData : IRbctData
@@ -1096,10 +1099,10 @@ namespace ROBarShapeDbLib
         int GetLongValue(string name, int index);
         string GetStringValue(string name, int index);
         object GetPoint3dValue(string name, int index);
-        void SetDoubleValue(string name, double value, int index);
-        void SetLongValue(string name, int value, int index);
-        void SetPoint3dValue(string name, double[] value, int index);
-        void SetMatrix3dValue(string name, double[,] value, int index);
+        int SetDoubleValue(string name, double value, int index);
+        int SetLongValue(string name, int value, int index);
+        int SetPoint3dValue(string name, double[] value, int index);
+        int SetMatrix3dValue(string name, double[,] value, int index);
     }
 
     public interface RbctAttribute : IRbctAttribute

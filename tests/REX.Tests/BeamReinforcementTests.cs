@@ -70,27 +70,32 @@ namespace REX.Tests
             Assert.All(rebars, r => Assert.Same(beam, r.Host));
         }
 
-        // (d) in the detailing host: the 3D-model command on an empty reinforcement drawing (stubs/Host/
-        // samples/beam-drawing.model) opens the main form on the module's default beam; OK builds the
-        // beam's element in the drawing's 3D reinforcement model: the beam's body and the bodies
-        // beside it (its supports).
+        // (d) in the detailing host, its drawing command on an empty reinforcement drawing (stubs/Host/
+        // samples/beam-drawing.model): the main form opens on the module's default beam; OK draws the
+        // beam's elevation with its top and bottom bars and its stirrups in their zone, each bar with
+        // its description (placed by the bar as read back from the drawing), and the beam element.
         [Fact]
-        public void BeamInTheDetailingHostBuildsItsModel()
+        public void BeamInTheDetailingHostIsDrawnWithItsBars()
         {
             Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("beam-drawing.model"));
 
-            Assert.True(DetailingStart.Start(typeof(REX.DReinfBeam.Application), DetailingStart.Context(h, "SOLRADEXCreate3d")));
+            Assert.True(DetailingStart.Start(typeof(REX.DReinfBeam.Application), DetailingStart.Context(h, "SOLRADEXCreate")));
 
-            RO3dDataLib.RO3dMngr model = (RO3dDataLib.RO3dMngr)h.Database.Settings.Attribute("RO3D").Get("MANAGER");
-            Assert.Equal(1, model.Elements.Count);
-            RO3dDataLib.IRO3dElement beam = model.Elements.Get(1);
-            Assert.Equal(1, beam.Solid.MainBodies.Count);
-            Assert.NotEqual(0, beam.Solid.AdjoiningBodies.Count);
+            List<string> kinds = h.Database.Entities.SelectMany(e => e.Data.AttributeKeys).ToList();
+            Assert.Contains("STIRRUPRECTANGULAR", kinds);
+            Assert.Contains("DISTRLINEARZONE", kinds);
+            Assert.Contains("RBCR_ATT_BEAM", kinds);
+            int[] bars = h.Database.Entities.Where(e => e.Data.AttributeKeys.Contains("BAR")).Select(e => e.Id).ToArray();
+            int[] described = h.Database.Entities.Where(e => e.Data.AttributeKeys.Contains("DESCRIPTION_BAR"))
+                .Select(e => e.Data.Attribute("DESCRIPTION_BAR").Get<int>("ID")).ToArray();
+            Assert.Equal(2, bars.Length);
+            Assert.Subset(new HashSet<int>(described), new HashSet<int>(bars));
         }
 
         // (c) in the analysis program: on the RC beam open in its RC beam module (two spans, stubs/Host/
         // samples/rcbeam.model) the main form opens; OK writes the designed bars back into the beam:
-        // its longitudinal bars and the transversal ones of both spans.
+        // its longitudinal bars and the transversal ones of both spans, each span's from end to end
+        // (the first span's clear length runs from 0.2 to 5.8 m).
         [Fact]
         public void RcBeamInTheAnalysisProgramGetsItsBars()
         {
@@ -103,7 +108,8 @@ namespace REX.Tests
 
             RCReinforcingBarClass[] bars = ((RCReinforcingBarsClass)((RCReinforcementClass)beam.Reinforcement).Bars).Cast<RCReinforcingBarClass>().ToArray();
             Assert.Contains(bars, b => b.Type == butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
-            Assert.Contains(bars, b => b.Type == butl.IRCBarType.I_BT_TRANSVERSAL && b.Position.Z < 5.6);
+            Assert.Contains(bars, b => b.Type == butl.IRCBarType.I_BT_TRANSVERSAL && b.Position.Z < 1.0);
+            Assert.Contains(bars, b => b.Type == butl.IRCBarType.I_BT_TRANSVERSAL && b.Position.Z > 5.0 && b.Position.Z < 5.8);
             Assert.Contains(bars, b => b.Type == butl.IRCBarType.I_BT_TRANSVERSAL && b.Position.Z > 6.0);
         }
     }

@@ -87,6 +87,12 @@ namespace REX.Tests
             Assert.Equal(-3.28 + cover, System.Math.Min(mat.GetEndPoint(0).X, mat.GetEndPoint(1).X), 6);
             Assert.Equal(3.28 - cover, System.Math.Max(mat.GetEndPoint(0).X, mat.GetEndPoint(1).X), 6);
             Assert.Equal(-cover, tie.Curves[0].GetEndPoint(0).Z, 6);
+            // each mat bar is a set laid out over the footing: (2.0 m - 2 x 5 cm) / 20 cm, 10 bars
+            Assert.All(bars.Where(r => !IsVertical(r.Curves.Single())), r =>
+            {
+                Assert.Equal(10, r.get_Parameter(BuiltInParameter.REBAR_ELEM_QUANTITY_OF_BARS).AsInteger());
+                Assert.Equal(0.2 / 0.3048, r.get_Parameter(BuiltInParameter.REBAR_ELEM_BAR_SPACING).AsDouble(), 6);
+            });
         }
 
         // (a) Run for the analysis program ("Robot" run context, as the BIM host's link to it runs the
@@ -96,7 +102,8 @@ namespace REX.Tests
         // module reads them back, tells the caller the footing is reinforced (IsReinfObject), and
         // after OK exports the footing into the RC footing open in the analysis program: its
         // dimensions, its cover and its bars (the mat's two directions, 12 mm bars 20 cm apart, and
-        // the dowels).
+        // the dowels), placed in the footing's frame (about its bottom centre, turned a quarter
+        // about Z): the mat at its cover over the bottom, within the footing's plan.
         [Fact]
         public void SpreadFootingRunForTheAnalysisProgramExportsTheFooting()
         {
@@ -138,6 +145,11 @@ namespace REX.Tests
             Assert.All(mat, b => Assert.Equal(0.012, b.Diameter, 4));
             Assert.Equal(0.2, Distance(mat[0].Position, mat[1].Position), 6);
             Assert.Equal(0.2, Distance(mat[10].Position, mat[11].Position), 6);
+            Assert.All(mat.Take(10), b => Assert.Equal(butl.IRCBarSubType.I_RCBST_DIR_X | butl.IRCBarSubType.I_RCBST_BOTTOM, b.SubType));
+            Assert.All(mat.Skip(10), b => Assert.Equal(butl.IRCBarSubType.I_RCBST_DIR_Y | butl.IRCBarSubType.I_RCBST_BOTTOM, b.SubType));
+            Assert.All(mat.Take(10), b => Assert.Equal(0.05, b.Position.Z, 6));
+            Assert.All(mat, b => Assert.InRange(b.Position.X, -0.95 - 1e-6, 0.95 + 1e-6));
+            Assert.All(mat, b => Assert.InRange(b.Position.Y, -0.95 - 1e-6, 0.95 + 1e-6));
             Assert.Contains(placed, b => b.Type == butl.IRCBarType.I_RCBT_TRANSVERSAL);
         }
 
@@ -156,6 +168,10 @@ namespace REX.Tests
         public void SpreadFootingInTheDetailingHostDrawsTheFootingWithItsBars()
         {
             Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("footing-drawing.model"));
+            // the drawing saved in a folder of this run's own: the module keeps its data beside it
+            string folder = Path.Combine(Path.GetTempPath(), "REX.Tests." + System.Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            h.Database.FullName = Path.Combine(folder, h.Database.FullName);
             REXContext context = DetailingStart.Context(h, "SOLRADEXCreate");
 
             DetailingStart.Start(typeof(REX.DReinfFootingSpread.Application), context);
@@ -170,6 +186,8 @@ namespace REX.Tests
             Autodesk.SOLRADEX.StandIn.DrawingEntity drawing = Assert.Single(h.Database.Entities);
             Assert.Equal("DRAWING", drawing.Kind);
             Assert.Equal(footing.ReturnId().String, drawing.Text);
+            Assert.True(File.Exists(Path.Combine(folder, "REX.DReinfFootingSpread.rex")));
+            Directory.Delete(folder, true);
         }
 
         private static bool IsVertical(Curve c)

@@ -254,7 +254,9 @@ namespace FootingReinforcement
         }
 
         /// <summary>
-        /// Moves the points (and turns the directions) by the transformation.
+        /// Takes the points (and the directions) into the coordinate system the transformation
+        /// gives (its origin and basis in the present one), as the analysis program's export and
+        /// import build theirs: about the footing's bottom centre, turned a quarter about Z.
         /// </summary>
         public void Transform(TransformDbl t)
         {
@@ -271,10 +273,7 @@ namespace FootingReinforcement
 
         private static double[] Apply(TransformDbl t, double[] v, bool point)
         {
-            double[] r = new double[3];
-            for (int k = 0; k < 3; k++)
-                r[k] = t.BasisX[k] * v[0] + t.BasisY[k] * v[1] + t.BasisZ[k] * v[2] + (point ? t.Origin[k] : 0.0);
-            return r;
+            return point ? REXGeomUtilityBase.TransformSinglePt2Local(v, t) : REXGeomUtilityBase.TransformVector2Local(v, t);
         }
     }
 

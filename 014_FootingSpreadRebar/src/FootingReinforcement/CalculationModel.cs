@@ -177,7 +177,6 @@ namespace FootingReinforcement
         public double[][] MainBarDirections;
         public double[] MainBarSpacings;
         public CurveSegment[] MainDistribution;
-        public CurveSegment[][] MainBarSegments;
         public int MainBarCount;
         public int BarCount;
         public int RebarBarCount;

@@ -100,22 +100,38 @@ namespace FootingReinforcement
         }
 
         /// <summary>
-        /// One mat: a bar in X distributed along Y and a bar in Y distributed along X, at the level.
+        /// The distribution of a bar over the given length along the direction, from the bar's
+        /// start point to the last bar's.
+        /// </summary>
+        private static CurveSegment[] Distribution(BarGeometry bar, double[] direction, double length, double spacing)
+        {
+            CurveSegment[] d = Distribution(length, spacing);
+            double[] a = bar.StartPoint;
+            d[0].StartPoint = a;
+            d[0].EndPoint = new double[] { a[0] + direction[0] * d[0].Length, a[1] + direction[1] * d[0].Length, a[2] + direction[2] * d[0].Length };
+            return d;
+        }
+
+        /// <summary>
+        /// One mat: a bar in X distributed along Y and a bar in Y distributed along X, each running
+        /// so that its distribution is on its left (the side the hosts lay a bar set out on), the
+        /// second layer a bar diameter inside the first (above it in the bottom mat, under it in
+        /// the top mat: side -1).
         /// </summary>
         private void AddMat(List<BarGeometry> main, List<CurveSegment[]> distributions, List<double[]> directions, List<double> spacings,
-            double[] box, double cover, double edgeX, double edgeY, double level, double spacing, int barIndex, int secondIndex)
+            double[] box, double cover, double edgeX, double edgeY, double level, double side, double spacing, int barIndex, int secondIndex)
         {
             double x0 = box[0] + cover + edgeX, x1 = box[3] - cover - edgeX;
             double y0 = box[1] + cover + edgeY, y1 = box[4] - cover - edgeY;
             if (x1 <= x0 || y1 <= y0) return;
             main.Add(Straight(new[] { x0, y0, level }, new[] { x1, y0, level }, barIndex, Diameter(barIndex), "X"));
-            distributions.Add(Distribution(y1 - y0, spacing));
             directions.Add(new double[] { 0.0, 1.0, 0.0 });
+            distributions.Add(Distribution(main[main.Count - 1], directions[directions.Count - 1], y1 - y0, spacing));
             spacings.Add(spacing);
-            double up = level + Diameter(barIndex);
-            main.Add(Straight(new[] { x0, y0, up }, new[] { x0, y1, up }, secondIndex, Diameter(secondIndex), "Y"));
-            distributions.Add(Distribution(x1 - x0, spacing));
+            double up = level + side * Diameter(barIndex);
+            main.Add(Straight(new[] { x0, y1, up }, new[] { x0, y0, up }, secondIndex, Diameter(secondIndex), "Y"));
             directions.Add(new double[] { 1.0, 0.0, 0.0 });
+            distributions.Add(Distribution(main[main.Count - 1], directions[directions.Count - 1], x1 - x0, spacing));
             spacings.Add(spacing);
         }
 
@@ -140,20 +156,19 @@ namespace FootingReinforcement
             // each direction. The bars are the catalogue entries the builders give: by index (the
             // bar shapes) or by id (the model's bar types).
             AddMat(main, distributions, directions, spacings, footing, bars.TopCover, bars.TopEdgeX, bars.TopEdgeY,
-                bottom + bars.TopCover, bars.TopSpacing, Entry(bars.TopBarIndex, bars.TopBarId), Entry(bars.TopSecondaryIndex, bars.TopSecondaryBarId));
+                bottom + bars.TopCover, 1.0, bars.TopSpacing, Entry(bars.TopBarIndex, bars.TopBarId), Entry(bars.TopSecondaryIndex, bars.TopSecondaryBarId));
             if (bars.BottomEnabled)
                 AddMat(main, distributions, directions, spacings, footing, bars.BottomCover, bars.BottomEdgeX, bars.BottomEdgeY,
-                    top - bars.BottomCover, bars.BottomSpacing, Entry(bars.BottomBarIndex, bars.BottomBarId), Entry(bars.BottomSecondaryIndex, bars.BottomSecondaryBarId));
+                    top - bars.BottomCover, -1.0, bars.BottomSpacing, Entry(bars.BottomBarIndex, bars.BottomBarId), Entry(bars.BottomSecondaryIndex, bars.BottomSecondaryBarId));
             result.MainBars = main.ToArray();
             result.MainBarDistributions = distributions.ToArray();
             result.MainBarDirections = directions.ToArray();
             result.MainBarSpacings = spacings.ToArray();
-            // a main bar is created from its first to its last point: its further legs (none for a
-            // straight bar) are added to it
-            result.MainBarSegments = main.ConvertAll(b => Legs(b, b.Points.Length / 3 - 1)).ToArray();
             result.MainBarCount = main.Count;
             result.MainDistribution = distributions.Count > 0 ? distributions[0] : null;
-            result.LayoutOffsets = new double[main.Count];
+            // the layout the BIM host gives each main bar when it creates it: its spacing (its
+            // distribution is added to it afterwards)
+            result.LayoutOffsets = spacings.ToArray();
 
             // dowels at the column's corners, from the bottom mat to the top of the pier
             double[] column = Box(context.ColumnSection ?? context.ColumnOutline);

@@ -19,7 +19,8 @@ namespace FootingReinforcement
     internal class FootingReinforcementData : RebarLayout
     {
         /// <summary>
-        /// Version of the stored data; files older than 8 are read without the hook catalog.
+        /// Version of the stored data last loaded (8, the version OnSave writes, until data is
+        /// loaded); files older than 8 are read without the hook catalog.
         /// </summary>
         public static double FileVersion = 8;
 
@@ -55,7 +56,7 @@ namespace FootingReinforcement
         public FootingReinforcementData(REXExtension Ext)
             : base(Ext)
         {
-            VersionCurrent = (long)FileVersion;
+            VersionCurrent = 8L;
         }
 
         /// <summary>
@@ -70,7 +71,7 @@ namespace FootingReinforcement
             double spacing = metric ? 0.2 : 0.2032;
             BottomBars.Cover = TopBars.Cover = cover;
             BottomBars.Spacing = TopBars.Spacing = spacing;
-            Spacing.Cover = Spacing.CoverLimit = cover;
+            Spacing.CoverLimit = cover;
             Stirrups.Cover = Stirrups.MinSpacing = cover;
             Stirrups.SpacingValue = spacing;
         }

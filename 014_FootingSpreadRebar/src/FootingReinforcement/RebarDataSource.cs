@@ -59,6 +59,7 @@ namespace FootingReinforcement
         private readonly Dictionary<int, Rebar> created = new Dictionary<int, Rebar>();
         private readonly Dictionary<int, List<Curve>> pendingCurves = new Dictionary<int, List<Curve>>();
         private readonly HashSet<int> seeded = new HashSet<int>();
+        private readonly Dictionary<int, double> spacings = new Dictionary<int, double>();
         private readonly List<string> errors = new List<string>();
         private ElementContext elements;
         private string barDatabase = "";
@@ -95,6 +96,7 @@ namespace FootingReinforcement
             created.Clear();
             pendingCurves.Clear();
             seeded.Clear();
+            spacings.Clear();
             if (!keepErrors) errors.Clear();
         }
 
@@ -324,24 +326,24 @@ namespace FootingReinforcement
         public double GetForwardLengthMinAngle(RebarHookType hook) { return GetHookLengthFactor(hook); }
 
         /// <summary>
-        /// The hook length the bar type gives the hook type; factor times diameter when the type
-        /// gives none.
+        /// The hook length the bar type gives the hook type, in bar diameters (the callers scale it
+        /// by the diameter in metres); the hook's length factor when the type gives none.
         /// </summary>
         public double GetHookLength(RebarBarType barType, RebarHookType hook)
         {
             if (barType == null || hook == null) return 0.0;
             double length = barType.GetHookLength(hook.Id);
-            return length > 0 ? length : GetHookLengthFactor(hook) * barType.BarDiameter;
+            return length > 0 && barType.BarDiameter > 0 ? length / barType.BarDiameter : GetHookLengthFactor(hook);
         }
 
         /// <summary>
-        /// Hook length of a catalogue hook segment on a bar size: its length factor times the
-        /// diameter.
+        /// Hook length of a catalogue hook segment on a bar size, in bar diameters: its length
+        /// factor.
         /// </summary>
         public double GetHookLength(BarBendingShape shape, PolarSegment hook)
         {
             if (shape == null || (object)hook == null) return 0.0;
-            return hook.GetLengthFactor() * shape.GetDiameter();
+            return hook.GetLengthFactor();
         }
 
         public RebarStyle GetRebarStyle(RebarHookType hook)
@@ -492,15 +494,15 @@ namespace FootingReinforcement
         }
 
         /// <summary>
-        /// As CreateRebar, moved by the offset along the bar's normal.
+        /// As CreateRebar, for a bar laid out at the given spacing (its layout offset): the
+        /// distribution added to it afterwards (AddSegment) gives the length it is laid out over.
         /// </summary>
         public int CreateRebar(double[] start, double[] end, RebarBarType barType, RebarHookType startHook, RebarHookType endHook,
             BarDirection startDirection, BarDirection endDirection, double offset)
         {
-            XYZ n = Normal(start, end) * offset;
-            double[] s = { start[0] + n.X, start[1] + n.Y, start[2] + n.Z };
-            double[] e = { end[0] + n.X, end[1] + n.Y, end[2] + n.Z };
-            return CreateRebar(s, e, barType, startHook, endHook, startDirection, endDirection);
+            int id = CreateRebar(start, end, barType, startHook, endHook, startDirection, endDirection);
+            if (id >= 0 && offset > 0) spacings[id] = offset;
+            return id;
         }
 
         public int CreateRebarFromShape(double[] start, double[] end, BarBendingShape shape, PolarSegment startHook, PolarSegment endHook,
@@ -551,12 +553,23 @@ namespace FootingReinforcement
         }
 
         /// <summary>
-        /// Adds a segment (straight, or an arc of the given radius) to a rebar created before.
+        /// Adds a segment (straight, or an arc of the given radius) to a rebar created before: to a
+        /// bar laid out at a spacing, the stretch it is distributed over (from the bar to the last
+        /// bar: as many bars as the spacing fits, on the side of the bar's normal it runs to); to
+        /// any other, a leg of its path.
         /// </summary>
         public bool AddSegment(int id, double[] start, double[] end, double radius)
         {
             Rebar rebar;
             if (!created.TryGetValue(id, out rebar) || start == null || end == null) return false;
+            double spacing;
+            if (spacings.TryGetValue(id, out spacing))
+            {
+                XYZ span = Point(end) - Point(start);
+                int count = (int)Math.Floor(span.GetLength() * 0.3048 / spacing + 1e-9) + 1;
+                rebar.SetLayoutAsNumberWithSpacing(count, spacing / 0.3048, span.DotProduct(rebar.Normal) >= 0, true, true);
+                return true;
+            }
             if (seeded.Remove(id)) rebar.Curves.Clear();
             rebar.Curves.Add(new Line(Point(start), Point(end), true));
             return true;

@@ -26,9 +26,9 @@ namespace FootingSpreadRebar
         /// <summary>
         /// Exports the rebar set of a layout built on the model's own bar and hook types (the
         /// detailed builders), into the bar sets as GenerateFootingRebars reads them: the main bars
-        /// with the legs added to each (LinkItems, LinkHooks), the dowels (AnchorItems) and the
-        /// stirrups with their outlines (BarItems, HookItems). No family database: the types are
-        /// already in the model.
+        /// with the distribution added to each (LinkItems, LinkHooks; the bar placement reads them
+        /// so too), the dowels (AnchorItems) and the stirrups with their outlines (BarItems,
+        /// HookItems). No family database: the types are already in the model.
         /// </summary>
         private bool ExportRebarSetDefault(CalculationResult result, PointGeometryData pointData)
         {
@@ -37,7 +37,7 @@ namespace FootingSpreadRebar
                 for (int i = 0; i < result.MainBars.Length; i++)
                 {
                     data.BarSets.LinkItems().Add(new BarEntry(result.MainBars[i]));
-                    data.BarSets.LinkHooks().Add(new CurveEntry(result.MainBarSegments != null && i < result.MainBarSegments.Length ? result.MainBarSegments[i] : null));
+                    data.BarSets.LinkHooks().Add(new CurveEntry(result.MainBarDistributions != null && i < result.MainBarDistributions.Length ? result.MainBarDistributions[i] : null));
                 }
             if (result.Dowels != null)
                 foreach (FootingReinforcement.BarGeometry dowel in result.Dowels)

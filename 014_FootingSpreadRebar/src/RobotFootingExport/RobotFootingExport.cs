@@ -107,15 +107,15 @@ namespace RobotFootingExport
         }
 
         /// <summary>
-        /// Copies the bar along the direction: one position per spacing over the length of the
-        /// distribution line (its first two points).
+        /// Copies the bar along the direction (the module's, turned as the bar's points are): one
+        /// position per spacing over the length of the distribution line (its first two points).
         /// </summary>
         public void Distribute(BarGeometry line, RobotBar bar, double spacing, double[] direction)
         {
             if (spacing <= 0 || line.Points.Length < 6) return;
             double dx = line.Points[3] - line.Points[0], dy = line.Points[4] - line.Points[1], dz = line.Points[5] - line.Points[2];
             double length = Math.Sqrt(dx * dx + dy * dy + dz * dz);
-            double[] u = REXGeomUtilityBase.UnitVector(direction);
+            double[] u = Turned(direction);
             for (int i = 1; i * spacing <= length + 1e-9; i++)
                 bar.Positions().Add(new double[] { u[0] * i * spacing, u[1] * i * spacing, u[2] * i * spacing });
         }
@@ -126,7 +126,7 @@ namespace RobotFootingExport
         public void DistributeDowels(double[] line, RobotBar dowel, double spacing, int number)
         {
             if (line == null || line.Length < 6) return;
-            double[] u = REXGeomUtilityBase.UnitVector(new double[] { line[3] - line[0], line[4] - line[1], line[5] - line[2] });
+            double[] u = Turned(new double[] { line[3] - line[0], line[4] - line[1], line[5] - line[2] });
             for (int i = 1; i < number; i++)
                 dowel.Positions().Add(new double[] { u[0] * i * spacing, u[1] * i * spacing, u[2] * i * spacing });
         }
@@ -141,10 +141,18 @@ namespace RobotFootingExport
             AddSegments(bar, segments, geometry.DistributionDirection ?? geometry.Normal);
         }
 
-        private static void AddSegments(RobotBar bar, CurveSegment[] segments, double[] direction)
+        /// <summary>
+        /// A direction of the module as a unit vector of the program's frame.
+        /// </summary>
+        private double[] Turned(double[] direction)
+        {
+            return REXGeomUtilityBase.UnitVector(REXGeomUtilityBase.TransformVector2Local(direction, transform));
+        }
+
+        private void AddSegments(RobotBar bar, CurveSegment[] segments, double[] direction)
         {
             if (segments == null || direction == null) return;
-            double[] u = REXGeomUtilityBase.UnitVector(direction);
+            double[] u = Turned(direction);
             foreach (CurveSegment s in segments)
                 for (int i = 1; i < s.Count; i++)
                 {

@@ -2,8 +2,8 @@ namespace BarGroups
 {
     /// <summary>
     /// One zone of equally spaced bars or stirrups along the beam: the offset of its first bar
-    /// from the start of the distribution, its length (the count times the spacing), the spacing
-    /// and the count. Quantity and Weight feed the bar schedule. The obfuscated names are the
+    /// from the start of the distribution, its length (the spacings between its bars), the spacing
+    /// and the count of bars. Quantity and Weight feed the bar schedule. The obfuscated names are the
     /// ones the drawers use: LYKVC0rCp (offset), SkZqs7Jkb (length), UoYhPEtV5 (spacing) and
     /// oieiDr9xW (count); xdQAH0pTv sets all four. dOffsetBeg, dOffsetEnd, dSpace and nBar are the
     /// names of the detailing-host zone export.
@@ -54,9 +54,13 @@ namespace BarGroups
             get { return Start; }
         }
 
+        /// <summary>
+        /// The zone's reach from its begin offset (its length): the zone export ends a zone at
+        /// dOffsetBeg + dOffsetEnd.
+        /// </summary>
         public double dOffsetEnd
         {
-            get { return End; }
+            get { return SkZqs7Jkb; }
         }
 
         public double dSpace

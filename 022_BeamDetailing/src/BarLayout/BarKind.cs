@@ -5,7 +5,9 @@ namespace BarKinds
     /// one zone (0), three zones (1), two zones (2) or a custom list of terms (3). The zone page
     /// maps its stored numbers 0, 1, 2 and 3 to these values, and the handlers count one, three,
     /// two or the parsed terms of zones for them. The other names are the ones the pages and the
-    /// automation use for the same values.
+    /// automation use for the same values; the design results read one zone as OneSided (only the
+    /// first zone's getters give values), three as TwoSided (the third zone's pitch and area) and
+    /// two as Anchored (the last zone ends at the end offset).
     /// </summary>
     internal enum BarKind
     {
@@ -19,15 +21,15 @@ namespace BarKinds
         Single = xdQAH0pTv,
         Uniform = xdQAH0pTv,
         Plain = xdQAH0pTv,
+        OneSided = xdQAH0pTv,
         Three = SkZqs7Jkb,
         Triple = SkZqs7Jkb,
         ThreeZones = SkZqs7Jkb,
-        OneSided = SkZqs7Jkb,
+        TwoSided = SkZqs7Jkb,
         Free = SkZqs7Jkb,
         Two = LYKVC0rCp,
         Double = LYKVC0rCp,
         TwoZones = LYKVC0rCp,
-        TwoSided = LYKVC0rCp,
         Anchored = LYKVC0rCp,
         SpacingAndLength = LYKVC0rCp,
         Custom = UoYhPEtV5,

@@ -33,8 +33,8 @@ namespace BeamDesign
 			}
 
 			/// <summary>
-			/// Support value reduced by the layout's allowances: TwoSided subtracts both Flanges
-			/// and Pitch, OneSided subtracts only Flanges, and other kinds subtract nothing.
+			/// Support value reduced by the layout's allowances: three zones (TwoSided) subtract
+			/// both Flanges and Pitch, two zones only Flanges, and other kinds nothing.
 			/// </summary>
 			public double NetSpanValue(int a)
 			{
@@ -46,7 +46,7 @@ namespace BeamDesign
 				}
 				else
 				{
-					if (this.Kinds[a] == BarKinds.BarKind.OneSided)
+					if (this.Kinds[a] == BarKinds.BarKind.TwoZones)
 					{
 						b -= Flanges[a];
 					}
@@ -122,7 +122,7 @@ namespace BeamDesign
 				// subtracts them.
 				Depths[a] = this.NetSpanValue(a);
 				// Any kind outside the four known layouts falls back to Plain.
-				if (Kinds[a] != BarKinds.BarKind.TwoSided && Kinds[a] != BarKinds.BarKind.OneSided && Kinds[a] != BarKinds.BarKind.Plain && Kinds[a] != BarKinds.BarKind.Custom)
+				if (Kinds[a] != BarKinds.BarKind.TwoSided && Kinds[a] != BarKinds.BarKind.TwoZones && Kinds[a] != BarKinds.BarKind.Plain && Kinds[a] != BarKinds.BarKind.Custom)
 				{
 					Kinds[a] = BarKinds.BarKind.Plain;
 				}

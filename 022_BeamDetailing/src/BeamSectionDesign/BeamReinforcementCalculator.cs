@@ -257,18 +257,18 @@ namespace BeamSectionDesign
                 double[] v1 = coords.GetPoint(profileContour, side % num + 1);
                 double[] v2 = coords.GetPoint(profileContour, (side + 1) % num + 1);
                 double[] direction = vectors.Subtract(v1, v2);
-                double[] orth = vectors.Perpendicular2D(direction);
+                double[] orth = vectors.Normalize(direction);
 
                 coords.CopyPoint(faceVertex, 1, v1, 1);
-                // The second vertex is offset from the first by width along the normal of the
-                // edge, scaled by the result of vectors.Magnitude for that edge.
+                // The second vertex lies along the edge from the first, at width times the edge's
+                // length (width is the band's share of the edge).
                 coords.CopyPoint(faceVertex, 2, vectors.Add(v1, vectors.Scale(orth, vectors.Magnitude(direction) * width)), 1);
 
                 v1 = coords.GetPoint(profileContour, (side + 1) % num + 1);
                 v2 = coords.GetPoint(profileContour, (side + 2) % num + 1);
 
                 direction = vectors.Subtract(v1, v2);
-                orth = vectors.Perpendicular2D(direction);
+                orth = vectors.Normalize(direction);
 
                 // The last two vertices follow the next edge, so the band closes as a
                 // quadrilateral on the edge's side.
@@ -745,9 +745,8 @@ namespace BeamSectionDesign
             int num = vertex - 1 == 0 ? geometry.iMPAwmTou.Length / 3 : vertex - 1;
             double[] shift = vectors.Subtract(coords.GetPoint(geometry.iMPAwmTou, vertex), coords.GetPoint(geometry.iMPAwmTou, num));
 
-            // The offset point is the middle of the edge moved along the edge normal. The sign
-            // sets the side it goes to.
-            shift = vectors.Add(vectors.Scale(shift, 0.5), vectors.Scale(vectors.Perpendicular2D(shift), -offset));
+            // The offset point is the middle of the edge moved back along the edge by the offset.
+            shift = vectors.Add(vectors.Scale(shift, 0.5), vectors.Scale(vectors.Normalize(shift), -offset));
 
             coords.CopyPoint(profileContour, 1, vectors.Add(coords.GetPoint(geometry.iMPAwmTou, vertex), shift), 1);
 
@@ -758,7 +757,7 @@ namespace BeamSectionDesign
 
             shift = vectors.Subtract(coords.GetPoint(geometry.iMPAwmTou, vertex), coords.GetPoint(geometry.iMPAwmTou, num));
 
-            shift = vectors.Add(vectors.Scale(shift, 0.5), vectors.Scale(vectors.Perpendicular2D(shift), -offset));
+            shift = vectors.Add(vectors.Scale(shift, 0.5), vectors.Scale(vectors.Normalize(shift), -offset));
 
             coords.CopyPoint(profileContour, 2, vectors.Add(coords.GetPoint(geometry.iMPAwmTou, vertex), shift), 1);
 
@@ -913,7 +912,7 @@ namespace BeamSectionDesign
                     if (Math.Abs(Math.Cos(angle)) > 0.01)
                     {
                         shiftedPoint = vectors.Add(startPoint[num1],
-                            vectors.Scale(vectors.Perpendicular2D(direction[num1]), iShift / Math.Cos(angle)));
+                            vectors.Scale(vectors.Normalize(direction[num1]), iShift / Math.Cos(angle)));
                         coords.SetPoint(profileContour, groupIndex[n][num1],
                             coords.GetPointX(shiftedPoint, 1), coords.GetPointY(shiftedPoint, 1), contourZ);
                     }
@@ -1596,9 +1595,9 @@ namespace BeamSectionDesign
                 {
                     segment = new double[12];
                 }
-                // The hook leg follows the normal of the sum of the first and last bar directions,
-                // which is the direction across the face.
-                sideDirection = vectors.Perpendicular2D(vectors.Add(coords.GetPoint(directions[travE], 1), coords.GetPoint(directions[travE], result.oyfi0f9Ml)));
+                // The hook leg follows the first and last bar directions (their sum, made a unit
+                // vector): across the face, as the X of every point is the bar's own below.
+                sideDirection = vectors.Normalize(vectors.Add(coords.GetPoint(directions[travE], 1), coords.GetPoint(directions[travE], result.oyfi0f9Ml)));
                 for (int bar = 0; bar < result.oyfi0f9Ml; bar++)
                 {
                     direction = coords.GetPoint(directions[travE], bar + 1);
@@ -1682,7 +1681,7 @@ namespace BeamSectionDesign
                 {
                     segment = new double[12];
                 }
-                sideDirection = vectors.Perpendicular2D(vectors.Add(coords.GetPoint(directions[travZ], 1), coords.GetPoint(directions[travZ], result.tUPIyd25v)));
+                sideDirection = vectors.Normalize(vectors.Add(coords.GetPoint(directions[travZ], 1), coords.GetPoint(directions[travZ], result.tUPIyd25v)));
                 // Top bars are moved in along the beam by the first bottom bar's value, so both
                 // ends clear the bottom bars.
                 double barOffset = result.NHFBIr390[0][0].C0ZNNIVp3;

@@ -46,7 +46,7 @@ namespace ExportItems
         /// <summary>
         /// One zone per pair of consecutive positions: zone k runs from positions[k] to
         /// positions[k + 1] with spacings[k] (the last spacing serves any further zone). The
-        /// count is the number of spacings that fit, at least one. centred places the bars in
+        /// count is the number of bars the spacings fit, at least one. centred places the bars in
         /// the middle of the zone; otherwise kind picks the end they start from.
         /// </summary>
         public ContourSegments(double[] positions, double[] spacings, bool centred, ElementKind kind)
@@ -57,8 +57,8 @@ namespace ExportItems
             {
                 double zoneLength = positions[k + 1] - positions[k];
                 double spacing = spacings != null && spacings.Length > 0 ? spacings[System.Math.Min(k, spacings.Length - 1)] : 0.0;
-                int count = spacing > 0.0 ? System.Math.Max(1, (int)System.Math.Floor(zoneLength / spacing + 1E-9)) : 1;
-                double length = spacing > 0.0 ? count * spacing : zoneLength;
+                int count = spacing > 0.0 ? System.Math.Max(0, (int)System.Math.Floor(zoneLength / spacing + 1E-9)) + 1 : 1;
+                double length = spacing > 0.0 ? (count - 1) * spacing : zoneLength;
                 double offset = positions[k];
                 if (centred)
                     offset += 0.5 * (zoneLength - length);

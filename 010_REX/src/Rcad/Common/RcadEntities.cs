@@ -489,9 +489,44 @@ namespace Rcad.Common
                 }
                 else if (v != null) att.SetStringValue(key, v.ToString());
             }
+            if (kind == "BAR") BarData(sys, data, pars);
             long id = editor.Create();
             editor.Close();
             return id;
+        }
+
+        /// <summary>
+        /// The data the host keeps for a bar and gives back when the bar is opened (RebarEntity): its
+        /// kind, cover, steel class, diameter, hook angles (radians), local system (the identity: the
+        /// points are the drawing's) and its boundary, one segment a point; points on the bar's axis
+        /// (ONAXIS) have no cover to the boundary.
+        /// </summary>
+        private static void BarData(RCADSystem sys, IRbcrData data, SortedList pars)
+        {
+            double cover = pars.ContainsKey("COVER") ? sys.Pref.Convert(Convert.ToDouble(pars["COVER"])) : 0.0;
+            double diameter = pars.ContainsKey("DIAMETER") ? sys.Pref.Convert(Convert.ToDouble(pars["DIAMETER"])) : 0.0;
+            int[] hooks = pars["HOOKANGLES"] as int[] ?? new int[2];
+            IRbcrAttribute att = data.GetAttribute("RBCR_ATT_BAR_GEN", -1);
+            att.SetLongValue("RBCR_PAR_BAR_TYPE", (int)EBarType.Bar);
+            att.SetDoubleValue("RBCR_PAR_BAR_COV", cover);
+            att = data.GetAttribute("RBCR_ATT_SHAPE_GEN", -1);
+            att.SetStringValue("RBCR_PAR_CLASS", Convert.ToString(pars["STEEL"]));
+            att.SetDoubleValue("RBCR_PAR_DIAMETER", diameter);
+            att.SetDoubleValue("RBCR_PAR_DIAMETER_REAL", diameter);
+            att = data.GetAttribute("RBCR_ATT_BAR_DEFPARAM", -1);
+            att.SetDoubleValue("RBCR_PAR_BAR_HOOKA1", Math.PI * hooks[0] / 180.0);
+            att.SetDoubleValue("RBCR_PAR_BAR_HOOKA2", Math.PI * hooks[1] / 180.0);
+            data.GetAttribute("RBCR_ATT_LCS", 0).SetMatrix3dValue("RBCR_PAR_MATRIX", new double[,] { { 1, 0, 0, 0 }, { 0, 1, 0, 0 }, { 0, 0, 1, 0 }, { 0, 0, 0, 1 } });
+            RCADPointArray pts = sys.Pref.Convert(pars["POINTS"] as RCADPointArray ?? new RCADPointArray());
+            bool onAxis = pars.ContainsKey("ONAXIS") && Convert.ToBoolean(pars["ONAXIS"]);
+            data.SetAttributeNumber("RBCR_ATT_BOUNDARYSEGMENT", pts.Count);
+            for (int i = 0; i < pts.Count; i++)
+            {
+                att = data.GetAttribute("RBCR_ATT_BOUNDARYSEGMENT", i);
+                att.SetPoint3dValue("RBCR_PAR_BOUNDARYSEGMENT_FIRSTPOINT", pts[i].ToArray());
+                att.SetDoubleValue("RBCR_PAR_BOUNDARYSEGMENT_COVER", onAxis ? 0.0 : cover);
+                att.SetDoubleValue("RBCR_PAR_BOUNDARYSEGMENT_NODECOVER", onAxis ? 0.0 : cover);
+            }
         }
     }
 
