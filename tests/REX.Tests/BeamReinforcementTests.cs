@@ -39,6 +39,8 @@ namespace REX.Tests
             Assert.All(rebars, r => Assert.Contains(r.BarType, doc.AllElements.OfType<RebarBarType>()));
             Assert.Contains(rebars, r => r.Style == RebarStyle.StirrupTie);
             Assert.Contains(rebars, r => r.Style == RebarStyle.Standard);
+            // the first stirrup set starts at its zone's start, past the face of support C1 (half its 1.312 width), not at the beam's end
+            Assert.All(rebars.First(r => r.Style == RebarStyle.StirrupTie).Curves, c => Assert.InRange(c.get_EndPoint(0).X, 0.656, 19.68 - 0.656));
         }
 
         // (b) automation: a program that scripts the BIM host takes the module's API on the selected

@@ -26,7 +26,7 @@ namespace ReinforcementSources
     {
         private readonly Dictionary<int, Rebar> created = new Dictionary<int, Rebar>();
         private readonly List<Rebar> createdList = new List<Rebar>();
-        private readonly HashSet<int> laidOut = new HashSet<int>();
+        private readonly Dictionary<int, double> laidOut = new Dictionary<int, double>();
         private RVTFamilyConverter converter;
         private string templateName;
 
@@ -411,8 +411,9 @@ namespace ReinforcementSources
         }
 
         /// <summary>
-        /// Lays the created bar out as count bars from start to end along its normal. A bar that
-        /// is laid out already gets a copy for the next group, moved to that group's start.
+        /// Lays the created bar out as count bars from start to end along its normal (start taken
+        /// from the bar as created). Each group is a copy moved to its start; the first one takes
+        /// the created bar's place, unless that bar lies at the start already.
         /// </summary>
         public bool SetBarGroup(int id, double start, double end, int count)
         {
@@ -420,10 +421,13 @@ namespace ReinforcementSources
             if (count <= 0 || !created.TryGetValue(id, out rebar))
                 return false;
             double spacing = count > 1 ? (end - start) / (count - 1) : 0.0;
-            if (laidOut.Contains(id))
+            double laidAt;
+            bool first = !laidOut.TryGetValue(id, out laidAt);
+            if (!first || Math.Abs(start) > 1e-9)
             {
+                Rebar original = rebar;
                 CurveArray curves = new CurveArray();
-                XYZ shift = rebar.Normal * start;
+                XYZ shift = rebar.Normal * (start - laidAt);
                 foreach (Curve c in rebar.Curves)
                     curves.Append(new Line(c.get_EndPoint(0) + shift, c.get_EndPoint(1) + shift, true));
                 try
@@ -436,14 +440,21 @@ namespace ReinforcementSources
                     errors.Add(new BeamReinforcement.ErrorItem(BeamReinforcement.ErrorKind.GeometryCheck, e.Message));
                     return false;
                 }
-                createdList.Add(rebar);
-                if (RebarProcessed != null)
-                    RebarProcessed(rebar);
+                if (first)
+                {
+                    ActiveDocument.Delete(original);
+                    createdList[createdList.IndexOf(original)] = rebar;
+                    created[id] = rebar;
+                }
+                else
+                {
+                    createdList.Add(rebar);
+                    if (RebarProcessed != null)
+                        RebarProcessed(rebar);
+                }
             }
-            else
-            {
-                laidOut.Add(id);
-            }
+            if (first)
+                laidOut[id] = start;
             rebar.SetLayoutAsNumberWithSpacing(count, spacing, true, true, true);
             return true;
         }
