@@ -710,8 +710,7 @@ namespace RBCTCOMSERVERLib
 
         public int getDOId(int id)
         {
-            DrawingEntity e = db.Get(id);
-            return e == null || !e.Values.ContainsKey("DefaultObject") ? -1 : Convert.ToInt32(e.Values["DefaultObject"]);
+            return db.Get(id) == null ? -1 : id; // as the .NET side's getDOId (Steel.cs)
         }
 
         public void printString(string text) { db.Log.Add(text); }
