@@ -1,9 +1,9 @@
 // Stand-in for the COM server library of the detailing host (RBCTCOMSERVERLib): the editors and iterators it
 // hands out as COM objects. Their callers free them with Marshal.ReleaseComObject, which takes runtime-callable
 // wrappers only, so each is a COM interface here (ComServer.cs), and each one handed out is a COM object in
-// unmanaged memory whose function table calls the in-memory object, as Sync2.cs does by hand for the steel
-// object editor: here the table of any such interface is made from its methods, in their order, each entry
-// returning the COM result code and giving the method's result through its last argument.
+// unmanaged memory whose function table calls the in-memory object: the table of an interface is made from
+// its methods, in their order, each entry returning the COM result code and giving the method's result
+// through its last argument.
 using System;
 using System.Collections.Generic;
 using System.Reflection;

@@ -7,6 +7,7 @@ using Autodesk.Revit.UI;
 using Host;
 using RobotOM;
 using Xunit;
+using static REX.Tests.Samples;
 
 namespace REX.Tests
 {
@@ -14,12 +15,6 @@ namespace REX.Tests
     // is answered OK by the Host's auto-OK, then the host model is read back.
     public class BeamReinforcementTests
     {
-        private static ModelFile Sample(string name)
-        {
-            string dir = Path.GetDirectoryName(typeof(BeamReinforcementTests).Assembly.Location);
-            return ModelFile.Read(Path.Combine(dir, "..", "..", "..", "..", "stubs", "Host", "samples", name));
-        }
-
         // (a) in the BIM host: on the selected concrete beam its main form opens; OK creates the
         // beam's stirrups and longitudinal bars as Rebar elements hosted by the beam, of the
         // document's bar types.

@@ -9,6 +9,7 @@ using Autodesk.Revit.UI;
 using Host;
 using RobotOM;
 using Xunit;
+using static REX.Tests.Samples;
 
 namespace REX.Tests
 {
@@ -16,12 +17,6 @@ namespace REX.Tests
     // is answered OK by the Host's auto-OK, then the host model is read back.
     public class ColumnReinforcementTests
     {
-        private static ModelFile Sample(string name)
-        {
-            string dir = Path.GetDirectoryName(typeof(ColumnReinforcementTests).Assembly.Location);
-            return ModelFile.Read(Path.Combine(dir, "..", "..", "..", "..", "stubs", "Host", "samples", name));
-        }
-
         // (a) in the BIM host: on the selected concrete column its main form opens; OK creates the
         // column's Rebar elements, hosted by the column.
         [Fact]

@@ -6,18 +6,13 @@ using Autodesk.Revit.DB.Structure;
 using Autodesk.Revit.UI;
 using Host;
 using Xunit;
+using static REX.Tests.Samples;
 
 namespace REX.Tests
 {
     // 014, spread-footing reinforcement (issue 11), started as the BIM host and the detailing host start it (stubs/Host).
     public class FootingTests
     {
-        private static ModelFile Sample(string name)
-        {
-            string dir = Path.GetDirectoryName(typeof(FootingTests).Assembly.Location);
-            return ModelFile.Read(Path.Combine(dir, "..", "..", "..", "..", "stubs", "Host", "samples", name));
-        }
-
         // (a) The steps of the start DirectRevitAccess.Execute up to its window: the context is filled
         // from the command and the selected footing (a rectangular concrete column on a rectangular
         // concrete footing), the engine is loaded and the module's Application created: the footing

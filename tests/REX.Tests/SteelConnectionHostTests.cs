@@ -9,6 +9,7 @@ using RobotOM;
 using SOLRADEX.GardeTro;
 using SOLRADEX.GardeTro.Resources.Dialogs;
 using Xunit;
+using static REX.Tests.Samples;
 
 namespace REX.Tests
 {
@@ -16,12 +17,6 @@ namespace REX.Tests
     // each module's screen is answered OK by the Host's auto-OK, then the host model is read back.
     public class SteelConnectionHostTests
     {
-        private static ModelFile Sample(string name)
-        {
-            string dir = Path.GetDirectoryName(typeof(SteelConnectionHostTests).Assembly.Location);
-            return ModelFile.Read(Path.Combine(dir, "..", "..", "..", "..", "stubs", "Host", "samples", name));
-        }
-
         /// <summary>
         /// A module started as the analysis program starts a joint's module: a user-mode dialog on the
         /// open joint, with no parent window; its screen is answered OK.

@@ -13,6 +13,7 @@ using SOLRADEX.RbcrCommon.Main;
 using SOLRADEX.RbcrCommon.Structures;
 using SOLRADEX.RbcrCommon.Types;
 using Xunit;
+using static REX.Tests.Samples;
 using Fw = Autodesk.SOLRADEX.Formwork.Enums;
 
 namespace REX.Tests
@@ -30,12 +31,6 @@ namespace REX.Tests
             public void Step() { }
             public void Hide() { }
             public void Show() { }
-        }
-
-        private static ModelFile Sample(string name)
-        {
-            string dir = Path.GetDirectoryName(typeof(SynchronizationTests).Assembly.Location);
-            return ModelFile.Read(Path.Combine(dir, "..", "..", "..", "..", "stubs", "Host", "samples", name));
         }
 
         /// <summary>The module attached to the host holding the sample, and the host's model read by it.</summary>
