@@ -146,7 +146,7 @@ namespace Host
             return ui;
         }
 
-        private static readonly string[] Known = { "selected", "family", "type", "at", "from", "to", "level", "base", "top", "material", "points", "class", "elevation", "host" };
+        private static readonly string[] Known = { "selected", "family", "type", "at", "from", "to", "level", "base", "top", "material", "points", "class", "elevation", "host", "category" };
 
         private static Element Create(Document doc, ModelFile.Line line, Dictionary<string, Element> named)
         {
@@ -180,6 +180,10 @@ namespace Host
                 case "grid":
                     element = doc.AddElement(new Grid { Curve = LineOf(line) });
                     return element;
+                case "familytype": // a loaded family's type with no instance; category = the category's number
+                    element = TypeOf<FamilySymbol>(doc, line, named);
+                    element.Category = doc.Settings.Categories.get_Item((BuiltInCategory)(int)line.Number("category"));
+                    break;
                 case "rebarbartype": // diameter in feet
                     element = doc.AddElement(new RebarBarType { BarDiameter = line.Number("diameter") });
                     break;

@@ -17,8 +17,9 @@ namespace REX.Tests
     // is answered OK by the Host's auto-OK, then the host model is read back.
     public class ColumnReinforcementTests
     {
-        // (a) in the BIM host: on the selected concrete column its main form opens; OK creates the
-        // column's Rebar elements, hosted by the column.
+        // (a) in the BIM host: on the selected concrete column its main form opens, with its
+        // mounting-parts page since the model holds a mounting-part family; OK creates the column's
+        // Rebar elements, hosted by the column, and no mounting part while none is chosen on that page.
         [Fact]
         public void ColumnInTheBimHostGetsItsRebars()
         {
@@ -33,6 +34,7 @@ namespace REX.Tests
             Rebar[] rebars = doc.AllElements.OfType<Rebar>().ToArray();
             Assert.NotEmpty(rebars);
             Assert.All(rebars, r => Assert.Same(column, r.Host));
+            Assert.DoesNotContain(doc.AllElements.OfType<FamilyInstance>(), e => e.Symbol.Family.Name == "Anchor-Plates");
         }
 
         // (d) automation: a program that scripts the BIM host takes the module's API and executes it on

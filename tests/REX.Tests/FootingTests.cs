@@ -47,7 +47,8 @@ namespace REX.Tests
         // creates them as Rebar elements hosted by the selected footing, with the model's bar type
         // and, on the stirrup, the model's stirrup hook type; the run ends without errors and the
         // window closes. The bars keep the data's default cover (5 cm) from the footing's faces:
-        // the mat above the footing's bottom and in from its sides, the stirrup under its top.
+        // the mat above the footing's bottom and in from its sides, the stirrup under its top,
+        // laid out down from there at the page's spacing (20 cm).
         [Fact]
         public void SpreadFootingRunAfterOkCreatesItsRebarsOnTheFooting()
         {
@@ -82,6 +83,9 @@ namespace REX.Tests
             Assert.Equal(-3.28 + cover, System.Math.Min(mat.GetEndPoint(0).X, mat.GetEndPoint(1).X), 6);
             Assert.Equal(3.28 - cover, System.Math.Max(mat.GetEndPoint(0).X, mat.GetEndPoint(1).X), 6);
             Assert.Equal(-cover, tie.Curves[0].GetEndPoint(0).Z, 6);
+            // (0.5 m - 2 x 5 cm) / 20 cm: two ties
+            Assert.Equal(2, tie.get_Parameter(BuiltInParameter.REBAR_ELEM_QUANTITY_OF_BARS).AsInteger());
+            Assert.Equal(0.2 / 0.3048, tie.get_Parameter(BuiltInParameter.REBAR_ELEM_BAR_SPACING).AsDouble(), 6);
             // each mat bar is a set laid out over the footing: (2.0 m - 2 x 5 cm) / 20 cm, 10 bars
             Assert.All(bars.Where(r => !IsVertical(r.Curves.Single())), r =>
             {

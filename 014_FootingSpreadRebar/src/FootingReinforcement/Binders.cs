@@ -83,9 +83,13 @@ namespace FootingReinforcement
             Watch(control, slot, "");
         }
 
+        /// <summary>
+        /// Binds the edit box to the named value, in the unit its Tag names.
+        /// </summary>
         public void Bind(IUnitObject control, string name)
         {
             named[name] = control;
+            extension.DFM.AddUnitObject(control);
             Watch(control, -1, name);
         }
 

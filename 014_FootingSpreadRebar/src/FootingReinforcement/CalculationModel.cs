@@ -176,14 +176,14 @@ namespace FootingReinforcement
         public CurveSegment[][] MainBarDistributions;
         public double[][] MainBarDirections;
         public double[] MainBarSpacings;
-        public CurveSegment[] MainDistribution;
         public int MainBarCount;
         public int BarCount;
         public int RebarBarCount;
 
         public BarGeometry[] SecondaryBars;
         public BarGeometry[] PedestalBars;
-        public CurveSegment[][] PedestalDistributions;
+        /// <summary>The main bars' distributions, one a bar, as the rebar-set export names them (it lists them in LinkHooks).</summary>
+        public CurveSegment[][] PedestalDistributions { get { return MainBarDistributions; } set { MainBarDistributions = value; } }
         public BarGeometry[] Anchors;
         public int AnchorCount;
 
@@ -199,11 +199,12 @@ namespace FootingReinforcement
         public HookParametersRecord BarSource;
         public CurveSegment[] StirrupDistribution;
         public CurveSegment[][] StirrupDistributions;
-        public CurveSegment[][] StirrupSegments;
         public double[] StirrupDirection;
         public int StirrupCount;
 
         public CurveSegment[] ColumnOutline { get { return StirrupDistribution; } set { StirrupDistribution = value; } }
+        /// <summary>The stirrup's distribution, as the rebar-set export names it (it lists it in HookItems, beside the stirrups).</summary>
+        public CurveSegment[] MainDistribution { get { return StirrupDistribution; } set { StirrupDistribution = value; } }
         public CurveSegment[][] ColumnCurves;
         public CurveSegment[][] ExtraCurves { get { return MainBarDistributions; } set { MainBarDistributions = value; } }
         public CurveSegment[][] FirstCurves;

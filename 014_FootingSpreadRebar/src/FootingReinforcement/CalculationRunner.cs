@@ -79,27 +79,6 @@ namespace FootingReinforcement
         }
 
         /// <summary>
-        /// The legs of a bar's polyline from the given point on, each from its start point to its end
-        /// point (straight legs: no radius), as the host's rebar creation adds them to a bar; none for
-        /// a bar that ends there.
-        /// </summary>
-        private static CurveSegment[] Legs(BarGeometry bar, int firstPoint)
-        {
-            List<CurveSegment> legs = new List<CurveSegment>();
-            double[] p = bar.Points;
-            for (int i = 3 * firstPoint; i + 5 < p.Length; i += 3)
-            {
-                CurveSegment leg = new CurveSegment();
-                leg.StartPoint = new double[] { p[i], p[i + 1], p[i + 2] };
-                leg.EndPoint = new double[] { p[i + 3], p[i + 4], p[i + 5] };
-                double dx = p[i + 3] - p[i], dy = p[i + 4] - p[i + 1], dz = p[i + 5] - p[i + 2];
-                leg.Initialize(0.0, Math.Sqrt(dx * dx + dy * dy + dz * dz), 0.0, 1);
-                legs.Add(leg);
-            }
-            return legs.ToArray();
-        }
-
-        /// <summary>
         /// The distribution of a bar over the given length along the direction, from the bar's
         /// start point to the last bar's.
         /// </summary>
@@ -165,7 +144,6 @@ namespace FootingReinforcement
             result.MainBarDirections = directions.ToArray();
             result.MainBarSpacings = spacings.ToArray();
             result.MainBarCount = main.Count;
-            result.MainDistribution = distributions.Count > 0 ? distributions[0] : null;
             // the layout the BIM host gives each main bar when it creates it: its spacing (its
             // distribution is added to it afterwards)
             result.LayoutOffsets = spacings.ToArray();
@@ -217,23 +195,27 @@ namespace FootingReinforcement
                 tie.Name = "S";
                 tie.Normal = new double[] { 0.0, 0.0, 1.0 };
                 tie.Origin = new double[] { column[0] + c, column[1] + c, z };
-                tie.Direction = tie.Normal;
+                // the BIM host creates the tie from its corner (Origin) and the diagonal to the
+                // opposite corner (Direction); the drawing and the bar placement lay the ties out
+                // down from the first one (AxisDirection, SecondaryDirection)
+                tie.Direction = new double[] { column[3] - column[0] - 2 * c, column[4] - column[1] - 2 * c, 0.0 };
+                result.StirrupDirection = new double[] { 0.0, 0.0, -1.0 };
+                tie.AxisDirection = result.StirrupDirection;
+                tie.SecondaryDirection = result.StirrupDirection;
                 double spacing = stirrups.Tolerance > 0 ? stirrups.Tolerance : (top - bottom) / 2;
                 result.Stirrup = tie;
                 result.StirrupData = tie;
                 result.BarSource = tie;
-                result.StirrupDistribution = Distribution(Math.Max(0.0, top - bottom - 2 * c), spacing);
+                // the stirrup's distribution, which every export puts in the stirrups' list of
+                // distributions (HookItems): from the first tie down to the last
+                result.StirrupDistribution = Distribution(tie, result.StirrupDirection, Math.Max(0.0, top - bottom - 2 * c), spacing);
                 result.StirrupDistributions = new CurveSegment[][] { result.StirrupDistribution };
-                // the tie is created at its origin and its outline is added to it leg by leg
-                result.StirrupSegments = new CurveSegment[][] { Legs(tie, 0) };
-                result.StirrupDirection = new double[] { 0.0, 0.0, -1.0 };
                 result.StirrupCount = 1;
                 result.RebarBarCount = 1;
             }
 
             result.BarCount = result.MainBarCount + result.DowelCount + result.StirrupCount;
             result.PedestalBars = new BarGeometry[0];
-            result.PedestalDistributions = new CurveSegment[0][];
             result.SecondaryBars = new BarGeometry[0];
             result.Anchors = new BarGeometry[0];
             return result;

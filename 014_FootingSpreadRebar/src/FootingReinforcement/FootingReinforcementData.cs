@@ -19,10 +19,11 @@ namespace FootingReinforcement
     internal class FootingReinforcementData : RebarLayout
     {
         /// <summary>
-        /// Version of the stored data last loaded (8, the version OnSave writes, until data is
-        /// loaded); files older than 8 are read without the hook catalog.
+        /// Version of the stored data last loaded (9, the version OnSave writes, until data is
+        /// loaded); files older than 8 are read without the hook catalog, older than 9 without
+        /// the parts' bar and hook choices.
         /// </summary>
-        public static double FileVersion = 8;
+        public static double FileVersion = 9;
 
         /// <summary>
         /// Centimetres per base length unit (metres): covers are kept in base units and shown in
@@ -56,7 +57,7 @@ namespace FootingReinforcement
         public FootingReinforcementData(REXExtension Ext)
             : base(Ext)
         {
-            VersionCurrent = 8L;
+            VersionCurrent = 9L;
         }
 
         /// <summary>
@@ -78,9 +79,10 @@ namespace FootingReinforcement
 
         /// <summary>
         /// What a later run reads back from the footing (BIM host) or the drawing file (detailing
-        /// host): where the data came from, the databases, the flags of the run, the parts' values
-        /// and the ids of the rebars created on the footing (the catalog's indexes). The bar
-        /// choices themselves are taken again from the catalog. OnLoad reads in this order.
+        /// host): where the data came from, the databases, the flags of the run, the parts' values,
+        /// the ids of the rebars created on the footing (the catalog's indexes) and the parts' bar
+        /// and hook choices by name (the pages and the run find them in the catalog again).
+        /// OnLoad reads in this order.
         /// </summary>
         protected override bool OnSave(ref System.IO.BinaryWriter Data)
         {
@@ -113,6 +115,9 @@ namespace FootingReinforcement
             Data.Write(Catalog.IndexCount());
             foreach (int id in Catalog.GetIndexes())
                 Data.Write(id);
+            foreach (PartParams part in new PartParams[] { BottomBars, TopBars, Spacing, Stirrups })
+                foreach (string name in new string[] { part.LayoutName, part.BarName, part.HookName, part.SecondaryLayoutName, part.SecondaryBarName, part.SecondaryHookName })
+                    Data.Write(name ?? "");
             return true;
         }
 
@@ -156,6 +161,17 @@ namespace FootingReinforcement
             Catalog.ClearIndexes();
             for (int count = Data.ReadInt32(); count > 0; count--)
                 Catalog.AddIndex(Data.ReadInt32());
+            if (VersionLoaded < 9L)
+                return true;
+            foreach (PartParams part in new PartParams[] { BottomBars, TopBars, Spacing, Stirrups })
+            {
+                part.LayoutName = Data.ReadString();
+                part.BarName = Data.ReadString();
+                part.HookName = Data.ReadString();
+                part.SecondaryLayoutName = Data.ReadString();
+                part.SecondaryBarName = Data.ReadString();
+                part.SecondaryHookName = Data.ReadString();
+            }
             return true;
         }
 

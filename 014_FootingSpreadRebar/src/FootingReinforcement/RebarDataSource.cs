@@ -58,7 +58,7 @@ namespace FootingReinforcement
         private readonly RebarPlugin plugin = new RebarPlugin();
         private readonly Dictionary<int, Rebar> created = new Dictionary<int, Rebar>();
         private readonly Dictionary<int, List<Curve>> pendingCurves = new Dictionary<int, List<Curve>>();
-        private readonly HashSet<int> seeded = new HashSet<int>();
+        private readonly HashSet<int> stirrups = new HashSet<int>();
         private readonly Dictionary<int, double> spacings = new Dictionary<int, double>();
         private readonly List<string> errors = new List<string>();
         private ElementContext elements;
@@ -95,7 +95,7 @@ namespace FootingReinforcement
         {
             created.Clear();
             pendingCurves.Clear();
-            seeded.Clear();
+            stirrups.Clear();
             spacings.Clear();
             if (!keepErrors) errors.Clear();
         }
@@ -530,19 +530,31 @@ namespace FootingReinforcement
         }
 
         /// <summary>
-        /// Creates a stirrup or tie at the origin, in the plane normal to the direction; its
-        /// outline comes from the segments added to it afterwards (the first one replaces the
-        /// stand-in leg along the reference axis it is created with).
+        /// Creates a closed stirrup or tie: the rectangle from its corner at the origin to the
+        /// opposite corner (origin + direction), in the plane normal to the reference axis, its sides
+        /// along the plane's X and Y. The distribution added to it afterwards (AddSegment) lays it
+        /// out along the reference axis at the pier stirrups' spacing.
         /// </summary>
         public int CreateStirrup(double[] origin, double[] direction, RebarBarType barType, RebarHookType startHook, RebarHookType endHook,
             BarDirection startDirection, BarDirection endDirection, double[] referenceAxis)
         {
             XYZ o = Point(origin);
-            XYZ axis = referenceAxis != null ? Point(referenceAxis) : XYZ.BasisX;
-            List<Curve> seed = new List<Curve> { new Line(o, o + axis, true) };
-            XYZ normal = direction != null ? Point(direction).Normalize() : XYZ.BasisZ;
-            int id = Create(RebarStyle.StirrupTie, barType, startHook, endHook, seed, normal, 1, 0);
-            if (id >= 0) seeded.Add(id);
+            XYZ n = referenceAxis != null ? new XYZ(referenceAxis[0], referenceAxis[1], referenceAxis[2]).Normalize() : XYZ.BasisZ;
+            XYZ u = XYZ.BasisX - n * n.DotProduct(XYZ.BasisX);
+            if (u.GetLength() < 1e-9) u = XYZ.BasisY - n * n.DotProduct(XYZ.BasisY);
+            u = u.Normalize();
+            XYZ v = n.CrossProduct(u);
+            XYZ d = direction != null ? Point(direction) : XYZ.Zero;
+            XYZ a = u * d.DotProduct(u), b = v * d.DotProduct(v);
+            List<Curve> outline = new List<Curve>
+            {
+                new Line(o, o + a, true), new Line(o + a, o + a + b, true), new Line(o + a + b, o + b, true), new Line(o + b, o, true)
+            };
+            int id = Create(RebarStyle.StirrupTie, barType, startHook, endHook, outline, n, 1, 0);
+            if (id < 0) return id;
+            stirrups.Add(id);
+            RexExtensions.FootingSpreadExtension2 host = extension as RexExtensions.FootingSpreadExtension2;
+            if (host != null && host.GetData().Stirrups.SpacingValue > 0) spacings[id] = host.GetData().Stirrups.SpacingValue;
             return id;
         }
 
@@ -555,8 +567,8 @@ namespace FootingReinforcement
         /// <summary>
         /// Adds a segment (straight, or an arc of the given radius) to a rebar created before: to a
         /// bar laid out at a spacing, the stretch it is distributed over (from the bar to the last
-        /// bar: as many bars as the spacing fits, on the side of the bar's normal it runs to); to
-        /// any other, a leg of its path.
+        /// bar: as many bars as the spacing fits, on the side of the bar's normal it runs to); to a
+        /// stirrup without one, nothing (a single tie); to any other, a leg of its path.
         /// </summary>
         public bool AddSegment(int id, double[] start, double[] end, double radius)
         {
@@ -570,7 +582,7 @@ namespace FootingReinforcement
                 rebar.SetLayoutAsNumberWithSpacing(count, spacing / 0.3048, span.DotProduct(rebar.Normal) >= 0, true, true);
                 return true;
             }
-            if (seeded.Remove(id)) rebar.Curves.Clear();
+            if (stirrups.Contains(id)) return true;
             rebar.Curves.Add(new Line(Point(start), Point(end), true));
             return true;
         }

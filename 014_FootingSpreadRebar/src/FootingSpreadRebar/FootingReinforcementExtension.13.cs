@@ -27,7 +27,7 @@ namespace FootingSpreadRebar
         /// Exports the rebar set of a layout built on the model's own bar and hook types (the
         /// detailed builders), into the bar sets as GenerateFootingRebars reads them: the main bars
         /// with the distribution added to each (LinkItems, LinkHooks; the bar placement reads them
-        /// so too), the dowels (AnchorItems) and the stirrups with their outlines (BarItems,
+        /// so too), the dowels (AnchorItems) and the stirrups with their distributions (BarItems,
         /// HookItems). No family database: the types are already in the model.
         /// </summary>
         private bool ExportRebarSetDefault(CalculationResult result, PointGeometryData pointData)
@@ -45,7 +45,7 @@ namespace FootingSpreadRebar
             for (int i = 0; i < result.StirrupCount; i++)
             {
                 data.BarSets.BarItems().Add(new RebarBar(result.Stirrup));
-                data.BarSets.HookItems().Add(new CurveEntry(result.StirrupSegments != null && i < result.StirrupSegments.Length ? result.StirrupSegments[i] : null));
+                data.BarSets.HookItems().Add(new CurveEntry(result.StirrupDistributions != null && i < result.StirrupDistributions.Length ? result.StirrupDistributions[i] : null));
             }
             return true;
         }

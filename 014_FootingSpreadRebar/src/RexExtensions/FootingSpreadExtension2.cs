@@ -157,9 +157,10 @@ namespace RexExtensions
         }
 
         /// <summary>
-        /// A part with no bar chosen yet (a footing reinforced for the first time) takes the first
-        /// bar type of the catalog and its first item; its hooks take the first hook entry, the
-        /// stirrups the third (as the generation's own defaults do).
+        /// A part with no bar chosen yet takes the choices stored by name (a footing reinforced
+        /// before), else (a footing reinforced for the first time) the first bar type of the catalog
+        /// and its first item; its hooks take the first hook entry, the stirrups the third (as the
+        /// generation's own defaults do).
         /// </summary>
         private void ApplyCatalogDefaults()
         {
@@ -172,23 +173,54 @@ namespace RexExtensions
                 Geometry.PolarSegment hook = part == data.Stirrups ? angles[Math.Min(2, angles.Count - 1)] : angles[0];
                 if (part.Layout == null)
                 {
-                    part.Layout = shapes[0];
-                    part.BarChoice = shapes[0].GetItem(0);
-                    part.BarType = hook;
+                    part.Layout = FindShape(shapes, part.LayoutName);
+                    part.BarChoice = FindItem(part.Layout, part.BarName);
+                    part.BarType = FindAngle(angles, part.HookName, hook);
                     part.LayoutName = part.Layout.GetName();
                     part.BarName = part.BarChoice.GetBar().GetName();
-                    part.HookName = hook.GetName();
+                    part.HookName = part.BarType.GetName();
                 }
                 if (part.SecondaryLayout == null)
                 {
-                    part.SecondaryLayout = shapes[0];
-                    part.SecondaryBarChoice = shapes[0].GetItem(0);
-                    part.HookType = angles[0];
+                    part.SecondaryLayout = FindShape(shapes, part.SecondaryLayoutName);
+                    part.SecondaryBarChoice = FindItem(part.SecondaryLayout, part.SecondaryBarName);
+                    part.HookType = FindAngle(angles, part.SecondaryHookName, angles[0]);
                     part.SecondaryLayoutName = part.SecondaryLayout.GetName();
                     part.SecondaryBarName = part.SecondaryBarChoice.GetBar().GetName();
                     part.SecondaryHookName = part.HookType.GetName();
                 }
             }
+        }
+
+        /// <summary>
+        /// The catalog's bar type of the given name; the first when none has it.
+        /// </summary>
+        private static BarBendingShape FindShape(ReadOnlyCollection<BarBendingShape> shapes, string name)
+        {
+            foreach (BarBendingShape shape in shapes)
+                if (shape.GetName() == name && shape.GetItems().Count > 0) return shape;
+            return shapes[0];
+        }
+
+        /// <summary>
+        /// The bar type's item of the given steel; the first when none has it.
+        /// </summary>
+        private static BarItem FindItem(BarBendingShape shape, string steel)
+        {
+            foreach (BarItem item in shape.GetItems())
+                if (item.GetBar().GetName() == steel) return item;
+            return shape.GetItem(0);
+        }
+
+        /// <summary>
+        /// The catalog's hook entry of the given name; the given default when none has it (or no
+        /// name is given).
+        /// </summary>
+        private static Geometry.PolarSegment FindAngle(ReadOnlyCollection<Geometry.PolarSegment> angles, string name, Geometry.PolarSegment fallback)
+        {
+            foreach (Geometry.PolarSegment angle in angles)
+                if (!string.IsNullOrEmpty(name) && angle.GetName() == name) return angle;
+            return fallback;
         }
 
         public override void OnSetData()

@@ -27,6 +27,7 @@ namespace ReinforcementSources
         private readonly Dictionary<int, Rebar> created = new Dictionary<int, Rebar>();
         private readonly List<Rebar> createdList = new List<Rebar>();
         private readonly Dictionary<int, double> laidOut = new Dictionary<int, double>();
+        private readonly Dictionary<int, RebarHookOrientation[]> orientations = new Dictionary<int, RebarHookOrientation[]>();
         private RVTFamilyConverter converter;
         private string templateName;
 
@@ -278,6 +279,7 @@ namespace ReinforcementSources
             created.Clear();
             createdList.Clear();
             laidOut.Clear();
+            orientations.Clear();
         }
 
         private static XYZ Point(double[] p, int index)
@@ -344,10 +346,12 @@ namespace ReinforcementSources
             }
             try
             {
+                RebarHookOrientation[] orientation = { Orientation(startCondition), Orientation(endCondition) };
                 Rebar rebar = ActiveDocument.Create.NewRebar(style, barType, startHook, endHook, host, Normal(points, normal), curves,
-                    Orientation(startCondition), Orientation(endCondition), true, true);
+                    orientation[0], orientation[1], true, true);
                 int id = rebar.Id.IntegerValue;
                 created[id] = rebar;
+                orientations[id] = orientation;
                 createdList.Add(rebar);
                 if (RebarProcessed != null)
                     RebarProcessed(rebar);
@@ -412,8 +416,9 @@ namespace ReinforcementSources
 
         /// <summary>
         /// Lays the created bar out as count bars from start to end along its normal (start taken
-        /// from the bar as created). Each group is a copy moved to its start; the first one takes
-        /// the created bar's place, unless that bar lies at the start already.
+        /// from the bar as created). Each group is a copy moved to its start, with the created
+        /// bar's hook orientations; the first one takes the created bar's place, unless that bar
+        /// lies at the start already.
         /// </summary>
         public bool SetBarGroup(int id, double start, double end, int count)
         {
@@ -433,7 +438,7 @@ namespace ReinforcementSources
                 try
                 {
                     rebar = ActiveDocument.Create.NewRebar(rebar.Style, rebar.BarType, rebar.StartHook, rebar.EndHook, rebar.Host, rebar.Normal, curves,
-                        RebarHookOrientation.Left, RebarHookOrientation.Right, true, true);
+                        orientations[id][0], orientations[id][1], true, true);
                 }
                 catch (Exception e)
                 {
