@@ -83,6 +83,14 @@ namespace REX.Tests
             Assert.Equal(-3.28 + cover, System.Math.Min(mat.GetEndPoint(0).X, mat.GetEndPoint(1).X), 6);
             Assert.Equal(3.28 - cover, System.Math.Max(mat.GetEndPoint(0).X, mat.GetEndPoint(1).X), 6);
             Assert.Equal(-cover, tie.Curves[0].GetEndPoint(0).Z, 6);
+            // the tie and the dowels around the column (1.312 ft square about the origin), in from
+            // its faces by the cover
+            double inColumn = 1.312 / 2 - cover;
+            Assert.All(tie.Curves.Select(c => c.GetEndPoint(0)).Concat(bars.Where(r => IsVertical(r.Curves.Single())).Select(r => r.Curves.Single().GetEndPoint(0))), p =>
+            {
+                Assert.Equal(inColumn, System.Math.Abs(p.X), 6);
+                Assert.Equal(inColumn, System.Math.Abs(p.Y), 6);
+            });
             // (0.5 m - 2 x 5 cm) / 20 cm: two ties
             Assert.Equal(2, tie.get_Parameter(BuiltInParameter.REBAR_ELEM_QUANTITY_OF_BARS).AsInteger());
             Assert.Equal(0.2 / 0.3048, tie.get_Parameter(BuiltInParameter.REBAR_ELEM_BAR_SPACING).AsDouble(), 6);

@@ -100,7 +100,7 @@ namespace FootingReinforcement
         private readonly ModelSourceKind source;
         private readonly List<Element> elements = new List<Element>();
         private readonly List<REXElement> analysed = new List<REXElement>();
-        private readonly ColumnSectionProvider columns = new ColumnSectionProvider();
+        private ColumnSectionProvider columns = new ColumnSectionProvider();
         private readonly List<NamedDistance> distances = new List<NamedDistance>();
         private readonly List<Element> additionalItems = new List<Element>();
         private readonly Dictionary<int, ElementSettings> settingsByIndex = new Dictionary<int, ElementSettings>();
@@ -137,7 +137,7 @@ namespace FootingReinforcement
         }
 
         /// <summary>
-        /// Adds a footing: the element and its section analysis.
+        /// Adds a footing: the element, its section analysis and that of the column standing on it.
         /// </summary>
         public void AddComponent(Element element)
         {
@@ -145,15 +145,39 @@ namespace FootingReinforcement
             elements.Add(element);
             ExternalCommandData commandData = extension.Revit.CommandData();
             // the host's section analysis of the footing; an element it does not recognise keeps no sections
-            REXElement rexElement = new REXAnalyseElement(commandData, true).GetElemConcrete(element) ?? new REXElement(element, commandData);
+            REXAnalyseElement analyser = new REXAnalyseElement(commandData, true);
+            REXElement rexElement = analyser.GetElemConcrete(element) ?? new REXElement(element, commandData);
             analysed.Add(rexElement);
-            columns.Add(rexElement);
+            columns.Add(ColumnOn(rexElement, analyser, commandData.Application.ActiveUIDocument.Document));
+        }
+
+        /// <summary>
+        /// The section analysis, in the footing's frame, of the first column of the document whose
+        /// base lies on the footing (within its plan, between its bottom and its top); null when none.
+        /// </summary>
+        private static REXElement ColumnOn(REXElement footing, REXAnalyseElement analyser, Document document)
+        {
+            XYZArray box = footing.rvtBox;
+            if (box == null) return null;
+            XYZ low = box.get_Item(0), high = box.get_Item(1);
+            const double eps = 1e-3;
+            foreach (Element candidate in REXGeomUtility.FilterElements(document, BuiltInCategory.OST_StructuralColumns))
+            {
+                REXElement column = analyser.GetElemConcrete(candidate);
+                if (column != null) column = analyser.TransformElem(column, footing.rvtTransform);
+                if (column == null) continue;
+                XYZ b = column.rvtStartPoint.Z <= column.rvtEndPoint.Z ? column.rvtStartPoint : column.rvtEndPoint;
+                if (b.X > low.X - eps && b.X < high.X + eps && b.Y > low.Y - eps && b.Y < high.Y + eps && b.Z > low.Z - eps && b.Z < high.Z + eps)
+                    return column;
+            }
+            return null;
         }
 
         public void Clear()
         {
             elements.Clear();
             analysed.Clear();
+            columns = new ColumnSectionProvider();
             distances.Clear();
             additionalItems.Clear();
             errors.Clear();
