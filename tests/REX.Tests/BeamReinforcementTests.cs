@@ -36,6 +36,12 @@ namespace REX.Tests
             Assert.Contains(rebars, r => r.Style == RebarStyle.Standard);
             // the first stirrup set starts at its zone's start, past the face of support C1 (half its 1.312 width), not at the beam's end
             Assert.All(rebars.First(r => r.Style == RebarStyle.StirrupTie).Curves, c => Assert.InRange(c.get_EndPoint(0).X, 0.656, 19.68 - 0.656));
+            // its legs sit the cover (Cover-50, 0.164) in from the faces of the 0.984 x 1.64 beam about its axis (y 0, z 11.48), to within the bar's radius
+            Assert.All(rebars.First(r => r.Style == RebarStyle.StirrupTie).Curves, c =>
+            {
+                Assert.InRange(0.492 - System.Math.Abs(c.get_EndPoint(0).Y), 0.164, 0.164 + 0.0394 / 2 + 1e-6);
+                Assert.InRange(0.82 - System.Math.Abs(c.get_EndPoint(0).Z - 11.48), 0.164, 0.164 + 0.0394 / 2 + 1e-6);
+            });
         }
 
         // (b) automation: a program that scripts the BIM host takes the module's API on the selected

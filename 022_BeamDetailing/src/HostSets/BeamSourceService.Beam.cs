@@ -137,7 +137,7 @@ namespace HostSets
                 if (loaded.familyInst == element)
                     return;
             }
-            REXElement beam = new REXAnalyseElement(extension.Revit.CommandData()).GetElemConcrete(element);
+            REXElement beam = new REXAnalyseElement(extension.Revit.CommandData(), true).GetElemConcrete(element);
             if (beam != null)
                 loadedBeams.Add(beam);
         }

@@ -140,7 +140,7 @@ namespace HostSets
         public void CalculationFCSection()
         {
             Element first = GetFirstElement();
-            hostElement = first == null ? null : new REXAnalyseElement(extension.Revit.CommandData()).GetElemConcrete(first);
+            hostElement = first == null ? null : new REXAnalyseElement(extension.Revit.CommandData(), true).GetElemConcrete(first);
         }
 
         /// <summary>
@@ -179,7 +179,7 @@ namespace HostSets
         public double GetLength()
         {
             double length = 0.0;
-            REXAnalyseElement analyser = new REXAnalyseElement(extension.Revit.CommandData());
+            REXAnalyseElement analyser = new REXAnalyseElement(extension.Revit.CommandData(), true);
             foreach (Element element in elements)
             {
                 REXElement span = element == GetFirstElement() ? GetHostElement() : analyser.GetElemConcrete(element);

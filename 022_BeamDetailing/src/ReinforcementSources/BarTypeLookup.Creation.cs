@@ -187,7 +187,7 @@ namespace ReinforcementSources
         /// </summary>
         public double GetBendDiameter(RebarBarType barType, RebarStyle style)
         {
-            return ParameterValue(barType, style == RebarStyle.StirrupTie ? BuiltInParameter.REBAR_BAR_STIRRUP_BEND_DIAMETER : BuiltInParameter.REBAR_STANDARD_BEND_DIAMETER);
+            return ParameterValue(barType, style == RebarStyle.StirrupTie ? BuiltInParameter.REBAR_BAR_STIRRUP_BEND_DIAMETER : BuiltInParameter.REBAR_STANDARD_BEND_DIAMETER) * MetresPerFoot;
         }
 
         /// <summary>
@@ -287,6 +287,33 @@ namespace ReinforcementSources
             return new XYZ(p[index], p[index + 1], p[index + 2]);
         }
 
+        // The module works in metres in the beam's frame (X along it from its start); the host in
+        // feet in the model's.
+        private const double MetresPerFoot = 0.3048;
+
+        /// <summary>
+        /// The module's points (x, y, z triples) in the host: in the first beam's frame, in feet;
+        /// a direction is only turned.
+        /// </summary>
+        private double[] ToHost(double[] points, bool direction)
+        {
+            REX.Common.Revit.Geometry.REXElement beam = source == null ? null : source.GetHostElement();
+            if (points == null || beam == null || beam.rvtTransform == null)
+                return points;
+            REX.Common.Revit.Geometry.TransformRvt frame = beam.rvtTransform;
+            double[] result = new double[points.Length];
+            for (int i = 0; i + 2 < points.Length; i += 3)
+            {
+                XYZ p = frame.BasisX * points[i] + frame.BasisY * points[i + 1] + frame.BasisZ * points[i + 2];
+                if (!direction)
+                    p = (p + frame.Origin) / MetresPerFoot;
+                result[i] = p.X;
+                result[i + 1] = p.Y;
+                result[i + 2] = p.Z;
+            }
+            return result;
+        }
+
         /// <summary>
         /// The polyline through the points (x, y, z triples); a stirrup is closed back to its
         /// first point.
@@ -338,6 +365,8 @@ namespace ReinforcementSources
             EndCondition startCondition, EndCondition endCondition)
         {
             Element host = source == null ? null : source.GetFirstElement();
+            points = ToHost(points, false);
+            normal = ToHost(normal, true);
             CurveArray curves = Polyline(points, style == RebarStyle.StirrupTie);
             if (host == null || barType == null || curves.IsEmpty)
             {
@@ -403,7 +432,7 @@ namespace ReinforcementSources
             if (id < 0)
                 return false;
             if (count > 1)
-                created[id].SetLayoutAsNumberWithSpacing(count, 2.0 * GetBarDiameter(barType), true, true, true);
+                created[id].SetLayoutAsNumberWithSpacing(count, 2.0 * GetBarDiameter(barType) / MetresPerFoot, true, true, true);
             return true;
         }
 
@@ -425,6 +454,8 @@ namespace ReinforcementSources
             Rebar rebar;
             if (count <= 0 || !created.TryGetValue(id, out rebar))
                 return false;
+            start /= MetresPerFoot;
+            end /= MetresPerFoot;
             double spacing = count > 1 ? (end - start) / (count - 1) : 0.0;
             double laidAt;
             bool first = !laidOut.TryGetValue(id, out laidAt);

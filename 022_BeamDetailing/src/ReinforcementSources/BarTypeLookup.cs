@@ -106,7 +106,7 @@ namespace ReinforcementSources
 
         public double GetBarDiameter(RebarBarType barType)
         {
-            return barType == null ? 0.0 : barType.BarDiameter;
+            return barType == null ? 0.0 : barType.BarDiameter * MetresPerFoot;
         }
 
         public double jbspHMLw5(RebarBarType barType)
@@ -147,7 +147,7 @@ namespace ReinforcementSources
         {
             if (barType == null || hookType == null)
                 return 0.0;
-            return barType.GetHookLength(hookType.Id);
+            return barType.GetHookLength(hookType.Id) * MetresPerFoot;
         }
 
         /// <summary>

@@ -27,7 +27,7 @@ namespace SupportTypes
         public BeamDataProvider(Autodesk.Revit.UI.ExternalCommandData commandData, IEnumerable<Element> hosts)
         {
             this.commandData = commandData;
-            REXAnalyseElement analyser = new REXAnalyseElement(commandData);
+            REXAnalyseElement analyser = new REXAnalyseElement(commandData, true);
             foreach (Element host in hosts)
             {
                 REXElement span = analyser.GetElemConcrete(host);
@@ -93,7 +93,7 @@ namespace SupportTypes
                 return null;
             XYZArray box = spans[span - 1].rvtBox;
             Document document = commandData.Application.ActiveUIDocument.Document;
-            REXAnalyseElement analyser = new REXAnalyseElement(commandData);
+            REXAnalyseElement analyser = new REXAnalyseElement(commandData, true);
             List<REXElement> result = new List<REXElement>();
             foreach (Type type in new[] { typeof(Floor), typeof(Wall) })
             {
