@@ -1,4 +1,7 @@
 using System;
+using System.ComponentModel;
+using System.Linq;
+using System.Reflection;
 using System.Windows.Forms;
 
 using REX.Common;
@@ -31,7 +34,7 @@ namespace Footing.Design.Ui
         /// </summary>
         public void LoadFromModel()
         {
-            grid.SelectedObject = dataSource();
+            grid.SelectedObject = new FieldRows(dataSource());
         }
 
         public void OnColumnChanged()
@@ -42,6 +45,42 @@ namespace Footing.Design.Ui
         public void OnFootingChanged()
         {
             LoadFromModel();
+        }
+
+        /// <summary>
+        /// The rows of the grid: the data object's public fields of plain values (numbers, flags, names),
+        /// which a property grid alone does not show.
+        /// </summary>
+        private sealed class FieldRows : CustomTypeDescriptor
+        {
+            private readonly PropertyDescriptorCollection rows;
+
+            public FieldRows(object data)
+            {
+                rows = new PropertyDescriptorCollection(data.GetType().GetFields(BindingFlags.Public | BindingFlags.Instance)
+                    .Where(f => f.FieldType.IsPrimitive || f.FieldType == typeof(string))
+                    .Select(f => (PropertyDescriptor)new FieldRow(f, data)).ToArray());
+            }
+
+            public override PropertyDescriptorCollection GetProperties() { return rows; }
+            public override PropertyDescriptorCollection GetProperties(Attribute[] attributes) { return rows; }
+        }
+
+        private sealed class FieldRow : PropertyDescriptor
+        {
+            private readonly FieldInfo member;
+            private readonly object data;
+
+            public FieldRow(FieldInfo member, object data) : base(member.Name, null) { this.member = member; this.data = data; }
+
+            public override Type ComponentType { get { return typeof(FieldRows); } }
+            public override Type PropertyType { get { return member.FieldType; } }
+            public override bool IsReadOnly { get { return false; } }
+            public override bool CanResetValue(object component) { return false; }
+            public override void ResetValue(object component) { }
+            public override bool ShouldSerializeValue(object component) { return false; }
+            public override object GetValue(object component) { return member.GetValue(data); }
+            public override void SetValue(object component, object value) { member.SetValue(data, value); OnValueChanged(component, EventArgs.Empty); }
         }
     }
 }
