@@ -441,7 +441,7 @@ namespace App.Extensions
 		{
 			// Returns the user's answer to the run question; a false answer stops the extension
 			// before any layout is created.
-			return RunQuestion(REX.DSteelConnB2C.Resources.Strings.Texts.RunQuestionText(), REX.DSteelConnB2C.Resources.Strings.Texts.RunQuestionCaption());
+			return RunQuestion(REX.DSteelConnB2C.Resources.Strings.Texts.RunQuestionCaption(), REX.DSteelConnB2C.Resources.Strings.Texts.RunQuestionText());
 		}
 		
 		// Run calculations etc. here.

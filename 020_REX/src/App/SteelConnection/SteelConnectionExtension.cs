@@ -389,7 +389,7 @@ namespace App.SteelConnection
 
         public override bool OnCanRun()
         {
-            return RunQuestion(Texts.RunQuestionText(), Texts.RunQuestionCaption());
+            return RunQuestion(Texts.RunQuestionCaption(), Texts.RunQuestionText());
         }
         /// <summary>
         /// savingJoint blocks the refresh that the "RASS:Refresh" command would otherwise run while
