@@ -301,6 +301,10 @@ namespace Host
             Element host = element is FamilyInstance ? ((FamilyInstance)element).Host : element is Rebar ? ((Rebar)element).Host : null;
             if (host != null)
                 text += " on " + host.Id;
+            if (element is Rebar) // its path, in feet
+                foreach (Curve curve in ((Rebar)element).Curves)
+                    text += string.Format(System.Globalization.CultureInfo.InvariantCulture, " ({0:0.###},{1:0.###},{2:0.###})-({3:0.###},{4:0.###},{5:0.###})",
+                        curve.GetEndPoint(0).X, curve.GetEndPoint(0).Y, curve.GetEndPoint(0).Z, curve.GetEndPoint(1).X, curve.GetEndPoint(1).Y, curve.GetEndPoint(1).Z);
             foreach (Parameter parameter in element.Parameters)
                 text += " " + parameter.Definition.Name + "=" + (parameter.AsValueString() ?? parameter.AsString());
             return text;

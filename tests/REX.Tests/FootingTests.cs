@@ -102,6 +102,51 @@ namespace REX.Tests
             });
         }
 
+        // (a) The run on two selected footings away from the origin (footing-offset.model: 3.0 x 2.4 m,
+        // 3.0 m along X, at (10,5) and (20,5) m, each with its column 0.5 m along X and 0.3 m along Y
+        // off its centre), run twice: each footing holds one set of bars (the second run replaces the
+        // first one's), in that footing's frame: the mat and the sets it is laid out to within the
+        // footing's plan at the cover, its bars along the footing's sides, the dowels around the column.
+        [Fact]
+        public void SpreadFootingRunPutsOneSetOnEachSelectedFootingWhereItStands()
+        {
+            UIApplication ui = BimHost.Load(Sample("footing-offset.model"));
+            Document doc = ui.ActiveUIDocument.Document;
+            string message = "";
+            Assert.Equal(Result.Succeeded, BimHost.Execute(new REX.DReinfFootingSpread.DirectRevitAccess(), ui, ref message));
+            Assert.Equal(Result.Succeeded, BimHost.Execute(new REX.DReinfFootingSpread.DirectRevitAccess(), ui, ref message));
+
+            const double foot = 0.3048, cover = 0.05;
+            foreach (string name in new[] { "F1", "F2" })
+            {
+                FamilyInstance footing = doc.AllElements.OfType<FamilyInstance>().Single(e => e.Name == name);
+                XYZ centre = ((LocationPoint)footing.Location).Point;
+                Rebar[] rebars = doc.AllElements.OfType<Rebar>().Where(r => r.Host == footing).ToArray();
+                Assert.Equal(7, rebars.Length);
+                Rebar[] mat = rebars.Where(r => r.Style == RebarStyle.Standard && !IsVertical(r.Curves.Single())).ToArray();
+                Assert.Equal(2, mat.Length);
+                foreach (Rebar set in mat)
+                {
+                    Curve bar = set.Curves.Single();
+                    XYZ along = bar.GetEndPoint(1) - bar.GetEndPoint(0);
+                    // one bar along X over 3.0 m, the other along Y over 2.4 m, less the covers
+                    Assert.Equal(System.Math.Abs(along.X) > 1e-6 ? (3.0 - 2 * cover) / foot : (2.4 - 2 * cover) / foot, along.GetLength(), 4);
+                    XYZ last = set.Normal * set.get_Parameter(BuiltInParameter.REBAR_ELEM_BAR_SPACING).AsDouble() * (set.get_Parameter(BuiltInParameter.REBAR_ELEM_QUANTITY_OF_BARS).AsInteger() - 1);
+                    Assert.All(new[] { bar.GetEndPoint(0), bar.GetEndPoint(1), bar.GetEndPoint(0) + last }, p =>
+                    {
+                        Assert.InRange(p.X - centre.X, -(1.5 - cover) / foot - 1e-6, (1.5 - cover) / foot + 1e-6);
+                        Assert.InRange(p.Y - centre.Y, -(1.2 - cover) / foot - 1e-6, (1.2 - cover) / foot + 1e-6);
+                    });
+                }
+                // the dowels at the corners of the 0.4 m column, in from its faces by the cover
+                Assert.All(rebars.Where(r => r.Style == RebarStyle.Standard && IsVertical(r.Curves.Single())).Select(r => r.Curves.Single().GetEndPoint(0)), p =>
+                {
+                    Assert.Equal(0.15 / foot, System.Math.Abs(p.X - centre.X - 0.5 / foot), 3);
+                    Assert.Equal(0.15 / foot, System.Math.Abs(p.Y - centre.Y - 0.3 / foot), 3);
+                });
+            }
+        }
+
         // (a) Run for the analysis program ("Robot" run context, as the BIM host's link to it runs the
         // module, the analysis program running, the caller asking for the bars: its export option,
         // IsFreezed): the footing selected in the BIM model (2000x2000x500 mm) was reinforced by the

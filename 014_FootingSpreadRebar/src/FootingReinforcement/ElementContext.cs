@@ -190,6 +190,11 @@ namespace FootingReinforcement
         public Element GetElement(int index) { return elements[index]; }
 
         /// <summary>
+        /// The section analysis of the footing of the given index (with its transformation).
+        /// </summary>
+        public REXElement GetElementAnalysis(int index) { return analysed[index]; }
+
+        /// <summary>
         /// The main footing's section analysis (with its transformation).
         /// </summary>
         public REXElement GetElement() { return GetMainElement(); }

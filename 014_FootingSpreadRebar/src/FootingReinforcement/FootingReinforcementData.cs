@@ -158,9 +158,13 @@ namespace FootingReinforcement
             Stirrups.MinSpacing = Data.ReadDouble();
             Stirrups.SpacingValue = Data.ReadDouble();
             Catalog.IsEnabled = Data.ReadBoolean();
-            Catalog.ClearIndexes();
+            // the rebars' ids of a later footing read in the same run (LoadCount not zeroed) join
+            // those read before
+            if (LoadCount == 0)
+                Catalog.ClearIndexes();
             for (int count = Data.ReadInt32(); count > 0; count--)
                 Catalog.AddIndex(Data.ReadInt32());
+            LoadCount = Catalog.IndexCount();
             if (VersionLoaded < 9L)
                 return true;
             foreach (PartParams part in new PartParams[] { BottomBars, TopBars, Spacing, Stirrups })

@@ -49,14 +49,15 @@ namespace FootingReinforcement
     /// <summary>
     /// The host model's rebar data for the footing command: bar types, hook types and cover
     /// types of the document, the bar and shape databases chosen, and the creation of the rebars
-    /// on the footings the element counter holds. Created rebars are kept by id, so their segments
-    /// can be added after they are created.
+    /// on the footings the element counter holds: each bar once on every footing, in that footing's
+    /// frame. Created rebars are kept by the id of the first, so their segments can be added after
+    /// they are created.
     /// </summary>
     internal class RebarDataSource : IDirectoryProvider, NamingSource
     {
         private readonly REXExtension extension;
         private readonly RebarPlugin plugin = new RebarPlugin();
-        private readonly Dictionary<int, Rebar> created = new Dictionary<int, Rebar>();
+        private readonly Dictionary<int, List<Rebar>> created = new Dictionary<int, List<Rebar>>();
         private readonly Dictionary<int, List<Curve>> pendingCurves = new Dictionary<int, List<Curve>>();
         private readonly HashSet<int> stirrups = new HashSet<int>();
         private readonly Dictionary<int, double> spacings = new Dictionary<int, double>();
@@ -429,45 +430,66 @@ namespace FootingReinforcement
 
         #region Creation
 
-        private Element CurrentHost()
+        /// <summary>
+        /// The frame of the footing of the given index in the host (feet): the calculation works in
+        /// the frame of the footing's section analysis (metres), turned and moved to where the
+        /// footing stands.
+        /// </summary>
+        private Transform HostFrame(int index)
         {
-            return elements != null && elements.Count() > 0 ? elements.GetElement(0) : null;
+            Transform frame = new Transform();
+            REX.Common.Revit.Geometry.REXElement footing = elements.GetElementAnalysis(index);
+            if (footing == null || footing.rvtTransform == null) return frame;
+            frame.BasisX = footing.rvtTransform.BasisX;
+            frame.BasisY = footing.rvtTransform.BasisY;
+            frame.BasisZ = footing.rvtTransform.BasisZ;
+            frame.Origin = footing.rvtTransform.Origin / 0.3048;
+            return frame;
         }
 
         /// <summary>
-        /// A point of the calculation (base units, metres) in the host's length unit (feet).
+        /// A point of the calculation (base units, metres) in the host's length unit (feet), in the
+        /// footing's frame.
         /// </summary>
         private static XYZ Point(double[] p) { return new XYZ(p[0] / 0.3048, p[1] / 0.3048, p[2] / 0.3048); }
 
         /// <summary>
-        /// Creates a rebar along the given curves on the current footing and keeps it by its id;
-        /// -1 when it cannot be created (the message is kept).
+        /// Creates a rebar along the given curves (in the footing's frame) on each footing, placed
+        /// in that footing's frame, and keeps them by the first one's id; -1 when none can be
+        /// created (the message is kept).
         /// </summary>
         private int Create(RebarStyle style, RebarBarType barType, RebarHookType start, RebarHookType end, IList<Curve> curves, XYZ normal, int count, double spacing)
         {
-            Element host = CurrentHost();
-            if (host == null || barType == null || curves.Count == 0)
+            if (elements == null || elements.Count() == 0 || barType == null || curves.Count == 0)
             {
                 errors.Add("A rebar could not be created: no footing, bar type or curve.");
                 return -1;
             }
-            CurveArray array = new CurveArray();
-            foreach (Curve c in curves) array.Append(c);
-            try
+            List<Rebar> set = new List<Rebar>();
+            for (int i = 0; i < elements.Count(); i++)
             {
-                Rebar rebar = Document.Create.NewRebar(style, barType, start, end, host, normal ?? XYZ.BasisZ, array,
-                    RebarHookOrientation.Left, RebarHookOrientation.Left, true, true);
-                if (count > 1) rebar.SetLayoutAsNumberWithSpacing(count, spacing, true, true, true);
-                int id = rebar.Id.IntegerValue;
-                created[id] = rebar;
-                if (counting) createdCount++;
-                return id;
+                Transform frame = HostFrame(i);
+                CurveArray array = new CurveArray();
+                foreach (Curve c in curves) array.Append(c.get_Transformed(frame));
+                try
+                {
+                    Rebar rebar = Document.Create.NewRebar(style, barType, start, end, elements.GetElement(i), frame.OfVector(normal ?? XYZ.BasisZ), array,
+                        RebarHookOrientation.Left, RebarHookOrientation.Left, true, true);
+                    if (count > 1) rebar.SetLayoutAsNumberWithSpacing(count, spacing, true, true, true);
+                    set.Add(rebar);
+                    if (counting) createdCount++;
+                }
+                catch (Exception e)
+                {
+                    errors.Add(e.Message);
+                    set.Add(null);
+                }
             }
-            catch (Exception e)
-            {
-                errors.Add(e.Message);
-                return -1;
-            }
+            Rebar first = set.Find(r => r != null);
+            if (first == null) return -1;
+            int id = first.Id.IntegerValue;
+            created[id] = set;
+            return id;
         }
 
         private static IList<Curve> Straight(double[] start, double[] end)
@@ -572,18 +594,25 @@ namespace FootingReinforcement
         /// </summary>
         public bool AddSegment(int id, double[] start, double[] end, double radius)
         {
-            Rebar rebar;
-            if (!created.TryGetValue(id, out rebar) || start == null || end == null) return false;
+            List<Rebar> set;
+            if (!created.TryGetValue(id, out set) || start == null || end == null) return false;
             double spacing;
-            if (spacings.TryGetValue(id, out spacing))
+            bool laidOut = spacings.TryGetValue(id, out spacing);
+            if (!laidOut && stirrups.Contains(id)) return true;
+            for (int i = 0; i < set.Count; i++)
             {
-                XYZ span = Point(end) - Point(start);
-                int count = (int)Math.Floor(span.GetLength() * 0.3048 / spacing + 1e-9) + 1;
-                rebar.SetLayoutAsNumberWithSpacing(count, spacing / 0.3048, span.DotProduct(rebar.Normal) >= 0, true, true);
-                return true;
+                Rebar rebar = set[i];
+                if (rebar == null) continue;
+                Transform frame = HostFrame(i);
+                if (laidOut)
+                {
+                    XYZ span = frame.OfVector(Point(end) - Point(start));
+                    int count = (int)Math.Floor(span.GetLength() * 0.3048 / spacing + 1e-9) + 1;
+                    rebar.SetLayoutAsNumberWithSpacing(count, spacing / 0.3048, span.DotProduct(rebar.Normal) >= 0, true, true);
+                }
+                else
+                    rebar.Curves.Add(new Line(frame.OfPoint(Point(start)), frame.OfPoint(Point(end)), true));
             }
-            if (stirrups.Contains(id)) return true;
-            rebar.Curves.Add(new Line(Point(start), Point(end), true));
             return true;
         }
 

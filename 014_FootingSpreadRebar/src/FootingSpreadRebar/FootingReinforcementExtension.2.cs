@@ -533,6 +533,8 @@ namespace FootingSpreadRebar
 
                 if (!ext.GetData().IsCustom)
                 {
+                    // the module's bars of an earlier run (their ids stored with the footing) give way to the new ones
+                    DeleteCreatedRebars(ext);
                     GenerateFootingRebars(result, genContext, pointData, rcadBars, ext, ext.GetData().SourceProgram != eSourceProgram.RST);
                 }
             }
