@@ -61,6 +61,60 @@ namespace Host
         }
 
         /// <summary>
+        /// A module's run for the analysis program, as the BIM host's link to that program runs it: the
+        /// analysis program running with its model file, the BIM host with its own; the module's command
+        /// of the BIM host (DirectRevitAccess beside the application) reinforces the selection first, then
+        /// the module's application is created on the selection in the "Robot" run context, the caller
+        /// asking for the bars (IsFreezed), and shown; the analysis program's RC footings and their bars
+        /// printed after (metres).
+        /// </summary>
+        public static int RunForAnalysis(ModelFile model, Type start, ModelFile analysisModel)
+        {
+            AnalysisHost.Load(analysisModel);
+            UIApplication ui = Load(model);
+            Type command = start == null ? null : start.Assembly.GetType(start.Namespace + ".DirectRevitAccess");
+            if (command == null)
+                return 1;
+            string message = "";
+            Console.WriteLine("BIM host run: " + Execute((IExternalCommand)Activator.CreateInstance(command), ui, ref message));
+
+            REX.Common.REXApplication application = (REX.Common.REXApplication)Activator.CreateInstance(start);
+            REXContext context = new REXContext();
+            context.Control.Mode = REXMode.Editing;
+            context.Control.ControlMode = REXControlMode.Revit;
+            ExternalCommandData data = new ExternalCommandData(ui);
+            ElementSet elements = ui.ActiveUIDocument.Selection.Elements;
+            new REX.Common.REXDirectRevitAccess().PresetContext(ref data, ref message, ref elements, ref context);
+            REX.Common.REXController.SetRunContext(ref context, "Robot");
+            REX.Common.Robot.RobotReinfSettings caller = new REX.Common.Robot.RobotReinfSettings();
+            caller.IsFreezed = true;
+            caller.Write(ref context);
+            bool created = new REXEnvironment(context.Control.EngineVersion).LoadEngine(ref context) && application.Create(ref context);
+            AutoOk.Arm(); // nobody at the screen: its modal windows are answered OK
+            if (created)
+                application.Show();
+            Console.WriteLine("analysis program run: " + (created ? context.Extension.Result.ToString() : "not created"));
+
+            RobotOM.IRobotProjectComponentMngr components = RobotOM.RobotHost.Application.Project.ComponentMngr;
+            for (int level = 1; level <= components.LevelCount; level++)
+            {
+                RobotOM.IRobotCollection footings = components.Get(RobotOM.IRobotProjectComponentType.I_PCT_RCFOOT, components.GetLevelName(level));
+                for (int i = 1; i <= footings.Count; i++)
+                {
+                    bsf.RCFoot foot = (bsf.RCFoot)((RobotOM.IRobotProjectComponent)footings.Get(i)).Data;
+                    butl.RCReinforcingBars bars = ((butl.RCReinforcement)foot.Reinforcement).Bars;
+                    Console.WriteLine(string.Format(System.Globalization.CultureInfo.InvariantCulture, "rc footing {0}: {1} x {2} x {3}, cover {4}, {5} bars", ((RobotOM.RCMemberBase)foot).Name,
+                        foot.Geometry.get_Dim(bsf.IRCFootDimensionType.I_FDT_WIDTH), foot.Geometry.get_Dim(bsf.IRCFootDimensionType.I_FDT_DEPTH), foot.Geometry.get_Dim(bsf.IRCFootDimensionType.I_FDT_HEIGHT), foot.CalculationOptions.Cover, bars.Count));
+                    for (int b = 1; b <= bars.Count; b++)
+                        Console.WriteLine(string.Format(System.Globalization.CultureInfo.InvariantCulture, "  {0} {1} d={2} at ({3:0.###},{4:0.###},{5:0.###}) along ({6:0.###},{7:0.###},{8:0.###}) length {9:0.###}, {10} segments",
+                            bars[b].Type, bars[b].SubType, bars[b].Diameter, bars[b].Position.X, bars[b].Position.Y, bars[b].Position.Z,
+                            bars[b].DirectionX.X, bars[b].DirectionX.Y, bars[b].DirectionX.Z, bars[b].Shape.Length, bars[b].Shape.Segments.Count));
+                }
+            }
+            return created ? 0 : 1;
+        }
+
+        /// <summary>
         /// A module's automation called as a program that scripts the BIM host calls it: Execute of the
         /// module's API on the selected elements with the template file; the error list and the elements
         /// printed after it.

@@ -20,6 +20,7 @@ namespace Host
                 Console.WriteLine("       Host sync-roundtrip <analysis model file>");
                 Console.WriteLine("       Host inventor <model file> REX.DInventor2Robot.ExtensionModule|REX.DInventor2Robot.Application import|update|save|load");
                 Console.WriteLine("       Host revit-api <model file> <module Application class> <template file>");
+                Console.WriteLine("       Host revit-robot <model file> <module Application class> <analysis model file>");
                 Console.WriteLine("       Host exchange <model file> REX.DRevit2Robot.RevitToRobotCmd send|sendfile|update|updatefile [file]");
                 Console.WriteLine("       Host civil <corridor model file> REX.Bridges.Common.Extension.Civil3D.CivilRoadBuilder");
                 Console.WriteLine("       Host detailing <drawing model file> <module Application class> [run context: SOLRADEXCreate|SOLRADEXCreate3d|...]");
@@ -34,6 +35,7 @@ namespace Host
             {
                 case "revit": return BimHost.Run(model, start);
                 case "revit-api": return BimHost.RunApi(model, start, args.Length > 3 ? Path.GetFullPath(args[3]) : "");
+                case "revit-robot": return BimHost.RunForAnalysis(model, start, ModelFile.Read(args[3]));
                 case "exchange": return ExchangeHost.Run(model, start, args);
                 case "robot": return AnalysisHost.Run(model, start);
                 case "inventor": return MechanicalHost.Run(model, start, args);

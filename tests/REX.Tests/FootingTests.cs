@@ -147,61 +147,47 @@ namespace REX.Tests
             }
         }
 
-        // (a) Run for the analysis program ("Robot" run context, as the BIM host's link to it runs the
-        // module, the analysis program running, the caller asking for the bars: its export option,
-        // IsFreezed): the footing selected in the BIM model (2000x2000x500 mm) was reinforced by the
-        // module in an earlier run, which stored its data and its rebars' ids on the footing; the
-        // module reads them back, tells the caller the footing is reinforced (IsReinfObject), and
-        // after OK exports the footing into the RC footing open in the analysis program: its
-        // dimensions, its cover and its bars (the mat's two directions, 12 mm bars 20 cm apart, and
-        // the dowels), placed in the footing's frame (about its bottom centre, turned a quarter
-        // about Z): the mat at its cover over the bottom, within the footing's plan.
+        // (a) Run for the analysis program, from the Host's start (revit-robot: the module's run in the
+        // BIM host first, then its run in the "Robot" run context, the analysis program running, the
+        // caller asking for the bars): the first selected footing of footing-offset.model (3.0 x 2.4 x
+        // 0.6 m), reinforced by the first run, is exported into the RC footing open in the analysis
+        // program: its dimensions, its cover and its bars in the footing's frame (about its bottom
+        // centre), each with its length, direction and one segment: the mat's two sets of 12 mm bars,
+        // each spread 20 cm apart over its own distribution, across the footing's plan at the cover.
         [Fact]
         public void SpreadFootingRunForTheAnalysisProgramExportsTheFooting()
         {
-            AnalysisHost.Load(Sample("footing-robot.model"));
-            UIApplication ui = BimHost.Load(Sample("footing.model"));
-            string message = "";
-            Assert.Equal(Result.Succeeded, BimHost.Execute(new REX.DReinfFootingSpread.DirectRevitAccess(), ui, ref message));
-            ExternalCommandData commandData = new ExternalCommandData(ui);
-            ElementSet elements = ui.ActiveUIDocument.Selection.Elements;
-            REX.DReinfFootingSpread.Application application = new REX.DReinfFootingSpread.Application();
-            REXContext context = new REXContext();
-            context.Control.Mode = REXMode.Editing;
-            context.Control.ControlMode = REXControlMode.Revit;
-            new REX.Common.REXDirectRevitAccess().PresetContext(ref commandData, ref message, ref elements, ref context);
-            REX.Common.REXController.SetRunContext(ref context, "Robot");
-            REX.Common.Robot.RobotReinfSettings caller = new REX.Common.Robot.RobotReinfSettings();
-            caller.IsFreezed = true;
-            caller.Write(ref context);
-            Assert.True(new REXEnvironment(EngineLocator.GetEngineVersionName()).LoadEngine(ref context));
-            AutoOk.Arm();
-
-            Assert.True(application.Create(ref context));
-            REX.Common.Robot.RobotReinfSettings told = new REX.Common.Robot.RobotReinfSettings();
-            told.Read(ref context);
-            Assert.True(told.IsReinfObject);
-            application.Show();
+            Assert.Equal(0, BimHost.RunForAnalysis(Sample("footing-offset.model"), typeof(REX.DReinfFootingSpread.Application), Sample("footing-robot.model")));
 
             RobotOM.RobotProjectComponentMngr components = RobotOM.RobotHost.Application.Project.ComponentMngr;
             bsf.RCFoot foot = (bsf.RCFoot)((RobotOM.RobotProjectComponent)components.Get(RobotOM.IRobotProjectComponentType.I_PCT_RCFOOT, components.StdLevelName).Get(1)).Data;
-            Assert.Equal(2.0, foot.Geometry.get_Dim(bsf.IRCFootDimensionType.I_FDT_WIDTH), 2);
-            Assert.Equal(2.0, foot.Geometry.get_Dim(bsf.IRCFootDimensionType.I_FDT_DEPTH), 2);
-            Assert.Equal(0.5, foot.Geometry.get_Dim(bsf.IRCFootDimensionType.I_FDT_HEIGHT), 2);
+            Assert.Equal(3.0, foot.Geometry.get_Dim(bsf.IRCFootDimensionType.I_FDT_WIDTH), 4);
+            Assert.Equal(2.4, foot.Geometry.get_Dim(bsf.IRCFootDimensionType.I_FDT_DEPTH), 4);
+            Assert.Equal(0.6, foot.Geometry.get_Dim(bsf.IRCFootDimensionType.I_FDT_HEIGHT), 4);
             Assert.Equal(0.05, foot.CalculationOptions.Cover, 6);
             butl.RCReinforcingBars bars = ((butl.RCReinforcement)foot.Reinforcement).Bars;
             butl.RCReinforcingBar[] placed = Enumerable.Range(1, bars.Count).Select(i => bars[i]).ToArray();
             butl.RCReinforcingBar[] mat = placed.Where(b => b.Type == butl.IRCBarType.I_RCBT_LONGITUDINAL).ToArray();
-            // (2.0 m - 2 x 5 cm) / 20 cm: 10 bars a direction
-            Assert.Equal(20, mat.Length);
+            // over 2.9 m: 15 bars 2.3 m long; over 2.3 m: 12 bars 2.9 m long
+            butl.RCReinforcingBar[] first = mat.Where(b => b.SubType == (butl.IRCBarSubType.I_RCBST_DIR_X | butl.IRCBarSubType.I_RCBST_BOTTOM)).ToArray();
+            butl.RCReinforcingBar[] second = mat.Where(b => b.SubType == (butl.IRCBarSubType.I_RCBST_DIR_Y | butl.IRCBarSubType.I_RCBST_BOTTOM)).ToArray();
+            Assert.Equal(new[] { 15, 12 }, new[] { first.Length, second.Length });
+            Assert.All(first, b => Assert.Equal(2.3, b.Shape.Length, 4));
+            Assert.All(second, b => Assert.Equal(2.9, b.Shape.Length, 4));
+            Assert.All(mat, b => Assert.Equal(b.Shape.Length, b.Shape.Segments[1].Length, 6));
             Assert.All(mat, b => Assert.Equal(0.012, b.Diameter, 4));
-            Assert.Equal(0.2, Distance(mat[0].Position, mat[1].Position), 6);
-            Assert.Equal(0.2, Distance(mat[10].Position, mat[11].Position), 6);
-            Assert.All(mat.Take(10), b => Assert.Equal(butl.IRCBarSubType.I_RCBST_DIR_X | butl.IRCBarSubType.I_RCBST_BOTTOM, b.SubType));
-            Assert.All(mat.Skip(10), b => Assert.Equal(butl.IRCBarSubType.I_RCBST_DIR_Y | butl.IRCBarSubType.I_RCBST_BOTTOM, b.SubType));
-            Assert.All(mat.Take(10), b => Assert.Equal(0.05, b.Position.Z, 6));
-            Assert.All(mat, b => Assert.InRange(b.Position.X, -0.95 - 1e-6, 0.95 + 1e-6));
-            Assert.All(mat, b => Assert.InRange(b.Position.Y, -0.95 - 1e-6, 0.95 + 1e-6));
+            Assert.Equal(0.2, Distance(first[0].Position, first[1].Position), 6);
+            Assert.Equal(0.2, Distance(second[0].Position, second[1].Position), 6);
+            Assert.All(first, b => Assert.Equal(0.05, b.Position.Z, 6));
+            // both ends of every bar within the footing's plan (3.0 m along X, 2.4 m along Y) at the cover
+            Assert.All(mat, b =>
+            {
+                foreach (double along in new[] { 0.0, b.Shape.Length })
+                {
+                    Assert.InRange(b.Position.X + b.DirectionX.X * along, -1.45 - 1e-6, 1.45 + 1e-6);
+                    Assert.InRange(b.Position.Y + b.DirectionX.Y * along, -1.15 - 1e-6, 1.15 + 1e-6);
+                }
+            });
             Assert.Contains(placed, b => b.Type == butl.IRCBarType.I_RCBT_TRANSVERSAL);
         }
 

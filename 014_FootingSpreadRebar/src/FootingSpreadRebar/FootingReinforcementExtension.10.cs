@@ -167,7 +167,7 @@ namespace FootingSpreadRebar
 							double[] start = REXGeomUtilityBase.GetXYZ(result.MainBars[index].Points, 0);
 							double[] end = REXGeomUtilityBase.GetXYZ(result.MainBars[index].Points, 1);
 							RCADVector direction = new RCADVector(new RCADPoint(start), new RCADPoint(end)).Normal;
-							barBuilder.Distribute(result.MainBars[index], bar, result.MainBarSpacings[index], direction.ToArray());
+							barBuilder.Distribute(result.MainBarDistributions[index], bar, result.MainBarSpacings[index], result.MainBarDirections[index]);
 							mainBars.Add(bar);
 						}
 					}

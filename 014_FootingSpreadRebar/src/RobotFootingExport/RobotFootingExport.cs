@@ -107,17 +107,20 @@ namespace RobotFootingExport
         }
 
         /// <summary>
-        /// Copies the bar along the direction (the module's, turned as the bar's points are): one
-        /// position per spacing over the length of the distribution line (its first two points).
+        /// Copies the bar over its distribution (from the bar to the last bar of the set) in the
+        /// direction it runs (the module's, turned as the bar's points are): one position per spacing
+        /// of its segments.
         /// </summary>
-        public void Distribute(BarGeometry line, RobotBar bar, double spacing, double[] direction)
+        public void Distribute(CurveSegment[] distribution, RobotBar bar, double spacing, double[] direction)
         {
-            if (spacing <= 0 || line.Points.Length < 6) return;
-            double dx = line.Points[3] - line.Points[0], dy = line.Points[4] - line.Points[1], dz = line.Points[5] - line.Points[2];
-            double length = Math.Sqrt(dx * dx + dy * dy + dz * dz);
+            if (distribution == null || direction == null) return;
             double[] u = Turned(direction);
-            for (int i = 1; i * spacing <= length + 1e-9; i++)
-                bar.Positions().Add(new double[] { u[0] * i * spacing, u[1] * i * spacing, u[2] * i * spacing });
+            foreach (CurveSegment s in distribution)
+                for (int i = 1; i < s.Count; i++)
+                {
+                    double d = s.Offset + i * (s.Spacing > 0 ? s.Spacing : spacing);
+                    bar.Positions().Add(new double[] { u[0] * d, u[1] * d, u[2] * d });
+                }
         }
 
         /// <summary>
@@ -289,6 +292,11 @@ namespace RobotFootingExport
             return Math.Abs(a - b) < 1e-6;
         }
 
+        private static double[] Scaled(double[] vector, double factor)
+        {
+            return new double[] { vector[0] * factor, vector[1] * factor, vector[2] * factor };
+        }
+
         public static bool HasReinforcement(IRConcrReinforcement reinforcement)
         {
             return reinforcement != null && reinforcement.Bars.Count > 0;
@@ -296,7 +304,9 @@ namespace RobotFootingExport
 
         /// <summary>
         /// Creates the bars that are to be created (state 1) in the footing's reinforcement, one
-        /// program bar per position, and steps the progress once per bar.
+        /// program bar per position, with the bar's length, the directions of its first leg (X) and
+        /// of the plane of its first bend (Y) and one segment a leg (its length, and the angle it
+        /// turns from the leg before); steps the progress once per bar.
         /// </summary>
         public void CreateBars(ref RCReinforcement reinforcement, ref RCSteel steel, ref List<RobotBar> first, ref List<RobotBar> second,
             IREXProgress progress, BarGroup group)
@@ -305,14 +315,33 @@ namespace RobotFootingExport
                 foreach (RobotBar bar in list)
                 {
                     if (bar.GetState() != 1) continue;
+                    List<double[]> legs = new List<double[]>();
+                    double length = 0.0;
+                    for (int i = 3; i + 2 < bar.Points.Length; i += 3)
+                    {
+                        legs.Add(REXGeomUtilityBase.SubXYZ(REXGeomUtilityBase.GetXYZ(bar.Points, i / 3), REXGeomUtilityBase.GetXYZ(bar.Points, i / 3 - 1)));
+                        length += REXGeomUtilityBase.GetLength(legs[legs.Count - 1]);
+                    }
+                    double[] x = legs.Count > 0 ? REXGeomUtilityBase.UnitVector(legs[0]) : new double[] { 1.0, 0.0, 0.0 };
+                    // Y: the second leg's part across the first, else across the first in plan, else X
+                    double[] y = legs.Count > 1 ? REXGeomUtilityBase.SubXYZ(legs[1], Scaled(x, REXGeomUtilityBase.DotProduct(legs[1], x))) : REXGeomUtilityBase.CrossProduct(new double[] { 0.0, 0.0, 1.0 }, x);
+                    y = REXGeomUtilityBase.GetLength(y) > 1e-9 ? REXGeomUtilityBase.UnitVector(y) : new double[] { 1.0, 0.0, 0.0 };
                     foreach (double[] position in bar.Positions())
                     {
-                        RCReinforcingBar created = reinforcement.Bars.Add2(bar.ShapeCode, bar.GetBarType(), bar.GetSubType(), bar.Diameter);
+                        RCReinforcingBar created = reinforcement.Bars.Add2(bar.ShapeCode, bar.GetBarType(), bar.GetSubType(), bar.Diameter, length);
                         // the bar's place: its first point, moved by the position (as ReadBars reads it back)
                         RCVector place = created.Position;
                         place.X = bar.Points[0] + position[0];
                         place.Y = bar.Points[1] + position[1];
                         place.Z = bar.Points[2] + position[2];
+                        created.SetDirections(x[0], x[1], x[2], y[0], y[1], y[2]);
+                        for (int i = 0; i < legs.Count; i++)
+                        {
+                            RCBarShapeSegment segment = created.Shape.Segments[i + 1];
+                            segment.Length = REXGeomUtilityBase.GetLength(legs[i]);
+                            segment.Diameter = bar.Diameter;
+                            segment.Angle = i == 0 ? 0.0 : REXGeomUtilityBase.AngleBetweenVect(legs[i - 1], legs[i]);
+                        }
                         if (progress != null) progress.Step();
                     }
                 }
