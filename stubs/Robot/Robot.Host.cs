@@ -3,16 +3,85 @@
 // model file calls these to start the running program and fill it; the modules then reach the same
 // program through RobotOM as usual (new RobotApplicationClass() attaches to it).
 using System;
+using System.IO;
 using System.Linq;
+using System.Reflection;
+using System.Xml.Linq;
 
 namespace RobotOM
 {
     public static class RobotHost
     {
-        /// <summary>Starts the program (once) with a new project of the type and returns it.</summary>
+        /// <summary>
+        /// Starts the program (once) with a new project of the type and returns it. The program comes with its
+        /// section and bolt databases installed (InstallDatabases); a new project searches every installed
+        /// section database.
+        /// </summary>
         public static RobotApplicationClass Start(IRobotProjectType type = IRobotProjectType.I_PT_FRAME_3D)
         {
-            return RobotApplicationClass.StartRunning(type);
+            bool starting = RobotApplicationClass.Running == null;
+            InstallDatabases();
+            RobotApplicationClass application = RobotApplicationClass.StartRunning(type);
+            var installed = RobotSectionDatabaseListClass.Installed;
+            if (starting)
+                for (int i = 1; i <= installed.Count; i++) application.Project.Preferences.SectionsActive.Add(installed.Get(i));
+            return application;
+        }
+
+        /// <summary>The shape code of a tube, as the modules read it (027's round sections).</summary>
+        private const IRobotBarSectionShapeType TubeShape = (IRobotBarSectionShapeType)36;
+
+        private static bool databasesInstalled;
+
+        /// <summary>
+        /// Installs, once, the databases that the program ships with, from the catalogue of the program's
+        /// content generator (its Sections.xml and Bolts.xml; a file of the name in REX.ContentGenerator/Data
+        /// beside the program's assembly takes the place of the one embedded in it): each section database
+        /// under its name, each section under its name and its alias with its shape, height, width and
+        /// thicknesses (m); the bolts (diameters in m) and bolt classes of the first bolt database.
+        /// </summary>
+        private static void InstallDatabases()
+        {
+            if (databasesInstalled) return;
+            databasesInstalled = true;
+            XDocument sections = Catalogue("Sections.xml"), bolts = Catalogue("Bolts.xml");
+            if (sections != null)
+                foreach (XElement database in sections.Root.Elements("Database"))
+                    foreach (XElement section in database.Elements("Section"))
+                    {
+                        var data = (RobotBarSectionDataClass)AddDatabaseSection((string)database.Attribute("Name"), (string)section.Attribute("Name"));
+                        string shape = (string)section.Attribute("Shape");
+                        data.Name = (string)section.Attribute("Name");
+                        data.ShapeType = shape == "I" ? IRobotBarSectionShapeType.I_BSST_IPE : shape == "T" ? IRobotBarSectionShapeType.I_BSST_TEE : shape == "Phi" || shape == "CHS" ? TubeShape : IRobotBarSectionShapeType.I_BSST_UNKNOWN;
+                        data.SetValue(IRobotBarSectionDataValue.I_BSDV_H, (double?)section.Attribute("h") ?? 0);
+                        data.SetValue(IRobotBarSectionDataValue.I_BSDV_B, (double?)section.Attribute("b") ?? 0);
+                        data.SetValue(IRobotBarSectionDataValue.I_BSDV_TW, (double?)section.Attribute("tw") ?? 0);
+                        data.SetValue(IRobotBarSectionDataValue.I_BSDV_TF, (double?)section.Attribute("tf") ?? 0);
+                        if (section.Attribute("Alias") != null)
+                            ((RobotSectionDatabaseClass)RobotSectionDatabaseListClass.Installed.GetDatabase(RobotSectionDatabaseListClass.Installed.Find((string)database.Attribute("Name")))).Sections[(string)section.Attribute("Alias")] = data;
+                    }
+            XElement boltDatabase = bolts == null ? null : bolts.Root.Elements("Database").FirstOrDefault();
+            if (boltDatabase != null)
+            {
+                foreach (XElement boltClass in boltDatabase.Elements("BoltClass")) RJointBoltDatabase.Classes.Add((string)boltClass.Attribute("Symbol"));
+                foreach (XElement bolt in boltDatabase.Elements("Bolt"))
+                {
+                    RJointBoltDatabase.Names.Add((string)bolt.Attribute("Symbol"));
+                    RJointBoltDatabase.Diameters.Add((double)bolt.Attribute("Diameter"));
+                }
+            }
+        }
+
+        /// <summary>The content generator's data file of the name, null where the program's assembly is not beside the stand-in.</summary>
+        private static XDocument Catalogue(string fileName)
+        {
+            Assembly program;
+            try { program = Assembly.Load("REX"); }
+            catch (IOException) { return null; }
+            string beside = Path.Combine(Path.Combine(Path.Combine(Path.GetDirectoryName(program.Location) ?? "", "REX.ContentGenerator"), "Data"), fileName);
+            if (File.Exists(beside)) return XDocument.Load(beside);
+            using (Stream stream = program.GetManifestResourceStream("REX.ContentGenerator.Data." + fileName))
+                return stream == null ? null : XDocument.Load(stream);
         }
 
         /// <summary>The running program.</summary>
@@ -98,7 +167,8 @@ namespace RobotOM
 
         /// <summary>
         /// Stores a joint (new RJointKneeClass(), RJointBeamColumnClass() ...) under the number, at the node,
-        /// between the bars, and returns it to be filled.
+        /// between the bars, and returns it to be filled; its members' profiles take the bars' sections and
+        /// materials, the main member (column, girder) from the first bar, the beams from the others.
         /// </summary>
         public static T AddJoint<T>(T joint, int number, IRJointConnectionType type, int node, params int[] bars) where T : RJointConnectionBase
         {
@@ -109,6 +179,15 @@ namespace RobotOM
             info.Node = node;
             info.Name = "Joint " + number;
             foreach (int b in bars) info.Elements.AddOne(b);
+            RJointProfile[] profiles = joint.BarProfiles;
+            for (int i = 0; i < bars.Length && i < profiles.Length; i++)
+            {
+                // the profile of each member that the joint joins carries its bar's section and material
+                var bar = (RobotBar)Structure.Bars.Get(bars[i]);
+                profiles[i].BarNumber = bars[i];
+                profiles[i].Section = bar.GetLabelName(IRobotLabelType.I_LT_BAR_SECTION);
+                profiles[i].Material = bar.GetLabelName(IRobotLabelType.I_LT_MATERIAL);
+            }
             server.Store(info, (RJointConnection)(object)joint);
             return joint;
         }

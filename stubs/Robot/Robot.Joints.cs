@@ -93,6 +93,37 @@ namespace RobotOM
             if (Server == null) throw new InvalidOperationException("The joint belongs to no project.");
             Server.Store(info, (RJointConnection)this);
         }
+
+        /// <summary>The profiles of the members that the joint joins, in the order of its bars (the main member first); none for a joint of another kind.</summary>
+        internal virtual RJointProfile[] BarProfiles { get { return new RJointProfile[0]; } }
+    }
+
+    public partial class RJointBeamColumnClass
+    {
+        internal override RJointProfile[] BarProfiles { get { return new[] { Column, BeamRight, BeamLeft }; } }
+    }
+
+    public partial class RJointBeamGirderClass
+    {
+        internal override RJointProfile[] BarProfiles { get { return new[] { Girder, BeamRight.Profile, BeamLeft.Profile }; } }
+    }
+
+    public partial class RJointFixedColumnBaseClass
+    {
+        internal override RJointProfile[] BarProfiles { get { return new[] { Profile }; } }
+    }
+
+    public partial class RJointPinnedColumnBaseClass
+    {
+        internal override RJointProfile[] BarProfiles { get { return new[] { Profile }; } }
+    }
+
+    /// <summary>The bolt database installed with the program (RobotHost installs it): its bolt classes, and its bolts by name with their diameters (m).</summary>
+    internal static class RJointBoltDatabase
+    {
+        internal static readonly List<string> Classes = new List<string>();
+        internal static readonly List<string> Names = new List<string>();
+        internal static readonly List<double> Diameters = new List<double>();
     }
 
     public partial class RJointProfileClass
@@ -147,15 +178,19 @@ namespace RobotOM
 
         public void SetMaterialName(IRJointColumnBElementType element, string name) { materials[element] = name; }
 
-        /// <summary>The bolt classes available for the bolt group of the index (the host fills them).</summary>
-        public RobotNamesArray BoltsClassVector(int index) { return Of(classes, index); }
-        public RobotNamesArray BoltsDimensionNamesVector(int index) { return Of(dimensionNames, index); }
-        public RobotValuesArray BoltsDimensionsVector(int index) { return Of(dimensions, index); }
+        /// <summary>The bolt classes available for the bolt group of the index (0: the anchors), at first those of the installed bolt database.</summary>
+        public RobotNamesArray BoltsClassVector(int index) { return Of(classes, index, RJointBoltDatabase.Classes); }
+        public RobotNamesArray BoltsDimensionNamesVector(int index) { return Of(dimensionNames, index, RJointBoltDatabase.Names); }
+        public RobotValuesArray BoltsDimensionsVector(int index) { return Of(dimensions, index, RJointBoltDatabase.Diameters); }
 
-        private static T Of<T>(Dictionary<int, T> map, int index) where T : new()
+        private static A Of<A, T>(Dictionary<int, A> map, int index, List<T> installed) where A : RobotArrayBase<T>, new()
         {
-            T v;
-            if (!map.TryGetValue(index, out v)) map[index] = v = new T();
+            A v;
+            if (!map.TryGetValue(index, out v))
+            {
+                map[index] = v = new A();
+                foreach (T item in installed) v.Set(v.Count + 1, item);
+            }
             return v;
         }
     }

@@ -146,6 +146,11 @@ namespace RobotOM
             get { double v; return values.TryGetValue(code, out v) ? v : 0.0; }
             set { values[code] = value; }
         }
+
+        internal void CopyFrom(RobotValueTable other)
+        {
+            foreach (var pair in other.values) values[pair.Key] = pair.Value;
+        }
     }
 
     public partial class RobotBarSectionDataClass
@@ -186,8 +191,18 @@ namespace RobotOM
 
         public void CalcNonstdGeometry() { }
 
-        /// <summary>Takes the name from the section database; the stand-in's database is empty, so nothing loads (0).</summary>
-        public int LoadFromDBase(string name) { return 0; }
+        /// <summary>Takes the data of the section of the name from the running program's active section databases (1); 0 when none holds it.</summary>
+        public int LoadFromDBase(string name)
+        {
+            RobotApplicationClass running = RobotApplicationClass.Running;
+            RobotBarSectionDataClass section = running == null ? null : ((RobotSectionDatabaseListClass)running.Project.Preferences.SectionsActive).FindSection(name);
+            if (section == null) return 0;
+            values.CopyFrom(section.values);
+            Name = section.Name;
+            ShapeType = section.ShapeType;
+            Type = section.Type;
+            return 1;
+        }
     }
 
     public partial class RobotBarSectionNonstdDataClass
