@@ -284,8 +284,8 @@ namespace RobotOM
     {
         I_JWT_Fillet = 0,
         I_JWT_Fully = 1,
-        I_WT_BUTT = 2,
-        I_WT_FILLET = 3,
+        I_WT_BUTT = I_JWT_Fully,
+        I_WT_FILLET = I_JWT_Fillet,
     }
 
     public enum RJointCoeffPunchingMethodType
@@ -1643,6 +1643,24 @@ namespace RobotOM
         double Width { get; set; }
         double Tg { get; set; }
         string Material { get; set; }
+        IRJointFoundationType Type { get; set; }
+        double L1 { get; set; }
+        double B1 { get; set; }
+        double H1 { get; set; }
+        double L2 { get; set; }
+        double B2 { get; set; }
+        double H2 { get; set; }
+        double O1 { get; set; }
+        double O2 { get; set; }
+        double A1 { get; set; }
+    }
+
+    /// <summary>The shape of a column base's foundation: a block, stepped (L1 x B1 x H1 on it) or sloped (up to L2 x B2 x H2).</summary>
+    public enum IRJointFoundationType
+    {
+        FoundationType_Rectangular = 0,
+        FoundationType_Stepped = 1,
+        FoundationType_Sloped = 2,
     }
 
     public interface RJointFoundation : IRJointFoundation
@@ -1663,6 +1681,16 @@ namespace RobotOM
         public double Width { get; set; }
         public double Tg { get; set; }
         public string Material { get; set; } = "";
+        public IRJointFoundationType Type { get; set; }
+        public double L1 { get; set; }
+        public double B1 { get; set; }
+        public double H1 { get; set; }
+        public double L2 { get; set; }
+        public double B2 { get; set; }
+        public double H2 { get; set; }
+        public double O1 { get; set; }
+        public double O2 { get; set; }
+        public double A1 { get; set; }
     }
 
     public interface IRJointFootStiff

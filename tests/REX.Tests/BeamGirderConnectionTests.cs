@@ -41,5 +41,28 @@ namespace REX.Tests
             Assert.True(joint.IsSymetric);
             Assert.Equal(IRJointElementType.I_ET_4_STIFF_SHORT_S, joint.ElementType);
         }
+
+        // The sample's joint takes its girder (IPE 300 of the installed catalogue) and beam from its bars:
+        // a stiffener is as wide as the girder's web between its flanges (300 - 2 x 10.7 mm); the plate's
+        // fillet weld (the joint's default) comes back a fillet weld.
+        [Fact]
+        public void StiffenerWidthComesFromTheGirderAndAFilletWeldStaysFillet()
+        {
+            Host.AnalysisHost.Load(Samples.Sample("beamgirder.model"));
+
+            double width = 0;
+            bool result = JointDialogUser.Run(() => new REX.DSteelConnB2G.ExtensionModule().Run(), form =>
+            {
+                object extension = ((REX.Common.REXExtensionForm)form).ThisExtension;
+                REX.DSteelConnBeamData.Data data = (REX.DSteelConnBeamData.Data)extension.GetType().GetMethod("GetJointData").Invoke(extension, null);
+                width = data.StiffLeft.width.val;
+            }, new List<string>());
+
+            Assert.True(result);
+            Assert.Equal(0.300 - 2 * 0.0107, width, 6);
+            RJointBeamGirder joint = (RJointBeamGirder)JointDialogUser.Joint(1);
+            Assert.Equal("IPE200", joint.BeamRight.Profile.Section);
+            Assert.Equal(IRJointWeldType.I_WT_FILLET, joint.PlateLeft.WeldsMain.Type);
+        }
     }
 }

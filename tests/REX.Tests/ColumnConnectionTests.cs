@@ -52,5 +52,35 @@ namespace REX.Tests
             Assert.Equal(0.025, joint.Base.Thick, 6);
             Assert.Equal("HEA300", joint.Profile.Section);
         }
+
+        // The sample's column (HEB 200 of the installed catalogue) on the column page's dimensions; the
+        // stepped foot chosen on the foot page reaches the joint with its dimensions, and the values the
+        // joint does not hold (0) are the module's own.
+        [Fact]
+        public void ColumnPageShowsTheSectionAndTheFootReachesTheJoint()
+        {
+            Host.AnalysisHost.Load(Samples.Sample("column.model"));
+
+            string height = null, flange = null;
+            bool result = JointDialogUser.Run(() => new REX.DSteelConnColumnC.ExtensionModule().Run(), form =>
+            {
+                height = JointDialogUser.Find<REXEditBox>(form, "hcEditBox").Text;
+                flange = JointDialogUser.Find<REXEditBox>(form, "tfcEditBox").Text;
+                HostToolbox toolbox = JointDialogUser.Find<HostToolbox>(form, "Toolbox");
+                toolbox.Items[2].Select(); // the foot page
+                JointDialogUser.Find<System.Windows.Forms.ComboBox>(form, "TypeComboBoxImage").SelectedIndex = 1; // stepped
+                JointDialogUser.Find<REXEditBox>(form, "l1EditBox").SetValue("700");
+            }, new List<string>());
+
+            Assert.True(result);
+            Assert.Equal("200", height);
+            Assert.Equal("15", flange);
+            RJointFixedColumnBase joint = (RJointFixedColumnBase)JointDialogUser.Joint(1);
+            Assert.Equal(IRJointFoundationType.FoundationType_Stepped, joint.Foundation.Type);
+            Assert.Equal(0.7, joint.Foundation.L1, 6);
+            Assert.Equal(0.4, joint.Foundation.H1, 6);
+            Assert.Equal(0.8, joint.Foundation.Height, 6);
+            Assert.Equal(0.02, joint.UpperPlate.Thick, 6);
+        }
     }
 }

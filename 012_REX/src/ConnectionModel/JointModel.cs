@@ -54,17 +54,21 @@ namespace ConnectionModel
 			if (fixedBase != null)
 			{
 				data.Column.Length = fixedBase.ColumnLength;
-				data.cPlateData.BpThickness = fixedBase.Base.Thick;
-				data.cPlateData.TpThickness = fixedBase.UpperPlate.Thick;
-				data.cPlateData.LpThickness = fixedBase.FootPlate.Thick;
+				data.cPlateData.BpThickness = Given(fixedBase.Base.Thick, data.cPlateData.BpThickness);
+				data.cPlateData.TpThickness = Given(fixedBase.UpperPlate.Thick, data.cPlateData.TpThickness);
+				data.cPlateData.LpThickness = Given(fixedBase.FootPlate.Thick, data.cPlateData.LpThickness);
 				data.cPlateData.Material = fixedBase.GetMaterialName(IRJointColumnBElementType.EType_BasePlate);
 				data.cCalcModel.eCalcModel = fixedBase.ColumnBaseCalcModel == IRJointColumnBaseCalcModelType.Model_Plastic
 					? ConnectionData.CalcModelSettings.CalcModelType.Plastic
 					: ConnectionData.CalcModelSettings.CalcModelType.Elastic;
-				data.Dimensions.L = fixedBase.Foundation.Length;
-				data.Dimensions.B = fixedBase.Foundation.Width;
-				data.Dimensions.H = fixedBase.Foundation.Height;
-				data.Concrete.Name = fixedBase.Foundation.Material ?? "";
+				RJointFoundation foundation = fixedBase.Foundation;
+				ConnectionData.FootDimensions d = data.Dimensions;
+				data.Foot.Type = (ConnectionData.FootTypes.FootType)foundation.Type;
+				d.L = Given(foundation.Length, d.L); d.B = Given(foundation.Width, d.B); d.H = Given(foundation.Height, d.H);
+				d.l1 = Given(foundation.L1, d.l1); d.b1 = Given(foundation.B1, d.b1); d.h1 = Given(foundation.H1, d.h1);
+				d.l2 = Given(foundation.L2, d.l2); d.b2 = Given(foundation.B2, d.b2); d.h2 = Given(foundation.H2, d.h2);
+				d.o1 = Given(foundation.O1, d.o1); d.o2 = Given(foundation.O2, d.o2); d.a1 = Given(foundation.A1, d.a1);
+				data.Concrete.Name = foundation.Material ?? "";
 			}
 			else if (pinnedBase != null)
 			{
@@ -110,16 +114,26 @@ namespace ConnectionModel
 				fixedBase.ColumnBaseCalcModel = data.cCalcModel.eCalcModel == ConnectionData.CalcModelSettings.CalcModelType.Plastic
 					? IRJointColumnBaseCalcModelType.Model_Plastic
 					: IRJointColumnBaseCalcModelType.Model_Elastic;
-				fixedBase.Foundation.Length = data.Dimensions.L;
-				fixedBase.Foundation.Width = data.Dimensions.B;
-				fixedBase.Foundation.Height = data.Dimensions.H;
-				fixedBase.Foundation.Material = data.Concrete.Name;
+				RJointFoundation foundation = fixedBase.Foundation;
+				ConnectionData.FootDimensions d = data.Dimensions;
+				foundation.Type = (IRJointFoundationType)data.Foot.Type;
+				foundation.Length = d.L; foundation.Width = d.B; foundation.Height = d.H;
+				foundation.L1 = d.l1; foundation.B1 = d.b1; foundation.H1 = d.h1;
+				foundation.L2 = d.l2; foundation.B2 = d.b2; foundation.H2 = d.h2;
+				foundation.O1 = d.o1; foundation.O2 = d.o2; foundation.A1 = d.a1;
+				foundation.Material = data.Concrete.Name;
 			}
 			RJointPinnedColumnBase pinnedBase = this.joint as RJointPinnedColumnBase;
 			if (pinnedBase != null)
 			{
 				pinnedBase.ColumnLength = data.Column.Length;
 			}
+		}
+
+		/// <summary>The joint's value where the joint holds one (above 0), else the data's own (its default).</summary>
+		private static double Given(double joint, double own)
+		{
+			return joint > 0 ? joint : own;
 		}
 
 		public ConnectionData.ConnectionKind GetConnectionKind()
