@@ -76,6 +76,25 @@ namespace REX.Tests
             Assert.Equal(0.75 * Math.PI, joint.DiagRightUpper.Profile.Angle, 6);
         }
 
+        // The sample's chord (TRON 168x8) and diagonals (TRON 88.9x5) from the installed catalogue: each
+        // diagonal's gap is (h0 / 2 + e) / tan(alpha) - h1 / (2 sin(alpha)), alpha = 45 degrees; OK writes
+        // the angles back as the joint held them.
+        [Fact]
+        public void GapsComeFromTheChordAndDiagonalHeightsAndOkKeepsTheAngles()
+        {
+            Host.AnalysisHost.Load(Samples.Sample("tubetruss.model"));
+
+            bool result = JointDialogUser.Run(() => new REX.DSteelConnTubeTruss.ExtensionModule().Run(), null, new List<string>());
+
+            Assert.True(result);
+            RJointTube joint = (RJointTube)JointDialogUser.Joint(1);
+            double gap = (0.168 / 2 + 0.01) - 0.0889 / (2 * Math.Sin(0.25 * Math.PI));
+            Assert.Equal(gap, joint.DiagLeftUpper.Gap, 6);
+            Assert.Equal(gap, joint.DiagRightUpper.Gap, 6);
+            Assert.Equal(0.75 * Math.PI, joint.DiagLeftUpper.Profile.Angle, 5);
+            Assert.Equal(0.75 * Math.PI, joint.DiagRightUpper.Profile.Angle, 5);
+        }
+
         /// <summary>A notice of the program to the open module (a command with its text).</summary>
         private static void Notice(REX.Common.REXExtension module, string text)
         {

@@ -458,19 +458,19 @@ namespace SteelTubeTruss
             switch (diagIndex)
             {
                 case 0:
-                    angle = diag.alpha;
+                    angle = Math.PI - diag.alpha;
                     break;
                 case 1:
                     // An X joint mirrors the left diagonal. Its model angle is stored as -(PI -
                     // alpha), e.g. alpha PI/3 is written as -2PI/3. Every other type and the right
-                    // diagonal use alpha directly.
+                    // diagonal store PI - alpha, as ReadDiagonal reads it back.
                     if (tubeType == TubeType.tube_X)
                     {
                         angle = -(Math.PI - diag.alpha);
                     }
                     else
                     {
-                        angle = diag.alpha;
+                        angle = Math.PI - diag.alpha;
                     }
                     break;
             }
