@@ -28,7 +28,7 @@ namespace HookModels
         public double Alpha;
         public double Beta;
         public int UoYhPEtV5;
-        public int BarIndex;
+        public int BarIndex { get { return FsuY0qLRk; } set { FsuY0qLRk = value; } }
         public int EndHook;
         public double EndHookLength;
         public double Grade;
@@ -46,7 +46,7 @@ namespace HookModels
         public int Angle;
         public int Angle2;
         public double BarDiameter;
-        public int BarId;
+        public int BarId { get { return FsuY0qLRk; } set { FsuY0qLRk = value; } }
         public int EndAngle;
         public int EndDirection;
         public string Name;

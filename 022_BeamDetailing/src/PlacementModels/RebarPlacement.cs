@@ -5,7 +5,9 @@ namespace PlacementModels
     /// record it uses. A value type: callers copy it, change the copy and store it back. The fields
     /// carry the names their callers use: the short generated names come from the calculator, the
     /// drawers and the analysis-program handler, the readable ones from the BIM-host and detailing-
-    /// host handlers; where two names stand for the same value they are still separate fields.
+    /// host handlers; where two names stand for the same value (the index of the record the bar
+    /// uses, which the builders write and the handlers and drawers read), the readable names are
+    /// properties over the generated field.
     /// </summary>
     internal struct RebarPlacement
     {
@@ -25,9 +27,9 @@ namespace PlacementModels
         public double[] C0ZNNIVp3;
         public double EndHookLength;
         public double[] ls;
-        public int RecordIndex;
+        public int RecordIndex { get { return mjGxX9gfX; } set { mjGxX9gfX = value; } }
         public double StartHookLength;
-        public int HookTypeIndex;
+        public int HookTypeIndex { get { return mjGxX9gfX; } set { mjGxX9gfX = value; } }
         public double jX05R5X9y;
         public double FyUy9rSRq;
         public double[] Direction;
@@ -39,11 +41,11 @@ namespace PlacementModels
         public double HookBendDiameter;
         public int StartHook;
         public int StartHookAngle;
-        public int BarIndex;
+        public int BarIndex { get { return mjGxX9gfX; } set { mjGxX9gfX = value; } }
         public int EndDirection;
         public double ispStMuOT;
         public int StartDirection;
-        public int BarId;
+        public int BarId { get { return mjGxX9gfX; } set { mjGxX9gfX = value; } }
         public int EndAngle;
         public int mxwHl4KSY;
         public string Name;
