@@ -44,6 +44,42 @@ namespace REX.Tests
             });
         }
 
+        // two beams meeting end to end (samples/beam-line.model: B1 0-6 m, B2 6-10 m) are one beam of
+        // two spans with no support between them: each span's stirrups on its own beam, every bar within
+        // the 10 m; the second size (16M) picked for the stirrups on the stirrup page keeps its type,
+        // the longitudinal bars keep theirs (12M).
+        [Fact]
+        public void TwoBeamsEndToEndGetTheirOwnBarsOfTheChosenSizes()
+        {
+            UIApplication ui = BimHost.Load(Sample("beam-line.model"));
+            Document doc = ui.ActiveUIDocument.Document;
+            string message = "";
+            AutoOk.Answer = form =>
+            {
+                // the stirrup page (the engine shows it in the form's panel) and its bar list
+                object extension = ((REX.Common.REXExtensionForm)form).ThisExtension;
+                System.Windows.Forms.Control page = (System.Windows.Forms.Control)extension.GetType().GetMethod("GetBeamControl").Invoke(extension, null);
+                System.Windows.Forms.ComboBox bars = (System.Windows.Forms.ComboBox)page.Controls.Find("comboBox2", true).Single();
+                bars.SelectedIndex = bars.Items.Count - 1;
+            };
+            try
+            {
+                Assert.Equal(Result.Succeeded, BimHost.Execute(new REX.DReinfBeam.DirectRevitAccess(), ui, ref message));
+            }
+            finally
+            {
+                AutoOk.Answer = null;
+            }
+
+            Rebar[] rebars = doc.AllElements.OfType<Rebar>().ToArray();
+            Rebar[] stirrups = rebars.Where(r => r.Style == RebarStyle.StirrupTie).ToArray();
+            Assert.All(stirrups, r => Assert.Equal("16M", r.BarType.Name));
+            Assert.All(rebars.Where(r => r.Style == RebarStyle.Standard), r => Assert.Equal("12M", r.BarType.Name));
+            Assert.All(rebars.SelectMany(r => r.Curves), c => Assert.InRange(c.get_EndPoint(0).X, 0, 32.808));
+            Assert.Contains(stirrups, r => r.Host.Name == "B1" && r.Curves.All(c => c.get_EndPoint(0).X < 19.685));
+            Assert.Contains(stirrups, r => r.Host.Name == "B2" && r.Curves.All(c => c.get_EndPoint(0).X > 19.685));
+        }
+
         // (b) automation: a program that scripts the BIM host takes the module's API on the selected
         // beam (no window) and has it generate the beam's rebars from a template (the module's data
         // saved as one, as the user saves it from the module).

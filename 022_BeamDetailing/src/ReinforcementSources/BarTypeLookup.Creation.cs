@@ -315,6 +315,25 @@ namespace ReinforcementSources
         }
 
         /// <summary>
+        /// The beam of the set that a bar lies along: the one whose location line spans the point
+        /// (in the host); the first beam when none does.
+        /// </summary>
+        private Element HostOf(XYZ point)
+        {
+            for (int i = 0; source != null && i < source.GetCount(); i++)
+            {
+                LocationCurve location = source.GetElement(i).Location as LocationCurve;
+                if (location == null)
+                    continue;
+                XYZ a = location.Curve.get_EndPoint(0), along = location.Curve.get_EndPoint(1) - a;
+                double t = (point - a).DotProduct(along) / along.DotProduct(along);
+                if (t >= 0 && t <= 1)
+                    return source.GetElement(i);
+            }
+            return source == null ? null : source.GetFirstElement();
+        }
+
+        /// <summary>
         /// The polyline through the points (x, y, z triples); a stirrup is closed back to its
         /// first point.
         /// </summary>
@@ -364,9 +383,9 @@ namespace ReinforcementSources
         private int Create(RebarStyle style, double[] points, double[] normal, RebarBarType barType, RebarHookType startHook, RebarHookType endHook,
             EndCondition startCondition, EndCondition endCondition)
         {
-            Element host = source == null ? null : source.GetFirstElement();
             points = ToHost(points, false);
             normal = ToHost(normal, true);
+            Element host = points == null || points.Length < 3 ? null : HostOf((Point(points, 0) + Point(points, points.Length - 3)) / 2);
             CurveArray curves = Polyline(points, style == RebarStyle.StirrupTie);
             if (host == null || barType == null || curves.IsEmpty)
             {
@@ -468,7 +487,8 @@ namespace ReinforcementSources
                     curves.Append(new Line(c.get_EndPoint(0) + shift, c.get_EndPoint(1) + shift, true));
                 try
                 {
-                    rebar = ActiveDocument.Create.NewRebar(rebar.Style, rebar.BarType, rebar.StartHook, rebar.EndHook, rebar.Host, rebar.Normal, curves,
+                    rebar = ActiveDocument.Create.NewRebar(rebar.Style, rebar.BarType, rebar.StartHook, rebar.EndHook,
+                        HostOf(curves[0].get_EndPoint(0) + rebar.Normal * ((end - start) / 2)), rebar.Normal, curves,
                         orientations[id][0], orientations[id][1], true, true);
                 }
                 catch (Exception e)

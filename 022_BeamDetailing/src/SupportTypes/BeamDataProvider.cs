@@ -48,7 +48,8 @@ namespace SupportTypes
 
         /// <summary>
         /// The width of a support: the distance from the end of the span before it to the start of
-        /// the span after it; zero at the two ends of the beam.
+        /// the span after it, both taken from their beam's frame into the model's; zero at the two
+        /// ends of the beam.
         /// </summary>
         public double GetBeamWidth(int support)
         {
@@ -56,7 +57,8 @@ namespace SupportTypes
                 return 0.0;
             XYZ end = spans[support - 1].rvtEndPoint;
             XYZ start = spans[support].rvtStartPoint;
-            return end == null || start == null ? 0.0 : end.DistanceTo(start);
+            return end == null || start == null ? 0.0
+                : end.TransformSinglePt2Global(spans[support - 1].rvtTransform).DistanceTo(start.TransformSinglePt2Global(spans[support].rvtTransform));
         }
 
         /// <summary>
