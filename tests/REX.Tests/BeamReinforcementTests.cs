@@ -134,7 +134,8 @@ namespace REX.Tests
         // (c) in the analysis program: on the RC beam open in its RC beam module (two spans, stubs/Host/
         // samples/rcbeam.model) the main form opens; OK writes the designed bars back into the beam:
         // its longitudinal bars and the transversal ones of both spans, each span's from end to end
-        // (the first span's clear length runs from 0.2 to 5.8 m).
+        // (along the beam from the outer face of its first support: the first span's clear length runs
+        // from 0.4 to 6.0 m).
         [Fact]
         public void RcBeamInTheAnalysisProgramGetsItsBars()
         {
