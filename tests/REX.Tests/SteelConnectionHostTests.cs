@@ -42,6 +42,7 @@ namespace REX.Tests
             UIApplication ui = BimHost.Load(Sample("columnbase.model"));
             Document doc = ui.ActiveUIDocument.Document;
             FamilyInstance column = doc.AllElements.OfType<FamilyInstance>().Single(e => e.Name == "C1");
+            ((LocationPoint)column.Location).Point = new XYZ(10, 5, 0);
             string message = "";
 
             Result result = BimHost.Execute(new REX.DSteelConnColumnB.DirectRevitAccess(), ui, ref message);
@@ -50,11 +51,11 @@ namespace REX.Tests
             FamilyInstance connection = doc.AllElements.OfType<FamilyInstance>().Single(e => e != column);
             Assert.NotNull(connection.Symbol);
             Assert.Contains(doc.AllElements.OfType<Family>(), f => f == connection.Symbol.Family && f.Name != "HEA");
-            // placed at the column's base (level 0), on its footprint (b 0.984 x h 0.951 ft around 0,0)
+            // placed at the column's base (level 0), on its axis (the column moved to 10,5)
             XYZ at = ((LocationPoint)connection.Location).Point;
+            Assert.Equal(10.0, at.X, 6);
+            Assert.Equal(5.0, at.Y, 6);
             Assert.Equal(0.0, at.Z, 6);
-            Assert.InRange(Math.Abs(at.X), 0.0, 0.984 / 2 + 1e-6);
-            Assert.InRange(Math.Abs(at.Y), 0.0, 0.951 / 2 + 1e-6);
         }
 
         // (c) 024, end plate, in the BIM host: on the selected steel column and beam (I sections) the

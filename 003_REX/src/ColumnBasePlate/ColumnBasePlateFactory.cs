@@ -219,7 +219,8 @@ namespace ColumnBasePlate
 
 		/// <summary>
 		/// Works out the column's centre line in global coordinates and requires it to be vertical.
-		/// The connection point is the transformed (dblBox[0], dblBox[1]) corner, and the host face
+		/// The connection point is the centre line's point in the plane of the transformed
+		/// (dblBox[0], dblBox[1]) corner, square to the axis, and the host face
 		/// is the column face whose normal points along the downward axis.
 		/// </summary>
 		private void AnalyzeColumnGeometry()

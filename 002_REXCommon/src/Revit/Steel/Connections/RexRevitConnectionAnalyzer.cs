@@ -102,14 +102,14 @@ namespace REX.Common.Revit.Steel.Connections
         }
 
         /// <summary>
-        /// Runs the centre line of the element along its location line (the location curve, or the
-        /// analysed start and end points) through the given points. With keepPlanPosition false
-        /// both ends take the position of start across the line, so the result is the line through
-        /// start parallel to the location line; with true each point keeps its own. With
-        /// bottomFirst the lower end is returned in start. A null start or end stands for the location
-        /// line's own end. Returns false when the element has no location line.
+        /// The centre line of the element: its location line (the location curve, or the analysed
+        /// start and end points). start is returned as the point of the line in the plane through
+        /// the given start square to the line; end likewise with keepEndPosition, else it is the
+        /// location line's end. With bottomFirst the lower point is returned in start. A null start
+        /// or end stands for the location line's own end. Returns false when the element has no
+        /// location line.
         /// </summary>
-        public bool GetGlobalCenterLineLocationBased(FamilyInstance instance, REXElement element, ref REXxyz start, ref REXxyz end, bool bottomFirst, bool keepPlanPosition)
+        public bool GetGlobalCenterLineLocationBased(FamilyInstance instance, REXElement element, ref REXxyz start, ref REXxyz end, bool bottomFirst, bool keepEndPosition)
         {
             XYZ lineStart = null;
             XYZ lineEnd = null;
@@ -121,27 +121,23 @@ namespace REX.Common.Revit.Steel.Connections
             }
             else if (element != null && element.rvtStartPoint != null && element.rvtEndPoint != null)
             {
-                lineStart = element.rvtStartPoint;
-                lineEnd = element.rvtEndPoint;
+                lineStart = ToGlobal(element, element.rvtStartPoint);
+                lineEnd = ToGlobal(element, element.rvtEndPoint);
             }
             if (lineStart == null || lineEnd == null || lineEnd.Subtract(lineStart).IsZeroLength())
             {
                 return false;
             }
-            if (bottomFirst && lineEnd.Z < lineStart.Z)
-            {
-                XYZ swap = lineStart;
-                lineStart = lineEnd;
-                lineEnd = swap;
-            }
             XYZ axis = lineEnd.Subtract(lineStart);
             XYZ unit = axis.Divide(axis.GetLength());
-            // a point not given is the location line's own end
-            XYZ startPoint = start == null ? lineStart : new XYZ(start.x, start.y, start.z);
-            XYZ endPoint = keepPlanPosition ? (end == null ? lineEnd : new XYZ(end.x, end.y, end.z)) : startPoint;
-            // Each point is slid along the axis onto the level of its end of the location line.
-            XYZ newStart = startPoint.Add(unit.Multiply(lineStart.Subtract(startPoint).DotProduct(unit)));
-            XYZ newEnd = endPoint.Add(unit.Multiply(lineEnd.Subtract(endPoint).DotProduct(unit)));
+            XYZ newStart = start == null ? lineStart : lineStart.Add(unit.Multiply(new XYZ(start.x, start.y, start.z).Subtract(lineStart).DotProduct(unit)));
+            XYZ newEnd = !keepEndPosition || end == null ? lineEnd : lineStart.Add(unit.Multiply(new XYZ(end.x, end.y, end.z).Subtract(lineStart).DotProduct(unit)));
+            if (bottomFirst && newEnd.Z < newStart.Z)
+            {
+                XYZ swap = newStart;
+                newStart = newEnd;
+                newEnd = swap;
+            }
             start = new REXxyz(newStart.X, newStart.Y, newStart.Z);
             end = new REXxyz(newEnd.X, newEnd.Y, newEnd.Z);
             return true;
@@ -269,8 +265,8 @@ namespace REX.Common.Revit.Steel.Connections
         }
 
         /// <summary>
-        /// The centre line of the element's box along its axis: the element's end points, or its
-        /// location line when it has none, in the system named by lcs.
+        /// The centre line of the element's box along its axis: the element's end points (kept in
+        /// its own system), or its location line when it has none, in the system named by lcs.
         /// </summary>
         public void GetCenterBoxLine(REXElement element, ref REXxyz start, ref REXxyz end, ELCS lcs)
         {
@@ -278,8 +274,8 @@ namespace REX.Common.Revit.Steel.Connections
             {
                 return;
             }
-            XYZ p1 = element.rvtStartPoint;
-            XYZ p2 = element.rvtEndPoint;
+            XYZ p1 = element.rvtStartPoint == null ? null : ToGlobal(element, element.rvtStartPoint);
+            XYZ p2 = element.rvtEndPoint == null ? null : ToGlobal(element, element.rvtEndPoint);
             LocationCurve locationCurve = element.familyInst == null ? null : element.familyInst.Location as LocationCurve;
             if ((p1 == null || p2 == null) && locationCurve != null && locationCurve.Curve != null)
             {
@@ -445,6 +441,12 @@ namespace REX.Common.Revit.Steel.Connections
             }
             location.Curve = NewLine(p0, p1);
             return true;
+        }
+
+        private XYZ ToGlobal(REXElement element, XYZ local)
+        {
+            REXxyz point = TransformXYZ(element, new REXxyz(local.X, local.Y, local.Z), ELCS.LCS, ELCS.GCS);
+            return new XYZ(point.x, point.y, point.z);
         }
 
         private Line NewLine(XYZ start, XYZ end)
