@@ -180,9 +180,15 @@ namespace Host
         /// <summary>A module's ExtensionModule.Run, as the program calls it.</summary>
         private static bool Start(Type start)
         {
+            MethodInfo run = start.GetMethod("Run", Type.EmptyTypes);
+            if (run == null)
+            {
+                Console.WriteLine(start.FullName + " has no start in the analysis program (no Run)");
+                return false;
+            }
             object module = Activator.CreateInstance(start);
             AutoOk.Arm(); // nobody at the screen: its modal windows are answered OK
-            return (bool)start.GetMethod("Run", Type.EmptyTypes).Invoke(module, null);
+            return (bool)run.Invoke(module, null);
         }
 
         private static void Print()

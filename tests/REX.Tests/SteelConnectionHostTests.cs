@@ -17,23 +17,6 @@ namespace REX.Tests
     // each module's screen is answered OK by the Host's auto-OK, then the host model is read back.
     public class SteelConnectionHostTests
     {
-        /// <summary>
-        /// A module started as the analysis program starts a joint's module: a user-mode dialog on the
-        /// open joint, with no parent window; its screen is answered OK.
-        /// </summary>
-        private static bool StartInTheAnalysisProgram(REX.Common.REXFoundationApplication application)
-        {
-            REXContext context = new REXContext();
-            context.Control.Mode = REXMode.REX_MODE_USER;
-            context.Control.ControlMode = REXControlMode.REX_CONTROL_MODE_DIALOG;
-            context.Product.Type = REXInterfaceType.REX_INTERFACE_ROBOT;
-            context.Control.Parent = null;
-            if (!new REXEnvironment(EngineLocator.GetEngineVersionName()).LoadEngine(ref context) || !application.Create(ref context))
-                return false;
-            AutoOk.Arm();
-            return application.Show();
-        }
-
         // (a) 003, column base, in the BIM host: on the selected column its main form opens; OK
         // generates the connection's family and places one instance of it at the column's base.
         [Fact]
@@ -79,8 +62,9 @@ namespace REX.Tests
             Assert.Contains(family, doc.AllElements.OfType<Family>());
         }
 
-        // (b) 003, column base, in the analysis program: on the open fixed column-base joint (HEA300 on
-        // node 1, a 20 mm base plate, the program's anchor bolt classes) the module reads the joint,
+        // (b) 003, column base, in the analysis program (its ExtensionModule, as the program starts it): on
+        // the open fixed column-base joint (HEA300 on node 1, a 20 mm base plate, the program's anchor bolt
+        // classes) the module reads the joint,
         // shows it, and on OK writes it back: the base plate and the column section as read, and the
         // stiffeners and foot plate of its data.
         [Fact]
@@ -106,7 +90,8 @@ namespace REX.Tests
             RobotHost.OpenJoint(1);
             Assert.NotEqual(IRJointFixedColumnBaseStiffType.FixedColumnBase_SimpleStiff, open.StiffType);
 
-            bool result = StartInTheAnalysisProgram(new REX.DSteelConnColumnB.Application());
+            AutoOk.Arm();
+            bool result = new REX.DSteelConnColumnB.ExtensionModule().Run();
 
             Assert.True(result);
             RJointFixedColumnBase joint = (RJointFixedColumnBase)JointDialogUser.Joint(1);
@@ -116,7 +101,7 @@ namespace REX.Tests
             Assert.Equal(IRJointFootPlateType.FootPlate_TypeWeld, joint.FootPlate.Type);
         }
 
-        // (d) 024, end plate, in the analysis program: on the open knee joint of stubs/Host/samples/
+        // (d) 024, end plate, in the analysis program (its ExtensionModule): on the open knee joint of stubs/Host/samples/
         // knee.model (column bar 1, beam bar 2 at node 2) the knee factory reads the joint, shows it,
         // and on OK writes it back with its bolt rows.
         [Fact]
@@ -127,7 +112,8 @@ namespace REX.Tests
             RJointKnee open = (RJointKnee)JointDialogUser.Joint(1);
             Assert.Equal(0, open.Bolts.Rows);
 
-            bool result = StartInTheAnalysisProgram(new REX.DSteelConnB2CEP.Application());
+            AutoOk.Arm();
+            bool result = new REX.DSteelConnB2CEP.ExtensionModule().Run();
 
             Assert.True(result);
             RJointKnee joint = (RJointKnee)JointDialogUser.Joint(1);
@@ -285,6 +271,7 @@ namespace REX.Tests
         [Fact]
         public void ConnectionParametersSavedAsATemplateAreLoadedBack()
         {
+            AutoOk.Disarm(); // the user of this test answers the save window
             string folder = Path.Combine(Path.GetTempPath(), "rt4-templates-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(folder);
             Autodesk.SOLRADEX.StandIn.DetailingHost host = Autodesk.SOLRADEX.StandIn.DetailingHost.Start("RBCS");
