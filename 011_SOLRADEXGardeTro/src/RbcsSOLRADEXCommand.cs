@@ -25,8 +25,28 @@ namespace SOLRADEX.GardeTro
         #endregion
 
         //Import functions for keyboard control
-        [System.Runtime.InteropServices.DllImport("user32.dll")]
-        private static extern int GetAsyncKeyState(int vKey);
+        [System.Runtime.InteropServices.DllImport("user32.dll", EntryPoint = "GetAsyncKeyState")]
+        private static extern int GetAsyncKeyStateOfUser32(int vKey);
+
+        /// <summary>
+        /// The key's state from user32. Where the system has no user32 (Mono off Windows) there is no key
+        /// state to read: a pick or keyword that failed is taken as ended by Esc (0x8000, the key down).
+        /// </summary>
+        private static int GetAsyncKeyState(int vKey)
+        {
+            try
+            {
+                return GetAsyncKeyStateOfUser32(vKey);
+            }
+            catch (DllNotFoundException)
+            {
+                return 0x8000;
+            }
+            catch (EntryPointNotFoundException)
+            {
+                return 0x8000;
+            }
+        }
 
         //Variables for keyboardcontrol GetAsyncKeyState()
         private const int VK_ESC = 0x1B;

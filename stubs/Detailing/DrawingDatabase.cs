@@ -26,11 +26,15 @@ namespace Autodesk.SOLRADEX.StandIn
         /// <summary>Which module the open drawing belongs to: "RBCS" (steel), "RBCR" (reinforcement), "RBCX" (formwork).</summary>
         public string DrawingModule { get; set; }
 
+        /// <summary>The defaults the host keeps in its registry for new objects, by object kind (RBCS_OBJ_BOLT ...).</summary>
+        public Dictionary<string, DataBag> RegistryDefaults { get; private set; }
+
         /// <summary>Starts the host with an empty drawing (module: "RBCS", "RBCR" or "RBCX") and makes it the current one.</summary>
         public static DetailingHost Start(string drawingModule = "RBCR", string drawingPath = "Drawing1.dwg")
         {
             DetailingHost h = new DetailingHost();
             h.DrawingModule = drawingModule;
+            h.RegistryDefaults = new Dictionary<string, DataBag>();
             h.Database = new DrawingDatabase(drawingPath);
             h.DotAutoCAD = new Root.IRbctDotAutoCAD(h);
             h.DotRcad = new Root.IRbctDotRcad(h);
@@ -129,6 +133,19 @@ namespace Autodesk.SOLRADEX.StandIn
         {
             List<ValueBag> l;
             return attributes.TryGetValue(ValueBag.Key(key), out l) ? l.Count : 0;
+        }
+
+        /// <summary>Sets each value of this data (of every attribute and parameter, at its index) in the other data.</summary>
+        public void CopyInto(DataBag other)
+        {
+            foreach (KeyValuePair<string, List<ValueBag>> attribute in attributes)
+                for (int i = 0; i < attribute.Value.Count; i++)
+                    foreach (string key in attribute.Value[i].Keys)
+                    {
+                        other.Attribute(attribute.Key, i).SetCount(key, attribute.Value[i].Count(key));
+                        for (int k = 0; k < attribute.Value[i].Count(key); k++)
+                            other.Attribute(attribute.Key, i).Set(key, attribute.Value[i].Get(key, k), k);
+                    }
         }
 
         public bool SetCount(object key, int n)

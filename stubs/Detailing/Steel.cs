@@ -275,7 +275,15 @@ namespace Autodesk.SOLRADEX.Steel
 
         public string getStructuralStandard() { return host.Database.Settings.Attribute("RBCS").Get<string>("STANDARD") ?? "EC3"; }
         public void printString(string text) { host.Database.Log.Add(text); }
-        public bool loadDOFromRegistryDefaults(int id) { return host.Database.Get(id) != null; }
+        /// <summary>Sets the host's registry defaults for objects of its kind in the object's data.</summary>
+        public bool loadDOFromRegistryDefaults(int id)
+        {
+            DrawingEntity e = host.Database.Get(id);
+            DataBag defaults;
+            if (e != null && host.RegistryDefaults.TryGetValue(e.Kind, out defaults))
+                defaults.CopyInto(e.Data);
+            return e != null;
+        }
         public bool saveDOToRegistryDefaults(int id) { return host.Database.Get(id) != null; }
         public bool startBoltDialog(int boltId, double gripLength) { return host.Database.Get(boltId) != null; }
         public bool startBoltDialogMulti(int[] boltIds, double[] gripLengths) { return boltIds != null && boltIds.Length > 0; }

@@ -11,11 +11,15 @@
 //     "units job work=cm cover=cm space=cm length=m surface=m2 mass=kg" the reinforcement job's units
 //     (RBCR_ATT_WORK, RBCR_ATT_DEF_COVER ... by name), which a drawing of that module always has;
 //     "barnorm NAME steel=B500 diameter=1.2 mass=0.888 ..." a row of the bar norm table (NAME the diameter's
-//     name, the other keys BarNormRecord's properties, lengths in the work unit).
+//     name, the other keys BarNormRecord's properties, lengths in the work unit);
+//     "registry KIND ATTRIBUTE.PARAMETER=value;value ..." the host's registry defaults for new objects of a
+//     kind (RBCS_OBJ_BOLT ...), a list's values by ';'; "choose NAME command=COMMAND" the option (a radio button
+//     or check box by its name) that the user checks on that command's screen before OK.
 //   start class: the module's Application (an IREXApplication2, e.g. REX.DReinfFootingSpread.Application).
 //   run context: the host's command, handed to the module as its RunContext: SOLRADEXCreate (default),
 //     SOLRADEXModify, SOLRADEXMcopy, SOLRADEXUpdate, SOLRADEXGenerate, SOLRADEXFormwork, SOLRADEXCreate3d,
-//     SOLRADEXCreate3dShape, SOLRADEXCreateShape.
+//     SOLRADEXCreate3dShape, SOLRADEXCreateShape; several by ',' run in turn, each next one on what the one
+//     before made, selected (SOLRADEXCreate,SOLRADEXModify).
 // The host starts a module as REX.Common.REXRCADAccess and REXApplication.LoadReferences read it: the product
 // type REXInterfaceType.SOLRADEX, the host's COM application objects under "RCad" and "RCadACad" in the
 // product's objects, the command as "REX_RunContext" in the extension's references; then the engine is loaded
@@ -40,13 +44,28 @@ namespace Host
             DetailingHost h = Load(model);
             bool result = false;
             REXResultType outcome = REXResultType.Unknown;
-            if (start != null)
+            // commands by ',' run one after the other on the drawing; before each next one the user selects
+            // what the one before made (the CAD's Previous selection): SOLRADEXCreate,SOLRADEXModify
+            string[] commands = (args.Length > 3 ? args[3] : "SOLRADEXCreate").Split(',');
+            int[] made = new int[0];
+            for (int i = 0; start != null && i < commands.Length; i++)
             {
+                if (i > 0)
+                {
+                    h.Database.PickFirst.Clear();
+                    h.Database.PickFirst.AddRange(made);
+                }
+                int[] before = h.Database.Entities.Select(e => e.Id).ToArray();
                 ModelFile.Line drawing = model.Lines.FirstOrDefault(l => l.Kind == "drawing");
-                REXContext context = Context(h, args.Length > 3 ? args[3] : "SOLRADEXCreate", drawing != null && drawing["api"] == "net");
+                REXContext context = Context(h, commands[i], drawing != null && drawing["api"] == "net");
+                // "choose NAME command=COMMAND": the option (radio button, check box) the user checks on that command's screen
+                string[] chosen = model.Lines.Where(l => l.Kind == "choose" && l["command"] == commands[i]).Select(l => l.Name).ToArray();
+                AutoOk.Answer = form => { foreach (string name in chosen) foreach (System.Windows.Forms.Control c in form.Controls.Find(name, true)) c.GetType().GetProperty("Checked").SetValue(c, true, null); };
                 result = Start(start, context);
+                AutoOk.Answer = null;
                 outcome = context.Extension.Result;
-                Console.WriteLine("result: " + result + " (" + outcome + ")");
+                made = h.Database.Entities.Select(e => e.Id).Except(before).ToArray();
+                Console.WriteLine((commands.Length > 1 ? commands[i] + " " : "") + "result: " + result + " (" + outcome + ")");
             }
             Print();
             // a main form that closes with Cancel after its OK has run the module (as 010's and 014's) ends
@@ -59,7 +78,7 @@ namespace Host
         {
             ModelFile.Line drawing = model.Lines.FirstOrDefault(l => l.Kind == "drawing");
             ModelFile objects = new ModelFile();
-            objects.Lines.AddRange(model.Lines.Where(l => l.Kind != "select" && l.Kind != "pick" && l.Kind != "units" && l.Kind != "barnorm"));
+            objects.Lines.AddRange(model.Lines.Where(l => l.Kind != "select" && l.Kind != "pick" && l.Kind != "units" && l.Kind != "barnorm" && l.Kind != "registry" && l.Kind != "choose"));
             DetailingHost h = SyncHost.LoadDrawing(drawing != null && drawing["module"] != null ? drawing["module"] : "RBCR", objects);
             // a reinforcement drawing keeps the 3D reinforcement model of its elements
             if (h.DrawingModule == "RBCR")
@@ -86,6 +105,21 @@ namespace Host
                     property.SetValue(record, Convert.ChangeType(value.Value, property.PropertyType, CultureInfo.InvariantCulture), null);
                 }
                 h.Database.BarNorm.Records.Add(record);
+            }
+            // "registry KIND ATTRIBUTE.PARAMETER=value;value ...": the host's defaults for new objects of a kind
+            foreach (ModelFile.Line line in model.Lines.Where(l => l.Kind == "registry"))
+            {
+                DataBag defaults = new DataBag(line.Name);
+                foreach (var value in line.Values)
+                {
+                    string[] path = value.Key.Split('.'), items = value.Value.Split(';');
+                    for (int i = 0; i < items.Length; i++)
+                    {
+                        double number;
+                        defaults.Attribute(path[0]).Set(path[1], double.TryParse(items[i], NumberStyles.Float, CultureInfo.InvariantCulture, out number) ? (object)number : items[i], i);
+                    }
+                }
+                h.RegistryDefaults[line.Name] = defaults;
             }
             return h;
         }
@@ -123,7 +157,23 @@ namespace Host
             return application.Show();
         }
 
-        /// <summary>The objects of the drawing: id, kind, class, name or text, points.</summary>
+        /// <summary>The values of a steel object the run made, by attribute: its parameters' first values.</summary>
+        private static string Values(DataBag data)
+        {
+            return string.Concat(data.AttributeKeys.Where(a => !a.StartsWith("#")).Select(a => "\n      " + a + ": " + string.Join(" ", data.Attribute(a).Keys
+                .Where(k => !k.StartsWith("#") && data.Attribute(a).Get(k) != null)
+                .Select(k => k + "=" + Show(data.Attribute(a).Get(k))))));
+        }
+
+        private static string Show(object value)
+        {
+            Autodesk.SOLRADEX.Common.RbctDotPoint3d p = value as Autodesk.SOLRADEX.Common.RbctDotPoint3d;
+            if (p != null)
+                return "(" + Show(p.x) + "," + Show(p.y) + "," + Show(p.z) + ")";
+            return value is double ? ((double)value).ToString("0.###", CultureInfo.InvariantCulture) : Convert.ToString(value, CultureInfo.InvariantCulture);
+        }
+
+        /// <summary>The objects of the drawing: id, kind, class, name or text, points; the values of the steel objects a run made.</summary>
         public static void Print()
         {
             DrawingDatabase db = DetailingHost.Current.Database;
@@ -132,7 +182,8 @@ namespace Host
                 Console.WriteLine("  " + e.Id + " " + e.Kind + (e.ObjectName != e.Kind ? " (" + e.ObjectName + ")" : "")
                     + (e.Values.ContainsKey("Name") ? " '" + e.Values["Name"] + "'" : string.IsNullOrEmpty(e.Text) ? "" : " '" + e.Text + "'")
                     + (e.Data.AttributeKeys.Any() ? " [" + string.Join(",", e.Data.AttributeKeys) + "]" : "")
-                    + " " + string.Join(" ", e.Points.Select(p => "(" + string.Join(",", p.Select(v => v.ToString("0.###", CultureInfo.InvariantCulture))) + ")")));
+                    + " " + string.Join(" ", e.Points.Select(p => "(" + string.Join(",", p.Select(v => v.ToString("0.###", CultureInfo.InvariantCulture))) + ")"))
+                    + (DetailingHost.Current.DrawingModule == "RBCS" && !e.Values.ContainsKey("Name") ? Values(e.Data) : ""));
             RO3dDataLib.RO3dMngr model = db.Settings.Attribute("RO3D").Get("MANAGER") as RO3dDataLib.RO3dMngr;
             if (model == null)
                 return;

@@ -124,8 +124,7 @@ namespace REX.Tests
         // endplate-drawing.model picks the column HEA300 (face at x 145 mm) and the beam IPE300 (at
         // z 3500), its screen is answered OK, and the bolted connection is built in the drawing: an end
         // plate as thick as the column flange and as wide as the beam flange against the column's face,
-        // the beam cut back by it, two welds of the beam to the plate and a bolt group through it. Then
-        // the modify command on that connection, made welded on its screen, rebuilds it in the drawing.
+        // the beam cut back by it, two welds of the beam to the plate and a bolt group through it.
         [Fact]
         public void EndPlateInTheDetailingHostBuildsTheConnectionInTheDrawing()
         {
@@ -153,22 +152,25 @@ namespace REX.Tests
             var bolts = h.Database.Entities.Single(e => e.Data.Count("RBCS_DRILL_A_DRMAP") > 0 && e.Data.Attribute("RBCS_DRILL_A_DRMAP").Get<int>("RBCS_DRILL_P_ROW") > 0);
             Assert.Equal(145.0 + 14, bolts.Data.Attribute("RBCS_BOLT_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_BOLT_P_ORIGIN").x, 6);
 
-            // the modify command on the connection the user picks; on its screen the user chooses welded
-            h.Database.PickFirst.Add(h.Database.Entities.Single(e => e.ObjectName == "RbCSMdlConnection").Id);
-            AutoOk.Answer = form => form.Controls.Find("weldedRadio", true).OfType<System.Windows.Forms.RadioButton>().Single().Checked = true;
-            try
-            {
-                result = DetailingStart.Start(typeof(REX.DSteelConnB2CEP.Application), DetailingStart.Context(h, "SOLRADEXModify", true));
-            }
-            finally
-            {
-                AutoOk.Answer = null;
-            }
+            // the scratch bolt of the module's bolt values left the drawing: one bolt object, the group
+            Assert.Single(h.Database.Entities, e => e.ObjectName == "RbCSMdlBolt");
+        }
 
-            // the same connection rebuilt: no plate, no bolts, the beam cut at the column's face and welded to the column
-            Assert.True(result);
-            Assert.Null(h.Database.Get(plate.Id));
-            Assert.Null(h.Database.Get(bolts.Id));
+        // (e2) 024's modify in the detailing host as a user runs it: the create command, then the modify
+        // command on what it made (endplate-drawing.model: on modify's screen the user chooses welded)
+        // rebuilds the same connection: no plate, no bolts, the beam cut at the column's face and welded
+        // to the column.
+        [Fact]
+        public void EndPlateModifiedAfterItsCreationIsRebuiltWelded()
+        {
+            ModelFile model = Sample("endplate-drawing.model");
+
+            DetailingStart.Run(model, typeof(REX.DSteelConnB2CEP.Application), new[] { "detailing", "", "", "SOLRADEXCreate,SOLRADEXModify" });
+
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = Autodesk.SOLRADEX.StandIn.DetailingHost.Current;
+            Func<string, Autodesk.SOLRADEX.StandIn.DrawingEntity> named = name => h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, name));
+            Assert.Single(h.Database.Entities, e => e.ObjectName == "RbCSMdlConnection");
+            Assert.DoesNotContain(h.Database.Entities, e => e.ObjectName == "RbCSMdlPlate" || e.ObjectName == "RbCSMdlBolt");
             Assert.Equal(0.0, named("B1").Data.Attribute("RBCS_FITLINE_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_FITLINE_P_ORIGIN").x, 6);
             Assert.Equal(2, h.Database.Entities.Count(e => e.Data.Count("RBCS_WELD_A_DEFINE") > 0
                 && new Autodesk.SOLRADEX.Steel.IRbCSDotAttribute(e.Data.Attribute("RBCS_WELD_A_DEFINE")).GetObjectIdValue("RBCS_WELD_P_SLAVE") == named("C1").Id));

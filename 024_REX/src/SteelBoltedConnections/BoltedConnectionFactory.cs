@@ -49,6 +49,8 @@ namespace SteelBoltedConnections
 			GardeTro.Init((IRbctDotAutoCAD)((REXRCADAccess)Extension.RCAD).AutoCAD, (IRbctDotRcad)((REXRCADAccess)Extension.RCAD).RCad);
 			connection=new RbcsConnection();			
 			boltParams=new RbcsBoltParameters();			
+			// only the bolt values and lists it read are used: the scratch bolt it made leaves the drawing
+			boltParams.TerminateBoltParameters();
 		}
 
 		private string connId="DSteelConnB2CEP";		
