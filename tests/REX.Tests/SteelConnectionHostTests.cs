@@ -17,23 +17,6 @@ namespace REX.Tests
     // each module's screen is answered OK by the Host's auto-OK, then the host model is read back.
     public class SteelConnectionHostTests
     {
-        /// <summary>
-        /// A module started as the analysis program starts a joint's module: a user-mode dialog on the
-        /// open joint, with no parent window; its screen is answered OK.
-        /// </summary>
-        private static bool StartInTheAnalysisProgram(REX.Common.REXFoundationApplication application)
-        {
-            REXContext context = new REXContext();
-            context.Control.Mode = REXMode.REX_MODE_USER;
-            context.Control.ControlMode = REXControlMode.REX_CONTROL_MODE_DIALOG;
-            context.Product.Type = REXInterfaceType.REX_INTERFACE_ROBOT;
-            context.Control.Parent = null;
-            if (!new REXEnvironment(EngineLocator.GetEngineVersionName()).LoadEngine(ref context) || !application.Create(ref context))
-                return false;
-            AutoOk.Arm();
-            return application.Show();
-        }
-
         // (a) 003, column base, in the BIM host: on the selected column its main form opens; OK
         // generates the connection's family and places one instance of it at the column's base.
         [Fact]
@@ -42,6 +25,7 @@ namespace REX.Tests
             UIApplication ui = BimHost.Load(Sample("columnbase.model"));
             Document doc = ui.ActiveUIDocument.Document;
             FamilyInstance column = doc.AllElements.OfType<FamilyInstance>().Single(e => e.Name == "C1");
+            ((LocationPoint)column.Location).Point = new XYZ(10, 5, 0);
             string message = "";
 
             Result result = BimHost.Execute(new REX.DSteelConnColumnB.DirectRevitAccess(), ui, ref message);
@@ -50,11 +34,11 @@ namespace REX.Tests
             FamilyInstance connection = doc.AllElements.OfType<FamilyInstance>().Single(e => e != column);
             Assert.NotNull(connection.Symbol);
             Assert.Contains(doc.AllElements.OfType<Family>(), f => f == connection.Symbol.Family && f.Name != "HEA");
-            // placed at the column's base (level 0), on its footprint (b 0.984 x h 0.951 ft around 0,0)
+            // placed at the column's base (level 0), on its axis (the column moved to 10,5)
             XYZ at = ((LocationPoint)connection.Location).Point;
+            Assert.Equal(10.0, at.X, 6);
+            Assert.Equal(5.0, at.Y, 6);
             Assert.Equal(0.0, at.Z, 6);
-            Assert.InRange(Math.Abs(at.X), 0.0, 0.984 / 2 + 1e-6);
-            Assert.InRange(Math.Abs(at.Y), 0.0, 0.951 / 2 + 1e-6);
         }
 
         // (c) 024, end plate, in the BIM host: on the selected steel column and beam (I sections) the
@@ -78,8 +62,9 @@ namespace REX.Tests
             Assert.Contains(family, doc.AllElements.OfType<Family>());
         }
 
-        // (b) 003, column base, in the analysis program: on the open fixed column-base joint (HEA300 on
-        // node 1, a 20 mm base plate, the program's anchor bolt classes) the module reads the joint,
+        // (b) 003, column base, in the analysis program (its ExtensionModule, as the program starts it): on
+        // the open fixed column-base joint (HEA300 on node 1, a 20 mm base plate, the program's anchor bolt
+        // classes) the module reads the joint,
         // shows it, and on OK writes it back: the base plate and the column section as read, and the
         // stiffeners and foot plate of its data.
         [Fact]
@@ -105,7 +90,8 @@ namespace REX.Tests
             RobotHost.OpenJoint(1);
             Assert.NotEqual(IRJointFixedColumnBaseStiffType.FixedColumnBase_SimpleStiff, open.StiffType);
 
-            bool result = StartInTheAnalysisProgram(new REX.DSteelConnColumnB.Application());
+            AutoOk.Arm();
+            bool result = new REX.DSteelConnColumnB.ExtensionModule().Run();
 
             Assert.True(result);
             RJointFixedColumnBase joint = (RJointFixedColumnBase)JointDialogUser.Joint(1);
@@ -115,7 +101,7 @@ namespace REX.Tests
             Assert.Equal(IRJointFootPlateType.FootPlate_TypeWeld, joint.FootPlate.Type);
         }
 
-        // (d) 024, end plate, in the analysis program: on the open knee joint of stubs/Host/samples/
+        // (d) 024, end plate, in the analysis program (its ExtensionModule): on the open knee joint of stubs/Host/samples/
         // knee.model (column bar 1, beam bar 2 at node 2) the knee factory reads the joint, shows it,
         // and on OK writes it back with its bolt rows.
         [Fact]
@@ -126,7 +112,8 @@ namespace REX.Tests
             RJointKnee open = (RJointKnee)JointDialogUser.Joint(1);
             Assert.Equal(0, open.Bolts.Rows);
 
-            bool result = StartInTheAnalysisProgram(new REX.DSteelConnB2CEP.Application());
+            AutoOk.Arm();
+            bool result = new REX.DSteelConnB2CEP.ExtensionModule().Run();
 
             Assert.True(result);
             RJointKnee joint = (RJointKnee)JointDialogUser.Joint(1);
@@ -137,8 +124,7 @@ namespace REX.Tests
         // endplate-drawing.model picks the column HEA300 (face at x 145 mm) and the beam IPE300 (at
         // z 3500), its screen is answered OK, and the bolted connection is built in the drawing: an end
         // plate as thick as the column flange and as wide as the beam flange against the column's face,
-        // the beam cut back by it, two welds of the beam to the plate and a bolt group through it. Then
-        // the modify command on that connection, made welded on its screen, rebuilds it in the drawing.
+        // the beam cut back by it, two welds of the beam to the plate and a bolt group through it.
         [Fact]
         public void EndPlateInTheDetailingHostBuildsTheConnectionInTheDrawing()
         {
@@ -166,22 +152,25 @@ namespace REX.Tests
             var bolts = h.Database.Entities.Single(e => e.Data.Count("RBCS_DRILL_A_DRMAP") > 0 && e.Data.Attribute("RBCS_DRILL_A_DRMAP").Get<int>("RBCS_DRILL_P_ROW") > 0);
             Assert.Equal(145.0 + 14, bolts.Data.Attribute("RBCS_BOLT_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_BOLT_P_ORIGIN").x, 6);
 
-            // the modify command on the connection the user picks; on its screen the user chooses welded
-            h.Database.PickFirst.Add(h.Database.Entities.Single(e => e.ObjectName == "RbCSMdlConnection").Id);
-            AutoOk.Answer = form => form.Controls.Find("weldedRadio", true).OfType<System.Windows.Forms.RadioButton>().Single().Checked = true;
-            try
-            {
-                result = DetailingStart.Start(typeof(REX.DSteelConnB2CEP.Application), DetailingStart.Context(h, "SOLRADEXModify", true));
-            }
-            finally
-            {
-                AutoOk.Answer = null;
-            }
+            // the scratch bolt of the module's bolt values left the drawing: one bolt object, the group
+            Assert.Single(h.Database.Entities, e => e.ObjectName == "RbCSMdlBolt");
+        }
 
-            // the same connection rebuilt: no plate, no bolts, the beam cut at the column's face and welded to the column
-            Assert.True(result);
-            Assert.Null(h.Database.Get(plate.Id));
-            Assert.Null(h.Database.Get(bolts.Id));
+        // (e2) 024's modify in the detailing host as a user runs it: the create command, then the modify
+        // command on what it made (endplate-drawing.model: on modify's screen the user chooses welded)
+        // rebuilds the same connection: no plate, no bolts, the beam cut at the column's face and welded
+        // to the column.
+        [Fact]
+        public void EndPlateModifiedAfterItsCreationIsRebuiltWelded()
+        {
+            ModelFile model = Sample("endplate-drawing.model");
+
+            DetailingStart.Run(model, typeof(REX.DSteelConnB2CEP.Application), new[] { "detailing", "", "", "SOLRADEXCreate,SOLRADEXModify" });
+
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = Autodesk.SOLRADEX.StandIn.DetailingHost.Current;
+            Func<string, Autodesk.SOLRADEX.StandIn.DrawingEntity> named = name => h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, name));
+            Assert.Single(h.Database.Entities, e => e.ObjectName == "RbCSMdlConnection");
+            Assert.DoesNotContain(h.Database.Entities, e => e.ObjectName == "RbCSMdlPlate" || e.ObjectName == "RbCSMdlBolt");
             Assert.Equal(0.0, named("B1").Data.Attribute("RBCS_FITLINE_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_FITLINE_P_ORIGIN").x, 6);
             Assert.Equal(2, h.Database.Entities.Count(e => e.Data.Count("RBCS_WELD_A_DEFINE") > 0
                 && new Autodesk.SOLRADEX.Steel.IRbCSDotAttribute(e.Data.Attribute("RBCS_WELD_A_DEFINE")).GetObjectIdValue("RBCS_WELD_P_SLAVE") == named("C1").Id));
@@ -284,6 +273,7 @@ namespace REX.Tests
         [Fact]
         public void ConnectionParametersSavedAsATemplateAreLoadedBack()
         {
+            AutoOk.Disarm(); // the user of this test answers the save window
             string folder = Path.Combine(Path.GetTempPath(), "rt4-templates-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(folder);
             Autodesk.SOLRADEX.StandIn.DetailingHost host = Autodesk.SOLRADEX.StandIn.DetailingHost.Start("RBCS");
