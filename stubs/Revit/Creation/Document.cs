@@ -102,7 +102,51 @@ namespace Autodesk.Revit.Creation
             instance.Level = level;
             instance.StructuralType = type;
             instance.Category = symbol == null ? null : symbol.Category;
+            Structural(instance, level == null ? ElementId.InvalidElementId : level.Id);
             return Document.AddElement(instance);
+        }
+
+        /// <summary>
+        /// The parameters the host gives a placed structural member, under their names: a column its
+        /// base and top level (the level it is placed on) with their offsets, its cross-section
+        /// rotation and material; a beam or brace its reference level, end
+        /// offsets, justifications, rotation, extensions and material.
+        /// </summary>
+        private static void Structural(FamilyInstance instance, ElementId level)
+        {
+            if (instance.StructuralType == StructuralType.Column)
+            {
+                Add(instance, "Base Level", BuiltInParameter.FAMILY_BASE_LEVEL_PARAM, level);
+                Add(instance, "Top Level", BuiltInParameter.FAMILY_TOP_LEVEL_PARAM, level);
+                Add(instance, "Base Offset", BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM, 0.0);
+                Add(instance, "Top Offset", BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM, 0.0);
+            }
+            else if (instance.StructuralType == StructuralType.Beam || instance.StructuralType == StructuralType.Brace)
+            {
+                Add(instance, "Reference Level", BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM, level);
+                if (instance.StructuralType == StructuralType.Beam)
+                {
+                    Add(instance, "Start Level Offset", BuiltInParameter.STRUCTURAL_BEAM_END0_ELEVATION, 0.0);
+                    Add(instance, "End Level Offset", BuiltInParameter.STRUCTURAL_BEAM_END1_ELEVATION, 0.0);
+                    Add(instance, "z-Direction Justification", BuiltInParameter.BEAM_V_JUSTIFICATION, 0);
+                    Add(instance, "z-Direction Offset Value", BuiltInParameter.BEAM_V_JUSTIFICATION_OTHER_VALUE, 0.0);
+                    Add(instance, "Lateral Justification", BuiltInParameter.BEAM_H_JUSTIFICATION, 0);
+                }
+                Add(instance, "Start Extension", BuiltInParameter.INVALID, 0.0);
+                Add(instance, "End Extension", BuiltInParameter.INVALID, 0.0);
+            }
+            else
+                return;
+            Add(instance, "Cross-Section Rotation", BuiltInParameter.STRUCTURAL_BEND_DIR_ANGLE, 0.0);
+            Add(instance, instance.StructuralType == StructuralType.Column ? "Column Material" : "Beam Material", BuiltInParameter.MATERIAL_ID_PARAM, ElementId.InvalidElementId)
+                .Definition.ParameterType = ParameterType.Material;
+        }
+
+        private static Parameter Add(FamilyInstance instance, string name, BuiltInParameter builtIn, object value)
+        {
+            Parameter p = instance.AddParameter(new InternalDefinition(name, builtIn), Parameter.StorageOf(value));
+            p.SetValue(value);
+            return p;
         }
 
         public FamilyInstance NewFamilyInstance(XYZ location, FamilySymbol symbol, StructuralType structuralType)
