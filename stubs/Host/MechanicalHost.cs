@@ -281,7 +281,19 @@ namespace Host
             // clicked from the message loop, so that this tick ends and ticks come in the windows of the run
             mainForm.BeginInvoke((Action)delegate
             {
-                apply.PerformClick();
+                try
+                {
+                    apply.PerformClick();
+                }
+                catch (Exception ex)
+                {
+                    // what the desktop shows in its error window (as AutoOk reports it); the run has ended there
+                    Console.Error.WriteLine("Exception on Apply of " + mainForm.GetType().Name + ": " + ex);
+                    Console.WriteLine("the run failed: " + ex.GetBaseException().Message + "; main window closed");
+                    Find<Button>(mainForm, "ButtonClose").PerformClick();
+                    Application.ExitThread();
+                    return;
+                }
                 applied = true;
                 busy = false;
             });
