@@ -406,7 +406,8 @@ namespace RobotOM
 
         public RobotObjMesh Mesh { get { return mesh; } }
         public RobotObjPartMain Main { get { return main; } }
-        public int PartsCount { get { return parts.Count; } }
+        /// <summary>An object is one part at least: its main part is its first (a single-contour panel is one part).</summary>
+        public int PartsCount { get { return Math.Max(1, parts.Count); } }
 
         public RobotObjPart GetPart(int index)
         {

@@ -146,7 +146,7 @@ namespace RobotOM
         I_LT_BAR_END_BRACKET = 7,
         I_LT_BAR_GEO_IMPERFECTIONS = 8,
         I_LT_BAR_NONLINEAR_HINGE = 9,
-        I_LT_PANEL_THICKNESS = 10,
+        I_LT_PANEL_THICKNESS = 11,
         I_LT_PANEL_REINFORCEMENT = 12,
         I_LT_PANEL_CALC_MODEL = 13,
         I_LT_NODE_RIGID_LINK = 14,
@@ -504,7 +504,7 @@ namespace RobotOM
         public bool IsSuperBar { get; set; }
         public bool InactiveBar { get; set; }
         public bool TrussBar { get; set; }
-        public IRobotBarTensionCompression TensionCompression { get; set; }
+        public IRobotBarTensionCompression TensionCompression { get; set; } = IRobotBarTensionCompression.I_BTC_TENSION_COMPRESSION; // a bar works both ways unless set otherwise
         public IRobotObjectStructuralType StructuralType { get; set; }
         public bool ShearForces { get; set; }
     }

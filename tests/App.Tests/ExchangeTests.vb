@@ -34,8 +34,13 @@ Public Class ExchangeTests
         Assert.Equal("C30", CType(model.Labels.Get(IRobotLabelType.I_LT_BAR_SECTION, "400x400").Data, RobotBarSectionData).MaterialName)
         Assert.Equal("S235", CType(model.Labels.Get(IRobotLabelType.I_LT_BAR_SECTION, "HEA200").Data, RobotBarSectionData).MaterialName)
         Assert.True(model.Labels.IsAvailable(IRobotLabelType.I_LT_MATERIAL, "C30") AndAlso model.Labels.IsAvailable(IRobotLabelType.I_LT_MATERIAL, "S235"))
-        ' the wall and the floor, each a panel
+        ' the wall and the floor, each a panel with the thickness of its type
         Assert.Equal(2, model.Objects.GetAll().Count)
+        Dim wall As RobotObjObject = CType(model.Objects.GetAll().Get(1), RobotObjObject)
+        Dim thickness As RobotLabel = model.Labels.Get(IRobotLabelType.I_LT_PANEL_THICKNESS, wall.Main.Attribs.GetLabelName(IRobotLabelType.I_LT_PANEL_THICKNESS))
+        Assert.Equal(0.82 * 0.3048, CType(CType(thickness.Data, RobotThicknessData).Data, RobotThicknessHomoData).ThickConst, 3)
+        ' the materials with the properties of the BIM host's materials
+        Assert.Equal(210000000000.0, CType(model.Labels.Get(IRobotLabelType.I_LT_MATERIAL, "S235").Data, RobotMaterialData).E, 0)
     End Sub
 
     <Fact>
@@ -168,23 +173,47 @@ Public Class ExchangeTests
         AssertFrameChanged(ui, answered)
     End Sub
 
+    ''' <summary>
+    ''' The tester's dump from the start console's send: the registry value Revit2RobotDump names the folder of
+    ''' the dispatcher file and the queries. The value is set, and the send run, in a home of the test's own,
+    ''' where Mono keeps the user's registry, so that the user's own registry stays as it is.
+    ''' </summary>
     <Fact>
     Public Sub SendWritesTheRegressionDumpWhenItsDispatcherIsThere()
+        Dim home As String = IO.Path.Combine(Folder, "home")
         Dim dir As String = IO.Path.Combine(Folder, "dump")
-        If IO.Directory.Exists(dir) Then IO.Directory.Delete(dir, True)
-        IO.Directory.CreateDirectory(dir)
+        For Each made As String In {home, dir}
+            If IO.Directory.Exists(made) Then IO.Directory.Delete(made, True)
+            IO.Directory.CreateDirectory(made)
+        Next
         IO.File.WriteAllText(IO.Path.Combine(dir, "RevitXmlDumpDispatcher.txt"), "")
         IO.File.WriteAllText(IO.Path.Combine(dir, "levels_query.xml"), "<allLevels/>")
-        ' the dump folder as the tester sets it for the exchange
-        Microsoft.Win32.Registry.SetValue("HKEY_CURRENT_USER\Software\Autodesk\REX\2011.0", "Revit2RobotDump", dir & IO.Path.DirectorySeparatorChar)
-        Try
-            SendLive(ExchangeUser.LoadBuilding(), New List(Of String))
-        Finally
-            Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Autodesk\REX\2011.0", True).DeleteValue("Revit2RobotDump", False)
-        End Try
-        Dim result As String = IO.File.ReadAllText(IO.Path.Combine(dir, "levels_result.xml"))
-        Assert.Contains("Level1", result)
-        Assert.Contains("Level2", result)
+        IO.File.WriteAllText(IO.Path.Combine(dir, "columns_query.xml"), "<allColumns/>")
+        Dim script As String = IO.Path.Combine(home, "dump.cs")
+        IO.File.WriteAllText(script, "Microsoft.Win32.Registry.SetValue(@""HKEY_CURRENT_USER\Software\Autodesk\REX\2011.0"", ""Revit2RobotDump"", @""" & dir & "/"");")
+        RunAtHome(home, "csharp", """" & script & """")
+        Dim hostExe As String = GetType(Host.ExchangeHost).Assembly.Location
+        Dim model As String = IO.Path.GetFullPath(IO.Path.Combine(IO.Path.GetDirectoryName(hostExe), "../../../../stubs/Host/samples/exchange.model"))
+        RunAtHome(home, "mono", """" & hostExe & """ exchange """ & model & """ REX.DRevit2Robot.RevitToRobotCmd send")
+        Dim levels As String = IO.File.ReadAllText(IO.Path.Combine(dir, "levels_result.xml"))
+        Assert.Contains("Level1", levels)
+        Assert.Contains("Level2", levels)
+        ' both columns whole, with their shared parameters named as the host names them
+        Dim columns As String = IO.File.ReadAllText(IO.Path.Combine(dir, "columns_result.xml"))
+        Assert.Contains("<ALL_MODEL_MARK>C2</ALL_MODEL_MARK>", columns)
+        Assert.Contains("<RM_User_Number>", columns)
+        Assert.EndsWith("</TheLog>", columns)
+    End Sub
+
+    ''' <summary>Runs the program with HOME at the folder (there Mono keeps the user's registry) and waits for its end.</summary>
+    Private Shared Sub RunAtHome(ByVal home As String, ByVal program As String, ByVal arguments As String)
+        Dim start As New ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = home}
+        start.EnvironmentVariables("HOME") = home
+        Using child As Process = Process.Start(start)
+            Dim output As String = child.StandardOutput.ReadToEnd()
+            Assert.True(child.WaitForExit(300000), program & " did not end")
+            Assert.True(child.ExitCode = 0, program & " " & arguments & " ended with " & child.ExitCode & ": " & output)
+        End Using
     End Sub
 
 End Class

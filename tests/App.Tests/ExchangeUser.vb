@@ -6,11 +6,13 @@ Imports System.Linq
 ' gets the file's name typed in, and each window is closed with its OK (or Save/Open) button.
 Public Module ExchangeUser
 
-    ''' <summary>The sample building of the start console (stubs/Host/samples/exchange.model).</summary>
+    ''' <summary>The sample building of the start console (stubs/Host/samples/exchange.model), its BIM host's lines.</summary>
     Public Function LoadBuilding() As Autodesk.Revit.UI.UIApplication
         Dim folder As String = IO.Path.GetDirectoryName(GetType(ExchangeUser).Assembly.Location)
         Dim path As String = IO.Path.GetFullPath(IO.Path.Combine(folder, "../../../../stubs/Host/samples/exchange.model"))
-        Return Host.BimHost.Load(Host.ModelFile.Read(path))
+        Dim model As Host.ModelFile = Host.ModelFile.Read(path)
+        model.Lines.RemoveAll(Function(l) l.Kind.StartsWith("robot.")) ' the user's edit in the analysis program: the tests make their own
+        Return Host.BimHost.Load(model)
     End Function
 
     ''' <summary>

@@ -127,7 +127,7 @@ namespace Autodesk.Revit.DB
         {
             if (definition == null) return null;
             foreach (Parameter p in m_parameters)
-                if (ReferenceEquals(p.Definition, definition)) return p;
+                if (ReferenceEquals(p.Definition, definition) || ReferenceEquals(p.Shared, definition)) return p;
             foreach (Parameter p in m_parameters)
                 if (p.Definition.Name == definition.Name) return p;
             return BoundParameter(d => ReferenceEquals(d, definition));
@@ -137,8 +137,7 @@ namespace Autodesk.Revit.DB
         {
             foreach (Parameter p in m_parameters)
             {
-                ExternalDefinition d = p.Definition as ExternalDefinition;
-                if (d != null && d.GUID == guid) return p;
+                if (p.Shared != null && p.Shared.GUID == guid) return p;
             }
             return BoundParameter(d => d is ExternalDefinition && ((ExternalDefinition)d).GUID == guid);
         }

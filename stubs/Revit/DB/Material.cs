@@ -10,7 +10,7 @@ namespace Autodesk.Revit.DB
 
     public class Material : Element
     {
-        public Color Color { get; set; }
+        public Color Color { get; set; } = new Color(127, 127, 127); // a material the user gave no colour shows grey
         public int Transparency { get; set; }
         public int Smoothness { get; set; }
         public int Shininess { get; set; }

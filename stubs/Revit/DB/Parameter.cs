@@ -18,7 +18,17 @@ namespace Autodesk.Revit.DB
             Element = element;
             Definition = definition;
             StorageType = storage;
+            // a shared parameter on an element has the element's own (internal) definition; it keeps the shared one's GUID
+            ExternalDefinition shared = definition as ExternalDefinition;
+            if (shared != null)
+            {
+                Shared = shared;
+                Definition = new InternalDefinition(shared.Name, BuiltInParameter.INVALID) { ParameterType = shared.ParameterType, ParameterGroup = shared.ParameterGroup };
+            }
         }
+
+        /// <summary>The shared-parameter file's definition of a shared parameter, else null.</summary>
+        internal ExternalDefinition Shared { get; private set; }
 
         public Element Element { get; private set; }
         public Definition Definition { get; private set; }
@@ -28,7 +38,7 @@ namespace Autodesk.Revit.DB
 
         internal Parameter CopyFor(Element element)
         {
-            Parameter p = new Parameter(element, Definition, StorageType);
+            Parameter p = new Parameter(element, (Definition)Shared ?? Definition, StorageType);
             p.m_value = m_value;
             p.IsReadOnly = IsReadOnly;
             return p;
