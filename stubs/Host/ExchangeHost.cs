@@ -163,7 +163,7 @@ namespace Host
 
         private static string Number(double value) { return Math.Round(value, 3).ToString(System.Globalization.CultureInfo.InvariantCulture); }
 
-        /// <summary>The structure in the analysis program: its nodes, its bars with their section (and the section's material) and material, its panels.</summary>
+        /// <summary>The structure in the analysis program: its nodes, its bars with their section (and the section's material) and material, its panels with their thickness, its materials and storeys.</summary>
         private static void PrintAnalysisModel(RobotOM.RobotStructure structure)
         {
             RobotOM.IRobotCollection nodes = structure.Nodes.GetAll();
