@@ -58,12 +58,12 @@ namespace Autodesk.REX.Common
 		AdvanceSteel = 11,
 		WPF = 20,
 		rmUI = WPF,
-		REXInterface_Click = WPF,
+		REXInterface_Click = GT1, // 004 writes the joint as its reads take it: its own product in the analysis program
 		INTRF_USER = WPF,
-		i_install = WPF,
+		i_install = Revit, // 024's connection factory: the BIM host's lengths
 		Document = WPF,
 		REX_INTERFACE_SI = Revit, // 010's detailing-host handler: its data take the SI (metric) defaults they have for the BIM host
-		Output = WPF,
+		Output = Revit, // 003's base-plate factory: the BIM host's section sizes
 		API = Revit, // 003's start in the BIM host (DirectRevitAccess)
 		META = 22,
 		STEEL = 23,

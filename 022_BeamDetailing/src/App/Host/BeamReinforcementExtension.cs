@@ -509,11 +509,11 @@ namespace App.Host
 
             data.Geometry.Reset();
 
-            data.Concrete.ApplyInterface(REXInterfaceType.REX, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_TRANSVERSAL), beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_TRANSVERSAL));
+            data.Concrete.ApplyInterface(REXInterfaceType.REX_RBV_INTERFACE_TYPE_BEGIN, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_TRANSVERSAL), beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_TRANSVERSAL));
             data.ResultSet.Reset();
-            data.Shear.UpdateUnits(REXInterfaceType.REX, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_LONGITUDINAL));
-            data.SpanData.ApplyInterface(REXInterfaceType.REX, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_LONGITUDINAL));
-            data.AuxSpanData.ApplyInterface(REXInterfaceType.REX, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_LONGITUDINAL));
+            data.Shear.UpdateUnits(REXInterfaceType.REX_RBV_INTERFACE_TYPE_BEGIN, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_LONGITUDINAL));
+            data.SpanData.ApplyInterface(REXInterfaceType.REX_RBV_INTERFACE_TYPE_BEGIN, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_LONGITUDINAL));
+            data.AuxSpanData.ApplyInterface(REXInterfaceType.REX_RBV_INTERFACE_TYPE_BEGIN, ThisApplication.Context2.Engine.Units.UnitsSystem, beam.Steel.get_SelectedName(IRConcrSteelType.I_CST_LONGITUDINAL));
             data.SetLocked(true);
             data.DesignNote = session.GetBarDatabaseName();
         }
