@@ -840,7 +840,7 @@ namespace ColumnDrawing
 					diameter,
 					_overUnder,
 					_additionalDimensions,
-					isFree,
+					true, // the bar type: a column's bars and stirrups are ordinary reinforcement; isFree picks none of the writer's arguments
 					out id,
 					out rebar);
 				// Set after CreateRebar; if CreateRebar throws, the catch returns 0 and the

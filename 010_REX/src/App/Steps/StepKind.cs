@@ -31,7 +31,7 @@ namespace App.Steps
         OPEN_CONTOUR = 21,
         Open = 22,
         Pin = 23,
-        Rectangular = 24,
+        Rectangular = Start,   // the 3D drawer's stirrup for the first layout, the closed tie around the section
         Results = Middle,      // the stirrup page's second layout (index 1)
         Round = 26,
         Single = Start,        // the column builder's closed tie, for the default LayoutType 1
