@@ -54,9 +54,9 @@ namespace REX.Common
         /// <returns></returns>
         public bool Create(ref REXContext AppContext)
         {
-            // An unnamed extension takes the name of this assembly before the call is forwarded.
+            // An unnamed extension takes its module's name (the name its assembly had) before the call is forwarded.
             if (AppContext.Extension.Name == null || AppContext.Extension.Name == "")
-                AppContext.Extension.Name = System.Reflection.Assembly.GetExecutingAssembly().GetName().Name;
+                AppContext.Extension.Name = GetType().Namespace;
             // ApplicationRef is set only by an OnCreateApplication override; the base version
             // leaves it null and every forwarded call then throws.
             return ApplicationRef.Create(ref AppContext);
@@ -69,7 +69,7 @@ namespace REX.Common
         public bool Modal(ref REXContext AppContext)
         {
             if (AppContext.Extension.Name == null || AppContext.Extension.Name == "")
-                AppContext.Extension.Name = System.Reflection.Assembly.GetExecutingAssembly().GetName().Name;
+                AppContext.Extension.Name = GetType().Namespace;
             return ApplicationRef.Modal(ref AppContext);
         }
         /// <summary>

@@ -193,12 +193,12 @@ namespace REX.Common
 				CultureHelper.SetResourceAssembly(null);
 				RexContext = AppContext;
 				REXController.m_Context = AppContext;
-				// Extension name falls back to the assembly name when empty, so later logging and
-				// settings have a name.
+				// Extension name falls back to the module's own name when empty (its Application's
+				// namespace, the name its assembly had), so later logging and settings have a name.
 				if (ThisContext.Extension.Name == null || ThisContext.Extension.Name == "")
 				{
-					Logger.Write(Logger.LogSeverity.Warning, "Name of Extension has not set!\n" + "Using assembly name: " + System.Reflection.Assembly.GetExecutingAssembly().GetName().Name);
-					ThisContext.Extension.Name = System.Reflection.Assembly.GetExecutingAssembly().GetName().Name;
+					Logger.Write(Logger.LogSeverity.Warning, "Name of Extension has not set!\n" + "Using assembly name: " + GetType().Namespace);
+					ThisContext.Extension.Name = GetType().Namespace;
 				}
 
 				if (ThisContext.Engine.System == null) 
