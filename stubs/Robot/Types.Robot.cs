@@ -271,8 +271,13 @@ namespace RobotOM
     {
     }
 
+    // the unit types that the engine's unit categories name (010's UnitsSynchronizer takes the category's
+    // name as a unit type of the program)
     public enum IRobotUnitType
     {
+        Length, StructureDim, Station, Elevation, Coordinate, SectionDim, SectionDiam, ConnectionDim, CoverChar, Spacing,
+        Displacement, SectionChar, Surface, Volume, Angle, Force, ForceDistLen, SurfForce, Moment, Stress, Pressure,
+        Mass, Percent, Coefficient, Number
     }
 
     public enum IRobotBarSectionType

@@ -281,7 +281,14 @@ namespace Autodesk.Revit.DB
         }
     }
 
-    public enum UnitType { Undefined = -2 }
+    // the unit types that the engine's unit categories name (the module's units handler takes the category's
+    // name as a unit type of the project)
+    public enum UnitType
+    {
+        Undefined = -2, Length = 0, StructureDim, Station, Elevation, Coordinate, SectionDim, SectionDiam, ConnectionDim, CoverChar,
+        Spacing, Displacement, SectionChar, Surface, Volume, Angle, Force, ForceDistLen, SurfForce, Moment, Stress, Pressure,
+        Mass, Percent, Coefficient, Number
+    }
 
     public enum UnitSymbolType { UST_NONE }
 
