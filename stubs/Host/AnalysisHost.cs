@@ -53,14 +53,7 @@ namespace Host
                         RobotHost.AddCase(number, line["name"] ?? line.Name);
                         break;
                     case "joint":
-                        // a joint of the kind named by its class (RJointKneeClass ...), opened for editing when "open"
-                        object joint = Activator.CreateInstance(typeof(RobotHost).Assembly.GetType("RobotOM." + line["kind"], true));
-                        MethodInfo add = typeof(RobotHost).GetMethod("AddJoint").MakeGenericMethod(joint.GetType());
-                        IRJointConnectionType type = (IRJointConnectionType)Enum.Parse(typeof(IRJointConnectionType), line["type"] ?? "I_JCT_NONE");
-                        add.Invoke(null, new object[] { joint, number, type, (int)line.Number("node"), line.Numbers("bars").Select(b => (int)b).ToArray() });
-                        SetPaths(joint, line);
-                        if (line.Has("open"))
-                            RobotHost.OpenJoint(number);
+                        AddJoint(line);
                         break;
                     case "rcmember":
                         object member = RobotHost.AddRCMember((IRobotProjectComponentType)Enum.Parse(typeof(IRobotProjectComponentType), line["type"]), line.Name, line["bars"]);
@@ -77,6 +70,19 @@ namespace Host
                         throw new FormatException("unknown kind of line: " + line.Kind);
                 }
             }
+        }
+
+        /// <summary>A joint of the kind named by its class (RJointKneeClass ...), opened for editing when "open".</summary>
+        public static void AddJoint(ModelFile.Line line)
+        {
+            int number = int.Parse(line.Name);
+            object joint = Activator.CreateInstance(typeof(RobotHost).Assembly.GetType("RobotOM." + line["kind"], true));
+            MethodInfo add = typeof(RobotHost).GetMethod("AddJoint").MakeGenericMethod(joint.GetType());
+            IRJointConnectionType type = (IRJointConnectionType)Enum.Parse(typeof(IRJointConnectionType), line["type"] ?? "I_JCT_NONE");
+            add.Invoke(null, new object[] { joint, number, type, (int)line.Number("node"), line.Numbers("bars").Select(b => (int)b).ToArray() });
+            SetPaths(joint, line);
+            if (line.Has("open"))
+                RobotHost.OpenJoint(number);
         }
 
         /// <summary>

@@ -23,6 +23,7 @@ namespace Host
                 Console.WriteLine("       Host exchange <model file> REX.DRevit2Robot.RevitToRobotCmd send|sendfile|update|updatefile [file]");
                 Console.WriteLine("       Host civil <corridor model file> REX.Bridges.Common.Extension.Civil3D.CivilRoadBuilder");
                 Console.WriteLine("       Host detailing <drawing model file> <module Application class> [run context: SOLRADEXCreate|SOLRADEXCreate3d|...]");
+                Console.WriteLine("       Host steel-export <BIM model file with robot.joint lines> REX.Common.Steel.Connections.REXSteelConnectionManager [joint number]");
                 return 2;
             }
             string host = args[0].ToLowerInvariant();
@@ -39,6 +40,7 @@ namespace Host
                 case "inventor": return MechanicalHost.Run(model, start, args);
                 case "civil": return CivilHost.Run(model, start, args);
                 case "detailing": return DetailingStart.Run(model, start, args);
+                case "steel-export": return SteelExportHost.Run(model, start, args);
                 default:
                     Console.WriteLine("unknown host: " + host);
                     return 2;

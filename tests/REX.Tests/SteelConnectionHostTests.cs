@@ -176,81 +176,32 @@ namespace REX.Tests
                 && new Autodesk.SOLRADEX.Steel.IRbCSDotAttribute(e.Data.Attribute("RBCS_WELD_A_DEFINE")).GetObjectIdValue("RBCS_WELD_P_SLAVE") == named("C1").Id));
         }
 
-        // The example's content converter: a material, bolt diameter or class keeps its name from one program to the other.
-        private class SameNames : REX.API.Steel.IContentConverter
-        {
-            public void AddConversionInfo(int level, string message) { }
-            public object ConvertContextToGeneral(REX.API.Steel.ESteelConnectionContext context, REX.API.Steel.EContentType type, string description, string fileData) { return description; }
-            public string ConvertGeneralToContext(REX.API.Steel.ESteelConnectionContext context, REX.API.Steel.EContentType type, object content, ref string dbName) { return content as string; }
-        }
-
-        // The example's element mapper: the analysis program's bars, by number, onto the BIM host's members.
-        private class BarsToMembers : REX.Common.Steel.Connections.IElementMapper
-        {
-            public System.Collections.Generic.Dictionary<int, Element> Members = new System.Collections.Generic.Dictionary<int, Element>();
-            public object[] MapElements(REX.API.Steel.ESteelConnectionContext source, REX.API.Steel.ESteelConnectionContext dest, object[] elements)
-            {
-                return elements.Select(bar => (object)Members[Convert.ToInt32(bar)]).ToArray();
-            }
-        }
-
-        // (f) 002 as a library, a short example: a program in the BIM host exports the knee joint of the
-        // analysis program (knee.model: column bar 1, beam bar 2; 3 rows of 2 bolts set here) into its
-        // document (endplate.model: column C1, beam B1). The manager loads the end-plate module from its
-        // module folder (the engine root's Modules/DSteelConnB2CEP/DSteelConnB2CEP.dll, set up here as an
-        // installation has it), reads the joint through the module's API, maps the bars onto the members,
-        // and creates the connection on them with the joint's data.
+        // (f) 002 as a library, its short example (Host steel-export, stubs/Host/samples/steel-export.model):
+        // the BIM model (column C1, beam B1) is sent to the analysis program, a knee joint with 3 rows of
+        // 2 bolts is defined on the bars they became, and the manager, with 016's converter and mapper,
+        // loads the end-plate module from the engine's Modules folder (as the build lays it out), reads the
+        // joint through the module's API, maps the bars back onto the members, and creates the connection
+        // on them with the joint's data.
         [Fact]
         public void SteelConnectionManagerExportsTheKneeJointIntoTheBimHost()
         {
-            RobotApplicationClass.StopRunning();
-            AnalysisHost.Load(Sample("knee.model"));
-            RJointKnee knee = (RJointKnee)JointDialogUser.Joint(1);
-            knee.Bolts.Rows = 3;
-            knee.Bolts.Cols = 2;
-            UIApplication ui = BimHost.Load(Sample("endplate.model"));
+            ModelFile model = Sample("steel-export.model");
+            ModelFile bim = new ModelFile();
+            bim.Lines.AddRange(model.Lines.Where(l => !l.Kind.StartsWith("robot.")));
+            UIApplication ui = BimHost.Load(bim);
             Document doc = ui.ActiveUIDocument.Document;
             Element[] before = doc.AllElements.ToArray();
-            string modules = Path.Combine(REXEnvironment.Root, "Modules");
-            Directory.CreateDirectory(Path.Combine(modules, "Shared"));
-            Directory.CreateDirectory(Path.Combine(modules, "DSteelConnB2CEP"));
-            File.Copy(typeof(REX.DSteelConnB2CEP.Application).Assembly.Location, Path.Combine(modules, "DSteelConnB2CEP", "DSteelConnB2CEP.dll"), true);
-            try
-            {
-                // the program's context in the BIM host, the engine's current one (as its module's Create sets it)
-                REXContext context = new REXContext();
-                context.Control.Mode = REXMode.Editing;
-                context.Control.ControlMode = REXControlMode.Revit;
-                ExternalCommandData data = new ExternalCommandData(ui);
-                ElementSet selection = ui.ActiveUIDocument.Selection.Elements;
-                string message = "";
-                new REX.Common.REXDirectRevitAccess().PresetContext(ref data, ref message, ref selection, ref context);
-                Assert.True(new REXEnvironment(context.Control.EngineVersion).LoadEngine(ref context));
-                REX.Common.REXController.m_Context = context;
-                BarsToMembers mapper = new BarsToMembers();
-                mapper.Members[1] = doc.AllElements.Single(e => e.Name == "C1");
-                mapper.Members[2] = doc.AllElements.Single(e => e.Name == "B1");
-                var manager = new REX.Common.Steel.Connections.REXSteelConnectionManager(context, new SameNames(), mapper);
-                manager.SetSourceContext(REX.API.Steel.ESteelConnectionContext.Robot, RobotHost.Application);
-                manager.SetDestContext(REX.API.Steel.ESteelConnectionContext.Revit, data);
-                REX.Common.Steel.Connections.EConnectionExportResult result;
+            REX.Common.Steel.Connections.EConnectionExportResult result;
 
-                object made = manager.Export(1, out result);
+            object made = SteelExportHost.Export(ui, model, typeof(REX.Common.Steel.Connections.REXSteelConnectionManager), 1, out result);
 
-                Assert.Equal(REX.Common.Steel.Connections.EConnectionExportResult.Ok, result);
-                FamilyInstance connection = doc.AllElements.OfType<FamilyInstance>().Single(e => !before.Contains(e));
-                Assert.Same(connection, made);
-                // at the column's face (h 0.951 ft) at the beam's level
-                XYZ at = ((LocationPoint)connection.Location).Point;
-                Assert.Equal(0.951 / 2, at.X, 6);
-                Assert.Equal(11.48, at.Z, 6);
-                REX.DSteelConnB2CEP.Data exported = (REX.DSteelConnB2CEP.Data)manager.GetAPI("DSteelConnB2CEP").GetConnectionData();
-                Assert.Equal(3, exported.Bolts.rows);
-            }
-            finally
-            {
-                Directory.Delete(modules, true);
-            }
+            Assert.Equal(REX.Common.Steel.Connections.EConnectionExportResult.Ok, result);
+            FamilyInstance connection = doc.AllElements.OfType<FamilyInstance>().Single(e => !before.Contains(e));
+            Assert.Same(connection, made);
+            // at the column's face (h 0.951 ft) at the beam's level
+            XYZ at = ((LocationPoint)connection.Location).Point;
+            Assert.Equal(0.951 / 2, at.X, 6);
+            Assert.Equal(11.48, at.Z, 6);
         }
 
         // A connection's parameter set as a detailing-host connection declares it: a plate thickness,

@@ -4,7 +4,7 @@ Imports RobotOM
 Imports REX.DRevit2Robot
 Imports REX.Geometry
 Imports Autodesk.Revit.DB.Structure
-Imports REX.SteelConnection
+Imports REX.Common.Steel.Connections
 
 Namespace RevitRobotBridge2
 Partial Friend Module RevitRobotBridge3

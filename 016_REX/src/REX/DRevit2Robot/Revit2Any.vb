@@ -13,7 +13,7 @@ Imports System.Windows.Forms
 Imports REX.Geometry
 Imports REX.ContentGenerator
 Imports REX.Foundation
-Imports REX.SteelConnection
+Imports REX.Common.Steel.Connections
 Imports REX.Reinforcement
 
 Imports REX.DRevit2Robot.REX.Common
