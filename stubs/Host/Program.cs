@@ -24,6 +24,7 @@ namespace Host
                 Console.WriteLine("       Host civil <corridor model file> REX.Bridges.Common.Extension.Civil3D.CivilRoadBuilder");
                 Console.WriteLine("       Host detailing <drawing model file> <module Application class> [run context: SOLRADEXCreate|SOLRADEXCreate3d|...]");
                 Console.WriteLine("       Host steel-export <BIM model file with robot.joint lines> REX.Common.Steel.Connections.REXSteelConnectionManager [joint number]");
+                Console.WriteLine("       Host templates <steel drawing model file with connection/parameter lines> SOLRADEX.GardeTro.RbcsAccessor <template name>");
                 return 2;
             }
             string host = args[0].ToLowerInvariant();
@@ -41,6 +42,7 @@ namespace Host
                 case "civil": return CivilHost.Run(model, start, args);
                 case "detailing": return DetailingStart.Run(model, start, args);
                 case "steel-export": return SteelExportHost.Run(model, start, args);
+                case "templates": return TemplatesHost.Run(model, start, args);
                 default:
                     Console.WriteLine("unknown host: " + host);
                     return 2;

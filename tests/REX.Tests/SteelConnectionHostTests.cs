@@ -7,7 +7,6 @@ using Autodesk.Revit.UI;
 using Host;
 using RobotOM;
 using SOLRADEX.GardeTro;
-using SOLRADEX.GardeTro.Resources.Dialogs;
 using Xunit;
 using static REX.Tests.Samples;
 
@@ -204,76 +203,22 @@ namespace REX.Tests
             Assert.Equal(11.48, at.Z, 6);
         }
 
-        // A connection's parameter set as a detailing-host connection declares it: a plate thickness,
-        // a bolt count and a weld flag.
-        private class EndPlateParameters : RbcsStructure
-        {
-            public override string Name() { return "EndPlate"; }
-
-            public override void InitParameters()
-            {
-                Parameters.Add(new RbcsParameter(0, RbcsParameterType.Numeric));
-                Parameters.Add(new RbcsParameter(1, RbcsParameterType.Numeric));
-                Parameters.Add(new RbcsParameter(2, RbcsParameterType.Bool));
-            }
-        }
-
-        // (g) 011, templates, in the detailing host: the template control saves the parameter set
-        // under a name typed in its save window (in the user's data folder of the host), and choosing
-        // that template again brings the saved values back after they were changed.
+        // (g) 011, templates, its short example (Host templates, stubs/Host/samples/templates.model): the
+        // connection's parameter set created through the library's accessor, saved as a template under a
+        // name typed in its save window (in the host's data folder), changed, and the template chosen again:
+        // the saved values are back.
         [Fact]
         public void ConnectionParametersSavedAsATemplateAreLoadedBack()
         {
-            AutoOk.Disarm(); // the user of this test answers the save window
             string folder = Path.Combine(Path.GetTempPath(), "rt4-templates-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(folder);
-            Autodesk.SOLRADEX.StandIn.DetailingHost host = Autodesk.SOLRADEX.StandIn.DetailingHost.Start("RBCS");
-            host.Database.DataPath = folder;
-            GardeTro.Init(host.DotAutoCAD, host.DotRcad);
-            GardeTro.HideParameterEvents = false;
-            RbcsStructure parameters = new EndPlateParameters();
-            parameters.Parameters[0].TextValue = "20";
-            parameters.Parameters[1].TextValue = "4";
-            parameters.Parameters[2].TextValue = "True";
-            RbcsTemplatCtr templates = new RbcsTemplatCtr();
-            templates.InitTemplate(ref parameters);
-            System.Windows.Forms.Form page = new System.Windows.Forms.Form(); // the connection's window the control sits on
-            page.Controls.Add(templates);
-            page.Show();
 
-            // the user at the save window: types the template's name and presses its OK (the window's accept button)
-            var answered = new System.Collections.Generic.List<string>();
-            using (System.Windows.Forms.Timer user = new System.Windows.Forms.Timer { Interval = 300 })
-            {
-                user.Tick += delegate
-                {
-                    System.Windows.Forms.Form form = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>()
-                        .FirstOrDefault(f => f.Visible && f.Modal && !answered.Contains(f.Name));
-                    if (form == null)
-                        return;
-                    answered.Add(form.Name);
-                    JointDialogUser.Find<System.Windows.Forms.TextBox>(form, "m_txt0").Text = "T20";
-                    form.BeginInvoke((Action)(() => ((System.Windows.Forms.Button)form.AcceptButton).PerformClick()));
-                };
-                user.Start();
-                templates.btnSaveAsTmpl.PerformClick();
-            }
-            parameters.Parameters[0].TextValue = "12";
-            parameters.Parameters[1].TextValue = "2";
-            parameters.Parameters[2].TextValue = "False";
-            // the user picks the saved template in the list; the desktop framework's list-only combo box
-            // raises TextChanged on a new selection, Mono's does not: raised here as the framework does
-            templates.cmbTmpl.SelectedIndex = -1;
-            templates.cmbTmpl.SelectedItem = "T20";
-            typeof(System.Windows.Forms.Control).GetMethod("OnTextChanged", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
-                .Invoke(templates.cmbTmpl, new object[] { EventArgs.Empty });
+            RbcsStructure connection = TemplatesHost.SaveAndChoose(Sample("templates.model"), typeof(RbcsAccessor), "T20", folder);
 
-            Assert.Equal(new[] { "TemplateSaveForm" }, answered);
-            Assert.Contains("T20", templates.cmbTmpl.Items.Cast<object>().Select(i => i.ToString()));
-            Assert.Equal(20.0, parameters.Parameters[0].NumericValue, 6);
-            Assert.Equal(4.0, parameters.Parameters[1].NumericValue, 6);
-            Assert.Equal("True", parameters.Parameters[2].TextValue);
-            page.Close();
+            Assert.True(File.Exists(Path.Combine(folder, "UsrEndPlate.xml")));
+            Assert.Equal(20.0, connection.Parameters[0].NumericValue, 6);
+            Assert.Equal(4.0, connection.Parameters[1].NumericValue, 6);
+            Assert.Equal("True", connection.Parameters[2].TextValue);
             Directory.Delete(folder, true);
         }
     }
