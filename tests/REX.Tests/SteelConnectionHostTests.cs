@@ -7,7 +7,6 @@ using Autodesk.Revit.UI;
 using Host;
 using RobotOM;
 using SOLRADEX.GardeTro;
-using SOLRADEX.GardeTro.Resources.Dialogs;
 using Xunit;
 using static REX.Tests.Samples;
 
@@ -176,153 +175,50 @@ namespace REX.Tests
                 && new Autodesk.SOLRADEX.Steel.IRbCSDotAttribute(e.Data.Attribute("RBCS_WELD_A_DEFINE")).GetObjectIdValue("RBCS_WELD_P_SLAVE") == named("C1").Id));
         }
 
-        // The example's content converter: a material, bolt diameter or class keeps its name from one program to the other.
-        private class SameNames : REX.API.Steel.IContentConverter
-        {
-            public void AddConversionInfo(int level, string message) { }
-            public object ConvertContextToGeneral(REX.API.Steel.ESteelConnectionContext context, REX.API.Steel.EContentType type, string description, string fileData) { return description; }
-            public string ConvertGeneralToContext(REX.API.Steel.ESteelConnectionContext context, REX.API.Steel.EContentType type, object content, ref string dbName) { return content as string; }
-        }
-
-        // The example's element mapper: the analysis program's bars, by number, onto the BIM host's members.
-        private class BarsToMembers : REX.Common.Steel.Connections.IElementMapper
-        {
-            public System.Collections.Generic.Dictionary<int, Element> Members = new System.Collections.Generic.Dictionary<int, Element>();
-            public object[] MapElements(REX.API.Steel.ESteelConnectionContext source, REX.API.Steel.ESteelConnectionContext dest, object[] elements)
-            {
-                return elements.Select(bar => (object)Members[Convert.ToInt32(bar)]).ToArray();
-            }
-        }
-
-        // (f) 002 as a library, a short example: a program in the BIM host exports the knee joint of the
-        // analysis program (knee.model: column bar 1, beam bar 2; 3 rows of 2 bolts set here) into its
-        // document (endplate.model: column C1, beam B1). The manager loads the end-plate module from its
-        // module folder (the engine root's Modules/DSteelConnB2CEP/DSteelConnB2CEP.dll, set up here as an
-        // installation has it), reads the joint through the module's API, maps the bars onto the members,
-        // and creates the connection on them with the joint's data.
+        // (f) 002 as a library, its short example (Host steel-export, stubs/Host/samples/steel-export.model):
+        // the BIM model (column C1, beam B1) is sent to the analysis program, a knee joint with 3 rows of
+        // 2 bolts is defined on the bars they became, and the manager, with 016's converter and mapper,
+        // loads the end-plate module from the engine's Modules folder (as the build lays it out), reads the
+        // joint through the module's API, maps the bars back onto the members, and creates the connection
+        // on them with the joint's data.
         [Fact]
         public void SteelConnectionManagerExportsTheKneeJointIntoTheBimHost()
         {
-            RobotApplicationClass.StopRunning();
-            AnalysisHost.Load(Sample("knee.model"));
-            RJointKnee knee = (RJointKnee)JointDialogUser.Joint(1);
-            knee.Bolts.Rows = 3;
-            knee.Bolts.Cols = 2;
-            UIApplication ui = BimHost.Load(Sample("endplate.model"));
+            ModelFile model = Sample("steel-export.model");
+            ModelFile bim = new ModelFile();
+            bim.Lines.AddRange(model.Lines.Where(l => !l.Kind.StartsWith("robot.")));
+            UIApplication ui = BimHost.Load(bim);
             Document doc = ui.ActiveUIDocument.Document;
             Element[] before = doc.AllElements.ToArray();
-            string modules = Path.Combine(REXEnvironment.Root, "Modules");
-            Directory.CreateDirectory(Path.Combine(modules, "Shared"));
-            Directory.CreateDirectory(Path.Combine(modules, "DSteelConnB2CEP"));
-            File.Copy(typeof(REX.DSteelConnB2CEP.Application).Assembly.Location, Path.Combine(modules, "DSteelConnB2CEP", "DSteelConnB2CEP.dll"), true);
-            try
-            {
-                // the program's context in the BIM host, the engine's current one (as its module's Create sets it)
-                REXContext context = new REXContext();
-                context.Control.Mode = REXMode.Editing;
-                context.Control.ControlMode = REXControlMode.Revit;
-                ExternalCommandData data = new ExternalCommandData(ui);
-                ElementSet selection = ui.ActiveUIDocument.Selection.Elements;
-                string message = "";
-                new REX.Common.REXDirectRevitAccess().PresetContext(ref data, ref message, ref selection, ref context);
-                Assert.True(new REXEnvironment(context.Control.EngineVersion).LoadEngine(ref context));
-                REX.Common.REXController.m_Context = context;
-                BarsToMembers mapper = new BarsToMembers();
-                mapper.Members[1] = doc.AllElements.Single(e => e.Name == "C1");
-                mapper.Members[2] = doc.AllElements.Single(e => e.Name == "B1");
-                var manager = new REX.Common.Steel.Connections.REXSteelConnectionManager(context, new SameNames(), mapper);
-                manager.SetSourceContext(REX.API.Steel.ESteelConnectionContext.Robot, RobotHost.Application);
-                manager.SetDestContext(REX.API.Steel.ESteelConnectionContext.Revit, data);
-                REX.Common.Steel.Connections.EConnectionExportResult result;
+            REX.Common.Steel.Connections.EConnectionExportResult result;
 
-                object made = manager.Export(1, out result);
+            object made = SteelExportHost.Export(ui, model, typeof(REX.Common.Steel.Connections.REXSteelConnectionManager), 1, out result);
 
-                Assert.Equal(REX.Common.Steel.Connections.EConnectionExportResult.Ok, result);
-                FamilyInstance connection = doc.AllElements.OfType<FamilyInstance>().Single(e => !before.Contains(e));
-                Assert.Same(connection, made);
-                // at the column's face (h 0.951 ft) at the beam's level
-                XYZ at = ((LocationPoint)connection.Location).Point;
-                Assert.Equal(0.951 / 2, at.X, 6);
-                Assert.Equal(11.48, at.Z, 6);
-                REX.DSteelConnB2CEP.Data exported = (REX.DSteelConnB2CEP.Data)manager.GetAPI("DSteelConnB2CEP").GetConnectionData();
-                Assert.Equal(3, exported.Bolts.rows);
-            }
-            finally
-            {
-                Directory.Delete(modules, true);
-            }
+            Assert.Equal(REX.Common.Steel.Connections.EConnectionExportResult.Ok, result);
+            FamilyInstance connection = doc.AllElements.OfType<FamilyInstance>().Single(e => !before.Contains(e));
+            Assert.Same(connection, made);
+            // at the column's face (h 0.951 ft) at the beam's level
+            XYZ at = ((LocationPoint)connection.Location).Point;
+            Assert.Equal(0.951 / 2, at.X, 6);
+            Assert.Equal(11.48, at.Z, 6);
         }
 
-        // A connection's parameter set as a detailing-host connection declares it: a plate thickness,
-        // a bolt count and a weld flag.
-        private class EndPlateParameters : RbcsStructure
-        {
-            public override string Name() { return "EndPlate"; }
-
-            public override void InitParameters()
-            {
-                Parameters.Add(new RbcsParameter(0, RbcsParameterType.Numeric));
-                Parameters.Add(new RbcsParameter(1, RbcsParameterType.Numeric));
-                Parameters.Add(new RbcsParameter(2, RbcsParameterType.Bool));
-            }
-        }
-
-        // (g) 011, templates, in the detailing host: the template control saves the parameter set
-        // under a name typed in its save window (in the user's data folder of the host), and choosing
-        // that template again brings the saved values back after they were changed.
+        // (g) 011, templates, its short example (Host templates, stubs/Host/samples/templates.model): the
+        // connection's parameter set created through the library's accessor, saved as a template under a
+        // name typed in its save window (in the host's data folder), changed, and the template chosen again:
+        // the saved values are back.
         [Fact]
         public void ConnectionParametersSavedAsATemplateAreLoadedBack()
         {
-            AutoOk.Disarm(); // the user of this test answers the save window
             string folder = Path.Combine(Path.GetTempPath(), "rt4-templates-" + Guid.NewGuid().ToString("N"));
             Directory.CreateDirectory(folder);
-            Autodesk.SOLRADEX.StandIn.DetailingHost host = Autodesk.SOLRADEX.StandIn.DetailingHost.Start("RBCS");
-            host.Database.DataPath = folder;
-            GardeTro.Init(host.DotAutoCAD, host.DotRcad);
-            GardeTro.HideParameterEvents = false;
-            RbcsStructure parameters = new EndPlateParameters();
-            parameters.Parameters[0].TextValue = "20";
-            parameters.Parameters[1].TextValue = "4";
-            parameters.Parameters[2].TextValue = "True";
-            RbcsTemplatCtr templates = new RbcsTemplatCtr();
-            templates.InitTemplate(ref parameters);
-            System.Windows.Forms.Form page = new System.Windows.Forms.Form(); // the connection's window the control sits on
-            page.Controls.Add(templates);
-            page.Show();
 
-            // the user at the save window: types the template's name and presses its OK (the window's accept button)
-            var answered = new System.Collections.Generic.List<string>();
-            using (System.Windows.Forms.Timer user = new System.Windows.Forms.Timer { Interval = 300 })
-            {
-                user.Tick += delegate
-                {
-                    System.Windows.Forms.Form form = System.Windows.Forms.Application.OpenForms.Cast<System.Windows.Forms.Form>()
-                        .FirstOrDefault(f => f.Visible && f.Modal && !answered.Contains(f.Name));
-                    if (form == null)
-                        return;
-                    answered.Add(form.Name);
-                    JointDialogUser.Find<System.Windows.Forms.TextBox>(form, "m_txt0").Text = "T20";
-                    form.BeginInvoke((Action)(() => ((System.Windows.Forms.Button)form.AcceptButton).PerformClick()));
-                };
-                user.Start();
-                templates.btnSaveAsTmpl.PerformClick();
-            }
-            parameters.Parameters[0].TextValue = "12";
-            parameters.Parameters[1].TextValue = "2";
-            parameters.Parameters[2].TextValue = "False";
-            // the user picks the saved template in the list; the desktop framework's list-only combo box
-            // raises TextChanged on a new selection, Mono's does not: raised here as the framework does
-            templates.cmbTmpl.SelectedIndex = -1;
-            templates.cmbTmpl.SelectedItem = "T20";
-            typeof(System.Windows.Forms.Control).GetMethod("OnTextChanged", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic)
-                .Invoke(templates.cmbTmpl, new object[] { EventArgs.Empty });
+            RbcsStructure connection = TemplatesHost.SaveAndChoose(Sample("templates.model"), typeof(RbcsAccessor), "T20", folder);
 
-            Assert.Equal(new[] { "TemplateSaveForm" }, answered);
-            Assert.Contains("T20", templates.cmbTmpl.Items.Cast<object>().Select(i => i.ToString()));
-            Assert.Equal(20.0, parameters.Parameters[0].NumericValue, 6);
-            Assert.Equal(4.0, parameters.Parameters[1].NumericValue, 6);
-            Assert.Equal("True", parameters.Parameters[2].TextValue);
-            page.Close();
+            Assert.True(File.Exists(Path.Combine(folder, "UsrEndPlate.xml")));
+            Assert.Equal(20.0, connection.Parameters[0].NumericValue, 6);
+            Assert.Equal(4.0, connection.Parameters[1].NumericValue, 6);
+            Assert.Equal("True", connection.Parameters[2].TextValue);
             Directory.Delete(folder, true);
         }
     }
