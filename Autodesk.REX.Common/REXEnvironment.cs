@@ -193,11 +193,12 @@ namespace Autodesk.REX.Common
 
 		/// <summary>
 		/// The folder of data common to the engine's modules: the user's (PerUser) or all users'
-		/// one; created when Create is set.
+		/// one, the data the install lays out in the engine's Data folder (the families of the BIM
+		/// host, for one); created when Create is set.
 		/// </summary>
 		public string GetCommonDataLocation(bool Create, bool PerUser)
 		{
-			string folder = PerUser ? GetPath(PathType.UserCommon) : GetPath(PathType.PathTypeSystem);
+			string folder = PerUser ? GetPath(PathType.UserCommon) : GetPath(PathType.DATA);
 			if (Create)
 			{
 				try

@@ -13,6 +13,8 @@ namespace Host
         {
             if (args.Length > 1 && args[0].StartsWith("sync", StringComparison.OrdinalIgnoreCase))
                 return SyncHost.Start(args);
+            if (args.Length > 1 && args[0].Equals("bridge", StringComparison.OrdinalIgnoreCase))
+                return BridgeHost.Start(args);
             if (args.Length < 3)
             {
                 Console.WriteLine("usage: Host <revit|robot> <model file> <start class> [more]");
@@ -22,6 +24,7 @@ namespace Host
                 Console.WriteLine("       Host revit-api <model file> <module Application class> <template file>");
                 Console.WriteLine("       Host exchange <model file> REX.DRevit2Robot.RevitToRobotCmd send|sendfile|update|updatefile [file]");
                 Console.WriteLine("       Host civil <corridor model file> REX.Bridges.Common.Extension.Civil3D.CivilRoadBuilder");
+                Console.WriteLine("       Host bridge <LandXML file> road|bridge|revit|window");
                 Console.WriteLine("       Host detailing <drawing model file> <module Application class> [run context: SOLRADEXCreate|SOLRADEXCreate3d|...]");
                 return 2;
             }

@@ -15,6 +15,7 @@ using REX.Common;
 using RoadDataModel;
 using RoadDataModel.Common;
 using RoadDataModel.Road;
+using Host;
 using Xunit;
 
 namespace REX.Tests
@@ -45,32 +46,11 @@ namespace REX.Tests
   </Alignments>
 </LandXML>";
 
-        /// <summary>The LandXML file read, its road part generated and validated (019's services, as a road tool calls them).</summary>
-        internal static RoadPart ReadRoad(REXExtension extension, out LandXMLProject project, List<UserMessage> errors)
+        /// <summary>The road of the bridge product's extension (stubs/Host's, which plays the product): the file of RoadXml.</summary>
+        static BridgeTests()
         {
-            string file = Path.GetTempFileName();
-            File.WriteAllText(file, RoadXml);
-            LandXMLParser parser = new LandXMLParser(extension);
-            project = new LandXMLProject();
-            bool read = parser.LoadRoadFromXML(file, ref project, new List<string> { "ETW" });
-            File.Delete(file);
-            Assert.True(read);
-            errors.AddRange(parser.Errors);
-
-            List<UserMessage> warnings = new List<UserMessage>();
-            project.ValidateProject(errors, warnings);
-            Alignment axis = project.Roads[0].Alignments[0];
-            List<TrimDescriptor> trims = new List<TrimDescriptor> { new TrimDescriptor(0, 0, axis.GetDefaultStart(), axis.GetDefaultEnd(), null) };
-            project.ValidateAlignmentParts(trims, errors, warnings, new List<AlignmentPart>());
-            project.GenerateAlignmentParts(trims, errors, warnings);
-            AlignmentPart part = project.SelectedAlignmentParts[0];
-            part.DefineVerticalProfile(0, 0);
-            part.VerticalGroupIndex = 0;
-            part.VerticalProfileIndex = 0;
-            part.TopologyGroupIndex = 0;
-            part.TopologyProfileIndex = -1;
-            Assert.True(project.GenerateRoads(errors, warnings));
-            return project.SelectedRoadParts[0];
+            BridgeExtension.RoadFile = Path.Combine(Path.GetTempPath(), "rex-bridge-road.xml");
+            File.WriteAllText(BridgeExtension.RoadFile, RoadXml);
         }
 
         [Fact]
@@ -79,7 +59,7 @@ namespace REX.Tests
             REXContext context;
             List<UserMessage> errors = new List<UserMessage>();
             LandXMLProject project;
-            RoadPart road = ReadRoad(FixtureApplication.Start(out context).GetExtension(), out project, errors);
+            RoadPart road = BridgeHost.ReadRoad(FixtureApplication.Start(out context).GetExtension(), BridgeExtension.RoadFile, out project, errors);
 
             Assert.Empty(errors);
             Assert.Equal("Bypass", project.Roads[0].Name);
@@ -105,8 +85,8 @@ namespace REX.Tests
         [Fact]
         public void B_BridgeOnTheRoadIsPositionedAndValidated()
         {
-            TestBridgeExtension extension = TestBridgeApplication.Start(REXInterfaceType.Common);
-            TestBridge bridge = (TestBridge)extension.Bridge;
+            BridgeExtension extension = BridgeApplication.Start(REXInterfaceType.Common);
+            SampleBridge bridge = (SampleBridge)extension.Bridge;
             Assert.NotNull(bridge);
             Assert.Same(extension.Road, bridge.RoadWrapper.Road);
 
@@ -181,7 +161,7 @@ namespace REX.Tests
 
             // the run in Civil 3D: the user answers the message the extension shows (and only this run's windows)
             List<string> answered = new List<string>();
-            TestBridgeExtension extension;
+            BridgeExtension extension;
             using (System.Windows.Forms.Timer user = new System.Windows.Forms.Timer { Interval = 300 })
             {
                 user.Tick += delegate
@@ -196,7 +176,7 @@ namespace REX.Tests
                     }
                 };
                 user.Start();
-                extension = TestBridgeApplication.Start(REXInterfaceType.TDASBridge, false);
+                extension = BridgeApplication.Start(REXInterfaceType.TDASBridge, false);
                 user.Stop();
             }
             // the expiry check of 2011-05-01 is in force: its message is the one window shown, the road definition never opens
@@ -235,7 +215,7 @@ namespace REX.Tests
         }
 
         [Fact]
-        public void C_InTheBimHostTheRoadAndTheBridgeMassesAreCreated()
+        public void C_InTheBimHostTheRoadAndTheBridgeAreCreatedFromTheShippedFamilies()
         {
             // the BIM host with an empty project open
             Autodesk.Revit.ApplicationServices.Application host = new Autodesk.Revit.ApplicationServices.Application { VersionBuild = "20110309_2315" };
@@ -246,19 +226,13 @@ namespace REX.Tests
             // road yet, so its road is the LandXML one
             Autodesk.Revit.DB.Transaction command = new Autodesk.Revit.DB.Transaction(project, "Bridge");
             command.Start();
-            TestBridgeApplication app;
-            TestBridgeExtension extension = TestBridgeApplication.Start(REXInterfaceType.Revit, out app, ui);
-            TestBridge bridge = (TestBridge)extension.Bridge;
+            BridgeApplication app;
+            BridgeExtension extension = BridgeApplication.Start(REXInterfaceType.Revit, out app, ui);
+            SampleBridge bridge = (SampleBridge)extension.Bridge;
             Assert.NotNull(bridge);
             Assert.NotNull(extension.ExtensionRevit);
 
-            // the install's mass family template (its families are of the Mass category) and the profile families of the mass elements
-            host.StoreDocument(REX.Bridges.Common.Bridge.Revit.BDefaultPathsRevit.Mass.GetFamilyTemplate(extension),
-                new Autodesk.Revit.DB.Document(null, "Mass", true) { FamilyCategory = Autodesk.Revit.DB.BuiltInCategory.OST_Mass });
-            foreach (BElement element in new BElement[] { bridge.Decks[0], bridge.Roadways[0], bridge.Barriers[0] })
-                ((TestBridgeExtensionRevit)extension.ExtensionRevit).AddProfileFamily(element.Revit.FamilyFilePath, 10, 1);
-
-            // the road: a mass family of the road surface (type parameter BrinoZas = Road), placed in the project
+            // the road (the mass family template and the element families: those that ship in the install's data): a mass family of the road surface (type parameter BrinoZas = Road), placed in the project
             Assert.True(extension.Factory.Create(extension.Road), "road created");
             Autodesk.Revit.DB.FamilyInstance road = extension.ExtensionRevit.Data.Road;
             Assert.NotNull(road);
@@ -280,19 +254,23 @@ namespace REX.Tests
                 // its mass family: a loft form through the element's profile at its cross-sections
                 Assert.Single(instance.Symbol.Family.FamilyDocument.AllElements.OfType<Autodesk.Revit.DB.Form>());
             }
-            Assert.Equal(bridge.GetElements().Count(e => e.RevitId > 0), bridge.RevitIds.Count(id => id > 0));
+            // the abutments, the pier and every bearing: an instance of its family each
+            List<BBearing> bearings = new List<BBearing>(bridge.GetSupports().Cast<BSupportWithBearings>().SelectMany(support => support.GetBearings().GetBearingSets()).SelectMany(set => set.GetBearings()));
+            foreach (BElement element in bridge.Abutments.Cast<BElement>().Concat(bridge.Piers).Concat(bearings))
+                Assert.Equal(element.Revit.FamilyName, instances.Single(i => i.Id.IntegerValue == element.RevitId).Symbol.Family.Name);
+            Assert.Equal(bridge.GetElements().Count(e => e.RevitId > 0) + bearings.Count, bridge.RevitIds.Count(id => id > 0));
             command.Commit();
 
             // started again on the same model: the road instance is found in the host by its road type parameter,
             // and the road and the bridge are read back from the data stored on it
-            TestBridgeApplication again;
+            BridgeApplication again;
             Host.AutoOk.Arm();
-            TestBridgeExtension reopened = TestBridgeApplication.Start(REXInterfaceType.Revit, out again, ui, false);
+            BridgeExtension reopened = BridgeApplication.Start(REXInterfaceType.Revit, out again, ui, false);
             Host.AutoOk.Disarm();
             Assert.Same(road, reopened.ExtensionRevit.Data.Road);
             Assert.NotSame(extension.Road, reopened.Road);
             Assert.Equal(extension.Road.GetRoadCenterPoint(120).Z.Value, reopened.Road.GetRoadCenterPoint(120).Z.Value, 6);
-            TestBridge readBack = Assert.IsType<TestBridge>(reopened.Bridge);
+            SampleBridge readBack = Assert.IsType<SampleBridge>(reopened.Bridge);
             Assert.Equal(bridge.GetElements().Select(e => e.GetType().Name + "@" + e.Station), readBack.GetElements().Select(e => e.GetType().Name + "@" + e.Station));
             Assert.Equal(3, readBack.Bearings.Count);
             Assert.Equal(bridge.RevitIds, readBack.RevitIds);
@@ -318,8 +296,8 @@ namespace REX.Tests
         [Fact]
         public void E_ScreensOpenWithTheBridgeAndRoadLoaded()
         {
-            TestBridgeExtension extension = TestBridgeApplication.Start(REXInterfaceType.Common);
-            TestBridge bridge = (TestBridge)extension.Bridge;
+            BridgeExtension extension = BridgeApplication.Start(REXInterfaceType.Common);
+            SampleBridge bridge = (SampleBridge)extension.Bridge;
             using (System.Windows.Forms.Form window = new REX.Bridges.Common.Resources.Dialogs.BExtensionForm(extension))
             {
                 window.Size = new Size(1000, 800);
@@ -351,205 +329,5 @@ namespace REX.Tests
                 window.Close();
             }
         }
-    }
-
-    /// <summary>The start of a bridge tool as a product would have it (006 has none): the application of the test bridge.</summary>
-    public class TestBridgeApplication : REXApplication
-    {
-        private TestBridgeExtension extension;
-        public override REXExtension GetExtension() { return extension ?? (extension = new TestBridgeExtension(this)); }
-        public override string GetVersion(REXVersionType version) { return "1.0"; }
-        public override string GetText(string name) { return ""; }
-
-        public static TestBridgeExtension Start(REXInterfaceType product, bool created = true)
-        {
-            TestBridgeApplication app;
-            return Start(product, out app, null, created);
-        }
-
-        /// <summary>Started as a host starts it; in the BIM host with the command data of the host's UI application.</summary>
-        public static TestBridgeExtension Start(REXInterfaceType product, out TestBridgeApplication app, Autodesk.Revit.UI.UIApplication ui, bool created = true)
-        {
-            app = new TestBridgeApplication();
-            REXContext context = new REXContext();
-            context.Extension.Name = "TestBridge";
-            context.Control.UserInterface = false;
-            context.Product.Type = product;
-            if (ui != null)
-                context.Product.Objects["ExternalCommandData"] = new Autodesk.Revit.UI.ExternalCommandData(ui);
-            new REXEnvironment(EngineLocator.GetEngineVersionName()).LoadEngine(ref context);
-            bool result = app.Create(ref context);
-            if (created)
-                Assert.True(result);
-            return (TestBridgeExtension)app.GetExtension();
-        }
-    }
-
-    /// <summary>A bridge extension on the LandXML road of the tests; its bridge is a TestBridge.</summary>
-    public class TestBridgeExtension : BExtension
-    {
-        public TestBridgeExtension(REXApplication application) : base(application) { }
-
-        protected override BData NewData()
-        {
-            BData data = new BData(this);
-            if (ProductType == REXInterfaceType.TDASBridge)
-                return data;
-            // in the BIM host the road of a model that has one is read from its road instance
-            if (ProductType == REXInterfaceType.Revit && ExtensionRevit.GetAllRoadInstances().Count > 0)
-                return data;
-            LandXMLProject project;
-            data.Road = BridgeTests.ReadRoad(this, out project, new List<UserMessage>());
-            return data;
-        }
-
-        protected override BFactory NewFactory()
-        {
-            if (ProductType == REXInterfaceType.TDASBridge)
-                return new REX.Bridges.Common.Extension.Civil3D.BFactoryCivil3D(this);
-            if (ProductType == REXInterfaceType.Revit)
-                return new REX.Bridges.Common.Extension.Revit.BFactoryRevit(this);
-            return null;
-        }
-
-        protected override IBDataExtension NewExtension()
-        {
-            if (ProductType == REXInterfaceType.TDASBridge)
-                return new REX.Bridges.Common.Extension.Civil3D.BExtensionCivil3D(this);
-            if (ProductType == REXInterfaceType.Revit)
-                return new TestBridgeExtensionRevit(this);
-            return new BExtensionCommon(this);
-        }
-
-        protected override BExtensionUnitsBridge NewUnitsBridge()
-        {
-            if (ProductType == REXInterfaceType.TDASBridge)
-                return new REX.Bridges.Common.Extension.Civil3D.BExtensionCivilUnitsBridge(this);
-            return base.NewUnitsBridge();
-        }
-
-        public override BBridge NewBridge(bool notifyParameterValueChanged) { return new TestBridge(this, notifyParameterValueChanged); }
-
-        private REX.Bridges.Common.Resources.Dialogs.BExtensionForm form;
-
-        /// <summary>The tool's window (the run hides it before the host works).</summary>
-        public override REXExtensionForm GetForm() { return form ?? (form = new REX.Bridges.Common.Resources.Dialogs.BExtensionForm(this)); }
-
-        public override Type BridgeType { get { return typeof(TestBridge); } }
-    }
-
-    /// <summary>The BIM-host side of the test bridge extension.</summary>
-    public class TestBridgeExtensionRevit : REX.Bridges.Common.Extension.Revit.BExtensionRevit
-    {
-        public TestBridgeExtensionRevit(BExtension extension) : base(extension) { }
-
-        /// <summary>
-        /// The profile family of a mass element (the install's family library is not here): a family document
-        /// under the library file's name holding one closed loop of model lines, open in the extension.
-        /// </summary>
-        public void AddProfileFamily(string familyFilePath, double width, double height)
-        {
-            Autodesk.Revit.DB.Document profile = Application.NewFamilyDocument(familyFilePath);
-            profile.PathName = familyFilePath;
-            Autodesk.Revit.DB.XYZ[] corners =
-            {
-                new Autodesk.Revit.DB.XYZ(-width / 2, 0, 0), new Autodesk.Revit.DB.XYZ(width / 2, 0, 0),
-                new Autodesk.Revit.DB.XYZ(width / 2, -height, 0), new Autodesk.Revit.DB.XYZ(-width / 2, -height, 0)
-            };
-            Autodesk.Revit.DB.CurveArray loop = new Autodesk.Revit.DB.CurveArray();
-            for (int i = 0; i < corners.Length; i++)
-                loop.Append(Application.Create.NewLineBound(corners[i], corners[(i + 1) % corners.Length]));
-            Autodesk.Revit.DB.SketchPlane plane = profile.FamilyCreate.NewSketchPlane(Application.Create.NewPlane(Autodesk.Revit.DB.XYZ.BasisZ, Autodesk.Revit.DB.XYZ.Zero));
-            profile.FamilyCreate.NewModelCurveArray(loop, plane);
-            DocumentsCore.Add(profile);
-        }
-    }
-
-    /// <summary>A bridge of two abutments, a pier, a deck, a roadway and a barrier on each side.</summary>
-    [Serializable]
-    public class TestBridge : BBridge, IBridgeWithAbutments, IBridgeWithPiers, IBridgeWithBearings, IBridgeWithDecks, IBridgeWithRoadways, IBridgeWithBarriers
-    {
-        public readonly BElements<BAbutment> Abutments = new BElements<BAbutment>(true, false, false, false);
-        public readonly BElements<BPier> Piers = new BElements<BPier>(true, true, true, false);
-        public readonly BElements<BBearings> Bearings = new BElements<BBearings>(true, false, false, false);
-        public readonly BElements<BMassDeck> Decks = new BElements<BMassDeck>(true, false, false, false);
-        public readonly BElements<BMassRoadway> Roadways = new BElements<BMassRoadway>(true, false, false, false);
-        public readonly BElements<BMassBarrier> Barriers = new BElements<BMassBarrier>(true, false, false, false);
-
-        public TestBridge(BExtension extension, bool notifyParameterValueChanged) : base(extension, notifyParameterValueChanged)
-        {
-            double start = RoadWrapper.GetRoadStartStation(), end = RoadWrapper.GetRoadEndStation();
-            Abutments.Add(new BAbutment(this, start + 10, BElementSide.Front, true));
-            Abutments.Add(new BAbutment(this, end - 10, BElementSide.Back, true));
-            Piers.Add(new BPier(this, (start + end) / 2, true));
-            foreach (BSupportWithBearings support in GetSupports())
-                Bearings.Add(support.GetBearings());
-            Decks.Add(new BMassDeck(this));
-            Roadways.Add(new BMassRoadway(this));
-            BMassBarrier left = new BMassBarrier(this), right = new BMassBarrier(this);
-            left.Side = BElementSide.Left;
-            right.Side = BElementSide.Right;
-            Barriers.Add(left);
-            Barriers.Add(right);
-        }
-
-        /// <summary>Read back from the host: the elements as GetObjectData wrote them; the bearings are the supports'.</summary>
-        protected TestBridge(SerializationInfo info, StreamingContext context) : base(info, context)
-        {
-            BEx.Deserialize(info, context, "Abutments", Abutments);
-            BEx.Deserialize(info, context, "Piers", Piers);
-            BEx.Deserialize(info, context, "Decks", Decks);
-            BEx.Deserialize(info, context, "Roadways", Roadways);
-            BEx.Deserialize(info, context, "Barriers", Barriers);
-            foreach (BSupportWithBearings support in GetSupports())
-                Bearings.Add(support.GetBearings());
-        }
-
-        public override void GetObjectData(SerializationInfo info, StreamingContext context)
-        {
-            base.GetObjectData(info, context);
-            BEx.Serialize(info, context, "Abutments", Abutments);
-            BEx.Serialize(info, context, "Piers", Piers);
-            BEx.Serialize(info, context, "Decks", Decks);
-            BEx.Serialize(info, context, "Roadways", Roadways);
-            BEx.Serialize(info, context, "Barriers", Barriers);
-        }
-
-        public override void SerializeTemplate(SerializationInfo info, StreamingContext context) { }
-        public override void DeserializeTemplate(SerializationInfo info, StreamingContext context) { }
-
-        public override IEnumerable<BElement> GetElements()
-        {
-            foreach (BElement e in Abutments) yield return e;
-            foreach (BElement e in Piers) yield return e;
-            foreach (BElement e in Decks) yield return e;
-            foreach (BElement e in Roadways) yield return e;
-            foreach (BElement e in Barriers) yield return e;
-        }
-
-        public override void CalculateBridge() { CalculateBridgeOld(); }
-        public override Image GetElementCategoriesImage(BElement element) { return null; }
-        public override double StartStation { get { return Abutments[0].Station; } }
-        public override double EndStation { get { return Abutments[1].Station; } }
-        public override string BridgeTypeName { get { return "Test bridge"; } }
-
-        BElements<BAbutment> IBridgeWithAbutments.Abutments { get { return Abutments; } }
-        BElements<BPier> IBridgeWithPiers.Piers { get { return Piers; } }
-        BElements<BBearings> IBridgeWithBearings.Bearings { get { return Bearings; } }
-        BElements<BMassDeck> IBridgeWithDecks.Decks { get { return Decks; } }
-        BElements<BMassRoadway> IBridgeWithRoadways.Roadways { get { return Roadways; } }
-        BElements<BMassBarrier> IBridgeWithBarriers.Barriers { get { return Barriers; } }
-        public Image GetAbutmentCategoryImage(BAbutment abutment) { return null; }
-        public Image GetBarrierCategoryImage(BMassBarrier barrier) { return null; }
-        public Image GetBearingsCategoryImage(BBearings bearings) { return null; }
-        public Image GetDeckCategoryImage(BMassDeck deck) { return null; }
-        public Image GetRoadwayCategoryImage(BMassRoadway roadway) { return null; }
-        public Image GetPierCategoryImage(BPier pier) { return null; }
-        public BPier AddPier() { throw new NotSupportedException(); }
-        public void InsertPier(int index) { throw new NotSupportedException(); }
-        public void RemovePier(int index) { Piers.RemoveAt(index); }
-        public void RemovePiers(List<int> indices) { foreach (int i in indices.OrderByDescending(i => i)) Piers.RemoveAt(i); }
-        public void ArrangePiers() { }
-        public void ClearPiers() { Piers.Clear(); }
     }
 }

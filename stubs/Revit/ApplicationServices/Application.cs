@@ -1,7 +1,8 @@
 // Stand-in for the BIM host's API: Autodesk.Revit.ApplicationServices.Application, the running host:
 // its open documents, the documents it keeps by path (the stand-in's "files": family and project
-// documents saved with SaveAs, or put there by a model reader with StoreDocument), its version, the
-// shared-parameter files (kept in memory by file name) and its events.
+// documents saved with SaveAs, or put there by a model reader with StoreDocument; a family or family
+// template file on disk that none was kept under is read in its plain form, see ReadFamilyFile), its
+// version, the shared-parameter files (kept in memory by file name) and its events.
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -52,20 +53,69 @@ namespace Autodesk.Revit.ApplicationServices
 
         public Document OpenDocumentFile(string path)
         {
-            Document d = FindDocument(path);
-            // a family file on disk that no document was kept under (a copy of a family template): an empty family
-            if (d == null && path != null && path.EndsWith(".rfa", StringComparison.OrdinalIgnoreCase) && System.IO.File.Exists(path))
-                StoreDocument(path, d = NewFamilyDocument(path));
+            Document d = FindFamilyDocument(path) ?? FindDocument(path);
             if (d == null) throw new Autodesk.Revit.Exceptions.ArgumentException("No document at " + path + ".");
             Documents.Insert(d);
             return d;
         }
 
-        /// <summary>A family document from a template: of the category of the template kept under the path, if one is.</summary>
+        /// <summary>A family document from a template: of the category of the template at the path; no template there, no family.</summary>
         public Document NewFamilyDocument(string templatePath)
         {
-            Document template = FindDocument(templatePath);
-            return new Document(this, System.IO.Path.GetFileNameWithoutExtension(templatePath), true) { FamilyCategory = template == null ? null : template.FamilyCategory };
+            Document template = FindFamilyDocument(templatePath);
+            if (template == null) throw new Autodesk.Revit.Exceptions.ArgumentException("The family template " + templatePath + " does not exist.");
+            return new Document(this, System.IO.Path.GetFileNameWithoutExtension(templatePath), true) { FamilyCategory = template.FamilyCategory };
+        }
+
+        /// <summary>
+        /// The family (or family template) document kept under a path, else the one that a family file on disk
+        /// holds (read and kept), else null.
+        /// </summary>
+        public Document FindFamilyDocument(string path)
+        {
+            Document d = FindDocument(path);
+            if (d == null && path != null && (path.EndsWith(".rfa", StringComparison.OrdinalIgnoreCase) || path.EndsWith(".rft", StringComparison.OrdinalIgnoreCase)) && System.IO.File.Exists(path))
+                StoreDocument(path, d = ReadFamilyFile(path));
+            return d != null && d.IsFamilyDocument ? d : null;
+        }
+
+        /// <summary>
+        /// A family file in the plain form that the stand-in reads: one item a line, '#' starts a comment;
+        /// "category NAME" (a BuiltInCategory), "type NAME" (a family type) and "line X,Y,Z X,Y,Z" (a model line
+        /// of the family, in feet). A line of another kind (as the title that SaveAs writes) adds nothing.
+        /// </summary>
+        private Document ReadFamilyFile(string path)
+        {
+            Document family = new Document(this, System.IO.Path.GetFileNameWithoutExtension(path), true) { PathName = path };
+            SketchPlane plane = null;
+            foreach (string raw in System.IO.File.ReadAllLines(path))
+            {
+                string[] words = raw.Split('#')[0].Split(new[] { ' ', '\t' }, StringSplitOptions.RemoveEmptyEntries);
+                if (words.Length < 2) continue;
+                switch (words[0])
+                {
+                    case "category":
+                        family.FamilyCategory = (BuiltInCategory)Enum.Parse(typeof(BuiltInCategory), words[1]);
+                        break;
+                    case "type":
+                        family.FamilyManager.NewType(words[1]);
+                        break;
+                    case "line":
+                        if (plane == null) plane = family.FamilyCreate.NewSketchPlane(new Plane(XYZ.BasisZ, XYZ.Zero));
+                        CurveArray curves = new CurveArray();
+                        curves.Append(new Line(Point(words[1]), Point(words[2]), true));
+                        family.FamilyCreate.NewModelCurveArray(curves, plane);
+                        break;
+                }
+            }
+            Documents.Erase(family); // read, not opened
+            return family;
+        }
+
+        private static XYZ Point(string text)
+        {
+            string[] xyz = text.Split(',');
+            return new XYZ(double.Parse(xyz[0], System.Globalization.CultureInfo.InvariantCulture), double.Parse(xyz[1], System.Globalization.CultureInfo.InvariantCulture), double.Parse(xyz[2], System.Globalization.CultureInfo.InvariantCulture));
         }
 
         public Document NewProjectDocument(string templatePath)

@@ -205,11 +205,11 @@ namespace Autodesk.Revit.DB
             return family;
         }
 
-        /// <summary>Loads the family document kept by the application under a path (see Application.StoreDocument).</summary>
+        /// <summary>Loads the family document kept by the application under a path (see Application.StoreDocument), or the family file there.</summary>
         public bool LoadFamily(string path, IFamilyLoadOptions options, out Family family)
         {
             family = null;
-            Document source = Application == null ? null : Application.FindDocument(path);
+            Document source = Application == null ? null : Application.FindFamilyDocument(path);
             if (source == null || !source.IsFamilyDocument) return false;
             Family existing = m_elements.OfType<Family>().FirstOrDefault(f => f.Name == source.Title);
             if (existing != null)

@@ -8,8 +8,8 @@ using REX.Common;
 
 namespace REX.Bridges.Common.Resources.Dialogs
 {
-    /// <summary>Provides a base class for the bridges main extension control.</summary>
-    public class BExtensionMainControl : REXExtensionMainControl, IBExtensionChildObject, IBExtensionObject, IBExtensionControl
+    /// <summary>Provides a base class for the bridges main extension control (in the modules' frame: its menu, page toolbox and splits).</summary>
+    public class BExtensionMainControl : REXModuleMainControl, IBExtensionChildObject, IBExtensionObject, IBExtensionControl
     {
         #region Поля
 
@@ -23,14 +23,18 @@ namespace REX.Bridges.Common.Resources.Dialogs
         /// <summary>Initializes a new instance of the class <see cref="BExtensionMainControl"/>
         /// with the property <see cref="Extension"/> assigned to a <c>null</c> reference.</summary>
         public BExtensionMainControl()
+            : base(PageCount)
         {
         }
+
+        /// <summary>The pages of the bridge tools' layout (BExtensionControlsBridge's items).</summary>
+        private const int PageCount = 9;
 
         /// <summary>Initializes a new instance of the class <see cref="BExtensionMainControl"/> with the property
         /// <see cref="REXExtensionMainControl.ExtensionObject"/> assigned to the parameter <paramref name="extension"/>.</summary>
         /// <param name="extension">The extension to assign to the property <see cref="Extension"/>.</param>
         public BExtensionMainControl(BExtension extension)
-            : base(extension) { }
+            : base(extension, PageCount) { }
 
         #endregion
 
