@@ -51,7 +51,9 @@ namespace Host
                 if (ok == null)
                     continue;
                 pressed.Add(form);
-                Console.WriteLine("OK pressed on " + form.GetType().Name);
+                // what a message box says, as the user reads it before pressing (Mono keeps its text in a field of the window)
+                System.Reflection.FieldInfo message = form.GetType().GetField("msgbox_text", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+                Console.WriteLine("OK pressed on " + form.GetType().Name + (message != null ? ": " + message.GetValue(form) : ""));
                 // pressed from the window's message loop, not from this tick: a window the press opens
                 // in turn (a question) is answered by a later tick
                 form.BeginInvoke((Action)(() => Press(form, ok)));

@@ -355,6 +355,8 @@ namespace Host
             Element host = element is FamilyInstance ? ((FamilyInstance)element).Host : element is Rebar ? ((Rebar)element).Host : null;
             if (host != null)
                 text += " on " + host.Id;
+            if (element is Rebar) // its hooks at start and end
+                text += " hooks " + (((Rebar)element).StartHook == null ? "-" : ((Rebar)element).StartHook.Name) + "/" + (((Rebar)element).EndHook == null ? "-" : ((Rebar)element).EndHook.Name);
             if (element is Rebar) // its path, in feet
                 foreach (Curve curve in ((Rebar)element).Curves)
                     text += string.Format(System.Globalization.CultureInfo.InvariantCulture, " ({0:0.###},{1:0.###},{2:0.###})-({3:0.###},{4:0.###},{5:0.###})",
