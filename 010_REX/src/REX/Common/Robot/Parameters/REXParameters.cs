@@ -6,13 +6,18 @@ namespace REX.Common.Robot.Parameters
 {
     /// <summary>
     /// Stores an extension's data on elements of the analysis program, by the element's unique id.
-    /// The values are kept by the engine for the running process (the program's own element
-    /// storage is not reached through its interface here); element 0 is the project.
+    /// The values are kept by the engine for the project open in the program (the program's own
+    /// element storage is not reached through its interface here); element 0 is the project.
     /// </summary>
     public class REXParameters : REXParametersControl2<RobotOM.RobotApplication, int>
     {
-        private static readonly Dictionary<int, Dictionary<REXParameter.ParameterType, string>> store =
-            new Dictionary<int, Dictionary<REXParameter.ParameterType, string>>();
+        private static readonly System.Runtime.CompilerServices.ConditionalWeakTable<object, Dictionary<int, Dictionary<REXParameter.ParameterType, string>>> stores =
+            new System.Runtime.CompilerServices.ConditionalWeakTable<object, Dictionary<int, Dictionary<REXParameter.ParameterType, string>>>();
+
+        private Dictionary<int, Dictionary<REXParameter.ParameterType, string>> store
+        {
+            get { return stores.GetOrCreateValue(AppRef == null ? (object)stores : AppRef.Project); }
+        }
 
         protected REXExtension ThisExtension;
 
