@@ -1,7 +1,8 @@
-// Stand-in for the analysis program's own side: what the user does in the program before a module runs
-// (open a model, pick objects, open a joint or an RC member for design). The host console that reads a
-// model file calls these to start the running program and fill it; the modules then reach the same
-// program through RobotOM as usual (new RobotApplicationClass() attaches to it).
+// Stand-in for the analysis program's own side: the section and bolt databases installed with it, and what
+// the user does in the program before a module runs (open a model, pick objects, open a joint or an RC
+// member for design). The host console that reads a model file calls these to start the running program
+// and fill it; the modules then reach the same program through RobotOM as usual (new
+// RobotApplicationClass() attaches to it).
 using System;
 using System.IO;
 using System.Linq;
