@@ -230,6 +230,7 @@ namespace REX.ContentGenerator
             return d;
         }
 
+        /// <summary>The materials of that name (every material where the name is null; an empty name is no material's).</summary>
         public static List<REXMaterialDBDescription> FindMaterials(string path, string dbName, string name, bool allDatabases)
         {
             List<REXMaterialDBDescription> found = new List<REXMaterialDBDescription>();
@@ -237,7 +238,7 @@ namespace REX.ContentGenerator
             {
                 if (!allDatabases && !string.IsNullOrEmpty(dbName) && !Named(db, dbName)) continue;
                 foreach (XElement m in db.Elements("Material"))
-                    if (string.IsNullOrEmpty(name) || Same(Text(m, "Name"), name))
+                    if (name == null || Same(Text(m, "Name"), name))
                         found.Add(ReadMaterial(db, m));
             }
             return found;

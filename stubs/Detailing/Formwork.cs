@@ -6,6 +6,7 @@ using System;
 using System.Collections.Generic;
 using Autodesk.SOLRADEX.Common;
 using Autodesk.SOLRADEX.Formwork.Enums;
+using Autodesk.SOLRADEX.Formwork.Enums.Profile;
 using Autodesk.SOLRADEX.Formwork.Geometry;
 using Autodesk.SOLRADEX.Formwork.Objects;
 using Autodesk.SOLRADEX.Root;
@@ -88,9 +89,13 @@ namespace Autodesk.SOLRADEX.Formwork
 
         public void SetId(int id) { this.id = id; }
 
+        /// <summary>A new object of the editor's type, in the storey that the user works in (SetActiveStorey).</summary>
         public int Create()
         {
             DrawingEntity e = db.Add(type.ToString(), "RbcxMdl" + type, data);
+            object storey = db.Settings.Attribute("RBCX").Get("ACTIVE_STOREY");
+            if (storey != null)
+                e.Values["Storey"] = storey;
             id = e.Id;
             return id;
         }
@@ -262,11 +267,28 @@ namespace Autodesk.SOLRADEX.Formwork
         private readonly DrawingDatabase db;
         internal IRbcxDotProfileSectionService(DrawingDatabase db) { this.db = db; }
 
+        /// <summary>
+        /// A new section, kept as the drawing keeps a section's data: its name (eFwfmAttSectProf) and
+        /// its type and dimensions (eFwfmAttSectDimensions: outer width and height, web and flange).
+        /// </summary>
         public int AddSection(ProfileSectionParametric section)
         {
             DrawingEntity e = db.Add("PROFILE_SECTION", "RbcxProfileSection");
             e.Values["Object"] = section;
             e.Text = section.Name;
+            e.Data.Attribute(eRBCX_ATT.eFwfmAttSectProf).Set(eRBCX_PAR.eFwfmParNameSection, section.Name);
+            ValueBag dimensions = e.Data.Attribute(eRBCX_ATT.eFwfmAttSectDimensions);
+            ProfileSectionL l = section as ProfileSectionL;
+            ProfileSectionT t = section as ProfileSectionT;
+            SectionType type = section is ProfileSectionRectangular ? SectionType.Rectangular : section is ProfileSectionRound ? SectionType.Circular
+                : l != null ? SectionType.L : t != null ? SectionType.T : SectionType.None;
+            dimensions.Set(eRBCX_PAR.eFwfmParTypeSection, (int)type);
+            if (type == SectionType.None)
+                return e.Id;
+            dimensions.Set(eRBCX_PAR.eFwfmParWidth, section.Width);
+            dimensions.Set(eRBCX_PAR.eFwfmParHeight, section.Height);
+            dimensions.Set(eRBCX_PAR.eFwfmParWidthWeb, l != null ? (double)l.b : t != null ? (double)t.b : 0.0);
+            dimensions.Set(eRBCX_PAR.eFwfmParWidthFlange, l != null ? (double)l.h : t != null ? (double)t.h : 0.0);
             return e.Id;
         }
 

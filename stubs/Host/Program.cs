@@ -16,8 +16,8 @@ namespace Host
             if (args.Length < 3)
             {
                 Console.WriteLine("usage: Host <revit|robot> <model file> <start class> [more]");
-                Console.WriteLine("       Host sync <revit|robot|steel|formwork> <model file> <module class> load|update [other program: BIM|StructAnal|...]");
-                Console.WriteLine("       Host sync-roundtrip <analysis model file>");
+                Console.WriteLine("       Host sync <revit|robot|steel|formwork> <model file> <module class> load|update [other program: BIM|StructAnal|... | <source host> <source model file>]");
+                Console.WriteLine("       Host sync-roundtrip <analysis model file> | <source host> <source model file> <target host> [<target model file>]");
                 Console.WriteLine("       Host inventor <model file> REX.DInventor2Robot.ExtensionModule|REX.DInventor2Robot.Application import|update|save|load");
                 Console.WriteLine("       Host revit-api <model file> <module Application class> <template file>");
                 Console.WriteLine("       Host exchange <model file> REX.DRevit2Robot.RevitToRobotCmd send|sendfile|update|updatefile [file]");

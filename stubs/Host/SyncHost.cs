@@ -1,9 +1,10 @@
 // The synchronization part of the start: a host's model file read into that host's stand-in, one
 // synchronization module (REX.ModelSynch.ISynchronizationModule) handed the host as that host hands
 // it, and the module asked to read the host model into a reference model (load) or to write the
-// reference model into the host (update); the reference model or the host model printed after. The
-// round trip reads the analysis program's model with its module and writes it into an empty BIM-host
-// document with the BIM host's module.
+// reference model into the host (update: the model that another host's module loads from its own
+// model, marked against what this host holds); the reference model or the host model printed after.
+// The round trip reads the analysis program's model with its module and writes it into an empty
+// BIM-host document with the BIM host's module (or one host's model into another's).
 using System;
 using System.Collections;
 using System.Collections.Generic;
@@ -25,17 +26,75 @@ namespace Host
         {
             AutoOk.Arm(); // nobody at the screen: a module's messages are answered OK
             if (args[0].ToLowerInvariant() == "sync-roundtrip")
-                return RoundTrip(ModelFile.Read(args[1]));
+                return RoundTrip(args);
             if (args.Length < 5)
             {
-                Console.WriteLine("usage: Host sync <revit|robot|steel|formwork> <model file> <module class> load|update [BIM|StructAnal|SteelDetailing|FormworkDetailing]");
+                Console.WriteLine("usage: Host sync <revit|robot|steel|formwork> <model file> <module class> load|update [BIM|StructAnal|SteelDetailing|FormworkDetailing | <source host> <source model file>]");
                 return 2;
             }
             Type moduleType = Program.FindType(args[3]);
             if (moduleType == null)
                 Console.WriteLine("module class not in the build: " + args[3]);
+            // update SOURCEHOST SOURCEMODEL: the reference model that the source host's module loads is written
+            if (args.Length > 6 && Modules.ContainsKey(args[5].ToLowerInvariant()))
+                return Update(args[5].ToLowerInvariant(), ModelFile.Read(args[6]), args[1].ToLowerInvariant(), ModelFile.Read(args[2]), moduleType);
             EnumSynchAppType other = args.Length > 5 ? (EnumSynchAppType)Enum.Parse(typeof(EnumSynchAppType), args[5], true) : EnumSynchAppType.BIM;
             return Run(args[1].ToLowerInvariant(), ModelFile.Read(args[2]), moduleType, args[4].ToLowerInvariant(), other);
+        }
+
+        /// <summary>The target's model as its module read it back after the last Update.</summary>
+        public static ReferenceModel ReadBack { get; private set; }
+
+        /// <summary>Each host's synchronization module and the kind of program it is to the others.</summary>
+        private static readonly Dictionary<string, KeyValuePair<string, EnumSynchAppType>> Modules = new Dictionary<string, KeyValuePair<string, EnumSynchAppType>>
+        {
+            { "revit", new KeyValuePair<string, EnumSynchAppType>("REX.ModelSynch.Rvt.SynchronizationModule", EnumSynchAppType.BIM) },
+            { "robot", new KeyValuePair<string, EnumSynchAppType>("REX.ModelSynch.Rsa.SynchronizationModule", EnumSynchAppType.StructAnal) },
+            { "steel", new KeyValuePair<string, EnumSynchAppType>("REX.ModelSynch.SolradexSteel.SynchronizationModule", EnumSynchAppType.SteelDetailing) },
+            { "formwork", new KeyValuePair<string, EnumSynchAppType>("REX.ModelSynch.SolradexFrm.SynchronizationModule", EnumSynchAppType.FormworkDetailing) },
+        };
+
+        /// <summary>
+        /// Host sync TARGETHOST TARGETMODEL MODULE update SOURCEHOST SOURCEMODEL: the source host's
+        /// module loads its reference model; the target's module loads what the target holds, and the
+        /// source's levels and members are written into it (see Mark): what the target lacks is
+        /// created, what has another section or material is updated, what the source lacks is erased.
+        /// The written model's report and the target's model read back by its module are printed.
+        /// </summary>
+        public static int Update(string sourceHost, ModelFile sourceModel, string host, ModelFile model, Type moduleType)
+        {
+            if (moduleType == null)
+                return 2;
+            AutoOk.Arm(); // nobody at the screen: a module's messages are answered OK
+            Progress progress = new Progress();
+            ISynchronizationModule source = Attach(sourceHost, sourceModel, (ISynchronizationModule)Activator.CreateInstance(Program.FindType(Modules[sourceHost].Key)));
+            ReferenceModel refModel = new ReferenceModel();
+            bool loaded = source.LoadRefModel(ref refModel, progress, Modules[host].Value);
+            progress.Done();
+            source.Close();
+            Console.WriteLine("load from " + sourceHost + ": " + loaded);
+            Console.Write(Describe(refModel));
+
+            ISynchronizationModule module = Attach(host, model, (ISynchronizationModule)Activator.CreateInstance(moduleType));
+            ReferenceModel held = new ReferenceModel();
+            bool heldLoaded = module.LoadRefModel(ref held, progress, Modules[sourceHost].Value);
+            progress.Done();
+            Console.WriteLine("load from " + host + ": " + heldLoaded);
+            ReferenceModel written = Mark(refModel, held);
+            bool updated = module.UpdateRefModel(ref written, progress);
+            progress.Done();
+            Console.WriteLine("update of " + host + ": " + updated);
+            foreach (RefElementBase element in Elements(written))
+                Console.WriteLine("  " + element.GetType().Name + " " + (element.UnId != null ? element.UnId.AsString() : "-") + " " + Report(element));
+            PrintHost(host);
+            ReadBack = new ReferenceModel();
+            ReferenceModel readBack = ReadBack;
+            bool read = module.LoadRefModel(ref readBack, progress, Modules[sourceHost].Value);
+            progress.Done();
+            Console.WriteLine("read back: " + read);
+            Console.Write(Describe(readBack));
+            module.Close();
+            return loaded && heldLoaded && updated && read ? 0 : 1;
         }
 
         /// <summary>One job of a module on one host; other is the kind of program on the other side.</summary>
@@ -69,24 +128,13 @@ namespace Host
             return result ? 0 : 1;
         }
 
-        /// <summary>Host sync-roundtrip &lt;analysis model&gt;: the analysis program's model read by its module and written by the BIM host's module into an empty document.</summary>
-        public static int RoundTrip(ModelFile robotModel)
+        /// <summary>Host sync-roundtrip &lt;analysis model&gt;: the analysis program's model read by its module and written by the BIM host's module into an empty document; or Host sync-roundtrip SOURCEHOST SOURCEMODEL TARGETHOST [TARGETMODEL]: the source's model written into the target's (empty where no model is named).</summary>
+        public static int RoundTrip(string[] args)
         {
-            ISynchronizationModule robot = Attach("robot", robotModel, (ISynchronizationModule)Activator.CreateInstance(Program.FindType("REX.ModelSynch.Rsa.SynchronizationModule")));
-            ReferenceModel refModel = new ReferenceModel();
-            Progress progress = new Progress();
-            bool loaded = robot.LoadRefModel(ref refModel, progress, EnumSynchAppType.BIM);
-            progress.Done();
-            Console.WriteLine("load from the analysis program: " + loaded);
-            Console.Write(Describe(refModel));
-            MarkForCreate(refModel);
-
-            ISynchronizationModule bim = Attach("revit", new ModelFile(), (ISynchronizationModule)Activator.CreateInstance(Program.FindType("REX.ModelSynch.Rvt.SynchronizationModule")));
-            bool updated = bim.UpdateRefModel(ref refModel, progress);
-            progress.Done();
-            Console.WriteLine("update of the BIM host: " + updated);
-            PrintHost("revit");
-            return loaded && updated ? 0 : 1;
+            if (args.Length < 4)
+                return Update("robot", ModelFile.Read(args[1]), "revit", new ModelFile(), Program.FindType(Modules["revit"].Key));
+            string target = args[3].ToLowerInvariant();
+            return Update(args[1].ToLowerInvariant(), ModelFile.Read(args[2]), target, args.Length > 4 ? ModelFile.Read(args[4]) : new ModelFile(), Program.FindType(Modules[target].Key));
         }
 
         /// <summary>The host's stand-in with the model in it, handed to the module as that host hands it.</summary>
@@ -185,8 +233,8 @@ namespace Host
         }
 
         /// <summary>
-        /// A drawing of the detailing host: "drawing NAME" names its file, "section NAME db=DATABASE"
-        /// and "material NAME db=DATABASE" are entries of its catalogues (of a formwork drawing,
+        /// A drawing of the detailing host: "drawing NAME" names its file, "section NAME db=DATABASE
+        /// [h=HEIGHT b=WIDTH]" and "material NAME db=DATABASE" are entries of its catalogues (of a formwork drawing,
         /// "material NAME type=MATERIALTYPE weight=UNITWEIGHT" is a material of the drawing, in N/m3);
         /// every other line is an
         /// object of the drawing: "KIND NAME object=CLASS attr.key=value ... key=value", the kind an
@@ -222,7 +270,7 @@ namespace Host
                 // the sections and materials of the drawing's catalogues: "section NAME db=DATABASE"
                 if (line.Kind == "section" || line.Kind == "material")
                 {
-                    (line.Kind == "section" ? h.Database.Sections : h.Database.Materials).Add(new[] { line["db"] ?? "", line.Name, line["type"] ?? "" });
+                    (line.Kind == "section" ? h.Database.Sections : h.Database.Materials).Add(line.Has("h") ? new[] { line["db"] ?? "", line.Name, line["type"] ?? "", line["h"], line["b"] } : new[] { line["db"] ?? "", line.Name, line["type"] ?? "" });
                     continue;
                 }
                 DrawingEntity e = h.Database.Add(line.Kind.ToUpperInvariant(), line["object"]);
@@ -284,11 +332,80 @@ namespace Host
             return double.TryParse(text, NumberStyles.Float, CultureInfo.InvariantCulture, out number) ? (object)number : text;
         }
 
-        /// <summary>Every element of the reference model is new to the host it is written into.</summary>
-        private static void MarkForCreate(ReferenceModel refModel)
+        /// <summary>
+        /// The source's levels and members marked for the target that holds held: a level at the
+        /// elevation of one of the target's is that level, else created; a member of the kind and at
+        /// the place (a column's plan point, a beam's or brace's two ends) of one of the target's is
+        /// that member, its section or material updated where they differ, else created; a member of
+        /// the target's that the source lacks is erased. The source's other elements are not written.
+        /// </summary>
+        public static ReferenceModel Mark(ReferenceModel source, ReferenceModel held)
         {
-            foreach (RefElementBase element in Elements(refModel))
-                element.Mark4Create = true;
+            ReferenceModel written = new ReferenceModel();
+            for (int i = 0; i < source.SizeLevel(); i++)
+            {
+                RefLevel level = source.GetLevel(i);
+                RefLevel same = held.LevelArr.FirstOrDefault(l => Math.Abs(l.m_elevation - level.m_elevation) < 0.01);
+                if (same != null)
+                    level.UnId = same.UnId;
+                level.Mark4Create = same == null;
+                written.Add(level);
+            }
+            List<RefFamilyInstance> left = Enumerable.Range(0, held.SizeFamInst()).Select(held.GetFamInstance).ToList();
+            for (int i = 0; i < source.SizeFamInst(); i++)
+            {
+                RefFamilyInstance member = source.GetFamInstance(i);
+                RefFamilyInstance same = left.FirstOrDefault(h => h.structuralType == member.structuralType && SamePlace(Ends(h), Ends(member)));
+                member.Mark4Create = same == null;
+                if (same != null)
+                {
+                    left.Remove(same);
+                    member.UnId = same.UnId;
+                    member.UpdateSection = Key(same.SectionFT.ft) != Key(member.SectionFT.ft);
+                    member.UpdateMaterial = Key(same.MaterialFT.ft) != Key(member.MaterialFT.ft);
+                }
+                written.Add(member);
+            }
+            foreach (RefFamilyInstance gone in left)
+            {
+                gone.Mark4Delete = true;
+                written.Add(gone);
+            }
+            return written;
+        }
+
+        /// <summary>A member's place: a column's plan point (its foot), a beam's or brace's two ends.</summary>
+        private static REX.Common.Geometry.REXxyz[] Ends(RefFamilyInstance member)
+        {
+            REX.ModelSynch.Data.DataLocation location = member is RefColumn ? ((RefColumn)member).location : member is RefBeam ? ((RefBeam)member).location : ((RefBrace)member).location;
+            REX.ModelSynch.Data.DataLocationCurve curve = location as REX.ModelSynch.Data.DataLocationCurve;
+            if (curve == null)
+                return new[] { ((REX.ModelSynch.Data.DataLocationPoint)location).Point };
+            REX.Common.Geometry.REXxyz start = curve.curve.GetEndPoint(0), end = curve.curve.GetEndPoint(1);
+            if (member is RefColumn)
+                return new[] { start.z <= end.z ? start : end };
+            return new[] { start, end };
+        }
+
+        private static bool SamePlace(REX.Common.Geometry.REXxyz[] a, REX.Common.Geometry.REXxyz[] b)
+        {
+            Func<REX.Common.Geometry.REXxyz, REX.Common.Geometry.REXxyz, bool> near = (p, q) => Math.Abs(p.x - q.x) < 0.01 && Math.Abs(p.y - q.y) < 0.01 && (a.Length == 1 || Math.Abs(p.z - q.z) < 0.01);
+            if (a.Length != b.Length)
+                return false;
+            return a.Length == 1 ? near(a[0], b[0]) : (near(a[0], b[0]) && near(a[1], b[1])) || (near(a[0], b[1]) && near(a[1], b[0]));
+        }
+
+        /// <summary>A section's or material's name as the hosts compare it: its type name without spaces.</summary>
+        private static string Key(REX.ContentGenerator.Families.REXFamilyType type)
+        {
+            return type == null ? "" : type.TypeName.Replace(" ", "").ToUpperInvariant();
+        }
+
+        private static string Report(RefElementBase element)
+        {
+            string done = element.Mark4Create ? "create" : element.Mark4Delete ? "erase" : (element.UpdateSection ? "section " : "") + (element.UpdateMaterial ? "material" : "");
+            string failed = (element.CreationFailed ? " CreationFailed" : "") + (element.DeletionFailed ? " DeletionFailed" : "") + (element.SectionUpdateFailed ? " SectionUpdateFailed" : "") + (element.MaterialUpdateFailed ? " MaterialUpdateFailed" : "");
+            return (done.Trim().Length == 0 ? "as held" : done.Trim()) + failed;
         }
 
         private static IEnumerable<RefElementBase> Elements(ReferenceModel m)

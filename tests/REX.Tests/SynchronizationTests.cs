@@ -95,11 +95,54 @@ namespace REX.Tests
         [Fact]
         public void AnalysisProgramModelIsWrittenIntoTheBimHost()
         {
-            Assert.Equal(0, SyncHost.RoundTrip(Sample("sync-frame.model")));
+            Assert.Equal(0, SyncHost.Update("robot", Sample("sync-frame.model"), "revit", new ModelFile(), typeof(REX.ModelSynch.Rvt.SynchronizationModule)));
 
             List<FamilyInstance> columns = SyncHost.BimDocument.AllElements.OfType<FamilyInstance>().ToList();
             Assert.Equal(new[] { "HEA 200", "HEA 200", "HEB 200", "HEB 200" }, columns.Select(c => c.Symbol.Name));
             Assert.Equal(6.0 / 0.3048, columns.Max(c => ((LocationPoint)c.Location).Point.X), 3);
+            // each column on the level made for it, 3.5 m high
+            Level level = SyncHost.BimDocument.AllElements.OfType<Level>().Single();
+            Assert.All(columns, c => Assert.Equal(level.Id, c.get_Parameter(BuiltInParameter.FAMILY_TOP_LEVEL_PARAM).AsElementId()));
+            Assert.All(columns, c => Assert.Equal(3.5 / 0.3048, c.get_Parameter(BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM).AsDouble(), 6));
+            // and read back so by 001
+            Assert.Equal(3.5, Member<RefColumn>(SyncHost.ReadBack, 3).topLevel.Offset, 6);
+            Assert.Equal("HEB 200", Member<RefColumn>(SyncHost.ReadBack, 3).SectionFT.ft.TypeName);
+        }
+
+        [Fact]
+        public void SteelDrawingTakesTheAnalysisProgramsColumns()
+        {
+            // the drawing's column at 0,0 re-sectioned, the column at 6,0 created, the beam erased
+            SyncHost.Update("robot", Sample("sync-frame-beam.model"), "steel", Sample("sync-steel.model"), typeof(REX.ModelSynch.SolradexSteel.SynchronizationModule));
+
+            Assert.Equal(2, SyncHost.ReadBack.SizeFamInst());
+            Assert.Equal("HEB 200", Member<RefColumn>(SyncHost.ReadBack, 0).SectionFT.ft.TypeName);
+            RefColumn created = Member<RefColumn>(SyncHost.ReadBack, 1);
+            Assert.Equal(6.0, ((DataLocationPoint)created.location).Point.x, 6);
+            Assert.Equal(3.5, created.topLevel.Offset, 6);
+            Assert.Equal("HEA 200", created.SectionFT.ft.TypeName);
+        }
+
+        [Fact]
+        public void FormworkDrawingTakesTheBimHostsColumns()
+        {
+            // C1 at 0,0 re-sectioned to 400x400, the column at 6,0 created in the storey, C9 erased
+            Assert.Equal(0, SyncHost.Update("revit", Sample("sync-building.model"), "formwork", Sample("sync-formwork-frame.model"), typeof(REX.ModelSynch.SolradexFrm.SynchronizationModule)));
+
+            Assert.Equal(2, SyncHost.ReadBack.SizeFamInst());
+            Assert.Equal("400x400", Member<RefColumn>(SyncHost.ReadBack, 0).SectionFT.ft.TypeName);
+            RefColumn created = Member<RefColumn>(SyncHost.ReadBack, 1);
+            Assert.Equal(6.0, ((DataLocationPoint)created.location).Point.x, 2);
+            Assert.Equal("Storey1", created.topLevel.LevelRef.LevelName);
+            Assert.Equal("400x400", created.SectionFT.ft.TypeName);
+        }
+
+        [Fact]
+        public void AnEmptyMaterialNameIsNoDatabaseMaterial()
+        {
+            REXFamilyType material = new REXFamilyConverter().GetFamilyDefault(EElementType.FamilyInstance, EMaterial.Custom, ECategoryType.Material, "");
+
+            Assert.Equal("", material.TypeName);
         }
 
         [Fact]

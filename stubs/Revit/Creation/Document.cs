@@ -103,13 +103,25 @@ namespace Autodesk.Revit.Creation
             instance.StructuralType = type;
             instance.Category = symbol == null ? null : symbol.Category;
             Structural(instance, level == null ? ElementId.InvalidElementId : level.Id);
+            // placed without a facing, a member faces the way the host gives it: a column the plan's
+            // y axis turned by its rotation, a beam or brace square to its line in plan
+            LocationPoint point = instance.Location as LocationPoint;
+            LocationCurve line = instance.Location as LocationCurve;
+            if (instance.FacingOrientation == null && point != null)
+                instance.FacingOrientation = new XYZ(-Math.Sin(point.Rotation), Math.Cos(point.Rotation), 0);
+            else if (instance.FacingOrientation == null && line != null)
+            {
+                XYZ d = line.Curve.get_EndPoint(1) - line.Curve.get_EndPoint(0);
+                double plan = Math.Sqrt(d.X * d.X + d.Y * d.Y);
+                instance.FacingOrientation = plan > 1e-9 ? new XYZ(-d.Y / plan, d.X / plan, 0) : new XYZ(0, 1, 0);
+            }
             return Document.AddElement(instance);
         }
 
         /// <summary>
         /// The parameters the host gives a placed structural member, under their names: a column its
-        /// base and top level (the level it is placed on) with their offsets, its cross-section
-        /// rotation and material; a beam or brace its reference level, end
+        /// base and top level (the level it is placed on) with their offsets, its analytical
+        /// projections, cross-section rotation and material; a beam or brace its reference level, end
         /// offsets, justifications, rotation, extensions and material.
         /// </summary>
         private static void Structural(FamilyInstance instance, ElementId level)
@@ -120,6 +132,8 @@ namespace Autodesk.Revit.Creation
                 Add(instance, "Top Level", BuiltInParameter.FAMILY_TOP_LEVEL_PARAM, level);
                 Add(instance, "Base Offset", BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM, 0.0);
                 Add(instance, "Top Offset", BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM, 0.0);
+                Add(instance, "Top Vertical Projection", BuiltInParameter.STRUCTURAL_ANALYTICAL_ROD_TOP, ElementId.InvalidElementId);
+                Add(instance, "Bottom Vertical Projection", BuiltInParameter.STRUCTURAL_ANALYTICAL_ROD_BOTTOM, ElementId.InvalidElementId);
             }
             else if (instance.StructuralType == StructuralType.Beam || instance.StructuralType == StructuralType.Brace)
             {
