@@ -71,6 +71,7 @@ namespace Autodesk.SOLRADEX.Steel
             entity = host.Database.Add(type.ToString(), ObjectNameOf(type));
             string name;
             entity.Data.Name = DataNames.TryGetValue(entity.ObjectName, out name) ? name : type.ToString();
+            new IRbcsDotTools(host).loadDOFromRegistryDefaults(entity.Id); // a new object starts from the host's defaults
         }
 
         /// <summary>The name of a new object's data, by its class, as the steel module's readers know it.</summary>

@@ -162,9 +162,14 @@ namespace RobotOM
 
         public IRobotLabel GetLabel(IRobotLabelType type)
         {
-            string name;
+            string name, material;
             if (!labelNames.TryGetValue(type, out name)) return null;
-            return owner.LabelServer.Get(type, name);
+            RobotLabelClass label = (RobotLabelClass)owner.LabelServer.Get(type, name);
+            // a bar's section, as the bar hands it (a copy), is of the bar's material where the section names none
+            RobotBarSectionDataClass section = label == null ? null : label.Data as RobotBarSectionDataClass;
+            if (section != null && section.MaterialName == "" && labelNames.TryGetValue(IRobotLabelType.I_LT_MATERIAL, out material))
+                section.MaterialName = material;
+            return label;
         }
 
         public string GetLabelName(IRobotLabelType type)

@@ -17,7 +17,8 @@ namespace REX.Tests
     public class SteelConnectionHostTests
     {
         // (a) 003, column base, in the BIM host: on the selected column its main form opens; OK
-        // generates the connection's family and places one instance of it at the column's base.
+        // generates the connection's family and places one instance of it at the column's base; a second
+        // run on the column edits that connection and leaves one.
         [Fact]
         public void ColumnBaseInTheBimHostPlacesTheConnectionOnTheColumn()
         {
@@ -38,6 +39,9 @@ namespace REX.Tests
             Assert.Equal(10.0, at.X, 6);
             Assert.Equal(5.0, at.Y, 6);
             Assert.Equal(0.0, at.Z, 6);
+            // run again on the column: its connection is edited and replaced, one stays
+            Assert.Equal(Result.Succeeded, BimHost.Execute(new REX.DSteelConnColumnB.DirectRevitAccess(), ui, ref message));
+            Assert.Single(doc.AllElements.OfType<FamilyInstance>(), e => e != column);
         }
 
         // (c) 024, end plate, in the BIM host: on the selected steel column and beam (I sections) the
@@ -150,6 +154,9 @@ namespace REX.Tests
             // the bolt group: rows and columns of bolts, set out on the plate's face
             var bolts = h.Database.Entities.Single(e => e.Data.Count("RBCS_DRILL_A_DRMAP") > 0 && e.Data.Attribute("RBCS_DRILL_A_DRMAP").Get<int>("RBCS_DRILL_P_ROW") > 0);
             Assert.Equal(145.0 + 14, bolts.Data.Attribute("RBCS_BOLT_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_BOLT_P_ORIGIN").x, 6);
+            // of the host's default bolt (the drawing's registry line): its diameter and grade
+            Assert.Equal(20.0, bolts.Data.Attribute("RBCS_BOLT_A_GENERAL").Get<double>("RBCS_BOLT_P_DIAMETER"), 6);
+            Assert.Equal("8.8", bolts.Data.Attribute("RBCS_BOLT_A_GENERAL").Get<string>("RBCS_BOLT_P_GRADE"));
 
             // the scratch bolt of the module's bolt values left the drawing: one bolt object, the group
             Assert.Single(h.Database.Entities, e => e.ObjectName == "RbCSMdlBolt");
