@@ -79,12 +79,7 @@ namespace Host
             Console.WriteLine("BIM host run: " + Execute((IExternalCommand)Activator.CreateInstance(command), ui, ref message));
 
             REX.Common.REXApplication application = (REX.Common.REXApplication)Activator.CreateInstance(start);
-            REXContext context = new REXContext();
-            context.Control.Mode = REXMode.Editing;
-            context.Control.ControlMode = REXControlMode.Revit;
-            ExternalCommandData data = new ExternalCommandData(ui);
-            ElementSet elements = ui.ActiveUIDocument.Selection.Elements;
-            new REX.Common.REXDirectRevitAccess().PresetContext(ref data, ref message, ref elements, ref context);
+            REXContext context = Context(ui, new ExternalCommandData(ui), message);
             REX.Common.REXController.SetRunContext(ref context, "Robot");
             REX.Common.Robot.RobotReinfSettings caller = new REX.Common.Robot.RobotReinfSettings();
             caller.IsFreezed = true;
@@ -158,18 +153,26 @@ namespace Host
         }
 
         /// <summary>
+        /// The context the BIM host hands a module on the selection: its command data, the selected
+        /// elements and the message, as a command's start presets it.
+        /// </summary>
+        public static REXContext Context(UIApplication ui, ExternalCommandData data, string message)
+        {
+            REXContext context = new REXContext();
+            context.Control.Mode = REXMode.Editing;
+            context.Control.ControlMode = REXControlMode.Revit;
+            ElementSet elements = ui.ActiveUIDocument.Selection.Elements;
+            new REX.Common.REXDirectRevitAccess().PresetContext(ref data, ref message, ref elements, ref context);
+            return context;
+        }
+
+        /// <summary>
         /// The module created on the host's selection without its window, in the host's API context, and
         /// the API object it hands out.
         /// </summary>
         public static REX.API.IExtensionAPI CreateApi(REX.Common.REXApplication application, UIApplication ui)
         {
-            REXContext context = new REXContext();
-            context.Control.Mode = REXMode.Editing;
-            context.Control.ControlMode = REXControlMode.Revit;
-            ExternalCommandData data = new ExternalCommandData(ui);
-            ElementSet elements = ui.ActiveUIDocument.Selection.Elements;
-            string message = "";
-            new REX.Common.REXDirectRevitAccess().PresetContext(ref data, ref message, ref elements, ref context);
+            REXContext context = Context(ui, new ExternalCommandData(ui), "");
             REX.Common.REXController.SetAPIRunContext(ref context);
             context.Extension.References["REX_NoUI"] = true;
             if (!new REXEnvironment(context.Control.EngineVersion).LoadEngine(ref context) || !application.Create(ref context))

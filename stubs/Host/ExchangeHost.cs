@@ -10,7 +10,6 @@ using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using System.Windows.Forms;
-using System.Xml.Linq;
 using Form = System.Windows.Forms.Form;
 using Autodesk.Revit.DB;
 using Autodesk.Revit.UI;
@@ -33,8 +32,7 @@ namespace Host
             Result result = Result.Failed;
             if (command != null)
             {
-                RobotOM.RobotHost.Start(); // the analysis program running
-                InstallSections();
+                RobotOM.RobotHost.Start(); // the analysis program running, with its section databases installed
                 Dictionary<Element, string> sent = null;
                 if (update)
                 {
@@ -64,28 +62,6 @@ namespace Host
             if (command != null)
                 PrintAnalysisModel(RobotOM.RobotHost.Structure);
             return result == Result.Failed ? 1 : 0;
-        }
-
-        /// <summary>
-        /// The section databases installed with the analysis program: the catalogue's rolled profiles as the
-        /// content generator ships them (its Sections.xml), each database under its name ("EURO"); the shapes
-        /// the program has a code for (I, T) with their height, width and thicknesses (m).
-        /// </summary>
-        public static void InstallSections()
-        {
-            XDocument catalogue;
-            using (Stream stream = typeof(REX.ContentGenerator.Converters.REXFamilyConverter).Assembly.GetManifestResourceStream("REX.ContentGenerator.Data.Sections.xml"))
-                catalogue = XDocument.Load(stream);
-            foreach (XElement database in catalogue.Root.Elements("Database"))
-                foreach (XElement section in database.Elements("Section").Where(e => (string)e.Attribute("Shape") == "I" || (string)e.Attribute("Shape") == "T"))
-                {
-                    RobotOM.RobotBarSectionData data = RobotOM.RobotHost.AddDatabaseSection((string)database.Attribute("Name"), (string)section.Attribute("Name"));
-                    data.ShapeType = (string)section.Attribute("Shape") == "I" ? RobotOM.IRobotBarSectionShapeType.I_BSST_IPE : RobotOM.IRobotBarSectionShapeType.I_BSST_TEE;
-                    data.SetValue(RobotOM.IRobotBarSectionDataValue.I_BSDV_H, (double)section.Attribute("h"));
-                    data.SetValue(RobotOM.IRobotBarSectionDataValue.I_BSDV_B, (double)section.Attribute("b"));
-                    data.SetValue(RobotOM.IRobotBarSectionDataValue.I_BSDV_TF, (double)section.Attribute("tf"));
-                    data.SetValue(RobotOM.IRobotBarSectionDataValue.I_BSDV_TW, (double)section.Attribute("tw"));
-                }
         }
 
         /// <summary>

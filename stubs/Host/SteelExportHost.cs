@@ -49,7 +49,6 @@ namespace Host
             // the model sent to the analysis program, running with its section databases
             RobotOM.RobotApplicationClass.StopRunning();
             RobotOM.RobotHost.Start();
-            ExchangeHost.InstallSections();
             string message = "";
             AutoOk.Arm();
             AutoOk.Answer = form => { foreach (Control send in form.Controls.Find("RadioButtonSend", true)) ((RadioButton)send).Checked = true; };
@@ -60,12 +59,8 @@ namespace Host
                 AnalysisHost.AddJoint(line);
 
             // the program's context in the BIM host, the engine's current one
-            REXContext context = new REXContext();
-            context.Control.Mode = REXMode.Editing;
-            context.Control.ControlMode = REXControlMode.Revit;
             ExternalCommandData data = new ExternalCommandData(ui);
-            ElementSet selection = ui.ActiveUIDocument.Selection.Elements;
-            new REX.Common.REXDirectRevitAccess().PresetContext(ref data, ref message, ref selection, ref context);
+            REXContext context = BimHost.Context(ui, data, message);
             result = EConnectionExportResult.FailedToLaunchModule;
             if (!new REXEnvironment(context.Control.EngineVersion).LoadEngine(ref context))
                 return null;

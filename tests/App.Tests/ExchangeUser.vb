@@ -21,7 +21,6 @@ Public Module ExchangeUser
     ''' type names of the windows answered, each followed by the rows of its tables ("row " and the cells).
     ''' </summary>
     Public Function Run(ByVal ui As Autodesk.Revit.UI.UIApplication, ByVal update As Boolean, ByVal toFile As Boolean, ByVal fileName As String, ByVal answered As List(Of String)) As Autodesk.Revit.UI.Result
-        Host.ExchangeHost.InstallSections() ' the section databases installed with the analysis program
         Dim seen As New HashSet(Of Form)
         Dim failed As Exception = Nothing
         Dim message As String = ""
