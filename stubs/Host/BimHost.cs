@@ -255,8 +255,11 @@ namespace Host
             }
             if (line.Has("level"))
                 element.Level = (Level)named[line["level"]];
-            if (line.Has("material"))
-                element.AddParameter(BuiltInParameter.MATERIAL_ID_PARAM, named[line["material"]].Id).Definition.ParameterType = ParameterType.Material; // the host's material parameter is of the material type
+            // the host's material parameter is of the material type; a column's and a beam's or brace's under the name the host gives it
+            if (line.Has("material") && (line.Kind == "column" || line.Kind == "beam" || line.Kind == "brace"))
+                element.AddParameter(new InternalDefinition(line.Kind == "column" ? "Column Material" : "Beam Material", BuiltInParameter.MATERIAL_ID_PARAM) { ParameterType = ParameterType.Material }, StorageType.ElementId).Set(named[line["material"]].Id);
+            else if (line.Has("material"))
+                element.AddParameter(BuiltInParameter.MATERIAL_ID_PARAM, named[line["material"]].Id).Definition.ParameterType = ParameterType.Material;
             foreach (KeyValuePair<string, string> pair in line.Values.Where(p => !Known.Contains(p.Key)))
                 AddParameter(element, pair.Key, pair.Value, named);
             return element;

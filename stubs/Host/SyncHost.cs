@@ -59,7 +59,8 @@ namespace Host
         /// module loads its reference model; the target's module loads what the target holds, and the
         /// source's levels and members are written into it (see Mark): what the target lacks is
         /// created, what has another section or material is updated, what the source lacks is erased.
-        /// The written model's report and the target's model read back by its module are printed.
+        /// The written model's report and the target's model read back by its module are printed; where the
+        /// source's load fails, the target is left as it is.
         /// </summary>
         public static int Update(string sourceHost, ModelFile sourceModel, string host, ModelFile model, Type moduleType)
         {
@@ -74,6 +75,8 @@ namespace Host
             source.Close();
             Console.WriteLine("load from " + sourceHost + ": " + loaded);
             Console.Write(Describe(refModel));
+            if (!loaded)
+                return 1; // the source's module reports its load failed: nothing is written into the target
 
             ISynchronizationModule module = Attach(host, model, (ISynchronizationModule)Activator.CreateInstance(moduleType));
             ReferenceModel held = new ReferenceModel();
