@@ -92,7 +92,9 @@ namespace Autodesk.SOLRADEX.Formwork
         /// <summary>A new object of the editor's type, in the storey that the user works in (SetActiveStorey).</summary>
         public int Create()
         {
-            DrawingEntity e = db.Add(type.ToString(), "RbcxMdl" + type, data);
+            // the object's kind is its object type (OBJ_...), the type its editor was made for
+            string kind = Array.Find(Enum.GetNames(typeof(eRBCX_OBJ)), n => n.StartsWith("OBJ_") && Enum.Parse(typeof(eRBCX_OBJ), n).Equals(type)) ?? type.ToString();
+            DrawingEntity e = db.Add(kind, "RbcxMdl" + kind, data);
             object storey = db.Settings.Attribute("RBCX").Get("ACTIVE_STOREY");
             if (storey != null)
                 e.Values["Storey"] = storey;
@@ -443,13 +445,27 @@ namespace Autodesk.SOLRADEX.Formwork
 
         private static RbctDotSegment2d Seg(DrawingEntity e, string key) { return e != null && e.Values.ContainsKey(key) ? (RbctDotSegment2d)e.Values[key] : null; }
 
-        /// <summary>The beam's axis, with its placement and reference curves through the refs.</summary>
+        /// <summary>
+        /// The beam's axis, with its placement and reference curves through the refs; a beam that the
+        /// beam editor made has the line (or arc) of the points it was made with as all three.
+        /// </summary>
         public RbctDotSegment2d GetBeamAxis(int beam, ref RbctDotSegment2d placementCurve, ref RbctDotSegment2d referenceCurve)
         {
             DrawingEntity e = db.Get(beam);
-            placementCurve = Seg(e, "PCurve");
-            referenceCurve = Seg(e, "RCurve");
-            return Seg(e, "Axis");
+            RbctDotSegment2d made = e == null ? null : Made(e.Data.Attribute(eRBCX_ATT.IdCsV2ItemChainAddEnd));
+            placementCurve = Seg(e, "PCurve") ?? made;
+            referenceCurve = Seg(e, "RCurve") ?? made;
+            return Seg(e, "Axis") ?? made;
+        }
+
+        /// <summary>The segment of a chain's points: start and last point, or start, middle and end point.</summary>
+        private static RbctDotSegment2d Made(ValueBag chain)
+        {
+            RbctDotPoint2d start = chain.Get<RbctDotPoint2d>(eRBCX_PAR.eRbcxParStartPoint), middle = chain.Get<RbctDotPoint2d>(eRBCX_PAR.eRbcxParMiddlePoint);
+            RbctDotPoint2d end = chain.Get<RbctDotPoint2d>(middle != null ? eRBCX_PAR.eRbcxParEndPoint : eRBCX_PAR.eRbcxParLastPoint);
+            if (start == null || end == null)
+                return null;
+            return middle != null ? (RbctDotSegment2d)new RbctDotCircArc2d(start, middle, end) : new RbctDotLineSeg2d(start, end);
         }
     }
 

@@ -2,11 +2,9 @@
 // sub-namespaces). Members are the ones the project names; values run in order of first use.
 namespace Autodesk.SOLRADEX.Formwork.Enums
 {
+    /// <summary>Object types; the type a beam, slab, footing or wall editor is made for is the type of the object it makes (030 lists by the one and erases by the other).</summary>
     public enum eRBCX_OBJ
     {
-        solradexIdd_BEAM,
-        eRBCX_OBJ_FOUNDATION,
-        eRBCX_OBJ_SLAB,
         RBCX_OBJ_OPENING,
         OBJ_COLUMN,
         OBJ_BEAM,
@@ -15,7 +13,10 @@ namespace Autodesk.SOLRADEX.Formwork.Enums
         OBJ_WALL,
         OBJ_FORMWORK,
         OBJ_CASTUNIT,
-        RBCX_WALL,
+        solradexIdd_BEAM = OBJ_BEAM,
+        eRBCX_OBJ_FOUNDATION = OBJ_FOOTING,
+        eRBCX_OBJ_SLAB = OBJ_SLAB,
+        RBCX_WALL = OBJ_WALL,
     }
 
     public enum eRBCX_PAR
