@@ -110,6 +110,17 @@ namespace REX.Tests
         }
 
         [Fact]
+        public void BimHostTakesTheAnalysisProgramsSectionAndMaterial()
+        {
+            // C1 at 0,0 re-sectioned to HEB200 of S355
+            Assert.Equal(0, SyncHost.Update("robot", Sample("sync-frame-beam.model"), "revit", Sample("sync-steel-building.model"), typeof(REX.ModelSynch.Rvt.SynchronizationModule)));
+
+            RefColumn column = Member<RefColumn>(SyncHost.ReadBack, 0);
+            Assert.Equal("HEB 200", column.SectionFT.ft.TypeName);
+            Assert.Equal("S355", column.MaterialFT.ft.TypeName);
+        }
+
+        [Fact]
         public void SteelDrawingTakesTheAnalysisProgramsColumns()
         {
             // the drawing's column at 0,0 re-sectioned, the column at 6,0 created, the beam erased
@@ -126,10 +137,13 @@ namespace REX.Tests
         [Fact]
         public void FormworkDrawingTakesTheBimHostsColumns()
         {
-            // C1 at 0,0 re-sectioned to 400x400, the column at 6,0 created in the storey, C9 erased
+            // C1 at 0,0 re-sectioned to 400x400, the column at 6,0 and the concrete beam created in the storey, C9 erased
             Assert.Equal(0, SyncHost.Update("revit", Sample("sync-building.model"), "formwork", Sample("sync-formwork-frame.model"), typeof(REX.ModelSynch.SolradexFrm.SynchronizationModule)));
 
-            Assert.Equal(2, SyncHost.ReadBack.SizeFamInst());
+            Assert.Equal(3, SyncHost.ReadBack.SizeFamInst());
+            RefBeam beam = Member<RefBeam>(SyncHost.ReadBack, 2);
+            Assert.Equal("300x500", beam.SectionFT.ft.TypeName);
+            Assert.Equal(6.0, beam.location.curve.LastPoint.x, 2);
             Assert.Equal("400x400", Member<RefColumn>(SyncHost.ReadBack, 0).SectionFT.ft.TypeName);
             RefColumn created = Member<RefColumn>(SyncHost.ReadBack, 1);
             Assert.Equal(6.0, ((DataLocationPoint)created.location).Point.x, 2);
