@@ -78,9 +78,9 @@ namespace Host
         private static int PrintRoad()
         {
             BridgeExtension extension = BridgeApplication.Start(REXInterfaceType.Common);
-            RoadPart road = extension.Road;
-            if (road == null)
+            if (extension == null)
                 return 1;
+            RoadPart road = extension.Road;
             LandXMLProject project;
             List<UserMessage> errors = new List<UserMessage>();
             ReadRoad(extension, BridgeExtension.RoadFile, out project, errors);
@@ -106,6 +106,8 @@ namespace Host
         private static int PrintBridge()
         {
             BridgeExtension extension = BridgeApplication.Start(REXInterfaceType.Common);
+            if (extension == null)
+                return 1;
             SampleBridge bridge = (SampleBridge)extension.Bridge;
             bridge.CalculateBridge();
             PrintElements(bridge);
@@ -140,7 +142,9 @@ namespace Host
             Autodesk.Revit.DB.Transaction command = new Autodesk.Revit.DB.Transaction(project, "Bridge");
             command.Start();
             BridgeApplication app;
-            BridgeExtension extension = BridgeApplication.Start(REXInterfaceType.Revit, out app, ui);
+            BridgeExtension extension = BridgeApplication.Start(REXInterfaceType.Revit, out app, ui, true, true);
+            if (extension == null)
+                return 1;
             Console.WriteLine("road created: " + extension.Factory.Create(extension.Road));
             AutoOk.Arm();
             bool run = app.Show();
@@ -195,6 +199,8 @@ namespace Host
             command.Start();
             BridgeApplication app;
             BridgeExtension extension = BridgeApplication.Start(REXInterfaceType.Revit, out app, ui, true, true);
+            if (extension == null)
+                return 1;
             Console.WriteLine("road created: " + extension.Factory.Create(extension.Road));
             Form window = extension.GetForm();
             window.Size = new Size(1000, 800);
@@ -276,7 +282,10 @@ namespace Host
             return Start(product, out app, null, created);
         }
 
-        /// <summary>Started as a host starts it; in the BIM host with the command data of the host's UI application; with its window or without.</summary>
+        /// <summary>
+        /// Started as a host starts it; in the BIM host with the command data of the host's UI application; with its window or without.
+        /// An extension that is to be created and is not (no road): the error box answered, the parser's errors printed, null.
+        /// </summary>
         public static BridgeExtension Start(REXInterfaceType product, out BridgeApplication app, Autodesk.Revit.UI.UIApplication ui, bool created = true, bool userInterface = false)
         {
             app = new BridgeApplication();
@@ -287,10 +296,19 @@ namespace Host
             if (ui != null)
                 context.Product.Objects["ExternalCommandData"] = new Autodesk.Revit.UI.ExternalCommandData(ui);
             new REXEnvironment(EngineLocator.GetEngineVersionName()).LoadEngine(ref context);
+            if (created)
+                AutoOk.Arm();
             bool result = app.Create(ref context);
+            if (created)
+                AutoOk.Disarm();
+            BridgeExtension extension = (BridgeExtension)app.GetExtension();
             if (created && !result)
-                throw new InvalidOperationException("the bridge extension was not created");
-            return (BridgeExtension)app.GetExtension();
+            {
+                foreach (UserMessage message in extension.RoadErrors)
+                    Console.WriteLine("error:   " + message.Message);
+                return null;
+            }
+            return extension;
         }
     }
 
@@ -299,6 +317,9 @@ namespace Host
     {
         /// <summary>The LandXML file of the road.</summary>
         public static string RoadFile;
+
+        /// <summary>The errors of 019's parser on the LandXML file.</summary>
+        public readonly List<UserMessage> RoadErrors = new List<UserMessage>();
 
         public BridgeExtension(REXApplication application) : base(application) { }
 
@@ -311,7 +332,7 @@ namespace Host
             if (ProductType == REXInterfaceType.Revit && ExtensionRevit.GetAllRoadInstances().Count > 0)
                 return data;
             LandXMLProject project;
-            data.Road = BridgeHost.ReadRoad(this, RoadFile, out project, new List<UserMessage>());
+            data.Road = BridgeHost.ReadRoad(this, RoadFile, out project, RoadErrors);
             return data;
         }
 
