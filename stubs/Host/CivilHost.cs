@@ -66,9 +66,9 @@ namespace Host
             List<UserMessage> errors = new List<UserMessage>(), warnings = new List<UserMessage>();
             RoadPart road = builder.BuildRoadObject(extension.ExtensionCivil, extendedBaseline, extendedRegion, profileItem, errors, warnings, corridor.Name);
             foreach (UserMessage message in errors)
-                Console.WriteLine("error:   " + message.Message);
+                Console.WriteLine("error:   " + builder.Convert(message, true).Description);
             foreach (UserMessage message in warnings)
-                Console.WriteLine("warning: " + message.Message);
+                Console.WriteLine("warning: " + builder.Convert(message, false).Description);
             Console.WriteLine("road '" + corridor.Name + "': " + (road == null ? "none" : "stations " + F(region.StartStation) + ".." + F(region.EndStation)));
             if (road == null)
                 return false;

@@ -194,7 +194,8 @@ namespace REX.Tests
                 new REX.Bridges.Common.CivilSupport.ComboItem(axisId, "Axis"), 0, 200, new REX.Bridges.Common.CivilSupport.ComboItem(corridor.ObjectId, "Bypass"),
                 profileItem, new List<REX.Bridges.Common.CivilSupport.ComboItem> { profileItem }, new List<REX.Bridges.Common.CivilSupport.ExtendedRegion> { extendedRegion });
             List<UserMessage> errors = new List<UserMessage>(), warnings = new List<UserMessage>();
-            RoadPart road = new REX.Bridges.Common.Extension.Civil3D.CivilRoadBuilder().BuildRoadObject(extension.ExtensionCivil, extendedBaseline, extendedRegion, profileItem, errors, warnings, "Bypass");
+            REX.Bridges.Common.Extension.Civil3D.CivilRoadBuilder builder = new REX.Bridges.Common.Extension.Civil3D.CivilRoadBuilder();
+            RoadPart road = builder.BuildRoadObject(extension.ExtensionCivil, extendedBaseline, extendedRegion, profileItem, errors, warnings, "Bypass");
 
             Assert.Empty(errors);
             Assert.NotNull(road);
@@ -212,6 +213,11 @@ namespace REX.Tests
                 Assert.Equal(0.0024, edge.X - middle.X, 4);
             }
             Assert.Equal(6, section.LeftPoint.Y - middle.Y, 3);
+
+            // a region of no length gives no alignment part: no road, and the library's own message names the road and its alignment
+            REX.Bridges.Common.CivilSupport.ExtendedRegion point = new REX.Bridges.Common.CivilSupport.ExtendedRegion(100, 100, new[] { 100.0 }, extension);
+            Assert.Null(builder.BuildRoadObject(extension.ExtensionCivil, extendedBaseline, point, profileItem, errors, warnings, "Bypass"));
+            Assert.Contains(errors, e => builder.Convert(e, true).Description.Contains("Bypass") && builder.Convert(e, true).Description.Contains("Axis"));
         }
 
         [Fact]
@@ -227,7 +233,7 @@ namespace REX.Tests
             Autodesk.Revit.DB.Transaction command = new Autodesk.Revit.DB.Transaction(project, "Bridge");
             command.Start();
             BridgeApplication app;
-            BridgeExtension extension = BridgeApplication.Start(REXInterfaceType.Revit, out app, ui);
+            BridgeExtension extension = BridgeApplication.Start(REXInterfaceType.Revit, out app, ui, true, true);
             SampleBridge bridge = (SampleBridge)extension.Bridge;
             Assert.NotNull(bridge);
             Assert.NotNull(extension.ExtensionRevit);
@@ -239,7 +245,7 @@ namespace REX.Tests
             Assert.True(extension.ExtensionRevit.IsRoadInstance(road), "road instance");
             Assert.Equal("Road", road.Symbol.get_Parameter("BrinoZas").AsString());
 
-            // the run (OK on the tool): the bridge is calculated, validated, created and its data stored
+            // the run (OK on the tool's window): the bridge is calculated, validated, created and its data stored
             Host.AutoOk.Arm(); // nobody at the screen: a message the run shows is answered OK
             Assert.True(app.Show(), "run: " + string.Join("; ", bridge.ElementMessages.Messages.Select(m => m.Element.Name + ": " + m.Message)));
             Host.AutoOk.Disarm();
@@ -258,6 +264,10 @@ namespace REX.Tests
             List<BBearing> bearings = new List<BBearing>(bridge.GetSupports().Cast<BSupportWithBearings>().SelectMany(support => support.GetBearings().GetBearingSets()).SelectMany(set => set.GetBearings()));
             foreach (BElement element in bridge.Abutments.Cast<BElement>().Concat(bridge.Piers).Concat(bearings))
                 Assert.Equal(element.Revit.FamilyName, instances.Single(i => i.Id.IntegerValue == element.RevitId).Symbol.Family.Name);
+            // each bearing on its support, across the road (within the deck's width of the support's place on the axis)
+            foreach (BSupportWithBearings support in bridge.GetSupports())
+                foreach (BBearing bearing in support.GetBearings().GetBearingSets().SelectMany(set => set.GetBearings()))
+                    Assert.InRange(Math.Sqrt(Math.Pow(bearing.Location.X - support.Location.X, 2) + Math.Pow(bearing.Location.Y - support.Location.Y, 2)), 0.1, 6);
             Assert.Equal(bridge.GetElements().Count(e => e.RevitId > 0) + bearings.Count, bridge.RevitIds.Count(id => id > 0));
             command.Commit();
 
@@ -327,6 +337,25 @@ namespace REX.Tests
                 Assert.NotNull(viewRoad);
                 Assert.True(viewRoad.Visible);
                 window.Close();
+            }
+        }
+
+        [Fact]
+        public void F_ARoadFileThatIsNotThereEndsTheStartWithTheModulesMessage()
+        {
+            string file = BridgeExtension.RoadFile;
+            BridgeExtension.RoadFile = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".xml");
+            try
+            {
+                // 006 records its error (its box answered by the host) and the extension is not created
+                BridgeApplication app;
+                Assert.Null(BridgeApplication.Start(REXInterfaceType.Common, out app, null));
+                List<REXError> errors = ((Autodesk.REX.Core.REXEngineErrors)app.GetExtension().System.Errors).Items;
+                Assert.Contains(errors, e => e.Level == REXErrorLevel.Error && !string.IsNullOrEmpty(e.Message));
+            }
+            finally
+            {
+                BridgeExtension.RoadFile = file;
             }
         }
     }

@@ -67,15 +67,14 @@ namespace REX.Bridges.Common.Extension.Civil3D
 
                 proj.ValidateAlignmentParts(td_list, errors, warn, new List<AlignmentPart>());
                 proj.GenerateAlignmentParts(td_list, errors, warn);
-                // This indexes SelectedAlignmentParts[0] before the Count check below, so it
-                // relies on GenerateAlignmentParts having produced at least one part.
-                proj.SelectedAlignmentParts[0].DefineVerticalProfile(0, 0);
-                // Set VerticalProfile to be Active
-                proj.SelectedAlignmentParts[0].VerticalGroupIndex = 0;
-                proj.SelectedAlignmentParts[0].VerticalProfileIndex = 0;
 
                 if (proj.SelectedAlignmentParts.Count > 0)
                 {
+                    proj.SelectedAlignmentParts[0].DefineVerticalProfile(0, 0);
+                    // Set VerticalProfile to be Active
+                    proj.SelectedAlignmentParts[0].VerticalGroupIndex = 0;
+                    proj.SelectedAlignmentParts[0].VerticalProfileIndex = 0;
+
                     // Topology profile index 1 is used because ConvertProfile adds the design
                     // profile as profile 0 and the terrain profile as profile 1 of the same
                     // vertical profile group.
@@ -537,8 +536,7 @@ namespace REX.Bridges.Common.Extension.Civil3D
         }
 
         /// <summary>
-        /// Fills the message's format placeholders in the order of its parameters. Parameter types
-        /// not handled below add nothing, which shifts the later placeholder indexes. Doubles are
+        /// Fills the message's format placeholders in the order of its parameters. Doubles are
         /// formatted as display length, station or angle; any other value uses ToString, and null
         /// becomes an empty string.
         /// </summary>
@@ -549,6 +547,7 @@ namespace REX.Bridges.Common.Extension.Civil3D
             {
                 switch (i.Type)
                 {
+                    case MessageParam.ParamType.String:
                     case MessageParam.ParamType.File:
                         list_param.Add(i.Value != null ? i.Value.ToString() : string.Empty);
                         break;
