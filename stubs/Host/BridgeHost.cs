@@ -131,7 +131,7 @@ namespace Host
         }
 
         /// <summary>
-        /// (c) In the BIM host with an empty project: the road created by 006's factory, the tool run (OK on it),
+        /// (c) In the BIM host with an empty project: the road created by 006's factory, the tool started with its window and run (OK on it),
         /// the project's instances printed; then the tool started again on the model, its road and bridge read
         /// back from the data stored on the road's instance, and the data of the deck's instance read back.
         /// </summary>
