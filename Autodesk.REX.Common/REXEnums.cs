@@ -56,10 +56,10 @@ namespace Autodesk.REX.Common
 		IFC_BRIDGEDESIGN = 10,
 		TDASBridge = IFC_BRIDGEDESIGN,
 		AdvanceSteel = 11,
-		WPF = 20,
+		WPF = 20, // the analysis program's joint as 003 and 024 write it: base units (angles in degrees)
 		rmUI = WPF,
 		REXInterface_Click = GT1, // 004 writes the joint as its reads take it: its own product in the analysis program
-		INTRF_USER = WPF,
+		INTRF_USER = WPF, // the joint's value arrays (bolt catalogue, spacings) that the modules convert
 		i_install = Revit, // 024's connection factory: the BIM host's lengths
 		Document = WPF,
 		REX_INTERFACE_SI = Revit, // 010's detailing-host handler: its data take the SI (metric) defaults they have for the BIM host
@@ -76,7 +76,7 @@ namespace Autodesk.REX.Common
 		RobotAutomTool = 30,
 		REX_IT_autocad = RobotAutomTool, // 007's start: the analysis program's joint tool
 		REX_INTERFACE_ETABS = 31,
-		COLUMN = 32,
+		COLUMN = Revit, // 010 in the analysis program: the column's defaults and its steels, as in the BIM host
 		BASIC = 33,
 		GENERATOR = 34,
 		REX_GS = 35,

@@ -114,8 +114,9 @@ namespace Autodesk.REX.Core
 
 		/// <summary>
 		/// Factor from base units to the units of an interface: a host that works in feet (the BIM
-		/// host) scales by the category's length power; the user interface uses display units; other
-		/// hosts work in base units.
+		/// host) scales by the category's length power; the analysis program's joints as 003's and
+		/// 024's connections write them (WPF) hold base units with angles in degrees; other hosts
+		/// work in base units.
 		/// </summary>
 		private double InterfaceFactor(string UnitName, REXInterfaceType Type)
 		{
@@ -127,7 +128,7 @@ namespace Autodesk.REX.Core
 				case REXInterfaceType.Revit:
 					return Math.Pow(1.0 / Foot, c.LengthPower);
 				case REXInterfaceType.WPF:
-					return DisplayFactor(UnitName);
+					return c.BaseName == "rad" ? 180.0 / Math.PI : 1.0;
 			}
 			return 1.0;
 		}

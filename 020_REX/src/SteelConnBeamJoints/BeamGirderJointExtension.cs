@@ -241,7 +241,7 @@ namespace SteelConnBeamJoints
                     seatBolts.ClassName = bolts.className;
                     // The host stores the diameter as an integer, so the converted value is
                     // truncated toward zero. For example, 15.9 becomes 15.
-                    seatBolts.Diameter = ( int ) units.Interface( bolts.diameter, DimensionUnits , 1 );
+                    seatBolts.Diameter = ( int ) units.Display( bolts.diameter, DimensionUnits );
                     seatBolts.DiameterName = bolts.diameterName;
                     seatBolts.Rows = bolts.rows;
                     seatBolts.Cols = bolts.cols;
@@ -250,7 +250,7 @@ namespace SteelConnBeamJoints
                     seatBolts.DistFromVertEdge = units.Interface( bolts.dist_e2, DimensionUnits , 1 );
                     seatBolts.SpacingV = units.Interface( bolts.dist_p, DimensionUnits , 1 );
                     seatBolts.SpacingH = units.Interface( bolts.dist_p2, DimensionUnits , 1 );
-                    seatBolts.Diameter = ( int ) units.Interface( bolts.diameter , DimensionUnits , 1 );
+                    seatBolts.Diameter = ( int ) units.Display( bolts.diameter, DimensionUnits );
 
                     seatBolts.CenterElement = bolts.symmetry ? 1 : 0;
                 }
@@ -271,7 +271,7 @@ namespace SteelConnBeamJoints
                     mainBolts.ClassName = bolts.className;
                     // The converted diameter is truncated toward zero when cast to the host's
                     // integer field.
-                    mainBolts.Diameter = ( int ) units.Interface( bolts.diameter, DimensionUnits, 1 );
+                    mainBolts.Diameter = ( int ) units.Display( bolts.diameter, DimensionUnits );
                     mainBolts.DiameterName = bolts.diameterName;
                     mainBolts.Rows = bolts.rows;
                     mainBolts.Cols = bolts.cols;
@@ -280,7 +280,7 @@ namespace SteelConnBeamJoints
                     mainBolts.DistFromVertElementEdge = units.Interface( bolts.dist_e2, DimensionUnits, 1 );
                     mainBolts.SpacingV = units.Interface( bolts.dist_p, DimensionUnits, 1 );
                     mainBolts.SpacingH = units.Interface( bolts.dist_p2, DimensionUnits, 1 );
-                    mainBolts.Diameter = ( int ) units.Interface( bolts.diameter , DimensionUnits , 1 );
+                    mainBolts.Diameter = ( int ) units.Display( bolts.diameter, DimensionUnits );
 
                     mainBolts.CenterElement = bolts.symmetry ? 1 : 0;
                 }
@@ -299,7 +299,7 @@ namespace SteelConnBeamJoints
                     beamBolts.ClassName = bolts.className;
                     // The converted diameter is truncated toward zero when cast to the host's
                     // integer field.
-                    beamBolts.Diameter = ( int ) units.Interface( bolts.diameter, DimensionUnits , 1 );
+                    beamBolts.Diameter = ( int ) units.Display( bolts.diameter, DimensionUnits );
                     beamBolts.DiameterName = bolts.diameterName;
                     beamBolts.Rows = bolts.rows;
                     beamBolts.Cols = bolts.cols;
@@ -308,7 +308,7 @@ namespace SteelConnBeamJoints
                     beamBolts.DistFromVertBeamEdge = units.Interface( bolts.dist_e2, DimensionUnits , 1 );
                     beamBolts.SpacingV = units.Interface( bolts.dist_p, DimensionUnits , 1 );
                     beamBolts.SpacingH = units.Interface( bolts.dist_p2, DimensionUnits , 1 );
-                    beamBolts.Diameter = ( int ) units.Interface( bolts.diameter , DimensionUnits , 1 );
+                    beamBolts.Diameter = ( int ) units.Display( bolts.diameter, DimensionUnits );
 
                     beamBolts.CenterElement = bolts.symmetry ? 1 : 0;
                 }

@@ -700,10 +700,9 @@ namespace KneeConnection
             knee.WebColumnStiffenerHUpper.Width = mainExtensionUnits.Interface(0.5 * (mainData2.Column.Dimens.b - mainData2.Column.Dimens.tw), UnitSystem, 1, REXInterfaceType.rmUI);
             knee.WebColumnStiffenerHUpper.Thick = mainExtensionUnits.Interface(mainData.HorClmn.upThick, UnitSystem, 1, REXInterfaceType.rmUI);
             knee.WebColumnStiffenerHLower.Thick = mainExtensionUnits.Interface(mainData.HorClmn.downThick, UnitSystem, 1, REXInterfaceType.rmUI);
-            // The lower stiffener's size is read back from COM values that are already in
-            // interface units, then passed through Interface a second time.
-            knee.WebColumnStiffenerHLower.Length = mainExtensionUnits.Interface(knee.WebColumnStiffenerHUpper.Length, UnitSystem, 1, REXInterfaceType.rmUI);
-            knee.WebColumnStiffenerHLower.Width = mainExtensionUnits.Interface(knee.WebColumnStiffenerHUpper.Width, UnitSystem, 1, REXInterfaceType.rmUI);
+            // The lower stiffener takes the upper one's size as written (already in the joint's units).
+            knee.WebColumnStiffenerHLower.Length = knee.WebColumnStiffenerHUpper.Length;
+            knee.WebColumnStiffenerHLower.Width = knee.WebColumnStiffenerHUpper.Width;
 
             // Пользовательские
             knee.set_Material(IRJointKneeMaterials.mRibbedConnect, mainData.HorClmn.materialName);
@@ -719,8 +718,8 @@ namespace KneeConnection
             knee.WebBeamStiffenerVLower.Exist = mainData.VerBeam.exist ? 1 : 0;
             knee.WebBeamStiffenerVUpper.Thick = mainExtensionUnits.Interface(mainData.VerBeam.upThick, UnitSystem, 1, REXInterfaceType.rmUI);
             knee.WebBeamStiffenerVLower.Thick = mainExtensionUnits.Interface(mainData.VerBeam.downThick, UnitSystem, 1, REXInterfaceType.rmUI);
-            knee.WebBeamStiffenerVLower.Length = mainExtensionUnits.Interface(knee.WebBeamStiffenerVUpper.Length, UnitSystem, 1, REXInterfaceType.rmUI);
-            knee.WebBeamStiffenerVLower.Width = mainExtensionUnits.Interface(knee.WebBeamStiffenerVUpper.Width, UnitSystem, 1, REXInterfaceType.rmUI);
+            knee.WebBeamStiffenerVLower.Length = knee.WebBeamStiffenerVUpper.Length;
+            knee.WebBeamStiffenerVLower.Width = knee.WebBeamStiffenerVUpper.Width;
 
             // Диагональные
             knee.StiffDiag.Type = (int)mainData.AddClmnWeb.Diagonal.type;

@@ -351,42 +351,42 @@ namespace SteelTubeTruss
             double eps = 1e-9;
 
             // A model value below 1e-9 is taken as unset and replaced by a default, converted from
-            // interface units. The defaults are height 80, length 500, thickness 10, and 5 for the
-            // offset. So a true zero in the model can never be read back as zero.
+            // interface units (the joint's metres): height 0.08, length 0.5, thickness 0.01, and
+            // 0.005 for the offset. So a true zero in the model can never be read back as zero.
             bs.bracketV.height = units.BaseFromInterface(tube.StiffLateral.Width, DimensionUnits);
             if (bs.bracketV.height < eps)
             {
-                bs.bracketV.height = units.BaseFromInterface(80, DimensionUnits);
+                bs.bracketV.height = units.BaseFromInterface(0.08, DimensionUnits);
             }
 
             bs.bracketV.length = units.BaseFromInterface(tube.StiffLateral.Length, DimensionUnits);
             if (bs.bracketV.length < eps)
             {
-                bs.bracketV.length = units.BaseFromInterface(500, DimensionUnits);
+                bs.bracketV.length = units.BaseFromInterface(0.5, DimensionUnits);
             }
 
             bs.bracketV.thick = units.BaseFromInterface(tube.StiffLateral.Thick, DimensionUnits);
             if (bs.bracketV.thick < eps)
             {
-                bs.bracketV.thick = units.BaseFromInterface(10, DimensionUnits);
+                bs.bracketV.thick = units.BaseFromInterface(0.01, DimensionUnits);
             }
             bs.bracketV.materialName = tube.StiffMaterial;
 
             bs.bracketH.height = units.BaseFromInterface(tube.StiffHoriz.Width, DimensionUnits);
             if (bs.bracketH.height < eps)
             {
-                bs.bracketH.height = units.BaseFromInterface(80, DimensionUnits);
+                bs.bracketH.height = units.BaseFromInterface(0.08, DimensionUnits);
             }
             bs.bracketH.length = units.BaseFromInterface(tube.StiffHoriz.Length, DimensionUnits);
             if (bs.bracketH.length < eps)
             {
-                bs.bracketH.length = units.BaseFromInterface(500, DimensionUnits);
+                bs.bracketH.length = units.BaseFromInterface(0.5, DimensionUnits);
             }
 
             bs.bracketH.thick = units.BaseFromInterface(tube.StiffHoriz.Thick, DimensionUnits);
             if (bs.bracketH.thick < eps)
             {
-                bs.bracketH.thick = units.BaseFromInterface(10, DimensionUnits);
+                bs.bracketH.thick = units.BaseFromInterface(0.01, DimensionUnits);
             }
             bs.bracketH.materialName = tube.StiffHBracketMaterial;
 
@@ -412,7 +412,7 @@ namespace SteelTubeTruss
             bs.BracketOffset = units.BaseFromInterface(tube.WeldStiff.Thick, DimensionUnits);
             if (bs.BracketOffset < eps)
             {
-                bs.BracketOffset = units.BaseFromInterface(5, DimensionUnits);
+                bs.BracketOffset = units.BaseFromInterface(0.005, DimensionUnits);
             }
         }
 
@@ -767,11 +767,11 @@ namespace SteelTubeTruss
             // diagonal weld thickness. WriteToModel writes them back to the same fields.
             jointData.ReferenceValue = units.BaseFromInterface(jointTube.Flange.Excentr, DimensionUnits);
             jointData.GeneralValue = units.BaseFromInterface(jointTube.WeldDiag.Thick, DimensionUnits);
-            // A zero diagonal weld thickness falls back to 3 in interface units. The threshold
-            // here is 1e-7, not the 1e-9 used for the brackets.
+            // A zero diagonal weld thickness falls back to 0.003 in interface units (metres). The
+            // threshold here is 1e-7, not the 1e-9 used for the brackets.
             if (jointData.GeneralValue < 1e-7)
             {
-                jointData.GeneralValue = units.BaseFromInterface(3, DimensionUnits);
+                jointData.GeneralValue = units.BaseFromInterface(0.003, DimensionUnits);
             }
 
             //read plates
