@@ -34,10 +34,10 @@ namespace REX.Tests
             Diagonal(open.DiagRightUpper, 0.25 * Math.PI);
             open.BoltsClassVector = Names("5.6", "8.8", "10.9");
             open.BoltsDimensionNamesVector = Names("M12", "M16", "M20");
-            RobotValuesArrayClass diameters = new RobotValuesArrayClass(); // in the user's units (mm)
-            diameters.Set(1, 12);
-            diameters.Set(2, 16);
-            diameters.Set(3, 20);
+            RobotValuesArrayClass diameters = new RobotValuesArrayClass(); // in metres, as the joint's other lengths
+            diameters.Set(1, 0.012);
+            diameters.Set(2, 0.016);
+            diameters.Set(3, 0.02);
             open.BoltsDimensionsVector = diameters;
             open.GussetPlate.Thick = 0.01;
             open.GussetPlate.Material = "S235";
