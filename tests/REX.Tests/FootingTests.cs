@@ -152,8 +152,9 @@ namespace REX.Tests
         // caller asking for the bars): the first selected footing of footing-offset.model (3.0 x 2.4 x
         // 0.6 m), reinforced by the first run, is exported into the RC footing open in the analysis
         // program: its dimensions, its cover and its bars in the footing's frame (about its bottom
-        // centre), each with its length, direction and one segment: the mat's two sets of 12 mm bars,
-        // each spread 20 cm apart over its own distribution, across the footing's plan at the cover.
+        // centre), each with its length, direction and segments: the mat's two sets of 12 mm bars,
+        // each spread 20 cm apart over its own distribution, across the footing's plan at the cover,
+        // the pier's ties and the dowels as the BIM host lays them out.
         [Fact]
         public void SpreadFootingRunForTheAnalysisProgramExportsTheFooting()
         {
@@ -188,7 +189,20 @@ namespace REX.Tests
                     Assert.InRange(b.Position.Y + b.DirectionX.Y * along, -1.15 - 1e-6, 1.15 + 1e-6);
                 }
             });
-            Assert.Contains(placed, b => b.Type == butl.IRCBarType.I_RCBT_TRANSVERSAL);
+            // the pier's ties, (0.6 m - 2 x 5 cm) / 20 cm: three closed ties of four 0.3 m legs, 20 cm
+            // apart down from under the top; the four dowels from the mat to the top; both at the
+            // corners of the 0.4 m column (its centre 0.5 m and 0.3 m off the footing's) at the cover
+            butl.RCReinforcingBar[] ties = placed.Where(b => b.Type == butl.IRCBarType.I_RCBT_TRANSVERSAL).ToArray();
+            Assert.Equal(new[] { 0.55, 0.35, 0.15 }, ties.Select(b => System.Math.Round(b.Position.Z, 3)));
+            Assert.All(ties, b => Assert.All(Enumerable.Range(1, 4), i => Assert.Equal(0.3, b.Shape.Segments[i].Length, 3)));
+            butl.RCReinforcingBar[] dowels = placed.Where(b => b.SubType == butl.IRCBarSubType.I_RCBST_DOWEL).ToArray();
+            Assert.Equal(4, dowels.Length);
+            Assert.All(dowels, b => Assert.Equal(new[] { 0.05, 0.55 }, new[] { b.Position.Z, b.Shape.Length }.Select(v => System.Math.Round(v, 3))));
+            Assert.All(ties.Concat(dowels), b =>
+            {
+                Assert.Equal(0.15, System.Math.Abs(b.Position.X - 0.5), 3);
+                Assert.Equal(0.15, System.Math.Abs(b.Position.Y - 0.3), 3);
+            });
         }
 
         private static double Distance(butl.RCVector a, butl.RCVector b)

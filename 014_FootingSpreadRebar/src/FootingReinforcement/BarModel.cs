@@ -586,7 +586,6 @@ namespace FootingReinforcement
         protected readonly List<RebarBar> barItems = new List<RebarBar>();
         protected readonly List<BarEntry> linkItems = new List<BarEntry>();
         protected readonly List<RebarElement> anchorItems = new List<RebarElement>();
-        protected readonly List<BarEntry> pedestalBars = new List<BarEntry>();
         protected readonly List<BarEntry> secondaryBarEntries = new List<BarEntry>();
         protected readonly List<CurveEntry> hookItems = new List<CurveEntry>();
         protected readonly List<CurveEntry> linkHooks = new List<CurveEntry>();
@@ -601,13 +600,13 @@ namespace FootingReinforcement
 
         public bool HasBars()
         {
-            return barItems.Count > 0 || linkItems.Count > 0 || anchorItems.Count > 0 || pedestalBars.Count > 0;
+            return barItems.Count > 0 || linkItems.Count > 0 || anchorItems.Count > 0;
         }
 
         public void Reset()
         {
             barItems.Clear(); linkItems.Clear(); anchorItems.Clear();
-            pedestalBars.Clear(); secondaryBarEntries.Clear();
+            secondaryBarEntries.Clear();
             hookItems.Clear(); linkHooks.Clear(); stirrupHooks.Clear(); curveItems.Clear();
             firstCurves.Clear(); secondCurves.Clear(); singleCurves.Clear();
         }
@@ -625,7 +624,6 @@ namespace FootingReinforcement
         public List<BarEntry> GetMainBarEntries() { return linkItems; }
         public List<BarEntry> MainItemsList() { return linkItems; }
         public List<RebarElement> DowelItemsList() { return anchorItems; }
-        public List<BarEntry> PedestalBarsList() { return pedestalBars; }
         public List<BarEntry> GetSecondaryBarEntries() { return secondaryBarEntries; }
         public List<CurveEntry> HookItems() { return hookItems; }
         public List<CurveEntry> HookItemsList() { return hookItems; }

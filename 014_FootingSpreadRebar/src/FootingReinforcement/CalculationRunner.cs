@@ -47,6 +47,15 @@ namespace FootingReinforcement
         }
 
         /// <summary>
+        /// The steel of a catalogue entry: a bar's Name, which the drawing gives its 3D bar as its
+        /// steel.
+        /// </summary>
+        private string Steel(int index)
+        {
+            return steel.Segments != null && index >= 0 && index < steel.Segments.Length ? steel.Segments[index].Material : "";
+        }
+
+        /// <summary>
         /// The catalogue entry of a bar: its index where the bar-shape builders set one, else the
         /// id the model's bar-type builders set.
         /// </summary>
@@ -103,12 +112,12 @@ namespace FootingReinforcement
             double x0 = box[0] + cover + edgeX, x1 = box[3] - cover - edgeX;
             double y0 = box[1] + cover + edgeY, y1 = box[4] - cover - edgeY;
             if (x1 <= x0 || y1 <= y0) return;
-            main.Add(Straight(new[] { x0, y0, level }, new[] { x1, y0, level }, barIndex, Diameter(barIndex), "X"));
+            main.Add(Straight(new[] { x0, y0, level }, new[] { x1, y0, level }, barIndex, Diameter(barIndex), Steel(barIndex)));
             directions.Add(new double[] { 0.0, 1.0, 0.0 });
             distributions.Add(Distribution(main[main.Count - 1], directions[directions.Count - 1], y1 - y0, spacing));
             spacings.Add(spacing);
             double up = level + side * Diameter(barIndex);
-            main.Add(Straight(new[] { x0, y1, up }, new[] { x0, y0, up }, secondIndex, Diameter(secondIndex), "Y"));
+            main.Add(Straight(new[] { x0, y1, up }, new[] { x0, y0, up }, secondIndex, Diameter(secondIndex), Steel(secondIndex)));
             directions.Add(new double[] { 1.0, 0.0, 0.0 });
             distributions.Add(Distribution(main[main.Count - 1], directions[directions.Count - 1], x1 - x0, spacing));
             spacings.Add(spacing);
@@ -163,14 +172,15 @@ namespace FootingReinforcement
                     new[] { column[3] - c, column[4] - c }, new[] { column[0] + c, column[4] - c }
                 };
                 foreach (double[] p in corners)
-                    dowelBars.Add(Straight(new[] { p[0], p[1], zBottom }, new[] { p[0], p[1], zTop }, Entry(dowels.BarIndex, dowels.BarId), Diameter(Entry(dowels.BarIndex, dowels.BarId)), "D"));
-                result.DowelLine = new double[] { column[0] + c, column[1] + c, zBottom, column[3] - c, column[1] + c, zBottom };
-                result.DowelSpacing = column[3] - column[0] - 2 * c;
-                result.DowelNumber = Math.Max(2, dowels.BarCount);
+                    dowelBars.Add(Straight(new[] { p[0], p[1], zBottom }, new[] { p[0], p[1], zTop }, Entry(dowels.BarIndex, dowels.BarId), Diameter(Entry(dowels.BarIndex, dowels.BarId)), Steel(Entry(dowels.BarIndex, dowels.BarId))));
             }
             result.Dowels = dowelBars.ToArray();
             result.DowelBars = result.Dowels;
-            result.DowelCount = dowelBars.Count;
+            // the export sends the dowels as anchors, which the rebar-set export lists (as the
+            // pedestal's bars) where the export reads them
+            result.Anchors = result.Dowels;
+            result.AnchorCount = dowelBars.Count;
+            result.PedestalBars = result.Dowels;
 
             // pier stirrups: closed ties around the column inside the footing's top part, at the
             // stirrups' cover (the builders keep it in Scale, the spacing in Tolerance)
@@ -192,7 +202,7 @@ namespace FootingReinforcement
                 tie.BarIndex = stirrups.Mode;
                 tie.SegmentIndex = stirrups.Mode;
                 tie.Diameter = Diameter(stirrups.Mode);
-                tie.Name = "S";
+                tie.Name = Steel(stirrups.Mode);
                 tie.Normal = new double[] { 0.0, 0.0, 1.0 };
                 tie.Origin = new double[] { column[0] + c, column[1] + c, z };
                 // the BIM host creates the tie from its corner (Origin) and the diagonal to the
@@ -212,12 +222,17 @@ namespace FootingReinforcement
                 result.StirrupDistributions = new CurveSegment[][] { result.StirrupDistribution };
                 result.StirrupCount = 1;
                 result.RebarBarCount = 1;
+                // the export lays the tie out along its dowel line (from the first tie to the
+                // last), at the ties' spacing, as many times as there are ties
+                CurveSegment ties = result.StirrupDistribution[0];
+                result.DowelLine = new double[] { ties.StartPoint[0], ties.StartPoint[1], ties.StartPoint[2], ties.EndPoint[0], ties.EndPoint[1], ties.EndPoint[2] };
+                result.DowelSpacing = spacing;
+                result.DowelNumber = ties.Count;
+                result.DowelCount = 1;
             }
 
-            result.BarCount = result.MainBarCount + result.DowelCount + result.StirrupCount;
-            result.PedestalBars = new BarGeometry[0];
+            result.BarCount = result.MainBarCount + result.AnchorCount + result.StirrupCount;
             result.SecondaryBars = new BarGeometry[0];
-            result.Anchors = new BarGeometry[0];
             return result;
         }
     }

@@ -190,7 +190,7 @@ namespace FootingSpreadRebar
 						RobotBar dowel;
 						if (input.ColumnType == ColumnKind.Rectangular)
 						{
-							// Only one bent dowel shape is built from the first bar item.
+							// Only one tie is built from the first bar item (the pier's tie).
 							// DistributeDowels then repeats it along the dowel line.
 							dowel = barBuilder.CreateBentBar(barSets.BarItems()[0], 2.0 * (input.ColumnHalfWidth - drawingOptions.Scale), 0.0);
 						}

@@ -162,6 +162,8 @@ namespace FootingSpreadRebar {
 				}
 			} else {
 				parameters.ColumnSection = ReversePointsIfNeeded(AlignSectionToTop(pointArray, d));
+				// half the column's width along X, the side the export lays the tie's first leg on
+				parameters.ColumnHalfWidth = (d[3] - d[0]) / 2;
 			}
 
 			// An empty column section is turned into null, so later code tests for null rather

@@ -196,7 +196,7 @@ namespace FootingSpreadRebar
                     // first bar.
                     polC.CreateRebarBar(demo, FTbarType, FThookBeg, FThookEnd, babelfish);
 
-                    data.BarSets.PedestalBarsList().Add(demo);
+                    data.BarSets.DowelItemsList().Add(demo);
                     babelfish = demo.Name;
                 }
             }

@@ -84,25 +84,33 @@ namespace RobotFootingExport
             return FromGeometry(entry.GetGeometry());
         }
 
+        /// <summary>
+        /// A bar from its first point to its last; a closed bar (a tie) keeps its points.
+        /// </summary>
         public RobotBar CreateStraightBar(RebarBar bar)
         {
             RobotBar result = FromGeometry(bar.GetRecord());
-            if (result.Points.Length > 6)
+            if (result.Points.Length > 6 && !bar.GetRecord().IsClosed)
                 result.Points = new double[] { result.Points[0], result.Points[1], result.Points[2],
                     result.Points[result.Points.Length - 3], result.Points[result.Points.Length - 2], result.Points[result.Points.Length - 1] };
             return result;
         }
 
         /// <summary>
-        /// A dowel bent at its foot: the bar's first leg, then a horizontal leg of the given width
-        /// at the given height.
+        /// The closed tie of a rectangular column: from the tie's first corner a side of the given
+        /// width along the tie's first side, then the tie's second side, and back round to the
+        /// corner, at the given height above the tie.
         /// </summary>
         public RobotBar CreateBentBar(RebarBar bar, double width, double height)
         {
             RobotBar result = CreateStraightBar(bar);
             double[] p = result.Points;
-            if (p.Length >= 6)
-                result.Points = new double[] { p[0] + width, p[1], p[2] + height, p[0], p[1], p[2] + height, p[3], p[4], p[5] };
+            if (p.Length < 9) return result;
+            double[] a = { p[0], p[1], p[2] + height };
+            double[] b = REXGeomUtilityBase.AddXYZ(a, REXGeomUtilityBase.MultiplyVector(REXGeomUtilityBase.UnitVector(REXGeomUtilityBase.SubXYZ(REXGeomUtilityBase.GetXYZ(p, 1), REXGeomUtilityBase.GetXYZ(p, 0))), width));
+            double[] side = REXGeomUtilityBase.SubXYZ(REXGeomUtilityBase.GetXYZ(p, 2), REXGeomUtilityBase.GetXYZ(p, 1));
+            double[] c = REXGeomUtilityBase.AddXYZ(b, side), d = REXGeomUtilityBase.AddXYZ(a, side);
+            result.Points = new double[] { a[0], a[1], a[2], b[0], b[1], b[2], c[0], c[1], c[2], d[0], d[1], d[2], a[0], a[1], a[2] };
             return result;
         }
 
@@ -124,7 +132,7 @@ namespace RobotFootingExport
         }
 
         /// <summary>
-        /// Copies the dowel number times along the dowel line (x y z triples of its corners).
+        /// Copies the bar number times along the dowel line (x y z of its first and last place).
         /// </summary>
         public void DistributeDowels(double[] line, RobotBar dowel, double spacing, int number)
         {
