@@ -624,6 +624,7 @@ namespace FootingReinforcement
         public List<BarEntry> GetMainBarEntries() { return linkItems; }
         public List<BarEntry> MainItemsList() { return linkItems; }
         public List<RebarElement> DowelItemsList() { return anchorItems; }
+        public List<RebarElement> PedestalBarsList() { return anchorItems; } // the pier's dowels, which the export reads as anchors
         public List<BarEntry> GetSecondaryBarEntries() { return secondaryBarEntries; }
         public List<CurveEntry> HookItems() { return hookItems; }
         public List<CurveEntry> HookItemsList() { return hookItems; }

@@ -196,7 +196,7 @@ namespace FootingSpreadRebar
                     // first bar.
                     polC.CreateRebarBar(demo, FTbarType, FThookBeg, FThookEnd, babelfish);
 
-                    data.BarSets.DowelItemsList().Add(demo);
+                    data.BarSets.PedestalBarsList().Add(demo);
                     babelfish = demo.Name;
                 }
             }
