@@ -36,6 +36,8 @@ namespace Host
                         RobotHost.AddNode(number, at[0], at[1], at[2]);
                         break;
                     case "section":
+                        if (new RobotBarSectionDataClass().LoadFromDBase(line.Name) == 0)
+                            Console.WriteLine("section " + line.Name + ": not in the program's section databases (the catalogue), its dimensions are 0");
                         SetPaths(RobotHost.AddLabel(IRobotLabelType.I_LT_BAR_SECTION, line.Name).Data, line);
                         break;
                     case "material":

@@ -183,6 +183,7 @@ namespace RobotOM
             RJointProfile[] profiles = joint.BarProfiles;
             for (int i = 0; i < bars.Length && i < profiles.Length; i++)
             {
+                if (profiles[i] == null) continue;
                 // the profile of each member that the joint joins carries its bar's section and material
                 var bar = (RobotBar)Structure.Bars.Get(bars[i]);
                 profiles[i].BarNumber = bars[i];

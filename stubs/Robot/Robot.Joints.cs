@@ -118,6 +118,23 @@ namespace RobotOM
         internal override RJointProfile[] BarProfiles { get { return new[] { Profile }; } }
     }
 
+    public partial class RJointKneeClass
+    {
+        internal override RJointProfile[] BarProfiles { get { return new[] { Column, Beam }; } }
+    }
+
+    /// <summary>The chord's two bars (the first one's profile is the chord's), then the diagonals left and right, the post, the lower left diagonal.</summary>
+    public partial class RJointTubeClass
+    {
+        internal override RJointProfile[] BarProfiles { get { return new[] { Flange.Profile, null, DiagLeftUpper.Profile, DiagRightUpper.Profile, PostUpper.Profile, DiagLeftLower.Profile }; } }
+    }
+
+    /// <summary>One diagonal's two bars, lower left then upper right, then the other's, upper left then lower right.</summary>
+    public partial class RJointGussetCrossClass
+    {
+        internal override RJointProfile[] BarProfiles { get { return new[] { DiagLeftLower.Profile, DiagRightUpper.Profile, DiagLeftUpper.Profile, DiagRightLower.Profile }; } }
+    }
+
     /// <summary>The bolt database installed with the program (RobotHost installs it): its bolt classes, and its bolts by name with their diameters (m).</summary>
     internal static class RJointBoltDatabase
     {
@@ -159,6 +176,19 @@ namespace RobotOM
         }
 
         public void set_Material(IRJointKneeMaterials part, string name) { materials[part] = name; }
+    }
+
+    /// <summary>A row, or a spacing, that the knee's bolts hold no value for holds the program's default: the bolt columns in a row (2 when none), 0.1 m apart.</summary>
+    public partial class RJointKneeBoltsClass
+    {
+        private const double DefaultSpacing = 0.1;
+        private RobotValuesArray quantityH = new RobotValuesArrayClass(), spacingH = new RobotValuesArrayClass(), spacingV = new RobotValuesArrayClass();
+
+        private static RobotValuesArray Filled(RobotValuesArray values, int count, double value)
+        {
+            while (values.Count < count) values.Set(values.Count + 1, value);
+            return values;
+        }
     }
 
     /// <summary>The material of each element of a column base, by element.</summary>

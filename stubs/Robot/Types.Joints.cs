@@ -1052,9 +1052,10 @@ namespace RobotOM
     [Serializable]
     public partial class RJointKneeClass : RJointConnectionBase, RJointKnee
     {
-        public IRJointConnectionType Type { get; set; }
+        /// <summary>Bolted (cmBolted) or welded, one state with IsBolted; a new knee is bolted.</summary>
+        public IRJointConnectionType Type { get { return IsBolted == 1 ? IRJointConnectionType.cmBolted : IRJointConnectionType.I_JCT_NONE; } set { IsBolted = value == IRJointConnectionType.cmBolted ? 1 : 0; } }
         public IRJointKneeType KneeType { get; set; }
-        public int IsBolted { get; set; }
+        public int IsBolted { get; set; } = 1;
         public string DefComponentMaterial { get; set; } = "";
         public int IsDefComponentMaterialSet { get; set; }
         public RJointProfile Beam { get; set; } = new RJointProfileClass();
@@ -1126,9 +1127,9 @@ namespace RobotOM
         public int EqualSpac { get; set; }
         public double Height1 { get; set; }
         public int Symmetry { get; set; }
-        public RobotValuesArray QuantityH { get; set; } = new RobotValuesArrayClass();
-        public RobotValuesArray SpacingH { get; set; } = new RobotValuesArrayClass();
-        public RobotValuesArray SpacingV { get; set; } = new RobotValuesArrayClass();
+        public RobotValuesArray QuantityH { get { return Filled(quantityH, Rows, Cols > 0 ? Cols : 2); } set { quantityH = value; } }
+        public RobotValuesArray SpacingH { get { return Filled(spacingH, Cols / 2 + 1, DefaultSpacing); } set { spacingH = value; } }
+        public RobotValuesArray SpacingV { get { return Filled(spacingV, Rows - 1, DefaultSpacing); } set { spacingV = value; } }
     }
 
     public interface IRJointKneeMaterial

@@ -635,7 +635,7 @@ namespace SteelJoints
 		private void WriteWelds(WeldsParams welds, RobotOM.RJointBeamAngle angleJoint, RobotOM.RJointBeamPlate plateJoint)
 		{
 			REXUnits units = base.ThisExtension.Units;
-			plateJoint.WeldsMain.Type = ((welds.mainPlateType != WeldType.fillet) ? RobotOM.IRJointWeldType.I_JWT_Fillet : RobotOM.IRJointWeldType.I_JWT_Fully);
+			plateJoint.WeldsMain.Type = ((welds.mainPlateType != WeldType.fillet) ? RobotOM.IRJointWeldType.I_JWT_Fully : RobotOM.IRJointWeldType.I_JWT_Fillet);
 			plateJoint.WeldsMain.Thick = units.Interface(welds.mainPlate, this.unitsDimension, 1, Autodesk.REX.Common.REXInterfaceType.REXInterface_Click);
 			plateJoint.WeldsBeam.Thick = units.Interface(welds.plateBeam, this.unitsDimension, 1, Autodesk.REX.Common.REXInterfaceType.REXInterface_Click);
 			angleJoint.WeldsMain.Thick = units.Interface(welds.mainAngle, this.unitsDimension, 1, Autodesk.REX.Common.REXInterfaceType.REXInterface_Click);
@@ -647,7 +647,7 @@ namespace SteelJoints
 			REXUnits units = base.ThisExtension.Units;
 			// Type mapping here must stay the exact inverse of WriteWelds, or a read and write
 			// cycle flips the weld type.
-			welds.mainPlateType = ((plateJoint.WeldsMain.Type != RobotOM.IRJointWeldType.I_JWT_Fillet) ? WeldType.fillet : WeldType.fully);
+			welds.mainPlateType = ((plateJoint.WeldsMain.Type != RobotOM.IRJointWeldType.I_JWT_Fillet) ? WeldType.fully : WeldType.fillet);
 			welds.mainPlate = units.BaseFromInterface(plateJoint.WeldsMain.Thick, this.unitsDimension);
 			welds.plateBeam = units.BaseFromInterface(plateJoint.WeldsBeam.Thick, this.unitsDimension);
 			welds.mainAngle = units.BaseFromInterface(angleJoint.WeldsMain.Thick, this.unitsDimension);
@@ -682,8 +682,8 @@ namespace SteelJoints
 		private void WriteBracketWelds(SBWeldsParams welds, RobotOM.RJointBeamColumnFlangePlate upperBracket, RobotOM.RJointBeamColumnFlangePlate lowerBracket)
 		{
 			REXUnits units = base.ThisExtension.Units;
-			upperBracket.WeldsMain.Type = ((welds.columnBracketUpperType != WeldType.fillet) ? RobotOM.IRJointWeldType.I_JWT_Fillet : RobotOM.IRJointWeldType.I_JWT_Fully);
-			lowerBracket.WeldsMain.Type = ((welds.columnBracketLowerType != WeldType.fillet) ? RobotOM.IRJointWeldType.I_JWT_Fillet : RobotOM.IRJointWeldType.I_JWT_Fully);
+			upperBracket.WeldsMain.Type = ((welds.columnBracketUpperType != WeldType.fillet) ? RobotOM.IRJointWeldType.I_JWT_Fully : RobotOM.IRJointWeldType.I_JWT_Fillet);
+			lowerBracket.WeldsMain.Type = ((welds.columnBracketLowerType != WeldType.fillet) ? RobotOM.IRJointWeldType.I_JWT_Fully : RobotOM.IRJointWeldType.I_JWT_Fillet);
 			upperBracket.WeldsMain.Thick = units.Interface(welds.mainUpperBracket, this.unitsDimension, 1, Autodesk.REX.Common.REXInterfaceType.REXInterface_Click);
 			lowerBracket.WeldsMain.Thick = units.Interface(welds.mainLowerBracket, this.unitsDimension, 1, Autodesk.REX.Common.REXInterfaceType.REXInterface_Click);
 			upperBracket.WeldsFlange.Thick = units.Interface(welds.upperBracketBeam, this.unitsDimension, 1, Autodesk.REX.Common.REXInterfaceType.REXInterface_Click);
@@ -695,8 +695,8 @@ namespace SteelJoints
 			REXUnits units = base.ThisExtension.Units;
 			// Type mapping must stay the exact inverse of WriteBracketWelds, so a read and write
 			// cycle keeps the type.
-			welds.columnBracketUpperType = ((upperBracket.WeldsMain.Type != RobotOM.IRJointWeldType.I_JWT_Fillet) ? WeldType.fillet : WeldType.fully);
-			welds.columnBracketLowerType = ((lowerBracket.WeldsMain.Type != RobotOM.IRJointWeldType.I_JWT_Fillet) ? WeldType.fillet : WeldType.fully);
+			welds.columnBracketUpperType = ((upperBracket.WeldsMain.Type != RobotOM.IRJointWeldType.I_JWT_Fillet) ? WeldType.fully : WeldType.fillet);
+			welds.columnBracketLowerType = ((lowerBracket.WeldsMain.Type != RobotOM.IRJointWeldType.I_JWT_Fillet) ? WeldType.fully : WeldType.fillet);
 			welds.mainUpperBracket = units.BaseFromInterface(upperBracket.WeldsMain.Thick, this.unitsDimension);
 			welds.mainLowerBracket = units.BaseFromInterface(lowerBracket.WeldsMain.Thick, this.unitsDimension);
 			welds.upperBracketBeam = units.BaseFromInterface(upperBracket.WeldsFlange.Thick, this.unitsDimension);
