@@ -2,6 +2,7 @@ using System;
 using System.IO;
 using System.Linq;
 using Autodesk.REX.Common;
+using Autodesk.REX.Controls.CREXToolbox;
 using Autodesk.Revit.DB;
 using Autodesk.Revit.UI;
 using Host;
@@ -106,7 +107,7 @@ namespace REX.Tests
 
         // (d) 024, end plate, in the analysis program (its ExtensionModule): on the open knee joint of stubs/Host/samples/
         // knee.model (column bar 1, beam bar 2 at node 2) the knee factory reads the joint, shows it,
-        // and on OK writes it back with its bolt rows.
+        // and on OK writes it back with its bolt rows, bolted, with its end plate.
         [Fact]
         public void KneeInTheAnalysisProgramWritesTheKneeJointBack()
         {
@@ -121,6 +122,8 @@ namespace REX.Tests
             Assert.True(result);
             RJointKnee joint = (RJointKnee)JointDialogUser.Joint(1);
             Assert.Equal(1, joint.Bolts.Rows);
+            Assert.Equal(1, joint.IsBolted);
+            Assert.Equal(1, joint.Plate.Exist);
         }
 
         // (e) 024, end plate, in the detailing host: the create command of stubs/Host/samples/
@@ -208,6 +211,8 @@ namespace REX.Tests
             XYZ at = ((LocationPoint)connection.Location).Point;
             Assert.Equal(0.951 / 2, at.X, 6);
             Assert.Equal(11.48, at.Z, 6);
+            // the knee is bolted: its family has solids (a welded knee's none)
+            Assert.NotEmpty(connection.Symbol.Family.FamilyDocument.AllElements.OfType<Extrusion>());
         }
 
         // (g) 011, templates, its short example (Host templates, stubs/Host/samples/templates.model): the
@@ -227,6 +232,33 @@ namespace REX.Tests
             Assert.Equal(4.0, connection.Parameters[1].NumericValue, 6);
             Assert.Equal("True", connection.Parameters[2].TextValue);
             Directory.Delete(folder, true);
+        }
+
+        // 004 in the analysis program (beamcolumn.model, its plates variant): the left plate's weld to the
+        // column is a butt weld in the joint; its weld page shows Butt, and Fillet chosen there is a fillet
+        // weld in the joint.
+        [Fact]
+        public void BeamColumnWeldPageShowsAndWritesTheJointsWeldKinds()
+        {
+            AnalysisHost.Load(Sample("beamcolumn.model"));
+            RJointBeamColumn open = (RJointBeamColumn)JointDialogUser.Joint(1);
+            open.ElementType = IRJointBeamColumnElementType.I_BeamColumnElementType_Plate_Flange;
+            open.PlateLeft.WeldsMain.Type = IRJointWeldType.I_JWT_Fully;
+            bool buttShown = false;
+
+            bool result = JointDialogUser.Run(() => new REX.DSteelConnB2C.ExtensionModule().Run(), form =>
+            {
+                HostToolbox toolbox = JointDialogUser.Find<HostToolbox>(form, "Toolbox");
+                foreach (var page in toolbox.Items.Cast<Toolbox.Item>().Concat(toolbox.Categories.Cast<Toolbox.Tab>().SelectMany(c => c.Items.Cast<Toolbox.Item>())))
+                    if (form.Controls.Find("ButtWeldRadioButton", true).Length == 0)
+                        page.Select(); // to the welds page
+                buttShown = JointDialogUser.Find<System.Windows.Forms.RadioButton>(form, "ButtWeldRadioButton").Checked;
+                JointDialogUser.Find<System.Windows.Forms.RadioButton>(form, "FilletWeldRadioButton").Checked = true;
+            }, new System.Collections.Generic.List<string>());
+
+            Assert.True(result);
+            Assert.True(buttShown);
+            Assert.Equal(IRJointWeldType.I_JWT_Fillet, ((RJointBeamColumn)JointDialogUser.Joint(1)).PlateLeft.WeldsMain.Type);
         }
     }
 }

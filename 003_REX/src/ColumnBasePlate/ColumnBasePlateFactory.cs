@@ -634,7 +634,7 @@ namespace ColumnBasePlate
 			}
 			if (this.GetSettings().FindMaterial(this.connection.Welds.Foot.materialName) == null)
 			{
-				this.connection.ColumnData.Foot.materialName = this.GetSettings().ConcreteNames[0];
+				this.connection.ColumnData.Foot.materialName = thisData.Global.availableConcrets[0];
 			}
 			if (this.GetSettings().FindMaterial(this.connection.Notes.Plate().materialName) == null)
 			{
