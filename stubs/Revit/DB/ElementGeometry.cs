@@ -107,7 +107,7 @@ namespace Autodesk.Revit.DB
             {
                 Parameter p = builtIn != BuiltInParameter.INVALID ? e.get_Parameter(builtIn) : null;
                 if (p == null && name != null) p = e.get_Parameter(name);
-                if (p != null && p.HasValue && p.StorageType == StorageType.Double) return p.AsDouble();
+                if (p != null && p.HasValue && (p.StorageType == StorageType.Double || p.StorageType == StorageType.Integer)) return p.AsDouble();
             }
             return null;
         }
