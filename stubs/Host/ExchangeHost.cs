@@ -93,6 +93,8 @@ namespace Host
                         break;
                     case "bar":
                         RobotOM.RobotBar bar = structure.Bars.Get(number);
+                        if (line["section"] != null && !structure.Labels.IsAvailable(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, line["section"]))
+                            structure.Labels.Store(structure.Labels.Create(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, line["section"])); // from the catalogue, as the program makes it
                         if (line["section"] != null)
                             bar.SetLabel(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, line["section"]);
                         if (line["material"] != null)
