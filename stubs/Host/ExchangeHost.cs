@@ -207,9 +207,13 @@ namespace Host
                 // a name that is not there goes to the module, whose own check tells the user so: the open
                 // window's check would keep the window open, which is pressed once
                 System.Reflection.FieldInfo owner = form.GetType().GetField("owner", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
-                OpenFileDialog open = owner == null ? null : owner.GetValue(form) as OpenFileDialog;
-                if (open != null && !File.Exists(file))
-                    open.CheckFileExists = false;
+                FileDialog dialog = owner == null ? null : owner.GetValue(form) as FileDialog;
+                if (dialog is OpenFileDialog && !File.Exists(file))
+                    ((OpenFileDialog)dialog).CheckFileExists = false;
+                // the typed name's folder is there: Mono's window checks the folder it shows instead (the
+                // Desktop, in a home that has none), and would stay open with the name typed
+                if (dialog != null && Directory.Exists(Path.GetDirectoryName(file)))
+                    dialog.CheckPathExists = false;
             }
         }
 

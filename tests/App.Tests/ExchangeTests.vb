@@ -205,15 +205,37 @@ Public Class ExchangeTests
         Assert.EndsWith("</TheLog>", columns)
     End Sub
 
-    ''' <summary>Runs the program with HOME at the folder (there Mono keeps the user's registry) and waits for its end.</summary>
-    Private Shared Sub RunAtHome(ByVal home As String, ByVal program As String, ByVal arguments As String)
+    ''' <summary>Runs the program with HOME at the folder (there Mono keeps the user's registry) and waits for its end; returns what it printed.</summary>
+    Private Shared Function RunAtHome(ByVal home As String, ByVal program As String, ByVal arguments As String) As String
         Dim start As New ProcessStartInfo(program, arguments) With {.UseShellExecute = False, .RedirectStandardOutput = True, .WorkingDirectory = home}
         start.EnvironmentVariables("HOME") = home
         Using child As Process = Process.Start(start)
             Dim output As String = child.StandardOutput.ReadToEnd()
             Assert.True(child.WaitForExit(300000), program & " did not end")
             Assert.True(child.ExitCode = 0, program & " " & arguments & " ended with " & child.ExitCode & ": " & output)
+            Return output
         End Using
+    End Function
+
+    ''' <summary>
+    ''' The start console's update from a file (README), in a home without a Desktop folder whose file window opens
+    ''' there (Mono's last folder is gone), over the sample with the wall's height a whole number and the user's
+    ''' edit giving the beam a catalogue section the model lacks: the window takes the file's name, the wall is a
+    ''' panel, the beam comes back of that section.
+    ''' </summary>
+    <Fact>
+    Public Sub UpdateFileFromTheConsoleInAHomeWithoutDesktop()
+        Dim home As String = IO.Path.Combine(Folder, "fresh")
+        If IO.Directory.Exists(home) Then IO.Directory.Delete(home, True)
+        IO.Directory.CreateDirectory(IO.Path.Combine(home, ".mono"))
+        IO.File.WriteAllText(IO.Path.Combine(home, ".mono/mwf_config"), "<MWFConfig><FileDialog><value name=""LastFolder"" type=""string"">" & IO.Path.Combine(home, "gone") & "</value></FileDialog></MWFConfig>")
+        Dim hostExe As String = GetType(Host.ExchangeHost).Assembly.Location
+        Dim model As String = IO.Path.Combine(home, "building.model")
+        IO.File.WriteAllLines(model, IO.File.ReadAllLines(IO.Path.Combine(IO.Path.GetDirectoryName(hostExe), "../../../../stubs/Host/samples/exchange.model")).Select(Function(l) l.Replace("HEIGHT_PARAM=11.48", "HEIGHT_PARAM=11").Replace("section=HEA200", "section=IPE300")))
+        Dim output As String = RunAtHome(home, "timeout", "120 mono """ & hostExe & """ exchange """ & model & """ REX.DRevit2Robot.RevitToRobotCmd updatefile """ & IO.Path.Combine(home, "building.rtd") & """")
+        Assert.Contains("updatefile: Succeeded", output)
+        Assert.Equal(2, output.Split(ControlChars.Lf).Count(Function(l) l.StartsWith("analysis panel ")))
+        Assert.Matches("updated: FamilyInstance .*'300x500'.* -> .*type 'IPE300'", output)
     End Sub
 
 End Class
