@@ -232,7 +232,7 @@ Public Class ExchangeTests
         Dim hostExe As String = GetType(Host.ExchangeHost).Assembly.Location
         Dim model As String = IO.Path.Combine(home, "building.model")
         IO.File.WriteAllLines(model, IO.File.ReadAllLines(IO.Path.Combine(IO.Path.GetDirectoryName(hostExe), "../../../../stubs/Host/samples/exchange.model")).Select(Function(l) l.Replace("HEIGHT_PARAM=11.48", "HEIGHT_PARAM=11").Replace("section=HEA200", "section=IPE300")))
-        Dim output As String = RunAtHome(home, "timeout", "120 mono """ & hostExe & """ exchange """ & model & """ REX.DRevit2Robot.RevitToRobotCmd updatefile """ & IO.Path.Combine(home, "building.rtd") & """")
+        Dim output As String = RunAtHome(home, "timeout", "60 mono """ & hostExe & """ exchange """ & model & """ REX.DRevit2Robot.RevitToRobotCmd updatefile """ & IO.Path.Combine(home, "building.rtd") & """")
         Assert.Contains("updatefile: Succeeded", output)
         Assert.Equal(2, output.Split(ControlChars.Lf).Count(Function(l) l.StartsWith("analysis panel ")))
         Assert.Matches("updated: FamilyInstance .*'300x500'.* -> .*type 'IPE300'", output)
