@@ -652,14 +652,21 @@ namespace BeamDesign
                     Order = 2;
                 }
 
+                // The bar and hook references are re-resolved against the database before the
+                // end legs, whose default length takes the bars' diameters.
+                UpdateReferences(beamData.SpanGeometry.GeomNumberSpan);
+
+                // The end legs of the bottom bars run from their axis up to the top bars' axis:
+                // the height inside the cover less the stirrups on both faces and half of each bar.
+                double legH = Math.Max(0, maxH - 2 * beamData.Concrete.SpanBarSet.GetDiameter() - (TopBarItem.GetDiameter() + BottomBarItem.GetDiameter()) / 2);
                 if (TopStartOffset < MinimumClearance() || TopStartOffset > TopMaxOffset())
                 {
-                    TopStartOffset = maxH;
+                    TopStartOffset = legH;
                 }
 
                 if (Depth < ExtraClearance() || Depth > BottomMaxOffset())
                 {
-                    Depth = maxH;
+                    Depth = legH;
                 }
 
                 if (BottomStartOffset < MinimumClearance() || BottomStartOffset > ClearWebDepth())
@@ -678,10 +685,6 @@ namespace BeamDesign
                 {
                     SpacingOffset = maxPileNotComp;
                 }
-
-                // Reset ends by re-resolving the bar and hook references against the database, so
-                // the corrected indices take effect.
-                UpdateReferences(beamData.SpanGeometry.GeomNumberSpan);
             }
 
             private void UpdateReferences(int a)

@@ -425,6 +425,10 @@ namespace BeamDetailing
             // cannot mix with the new geometry.
             beamData.Geometry.Reset();
             beamData.Concrete.Reset();
+            // The cover is the cover type's (the host's), as the stirrup page takes it, before the
+            // bars' end legs are measured inside it.
+            if (beamData.Concrete.LinkSet != null)
+                beamData.Concrete.MiddleSpacing = beamData.Concrete.LinkSet.Value;
             beamData.ResultSet.Reset();
             beamData.Shear.Reset();
             beamData.SpanData.Reset();
