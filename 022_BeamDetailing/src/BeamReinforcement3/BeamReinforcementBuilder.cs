@@ -920,7 +920,8 @@ namespace BeamReinforcement3
 
                 dia = RcadSystem.Pref.Convert(dia, Unit, MassUnit); ; 
                 IRO3dReBar _newRebar;
-                Reinforcement.GetRebarWriter().AddBarShapeSegments(Element, reShape, matName, dia, rotX, rotZ, _360,out npozicija,out _newRebar);
+                // the writer's last flag is the bar type: a beam's bars and stirrups are ordinary reinforcement, not prestress
+                Reinforcement.GetRebarWriter().AddBarShapeSegments(Element, reShape, matName, dia, rotX, rotZ, true,out npozicija,out _newRebar);
                 _newRebar.StirrupType = stType;
                 return npozicija;
             }
