@@ -42,6 +42,14 @@ namespace REX.Tests
                 Assert.InRange(0.492 - System.Math.Abs(c.get_EndPoint(0).Y), 0.164, 0.164 + 0.0394 / 2 + 1e-6);
                 Assert.InRange(0.82 - System.Math.Abs(c.get_EndPoint(0).Z - 11.48), 0.164, 0.164 + 0.0394 / 2 + 1e-6);
             });
+            // every bar, the end legs of the bottom bars too, lies inside the beam less the cover
+            Assert.All(rebars, r => Assert.All(r.Curves.Cast<Curve>().SelectMany(c => new[] { c.get_EndPoint(0), c.get_EndPoint(1) }), p =>
+            {
+                double inside = 0.164 + r.BarType.BarDiameter / 2 - 1e-6;
+                Assert.InRange(p.X, inside, 19.68 - inside);
+                Assert.InRange(System.Math.Abs(p.Y), 0, 0.492 - inside);
+                Assert.InRange(System.Math.Abs(p.Z - 11.48), 0, 0.82 - inside);
+            }));
         }
 
         // two beams meeting end to end (samples/beam-line.model: B1 0-6 m, B2 6-10 m) are one beam of
