@@ -169,7 +169,8 @@ namespace RobotOM
         /// <summary>
         /// Stores a joint (new RJointKneeClass(), RJointBeamColumnClass() ...) under the number, at the node,
         /// between the bars, and returns it to be filled; its members' profiles take the bars' sections and
-        /// materials, the main member (column, girder) from the first bar, the beams from the others.
+        /// materials, the main member (column, girder) from the first bar, the beams from the others, and
+        /// the angles that the bars make in the joint (RJointConnectionBase.SetAngles).
         /// </summary>
         public static T AddJoint<T>(T joint, int number, IRJointConnectionType type, int node, params int[] bars) where T : RJointConnectionBase
         {
@@ -190,8 +191,19 @@ namespace RobotOM
                 profiles[i].Section = bar.GetLabelName(IRobotLabelType.I_LT_BAR_SECTION);
                 profiles[i].Material = bar.GetLabelName(IRobotLabelType.I_LT_MATERIAL);
             }
+            joint.SetAngles(bars.Select(b => Away(b, node)).ToArray());
             server.Store(info, (RJointConnection)(object)joint);
             return joint;
+        }
+
+        /// <summary>The unit direction of the bar from the node to its other end.</summary>
+        private static double[] Away(int bar, int node)
+        {
+            var b = (RobotBar)Structure.Bars.Get(bar);
+            RobotNode from = Structure.Nodes.Get(node), to = Structure.Nodes.Get(b.StartNode == node ? b.EndNode : b.StartNode);
+            double[] d = { to.X - from.X, to.Y - from.Y, to.Z - from.Z };
+            double length = Math.Sqrt(d[0] * d[0] + d[1] * d[1] + d[2] * d[2]);
+            return d.Select(c => c / length).ToArray();
         }
 
         /// <summary>Opens the joint for editing: the connection modules work on it (number -1).</summary>

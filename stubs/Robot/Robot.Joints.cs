@@ -96,6 +96,11 @@ namespace RobotOM
 
         /// <summary>The profiles of the members that the joint joins, in the order of its bars (the main member first); none for a joint of another kind.</summary>
         internal virtual RJointProfile[] BarProfiles { get { return new RJointProfile[0]; } }
+
+        /// <summary>Sets its profiles' angles from the unit directions of its bars away from the node, in the order of its bars; a joint of another kind keeps them.</summary>
+        internal virtual void SetAngles(double[][] away) { }
+
+        internal static double Dot(double[] u, double[] v) { return u[0] * v[0] + u[1] * v[1] + u[2] * v[2]; }
     }
 
     public partial class RJointBeamColumnClass
@@ -127,12 +132,35 @@ namespace RobotOM
     public partial class RJointTubeClass
     {
         internal override RJointProfile[] BarProfiles { get { return new[] { Flange.Profile, null, DiagLeftUpper.Profile, DiagRightUpper.Profile, PostUpper.Profile, DiagLeftLower.Profile }; } }
+
+        /// <summary>Each diagonal's angle (rad) from the chord on the side away from it, the chord's first bar on the left; the lower left one's less than 0 across the chord from the upper left one.</summary>
+        internal override void SetAngles(double[][] away)
+        {
+            RJointProfile[] diagonals = { null, null, DiagLeftUpper.Profile, DiagRightUpper.Profile, null, DiagLeftLower.Profile };
+            for (int i = 2; i < away.Length && i < diagonals.Length; i++)
+            {
+                if (diagonals[i] == null) continue;
+                double c = Dot(away[i], away[0]);
+                diagonals[i].Angle = Math.Acos(i == 3 ? c : -c);
+                if (i == 5 && Dot(away[5], away[2]) - c * Dot(away[2], away[0]) < 0) diagonals[i].Angle = -diagonals[i].Angle;
+            }
+        }
     }
 
     /// <summary>One diagonal's two bars, lower left then upper right, then the other's, upper left then lower right.</summary>
     public partial class RJointGussetCrossClass
     {
         internal override RJointProfile[] BarProfiles { get { return new[] { DiagLeftLower.Profile, DiagRightUpper.Profile, DiagLeftUpper.Profile, DiagRightLower.Profile }; } }
+
+        /// <summary>Each diagonal's angle (rad) from the upward vertical, more than 0 to the right (where the upper right bar lies from the lower left one).</summary>
+        internal override void SetAngles(double[][] away)
+        {
+            if (away.Length < 2) return;
+            double rx = away[1][0] - away[0][0], ry = away[1][1] - away[0][1], r = Math.Sqrt(rx * rx + ry * ry);
+            RJointProfile[] profiles = BarProfiles;
+            for (int i = 0; i < away.Length && i < profiles.Length; i++)
+                profiles[i].Angle = Math.Atan2((away[i][0] * rx + away[i][1] * ry) / r, away[i][2]);
+        }
     }
 
     /// <summary>The bolt database installed with the program (RobotHost installs it): its bolt classes, and its bolts by name with their diameters (m).</summary>

@@ -95,6 +95,29 @@ namespace REX.Tests
             Assert.Equal(0.75 * Math.PI, joint.DiagRightUpper.Profile.Angle, 5);
         }
 
+        // A tube joint given no angles takes them from its bars (the left diagonal at 60 degrees to the
+        // chord, the right one at 45): each diagonal's gap comes from its own angle.
+        [Fact]
+        public void AJointGivenNoAnglesTakesThemFromItsBars()
+        {
+            JointDialogUser.NewStructure("TRON168x8", "S235", new[] { 0.0, 0, 0 }, new[] { 3.0, 0, 0 }, new[] { 6.0, 0, 0 }, new[] { 2.0, 0, Math.Sqrt(3) }, new[] { 4.5, 0, 1.5 });
+            RobotHost.AddLabel(IRobotLabelType.I_LT_BAR_SECTION, "TRON88.9x5");
+            RobotHost.AddBar(1, 1, 2, "TRON168x8", "S235");
+            RobotHost.AddBar(2, 2, 3, "TRON168x8", "S235");
+            RobotHost.AddBar(3, 4, 2, "TRON88.9x5", "S235");
+            RobotHost.AddBar(4, 2, 5, "TRON88.9x5", "S235");
+            RJointTubeClass open = RobotHost.AddJoint(new RJointTubeClass(), 1, IRJointConnectionType.I_JCT_NONE, 2, 1, 2, 3, 4);
+            open.TubeType = IRJointTubeType.K_Joint_tube_type;
+            open.Flange.Excentr = 0.01;
+            RobotHost.OpenJoint(1);
+
+            Assert.True(JointDialogUser.Run(() => new REX.DSteelConnTubeTruss.ExtensionModule().Run(), null, new List<string>()));
+
+            RJointTube joint = (RJointTube)JointDialogUser.Joint(1);
+            Assert.Equal(0.094 / Math.Tan(Math.PI / 3) - 0.0889 / (2 * Math.Sin(Math.PI / 3)), joint.DiagLeftUpper.Gap, 6);
+            Assert.Equal(0.094 - 0.0889 / (2 * Math.Sin(Math.PI / 4)), joint.DiagRightUpper.Gap, 6);
+        }
+
         /// <summary>A notice of the program to the open module (a command with its text).</summary>
         private static void Notice(REX.Common.REXExtension module, string text)
         {
