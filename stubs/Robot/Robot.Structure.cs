@@ -168,7 +168,10 @@ namespace RobotOM
             // a bar's section, as the bar hands it (a copy), is of the bar's material where the section names none
             RobotBarSectionDataClass section = label == null ? null : label.Data as RobotBarSectionDataClass;
             if (section != null && section.MaterialName == "" && labelNames.TryGetValue(IRobotLabelType.I_LT_MATERIAL, out material))
-                section.MaterialName = material;
+            {
+                label = label.Copy(); // the stored label, shared by bars of other materials, stays as it is
+                ((RobotBarSectionDataClass)label.Data).MaterialName = material;
+            }
             return label;
         }
 
