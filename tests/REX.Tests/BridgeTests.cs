@@ -282,6 +282,7 @@ namespace REX.Tests
             Assert.Equal(extension.Road.GetRoadCenterPoint(120).Z.Value, reopened.Road.GetRoadCenterPoint(120).Z.Value, 6);
             SampleBridge readBack = Assert.IsType<SampleBridge>(reopened.Bridge);
             Assert.Equal(bridge.GetElements().Select(e => e.GetType().Name + "@" + e.Station), readBack.GetElements().Select(e => e.GetType().Name + "@" + e.Station));
+            Assert.Equal(bridge.GetElements().Select(e => e.Name), readBack.GetElements().Select(e => e.Name)); // the barriers' sides survive
             Assert.Equal(3, readBack.Bearings.Count);
             Assert.Equal(bridge.RevitIds, readBack.RevitIds);
 

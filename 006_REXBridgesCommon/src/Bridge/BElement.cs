@@ -85,7 +85,7 @@ namespace REX.Bridges.Common.Bridge
             _ID = info.GetString(PropertyNames.Id);
             _Index = info.GetInt32(PropertyNames.Index);
             _DisplayIndex = info.GetInt32(PropertyNames.DisplayIndex);
-            _Side = (BElementSide)info.GetValue(PropertyNames.Side, typeof(BElementSide));
+            Side = (BElementSide)info.GetValue(PropertyNames.Side, typeof(BElementSide));
             _Station = info.GetDouble(PropertyNames.Station);
             _SkewAngle = info.GetDouble(PropertyNames.SkewAngle);
             _Azimuth = info.GetDouble(PropertyNames.AzimuthPropertyName);
@@ -125,7 +125,7 @@ namespace REX.Bridges.Common.Bridge
             info.AddValue(PropertyNames.Id, _ID);
             info.AddValue(PropertyNames.Index, _Index);
             info.AddValue(PropertyNames.DisplayIndex, _DisplayIndex);
-            info.AddValue(PropertyNames.Side, _Side);
+            info.AddValue(PropertyNames.Side, Side);
             info.AddValue(PropertyNames.Station, _Station);
             info.AddValue(PropertyNames.SkewAngle, _SkewAngle);
             info.AddValue(PropertyNames.AzimuthPropertyName, _Azimuth);
