@@ -182,7 +182,10 @@ namespace Host
             try
             {
                 string message = "";
-                return BimHost.Execute((IExternalCommand)Activator.CreateInstance(command), ui, ref message);
+                Result result = BimHost.Execute((IExternalCommand)Activator.CreateInstance(command), ui, ref message);
+                if (result == Result.Failed && !string.IsNullOrEmpty(message))
+                    Console.WriteLine("the BIM host reports: " + message); // the failed command's message, as the host shows it
+                return result;
             }
             finally
             {
