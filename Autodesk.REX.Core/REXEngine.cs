@@ -170,7 +170,7 @@ namespace Autodesk.REX.Core
 			{
 				REXError error = items[0];
 				MessageBoxIcon icon = error.Level >= REXErrorLevel.Error ? MessageBoxIcon.Error : (error.Level == REXErrorLevel.Warning ? MessageBoxIcon.Warning : MessageBoxIcon.Information);
-				MessageBox.Show(Owner, error.Message ?? "", "Errors", MessageBoxButtons.OK, icon);
+				MessageBox.Show(Owner != null && Control.FromHandle(Owner.Handle) != null ? Owner : null, error.Message ?? "", "Errors", MessageBoxButtons.OK, icon); // a window of no form here (the host's) owns no box
 				if (ErrorsEventHandler != null)
 					ErrorsEventHandler(this, new REXErrorsEventArgs(error));
 				return true;
