@@ -235,7 +235,7 @@ namespace Host
                     element = floor;
                     break;
                 case "grid":
-                    element = doc.AddElement(new Grid { Curve = LineOf(line) });
+                    element = doc.AddElement(new Grid { Curve = LineOf(line), GridType = TypeOf<GridType>(doc, line, named) });
                     return element;
                 case "familytype": // a loaded family's type with no instance; category = the category's number
                     element = TypeOf<FamilySymbol>(doc, line, named);

@@ -1,8 +1,8 @@
 using System.IO;
-using Autodesk.Revit.ApplicationServices;
 using Autodesk.Revit.DB;
 using DRevitTestDump;
 using Xunit;
+using static REX.Tests.Samples;
 
 namespace REX.Tests
 {
@@ -16,16 +16,16 @@ namespace REX.Tests
             Directory.CreateDirectory(dir);
             File.WriteAllText(Path.Combine(dir, "levels_query.xml"), "<allLevels/>");
             File.WriteAllText(Path.Combine(dir, "later_query.xml"), "<allLevels runMoment=\"afterUpdate\"/>");
-            Document doc = new Document(new Application(), "model", false);
-            doc.AddElement(new Level { Name = "Level 1", Elevation = 0 });
-            doc.AddElement(new Level { Name = "Level 2", Elevation = 10 });
+            File.WriteAllText(Path.Combine(dir, "grids_query.xml"), "<allGrids/>");
+            Document doc = Host.BimHost.Load(Sample("building.model")).ActiveUIDocument.Document;
 
             new Dumper().Dump(doc, "afterSend", Path.Combine(dir, "dispatcher.xml"));
 
             string result = File.ReadAllText(Path.Combine(dir, "levels_result.xml"));
-            Assert.Contains("Level 1", result);
-            Assert.Contains("Level 2", result);
+            Assert.Contains("Level1", result);
+            Assert.Contains("Level2", result);
             Assert.DoesNotContain("EXCEPTION_THROWN", result);
+            Assert.DoesNotContain("EXCEPTION_THROWN", File.ReadAllText(Path.Combine(dir, "grids_result.xml")));
             Assert.False(File.Exists(Path.Combine(dir, "later_result.xml")));
             Directory.Delete(dir, true);
         }
