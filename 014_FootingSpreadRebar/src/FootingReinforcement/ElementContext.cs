@@ -158,8 +158,10 @@ namespace FootingReinforcement
         private static REXElement ColumnOn(REXElement footing, REXAnalyseElement analyser, Document document)
         {
             XYZArray box = footing.rvtBox;
-            if (box == null) return null;
-            XYZ low = box.get_Item(0), high = box.get_Item(1);
+            if (box == null || footing.sectionBase == null) return null;
+            // the plan is the base section's in the footing's frame (the box stays unturned where the analysis turns a footing wider than long a quarter turn)
+            XYZArray plan = footing.sectionBase.rvtContourFaceCoord.GetBoundaryBox();
+            XYZ low = new XYZ(plan.get_Item(0).X, plan.get_Item(0).Y, box.get_Item(0).Z), high = new XYZ(plan.get_Item(1).X, plan.get_Item(1).Y, box.get_Item(1).Z);
             const double eps = 1e-3;
             foreach (Element candidate in REXGeomUtility.FilterElements(document, BuiltInCategory.OST_StructuralColumns))
             {
