@@ -112,11 +112,14 @@ namespace REX.Tests
         {
             UIApplication ui = BimHost.Load(Sample("footing-offset.model"));
             Document doc = ui.ActiveUIDocument.Document;
+            const double foot = 0.3048, cover = 0.05;
+            // each column 1.3 m along X off its footing's centre: beyond half the footing's width across, still on it (3.0 m along X)
+            foreach (FamilyInstance column in doc.AllElements.OfType<FamilyInstance>().Where(e => e.Name.StartsWith("C")))
+                column.Location.Move(new XYZ(0.8 / foot, 0, 0));
             string message = "";
             Assert.Equal(Result.Succeeded, BimHost.Execute(new REX.DReinfFootingSpread.DirectRevitAccess(), ui, ref message));
             Assert.Equal(Result.Succeeded, BimHost.Execute(new REX.DReinfFootingSpread.DirectRevitAccess(), ui, ref message));
 
-            const double foot = 0.3048, cover = 0.05;
             foreach (string name in new[] { "F1", "F2" })
             {
                 FamilyInstance footing = doc.AllElements.OfType<FamilyInstance>().Single(e => e.Name == name);
@@ -141,7 +144,7 @@ namespace REX.Tests
                 // the dowels at the corners of the 0.4 m column, in from its faces by the cover
                 Assert.All(rebars.Where(r => r.Style == RebarStyle.Standard && IsVertical(r.Curves.Single())).Select(r => r.Curves.Single().GetEndPoint(0)), p =>
                 {
-                    Assert.Equal(0.15 / foot, System.Math.Abs(p.X - centre.X - 0.5 / foot), 3);
+                    Assert.Equal(0.15 / foot, System.Math.Abs(p.X - centre.X - 1.3 / foot), 3);
                     Assert.Equal(0.15 / foot, System.Math.Abs(p.Y - centre.Y - 0.3 / foot), 3);
                 });
             }
