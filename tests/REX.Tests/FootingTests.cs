@@ -116,6 +116,10 @@ namespace REX.Tests
             // each column 1.3 m along X off its footing's centre: beyond half the footing's width across, still on it (3.0 m along X)
             foreach (FamilyInstance column in doc.AllElements.OfType<FamilyInstance>().Where(e => e.Name.StartsWith("C")))
                 column.Location.Move(new XYZ(0.8 / foot, 0, 0));
+            // the footings' tops and the columns' base level 1 m below the origin
+            foreach (FamilyInstance footing in doc.AllElements.OfType<FamilyInstance>().Where(e => e.Name.StartsWith("F")))
+                footing.Location.Move(new XYZ(0, 0, -1 / foot));
+            doc.AllElements.OfType<Level>().Single(l => l.Name == "Level1").Elevation = -1 / foot;
             string message = "";
             Assert.Equal(Result.Succeeded, BimHost.Execute(new REX.DReinfFootingSpread.DirectRevitAccess(), ui, ref message));
             Assert.Equal(Result.Succeeded, BimHost.Execute(new REX.DReinfFootingSpread.DirectRevitAccess(), ui, ref message));

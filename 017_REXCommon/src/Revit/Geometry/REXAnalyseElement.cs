@@ -807,7 +807,7 @@ namespace REX.Common.Revit.Geometry
                 if (!slanted && boxLoc.Size == 2)
                 {
                     Double b = boxLoc.get_Item(1).Z - boxLoc.get_Item(0).Z;
-                    StartPoint = new XYZ(StartPoint.X, StartPoint.Y, boxLoc.get_Item(0).Z);
+                    StartPoint = new XYZ(StartPoint.X, StartPoint.Y, boxLoc.get_Item(0).TransformSinglePt2Global(transform).Z);
                     XYZ vect = REXGeomUtility.MultiplyVector(REXGeomUtility.UnitVector(vectD), b);
                     EndPoint = REXGeomUtility.AddXYZ(StartPoint, vect);
                 }
