@@ -142,8 +142,9 @@ namespace REX.Tests
         // (c) in the analysis program: on the RC beam open in its RC beam module (two spans, stubs/Host/
         // samples/rcbeam.model) the main form opens; OK writes the designed bars back into the beam:
         // its longitudinal bars and the transversal ones of both spans, each span's from end to end
-        // (along the beam from the outer face of its first support: the first span's clear length runs
-        // from 0.4 to 6.0 m).
+        // (along the beam, the beam's X, from the outer face of its first support: the first span's
+        // clear length runs from 0.4 to 6.0 m); every bar inside the 12.4 x 0.3 x 0.5 m beam (Y
+        // across it, Z through its height, both from a corner of its section).
         [Fact]
         public void RcBeamInTheAnalysisProgramGetsItsBars()
         {
@@ -156,9 +157,15 @@ namespace REX.Tests
 
             RCReinforcingBarClass[] bars = ((RCReinforcingBarsClass)((RCReinforcementClass)beam.Reinforcement).Bars).Cast<RCReinforcingBarClass>().ToArray();
             Assert.Contains(bars, b => b.Type == butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
-            Assert.Contains(bars, b => b.Type == butl.IRCBarType.I_BT_TRANSVERSAL && b.Position.Z < 1.0);
-            Assert.Contains(bars, b => b.Type == butl.IRCBarType.I_BT_TRANSVERSAL && b.Position.Z > 5.0 && b.Position.Z < 5.8);
-            Assert.Contains(bars, b => b.Type == butl.IRCBarType.I_BT_TRANSVERSAL && b.Position.Z > 6.0);
+            Assert.Contains(bars, b => b.Type == butl.IRCBarType.I_BT_TRANSVERSAL && b.Position.X < 1.0);
+            Assert.Contains(bars, b => b.Type == butl.IRCBarType.I_BT_TRANSVERSAL && b.Position.X > 5.0 && b.Position.X < 5.8);
+            Assert.Contains(bars, b => b.Type == butl.IRCBarType.I_BT_TRANSVERSAL && b.Position.X > 6.0);
+            Assert.All(bars, b =>
+            {
+                Assert.InRange(b.Position.X, 0, 12.4);
+                Assert.InRange(b.Position.Y, 0, 0.3);
+                Assert.InRange(b.Position.Z, 0, 0.5);
+            });
         }
     }
 }

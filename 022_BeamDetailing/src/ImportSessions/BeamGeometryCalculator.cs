@@ -138,8 +138,8 @@ namespace ImportSessions
         }
 
         /// <summary>
-        /// Spaces the bar's positions evenly by spacing along the beam axis from its first one,
-        /// keeping their number; append adds one more position after the last.
+        /// Spaces the bar's positions evenly by spacing along the beam axis (the frame's X) from
+        /// its first one, keeping their number; append adds one more position after the last.
         /// </summary>
         public void UpdateBar(RebarShapeLoad.RebarShape2 bar, double spacing, bool append)
         {
@@ -149,7 +149,7 @@ namespace ImportSessions
             RobotPoint first = bar.Positions[0];
             bar.Positions.Clear();
             for (int i = 0; i < count; i++)
-                bar.Positions.Add(Along(first, transform.BasisX, i * spacing));
+                bar.Positions.Add(Along(first, BeamAxis, i * spacing));
         }
 
         /// <summary>
@@ -163,7 +163,7 @@ namespace ImportSessions
                 foreach (BarGroup[] span in spanZones)
                     if (span != null)
                         zones.AddRange(span);
-            Distribute(bar, zones.ToArray(), transform.BasisX, append);
+            Distribute(bar, zones.ToArray(), BeamAxis, append);
         }
 
         /// <summary>
@@ -172,7 +172,7 @@ namespace ImportSessions
         /// </summary>
         public void ApplySpacing(RebarShapeLoad.RebarShape2 bar, BarGroup[] groups, bool append)
         {
-            Distribute(bar, groups, transform.BasisX, append);
+            Distribute(bar, groups, BeamAxis, append);
         }
 
         /// <summary>
@@ -183,7 +183,7 @@ namespace ImportSessions
         {
             double[] direction = placement.Direction != null && placement.Direction.Length >= 3 && Length(placement.Direction) > 1E-9
                 ? Rotate(placement.Direction)
-                : transform.BasisX;
+                : BeamAxis;
             Distribute(bar, groups, direction, false);
         }
 
@@ -193,7 +193,7 @@ namespace ImportSessions
         /// </summary>
         public void ApplyCurvedSpacing(BarHookData data, RebarShapeLoad.RebarShape2 bar, BarGroup[] groups)
         {
-            Distribute(bar, groups, transform.BasisY, false);
+            Distribute(bar, groups, new double[] { 0, 1, 0 }, false);
         }
 
         private void Distribute(RebarShapeLoad.RebarShape2 bar, BarGroup[] groups, double[] axis, bool append)
@@ -234,22 +234,25 @@ namespace ImportSessions
             bar.Positions.Add(points.Count > 0 ? new RobotPoint(points[0]) : Place(new double[3], 0));
         }
 
+        // The beam axis in the frame (its X; BasisX gives it among the design points).
+        private static readonly double[] BeamAxis = { 1, 0, 0 };
+
+        /// <summary>A design point in the frame: its distances from the origin along the frame's axes.</summary>
         private RobotPoint Place(double[] coordinates, int index)
         {
-            double x = coordinates[3 * index], y = coordinates[3 * index + 1], z = coordinates[3 * index + 2];
-            double[] o = transform.Origin, bx = transform.BasisX, by = transform.BasisY, bz = transform.BasisZ;
-            return new RobotPoint(
-                o[0] + x * bx[0] + y * by[0] + z * bz[0],
-                o[1] + x * bx[1] + y * by[1] + z * bz[1],
-                o[2] + x * bx[2] + y * by[2] + z * bz[2]);
+            double[] o = transform.Origin;
+            double[] d = { coordinates[3 * index] - o[0], coordinates[3 * index + 1] - o[1], coordinates[3 * index + 2] - o[2] };
+            return new RobotPoint(Dot(d, transform.BasisX), Dot(d, transform.BasisY), Dot(d, transform.BasisZ));
+        }
+
+        private static double Dot(double[] a, double[] b)
+        {
+            return a[0] * b[0] + a[1] * b[1] + a[2] * b[2];
         }
 
         private double[] Rotate(double[] v)
         {
-            double[] bx = transform.BasisX, by = transform.BasisY, bz = transform.BasisZ;
-            double[] r = new double[3];
-            for (int i = 0; i < 3; i++)
-                r[i] = v[0] * bx[i] + v[1] * by[i] + v[2] * bz[i];
+            double[] r = { Dot(v, transform.BasisX), Dot(v, transform.BasisY), Dot(v, transform.BasisZ) };
             double l = Length(r);
             for (int i = 0; i < 3; i++)
                 r[i] /= l;
