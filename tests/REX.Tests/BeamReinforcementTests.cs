@@ -137,6 +137,9 @@ namespace REX.Tests
                 .Select(e => e.Data.Attribute("DESCRIPTION_BAR").Get<int>("ID")).ToArray();
             Assert.Equal(2, bars.Length);
             Assert.Subset(new HashSet<int>(described), new HashSet<int>(bars));
+            // the elevation's outline is drawn once (the formwork drawn again with its support axes drew it twice)
+            string[] lines = h.Database.Entities.Where(e => e.Kind == "AcDbPolyline").Select(e => string.Join(";", e.Points.Select(p => string.Join(",", p)))).ToArray();
+            Assert.Equal(lines.Length, lines.Distinct().Count());
         }
 
         // (c) in the analysis program: on the RC beam open in its RC beam module (two spans, stubs/Host/

@@ -298,6 +298,8 @@ namespace Rcad.Common.Acad
         {
             foreach (RCADAcadEntity part in parts)
             {
+                if (part.IsDrawn) // drawn by an earlier Draw: only the parts added since are drawn
+                    continue;
                 long id = part.Draw();
                 if (id != 0) objID.Add(id);
             }
