@@ -157,6 +157,7 @@ namespace REX.Tests
             // the bolt group: rows and columns of bolts, set out on the plate's face
             var bolts = h.Database.Entities.Single(e => e.Data.Count("RBCS_DRILL_A_DRMAP") > 0 && e.Data.Attribute("RBCS_DRILL_A_DRMAP").Get<int>("RBCS_DRILL_P_ROW") > 0);
             Assert.Equal(145.0 + 14, bolts.Data.Attribute("RBCS_BOLT_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_BOLT_P_ORIGIN").x, 6);
+            Assert.Equal(-100.0, bolts.Data.Attribute("RBCS_DRILL_A_DRMAP").Get<double>("RBCS_DRILL_MP_DISTCOLS"), 6); // its two columns 100 mm apart, clear of the web
             // of the host's default bolt (the drawing's registry line): its diameter and grade
             Assert.Equal(20.0, bolts.Data.Attribute("RBCS_BOLT_A_GENERAL").Get<double>("RBCS_BOLT_P_DIAMETER"), 6);
             Assert.Equal("8.8", bolts.Data.Attribute("RBCS_BOLT_A_GENERAL").Get<string>("RBCS_BOLT_P_GRADE"));

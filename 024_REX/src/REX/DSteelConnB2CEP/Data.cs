@@ -1420,7 +1420,7 @@ namespace REX.DSteelConnB2CEP
             Bolts.dist_h1 = 50e-3;
             Bolts.symmetry = false;
             //расстояние между рядами по горизонтали
-            Bolts.horSpac.Add(15e-3);
+            Bolts.horSpac.Add(100e-3);
             //расстояние между рядами по вертикали
             for (int i = 1; i <= 5; i++) 
                 Bolts.verSpac.Add(100e-3);
