@@ -277,6 +277,8 @@ namespace Host
                     instance.Location = new LocationPoint(new XYZ(at[0], at[1], at.Length > 2 ? at[2] : 0));
                     instance.AddParameter(BuiltInParameter.FAMILY_BASE_LEVEL_PARAM, named[line["base"]].Id);
                     instance.AddParameter(BuiltInParameter.FAMILY_TOP_LEVEL_PARAM, named[line["top"]].Id);
+                    instance.AddParameter(BuiltInParameter.STRUCTURAL_START_RELEASE_TYPE, 0); // the column's end releases, as the host gives every column (fixed unless the line sets them)
+                    instance.AddParameter(BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_TYPE, 0);
                     instance.Level = (Level)named[line["base"]];
                     break;
                 case "footing":
