@@ -293,6 +293,8 @@ namespace Host
                     instance.Location = new LocationCurve(LineOf(line));
                     break;
             }
+            if (instance.Symbol.Category == null)
+                instance.Symbol.Category = instance.Category; // a family's type is of its family's category, as the host holds it
             return instance;
         }
 

@@ -119,6 +119,7 @@ Public Class ExchangeTests
         Dim beam As Autodesk.Revit.DB.FamilyInstance = Marked(ui, "B1")
         Assert.Equal(19.68 + 0.5 / 0.3048, CType(beam.Location, Autodesk.Revit.DB.LocationCurve).Curve.EndPoint(1).X, 2)
         Assert.Equal("HEA200", beam.Symbol.Name)
+        Assert.Equal("HEA", beam.Symbol.Family.Name) ' the brace's type of that name in the project, not a second one loaded
         Assert.Equal("S235", doc.Element(beam.Parameter(Autodesk.Revit.DB.BuiltInParameter.MATERIAL_ID_PARAM).AsElementId()).Name)
     End Sub
 

@@ -78,6 +78,12 @@ namespace Autodesk.Revit.DB
                 LocationCurve lc = instance.Location as LocationCurve;
                 if (lc != null) return new AnalyticalModel(new[] { lc.Curve });
                 LocationPoint lp = instance.Location as LocationPoint;
+                if (lp != null && instance.StructuralType == StructuralType.Column) // a column's axis between its levels, also without its sizes
+                {
+                    double bottom = LevelElevation(instance, BuiltInParameter.FAMILY_BASE_LEVEL_PARAM) + (Value(instance, BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM, null) ?? 0.0);
+                    double top = LevelElevation(instance, BuiltInParameter.FAMILY_TOP_LEVEL_PARAM) + (Value(instance, BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM, null) ?? 0.0);
+                    if (top > bottom) return new AnalyticalModel(new Curve[] { new Line(new XYZ(lp.Point.X, lp.Point.Y, bottom), new XYZ(lp.Point.X, lp.Point.Y, top), true) });
+                }
                 return lp == null ? null : new AnalyticalModel(lp.Point);
             }
             if (element is Wall)
