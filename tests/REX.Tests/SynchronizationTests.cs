@@ -152,6 +152,22 @@ namespace REX.Tests
         }
 
         [Fact]
+        public void FormworkDrawingTakesANewLevelAboveItsStorey()
+        {
+            // a level at 6 m over the drawing's storey (0 to 3 m): a storey stacked on the drawing's, the ground storey kept
+            ISynchronizationModule module = new REX.ModelSynch.SolradexFrm.SynchronizationModule();
+            ReferenceModel model = Load("formwork", "sync-formwork.model", module);
+            model.Add(new RefLevel { LevelName = "Level3", m_elevation = 6.0, Mark4Create = true });
+
+            module.UpdateRefModel(ref model, new Progress());
+
+            List<DrawingEntity> storeys = DetailingHost.Current.Database.OfKind("STOREY");
+            Assert.Equal(2, storeys.Count);
+            Assert.Equal(300.0, System.Convert.ToDouble(storeys[0].Values["Height"]), 6);
+            Assert.Equal(300.0, System.Convert.ToDouble(storeys[1].Values["Height"]), 6);
+        }
+
+        [Fact]
         public void AnEmptyMaterialNameIsNoDatabaseMaterial()
         {
             REXFamilyType material = new REXFamilyConverter().GetFamilyDefault(EElementType.FamilyInstance, EMaterial.Custom, ECategoryType.Material, "");

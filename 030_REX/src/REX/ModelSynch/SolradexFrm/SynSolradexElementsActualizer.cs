@@ -535,14 +535,14 @@ namespace REX.ModelSynch.SolradexFrm
         }
 
         /// <summary>
-        /// Collects levels needing an update or marked for creation, and syncs them in one batch
-        /// through the level manager.
+        /// When a level needs an update or is marked for creation, syncs all the levels in one batch
+        /// through the level manager, which stacks the storeys from the lowest level up.
         /// </summary>
         private bool UpdateLevelsInSolradexBasedOnRefModelTypeConvert()
         {
             List<RefLevel> ToUpdate = new List<RefLevel>();
-            foreach (RefLevel RLev in m_RefModel.LevelArr)
-                if (RLev.NeedsUpdate() || RLev.Mark4Create) ToUpdate.Add(RLev);
+            if (m_RefModel.LevelArr.Exists(RLev => RLev.NeedsUpdate()))
+                ToUpdate.AddRange(m_RefModel.LevelArr);
 
             return m_LevelMang.SynchronizeLevels(ref ToUpdate);
         }
