@@ -337,7 +337,7 @@ namespace REX.ModelSynch.SolradexSteel
                         profile.m_bend = true;
                         profile.m_bulge = blg;
 
-                        object endO = attr.GetPoint3dValue("RBCS_PRF_P_POINT", 1);
+                        object endO = data.GetAttribute("RBCS_PRF_A_GEN").GetPoint3dValue("RBCS_PRF_P_POINT", 1);
                         double[] end = (double[])endO;
                         profile.m_end.X = end[0];
                         profile.m_end.Y = end[1];

@@ -189,6 +189,22 @@ namespace REX.Tests
         }
 
         [Fact]
+        public void SteelDrawingCurvedBeamEndsAtItsLastPoint()
+        {
+            // the drawing's beam bent (a bulge at its first point): it runs from 0,0,3.5 to 6,0,3.5 m
+            ModelFile drawing = Sample("sync-steel.model");
+            drawing.Lines.Single(l => l.Name == "P2").Values["RBCS_PRF_A_GEN.RBCS_PRF_P_BULGE"] = "0.25";
+            ISynchronizationModule module = SyncHost.Attach("steel", drawing, new REX.ModelSynch.SolradexSteel.SynchronizationModule());
+            ReferenceModel model = new ReferenceModel();
+            Assert.True(module.LoadRefModel(ref model, new Progress(), EnumSynchAppType.BIM));
+
+            SynCurve curve = Member<RefBeam>(model, 1).location.curve;
+            Assert.Equal(0.0, curve.GetEndPoint(0).x, 6);
+            Assert.Equal(6.0, curve.GetEndPoint(1).x, 6);
+            Assert.Equal(3.5, curve.GetEndPoint(1).z, 6);
+        }
+
+        [Fact]
         public void SteelDrawingMembersAreCreatedUpdatedAndErased()
         {
             ISynchronizationModule module = new REX.ModelSynch.SolradexSteel.SynchronizationModule();
