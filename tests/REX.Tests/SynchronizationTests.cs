@@ -152,6 +152,22 @@ namespace REX.Tests
         }
 
         [Fact]
+        public void FormworkDrawingTakesANewLevelAboveItsStorey()
+        {
+            // a level at 6 m over the drawing's storey (0 to 3 m): a storey stacked on the drawing's, the ground storey kept
+            ISynchronizationModule module = new REX.ModelSynch.SolradexFrm.SynchronizationModule();
+            ReferenceModel model = Load("formwork", "sync-formwork.model", module);
+            model.Add(new RefLevel { LevelName = "Level3", m_elevation = 6.0, Mark4Create = true });
+
+            module.UpdateRefModel(ref model, new Progress());
+
+            List<DrawingEntity> storeys = DetailingHost.Current.Database.OfKind("STOREY");
+            Assert.Equal(2, storeys.Count);
+            Assert.Equal(300.0, System.Convert.ToDouble(storeys[0].Values["Height"]), 6);
+            Assert.Equal(300.0, System.Convert.ToDouble(storeys[1].Values["Height"]), 6);
+        }
+
+        [Fact]
         public void AnEmptyMaterialNameIsNoDatabaseMaterial()
         {
             REXFamilyType material = new REXFamilyConverter().GetFamilyDefault(EElementType.FamilyInstance, EMaterial.Custom, ECategoryType.Material, "");
@@ -170,6 +186,22 @@ namespace REX.Tests
             Assert.Equal("HEA 200", column.SectionFT.ft.TypeName);
             Assert.Equal("S235", column.MaterialFT.ft.TypeName);
             Assert.Equal("IPE 200", Member<RefBeam>(model, 1).SectionFT.ft.TypeName);
+        }
+
+        [Fact]
+        public void SteelDrawingCurvedBeamEndsAtItsLastPoint()
+        {
+            // the drawing's beam bent (a bulge at its first point): it runs from 0,0,3.5 to 6,0,3.5 m
+            ModelFile drawing = Sample("sync-steel.model");
+            drawing.Lines.Single(l => l.Name == "P2").Values["RBCS_PRF_A_GEN.RBCS_PRF_P_BULGE"] = "0.25";
+            ISynchronizationModule module = SyncHost.Attach("steel", drawing, new REX.ModelSynch.SolradexSteel.SynchronizationModule());
+            ReferenceModel model = new ReferenceModel();
+            Assert.True(module.LoadRefModel(ref model, new Progress(), EnumSynchAppType.BIM));
+
+            SynCurve curve = Member<RefBeam>(model, 1).location.curve;
+            Assert.Equal(0.0, curve.GetEndPoint(0).x, 6);
+            Assert.Equal(6.0, curve.GetEndPoint(1).x, 6);
+            Assert.Equal(3.5, curve.GetEndPoint(1).z, 6);
         }
 
         [Fact]
