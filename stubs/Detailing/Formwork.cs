@@ -171,6 +171,16 @@ namespace Autodesk.SOLRADEX.Formwork
             DrawingEntity e = db.Add("STOREY", "RbcxStorey");
             e.Values["Height"] = height;
             e.Text = "Storey " + db.OfKind("STOREY").Count;
+            // its top plane a height above the highest plane of the storeys below (the first storey's bottom plane too)
+            double bottom = 0.0;
+            foreach (DrawingEntity p in db.OfKind("PLANE"))
+                bottom = Math.Max(bottom, Convert.ToDouble(p.Values["Elevation"]));
+            foreach (double z in db.OfKind("PLANE").Count == 0 ? new[] { bottom, bottom + height } : new[] { bottom + height })
+            {
+                DrawingEntity plane = db.Add("PLANE", "RbcxPlane");
+                plane.Values["Storey"] = e.Id;
+                plane.Values["Elevation"] = z;
+            }
             return e.Id;
         }
 

@@ -175,7 +175,8 @@ namespace Autodesk.Revit.Creation
 
         public FamilyInstance NewFamilyInstance(Curve curve, FamilySymbol symbol, Level level, StructuralType structuralType)
         {
-            return Place(new FamilyInstance { Location = new LocationCurve(curve) }, symbol, level, structuralType);
+            // a column placed on a curve is a slanted column
+            return Place(new FamilyInstance { Location = new LocationCurve(curve), IsSlantedColumn = structuralType == StructuralType.Column }, symbol, level, structuralType);
         }
 
         /// <summary>An instance on a face, at a point, its X along the given direction.</summary>
