@@ -170,7 +170,8 @@ namespace RobotOM
         /// Stores a joint (new RJointKneeClass(), RJointBeamColumnClass() ...) under the number, at the node,
         /// between the bars, and returns it to be filled; its members' profiles take the bars' sections and
         /// materials, the main member (column, girder) from the first bar, the beams from the others, and
-        /// the angles that the bars make in the joint (RJointConnectionBase.SetAngles).
+        /// the angles that the bars make in the joint (RJointConnectionBase.SetAngles), and the members that
+        /// the bars make present are there (SetPresent: a beam on the left, a diagonal, a post).
         /// </summary>
         public static T AddJoint<T>(T joint, int number, IRJointConnectionType type, int node, params int[] bars) where T : RJointConnectionBase
         {
@@ -192,6 +193,7 @@ namespace RobotOM
                 profiles[i].Material = bar.GetLabelName(IRobotLabelType.I_LT_MATERIAL);
             }
             joint.SetAngles(bars.Select(b => Away(b, node)).ToArray());
+            joint.SetPresent(bars.Length);
             server.Store(info, (RJointConnection)(object)joint);
             return joint;
         }

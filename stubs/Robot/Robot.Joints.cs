@@ -100,17 +100,24 @@ namespace RobotOM
         /// <summary>Sets its profiles' angles from the unit directions of its bars away from the node, in the order of its bars; a joint of another kind keeps them.</summary>
         internal virtual void SetAngles(double[][] away) { }
 
+        /// <summary>Marks the members that its bars make present (a beam on the left, a diagonal, a post), from the count of its bars; a joint of another kind keeps them.</summary>
+        internal virtual void SetPresent(int bars) { }
+
         internal static double Dot(double[] u, double[] v) { return u[0] * v[0] + u[1] * v[1] + u[2] * v[2]; }
     }
 
     public partial class RJointBeamColumnClass
     {
         internal override RJointProfile[] BarProfiles { get { return new[] { Column, BeamRight, BeamLeft }; } }
+
+        internal override void SetPresent(int bars) { BeamLeftExist = bars > 2; }
     }
 
     public partial class RJointBeamGirderClass
     {
         internal override RJointProfile[] BarProfiles { get { return new[] { Girder, BeamRight.Profile, BeamLeft.Profile }; } }
+
+        internal override void SetPresent(int bars) { BeamLeftExist = bars > 2; }
     }
 
     public partial class RJointFixedColumnBaseClass
@@ -133,6 +140,8 @@ namespace RobotOM
     {
         internal override RJointProfile[] BarProfiles { get { return new[] { Flange.Profile, null, DiagLeftUpper.Profile, DiagRightUpper.Profile, PostUpper.Profile, DiagLeftLower.Profile }; } }
 
+        internal override void SetPresent(int bars) { PostUpper.Exist = bars > 4; }
+
         /// <summary>Each diagonal's angle (rad) from the chord on the side away from it, the chord's first bar on the left; the lower left one's less than 0 across the chord from the upper left one.</summary>
         internal override void SetAngles(double[][] away)
         {
@@ -152,6 +161,14 @@ namespace RobotOM
     {
         internal override RJointProfile[] BarProfiles { get { return new[] { DiagLeftLower.Profile, DiagRightUpper.Profile, DiagLeftUpper.Profile, DiagRightLower.Profile }; } }
 
+        internal override void SetPresent(int bars)
+        {
+            DiagLeftLower.Exist = bars > 0;
+            DiagRightUpper.Exist = bars > 1;
+            DiagLeftUpper.Exist = bars > 2;
+            DiagRightLower.Exist = bars > 3;
+        }
+
         /// <summary>Each diagonal's angle (rad) from the upward vertical, more than 0 to the right (where the upper right bar lies from the lower left one).</summary>
         internal override void SetAngles(double[][] away)
         {
@@ -169,6 +186,14 @@ namespace RobotOM
         internal static readonly List<string> Classes = new List<string>();
         internal static readonly List<string> Names = new List<string>();
         internal static readonly List<double> Diameters = new List<double>();
+
+        /// <summary>A copy of the installed items, as a joint made in the program holds its bolt catalogue.</summary>
+        internal static A Copy<A, T>(List<T> installed) where A : RobotArrayBase<T>, new()
+        {
+            A v = new A();
+            foreach (T item in installed) v.Set(v.Count + 1, item);
+            return v;
+        }
     }
 
     public partial class RJointProfileClass

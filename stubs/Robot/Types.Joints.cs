@@ -524,9 +524,9 @@ namespace RobotOM
         public RJointBeamSeatT TSeatLeftDown { get; set; } = new RJointBeamSeatTClass();
         public RJointBeamSeatT TSeatRightUp { get; set; } = new RJointBeamSeatTClass();
         public RJointBeamSeatT TSeatRightDown { get; set; } = new RJointBeamSeatTClass();
-        public RobotNamesArray BoltsClassVector { get; set; } = new RobotNamesArrayClass();
-        public RobotNamesArray BoltsDimensionNamesVector { get; set; } = new RobotNamesArrayClass();
-        public RobotValuesArray BoltsDimensionsVector { get; set; } = new RobotValuesArrayClass();
+        public RobotNamesArray BoltsClassVector { get; set; } = RJointBoltDatabase.Copy<RobotNamesArrayClass, string>(RJointBoltDatabase.Classes);
+        public RobotNamesArray BoltsDimensionNamesVector { get; set; } = RJointBoltDatabase.Copy<RobotNamesArrayClass, string>(RJointBoltDatabase.Names);
+        public RobotValuesArray BoltsDimensionsVector { get; set; } = RJointBoltDatabase.Copy<RobotValuesArrayClass, double>(RJointBoltDatabase.Diameters);
     }
 
     public interface IRJointBeamAngle
@@ -749,7 +749,7 @@ namespace RobotOM
         public IRJointConnectorsType ConnectorsToBeam { get; set; }
         public IRJointConnectorsType ConnectorsToMain { get; set; }
         public double Length { get; set; }
-        public string Material { get; set; } = "";
+        public string Material { get { return Profile.Material; } set { Profile.Material = value; } } // the seat's material is its profile's
         public RJointProfile Profile { get; set; } = new RJointProfileClass();
         public IRJointAngleProfilePosition ProfilePosition { get; set; }
         public RJointWeld WeldsBeam { get; set; } = new RJointWeldClass();
@@ -783,7 +783,7 @@ namespace RobotOM
         public IRJointConnectorsType ConnectorsToBeam { get; set; }
         public IRJointConnectorsType ConnectorsToMain { get; set; }
         public double Length { get; set; }
-        public string Material { get; set; } = "";
+        public string Material { get { return Profile.Material; } set { Profile.Material = value; } } // the seat's material is its profile's
         public RJointProfile Profile { get; set; } = new RJointProfileClass();
         public RJointWeld WeldsBeam { get; set; } = new RJointWeldClass();
         public RJointWeld WeldsMain { get; set; } = new RJointWeldClass();
@@ -845,9 +845,9 @@ namespace RobotOM
         public RJointBeamGirderSeat SeatRightDown { get; set; } = new RJointBeamGirderSeatClass();
         public RJointBeamGirderStiffener StiffenerLeft { get; set; } = new RJointBeamGirderStiffenerClass();
         public RJointBeamGirderStiffener StiffenerRight { get; set; } = new RJointBeamGirderStiffenerClass();
-        public RobotNamesArray BoltsClassVector { get; set; } = new RobotNamesArrayClass();
-        public RobotNamesArray BoltsDimensionNamesVector { get; set; } = new RobotNamesArrayClass();
-        public RobotValuesArray BoltsDimensionsVector { get; set; } = new RobotValuesArrayClass();
+        public RobotNamesArray BoltsClassVector { get; set; } = RJointBoltDatabase.Copy<RobotNamesArrayClass, string>(RJointBoltDatabase.Classes);
+        public RobotNamesArray BoltsDimensionNamesVector { get; set; } = RJointBoltDatabase.Copy<RobotNamesArrayClass, string>(RJointBoltDatabase.Names);
+        public RobotValuesArray BoltsDimensionsVector { get; set; } = RJointBoltDatabase.Copy<RobotValuesArrayClass, double>(RJointBoltDatabase.Diameters);
     }
 
     public interface IRJointBeamGirderBeam
@@ -922,7 +922,7 @@ namespace RobotOM
         public IRJointConnectorsType ConnectorsToBeamFlange { get; set; }
         public IRJointConnectorsType ConnectorsToWebType { get; set; }
         public double Length { get; set; }
-        public string Material { get; set; } = "";
+        public string Material { get { return Profile.Material; } set { Profile.Material = value; } } // the seat's material is its profile's
         public RJointProfile Profile { get; set; } = new RJointProfileClass();
         public IRJointAngleProfilePosition ProfilePosition { get; set; }
         public RJointWeld WeldsBeam { get; set; } = new RJointWeldClass();
@@ -1061,9 +1061,9 @@ namespace RobotOM
         public RJointProfile Beam { get; set; } = new RJointProfileClass();
         public RJointProfile Column { get; set; } = new RJointProfileClass();
         public RJointKneeBolts Bolts { get; set; } = new RJointKneeBoltsClass();
-        public RobotNamesArray BoltsClassVector { get; set; } = new RobotNamesArrayClass();
-        public RobotNamesArray BoltsDimensionNamesVector { get; set; } = new RobotNamesArrayClass();
-        public RobotValuesArray BoltsDimensionsVector { get; set; } = new RobotValuesArrayClass();
+        public RobotNamesArray BoltsClassVector { get; set; } = RJointBoltDatabase.Copy<RobotNamesArrayClass, string>(RJointBoltDatabase.Classes);
+        public RobotNamesArray BoltsDimensionNamesVector { get; set; } = RJointBoltDatabase.Copy<RobotNamesArrayClass, string>(RJointBoltDatabase.Names);
+        public RobotValuesArray BoltsDimensionsVector { get; set; } = RJointBoltDatabase.Copy<RobotValuesArrayClass, double>(RJointBoltDatabase.Diameters);
         public RJointKneeBracket BracketLow { get; set; } = new RJointKneeBracketClass();
         public RJointKneeBracket BracketUp { get; set; } = new RJointKneeBracketClass();
         public IRJointKneeReinfType StiffTypeLow { get; set; }
@@ -1849,9 +1849,9 @@ namespace RobotOM
         public IRJointGussetFixType FixType_RightUpper { get; set; }
         public RJointGussetCrossPlate GussetPlate { get; set; } = new RJointGussetCrossPlateClass();
         public IRJointGussetCrossProfileCutting ProfileCutting { get; set; }
-        public RobotNamesArray BoltsClassVector { get; set; } = new RobotNamesArrayClass();
-        public RobotNamesArray BoltsDimensionNamesVector { get; set; } = new RobotNamesArrayClass();
-        public RobotValuesArray BoltsDimensionsVector { get; set; } = new RobotValuesArrayClass();
+        public RobotNamesArray BoltsClassVector { get; set; } = RJointBoltDatabase.Copy<RobotNamesArrayClass, string>(RJointBoltDatabase.Classes);
+        public RobotNamesArray BoltsDimensionNamesVector { get; set; } = RJointBoltDatabase.Copy<RobotNamesArrayClass, string>(RJointBoltDatabase.Names);
+        public RobotValuesArray BoltsDimensionsVector { get; set; } = RJointBoltDatabase.Copy<RobotValuesArrayClass, double>(RJointBoltDatabase.Diameters);
     }
 
     public interface IRJointGussetCrossPlate
