@@ -693,7 +693,8 @@ namespace RoadDataModel
         }
 
         /// <summary>
-        /// Reads an "offset slope" pair. Only the offset is unit-converted, and neither value is
+        /// Reads an "offset elevation" pair (the point's height to the axis, which CrossSectionPnt
+        /// turns into a slope over the offset). Both are unit-converted, and neither value is
         /// rebased. Anything other than exactly two space-separated parts gives (0, 0).
         /// </summary>
         private void CrdInterprete0(string source, out double X, out double Y)
@@ -705,7 +706,7 @@ namespace RoadDataModel
             if (parts.Length == 2)
             {
                 X = GetAttributeDouble(parts[0]);
-                Y = ParseDouble(parts[1]);
+                Y = GetAttributeDouble(parts[1]);
             }
         }       
 
