@@ -81,10 +81,10 @@ namespace REX.Tests
             Assert.Equal(-0.02, section.LeftPoint.Z.Value - section.CenterPoint.Z.Value, 3);
             Assert.Equal(-0.02, section.RightPoint.Z.Value - section.CenterPoint.Z.Value, 3);
 
-            // the file in feet with a vertical curve (100 ft at PVI 100 ft): in the curve the edges stay 0.02 ft below the axis
+            // the file in feet with a crest curve (100 ft at PVI 100 ft): in the curve the edges stay 0.02 ft below the axis
             string feet = Path.Combine(Path.GetTempPath(), "rex-bridge-road-ft.xml");
             File.WriteAllText(feet, RoadXml.Replace("<Metric linearUnit=\"meter\"", "<Imperial linearUnit=\"foot\"")
-                .Replace("<PVI>200 104</PVI>", "<ParaCurve length=\"100\">100 106</ParaCurve><PVI>200 104</PVI>"));
+                .Replace("<PVI>200 104</PVI>", "<CircCurve length=\"100\" radius=\"1250\">100 106</CircCurve><PVI>200 104</PVI>"));
             section = BridgeHost.ReadRoad(FixtureApplication.Start(out context).GetExtension(), feet, out project, errors).GetCorssSection(90 * 0.3048);
             Assert.Equal(-0.02 * 0.3048, section.LeftPoint.Z.Value - section.CenterPoint.Z.Value, 4);
         }

@@ -118,6 +118,16 @@ namespace RoadDataModel.Curves.Vertical
 
         #endregion
 
+        /// <summary>
+        /// The base line's sign follows the side of the centre; it is matched to increasing station
+        /// (as HorizontalArc matches its own to the travel), so a crest is not read as a grade turned over.
+        /// </summary>
+        public override double[] GetTangentParameters(CommonDataModel.SpaceXYZ point)
+        {
+            double[] tangent = base.GetTangentParameters(point);
+            return tangent[1] > 0 ? new double[] { -tangent[0], -tangent[1], -tangent[2] } : tangent;
+        }
+
         #region Implementation of IVerticalElement
 
         /// <summary>
