@@ -179,7 +179,7 @@ namespace RoadDataModel
                         }
                     default:
                         {
-                            throw new LandXMLOperationException(Strings.Texts.ER_NotSupportedXMLFile);
+                            throw new LandXMLOperationException(string.Format(Strings.Texts.ER_NotSupportedXMLFile, path));
                         }
                 }
 
