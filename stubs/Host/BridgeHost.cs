@@ -85,7 +85,7 @@ namespace Host
             List<UserMessage> errors = new List<UserMessage>();
             ReadRoad(extension, BridgeExtension.RoadFile, out project, errors);
             foreach (UserMessage message in errors)
-                Console.WriteLine("error:   " + message.Message);
+                Console.WriteLine("error:   " + string.Format(message.Message, message.Parameters.Select(p => ((MessageParam)p).Value).ToArray()));
             Alignment axis = project.Roads[0].Alignments[0];
             Console.WriteLine("road '" + project.Roads[0].Name + "' alignment '" + axis.Name + "': " + string.Join(", ", axis.HorizontalProfile.Select(e => e.GetType().Name))
                 + "; stations " + F(road.Start) + ".." + F(road.End));
@@ -305,7 +305,7 @@ namespace Host
             if (created && !result)
             {
                 foreach (UserMessage message in extension.RoadErrors)
-                    Console.WriteLine("error:   " + message.Message);
+                    Console.WriteLine("error:   " + string.Format(message.Message, message.Parameters.Select(p => ((MessageParam)p).Value).ToArray()));
                 return null;
             }
             return extension;
