@@ -142,6 +142,39 @@ namespace REX.Tests
             Assert.Equal(lines.Length, lines.Distinct().Count());
         }
 
+        // (d) its 3D command (SOLRADEXCreate3d) on the same drawing: the beam's 3D reinforcement model,
+        // every bar point within the 3.6 x 0.4 x 0.6 m beam (X along it, Y across, Z up from its bottom; the
+        // legs' length below is the module's saved setting): the top bar bent down at both ends was folded
+        // up to 1.07 m, its plane's normal along its hooks
+        [Fact]
+        public void BeamInTheDetailingHostGetsIts3dBarsInsideTheBeam()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("beam-drawing.model"));
+
+            Assert.True(DetailingStart.Start(typeof(REX.DReinfBeam.Application), DetailingStart.Context(h, "SOLRADEXCreate3d")));
+
+            RO3dDataLib.RO3dMngr model = (RO3dDataLib.RO3dMngr)h.Database.Settings.Attribute("RO3D").Get("MANAGER");
+            List<ROGeLib.ROGePoint3d> points = new List<ROGeLib.ROGePoint3d>();
+            Collect(model.Elements.Get(1).Reinforcement, points, new HashSet<object>());
+            Assert.Contains(points, p => p.Z > 0.5);
+            Assert.All(points, p => Assert.True(p.X > -1e-6 && p.X < 3.6 + 1e-6 && System.Math.Abs(p.Y) < 0.2 + 1e-6 && p.Z < 0.6 + 1e-6, p.X + "," + p.Y + "," + p.Z));
+        }
+
+        // the points of the stand-in's 3D model (its bar shapes and distributions keep them in their fields)
+        private static void Collect(object o, List<ROGeLib.ROGePoint3d> points, HashSet<object> seen)
+        {
+            if (o == null || o is string || o.GetType().IsValueType || !seen.Add(o))
+                return;
+            if (o is ROGeLib.ROGePoint3d)
+                points.Add((ROGeLib.ROGePoint3d)o);
+            else if (o is System.Collections.IEnumerable)
+                foreach (object item in (System.Collections.IEnumerable)o) Collect(item, points, seen);
+            else
+                for (System.Type t = o.GetType(); t != null; t = t.BaseType)
+                    foreach (System.Reflection.FieldInfo f in t.GetFields(System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.DeclaredOnly))
+                        Collect(f.GetValue(o), points, seen);
+        }
+
         // (c) in the analysis program: on the RC beam open in its RC beam module (two spans, stubs/Host/
         // samples/rcbeam.model) the main form opens; OK writes the designed bars back into the beam:
         // its longitudinal bars and the transversal ones of both spans, each span's from end to end

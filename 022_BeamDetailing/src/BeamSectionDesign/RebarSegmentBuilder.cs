@@ -5,7 +5,8 @@ namespace BeamSectionDesign
 {
     /// <summary>
     /// A longitudinal bar of the layout: its points (x, y, z triples; z along the beam), the
-    /// direction across the section it lies in, the directions of its start and end hooks, the
+    /// direction across the section its hooks bend to (the normal of its plane kept), the
+    /// directions of its start and end hooks, the
     /// bar data (diameter, steel, bend diameters, hook angles and lengths) and the bar record.
     /// xdQAH0pTv gives the bar.
     /// </summary>
@@ -27,7 +28,9 @@ namespace BeamSectionDesign
             bar = new BarHookData();
             bar.SkZqs7Jkb = barPoints;
             bar.EjqDPSdW5 = ends;
-            bar.QDMWQDanu = (double[])direction.Clone();
+            // the normal of the bar's plane (as the 3D model and the host's bars read it): across the
+            // direction its hooks bend to and the beam's axis (z)
+            bar.QDMWQDanu = new double[] { direction[1], -direction[0], 0 };
             bar.xEx8nlQ3u = (double[])startDirection.Clone();
             bar.oieiDr9xW = (double[])endDirection.Clone();
             bar.C0ZNNIVp3 = diameter;
