@@ -160,13 +160,13 @@ namespace REX.Tests
             Assert.All(points, p => Assert.True(p.X > -1e-6 && p.X < 3.6 + 1e-6 && System.Math.Abs(p.Y) < 0.2 + 1e-6 && p.Z < 0.6 + 1e-6, p.X + "," + p.Y + "," + p.Z));
         }
 
-        // the points of the stand-in's 3D model (its bar shapes and distributions keep them in their fields)
-        private static void Collect(object o, List<ROGeLib.ROGePoint3d> points, HashSet<object> seen)
+        // the objects of a kind in the stand-in's 3D model (its bar shapes and distributions keep them in their fields)
+        internal static void Collect<T>(object o, List<T> points, HashSet<object> seen)
         {
             if (o == null || o is string || o.GetType().IsValueType || !seen.Add(o))
                 return;
-            if (o is ROGeLib.ROGePoint3d)
-                points.Add((ROGeLib.ROGePoint3d)o);
+            if (o is T)
+                points.Add((T)o);
             else if (o is System.Collections.IEnumerable)
                 foreach (object item in (System.Collections.IEnumerable)o) Collect(item, points, seen);
             else

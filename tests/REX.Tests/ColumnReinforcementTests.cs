@@ -83,6 +83,21 @@ namespace REX.Tests
             Assert.Equal(60, section.Points.Max(p => p[1]) - section.Points.Min(p => p[1]), 6);
         }
 
+        // (c) its shape-layout 3D command (SOLRADEXCreate3dShape): the column's bar and its stirrup as
+        // shapes of the 3D reinforcement model, both ordinary reinforcement (the stirrup was prestress)
+        [Fact]
+        public void ColumnInTheDetailingHostGetsIts3dShapes()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("column-drawing.model"));
+
+            DetailingStart.Start(typeof(REX.DReinfColumn.Application), DetailingStart.Context(h, "SOLRADEXCreate3dShape"));
+
+            List<RO3dDataLib.IRO3dReBar> bars = new List<RO3dDataLib.IRO3dReBar>();
+            BeamReinforcementTests.Collect(h.Database.Settings.Attribute("RO3D").Get("MANAGER"), bars, new HashSet<object>());
+            Assert.Equal(2, bars.Count);
+            Assert.All(bars, b => Assert.Equal(RO3dDataLib.EROBarType.eBarTypeReinforcement, b.BarType));
+        }
+
         // (b) in the analysis program: on the RC column open in its RC column module (40x40 cm, its
         // steels and bar standard) the main form opens; OK writes the bars into the column: the four
         // corner bars and the stirrups, of the standard's diameters, placed in the section.

@@ -444,7 +444,7 @@ namespace RebarPlacement2
                 };
 
                 RO3dDataLib.IRO3dReBar value;
-                ReinforcementModel.GetRebarWriter().AddParameterBarDetailed(this.DrawingElement, x.Mark, geometry.Label, RcadSystem.Pref.Convert(geometry.OriginX, this.UserUnit, this.InternalUnit), SortedDim, origin, axes, geometry.StartIndex, geometry.EndIndex, RcadSystem.Pref.Convert(geometry.MinParameter, this.UserUnit, this.InternalUnit), RcadSystem.Pref.Convert(geometry.MaxParameter, this.UserUnit, this.InternalUnit), false, out result, out value);
+                ReinforcementModel.GetRebarWriter().AddParameterBarDetailed(this.DrawingElement, x.Mark, geometry.Label, RcadSystem.Pref.Convert(geometry.OriginX, this.UserUnit, this.InternalUnit), SortedDim, origin, axes, geometry.StartIndex, geometry.EndIndex, RcadSystem.Pref.Convert(geometry.MinParameter, this.UserUnit, this.InternalUnit), RcadSystem.Pref.Convert(geometry.MaxParameter, this.UserUnit, this.InternalUnit), true, out result, out value); // the bar type: a stirrup is ordinary reinforcement, not prestress
                 // If the call above throws before value is set, the catch returns 0 and the
                 // stirrup type is not applied.
                 value.StirrupType = Ebin;
