@@ -1,3 +1,4 @@
+using System.Collections.Generic;
 using System.IO;
 using System.Linq;
 using Autodesk.REX.Common;
@@ -242,6 +243,12 @@ namespace REX.Tests
             Assert.Equal(1, footing.Solid.MainBodies.Count);
             Assert.Equal(1, footing.Solid.AdjoiningBodies.Count);
             Assert.Equal(4, footing.Reinforcement.Items.Count);
+            // the mat's first bar is straight: its two ends (a third, zero-length segment repeated its end)
+            List<RO3dDataLib.IRO3dReBar> bars = new List<RO3dDataLib.IRO3dReBar>();
+            BeamReinforcementTests.Collect(footing.Reinforcement, bars, new HashSet<object>());
+            List<RO3dDataLib.IRO3dReShapeLineSegment> ends = new List<RO3dDataLib.IRO3dReShapeLineSegment>();
+            BeamReinforcementTests.Collect(bars[0], ends, new HashSet<object>());
+            Assert.Equal(2, ends.Count);
             Autodesk.SOLRADEX.StandIn.DrawingEntity drawing = Assert.Single(h.Database.Entities);
             Assert.Equal("DRAWING", drawing.Kind);
             Assert.Equal(footing.ReturnId().String, drawing.Text);

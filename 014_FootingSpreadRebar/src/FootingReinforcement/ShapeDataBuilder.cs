@@ -44,12 +44,13 @@ namespace FootingReinforcement
             }
             else
             {
-                for (int i = 0; i < n; i++)
+                for (int i = 0; i < n - 1; i++)
                 {
                     AREXRO3dShapeData line = new AREXRO3dShapeData();
                     line.SegType = AREXRO3dSegment.Segment;
                     line.Points = new RCADPointArray();
                     line.Points.Add(Point(i));
+                    line.Points.Add(Point(i + 1));
                     list.Add(line);
                 }
             }
