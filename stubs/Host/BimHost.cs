@@ -141,15 +141,31 @@ namespace Host
             using (Transaction transaction = new Transaction(ui.ActiveUIDocument.Document, "automation"))
             {
                 transaction.Start();
+                if (template != "" && !System.IO.File.Exists(template))
+                    Console.WriteLine("template " + template + (SaveTemplate((REX.Common.REXApplication)Activator.CreateInstance(application.GetType()), ui, template) ? " saved" : " not saved"));
                 REX.API.IExtensionAPI api = CreateApi(application, ui);
                 if (api == null)
                     return null;
-                if (template != "" && !System.IO.File.Exists(template))
-                    Console.WriteLine("template " + template + (application.GetExtension().System.SaveToFile(template) ? " saved" : " not saved"));
                 List<string> errors = api.Automation.Execute(ui.ActiveUIDocument.Selection.Elements.Cast<object>().ToList(), template, false);
                 transaction.Commit();
                 return errors;
             }
+        }
+
+        /// <summary>
+        /// The template saved as the user saves one from the module in the host: the module run on the
+        /// selection in the template-editing context with the template's path, its window answered OK.
+        /// </summary>
+        public static bool SaveTemplate(REX.Common.REXApplication application, UIApplication ui, string template)
+        {
+            REXContext context = Context(ui, new ExternalCommandData(ui), "");
+            REX.Common.REXController.SetRunContext(ref context, "OperationEditTemplate");
+            REX.Common.REXController.SetTemplatePath(ref context, template);
+            AutoOk.Arm(); // nobody at the screen: its modal windows are answered OK
+            if (!new REXEnvironment(context.Control.EngineVersion).LoadEngine(ref context) || !application.Create(ref context))
+                return false;
+            application.Show();
+            return System.IO.File.Exists(template);
         }
 
         /// <summary>

@@ -89,8 +89,8 @@ namespace REX.Tests
         }
 
         // (b) automation: a program that scripts the BIM host takes the module's API on the selected
-        // beam (no window) and has it generate the beam's rebars from a template (the module's data
-        // saved as one, as the user saves it from the module).
+        // beam (no window) and has it generate the beam's rebars from a template (saved first as the
+        // user saves one from the module).
         [Fact]
         public void BeamRebarsFromATemplateThroughTheApi()
         {
@@ -98,17 +98,8 @@ namespace REX.Tests
             Document doc = ui.ActiveUIDocument.Document;
             FamilyInstance beam = doc.AllElements.OfType<FamilyInstance>().Single(e => e.Name == "B1");
             string template = Path.Combine(Path.GetTempPath(), "rex-beam-" + System.Guid.NewGuid().ToString("N") + ".tpl");
-            List<string> errors;
-            using (Transaction transaction = new Transaction(doc, "automation"))
-            {
-                transaction.Start();
-                REX.DReinfBeam.Application application = new REX.DReinfBeam.Application();
-                REX.API.IExtensionAPI api = BimHost.CreateApi(application, ui);
-                Assert.True(application.GetExtension().System.SaveToFile(template));
-
-                errors = api.Automation.Execute(ui.ActiveUIDocument.Selection.Elements.Cast<object>().ToList(), template, false);
-                transaction.Commit();
-            }
+            List<string> errors = BimHost.ExecuteApi(new REX.DReinfBeam.Application(), ui, template);
+            Assert.True(File.Exists(template));
             File.Delete(template);
 
             Assert.Empty(errors);

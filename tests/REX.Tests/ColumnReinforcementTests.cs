@@ -56,6 +56,8 @@ namespace REX.Tests
             Rebar[] rebars = doc.AllElements.OfType<Rebar>().ToArray();
             Assert.NotEmpty(rebars);
             Assert.All(rebars, r => Assert.Same(column, r.Host));
+            // the template saved as the user saves one: the stirrup at the document's 50 mm cover (feet)
+            Assert.Equal(0.656 - 0.164 - 0.0394 / 2, rebars.Last().Curves.Cast<Curve>().Max(c => c.GetEndPoint(0).X), 3);
             Assert.NotEmpty(BimHost.ExecuteApi(new REX.DReinfColumn.Application(), ui, other));
             Assert.Equal(rebars.Length, doc.AllElements.OfType<Rebar>().Count());
             File.Delete(template);
