@@ -84,13 +84,19 @@ namespace REX.Tests
             Assert.Equal(-3.28 + cover, System.Math.Min(mat.GetEndPoint(0).X, mat.GetEndPoint(1).X), 6);
             Assert.Equal(3.28 - cover, System.Math.Max(mat.GetEndPoint(0).X, mat.GetEndPoint(1).X), 6);
             Assert.Equal(-cover, tie.Curves[0].GetEndPoint(0).Z, 6);
-            // the tie and the dowels around the column (1.312 ft square about the origin), in from
-            // its faces by the cover
-            double inColumn = 1.312 / 2 - cover;
-            Assert.All(tie.Curves.Select(c => c.GetEndPoint(0)).Concat(bars.Where(r => IsVertical(r.Curves.Single())).Select(r => r.Curves.Single().GetEndPoint(0))), p =>
+            // the tie and the dowels around the column (1.312 ft square about the origin): the tie in
+            // from its faces by the cover, the dowels inside the tie (half the tie's and half their
+            // own 0.0394 ft diameter further in)
+            double tieIn = 1.312 / 2 - cover, dowelIn = tieIn - 0.0394;
+            Assert.All(tie.Curves.Select(c => c.GetEndPoint(0)), p =>
             {
-                Assert.Equal(inColumn, System.Math.Abs(p.X), 6);
-                Assert.Equal(inColumn, System.Math.Abs(p.Y), 6);
+                Assert.Equal(tieIn, System.Math.Abs(p.X), 6);
+                Assert.Equal(tieIn, System.Math.Abs(p.Y), 6);
+            });
+            Assert.All(bars.Where(r => IsVertical(r.Curves.Single())).Select(r => r.Curves.Single().GetEndPoint(0)), p =>
+            {
+                Assert.Equal(dowelIn, System.Math.Abs(p.X), 6);
+                Assert.Equal(dowelIn, System.Math.Abs(p.Y), 6);
             });
             // (0.5 m - 2 x 5 cm) / 20 cm: two ties
             Assert.Equal(2, tie.get_Parameter(BuiltInParameter.REBAR_ELEM_QUANTITY_OF_BARS).AsInteger());
@@ -146,11 +152,11 @@ namespace REX.Tests
                         Assert.InRange(p.Y - centre.Y, -(1.2 - cover) / foot - 1e-6, (1.2 - cover) / foot + 1e-6);
                     });
                 }
-                // the dowels at the corners of the 0.4 m column, in from its faces by the cover
+                // the dowels at the corners of the 0.4 m column, inside the tie (at the cover; 12 mm bars)
                 Assert.All(rebars.Where(r => r.Style == RebarStyle.Standard && IsVertical(r.Curves.Single())).Select(r => r.Curves.Single().GetEndPoint(0)), p =>
                 {
-                    Assert.Equal(0.15 / foot, System.Math.Abs(p.X - centre.X - 1.3 / foot), 3);
-                    Assert.Equal(0.15 / foot, System.Math.Abs(p.Y - centre.Y - 0.3 / foot), 3);
+                    Assert.Equal(0.138 / foot, System.Math.Abs(p.X - centre.X - 1.3 / foot), 3);
+                    Assert.Equal(0.138 / foot, System.Math.Abs(p.Y - centre.Y - 0.3 / foot), 3);
                 });
             }
         }
@@ -199,18 +205,16 @@ namespace REX.Tests
             });
             // the pier's ties, (0.6 m - 2 x 5 cm) / 20 cm: three closed ties of four 0.3 m legs, 20 cm
             // apart down from under the top; the four dowels from the mat to the top; both at the
-            // corners of the 0.4 m column (its centre 0.5 m and 0.3 m off the footing's) at the cover
+            // corners of the 0.4 m column (its centre 0.5 m and 0.3 m off the footing's): the ties at
+            // the cover, the dowels inside them (12 mm bars)
             butl.RCReinforcingBar[] ties = placed.Where(b => b.Type == butl.IRCBarType.I_RCBT_TRANSVERSAL).ToArray();
             Assert.Equal(new[] { 0.55, 0.35, 0.15 }, ties.Select(b => System.Math.Round(b.Position.Z, 3)));
             Assert.All(ties, b => Assert.All(Enumerable.Range(1, 4), i => Assert.Equal(0.3, b.Shape.Segments[i].Length, 3)));
             butl.RCReinforcingBar[] dowels = placed.Where(b => b.SubType == butl.IRCBarSubType.I_RCBST_DOWEL).ToArray();
             Assert.Equal(4, dowels.Length);
             Assert.All(dowels, b => Assert.Equal(new[] { 0.05, 0.55 }, new[] { b.Position.Z, b.Shape.Length }.Select(v => System.Math.Round(v, 3))));
-            Assert.All(ties.Concat(dowels), b =>
-            {
-                Assert.Equal(0.15, System.Math.Abs(b.Position.X - 0.5), 3);
-                Assert.Equal(0.15, System.Math.Abs(b.Position.Y - 0.3), 3);
-            });
+            Assert.All(ties, b => Assert.Equal(new[] { 0.15, 0.15 }, new[] { System.Math.Abs(b.Position.X - 0.5), System.Math.Abs(b.Position.Y - 0.3) }.Select(v => System.Math.Round(v, 3))));
+            Assert.All(dowels, b => Assert.Equal(new[] { 0.138, 0.138 }, new[] { System.Math.Abs(b.Position.X - 0.5), System.Math.Abs(b.Position.Y - 0.3) }.Select(v => System.Math.Round(v, 3))));
         }
 
         private static double Distance(butl.RCVector a, butl.RCVector b)
@@ -249,6 +253,10 @@ namespace REX.Tests
             List<RO3dDataLib.IRO3dReShapeLineSegment> ends = new List<RO3dDataLib.IRO3dReShapeLineSegment>();
             BeamReinforcementTests.Collect(bars[0], ends, new HashSet<object>());
             Assert.Equal(2, ends.Count);
+            // the mat's distribution runs from the footing's edge: its first bar at the cover, as the bar stands
+            List<RO3dDataLib.IRO3dReDistrZone> zones = new List<RO3dDataLib.IRO3dReDistrZone>();
+            BeamReinforcementTests.Collect(footing.Reinforcement, zones, new HashSet<object>());
+            Assert.Equal(0.05, zones[0].LeftOffset, 6);
             Autodesk.SOLRADEX.StandIn.DrawingEntity drawing = Assert.Single(h.Database.Entities);
             Assert.Equal("DRAWING", drawing.Kind);
             Assert.Equal(footing.ReturnId().String, drawing.Text);

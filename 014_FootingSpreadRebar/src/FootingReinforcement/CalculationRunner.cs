@@ -115,11 +115,14 @@ namespace FootingReinforcement
             main.Add(Straight(new[] { x0, y0, level }, new[] { x1, y0, level }, barIndex, Diameter(barIndex), Steel(barIndex)));
             directions.Add(new double[] { 0.0, 1.0, 0.0 });
             distributions.Add(Distribution(main[main.Count - 1], directions[directions.Count - 1], y1 - y0, spacing));
+            // the first bar's distance from the footing's edge, where the drawing's distribution starts
+            distributions[distributions.Count - 1][0].Offset = y0 - box[1];
             spacings.Add(spacing);
             double up = level + side * Diameter(barIndex);
             main.Add(Straight(new[] { x0, y1, up }, new[] { x0, y0, up }, secondIndex, Diameter(secondIndex), Steel(secondIndex)));
             directions.Add(new double[] { 1.0, 0.0, 0.0 });
             distributions.Add(Distribution(main[main.Count - 1], directions[directions.Count - 1], x1 - x0, spacing));
+            distributions[distributions.Count - 1][0].Offset = x0 - box[0];
             spacings.Add(spacing);
         }
 
@@ -162,7 +165,9 @@ namespace FootingReinforcement
             List<BarGeometry> dowelBars = new List<BarGeometry>();
             if (dowels.IsEnabled && column[3] > column[0])
             {
-                double c = Math.Max(dowels.CoverLimit, 0.0);
+                // the dowels' centres inside the tie (its centreline at the cover, as the export takes
+                // its width): half the tie's diameter and half their own in from it
+                double c = Math.Max(dowels.CoverLimit, 0.0) + 0.5 * ((stirrups.IsEnabled ? Diameter(stirrups.Mode) : 0.0) + Diameter(Entry(dowels.BarIndex, dowels.BarId)));
                 double zBottom = bottom + bars.TopCover;
                 double zTop = Math.Max(top + context.ColumnHeight, zBottom + dowels.MinLength);
                 if (dowels.MaxLength > 0) zTop = Math.Min(zTop, zBottom + dowels.MaxLength);

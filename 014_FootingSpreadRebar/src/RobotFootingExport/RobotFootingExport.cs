@@ -126,7 +126,7 @@ namespace RobotFootingExport
             foreach (CurveSegment s in distribution)
                 for (int i = 1; i < s.Count; i++)
                 {
-                    double d = s.Offset + i * (s.Spacing > 0 ? s.Spacing : spacing);
+                    double d = i * (s.Spacing > 0 ? s.Spacing : spacing);
                     bar.Positions().Add(new double[] { u[0] * d, u[1] * d, u[2] * d });
                 }
         }
