@@ -244,6 +244,14 @@ namespace RobotOM
         }
     }
 
+    /// <summary>What the bolts of a beam-to-girder or beam-to-column joint made in the program hold until they are set: one column
+    /// of two rows, 0.1 m apart as the knee's.</summary>
+    internal static class RJointBoltDefaults
+    {
+        internal const int Rows = 2, Cols = 1;
+        internal const double Spacing = 0.1;
+    }
+
     /// <summary>The material of each element of a column base, by element.</summary>
     [Serializable]
     public abstract class RJointColumnBaseBase : RJointConnectionBase

@@ -581,14 +581,14 @@ namespace RobotOM
     {
         public int CenterElement { get; set; }
         public string ClassName { get; set; } = "";
-        public int Cols { get; set; }
-        public int Rows { get; set; }
+        public int Cols { get; set; } = RJointBoltDefaults.Cols;
+        public int Rows { get; set; } = RJointBoltDefaults.Rows;
         public int Diameter { get; set; }
         public string DiameterName { get; set; } = "";
         public double DistFromUpperBeamEdge { get; set; }
         public double DistFromVertBeamEdge { get; set; }
-        public double SpacingH { get; set; }
-        public double SpacingV { get; set; }
+        public double SpacingH { get; set; } = RJointBoltDefaults.Spacing;
+        public double SpacingV { get; set; } = RJointBoltDefaults.Spacing;
     }
 
     public interface IRJointMainBolts
@@ -614,14 +614,14 @@ namespace RobotOM
     {
         public int CenterElement { get; set; }
         public string ClassName { get; set; } = "";
-        public int Cols { get; set; }
-        public int Rows { get; set; }
+        public int Cols { get; set; } = RJointBoltDefaults.Cols;
+        public int Rows { get; set; } = RJointBoltDefaults.Rows;
         public int Diameter { get; set; }
         public string DiameterName { get; set; } = "";
         public double DistFromUpperElementEdge { get; set; }
         public double DistFromVertElementEdge { get; set; }
-        public double SpacingH { get; set; }
-        public double SpacingV { get; set; }
+        public double SpacingH { get; set; } = RJointBoltDefaults.Spacing;
+        public double SpacingV { get; set; } = RJointBoltDefaults.Spacing;
     }
 
     public interface IRJointBeamSeatMainBolts
@@ -647,14 +647,14 @@ namespace RobotOM
     {
         public int CenterElement { get; set; }
         public string ClassName { get; set; } = "";
-        public int Cols { get; set; }
-        public int Rows { get; set; }
+        public int Cols { get; set; } = RJointBoltDefaults.Cols;
+        public int Rows { get; set; } = RJointBoltDefaults.Rows;
         public int Diameter { get; set; }
         public string DiameterName { get; set; } = "";
         public double DistFromFlangeEdge { get; set; }
         public double DistFromVertElementEdge { get; set; }
-        public double SpacingH { get; set; }
-        public double SpacingV { get; set; }
+        public double SpacingH { get; set; } = RJointBoltDefaults.Spacing;
+        public double SpacingV { get; set; } = RJointBoltDefaults.Spacing;
     }
 
     public interface IRJointBeamPlate
@@ -954,14 +954,14 @@ namespace RobotOM
     {
         public int CenterElement { get; set; }
         public string ClassName { get; set; } = "";
-        public int Cols { get; set; }
-        public int Rows { get; set; }
+        public int Cols { get; set; } = RJointBoltDefaults.Cols;
+        public int Rows { get; set; } = RJointBoltDefaults.Rows;
         public int Diameter { get; set; }
         public string DiameterName { get; set; } = "";
         public double DistFromPerpendicularArmEdge { get; set; }
         public double DistFromVertEdge { get; set; }
-        public double SpacingH { get; set; }
-        public double SpacingV { get; set; }
+        public double SpacingH { get; set; } = RJointBoltDefaults.Spacing;
+        public double SpacingV { get; set; } = RJointBoltDefaults.Spacing;
     }
 
     public interface IRJointBeamGirderStiffener

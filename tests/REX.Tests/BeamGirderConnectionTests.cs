@@ -44,7 +44,8 @@ namespace REX.Tests
 
         // The sample's joint takes its girder (IPE 300 of the installed catalogue) and beam from its bars:
         // a stiffener is as wide as the girder's web between its flanges (300 - 2 x 10.7 mm); the plate's
-        // fillet weld (the joint's default) comes back a fillet weld.
+        // fillet weld (the joint's default) comes back a fillet weld; the stiffener's bolts, two rows as a new
+        // joint holds them with no edge distance, come back one pitch of the whole width apart.
         [Fact]
         public void StiffenerWidthComesFromTheGirderAndAFilletWeldStaysFillet()
         {
@@ -63,6 +64,7 @@ namespace REX.Tests
             RJointBeamGirder joint = (RJointBeamGirder)JointDialogUser.Joint(1);
             Assert.Equal("IPE200", joint.BeamRight.Profile.Section);
             Assert.Equal(IRJointWeldType.I_WT_FILLET, joint.PlateLeft.WeldsMain.Type);
+            Assert.Equal(width, joint.StiffenerLeft.BoltsBeam.SpacingV, 6);
         }
     }
 }
