@@ -149,6 +149,10 @@ namespace REX.Tests
             Collect(model.Elements.Get(1).Reinforcement, points, new HashSet<object>());
             Assert.Contains(points, p => p.Z > 0.5);
             Assert.All(points, p => Assert.True(p.X > -1e-6 && p.X < 3.6 + 1e-6 && System.Math.Abs(p.Y) < 0.2 + 1e-6 && p.Z < 0.6 + 1e-6, p.X + "," + p.Y + "," + p.Z));
+            // the closed stirrup is its rectangle of line segments, not one circle through its corners
+            List<RO3dDataLib.IRO3dReShapeCircle> circles = new List<RO3dDataLib.IRO3dReShapeCircle>();
+            Collect(model.Elements.Get(1).Reinforcement, circles, new HashSet<object>());
+            Assert.Empty(circles);
         }
 
         // the objects of a kind in the stand-in's 3D model (its bar shapes and distributions keep them in their fields)

@@ -624,18 +624,19 @@ namespace BeamDesign
                 // run for all types.
                 if (interfaceType == (Autodesk.REX.Common.REXInterfaceType)3 || interfaceType == (Autodesk.REX.Common.REXInterfaceType)4)
                 {
+                    double legH = LegHeight();
                     beamData.FindLayerForBar(ref TopBarItem, Material, ref TopBarInfo, TopBarSize, normName);
                     beamData.FindLayerForBar(ref BottomBarItem, BottomMaterial, ref BottomBarInfo, BottomBarSize, normName);
+                    // end legs that Reset gave their default length are sized again with the bars chosen here
+                    if (TopStartOffset == legH)
+                        TopStartOffset = LegHeight();
+                    if (Depth == legH)
+                        Depth = LegHeight();
                 }
             }
 
             public void Reset()
             {
-                // This is the usable height inside the cover on both faces. It is clamped to 0 so
-                // an over-large cover cannot give a negative limit.
-                double maxH = beamData.SpanGeometry.GeomHBeam - beamData.Concrete.MiddleSpacing * 2;
-                if (maxH < 0)
-                    maxH = 0;
                 if (Count < 1 || Count > beamData.SpanGeometry.GeomNumberSpan)
                 {
                     Count = 1;
@@ -656,9 +657,7 @@ namespace BeamDesign
                 // end legs, whose default length takes the bars' diameters.
                 UpdateReferences(beamData.SpanGeometry.GeomNumberSpan);
 
-                // The end legs of the bottom bars run from their axis up to the top bars' axis:
-                // the height inside the cover less the stirrups on both faces and half of each bar.
-                double legH = Math.Max(0, maxH - 2 * beamData.Concrete.SpanBarSet.GetDiameter() - (TopBarItem.GetDiameter() + BottomBarItem.GetDiameter()) / 2);
+                double legH = LegHeight();
                 if (TopStartOffset < MinimumClearance() || TopStartOffset > TopMaxOffset())
                 {
                     TopStartOffset = legH;
@@ -685,6 +684,17 @@ namespace BeamDesign
                 {
                     SpacingOffset = maxPileNotComp;
                 }
+            }
+
+            /// <summary>
+            /// The default length of the end legs: from the bottom bars' axis up to the top bars'
+            /// axis, the height inside the cover (on both faces) less the stirrups on both faces and
+            /// half of each bar.
+            /// </summary>
+            private double LegHeight()
+            {
+                double maxH = Math.Max(0, beamData.SpanGeometry.GeomHBeam - beamData.Concrete.MiddleSpacing * 2);
+                return Math.Max(0, maxH - 2 * beamData.Concrete.SpanBarSet.GetDiameter() - (TopBarItem.GetDiameter() + BottomBarItem.GetDiameter()) / 2);
             }
 
             private void UpdateReferences(int a)

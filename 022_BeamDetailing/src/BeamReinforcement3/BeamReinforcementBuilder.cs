@@ -751,7 +751,7 @@ namespace BeamReinforcement3
             
 
             RebarShapeBuilder ksakjd = new RebarShapeBuilder(pnow.ToArray(), y1 != null ? y1.ToArray() : null, solradex != null ? solradex.ToArray() : null, diph[index].xEx8nlQ3u, diph[index].jX05R5X9y, diph[index].FyUy9rSRq, Math.PI * diph[index].jbspHMLw5 / 180.0, diph[index].QDMWQDanu, Math.PI * diph[index].EjqDPSdW5 / 180.0, diph[index].GSYekgkro);
-            ksakjd.IsClosed(pnow.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv || 
+            ksakjd.HasNodeCover(pnow.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv || 
                                                 StirrupParams.iMPAwmTou == DesignMode.Default2));
             AREXRO3dShapeData[] shapedata = null;
             if (!ksakjd.TryGetShapes(out shapedata))
@@ -1045,7 +1045,7 @@ namespace BeamReinforcement3
 
 
                 RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr2 != null ? vr2.ToArray() : null, vr1 != null ? vr1.ToArray() : null, diph[i].xEx8nlQ3u, diph[i].jX05R5X9y, diph[i].FyUy9rSRq, Math.PI * diph[i].jbspHMLw5 / 180.0, diph[i].QDMWQDanu, Math.PI * diph[i].EjqDPSdW5 / 180.0, diph[i].GSYekgkro);
-                ksakjd.IsClosed(rpar1.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv ||
+                ksakjd.HasNodeCover(rpar1.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv ||
                                                     StirrupParams.iMPAwmTou == DesignMode.Default2));
 
                 if (!ksakjd.TryGetShapes(out rshp))
@@ -1099,7 +1099,7 @@ namespace BeamReinforcement3
 
             RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr2 != null ? vr2.ToArray() : null, vr1 != null ? vr1.ToArray() : null, first.xEx8nlQ3u, first.jX05R5X9y, first.FyUy9rSRq, Math.PI * first.jbspHMLw5 / 180.0, 
                first.QDMWQDanu, Math.PI * first.EjqDPSdW5 / 180.0, first.GSYekgkro);
-            ksakjd.IsClosed(rpar1.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv ||
+            ksakjd.HasNodeCover(rpar1.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv ||
                                                  StirrupParams.iMPAwmTou == DesignMode.Default2));
 
             if (!ksakjd.TryGetShapes(out rshp))

@@ -8,7 +8,7 @@ namespace BeamReinforcement3
     /// The segments (straight parts, bends and hooks) of one computed bar or stirrup for the 3D
     /// reinforcement model: the column module's bar shape builder, made from a beam placement
     /// (stirrup or link) or bar. Hook angles arrive in degrees and are passed on in radians.
-    /// The model builder calls the base class's IsClosed (closed outline) and TryGetShapes (segments).
+    /// The model builder calls the base class's HasNodeCover (node cover at free ends) and TryGetShapes (segments).
     /// </summary>
     internal class RebarShapeBuilder : BarShapes.BarShapeBuilder
     {

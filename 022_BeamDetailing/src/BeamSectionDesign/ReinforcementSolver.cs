@@ -127,6 +127,8 @@ namespace BeamSectionDesign
             leftVector = new double[sides][];
             double[] outline = stirrup.SkZqs7Jkb ?? new double[0];
             int corners = outline.Length / 3;
+            if (corners > 2 && outline[0] == outline[3 * corners - 3] && outline[1] == outline[3 * corners - 2])
+                corners--;
             double[] inner = corners == 0 ? outline
                 : SectionPolygon.OffsetInwards(outline, corners, closed || corners > 2, 0.5 * (stirrup.xEx8nlQ3u + diameter));
             double sense = SectionPolygon.SignedArea(outline, corners) < 0 ? -1.0 : 1.0;

@@ -34,6 +34,12 @@ namespace BeamSectionDesign
         {
             count = Math.Min(count, contour.Length / 3);
             double[] points = OffsetInwards(contour, count, closed, cover + 0.5 * diameter);
+            if (closed && count > 2)
+            {
+                // a closed stirrup's line returns to its first point (its last side)
+                Array.Resize(ref points, points.Length + 3);
+                Array.Copy(points, 0, points, points.Length - 3, 3);
+            }
 
             placement = new RebarPlacement();
             placement.SkZqs7Jkb = points;
