@@ -80,7 +80,8 @@ namespace REX.Tests
             // bottom 1.64 ft under its top at 0
             double cover = 0.05 / 0.3048;
             Curve mat = bars.Where(r => !IsVertical(r.Curves.Single())).Select(r => r.Curves.Single()).OrderBy(c => c.GetEndPoint(0).Z).First();
-            Assert.Equal(-1.64 + cover, mat.GetEndPoint(0).Z, 6);
+            // the mat's lower bars half their 0.0394 ft diameter above the cover (the cover to their face)
+            Assert.Equal(-1.64 + cover + 0.0394 / 2, mat.GetEndPoint(0).Z, 6);
             Assert.Equal(-3.28 + cover, System.Math.Min(mat.GetEndPoint(0).X, mat.GetEndPoint(1).X), 6);
             Assert.Equal(3.28 - cover, System.Math.Max(mat.GetEndPoint(0).X, mat.GetEndPoint(1).X), 6);
             Assert.Equal(-cover, tie.Curves[0].GetEndPoint(0).Z, 6);
@@ -193,7 +194,9 @@ namespace REX.Tests
             Assert.All(mat, b => Assert.Equal(0.012, b.Diameter, 4));
             Assert.Equal(0.2, Distance(first[0].Position, first[1].Position), 6);
             Assert.Equal(0.2, Distance(second[0].Position, second[1].Position), 6);
-            Assert.All(first, b => Assert.Equal(0.05, b.Position.Z, 6));
+            // the cover to the bars' faces: the lower layer's centres 6 mm above it, the upper layer on it
+            Assert.All(first, b => Assert.Equal(0.05 + 0.006, b.Position.Z, 4));
+            Assert.All(second, b => Assert.Equal(0.05 + 0.012 + 0.006, b.Position.Z, 4));
             // both ends of every bar within the footing's plan (3.0 m along X, 2.4 m along Y) at the cover
             Assert.All(mat, b =>
             {

@@ -103,8 +103,8 @@ namespace FootingReinforcement
         /// <summary>
         /// One mat: a bar in X distributed along Y and a bar in Y distributed along X, each running
         /// so that its distribution is on its left (the side the hosts lay a bar set out on), the
-        /// second layer a bar diameter inside the first (above it in the bottom mat, under it in
-        /// the top mat: side -1).
+        /// cover to the bars' faces (the first layer's centre half its diameter in from it), the
+        /// second layer on the first (above it in the bottom mat, under it in the top mat: side -1).
         /// </summary>
         private void AddMat(List<BarGeometry> main, List<CurveSegment[]> distributions, List<double[]> directions, List<double> spacings,
             double[] box, double cover, double edgeX, double edgeY, double level, double side, double spacing, int barIndex, int secondIndex)
@@ -112,13 +112,14 @@ namespace FootingReinforcement
             double x0 = box[0] + cover + edgeX, x1 = box[3] - cover - edgeX;
             double y0 = box[1] + cover + edgeY, y1 = box[4] - cover - edgeY;
             if (x1 <= x0 || y1 <= y0) return;
+            level += side * 0.5 * Diameter(barIndex);
             main.Add(Straight(new[] { x0, y0, level }, new[] { x1, y0, level }, barIndex, Diameter(barIndex), Steel(barIndex)));
             directions.Add(new double[] { 0.0, 1.0, 0.0 });
             distributions.Add(Distribution(main[main.Count - 1], directions[directions.Count - 1], y1 - y0, spacing));
             // the first bar's distance from the footing's edge, where the drawing's distribution starts
             distributions[distributions.Count - 1][0].Offset = y0 - box[1];
             spacings.Add(spacing);
-            double up = level + side * Diameter(barIndex);
+            double up = level + side * 0.5 * (Diameter(barIndex) + Diameter(secondIndex));
             main.Add(Straight(new[] { x0, y1, up }, new[] { x0, y0, up }, secondIndex, Diameter(secondIndex), Steel(secondIndex)));
             directions.Add(new double[] { 1.0, 0.0, 0.0 });
             distributions.Add(Distribution(main[main.Count - 1], directions[directions.Count - 1], x1 - x0, spacing));
