@@ -24,14 +24,31 @@ namespace RobotOM
         public string GetActiveCode(IRobotCodeType type)
         {
             string code;
-            return codes.TryGetValue(type, out code) ? code : "";
+            if (codes.TryGetValue(type, out code)) return code;
+            return DefaultCodes.TryGetValue(type, out code) ? code : "";
         }
 
-        /// <summary>The position of the active code among the codes set so far (1-based), 0 when none is set.</summary>
+        /// <summary>
+        /// A running program always has an active code of each kind: where none is set, the steel joint
+        /// kinds the modules read have Eurocode 3 (1993-1-8), number 523 of the joint modules' code list.
+        /// </summary>
+        private static readonly Dictionary<IRobotCodeType, string> DefaultCodes = new Dictionary<IRobotCodeType, string>
+        {
+            { IRobotCodeType.IRobotCodeConnectionSteelJoint, "EN 1993-1-8:2005" },
+            { IRobotCodeType.I_CT_STEEL_JOINT, "EN 1993-1-8:2005" },
+            { IRobotCodeType.I_CT_GENERAL_TYPE, "EN 1993-1-8:2005" },
+            { IRobotCodeType.I_RCT_PLASTICAL, "EN 1993-1-8:2005" },
+            { IRobotCodeType.I_CT_STEEL, "EN 1993-1:2005" },
+        };
+        private const int DefaultJointCodeNumber = 523;
+
+        /// <summary>The position of the active code among the codes set so far (1-based), 0 when none is set
+        /// and the kind has no default.</summary>
         public int GetActiveCodeNumber(IRobotCodeType type)
         {
             int number;
             if (codeNumbers.TryGetValue(type, out number)) return number;
+            if (!codes.ContainsKey(type) && DefaultCodes.ContainsKey(type)) return DefaultJointCodeNumber;
             string code = GetActiveCode(type);
             if (code == "") return 0;
             var all = codes.Values.Distinct().OrderBy(c => c, StringComparer.Ordinal).ToList();

@@ -94,10 +94,15 @@ namespace REX.Tests
             RobotHost.OpenJoint(1);
             Assert.NotEqual(IRJointFixedColumnBaseStiffType.FixedColumnBase_SimpleStiff, open.StiffType);
 
+            string title = null;
+            AutoOk.Answer = form => title = title ?? form.Text;
             AutoOk.Arm();
-            bool result = new REX.DSteelConnColumnB.ExtensionModule().Run();
+            bool result;
+            try { result = new REX.DSteelConnColumnB.ExtensionModule().Run(); }
+            finally { AutoOk.Answer = null; }
 
             Assert.True(result);
+            Assert.EndsWith(" - EN 1993-1-8:2005", title); // the program's active joint code where the model sets none
             RJointFixedColumnBase joint = (RJointFixedColumnBase)JointDialogUser.Joint(1);
             Assert.Equal(0.02, joint.Base.Thick, 6);
             Assert.Equal("HEA300", joint.Profile.Section);
