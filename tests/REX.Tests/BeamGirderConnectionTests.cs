@@ -45,7 +45,8 @@ namespace REX.Tests
         // The sample's joint takes its girder (IPE 300 of the installed catalogue) and beam from its bars:
         // a stiffener is as wide as the girder's web between its flanges (300 - 2 x 10.7 mm); the plate's
         // fillet weld (the joint's default) comes back a fillet weld; the stiffener's bolts, two rows as a new
-        // joint holds them with no edge distance, come back one pitch of the whole width apart.
+        // joint holds them, come back at the joint's own pitch (0.1 m), as the program's active joint code
+        // (EN 1993-1-8:2005) lays them out symmetrically.
         [Fact]
         public void StiffenerWidthComesFromTheGirderAndAFilletWeldStaysFillet()
         {
@@ -64,7 +65,7 @@ namespace REX.Tests
             RJointBeamGirder joint = (RJointBeamGirder)JointDialogUser.Joint(1);
             Assert.Equal("IPE200", joint.BeamRight.Profile.Section);
             Assert.Equal(IRJointWeldType.I_WT_FILLET, joint.PlateLeft.WeldsMain.Type);
-            Assert.Equal(width, joint.StiffenerLeft.BoltsBeam.SpacingV, 6);
+            Assert.Equal(0.1, joint.StiffenerLeft.BoltsBeam.SpacingV, 6);
         }
     }
 }
