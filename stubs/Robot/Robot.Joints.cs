@@ -234,7 +234,6 @@ namespace RobotOM
     /// <summary>A row, or a spacing, that the knee's bolts hold no value for holds the program's default: the bolt columns in a row (2 when none), 0.1 m apart.</summary>
     public partial class RJointKneeBoltsClass
     {
-        private const double DefaultSpacing = 0.1;
         private RobotValuesArray quantityH = new RobotValuesArrayClass(), spacingH = new RobotValuesArrayClass(), spacingV = new RobotValuesArrayClass();
 
         private static RobotValuesArray Filled(RobotValuesArray values, int count, double value)
@@ -278,10 +277,7 @@ namespace RobotOM
         {
             A v;
             if (!map.TryGetValue(index, out v))
-            {
-                map[index] = v = new A();
-                foreach (T item in installed) v.Set(v.Count + 1, item);
-            }
+                map[index] = v = RJointBoltDatabase.Copy<A, T>(installed);
             return v;
         }
     }

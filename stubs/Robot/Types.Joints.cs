@@ -1128,8 +1128,8 @@ namespace RobotOM
         public double Height1 { get; set; }
         public int Symmetry { get; set; }
         public RobotValuesArray QuantityH { get { return Filled(quantityH, Rows, Cols > 0 ? Cols : 2); } set { quantityH = value; } }
-        public RobotValuesArray SpacingH { get { return Filled(spacingH, Cols / 2 + 1, DefaultSpacing); } set { spacingH = value; } }
-        public RobotValuesArray SpacingV { get { return Filled(spacingV, Rows - 1, DefaultSpacing); } set { spacingV = value; } }
+        public RobotValuesArray SpacingH { get { return Filled(spacingH, Cols / 2 + 1, RJointBoltDefaults.Spacing); } set { spacingH = value; } }
+        public RobotValuesArray SpacingV { get { return Filled(spacingV, Rows - 1, RJointBoltDefaults.Spacing); } set { spacingV = value; } }
     }
 
     public interface IRJointKneeMaterial

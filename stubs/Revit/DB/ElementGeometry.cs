@@ -80,8 +80,8 @@ namespace Autodesk.Revit.DB
                 LocationPoint lp = instance.Location as LocationPoint;
                 if (lp != null && instance.StructuralType == StructuralType.Column) // a column's axis between its levels, also without its sizes
                 {
-                    double bottom = LevelElevation(instance, BuiltInParameter.FAMILY_BASE_LEVEL_PARAM) + (Value(instance, BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM, null) ?? 0.0);
-                    double top = LevelElevation(instance, BuiltInParameter.FAMILY_TOP_LEVEL_PARAM) + (Value(instance, BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM, null) ?? 0.0);
+                    double bottom = LevelHeight(instance, BuiltInParameter.FAMILY_BASE_LEVEL_PARAM, BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM);
+                    double top = LevelHeight(instance, BuiltInParameter.FAMILY_TOP_LEVEL_PARAM, BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM);
                     if (top > bottom) return new AnalyticalModel(new Curve[] { new Line(new XYZ(lp.Point.X, lp.Point.Y, bottom), new XYZ(lp.Point.X, lp.Point.Y, top), true) });
                 }
                 return lp == null ? null : new AnalyticalModel(lp.Point);
@@ -116,6 +116,12 @@ namespace Autodesk.Revit.DB
                 if (p != null && p.HasValue && (p.StorageType == StorageType.Double || p.StorageType == StorageType.Integer)) return p.AsDouble();
             }
             return null;
+        }
+
+        /// <summary>The elevation of a column's end: its level's plus the end's offset.</summary>
+        private static double LevelHeight(Element element, BuiltInParameter levelParameter, BuiltInParameter offsetParameter)
+        {
+            return LevelElevation(element, levelParameter) + (Value(element, offsetParameter, null) ?? 0.0);
         }
 
         private static double LevelElevation(Element element, BuiltInParameter levelParameter)
@@ -201,8 +207,8 @@ namespace Autodesk.Revit.DB
             double? b = Value(instance, BuiltInParameter.INVALID, "b");
             double? h = Value(instance, BuiltInParameter.INVALID, "h");
             if (b == null || h == null) return null;
-            double bottom = LevelElevation(instance, BuiltInParameter.FAMILY_BASE_LEVEL_PARAM) + (Value(instance, BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM, null) ?? 0.0);
-            double top = LevelElevation(instance, BuiltInParameter.FAMILY_TOP_LEVEL_PARAM) + (Value(instance, BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM, null) ?? 0.0);
+            double bottom = LevelHeight(instance, BuiltInParameter.FAMILY_BASE_LEVEL_PARAM, BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM);
+            double top = LevelHeight(instance, BuiltInParameter.FAMILY_TOP_LEVEL_PARAM, BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM);
             if (top <= bottom) return null;
             XYZ x = new XYZ(Math.Cos(point.Rotation), Math.Sin(point.Rotation), 0);
             return new Prism
