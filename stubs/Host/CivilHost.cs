@@ -102,7 +102,7 @@ namespace Host
                         alignment.Entities.Add(new AlignmentLine(Point(line.Numbers("from")), Point(line.Numbers("to"))));
                         break;
                     case "arc":
-                        alignment.Entities.Add(new AlignmentArc(Point(line.Numbers("from")), Point(line.Numbers("to")), Point(line.Numbers("center")), line.Has("clockwise")));
+                        alignment.Entities.Add(new AlignmentArc(Point(line.Numbers("from")), Point(line.Numbers("to")), Point(line.Numbers("center")), line.Number("clockwise") != 0));
                         break;
                     case "profile":
                         Profile profile = new Profile { Name = line.Name };

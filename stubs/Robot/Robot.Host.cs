@@ -169,7 +169,8 @@ namespace RobotOM
         /// <summary>
         /// Stores a joint (new RJointKneeClass(), RJointBeamColumnClass() ...) under the number, at the node,
         /// between the bars, and returns it to be filled; its members' profiles take the bars' sections and
-        /// materials, the main member (column, girder) from the first bar, the beams from the others, and
+        /// materials, the main member (column, girder) from the first bar, the beams from the others, a
+        /// column base its column length from its column bar (SetLengths), and
         /// the angles that the bars make in the joint (RJointConnectionBase.SetAngles), and the members that
         /// the bars make present are there (SetPresent: a beam on the left, a diagonal, a post).
         /// </summary>
@@ -194,8 +195,17 @@ namespace RobotOM
             }
             joint.SetAngles(bars.Select(b => Away(b, node)).ToArray());
             joint.SetPresent(bars.Length);
+            joint.SetLengths(bars.Select(Length).ToArray());
             server.Store(info, (RJointConnection)(object)joint);
             return joint;
+        }
+
+        /// <summary>The bar's length, from its start node to its end node.</summary>
+        private static double Length(int bar)
+        {
+            var b = (RobotBar)Structure.Bars.Get(bar);
+            RobotNode from = Structure.Nodes.Get(b.StartNode), to = Structure.Nodes.Get(b.EndNode);
+            return Math.Sqrt((to.X - from.X) * (to.X - from.X) + (to.Y - from.Y) * (to.Y - from.Y) + (to.Z - from.Z) * (to.Z - from.Z));
         }
 
         /// <summary>The unit direction of the bar from the node to its other end.</summary>

@@ -103,6 +103,9 @@ namespace RobotOM
         /// <summary>Marks the members that its bars make present (a beam on the left, a diagonal, a post), from the count of its bars; a joint of another kind keeps them.</summary>
         internal virtual void SetPresent(int bars) { }
 
+        /// <summary>Sets its column length from the lengths of its bars, in the order of its bars (a column base: its column bar's); a joint of another kind keeps it.</summary>
+        internal virtual void SetLengths(double[] lengths) { }
+
         internal static double Dot(double[] u, double[] v) { return u[0] * v[0] + u[1] * v[1] + u[2] * v[2]; }
     }
 
@@ -123,11 +126,15 @@ namespace RobotOM
     public partial class RJointFixedColumnBaseClass
     {
         internal override RJointProfile[] BarProfiles { get { return new[] { Profile }; } }
+
+        internal override void SetLengths(double[] lengths) { if (lengths.Length > 0) ColumnLength = lengths[0]; }
     }
 
     public partial class RJointPinnedColumnBaseClass
     {
         internal override RJointProfile[] BarProfiles { get { return new[] { Profile }; } }
+
+        internal override void SetLengths(double[] lengths) { if (lengths.Length > 0) ColumnLength = lengths[0]; }
     }
 
     public partial class RJointKneeClass

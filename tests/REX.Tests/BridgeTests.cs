@@ -366,5 +366,22 @@ namespace REX.Tests
                 BridgeExtension.RoadFile = file;
             }
         }
+
+        // The civil host's start on a corridor whose axis turns left (its arc written clockwise=0, about 8140,5770,
+        // radius 250, from 90 degrees): 40 m into the arc the axis is 0.16 rad further on.
+        [Fact]
+        public void G_CivilCorridorOnALeftArcRunsRoundTheArc()
+        {
+            string path = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".model");
+            File.WriteAllLines(path, new[] { "alignment Axis start=1200", "line L1 from=8240,6020 to=8140,6020",
+                "arc A1 from=8140,6020 to=7890,5770 center=8140,5770 clockwise=0", "profile Grade pvis=1200,100,1700,110",
+                "corridor Ring alignment=Axis profile=Grade from=1200 to=1600 stations=1200,1300,1340 code=ETW left=-6,-0.12 right=6,-0.12" });
+            TextWriter console = Console.Out;
+            StringWriter printed = new StringWriter();
+            Console.SetOut(printed);
+            try { Assert.Equal(0, CivilHost.Run(ModelFile.Read(path), typeof(REX.Bridges.Common.Extension.Civil3D.CivilRoadBuilder), new string[0])); }
+            finally { Console.SetOut(console); File.Delete(path); }
+            Assert.Contains("station 1340: axis 8100.17,6016.807,", printed.ToString());
+        }
     }
 }
