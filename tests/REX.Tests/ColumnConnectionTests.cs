@@ -22,7 +22,6 @@ namespace REX.Tests
             open.Profile.BarNumber = 1;
             open.Profile.Section = "HEA300";
             open.Profile.Material = "S235";
-            open.ColumnLength = 4;
             open.Base.Thick = 0.02;
             RobotHost.OpenJoint(1);
 
