@@ -162,6 +162,21 @@ namespace REX.Tests
             }
         }
 
+        // (a) Footings selected together take the first one's calculation: one whose column stands
+        // elsewhere on it (footing-offset.model's C2 0.5 m along X nearer its centre) is named, and
+        // no bars are created (its dowels stood at the first footing's column)
+        [Fact]
+        public void SpreadFootingRunRefusesAFootingUnlikeTheFirst()
+        {
+            UIApplication ui = BimHost.Load(Sample("footing-offset.model"));
+            Document doc = ui.ActiveUIDocument.Document;
+            doc.AllElements.OfType<FamilyInstance>().Single(e => e.Name == "C2").Location.Move(new XYZ(-0.5 / 0.3048, 0, 0));
+            string message = "";
+
+            Assert.Equal(Result.Failed, BimHost.Execute(new REX.DReinfFootingSpread.DirectRevitAccess(), ui, ref message));
+            Assert.Empty(doc.AllElements.OfType<Rebar>());
+        }
+
         // (a) Run for the analysis program, from the Host's start (revit-robot: the module's run in the
         // BIM host first, then its run in the "Robot" run context, the analysis program running, the
         // caller asking for the bars): the first selected footing of footing-offset.model (3.0 x 2.4 x

@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Linq;
 
 using Autodesk.Revit.DB;
 using Autodesk.Revit.DB.Structure;
@@ -225,21 +226,32 @@ namespace FootingReinforcement
         }
 
         /// <summary>
-        /// True when footings are selected and each has a base section; with HostAlert a message is
-        /// kept for each one that has none.
+        /// True when footings are selected and each has a base section of the first one's overall
+        /// sizes, its height and its column as the first one's (the calculation is the first
+        /// footing's, laid on each); with HostAlert a message is kept for each one that differs.
         /// </summary>
         public bool CheckSelection(bool requireSections, CheckLevel level)
         {
             bool ok = elements.Count > 0;
             for (int i = 0; i < analysed.Count; i++)
             {
-                if (requireSections && analysed[i].sectionBase == null)
+                if (requireSections && (analysed[i].sectionBase == null || !Sizes(i).SequenceEqual(Sizes(0))))
                 {
                     ok = false;
                     if (level == CheckLevel.HostAlert) errors.Add(elements[i].Name);
                 }
             }
             return ok;
+        }
+
+        /// <summary>The footing's overall sizes and height, and its column's place and sizes in its frame (mm).</summary>
+        private IEnumerable<double> Sizes(int index)
+        {
+            REXElement footing = analysed[index], column = columns.GetSection(index);
+            ParamSection f = footing.sectionBase ?? new ParamSection(), c = column == null ? null : column.sectionBase;
+            double height = footing.rvtBox == null ? 0 : footing.rvtBox.get_Item(1).Z - footing.rvtBox.get_Item(0).Z;
+            double[] sizes = { f.Dimens.b, f.Dimens.h, height, column == null ? 0 : column.rvtStartPoint.X, column == null ? 0 : column.rvtStartPoint.Y, c == null ? 0 : c.Dimens.b, c == null ? 0 : c.Dimens.h };
+            return sizes.Select(v => Math.Round(v * 1000));
         }
 
         public string ErrorReport()
