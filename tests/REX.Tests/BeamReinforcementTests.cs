@@ -36,6 +36,10 @@ namespace REX.Tests
             Assert.Contains(rebars, r => r.Style == RebarStyle.Standard);
             // the first stirrup set starts at its zone's start, past the face of support C1 (half its 1.312 width), not at the beam's end
             Assert.All(rebars.First(r => r.Style == RebarStyle.StirrupTie).Curves, c => Assert.InRange(c.get_EndPoint(0).X, 0.656, 19.68 - 0.656));
+            // and its last stirrup stands no further than the face of C2, the support at the beam's end (19.68 - 0.656)
+            Rebar set = rebars.First(r => r.Style == RebarStyle.StirrupTie);
+            double last = set.Curves[0].get_EndPoint(0).X + set.Normal.X * set.get_Parameter(BuiltInParameter.REBAR_ELEM_BAR_SPACING).AsDouble() * (set.get_Parameter(BuiltInParameter.REBAR_ELEM_QUANTITY_OF_BARS).AsInteger() - 1);
+            Assert.InRange(last, 0.656, 19.68 - 0.656 + 1e-6);
             // its legs sit the cover (Cover-50, 0.164) in from the faces of the 0.984 x 1.64 beam about its axis (y 0, z 11.48), to within the bar's radius
             Assert.All(rebars.First(r => r.Style == RebarStyle.StirrupTie).Curves, c =>
             {

@@ -16,13 +16,17 @@ namespace SupportTypes
     /// <summary>
     /// The spans and supports of a concrete beam made of host beams, one per span, in the order the
     /// set holds them: each span is the host beam as the engine reads it, a support is the gap
-    /// between one span's end and the next span's start (the two ends are supports of no width).
+    /// between one span's end and the next span's start; each of the two ends is the column it
+    /// stands in (a support of no width without one).
     /// </summary>
     internal class BeamDataProvider : ISupportConnectReader
     {
         private readonly List<REXElement> spans = new List<REXElement>();
         // The command data the spans were read with; collisions are searched in its document.
         private readonly Autodesk.Revit.UI.ExternalCommandData commandData;
+        // How far the beam's start and end reach past the face of the column each stands in (zero
+        // without a column).
+        private readonly double[] endDepths = new double[2];
 
         public BeamDataProvider(Autodesk.Revit.UI.ExternalCommandData commandData, IEnumerable<Element> hosts)
         {
@@ -33,6 +37,49 @@ namespace SupportTypes
                 REXElement span = analyser.GetElemConcrete(host);
                 if (span != null)
                     spans.Add(span);
+            }
+            if (spans.Count > 0)
+            {
+                ReadEndColumn(0, spans[0].rvtStartPoint, spans[0].rvtEndPoint, spans[0].rvtTransform);
+                ReadEndColumn(1, spans[spans.Count - 1].rvtEndPoint, spans[spans.Count - 1].rvtStartPoint, spans[spans.Count - 1].rvtTransform);
+            }
+        }
+
+        /// <summary>
+        /// Finds the column whose box (in its own frame) holds the end of the beam and keeps how far
+        /// the beam reaches into it: from the column's face along the beam's axis to the end.
+        /// </summary>
+        private void ReadEndColumn(int end, XYZ point, XYZ other, TransformRvt transform)
+        {
+            if (point == null || other == null)
+                return;
+            const double tolerance = 1e-6;
+            XYZ at = point.TransformSinglePt2Global(transform);
+            XYZ inward = other.TransformSinglePt2Global(transform).SubXYZ(at).UnitVector();
+            REXAnalyseElement analyser = new REXAnalyseElement(commandData, true);
+            foreach (Element element in new FilteredElementCollector(commandData.Application.ActiveUIDocument.Document).OfClass(typeof(FamilyInstance)))
+            {
+                REXElement column = analyser.GetElemConcrete(element);
+                if (column == null || column.typeElement != REXElementType.COLUMN || column.rvtBox == null)
+                    continue;
+                XYZArray box = column.rvtBox;
+                XYZ p = at.TransformSinglePt2Local(column.rvtTransform);
+                XYZ d = inward.TransformVector2Local(column.rvtTransform);
+                if (p.X < box[0].X - tolerance || p.X > box[1].X + tolerance || p.Y < box[0].Y - tolerance
+                    || p.Y > box[1].Y + tolerance || p.Z < box[0].Z - tolerance || p.Z > box[1].Z + tolerance)
+                    continue;
+                // From the end along the beam to the face it leaves the column by.
+                double depth = double.MaxValue;
+                double[] pt = { p.X, p.Y }, dir = { d.X, d.Y }, low = { box[0].X, box[0].Y }, high = { box[1].X, box[1].Y };
+                for (int i = 0; i < 2; i++)
+                {
+                    if (Math.Abs(dir[i]) > 1e-9)
+                        depth = Math.Min(depth, ((dir[i] > 0 ? high[i] : low[i]) - pt[i]) / dir[i]);
+                }
+                if (depth == double.MaxValue)
+                    continue;
+                endDepths[end] = depth;
+                return;
             }
         }
 
@@ -48,13 +95,15 @@ namespace SupportTypes
 
         /// <summary>
         /// The width of a support: the distance from the end of the span before it to the start of
-        /// the span after it, both taken from their beam's frame into the model's; zero at the two
-        /// ends of the beam.
+        /// the span after it, both taken from their beam's frame into the model's; at the two ends
+        /// of the beam the width along it of the column the end stands in, twice the part the
+        /// beam's axis reaches into (the reader halves an end support back to that part; zero
+        /// without a column).
         /// </summary>
         public double GetBeamWidth(int support)
         {
             if (support <= 0 || support >= spans.Count)
-                return 0.0;
+                return support == 0 ? 2.0 * endDepths[0] : support == spans.Count ? 2.0 * endDepths[1] : 0.0;
             XYZ end = spans[support - 1].rvtEndPoint;
             XYZ start = spans[support].rvtStartPoint;
             return end == null || start == null ? 0.0
@@ -62,23 +111,29 @@ namespace SupportTypes
         }
 
         /// <summary>
-        /// The clear length of a span (its host beam's length).
+        /// The clear length of a span: its host beam's length less the part of it inside the
+        /// column at either end of the beam.
         /// </summary>
         public double GetSpaceSupport(int span)
         {
-            return spans[span].Length;
+            return spans[span].Length - (span == 0 ? endDepths[0] : 0.0) - (span == spans.Count - 1 ? endDepths[1] : 0.0);
         }
 
         /// <summary>
-        /// The axis length of a span: its clear length and half of each support beside it.
+        /// The axis length of a span: its clear length and half of each support beside it, an end
+        /// support taken as the reader keeps it, the part of the column the beam reaches into (the
+        /// reader's own span formula for merged spans takes the same).
         /// </summary>
         public double GetSpan(int span)
         {
-            return GetSpaceSupport(span) + (GetBeamWidth(span) + GetBeamWidth(span + 1)) / 2.0;
+            double left = span == 0 ? endDepths[0] : GetBeamWidth(span);
+            double right = span == spans.Count - 1 ? endDepths[1] : GetBeamWidth(span + 1);
+            return GetSpaceSupport(span) + (left + right) / 2.0;
         }
 
         /// <summary>
-        /// A support of some width carries the spans; the two ends and spans that touch carry none.
+        /// A support of some width carries the spans; spans that touch and an end without a column
+        /// carry none.
         /// </summary>
         public SupportConnectFlags GetSupportConnect(int support)
         {
