@@ -81,7 +81,8 @@ namespace REX.ContentGenerator.Families
     }
 
     /// <summary>
-    /// The material kind of a family type.
+    /// The material kind of a family type. The analysis-program bridge (016) casts its numbers: 1 steel,
+    /// 2 timber (its shapes 100, 41, 99), 3 concrete.
     /// </summary>
     public enum EMaterial
     {
@@ -96,18 +97,18 @@ namespace REX.ContentGenerator.Families
         Steel = 1,
         eRC_Steel = Steel,
 
-        Concrete = 2,
+        Concrete = 3,
         EMConcrete = Concrete,
 
         /// <summary>Reinforcing steel.</summary>
-        Reinforcement = 3,
+        Reinforcement = 4,
         Rebar = Reinforcement,
         Reinforced = Reinforcement,
         e_RebarSteel = Reinforcement,
         I_MAT_REINFORCING_STEEL = Reinforcement,
         REX_GENERATOR_MATERIAL_STEEL = Reinforcement,
 
-        Timber = 4,
+        Timber = 2,
         Aluminium = 5,
         Ceramic = 6,
         Other = 7,

@@ -43,6 +43,19 @@ Public Class ExchangeTests
         Assert.Equal(210000000000.0, CType(model.Labels.Get(IRobotLabelType.I_LT_MATERIAL, "S235").Data, RobotMaterialData).E, 0)
     End Sub
 
+    ''' <summary>A concrete column type of sizes and a material but no shape code is sent as a concrete section.</summary>
+    <Fact>
+    Public Sub SendMakesAConcreteSectionOfAConcreteTypeOfSizes()
+        IO.Directory.CreateDirectory(Folder)
+        Dim path As String = IO.Path.Combine(Folder, "sizes.model")
+        Dim sample As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ExchangeUser).Assembly.Location), "../../../../stubs/Host/samples/exchange.model")
+        IO.File.WriteAllLines(path, IO.File.ReadAllLines(sample).Where(Function(l) Not l.StartsWith("robot.")).Select(Function(l) l.Replace("type.Shape_Type=-108", "type.MATERIAL_ID_PARAM=C30")))
+        Dim robot As RobotApplicationClass = SendLive(Host.BimHost.Load(Host.ModelFile.Read(path)), New List(Of String))
+        Dim column As RobotBarSectionData = CType(robot.Project.Structure.Labels.Get(IRobotLabelType.I_LT_BAR_SECTION, "400x400").Data, RobotBarSectionData)
+        Assert.True(column.IsConcrete)
+        Assert.Equal(-108, CInt(column.ShapeType))
+    End Sub
+
     <Fact>
     Public Sub SendToFileWritesTheAnalysisModelFile()
         IO.Directory.CreateDirectory(Folder)
