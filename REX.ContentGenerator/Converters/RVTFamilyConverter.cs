@@ -305,7 +305,11 @@ namespace REX.ContentGenerator.Converters
                 if (existing != null) return existing;
             }
             else
+            {
                 fam = m_document.AddElement(new Family { Name = familyName, Category = m_document.Settings.Categories.get_Item(bic) });
+                if (family.Material == EMaterial.Steel || family.Material == EMaterial.Concrete)
+                    fam.AddParameter(BuiltInParameter.FAMILY_STRUCT_MATERIAL_TYPE, (int)(family.Material == EMaterial.Steel ? StructuralMaterialType.Steel : StructuralMaterialType.Concrete));
+            }
 
             FamilySymbol symbol = new FamilySymbol { Name = typeName, Category = fam.Category ?? m_document.Settings.Categories.get_Item(bic) };
             symbol.Family = fam;

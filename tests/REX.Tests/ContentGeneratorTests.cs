@@ -53,6 +53,7 @@ namespace REX.Tests
 
             FamilyInstance beam = doc.Create.NewFamilyInstance(new Line(new XYZ(0, 0, 0), new XYZ(10, 0, 0), true), symbol, null, StructuralType.Beam);
             Assert.Equal(ECategoryType.Section, rvt.GetCertifiedCategoryOfElement(beam));
+            Assert.Equal(StructuralMaterialType.Steel, beam.StructuralMaterialType); // of its family's structural material
             REXFamilyType_DBSection back = (REXFamilyType_DBSection)rvt.GetFamily(beam, ECategoryType.Section);
             Assert.Equal("HEB 100", back.Parameters.GetName());
             Assert.Equal("EUROpro", back.Parameters.DBName);
