@@ -186,10 +186,18 @@ namespace Autodesk.SOLRADEX.Formwork
 
         public string GetStoreyName(int storey) { DrawingEntity e = db.Get(storey); return e == null ? null : e.Text; }
 
+        /// <summary>A storey's height: the storeys stand on each other, so its top plane and the planes above it move by the change.</summary>
         public bool SetStoreyHeight(int storey, double height)
         {
             DrawingEntity e = db.Get(storey);
             if (e == null) return false;
+            int top = 0, bottom = 0;
+            if (GetTopAndBottomStoreyPlanes(storey, ref top, ref bottom))
+            {
+                double z = Convert.ToDouble(db.Get(top).Values["Elevation"]), change = height - Convert.ToDouble(e.Values["Height"]);
+                foreach (DrawingEntity p in db.OfKind("PLANE").FindAll(p => Convert.ToDouble(p.Values["Elevation"]) >= z))
+                    p.Values["Elevation"] = Convert.ToDouble(p.Values["Elevation"]) + change;
+            }
             e.Values["Height"] = height;
             return true;
         }

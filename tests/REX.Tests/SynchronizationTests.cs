@@ -168,6 +168,18 @@ namespace REX.Tests
         }
 
         [Fact]
+        public void FormworkStoreyRisesToTheBimHostsLevel()
+        {
+            // the BIM host's Level2 at 3.2 m over the drawing's storey of 3 m: the storey's top plane goes up to it
+            ModelFile building = Sample("sync-building.model");
+            building.Lines.Single(l => l.Name == "Level2").Values["elevation"] = "10.4987";
+
+            SyncHost.Update("revit", building, "formwork", Sample("sync-formwork.model"), typeof(REX.ModelSynch.SolradexFrm.SynchronizationModule));
+
+            Assert.Equal(3.2, SyncHost.ReadBack.GetLevel(1).m_elevation, 3);
+        }
+
+        [Fact]
         public void AnEmptyMaterialNameIsNoDatabaseMaterial()
         {
             REXFamilyType material = new REXFamilyConverter().GetFamilyDefault(EElementType.FamilyInstance, EMaterial.Custom, ECategoryType.Material, "");
