@@ -338,9 +338,10 @@ namespace Host
         /// <summary>
         /// The source's levels and members marked for the target that holds held: a level at the
         /// elevation of one of the target's is that level, else created; a member of the kind and at
-        /// the place (a column's plan point, a beam's or brace's two ends) of one of the target's is
-        /// that member, its section or material updated where they differ, else created; a member of
-        /// the target's that the source lacks is erased. The source's other elements are not written.
+        /// the place (a column's plan point, of stacked columns the one whose foot is nearest; a beam's
+        /// or brace's two ends) of one of the target's is that member, its section or material updated
+        /// where they differ, else created; a member of the target's that the source lacks is erased.
+        /// The source's other elements are not written.
         /// </summary>
         public static ReferenceModel Mark(ReferenceModel source, ReferenceModel held)
         {
@@ -358,7 +359,7 @@ namespace Host
             for (int i = 0; i < source.SizeFamInst(); i++)
             {
                 RefFamilyInstance member = source.GetFamInstance(i);
-                RefFamilyInstance same = left.FirstOrDefault(h => h.structuralType == member.structuralType && SamePlace(Ends(h), Ends(member)));
+                RefFamilyInstance same = left.Where(h => h.structuralType == member.structuralType && SamePlace(Ends(h), Ends(member))).OrderBy(h => Math.Abs(Foot(h) - Foot(member))).FirstOrDefault();
                 member.Mark4Create = same == null;
                 if (same != null)
                 {
@@ -375,6 +376,13 @@ namespace Host
                 written.Add(gone);
             }
             return written;
+        }
+
+        /// <summary>A column's foot elevation: its base level's elevation and its offset (0 for a beam or brace).</summary>
+        private static double Foot(RefFamilyInstance member)
+        {
+            RefColumn column = member as RefColumn;
+            return column == null ? 0 : (column.baseLevel.LevelRef != null ? column.baseLevel.LevelRef.m_elevation : 0) + column.baseLevel.Offset;
         }
 
         /// <summary>A member's place: a column's plan point (its foot), a beam's or brace's two ends.</summary>
