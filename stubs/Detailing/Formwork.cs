@@ -4,6 +4,7 @@
 // database; formwork objects are its entities (kind = the eRBCX_OBJ member or STOREY/PLANE/MATERIAL/...).
 using System;
 using System.Collections.Generic;
+using System.Linq;
 using Autodesk.SOLRADEX.Common;
 using Autodesk.SOLRADEX.Formwork.Enums;
 using Autodesk.SOLRADEX.Formwork.Enums.Profile;
@@ -257,7 +258,16 @@ namespace Autodesk.SOLRADEX.Formwork
     {
         private readonly DrawingDatabase db;
         internal IRbcxDotBuildingService(DrawingDatabase db) { this.db = db; }
-        public bool SetBuildingOffset(double offset) { return db.Settings.Attribute("RBCX").Set("BUILDING_OFFSET", offset); }
+
+        /// <summary>The building's offset: its planes move with it, the lowest (the ground storey's bottom) to the offset.</summary>
+        public bool SetBuildingOffset(double offset)
+        {
+            List<DrawingEntity> planes = db.OfKind("PLANE");
+            double change = planes.Count == 0 ? 0 : offset - planes.ConvertAll(p => Convert.ToDouble(p.Values["Elevation"])).Min();
+            foreach (DrawingEntity p in planes)
+                p.Values["Elevation"] = Convert.ToDouble(p.Values["Elevation"]) + change;
+            return db.Settings.Attribute("RBCX").Set("BUILDING_OFFSET", offset);
+        }
     }
 
     /// <summary>Materials: MATERIAL entities holding a Material object.</summary>

@@ -168,15 +168,16 @@ namespace REX.Tests
         }
 
         [Fact]
-        public void FormworkStoreyRisesToTheBimHostsLevel()
+        public void FormworkStoreyTakesTheBimHostsLevels()
         {
-            // the BIM host's Level2 at 3.2 m over the drawing's storey of 3 m: the storey's top plane goes up to it
+            // the BIM host's levels at -3 and 3.2 m, the drawing's storey from 0 to 3 m: its planes go down and up to them
             ModelFile building = Sample("sync-building.model");
+            building.Lines.Single(l => l.Name == "Level1").Values["elevation"] = "-9.8425";
             building.Lines.Single(l => l.Name == "Level2").Values["elevation"] = "10.4987";
 
             SyncHost.Update("revit", building, "formwork", Sample("sync-formwork.model"), typeof(REX.ModelSynch.SolradexFrm.SynchronizationModule));
 
-            Assert.Equal(3.2, SyncHost.ReadBack.GetLevel(1).m_elevation, 3);
+            Assert.Equal(new[] { -3.0, 3.2 }, SyncHost.ReadBack.LevelArr.Select(l => System.Math.Round(l.m_elevation, 3)));
         }
 
         [Fact]
