@@ -338,10 +338,10 @@ namespace Host
         /// <summary>
         /// The source's levels and members marked for the target that holds held: a level at the
         /// elevation of one of the target's is that level, else created; a member of the kind and at
-        /// the place (a column's plan point, of stacked columns the one whose foot is nearest; a beam's
-        /// or brace's two ends) of one of the target's is that member, its section or material updated
-        /// where they differ, else created; a member of the target's that the source lacks is erased.
-        /// The source's other elements are not written.
+        /// the place (a column's plan point, a beam's or brace's two ends; of columns stacked there, the
+        /// pairs of the nearest feet first) of one of the target's is that member, its section or
+        /// material updated where they differ, else created; a member of the target's that the source
+        /// lacks is erased. The source's other elements are not written.
         /// </summary>
         public static ReferenceModel Mark(ReferenceModel source, ReferenceModel held)
         {
@@ -356,10 +356,16 @@ namespace Host
                 written.Add(level);
             }
             List<RefFamilyInstance> left = Enumerable.Range(0, held.SizeFamInst()).Select(held.GetFamInstance).ToList();
+            // the pairs of a source and a target member at one place, the nearest feet first: each member is that of its first pair
+            Dictionary<RefFamilyInstance, RefFamilyInstance> pairs = new Dictionary<RefFamilyInstance, RefFamilyInstance>();
+            foreach (var pair in Enumerable.Range(0, source.SizeFamInst()).Select(source.GetFamInstance).SelectMany(m => left.Where(h => h.structuralType == m.structuralType && SamePlace(Ends(h), Ends(m))).Select(h => new { m, h })).OrderBy(p => Math.Abs(Foot(p.h) - Foot(p.m))).ToList())
+                if (!pairs.ContainsKey(pair.m) && !pairs.ContainsValue(pair.h))
+                    pairs[pair.m] = pair.h;
             for (int i = 0; i < source.SizeFamInst(); i++)
             {
                 RefFamilyInstance member = source.GetFamInstance(i);
-                RefFamilyInstance same = left.Where(h => h.structuralType == member.structuralType && SamePlace(Ends(h), Ends(member))).OrderBy(h => Math.Abs(Foot(h) - Foot(member))).FirstOrDefault();
+                RefFamilyInstance same;
+                pairs.TryGetValue(member, out same);
                 member.Mark4Create = same == null;
                 if (same != null)
                 {
