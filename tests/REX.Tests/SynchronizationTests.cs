@@ -183,22 +183,19 @@ namespace REX.Tests
         [Fact]
         public void StackedColumnsKeepTheirStoreys()
         {
-            // the analysis program's HEB200 column on its HEA200 column at 0,0, as in the drawing (the upper listed first): each as held
+            // the analysis program's HEA200 column (listed first) on its HEB200 column at 0,0; the drawing's one column there, from
+            // the ground, is the lower one (re-sectioned), the upper one is created
             ModelFile frame = Sample("sync-frame.model");
-            frame.Lines.Single(l => l.Kind == "node" && l.Name == "5").Values["at"] = "0,0,3.5";
-            frame.Lines.Single(l => l.Kind == "node" && l.Name == "6").Values["at"] = "0,0,7";
-            ModelFile drawing = Sample("sync-steel.model");
-            ModelFile.Line upper = new ModelFile.Line { Kind = "profile", Name = "P0", Values = new Dictionary<string, string>(drawing.Lines.Single(l => l.Name == "P1").Values, System.StringComparer.OrdinalIgnoreCase) };
-            upper.Values["RBCS_PRF_A_GEN.RBCS_PRF_P_POINT"] = "0,0,3500;0,0,7000";
-            upper.Values["RBCS_PRF_A_DEFINE.RBCS_REP_DEFINE_P_ORIGIN"] = "0,0,3500";
-            upper.Values["RBCS_PRF_A_SEC.RBCS_PRF_P_SEC_TYPE"] = "HEB200";
-            drawing.Lines.Insert(drawing.Lines.FindIndex(l => l.Name == "P1"), upper);
+            string[] at = { "1", "0,0,3.5", "2", "0,0,7", "5", "0,0,0", "6", "0,0,3.5" };
+            for (int i = 0; i < at.Length; i += 2)
+                frame.Lines.Single(l => l.Kind == "node" && l.Name == at[i]).Values["at"] = at[i + 1];
 
-            SyncHost.Update("robot", frame, "steel", drawing, typeof(REX.ModelSynch.SolradexSteel.SynchronizationModule));
+            SyncHost.Update("robot", frame, "steel", Sample("sync-steel.model"), typeof(REX.ModelSynch.SolradexSteel.SynchronizationModule));
 
             List<RefColumn> stack = Enumerable.Range(0, SyncHost.ReadBack.SizeFamInst()).Select(SyncHost.ReadBack.GetFamInstance).OfType<RefColumn>()
                 .Where(c => ((DataLocationPoint)c.location).Point.x == 0 && ((DataLocationPoint)c.location).Point.y == 0).OrderBy(c => c.baseLevel.Offset).ToList();
-            Assert.Equal(new[] { "HEA 200", "HEB 200" }, stack.Select(c => c.SectionFT.ft.TypeName));
+            Assert.Equal(new[] { "HEB 200", "HEA 200" }, stack.Select(c => c.SectionFT.ft.TypeName));
+            Assert.Equal(3.5, stack[1].baseLevel.Offset, 6);
         }
 
         [Fact]
