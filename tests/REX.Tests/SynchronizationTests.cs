@@ -168,6 +168,37 @@ namespace REX.Tests
         }
 
         [Fact]
+        public void FormworkStoreyTakesTheBimHostsLevels()
+        {
+            // the BIM host's levels at -3 and 3.2 m, the drawing's storey from 0 to 3 m: its planes go down and up to them
+            ModelFile building = Sample("sync-building.model");
+            building.Lines.Single(l => l.Name == "Level1").Values["elevation"] = "-9.8425";
+            building.Lines.Single(l => l.Name == "Level2").Values["elevation"] = "10.4987";
+
+            SyncHost.Update("revit", building, "formwork", Sample("sync-formwork.model"), typeof(REX.ModelSynch.SolradexFrm.SynchronizationModule));
+
+            Assert.Equal(new[] { -3.0, 3.2 }, SyncHost.ReadBack.LevelArr.Select(l => System.Math.Round(l.m_elevation, 3)));
+        }
+
+        [Fact]
+        public void StackedColumnsKeepTheirStoreys()
+        {
+            // the analysis program's HEA200 column (listed first) on its HEB200 column at 0,0; the drawing's one column there, from
+            // the ground, is the lower one (re-sectioned), the upper one is created
+            ModelFile frame = Sample("sync-frame.model");
+            string[] at = { "1", "0,0,3.5", "2", "0,0,7", "5", "0,0,0", "6", "0,0,3.5" };
+            for (int i = 0; i < at.Length; i += 2)
+                frame.Lines.Single(l => l.Kind == "node" && l.Name == at[i]).Values["at"] = at[i + 1];
+
+            SyncHost.Update("robot", frame, "steel", Sample("sync-steel.model"), typeof(REX.ModelSynch.SolradexSteel.SynchronizationModule));
+
+            List<RefColumn> stack = Enumerable.Range(0, SyncHost.ReadBack.SizeFamInst()).Select(SyncHost.ReadBack.GetFamInstance).OfType<RefColumn>()
+                .Where(c => ((DataLocationPoint)c.location).Point.x == 0 && ((DataLocationPoint)c.location).Point.y == 0).OrderBy(c => c.baseLevel.Offset).ToList();
+            Assert.Equal(new[] { "HEB 200", "HEA 200" }, stack.Select(c => c.SectionFT.ft.TypeName));
+            Assert.Equal(3.5, stack[1].baseLevel.Offset, 6);
+        }
+
+        [Fact]
         public void AnEmptyMaterialNameIsNoDatabaseMaterial()
         {
             REXFamilyType material = new REXFamilyConverter().GetFamilyDefault(EElementType.FamilyInstance, EMaterial.Custom, ECategoryType.Material, "");
