@@ -271,7 +271,7 @@ namespace REX.ContentGenerator.Converters
             Material m = m_document.Settings.Materials.get_Item(name);
             if (m != null) return m;
             EMaterial kind = family.Parameters.MaterialType != EMaterial.Unknown ? family.Parameters.MaterialType : family.Material;
-            MaterialStructural s = kind == EMaterial.Concrete ? (MaterialStructural)m_document.Settings.Materials.AddConcrete(name) : m_document.Settings.Materials.AddSteel(name);
+            MaterialStructural s = kind == EMaterial.Concrete || kind == EMaterial.SteelConcrete ? (MaterialStructural)m_document.Settings.Materials.AddConcrete(name) : m_document.Settings.Materials.AddSteel(name);
             REXMaterialCharacteristics c = family.Parameters.Characteristics;
             s.PoissonModulusX = c.NU;
             s.ThermalExpansionCoefficientX = c.LX;

@@ -170,6 +170,9 @@ namespace Autodesk.Revit.Creation
 
         public FamilyInstance NewFamilyInstance(XYZ location, FamilySymbol symbol, Level level, StructuralType structuralType)
         {
+            // a beam or brace is placed on a line (from the point, until the caller sets its line)
+            if (structuralType == StructuralType.Beam || structuralType == StructuralType.Brace)
+                return Place(new FamilyInstance { Location = new LocationCurve(new Line(location, location, true)) }, symbol, level, structuralType);
             return Place(new FamilyInstance { Location = new LocationPoint(location) }, symbol, level, structuralType);
         }
 
