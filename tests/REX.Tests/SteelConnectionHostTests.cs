@@ -54,6 +54,8 @@ namespace REX.Tests
             UIApplication ui = BimHost.Load(Sample("endplate.model"));
             Document doc = ui.ActiveUIDocument.Document;
             FamilyInstance[] members = doc.AllElements.OfType<FamilyInstance>().ToArray();
+            FamilyInstance column = members.Single(e => e.Name == "C1");
+            column.AddParameter(BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM, 0.0); // as the host gives every column
             string message = "";
 
             Result result = BimHost.Execute(new REX.DSteelConnB2CEP.DirectRevitAccess(), ui, ref message);
@@ -64,6 +66,8 @@ namespace REX.Tests
             Family family = connection.Symbol.Family;
             Assert.DoesNotContain(family.Name, new[] { "HEA", "IPE" });
             Assert.Contains(family, doc.AllElements.OfType<Family>());
+            // extended: the column's top at the beam's top, half the beam's depth (1.312 ft) above its level
+            Assert.Equal(1.312 / 2, column.get_Parameter(BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM).AsDouble(), 6);
         }
 
         // (b) 003, column base, in the analysis program (its ExtensionModule, as the program starts it): on

@@ -412,10 +412,16 @@ namespace REX.Common.Revit.Steel.Connections
         }
 
         /// <summary>
-        /// Extends the column by length at its upper end (atEnd) or its lower end, along its axis.
+        /// Extends the column by length at its upper end (atEnd) or its lower end, along its axis; a
+        /// vertical column (on a point between its levels) by its top or base level offset.
         /// </summary>
         public bool ExtendColumn(bool atEnd, double length, FamilyInstance column, REXElement element, ELCS lcs)
         {
+            if (column != null && column.Location is LocationPoint)
+            {
+                Parameter offset = column.get_Parameter(atEnd ? BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM : BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM);
+                return offset != null && offset.Set(offset.AsDouble() + (atEnd ? length : -length));
+            }
             LocationCurve location = column == null ? null : column.Location as LocationCurve;
             XYZ start, end;
             if (location == null || location.Curve == null || !GetAxis(column, out start, out end))
