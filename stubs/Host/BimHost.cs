@@ -295,6 +295,8 @@ namespace Host
                     instance.AddParameter(BuiltInParameter.FAMILY_TOP_LEVEL_PARAM, named[line["top"]].Id);
                     instance.AddParameter(BuiltInParameter.STRUCTURAL_START_RELEASE_TYPE, 0); // the column's end releases, as the host gives every column (fixed unless the line sets them)
                     instance.AddParameter(BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_TYPE, 0);
+                    instance.AddParameter(BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM, 0.0); // and its level offsets (0 unless the line sets them)
+                    instance.AddParameter(BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM, 0.0);
                     instance.Level = (Level)named[line["base"]];
                     break;
                 case "footing":

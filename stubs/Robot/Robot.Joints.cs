@@ -140,6 +140,12 @@ namespace RobotOM
     public partial class RJointKneeClass
     {
         internal override RJointProfile[] BarProfiles { get { return new[] { Column, Beam }; } }
+
+        /// <summary>The beam's slope (rad) from the horizontal, more than 0 where it rises away from the column.</summary>
+        internal override void SetAngles(double[][] away)
+        {
+            if (away.Length > 1) Beam.Angle = Math.Atan2(away[1][2], Math.Sqrt(away[1][0] * away[1][0] + away[1][1] * away[1][1]));
+        }
     }
 
     /// <summary>The chord's two bars (the first one's profile is the chord's), then the diagonals left and right, the post, the lower left diagonal.</summary>
