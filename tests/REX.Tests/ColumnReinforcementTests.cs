@@ -39,7 +39,8 @@ namespace REX.Tests
 
         // (d) automation: a program that scripts the BIM host takes the module's API and executes it on
         // the selected column with a template file (saved from the module first): the column gets its
-        // rebars, the error list is empty; a file that is no template gives the error list and no rebar.
+        // rebars, the error list is empty; a file that is no template, or a column not of concrete, gives
+        // the error list and no rebar.
         [Fact]
         public void AutomationGivesTheColumnItsRebarsFromATemplate()
         {
@@ -60,6 +61,9 @@ namespace REX.Tests
             Assert.Equal(0.656 - 0.164 - 0.0394 / 2, rebars.Last().Curves.Cast<Curve>().Max(c => c.GetEndPoint(0).X), 3);
             Assert.NotEmpty(BimHost.ExecuteApi(new REX.DReinfColumn.Application(), ui, other));
             Assert.Equal(rebars.Length, doc.AllElements.OfType<Rebar>().Count());
+            // a column that is not of concrete (its family's material steel) is refused, as the BIM host's start refuses it
+            column.Symbol.Family.get_Parameter(BuiltInParameter.FAMILY_STRUCT_MATERIAL_TYPE).Set((int)StructuralMaterialType.Steel);
+            Assert.NotEmpty(BimHost.ExecuteApi(new REX.DReinfColumn.Application(), ui, template));
             File.Delete(template);
             File.Delete(other);
         }

@@ -173,10 +173,9 @@ namespace ColumnReinforcement2
         }
 
         /// <summary>
-        /// Unlike the single-element overload, this one adds elements without checking their type
-        /// or material and ignores the result of AddElement. It is owned if at least one element
-        /// was added and the whole set validates. An empty list, or one where nothing was added, is
-        /// rejected.
+        /// Like the single-element overload, only elements with concrete material are added; the
+        /// result of AddElement is ignored. It is owned if at least one element was added and the
+        /// whole set validates. An empty list, or one where nothing was added, is rejected.
         /// </summary>
         public bool IsOwner(List<object> elements)
                 {
@@ -184,7 +183,8 @@ namespace ColumnReinforcement2
             for (int i = 0; i < elements.Count; i++)
             {
                 Autodesk.Revit.DB.Element element = elements[i] as Autodesk.Revit.DB.Element;
-                ColumnModel.AcceptElement(element);
+                if (this.HasConcreteMaterial(element as Autodesk.Revit.DB.FamilyInstance))
+                    ColumnModel.AcceptElement(element);
             }
             if (ColumnModel.GetEntryCount() > 0)
             {
