@@ -220,7 +220,7 @@ namespace REX.ContentGenerator
             c.E = Num(material, "E");
             c.NU = Num(material, "NU");
             c.KIRCHOFF = Num(material, "KIRCHOFF");
-            c.RO = Num(material, "RO");
+            c.RO = Num(material, "RO") * 9.80665; // the file's density (kg/m3) as the unit weight (N/m3) that RO holds for the modules
             c.LX = Num(material, "LX");
             c.RE = Num(material, "RE");
             c.RT = Num(material, "RT");

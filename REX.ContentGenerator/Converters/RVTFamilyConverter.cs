@@ -281,6 +281,13 @@ namespace REX.ContentGenerator.Converters
                 double v = (double)p.GetValue(c, null);
                 if (v != 0.0) s.AddParameter(p.Name, v);
             }
+            // the structural properties as the host holds them: built-in parameters by number, in its units (Pa x ft/m, N/m3 x (ft/m)^2)
+            s.AddParameter((BuiltInParameter)(-1140300), c.E * FootInMetres);
+            s.AddParameter((BuiltInParameter)(-1140303), c.NU);
+            s.AddParameter((BuiltInParameter)(-1140306), c.KIRCHOFF * FootInMetres);
+            s.AddParameter((BuiltInParameter)(-1140310), c.LX);
+            s.AddParameter((BuiltInParameter)(-1140309), c.RO * FootInMetres * FootInMetres);
+            s.AddParameter((BuiltInParameter)(kind == EMaterial.Concrete ? -1140314 : -1140318), (c.RE != 0.0 ? c.RE : c.CS) * FootInMetres); // a concrete of the database gives its strength as CS
             return s;
         }
 

@@ -183,7 +183,7 @@ namespace REX.ContentGenerator.Families
 
     /// <summary>
     /// The mechanical characteristics of a material: E (Young's modulus), NU (Poisson's ratio),
-    /// KIRCHOFF (shear modulus), RO (density), LX (thermal expansion), RE (yield or characteristic
+    /// KIRCHOFF (shear modulus), RO (unit weight, N/m3), LX (thermal expansion), RE (yield or characteristic
     /// strength), RT (tensile strength), CS (compressive strength), GMEAN, DAMPCOEF and the reduction
     /// factors RE_*.
     /// </summary>

@@ -290,7 +290,7 @@ namespace Host
                     instance.StructuralType = StructuralType.Column;
                     instance.Category = doc.Settings.Categories.get_Item(BuiltInCategory.OST_StructuralColumns);
                     double[] at = line.Numbers("at");
-                    instance.Location = new LocationPoint(new XYZ(at[0], at[1], at.Length > 2 ? at[2] : 0));
+                    instance.Location = new LocationPoint(new XYZ(at[0], at[1], at.Length > 2 ? at[2] : ((Level)named[line["base"]]).Elevation + line.Number("FAMILY_BASE_LEVEL_OFFSET_PARAM"))); // at its base, as the host places it
                     instance.AddParameter(BuiltInParameter.FAMILY_BASE_LEVEL_PARAM, named[line["base"]].Id);
                     instance.AddParameter(BuiltInParameter.FAMILY_TOP_LEVEL_PARAM, named[line["top"]].Id);
                     instance.AddParameter(BuiltInParameter.STRUCTURAL_START_RELEASE_TYPE, 0); // the column's end releases, as the host gives every column (fixed unless the line sets them)

@@ -110,7 +110,8 @@ namespace REX.Tests
             Material m = (Material)rvt.GetElement(s355, ECategoryType.Material);
             Assert.IsType<MaterialSteel>(m);
             Assert.Equal("S355", m.Name);
-            Assert.Equal(7850, ((MaterialSteel)m).UnitWeight, 6);
+            Assert.Equal(7850 * 9.80665, ((MaterialSteel)m).UnitWeight, 6);
+            Assert.Equal(2.1E+11 * 0.3048, m.get_Parameter((BuiltInParameter)(-1140300)).AsDouble(), 0); // Young's modulus where 016's send reads it, in the host's units
 
             // A name the database does not know takes the characteristics of the kind's first grade.
             REXFamilyType_Material custom = (REXFamilyType_Material)rex.GetFamilyDefault(EElementType.Material, EMaterial.Concrete, ECategoryType.Other, "Site mix");
