@@ -92,6 +92,50 @@ namespace REX.Tests
             Assert.Contains(stirrups, r => r.Host.Name == "B2" && r.Curves.All(c => c.get_EndPoint(0).X > 19.685));
         }
 
+        // beams meeting in columns, selected out of their order along the line and one drawn against the
+        // others (beam-line.model's B1 from 6 to 10 m, B2 from 0 to 6 m, a B3 from 14 back to 10 m; a
+        // 400x400 column at 0, 6, 10 and 14 m): each stirrup stands outside every column, every bar
+        // within the 14 m less the cover.
+        [Fact]
+        public void BeamsMeetingInColumnsInAnyOrderKeepTheirBarsBetweenTheColumns()
+        {
+            ModelFile model = Sample("beam-line.model");
+            double[] columns = { 0, 19.685, 32.808, 45.931 };
+            ModelFile.Line c3 = model.Lines.Single(l => l.Name == "C3"), b2 = model.Lines.Single(l => l.Name == "B2");
+            model.Lines.Single(l => l.Name == "B1").Values["from"] = "19.685,0,11.48";
+            model.Lines.Single(l => l.Name == "B1").Values["to"] = b2.Values["to"];
+            b2.Values["from"] = "0,0,11.48";
+            b2.Values["to"] = "19.685,0,11.48";
+            foreach (string[] line in new[] { new[] { "column", "C2", "at", "19.685,0" }, new[] { "column", "C4", "at", "45.931,0" }, new[] { "beam", "B3", "from", "45.931,0,11.48" } })
+            {
+                ModelFile.Line added = new ModelFile.Line { Kind = line[0], Name = line[1] };
+                foreach (KeyValuePair<string, string> pair in (line[0] == "beam" ? b2 : c3).Values)
+                    added.Values[pair.Key] = pair.Value;
+                added.Values[line[2]] = line[3];
+                if (line[0] == "beam")
+                    added.Values["to"] = "32.808,0,11.48";
+                model.Lines.Add(added);
+            }
+            UIApplication ui = BimHost.Load(model);
+            string message = "";
+
+            Assert.Equal(Result.Succeeded, BimHost.Execute(new REX.DReinfBeam.DirectRevitAccess(), ui, ref message));
+
+            Rebar[] rebars = ui.ActiveUIDocument.Document.AllElements.OfType<Rebar>().ToArray();
+            Rebar[] stirrups = rebars.Where(r => r.Style == RebarStyle.StirrupTie).ToArray();
+            Assert.Equal(new[] { "B1", "B2", "B3" }, stirrups.Select(r => r.Host.Name).OrderBy(n => n));
+            Assert.All(stirrups, r =>
+            {
+                double spacing = r.get_Parameter(BuiltInParameter.REBAR_ELEM_BAR_SPACING).AsDouble();
+                for (int i = 0; i < r.get_Parameter(BuiltInParameter.REBAR_ELEM_QUANTITY_OF_BARS).AsInteger(); i++)
+                {
+                    double x = r.Curves[0].get_EndPoint(0).X + r.Normal.X * spacing * i;
+                    Assert.All(columns, c => Assert.True(System.Math.Abs(x - c) > 0.656 - 1e-6, x + " in the column at " + c));
+                }
+            });
+            Assert.All(rebars.SelectMany(r => r.Curves.Cast<Curve>()), c => Assert.InRange(c.get_EndPoint(0).X, 0.164, 45.931 - 0.164));
+        }
+
         // (b) automation: a program that scripts the BIM host takes the module's API on the selected
         // beam (no window) and has it generate the beam's rebars from a template (saved first as the
         // user saves one from the module).

@@ -27,7 +27,29 @@ namespace HostSets
         public void AddElement(Element element)
         {
             if (element != null && !elements.Contains(element))
-                elements.Add(element);
+                elements.Insert(ChainIndex(element), element);
+        }
+
+        /// <summary>
+        /// Where a beam goes in the set: before the first held beam whose middle lies further along
+        /// the line of the first held beam, so beams meeting end to end are spans in their order
+        /// along it whatever order they were selected in; last for an element without a line.
+        /// </summary>
+        private int ChainIndex(Element element)
+        {
+            LocationCurve location = element.Location as LocationCurve;
+            LocationCurve first = elements.Count == 0 ? null : elements[0].Location as LocationCurve;
+            if (location == null || first == null)
+                return elements.Count;
+            XYZ along = first.Curve.get_EndPoint(1) - first.Curve.get_EndPoint(0);
+            double at = (location.Curve.get_EndPoint(0) + location.Curve.get_EndPoint(1)).DotProduct(along);
+            for (int i = 0; i < elements.Count; i++)
+            {
+                LocationCurve other = elements[i].Location as LocationCurve;
+                if (other != null && (other.Curve.get_EndPoint(0) + other.Curve.get_EndPoint(1)).DotProduct(along) > at)
+                    return i;
+            }
+            return elements.Count;
         }
 
         public void Add(FamilyInstance instance)

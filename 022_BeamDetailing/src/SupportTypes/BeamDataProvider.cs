@@ -16,17 +16,21 @@ namespace SupportTypes
     /// <summary>
     /// The spans and supports of a concrete beam made of host beams, one per span, in the order the
     /// set holds them: each span is the host beam as the engine reads it, a support is the gap
-    /// between one span's end and the next span's start; each of the two ends is the column it
-    /// stands in (a support of no width without one).
+    /// between one span's end and the next span's start with the parts of both spans inside a
+    /// column they stand in; each of the two ends is the column it stands in (a support of no
+    /// width without one).
     /// </summary>
     internal class BeamDataProvider : ISupportConnectReader
     {
         private readonly List<REXElement> spans = new List<REXElement>();
         // The command data the spans were read with; collisions are searched in its document.
         private readonly Autodesk.Revit.UI.ExternalCommandData commandData;
-        // How far the beam's start and end reach past the face of the column each stands in (zero
+        // How far each span's start and end reach past the face of the column each stands in (zero
         // without a column).
-        private readonly double[] endDepths = new double[2];
+        private readonly List<double[]> endDepths = new List<double[]>();
+        // Each span's start and end in the model's frame, a span drawn against the first one taken
+        // from its end (null without both points).
+        private readonly List<XYZ[]> ends = new List<XYZ[]>();
 
         public BeamDataProvider(Autodesk.Revit.UI.ExternalCommandData commandData, IEnumerable<Element> hosts)
         {
@@ -38,10 +42,14 @@ namespace SupportTypes
                 if (span != null)
                     spans.Add(span);
             }
-            if (spans.Count > 0)
+            foreach (REXElement span in spans)
             {
-                ReadEndColumn(0, spans[0].rvtStartPoint, spans[0].rvtEndPoint, spans[0].rvtTransform);
-                ReadEndColumn(1, spans[spans.Count - 1].rvtEndPoint, spans[spans.Count - 1].rvtStartPoint, spans[spans.Count - 1].rvtTransform);
+                XYZ[] points = span.rvtStartPoint == null || span.rvtEndPoint == null ? null
+                    : new[] { span.rvtStartPoint.TransformSinglePt2Global(span.rvtTransform), span.rvtEndPoint.TransformSinglePt2Global(span.rvtTransform) };
+                if (points != null && ends.Count > 0 && ends[0] != null && points[1].SubXYZ(points[0]).DotProduct(ends[0][1].SubXYZ(ends[0][0])) < 0)
+                    points = new[] { points[1], points[0] };
+                ends.Add(points);
+                endDepths.Add(points == null ? new double[2] : new[] { ReadEndColumn(points[0], points[1]), ReadEndColumn(points[1], points[0]) });
             }
         }
 
@@ -49,13 +57,10 @@ namespace SupportTypes
         /// Finds the column whose box (in its own frame) holds the end of the beam and keeps how far
         /// the beam reaches into it: from the column's face along the beam's axis to the end.
         /// </summary>
-        private void ReadEndColumn(int end, XYZ point, XYZ other, TransformRvt transform)
+        private double ReadEndColumn(XYZ at, XYZ other)
         {
-            if (point == null || other == null)
-                return;
             const double tolerance = 1e-6;
-            XYZ at = point.TransformSinglePt2Global(transform);
-            XYZ inward = other.TransformSinglePt2Global(transform).SubXYZ(at).UnitVector();
+            XYZ inward = other.SubXYZ(at).UnitVector();
             REXAnalyseElement analyser = new REXAnalyseElement(commandData, true);
             foreach (Element element in new FilteredElementCollector(commandData.Application.ActiveUIDocument.Document).OfClass(typeof(FamilyInstance)))
             {
@@ -78,9 +83,9 @@ namespace SupportTypes
                 }
                 if (depth == double.MaxValue)
                     continue;
-                endDepths[end] = depth;
-                return;
+                return depth;
             }
+            return 0.0;
         }
 
         public int GetSpanNumber()
@@ -95,28 +100,26 @@ namespace SupportTypes
 
         /// <summary>
         /// The width of a support: the distance from the end of the span before it to the start of
-        /// the span after it, both taken from their beam's frame into the model's; at the two ends
-        /// of the beam the width along it of the column the end stands in, twice the part the
-        /// beam's axis reaches into (the reader halves an end support back to that part; zero
-        /// without a column).
+        /// the span after it, both in the model's frame, and the parts of both inside the column
+        /// they stand in; at the two ends of the beam the width along it of the column the end
+        /// stands in, twice the part the beam's axis reaches into (the reader halves an end support
+        /// back to that part; zero without a column).
         /// </summary>
         public double GetBeamWidth(int support)
         {
             if (support <= 0 || support >= spans.Count)
-                return support == 0 ? 2.0 * endDepths[0] : support == spans.Count ? 2.0 * endDepths[1] : 0.0;
-            XYZ end = spans[support - 1].rvtEndPoint;
-            XYZ start = spans[support].rvtStartPoint;
-            return end == null || start == null ? 0.0
-                : end.TransformSinglePt2Global(spans[support - 1].rvtTransform).DistanceTo(start.TransformSinglePt2Global(spans[support].rvtTransform));
+                return spans.Count == 0 ? 0.0 : support == 0 ? 2.0 * endDepths[0][0] : support == spans.Count ? 2.0 * endDepths[spans.Count - 1][1] : 0.0;
+            return endDepths[support - 1][1] + endDepths[support][0]
+                + (ends[support - 1] == null || ends[support] == null ? 0.0 : ends[support - 1][1].DistanceTo(ends[support][0]));
         }
 
         /// <summary>
         /// The clear length of a span: its host beam's length less the part of it inside the
-        /// column at either end of the beam.
+        /// column at either end of it.
         /// </summary>
         public double GetSpaceSupport(int span)
         {
-            return spans[span].Length - (span == 0 ? endDepths[0] : 0.0) - (span == spans.Count - 1 ? endDepths[1] : 0.0);
+            return spans[span].Length - endDepths[span][0] - endDepths[span][1];
         }
 
         /// <summary>
@@ -126,8 +129,8 @@ namespace SupportTypes
         /// </summary>
         public double GetSpan(int span)
         {
-            double left = span == 0 ? endDepths[0] : GetBeamWidth(span);
-            double right = span == spans.Count - 1 ? endDepths[1] : GetBeamWidth(span + 1);
+            double left = span == 0 ? endDepths[0][0] : GetBeamWidth(span);
+            double right = span == spans.Count - 1 ? endDepths[span][1] : GetBeamWidth(span + 1);
             return GetSpaceSupport(span) + (left + right) / 2.0;
         }
 
