@@ -93,29 +93,28 @@ namespace REX.Tests
         }
 
         // beams meeting in columns, selected out of their order along the line and one drawn against the
-        // others (beam-line.model's B1 from 6 to 10 m, B2 from 0 to 6 m, a B3 from 14 back to 10 m; a
-        // 400x400 column at 0, 6, 10 and 14 m): each stirrup stands outside every column, every bar
-        // within the 14 m less the cover.
+        // others (beam-line.model's types; B1 from 6 to 10 m, B2 from 0 to 6 m, B3 from 14 back to 10 m; a
+        // 400x400 column at 0, 6, 10 and 14 m, at 6 m a 300x300 one on it): each stirrup stands outside
+        // every 400x400 column, every bar within the 14 m less the cover.
         [Fact]
         public void BeamsMeetingInColumnsInAnyOrderKeepTheirBarsBetweenTheColumns()
         {
-            ModelFile model = Sample("beam-line.model");
+            string path = Path.Combine(Path.GetTempPath(), "rex-beams-" + System.Guid.NewGuid().ToString("N") + ".model");
+            string column = "family=Concrete-Rectangular-Column type=400x400 base=Level1 top=Level2 material=C30 at=";
+            string beam = "family=Concrete-Rectangular-Beam type=300x500 level=Level2 material=C30 selected ";
             double[] columns = { 0, 19.685, 32.808, 45.931 };
-            ModelFile.Line c3 = model.Lines.Single(l => l.Name == "C3"), b2 = model.Lines.Single(l => l.Name == "B2");
-            model.Lines.Single(l => l.Name == "B1").Values["from"] = "19.685,0,11.48";
-            model.Lines.Single(l => l.Name == "B1").Values["to"] = b2.Values["to"];
-            b2.Values["from"] = "0,0,11.48";
-            b2.Values["to"] = "19.685,0,11.48";
-            foreach (string[] line in new[] { new[] { "column", "C2", "at", "19.685,0" }, new[] { "column", "C4", "at", "45.931,0" }, new[] { "beam", "B3", "from", "45.931,0,11.48" } })
+            File.WriteAllLines(path, File.ReadAllLines(Sample("beam-line.model").FileName).Where(l => !l.StartsWith("beam ") && !l.StartsWith("column ")).Concat(new[]
             {
-                ModelFile.Line added = new ModelFile.Line { Kind = line[0], Name = line[1] };
-                foreach (KeyValuePair<string, string> pair in (line[0] == "beam" ? b2 : c3).Values)
-                    added.Values[pair.Key] = pair.Value;
-                added.Values[line[2]] = line[3];
-                if (line[0] == "beam")
-                    added.Values["to"] = "32.808,0,11.48";
-                model.Lines.Add(added);
-            }
+                "level Level3 elevation=22.96",
+                "column U2 family=Concrete-Rectangular-Column family.FAMILY_STRUCT_MATERIAL_TYPE=2 type=300x300 type.b=0.984 type.h=0.984 at=19.685,0 base=Level2 top=Level3 material=C30",
+                "column C1 type.b=1.312 type.h=1.312 " + column + "0,0",
+                "column C2 " + column + "19.685,0", "column C3 " + column + "32.808,0", "column C4 " + column + "45.931,0",
+                "beam B1 family.FAMILY_STRUCT_MATERIAL_TYPE=2 type.b=0.984 type.h=1.64 " + beam + "from=19.685,0,11.48 to=32.808,0,11.48",
+                "beam B2 " + beam + "from=0,0,11.48 to=19.685,0,11.48",
+                "beam B3 " + beam + "from=45.931,0,11.48 to=32.808,0,11.48",
+            }));
+            ModelFile model = ModelFile.Read(path);
+            File.Delete(path);
             UIApplication ui = BimHost.Load(model);
             string message = "";
 

@@ -55,13 +55,15 @@ namespace SupportTypes
 
         /// <summary>
         /// Finds the column whose box (in its own frame) holds the end of the beam and keeps how far
-        /// the beam reaches into it: from the column's face along the beam's axis to the end.
+        /// the beam reaches into it: from the column's face along the beam's axis to the end. Of two
+        /// columns stacked there, the one below, whose top the beam rests on.
         /// </summary>
         private double ReadEndColumn(XYZ at, XYZ other)
         {
             const double tolerance = 1e-6;
             XYZ inward = other.SubXYZ(at).UnitVector();
             REXAnalyseElement analyser = new REXAnalyseElement(commandData, true);
+            double result = 0.0, below = double.MinValue;
             foreach (Element element in new FilteredElementCollector(commandData.Application.ActiveUIDocument.Document).OfClass(typeof(FamilyInstance)))
             {
                 REXElement column = analyser.GetElemConcrete(element);
@@ -81,11 +83,12 @@ namespace SupportTypes
                     if (Math.Abs(dir[i]) > 1e-9)
                         depth = Math.Min(depth, ((dir[i] > 0 ? high[i] : low[i]) - pt[i]) / dir[i]);
                 }
-                if (depth == double.MaxValue)
+                if (depth == double.MaxValue || p.Z - box[0].Z <= below)
                     continue;
-                return depth;
+                result = depth;
+                below = p.Z - box[0].Z;
             }
-            return 0.0;
+            return result;
         }
 
         public int GetSpanNumber()
