@@ -92,6 +92,49 @@ namespace REX.Tests
             Assert.Contains(stirrups, r => r.Host.Name == "B2" && r.Curves.All(c => c.get_EndPoint(0).X > 19.685));
         }
 
+        // beams meeting in columns, selected out of their order along the line and one drawn against the
+        // others (beam-line.model's types; B1 from 6 to 10 m, B2 from 0 to 6 m, B3 from 14 back to 10 m; a
+        // 400x400 column at 0, 6, 10 and 14 m, at 6 m a 300x300 one on it): each stirrup stands outside
+        // every 400x400 column, every bar within the 14 m less the cover.
+        [Fact]
+        public void BeamsMeetingInColumnsInAnyOrderKeepTheirBarsBetweenTheColumns()
+        {
+            string path = Path.Combine(Path.GetTempPath(), "rex-beams-" + System.Guid.NewGuid().ToString("N") + ".model");
+            string column = "family=Concrete-Rectangular-Column type=400x400 base=Level1 top=Level2 material=C30 at=";
+            string beam = "family=Concrete-Rectangular-Beam type=300x500 level=Level2 material=C30 selected ";
+            double[] columns = { 0, 19.685, 32.808, 45.931 };
+            File.WriteAllLines(path, File.ReadAllLines(Sample("beam-line.model").FileName).Where(l => !l.StartsWith("beam ") && !l.StartsWith("column ")).Concat(new[]
+            {
+                "level Level3 elevation=22.96",
+                "column U2 family=Concrete-Rectangular-Column family.FAMILY_STRUCT_MATERIAL_TYPE=2 type=300x300 type.b=0.984 type.h=0.984 at=19.685,0 base=Level2 top=Level3 material=C30",
+                "column C1 type.b=1.312 type.h=1.312 " + column + "0,0",
+                "column C2 " + column + "19.685,0", "column C3 " + column + "32.808,0", "column C4 " + column + "45.931,0",
+                "beam B1 family.FAMILY_STRUCT_MATERIAL_TYPE=2 type.b=0.984 type.h=1.64 " + beam + "from=19.685,0,11.48 to=32.808,0,11.48",
+                "beam B2 " + beam + "from=0,0,11.48 to=19.685,0,11.48",
+                "beam B3 " + beam + "from=45.931,0,11.48 to=32.808,0,11.48",
+            }));
+            ModelFile model = ModelFile.Read(path);
+            File.Delete(path);
+            UIApplication ui = BimHost.Load(model);
+            string message = "";
+
+            Assert.Equal(Result.Succeeded, BimHost.Execute(new REX.DReinfBeam.DirectRevitAccess(), ui, ref message));
+
+            Rebar[] rebars = ui.ActiveUIDocument.Document.AllElements.OfType<Rebar>().ToArray();
+            Rebar[] stirrups = rebars.Where(r => r.Style == RebarStyle.StirrupTie).ToArray();
+            Assert.Equal(new[] { "B1", "B2", "B3" }, stirrups.Select(r => r.Host.Name).OrderBy(n => n));
+            Assert.All(stirrups, r =>
+            {
+                double spacing = r.get_Parameter(BuiltInParameter.REBAR_ELEM_BAR_SPACING).AsDouble();
+                for (int i = 0; i < r.get_Parameter(BuiltInParameter.REBAR_ELEM_QUANTITY_OF_BARS).AsInteger(); i++)
+                {
+                    double x = r.Curves[0].get_EndPoint(0).X + r.Normal.X * spacing * i;
+                    Assert.All(columns, c => Assert.True(System.Math.Abs(x - c) > 0.656 - 1e-6, x + " in the column at " + c));
+                }
+            });
+            Assert.All(rebars.SelectMany(r => r.Curves.Cast<Curve>()), c => Assert.InRange(c.get_EndPoint(0).X, 0.164, 45.931 - 0.164));
+        }
+
         // (b) automation: a program that scripts the BIM host takes the module's API on the selected
         // beam (no window) and has it generate the beam's rebars from a template (saved first as the
         // user saves one from the module).
