@@ -314,7 +314,7 @@ namespace Host
             }
         }
 
-        /// <summary>The analysis program's structure: nodes with their supports, bars with their labels, load cases.</summary>
+        /// <summary>The analysis program's structure: nodes with their supports, bars with their labels, their sections' properties, load cases with their records.</summary>
         public static void Print()
         {
             Console.WriteLine("analysis program: " + RobotHost.Describe());
@@ -333,12 +333,28 @@ namespace Host
                 Console.WriteLine(string.Format(CultureInfo.InvariantCulture, "bar {0} nodes={1},{2} section={3} material={4} gamma={5:0.###}", bar.Number, bar.StartNode, bar.EndNode,
                     bar.GetLabelName(IRobotLabelType.I_LT_BAR_SECTION), bar.GetLabelName(IRobotLabelType.I_LT_MATERIAL), bar.Gamma));
             }
+            HashSet<string> sections = new HashSet<string>();
+            for (int i = 1; i <= bars.Count; i++)
+            {
+                IRobotLabel label = ((RobotBarClass)bars.Get(i)).GetLabel(IRobotLabelType.I_LT_BAR_SECTION);
+                RobotBarSectionDataClass data = label == null ? null : label.Data as RobotBarSectionDataClass;
+                if (data != null && sections.Add(label.Name))
+                    Console.WriteLine(string.Format(CultureInfo.InvariantCulture, "section {0} A={1} Iy={2} Iz={3} J={4}", label.Name, data.GetValue(IRobotBarSectionDataValue.I_BSDV_AX),
+                        data.GetValue(IRobotBarSectionDataValue.I_BSDV_IY), data.GetValue(IRobotBarSectionDataValue.I_BSDV_IZ), data.GetValue(IRobotBarSectionDataValue.I_BSDV_IX)));
+            }
             RobotCaseServerClass cases = (RobotCaseServerClass)structure.Cases;
             for (int number = 1; number < cases.FreeNumber; number++)
             {
                 RobotSimpleCaseClass simple = cases.Get(number) as RobotSimpleCaseClass;
-                if (simple != null)
-                    Console.WriteLine("case " + simple.Number + " " + simple.Name + ": load records " + simple.Records.Count);
+                if (simple == null)
+                    continue;
+                Console.WriteLine("case " + simple.Number + " " + simple.Name + ": load records " + simple.Records.Count);
+                for (int i = 1; i <= simple.Records.Count; i++)
+                {
+                    RobotLoadRecord record = (RobotLoadRecord)simple.Records.Get(i);
+                    Console.WriteLine(string.Format(CultureInfo.InvariantCulture, "  {0} on {1}: {2}", record.Type, string.Join(",", Enumerable.Range(1, record.Objects.Count).Select(k => record.Objects.Get(k))),
+                        string.Join(",", Enumerable.Range(0, 6).Select(k => record.GetValue(k).ToString(CultureInfo.InvariantCulture)))));
+                }
             }
         }
     }

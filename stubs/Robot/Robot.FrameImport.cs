@@ -32,7 +32,7 @@ namespace RobotOM
 
         /// <summary>
         /// The structure of the add-in's export: MATERIAL (a material label: E, G, density), SECTION (a section
-        /// label of the name), NODE, MEMBER (a bar with its section and material labels, its rotation in degrees
+        /// label of the name with its area, Iy, Iz and torsion constant J as AX, IY, IZ, IX), NODE, MEMBER (a bar with its section and material labels, its rotation in degrees
         /// as Gamma), SUPPORT (a support label per set of fixed directions, given to the node), LOADCASE (a simple
         /// case, numbered in order), MEMBERLOAD (a uniform load: a trapezoidal record on the bar, values 0..2 the
         /// start qx, qy, qz and 3..5 the same at the end), NODALLOAD (a force record on the node, values 0..5 the
@@ -70,7 +70,12 @@ namespace RobotOM
                         case "SECTION":
                             {
                                 RobotLabel label = structure.Labels.Create(IRobotLabelType.I_LT_BAR_SECTION, f[1]);
-                                ((RobotBarSectionDataClass)label.Data).Name = f[1];
+                                RobotBarSectionDataClass data = (RobotBarSectionDataClass)label.Data;
+                                data.Name = f[1];
+                                data.SetValue(IRobotBarSectionDataValue.I_BSDV_AX, Number(f[2]));
+                                data.SetValue(IRobotBarSectionDataValue.I_BSDV_IY, Number(f[3]));
+                                data.SetValue(IRobotBarSectionDataValue.I_BSDV_IZ, Number(f[4]));
+                                data.SetValue(IRobotBarSectionDataValue.I_BSDV_IX, Number(f[5]));
                                 structure.Labels.Store(label);
                                 break;
                             }

@@ -81,24 +81,43 @@ namespace RobotOM
         /// Copies the nodes, bars, labels and simple load cases (with their records) of the other structure into
         /// this one. The names array holds "option=value" texts; with MergeFromSchemaId (025's update of an open
         /// model) a node at the place of an existing node updates that node, and a bar between the same two nodes
-        /// updates that bar; otherwise each is added with a new number. The other options are not acted on.
+        /// updates that bar; otherwise each is added with a new number. With CorrectZAxis=TRUE a frame that stands
+        /// along Y or X (its supported nodes all at its lowest level on that axis) is turned so that the axis becomes
+        /// Z, its loads with it; with CorrectModel=TRUE nodes of the other structure at one place become one node
+        /// and a bar left between one node and itself is dropped. A correction made is written to a log beside
+        /// the loaded file (INFO_AXE_CORR:+Y+Z, INFO_MODEL_CORR:), named by the LogFile parameter of the
+        /// Inventor2RobotSchema schema of both structures. The other options are not acted on.
         /// </summary>
         public void Merge(RobotStructureMergeData data, RobotNamesArray names)
         {
             var other = (RobotStructureClass)data.Structure;
-            bool update = false;
+            bool update = false, correctModel = false, correctZ = false;
             for (int i = 1; i <= names.Count; i++)
-                if ((names.Get(i) ?? "").StartsWith("MergeFromSchemaId=", StringComparison.Ordinal)) update = true;
+            {
+                string option = names.Get(i) ?? "";
+                if (option.StartsWith("MergeFromSchemaId=", StringComparison.Ordinal)) update = true;
+                if (option == "CorrectModel=TRUE") correctModel = true;
+                if (option == "CorrectZAxis=TRUE") correctZ = true;
+            }
+            int up = correctZ ? UpAxis(other) : 2;
+            var log = new List<string>();
+            if (up != 2) log.Add("INFO_AXE_CORR:" + (up == 1 ? "+Y" : "+X") + "+Z");
 
             var nodeNumbers = new Dictionary<int, int>();
+            var added = new List<RobotNodeClass>();
             foreach (RobotNodeClass n in other.nodes.All)
             {
-                RobotNodeClass node = update ? nodes.All.FirstOrDefault(e => Math.Abs(e.X - n.X) < 1e-6 && Math.Abs(e.Y - n.Y) < 1e-6 && Math.Abs(e.Z - n.Z) < 1e-6) : null;
+                double[] p = Turned(up, n.X, n.Y, n.Z);
+                Func<RobotNodeClass, bool> here = e => Math.Abs(e.X - p[0]) < 1e-6 && Math.Abs(e.Y - p[1]) < 1e-6 && Math.Abs(e.Z - p[2]) < 1e-6;
+                RobotNodeClass node = update ? nodes.All.FirstOrDefault(here) : null;
+                if (node == null && correctModel && (node = added.FirstOrDefault(here)) != null && !log.Contains("INFO_MODEL_CORR:"))
+                    log.Add("INFO_MODEL_CORR:");
                 if (node == null)
                 {
                     int number = nodes.FreeNumber;
-                    nodes.Create(number, n.X, n.Y, n.Z);
+                    nodes.Create(number, p[0], p[1], p[2]);
                     node = (RobotNodeClass)nodes.Get(number);
+                    added.Add(node);
                 }
                 nodeNumbers[n.Number] = node.Number;
                 n.CopyLabelsTo(node);
@@ -107,6 +126,7 @@ namespace RobotOM
             foreach (RobotBarClass b in other.bars.All)
             {
                 int start = nodeNumbers[b.StartNode], end = nodeNumbers[b.EndNode];
+                if (correctModel && start == end) continue;
                 RobotBarClass copy = update ? bars.All.FirstOrDefault(e => e.StartNode == start && e.EndNode == end) : null;
                 if (copy == null)
                 {
@@ -131,6 +151,11 @@ namespace RobotOM
                     var record = (RobotLoadRecordClass)simple.Records.Get(i);
                     var target = (RobotLoadRecordClass)copy.Records.Get(copy.Records.New(record.Type));
                     for (int code = 0; code < RecordValueCodes; code++) target.SetValue(code, record.GetValue(code));
+                    for (int code = 0; code < 6 && up != 2 && (record.Type == IRobotLoadRecordType.I_LRT_NODE_FORCE || record.Type == IRobotLoadRecordType.I_LRT_BAR_TRAPEZOIDALE); code += 3)
+                    {
+                        double[] v = Turned(up, record.GetValue(code), record.GetValue(code + 1), record.GetValue(code + 2));
+                        for (int k = 0; k < 3; k++) target.SetValue(code + k, v[k]);
+                    }
                     var objects = (RobotSelectionClass)record.Objects;
                     var numbers = record.Type == IRobotLoadRecordType.I_LRT_NODE_FORCE ? nodeNumbers : barNumbers;
                     if (objects.IsAll) target.Objects.FromText("all");
@@ -138,6 +163,38 @@ namespace RobotOM
                             if (numbers.ContainsKey(objects.Get(k))) target.Objects.AddOne(numbers[objects.Get(k)]);
                 }
             }
+
+            string path = ((RobotStructureMergeDataClass)data).Path;
+            if (log.Count > 0 && path != null)
+            {
+                string logFile = System.IO.Path.ChangeExtension(path, ".log");
+                File.WriteAllLines(logFile, log);
+                foreach (RobotStructureClass s in new[] { other, this })
+                    s.ExtParams.Schemas.Create("Inventor2RobotSchema").SetParam(0, "LogFile", logFile);
+            }
+        }
+
+        /// <summary>
+        /// The axis the frame stands along: 2 (Z) where its supported nodes all lie at its lowest Z above which it
+        /// rises, else 1 (Y) or 0 (X) where they do so on that axis; 2 where on none.
+        /// </summary>
+        private static int UpAxis(RobotStructureClass s)
+        {
+            var all = s.nodes.All.ToList();
+            var supported = all.Where(n => n.HasLabel(IRobotLabelType.I_LT_SUPPORT) == 1).ToList();
+            for (int axis = 2; axis >= 0 && supported.Count > 0; axis--)
+            {
+                Func<RobotNodeClass, double> at = n => axis == 0 ? n.X : axis == 1 ? n.Y : n.Z;
+                double low = all.Min(at);
+                if (all.Max(at) - low > 1e-6 && supported.All(n => Math.Abs(at(n) - low) < 1e-6)) return axis;
+            }
+            return 2;
+        }
+
+        /// <summary>The vector turned so that the up axis becomes Z: about X for Y (Z becomes -Y), about Y for X (Z becomes -X).</summary>
+        private static double[] Turned(int up, double x, double y, double z)
+        {
+            return up == 1 ? new[] { x, -z, y } : up == 0 ? new[] { -z, y, x } : new[] { x, y, z };
         }
 
         /// <summary>The value codes of a load record that a merge copies (the project's callers set codes below 32).</summary>
@@ -568,8 +625,12 @@ namespace RobotOM
 
         public RobotStructure Structure { get { return structure; } }
 
+        /// <summary>The file loaded last.</summary>
+        internal string Path { get; private set; }
+
         public void LoadStructure(string path)
         {
+            Path = path;
             if (IsFrameFile(path)) { structure = ReadFrame(path); return; }
             using (var stream = File.OpenRead(path))
                 structure = ((RobotProjectState)new BinaryFormatter().Deserialize(stream)).Structure;

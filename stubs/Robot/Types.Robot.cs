@@ -35,6 +35,10 @@ namespace RobotOM
         I_BSDV_R2 = 5,
         I_BSDV_TF = 6,
         I_BSDV_TW = 7,
+        I_BSDV_AX = 8,
+        I_BSDV_IX = 9,
+        I_BSDV_IY = 10,
+        I_BSDV_IZ = 11,
     }
 
     public enum IRobotBarSectionNonstdDataValue

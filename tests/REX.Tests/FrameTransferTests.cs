@@ -118,10 +118,33 @@ namespace REX.Tests
             Assert.Equal(3, Record(Case(1), IRobotLoadRecordType.I_LRT_NODE_FORCE).Objects.Get(1));
         }
 
-        private static int Run(Type start, string job, string name)
+        [Fact]
+        public void ImportCorrectsAFrameDrawnYUpAndKeepsItsSections()
+        {
+            // a portal drawn Y-up whose beam has its own end nodes (4, 5) at the columns' tops; both corrections ticked
+            string[] frame =
+            {
+                "material S235 E=210000e6 G=81000e6 density=78.5e3", "section BOX A=27e-4 Iy=900e-8 Iz=800e-8 J=1400e-8",
+                "node 1 at=0,0,0", "node 2 at=0,5,0", "node 3 at=8,5,0", "node 4 at=0,5,0", "node 5 at=8,5,0", "node 6 at=8,0,0",
+                "member 1 nodes=1,2 section=BOX material=S235", "member 2 nodes=4,5 section=BOX material=S235", "member 3 nodes=3,6 section=BOX material=S235",
+                "support 1 fixed=111111", "support 6 fixed=111111", "case G", "load G member=2 q=0,-3000,0",
+            };
+            Assert.Equal(0, Run(typeof(REX.DInventor2Robot.ExtensionModule), "import", "portal-yup", frame));
+
+            // Y turned into Z (Z into -Y), the beam on the columns' nodes, its load downwards
+            Assert.Equal(new[] { "1:1-2 BOX S235", "2:2-3 BOX S235", "3:3-4 BOX S235" }, Bars());
+            RobotNodeClass top = (RobotNodeClass)RobotHost.Structure.Nodes.Get(3);
+            Assert.Equal(new[] { 8.0, 0, 5 }, new[] { top.X, top.Y, top.Z });
+            Assert.Equal(-3000, Record(Case(1), IRobotLoadRecordType.I_LRT_BAR_TRAPEZOIDALE).GetValue(2));
+            RobotBarSectionDataClass box = (RobotBarSectionDataClass)RobotHost.Structure.Bars.Get(1).GetLabel(IRobotLabelType.I_LT_BAR_SECTION).Data;
+            Assert.Equal(new[] { 27e-4, 900e-8, 800e-8, 1400e-8 }, new[] { IRobotBarSectionDataValue.I_BSDV_AX, IRobotBarSectionDataValue.I_BSDV_IY,
+                IRobotBarSectionDataValue.I_BSDV_IZ, IRobotBarSectionDataValue.I_BSDV_IX }.Select(box.GetValue));
+        }
+
+        private static int Run(Type start, string job, string name, string[] lines = null)
         {
             RobotApplicationClass.StopRunning(); // a new analysis program for each test
-            return MechanicalHost.Run(Model(Portal), start, job, name);
+            return MechanicalHost.Run(Model(lines ?? Portal), start, job, name);
         }
 
         private static ModelFile Model(string[] lines)
