@@ -221,14 +221,14 @@ namespace Host
                 }
         }
 
-        /// <summary>An RC member and its bars: kind, shape code, diameter, position.</summary>
+        /// <summary>An RC member and its bars: kind, shape code, diameter, position, length and weight.</summary>
         private static void PrintMember(RCMemberBase member)
         {
             RCReinforcingBarsClass bars = (RCReinforcingBarsClass)((RCReinforcementClass)member.Reinforcement).Bars;
             Console.WriteLine("rc member " + member.Name + " " + member.GetType().Name + ": " + bars.Count + " bars");
             foreach (RCReinforcingBarClass bar in bars)
-                Console.WriteLine(string.Format(System.Globalization.CultureInfo.InvariantCulture, "  {0} {1} shape '{2}' d={3} at ({4:0.###},{5:0.###},{6:0.###})",
-                    bar.Type, bar.SubType, bar.ShapeCode, bar.Diameter, bar.Position.X, bar.Position.Y, bar.Position.Z));
+                Console.WriteLine(string.Format(System.Globalization.CultureInfo.InvariantCulture, "  {0} {1} shape '{2}' d={3} at ({4:0.###},{5:0.###},{6:0.###}) length {7:0.###} weight {8:0.###}",
+                    bar.Type, bar.SubType, bar.ShapeCode, bar.Diameter, bar.Position.X, bar.Position.Y, bar.Position.Z, bar.Shape.Length, bar.Weight));
         }
 
         /// <summary>The properties of an object of the program, and those of the program's objects it holds (a joint's profiles ...), indented.</summary>

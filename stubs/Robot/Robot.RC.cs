@@ -262,18 +262,26 @@ namespace RobotOM
 
         public int Count { get { return bars.Count; } }
 
-        public RCReinforcingBar Add(short span, IRCBarType type, IRCBarSubType subType, double diameter, double length = 0)
+        public RCReinforcingBar Add(short span, IRCBarType type, IRCBarSubType subType, double diameter, double bendRadius = 0)
         {
-            var b = new RCReinforcingBarClass(this, type, subType, diameter, length, "", ++lastEditorId) { Span = span };
+            var b = new RCReinforcingBarClass(this, type, subType, diameter, bendRadius, "", ++lastEditorId) { Span = span };
             bars.Add(b);
             return b;
         }
 
-        /// <summary>Adds a bar of the shape code; a length that is not a number (Type.Missing) counts as none.</summary>
-        public RCReinforcingBar Add2(string shapeCode, IRCBarType type, IRCBarSubType subType, double diameter, object length = null)
+        /// <summary>
+        /// Adds a bar of the shape code, with the bend radius its callers hand (Type.Missing: none); a code of the
+        /// project's shapes (NN: an open bar of NN + 2 points, CNN: a closed one of NN + 1) gets a template of
+        /// that many boundary points, one shape parameter (a segment's length) each.
+        /// </summary>
+        public RCReinforcingBar Add2(string shapeCode, IRCBarType type, IRCBarSubType subType, double diameter, object bendRadius = null)
         {
-            double len = length is double ? (double)length : 0;
-            var b = new RCReinforcingBarClass(this, type, subType, diameter, len, shapeCode, ++lastEditorId);
+            double radius = bendRadius is double ? (double)bendRadius : 0;
+            var b = new RCReinforcingBarClass(this, type, subType, diameter, radius, shapeCode, ++lastEditorId);
+            int segments;
+            string count = (shapeCode ?? "").StartsWith("C") ? shapeCode.Substring(1) : shapeCode;
+            if (count != null && count.Length == 2 && int.TryParse(count, out segments))
+                ((ROBarShapeDbLib.ROBarEditorClass)b.GetROBarEditor(true)).GetData().SetAttributeNumber("RBCR_ATT_BOUNDARYSEGMENT", count == shapeCode ? segments + 2 : segments + 1);
             bars.Add(b);
             return b;
         }
@@ -348,17 +356,17 @@ namespace RobotOM
         private double[] position = new double[3];
         private double[] dirX = { 1, 0, 0 };
         private double[] dirY = { 0, 1, 0 };
-        private readonly double length;
+        private readonly double bendRadius;
         private readonly RCBarShapeSegmentsClass segments = new RCBarShapeSegmentsClass();
         private object editor;
 
-        internal RCReinforcingBarClass(RCReinforcingBarsClass owner, IRCBarType type, IRCBarSubType subType, double diameter, double length, string shapeCode, int editorId)
+        internal RCReinforcingBarClass(RCReinforcingBarsClass owner, IRCBarType type, IRCBarSubType subType, double diameter, double bendRadius, string shapeCode, int editorId)
         {
             this.owner = owner;
             Type = type;
             SubType = subType;
             Diameter = diameter;
-            this.length = length;
+            this.bendRadius = bendRadius;
             ShapeCode = shapeCode ?? "";
             ROBarEditorId = editorId;
             IsParametric = true;
@@ -373,8 +381,32 @@ namespace RobotOM
         public bool IsParametric { get; set; }
         public int ROBarEditorId { get; private set; }
 
+        /// <summary>The bend radius the bar was added with (0: none).</summary>
+        internal double BendRadius { get { return bendRadius; } }
+
         /// <summary>The steel weight of the bar from its diameter and length.</summary>
-        public double Weight { get { return Math.PI * Diameter * Diameter / 4.0 * length * SteelDensity; } }
+        public double Weight { get { return Math.PI * Diameter * Diameter / 4.0 * Length() * SteelDensity; } }
+
+        /// <summary>
+        /// The bar's length from its shape: the sum of its template's shape parameters (its segments' lengths, mm),
+        /// else of the sides of its boundary polygon (mm), else of its segments' lengths.
+        /// </summary>
+        private double Length()
+        {
+            ROBarShapeDbLib.IRbctData data = ((ROBarShapeDbLib.ROBarEditorClass)GetROBarEditor(true)).GetData();
+            double template = 0, polygon = 0, legs = 0;
+            for (short i = 0; i < data.GetAttributeNumber("RBCR_ATT_BAR_TEMPLATE_PARAM"); i++)
+                template += data.GetAttribute("RBCR_ATT_BAR_TEMPLATE_PARAM", i).GetDoubleValue("RBCR_PAR_SHAPEPARAM", -1) / 1000.0;
+            for (short i = 1; i < data.GetAttributeNumber("RBCR_ATT_BOUNDARYSEGMENT"); i++)
+            {
+                double[] a = (double[])data.GetAttribute("RBCR_ATT_BOUNDARYSEGMENT", i - 1).GetPoint3dValue("RBCR_PAR_BOUNDARYSEGMENT_FIRSTPOINT", -1);
+                double[] b = (double[])data.GetAttribute("RBCR_ATT_BOUNDARYSEGMENT", i).GetPoint3dValue("RBCR_PAR_BOUNDARYSEGMENT_FIRSTPOINT", -1);
+                polygon += Math.Sqrt((b[0] - a[0]) * (b[0] - a[0]) + (b[1] - a[1]) * (b[1] - a[1]) + (b[2] - a[2]) * (b[2] - a[2])) / 1000.0;
+            }
+            for (int i = 1; i <= segments.Count; i++)
+                legs += segments[i].Length;
+            return template > 0 ? template : polygon > 0 ? polygon : legs;
+        }
 
         public RCVector Position { get { return new RCVectorClass(position); } }
         public RCVector DirectionX { get { return new RCVectorClass(dirX[0], dirX[1], dirX[2]); } }
@@ -389,7 +421,7 @@ namespace RobotOM
             }
         }
 
-        public RCBarShape Shape { get { return new RCBarShapeClass(length, segments); } }
+        public RCBarShape Shape { get { return new RCBarShapeClass(Length(), segments); } }
 
         public void SetDirections(double xx, double xy, double xz, double yx, double yy, double yz)
         {

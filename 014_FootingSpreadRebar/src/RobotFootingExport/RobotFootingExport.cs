@@ -312,7 +312,7 @@ namespace RobotFootingExport
 
         /// <summary>
         /// Creates the bars that are to be created (state 1) in the footing's reinforcement, one
-        /// program bar per position, with the bar's length, the directions of its first leg (X) and
+        /// program bar per position, with no bend radius (as 010's bar shapes pass none), the directions of its first leg (X) and
         /// of the plane of its first bend (Y) and one segment a leg (its length, and the angle it
         /// turns from the leg before); steps the progress once per bar.
         /// </summary>
@@ -324,19 +324,15 @@ namespace RobotFootingExport
                 {
                     if (bar.GetState() != 1) continue;
                     List<double[]> legs = new List<double[]>();
-                    double length = 0.0;
                     for (int i = 3; i + 2 < bar.Points.Length; i += 3)
-                    {
                         legs.Add(REXGeomUtilityBase.SubXYZ(REXGeomUtilityBase.GetXYZ(bar.Points, i / 3), REXGeomUtilityBase.GetXYZ(bar.Points, i / 3 - 1)));
-                        length += REXGeomUtilityBase.GetLength(legs[legs.Count - 1]);
-                    }
                     double[] x = legs.Count > 0 ? REXGeomUtilityBase.UnitVector(legs[0]) : new double[] { 1.0, 0.0, 0.0 };
                     // Y: the second leg's part across the first, else across the first in plan, else X
                     double[] y = legs.Count > 1 ? REXGeomUtilityBase.SubXYZ(legs[1], Scaled(x, REXGeomUtilityBase.DotProduct(legs[1], x))) : REXGeomUtilityBase.CrossProduct(new double[] { 0.0, 0.0, 1.0 }, x);
                     y = REXGeomUtilityBase.GetLength(y) > 1e-9 ? REXGeomUtilityBase.UnitVector(y) : new double[] { 1.0, 0.0, 0.0 };
                     foreach (double[] position in bar.Positions())
                     {
-                        RCReinforcingBar created = reinforcement.Bars.Add2(bar.ShapeCode, bar.GetBarType(), bar.GetSubType(), bar.Diameter, length);
+                        RCReinforcingBar created = reinforcement.Bars.Add2(bar.ShapeCode, bar.GetBarType(), bar.GetSubType(), bar.Diameter, System.Type.Missing);
                         // the bar's place: its first point, moved by the position (as ReadBars reads it back)
                         RCVector place = created.Position;
                         place.X = bar.Points[0] + position[0];
