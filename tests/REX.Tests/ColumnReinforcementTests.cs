@@ -123,6 +123,9 @@ namespace REX.Tests
             Assert.All(bars, b => Assert.Contains(Math.Round(b.Diameter * 1000, 6), new[] { 8.0, 10, 12, 16, 20, 25 }));
             Assert.All(bars, b => Assert.InRange(b.Position.Y, 0.0, 0.4)); // in the section, from its corner
             Assert.All(bars, b => Assert.InRange(b.Position.Z, 0.0, 0.4));
+            // a corner bar runs the column's 3 m and on; a stirrup goes round inside the 40x40 cm section
+            Assert.All(bars.Where(b => b.Type == butl.IRCBarType.I_RCBT_LONGITUDINAL), b => Assert.InRange(b.Shape.Length, 3.0, 4.0));
+            Assert.All(bars.Where(b => b.Type == butl.IRCBarType.I_RCBT_TRANSVERSAL), b => Assert.InRange(b.Shape.Length, 1.0, 1.6));
         }
     }
 }
