@@ -159,7 +159,7 @@ namespace Host
             {
                 Autodesk.Revit.DB.LocationPoint point = instance.Location as Autodesk.Revit.DB.LocationPoint;
                 Console.WriteLine("FamilyInstance " + instance.Id + " family '" + instance.Symbol.Family.Name + "' type '" + instance.Symbol.Name + "'"
-                    + (point != null ? " at " + F(point.Point.X) + "," + F(point.Point.Y) + "," + F(point.Point.Z) : ""));
+                    + (point != null ? " at " + F(point.Point.X) + "," + F(point.Point.Y) + "," + F(point.Point.Z) + " rotation " + F(point.Rotation) : ""));
             }
 
             BridgeApplication again;

@@ -271,6 +271,8 @@ namespace REX.Tests
             List<BBearing> bearings = new List<BBearing>(bridge.GetSupports().Cast<BSupportWithBearings>().SelectMany(support => support.GetBearings().GetBearingSets()).SelectMany(set => set.GetBearings()));
             foreach (BElement element in bridge.Abutments.Cast<BElement>().Concat(bridge.Piers).Concat(bearings))
                 Assert.Equal(element.Revit.FamilyName, instances.Single(i => i.Id.IntegerValue == element.RevitId).Symbol.Family.Name);
+            // turned to its azimuth: the back abutment faces back along the road
+            Assert.Equal(-Math.PI, ((Autodesk.Revit.DB.LocationPoint)instances.Single(i => i.Id.IntegerValue == bridge.Abutments[1].RevitId).Location).Rotation, 6);
             // each bearing on its support, across the road (within the deck's width of the support's place on the axis)
             foreach (BSupportWithBearings support in bridge.GetSupports())
                 foreach (BBearing bearing in support.GetBearings().GetBearingSets().SelectMany(set => set.GetBearings()))

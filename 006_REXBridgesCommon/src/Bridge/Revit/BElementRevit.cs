@@ -330,6 +330,10 @@ namespace REX.Bridges.Common.Bridge.Revit
             if (created && familyInstance != null)
             {
                 FamilyInstanceId = familyInstance.Id.IntegerValue;
+                // turned to the element's azimuth (clockwise from north; the host turns counter-clockwise)
+                LocationPoint point = familyInstance.Location as LocationPoint;
+                if (DoResetLocationAndRotationCore && point != null)
+                    point.Rotate(Application.Create.NewLineBound(point.Point, point.Point + XYZ.BasisZ), -Element.AzimuthCreateValue);
                 created &= UpdateInstanceParameters();
             }
             return created;
