@@ -244,9 +244,11 @@ namespace RobotOM
         public void set_Material(IRJointKneeMaterials part, string name) { materials[part] = name; }
     }
 
-    /// <summary>A row, or a spacing, that the knee's bolts hold no value for holds the program's default: the bolt columns in a row (2 when none), 0.1 m apart.</summary>
+    /// <summary>A row, or a spacing, that the knee's bolts hold no value for holds the program's default: the bolt columns in a row (2 when none), 0.1 m apart.
+    /// A bolt named (DiameterName) of the installed bolt database takes its diameter (m) from it.</summary>
     public partial class RJointKneeBoltsClass
     {
+        private string diameterName = "";
         private RobotValuesArray quantityH = new RobotValuesArrayClass(), spacingH = new RobotValuesArrayClass(), spacingV = new RobotValuesArrayClass();
 
         private static RobotValuesArray Filled(RobotValuesArray values, int count, double value)

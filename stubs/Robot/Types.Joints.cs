@@ -1123,7 +1123,7 @@ namespace RobotOM
         public int Cols { get; set; }
         public int Rows { get; set; }
         public double Diameter { get; set; }
-        public string DiameterName { get; set; } = "";
+        public string DiameterName { get { return diameterName; } set { diameterName = value; int i = RJointBoltDatabase.Names.IndexOf(value); if (i >= 0) Diameter = RJointBoltDatabase.Diameters[i]; } }
         public int EqualSpac { get; set; }
         public double Height1 { get; set; }
         public int Symmetry { get; set; }
