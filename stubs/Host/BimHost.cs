@@ -309,6 +309,10 @@ namespace Host
                     instance.StructuralType = line.Kind == "beam" ? StructuralType.Beam : StructuralType.Brace;
                     instance.Category = doc.Settings.Categories.get_Item(BuiltInCategory.OST_StructuralFraming);
                     instance.Location = new LocationCurve(LineOf(line));
+                    if (line.Kind == "beam" && line.Has("level")) // the heights of its ends above its level, as the host gives every beam
+                        foreach (int end in new[] { 0, 1 })
+                            instance.AddParameter(new InternalDefinition(end == 0 ? "Start Level Offset" : "End Level Offset", end == 0 ? BuiltInParameter.STRUCTURAL_BEAM_END0_ELEVATION : BuiltInParameter.STRUCTURAL_BEAM_END1_ELEVATION), StorageType.Double)
+                                .Set(((LocationCurve)instance.Location).Curve.get_EndPoint(end).Z - ((Level)named[line["level"]]).Elevation);
                     break;
             }
             if (instance.Symbol.Category == null)

@@ -163,18 +163,15 @@ Public Class ExchangeTests
         AssertFrameChanged(ui, answered)
     End Sub
 
-    ''' <summary>The beam's end raised half a metre in the analysis program: the update writes its end level offset (1.64 feet).</summary>
+    ''' <summary>The beam's end raised half a metre in the analysis program: the update writes its end level offset (1.64 feet), and the end goes up by it.</summary>
     <Fact>
     Public Sub UpdateWritesARaisedBeamEndsLevelOffset()
-        IO.Directory.CreateDirectory(Folder)
-        Dim path As String = IO.Path.Combine(Folder, "offset.model")
-        Dim sample As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ExchangeUser).Assembly.Location), "../../../../stubs/Host/samples/exchange.model")
-        IO.File.WriteAllLines(path, IO.File.ReadAllLines(sample).Where(Function(l) Not l.StartsWith("robot.")).Select(Function(l) If(l.EndsWith("ALL_MODEL_MARK=B1"), l & " STRUCTURAL_BEAM_END1_ELEVATION=0.0", l)))
-        Dim ui As Autodesk.Revit.UI.UIApplication = Host.BimHost.Load(Host.ModelFile.Read(path))
+        Dim ui As Autodesk.Revit.UI.UIApplication = ExchangeUser.LoadBuilding()
         Dim node As RobotNode = CType(SendLive(ui, New List(Of String)).Project.Structure.Nodes.Get(4), RobotNode) ' the beam's end
         node.Z = node.Z + 0.5
         Assert.Equal(Autodesk.Revit.UI.Result.Succeeded, ExchangeUser.Run(ui, True, False, Nothing, New List(Of String)))
         Assert.Equal(0.5 / 0.3048, Marked(ui, "B1").Parameter(Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BEAM_END1_ELEVATION).AsDouble(), 2)
+        Assert.Equal(11.48 + 0.5 / 0.3048, CType(Marked(ui, "B1").Location, Autodesk.Revit.DB.LocationCurve).Curve.EndPoint(1).Z, 2)
     End Sub
 
     <Fact>

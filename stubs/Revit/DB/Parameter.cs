@@ -94,7 +94,21 @@ namespace Autodesk.Revit.DB
         {
             if (IsReadOnly || StorageType != storage) return false;
             SetValue(value);
+            MoveBeamEnd();
             return true;
+        }
+
+        /// <summary>A beam's end offset above its level, set: that end of its line goes to the level plus the offset, as the host moves it.</summary>
+        private void MoveBeamEnd()
+        {
+            InternalDefinition d = Definition as InternalDefinition;
+            LocationCurve location = Element == null ? null : Element.Location as LocationCurve;
+            if (d == null || location == null || Element.Level == null || (d.BuiltInParameter != BuiltInParameter.STRUCTURAL_BEAM_END0_ELEVATION && d.BuiltInParameter != BuiltInParameter.STRUCTURAL_BEAM_END1_ELEVATION))
+                return;
+            XYZ[] ends = { location.Curve.get_EndPoint(0), location.Curve.get_EndPoint(1) };
+            int end = d.BuiltInParameter == BuiltInParameter.STRUCTURAL_BEAM_END0_ELEVATION ? 0 : 1;
+            ends[end] = new XYZ(ends[end].X, ends[end].Y, Element.Level.Elevation + AsDouble());
+            location.Curve = new Line(ends[0], ends[1], true);
         }
 
         public bool Set(double value) { return Store(value, StorageType.Double); }
