@@ -27,6 +27,7 @@ namespace REX.Tests
             Document doc = ui.ActiveUIDocument.Document;
             FamilyInstance column = doc.AllElements.OfType<FamilyInstance>().Single(e => e.Name == "C1");
             ((LocationPoint)column.Location).Point = new XYZ(10, 5, 0);
+            ((LocationPoint)column.Location).Rotation = Math.PI / 6; // turned 30 degrees
             string message = "";
 
             Result result = BimHost.Execute(new REX.DSteelConnColumnB.DirectRevitAccess(), ui, ref message);
@@ -40,6 +41,12 @@ namespace REX.Tests
             Assert.Equal(10.0, at.X, 6);
             Assert.Equal(5.0, at.Y, 6);
             Assert.Equal(0.0, at.Z, 6);
+            // turned with the column (its X along the column's), its family drawn in its own axes: the base plate 4 h long along X
+            Assert.Equal(Math.Cos(Math.PI / 6), connection.FacingOrientation.X, 6);
+            Assert.Equal(Math.Sin(Math.PI / 6), connection.FacingOrientation.Y, 6);
+            double[] x = connection.Symbol.Family.FamilyDocument.AllElements.OfType<Extrusion>().Select(e => (CurveArrArray)typeof(Extrusion).GetProperty("Sketch", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).GetValue(e))
+                .First().get_Item(0).Cast<Curve>().Select(c => c.get_EndPoint(0).X).ToArray();
+            Assert.Equal(4 * 0.951, x.Max() - x.Min(), 6);
             // run again on the column: its connection is edited and replaced, one stays
             Assert.Equal(Result.Succeeded, BimHost.Execute(new REX.DSteelConnColumnB.DirectRevitAccess(), ui, ref message));
             Assert.Single(doc.AllElements.OfType<FamilyInstance>(), e => e != column);
@@ -47,7 +54,9 @@ namespace REX.Tests
 
         // (c) 024, end plate, in the BIM host: on the selected steel column and beam (I sections) the
         // beam-to-column factory analyses the two members and, on OK (and Yes to extending the column),
-        // generates the end-plate connection's family and places one instance of it.
+        // generates the end-plate connection's family and places one instance of it. The beam frames
+        // into the column's flange: the column turned 90 degrees (its h along X), the beam along X, its
+        // axis 0.5 ft above the column's top.
         [Fact]
         public void EndPlateInTheBimHostPlacesTheConnectionOfBeamAndColumn()
         {
@@ -55,7 +64,9 @@ namespace REX.Tests
             Document doc = ui.ActiveUIDocument.Document;
             FamilyInstance[] members = doc.AllElements.OfType<FamilyInstance>().ToArray();
             FamilyInstance column = members.Single(e => e.Name == "C1");
-            column.AddParameter(BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM, 0.0); // as the host gives every column
+            ((LocationPoint)column.Location).Rotation = Math.PI / 2;
+            column.get_Parameter(BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM).Set(-0.5);
+            ((LocationCurve)members.Single(e => e.Name == "B1").Location).Curve = ui.Application.Create.NewLineBound(new XYZ(0, 0, 11.48), new XYZ(19.68, 0, 11.48));
             string message = "";
 
             Result result = BimHost.Execute(new REX.DSteelConnB2CEP.DirectRevitAccess(), ui, ref message);
@@ -66,6 +77,8 @@ namespace REX.Tests
             Family family = connection.Symbol.Family;
             Assert.DoesNotContain(family.Name, new[] { "HEA", "IPE" });
             Assert.Contains(family, doc.AllElements.OfType<Family>());
+            // on the flange's face, h/2 (0.951 ft) from the column's axis
+            Assert.Equal(0.951 / 2, ((LocationPoint)connection.Location).Point.X, 6);
             // extended: the column's top at the beam's top, half the beam's depth (1.312 ft) above its level
             Assert.Equal(1.312 / 2, column.get_Parameter(BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM).AsDouble(), 6);
         }
@@ -209,6 +222,8 @@ namespace REX.Tests
             bim.Lines.AddRange(model.Lines.Where(l => !l.Kind.StartsWith("robot.")));
             UIApplication ui = BimHost.Load(bim);
             Document doc = ui.ActiveUIDocument.Document;
+            // the beam along Y, into the flange of the column (its h along Y)
+            ((LocationCurve)doc.AllElements.OfType<FamilyInstance>().Single(e => e.Name == "B1").Location).Curve = ui.Application.Create.NewLineBound(new XYZ(0, 0, 11.48), new XYZ(0, 19.68, 11.48));
             Element[] before = doc.AllElements.ToArray();
             REX.Common.Steel.Connections.EConnectionExportResult result;
 
@@ -219,7 +234,7 @@ namespace REX.Tests
             Assert.Same(connection, made);
             // at the column's face (h 0.951 ft) at the beam's level
             XYZ at = ((LocationPoint)connection.Location).Point;
-            Assert.Equal(0.951 / 2, at.X, 6);
+            Assert.Equal(0.951 / 2, at.Y, 6);
             Assert.Equal(11.48, at.Z, 6);
             // the knee is bolted: its family has solids (a welded knee's none)
             Assert.NotEmpty(connection.Symbol.Family.FamilyDocument.AllElements.OfType<Extrusion>());

@@ -39,7 +39,7 @@ namespace ColumnBasePlate
             }
 
             TransformDbl lcs = this.analyzer.TransformObj;
-            TransformDbl axes = new TransformDbl(lcs);
+            TransformDbl axes = new TransformDbl(); // the connection's own axes: its instance is turned by the reference direction below
             axes.Origin = new double[] { 0, 0, 0 };
             REXFamilyFactory familyFactory = new REXFamilyFactory(this.cmndData, axes);
             IREXProgress progress = this.CreateProgress(familyFactory, solids);

@@ -410,7 +410,7 @@ namespace ColumnBasePlate
 				v3[0] = v1w.x;
 				v3[1] = v1w.y;
 				v3[2] = v1w.z;
-				v1w = new REXxyz(REXGeomUtilityBase.RotateXY(v3, angleOfEl)).GetUnitVector();
+				v1w = new REXxyz(v3); // the column's axis: a turn in plan leaves it (RotateXY would flatten it to nothing)
 				this.analyzer.SetConnectionLCS(globalPointOnPlaneOfDistanceToPoint2, globalPointOnPlaneOfDistanceToPoint3, v1w, connection.Point);
 			}
 		}

@@ -259,8 +259,8 @@ namespace SteelConnections
                 throw new ConnectionGenerationException(Texts.InvalidColumnSection());
             }
 
-            // Sections are read before the axes are analysed, because Beam.Section.Dimens.h is
-            // used later in this method to build upperPoint and lowerPoint.
+            // Sections are read (and checked) before the axes are analysed; upperPoint and
+            // lowerPoint below take the beam's depth in the host's units from the analysed beam.
             ReadSections(beamElement, beam, columnElement, column);
 
             REXxyz beamStart = null;
@@ -334,8 +334,8 @@ namespace SteelConnections
             // The search segment runs from half a beam depth below the column start to a full beam
             // depth above the column end. A beam that meets the column slightly beyond either end
             // is still found, and ExtendColumnIfNeeded can then offer to extend the column.
-            REXxyz upperPoint = ThisMainExtension.ThisData.Beam.Section.Dimens.h * axisZ + columnEnd;
-            REXxyz lowerPoint = columnStart - ThisMainExtension.ThisData.Beam.Section.Dimens.h / 2.0 * axisZ;
+            REXxyz upperPoint = beamElement.sectionBase.Dimens.h * axisZ + columnEnd;
+            REXxyz lowerPoint = columnStart - beamElement.sectionBase.Dimens.h / 2.0 * axisZ;
             GetConnection().StiffenerBuilder.IsMirrored = reversed;
 
             if (reversed)

@@ -182,9 +182,9 @@ namespace REX.Common.Revit.Steel.Connections
         }
 
         /// <summary>
-        /// Angle in the plane across the axis from p1 to p2 between the global X axis and the
-        /// element's local X axis, both projected on that plane; counter-clockwise about the axis
-        /// is positive.
+        /// Angle in the plane across the axis from p1 to p2 between the connection's X axis and
+        /// the element's local X axis, both projected on that plane; clockwise about the axis is
+        /// positive (the turn RotateXY makes by it).
         /// </summary>
         public double GetAngleOfEl(REXxyz p1, REXxyz p2, REXElement element)
         {
@@ -196,17 +196,17 @@ namespace REX.Common.Revit.Steel.Connections
             axis = axis.IsZeroLength() ? XYZ.BasisZ : axis.Divide(axis.GetLength());
             double[] bx = element.dblTransform.BasisX;
             XYZ local = ProjectOnPlane(new XYZ(bx[0], bx[1], bx[2]), axis);
-            XYZ global = ProjectOnPlane(XYZ.BasisX, axis);
+            XYZ global = ProjectOnPlane(GetRvtXYZ(new REXxyz(connectionLCS.BasisX)), axis);
             if (global.IsZeroLength())
             {
-                global = ProjectOnPlane(XYZ.BasisY, axis);
+                global = ProjectOnPlane(GetRvtXYZ(new REXxyz(connectionLCS.BasisY)), axis);
             }
             if (local.IsZeroLength() || global.IsZeroLength())
             {
                 return 0.0;
             }
             double cos = global.DotProduct(local);
-            double sin = axis.DotProduct(global.CrossProduct(local));
+            double sin = axis.DotProduct(local.CrossProduct(global));
             return System.Math.Atan2(sin, cos);
         }
 
