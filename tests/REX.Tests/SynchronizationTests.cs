@@ -199,6 +199,22 @@ namespace REX.Tests
         }
 
         [Fact]
+        public void FormworkBeamUnderItsPlaneKeepsItsHeight()
+        {
+            // a beam 20 cm under the storey's top plane (3 m), written from one formwork drawing into another: at 2.8 m, not on the plane
+            ModelFile source = Sample("sync-formwork.model");
+            ModelFile.Line beam = new ModelFile.Line { Kind = "OBJ_BEAM", Name = "B1" };
+            foreach (string pair in new[] { "Storey=Storey1", "IdSsV2DataMaterialProfileObject.Id=Sect1", "IdSsV2DataMaterialObject.Id=C30", "IdSsV2DataMaterialLevel.LevelId=Top",
+                "IdSsV2DataMaterialLevel.Centimeter=-20", "IdCsV2ItemChainAddEnd.eRbcxParStartPoint=0,0", "IdCsV2ItemChainAddEnd.eRbcxParLastPoint=600,0" })
+                beam.Values[pair.Split('=')[0]] = pair.Split('=')[1];
+            source.Lines.Add(beam);
+
+            SyncHost.Update("formwork", source, "formwork", Sample("sync-formwork.model"), typeof(REX.ModelSynch.SolradexFrm.SynchronizationModule));
+
+            Assert.Equal(2.8, Member<RefBeam>(SyncHost.ReadBack, 1).location.curve.FirstPoint.z, 6);
+        }
+
+        [Fact]
         public void AnEmptyMaterialNameIsNoDatabaseMaterial()
         {
             REXFamilyType material = new REXFamilyConverter().GetFamilyDefault(EElementType.FamilyInstance, EMaterial.Custom, ECategoryType.Material, "");

@@ -413,7 +413,7 @@ namespace BeamSynchronization
 			}
 			beam.sectRotation = sectRotationInModelCoords;
 			beam.baseLevel.LevelRef = level;
-			beam.baseLevel.Offset = _beamBaseZModel;
+			beam.startOffset = beam.endOffset = _beamBaseZModel; // its ends above its level, where ExportBeam (and the other hosts) take a beam's height
 			beam.SectionFT.ft = sectionFT;
 			beam.MaterialFT.ft = materialFT;
 			beam.justV.justType = vertJustAsEnum;
