@@ -271,6 +271,8 @@ namespace Host
             }
             if (line.Has("level"))
                 element.Level = (Level)named[line["level"]];
+            if (line.Has("level") && (line.Kind == "beam" || line.Kind == "brace") && !line.Has("INSTANCE_REFERENCE_LEVEL_PARAM")) // its reference level, as the host gives every beam and brace
+                element.AddParameter(BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM, named[line["level"]].Id);
             // the host's material parameter is of the material type; a column's and a beam's or brace's under the name the host gives it
             if (line.Has("material") && (line.Kind == "column" || line.Kind == "beam" || line.Kind == "brace"))
                 element.AddParameter(new InternalDefinition(line.Kind == "column" ? "Column Material" : "Beam Material", BuiltInParameter.MATERIAL_ID_PARAM) { ParameterType = ParameterType.Material }, StorageType.ElementId).Set(named[line["material"]].Id);

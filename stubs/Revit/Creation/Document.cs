@@ -140,8 +140,8 @@ namespace Autodesk.Revit.Creation
                 Add(instance, "Reference Level", BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM, level);
                 if (instance.StructuralType == StructuralType.Beam)
                 {
-                    Add(instance, "Start Level Offset", BuiltInParameter.STRUCTURAL_BEAM_END0_ELEVATION, 0.0);
-                    Add(instance, "End Level Offset", BuiltInParameter.STRUCTURAL_BEAM_END1_ELEVATION, 0.0);
+                    Add(instance, "Start Level Offset", BuiltInParameter.STRUCTURAL_BEAM_END0_ELEVATION, EndOffset(instance, 0));
+                    Add(instance, "End Level Offset", BuiltInParameter.STRUCTURAL_BEAM_END1_ELEVATION, EndOffset(instance, 1));
                     Add(instance, "z-Direction Justification", BuiltInParameter.BEAM_V_JUSTIFICATION, 0);
                     Add(instance, "z-Direction Offset Value", BuiltInParameter.BEAM_V_JUSTIFICATION_OTHER_VALUE, 0.0);
                     Add(instance, "Lateral Justification", BuiltInParameter.BEAM_H_JUSTIFICATION, 0);
@@ -154,6 +154,13 @@ namespace Autodesk.Revit.Creation
             Add(instance, "Cross-Section Rotation", BuiltInParameter.STRUCTURAL_BEND_DIR_ANGLE, 0.0);
             Add(instance, instance.StructuralType == StructuralType.Column ? "Column Material" : "Beam Material", BuiltInParameter.MATERIAL_ID_PARAM, ElementId.InvalidElementId)
                 .Definition.ParameterType = ParameterType.Material;
+        }
+
+        /// <summary>The height of a placed beam's end above its level, as the host gives it.</summary>
+        private static double EndOffset(FamilyInstance instance, int end)
+        {
+            LocationCurve line = instance.Location as LocationCurve;
+            return line == null || instance.Level == null ? 0.0 : line.Curve.get_EndPoint(end).Z - instance.Level.Elevation;
         }
 
         private static Parameter Add(FamilyInstance instance, string name, BuiltInParameter builtIn, object value)
