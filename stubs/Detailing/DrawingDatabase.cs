@@ -218,6 +218,9 @@ namespace Autodesk.SOLRADEX.StandIn
                     if (i == 0 || v < min[k]) min[k] = v;
                     if (i == 0 || v > max[k]) max[k] = v;
                 }
+            // a circle reaches its radius round its centre
+            double r = Values.ContainsKey("Radius") ? Convert.ToDouble(Values["Radius"], CultureInfo.InvariantCulture) : 0.0;
+            for (int k = 0; k < 2; k++) { min[k] -= r; max[k] += r; }
         }
     }
 
