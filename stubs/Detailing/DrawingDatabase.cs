@@ -195,6 +195,21 @@ namespace Autodesk.SOLRADEX.StandIn
             for (int i = 0; i < Points.Count; i++)
                 for (int k = 0; k < 3 && k < Points[i].Length; k++)
                     Points[i][k] += to[k] - from[k];
+            // a reinforcement object moves with the places its data holds
+            foreach (double[] p in DataPoints())
+                for (int i = 0; i < p.Length; i++)
+                    p[i] += to[i % 3] - from[i % 3];
+        }
+
+        /// <summary>The places a reinforcement object's data holds (points, boundary, start, end, centre), x y z each.</summary>
+        private IEnumerable<double[]> DataPoints()
+        {
+            foreach (string a in Data.AttributeKeys)
+                for (int i = 0; i < Data.Count(a); i++)
+                    foreach (string k in new[] { "POINTS", "POINT", "STARTPOINT", "ENDPOINT", "CENTER", "BOUNDARY", "RBCR_PAR_BOUNDARYSEGMENT_FIRSTPOINT" })
+                        for (int j = 0; j < Data.Attribute(a, i).Count(k); j++)
+                            if (Data.Attribute(a, i).Get(k, j) is double[])
+                                yield return (double[])Data.Attribute(a, i).Get(k, j);
         }
 
         public void Rotate(double[] center, double angle)
@@ -211,10 +226,14 @@ namespace Autodesk.SOLRADEX.StandIn
         public void GetBoundingBox(out double[] min, out double[] max)
         {
             min = new double[3]; max = new double[3];
-            for (int i = 0; i < Points.Count; i++)
+            List<double[]> points = new List<double[]>(Points);
+            foreach (double[] p in DataPoints())
+                for (int i = 0; i + 2 < p.Length; i += 3)
+                    points.Add(new[] { p[i], p[i + 1], p[i + 2] });
+            for (int i = 0; i < points.Count; i++)
                 for (int k = 0; k < 3; k++)
                 {
-                    double v = k < Points[i].Length ? Points[i][k] : 0.0;
+                    double v = k < points[i].Length ? points[i][k] : 0.0;
                     if (i == 0 || v < min[k]) min[k] = v;
                     if (i == 0 || v > max[k]) max[k] = v;
                 }

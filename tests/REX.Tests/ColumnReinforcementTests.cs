@@ -70,7 +70,7 @@ namespace REX.Tests
 
         // (c) in the detailing host, its section-drawing command: the main form opens on the column's
         // defaults (40x60 cm); OK draws the section and the side view, the bars and the stirrup with
-        // their distributions and descriptions, and the column element.
+        // their distributions and descriptions (the section's moved with it), and the column element.
         [Fact]
         public void ColumnInTheDetailingHostIsDrawnWithItsBars()
         {
@@ -87,6 +87,9 @@ namespace REX.Tests
             Autodesk.SOLRADEX.StandIn.DrawingEntity section = h.Database.Entities.First(e => e.Kind == "AcDbPolyline");
             Assert.Equal(40, section.Points.Max(p => p[0]) - section.Points.Min(p => p[0]), 6);
             Assert.Equal(60, section.Points.Max(p => p[1]) - section.Points.Min(p => p[1]), 6);
+            // the stirrup lies on the section's outline where the section was moved to (below the side view)
+            Autodesk.SOLRADEX.StandIn.ValueBag stirrup = h.Database.Entities.First(e => e.Data.AttributeKeys.Contains("STIRRUPRECTANGULAR")).Data.Attribute("STIRRUPRECTANGULAR");
+            Assert.Equal(section.Points.Min(p => p[1]), Enumerable.Range(0, stirrup.Count("POINTS")).Min(j => ((double[])stirrup.Get("POINTS", j))[1]), 6);
         }
 
         // (c) its shape-layout 3D command (SOLRADEXCreate3dShape): the column's bar and its stirrup as
