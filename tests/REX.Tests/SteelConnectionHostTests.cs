@@ -192,11 +192,19 @@ namespace REX.Tests
         // (e2) 024's modify in the detailing host as a user runs it: the create command, then the modify
         // command on what it made (endplate-drawing.model: on modify's screen the user chooses welded)
         // rebuilds the same connection: no plate, no bolts, the beam cut at the column's face and welded
-        // to the column.
+        // to the column. The beam rises 7 in 24 from the column's face: the modify reads back the axes
+        // that the create wrote.
         [Fact]
         public void EndPlateModifiedAfterItsCreationIsRebuiltWelded()
         {
             ModelFile model = Sample("endplate-drawing.model");
+            ModelFile.Line b1 = model.Lines.Single(l => l.Kind == "rbcs_prf_obj" && l.Name == "B1");
+            b1.Values["RBCS_PRF_A_DEFINE.RBCS_PRF_P_EPOINT"] = "2885.8,0,4299.4";
+            b1.Values["RBCS_PRF_A_DEFINE_FREE.RBCS_PRF_P_POINT"] = "145,0,3500;2885.8,0,4299.4";
+            b1.Values["RBCS_PRF_A_DEFINE_FREE.RBCS_PRF_P_NORMAL"] = "-0.28,0,0.96;-0.28,0,0.96";
+            b1.Values["RBCS_REP_A_DEFINE.RBCS_REP_DEFINE_P_OCS"] = "0.96,0,-0.28,145,0,1,0,0,0.28,0,0.96,3500,0,0,0,1";
+            b1.Values["RBCS_PART_A_GENERAL.RBCS_P_HPLANES"] = "-0.28,0,0.96,-3469.4,-0.28,0,0.96,-3458.7,0.28,0,-0.96,3180.1,0.28,0,-0.96,3169.4";
+            b1.Values["RBCS_PART_A_GENERAL.RBCS_P_EPLANES"] = "-0.96,0,-0.28,1119.2,0.96,0,0.28,-3974.2,-0.96,0,-0.28,1119.2,0.96,0,0.28,-3974.2";
 
             DetailingStart.Run(model, typeof(REX.DSteelConnB2CEP.Application), new[] { "detailing", "", "", "SOLRADEXCreate,SOLRADEXModify" });
 
@@ -204,7 +212,8 @@ namespace REX.Tests
             Func<string, Autodesk.SOLRADEX.StandIn.DrawingEntity> named = name => h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, name));
             Assert.Single(h.Database.Entities, e => e.ObjectName == "RbCSMdlConnection");
             Assert.DoesNotContain(h.Database.Entities, e => e.ObjectName == "RbCSMdlPlate" || e.ObjectName == "RbCSMdlBolt");
-            Assert.Equal(0.0, named("B1").Data.Attribute("RBCS_FITLINE_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_FITLINE_P_ORIGIN").x, 6);
+            // cut at the column's face (x 145, the beam's start): in the beam's axes 0.28 x -3500 along it
+            Assert.Equal(-980.0, named("B1").Data.Attribute("RBCS_FITLINE_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_FITLINE_P_ORIGIN").x, 6);
             Assert.Equal(2, h.Database.Entities.Count(e => e.Data.Count("RBCS_WELD_A_DEFINE") > 0
                 && new Autodesk.SOLRADEX.Steel.IRbCSDotAttribute(e.Data.Attribute("RBCS_WELD_A_DEFINE")).GetObjectIdValue("RBCS_WELD_P_SLAVE") == named("C1").Id));
         }

@@ -54,21 +54,20 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     {
                         #region
 
-                        // Row 0 receives the X axis, row 1 the Y axis, row 2 the Z axis, and row 3
-                        // the origin point. The axes and origin therefore sit in rows, not
-                        // columns, so the reader must use the same layout.
+                        // Column 0 receives the X axis, column 1 the Y axis, column 2 the Z axis,
+                        // and column 3 the origin point: the layout the reader below takes.
                         ocsMatrix.m[0, 0] = Profile.Matrix.XVector.X;
-                        ocsMatrix.m[0, 1] = Profile.Matrix.XVector.Y;
-                        ocsMatrix.m[0, 2] = Profile.Matrix.XVector.Z;
-                        ocsMatrix.m[1, 0] = Profile.Matrix.YVector.X;
+                        ocsMatrix.m[1, 0] = Profile.Matrix.XVector.Y;
+                        ocsMatrix.m[2, 0] = Profile.Matrix.XVector.Z;
+                        ocsMatrix.m[0, 1] = Profile.Matrix.YVector.X;
                         ocsMatrix.m[1, 1] = Profile.Matrix.YVector.Y;
-                        ocsMatrix.m[1, 2] = Profile.Matrix.YVector.Z;
-                        ocsMatrix.m[2, 0] = Profile.Matrix.ZVector.X;
-                        ocsMatrix.m[2, 1] = Profile.Matrix.ZVector.Y;
+                        ocsMatrix.m[2, 1] = Profile.Matrix.YVector.Z;
+                        ocsMatrix.m[0, 2] = Profile.Matrix.ZVector.X;
+                        ocsMatrix.m[1, 2] = Profile.Matrix.ZVector.Y;
                         ocsMatrix.m[2, 2] = Profile.Matrix.ZVector.Z;
-                        ocsMatrix.m[3, 0] = Profile.Matrix.mPoint.X;
-                        ocsMatrix.m[3, 1] = Profile.Matrix.mPoint.Y;
-                        ocsMatrix.m[3, 2] = Profile.Matrix.mPoint.Z;
+                        ocsMatrix.m[0, 3] = Profile.Matrix.mPoint.X;
+                        ocsMatrix.m[1, 3] = Profile.Matrix.mPoint.Y;
+                        ocsMatrix.m[2, 3] = Profile.Matrix.mPoint.Z;
                         // Once the straight-profile block ends, SteelAttribute is set to null, so
                         // a later section can only use it after fetching its own attribute.
                         SteelAttribute = pData.GetAttribute("RBCS_REP_A_DEFINE");
