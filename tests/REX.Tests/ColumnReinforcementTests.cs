@@ -70,7 +70,8 @@ namespace REX.Tests
 
         // (c) in the detailing host, its section-drawing command: the main form opens on the column's
         // defaults (40x60 cm); OK draws the section and the side view, the bars and the stirrup with
-        // their distributions and descriptions (the section's moved with it), and the column element.
+        // their distributions (the stirrups' zone with its count and spacing) and descriptions (the
+        // section's moved with it), its dimensions, and the column element.
         [Fact]
         public void ColumnInTheDetailingHostIsDrawnWithItsBars()
         {
@@ -90,6 +91,10 @@ namespace REX.Tests
             // the stirrup lies on the section's outline where the section was moved to (below the side view)
             Autodesk.SOLRADEX.StandIn.ValueBag stirrup = h.Database.Entities.First(e => e.Data.AttributeKeys.Contains("STIRRUPRECTANGULAR")).Data.Attribute("STIRRUPRECTANGULAR");
             Assert.Equal(section.Points.Min(p => p[1]), Enumerable.Range(0, stirrup.Count("POINTS")).Min(j => ((double[])stirrup.Get("POINTS", j))[1]), 6);
+            // the stirrups' distribution holds its zone (bars, spacing) and the section's dimension its 60 cm, in the drawing's cm
+            Autodesk.SOLRADEX.StandIn.ValueBag zone = h.Database.Entities.First(e => e.Data.AttributeKeys.Contains("DISTRLINEARZONE")).Data.Attribute("DISTRLINEARZONE").Get<Autodesk.SOLRADEX.StandIn.DataBag>("ZONE").Attribute("ZONE");
+            Assert.Equal(new[] { 25, 12.667 }, new[] { zone.Get<int>("NBAR"), Math.Round(zone.Get<double>("SPACE"), 3) });
+            Assert.Equal(60, ((double[])h.Database.Entities.First(e => e.Data.AttributeKeys.Contains("DIMENSION")).Data.Attribute("DIMENSION").Get("VECTOR"))[1], 6);
         }
 
         // (c) its shape-layout 3D command (SOLRADEXCreate3dShape): the column's bar and its stirrup as

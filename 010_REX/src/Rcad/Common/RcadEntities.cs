@@ -481,13 +481,42 @@ namespace Rcad.Common
                 if (v is double || v is float) att.SetDoubleValue(key, Convert.ToDouble(v));
                 else if (v is int || v is short || v is long || v is bool || v is Enum) att.SetLongValue(key, Convert.ToInt32(v));
                 else if (v is RCADPoint) att.SetPoint3dValue(key, sys.Pref.Convert((RCADPoint)v).ToArray());
-                else if (v is RCADVector) att.SetPoint3dValue(key, ((RCADVector)v).ToArray());
+                else if (v is RCADVector) att.SetPoint3dValue(key, sys.Pref.Convert(((RCADVector)v).ToArray()));
                 else if (v is double[]) att.SetPoint3dValue(key, v);
                 else if (v is RCADPointArray)
                 {
                     RCADPointArray pts = sys.Pref.Convert((RCADPointArray)v);
                     att.SetParamNum(key, pts.Count);
                     for (int i = 0; i < pts.Count; i++) att.SetPoint3dValue(key, pts[i].ToArray(), i);
+                }
+                else if (v is RCADDistrZone[])
+                {
+                    // a zone a value: its bar count, spacing, offsets and end, lengths in the work unit
+                    RCADDistrZone[] zones = (RCADDistrZone[])v;
+                    att.SetParamNum(key, zones.Length);
+                    for (int i = 0; i < zones.Length; i++)
+                    {
+                        IRbctAttribute zone = att.GetDataPointerValue(key, i).GetAttribute(key);
+                        zone.SetLongValue("NBAR", zones[i].nBar);
+                        zone.SetDoubleValue("SPACE", sys.Pref.Convert(zones[i].dSpace));
+                        zone.SetDoubleValue("OFFSETBEG", sys.Pref.Convert(zones[i].dOffsetBeg));
+                        zone.SetDoubleValue("OFFSETEND", sys.Pref.Convert(zones[i].dOffsetEnd));
+                        zone.SetDoubleValue("END", sys.Pref.Convert(zones[i].dEnd));
+                    }
+                }
+                else if (v is string[])
+                {
+                    // the lines of a TEXT, a line a value
+                    string[] lines = (string[])v;
+                    att.SetParamNum(key, lines.Length);
+                    for (int i = 0; i < lines.Length; i++) att.SetStringValue(key, lines[i], i);
+                }
+                else if (v is Array)
+                {
+                    // numbers and flags (HOOKANGLES, CONTROLS, OBJECTS, ARROWPOINTS), an item a value
+                    Array items = (Array)v;
+                    att.SetParamNum(key, items.Length);
+                    for (int i = 0; i < items.Length; i++) att.SetLongValue(key, Convert.ToInt32(items.GetValue(i)), i);
                 }
                 else if (v != null) att.SetStringValue(key, v.ToString());
             }
