@@ -67,5 +67,27 @@ namespace REX.Tests
             Assert.Equal(IRJointWeldType.I_WT_FILLET, joint.PlateLeft.WeldsMain.Type);
             Assert.Equal(0.1, joint.StiffenerLeft.BoltsBeam.SpacingV, 6);
         }
+
+        // Short stiffeners on both sides (IPE 200 beams on an IPE 400 girder): a stiffener spans its beam's
+        // depth, so its two centred bolts 80 mm apart lie (200 - 80) / 2 below the beam's upper edge.
+        [Fact]
+        public void CentredBoltsOfShortStiffenersLieOnTheBeamsDepth()
+        {
+            JointDialogUser.NewStructure("IPE400", "S235", new[] { 0.0, 0, 4 }, new[] { 6.0, 0, 4 }, new[] { 3.0, 0, 4 }, new[] { 3.0, 5, 4 }, new[] { 3.0, -5, 4 });
+            RobotHost.AddLabel(IRobotLabelType.I_LT_BAR_SECTION, "IPE200");
+            RobotHost.AddBar(1, 1, 3, "IPE400", "S235");
+            RobotHost.AddBar(2, 3, 2, "IPE400", "S235");
+            RobotHost.AddBar(3, 3, 4, "IPE200", "S235");
+            RobotHost.AddBar(4, 5, 3, "IPE200", "S235");
+            RJointBeamGirderClass open = RobotHost.AddJoint(new RJointBeamGirderClass(), 1, IRJointConnectionType.I_JCT_NONE, 3, 1, 3, 4);
+            open.ElementType = IRJointElementType.I_ET_4_STIFF_SHORT_S;
+            open.StiffenerRight.BoltsBeam.CenterElement = 1;
+            open.StiffenerRight.BoltsBeam.SpacingV = 0.08;
+            RobotHost.OpenJoint(1);
+
+            Assert.True(JointDialogUser.Run(() => new REX.DSteelConnB2G.ExtensionModule().Run(), null, new List<string>()));
+
+            Assert.Equal(0.06, ((RJointBeamGirder)JointDialogUser.Joint(1)).StiffenerRight.BoltsBeam.DistFromUpperBeamEdge, 6);
+        }
     }
 }

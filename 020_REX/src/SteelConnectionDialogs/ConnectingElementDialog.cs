@@ -479,15 +479,25 @@ namespace SteelConnectionDialogs
 					switch (GetElementType())
 					{
 					case Data.ElemTypeG.r_stiff_long:
+					case Data.ElemTypeG.l_stiff_long_r_stiff_long:
 						// A long stiffener fills the girder depth between flanges, less its cuts;
 						// for h=400, tf=15, cuts 10 and 10 the width is 400-30-20=350.
 						data.StiffRight.width.val = data.Girder.Dimens.h - 2.0 * data.Girder.Dimens.tf - data.StiffRight.cutsParams.top - data.StiffRight.cutsParams.bottom;
 						data.StiffLeft.width.val = data.Girder.Dimens.h - 2.0 * data.Girder.Dimens.tf - data.StiffLeft.cutsParams.top - data.StiffLeft.cutsParams.bottom;
 						break;
 					case Data.ElemTypeG.r_stiff_short:
+					case Data.ElemTypeG.l_stiff_short_r_stiff_short:
 						// A short stiffener matches the beam depth less the beam's top and bottom
 						// cuts; for h=300, cuts 20 and 20 the width is 260.
 						data.StiffRight.width.val = data.BeamRight.Dimens.h - data.BeamParamsRight.cutUp - data.BeamParamsRight.cutDown;
+						data.StiffLeft.width.val = data.BeamLeft.Dimens.h - data.BeamParamsLeft.cutUp - data.BeamParamsLeft.cutDown;
+						break;
+					case Data.ElemTypeG.l_stiff_long_r_stiff_short:
+						data.StiffRight.width.val = data.BeamRight.Dimens.h - data.BeamParamsRight.cutUp - data.BeamParamsRight.cutDown;
+						data.StiffLeft.width.val = data.Girder.Dimens.h - 2.0 * data.Girder.Dimens.tf - data.StiffLeft.cutsParams.top - data.StiffLeft.cutsParams.bottom;
+						break;
+					case Data.ElemTypeG.l_stiff_short_r_stiff_long:
+						data.StiffRight.width.val = data.Girder.Dimens.h - 2.0 * data.Girder.Dimens.tf - data.StiffRight.cutsParams.top - data.StiffRight.cutsParams.bottom;
 						data.StiffLeft.width.val = data.BeamLeft.Dimens.h - data.BeamParamsLeft.cutUp - data.BeamParamsLeft.cutDown;
 						break;
 					}
