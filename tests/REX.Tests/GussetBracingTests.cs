@@ -81,6 +81,27 @@ namespace REX.Tests
             Assert.Equal(0.25 * Math.PI, joint.DiagRightUpper.Profile.Angle, 6);
         }
 
+        // The sample's diagonals hold no bolts; three bolts typed on a diagonal's bolt page get the
+        // page's default pitch, 60 mm (the joint's lengths in metres).
+        [Fact]
+        public void BoltsTypedOnADiagonalWithoutSpacingsGetA60MillimetrePitch()
+        {
+            Host.AnalysisHost.Load(Samples.Sample("gusset.model"));
+
+            Assert.True(JointDialogUser.Run(() => new REX.DSteelConnGussBracing.ExtensionModule().Run(), form =>
+            {
+                JointDialogUser.Find<HostToolbox>(form, "Toolbox").Items[3].Select();
+                REXEditBox number = form.Controls.Find("nbEditBox", true).OfType<REXEditBox>().First(b => b.Visible);
+                number.SetValue("3");
+                typeof(System.Windows.Forms.Control).GetMethod("OnLeave", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(number, new object[] { EventArgs.Empty });
+            }, new List<string>()));
+
+            RJointGussetCross joint = (RJointGussetCross)JointDialogUser.Joint(1);
+            RJointGussetDiagonale bolted = new[] { joint.DiagLeftLower, joint.DiagRightUpper, joint.DiagLeftUpper, joint.DiagRightLower }.Single(d => d.BoltsDiag.Rows == 3);
+            Assert.Equal(2, bolted.BoltsDiag.Spacing.Count);
+            Assert.Equal(0.06, bolted.BoltsDiag.Spacing.Get(2), 6);
+        }
+
         /// <summary>A notice of the program to the open module (a command with its text).</summary>
         private static void Notice(REX.Common.REXExtension module, string text)
         {

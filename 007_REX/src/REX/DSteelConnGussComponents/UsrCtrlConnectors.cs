@@ -336,10 +336,10 @@ namespace REX.DSteelConnGussComponents
             // neighbouring bolts. Entries beyond that count are dropped.
             List<double> spacings = new List<double>();
             int nb = Convert.ToInt32(nbEditBox.Text);
-            // New spacings repeat the last stored spacing, or 60.0 when none is stored. For
+            // New spacings repeat the last stored spacing, or 0.06 (60 mm) when none is stored. For
             // example, stored [50, 70] with nb = 5 gives [50, 70, 70, 70]. With nb = 1 the list
             // comes out empty.
-            double lastSpacing = (connector.spacing.Count > 0) ? connector.spacing[connector.spacing.Count - 1] : 60.0;
+            double lastSpacing = (connector.spacing.Count > 0) ? connector.spacing[connector.spacing.Count - 1] : 0.06;
             for (int i = 0; i < nb - 1; i++)
                 spacings.Add(i < connector.spacing.Count ? connector.spacing[i] : lastSpacing);
 
@@ -361,7 +361,7 @@ namespace REX.DSteelConnGussComponents
             int nb = Convert.ToInt32(nbEditBox.Text);
             // The fallback is read before the Clear below, since the Clear would lose the last
             // stored spacing.
-            double lastSpacing = (connector.spacing.Count > 0) ? connector.spacing[connector.spacing.Count - 1] : 60.0;
+            double lastSpacing = (connector.spacing.Count > 0) ? connector.spacing[connector.spacing.Count - 1] : 0.06;
             // connector.spacing is rebuilt from the typed entries before the call below. The call
             // reads connector.spacing, so the box is redrawn from the trimmed or padded list.
             connector.spacing.Clear();
