@@ -102,6 +102,24 @@ namespace REX.Tests
             Assert.Equal(0.06, bolted.BoltsDiag.Spacing.Get(2), 6);
         }
 
+        // A gusset of three diagonals: the module gives the missing one (lower right) its defaults, an
+        // end distance of 100 mm among them (the joint's lengths in metres).
+        [Fact]
+        public void AMissingDiagonalGetsA100MillimetreEndDistance()
+        {
+            JointDialogUser.NewStructure("L100X100X10", "S235", new[] { 2.0, 0, 2 }, new[] { 0.0, 0, 0 }, new[] { 4.0, 0, 4 }, new[] { 0.0, 0, 4 });
+            ((RobotMaterialData)RobotHost.Structure.Labels.Get(IRobotLabelType.I_LT_MATERIAL, "S235").Data).Type = IRobotMaterialType.I_MT_STEEL;
+            RobotHost.AddBar(1, 2, 1, "L100X100X10", "S235");
+            RobotHost.AddBar(2, 1, 3, "L100X100X10", "S235");
+            RobotHost.AddBar(3, 4, 1, "L100X100X10", "S235");
+            RobotHost.AddJoint(new RJointGussetCrossClass(), 1, IRJointConnectionType.I_JCT_NONE, 1, 1, 2, 3);
+            RobotHost.OpenJoint(1);
+
+            Assert.True(JointDialogUser.Run(() => new REX.DSteelConnGussBracing.ExtensionModule().Run(), null, new List<string>()));
+
+            Assert.Equal(0.1, ((RJointGussetCross)JointDialogUser.Joint(1)).DiagRightLower.DistanceEC, 6);
+        }
+
         /// <summary>A notice of the program to the open module (a command with its text).</summary>
         private static void Notice(REX.Common.REXExtension module, string text)
         {

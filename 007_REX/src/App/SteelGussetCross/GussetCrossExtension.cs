@@ -543,28 +543,28 @@ namespace App.SteelGussetCross
 				gussetCross.DiagLeftUpper.Profile.Material = p.Material;
 				gussetCross.DiagLeftUpper.Profile.Section = p.Section;
 				gussetCross.DiagLeftUpper.Profile.set_AngleExt(IRJointAngleUnit.I_J_AU_DEG, -45);
-				gussetCross.DiagLeftUpper.DistanceEC = 100;
+				gussetCross.DiagLeftUpper.DistanceEC = 0.1;
 			}
 			if (gussetCross.DiagLeftLower.Profile.Material == "" || gussetCross.DiagLeftLower.Profile.Section == "")
 			{
 				gussetCross.DiagLeftLower.Profile.Material = p.Material;
 				gussetCross.DiagLeftLower.Profile.Section = p.Section;
 				gussetCross.DiagLeftLower.Profile.set_AngleExt(IRJointAngleUnit.I_J_AU_DEG, -135);
-				gussetCross.DiagLeftLower.DistanceEC = 100;
+				gussetCross.DiagLeftLower.DistanceEC = 0.1;
 			}
 			if (gussetCross.DiagRightLower.Profile.Material == "" || gussetCross.DiagRightLower.Profile.Section == "")
 			{
 				gussetCross.DiagRightLower.Profile.Material = p.Material;
 				gussetCross.DiagRightLower.Profile.Section = p.Section;
 				gussetCross.DiagRightLower.Profile.set_AngleExt(IRJointAngleUnit.I_J_AU_DEG, 135);
-				gussetCross.DiagRightLower.DistanceEC = 100;
+				gussetCross.DiagRightLower.DistanceEC = 0.1;
 			}
 			if (gussetCross.DiagRightUpper.Profile.Material == "" || gussetCross.DiagRightUpper.Profile.Section == "")
 			{
 				gussetCross.DiagRightUpper.Profile.Material = p.Material;
 				gussetCross.DiagRightUpper.Profile.Section = p.Section;
 				gussetCross.DiagRightUpper.Profile.set_AngleExt(IRJointAngleUnit.I_J_AU_DEG, 45);
-				gussetCross.DiagRightUpper.DistanceEC = 100;
+				gussetCross.DiagRightUpper.DistanceEC = 0.1;
 			}
 
 		}
