@@ -287,7 +287,7 @@ namespace REX.ContentGenerator.Converters
             s.AddParameter((BuiltInParameter)(-1140306), c.KIRCHOFF * FootInMetres);
             s.AddParameter((BuiltInParameter)(-1140310), c.LX);
             s.AddParameter((BuiltInParameter)(-1140309), c.RO * FootInMetres * FootInMetres);
-            s.AddParameter((BuiltInParameter)(kind == EMaterial.Concrete ? -1140314 : -1140318), (c.RE != 0.0 ? c.RE : c.CS) * FootInMetres); // a concrete of the database gives its strength as CS
+            s.AddParameter((BuiltInParameter)(kind == EMaterial.Concrete || kind == EMaterial.SteelConcrete ? -1140314 : -1140318), (c.RE != 0.0 ? c.RE : c.CS) * FootInMetres); // a concrete of the database gives its strength as CS
             return s;
         }
 

@@ -264,20 +264,19 @@ namespace RobotOM
 
         public RCReinforcingBar Add(short span, IRCBarType type, IRCBarSubType subType, double diameter, double bendRadius = 0)
         {
-            var b = new RCReinforcingBarClass(this, type, subType, diameter, bendRadius, "", ++lastEditorId) { Span = span };
+            var b = new RCReinforcingBarClass(this, type, subType, diameter, "", ++lastEditorId) { Span = span };
             bars.Add(b);
             return b;
         }
 
         /// <summary>
-        /// Adds a bar of the shape code, with the bend radius its callers hand (Type.Missing: none); a code of the
+        /// Adds a bar of the shape code (its callers hand a bend radius, or Type.Missing for none, which a bar's length does not take); a code of the
         /// project's shapes (NN: an open bar of NN + 2 points, CNN: a closed one of NN + 1) gets a template of
         /// that many boundary points, one shape parameter (a segment's length) each.
         /// </summary>
         public RCReinforcingBar Add2(string shapeCode, IRCBarType type, IRCBarSubType subType, double diameter, object bendRadius = null)
         {
-            double radius = bendRadius is double ? (double)bendRadius : 0;
-            var b = new RCReinforcingBarClass(this, type, subType, diameter, radius, shapeCode, ++lastEditorId);
+            var b = new RCReinforcingBarClass(this, type, subType, diameter, shapeCode, ++lastEditorId);
             int segments;
             string count = (shapeCode ?? "").StartsWith("C") ? shapeCode.Substring(1) : shapeCode;
             if (count != null && count.Length == 2 && int.TryParse(count, out segments))
@@ -356,17 +355,15 @@ namespace RobotOM
         private double[] position = new double[3];
         private double[] dirX = { 1, 0, 0 };
         private double[] dirY = { 0, 1, 0 };
-        private readonly double bendRadius;
         private readonly RCBarShapeSegmentsClass segments = new RCBarShapeSegmentsClass();
         private object editor;
 
-        internal RCReinforcingBarClass(RCReinforcingBarsClass owner, IRCBarType type, IRCBarSubType subType, double diameter, double bendRadius, string shapeCode, int editorId)
+        internal RCReinforcingBarClass(RCReinforcingBarsClass owner, IRCBarType type, IRCBarSubType subType, double diameter, string shapeCode, int editorId)
         {
             this.owner = owner;
             Type = type;
             SubType = subType;
             Diameter = diameter;
-            this.bendRadius = bendRadius;
             ShapeCode = shapeCode ?? "";
             ROBarEditorId = editorId;
             IsParametric = true;
@@ -380,9 +377,6 @@ namespace RobotOM
         public string ShapeCode { get; private set; }
         public bool IsParametric { get; set; }
         public int ROBarEditorId { get; private set; }
-
-        /// <summary>The bend radius the bar was added with (0: none).</summary>
-        internal double BendRadius { get { return bendRadius; } }
 
         /// <summary>The steel weight of the bar from its diameter and length.</summary>
         public double Weight { get { return Math.PI * Diameter * Diameter / 4.0 * Length() * SteelDensity; } }

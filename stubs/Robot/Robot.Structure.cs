@@ -86,7 +86,7 @@ namespace RobotOM
         /// Z, its loads with it; with CorrectModel=TRUE nodes of the other structure at one place become one node
         /// and a bar left between one node and itself is dropped. A correction made is written to a log beside
         /// the loaded file (INFO_AXE_CORR:+Y+Z, INFO_MODEL_CORR:), named by the LogFile parameter of the
-        /// Inventor2RobotSchema schema of both structures. The other options are not acted on.
+        /// schema 025 reads (its IFASchemaName) of both structures. The other options are not acted on.
         /// </summary>
         public void Merge(RobotStructureMergeData data, RobotNamesArray names)
         {

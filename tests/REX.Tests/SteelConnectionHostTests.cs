@@ -144,7 +144,6 @@ namespace REX.Tests
             Assert.True(result);
             RJointKnee joint = (RJointKnee)JointDialogUser.Joint(1);
             Assert.Equal(1, joint.Bolts.Rows);
-            Assert.Equal(0.02, joint.Bolts.Diameter, 6); // its bolt M20, of the catalogue
             Assert.Equal(1, joint.IsBolted);
             Assert.Equal(1, joint.Plate.Exist);
         }

@@ -382,7 +382,7 @@ namespace ColumnBasePlate
 
 		/// <summary>
 		/// Sets the connection's local axes to the global X, Y and Z at the connection point. When
-		/// the column section is rotated in plan by an angle other than 0 or ±π, all three axes are
+		/// the column section is rotated in plan by an angle other than 0 or ±π, X and Y are
 		/// turned by that angle and set again.
 		/// </summary>
 		private void SetConnectionCoordinateSystem(REXxyz globalPointOnPlaneOfDistanceToPoint, REXxyz globalBasePoint)

@@ -244,7 +244,7 @@ namespace FootingReinforcement
             return ok;
         }
 
-        /// <summary>The footing's overall sizes and height, and its column's place and sizes in its frame (mm).</summary>
+        /// <summary>The footing's overall sizes and height, and its column's place and sizes in its frame (thousandths of the host's foot).</summary>
         private IEnumerable<double> Sizes(int index)
         {
             REXElement footing = analysed[index], column = columns.GetSection(index);

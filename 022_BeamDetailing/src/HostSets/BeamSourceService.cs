@@ -4,8 +4,8 @@ using Autodesk.Revit.DB;
 namespace HostSets
 {
     /// <summary>
-    /// The beams of the BIM host the handler works on: the selected beam elements in selection
-    /// order, each at most once, and the errors found while reading them. ERPAzigK8m and
+    /// The beams of the BIM host the handler works on: the selected beam elements in their order
+    /// along the first selected one's line, each at most once, and the errors found while reading them. ERPAzigK8m and
     /// ispStMuOT are the names the generation code uses for GetCount and GetElement;
     /// xdQAH0pTv is its name for Clear.
     /// </summary>
@@ -14,6 +14,8 @@ namespace HostSets
         private readonly REX.Common.REXExtension extension;
         private readonly SourceModes.RebarSourceMode mode;
         private readonly List<Element> elements = new List<Element>();
+        // The line of the first beam selected, which the set keeps its beams in order along.
+        private XYZ along;
         private readonly List<BeamReinforcement.ErrorItem> errors = new List<BeamReinforcement.ErrorItem>();
         private readonly List<BeamReinforcement.ErrorItem> noAnalyticalErrors = new List<BeamReinforcement.ErrorItem>();
         private readonly ProgressTracking.ProgressTracker progressTracker = new ProgressTracking.ProgressTracker();
@@ -32,16 +34,16 @@ namespace HostSets
 
         /// <summary>
         /// Where a beam goes in the set: before the first held beam whose middle lies further along
-        /// the line of the first held beam, so beams meeting end to end are spans in their order
+        /// the line of the first selected beam, so beams meeting end to end are spans in their order
         /// along it whatever order they were selected in; last for an element without a line.
         /// </summary>
         private int ChainIndex(Element element)
         {
             LocationCurve location = element.Location as LocationCurve;
-            LocationCurve first = elements.Count == 0 ? null : elements[0].Location as LocationCurve;
-            if (location == null || first == null)
+            if (location != null && elements.Count == 0)
+                along = location.Curve.get_EndPoint(1) - location.Curve.get_EndPoint(0);
+            if (location == null || elements.Count == 0 || along == null)
                 return elements.Count;
-            XYZ along = first.Curve.get_EndPoint(1) - first.Curve.get_EndPoint(0);
             double at = (location.Curve.get_EndPoint(0) + location.Curve.get_EndPoint(1)).DotProduct(along);
             for (int i = 0; i < elements.Count; i++)
             {
