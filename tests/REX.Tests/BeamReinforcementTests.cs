@@ -178,6 +178,9 @@ namespace REX.Tests
             // the elevation's outline is drawn once (the formwork drawn again with its support axes drew it twice)
             string[] lines = h.Database.Entities.Where(e => e.Kind == "AcDbPolyline").Select(e => string.Join(";", e.Points.Select(p => string.Join(",", p)))).ToArray();
             Assert.Equal(lines.Length, lines.Distinct().Count());
+            // the stirrup's hooks are its default hook of 135 degrees (hook angles in degrees taken for radians drew 5157 or 7735)
+            Autodesk.SOLRADEX.StandIn.ValueBag stirrup = h.Database.Entities.First(e => e.Data.AttributeKeys.Contains("STIRRUPRECTANGULAR")).Data.Attribute("STIRRUPRECTANGULAR");
+            Assert.Equal(new[] { 135, 135 }, Enumerable.Range(0, stirrup.Count("HOOKANGLES")).Select(j => System.Convert.ToInt32(stirrup.Get("HOOKANGLES", j))));
         }
 
         // (d) its 3D command (SOLRADEXCreate3d) on the same drawing: the beam's 3D reinforcement model,

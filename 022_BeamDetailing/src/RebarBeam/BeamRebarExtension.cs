@@ -1198,7 +1198,7 @@ namespace RebarBeam
             List<int> hookAngles = this.rbcr.Database.GetBarDatabase().GetHookAngles();
             for (int i = 0; i < hookAngles.Count; i++)
             {
-                mTypesLine = new RebarHooks.HookItem(hookAngles[i].ToString(), hookAngles[i], 0d);
+                mTypesLine = new RebarHooks.HookItem(hookAngles[i].ToString(), AngleConversion.AngleConverter.ToRadians(hookAngles[i]), 0d);
                 Data.Results.AddConnection(mTypesLine);
             }
         }
