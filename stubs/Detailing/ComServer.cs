@@ -165,7 +165,12 @@ namespace RBCTCOMSERVERLib
         public void GetBoundingBox(out object min, out object max)
         {
             double[] a, b;
-            Entity.GetBoundingBox(out a, out b);
+            DrawingEntity e = Entity;
+            // a description that its manager puts on the object it describes (ID) has no place of its own: it lies at that object
+            foreach (string k in e.HasPlaces ? new string[0] : e.Data.AttributeKeys)
+                if (e.Data.Attribute(k).Get("ID") != null && Doc.Db.Get(Convert.ToInt32(e.Data.Attribute(k).Get("ID"), CultureInfo.InvariantCulture)) != null)
+                    e = Doc.Db.Get(Convert.ToInt32(e.Data.Attribute(k).Get("ID"), CultureInfo.InvariantCulture));
+            e.GetBoundingBox(out a, out b);
             min = a; max = b;
         }
     }

@@ -201,6 +201,9 @@ namespace Autodesk.SOLRADEX.StandIn
                     p[i] += to[i % 3] - from[i % 3];
         }
 
+        /// <summary>Whether the entity has a place of its own: points, or places in its data.</summary>
+        public bool HasPlaces { get { return Points.Count > 0 || DataPoints().GetEnumerator().MoveNext(); } }
+
         /// <summary>The places a reinforcement object's data holds (points, boundary, start, end, centre), x y z each.</summary>
         private IEnumerable<double[]> DataPoints()
         {
