@@ -181,6 +181,9 @@ namespace REX.Tests
             // the stirrup's hooks are its default hook of 135 degrees (hook angles in degrees taken for radians drew 5157 or 7735)
             Autodesk.SOLRADEX.StandIn.ValueBag stirrup = h.Database.Entities.First(e => e.Data.AttributeKeys.Contains("STIRRUPRECTANGULAR")).Data.Attribute("STIRRUPRECTANGULAR");
             Assert.Equal(new[] { 135, 135 }, Enumerable.Range(0, stirrup.Count("HOOKANGLES")).Select(j => System.Convert.ToInt32(stirrup.Get("HOOKANGLES", j))));
+            // the descriptions' columns are in the drawing's cm, as its points (in mm they lay ten times too far: XRIGHT 3602.5)
+            double xRight = h.Database.Entities.First(e => e.Data.AttributeKeys.Contains("DESCRIPTION_BAR")).Data.Attribute("DESCRIPTION_BAR").Get<double>("XRIGHT");
+            Assert.InRange(xRight, 0, h.Database.Entities.Where(e => e.Kind == "AcDbPolyline").SelectMany(e => e.Points).Max(p => p[0]));
         }
 
         // (d) its 3D command (SOLRADEXCreate3d) on the same drawing: the beam's 3D reinforcement model,

@@ -679,6 +679,9 @@ namespace Rcad.Common
         public void Create(EDescObj kind, SortedList descPars)
         {
             SortedList all = (SortedList)pars.Clone();
+            // the manager's columns, levels and distances are lengths of the drawing: in the work unit, as its points
+            foreach (string k in new[] { "XLEFT", "XRIGHT", "UPLEFT", "UPRIGHT", "LOWLEFT", "LOWRIGHT", "TABLETSHIFT", "TABLETSPACING" })
+                if (all.ContainsKey(k)) all[k] = rcSys.Pref.Convert(Convert.ToDouble(all[k]));
             if (descPars != null) foreach (DictionaryEntry e in descPars) all[e.Key] = e.Value;
             long id = RCADParams.Create(rcSys, "DESCRIPTION_" + kind, all);
             if (id != 0)
