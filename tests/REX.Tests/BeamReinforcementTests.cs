@@ -92,8 +92,8 @@ namespace REX.Tests
             Assert.Contains(stirrups, r => r.Host.Name == "B2" && r.Curves.All(c => c.get_EndPoint(0).X > 19.685));
         }
 
-        // beams meeting in columns, selected out of their order along the line and one drawn against the
-        // others (beam-line.model's types; B1 from 6 to 10 m, B2 from 0 to 6 m, B3 from 14 back to 10 m; a
+        // beams meeting in columns, selected out of their order along the line and both end ones drawn
+        // outward (beam-line.model's types; B1 from 6 to 10 m, B2 from 6 back to 0 m, B3 from 14 back to 10 m; a
         // 400x400 column at 0, 6, 10 and 14 m, at 6 m a 300x300 one on it): each stirrup stands outside
         // every 400x400 column, every bar within the 14 m less the cover.
         [Fact]
@@ -110,7 +110,7 @@ namespace REX.Tests
                 "column C1 type.b=1.312 type.h=1.312 " + column + "0,0",
                 "column C2 " + column + "19.685,0", "column C3 " + column + "32.808,0", "column C4 " + column + "45.931,0",
                 "beam B1 family.FAMILY_STRUCT_MATERIAL_TYPE=2 type.b=0.984 type.h=1.64 " + beam + "from=19.685,0,11.48 to=32.808,0,11.48",
-                "beam B2 " + beam + "from=0,0,11.48 to=19.685,0,11.48",
+                "beam B2 " + beam + "from=19.685,0,11.48 to=0,0,11.48",
                 "beam B3 " + beam + "from=45.931,0,11.48 to=32.808,0,11.48",
             }));
             ModelFile model = ModelFile.Read(path);

@@ -23,7 +23,7 @@ namespace HostSets
         /// </summary>
         public BeamDataProvider GetRcBeam()
         {
-            return new BeamDataProvider(extension.Revit.CommandData(), elements);
+            return new BeamDataProvider(extension.Revit.CommandData(), elements, along);
         }
 
         /// <summary>

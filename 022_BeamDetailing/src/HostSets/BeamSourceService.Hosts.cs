@@ -135,12 +135,21 @@ namespace HostSets
 
         /// <summary>
         /// Reads the first host beam through the engine (geometry, sections, faces) and keeps it
-        /// until the set is cleared; the sections are read from it.
+        /// until the set is cleared; the sections are read from it. A first beam drawn against the
+        /// line the set is in order along is read from its end: its frame turned about the vertical
+        /// to start there, X along the line.
         /// </summary>
         public void CalculationFCSection()
         {
             Element first = GetFirstElement();
             hostElement = first == null ? null : new REXAnalyseElement(extension.Revit.CommandData(), true).GetElemConcrete(first);
+            if (hostElement == null || along == null || hostElement.rvtEndPoint == null || hostElement.rvtTransform.BasisX.DotProduct(along) >= 0)
+                return;
+            TransformRvt turned = new TransformRvt(hostElement.rvtTransform);
+            turned.Origin = hostElement.rvtEndPoint.TransformSinglePt2Global(hostElement.rvtTransform);
+            turned.BasisX = turned.BasisX.Negate();
+            turned.BasisY = turned.BasisY.Negate();
+            hostElement.Set_Transform = turned;
         }
 
         /// <summary>

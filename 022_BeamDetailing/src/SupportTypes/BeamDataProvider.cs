@@ -28,11 +28,11 @@ namespace SupportTypes
         // How far each span's start and end reach past the face of the column each stands in (zero
         // without a column).
         private readonly List<double[]> endDepths = new List<double[]>();
-        // Each span's start and end in the model's frame, a span drawn against the first one taken
-        // from its end (null without both points).
+        // Each span's start and end in the model's frame, a span drawn against the line the spans
+        // are in order along taken from its end (null without both points).
         private readonly List<XYZ[]> ends = new List<XYZ[]>();
 
-        public BeamDataProvider(Autodesk.Revit.UI.ExternalCommandData commandData, IEnumerable<Element> hosts)
+        public BeamDataProvider(Autodesk.Revit.UI.ExternalCommandData commandData, IEnumerable<Element> hosts, XYZ along)
         {
             this.commandData = commandData;
             REXAnalyseElement analyser = new REXAnalyseElement(commandData, true);
@@ -46,7 +46,7 @@ namespace SupportTypes
             {
                 XYZ[] points = span.rvtStartPoint == null || span.rvtEndPoint == null ? null
                     : new[] { span.rvtStartPoint.TransformSinglePt2Global(span.rvtTransform), span.rvtEndPoint.TransformSinglePt2Global(span.rvtTransform) };
-                if (points != null && ends.Count > 0 && ends[0] != null && points[1].SubXYZ(points[0]).DotProduct(ends[0][1].SubXYZ(ends[0][0])) < 0)
+                if (points != null && along != null && points[1].SubXYZ(points[0]).DotProduct(along) < 0)
                     points = new[] { points[1], points[0] };
                 ends.Add(points);
                 endDepths.Add(points == null ? new double[2] : new[] { ReadEndColumn(points[0], points[1]), ReadEndColumn(points[1], points[0]) });
