@@ -42,6 +42,14 @@ namespace SupportTypes
                 if (span != null)
                     spans.Add(span);
             }
+            // the model's concrete columns, read once for the ends of every span
+            List<REXElement> columns = new List<REXElement>();
+            foreach (Element element in new FilteredElementCollector(commandData.Application.ActiveUIDocument.Document).OfClass(typeof(FamilyInstance)))
+            {
+                REXElement column = analyser.GetElemConcrete(element);
+                if (column != null && column.typeElement == REXElementType.COLUMN && column.rvtBox != null)
+                    columns.Add(column);
+            }
             foreach (REXElement span in spans)
             {
                 XYZ[] points = span.rvtStartPoint == null || span.rvtEndPoint == null ? null
@@ -49,26 +57,22 @@ namespace SupportTypes
                 if (points != null && along != null && points[1].SubXYZ(points[0]).DotProduct(along) < 0)
                     points = new[] { points[1], points[0] };
                 ends.Add(points);
-                endDepths.Add(points == null ? new double[2] : new[] { ReadEndColumn(points[0], points[1]), ReadEndColumn(points[1], points[0]) });
+                endDepths.Add(points == null ? new double[2] : new[] { ReadEndColumn(points[0], points[1], columns), ReadEndColumn(points[1], points[0], columns) });
             }
         }
 
         /// <summary>
-        /// Finds the column whose box (in its own frame) holds the end of the beam and keeps how far
-        /// the beam reaches into it: from the column's face along the beam's axis to the end. Of two
-        /// columns stacked there, the one below, whose top the beam rests on.
+        /// Finds the column, of those given, whose box (in its own frame) holds the end of the beam
+        /// and keeps how far the beam reaches into it: from the column's face along the beam's axis
+        /// to the end. Of two columns stacked there, the one below, whose top the beam rests on.
         /// </summary>
-        private double ReadEndColumn(XYZ at, XYZ other)
+        private static double ReadEndColumn(XYZ at, XYZ other, List<REXElement> columns)
         {
             const double tolerance = 1e-6;
             XYZ inward = other.SubXYZ(at).UnitVector();
-            REXAnalyseElement analyser = new REXAnalyseElement(commandData, true);
             double result = 0.0, below = double.MinValue;
-            foreach (Element element in new FilteredElementCollector(commandData.Application.ActiveUIDocument.Document).OfClass(typeof(FamilyInstance)))
+            foreach (REXElement column in columns)
             {
-                REXElement column = analyser.GetElemConcrete(element);
-                if (column == null || column.typeElement != REXElementType.COLUMN || column.rvtBox == null)
-                    continue;
                 XYZArray box = column.rvtBox;
                 XYZ p = at.TransformSinglePt2Local(column.rvtTransform);
                 XYZ d = inward.TransformVector2Local(column.rvtTransform);
