@@ -779,7 +779,7 @@ namespace App.Conversion
                 {
                     Element eleMater = RVTFC.GetElement(l1.MaterialFT.ft, REX.ContentGenerator.Families.ECategoryType.Material);
                     Autodesk.Revit.DB.Material mater = eleMater as Material;
-                    if (l2.Material.Name != mater.Name)
+                    if (mater == null || l2.Material.Name != mater.Name)
                         return false;
                 }
             }
