@@ -269,6 +269,9 @@ namespace ElementCreation
          }
          catch (Exception ex)
          {
+            if (newFI != null)
+               m_doc.Delete(newFI);
+            newFI = null;
             return Create_Errors.eNOT_CREATED;
          }
       }
@@ -364,6 +367,9 @@ namespace ElementCreation
          }
          catch (Exception ex)
          {
+            if (newFI != null)
+               m_doc.Delete(newFI);
+            newFI = null;
             return Create_Errors.eNOT_CREATED;
          }
       }
@@ -429,6 +435,9 @@ namespace ElementCreation
          }
          catch (Exception ex)
          {
+            if (newFI != null)
+               m_doc.Delete(newFI);
+            newFI = null;
             return Create_Errors.eNOT_CREATED;
          }
       }
@@ -587,6 +596,9 @@ namespace ElementCreation
          }
          catch (Exception ex)
          {
+            if (newFloor != null)
+               m_doc.Delete(newFloor);
+            newFloor = null;
             return Create_Errors.eNOT_CREATED;
          }
       }
@@ -693,6 +705,9 @@ namespace ElementCreation
          }
          catch (Exception ex)
          {
+            if (newFloor != null)
+               m_doc.Delete(newFloor);
+            newFloor = null;
             return Create_Errors.eNOT_CREATED;
          }
       }
@@ -780,6 +795,9 @@ namespace ElementCreation
          }
          catch (Exception ex)
          {
+            if (newFloor != null)
+               m_doc.Delete(newFloor);
+            newFloor = null;
             return Create_Errors.eNOT_CREATED;
          }
       }
@@ -900,6 +918,9 @@ namespace ElementCreation
          }
          catch (Exception ex)
          {
+            if (newWall != null)
+               m_doc.Delete(newWall);
+            newWall = null;
             return Create_Errors.eNOT_CREATED;
          }
       }
@@ -968,7 +989,7 @@ namespace ElementCreation
                   REX.ModelSynch.Data.SynLine line = e.curveArray.GetSegment(i) as REX.ModelSynch.Data.SynLine;
 
                   XYZ pp1 = m_oUnitConverter.ConvertToApi(line.EndPoint[0]);
-                  // Line ends are flattened to z = 0, but arc points below keep their Z.
+                  // Line ends are flattened to z = 0, and arc points below are flattened the same way.
                   XYZ pp11 = new XYZ(pp1.X, pp1.Y, 0);
                   XYZ pp2 = m_oUnitConverter.ConvertToApi(line.EndPoint[1]);
                   XYZ pp22 = new XYZ(pp2.X, pp2.Y, 0);
@@ -977,7 +998,10 @@ namespace ElementCreation
                else if (e.curveArray.GetSegment(i).GetType().Equals(typeof(REX.ModelSynch.Data.SynArc)))
                {
                   REX.ModelSynch.Data.SynArc arc = e.curveArray.GetSegment(i) as REX.ModelSynch.Data.SynArc;
-                  c = m_application.Create.NewArc(m_oUnitConverter.ConvertToApi(arc.EndPoint[0]), m_oUnitConverter.ConvertToApi(arc.EndPoint[1]), m_oUnitConverter.ConvertToApi(arc.MidPoint));
+                  XYZ ap1 = m_oUnitConverter.ConvertToApi(arc.EndPoint[0]);
+                  XYZ ap2 = m_oUnitConverter.ConvertToApi(arc.EndPoint[1]);
+                  XYZ ap3 = m_oUnitConverter.ConvertToApi(arc.MidPoint);
+                  c = m_application.Create.NewArc(new XYZ(ap1.X, ap1.Y, 0), new XYZ(ap2.X, ap2.Y, 0), new XYZ(ap3.X, ap3.Y, 0));
                }
 
                if (c != null) curveArray.Append(c);
