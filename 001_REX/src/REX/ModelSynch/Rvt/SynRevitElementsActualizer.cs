@@ -45,10 +45,11 @@ namespace REX.ModelSynch.Rvt
             for (int i = 0; i < model.SizeLevel(); i++)
             {
                 SynchProgress.Step();
+                RefLevel RL = null;
                 try
                 {
                 retCreatingState = Create_Errors.eNOT_CREATED;
-                RefLevel RL = model.GetLevel(i);
+                RL = model.GetLevel(i);
                 // Items that need no update are skipped entirely; their report state is kept.
                 if (RL.NeedsUpdate())
                 {
@@ -84,15 +85,23 @@ namespace REX.ModelSynch.Rvt
                 catch (Exception e)
                 {
                     string s = e.Message;
+                    if (RL != null)
+                    {
+                        if (RL.Mark4Create)
+                            RL.CreationFailed = true;
+                        else if (RL.Mark4Delete)
+                            RL.DeletionFailed = true;
+                    }
                 }
             }
             for (int i = 0; i < model.SizeFamInst(); i++)
             {
                 SynchProgress.Step();
+                RefFamilyInstance RI = null;
                 try
                 {
                     retCreatingState = Create_Errors.eNOT_CREATED;
-                    RefFamilyInstance RI = model.GetFamInstance(i);
+                    RI = model.GetFamInstance(i);
                     if (RI.NeedsUpdate())
                     {
                         RI.ReportReset();
@@ -121,12 +130,14 @@ namespace REX.ModelSynch.Rvt
 
                             if (RI.UpdateSection)
                             {//Обновление типоразмера
-                                mParUpdater.UpdateFamilySymbol(ref RI);
+                                if (mParUpdater.UpdateFamilySymbol(ref RI) != Update_Errors.eOK)
+                                    RI.SectionUpdateFailed = true;
                             }
 
                             if (RI.UpdateMaterial)
                             {
-                                mParUpdater.UpdateFamilyMaterial(ref RI);
+                                if (mParUpdater.UpdateFamilyMaterial(ref RI) != Update_Errors.eOK)
+                                    RI.MaterialUpdateFailed = true;
                             }
 
                         }
@@ -136,16 +147,24 @@ namespace REX.ModelSynch.Rvt
                 catch (Exception e)
                 {
                     string s = e.Message;
+                    if (RI != null)
+                    {
+                        if (RI.Mark4Create)
+                            RI.CreationFailed = true;
+                        else if (RI.Mark4Delete)
+                            RI.DeletionFailed = true;
+                    }
                 }
             }
 
             for (int i = 0; i < model.SizeFloor(); i++)
             {
                 SynchProgress.Step();
+                RefFloor RF = null;
                 try
                 {
                     retCreatingState = Create_Errors.eNOT_CREATED;
-                    RefFloor RF = model.GetFloor(i);
+                    RF = model.GetFloor(i);
                     if (RF.NeedsUpdate())
                     {
                         RF.ReportReset();
@@ -169,7 +188,8 @@ namespace REX.ModelSynch.Rvt
                         {
                             if (RF.UpdateSection)
                             {//Обновление типа перекрытия
-                            mParUpdater.UpdateFloorType(ref RF);
+                            if (mParUpdater.UpdateFloorType(ref RF) != Update_Errors.eOK)
+                                RF.SectionUpdateFailed = true;
                             }
 
                         }
@@ -178,6 +198,13 @@ namespace REX.ModelSynch.Rvt
                 catch (Exception e)
                 {
                     string s = e.Message;
+                    if (RF != null)
+                    {
+                        if (RF.Mark4Create)
+                            RF.CreationFailed = true;
+                        else if (RF.Mark4Delete)
+                            RF.DeletionFailed = true;
+                    }
                 }
             }
 
@@ -185,10 +212,11 @@ namespace REX.ModelSynch.Rvt
             for (int i = 0; i < model.SizeWall(); i++)
             {
                 SynchProgress.Step();
+                RefWall RW = null;
                 try
                 {
                     retCreatingState = Create_Errors.eNOT_CREATED;
-                    RefWall RW = model.GetWall(i);
+                    RW = model.GetWall(i);
                     if (RW.NeedsUpdate())
                     {
                         RW.ReportReset();
@@ -212,7 +240,8 @@ namespace REX.ModelSynch.Rvt
                         {
                             if (RW.UpdateSection)
                             {//Обновление типа стены
-                            mParUpdater.UpdateWallType(ref RW);
+                            if (mParUpdater.UpdateWallType(ref RW) != Update_Errors.eOK)
+                                RW.SectionUpdateFailed = true;
                             }
 
                         }
@@ -221,6 +250,13 @@ namespace REX.ModelSynch.Rvt
                 catch (Exception e)
                 {
                     string s = e.Message;
+                    if (RW != null)
+                    {
+                        if (RW.Mark4Create)
+                            RW.CreationFailed = true;
+                        else if (RW.Mark4Delete)
+                            RW.DeletionFailed = true;
+                    }
                 }
             }
 
@@ -282,10 +318,11 @@ namespace REX.ModelSynch.Rvt
             for (int i = 0; i < model.SizeGroups(); i++)
             {
                 SynchProgress.Step();
+                RefGroup RG = null;
                 try
                 {
                     retCreatingState = Create_Errors.eNOT_CREATED;
-                    RefGroup RG = model.GetGroup(i);
+                    RG = model.GetGroup(i);
                     if (RG.NeedsUpdate())
                     {
                         RG.ReportReset();
@@ -303,6 +340,8 @@ namespace REX.ModelSynch.Rvt
                 catch (Exception e)
                 {
                     string s = e.Message;
+                    if (RG != null && RG.Mark4Create)
+                        RG.CreationFailed = true;
                 }
             }
         }
