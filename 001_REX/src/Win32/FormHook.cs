@@ -119,7 +119,7 @@ namespace Win32
                             Marshal.WriteInt32(e.lParam, (int)Marshal.OffsetOf(typeof(User32.MSG), "lParam"), 0);
                         }
                     }
-                    else
+                    else if (message == WM_KEYDOWN && mainForm.ContainsFocus)
                     {
                         if (virtualKeys == (int) Keys.Escape)
                         {
