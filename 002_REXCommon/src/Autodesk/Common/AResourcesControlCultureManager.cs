@@ -48,8 +48,8 @@ namespace Autodesk.Common
                 m_Language = Lang;
                 return ReGet(Lang);
             }
-            // Reached only when Lang equals the remembered language, which Get(string) does not
-            // update, so a cached culture-based manager can be returned here.
+            // Reached only when Lang equals the remembered language; a culture-based rebuild clears
+            // the remembered language, so the cached manager here was built for Lang.
             if (object.ReferenceEquals(m_ResControl, null))
             {
                 m_ResControl = new AResourcesControl.CultureManager(MainAssembly, Lang);
@@ -63,6 +63,7 @@ namespace Autodesk.Common
 
         public static AResourcesControl.CultureManager ReGet(long Lang)
         {
+            m_CultureInfo = "";
             m_ResControl = new AResourcesControl.CultureManager(MainAssembly, Lang);
             if (m_ResControl.Loaded() == false)
             {
@@ -97,6 +98,7 @@ namespace Autodesk.Common
         /// </summary>
         public static AResourcesControl.CultureManager ReGet(string CultureInfoName)
         {
+            m_Language = -1;
             m_ResControl = new AResourcesControl.CultureManager(MainAssembly, CultureInfoName);
             if (m_ResControl.Loaded() == false)
             {
