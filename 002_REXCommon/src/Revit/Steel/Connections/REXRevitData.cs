@@ -269,9 +269,10 @@ namespace REX.Common.Revit.Steel.Connections
 
         private string GetDBPath(ECategoryType type)
         {
-            // GetOne is dereferenced directly, so only the database lookup is checked for null; an
+            // A missing catalogue is treated like a missing database; an
             // empty string means no database is selected for the region.
-            Autodesk.REX.Common.REXDatabase db = ThisExtension.Preferences.PreferencesBase2.RegionalSettings.Catalogues.GetOne(GetRegionalCategory(type)).Databases.GetSelectedByRegionOne(ThisExtension.Preferences.PreferencesBase2.RegionalSettings.Selected);
+            REXCatalogue cat = ThisExtension.Preferences.PreferencesBase2.RegionalSettings.Catalogues.GetOne(GetRegionalCategory(type));
+            Autodesk.REX.Common.REXDatabase db = cat == null ? null : cat.Databases.GetSelectedByRegionOne(ThisExtension.Preferences.PreferencesBase2.RegionalSettings.Selected);
 
             if (db == null)
             {
@@ -282,7 +283,8 @@ namespace REX.Common.Revit.Steel.Connections
 
         private string GetDBName(ECategoryType type)
         {
-            Autodesk.REX.Common.REXDatabase db = ThisExtension.Preferences.PreferencesBase2.RegionalSettings.Catalogues.GetOne(GetRegionalCategory(type)).Databases.GetSelectedByRegionOne(ThisExtension.Preferences.PreferencesBase2.RegionalSettings.Selected);
+            REXCatalogue cat = ThisExtension.Preferences.PreferencesBase2.RegionalSettings.Catalogues.GetOne(GetRegionalCategory(type));
+            Autodesk.REX.Common.REXDatabase db = cat == null ? null : cat.Databases.GetSelectedByRegionOne(ThisExtension.Preferences.PreferencesBase2.RegionalSettings.Selected);
 
             if (db == null)
             {
