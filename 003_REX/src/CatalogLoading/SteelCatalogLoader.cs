@@ -419,17 +419,17 @@ namespace CatalogLoading
             if( null == section )
                 return null;
 
-            // If the aliased section matches one already loaded, the alias object is returned
-            // rather than the stored one.
+            // If the aliased section matches one already loaded, the stored one is returned
+            // rather than the alias object.
             foreach( REXFamilyType_DBSection sec in TubeSections.Values )
             {
                 if( 0 == sec.CompareTo( section ) )
-                    return section;
+                    return sec;
             }
             foreach( REXFamilyType_DBSection sec in Sections.Values )
             {
                 if( 0 == sec.CompareTo( section ) )
-                    return section;
+                    return sec;
             }
 
             REXDatabase db = m_regionalSettings.Catalogues.GetOne( REXCatalogues.KnownNames.SteelSections ).Databases.GetByNameOne( section.Parameters.DBName );
