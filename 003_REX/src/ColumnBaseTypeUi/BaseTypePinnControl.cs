@@ -293,6 +293,10 @@ namespace ColumnBaseTypeUi
 				this.ThisData.BaseStiffTypes.pinnCompl = BaseStiffTypesParams.PinnCompls.welds;
 				this.anglesRadioButton.Enabled = false;
 			}
+			else
+			{
+				this.anglesRadioButton.Enabled = true;
+			}
 
 			if (this.weldsRadioButton.Checked == (this.ThisData.BaseStiffTypes.pinnCompl == BaseStiffTypesParams.PinnCompls.welds))
 			{
