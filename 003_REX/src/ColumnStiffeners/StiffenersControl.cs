@@ -1406,12 +1406,13 @@ namespace ColumnStiffeners
 		}
 
 		/// <summary>
-		/// Appends O5 to O7 for pinned joints. This can follow the O1 to O4 list, since non-514/515
+		/// Appends O5 to O7 for pinned joints outside 514 and 515, whose list already holds them.
+		/// This can follow the O1 to O4 list, since non-514/515
 		/// codes take the first branch of FillComboForOSection.
 		/// </summary>
 		private void AddPinnedItemsForOSection()
 		{
-			if (base.ThisData.Global.columnBaseType == ColumnBaseType.PINNED)
+			if (base.ThisData.Global.columnBaseType == ColumnBaseType.PINNED && base.ThisData.Global.code != JointCodeNumber.CM66 && base.ThisData.Global.code != JointCodeNumber.EURO)
 			{
 				int count = stiffTypeImageList.Images.Count;
 				stiffTypeImageList.Images.Add(Resources.ComboStiffProfO5());
