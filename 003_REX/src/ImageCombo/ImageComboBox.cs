@@ -35,6 +35,7 @@ namespace ImageCombo
 
 		protected override void OnDrawItem(DrawItemEventArgs e)
 		{
+			e.DrawBackground();
 			// A negative index means no item, so the current Text is drawn in the edit area.
 			if (e.Index < 0)
 			{
