@@ -219,12 +219,14 @@ namespace REX.Common.Robot.Components
 			string temp_mat=m_SectProfA.Material;
 			string temp_sect=m_SectProfA.Section;
 			
-			// Bar number, material and section are exchanged, and each later change swaps them
+			// Angle, bar number, material and section are exchanged, and each later change swaps them
 			// back again.
+			m_SectProfA.Angle=m_SectProfB.Angle;
 			m_SectProfA.BarNumber=m_SectProfB.BarNumber;
 			m_SectProfA.Material=m_SectProfB.Material;
 			m_SectProfA.Section=m_SectProfB.Section;
 			
+			m_SectProfB.Angle=temp_a;
 			m_SectProfB.BarNumber=temp_bar;
 			m_SectProfB.Material=temp_mat;
 			m_SectProfB.Section=temp_sect;
