@@ -797,10 +797,13 @@ namespace REX.DSteelConnColumnB
 
             /// <summary>
             /// Only type needs special handling; returning false leaves the other members to the
-            /// base.
+            /// base. The stream holds no material content name here, so it is taken from
+            /// materialName, read before it.
             /// </summary>
             protected override bool LoadSpecialMember(string member, ref BinaryReader Data, long Version)
             {
+                if (member.Equals("KEY_MATERIAL_NAME"))
+                    ContentList[MaterialNameKey] = materialName;
                 if (!member.Equals("type"))
                     return false;
                 type = (AnchorPlateType)Data.ReadInt16();
@@ -1045,6 +1048,8 @@ namespace REX.DSteelConnColumnB
             /// </summary>
             protected override bool LoadSpecialMember(string member, ref BinaryReader Data, long Version)
             {
+                if (member.Equals("KEY_MATERIAL_NAME"))
+                    ContentList[MaterialNameKey] = materialName;
                 if (!member.Equals("Plate"))
                     return false;
                 Plate.OnLoad(ref Data, Version);
