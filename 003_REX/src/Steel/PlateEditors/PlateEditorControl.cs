@@ -444,6 +444,13 @@ namespace Steel.PlateEditors
 					break;
 				case BaseStiffTypesParams.StiffTypes.simple:
 				case BaseStiffTypesParams.StiffTypes.trapezoid:
+					lengthLabel.Enabled = true;
+					lpIndexLabel.Enabled = true;
+					lpEditBox.Enabled = true;
+					widthLabel.Enabled = true;
+					wpIndexLabel.Enabled = true;
+					wpEditBox.Enabled = true;
+					materialComboBox.Enabled = true;
 					base.Enabled = base.ThisData.BaseStiffTypes.isUpperPlate;
 					if (base.ThisData.BaseStiffTypes.isUpperPlate)
 					{
@@ -518,6 +525,13 @@ namespace Steel.PlateEditors
 					break;
 				case BaseStiffTypesParams.StiffTypes.simple:
 				case BaseStiffTypesParams.StiffTypes.trapezoid:
+					lengthLabel.Enabled = true;
+					lpIndexLabel.Enabled = true;
+					lpEditBox.Enabled = true;
+					widthLabel.Enabled = true;
+					wpIndexLabel.Enabled = true;
+					wpEditBox.Enabled = true;
+					materialComboBox.Enabled = true;
 					base.Enabled = base.ThisData.BaseStiffTypes.isUpperPlate;
 					if (base.ThisData.BaseStiffTypes.isUpperPlate)
 					{
