@@ -17,7 +17,7 @@ namespace SteelColumnCodeParams
 			// stored base units and displayed units; the friction and beta coefficients are
 			// unitless.
 			base.DFM.AddUnitObject(this.LcEditBox, EnumUnits.LENGTH, 1);
-			base.DFM.AddUnitObject(this.fckgEditBox, EnumUnits.FORCE, 1);
+			base.DFM.AddUnitObject(this.fckgEditBox, EnumUnits.MeasureStress, 1);
 			base.DFM.AddUnitObject(this.CfdEditBox, EnumUnits.NONE, 1);
 			base.DFM.AddUnitObject(this.betaEditBox, EnumUnits.NONE, 1);
 		}
