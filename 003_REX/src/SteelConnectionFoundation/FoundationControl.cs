@@ -142,9 +142,11 @@ namespace SteelConnectionFoundation
 			base.ThisData.Foot.length = base.DFM.GetDataBase(lengthEditBox);
 			base.ThisData.Foot.width = base.DFM.GetDataBase(widthEditBox);
 			base.ThisData.Foot.height = base.DFM.GetDataBase(heightEditBox);
-			// This relies on the combo box having a selection, which SetDialog_Common sets; it
-			// throws if the list was empty.
-			base.ThisData.Foot.materialName = concreteComboBox.SelectedItem.ToString();
+			// With no selection (a name typed that is not in the list), the stored name is kept.
+			if (concreteComboBox.SelectedItem != null)
+			{
+				base.ThisData.Foot.materialName = concreteComboBox.SelectedItem.ToString();
+			}
 			base.ThisData.Foot.tg = base.DFM.GetDataBase(groutThicknessEditBox);
 		}
 
