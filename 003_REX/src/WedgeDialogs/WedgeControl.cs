@@ -165,6 +165,10 @@ namespace WedgeDialogs
 					ThisData.Wedge.width = ThisData.Wedge.section.Dimens.b;
 					ThisData.Wedge.thick = ThisData.Wedge.section.Dimens.tf;
 
+					DFM.SetDataBase(lwEditBox, ThisData.Wedge.height);
+					DFM.SetDataBase(bwEditBox, ThisData.Wedge.width);
+					DFM.SetDataBase(ThickBox, ThisData.Wedge.thick);
+
 					break;
 				case Data.WedgeParams.Types.x:
 					TypeComboBoxImage.SelectedIndex = 1;
