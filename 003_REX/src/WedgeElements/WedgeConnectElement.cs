@@ -80,6 +80,7 @@ namespace WedgeElements
 
             if( REXGeomUtilityBase.IsZero( a ) )
             {
+                halfW = b;
                 // Solid square case: the start offset by -halfW/2 on both axes centres the square
                 // on the origin.
                 wedge.StartContour( new REXxyz( 0, 0, 0 ),
