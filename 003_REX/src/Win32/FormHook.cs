@@ -133,7 +133,7 @@ namespace Win32
 								Marshal.WriteInt32(e.lParam, (int)Marshal.OffsetOf(typeof(User32.MSG), "lParam"), 0);
 								return;
 							}
-						}else
+						}else if (Msg == 0x0100 && mForm.ContainsFocus)//key down, in this form only
 						{
 							if (wParam == (uint)VirtualKeys.VK_ESCAPE)
 							{
