@@ -950,7 +950,7 @@ namespace App.Extensions
 			                               "NULL",
 			                               "bc_web_L_table_plate_R_table_plate",
 			                               "bc_web_L_tableT_plate_R_tableT_plate",
-			                               "bc_web_L_tableT_angle_R_tableT_angle"};
+			                               "NULL"};
 			
 			CheckBitmaps(geometryTables, verifyBitmaps);
 			
