@@ -159,8 +159,8 @@ namespace App.Logging
 		{
 			Level = LogLevel.Error;
 			levelTags = new Dictionary<LogLevel, string>();
-			// Fatal has no tag; if a Fatal entry reached the file branch, the levelTags lookup
-			// would throw and be caught as a write error.
+			// Every level that can reach the file branch has a tag.
+			levelTags[LogLevel.Fatal] = "[F]";
 			levelTags[LogLevel.Debug] = "[D]";
 			levelTags[LogLevel.Verbose] = "[L]";
 			levelTags[LogLevel.Notice] = "[N]";
