@@ -81,7 +81,7 @@ namespace FormControlHelpers
         gbox = c as GroupBox;
         if (gbox != null)
         {
-          gbox.Enabled = false;
+          gbox.Enabled = readOnly;
         }
 
         // Recurses into any container, so nested panels are handled at every depth.
