@@ -237,11 +237,11 @@ namespace REX.Bridges.Common
         }
 
         /// <summary>
-        /// Computes this * (value * -1) component-wise; it does not divide by value.
+        /// Divides this by value component-wise.
         /// </summary>
         public BXyz Divide(BXyz value)
         {
-            return Multiply(value.Multiply(-1));
+            return new BXyz(X / value.X, Y / value.Y, Z / value.Z);
         }
 
         public override bool Equals(object obj)
