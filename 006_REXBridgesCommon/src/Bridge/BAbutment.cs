@@ -1566,6 +1566,7 @@ namespace REX.Bridges.Common.Bridge
             double wAngleWingLeft = this.GetUsedLeftWingWallAngleParameter().Value - this.SkewAngle;
             double wAngleWingRight = this.GetUsedRightWingWallAngleParameter().Value - this.SkewAngle;
             BXyz p1, p2, p3, p4;
+            double bentDistanceOffset = BEx.Contains(this.Side, BElementSides.Back) ? this.BentDistance : -this.BentDistance;
             
             BXyz p5 = CrossSection.Transform(new BXyz(this.GetBackWallOffset(), this.LeftWidth, 0));
             BXyz p8 = CrossSection.Transform(new BXyz(this.GetBackWallOffset(), -this.RightWidth, 0));
@@ -1573,7 +1574,7 @@ namespace REX.Bridges.Common.Bridge
             if (wAngleWingLeft == 0)
             {
                 p1 = CrossSection.Transform(new BXyz(this.GetBentDepthOffset(), this.LeftWidth, 0));
-                p4 = CrossSection.Transform(new BXyz(-this.BentDistance, this.LeftWidth, 0));
+                p4 = CrossSection.Transform(new BXyz(bentDistanceOffset, this.LeftWidth, 0));
             }
             else
             {
@@ -1582,23 +1583,23 @@ namespace REX.Bridges.Common.Bridge
                 rotated = this.RotatePoint(this.GetBentDepthOffset(), this.LeftWidth, wAngleWingLeft, this.GetBackWallOffset(), this.LeftWidth);
                 p1 = CrossSection.Transform(new BXyz(this.GetBentDepthOffset(), rotated[1], 0));
                 
-                rotated = this.RotatePoint( -this.BentDistance, this.LeftWidth, wAngleWingLeft, this.GetBackWallOffset(), this.LeftWidth);
-                p4 = CrossSection.Transform(new BXyz(-this.BentDistance, rotated[1], 0));
-                p4 = CrossSection.Transform(new BXyz(-this.BentDistance, rotated[1], 0));
+                rotated = this.RotatePoint( bentDistanceOffset, this.LeftWidth, wAngleWingLeft, this.GetBackWallOffset(), this.LeftWidth);
+                p4 = CrossSection.Transform(new BXyz(bentDistanceOffset, rotated[1], 0));
+                p4 = CrossSection.Transform(new BXyz(bentDistanceOffset, rotated[1], 0));
             }
             
             if (wAngleWingRight == 0)
             {
                 p2 = CrossSection.Transform(new BXyz(this.GetBentDepthOffset(), -this.RightWidth, 0));
-                p3 = CrossSection.Transform(new BXyz(-this.BentDistance, -this.RightWidth, 0));
+                p3 = CrossSection.Transform(new BXyz(bentDistanceOffset, -this.RightWidth, 0));
             }
             else
             {
                 rotated = this.RotatePoint(this.GetBentDepthOffset(), -this.RightWidth, wAngleWingRight, this.GetBackWallOffset(), -this.RightWidth);
                 p2 = CrossSection.Transform(new BXyz(this.GetBentDepthOffset(), rotated[1], 0));
                 
-                rotated = this.RotatePoint(-this.BentDistance, -this.RightWidth, wAngleWingRight, this.GetBackWallOffset(), -this.RightWidth);
-                p3 = CrossSection.Transform(new BXyz(-this.BentDistance, rotated[1], 0));
+                rotated = this.RotatePoint(bentDistanceOffset, -this.RightWidth, wAngleWingRight, this.GetBackWallOffset(), -this.RightWidth);
+                p3 = CrossSection.Transform(new BXyz(bentDistanceOffset, rotated[1], 0));
             }
 
             List<BCurve> curvesAbutment = new List<BCurve>();
