@@ -54,18 +54,17 @@ namespace REX.Bridges.Common.Bridge
 		public BBearingSet(BSupport parentElement, BElementSide roadSide)
 			: base(parentElement)
 		{
-			// Four items are created so that the constructor can read defaults from bearings[0],
-			// bearingPedestals[0] and bearingPedestals[1]. An NBearings below 2 here would make
-			// index 1 fail.
+			// Four items are created so that the constructor can read defaults from bearings[0]
+			// and bearingPedestals[0]. An NBearings below 1 here would make index 0 fail.
 			NBearings = 4;
 			UpdateBearingCount();
 			BearingHeight = bearings[0].Height;
 			BearingDepth = bearings[0].Depth;
 			BearingWidth = bearings[0].Width;
 			BearingPedestalMinHeight = defaultBearingPedestalMinHeight;
-			// The pedestal width is built from the left half of the first pedestal plus the right
-			// half of the second.
-			BearingPedestalWidth = bearingPedestals[0].Width1 + bearingPedestals[1].Width2;
+			// The pedestal width is built from the left half of the first pedestal plus its right
+			// half.
+			BearingPedestalWidth = bearingPedestals[0].Width1 + bearingPedestals[0].Width2;
 			BearingPedestalDepth1 = bearingPedestals[0].Depth1;
 			BearingPedestalDepth2 = bearingPedestals[0].Depth2;
 			Side = roadSide;
