@@ -874,6 +874,11 @@ namespace REX.Bridges.Common.Bridge
         {
             base.OnDeserialization(sender);
 
+            foreach (BBearingSet bearingSet in _bearingSets)
+            {
+                bearingSet.PropertyChanged += BearingSets_PropertyChanged;
+            }
+
             UpdateBearingSets();
 
             //refresh the ui.
@@ -1025,11 +1030,14 @@ namespace REX.Bridges.Common.Bridge
         /// <summary>
         /// Follows category changes on the reference support, but only when this support has a
         /// category of the same type and this element shows it too. It assumes the reference is a
-        /// BBearings and that e.NewIndex is a valid index in both category lists.
+        /// BBearings and that e.NewIndex, unless negative as on a Reset, is a valid index in both
+        /// category lists.
         /// </summary>
         protected virtual void OnFirstParentCategoriesChanged(object sender, ListChangedEventArgs e)
         {
             BBearings firstBEement = AsIBElementWithFirst.FirstElement as BBearings;
+            if (e.NewIndex < 0)
+                return;
             BElementCategory newCategory = firstBEement.Parent.Categories[e.NewIndex];
 
             //If the category is not in the support, then mechanism should not apply: 
