@@ -83,6 +83,12 @@ namespace REX.Bridges.Common.Bridge
 
             // restore the elements
             BEx.Deserialize(info, context, "Elements", _elements);
+
+            // be notified again when parameters of the first element are changing
+            if (_elements.Count > 0)
+            {
+                _elements[0].ParameterChanged += new EventHandler<BElementParameterChangedEventArgs>(FirstElementInSet_ParameterChanged);
+            }
         }
         #endregion Serialization
 
