@@ -110,7 +110,7 @@ namespace REX.Bridges.Common.Bridge
         /// <summary>
         /// Represents the back vertical plane of a BElement.
         /// </summary>
-        BackVertical = Vertical,
+        BackVertical = Back | Vertical,
         /// <summary>
         /// Represents the top horizontal plane of a BElement.
         /// </summary>
