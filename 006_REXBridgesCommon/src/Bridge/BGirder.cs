@@ -404,11 +404,11 @@ namespace REX.Bridges.Common.Bridge
             }
 
             // With fewer than two cross sections these loops add nothing. The two closing lines
-            // then join the single left and right points.
+            // then join the single left and right points. With none, the outline is empty.
+            if (leftPoints.Count == 0)
+                return resultingCurves.AsReadOnly();
             for (int i = 0; i < leftPoints.Count - 1; i++) 
                 resultingCurves.Add(new BLine(leftPoints[i], leftPoints[i + 1]));
-            // This indexes Count - 1, so at least one cross section is required. With none, the
-            // index is -1 and an exception is thrown.
             resultingCurves.Add(new BLine(leftPoints[leftPoints.Count - 1], rightPoints[rightPoints.Count - 1]));
             for (int i = rightPoints.Count - 1; i > 0; i--) 
                 resultingCurves.Add(new BLine(rightPoints[i], rightPoints[i - 1]));
@@ -498,12 +498,12 @@ namespace REX.Bridges.Common.Bridge
                 
                 // The lines run around one side from the bottom to the top, then down the other
                 // side, back to the bottom line.
-                curves.Add(new BLine(c, d));
                 curves.Add(new BLine(d, h));
                 curves.Add(new BLine(h, l));
                 curves.Add(new BLine(l, j));
                 curves.Add(new BLine(j, f));
                 curves.Add(new BLine(f, b));
+                curves.Add(new BLine(b, a));
 
                 curves.Add(new BLine(a, e));
                 curves.Add(new BLine(e, i));
@@ -762,9 +762,8 @@ namespace REX.Bridges.Common.Bridge
             }
 
             /// <summary>
-            /// The symmetry type is checked before the concrete type. So a concrete girder carrying
-            /// a symmetry category takes a non-slope branch, and the slope heights are passed only
-            /// when neither symmetry category is set. Values come from GetCreateInterfaceValue by
+            /// A concrete girder takes the slope branch whatever its symmetry category, and other
+            /// girders take a non-slope branch chosen by their symmetry category. Values come from GetCreateInterfaceValue by
             /// parameter name, and the names must match the names given in the Core properties.
             /// </summary>
             public override bool Create()
@@ -773,7 +772,8 @@ namespace REX.Bridges.Common.Bridge
 
                 Autodesk.AutoCAD.DatabaseServices.Solid3d girder = null;
 
-                if (Element.Categories.Contains(BElementCategory.Girder.SymmetryType.Symmetric))
+                if (!Element.Categories.Contains(BElementCategory.Girder.Type.Concrete) &&
+                  Element.Categories.Contains(BElementCategory.Girder.SymmetryType.Symmetric))
                 {
                     // For a symmetric girder the top values are passed again as the bottom width
                     // and bottom height. The slope arguments are 0.0.
@@ -789,7 +789,8 @@ namespace REX.Bridges.Common.Bridge
                       ExtensionCivil.AsPoint3d(Element.FrontEndPoint),
                       ExtensionCivil.AsPoint3d(Element.BackEndPoint));
                 }
-                else if (Element.Categories.Contains(BElementCategory.Girder.SymmetryType.NonSymmetric))
+                else if (!Element.Categories.Contains(BElementCategory.Girder.Type.Concrete) &&
+                  Element.Categories.Contains(BElementCategory.Girder.SymmetryType.NonSymmetric))
                 {
                     girder = factory.CreateGirder(
                       Element.GetCreateInterfaceValue("TopWidth"),
