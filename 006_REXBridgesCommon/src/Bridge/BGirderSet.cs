@@ -111,24 +111,24 @@ namespace REX.Bridges.Common.Bridge {
       // The four dimensions yielded here apply to every girder category. Each one is built on
       // first access, so enumerating the parameters is what creates them with their defaults and
       // validators.
-      yield return TopWidthParameter;
-      yield return CenterWidthParameter;
-      yield return HeightParameter;
-      yield return TopHeightParameter;
+      yield return _topWidthParameter;
+      yield return _centerWidthParameter;
+      yield return _HeightParameter;
+      yield return _topHeightParameter;
 
       // The && binds tighter than ||, so this reads as (steel and non-symmetric) or concrete.
       // Bottom width and bottom height therefore appear for a concrete girder of either symmetry
       // and for a non-symmetric steel girder, but never for a symmetric steel girder.
       if (Categories.Contains(BElementCategory.Girder.Type.Steel) && Categories.Contains(BElementCategory.Girder.SymmetryType.NonSymmetric) ||
           Categories.Contains(BElementCategory.Girder.Type.Concrete)) {
-        yield return BottomWidthParameter;
-        yield return BottomHeightParameter;
+        yield return _bottomWidthParameter;
+        yield return _bottomHeightParameter;
       }
       // Only concrete girders expose the top and bottom slope heights, so a steel girder of either
       // symmetry never lists them.
       if (Categories.Contains(BElementCategory.Girder.Type.Concrete)) {
-        yield return TopSlopeHeightParameter;
-        yield return BottomSlopeHeightParameter;
+        yield return _topSlopeHeightParameter;
+        yield return _bottomSlopeHeightParameter;
       }
     }
 
@@ -148,8 +148,8 @@ namespace REX.Bridges.Common.Bridge {
 
     protected BParameter<IBLength> HeightParameter {
       get {
-        // Parameters enumerates OnGetParameters, which calls this getter back; the check goes
-        // through the private backing property so it never recurses. A dimension hidden for the
+        // Parameters enumerates OnGetParameters, which yields the private backing properties; the
+        // check goes through the private backing property so it never recurses. A dimension hidden for the
         // current categories comes back as BParameter.Empty rather than null, so callers can read
         // it without a null check.
         if (!Parameters.Contains(_HeightParameter)) {
