@@ -78,7 +78,7 @@ namespace REX.Bridges.Common.Bridge
         {
             // This overrides the label set when the top height parameter is created, so that it is
             // shown under the top flange height name rather than its symbol text.
-            topHeightParameter.Text = Resources.Strings.Bridge.BParameterName_TopFlangeHeight;
+            TopHeight.Text = Resources.Strings.Bridge.BParameterName_TopFlangeHeight;
         }
 
         /// <summary>
