@@ -476,12 +476,14 @@ namespace REX.Bridges.Common.Bridge
                 curvePoints.Add(crossSection.Transform(new BXyz(0, Width / 2, 0)));
                 curvePoints2.Add(crossSection.Transform(new BXyz(0, -Width / 2, 0)));
             }
+            // With no cross sections the outline is empty; one section gives only two degenerate
+            // crossing lines.
+            if (curvePoints.Count == 0)
+                return crossSectionSequence.AsReadOnly();
             for (int i = 0; i < curvePoints.Count - 1; i++)
             {
                 crossSectionSequence.Add(new BLine(curvePoints[i], curvePoints[i + 1]));
             }
-            // With no cross sections, indexing the last point throws; one section gives only two
-            // degenerate crossing lines.
             crossSectionSequence.Add(new BLine(curvePoints[curvePoints.Count - 1], curvePoints2[curvePoints2.Count - 1]));
             for (int i = curvePoints2.Count - 1; i > 0; i--)
             {
@@ -714,7 +716,7 @@ namespace REX.Bridges.Common.Bridge
                     // Наклонные вуты
                     if (Element.Categories.Contains(BElementCategory.Haunch.Type.AngleOnly))
                     {
-                        double haunchAngle = Extension.UnitsBridge.AsInterfaceLength(Element.HaunchAngle);
+                        double haunchAngle = Element.GetCreateInterfaceValue("HaunchAngle");
 
                         entity = factory.CreateCrossSectionForHaunch(
                             evidentHaunchWidth, localheight, dposition,
@@ -726,7 +728,7 @@ namespace REX.Bridges.Common.Bridge
                     // Прямолинейные с наклонной частью вуты
                     if (Element.Categories.Contains(BElementCategory.Haunch.Type.AngleAndStraight))
                     {
-                        double haunchBottomAngle = Extension.UnitsBridge.AsInterfaceLength(Element.HaunchAngle);
+                        double haunchBottomAngle = Element.GetCreateInterfaceValue("HaunchAngle");
 
                         entity = factory.CreateCrossSectionForHaunch(
                             evidentHaunchWidth, localheight, dposition,
