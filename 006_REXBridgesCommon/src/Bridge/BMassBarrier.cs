@@ -369,9 +369,11 @@ namespace REX.Bridges.Common.Bridge
                 centerLine.Add(crossSection.Transform(new BXyz(0d, this.Width / 2, 0d)));
                 centerLine2.Add(crossSection.Transform(new BXyz(0d, -this.Width / 2, 0d)));
             }
-            // An outline needs at least one cross section. With none, the index at the far-end
-            // edge below throws. With exactly one, the loop adds nothing and both end edges join
+            // An outline needs at least one cross section. With none, the empty list is returned.
+            // With exactly one, the loop adds nothing and both end edges join
             // the same two points.
+            if (centerLine.Count == 0)
+                return curves.AsReadOnly();
             for (int i = 0; i < centerLine.Count - 1; i++)
                 curves.Add(new BLine(centerLine[i], centerLine[i + 1]));
 
