@@ -361,7 +361,7 @@ namespace REX.Bridges.Common.Bridge
 
             if (args.ListChangedType != ListChangedType.Reset)
             {
-                BElementCategory category = Categories[args.NewIndex];
+                BElementCategory category = args.ListChangedType == ListChangedType.ItemDeleted ? default(BElementCategory) : Categories[args.NewIndex];
 
                 if (Categories.Contains(BElementCategory.Deck.Type.ConstantHeight))
                 {
@@ -438,6 +438,8 @@ namespace REX.Bridges.Common.Bridge
                 points_right.Add((cs.Transform(new BXyz(0, -right, 0))));
             }
 
+            if (points_left.Count == 0)
+                return curves.AsReadOnly();
             for (int i = 0; i < points_left.Count - 1; i++)
             {
                 curves.Add(new BLine(points_left[i], points_left[i + 1]));
