@@ -87,14 +87,14 @@ namespace REX.Bridges.Common.Bridge
         // never leaves a stale entry.
         if (_joinElement != null)
         {
-          JoinElementsCore.Remove(JoinElement);
+          _joinElement.JoinElementsCore.Remove(this);
         }
 
         _joinElement = value;
 
         if (_joinElement != null)
         {
-          JoinElementsCore.Add(JoinElement);
+          _joinElement.JoinElementsCore.Add(this);
         }
       }
     }
