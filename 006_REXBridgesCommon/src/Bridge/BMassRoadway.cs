@@ -554,7 +554,12 @@ namespace REX.Bridges.Common.Bridge
           curves.Add(new BLine(list1[i], list1[i + 1]));
         }
 
-        // Throws if there are no cross sections.
+        // With no cross sections the outline is empty.
+        if (list1.Count == 0)
+        {
+          return curves.AsReadOnly();
+        }
+
         curves.Add(new BLine(list1[list1.Count - 1], list2[list2.Count - 1]));
 
         for (int i = list2.Count - 1; i > 0; i--)
