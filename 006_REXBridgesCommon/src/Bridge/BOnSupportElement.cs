@@ -173,8 +173,11 @@ namespace REX.Bridges.Common.Bridge
         {
             get
             {
-                // Unlike Station and SkewAngle, this has no null check on the support.
-                return _support.Azimuth;
+                // Without a support, the azimuth is taken as 0, as with SkewAngle.
+                if (_support != null)
+                    return _support.Azimuth;
+                else
+                    return 0d;
             }
             // Azimuth comes from the support, so assignments are ignored.
             set 
