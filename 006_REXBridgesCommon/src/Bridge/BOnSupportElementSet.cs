@@ -162,7 +162,7 @@ namespace REX.Bridges.Common.Bridge
         {
             // The side offsets are assigned by index, so the list must have at least
             // Elements.Count entries.
-            List<double> offsets = BPositioningUtils.GetElementSideOffsets(  CrossSection, LeftmostElementOffset, RightmostElementOffset, NOfElements );
+            List<double> offsets = BPositioningUtils.GetElementSideOffsets(  CrossSection, LeftmostElementOffset, RightmostElementOffset, NOfElements, Side );
 
             for (int i = 0; i < Elements.Count; i++)
             {
