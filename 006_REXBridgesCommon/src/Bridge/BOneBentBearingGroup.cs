@@ -741,7 +741,7 @@ namespace REX.Bridges.Common.Bridge
         public virtual void ConcatBearingSets()
         {
             // The right sets must exist here. The method dereferences them without a check and is
-            // only reached from BearingSetCount when the count goes from One to Two.
+            // only reached from BearingSetCount when the count goes from Two to One.
             leftBearingSet.NOfElements += rightBearinSet.NOfElements;
             // The joined set spans from the left set's leftmost offset to the right set's
             // rightmost offset.
@@ -757,6 +757,9 @@ namespace REX.Bridges.Common.Bridge
             leftPedestalSet.Side = BElementSide.Center;
 
             rightPedestalSet = null;
+            // The group's first-set parameters take the joined set's count and offsets, so a
+            // later division starts from them.
+            CopyParametersFromBearingSets();
         }
 
         /// <summary>
@@ -770,24 +773,35 @@ namespace REX.Bridges.Common.Bridge
             // run before those are overwritten below.
             SplitBearings(leftBearingSet.NOfElements, out nLeft, out nRight);
 
-            // The new right sets are built with nRight, but the left set's count is not reduced
-            // here. The left count only follows NBearings1 when that parameter changes.
+            // The new right sets are built with nRight, and the left set's count is reduced to
+            // nLeft through NBearings1 once the offsets below have been set.
             rightBearinSet = new BBearingSet2(Support, BElementSide.Right, nRight,
                 OffsetFromSupportStation);
             rightPedestalSet = new BBearingPedestalSet(Support, BElementSide.Right,
                 nRight, OffsetFromSupportStation);
+            rightBearinSet.FamilyName = FamilyName;
+            if (FamilyTypeName != null)
+                rightBearinSet.FamilyTypeName = FamilyTypeName;
 
             // Set initial bearing configuration
             double first = leftBearingSet.LeftmostElementOffset;
             double last = leftBearingSet.RightmostElementOffset;
+            double half = leftBearingSet.ElementDistance / 2;
+            // The group's parameters take the sets' values first, so each assignment below
+            // reaches the sets.
+            CopyParametersFromBearingSets();
 
             // Inner offsets of both sets become half the spacing of the joined set, while the
             // outer offsets keep the joined set's first and last values. With a spacing of 3.0,
             // the inner offsets are 1.5.
-            RightmostBearingOffset1Parameter.Value = leftBearingSet.ElementDistance / 2;
+            RightmostBearingOffset1Parameter.Value = half;
             LeftmostBearingOffset1Parameter.Value = first;
             RightmostBearingOffset2Parameter.Value = last;
-            LeftmostBearingOffset2Parameter.Value = leftBearingSet.ElementDistance / 2;
+            LeftmostBearingOffset2Parameter.Value = half;
+            // The spacing above is the joined set's, so the left set turns to the left side only now.
+            leftBearingSet.Side = BElementSide.Left;
+            leftPedestalSet.Side = BElementSide.Left;
+            NBearings1Parameter.Value = nLeft;
         }
 
         /// <summary>
@@ -912,13 +926,13 @@ namespace REX.Bridges.Common.Bridge
 
                 if (prevBearingCntType != bearingSetCount)
                 {
-                    // Going from One toward another count joins the sets, and anything else
-                    // divides them. This is the reverse of what the method names suggest, so any
-                    // change here must keep the call and the stored value consistent.
+                    // Going from One toward another count divides the set, and anything else
+                    // joins them, so any change here must keep the call and the stored value
+                    // consistent.
                     if (prevBearingCntType == BElementSetCount.One)
-                        ConcatBearingSets();
-                    else
                         DivideBearingSets();
+                    else
+                        ConcatBearingSets();
                 }
             }
         }
