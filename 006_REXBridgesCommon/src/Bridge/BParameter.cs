@@ -464,9 +464,9 @@ namespace REX.Bridges.Common.Bridge
                     {
                         _UndoValue = _Value;
                     }
-                    // The handler is attached on every accepted change and detached once in
-                    // OnTransactionEnded, so two changes in one transaction leave one handler
-                    // attached after it ends.
+                    // The handler is detached before it is attached, so several changes in one
+                    // transaction leave a single handler, which OnTransactionEnded detaches.
+                    this.Extension.Transaction.Ended -= OnTransactionEnded;
                     this.Extension.Transaction.Ended += OnTransactionEnded;
                     // The value is stored before validation runs; a rejected value stays in place
                     // until the transaction reports cancellation and OnTransactionEnded restores
@@ -601,7 +601,7 @@ namespace REX.Bridges.Common.Bridge
             if (!string.IsNullOrEmpty(text) && !this.ErrorTexts.Contains(text))
             {
                 _ErrorTextsCore.Add(text);
-                ErrorText = ErrorTexts.ToString();
+                ErrorText = string.Join(Environment.NewLine, ErrorTexts);
             }
         }
 
@@ -1414,6 +1414,7 @@ namespace REX.Bridges.Common.Bridge
             {
                 if (this.UnitType.Equals(BUnitType.Text))
                 {
+                    string oldTextValue = _TextValue;
                     _TextValue = value;
 
                     // Validation and the change notice run here once before the transaction
@@ -1429,10 +1430,11 @@ namespace REX.Bridges.Common.Bridge
                     // undo text is taken only once per transaction.
                     if (!_UndoTextValueSet)
                     {
-                        _UndoTextValue = _TextValue;
+                        _UndoTextValue = oldTextValue;
+                        _UndoTextValueSet = true;
                         this.Extension.Transaction.Ended += OnTransactionEnded;
                         // Changing between null and an empty string does not count as a change.
-                        if (_TextValue != value && (!string.IsNullOrEmpty(value) || !string.IsNullOrEmpty(_TextValue)))
+                        if (oldTextValue != value && (!string.IsNullOrEmpty(value) || !string.IsNullOrEmpty(oldTextValue)))
                         {
                             _TextValue = value;
                             if (this.UserTextValidation(value, null))
