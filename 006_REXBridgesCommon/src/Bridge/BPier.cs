@@ -743,7 +743,6 @@ namespace REX.Bridges.Common.Bridge
                         leftWith1 = rightWith1;
                         rightWith1 = temp;  
                         skewAngle = -skewAngle; 
-                        skewAngle = 0.0;
                 }
 
                 // Create
