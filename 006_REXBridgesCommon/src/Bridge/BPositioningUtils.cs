@@ -53,8 +53,9 @@ namespace REX.Bridges.Common.Bridge
                 // This holds the index of the last point placed on the left slope. Right-side
                 // points count on from it, so the right slope restarts its spacing at its own edge
                 // offset.
-                int i_break = 0;
-                for (int i = 0; i < noOfPointsNeeded; i++)
+                int start = noOfPointsNeeded == 1 ? 1 : 0;
+                int i_break = -start;
+                for (int i = start; i < noOfPointsNeeded + start; i++)
                 {
                     // Horizontal distance from the left edge decides the slope. While it is still
                     // within DistanceLeft, the point goes on the left slope.
@@ -143,10 +144,9 @@ namespace REX.Bridges.Common.Bridge
 
             BXyz unitDirect = direct / direct.Length;
 
-            // The left half uses AngleRight and the right half uses AngleLeft for the slope
-            // correction.
-            BXyz firstPointDirect = left + unitDirect * leftmostPointOffset1 / Math.Cos(-crossSection.AngleRight);
-            BXyz lastPointDirect = middle - unitDirect * rightmostPointOffset1 / Math.Cos(-crossSection.AngleRight);
+            // The left half uses AngleLeft and the right half AngleRight for the slope correction.
+            BXyz firstPointDirect = left + unitDirect * leftmostPointOffset1 / Math.Cos(-crossSection.AngleLeft);
+            BXyz lastPointDirect = middle - unitDirect * rightmostPointOffset1 / Math.Cos(-crossSection.AngleLeft);
 
             BXyz d = lastPointDirect - firstPointDirect;
 
@@ -175,8 +175,8 @@ namespace REX.Bridges.Common.Bridge
 
             unitDirect = direct / direct.Length;
 
-            firstPointDirect = left + unitDirect * leftmostPointOffset2 / Math.Cos(-crossSection.AngleLeft);
-            lastPointDirect = middle - unitDirect * rightmostPointOffset2 / Math.Cos(-crossSection.AngleLeft);
+            firstPointDirect = left + unitDirect * leftmostPointOffset2 / Math.Cos(-crossSection.AngleRight);
+            lastPointDirect = middle - unitDirect * rightmostPointOffset2 / Math.Cos(-crossSection.AngleRight);
 
             d = lastPointDirect - firstPointDirect;
 
@@ -243,9 +243,10 @@ namespace REX.Bridges.Common.Bridge
         /// <summary>
         /// Returns signed offsets from the alignment. They start at DistanceLeft minus the left
         /// offset and step down by the spacing. A single element gets offset 0. For example,
-        /// DistanceLeft 6, left offset 1 and spacing 2.5 give 5, 2.5, 0 and so on.
+        /// DistanceLeft 6, left offset 1 and spacing 2.5 give 5, 2.5, 0 and so on. A left or right
+        /// side spreads the elements over its own half only, a right side starting at the alignment.
         /// </summary>
-        public static List<double> GetElementSideOffsets(Geometry.BCrossSection cs, double leftElementOffset, double rightElementOffset, int nOfElements)
+        public static List<double> GetElementSideOffsets(Geometry.BCrossSection cs, double leftElementOffset, double rightElementOffset, int nOfElements, BElementSide side)
         {
             List<double> ret = new List<double>();
 
@@ -257,7 +258,9 @@ namespace REX.Bridges.Common.Bridge
             {
                 double space = GetElementDistanceOnSupportCrossSection(cs, leftElementOffset, rightElementOffset,
                     nOfElements, BElementSide.Center);
-                double current = cs.DistanceLeft - leftElementOffset;
+                if (side.IsLeftOrRight())
+                    space = ((side.IsLeft() ? cs.DistanceLeft : cs.DistanceRight) - leftElementOffset - rightElementOffset) / (nOfElements - 1);
+                double current = (side.IsRight() ? 0 : cs.DistanceLeft) - leftElementOffset;
                 for (int i = 0; i < nOfElements; i++)
                 {
                     ret.Add(current);
