@@ -53,8 +53,8 @@ namespace REX.Bridges.Common.Bridge.Revit
         good &= result;
       }
 
-      // The combined result in good is not returned; callers always get true.
-      return true;
+      // The combined result in good is returned to callers.
+      return good;
     }
 
     public virtual IEnumerable<BElement> GetElementsRevit()
