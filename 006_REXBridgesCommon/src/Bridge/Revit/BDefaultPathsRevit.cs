@@ -154,7 +154,7 @@ namespace REX.Bridges.Common.Bridge.Revit
 			/// no extension. The file extension is not part of this string.
 			/// </summary>
 			public static BDefaultPathRevit OneSlopeOneBent
-				= new BDefaultPathRevit("Pier\\OneSlope1Bent\\Metric\\M_Bent_slope_modified", "Pier\\OneSlope1Bent\\I_Bent_slope_modified");
+				= new BDefaultPathRevit("Pier\\OneSlope1Bent\\Metric\\M_Bent_slope_modified", "Pier\\OneSlope1Bent\\Imperial\\I_Bent_slope_modified");
 
 			public static BDefaultPathRevit TwoSlopesOneBent
 				= new BDefaultPathRevit("Pier\\TwoSlopes1Bent\\Metric\\M_Pier_two_slopes_cap", "Pier\\TwoSlopes1Bent\\Imperial\\I_Pier_two_slopes_cap");
