@@ -119,8 +119,8 @@ namespace REX.Bridges.Common.Bridge.Revit
             Double rightAngle = Element.Bridge.GetRightAngle(Element, crossSection.Station, crossSection.SkewAngle, 0);
             AdbrinoZaParameterCore(result, "RightAngle", rightAngle);
 
-            // Depth
-            Double height = Element.GetHeight(crossSection.Station);
+            // Depth, as the update writes it
+            Double height = Element.GetHeightMin(crossSection.Station);
             AdbrinoZaParameterCore(result, "Depth", height);
 
             return result;
