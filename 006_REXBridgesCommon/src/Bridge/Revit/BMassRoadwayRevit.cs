@@ -54,9 +54,9 @@ namespace REX.Bridges.Common.Bridge.Revit
          AdbrinoZaParameterCore(validationParams, "LeftAngle", angleLeft);
          double angleRight = crossSection.AngleRight;
          AdbrinoZaParameterCore(validationParams, "RightAngle", angleRight);
-         // GetHeight is used here, but the update uses GetHeightMin. On a variable-height deck the
-         // two values can differ at the same station.
-         double depth = Element.GetHeight(crossSection.Station);
+         // GetHeightMin is used here, as in the update. On a variable-height deck GetHeight and
+         // GetHeightMin can differ at the same station.
+         double depth = Element.GetHeightMin(crossSection.Station);
          AdbrinoZaParameterCore(validationParams, "Depth", depth);
          return validationParams;
       }
