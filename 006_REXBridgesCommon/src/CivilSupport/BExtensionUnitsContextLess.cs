@@ -74,11 +74,11 @@ namespace REX.Bridges.Common.CivilSupport
 			string unit2Use = unit;
 			double value2Use = value;
 
-			// Decimetres are handled by dividing by ten and passing cm to REX.
+			// Decimetres are handled by multiplying by ten and passing cm to REX.
 			if (unit == REX.Bridges.Common.CivilSupport.AbstractUnitsProvider.UnitSymbolDecimeter)
 			{
 				unit2Use = REX.Bridges.Common.CivilSupport.AbstractUnitsProvider.UnitSymbolCentimeter;
-				value2Use = value / 10; // Use cm for REX
+				value2Use = value * 10; // Use cm for REX
 			}
 
 			return Extension.Units.Calculate(value2Use, 1, enumUnit, unit2Use, REX.Bridges.Common.CivilSupport.AbstractUnitsProvider.UnitSymbolMeter);
