@@ -48,10 +48,10 @@ namespace REX.Bridges.Common.Collections
 			//        the widest list possible ... I could use bases.ConvertAll<string>
 			//        but it is cleaner looking the way I have done it here.
 			string[] sTemp = new string[items.Count];
-			// Null elements throw NullReferenceException when ToString is called on them. An empty
+			// Null elements give empty entries, as with String.Join. An empty
 			// list gives an empty string.
 			for (int iIndex = 0; (iIndex < sTemp.Length); iIndex++) {
-				sTemp[iIndex] = items[iIndex].ToString();
+				sTemp[iIndex] = (items[iIndex] == null) ? null : items[iIndex].ToString();
 			}
 			string sReturn = String.Join(separator, sTemp);
 			return sReturn;
@@ -114,6 +114,7 @@ namespace REX.Bridges.Common.Collections
 	{
 		#region Private Fields
 		private BReadOnlyCollection<T> _ReadOnly;
+		private int _MoveIndex = -1;
 		#endregion
 
 		#region Constructors
@@ -137,7 +138,12 @@ namespace REX.Bridges.Common.Collections
 		public void Move(int index, int newIndex)
 		{
 			T item = this[index];
-			Move(item, newIndex);
+			_MoveIndex = index;
+			try {
+				Move(item, newIndex);
+			} finally {
+				_MoveIndex = -1;
+			}
 		}
 
 		public void Move(T item, int newIndex)
@@ -172,19 +178,17 @@ namespace REX.Bridges.Common.Collections
 		protected virtual void MoveItem(T item, int newIndex)
 		{
 			bool cancel;
-			// Move reports index 0 and oldIndex 0 rather than the real positions.
-			OnListChanging(ListChangedType.ItemMoved, 0, 0, item, out cancel);
+			// The index given to Move(int, int) is used when set; otherwise IndexOf finds
+			// the first equal item.
+			int iIndex = (_MoveIndex >= 0) ? _MoveIndex : this.IndexOf(item);
+			OnListChanging(ListChangedType.ItemMoved, newIndex, iIndex, item, out cancel);
 			if (cancel == false) {
-				// IndexOf finds the first equal item, so with duplicates the first occurrence
-				// moves rather than the one at the index given to Move(int, int).
-				int iIndex = this.IndexOf(item);
-				// The base remove raises no removal notification; the reinsert goes through
-				// InsertItem and so also raises ItemAdded, and a cancel there drops the item.
+				// The base remove and reinsert raise no notifications of their own.
 				base.RemoveItem(iIndex);
 				// newIndex counts positions after the removal; one greater than the last position
 				// is accepted and appends.
-				this.InsertItem(newIndex, item);
-				OnListChanged(ListChangedType.ItemMoved, 0, 0, item);
+				base.InsertItem(newIndex, item);
+				OnListChanged(ListChangedType.ItemMoved, newIndex, iIndex, item);
 			}
 		}
 
