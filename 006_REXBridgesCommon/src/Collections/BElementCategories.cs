@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Runtime.Serialization;
 using System.Runtime.Serialization.Formatters.Binary;
 using System.IO;
 using System.Linq;
@@ -48,6 +49,7 @@ namespace REX.Bridges.Common.Collections
         public static List<IBElementCategoryType> Deserialize(string categoryTypes)
         {
            BinaryFormatter binaryFormatter = new BinaryFormatter();
+           binaryFormatter.Binder = new CategoryTypesBinder();
            List<IBElementCategoryType> categoryTypesCollection = null;
            byte[] imageBytes = Convert.FromBase64String(categoryTypes);
 
@@ -62,6 +64,20 @@ namespace REX.Bridges.Common.Collections
                 categoryTypesCollection = deserializedObj as List<IBElementCategoryType>;
             }
             return categoryTypesCollection;
+        }
+
+        private sealed class CategoryTypesBinder : SerializationBinder
+        {
+            public override Type BindToType(string assemblyName, string typeName)
+            {
+                Type type = Type.GetType(typeName + ", " + assemblyName, false);
+                if (type != null && (type == typeof(List<IBElementCategoryType>) || type == typeof(IBElementCategoryType[])
+                    || type.IsPrimitive || type.IsEnum || type == typeof(string) || typeof(IBElementCategoryType).IsAssignableFrom(type)))
+                {
+                    return type;
+                }
+                throw new SerializationException("Unexpected type: " + typeName);
+            }
         }
 
         protected override void ClearItems()
