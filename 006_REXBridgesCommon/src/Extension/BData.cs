@@ -107,6 +107,7 @@ namespace REX.Bridges.Common.Extension
     {
       // Instantiate data serialization object
       DataSerializableRef = NewDataSerializable();
+      bool saved = true;
 
       // Serialize the data
       if (DataSerializableRef != null)
@@ -122,6 +123,7 @@ namespace REX.Bridges.Common.Extension
         }
         catch (Exception serializationException)
         {
+          saved = false;
           string message = "Failed try of serialization type: " +
                            DataSerializationType;
           serializationException.GetType();
@@ -133,8 +135,8 @@ namespace REX.Bridges.Common.Extension
         dataFormater.Context = context;
       }
 
-      // Return success.
-      return true;
+      // Return result.
+      return saved;
     }
 
     public virtual bool Serialize(
@@ -267,7 +269,8 @@ namespace REX.Bridges.Common.Extension
     {
       if (Bridge != null)
       {
-        ExtensionData.DeleteBridge();
+        if (ExtensionData != null)
+          ExtensionData.DeleteBridge();
         Bridge = null;
         Serialize(BDataSerializationType.RoadAnbrinoZa);
       }
@@ -279,7 +282,8 @@ namespace REX.Bridges.Common.Extension
     {
       if (Road != null)
       {
-        ExtensionData.DeleteRoad();
+        if (ExtensionData != null)
+          ExtensionData.DeleteRoad();
         Road = null;
       }
 
