@@ -169,7 +169,7 @@ namespace REX.Bridges.Common.Extension
       foreach (var bridgeClass in result)
       {
 
-        REXAccessibility.LoadStandardExtension(Path.GetFileNameWithoutExtension(bridgeClass));
+        REXAccessibility.LoadStandardExtension(bridgeClass);
 
       }
 
@@ -192,7 +192,7 @@ namespace REX.Bridges.Common.Extension
         var fileName = string.Empty;
         foreach (var file in files)
         {
-          var temp = Path.GetFileNameWithoutExtension(file);
+          var temp = file;
           if (name == temp)
           {
             fileName = file;
