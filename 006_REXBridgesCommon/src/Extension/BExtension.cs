@@ -318,7 +318,7 @@ namespace REX.Bridges.Common.Extension
                     this.Bridge = this.NewBridge();
                     this.Bridge.BridgeProduct.CanRefresh();
                 }
-                else if (this.Errors.Count == 0)
+                else if (this.Bridge != null && this.Errors.Count == 0)
                 {
                     Type bridgeType = this.Bridge.GetType();
                     string assemblyName = bridgeType.Assembly.GetName().Name;
