@@ -214,12 +214,18 @@ namespace REX.Bridges.Common.Extension
             }
 
             /// <summary>
-            /// When the item is not found, IndexOf returns -1 and RemoveAt(-1) throws
-            /// ArgumentOutOfRangeException instead of returning false.
+            /// When the item is not found, IndexOf returns -1 and nothing is removed; the result
+            /// is false.
             /// </summary>
             public bool Remove(ErrorItem item)
             {
-                RemoveAt(IndexOf(item));
+                int index = IndexOf(item);
+                if (index < 0)
+                {
+                    return false;
+                }
+
+                RemoveAt(index);
                 // Returns true only when no entry with the same Name is left, so with duplicate
                 // names a successful removal can still return false.
                 bool result = IndexOf(item) < 0;
