@@ -70,7 +70,7 @@ namespace REX.Bridges.Common.Extension
                         {
                             string strName = Autodesk.REX.Common.REXXMLHelper.GetAttributeAsString(Node.ChildNodes[i], "Name");
 
-                            XmlAttribute CNattr = Node.Attributes["CountryKit"];
+                            XmlAttribute CNattr = Node.ChildNodes[i].Attributes["CountryKit"];
                             Autodesk.REX.Common.REXRegional regional = base.ThisExtension.System.RegionalSettings.Regional;
                             if (CNattr != null)
                             {
