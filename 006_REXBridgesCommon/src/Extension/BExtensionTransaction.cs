@@ -74,6 +74,7 @@ namespace REX.Bridges.Common.Extension
             {
                 this.IsStartedCore = false;
                 cancel |= this.IsCancelled;
+                this.IsCancelledCore = false;
                 EventHandler<BExtensionTransactionEndedEventArgs> ended = this.EndedCore;
                 if (ended != null)
                 {
