@@ -105,7 +105,10 @@ namespace REX.Bridges.Common.Extension
         /// </summary>
         public virtual void Close()
         {
-            ApplicationCore.Close();
+            if (null != ApplicationCore)
+            {
+                ApplicationCore.Close();
+            }
             
             ApplicationInstanceCore.FreeExtension();
             
