@@ -1310,8 +1310,8 @@ namespace REX.Bridges.Common.Extension.Revit
         }
 
         /// <summary>
-        /// Returns the last level found, creating a new level at elevation 0 whenever a level is
-        /// not at 0 and also when the model has no levels at all.
+        /// Returns the first level found at elevation 0, creating a new level at elevation 0 only
+        /// when the model has no such level.
         /// </summary>
         public virtual Level GetLevelZero()
         {
@@ -1324,10 +1324,13 @@ namespace REX.Bridges.Common.Extension.Revit
                 // The exact type check leaves out classes derived from Level.
                 if (iterator.Current.GetType() == typeof(Level))
                 {
-                    zeroLevel = (Level)iterator.Current;
+                    Level level = (Level)iterator.Current;
 
-                    if (zeroLevel.ProjectElevation != 0.0)
-                        zeroLevel = Document.Create.NewLevel(0.0);
+                    if (level.ProjectElevation == 0.0)
+                    {
+                        zeroLevel = level;
+                        break;
+                    }
                 }
             }
 
