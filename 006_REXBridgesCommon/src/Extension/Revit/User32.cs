@@ -186,15 +186,15 @@ namespace REX.Bridges.Common.Extension.Revit
             private Flags() {}
 
             /// <summary>
-            /// These are not bit flags as numbered here; SkipOwnThread is 3, the sum of the two
-            /// values before it.
+            /// These are the Win32 WINEVENT_* values; OutOfContext is zero and the others are
+            /// single bits.
             /// </summary>
             public enum WinEvent
             {
-                InContext       = 0,
-                OutOfContext    = 1,
+                InContext       = 4,
+                OutOfContext    = 0,
                 SkipOwnProcess  = 2,
-                SkipOwnThread   = 3,
+                SkipOwnThread   = 1,
             }
         }
         #endregion
@@ -207,7 +207,7 @@ namespace REX.Bridges.Common.Extension.Revit
         public sealed class WinEvent : IDisposable
         {
             /// <summary>
-            /// Not used by the hook call below, which passes Flags.WinEvent.InContext.
+            /// Not used by the hook call below, which passes Flags.WinEvent.OutOfContext.
             /// </summary>
             const uint WINEVENT_OUTOFCONTEXT = 0x00000000;
             
@@ -296,9 +296,9 @@ namespace REX.Bridges.Common.Extension.Revit
                 // to root a delegate.
                 _processDelegate = this.OnWinEvent;
 
-                // With the in-context flag and no module handle, the callback runs on the thread
+                // With the out-of-context flag and no module handle, the callback runs on the thread
                 // that set the hook, so that thread needs a message loop for events to arrive.
-                _eventHook = User32.SetWinEventHook(minEvent, maxEvent, IntPtr.Zero, _processDelegate, 0, 0, Flags.WinEvent.InContext);
+                _eventHook = User32.SetWinEventHook(minEvent, maxEvent, IntPtr.Zero, _processDelegate, 0, 0, Flags.WinEvent.OutOfContext);
 
                 // A zero handle means the hook was not set; Win32Exception picks up the last Win32
                 // error.
