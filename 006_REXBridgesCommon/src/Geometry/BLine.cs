@@ -96,7 +96,17 @@ namespace REX.Bridges.Common.Geometry
       }
       else
       {
-        // This line is vertical and the other is not, so the result is always false here.
+        // This line is vertical and the other is not, so the other line's Y at this line's X is
+        // tested against this line's Y range.
+        double miny = Math.Min(Start.Y, End.Y);
+        double maxy = Math.Max(Start.Y, End.Y);
+        double y = line.Start.Y + (Start.X - line.Start.X) * (line.End.Y - line.Start.Y) / (line.End.X - line.Start.X);
+
+        if (y >= miny && y <= maxy)
+        {
+          return true;
+        }
+
         return false;
       }
 
