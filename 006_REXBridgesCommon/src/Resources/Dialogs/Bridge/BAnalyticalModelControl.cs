@@ -11,6 +11,7 @@ using REX.Bridges.Common.Utilities;
 using REX.Bridges.Common.Resources.Strings;
 
 using System.ComponentModel;
+using System.Globalization;
 
 using System.Drawing;
 using System.Drawing.Drawing2D;
@@ -379,7 +380,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
 				double angle = 0;
 				if (!String.IsNullOrEmpty(txtValue2.Text))
 				{
-					angle = Convert.ToDouble(txtValue2.Text);
+					angle = Convert.ToDouble(txtValue2.Text, CultureInfo.InvariantCulture);
 				}
 				// The angle box is in degrees and the cross-section call takes radians, e.g. 90
 				// becomes about 1.5708.
@@ -387,7 +388,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
 				double length = 0;
 				if (!String.IsNullOrEmpty(txtValue1.Text))
 				{
-					length = Convert.ToDouble(txtValue1.Text);
+					length = Convert.ToDouble(txtValue1.Text, CultureInfo.InvariantCulture);
 				}
 				BCrossSection pln = this.Extension.Bridge.RoadWrapper.GetCrossSection(length, angle);
 				foreach (var element in this.Extension.Bridge.GetElements(pln))
