@@ -332,7 +332,8 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge {
 			BEx.RefreshDisplayIndexes(this._PiersDataGridView);
 
 			if (!DesignMode) { //--- condition for functionality in loading bridge	
-				this._ViewRoad.RotateNorthPicture(Extension.Data.Road.ZRotationRad);
+				if (this.Extension.Data.Road != null)
+					this._ViewRoad.RotateNorthPicture(Extension.Data.Road.ZRotationRad);
 
 				this.Extension.Data.BridgeChanging += new EventHandler(this.OnExtensionDataBridgeChanging);
 				this.Extension.Data.BridgeChanged += new EventHandler(this.OnExtensionDataBridgeChanged);
