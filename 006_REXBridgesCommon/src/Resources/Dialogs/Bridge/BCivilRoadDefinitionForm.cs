@@ -382,6 +382,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
 
             // When bridge defaults exist, the first profile whose name matches the stored one is
             // selected.
+            bool foundDefault = false;
             if( defaults != null )
             {
                 foreach( ComboItem item in topologyProfileCombo.Items )
@@ -390,15 +391,17 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
                         item.DisplayName == defaults.Profile() )
                     {
                         topologyProfileCombo.SelectedItem = item;
+                        foundDefault = true;
 
                         break;
                     }
                 }
             }
             
-            // This pass selects the first profile that is not the baseline's own. If every entry
-            // is that profile, the selection made by the data source binding is kept.
-            if( topologyProfileCombo.Items.Count > 0 )
+            // When no stored profile matched, this pass selects the first profile that is not the
+            // baseline's own. If every entry is that profile, the selection made by the data
+            // source binding is kept.
+            if( !foundDefault && topologyProfileCombo.Items.Count > 0 )
             {
                 foreach( ComboItem combo in names )
                 {
@@ -610,11 +613,10 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
 
             ExtendedRegion region = corridorRegionCombo.SelectedItem as ExtendedRegion;
 
-            // SetError reports a warning and closes the extension, but execution still continues
-            // below.
-            if (region == null) { SetError(BCivilIntegration.errorRegionNotSelected); }
+            // SetError reports a warning and closes the extension, and nothing further is done.
+            if (region == null) { SetError(BCivilIntegration.errorRegionNotSelected); return; }
             ExtendedBaseline baseLine = corridorBaseLineCombo.SelectedItem as ExtendedBaseline;
-            if (baseLine == null) { SetError(BCivilIntegration.errorBaseLine); }
+            if (baseLine == null) { SetError(BCivilIntegration.errorBaseLine); return; }
             ComboItem profile = topologyProfileCombo.SelectedItem as ComboItem;
             ComboItem corridor = corridorCombo.SelectedItem as ComboItem;
 
