@@ -568,7 +568,10 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
 			this.Text = (this.Element == null) ? (null) : (this.Element.Name);
 
 			// Link Element.NameChanged to OnElementNameChanged
-			Element.NameChanged += new EventHandler(OnElementNameChanged);
+			if (this.Element != null)
+			{
+				Element.NameChanged += new EventHandler(OnElementNameChanged);
+			}
 
 			// Invoke event
 			base.OnElementChanged();
@@ -589,7 +592,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
 			if (this.Extension.ProductType == REXInterfaceType.Revit)
 			{
 				// Set the visible of label to the proper value...
-				if (this.Element.HasMoreParameters)
+				if (this.Element != null && this.Element.HasMoreParameters)
 				{
 					LinkLabelsControlCore.MoreParametersLinkLabelEnabled = true;
 					LinkLabelsControlCore.MoreParametersLinkLabelVisible = true;
@@ -602,15 +605,18 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
 			}
 
 			// Refresh element CheckBoxesControlCore only
-			SetCheckBoxesControlCore();
+			if (this.Element != null)
+			{
+				SetCheckBoxesControlCore();
+			}
 
 			#region Hack to update CopyFromFirst and CheckBoxControlCore
 
 			if (_Element != null)
 			{
-				// PropertyChanged is subscribed each time the element changes without removing the
-				// earlier subscription. Re-assigning the same element twice doubles the check-box
-				// refresh per notification.
+				// PropertyChanged is subscribed each time this runs; the Element setter removes it
+				// from the old element, but a second run for the same element (OnExtensionChanged)
+				// doubles the check-box refresh per notification.
 				_Element.PropertyChanged += new PropertyChangedEventHandler(_Element_PropertyChanged);
 			}
 
@@ -692,6 +698,13 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
 				// until the element is set again after handle creation.
 				if (_Element != value)
 				{
+					// The old element's handlers are removed, so its later changes no longer reach
+					// this control.
+					if (_Element != null)
+					{
+						_Element.NameChanged -= OnElementNameChanged;
+						_Element.PropertyChanged -= _Element_PropertyChanged;
+					}
 					_Element = value;
 
 					// Assigning the element before the handle is created leaves the tab title,
