@@ -120,7 +120,14 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
         ReadOnlyCollection<string> familyTypeNames = this.Element.Revit.FamilyTypeNames;
         if (this.FamilyTypeNameComboBoxCore.DataSource != familyTypeNames)
         {
+          this._SettingValue = true;
           this.FamilyTypeNameComboBoxCore.DataSource = familyTypeNames;
+          this._SettingValue = false;
+          // A type that the new family lacks gives way to the first listed one.
+          if (familyTypeNames.Count > 0 && familyTypeNames.IndexOf(this.Element.Revit.FamilyTypeName) < 0)
+          {
+            this.OnFamilyTypeNameChanged();
+          }
           // With one type or none there is nothing to choose, so the box is disabled.
           this.FamilyTypeNameComboBoxCore.Enabled = (familyTypeNames.Count > 1);
         }
@@ -150,12 +157,15 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
     }
 
     /// <summary>
-    /// This handler has no guard flag, so binding a new type list can write the element's type name
-    /// back to it.
+    /// Ignores the index changes raised while a new type list is being bound.
     /// </summary>
     protected virtual void OnFamilyTypeNameComboBoxSelectedIndexChanged(object sender, EventArgs e)
     {
-      this.OnFamilyTypeNameChanged();
+      // Check if we are not setting the value programmatically
+      if (this._SettingValue == false)
+      {
+        this.OnFamilyTypeNameChanged();
+      }
     }
 
     /// <summary>
@@ -192,6 +202,11 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
         // Assigning the same element does nothing, so handlers are not attached twice.
         if (this.Element != value)
         {
+          if (this._Element != null)
+          {
+            this._Element.PropertyChanged -= OnElementPropertyChanged;
+          }
+
           this._Element = value;
 
           this.OnElementChanged();
