@@ -97,8 +97,8 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
 
 			if ( (object)this.Element != null )
 			{
-				// The handler is attached on every change of element and never detached from the
-				// previous one, so an earlier element can still trigger refreshes.
+				// The handler is attached on every change of element; the setter detaches it from
+				// the previous one.
 				this.Element.CategoriesChanged += OnElementCategoriesChanged;
 			}
 		}
@@ -129,7 +129,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
 		{
 			// The controls are disposed before the collection and the group list are cleared, so
 			// no group panel outlives a refresh.
-			foreach ( Control control in this.Controls ) control.Dispose();
+			for ( int i = this.Controls.Count - 1; i >= 0; i-- ) this.Controls[ i ].Dispose();
 
 			GroupControlsByNameCore.Clear();
 			this.Controls.Clear();
@@ -186,6 +186,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
 				// Reference comparison, so assigning the same element again causes no refresh.
 				if ( (object)_element != (object)value )
 				{
+					if ( (object)_element != null ) _element.CategoriesChanged -= OnElementCategoriesChanged;
 					_element = value;
 					OnElementChanged();
 				}
