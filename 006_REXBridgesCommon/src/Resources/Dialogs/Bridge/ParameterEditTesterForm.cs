@@ -20,7 +20,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
         private IBParameter bParameter;
         #endregion
 
-        public ParameterEditTesterForm() : base() { }
+        public ParameterEditTesterForm() : base() { InitializeComponent(); }
         public ParameterEditTesterForm(BExtension Ext)
             : base(Ext)
         {
