@@ -371,7 +371,7 @@ public class BDataGridViewComboBoxCell : BDataGridViewCell
                 control.Width = borderBounds.Width;
                 // Item height follows the available content height so the drawn combo box fills
                 // the cell.
-                control.ItemHeight = this.GetItemHeightCore(borderBounds.Height);
+                control.ItemHeight = Math.Max(1, this.GetItemHeightCore(borderBounds.Height));
 
                 Rectangle bounds = new Rectangle(0, 0, borderBounds.Width, borderBounds.Height);
                 // Zero-size cells are skipped, because a Bitmap cannot have zero width or height.
@@ -400,7 +400,7 @@ public class BDataGridViewComboBoxCell : BDataGridViewCell
         }
         if (obj2 != null)
         {
-            obj2.ItemHeight = this.GetItemHeightCore(editPanelBounds.Height);
+            obj2.ItemHeight = Math.Max(1, this.GetItemHeightCore(editPanelBounds.Height));
             obj2.Width = editPanelBounds.Width;
         }
     }
