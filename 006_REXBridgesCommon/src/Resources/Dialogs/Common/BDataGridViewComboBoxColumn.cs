@@ -123,9 +123,15 @@ public class BDataGridViewComboBoxColumn : BDataGridViewColumn<BDataGridViewComb
             {
                 this.CellTemplateCasted.UnitType = value;
                 // Dropping the painting control makes it be created again on its next use.
-                this._paintingControl = null;
+                if (this._paintingControl != null)
+                {
+                    this._paintingControl.Dispose();
+                    this._paintingControl = null;
+                }
                 if (this.DataGridView != null)
                 {
+                    this.PaintingControl.Location = new Point(-100, -100);
+                    this.PaintingControl.Parent = this.DataGridView;
                     var rows = this.DataGridView.Rows;
                     for (int i = 0; i < rows.Count; i++)
                     {
