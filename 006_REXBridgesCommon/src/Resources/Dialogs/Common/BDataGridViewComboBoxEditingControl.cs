@@ -230,12 +230,11 @@ namespace REX.Bridges.Common.Resources.Dialogs.Common
         bool IDataGridViewEditingControl.EditingControlWantsInputKey(Keys keyData, bool dataGridViewWantsInputKey)
         {
             // Let the combo box handle the keys listed when Alt is pressed.
-            if ((keyData & Keys.Up) == Keys.Up || (keyData & Keys.Down) == Keys.Down || (keyData & Keys.End) == Keys.End
-                || (keyData & Keys.Home) == Keys.Home || (keyData & Keys.Left) == Keys.Left || (keyData & Keys.Right) == Keys.Right)
+            if ((keyData & Keys.KeyCode) == Keys.Up || (keyData & Keys.KeyCode) == Keys.Down || (keyData & Keys.KeyCode) == Keys.End
+                || (keyData & Keys.KeyCode) == Keys.Home || (keyData & Keys.KeyCode) == Keys.Left || (keyData & Keys.KeyCode) == Keys.Right)
             {
                 // Arrow, Home and End keys go to the grid for cell navigation unless Alt is held.
-                // These are tested as bit masks, so some other keys that share those bits also
-                // match here.
+                // These are compared by key code, so only these keys match here.
                 if ((keyData & Keys.Alt) != Keys.Alt)
                 {
                     return false;
