@@ -266,7 +266,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Common {
 
         /// <summary>
         /// After the base stores the value, a bool Value syncs the Checked bit and the column. True
-        /// makes this row the column's checked row, and false sets the column's CheckedIndex to -1.
+        /// makes this row the column's checked row, and false on the checked row sets the column's CheckedIndex to -1.
         /// Non-bool values change neither.
         /// </summary>
         protected override bool SetValue(int rowIndex, object value) {
@@ -280,7 +280,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Common {
                 }
                 else {
                     RadioButtonState &= ~RadioButtonStates.Checked;
-                    if (RadioButtonColumn != null) {
+                    if (RadioButtonColumn != null && RadioButtonColumn.CheckedIndex == rowIndex) {
                         RadioButtonColumn.CheckedIndex = -1;
                     }
                 }
