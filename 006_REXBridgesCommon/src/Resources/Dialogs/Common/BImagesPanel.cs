@@ -25,6 +25,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Common
         /// </summary>
         /// <param name="extension">The <see cref="BExtension"/> object that owns this control.</param>
         public BImagesPanel(BExtension extension)
+            : base(extension)
         {
             Initialize();
         }
