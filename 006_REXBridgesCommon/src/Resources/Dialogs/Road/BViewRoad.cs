@@ -1419,7 +1419,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Road
                     panelCanvas.Invalidate(_invalidate);
                     return;
                 }
-                if (e.Button == MouseButtons.Middle)
+                if (e.Button == MouseButtons.Middle && convCooor != null)
                 {
                     // Pan: the land offset between the last and the current mouse positions is
                     // subtracted from both corners, so the content follows the cursor.
@@ -1663,6 +1663,10 @@ namespace REX.Bridges.Common.Resources.Dialogs.Road
                 {
                     isSelectingZone = false;
                     isZoneMoving = false;
+                    if (convCooor == null)
+                    {
+                        return;
+                    }
                     //========Conver point land correct.
                     PointF pointLeftBottom = new PointF(), pointRightTop = new PointF();
                     pointLeftBottom.X = Math.Min(mouseDownLocation.X, mouseMoveLocation.X);
@@ -1986,11 +1990,11 @@ namespace REX.Bridges.Common.Resources.Dialogs.Road
                 double landMinY = ((TemporaryXYZ)convCooor.LandMin).Y;
                 double landMaxX = ((TemporaryXYZ)convCooor.LandMax).X;
                 double landMaxY = ((TemporaryXYZ)convCooor.LandMax).Y;
-                // The step is (1 - a) times a difference of absolute values, which is negative for
+                // The step is (1 - a) times the displayed width, which is negative for
                 // a > 1. For land 0..100 and a = 1.2 the step is -20: zoom in gives 20..80 and
                 // zoom out gives -20..120.
-                double incrementX = (Math.Abs(landMaxX) - Math.Abs(landMinX)) * (1 - a);
-                double incrementY = (Math.Abs(landMaxY) - Math.Abs(landMinY)) * (1 - a);
+                double incrementX = (landMaxX - landMinX) * (1 - a);
+                double incrementY = (landMaxY - landMinY) * (1 - a);
                 RoadDataModel.Common.SpaceXYZ spaceMin = new RoadDataModel.Common.SpaceXYZ();
                 RoadDataModel.Common.SpaceXYZ spaceMax = new RoadDataModel.Common.SpaceXYZ();
                 if (zooming == ZoomType.Out)
@@ -2105,6 +2109,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Road
                             item.ColorItem = colors[idAlignment];
                         }
                         item.CrossSections = roads[indexRoad].Alignments[idAlignment].PureCrossectionsList;
+                        BindingList<RoadDataModel.Road.CrossSection> _listCrossSection = new BindingList<RoadDataModel.Road.CrossSection>();
                         List<RoadDataModel.Common.SpaceXYZ> _listPoints = new List<RoadDataModel.Common.SpaceXYZ>();
                         List<double?> _listAngle = new List<double?>();
                         double[] _parametersX = null;
@@ -2115,11 +2120,12 @@ namespace REX.Bridges.Common.Resources.Dialogs.Road
                         foreach (RoadDataModel.Road.CrossSection idemCrossSection in crossSectionCollection)
                         {
                             dStation = idemCrossSection.Sta;
-                            // Stations that have no point on the alignment are skipped, so points
-                            // and angles can be fewer than the cross sections.
+                            // Stations that have no point on the alignment are skipped together
+                            // with their cross sections, so points, angles and sections stay aligned.
                             RoadDataModel.Common.SpaceXYZ _Xyz = ((BaseAlignment)roads[indexRoad].Alignments[idAlignment]).GetPointAtLength(dStation, null);
                             if (_Xyz != null)
                             {
+                                _listCrossSection.Add(idemCrossSection);
                                 if (_Xyz.HorizontalSegment != null)
                                 {
                                     _parametersX = ((IElement)_Xyz.HorizontalSegment).GetTangentParameters(_Xyz);
@@ -2142,6 +2148,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Road
                         {
                             item.LandXyz = _listPoints;
                             item.AngleLists = _listAngle;
+                            item.CrossSections = _listCrossSection;
                             item.LandMax = GetExtremePoint(item.LandXyz, true);
                             item.LandMin = GetExtremePoint(item.LandXyz, false);
                             shapes.Add(item);
@@ -2427,15 +2434,18 @@ namespace REX.Bridges.Common.Resources.Dialogs.Road
             // Checker and create Alignment.
             double dStation;
             List<RoadDataModel.Common.SpaceXYZ> _listPoints = new List<RoadDataModel.Common.SpaceXYZ>();
+            BindingList<RoadDataModel.Road.CrossSection> _listCrossSection = new BindingList<RoadDataModel.Road.CrossSection>();
             foreach (RoadDataModel.Road.CrossSection crossSec in alignment.PureCrossectionsList)
             {
                 dStation = crossSec.Sta;
                 RoadDataModel.Common.SpaceXYZ _Xyz = ((BaseAlignment)alignment).GetPointAtLength(dStation, null);
                 if (_Xyz != null)
                 {
+                    _listCrossSection.Add(crossSec);
                     _listPoints.Add(_Xyz);
                 }
             }
+            item.CrossSections = _listCrossSection;
             item.LandXyz = _listPoints;
             if (item.LandXyz != null)
             {
@@ -2707,8 +2717,8 @@ namespace REX.Bridges.Common.Resources.Dialogs.Road
                 {
                     if ((terrain.Land.Count > 0) && (terrain.LandMin != null) && (terrain.LandMax != null))
                     {
-                        _totalLandMin = terrain.LandMin;
-                        _totalLandMax = terrain.LandMax;
+                        _totalLandMin = terrain.LandMin.Clone();
+                        _totalLandMax = terrain.LandMax.Clone();
                         if (terrainRectangle != null && visibleRectTerrain == true)
                         {
                             RoadDataModel.Common.SpaceXYZ __totalLandMin = GetExtremePoint(terrainRectangle, false);
