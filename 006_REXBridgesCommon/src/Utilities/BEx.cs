@@ -280,12 +280,12 @@ namespace REX.Bridges.Common.Utilities
 
 		public static bool IsFront(this BElementSide side)
 		{
-			return (side & BElementSide.Front) != BElementSide.Front;
+			return (side & BElementSide.Front) == BElementSide.Front;
 		}
 
 		public static bool IsBack(this BElementSide side)
 		{
-			return (side & BElementSide.Back) != BElementSide.Back;
+			return (side & BElementSide.Back) == BElementSide.Back;
 		}
 
 		#endregion
@@ -564,7 +564,7 @@ namespace REX.Bridges.Common.Utilities
 				if (contains)
 				{
 					object value = dic[name];
-					contains = value.GetType().IsAssignableFrom(type);
+					contains = type.IsInstanceOfType(value);
 				}
 			}
 
@@ -709,7 +709,7 @@ namespace REX.Bridges.Common.Utilities
 
 			using (MemoryStream stream = new MemoryStream())
 			{
-				var itemBytes = Convert.FromBase64String(itemStr);
+				var itemBytes = Convert.FromBase64String(itemStr ?? string.Empty);
 
 				if (itemBytes.Length > 0)
 				{
