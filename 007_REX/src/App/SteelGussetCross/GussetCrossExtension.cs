@@ -115,7 +115,7 @@ namespace App.SteelGussetCross
 			switch (v.Position)
 			{
 			case IRJointGussetDiagonalePositionType.I_J_G_DP_FLANGE:
-				d.diagPosition = DiagPosition.flange;
+				d.diagPosition = DiagPosition.long_arm;
 				if (flag2)
 				{
 					d.diagPosition = DiagPosition.isosceles;
@@ -137,10 +137,14 @@ namespace App.SteelGussetCross
 				}
 				break;
 			case IRJointGussetDiagonalePositionType.I_J_G_DP_FLANGE_ROT:
-				d.diagPosition = DiagPosition.flange_rot;
+				d.diagPosition = DiagPosition.long_arm_rot;
 				if (flag2)
 				{
 					d.diagPosition = DiagPosition.isosceles_rot;
+				}
+				if (flag)
+				{
+					d.diagPosition = DiagPosition.flange_rot;
 				}
 				break;
 			case IRJointGussetDiagonalePositionType.I_J_G_DP_PLATE_ROT:
@@ -305,7 +309,8 @@ namespace App.SteelGussetCross
 			// diameter in the size list it fills.
 			this.statusHandler += new MessageHandler(control.ShowError);
 			RobotDataManagers.LoadSteelMaterials(ref control.GetConnectionData().globalParams.availableMaterials, ActiveApplication);
-			this.ReadBoltVectors();
+			if (!this.ReadBoltVectors())
+				this.RaiseStatus(REX.DSteelConnGussBracing.Resources.Strings.Texts.ErrorSelectType(), REXErrorLevel.Error);
 			this.ReadFromRobot();
 			this.statusHandler -= new MessageHandler(control.ShowError);
 		}
@@ -471,6 +476,7 @@ namespace App.SteelGussetCross
 
 			REX.DSteelConnGuss.Data cleeeega = control.GetConnectionData();
 
+			if (this.gussetCross == null) return false;
 			Converter.Convert(this.gussetCross.BoltsClassVector, ref cleeeega.globalParams.boltsClassVector);
 			Converter.Convert(this.gussetCross.BoltsDimensionNamesVector, ref cleeeega.globalParams.boltsDimensionNamesVector);
 			// Bolt diameters are converted to connection units for the whole length of the list.
