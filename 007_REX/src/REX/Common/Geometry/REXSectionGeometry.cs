@@ -121,11 +121,13 @@ namespace REX.Common.Geometry
                     {
                         temp_B = sectionDimens.b;
                         temp_H = sectionDimens.h;
+                        angle += Math.PI / 2;
                     }
                     else if (sectionType == REXSectionType.OTHER)
                     {
                         sectionDimens.b = temp_B;
                         sectionDimens.h = temp_H;
+                        angle -= Math.PI / 2;
                     }
                     else if (i == 0)
                         angle += Math.PI / 2;
@@ -488,8 +490,8 @@ namespace REX.Common.Geometry
         }
 
         /// <summary>
-        /// Double-tee test: the levels must hold 4, 6 and 2 corners, that is the flange, a level
-        /// shared by both web roots, and the two web ends.
+        /// Double-tee test: the levels must hold 4, 6 and 2 corners or 2, 6 and 4, that is the web
+        /// ends or the flange, a level shared by both web roots, and the flange or the web ends.
         /// </summary>
         private bool isTT_sect(List<REXxyz> point_arr, bool isclose, REXSectionDimens sectionDimens, ref bool turned)
         {
@@ -508,14 +510,15 @@ namespace REX.Common.Geometry
             {
                 int k = 0;
                 double temp = point_for_sort[1, k];
+                int n = Math.Abs(point_for_sort[1, 0] - point_for_sort[1, 3]) > rect_width ? 2 : 4;
 
-                for (int i = k; i <= k + 3; i++)
+                for (int i = k; i <= k + n - 1; i++)
                 {
                     if (Math.Abs(temp - point_for_sort[1, i]) > rect_width)
                         return false;
                 }
 
-                k = k + 4;
+                k = k + n;
                 temp = point_for_sort[1, k];
 
                 for (int i = k; i <= k + 5; i++)
@@ -527,7 +530,7 @@ namespace REX.Common.Geometry
                 k = k + 6;
                 temp = point_for_sort[1, k];
 
-                for (int i = k; i <= k + 1; i++)
+                for (int i = k; i <= k + 5 - n; i++)
                 {
                     if (Math.Abs(temp - point_for_sort[1, i]) > rect_width)
                         return false;
