@@ -335,7 +335,7 @@ namespace REX.DSteelConnGussComponents
             // This keeps the spacing box at exactly nb - 1 entries, one gap between each pair of
             // neighbouring bolts. Entries beyond that count are dropped.
             List<double> spacings = new List<double>();
-            int nb = Convert.ToInt32(nbEditBox.Text);
+            int nb = (int)rexDFM.GetDataBase(nbEditBox);
             // New spacings repeat the last stored spacing, or 0.06 (60 mm) when none is stored. For
             // example, stored [50, 70] with nb = 5 gives [50, 70, 70, 70]. With nb = 1 the list
             // comes out empty.
@@ -358,7 +358,7 @@ namespace REX.DSteelConnGussComponents
 
             // The count is taken from the box text, not from connector.nb, so an edit not yet
             // written back through SetData still applies.
-            int nb = Convert.ToInt32(nbEditBox.Text);
+            int nb = (int)rexDFM.GetDataBase(nbEditBox);
             // The fallback is read before the Clear below, since the Clear would lose the last
             // stored spacing.
             double lastSpacing = (connector.spacing.Count > 0) ? connector.spacing[connector.spacing.Count - 1] : 0.06;
