@@ -92,7 +92,13 @@ namespace Autodesk.Common.AResourcesControl
         private string m_Path = "";
         private string m_SubPath = "";
 
-        private List<string> m_TextTypes = null;
+        private List<string> m_TextTypes = new List<string>(new string[] {
+                                            "System.Windows.Forms.Label",
+                                            "System.Windows.Forms.Button",
+                                            "System.Windows.Forms.MenuStrip",
+                                            "System.Windows.Forms.MenuItem",
+                                            "System.Windows.Forms.TextBox",
+                                            "System.Windows.Forms.RichTextBox" });
 
         private System.Resources.ResourceManager m_ResourceManager;
 
@@ -199,8 +205,7 @@ namespace Autodesk.Common.AResourcesControl
 
         /// <summary>
         /// Uses the satellite assembly for the UI culture of the given thread, so that culture must
-        /// be set before this call. On success m_Loaded is not set here, so Loaded() keeps its
-        /// earlier value.
+        /// be set before this call. On success m_Loaded is set, so Loaded() reports true.
         /// </summary>
         public void Load(Assembly ExecutingAssembly, Thread Thread, string Name)
         {
@@ -211,6 +216,7 @@ namespace Autodesk.Common.AResourcesControl
                 {
                     m_ResourceManager = new System.Resources.ResourceManager(
                                             Name, _assembly);
+                    m_Loaded = true;
                 }
             }
             catch (System.Exception)
@@ -296,8 +302,8 @@ namespace Autodesk.Common.AResourcesControl
         //resource file.
         public bool InitializeForm(Form InitForm)
         {
-            // The list of text types is built on first use; AddtextType before the first
-            // InitializeForm call would find it still null.
+            // The list of text types is filled when the manager is created; it is rebuilt here
+            // only if it is missing.
             if (m_TextTypes == null)
             {
                 m_TextTypes = new List<string>();
