@@ -208,11 +208,12 @@ namespace App.Zoning
             {
                 CompactSpacings();
             }
+            this.length = SubtractRounded(coords[zoneCount], coords[0]);
             for (int i = 0; i < zoneCount; i++)
 	        {
 		        // Lengths are taken after rounding to five decimals, so floating noise in the
 		        // coordinates does not change the stirrup counts.
-		        length = SubtractRounded(coords[i+1],coords[i]);
+		        double length = SubtractRounded(coords[i+1],coords[i]);
 		        lengths[i] = length;
         		
                 if (spacings[i] > 0)
@@ -388,6 +389,7 @@ namespace App.Zoning
 
             for (int i = 1; i < zoneCount - 1; i++)
             {
+                adjusted = false;
                 if (counts[i] > 0)
                 {
                     do
