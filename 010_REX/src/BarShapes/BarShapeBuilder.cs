@@ -295,13 +295,13 @@ namespace BarShapes
 							attribute.SetDoubleValue("RBCR_PAR_DIAMETER", this.diameter, -1);
 							attribute.SetDoubleValue("RBCR_PAR_DIAMETER_REAL", this.diameter, -1);
 							// A closed bar is sent as one full circle through three of the local
-							// points, at index 2, one third and two thirds of the count. This
+							// points, at index 0, one third and two thirds of the count. This
 							// needs at least 3 points.
 							bool flag4 = this.IsClosed();
 							if (flag4)
 							{
 								RCADPointArray rcadpointArray2 = new RCADPointArray();
-								rcadpointArray2.Add(rcadpointArray[2]);
+								rcadpointArray2.Add(rcadpointArray[0]);
 								rcadpointArray2.Add(rcadpointArray[rcadpointArray.Count / 3]);
 								rcadpointArray2.Add(rcadpointArray[2 * rcadpointArray.Count / 3]);
 								data.SetAttributeNumber("RBCR_ATT_BOUNDARYSEGMENT", 1);
