@@ -349,6 +349,7 @@ namespace BaseControls
             }
             // Releases the family converter. It was opened for reading only.
             converter.Close();
+            placer.Release();
             return true;
         }
 
@@ -474,8 +475,8 @@ namespace BaseControls
                         // The frozen state and the steel kinds must be set before the settings
                         // reach the editor or the exporter.
                         reinfSettings.IsFreezed = column.Reinforcement.IsFrozen;
-                        reinfSettings.IsLongSteelRibbed = bendCalculator.IsPlainSteel(reinfSettings.LongSteelName);
-                        reinfSettings.IsTranSteelRibbed = bendCalculator.IsPlainSteel(reinfSettings.TranSteelName);
+                        reinfSettings.IsLongSteelRibbed = !bendCalculator.IsPlainSteel(reinfSettings.LongSteelName);
+                        reinfSettings.IsTranSteelRibbed = !bendCalculator.IsPlainSteel(reinfSettings.TranSteelName);
 
                         SectionModels.SectionData result = default(SectionModels.SectionData);
 
