@@ -864,7 +864,7 @@ namespace ColumnDrawing
 				RCADDistrZone[] zones = BarZoneHelper.ToDistributionZones(_distributionZones, RcadSystem, 0, UserUnit, InternalUnit);
 
 				int id;
-				double[] p1 = REXGeomUtilityBase.GetXYZ(group.PrimaryCurve, 0);
+				double[] p1 = RcadSystem.Pref.Convert(REXGeomUtilityBase.GetXYZ(group.PrimaryCurve, 0), UserUnit, InternalUnit);
 				double[] aBor = null;
 				if (group.ControlPolygon != null)
 					aBor = REXGeomUtilityBase.UnitVector(group.ControlPolygon);
@@ -872,10 +872,10 @@ namespace ColumnDrawing
 					aBor = REXGeomUtilityBase.UnitVector(group.StartPoint);
                 // Distribution length is the start offset of the first zone plus every zone's Y.
                 // Example: zones X=0.05, Y=0.3, 0.4 give 0.75 along aBor.
-                double barLen = _distributionZones[0].X;
+                double barLen = RcadSystem.Pref.Convert(_distributionZones[0].X, UserUnit, InternalUnit);
                 for (int i = 0; i < _distributionZones.Length; i++)
                 {
-                    barLen += _distributionZones[i].Y;
+                    barLen += RcadSystem.Pref.Convert(_distributionZones[i].Y, UserUnit, InternalUnit);
                 }
 				double[] p2 = REXGeomUtilityBase.AddXYZ(p1, REXGeomUtilityBase.MultiplyVector(aBor, barLen));
 				//set
@@ -1007,14 +1007,14 @@ namespace ColumnDrawing
 				RCADDistrZone[] zones = BarZoneHelper.ToDistributionZones(_distributionZones, RcadSystem, 0, UserUnit, InternalUnit);
 
 				int id;
-				double[] p1 = REXGeomUtilityBase.GetXYZ(bar.Points, 0);
+				double[] p1 = RcadSystem.Pref.Convert(REXGeomUtilityBase.GetXYZ(bar.Points, 0), UserUnit, InternalUnit);
 				double[] aBor = REXGeomUtilityBase.UnitVector(bar.NormalVector);
 				// Length starts at 0.001 rather than zero, so a single zone with Y=0.3 spans 0.301
 				// along the normal.
 				double barLen = 0.001;
 				for (int i = 0; i < _distributionZones.Length; i++)
 				{
-					barLen += _distributionZones[i].Y;
+					barLen += RcadSystem.Pref.Convert(_distributionZones[i].Y, UserUnit, InternalUnit);
 				}
 				double[] p2 = REXGeomUtilityBase.AddXYZ(p1, REXGeomUtilityBase.MultiplyVector(aBor, barLen));
 				ReinforcementModel.GetRebarWriter().AddZoneDistribution(
