@@ -479,10 +479,11 @@ namespace ColumnReinforcement4
 				{
 					SetHasReinfAreas(true);
 
-					// Page L6 is added only in the same step that first creates controlReinfAreas.
-					if (controlReinfAreas == null)
+					// Page L6 is added whenever it is absent, and controlReinfAreas is created on first need.
+					if (this.Layout.GetItem("L6") == null)
 					{
-						controlReinfAreas = new UserControlReinfAreas(this);
+						if (controlReinfAreas == null)
+							controlReinfAreas = new UserControlReinfAreas(this);
 						this.Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L6", "", Texts.ListType6(), 2, controlReinfAreas, null, 5));
 						this.Layout.Setup();
 					}
