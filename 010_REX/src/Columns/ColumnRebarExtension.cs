@@ -323,6 +323,7 @@ namespace RebarExport {
          }
          // The converter opened at the start is closed once all groups are written.
          converter.Close();
+         placer.Release();
          return true;
       }
       private bool UpdateLayout(RebarData3.BarLayout layout)
@@ -413,7 +414,8 @@ namespace RebarExport {
                placer.PlaceBarWithHooks(stirrup, barFamily, startHookFamily, endHookFamily);
             }
          }
-         // The converter is not closed here, unlike in WriteLayoutFamilies.
+         // The converter is closed here, as in WriteLayoutFamilies.
+         converter.Close();
          placer.Release();
          return true;
       }
