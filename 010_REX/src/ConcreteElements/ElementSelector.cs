@@ -1519,8 +1519,8 @@ namespace ConcreteElements
             }
         }
         /// <summary>
-        /// Wall openings arrive in interface units and are converted to base units in place, so the
-        /// REXWallAdvanced openings are changed by this call. Each box is moved into the host
+        /// Wall openings arrive in interface units and are converted to base units on local copies,
+        /// so the REXWallAdvanced openings are not changed by this call. Each box is moved into the host
         /// frame, flattened to the X–Z plane, and kept when any corner lies inside the host's long
         /// section.
         /// </summary>
@@ -1534,15 +1534,15 @@ namespace ConcreteElements
                 double x = ThisExtension.Units.BaseFromInterface(opening.Shape.BBox2D.Start.X, REXUnits.EnumUnits.Dimensions_StructureDim);
                 double y = ThisExtension.Units.BaseFromInterface(opening.Shape.BBox2D.Start.Y, REXUnits.EnumUnits.Dimensions_StructureDim);
                 double z = ThisExtension.Units.BaseFromInterface(opening.Shape.BBox2D.Start.Z, REXUnits.EnumUnits.Dimensions_StructureDim);
-                opening.Shape.BBox2D.Start = new XYZ(x, y, z);
+                XYZ baseStart = new XYZ(x, y, z);
 
                 x = ThisExtension.Units.BaseFromInterface(opening.Shape.BBox2D.End.X, REXUnits.EnumUnits.Dimensions_StructureDim);
                 y = ThisExtension.Units.BaseFromInterface(opening.Shape.BBox2D.End.Y, REXUnits.EnumUnits.Dimensions_StructureDim);
                 z = ThisExtension.Units.BaseFromInterface(opening.Shape.BBox2D.End.Z, REXUnits.EnumUnits.Dimensions_StructureDim);
-                opening.Shape.BBox2D.End = new XYZ(x, y, z);
+                XYZ baseEnd = new XYZ(x, y, z);
 
-                XYZ start = REXGeomUtility.TransformSinglePt2Local(opening.Shape.BBox2D.Start, entry.RexElement.rvtTransform);
-                XYZ end = REXGeomUtility.TransformSinglePt2Local(opening.Shape.BBox2D.End, entry.RexElement.rvtTransform);
+                XYZ start = REXGeomUtility.TransformSinglePt2Local(baseStart, entry.RexElement.rvtTransform);
+                XYZ end = REXGeomUtility.TransformSinglePt2Local(baseEnd, entry.RexElement.rvtTransform);
 
                 XYZArray contour = new XYZArray();
                 contour.Append(new XYZ(end.X, 0, end.Z));
@@ -2115,7 +2115,7 @@ namespace ConcreteElements
                         (hostStart.Z > elemStart.Z || Math.Abs(hostStart.Z - elemStart.Z) < Tolerance) &&
                         hostEnd.Z > elemEnd.Z && REXGeomUtility.InsideObjectXY(secondFace, hostStart))
                     {
-                        point = hostEnd;
+                        point = hostStart;
                         return Features2.Secondary;
                     }
                 }
