@@ -309,8 +309,8 @@ namespace Geometry
       // direction.
       double distance = DotProduct(Subtract(basePoint, point),
                                    unitDirection);
-      double[] projected = Add(basePoint,
-                               Scale(unitDirection, distance));
+      double[] projected = Add(point,
+                               Scale(unitDirection, -distance));
 
       return projected;
     }
