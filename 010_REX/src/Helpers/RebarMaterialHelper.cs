@@ -424,7 +424,7 @@ namespace Helpers
                 {
                     try
                     {
-                        if (material.GetMaterialType() == 0)
+                        if (material is MaterialData)
                         {
                             Autodesk.Revit.DB.MaterialConcrete concrete = document.Settings.Materials.AddConcrete(material.GetName());
                             if (null != concrete)
@@ -438,9 +438,6 @@ namespace Helpers
                                 concrete.Smoothness = 50;
                                 concrete.Shininess = 128;
 
-                                // The as-cast to MaterialData must succeed for the material type
-                                // checked above. A null cast throws here and is rethrown as the
-                                // name message.
                                 MaterialData data = material as MaterialData;
                                 concrete.PoissonModulusX = data.GetPoissonRatio();
                                 concrete.ThermalExpansionCoefficientX = data.GetThermalExpansion();
@@ -456,7 +453,7 @@ namespace Helpers
                                 return concrete;
                             }
                         }
-                        else if (material.GetMaterialType() == FamilyKind.Familly)
+                        else if (material is SteelMaterial)
                         {
                             Autodesk.Revit.DB.MaterialSteel steel = document.Settings.Materials.AddSteel(material.GetName());
                             if (null != steel)
