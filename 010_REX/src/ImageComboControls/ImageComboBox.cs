@@ -59,6 +59,7 @@ namespace ImageComboControls
         /// <param name="e">The drawing data.</param>
         protected override void OnDrawItem(DrawItemEventArgs e)
         {
+            e.DrawBackground();
             // A negative index is drawn as the control's own Text.
             if (e.Index < 0)
             {
