@@ -515,34 +515,22 @@ namespace MountingPartsUI
 
 		}
 		/// <summary>
-		/// Closes the gap left by a deleted row. Example with keys 0..4 and delRow 1: delim is 3,
-		/// entries 2,3,4 move to 1,2,3, and key 4 is removed. This assumes the keys are contiguous
-		/// from 0.
+		/// Closes the gap left by a deleted row. Example with keys 0..4 and delRow 1: entries
+		/// 2,3,4 move to 1,2,3, and key 4 is removed. Keys need not be contiguous; every key above
+		/// delRow moves down by one.
 		/// </summary>
 		private void RemoveInstanceParams(int delRow)
 		{
-			bool flag = false;
-			int delim = 0;
-			for (int i = 0; i < instanceParams.Keys.Count; i++)
+			instanceParams.Remove(delRow);
+			List<int> keys = new List<int>(instanceParams.Keys);
+			keys.Sort();
+			foreach (int key in keys)
 			{
-				if (flag)
+				if (key > delRow)
 				{
-					delim++;
+					instanceParams[key - 1] = instanceParams[key];
+					instanceParams.Remove(key);
 				}
-
-				if (delRow == i)
-				{
-					flag = true;
-				}
-			}
-
-			if (flag)
-			{
-				for (int i = delRow; i < delRow + delim; i++)
-				{
-					instanceParams[i] = instanceParams[i + 1];
-				}
-				instanceParams.Remove(delRow + delim);
 			}
 		}
 		/// <summary>
