@@ -288,8 +288,12 @@ namespace PropertyGridExtensions
             public override Type PropertyType
             {
                 // The type comes from the current value at runtime, and the grid uses it to choose
-                // an editor. A null current value makes this throw.
-                get { return this.myProperty.GetCurrentValue().GetType(); }
+                // an editor. A null current value is reported as object.
+                get
+                {
+                    object oCurrent = this.myProperty.GetCurrentValue();
+                    return oCurrent == null ? typeof(object) : oCurrent.GetType();
+                }
             }
         }
 
