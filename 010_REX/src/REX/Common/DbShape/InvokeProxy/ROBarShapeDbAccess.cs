@@ -68,21 +68,19 @@ namespace REX.Common.DbShape.InvokeProxy
         }
 
         /// <summary>
-        /// acceptNullParams is not forwarded; the server receives only barId. This is the reverse
-        /// of the one-argument overload.
+        /// Sends acceptNullParams as the second argument.
         /// </summary>
         public int SetBarShape(int barId, int acceptNullParams)
         {
-            return (int)Obj.Invoke("SetBarShape", barId);
+            return (int)Obj.Invoke("SetBarShape", barId, acceptNullParams);
         }
 
         /// <summary>
-        /// Also drops acceptNullParams, passing two arguments where the three-argument overload
-        /// above sends a trailing 0.
+        /// Sends acceptNullParams as the third argument.
         /// </summary>
         public int SetBarShapeTo(int barId, string shapeName, int acceptNullParams)
         {
-            return (int)Obj.Invoke("SetBarShapeTo", barId, shapeName);
+            return (int)Obj.Invoke("SetBarShapeTo", barId, shapeName, acceptNullParams);
         }
 
         public int CloneBar(int sourceId)
