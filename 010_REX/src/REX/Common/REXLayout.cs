@@ -245,7 +245,7 @@ namespace REX.Common
             // caller's first control lands in the Dialog slot.
             m_REXLayout.Add(
                 new REXLayoutItem(REXLayoutItem.LayoutType.Layout, Name, GroupName,
-                Description, 655L, BottomDialog, Dialog, LayoutImage));
+                Description, 669L, BottomDialog, Dialog, LayoutImage));
         }
         #endregion
 
@@ -620,6 +620,8 @@ namespace REX.Common
                 // before the new ones are set up.
                 DeSelect(CurrentLayout);
                 Select(GetItem(Name));
+                bool disableEvents = m_DisableEvents;
+                m_DisableEvents = true;
                 foreach (Autodesk.REX.Controls.CREXToolbox.Toolbox.Tab Tab in Toolbox.Categories)
                 {
 
@@ -638,6 +640,7 @@ namespace REX.Common
                         item.Select();
 
                 }
+                m_DisableEvents = disableEvents;
             }
         }
         public void ToolboxRemoveLayout(string Name)
