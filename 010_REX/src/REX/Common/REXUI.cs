@@ -805,15 +805,15 @@ namespace REX.Common
                         }
                         if ((Options & (Int32)SetupOptions.ToolMenu) != 0)
                         {
-                            addedHeight = this.GetMenuBar().Height;
+                            addedHeight += this.GetMenuBar().Height;
                         }
                         if ((Options & (Int32)SetupOptions.ToolBar) != 0)
                         {
-                            addedHeight = this.GetToolBar().Height;
+                            addedHeight += this.GetToolBar().Height;
                         }
                         if ((Options & (Int32)SetupOptions.ToolBarInner) != 0)
                         {
-                            addedHeight = this.GetToolBarInner().Height;
+                            addedHeight += this.GetToolBarInner().Height;
                         }
                         if (addedHeight > 0)
                         {
@@ -918,13 +918,17 @@ namespace REX.Common
                 }
             }
             // Reached only when setup completes, so early returns keep reset true. A call without
-            // a layout item keeps the previous name, so a following call with that same layout
-            // still returns early.
+            // a layout item clears the stored name, so a following call with any layout is set up
+            // again.
             reset = false;
             this.controlsShown = tabCount;
             if (LayoutItem != null)
             {
                 this.currentLayoutName = LayoutItem.Name;
+            }
+            else
+            {
+                this.currentLayoutName = "";
             }
             lastOptionFlags = lastOption;
         }
