@@ -1483,8 +1483,9 @@ namespace REX.Common.Revit.Parameters
                         if (aszIDGuid.TryGetValue(Element.Id.IntegerValue, out szElementIdInDictionary))
                             if (szElementIdInDictionary == Element.UniqueId)
                             {
+                                int iDeletedId = Element.Id.IntegerValue;
                                 ActiveDocument.Delete(Element);
-                                aszIDGuid.Remove(Element.Id.IntegerValue);
+                                aszIDGuid.Remove(iDeletedId);
                                 if (!bModified) bModified = true;
                             }
                     }
