@@ -889,14 +889,17 @@ namespace REX.Common
 				if (unitObject.DataType != EControlType.Text)
 				{
 					updateControl = true;
+					bool valid;
 					if (HasDisplayDefinition(myUnitObject))
 					{
-						return unitObject.ValidateValue(ThisExtension.Units.CalculateFromBase(Value, myUnitObject.Power2, myUnitObject.Display.UnitDefinition));
+						valid = unitObject.ValidateValue(ThisExtension.Units.CalculateFromBase(Value, myUnitObject.Power2, myUnitObject.Display.UnitDefinition));
 					}
 					else
 					{
-						return unitObject.ValidateValue(ThisExtension.Units.Display(Value, myUnitObject.UnitName, myUnitObject.Power2));
+						valid = unitObject.ValidateValue(ThisExtension.Units.Display(Value, myUnitObject.UnitName, myUnitObject.Power2));
 					}
+					updateControl = false;
+					return valid;
 				}
 			}
 			return false;
@@ -1367,8 +1370,10 @@ namespace REX.Common
 				for (int i = pos + 1; i < tagString.Length; i++)
 				{
 					string caren = tagString.Substring(i, 1);
-					if (int.TryParse(caren, out power))
+					int digit;
+					if (int.TryParse(caren, out digit))
 					{
+						power = digit;
 						break;
 					}
 				}
