@@ -593,7 +593,7 @@ namespace REX.DReinfColumn.Resources.Dialogs
                 {
                     dgvAreaReinf.Rows.Add();
 
-                    for (int iCol = 0; iCol < convertedClipboardData[iRow].Length; ++iCol)
+                    for (int iCol = 0; iCol < convertedClipboardData[iRow].Length && (a_iCol + iCol) < dgvAreaReinf.ColumnCount; ++iCol)
                     {
                         try
                         {
