@@ -308,8 +308,8 @@ namespace RebarBars
         /// </summary>
         public bool Save(ref System.IO.BinaryWriter a)
 		{
-			a.Write(RebarBar.FormatVersion);
 			PointPattern kp = GetShapeData();
+			a.Write(kp.Points.Length > 0 ? RebarBar.FormatVersion : 0);
 			if (kp.Points.Length > 0)
 			{
 				a.Write(kp.StyleIndex);
