@@ -57,7 +57,7 @@ namespace RebarBendCalc
                     if (steelName == steel)
                     {
                         bool flag = !(this.SteelDb.GetSteelDiam_IsPlain(index, 0) == 0);
-                        return !flag;
+                        return flag;
                     }
                 }
             }
@@ -221,8 +221,10 @@ namespace RebarBendCalc
                     }
                 }
                 // If the database has no steels, diameters or hook angles, nothing is stored under
-                // this key and this lookup throws KeyNotFoundException.
-                BendValues cached = this.cache[key];
+                // this key and false is returned with zero lengths.
+                BendValues cached;
+                if (!this.cache.TryGetValue(key, out cached))
+                    return false;
                 double bendDiameter = cached.BendDiameter;
                 double total = bendDiameter + diameter;
                 bendLength = total;
