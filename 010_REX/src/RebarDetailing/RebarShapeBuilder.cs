@@ -2018,7 +2018,7 @@ namespace RebarDetailing
             _ActiveRebar.SetDirectionX(new RobotPoint(_DotProduct[0], _DotProduct[1],
                 _DotProduct[2]));
 
-            RobotPoint _ActiveAnchorPoint = _ActiveRebar.GetPointGroup(0)[0];
+            RobotPoint _ActiveAnchorPoint = new RobotPoint(_ActiveRebar.GetPointGroup(0)[0]);
 
             // Rotate vectors
             if (_dRotAnlges[0] == -1)
