@@ -597,6 +597,8 @@ namespace RebarExport
             {
                 startHook = null;
                 endHook = null;
+                nf = null;
+                t0F = null;
 
                 var bt = item;
 
