@@ -90,16 +90,16 @@ namespace RebarExport
                 }
 
                 // Get rebar normal vector
-                double[] normalLocal = new double[] { Math.Abs(normalVec.x)
+                double[] normalLocal = normalVec == null ? null : new double[] { Math.Abs(normalVec.x)
                     , Math.Abs(normalVec.y), Math.Abs(normalVec.z)};
                 // Absolute values on both vectors make the test ignore sign, so a normal pointing
                 // up or down along the column axis counts the same.
-                double[] zLocal = new double[] {Math.Abs(element.rvtTransform.BasisZ[0])
+                double[] zLocal = element == null ? null : new double[] {Math.Abs(element.rvtTransform.BasisZ[0])
                     , Math.Abs(element.rvtTransform.BasisZ[1]), Math.Abs(element.rvtTransform.BasisZ[2])};
                 // A bar whose normal matches the host's local Z axis (abs components, within 0.01
                 // of length) is treated as a tie; everything else is exported as a longitudinal
                 // bar.
-                if (REX.Common.Geometry.REXGeomUtilityBase.GetLength(
+                if (normalLocal != null && zLocal != null && REX.Common.Geometry.REXGeomUtilityBase.GetLength(
                     REX.Common.Geometry.REXGeomUtilityBase.SubXYZ(
                     REX.Common.Geometry.REXGeomUtilityBase.UnitVector(normalLocal)
                     , REX.Common.Geometry.REXGeomUtilityBase.UnitVector(zLocal))) < 1e-2)
