@@ -67,10 +67,11 @@ namespace RebarExport
 			ColumnReinforcementData.AddedReinforcement addedBars = extension.GetExtensionData().AddedBars;
 			ColumnReinforcementData.ReinforcementSet secondaryReinf = extension.GetExtensionData().SecondaryReinf;
 			
-			// The modified flag is cleared here, before the later checks of
-			// addedBars.IsModified(). Those checks then see false, so main bars add no progress
-			// steps and are not applied with ExportMode.Standard in this call.
-			if (addedBars.IsModified())
+			// The modified flag is read once and kept, then cleared here. The later checks use
+			// the kept value, so main bars still add progress steps and are applied with
+			// ExportMode.Standard in this call.
+			bool mainBarsModified = addedBars.IsModified();
+			if (mainBarsModified)
 			{
 				addedBars.ClearModified();
 				this.WriteLayoutFamilies(model, layout, exporter.GetShapeLibraryName());
@@ -308,7 +309,7 @@ namespace RebarExport
 					// 4 fixed steps. Three of these fixed steps are stepped below; the rest are
 					// left to ApplyReinforcementMode.
 					int stepCount = 0;
-					if (addedBars.IsModified())
+					if (mainBarsModified)
 					{
 						for (int i = 0; i < mainLongitudinal.Count; i++)
 							stepCount += mainLongitudinal[i].AsReadOnlyPositions().Count;
@@ -364,7 +365,7 @@ namespace RebarExport
 							reinfConfigIsSet ? null : extension.System.SystemBase.Tools.Prograss,
 							RobotRebarExporter.ExportMode.Alternate);
 					
-					if (addedBars.IsModified())
+					if (mainBarsModified)
 						exporter.ApplyReinforcementMode(
 							ref reinforcement, ref columnSteel,
 							ref mainLongitudinal, ref mainTransversal,
