@@ -66,7 +66,10 @@ namespace RebarGrouping
                             else
                             {
                                 shape = new RebarShapeLoad.RebarShape2();
-                                shape.ReadBarData(reinforcement, bars.get_item(index));
+                                if (!shape.ReadBarData(reinforcement, bars.get_item(index)))
+                                {
+                                    throw new InvalidOperationException();
+                                }
                                 // The first point group is replaced by its extended straight
                                 // segment; copied shapes inherit the result through lastShape, so
                                 // they are not extended a second time.
@@ -128,7 +131,10 @@ namespace RebarGrouping
                             else
                             {
                                 shape = new RebarShapeLoad.RebarShape2();
-                                shape.ReadBarData(reinforcement, bars.get_item(index));
+                                if (!shape.ReadBarData(reinforcement, bars.get_item(index)))
+                                {
+                                    throw new InvalidOperationException();
+                                }
                                 shape.SetPointGroup(0, shape.ExtendStraightSegment(shape.GetPointGroup(0)));
                                 lastEditorId = editorId;
                                 lastShape = shape;
@@ -215,7 +221,10 @@ namespace RebarGrouping
                         else
                         {
                             shape = new RebarShapeLoad.RebarShape2();
-                            shape.ReadBarData(reinforcement, ((butl.IRCReinforcingBars)bars)[index]);
+                            if (!shape.ReadBarData(reinforcement, ((butl.IRCReinforcingBars)bars)[index]))
+                            {
+                                throw new InvalidOperationException();
+                            }
                             shape.SetPointGroup(0, shape.ExtendStraightSegment(shape.GetPointGroup(0)));
                             lastEditorId = editorId;
                             lastShape = shape;
@@ -272,7 +281,10 @@ namespace RebarGrouping
                         else
                         {
                             shape = new RebarShapeLoad.RebarShape2();
-                            shape.ReadBarData(reinforcement, ((butl.IRCReinforcingBars)bars)[index]);
+                            if (!shape.ReadBarData(reinforcement, ((butl.IRCReinforcingBars)bars)[index]))
+                            {
+                                throw new InvalidOperationException();
+                            }
                             shape.SetPointGroup(0, shape.ExtendStraightSegment(shape.GetPointGroup(0)));
                             lastEditorId = editorId;
                             lastShape = shape;
