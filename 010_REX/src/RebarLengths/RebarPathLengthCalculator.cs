@@ -148,6 +148,7 @@ namespace RebarLengths
                 // leg is half the corner's interior angle, and that half angle drives both the
                 // tangent cut and the arc below.
                 double[] bisector = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(toStart, toEnd));
+                k -= 3;
                 double length = REX.Common.Geometry.REXGeomUtilityBase.GetLength(bisector);
                 double length2 = REX.Common.Geometry.REXGeomUtilityBase.GetLength(toStart);
                 double angle = Math.Acos(REX.Common.Geometry.REXGeomUtilityBase.MultiplyScalar(bisector, toStart) / (length * length2));
@@ -179,14 +180,15 @@ namespace RebarLengths
                 {
                     REX.Common.Revit.Geometry.REXElementArc rEXElementArc = firstElement as REX.Common.Revit.Geometry.REXElementArc;
                     Autodesk.Revit.DB.XYZ xYZ = new Autodesk.Revit.DB.XYZ(points[0], points[1], points[2]);
-                    Autodesk.Revit.DB.XYZ xYZ2 = new Autodesk.Revit.DB.XYZ(points[3], points[4], points[5]);
+                    Autodesk.Revit.DB.XYZ xYZ2 = new Autodesk.Revit.DB.XYZ(points[points.Length - 3], points[points.Length - 2], points[points.Length - 1]);
                     // The X offsets of the first and last points along the column are turned into
                     // extra angle through ChordAngle. The end offset is taken relative to the
                     // first element's length.
                     double x = xYZ.X;
                     double x2 = xYZ2.X - elementSource.GetFirstLength();
                     Autodesk.Revit.DB.XYZ rvtCenterPoint = rEXElementArc.rvtCenterPoint;
-                    xYZ = REX.Common.Revit.Geometry.REXGeomUtility.TransformSinglePt2Local(xYZ, firstElement.rvtTransform);
+                    xYZ = REX.Common.Revit.Geometry.REXGeomUtility.TransformSinglePt2Global(xYZ, firstElement.rvtTransform);
+                    rvtCenterPoint = REX.Common.Revit.Geometry.REXGeomUtility.TransformSinglePt2Global(rvtCenterPoint, firstElement.rvtTransform);
                     // The centre is lifted to the height of the bar start, so the radius is
                     // measured in the horizontal plane of the bar.
                     rvtCenterPoint = new Autodesk.Revit.DB.XYZ(rvtCenterPoint.X, rvtCenterPoint.Y, xYZ.Z);
@@ -274,6 +276,7 @@ namespace RebarLengths
                 double[] toStart = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(REX.Common.Geometry.REXGeomUtilityBase.SubXYZ(start, corner));
                 double[] toEnd = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(REX.Common.Geometry.REXGeomUtilityBase.SubXYZ(end, corner));
                 double[] bisector = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(toStart, toEnd));
+                k -= 3;
                 double length = REX.Common.Geometry.REXGeomUtilityBase.GetLength(bisector);
                 double length2 = REX.Common.Geometry.REXGeomUtilityBase.GetLength(toStart);
                 double angle = Math.Acos(REX.Common.Geometry.REXGeomUtilityBase.MultiplyScalar(bisector, toStart) / (length * length2));
@@ -297,11 +300,12 @@ namespace RebarLengths
                 {
                     REX.Common.Revit.Geometry.REXElementArc rEXElementArc = firstElement as REX.Common.Revit.Geometry.REXElementArc;
                     Autodesk.Revit.DB.XYZ xYZ = new Autodesk.Revit.DB.XYZ(points[0], points[1], points[2]);
-                    Autodesk.Revit.DB.XYZ xYZ2 = new Autodesk.Revit.DB.XYZ(points[3], points[4], points[5]);
+                    Autodesk.Revit.DB.XYZ xYZ2 = new Autodesk.Revit.DB.XYZ(points[points.Length - 3], points[points.Length - 2], points[points.Length - 1]);
                     double x = xYZ.X;
                     double x2 = xYZ2.X - elementSource.GetFirstLength();
                     Autodesk.Revit.DB.XYZ rvtCenterPoint = rEXElementArc.rvtCenterPoint;
-                    xYZ = REX.Common.Revit.Geometry.REXGeomUtility.TransformSinglePt2Local(xYZ, firstElement.rvtTransform);
+                    xYZ = REX.Common.Revit.Geometry.REXGeomUtility.TransformSinglePt2Global(xYZ, firstElement.rvtTransform);
+                    rvtCenterPoint = REX.Common.Revit.Geometry.REXGeomUtility.TransformSinglePt2Global(rvtCenterPoint, firstElement.rvtTransform);
                     rvtCenterPoint = new Autodesk.Revit.DB.XYZ(rvtCenterPoint.X, rvtCenterPoint.Y, xYZ.Z);
                     double arcRadius = REX.Common.Revit.Geometry.REXGeomUtility.GetLength(xYZ, rvtCenterPoint);
                     double startAngle = GetArcStartAngle(firstElement);
