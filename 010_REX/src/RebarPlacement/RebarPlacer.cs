@@ -141,7 +141,7 @@ namespace RebarPlacement
                 }
                 // Only exact values of 90, 135 and 180 give a hook. Any other value, zero
                 // included, gives no hook.
-                switch( rebStr.StartIndex )
+                switch( Math.Abs( rebStr.StartIndex ) )
                 {
                     case 90:
                         rebarHook.Parameters.Angle = EHookAngles.e_90;
@@ -169,7 +169,7 @@ namespace RebarPlacement
                 {
                     rebarHook_2.Parameters.HookOrient = EHookOrient.e_Right;
                 }
-                switch( rebStr.EndIndex )
+                switch( Math.Abs( rebStr.EndIndex ) )
                 {
                     case 90:
                         rebarHook_2.Parameters.Angle = EHookAngles.e_90;
@@ -505,7 +505,7 @@ namespace RebarPlacement
                 { // regular
                     rebarHook.Parameters.HookOrient = EHookOrient.e_Left;
                 }
-                switch( rebRectLoop.StartIndex )
+                switch( Math.Abs( rebRectLoop.StartIndex ) )
                 {
                     case 90:
                         rebarHook.Parameters.Angle = EHookAngles.e_90;
@@ -521,8 +521,8 @@ namespace RebarPlacement
                         break;
                 }
                 REXFamilyType_RebarHook rebarHook_2 = new REXFamilyType_RebarHook();
-                // The end hook is flagged as a stirrup hook here, while the start hook is not.
-                rebarHook_2.Parameters.Stirrup = true;
+                // Like the start hook, the end hook is not flagged as a stirrup hook.
+                rebarHook_2.Parameters.Stirrup = false;
                 rebarHook_2.Parameters.Seismic = Seismic;
                 // A negative end index puts the end hook on the left.
                 if( rebRectLoop.EndIndex < 0 )
@@ -533,7 +533,7 @@ namespace RebarPlacement
                 {
                     rebarHook_2.Parameters.HookOrient = EHookOrient.e_Right;
                 }
-                switch( rebRectLoop.EndIndex )
+                switch( Math.Abs( rebRectLoop.EndIndex ) )
                 {
                     case 90:
                         rebarHook_2.Parameters.Angle = EHookAngles.e_90;
