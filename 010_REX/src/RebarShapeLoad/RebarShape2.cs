@@ -939,7 +939,7 @@ namespace RebarShapeLoad
                 ShapeTransform.BasisY = DirectionZ.ToArray();
                 ShapeTransform.BasisZ = REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(DirectionY.ToArray(), DirectionZ.ToArray());
 
-                List<RobotGeometry.RobotPoint> TvarBodyOwn = this.GetPointGroup(0);
+                List<RobotGeometry.RobotPoint> TvarBodyOwn = this.GetPointGroup(0) ?? new List<RobotGeometry.RobotPoint>();
                 List<RobotGeometry.RobotPoint> TvarBodyCopy = b.GetPointGroup(0);
                 double[] coords = new double[3 * TvarBodyCopy.Count];
                 for (int i = 0; i < TvarBodyCopy.Count; i++)
