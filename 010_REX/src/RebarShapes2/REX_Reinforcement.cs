@@ -392,7 +392,7 @@ namespace w57puLBpp8Z7kKECh7Y
 			{
 				vectorOps.CopyPoint(data.SecondaryCurve, ++data.Degree, data.SecondaryCurve, 1);
 			}
-			data.SecondaryCurve = vectorOps.TakeFirstPoints(data.SecondaryCurve, data.Order);
+			data.SecondaryCurve = vectorOps.TakeFirstPoints(data.SecondaryCurve, data.Degree);
 			//起こし点を折れ点と同じ法線ベクトル(通り芯)上に載せ直す----------------
 			for (int i = 1; i <= data.Order; i++)
 			{
