@@ -397,7 +397,7 @@ namespace RebarStirrupDesign
 			double vDNominal_stirrups;
 			if (isSpiralRC == true)
 			{
-				vDNominal_stirrups = pUnitManagerOfExt.GetDataBase(ItemStirrupDiameter);
+				vDNominal_stirrups = ThisExtension.DFM.GetDataBase((IUnitObject)rexComboBox1.EditBox);
 			}
 			else {
 				if (pActualKK1 != null)
@@ -470,6 +470,7 @@ namespace RebarStirrupDesign
 		void GetUpToBeamControlBoundaries()
 		{
 			double vSectionDimensionHeight = pControlDataModel.Geometry.Height;
+			double vDNominal_stirrups = isSpiralRC ? ThisExtension.DFM.GetDataBase((IUnitObject)rexComboBox1.EditBox) : pUnitManagerOfExt.GetDataBase(ItemStirrupDiameter);
 			ColumnReinforcementExtension aExt = (ColumnReinforcementExtension)ThisExtension;
 			double availableHeightBelow = vSectionDimensionHeight;
 			double availableHeightAbove = vSectionDimensionHeight;
@@ -505,9 +506,9 @@ namespace RebarStirrupDesign
 				vAnchorCotaMax = vSectionDimensionHeight*0.4;
 				vComplementaryCotaMax = vSectionDimensionHeight * 0.8;
 
-				double vAvailableAnchorCota = vAnchorCotaMax - pUnitManagerOfExt.GetDataBase(ItemStirrupDiameter);
+				double vAvailableAnchorCota = vAnchorCotaMax - vDNominal_stirrups;
 
-				double vAvailableComplementaryCota = vComplementaryCotaMax - pUnitManagerOfExt.GetDataBase(ItemStirrupDiameter);
+				double vAvailableComplementaryCota = vComplementaryCotaMax - vDNominal_stirrups;
 
 				if (vAvailableComplementaryCota < 2*pControlDataModel.GetUnitFactor()) vAvailableComplementaryCota = 2*pControlDataModel.GetUnitFactor();
 				if (vAvailableAnchorCota < 2*pControlDataModel.GetUnitFactor()) vAvailableAnchorCota = 2*pControlDataModel.GetUnitFactor();
@@ -539,9 +540,9 @@ namespace RebarStirrupDesign
 				// is not clamped here, only given a new maximum.
 				vAnchorCotaMaxInMidShaft = vSectionDimensionHeight*0.9;
 				vAnchorCotaInMidShaft = vSectionDimensionHeight*0.9;
-				double vAvailableAnchorCota = vAnchorCotaMaxInMidShaft - pUnitManagerOfExt.GetDataBase(ItemStirrupDiameter);
+				double vAvailableAnchorCota = vAnchorCotaMaxInMidShaft - vDNominal_stirrups;
 
-				double vAvailableMidShaftCota = vAnchorCotaInMidShaft - pUnitManagerOfExt.GetDataBase(ItemStirrupDiameter);
+				double vAvailableMidShaftCota = vAnchorCotaInMidShaft - vDNominal_stirrups;
 
 				if (vAvailableMidShaftCota < 2*pControlDataModel.GetUnitFactor()) vAvailableMidShaftCota = 2*pControlDataModel.GetUnitFactor();
 				if (vAvailableAnchorCota < 2*pControlDataModel.GetUnitFactor()) vAvailableAnchorCota = 2*pControlDataModel.GetUnitFactor();
