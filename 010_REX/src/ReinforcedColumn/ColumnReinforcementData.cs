@@ -311,9 +311,13 @@ namespace ReinforcedColumn
 				// set exists only after version 13.
 				if (Mode != REX.Common.REXExtensionData.DataMode.ModeFile)
 				{
+					TopBarSet.ClearStartIndices();
+					TopBarSet.ClearEndIndices();
 					TopBarSet.Load3(reader);
 					if (VersionLoaded > 13L)
 					{
+						BottomBarSet.ClearStartIndices();
+						BottomBarSet.ClearEndIndices();
 						BottomBarSet.Load3(reader);
 					}
 				}
