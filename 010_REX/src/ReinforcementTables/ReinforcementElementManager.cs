@@ -75,7 +75,7 @@ namespace ReinforcementTables
                 iterator = editService.CreateElementIterator();
             } catch
             {
-                return true;
+                return false;
             }
 
             if (iterator == null)
@@ -256,7 +256,7 @@ namespace ReinforcementTables
                     int j2 = 0;
                     for (; j1 < rows[i].BarId.Length; ++j1)
                     {
-                        if (rows[i].BarId[j1] >= 0)
+                        if (rows[i].BarId[j1] > 0)
                         {
                             attribute.SetObjectIdValue("RBCR_PAR_BAR_ID", rows[i].BarId[j1], j2);
                             attribute.SetLongValue("RBCR_PAR_BAR_TYPE", rows[i].BarType[j1], j2);
@@ -288,7 +288,7 @@ namespace ReinforcementTables
                     int j2 = 0;
                     for (; j1 < rows[i].StirId.Length; ++j1)
                     {
-                        if (rows[i].StirId[j1] >= 0)
+                        if (rows[i].StirId[j1] > 0)
                         {
                             attribute.SetObjectIdValue("RBCR_PAR_STIRRUP_ID", rows[i].StirId[j1], j2);
                             attribute.SetLongValue("RBCR_PAR_STIRRUP_TYPE", rows[i].StirType[j1], j2);
@@ -306,10 +306,13 @@ namespace ReinforcementTables
                         attribute.SetDoubleValue("RBCR_PAR_STIRRUP_SPACE", system.Pref.Convert(rows[i].StirSpacing[j]), j);
                     }
 
-                    attribute.SetParamNum("RBCR_PAR_COUNT", rows[i].SpacingNum.Length);
-                    for (int j = 0; j < rows[i].SpacingNum.Length; ++j)
+                    if (rows[i].SpacingNum != null)
                     {
-                        attribute.SetLongValue("RBCR_PAR_COUNT", rows[i].SpacingNum[j], j);
+                        attribute.SetParamNum("RBCR_PAR_COUNT", rows[i].SpacingNum.Length);
+                        for (int j = 0; j < rows[i].SpacingNum.Length; ++j)
+                        {
+                            attribute.SetLongValue("RBCR_PAR_COUNT", rows[i].SpacingNum[j], j);
+                        }
                     }
                 }
 
