@@ -96,7 +96,9 @@ namespace RobotGeometry
         }
         public override int GetHashCode()
         {
-            return base.GetHashCode();
+            // Equality allows a tolerance and is not transitive, so any two points may be equal
+            // through a chain; only a constant keeps equal points on the same hash code.
+            return 0;
         }
         public static RobotPoint operator +(
           RobotPoint a,
