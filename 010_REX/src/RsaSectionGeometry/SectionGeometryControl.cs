@@ -32,6 +32,8 @@ namespace RsaSectionGeometry
             SelectSectionTypeInCombo();
             UpdateControlsForSectionType();
             SetupUnitObjects();
+            UpdateSectionLimits("");
+            UpdateBeamSlabLimits();
             isInitialized = true;
         }
 
