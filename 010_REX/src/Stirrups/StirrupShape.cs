@@ -293,9 +293,9 @@ namespace Stirrups
         return false;
 
       double TOLERANCE = CoordinateTolerance;
-      // The loop compares Order - 2 consecutive point pairs; with an Order of 5 it compares the
-      // segments 0-1, 1-2 and 2-3.
-      for (int i = 0; i < Shape_A.Order - 2; i++)
+      // The loop compares Order - 1 consecutive point pairs; with an Order of 5 it compares the
+      // segments 0-1, 1-2, 2-3 and 3-4.
+      for (int i = 0; i < Shape_A.Order - 1; i++)
       {
         double Length_A = REXGeomUtilityBase.GetLength(
           REXGeomUtilityBase.GetXYZ(Shape_A.PrimaryCurve, i),
@@ -358,12 +358,10 @@ namespace Stirrups
 
     public bool Save(ref BinaryWriter BinStream)
     {
-      // The version is written even when nothing else follows, so Load can read it back in either
-      // case.
-      BinStream.Write(FormatVersion);
-
       GeometryState geometry = this.GetGeometryState();
-      // An empty curve writes only the version and returns false.
+      // An empty curve writes only a version of 0, which Load reads as no record, and returns
+      // false.
+      BinStream.Write(geometry.PrimaryCurve.Length > 0 ? FormatVersion : 0);
       if (geometry.PrimaryCurve.Length > 0)
       {
         BinStream.Write(geometry.Order);
