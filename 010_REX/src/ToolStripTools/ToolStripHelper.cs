@@ -60,7 +60,6 @@ namespace ToolStripTools
                 {
                     if (toolStripItem is ToolStripSeparator)
                     {
-                        index2 = index3;
                         if (index1 != -1)
                             toolStrip.Items[index1].Visible = false;
                         index1 = index3;
@@ -81,7 +80,7 @@ namespace ToolStripTools
                 }
             }
             // A separator left pending after the last visible item is trailing and is hidden.
-            if (index2 == -1 || index1 == -1 || index1 < index2)
+            if (index1 == -1 || index1 < index2)
                 return;
             toolStrip.Items[index1].Visible = false;
         }
