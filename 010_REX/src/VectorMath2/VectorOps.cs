@@ -240,7 +240,7 @@ namespace VectorMath2
             // Reduces the shift modulo the count when it is larger than count. For example, 4
             // points with shift 6 gives shift 2. A shift equal to count leaves the order unchanged
             // through the wrap below.
-            if (shift > count)
+            if (count > 0 && shift > count)
             {
                 shift -= shift / count * count;
             }
