@@ -112,7 +112,7 @@ namespace Win32
                                 Marshal.WriteInt32(e.lParam, Marshal.OffsetOf(typeof(User32.MSG), "lParam").ToInt32(), 0);
                             }
                         }
-                        else
+                        else if (msg == User32.WM_KEYDOWN && RootForm.ContainsFocus)
                         {
                             switch ((Keys)wParam)
                             {
