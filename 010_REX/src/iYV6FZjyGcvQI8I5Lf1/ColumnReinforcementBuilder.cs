@@ -60,9 +60,11 @@ namespace iYV6FZjyGcvQI8I5Lf1
 				break;
 			}
 			// The T and L tie builders store corner indices in CodeYear and CodeVersion, and they
-			// are handed back through the ref input.
+			// are handed back through the ref input with the outline they index (reversed by
+			// FindStartIndex for the other winding).
 			input.CodeYear = this.section.CodeYear;
 			input.CodeVersion = this.section.CodeVersion;
+			input.StrainValues = this.section.StrainValues;
 			return this.result;
 		}
 
@@ -402,8 +404,9 @@ namespace iYV6FZjyGcvQI8I5Lf1
 				}
 				if (found)
 				{
+					this.section.StrainValues = outline.ToArray();
 					this.StartIndex = i;
-					this.IsReversed = false;
+					this.IsReversed = true;
 					return true;
 				}
 			}
