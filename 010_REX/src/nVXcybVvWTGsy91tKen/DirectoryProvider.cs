@@ -2284,8 +2284,8 @@ namespace nVXcybVvWTGsy91tKen
 			AreaReinforcement tmpBarRebarFloor = mCreDoc.NewAreaReinforcement( InfoData.HostElement, tmpBaseSketch, tmpNormalDir );
 			mRebarFloorList.Add( tmpBarRebarFloor );
 
-			// tmpHkType and tmpBarType are shared between layers. A layer with no hook of its own
-			// therefore gets the id set for the previous layer.
+			// tmpHkType and tmpBarType are shared between layers. The hook id is set again for
+			// each layer, so a layer with no hook of its own gets no hook id.
 			ElementId tmpHkType = null;
 			ElementId tmpBarType = null;
 
@@ -2308,8 +2308,7 @@ namespace nVXcybVvWTGsy91tKen
 
 			if ( InfoData.BarTypes[ 1 ] != null )
 			{
-				if ( InfoData.HookTypes[ 1 ] != null )
-					tmpHkType = new ElementId( InfoData.HookTypes[ 1 ].Id.IntegerValue );
+				tmpHkType = InfoData.HookTypes[ 1 ] != null ? new ElementId( InfoData.HookTypes[ 1 ].Id.IntegerValue ) : null;
 				if ( InfoData.BarTypes[ 1 ] != null )
 					tmpBarType = new ElementId( InfoData.BarTypes[ 1 ].Id.IntegerValue );
 
@@ -2328,8 +2327,7 @@ namespace nVXcybVvWTGsy91tKen
 			{
 				if ( InfoData.BarTypes[ 0 ] != null )
 				{
-					if ( InfoData.HookTypes[ 0 ] != null )
-						tmpHkType = new ElementId( InfoData.HookTypes[ 0 ].Id.IntegerValue );
+					tmpHkType = InfoData.HookTypes[ 0 ] != null ? new ElementId( InfoData.HookTypes[ 0 ].Id.IntegerValue ) : null;
 					if ( InfoData.BarTypes[ 0 ] != null )
 						tmpBarType = new ElementId( InfoData.BarTypes[ 0 ].Id.IntegerValue );
 
@@ -2344,8 +2342,7 @@ namespace nVXcybVvWTGsy91tKen
 
 				if ( InfoData.BarTypes[ 1 ] != null )
 				{
-					if ( InfoData.HookTypes[ 1 ] != null )
-						tmpHkType = new ElementId( InfoData.HookTypes[ 1 ].Id.IntegerValue );
+					tmpHkType = InfoData.HookTypes[ 1 ] != null ? new ElementId( InfoData.HookTypes[ 1 ].Id.IntegerValue ) : null;
 					if ( InfoData.BarTypes[ 1 ] != null )
 						tmpBarType = new ElementId( InfoData.BarTypes[ 1 ].Id.IntegerValue );
 
@@ -2676,9 +2673,9 @@ namespace nVXcybVvWTGsy91tKen
 				{
 					RebarHook tmpBasicSample = RebarMaterialHelper.ReadRebarHookData( tmpType );
 
-					// A match is tested against the caller's unconverted description. Only
+					// A match is tested against the converted copy of the description. Only
 					// standard-style hooks are searched.
-					if ( tmpBasicSample == eBasicHookTypeDescription )
+					if ( tmpBasicSample == tmpBasicHookType )
 						return tmpType;
 				}
 
