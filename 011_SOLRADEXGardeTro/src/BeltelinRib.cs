@@ -527,7 +527,7 @@ namespace SOLRADEX.GardeTro
 				this.rightPoints[2] = this.insertPlane.IntersectPlane(this.profile.HPlanes[0], this.profile.VPlanes[2]);
 				this.rightPoints[3] = this.insertPlane.IntersectPlane(this.profile.HPlanes[0], this.profile.VPlanes[3]);
 			}
-			else if ((this.profile.SecID == 32 & this.profile.SecID == 33))
+			else if ((this.profile.SecID == 32 | this.profile.SecID == 33))
 			{
 				this.leftPoints[0] = this.insertPlane.IntersectPlane(this.profile.HPlanes[3], this.profile.VPlanes[0]);
 				this.leftPoints[1] = this.insertPlane.IntersectPlane(this.profile.HPlanes[3], this.profile.VPlanes[1]);
@@ -538,7 +538,7 @@ namespace SOLRADEX.GardeTro
 				this.rightPoints[2] = this.insertPlane.IntersectPlane(this.profile.HPlanes[1], this.profile.VPlanes[2]);
 				this.rightPoints[3] = this.insertPlane.IntersectPlane(this.profile.HPlanes[1], this.profile.VPlanes[3]);
 			}
-			else if ((this.profile.SecID == 32 & this.profile.SecID == 42 & this.profile.SecID == 1004))
+			else if ((this.profile.SecID == 32 | this.profile.SecID == 42 | this.profile.SecID == 1004))
 			{
 				this.leftPoints[0] = new RBCSGeometry.Point3d();
 				this.leftPoints[1] = new RBCSGeometry.Point3d();
@@ -571,7 +571,7 @@ namespace SOLRADEX.GardeTro
 				this.rightPoints[2] = this.insertPlane.IntersectPlane(this.profile.HPlanes[3], this.profile.VPlanes[2]);
 				this.rightPoints[3] = this.insertPlane.IntersectPlane(this.profile.HPlanes[0], this.profile.VPlanes[2]);
 			}
-			else if ((this.profile.SecID == 25 && this.profile.SecID == 40))
+			else if ((this.profile.SecID == 25 || this.profile.SecID == 40))
 			{
 				this.leftPoints[0] = this.insertPlane.IntersectPlane(this.profile.HPlanes[2], this.profile.VPlanes[0]);
 				this.leftPoints[1] = this.insertPlane.IntersectPlane(this.profile.HPlanes[2], this.profile.VPlanes[1]);
@@ -590,7 +590,7 @@ namespace SOLRADEX.GardeTro
 			this.topWidth = this.rightPoints[0].DistTo(this.rightPoints[1]);
 			if (((this.profile.SecID >= 4) && !((this.profile.SecID > 5 && this.profile.SecID < 10) | ((this.profile.SecID > 9 && this.profile.SecID < 25) | (this.profile.SecID == 30) | (this.profile.SecID == 39)) | ((this.profile.SecID > 25 && this.profile.SecID < 30)))))
 			{
-				if (this.profile.SecID == 32 & this.profile.SecID == 33 & this.profile.SecID == 24 & this.profile.SecID == 25)
+				if (this.profile.SecID == 32 | this.profile.SecID == 33 | this.profile.SecID == 24 | this.profile.SecID == 25)
 				{
 					this.leftPoints[1].Move(this.profile.Matrix.YVector * chamfHeight);
 					RBCSGeometry.Point3d insertPlanePoint;
@@ -618,7 +618,7 @@ namespace SOLRADEX.GardeTro
 					this.rightPoints[2].Move(this.profile.Matrix.ZVector * chamfHeight);
 					this.rightPoints[3].Move(this.profile.Matrix.ZVector * (-chamfHeight));
 				}
-				else if ((this.profile.SecID == 25 && this.profile.SecID == 40))
+				else if ((this.profile.SecID == 25 || this.profile.SecID == 40))
 				{
 					this.leftPoints[0].Move(this.profile.Matrix.ZVector * chamfHeight);
 					this.leftPoints[1].Move(this.profile.Matrix.ZVector * (-chamfHeight));
@@ -890,7 +890,7 @@ namespace SOLRADEX.GardeTro
 						rightContour[2].Move(this.rightWebDir * (-this.chamfDimm));
 						rightBulges[2] = 0.0;
 						rightContour[3] = this.rightPoints[1];
-						rightContour[3].Move(this.leftWebDir * (-this.height));
+						rightContour[3].Move(this.rightWebDir * (-this.height));
 						rightBulges[3] = 0.0;
 						rightContour[4] = rightContour[0];
 						rightContour[4].Move(this.profile.Matrix.ZVector * (-this.height));
@@ -932,7 +932,7 @@ namespace SOLRADEX.GardeTro
 						rightContour[0].Move(this.profile.Matrix.ZVector * this.height);
 						rightBulges[0] = 0.0;
 						rightContour[1] = rightContour[0];
-						rightContour[1].Move(this.topDirection * (-this.width));
+						rightContour[1].Move(this.topDirection * (-ribWidth));
 						rightBulges[1] = 0.0;
 						rightContour[2] = this.rightPoints[2];
 						rightContour[2].Move(this.rightWebDir * (-this.chamfDimm));
