@@ -71,6 +71,8 @@ namespace SOLRADEX.GardeTro
             // Insert the item at the correct index.
             if (index > List.Count)
                 this.Capacity = index;
+            while (List.Count < index)
+                List.Add(default(_T));
             List.Insert(index, value);
         }
 
