@@ -143,7 +143,7 @@ namespace SOLRADEX.GardeTro.RBCSGeometry
        // n × (this × n) equals this·|n|² − n(this·n), which is the part of this perpendicular to n
        // scaled by |n|².
        retVct = vctPlnProj.ProdVector ( tmpVct );
-       double scale = retVct.X * coordX + retVct.Y * coordY + retVct.Z * coordZ;
+       double scale = 1.0 / ( vctPlnProj.X * vctPlnProj.X + vctPlnProj.Y * vctPlnProj.Y + vctPlnProj.Z * vctPlnProj.Z );
        retVct.X *= scale;
        retVct.Y *= scale;
        retVct.Z *= scale;
