@@ -1048,14 +1048,14 @@ namespace SOLRADEX.GardeTro.RBCSParts {
                 // The polyline is reversed when the side vector (normal × chord) is more than 90°
                 // away from CourseVector. This puts the chord's left side toward the course.
                 if(side.AngleBy(machining.CourseVector) > Math.PI / 2) {
-                    // Reversing P0,P1,P2 with bulges b0,b1,b2 gives P2,P1,P0 with bulges b1,b0,0.
+                    // Reversing P0,P1,P2 with bulges b0,b1,b2 gives P2,P1,P0 with bulges -b1,-b0,0.
                     // The bulge list always ends up with one entry per point, and missing bulges
                     // become 0.
                     for(int index = points.Count - 1; index >= 0; index--) {
                         reversedPoints.Add(points[index]);
                         if(index < points.Count - 1) {
                             if(bulges.Count > index) {
-                                reversedBulges.Add(bulges[index]);
+                                reversedBulges.Add(-bulges[index]);
                             } else {
                                 reversedBulges.Add(0);
                             }
