@@ -787,6 +787,14 @@ namespace SOLRADEX.GardeTro.RBCSParts
                         machAttribute = pData.GetAttribute("RBCS_BENTLINE_A_DEFINE", -1);
                         machOwner = machAttribute.GetObjectIdValue("RBCS_BENTLINE_P_OWNER", -1);
                         break;
+                    case "RBCS_LENSHORT_OBJ":
+                        machAttribute = pData.GetAttribute("RBCS_LENSHORT_A_DEFINE", -1);
+                        machOwner = machAttribute.GetObjectIdValue("RBCS_LENSHORT_P_OWNER", -1);
+                        break;
+                    case "RBCS_SPLIT_OBJ":
+                        machAttribute = pData.GetAttribute("RBCS_SPLIT_A_DEFINE", -1);
+                        machOwner = machAttribute.GetObjectIdValue("RBCS_SPLIT_P_OWNER", -1);
+                        break;
                     // An unrecognised machining type leaves machOwner at 0, which is still
                     // converted and compared below.
                     default:
@@ -821,7 +829,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 iEditor = ServiceT.CreateSteelEditor(eRBCS_OBJ.eRBCS_OBJ_COMPONENT, eRBCS_EDITOR.eRBCS_EDIT_STANDARD);
                 iEditor.SetId(partId);
                 IRbCSDotData iData;
-                iData = SteelEditor.GetData();
+                iData = iEditor.GetData();
                 IRbCSDotAttribute iBodyInfo;
                 iBodyInfo = iData.GetAttribute("RBCS_PART_A_BODYINFO", -1);
                 long lngFace;
@@ -842,7 +850,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     AuxPlane = null;
                     lngFace = iBodyInfo.GetLongValue("RBCS_PART_P_FACE_NEXT", -1);
                 }
-                while (!(lngFace != 0));
+                while (lngFace != 0);
                 iBodyInfo = null;
                 iEditor.Close();
                 iEditor.Dispose();
@@ -851,7 +859,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 int nearestIndex;
                 ArrayList transformedPlanes = new ArrayList();
                 int I;
-                for (I = 1; I < myLists.Count + 1; I++)
+                for (I = 0; I < myLists.Count; I++)
                 {
                     RBCSGeometry.Plane Aplane = new RBCSGeometry.Plane((RBCSGeometry.Plane)myLists[I]);
                     RbcsPlate Part = new RbcsPlate(partId);
@@ -859,18 +867,18 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     transformedPlanes.Add(Aplane);
                     Part = null;
                 }
-                for (int I2 = myLists.Count; I2 < 1; I2--)
+                for (int I2 = myLists.Count - 1; I2 >= 0; I2--)
                 {
                     myLists.RemoveAt(I2);
                 }
-                for (int I4 = 1; I4 < transformedPlanes.Count + 1; I4++)
+                for (int I4 = 0; I4 < transformedPlanes.Count; I4++)
                 {
                     myLists.Add(transformedPlanes[I4]);
                 }
                 transformedPlanes = null;
-                minAngle = direction.AngleBy((RBCSGeometry.Plane)myLists[1]);
-                nearestIndex = 1;
-                for (int I3 = 1; I3 < myLists.Count + 1; I3++)
+                minAngle = direction.AngleBy((RBCSGeometry.Plane)myLists[0]);
+                nearestIndex = 0;
+                for (int I3 = 0; I3 < myLists.Count; I3++)
                 {
                     if (minAngle > direction.AngleBy((RBCSGeometry.Plane)myLists[I3]))
                     {
