@@ -280,7 +280,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     IRbCSDotAttribute iAtt0 = null;
                     int iAtt0_idobject = 0;
 
-                    // Only these five types are checked for ownership. Any other type keeps an
+                    // Only these seven types are checked for ownership. Any other type keeps an
                     // owner of 0.
                     switch (MachType)
                     {
@@ -307,6 +307,16 @@ namespace SOLRADEX.GardeTro.RBCSParts
                         case "RBCS_BENTLINE_OBJ":
                             iAtt0 = pData.GetAttribute("RBCS_BENTLINE_A_DEFINE");
                             iAtt0_idobject = iAtt0.GetObjectIdValue("RBCS_BENTLINE_P_OWNER");
+                            break;
+
+                        case "RBCS_LENSHORT_OBJ":
+                            iAtt0 = pData.GetAttribute("RBCS_LENSHORT_A_DEFINE");
+                            iAtt0_idobject = iAtt0.GetObjectIdValue("RBCS_LENSHORT_P_OWNER");
+                            break;
+
+                        case "RBCS_SPLIT_OBJ":
+                            iAtt0 = pData.GetAttribute("RBCS_SPLIT_A_DEFINE");
+                            iAtt0_idobject = iAtt0.GetObjectIdValue("RBCS_SPLIT_P_OWNER");
                             break;
                     }
 
@@ -426,8 +436,8 @@ namespace SOLRADEX.GardeTro.RBCSParts
                             SteelAttribute.SetStringValue("RBCS_DRILL_P_GRADE", oMach.Grade);
                             SteelAttribute = null;
 
-                            //A_DRILL_TYPEMAP
-                            SteelAttribute = pData.GetAttribute("RBCS_DRILL_P_TYPEMAP");
+                            //A_DRILL_DRMAP
+                            SteelAttribute = pData.GetAttribute("RBCS_DRILL_A_DRMAP");
                             SteelAttribute.SetDoubleValue("RBCS_DRILL_P_DROW", oMach.DRow);
                             SteelAttribute.SetDoubleValue("RBCS_DRILL_P_DCOL", oMach.DCol);
                             SteelAttribute.SetDoubleValue("RBCS_DRILL_P_RAD", oMach.RadMap);
