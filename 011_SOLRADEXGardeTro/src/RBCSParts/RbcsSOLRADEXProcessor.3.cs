@@ -194,8 +194,8 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     IRbCSDotAttribute attMach = null;
                     int IDMach = 0;
                     // The owner is found by looking up the define attribute for the machining's
-                    // type. Split machinings are written with an owner below, but they have no
-                    // case here, so their IDMach stays 0.
+                    // type. Split machinings are written with an owner below and are matched the
+                    // same way.
                     switch (tipo)
                     {
                         case "RBCS_FITLINE_OBJ":
@@ -217,6 +217,10 @@ namespace SOLRADEX.GardeTro.RBCSParts
                         case "RBCS_BENTLINE_OBJ":
                             attMach = pData.GetAttribute("RBCS_BENTLINE_A_DEFINE", -1);
                             IDMach = attMach.GetObjectIdValue("RBCS_BENTLINE_P_OWNER", -1);
+                            break;
+                        case "RBCS_SPLIT_OBJ":
+                            attMach = pData.GetAttribute("RBCS_SPLIT_A_DEFINE", -1);
+                            IDMach = attMach.GetObjectIdValue("RBCS_SPLIT_P_OWNER", -1);
                             break;
                     }
 
@@ -317,9 +321,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                             this.SteelAttribute.SetStringValue("RBCS_DRILL_P_GRADE", MachiningDrill.Grade, -1);
                             this.SteelAttribute = null;
 
-                            // The drill pattern group is fetched by the name RBCS_DRILL_P_TYPEMAP,
-                            // which is also used below as the name of the long value inside it.
-                            this.SteelAttribute = this.pData.GetAttribute("RBCS_DRILL_P_TYPEMAP", -1);
+                            this.SteelAttribute = this.pData.GetAttribute("RBCS_DRILL_A_DRMAP", -1);
                             this.SteelAttribute.SetDoubleValue("RBCS_DRILL_P_DROW", MachiningDrill.DRow, -1);
                             this.SteelAttribute.SetDoubleValue("RBCS_DRILL_P_DCOL", MachiningDrill.DCol, -1);
                             this.SteelAttribute.SetDoubleValue("RBCS_DRILL_P_RAD", MachiningDrill.RadMap, -1);
@@ -418,10 +420,13 @@ namespace SOLRADEX.GardeTro.RBCSParts
                         }
                         else if (p.Machinings[i8] is RbcsBentPlateMachining)
                         {
-                            // No RBCS_MACH_P_APPEND is called for this type. Its attributes are
-                            // set on whichever bent-line entry the define group currently resolves
-                            // to.
+                            // A new bent-line entry is appended first, and its attributes are set
+                            // on that entry.
                             RbcsBentPlateMachining MachiningBentPlate = (RbcsBentPlateMachining)(p.Machinings[i8]);
+
+                            this.SteelAttribute = this.pData.GetAttribute("RBCS_PART_A_MACH", -1);
+                            this.SteelAttribute.SetStringValue("RBCS_MACH_P_APPEND", "RBCS_BENTLINE_OBJ", -1);
+                            this.SteelAttribute = null;
 
                             this.SteelAttribute = this.pData.GetAttribute("RBCS_BENTLINE_A_DEFINE", -1);
                             this.SteelAttribute.SetPoint3dValue("RBCS_BENTLINE_P_ORIGIN", MachiningBentPlate.Origin.DotNet3DPoint, -1);
