@@ -203,6 +203,10 @@ namespace SOLRADEX.GardeTro.RBCSParts
                             tmpAtr = pData.GetAttribute("RBCS_BENTLINE_A_DEFINE");
                             tmpI = tmpAtr.GetObjectIdValue("RBCS_BENTLINE_P_OWNER");
                             break;
+                        case "RBCS_SPLIT_OBJ":
+                            tmpAtr = pData.GetAttribute("RBCS_SPLIT_A_DEFINE", -1);
+                            tmpI = tmpAtr.GetObjectIdValue("RBCS_SPLIT_P_OWNER");
+                            break;
                     }
                     // A machining is removed only when its owner is this grate's connection, so
                     // machinings from other owners stay on the part.
@@ -225,9 +229,9 @@ namespace SOLRADEX.GardeTro.RBCSParts
                             SteelAttribute = pData.GetAttribute("RBCS_PART_A_MACH", -1);
                             SteelAttribute.SetStringValue("RBCS_MACH_P_APPEND", "RBCS_FITOBJ_OBJ");
                             SteelAttribute = null;
-                            // The owner id is written through the bentline define attribute, but
-                            // the parameter name is taken from the machining's own type.
-                            SteelAttribute = pData.GetAttribute("RBCS_BENTLINE_A_DEFINE", -1);
+                            // The owner id is written through the machining's own define
+                            // attribute, under the parameter name of the same type.
+                            SteelAttribute = pData.GetAttribute("RBCS_FITOBJ_A_DEFINE", -1);
                             SteelAttribute.SetObjectIdValue("RBCS_FITOBJ_P_OWNER", gPart.IDConn);
                             SteelAttribute = null;
                             SteelAttribute = pData.GetAttribute("RBCS_FITOBJ_A_GEN", -1);
@@ -266,7 +270,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                             SteelAttribute = pData.GetAttribute("RBCS_PART_A_MACH", -1);
                             SteelAttribute.SetStringValue("RBCS_MACH_P_APPEND", "RBCS_DRILL_OBJ");
                             SteelAttribute = null;
-                            SteelAttribute = pData.GetAttribute("RBCS_BENTLINE_A_DEFINE", -1);
+                            SteelAttribute = pData.GetAttribute("RBCS_DRILL_A_DEFINE", -1);
                             SteelAttribute.SetObjectIdValue("RBCS_DRILL_P_OWNER", gPart.IDConn);
                             SteelAttribute = null;
                             SteelAttribute = pData.GetAttribute("RBCS_DRILL_A_GEN", -1);
@@ -282,7 +286,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                             SteelAttribute.SetLongValue("RBCS_DRILL_P_ISBOLT", tmpDrill.IsBolt);
                             SteelAttribute.SetStringValue("RBCS_DRILL_P_GRADE", tmpDrill.Grade);
                             SteelAttribute = null;
-                            SteelAttribute = pData.GetAttribute("RBCS_DRILL_P_TYPEMAP", -1);
+                            SteelAttribute = pData.GetAttribute("RBCS_DRILL_A_DRMAP", -1);
                             SteelAttribute.SetDoubleValue("RBCS_DRILL_P_DROW", tmpDrill.DRow);
                             SteelAttribute.SetDoubleValue("RBCS_DRILL_P_DCOL", tmpDrill.DCol);
                             SteelAttribute.SetDoubleValue("RBCS_DRILL_P_RAD", tmpDrill.RadMap);
@@ -325,7 +329,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                             SteelAttribute = pData.GetAttribute("RBCS_PART_A_MACH", -1);
                             SteelAttribute.SetStringValue("RBCS_MACH_P_APPEND", "RBCS_FITLINE_OBJ");
                             SteelAttribute = null;
-                            SteelAttribute = pData.GetAttribute("RBCS_BENTLINE_A_DEFINE", -1);
+                            SteelAttribute = pData.GetAttribute("RBCS_FITLINE_A_DEFINE", -1);
                             SteelAttribute.SetObjectIdValue("RBCS_FITLINE_P_OWNER", gPart.IDConn);
                             SteelAttribute = null;
                             SteelAttribute = pData.GetAttribute("RBCS_FITLINE_A_DEFINE", -1);
@@ -339,7 +343,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                             SteelAttribute = pData.GetAttribute("RBCS_PART_A_MACH", -1);
                             SteelAttribute.SetStringValue("RBCS_MACH_P_APPEND", "RBCS_FITPLINE_OBJ");
                             SteelAttribute = null;
-                            SteelAttribute = pData.GetAttribute("RBCS_BENTLINE_A_DEFINE", -1);
+                            SteelAttribute = pData.GetAttribute("RBCS_FITPLINE_A_DEFINE", -1);
                             SteelAttribute.SetObjectIdValue("RBCS_FITPLINE_P_OWNER", gPart.IDConn);
                             SteelAttribute = null;
                             SteelAttribute = pData.GetAttribute("RBCS_FITPLINE_A_DEFINE", -1);
@@ -363,9 +367,12 @@ namespace SOLRADEX.GardeTro.RBCSParts
                         }
                         else if (gPart.Machinings[t1] is RbcsBentPlateMachining)
                         {
-                            // A bent plate writes its define and general data without an APPEND
-                            // call of its own, unlike the other machining types.
+                            // A bent plate is appended like the other machining types before
+                            // its define and general data are written.
                             tmpBent = (RbcsBentPlateMachining)gPart.Machinings[t1];
+                            SteelAttribute = pData.GetAttribute("RBCS_PART_A_MACH", -1);
+                            SteelAttribute.SetStringValue("RBCS_MACH_P_APPEND", "RBCS_BENTLINE_OBJ");
+                            SteelAttribute = null;
                             SteelAttribute = pData.GetAttribute("RBCS_BENTLINE_A_DEFINE", -1);
                             SteelAttribute.SetPoint3dValue("RBCS_BENTLINE_P_ORIGIN", tmpBent.Origin.DotNet3DPoint);
                             SteelAttribute.SetPoint3dValue("RBCS_BENTLINE_P_NORMAL", tmpBent.Normal.DotNet3DVector);
@@ -386,7 +393,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                             SteelAttribute = pData.GetAttribute("RBCS_PART_A_MACH", -1);
                             SteelAttribute.SetStringValue("RBCS_MACH_P_APPEND", "RBCS_SPLIT_OBJ");
                             SteelAttribute = null;
-                            SteelAttribute = pData.GetAttribute("RBCS_BENTLINE_A_DEFINE", -1);
+                            SteelAttribute = pData.GetAttribute("RBCS_SPLIT_A_DEFINE", -1);
                             SteelAttribute.SetObjectIdValue("RBCS_SPLIT_P_OWNER", gPart.IDConn);
                             SteelAttribute = null;
                             SteelAttribute = pData.GetAttribute("RBCS_SPLIT_A_DEFINE", -1);
@@ -426,7 +433,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 maxPoint = SteelAttribute.GetPoint3dValue("RBCS_P_MAX");
                 gPart.m_minB_Point = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(minPoint.x, minPoint.y, minPoint.z);
                 gPart.m_maxB_Point = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(maxPoint.x, maxPoint.y, maxPoint.z);
-                gPart.isSubPart = SteelAttribute.GetLongValue("RBCS_PART_P_SUBPART", -1);
+                gPart.isSubPart = pData.GetAttribute("RBCS_GRATE_A_GEN", -1).GetLongValue("RBCS_PART_P_SUBPART", -1);
                 SteelAttribute = null;
                 //plate Parameters
                 SteelAttribute = pData.GetAttribute("RBCS_PLT_A_GEN", -1);
@@ -451,9 +458,8 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 SteelAttribute = null;
                 //Plate Parameters
                 SteelAttribute = pData.GetAttribute("RBCS_PLT_A_SHAPE", -1);
-                // Thickness is read from the shape attribute, while the write branch stores it on
-                // the grate attribute.
-                gPart.Thick = SteelAttribute.GetDoubleValue("RBCS_PLT_P_THICKN");
+                // Thickness is read from the grate attribute, where the write branch stores it.
+                gPart.Thick = pData.GetAttribute("RBCS_GRATE_A_GEN", -1).GetDoubleValue("RBCS_PLT_P_THICKN");
                 //Rect-Oval Shape
                 if (gPart.PlateType == 0)
                 {
@@ -467,12 +473,12 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     // Fields for the type that does not apply keep the values gPart already had.
                     gPart.PlateRadius = SteelAttribute.GetDoubleValue("RBCS_PLT_P_RADIUS", -1);
                 }
-                gPart.InsertSurf = SteelAttribute.GetLongValue("RBCS_PLT_P_INSURF", -1);
+                gPart.InsertSurf = pData.GetAttribute("RBCS_GRATE_A_GEN", -1).GetLongValue("RBCS_PLT_P_INSURF", -1);
                 gPart.Offset = SteelAttribute.GetDoubleValue("RBCS_PLT_P_OFFSET", -1);
                 gPart.Dx = SteelAttribute.GetDoubleValue("RBCS_PLT_P_DX", -1);
-                // Dy and Dr are read under names that differ from the ones the write branch uses.
-                gPart.Dy = SteelAttribute.GetDoubleValue("RBCS_P_DY", -1);
-                gPart.Dr = SteelAttribute.GetDoubleValue("RBCS_P_DR", -1);
+                // Dy and Dr are read under the same names the write branch uses.
+                gPart.Dy = SteelAttribute.GetDoubleValue("RBCS_PLT_P_DY", -1);
+                gPart.Dr = SteelAttribute.GetDoubleValue("RBCS_PLT_P_DR", -1);
                 //chamfers
                 paramCount = SteelAttribute.GetParamNum("RBCS_PLT_MP_CHAMFTYPE");
                 for (m = 0; m < paramCount; m++)
