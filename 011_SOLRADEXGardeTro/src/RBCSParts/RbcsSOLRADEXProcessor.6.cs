@@ -218,7 +218,6 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 b.ClamRangeStandard = SteelAttribute.GetStringValue("RBCS_BOLT_P_CLAMPSTAND");
                 b.ExactLength = SteelAttribute.GetDoubleValue("RBCS_BOLT_P_EXACTLEN");
                 b.ThreadLength = SteelAttribute.GetDoubleValue("RBCS_BOLT_P_THREADLEN");
-                b.ThreadLength = SteelAttribute.GetDoubleValue("RBCS_BOLT_P_PITCH");
                 b.PathVerify = SteelAttribute.GetLongValue("RBCS_BOLT_P_PATHVER");
                 SteelAttribute = null;
 
