@@ -690,7 +690,22 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     }
                 }
             }
-            catch (Exception) { }
+            catch (Exception)
+            {
+                stateFlag = false;
+                if (!updateMachinings && SteelEditor != null)
+                {
+                    try
+                    {
+                        SteelEditor.Close();
+                        SteelEditor.Dispose();
+                    }
+                    catch (Exception) { }
+                    SteelEditor = null;
+                    pData = null;
+                }
+                throw;
+            }
         }
         #endregion
         #region Globals
