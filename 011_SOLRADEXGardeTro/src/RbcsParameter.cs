@@ -672,16 +672,19 @@ namespace SOLRADEX.GardeTro
 
                     if (arrEnable)
                     {
-                        // When arrEqual is set, the value must equal every element of the array,
-                        // so with two different elements any value fails. Otherwise the array is a
+                        // When arrEqual is set, the value must equal at least one element of the
+                        // array. Otherwise the array is a
                         // list of forbidden values. Both tests use exact floating-point equality.
                         if (arrEqual)
                         {
+                            bool found = false;
                             for (int i = 0; i < arrValue.Length; i++)
                             {
-                                if (numericValue != arrValue[i])
-                                    bs = false;
+                                if (numericValue == arrValue[i])
+                                    found = true;
                             }
+                            if (!found && arrValue.Length > 0)
+                                bs = false;
                         }
                         else
                         {
