@@ -768,8 +768,8 @@ namespace SOLRADEX.GardeTro
             /// <param name="b">Опорная плоскость</param>
             internal void AddHPlaneSet(RbcsCollection<Plane> b)
             {
-                // Sets are stored as RbcsCollection<Plane>, while Get_HsubPlane casts each element
-                // to Plane[]; the stored objects must actually be Plane[] for the cast to succeed.
+                // Sets are stored as RbcsCollection<Plane>; Get_HsubPlane copies the requested set
+                // into a Plane[] when it is read.
                 m_arraySurfZero.Add(b);
             }
 
@@ -789,7 +789,7 @@ namespace SOLRADEX.GardeTro
                     idx_segm = 1;
                 }
                 // For types 26 and 27 the index is used as given with no bounds check.
-                return (Plane[])m_arraySurfZero[idx_segm];
+                return ToPlaneArray((RbcsCollection<Plane>)m_arraySurfZero[idx_segm]);
             }
 
             /// <summary>
@@ -815,9 +815,16 @@ namespace SOLRADEX.GardeTro
                     //Если сечение простое, то количество сегментов равно 2-точечное.
                     idx_segm = 1;
                 }
-                // The cast to Plane[] needs the stored element to be an array of planes, not a
-                // collection.
-                return (Plane[])m_arraySurfOne[idx_segm];
+                // The stored element is a collection of planes and is copied into a Plane[].
+                return ToPlaneArray((RbcsCollection<Plane>)m_arraySurfOne[idx_segm]);
+            }
+
+            private static Plane[] ToPlaneArray(RbcsCollection<Plane> set)
+            {
+                Plane[] arr = new Plane[set.Count];
+                for (int i = 0; i < set.Count; i++)
+                    arr[i] = set[i];
+                return arr;
             }
 
             /// <summary>
