@@ -151,13 +151,23 @@ public abstract class RbcsStructure : ICloneable
 	}
 
 	/// <summary>
-	/// MemberwiseClone is shallow, so a clone shares the same parameter and bolt parameter
-	/// collections as its source.
+	/// MemberwiseClone is shallow; the clone gets its own parameter and bolt parameter
+	/// collections holding the same entries as its source.
 	/// </summary>
 	public virtual object Clone()
 	{
 		object obj = MemberwiseClone();
-		_ = (RbcsStructure)obj;
+		RbcsStructure rbcsStructure = (RbcsStructure)obj;
+		rbcsStructure.mParametersCol = new RbcsCollection<RbcsParameter>();
+		for (int i = 0; i < mParametersCol.Count; i++)
+		{
+			rbcsStructure.mParametersCol.Add(mParametersCol[i]);
+		}
+		rbcsStructure.mBoltParametersCol = new RbcsCollection<RbcsBoltParameters>();
+		for (int i = 0; i < mBoltParametersCol.Count; i++)
+		{
+			rbcsStructure.mBoltParametersCol.Add(mBoltParametersCol[i]);
+		}
 		return obj;
 	}
 
