@@ -57,6 +57,9 @@ namespace SOLRADEX.GardeTro.Resources.Dialogs
             // In the designer file the two radio buttons share the group box, so checking type 1
             // clears type 2 and its handler keeps ribType2Checked false.
             this.optRibTipe1.Checked = true;
+            // The Flat checkbox starts unchecked, so its handler is called directly to apply the
+            // enabled state of the flat section combo and its button.
+            this.chkFlat_CheckedChanged(this.chkFlat, EventArgs.Empty);
         }
 
         /// <summary>
