@@ -33,11 +33,13 @@ namespace  SOLRADEX.GardeTro.Resources.Dialogs
             // style stops typing into the box.
             this.DropDownStyle = ComboBoxStyle.DropDownList;
             this.DrawMode = DrawMode.OwnerDrawFixed;
+            this.ItemHeight = imgList.ImageSize.Height;
             this.Size = new Size(20 , 40);
        }
        //--------------------------------------------
         protected override void OnDrawItem(DrawItemEventArgs ea)
         {
+            ea.DrawBackground();
             Rectangle rec = ea.Bounds;
             try
             {
