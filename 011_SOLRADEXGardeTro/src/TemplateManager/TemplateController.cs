@@ -834,8 +834,13 @@ namespace TemplateManager
                             // appended for the lookup and the bare name restored before the file
                             // is created.
                             this.databaseList.Items[0].Text = this.databaseList.Items[0].Text + ".xml";
-                            this.RemoveDatabase();
+                            bool removed = this.RemoveDatabase();
                             this.databaseList.Items[0].Text = tempDiscription;
+                            if (!removed)
+                            {
+                                e.SetLoaded(false);
+                                return;
+                            }
                             this.CreateDatabaseFile(this.databaseList.Items[0].Text);
                         }
                         e.SetLoaded(this.RegisterDatabase());
@@ -963,15 +968,16 @@ namespace TemplateManager
                                     {
                                         if (column.Caption.Length > 4)
                                         {
-                                            // The bolt_ test result is overwritten at once, so
-                                            // every column name longer than four characters other
-                                            // than Name, N, Q and M counts as bolt data, including
-                                            // parameter columns.
+                                            // Only columns whose names start with bolt_ count as
+                                            // bolt data.
                                             if (column.Caption.Substring(0, 5) != "bolt_")
                                             {
                                                 ObtainBoltData = false;
                                             }
-                                            ObtainBoltData = true;
+                                            else
+                                            {
+                                                ObtainBoltData = true;
+                                            }
                                         }
                                         else
                                         {
