@@ -144,7 +144,7 @@ namespace REX.Common.Robot.Tools
                 IRobotLabel label2 = robotApp.Project.Structure.Labels.Create(IRobotLabelType.I_LT_BAR_SECTION, @default);
                 if (label2 == null)
                 {
-                    // Returning here leaves Interactive at 0.
+                    robotApp.Interactive = 1;
                     return false;
                 }
                 data = label2.Data as IRobotBarSectionData;
@@ -191,6 +191,7 @@ namespace REX.Common.Robot.Tools
                 IRobotLabel label2 = robotApp.Project.Structure.Labels.Create(IRobotLabelType.I_LT_BAR_SECTION, "");
                 if (label2 == null)
                 {
+                    robotApp.Interactive = 1;
                     return false;
                 }
                 data = label2.Data as IRobotBarSectionData;
