@@ -61,7 +61,7 @@ namespace REX.DSteelConnColumnC.Resources.Dialogs.Revit
                                          : "default");
                 materialCombo.SelectedIndex = 0;
             }
-            else if (elemType == ElemType.SECOND)
+            else if (elemType == ElemType.SECOND && materialCombo.Items.Count > 0)
                 materialCombo.SelectedIndex = 0;
         }
 
