@@ -479,9 +479,9 @@ namespace REX.DSteelConnColumnC.Resources.Dialogs
         /// </summary>
         internal void UpdateEnabledStates()
         {
-            // Concrete inputs apply only to a column standing without a base plate; any other
-            // connection kind, including base plate, disables them.
-            bool bEnableOther = (ud.Connection.Kind == ConnectionModel.ConnectionData.ConnectionKind.ColumnOnly) ? true : false;
+            // Concrete inputs apply only to a base plate bearing on a concrete foundation; any other
+            // connection kind, including a bare column, disables them.
+            bool bEnableOther = (ud.Connection.Kind == ConnectionModel.ConnectionData.ConnectionKind.BasePlate) ? true : false;
 
             ClassEditBox.Enabled = bEnableOther;
             // When disabled, the box shows its default text instead of going blank, so the stored
