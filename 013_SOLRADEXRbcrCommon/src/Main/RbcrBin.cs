@@ -652,7 +652,19 @@ namespace SOLRADEX.RbcrCommon.Main
             /// </summary>
             internal KeyedBin()
             {
-                KeyedIds = new SortedList<object, List<int>>();
+                KeyedIds = new SortedList<object, List<int>>(new KeyComparer());
+            }
+
+            /// <summary>
+            /// Orders keys by their type first and then by value, so keys of different enum types can be stored together.
+            /// </summary>
+            private class KeyComparer : IComparer<object>
+            {
+                public int Compare(object x, object y)
+                {
+                    int byType = string.CompareOrdinal(x.GetType().AssemblyQualifiedName, y.GetType().AssemblyQualifiedName);
+                    return byType != 0 ? byType : Comparer<object>.Default.Compare(x, y);
+                }
             }
 
             /// <summary>
@@ -664,8 +676,8 @@ namespace SOLRADEX.RbcrCommon.Main
             /// <returns> <i>true</i> if no error occurs <i>false</i> otherwise </returns>
             internal bool Add(int aAcadEl, object aSolradexObj)
             {
-                // The SortedList orders keys with the default comparer, so every key passed in
-                // must be comparable with the keys already stored.
+                // The SortedList orders keys by type and then by value, so keys of different enum
+                // types can be stored in the same bin.
                 try
                 {
                     // The list for a type is created on its first id, so a key never exists with a
