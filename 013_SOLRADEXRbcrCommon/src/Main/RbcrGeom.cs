@@ -183,7 +183,7 @@ namespace SOLRADEX.RbcrCommon.Main
                     // axis is dropped and that next item is handled on the following pass. Peek
                     // throws when the axis was the last item in the queue.
                     if (toDoQueue.Peek() is Double || toDoQueue.Peek() is int)
-                        matrix.AddRotation(axis, (Double)toDoQueue.Dequeue());
+                        matrix.AddRotation(axis, Convert.ToDouble(toDoQueue.Dequeue()));
                 }
                 else
                     //pripadna chyba -> dalsi vec z fronty
