@@ -497,6 +497,7 @@ namespace SOLRADEX.RbcrCommon.Main {
       /// </summary>
       public static bool Create(out IRbctDotAcadSelectionSet selection, string name) {
         selection = null;
+        if (RbcrSys.AutoCAD == null) return false;
         try {
           int n = 1;
           while (selection == null) {
