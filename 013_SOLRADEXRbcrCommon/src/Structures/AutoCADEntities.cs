@@ -254,9 +254,9 @@ namespace SOLRADEX.RbcrCommon.Structures
 
 				while (_Pts.Count > 0)
 				{
-					// validPrevLine is false on the first pass, so gap handling only applies
-					// between groups. lastGap keeps its value until another gap is read.
-					if (validPrevLine && _Pts.Count > 0 && _Pts.Peek() is RbcrAcadDimensionGap)
+					// Leading gaps were removed above, so gap handling only applies between
+					// groups. lastGap keeps its value until another gap is read.
+					while (_Pts.Count > 0 && _Pts.Peek() is RbcrAcadDimensionGap)
 					{
 						lastGap = (RbcrAcadDimensionGap)_Pts.Dequeue();
 					}
@@ -268,6 +268,9 @@ namespace SOLRADEX.RbcrCommon.Structures
 					{
 						tmpPts.Add(RbcrGeom.ProjectPointOnLine((RbcrPoint)_Pts.Dequeue(), dimLine));
 					}
+
+					if (tmpPts.Count < 2)
+						continue;
 
 					SetShifts(validPrevLine, lastGap, ref pDist, ref pnDist);
 
@@ -337,10 +340,10 @@ namespace SOLRADEX.RbcrCommon.Structures
 						// For the first outer line, the text and extension centre sits at tmpDist.
 						// The line itself is pushed out to at least two text heights plus the text
 						// gap. With TextSize 2.5, TextDistance 1 and ExtensionLength 2, Dist is
-						// 3.5, tmpDist is 3.75, pDist is max(6, 3.75) = 6 and pnDist is -2.25.
+						// 3.5, tmpDist is 3.75, pDist is max(6, 3.75) = 6 and pnDist is 2.25.
 						double tmpDist = _Ext + 0.5 * _Dist;
 						pDist = Math.Max(2 * _Tsz + _Tdst, tmpDist);
-						pnDist = tmpDist - pDist;
+						pnDist = pDist - tmpDist;
 					}
 					else // pomiar wewnêtrzny (od œrodka rozstawu do miar)
 					{
