@@ -434,7 +434,7 @@ namespace SOLRADEX.RbcrCommon.Structures {
 				if(left && !(cp.X < p0.X)) {
 					return false;
 				}
-				if(!(cp.X > p0.X)) {
+				if(!left && !(cp.X > p0.X)) {
 					return false;
 				}
 
