@@ -80,6 +80,62 @@ namespace REX.Tests
         }
 
         [Fact]
+        public void BimHostFloorTakesATypeWhoseLayerHasNoMaterial()
+        {
+            ISynchronizationModule module = new REX.ModelSynch.Rvt.SynchronizationModule();
+            ReferenceModel model = Load("revit", "sync-building.model", module);
+            // the host's floor type of one 200 mm C30 layer; the floor's type in the model has its layer without a material
+            Material c30 = SyncHost.BimDocument.AllElements.OfType<Material>().Single(m => m.Name == "C30");
+            SyncHost.BimDocument.AllElements.OfType<FloorType>().First(t => t.Name == "Concrete-200").CompoundStructure.Layers.Append(new CompoundStructureLayer(0.2 / 0.3048, c30, CompoundStructureLayerFunction.Structure));
+            RefFloor floor = model.GetFloor(0);
+            floor.floorType.layerArr.AddLayer(new DataLayer(0.2, true));
+            floor.UpdateSection = true;
+
+            Assert.True(module.UpdateRefModel(ref model, new Progress()));
+
+            Floor s1 = SyncHost.BimDocument.AllElements.OfType<Floor>().Single();
+            Assert.Null(s1.FloorType.CompoundStructure.Layers[0].Material);
+        }
+
+        [Fact]
+        public void BimHostFloorOpeningOfLinesAndAnArcIsOneLoop()
+        {
+            ISynchronizationModule module = new REX.ModelSynch.Rvt.SynchronizationModule();
+            ReferenceModel model = Load("revit", "sync-building.model", module);
+            RefOpening opening = new RefOpening();
+            SynLine line = new SynLine();
+            line.SetEndPoint(0, new REX.Common.Geometry.REXxyz(1, 1, 3));
+            line.SetEndPoint(1, new REX.Common.Geometry.REXxyz(3, 1, 3));
+            SynArc arc = new SynArc { MidPoint = new REX.Common.Geometry.REXxyz(2, 2, 3) };
+            arc.SetEndPoint(0, new REX.Common.Geometry.REXxyz(3, 1, 3));
+            arc.SetEndPoint(1, new REX.Common.Geometry.REXxyz(1, 1, 3));
+            opening.curveArray.AddSegment(line);
+            opening.curveArray.AddSegment(arc);
+            model.GetFloor(0).openingsArray.Add(new DataOpening { OpeningRef = opening });
+
+            Assert.True(module.UpdateRefModel(ref model, new Progress()));
+
+            List<Curve> loop = SyncHost.BimDocument.AllElements.OfType<Opening>().Single().BoundaryCurves.Cast<Curve>().ToList();
+            Assert.Equal(2, loop.Count);
+            for (int i = 0; i < loop.Count; i++)
+                Assert.True(loop[i].get_EndPoint(1).IsAlmostEqualTo(loop[(i + 1) % loop.Count].get_EndPoint(0)));
+        }
+
+        [Fact]
+        public void BimHostLevelAlreadyErasedIsReportedNotDeleted()
+        {
+            ISynchronizationModule module = new REX.ModelSynch.Rvt.SynchronizationModule();
+            ReferenceModel model = Load("revit", "sync-building.model", module);
+            RefLevel level = model.GetLevel(1);
+            SyncHost.BimDocument.Delete(SyncHost.BimDocument.AllElements.OfType<Level>().Single(l => l.Name == "Level2"));
+            level.Mark4Delete = true;
+
+            Assert.True(module.UpdateRefModel(ref model, new Progress()));
+
+            Assert.True(level.DeletionFailed);
+        }
+
+        [Fact]
         public void AnalysisProgramColumnsAreRead()
         {
             ReferenceModel model = Load("robot", "sync-frame.model", new REX.ModelSynch.Rsa.SynchronizationModule());
