@@ -81,5 +81,28 @@ namespace REX.Tests
             Assert.Equal(0.8, joint.Foundation.Height, 6);
             Assert.Equal(0.02, joint.UpperPlate.Thick, 6);
         }
+
+        // 003, column base, in the analysis program (columnbase-robot.model): the grout's
+        // characteristic strength of the joint (25 MPa) is a stress, shown on the code parameters
+        // page in MPa; the 30 typed there reaches the joint as 30 MPa.
+        [Fact]
+        public void ColumnBaseGroutStrengthIsShownAndSavedAsAStress()
+        {
+            Host.AnalysisHost.Load(Samples.Sample("columnbase-robot.model"));
+            ((RJointFixedColumnBase)JointDialogUser.Joint(1)).Foundation.GroutLayer_fckg = 25e6;
+
+            string shown = null;
+            bool result = JointDialogUser.Run(() => new REX.DSteelConnColumnB.ExtensionModule().Run(), form =>
+            {
+                JointDialogUser.Find<HostToolbox>(form, "Toolbox").Items.Single(i => i.Name == "CodeParams").Select();
+                REXEditBox strength = JointDialogUser.Find<REXEditBox>(form, "fckgEditBox");
+                shown = strength.Text;
+                strength.SetValue("30");
+            }, new List<string>());
+
+            Assert.True(result);
+            Assert.Equal("25", shown);
+            Assert.Equal(30e6, ((RJointFixedColumnBase)JointDialogUser.Joint(1)).Foundation.GroutLayer_fckg, 6);
+        }
     }
 }
