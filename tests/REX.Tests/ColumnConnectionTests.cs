@@ -104,5 +104,35 @@ namespace REX.Tests
             Assert.Equal("25", shown);
             Assert.Equal(30e6, ((RJointFixedColumnBase)JointDialogUser.Joint(1)).Foundation.GroutLayer_fckg, 6);
         }
+
+        // 003, column base, in the BIM host (columnbase.model, lengths shown in metres): a shear key
+        // chosen as a cross of plates as thick as it is wide (0.04) is a solid square bar of that
+        // side in the connection's family.
+        [Fact]
+        public void ColumnBaseCrossShearKeyAsThickAsWideIsASquareOfItsWidth()
+        {
+            Autodesk.Revit.UI.UIApplication ui = Host.BimHost.Load(Samples.Sample("columnbase.model"));
+            string message = "";
+            Host.AutoOk.Answer = form =>
+            {
+                if (form.GetType().Name != "MainForm")
+                    return;
+                JointDialogUser.Find<HostToolbox>(form, "Toolbox").Items.Single(i => i.Name == "Wedge").Select();
+                System.Windows.Forms.Control page = JointDialogUser.Find<System.Windows.Forms.Control>(form, "UsrCtrlWedge");
+                page.Controls.Find("TypeComboBoxImage", true).OfType<System.Windows.Forms.ComboBox>().First().SelectedIndex = 1; // cross of plates
+                page.Controls.Find("twEditBox", true).OfType<REXEditBox>().First().SetValue("0.04");
+                page.Controls.Find("bwEditBox", true).OfType<REXEditBox>().First().SetValue("0.04");
+            };
+            Autodesk.Revit.UI.Result result;
+            try { result = Host.BimHost.Execute(new REX.DSteelConnColumnB.DirectRevitAccess(), ui, ref message); }
+            finally { Host.AutoOk.Answer = null; }
+
+            Assert.Equal(Autodesk.Revit.UI.Result.Succeeded, result);
+            Autodesk.Revit.DB.Family family = ui.ActiveUIDocument.Document.AllElements.OfType<Autodesk.Revit.DB.Family>().Single(f => f.FamilyDocument != null);
+            double[][] loops = family.FamilyDocument.AllElements.OfType<Autodesk.Revit.DB.Extrusion>()
+                .Select(e => ((Autodesk.Revit.DB.CurveArrArray)typeof(Autodesk.Revit.DB.Extrusion).GetProperty("Sketch", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).GetValue(e)).get_Item(0)
+                    .Cast<Autodesk.Revit.DB.Curve>().Select(c => c.get_EndPoint(0).DistanceTo(c.get_EndPoint(1))).ToArray()).ToArray();
+            Assert.Contains(loops, l => l.Length == 4 && l.All(side => System.Math.Abs(side - 0.04 / 0.3048) < 1e-6));
+        }
     }
 }
