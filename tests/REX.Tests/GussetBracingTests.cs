@@ -120,6 +120,32 @@ namespace REX.Tests
             Assert.Equal(0.1, ((RJointGussetCross)JointDialogUser.Joint(1)).DiagRightLower.DistanceEC, 6);
         }
 
+        // The module started on an open joint of another kind (a knee): it says that the elements are not of
+        // a supported type and does not start.
+        [Fact]
+        public void AJointOfAnotherKindIsRefused()
+        {
+            JointDialogUser.NewStructure("IPE200", "S235", new[] { 0.0, 0, 3 }, new[] { 0.0, 0, 0 }, new[] { 5.0, 0, 3 });
+            RobotHost.AddBar(1, 2, 1, "IPE200", "S235");
+            RobotHost.AddBar(2, 1, 3, "IPE200", "S235");
+            RobotHost.AddJoint(new RJointKneeClass(), 1, IRJointConnectionType.I_JCT_NONE, 1, 1, 2);
+            RobotHost.OpenJoint(1);
+            System.IO.StringWriter said = new System.IO.StringWriter();
+            System.IO.TextWriter console = Console.Out;
+            Console.SetOut(said);
+            Host.AutoOk.Arm();
+            try
+            {
+                Assert.False(new REX.DSteelConnGussBracing.ExtensionModule().Run());
+            }
+            finally
+            {
+                Host.AutoOk.Disarm();
+                Console.SetOut(console);
+            }
+            Assert.Contains("OK pressed on MessageBoxForm: The selected elements are not of a supported type.", said.ToString());
+        }
+
         /// <summary>A notice of the program to the open module (a command with its text).</summary>
         private static void Notice(REX.Common.REXExtension module, string text)
         {
