@@ -207,7 +207,7 @@ namespace REX.Common.Robot.Components
 
         #region callbacks
         /// <summary>
-        /// Picking either entry swaps bar number, material and section between profile1 and
+        /// Picking either entry swaps bar number, material, section and angle between profile1 and
         /// profile2. profile1 always holds the displayed member, and the combo entries are not
         /// rebuilt.
         /// </summary>
@@ -217,8 +217,6 @@ namespace REX.Common.Robot.Components
             if (m_fUpdating)
                 return;
 
-            // angle is read but never written back, so each profile keeps its own Angle after the
-            // swap.
             double angle = profile1.Angle;
             int barNumber = profile1.BarNumber;
             string material = profile1.Material;
@@ -227,10 +225,12 @@ namespace REX.Common.Robot.Components
             profile1.BarNumber = profile2.BarNumber;
             profile1.Material = profile2.Material;
             profile1.Section = profile2.Section;
+            profile1.Angle = profile2.Angle;
 
             profile2.BarNumber = barNumber;
             profile2.Material = material;
             profile2.Section = section;
+            profile2.Angle = angle;
 
             // Both section records are reread as beam members for the swapped profiles. jointInfo
             // and m_RobotApp must have been set by SetJointProfile and SetSecondProfile
