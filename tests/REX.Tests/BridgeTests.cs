@@ -385,5 +385,58 @@ namespace REX.Tests
             finally { Console.SetOut(console); File.Delete(path); }
             Assert.Contains("station 1340: axis 8100.17,6016.807,", printed.ToString());
         }
+    
+
+        // Girders between the sample's abutments: the girder type view and a girder set list their dimensions.
+        [Fact]
+        public void H_GirderTypeViewAndGirderSetListTheirDimensions()
+        {
+            SampleBridge bridge = (SampleBridge)BridgeApplication.Start(REXInterfaceType.Common).Bridge;
+
+            BGirdersTypeView view = new BGirdersTypeView(bridge);
+            Assert.Contains(view.Parameters, p => p.BridgeName == "TopHeight" && p.Text == REX.Bridges.Common.Resources.Strings.Bridge.BParameterName_TopFlangeHeight);
+
+            BGirderSet girders = new BGirderSet(bridge.Abutments[0], bridge.Abutments[1], 3);
+            Assert.Equal(new[] { "TopWidth", "CenterWidth", "Height", "TopHeight", "BottomWidth", "BottomHeight", "TopSlopeHeight", "BottomSlopeHeight" },
+                girders.Parameters.Select(p => p.BridgeName).SkipWhile(n => n != "TopWidth").Take(8));
+        }
+
+        // A one-bent bearing group on the sample's pier (road 6 m either side, outer offsets 1.2 m, 4 bearings 3.2 m apart)
+        // turned from one set into two, back, and into two again.
+        [Fact]
+        public void I_BearingGroupIsDividedIntoTwoSetsAndJoinedAgain()
+        {
+            SampleBridge bridge = (SampleBridge)BridgeApplication.Start(REXInterfaceType.Common).Bridge;
+            BOneBentBearingGroup group = new BOneBentBearingGroup(bridge, bridge.Piers[0], BElementSetCount.One);
+            Assert.Equal(new[] { 4.8, 1.6, -1.6, -4.8 }, group.CenterBearingSet.Elements.Select(b => Math.Round(b.SideOffset, 3)));
+
+            // two sets: the four bearings shared out, each set on its own half of the road
+            group.BearingSetCount = BElementSetCount.Two;
+            Assert.Equal(BElementSide.Left, group.LeftBearingSet.Side);
+            Assert.Equal(BElementSide.Right, group.RightBearingSet.Side);
+            Assert.Equal(4, group.LeftBearingSet.NOfElements + group.RightBearingSet.NOfElements);
+            Assert.Equal(1.6, group.LeftBearingSet.RightmostElementOffset, 3);
+            Assert.True(group.LeftBearingSet.Elements.All(b => b.SideOffset > 0), string.Join(",", group.LeftBearingSet.Elements.Select(b => b.SideOffset)));
+            Assert.Equal(new[] { -1.6, -4.8 }, group.RightBearingSet.Elements.Select(b => Math.Round(b.SideOffset, 3)));
+
+            // one set again: the four bearings across the road as before
+            group.BearingSetCount = BElementSetCount.One;
+            Assert.Null(group.RightBearingSet);
+            Assert.Equal(4, group.CenterBearingSet.NOfElements);
+
+            // two sets again: shared out as the first time
+            group.BearingSetCount = BElementSetCount.Two;
+            Assert.Equal(new[] { 4.8, 1.6 }, group.LeftBearingSet.Elements.Select(b => Math.Round(b.SideOffset, 3)));
+            Assert.Equal(new[] { -1.6, -4.8 }, group.RightBearingSet.Elements.Select(b => Math.Round(b.SideOffset, 3)));
+        }
+
+        // A new bearing set's pedestal width is its pedestals' width, both halves (0.7 m each by default).
+        [Fact]
+        public void J_BearingSetStartsWithTheFullPedestalWidth()
+        {
+            SampleBridge bridge = (SampleBridge)BridgeApplication.Start(REXInterfaceType.Common).Bridge;
+            BBearingSet set = new BBearingSet(bridge.Piers[0], BElementSide.Both);
+            Assert.Equal(BDefaultValue.Bridge.BBearingPedestal.DefaultBearingPedestalWidth1 + BDefaultValue.Bridge.BBearingPedestal.DefaultBearingPedestalWidth2, set.BearingPedestalWidth, 6);
+        }
     }
 }
