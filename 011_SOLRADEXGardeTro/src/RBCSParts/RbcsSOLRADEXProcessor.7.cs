@@ -10,7 +10,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
     {
         /// <summary>
         /// Builds compound profile b from the member parts recorded on its connection, in place.
-        /// Every failure is swallowed by the empty catch, so b can be left partly filled, for
+        /// Every failure is swallowed by the catch, so b can be left partly filled, for
         /// example with parts added but no matrix or planes.
         /// </summary>
         private void BuildCompoundProfile(ref RbcsProfile b)
@@ -117,8 +117,8 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 vectord3 = null;
                 vectord2 = null;
                 // The translation column is the start point taken into the frame of the first
-                // member. b.Get(0) throws when every created id was filtered out, and the empty
-                // catch then hides it.
+                // member. b.Get(0) throws when every created id was filtered out, and the catch
+                // then hides it.
                 point = new Point3d(b.SPoint);
                 profile = null;
                 profile = new RbcsProfile();
@@ -419,7 +419,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                                 this.SteelAttribute.SetLongValue("RBCS_DRILL_P_ISBOLT", machining2.IsBolt, -1);
                                 this.SteelAttribute.SetStringValue("RBCS_DRILL_P_GRADE", machining2.Grade, -1);
                                 this.SteelAttribute = null;
-                                this.SteelAttribute = this.pData.GetAttribute("RBCS_DRILL_P_TYPEMAP", -1);
+                                this.SteelAttribute = this.pData.GetAttribute("RBCS_DRILL_A_DRMAP", -1);
                                 this.SteelAttribute.SetDoubleValue("RBCS_DRILL_P_DROW", machining2.DRow, -1);
                                 this.SteelAttribute.SetDoubleValue("RBCS_DRILL_P_DCOL", machining2.DCol, -1);
                                 this.SteelAttribute.SetDoubleValue("RBCS_DRILL_P_RAD", machining2.RadMap, -1);
@@ -499,6 +499,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
             }
             catch (Exception)
             {
+                this.stateFlag = false;
             }
         }
     }
