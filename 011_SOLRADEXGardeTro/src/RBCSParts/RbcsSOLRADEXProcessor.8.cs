@@ -27,7 +27,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
         /// Rebuilds b as one combined profile from the segment parts listed on the part's
         /// connection attribute. It fills the axes, extents, planes and section values, then writes
         /// each segment's machinings back to the model attributes. Any exception is swallowed by
-        /// the empty catch, so b can be left partly filled with no sign to the caller.
+        /// the catch, so b can be left partly filled with no sign to the caller.
         /// </summary>
         private void ReadDoubleProfile (ref RbcsProfile b)
         {
@@ -1043,7 +1043,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
                            SteelAttribute= null;
 
-                            SteelAttribute= pData.GetAttribute("RBCS_DRILL_P_TYPEMAP",-1);
+                            SteelAttribute= pData.GetAttribute("RBCS_DRILL_A_DRMAP",-1);
 
                             SteelAttribute.SetDoubleValue("RBCS_DRILL_P_DROW",RF.DRow, -1);
 
@@ -1197,6 +1197,8 @@ namespace SOLRADEX.GardeTro.RBCSParts
             catch (Exception)
 
             {
+
+                stateFlag = false;
 
             }
 
