@@ -268,6 +268,59 @@ namespace REX.Tests
             Directory.Delete(folder, true);
         }
 
+        // (h) 011, a grate of the steel detailing library written into the detailing host's drawing
+        // (stubs/Host/samples/endplate-drawing.model) and read back: its thickness, insert side, sub-part
+        // flag and Dy, Dr come back as they were written.
+        [Fact]
+        public void GrateWrittenToTheDrawingIsReadBackWithItsValues()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
+            GardeTro.Init(h.DotAutoCAD, h.DotRcad);
+            SOLRADEX.GardeTro.RBCSParts.RbcsGrate grate = GardeTro.SOLRADEXProcessor.GetGrate();
+            grate.Thick = 30;
+            grate.InsertSurf = 1;
+            grate.isSubPart = 3;
+            grate.Dy = 5;
+            grate.Dr = 7;
+            grate.Update(true);
+
+            SOLRADEX.GardeTro.RBCSParts.RbcsGrate read = GardeTro.SOLRADEXProcessor.GetGrate(grate.IDPart);
+            read.Matrix = new SOLRADEX.GardeTro.RBCSGeometry.Matrix(); // a part made by its id has none
+            read.Update(false);
+
+            Assert.Equal(30.0, read.Thick, 6);
+            Assert.Equal(1, read.InsertSurf);
+            Assert.Equal(3, read.isSubPart);
+            Assert.Equal(5.0, read.Dy, 6);
+            Assert.Equal(7.0, read.Dr, 6);
+        }
+
+        // 011's geometry: a vector projected onto a plane is its part in the plane, (2, 0, 1) onto z = 0
+        // is (2, 0, 0).
+        [Fact]
+        public void VectorProjectedOntoAPlaneIsItsPartInThePlane()
+        {
+            SOLRADEX.GardeTro.RBCSGeometry.Vector3d v = new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(2, 0, 1)
+                .Project(new SOLRADEX.GardeTro.RBCSGeometry.Plane(0, 0, 1, 0));
+
+            Assert.Equal(2.0, v.X, 6);
+            Assert.Equal(0.0, v.Y, 6);
+            Assert.Equal(0.0, v.Z, 6);
+        }
+
+        // 011's connection parameters: a number limited to a list of allowed values (ArrEqual) is valid
+        // when it is one of them, and not when it is none.
+        [Fact]
+        public void NumberLimitedToAllowedValuesIsValidWhenItIsOneOfThem()
+        {
+            RbcsParameter parameter = new RbcsParameter(0, RbcsParameterType.Numeric) { ArrValue = new double[] { 10, 20 }, ArrEqual = true, ArrEnable = true };
+
+            parameter.TextValue = "20";
+            Assert.True(parameter.CheckValue());
+            parameter.TextValue = "15";
+            Assert.False(parameter.CheckValue());
+        }
+
         // 004 in the analysis program (beamcolumn.model, its plates variant): the left plate's weld to the
         // column is a butt weld in the joint; its weld page shows Butt, and Fillet chosen there is a fillet
         // weld in the joint.
