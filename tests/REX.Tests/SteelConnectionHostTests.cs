@@ -295,6 +295,36 @@ namespace REX.Tests
             Assert.Equal(7.0, read.Dr, 6);
         }
 
+        // (i) 011, a plate of the steel detailing library cut by a polyline (a 10 mm chord with an arc, bulge
+        // 0.5) whose side faces away from its course: the polyline is written reversed, end to start, and
+        // its arc, walked the other way, keeps bowing to the same side (bulge -0.5).
+        [Fact]
+        public void PlateCutByAReversedPolylineKeepsItsArcOnTheSameSide()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
+            GardeTro.Init(h.DotAutoCAD, h.DotRcad);
+            SOLRADEX.GardeTro.RBCSParts.RbcsPlate plate = GardeTro.SOLRADEXProcessor.GetPlate();
+            plate.Thick = 10;
+            SOLRADEX.GardeTro.RBCSMachinings.RbcsFitPLineMachining cut = new SOLRADEX.GardeTro.RBCSMachinings.RbcsFitPLineMachining
+            {
+                Origin = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(0, 0, 0),
+                Normal = new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(0, 0, 1),
+                Direction = new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(1, 0, 0),
+                CourseVector = new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(0, -1, 0),
+            };
+            cut.StartPoint.Add(new SOLRADEX.GardeTro.RBCSGeometry.Point3d(0, 0, 0));
+            cut.StartPoint.Add(new SOLRADEX.GardeTro.RBCSGeometry.Point3d(10, 0, 0));
+            cut.Bulge.Add(0.5);
+            cut.Bulge.Add(0);
+            plate.Machinings.Add(cut);
+
+            plate.Update(true);
+
+            Autodesk.SOLRADEX.StandIn.DataBag data = h.Database.Get(plate.IDPart).Data;
+            Assert.Equal(10.0, data.Attribute("RBCS_FITPLINE_MA_DEFINE", 0).Get<Autodesk.SOLRADEX.Common.RbctDotPoint2d>("RBCS_FITPLINE_P_SPOINT", 0).x, 6);
+            Assert.Equal(-0.5, data.Attribute("RBCS_FITPLINE_MA_DEFINE", 0).Get<double>("RBCS_FITPLINE_P_BULGE", 0), 6);
+        }
+
         // 011's geometry: a vector projected onto a plane is its part in the plane, (2, 0, 1) onto z = 0
         // is (2, 0, 0).
         [Fact]
