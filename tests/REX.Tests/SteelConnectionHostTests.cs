@@ -351,6 +351,25 @@ namespace REX.Tests
             Assert.False(parameter.CheckValue());
         }
 
+        // (g2) 011, templates, with a parameter whose index has five digits (templates.model, its bolt count
+        // as parameter 10001): its column name is longer than four characters, and the template chosen
+        // again brings back its value and the ones after it.
+        [Fact]
+        public void ParametersWithLongIndexesSavedAsATemplateAreLoadedBack()
+        {
+            string folder = Path.Combine(Path.GetTempPath(), "rt4-templates-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            ModelFile model = Sample("templates.model");
+            model.Lines.Single(l => l.Kind == "parameter" && l.Name == "1").Name = "10001";
+
+            RbcsStructure connection = TemplatesHost.SaveAndChoose(model, typeof(RbcsAccessor), "T20", folder);
+
+            Assert.Equal(20.0, connection.Parameters[0].NumericValue, 6);
+            Assert.Equal(4.0, connection.Parameters[1].NumericValue, 6);
+            Assert.Equal("True", connection.Parameters[2].TextValue);
+            Directory.Delete(folder, true);
+        }
+
         // 004 in the analysis program (beamcolumn.model, its plates variant): the left plate's weld to the
         // column is a butt weld in the joint; its weld page shows Butt, and Fillet chosen there is a fillet
         // weld in the joint.
