@@ -111,8 +111,13 @@ namespace REX.Bridges.Common.Resources.Dialogs.Common {
                     CellTemplateCasted.UnitType = value;
                     // Dropping the painting box makes the next PaintingControl access create a new
                     // one.
-                    _PaintingControl = null;
+                    if (_PaintingControl != null) {
+                        _PaintingControl.Dispose();
+                        _PaintingControl = null;
+                    }
                     if (DataGridView != null) {
+                        PaintingControl.Location = new Point(-100, -100);
+                        PaintingControl.Parent = DataGridView;
                         DataGridViewRowCollection rows = DataGridView.Rows;
                         for (int i = 0; i < rows.Count; i++) {
                             BDataGridViewEditBoxCell cell = rows.SharedRow(i).Cells[Index] as BDataGridViewEditBoxCell;
