@@ -1,4 +1,6 @@
 using System;
+using REX.Bridges.Common;
+using REX.Bridges.Common.Geometry;
 using RoadDataModel.Common;
 using RoadDataModel.Curves.Horizontal;
 using RoadDataModel.Road;
@@ -48,6 +50,19 @@ namespace REX.Tests
             Assert.Equal(0.5207, middle.Y, 3);
             Assert.Equal(spiral.EndPoint.X, spiral.GetCenterCoordinates(50).X, 6);
             Assert.Null(spiral.GetCenterCoordinates(60));
+        }
+
+        [Fact]
+        public void ACrossSectionLineMeetsAnOutlineEdgeAlongY()
+        {
+            // 006: an element's outline edge along Y (x = 5, y 0..10) and cross-section lines in plan
+            BLine edge = new BLine(new BXyz(5, 0, 0), new BXyz(5, 10, 0));
+            Assert.True(edge.IntersectsHorizontal(new BLine(new BXyz(0, 4, 0), new BXyz(10, 4, 0))), "across the edge");
+            Assert.True(edge.IntersectsHorizontal(new BLine(new BXyz(0, -1, 0), new BXyz(10, 9, 0))), "skewed, at y = 4 on the edge");
+            Assert.False(edge.IntersectsHorizontal(new BLine(new BXyz(0, 4, 0), new BXyz(10, 40, 0))), "skewed, at y = 22 past the edge");
+            Assert.False(edge.IntersectsHorizontal(new BLine(new BXyz(0, 12, 0), new BXyz(10, 12, 0))), "beyond the edge's end");
+            // the mirror: the edge along X, the line along Y
+            Assert.True(new BLine(new BXyz(0, 5, 0), new BXyz(10, 5, 0)).IntersectsHorizontal(new BLine(new BXyz(4, 0, 0), new BXyz(4, 10, 0))), "mirror");
         }
 
         private static Clothoid NewClothoid()
