@@ -27,6 +27,22 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
       }
     }
 
+    /// <summary>
+    /// The previous element's Revit side loses the handler before the element changes.
+    /// </summary>
+    public override BElement Element
+    {
+      get { return base.Element; }
+      set
+      {
+        if (base.Element != null && base.Element != value)
+        {
+          base.Element.Revit.MoreParametersChanged -= OnElementRevitMoreParametersChanged;
+        }
+        base.Element = value;
+      }
+    }
+
     protected override void OnElementChanged()
     {
       base.OnElementChanged();
