@@ -537,15 +537,15 @@ namespace RebarPlacement2
                 int shapeIndex = CreateStirrupShape(stirrup, RO3dDataLib.EROStirrupType.roStirrupOpen);
                 Primitives.ProfilePoint[] slices = ERB.GetZones();
                 Rcad.Common.Reinforcement.RCADDistrZone[] zones = BarZoning.BarZoneHelper.ToDistributionZones(slices, base.RcadSystem, 0.0, this.UserUnit, this.InternalUnit);
-                double[] xYZ = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(stirrup.GetGeometryState().PrimaryCurve, 0);
+                double[] xYZ = base.RcadSystem.Pref.Convert(REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(stirrup.GetGeometryState().PrimaryCurve, 0), this.UserUnit, this.InternalUnit);
                 double[] p = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(stirrup.GetGeometryState().ControlPolygon);
                 // Run length is the first slice's X plus the sum of every slice's Y; for example X
                 // = 0.05 with Y values 0.3 and 0.4 gives 0.75.
-                double length = slices[0].X;
+                double length = base.RcadSystem.Pref.Convert(slices[0].X, this.UserUnit, this.InternalUnit);
                 int index;
                 for (index = 0; index < slices.Length; index++)
                 {
-                    length += slices[index].Y;
+                    length += base.RcadSystem.Pref.Convert(slices[index].Y, this.UserUnit, this.InternalUnit);
                 }
 
                 double[] xYZ2 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(xYZ, REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(p, length));
@@ -583,7 +583,7 @@ namespace RebarPlacement2
                 Primitives.ProfilePoint[] slices = ERB.GetZones();
                 Rcad.Common.Reinforcement.RCADDistrZone[] zones = BarZoning.BarZoneHelper.ToDistributionZones(slices, base.RcadSystem, 0.0, this.UserUnit, this.InternalUnit);
                 RebarGeometry.PointPattern shape = J.GetShapeData();
-                double[] xYZ = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(shape.Points, 0);
+                double[] xYZ = base.RcadSystem.Pref.Convert(REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(shape.Points, 0), this.UserUnit, this.InternalUnit);
                 double[] direction = null;
                 // The bar is distributed along its normal when it has one, otherwise along its
                 // axis.
@@ -594,13 +594,13 @@ namespace RebarPlacement2
                 int index;
                 for (index = 0; index < slices.Length; index++)
                 {
-                    length += slices[index].Y;
+                    length += base.RcadSystem.Pref.Convert(slices[index].Y, this.UserUnit, this.InternalUnit);
                 }
 
                 double[] xYZ2 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(xYZ, REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(direction, length));
                 // The start point moves back by the first slice's X, so the distribution begins
                 // ahead of the bar's first point.
-                xYZ = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(xYZ, REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(direction, 0.0 - slices[0].X));
+                xYZ = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(xYZ, REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(direction, 0.0 - base.RcadSystem.Pref.Convert(slices[0].X, this.UserUnit, this.InternalUnit)));
                 ReinforcementModel.GetRebarWriter().AddZoneDistribution(this.DrawingElement, new Rcad.Common.RCADPoint(xYZ), new Rcad.Common.RCADPoint(xYZ2), 0.0, zones, out int DistributionIndex);
                 if (shapeIndex > 0)
                 {
