@@ -740,6 +740,7 @@ namespace ColumnReinforcement3
             // The converter is closed only when the method reaches this point. The early return
             // above skips it.
             converter.Close();
+            placer.Release();
             return true;
         }
         private bool writeBarTypeToSOLRADEX(string p_src_data_base_file_name, string database_name, string database_path)
@@ -830,6 +831,7 @@ namespace ColumnReinforcement3
 
             // The placer is released once both groups are placed.
             placer.Release();
+            converter.Close();
             return true;
         }
         private BarSet FindBarSet(double rad, String MaterialType, out RebarBend par_out)
