@@ -1249,8 +1249,9 @@ namespace REX.Shared.Common.Revit.Parameters
                         String UQID;
                         if (Elem.TryGetValue(EL.Id.IntegerValue, out UQID) && UQID == EL.UniqueId)
                         {
+                            int DeletedId = EL.Id.IntegerValue;
                             ActiveDocument.Delete(EL);
-                            Elem.Remove(EL.Id.IntegerValue);
+                            Elem.Remove(DeletedId);
                             if (Changed == false)
                             {
                                 Changed = true;
