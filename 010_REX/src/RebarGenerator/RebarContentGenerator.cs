@@ -1784,8 +1784,7 @@ namespace RebarGenerator
 
       if (null != areaItem.BarTypes[1])
       {
-        if (null != areaItem.HookTypes[1])
-          hookTypeId = new ElementId(areaItem.HookTypes[1].Id.IntegerValue);
+        hookTypeId = null != areaItem.HookTypes[1] ? new ElementId(areaItem.HookTypes[1].Id.IntegerValue) : null;
         if (null != areaItem.BarTypes[1])
           barTypeId = new ElementId(areaItem.BarTypes[1].Id.IntegerValue);
         REXGeomUtility.SetParameter(areaRein, BuiltInParameter.REBAR_SYSTEM_SPACING_TOP_DIR_2, spacing2);
@@ -1805,8 +1804,7 @@ namespace RebarGenerator
       {
         if (null != areaItem.BarTypes[0])
         {
-          if (null != areaItem.HookTypes[0])
-            hookTypeId = new ElementId(areaItem.HookTypes[0].Id.IntegerValue);
+          hookTypeId = null != areaItem.HookTypes[0] ? new ElementId(areaItem.HookTypes[0].Id.IntegerValue) : null;
           if (null != areaItem.BarTypes[0])
             barTypeId = new ElementId(areaItem.BarTypes[0].Id.IntegerValue);
           REXGeomUtility.SetParameter(areaRein, BuiltInParameter.REBAR_SYSTEM_SPACING_BOTTOM_DIR_1, spacing1);
@@ -1822,8 +1820,7 @@ namespace RebarGenerator
 
         if (null != areaItem.BarTypes[1])
         {
-          if (null != areaItem.HookTypes[1])
-            hookTypeId = new ElementId(areaItem.HookTypes[1].Id.IntegerValue);
+          hookTypeId = null != areaItem.HookTypes[1] ? new ElementId(areaItem.HookTypes[1].Id.IntegerValue) : null;
           if (null != areaItem.BarTypes[1])
             barTypeId = new ElementId(areaItem.BarTypes[1].Id.IntegerValue);
           REXGeomUtility.SetParameter(areaRein, BuiltInParameter.REBAR_SYSTEM_SPACING_BOTTOM_DIR_2, spacing2);
