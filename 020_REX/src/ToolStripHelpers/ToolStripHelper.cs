@@ -52,7 +52,7 @@ namespace ToolStripHelpers
         /// <summary>
         /// Hidden items are skipped, so separators with only hidden items between them count as
         /// adjacent. Of two adjacent visible separators the earlier is hidden, and a separator that
-        /// ends the visible items is hidden too.
+        /// starts or ends the visible items is hidden too.
         /// </summary>
         public static void HideDuplicateSeparators(ToolStrip toolStrip)
         {
@@ -65,7 +65,6 @@ namespace ToolStripHelpers
                 {
                     if (item is ToolStripSeparator)
                     {
-                        num2 = i;
                         // A separator is still pending, so no visible item came between the two
                         // and the earlier one is hidden.
                         if (index != -1)
@@ -90,7 +89,7 @@ namespace ToolStripHelpers
                 }
             }
             // index >= num2 means the last visible item is the pending separator.
-            if (((num2 != -1) && (index != -1)) && (index >= num2))
+            if ((index != -1) && (index >= num2))
             {
                 toolStrip.Items[index].Visible = false;
             }
