@@ -142,7 +142,7 @@ namespace Win32
                                 0);
                         }
                     }
-                    else
+                    else if (msg == 0x0100u && m_form.ContainsFocus)
                     {
                         // Arrow keys match no branch here and reach the focused control normally.
                         if (vk == (uint)User32.VK_ESCAPE)
