@@ -169,7 +169,7 @@ namespace Win32
                                 return;
                             }
                         }
-                        else
+                        else if (msg == 256 && form.ContainsFocus)
                         { 
                             // Escape key
                             if (key == 27)
