@@ -80,7 +80,10 @@ namespace RebarGrouping
                             else
                             {
                                 A = new RebarShapeLoad.RebarShape2();
-                                A.ReadBarData(reinforcement, rebars.get_item(z));
+                                if (!A.ReadBarData(reinforcement, rebars.get_item(z)))
+                                {
+                                    throw new InvalidOperationException();
+                                }
                                 // Fills entry 0 with a value derived from entry 0; the merge loops
                                 // later copy these values per entry.
                                 A.pddVWRpbL(0, A.ExtendStraightSegment(A.GetPointGroup(0)));
@@ -143,7 +146,10 @@ namespace RebarGrouping
                             else
                             {
                                 A = new RebarShapeLoad.RebarShape2();
-                                A.ReadBarData(reinforcement, rebars.get_item(z));
+                                if (!A.ReadBarData(reinforcement, rebars.get_item(z)))
+                                {
+                                    throw new InvalidOperationException();
+                                }
                                 A.pddVWRpbL(0, A.ExtendStraightSegment(A.GetPointGroup(0)));
                                 x = currentID;
                                 lastAdded = A;
@@ -231,7 +237,10 @@ namespace RebarGrouping
                         else
                         {
                             A = new RebarShapeLoad.RebarShape2();
-                            A.ReadBarData(reinforcement, rebars[z]);
+                            if (!A.ReadBarData(reinforcement, rebars[z]))
+                            {
+                                throw new InvalidOperationException();
+                            }
                             A.pddVWRpbL(0, A.ExtendStraightSegment(A.GetPointGroup(0)));
                             x = currentID;
                             lastAdded = A;
@@ -292,7 +301,10 @@ namespace RebarGrouping
                         else
                         {
                             A = new RebarShapeLoad.RebarShape2();
-                            A.ReadBarData(reinforcement, rebars[z]);
+                            if (!A.ReadBarData(reinforcement, rebars[z]))
+                            {
+                                throw new InvalidOperationException();
+                            }
                             A.pddVWRpbL(0, A.ExtendStraightSegment(A.GetPointGroup(0)));
                             x = currentID;
                             lastAdded = A;
