@@ -704,6 +704,8 @@ namespace REX.DReinfBeam.Resources.Dialogs
             FillSectionTypes();
             SetSectionType(beamData.SpanGeometry.Section);
             LoadData();
+            UpdateSectionLimits(editSectionB);
+            UpdateSectionLimits(editSectionH);
             FillSupportTypes();
             numSpanNumber.Value = 1;
             ShowSpan(1, true);
