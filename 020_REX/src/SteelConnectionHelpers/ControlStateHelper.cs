@@ -71,9 +71,7 @@ namespace SteelConnectionHelpers
 				GroupBox groupBox = item as GroupBox;
 				if (groupBox != null)
 				{
-					// Group boxes are always disabled here, even when e is true; their children
-					// are still walked below.
-					groupBox.Enabled = false;
+					groupBox.Enabled = e;
 				}
 				// Recurses into every container, so nested controls are covered at any depth.
 				if (item.Controls.Count > 0)
