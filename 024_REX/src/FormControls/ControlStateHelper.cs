@@ -53,9 +53,7 @@ namespace FormControls
                 if (ctrl is Label) { ((Label)ctrl).ForeColor = enabled ? SystemColors.ControlText : SystemColors.ControlDark; }
                 if (ctrl is ImageComboControls.ImageComboBox) { ((ImageComboControls.ImageComboBox)ctrl).Enabled = enabled; }
                 if (ctrl is CheckBox) { ((CheckBox)ctrl).Enabled = enabled; ((CheckBox)ctrl).ForeColor = enabled ? SystemColors.ControlText : SystemColors.ControlDark; }
-                // Group boxes are disabled whatever enabled is passed, while their children are
-                // still set from enabled by the recursion below.
-                if (ctrl is GroupBox) { ((GroupBox)ctrl).Enabled = false; }
+                if (ctrl is GroupBox) { ((GroupBox)ctrl).Enabled = enabled; }
 
                 if (ctrl.Controls.Count > 0)
                     SetControlsEnabled(ctrl.Controls, enabled);
