@@ -83,6 +83,7 @@ namespace Autodesk.Common
         {
             // Always builds a new manager, falling back to language 1 when the requested one fails
             // to load.
+            m_CultureInfo = "";
             m_ResControl = new AResourcesControl.CultureManager(AResourcesControlCultureManager.MainAssembly, Lang);
             if (!m_ResControl.Loaded())
                 m_ResControl = new AResourcesControl.CultureManager(AResourcesControlCultureManager.MainAssembly, 1);
@@ -121,6 +122,7 @@ namespace Autodesk.Common
         {
             // Always builds a new manager, falling back to "en-US" when the requested culture
             // fails to load.
+            m_Language = -1;
             m_ResControl = new AResourcesControl.CultureManager(AResourcesControlCultureManager.MainAssembly, CultureInfoName);
             if (!m_ResControl.Loaded())
                 m_ResControl = new AResourcesControl.CultureManager(AResourcesControlCultureManager.MainAssembly, "en-US");
