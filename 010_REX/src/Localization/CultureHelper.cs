@@ -85,6 +85,7 @@ namespace Localization
         }
         public static CultureManager CreateCultureManagerByLcid(long nArxLanguage)
         {
+            currentLanguage = "";
             cultureManager = new CultureManager(GetResourceAssembly(), nArxLanguage);
             // Use the default language when no resources
             if (!cultureManager.Loaded())
@@ -123,6 +124,7 @@ namespace Localization
         }
         public static CultureManager CreateCultureManagerByName(string aLanguage)
         {
+            currentLcid = -1;
             cultureManager = new CultureManager(GetResourceAssembly(), aLanguage);
             // Use "en-US" when no resources
             if (!cultureManager.Loaded())
