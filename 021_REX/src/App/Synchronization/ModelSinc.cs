@@ -594,8 +594,8 @@ namespace App.Localization
 		public static AResourcesControl.CultureManager GetCultureManagerByLcid(long A_lngLanguage)
 		{
 			// Reloads whenever the id differs from the last requested one. The starting value of
-			// -1 forces a load on the first real id. A repeated id returns the cached manager,
-			// which may have been loaded by name in between.
+			// -1 forces a load on the first real id; a load by name clears the id, so a repeated id
+			// returns the manager loaded for it.
 			if (A_lngLanguage != currentLanguageId)
 			{
 				currentLanguageId = A_lngLanguage;
@@ -615,6 +615,7 @@ namespace App.Localization
 
 		public static AResourcesControl.CultureManager LoadCultureManager(long A_lngNewLanguage)
 		{
+			currentCultureName = string.Empty;
 			cultureManager = new AResourcesControl.CultureManager(GetResourceAssembly(), A_lngNewLanguage);
 			if (!cultureManager.Loaded())
 			{
@@ -647,6 +648,7 @@ namespace App.Localization
 
 		public static AResourcesControl.CultureManager LoadCultureManagerByName(string A_strNewCulturalLanguage)
 		{
+			currentLanguageId = -1L;
 			cultureManager = new AResourcesControl.CultureManager(GetResourceAssembly(), A_strNewCulturalLanguage);
 			if (!cultureManager.Loaded())
 			{
