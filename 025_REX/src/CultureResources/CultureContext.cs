@@ -44,8 +44,8 @@ namespace CultureResources {
 
         public static Autodesk.Common.AResourcesControl.CultureManager GetCultureManagerById(long langID) {
 
-            // A new id always reloads; the same id reuses the cached manager unless a name lookup
-            // or LoadCultureManager replaced or cleared it.
+            // A new id always reloads; the same id reuses the cached manager, as a load by name
+            // clears the id.
             if (langID != lastLanguageId) {
                 lastLanguageId = langID;
                 return LoadCultureManager(langID);
@@ -61,6 +61,7 @@ namespace CultureResources {
         }
 
         public static Autodesk.Common.AResourcesControl.CultureManager LoadCultureManager(long langID) {
+            lastCultureName = "";
 
             cultureManager = new Autodesk.Common.AResourcesControl.CultureManager(ResourceAssembly(), langID);
             if (!cultureManager.Loaded())
@@ -86,6 +87,7 @@ namespace CultureResources {
         }
 
         public static Autodesk.Common.AResourcesControl.CultureManager LoadCultureManagerByName(string cultureName) {
+            lastLanguageId = -1;
 
             cultureManager = new Autodesk.Common.AResourcesControl.CultureManager(ResourceAssembly(), cultureName);
             if (!cultureManager.Loaded())
