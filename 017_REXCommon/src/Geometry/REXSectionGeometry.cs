@@ -118,6 +118,7 @@ namespace REX.Common.Geometry
                         {
                             b = dimens.b;
                             h = dimens.h;
+                            angle = angle + Math.PI / 2;
                         }
                         else if (contourType == REXSectionType.OTHER)
                         {
@@ -125,6 +126,7 @@ namespace REX.Common.Geometry
                             // restores the first-pass values for an OTHER result.
                             dimens.b = b;
                             dimens.h = h;
+                            angle = angle - Math.PI / 2;
                         }
                         else
                         {
@@ -497,17 +499,19 @@ namespace REX.Common.Geometry
                 conPt[1, i] = contour[i].y;
             }
             QuickSortSpec(ref conPt, 1);
-            // The double-T outline needs levels of 4, 6 and 2 points when sorted by y.
+            // The double-T outline needs levels of 4, 6 and 2 points (or 2, 6 and 4, flange at the
+            // bottom) when sorted by y.
             if (size == 12)
             {
                 int i = 0;
                 double kzn = conPt[1, i];
-                for (int j = i; j <= i + 3; j++)
+                int n = Math.Abs(conPt[1, 0] - conPt[1, 3]) > m_Epsilon2 ? 2 : 4;
+                for (int j = i; j <= i + n - 1; j++)
                 {
                     if (Math.Abs(kzn - conPt[1, j]) > m_Epsilon2)
                         return false;
                 }
-                i = i + 4;
+                i = i + n;
                 kzn = conPt[1, i];
                 for (int j = i; j <= i + 5; j++)
                 {
@@ -516,7 +520,7 @@ namespace REX.Common.Geometry
                 }
                 i = i + 6;
                 kzn = conPt[1, i];
-                for (int j = i; j <= i + 1; j++)
+                for (int j = i; j <= i + 5 - n; j++)
                 {
                     if (Math.Abs(kzn - conPt[1, j]) > m_Epsilon2)
                         return false;
