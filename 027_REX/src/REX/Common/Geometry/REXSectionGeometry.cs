@@ -134,11 +134,13 @@ namespace REX.Common.Geometry
                     {
                         oldB = dimens.b;
                         oldH = dimens.h;
+                        angl += (Math.PI / 2);
                     }
                     else if (type == REXSectionType.OTHER)
                     {
                         dimens.b = oldB;
                         dimens.h = oldH;
+                        angl -= (Math.PI / 2);
                     }
                     else if (k == 0)
                     {
@@ -525,7 +527,7 @@ namespace REX.Common.Geometry
         #region --------------------  TT  ------------------------------------
 
         /// <summary>
-        /// A double tee has levels of 4, 6 and 2 points, which gives two webs under one flange.
+        /// A double tee has levels of 4, 6 and 2 points (or 2, 6 and 4, flange at the bottom), which gives two webs under one flange.
         /// Each group of x values is sorted separately because sortABCD leaves x unordered within a
         /// level.
         /// </summary>
@@ -546,12 +548,13 @@ namespace REX.Common.Geometry
             {
                 int pos = 0;
                 double y = coords[1, pos];
-                for (int i = pos; i <= pos + 3; i++)
+                int n = Math.Abs(coords[1, 0] - coords[1, 3]) > _precSmall ? 2 : 4;
+                for (int i = pos; i <= pos + n - 1; i++)
                 {
                     if (Math.Abs(y - coords[1, i]) > _precSmall) { return false; }
                 }
 
-                pos += 4;
+                pos += n;
                 y = coords[1, pos];
                 for (int i = pos; i <= pos + 5; i++)
                 {
@@ -560,7 +563,7 @@ namespace REX.Common.Geometry
 
                 pos += 6;
                 y = coords[1, pos];
-                for (int i = pos; i <= pos + 1; i++)
+                for (int i = pos; i <= pos + 5 - n; i++)
                 {
                     if (Math.Abs(y - coords[1, i]) > _precSmall) { return false; }
                 }
