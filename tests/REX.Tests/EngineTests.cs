@@ -1,6 +1,8 @@
+using System.Collections.Generic;
 using System.IO;
 using Autodesk.REX.Common;
 using REX.Common;
+using REX.Common.Geometry;
 using Xunit;
 
 namespace REX.Tests
@@ -51,6 +53,24 @@ namespace REX.Tests
             data.Value = 99;
             ext.System.DataStackPop(REXSystem.DataOperationType.All, REXExtensionData.DataMode.ModeFile);
             Assert.Equal(42, data.Value);
+        }
+
+        // A double tee lying on its side (flange upright at the left, webs to the right) and one with
+        // its flange at the bottom are double tees (lengths in m).
+        [Fact]
+        public void ADoubleTeeOnItsSideOrUpsideDownIsADoubleTee()
+        {
+            foreach (double[] c in new[] {
+                new[] { 0, 0, 0.05, 0, 0.05, 0.55, 0.6, 0.55, 0.6, 0.65, 0.05, 0.65, 0.05, 1.75, 0.6, 1.75, 0.6, 1.85, 0.05, 1.85, 0.05, 2.4, 0, 2.4 },
+                new[] { 0, 0, 2.4, 0, 2.4, 0.05, 1.85, 0.05, 1.85, 0.6, 1.75, 0.6, 1.75, 0.05, 0.65, 0.05, 0.65, 0.6, 0.55, 0.6, 0.55, 0.05, 0, 0.05 } })
+            {
+                List<REXxyz> outline = new List<REXxyz>();
+                for (int i = 0; i < c.Length; i += 2)
+                    outline.Add(new REXxyz(c[i], c[i + 1], 0));
+                REXSectionGeometry section = new REXSectionGeometry();
+                Assert.True(section.Analyse(outline, REXAnalizeType.ONLY_LINE));
+                Assert.Equal(REXSectionType.TT_SECTION, section.Params.type);
+            }
         }
     }
 }
