@@ -86,7 +86,7 @@ namespace REX.Common.Robot.Tools
             bool isAvailable = true;
 
             // Robot's interactive mode is switched off while labels are queried and set back to 1
-            // before returning; the early false return below leaves it off.
+            // before returning.
             robotApp.Interactive = 0;
 
             if (robotApp.Project.Structure.Labels.IsAvailable(IRobotLabelType.I_LT_BAR_SECTION, section.name))
@@ -105,7 +105,10 @@ namespace REX.Common.Robot.Tools
                 // database by section name.
                 IRobotLabel defaultSection_label = robotApp.Project.Structure.Labels.Create(IRobotLabelType.I_LT_BAR_SECTION, "");
                 if (defaultSection_label == null)
+                {
+                    robotApp.Interactive = 1;
                     return false;
+                }
 
                 sectionData = defaultSection_label.Data as IRobotBarSectionData;
                 sectionData.LoadFromDBase(section.name);
@@ -233,7 +236,10 @@ namespace REX.Common.Robot.Tools
                 string nume = (string)robotApp.Project.Structure.Labels.GetDefault(IRobotLabelType.I_LT_BAR_SECTION);
                 IRobotLabel defaultSection_label = robotApp.Project.Structure.Labels.Create(IRobotLabelType.I_LT_BAR_SECTION, nume);
                 if (defaultSection_label == null)
+                {
+                    robotApp.Interactive = 1;
                     return false;
+                }
 
                 sectionData = defaultSection_label.Data as IRobotBarSectionData;
                 sectionData.LoadFromDBase(label);
