@@ -85,7 +85,10 @@ namespace REX.Common.Robot.Tools
                 label = robotApp.Project.Structure.Labels.Create(IRobotLabelType.I_LT_BAR_SECTION, "");
 
                 if (label == null) //can't read section
+                {
+                    robotApp.Interactive = 1;
                     return false;
+                }
 
                 sectionData = label.Data as IRobotBarSectionData;
                 sectionData.LoadFromDBase(section.name);
@@ -232,7 +235,10 @@ namespace REX.Common.Robot.Tools
                 label = robotApp.Project.Structure.Labels.Create(IRobotLabelType.I_LT_BAR_SECTION, sect_default);
 
                 if (label == null) //can't read section
+                {
+                    robotApp.Interactive = 1;
                     return false;
+                }
 
                 sectionData = label.Data as IRobotBarSectionData;
                 sectionData.LoadFromDBase(sectionName);
