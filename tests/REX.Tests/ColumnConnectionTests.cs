@@ -134,5 +134,21 @@ namespace REX.Tests
                     .Cast<Autodesk.Revit.DB.Curve>().Select(c => c.get_EndPoint(0).DistanceTo(c.get_EndPoint(1))).ToArray()).ToArray();
             Assert.Contains(loops, l => l.Length == 4 && l.All(side => System.Math.Abs(side - 0.04 / 0.3048) < 1e-6));
         }
+
+        // A base plate bears on a concrete foundation: the concrete class, cement amount and steel to
+        // concrete ratio on the column page can be typed in (column.model: a fixed column base).
+        [Fact]
+        public void ConcreteInputsAreOpenForABasePlate()
+        {
+            Host.AnalysisHost.Load(Samples.Sample("column.model"));
+
+            bool[] enabled = null;
+            Assert.True(JointDialogUser.Run(() => new REX.DSteelConnColumnC.ExtensionModule().Run(), form =>
+            {
+                enabled = new[] { "ClassEditBox", "CementAmountEditBox", "nEditBox" }.Select(n => JointDialogUser.Find<REXEditBox>(form, n).Enabled).ToArray();
+            }, new List<string>()));
+
+            Assert.Equal(new[] { true, true, true }, enabled);
+        }
     }
 }
