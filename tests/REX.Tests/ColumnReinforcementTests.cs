@@ -112,6 +112,35 @@ namespace REX.Tests
             Assert.All(bars, b => Assert.Equal(RO3dDataLib.EROBarType.eBarTypeReinforcement, b.BarType));
         }
 
+        // (c) its formwork command (SOLRADEXFormwork): the column's outline without bars, so with no
+        // bar table; the layers are still arranged: the section moved to just below the side view.
+        [Fact]
+        public void ColumnFormworkInTheDetailingHostIsArrangedWithoutATable()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("column-drawing.model"));
+
+            DetailingStart.Start(typeof(REX.DReinfColumn.Application), DetailingStart.Context(h, "SOLRADEXFormwork"));
+
+            Assert.DoesNotContain(h.Database.Entities.SelectMany(e => e.Data.AttributeKeys), k => k == "BAR" || k == "TABLE");
+            List<Autodesk.SOLRADEX.StandIn.DrawingEntity> outlines = h.Database.Entities.Where(e => e.Kind == "AcDbPolyline").ToList();
+            Assert.InRange(outlines[1].Points.Min(p => p[1]) - outlines[0].Points.Max(p => p[1]), 0.0, 5.0);
+        }
+
+        // A turn about Z by a whole-number angle (0, queued as an int) leaves the point where it is.
+        [Fact]
+        public void AWholeNumberAngleTurnsThePoints()
+        {
+            System.Collections.Queue toDo = new System.Collections.Queue();
+            toDo.Enqueue(SOLRADEX.RbcrCommon.Types.ERbcrAxis.Z);
+            toDo.Enqueue(0);
+            SOLRADEX.RbcrCommon.Types.RbcrPointArray points = new SOLRADEX.RbcrCommon.Types.RbcrPointArray();
+            points.Add(new SOLRADEX.RbcrCommon.Types.RbcrPoint(1, 2, 0));
+            SOLRADEX.RbcrCommon.Types.RbcrPointArray turned;
+            Assert.True(SOLRADEX.RbcrCommon.Main.RbcrGeom.Transform(toDo, points, out turned));
+            Assert.Equal(1, turned[0].X, 6);
+            Assert.Equal(2, turned[0].Y, 6);
+        }
+
         // (b) in the analysis program: on the RC column open in its RC column module (40x40 cm, its
         // steels and bar standard) the main form opens; OK writes the bars into the column: the four
         // corner bars and the stirrups, of the standard's diameters, placed in the section.
