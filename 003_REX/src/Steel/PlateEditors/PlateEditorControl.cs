@@ -444,13 +444,7 @@ namespace Steel.PlateEditors
 					break;
 				case BaseStiffTypesParams.StiffTypes.simple:
 				case BaseStiffTypesParams.StiffTypes.trapezoid:
-					lengthLabel.Enabled = true;
-					lpIndexLabel.Enabled = true;
-					lpEditBox.Enabled = true;
-					widthLabel.Enabled = true;
-					wpIndexLabel.Enabled = true;
-					wpEditBox.Enabled = true;
-					materialComboBox.Enabled = true;
+					EnableSizeControls();
 					base.Enabled = base.ThisData.BaseStiffTypes.isUpperPlate;
 					if (base.ThisData.BaseStiffTypes.isUpperPlate)
 					{
@@ -510,6 +504,21 @@ namespace Steel.PlateEditors
 			}
 		}
 
+		/// <summary>
+		/// Turns the length, width and material controls back on, which the complex stiffener case
+		/// turns off.
+		/// </summary>
+		private void EnableSizeControls()
+		{
+			lengthLabel.Enabled = true;
+			lpIndexLabel.Enabled = true;
+			lpEditBox.Enabled = true;
+			widthLabel.Enabled = true;
+			wpIndexLabel.Enabled = true;
+			wpEditBox.Enabled = true;
+			materialComboBox.Enabled = true;
+		}
+
 		private void UpdateLayoutRobot()
 		{
 			switch (plateRole)
@@ -525,13 +534,7 @@ namespace Steel.PlateEditors
 					break;
 				case BaseStiffTypesParams.StiffTypes.simple:
 				case BaseStiffTypesParams.StiffTypes.trapezoid:
-					lengthLabel.Enabled = true;
-					lpIndexLabel.Enabled = true;
-					lpEditBox.Enabled = true;
-					widthLabel.Enabled = true;
-					wpIndexLabel.Enabled = true;
-					wpEditBox.Enabled = true;
-					materialComboBox.Enabled = true;
+					EnableSizeControls();
 					base.Enabled = base.ThisData.BaseStiffTypes.isUpperPlate;
 					if (base.ThisData.BaseStiffTypes.isUpperPlate)
 					{
