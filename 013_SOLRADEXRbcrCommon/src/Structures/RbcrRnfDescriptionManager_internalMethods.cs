@@ -7,8 +7,8 @@ using SOLRADEX.RbcrCommon.Types;
 namespace SOLRADEX.RbcrCommon.Structures {
 	public partial class RbcrRnfDescriptionManager : RbcrBaseEntity {
 		/// <summary>
-		/// Scale is stored here, but the Scale getter always returns 1.0, so every scaled length
-		/// below uses a factor of 1.
+		/// Scale is stored here and read back by the Scale getter, which every scaled length below
+		/// uses; Initialize sets it to 1.
 		/// </summary>
 		private double fScale = 0;
 		private double fTableDist = 0;

@@ -328,7 +328,7 @@ namespace SOLRADEX.RbcrCommon.Structures {
 		}
 		public double Scale {
 			get {
-				return 1.0;
+				return this.fScale;
 			}
 			set {
 				this.fScale = value;
