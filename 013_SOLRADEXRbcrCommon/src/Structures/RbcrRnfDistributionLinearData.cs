@@ -109,9 +109,9 @@ namespace SOLRADEX.RbcrCommon.Structures
                 this.ObjIsDrawn = true;
                 
                 editor.Close();
-                // The editor is closed before SetBoundary, whose result becomes the return value;
-                // retval gathered above is not returned.
-                return this.SetBoundary();
+                // The editor is closed before SetBoundary; the return value combines retval
+                // gathered above with its result.
+                return retval & this.SetBoundary();
             }
             catch
             {
