@@ -80,6 +80,7 @@ namespace SOLRADEX.RbcrCommon.Structures
                     Update();
                     ret &= SetBoundary();
                 }
+                else { ret = false; }
                 // On success ed has already been closed above, so this second Close runs on an
                 // editor that is closed.
                 if (null != ed) { ed.Close(); }
@@ -327,8 +328,9 @@ namespace SOLRADEX.RbcrCommon.Structures
                 {
                     // The last segment is turned by asin(3 * hook / length). For example, hook 50
                     // and length 300 give asin(0.5), about 0.524 rad. When 3 * hook is longer than
-                    // the segment, the angle is NaN.
+                    // the segment, the angle is NaN and the segment is left as it is.
                     double ang = System.Math.Asin(3.0 * hook / ss.Len);
+                    if (double.IsNaN(ang)) { return; }
                     ss.Rotate(ERbcrAxis.Z, ss.Start, ang);
                     ObjPoints[size + 1] = ss.End;
                     if (IsArcwise(size))
