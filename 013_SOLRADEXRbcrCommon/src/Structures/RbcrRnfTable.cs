@@ -63,11 +63,13 @@ namespace SOLRADEX.RbcrCommon.Structures
                     if (!item.ObjectName.StartsWith("RBCR", StringComparison.OrdinalIgnoreCase)) { continue; }
                     if (RbcrSys.RbcrService.ObjectType(item.ObjectID) != ObjRnfType) { continue; }
                     IRbcrDotDbEditor ed;
-                    // Editors opened here are never closed in this loop.
+                    // Editors opened here are closed before the loop moves on.
                     if (!OpenInRbcrEd(out ed, ObjRnfType, item.ObjectID, false)) { continue; }
                     IRbcrDotData data = ed.GetData();
                     Boolean isglobal;
-                    if (!ED_GetTableIsGlobal(data, out isglobal)) { continue; }
+                    Boolean read = ED_GetTableIsGlobal(data, out isglobal);
+                    ed.Close();
+                    if (!read) { continue; }
                     // The first global table of the same type wins, and any others are left alone.
                     if (isglobal) { idtorefresh = item.ObjectID; break; }
                 }
