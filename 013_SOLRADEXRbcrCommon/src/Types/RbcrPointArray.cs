@@ -121,7 +121,7 @@ namespace SOLRADEX.RbcrCommon.Types
         {
             if (null == pts) return;
 
-            for (int i = 0; i < pts.Count; i++)
+            for (int i = 0, n = pts.Count; i < n; i++)
             {
                 mPts.Add(new RbcrPoint(pts[i]));
             }
