@@ -66,8 +66,8 @@ namespace SOLRADEX.RbcrCommon.Types
         #region Static fields
 
         /// <summary>
-        /// The four shared vectors are built once in the static constructor and handed out by
-        /// reference, so callers that mutate them change them for every other user.
+        /// The four shared vectors are built once in the static constructor; the three versors are
+        /// handed out as copies, so a caller that rotates one does not change it for other users.
         /// </summary>
         private static RbcrVector zero = null;
         private static RbcrVector versorX = null;
@@ -112,7 +112,7 @@ namespace SOLRADEX.RbcrCommon.Types
         {
             get
             {
-                return versorX;
+                return new RbcrVector(versorX);
             }
         }
 
@@ -123,7 +123,7 @@ namespace SOLRADEX.RbcrCommon.Types
         {
             get
             {
-                return versorY;
+                return new RbcrVector(versorY);
             }
         }
 
@@ -134,7 +134,7 @@ namespace SOLRADEX.RbcrCommon.Types
         {
             get
             {
-                return versorZ;
+                return new RbcrVector(versorZ);
             }
         }
         #endregion
