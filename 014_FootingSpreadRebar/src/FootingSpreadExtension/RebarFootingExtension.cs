@@ -742,9 +742,9 @@ namespace FootingSpreadExtension
       REX.ContentGenerator.Families.REXRebarBarTypeDescription rEXRebarBarTypeDescription = 
         new REX.ContentGenerator.Families.REXRebarBarTypeDescription(dbaseCode);
       rEXRebarBarTypeDescription.Directory = dbasePath;
-      // With no database name or a directory path shorter than 8 characters, no families are
-      // registered and the bar sets stay empty.
-      if (rEXRebarBarTypeDescription == null || dbaseName == "" || rEXRebarBarTypeDescription.Directory.Length < 8)
+      // With no database name, no directory path or one shorter than 8 characters, no families
+      // are registered and the bar sets stay empty.
+      if (rEXRebarBarTypeDescription == null || dbaseName == "" || rEXRebarBarTypeDescription.Directory == null || rEXRebarBarTypeDescription.Directory.Length < 8)
       {
         return false;
       }
