@@ -660,7 +660,7 @@ namespace FootingSpreadRebar
                 // Secondary link bars are given families even when skipParameters is set, and even
                 // when updateBars is not set. Each one takes its own position after the anchors,
                 // which is index plus its item number.
-                if (secondaryBars.LinkItemsList().Count > 0 && barSizes.Count > index && steelGrades.Count > index)
+                if (secondaryBars.LinkItemsList().Count > 0 && barSizes.Count >= index + secondaryBars.LinkItemsList().Count && steelGrades.Count >= index + secondaryBars.LinkItemsList().Count)
                 {
                     for (int itemIndex = 0; itemIndex < secondaryBars.LinkItemsList().Count; itemIndex++)
                     {
@@ -725,7 +725,7 @@ namespace FootingSpreadRebar
 
                 // Each secondary stirrup reads the position index plus its item number, in the
                 // same way as the secondary link bars.
-                if (secondaryBars.BarItemsList().Count > 0 && stirrupSteelGrades.Count > index && stirrupBarSizes.Count >= index)
+                if (secondaryBars.BarItemsList().Count > 0 && stirrupSteelGrades.Count >= index + secondaryBars.BarItemsList().Count && stirrupBarSizes.Count >= index + secondaryBars.BarItemsList().Count)
                 {
                     for (int itemIndex = 0; itemIndex < secondaryBars.BarItemsList().Count; itemIndex++)
                     {
