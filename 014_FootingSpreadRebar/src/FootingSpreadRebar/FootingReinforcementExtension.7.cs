@@ -364,6 +364,7 @@ namespace FootingSpreadRebar
             // A single save after both loops means a failure part way through leaves nothing
             // written by this call.
             gde.Save();
+            REXconv.Close();
             return true;
         }
 
