@@ -329,8 +329,8 @@ namespace RebarPlacement
 
 
         /// <summary>
-        /// Groups StirrupItems for placement. Returns false when the list is empty or no item has
-        /// an empty hook set. In that case the caller places items one by one.
+        /// Groups StirrupItems for placement. Returns false when the list is empty or every item
+        /// has hook diameters at its index. In that case the caller places items one by one.
         /// </summary>
         private bool CreateLowerRequestGroups(out List<List<RebarElement>> result, out List<int> Offset)
         {
@@ -338,13 +338,13 @@ namespace RebarPlacement
             Offset = new List<int>();
             if (this.extension_data.SecondaryBars.StirrupItems().Count > 0)
             {
-                // Default 0 marks an item that has hook diameters, or one with no hook at that
-                // index. -1 marks a free item with an empty hook set. 1 and up are group numbers.
+                // Default 0 marks an item that has hook diameters. -1 marks a free item, one with
+                // an empty hook set or no hook at that index. 1 and up are group numbers.
                 int[] groupIndexes = new int[this.extension_data.SecondaryBars.StirrupItems().Count];
                 int freeCount = 0;
                 for (int i = 0; i < this.extension_data.SecondaryBars.StirrupItems().Count; i++)
                 {
-                    if ((i < this.extension_data.SecondaryBars.StirrupHooks().Count) && (this.extension_data.SecondaryBars.StirrupHooks()[i].GetDiametersCount() == 0))
+                    if ((i >= this.extension_data.SecondaryBars.StirrupHooks().Count) || (this.extension_data.SecondaryBars.StirrupHooks()[i].GetDiametersCount() == 0))
                     {
                         groupIndexes[i] = -1;
                         freeCount++;
@@ -460,7 +460,7 @@ namespace RebarPlacement
                 int freeCount = 0;
                 for (int i = 0; i < this.extension_data.SecondaryBars.BarItems().Count; i++)
                 {
-                    if ((i < this.extension_data.SecondaryBars.HookItems().Count) && (this.extension_data.SecondaryBars.HookItems()[i].GetDiametersCount() == 0))
+                    if ((i >= this.extension_data.SecondaryBars.HookItems().Count) || (this.extension_data.SecondaryBars.HookItems()[i].GetDiametersCount() == 0))
                     {
                         groupIndexes[i] = -1;
                         freeCount++;
