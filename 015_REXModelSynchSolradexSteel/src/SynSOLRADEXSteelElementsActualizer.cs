@@ -131,11 +131,12 @@ namespace REX.ModelSynch.SolradexSteel
                 SynchProgress.Step();
                 // Each instance is wrapped separately, so one failure does not stop the rest of
                 // the pass.
+                RefFamilyInstance famInst = null;
                 try
                 {
                     cret = Create_Errors.eNOT_CREATED;
                     uret = Update_Errors.eNOT_UPDATED;
-                    RefFamilyInstance famInst = model.GetFamInstance(i);
+                    famInst = model.GetFamInstance(i);
                     if (famInst.NeedsUpdate())
                     {
                         famInst.ReportReset();
@@ -196,6 +197,20 @@ namespace REX.ModelSynch.SolradexSteel
                 catch (Exception e)
                 {
                     string s = e.Message;
+                    if (famInst != null)
+                    {
+                        if (famInst.Mark4Create)
+                            famInst.CreationFailed = true;
+                        else if (famInst.Mark4Delete)
+                            famInst.DeletionFailed = true;
+                        else
+                        {
+                            if (famInst.UpdateMaterial)
+                                famInst.MaterialUpdateFailed = true;
+                            if (famInst.UpdateSection)
+                                famInst.SectionUpdateFailed = true;
+                        }
+                    }
                 }
             }
 
