@@ -60,8 +60,12 @@ namespace REX.ModelSynch.SolradexSteel
             }
             // The editor is closed and released after every call, so the m_dbEditor field never
             // carries an open editor between calls.
-            m_dbEditor.Close();
-            Marshal.ReleaseComObject(m_dbEditor);
+            if (m_dbEditor != null)
+            {
+                m_dbEditor.Close();
+                Marshal.ReleaseComObject(m_dbEditor);
+                m_dbEditor = null;
+            }
             return true;
         }
         /// <summary>
@@ -69,6 +73,7 @@ namespace REX.ModelSynch.SolradexSteel
         /// </summary>
         public bool Load(ref SynSOLRADEXSteelGroup group, int id)
         {
+            bool loaded = true;
             try
             {
                 m_dbEditor = m_dbEditService.CreateSteelEditor(RBCTCOMSERVERLib.eRbCSObjectType.rbCST_BASIC_SESSION, RBCTCOMSERVERLib.eRbCSEditorType.CreateENV);
@@ -91,10 +96,15 @@ namespace REX.ModelSynch.SolradexSteel
             }
             catch (Exception)
             {
+                loaded = false;
             }
-            m_dbEditor.Close();
-            Marshal.ReleaseComObject(m_dbEditor);
-            return true;
+            if (m_dbEditor != null)
+            {
+                m_dbEditor.Close();
+                Marshal.ReleaseComObject(m_dbEditor);
+                m_dbEditor = null;
+            }
+            return loaded;
         }
     }
 
