@@ -132,7 +132,7 @@ namespace REX.ModelSynch.SolradexSteel
                     REXFamilyType_DBSection secDB = sec as REXFamilyType_DBSection;
                     for (int i = 0; i < mSectionList.Count; i++)
                     {
-                        if (mSectionList[i].REXSectionDB.CompareTo(secDB) == 0)
+                        if (mSectionList[i].REXSectionDB != null && mSectionList[i].REXSectionDB.CompareTo(secDB) == 0)
                         {
                             return mSectionList[i].SOLRADEXSection;
                         }
