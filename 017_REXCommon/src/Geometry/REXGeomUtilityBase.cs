@@ -179,7 +179,7 @@ namespace REX.Common.Geometry
             double temp = 1;
             if (Length1 * Length2 > 0)
             {
-                temp = MultiplyScalar(Vect1, Vect2) / (Length1 * Length2);
+                temp = Math.Max(-1.0, Math.Min(1.0, MultiplyScalar(Vect1, Vect2) / (Length1 * Length2)));
             }
             return Math.Acos(temp);            
         }
