@@ -1431,7 +1431,7 @@ namespace REX.Common.Math
                                     }
 
                                     // Same end-corner rule as above, applied to in_Shape2.
-                                    if (in_Shape2.CurrentEdge.IsEndPoint(op))
+                                    if (in_Shape2.CurrentEdge.IsEndPoint(FinishPoint))
                                     {
                                         CurrentEdge = in_Shape2.GetEdgeOfIndex(in_Shape2.CurrentEdIndex + 1);
                                     }
