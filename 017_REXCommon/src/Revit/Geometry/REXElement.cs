@@ -495,9 +495,10 @@ namespace REX.Common.Revit.Geometry
                             if ((pt2l.CheckTheSamePoint(pt1l) && pt2f.CheckTheSamePoint(pt1f)) ||
                                 (pt2l.CheckTheSamePoint(pt1f) && pt2f.CheckTheSamePoint(pt1l))) 
                             {
+                                bool reverse = pt2l.CheckTheSamePoint(pt1l) && pt2f.CheckTheSamePoint(pt1f);
                                 for (int j = 1; j < loc.Size; j++) 
                                 {
-                                    XYZ pt1 = loc.get_Item(j);
+                                    XYZ pt1 = loc.get_Item(reverse ? loc.Size - 1 - j : j);
                                     AddPt(pt1, locMain, false);
                                 }
                                 listArray.RemoveAt(i);
@@ -2048,6 +2049,8 @@ namespace REX.Common.Revit.Geometry
                             case typeAction.AddHole:
                                 param1 = param2;
                                 param2 = new ShapeObject();
+                                m_Shape.Remove(m_Shape[i]);
+                                i--;
                                 break;
                             case typeAction.Null:
                             // Aut means the outline was already added as a hole of the stored
