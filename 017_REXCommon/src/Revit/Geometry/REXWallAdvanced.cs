@@ -381,7 +381,7 @@ namespace REX.Common.Revit.Geometry
                 else
                 {
                     for (int i = 0; i <= left.RightBottomConnPntIdx; i++) combine.Add(left.EdgeLoop[i]);
-                    int step = right.Orientation == REXShapeAdvancedOrientationType.ANTICLOCKWISE ? +1 : -1;
+                    int step = right.Orientation == REXShapeAdvancedOrientationType.ANTICLOCKWISE ? -1 : +1;
                     int idx = right.LeftBottomConnPntIdx;
                     for (; ; )
                     {
