@@ -109,6 +109,7 @@ namespace REX.Shared.Common
             mLevelStrings[Level.NOTICE] = "[N]";
             mLevelStrings[Level.WARNING] = "[W]";
             mLevelStrings[Level.ERROR] = "[E]";
+            mLevelStrings[Level.CRITICAL] = "[C]";
 
             Format = "{date} {time} - {level} - {message}";
         }
