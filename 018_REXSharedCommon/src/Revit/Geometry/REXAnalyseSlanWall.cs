@@ -69,9 +69,8 @@ namespace REX.Shared.Common.Revit.Geometry
                         m_transform = CreateTransformFromCurves(miscObj);
                     }
 
-                    // lc is dereferenced here without a check, so a wall without a location curve
-                    // fails at this point.
-                    Autodesk.Revit.DB.Line GeomCurve = lc.Curve as Autodesk.Revit.DB.Line;
+                    // lc is null when the fallback transform was used, so no line is taken from it.
+                    Autodesk.Revit.DB.Line GeomCurve = (lc != null) ? lc.Curve as Autodesk.Revit.DB.Line : null;
                     if (GeomCurve != null)
                     {
                         // A straight location line sets the curve type to IS_LINE, whatever the
@@ -95,7 +94,7 @@ namespace REX.Shared.Common.Revit.Geometry
                         RefineArc(m_Box, arc, m_transform);
 
                         List<XYZArray> arrSectLS = GetSectionListForSolid(listFace, arc, m_transform, boolIsBoxTransform);
-                        if (arrSectLS.Count >= 3)
+                        if (arrSectLS.Count >= 4)
                         {
                             arrSectLS[0] = RefineSection_10_2017(arrSectLS[0]);
                             arrSectLS[1] = RefineSection_10_2017(arrSectLS[1]);
