@@ -161,7 +161,7 @@ namespace REX.Shared.Common.Revit.Geometry
                             m_Box = GetBox(listFace, m_transform);
                         }
                         List<XYZArray> listSect = GetSectionListForSolid(listFace, arc, m_transform, boolIsBoxTransform);
-                        if (listSect.Count >= 3 && CreateGeomSection(listSect[0], REXSectionTypeCut.BASE) && CreateGeomSection(listSect[1], REXSectionTypeCut.TOP))
+                        if (listSect.Count >= 4 && CreateGeomSection(listSect[0], REXSectionTypeCut.BASE) && CreateGeomSection(listSect[1], REXSectionTypeCut.TOP))
                         {
                             CreateGeomSection(listSect[2], REXSectionTypeCut.WIDTH);
                             CreateGeomSection(listSect[3], REXSectionTypeCut.ALONG);
