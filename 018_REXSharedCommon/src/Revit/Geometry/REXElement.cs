@@ -2136,6 +2136,7 @@ namespace REX.Shared.Common.Revit.Geometry
                 CurvesSections NewPlane = new CurvesSections();
                 CorrPlane.LoopShape = GetSHape(section);
                 int index = 0;
+                bool joined = m_CallectionPlane.Count == 0;
                 if (m_CallectionPlane.Count > 0)
                 {
                     do
@@ -2149,14 +2150,19 @@ namespace REX.Shared.Common.Revit.Geometry
                                 NewPlane = new CurvesSections();
                                 m_CallectionPlane.Remove(m_CallectionPlane[index]);
                                 index--;
+                                joined = true;
                                 break;
                             // The new section encloses this loop, which becomes one of its holes;
-                            // the stored loop stays in the list and the loop keeps scanning.
+                            // the stored loop is removed and the loop keeps scanning.
                             case SectionRelation.Covers:
                                 CorrPlane = NewPlane;
                                 NewPlane = new CurvesSections();
+                                m_CallectionPlane.Remove(m_CallectionPlane[index]);
+                                index--;
+                                joined = true;
                                 break;
                             case SectionRelation.Disjoint:
+                                break;
                             // A Covered section has already been added as a hole of the stored
                             // loop inside GetCurvesSections, so it must not be stored again.
                             case SectionRelation.Covered:
@@ -2164,6 +2170,8 @@ namespace REX.Shared.Common.Revit.Geometry
                         }
                         index++;
                     } while (index < m_CallectionPlane.Count);
+                    if (!joined)
+                        return false;
                 }
                 // An empty shape, as from an empty or degenerate section, is never stored.
                 if (CorrPlane.Exist)
