@@ -73,13 +73,17 @@ namespace RoadDataModel.Common
 		public static SpaceXYZ SubXYZ(SpaceXYZ pEnd, SpaceXYZ pStart)
 		{
 			// Cloning the end point keeps its type and extra data; when either Z is missing, the
-			// result keeps the end point's own Z, not a difference.
+			// result has no Z.
 			var newSpaceXYZ = pEnd.Clone();
 			newSpaceXYZ.X = pEnd.X - pStart.X;
 			newSpaceXYZ.Y = pEnd.Y - pStart.Y;
 			if (pEnd.Z.HasValue && pStart.Z.HasValue)
 			{
 				newSpaceXYZ.Z = pEnd.Z.Value - pStart.Z.Value;
+			}
+			else
+			{
+				newSpaceXYZ.Z = null;
 			}
 
 			// Components below Epsilon (0.0001, a tenth of DeltaInDoubleComparsion) are snapped to
@@ -373,9 +377,9 @@ namespace RoadDataModel.Common
 			var northVect = SubXYZ(northVector, firstPoint);
 			var angle = GeomUtility.AngleBetweenVect(lineVector, northVect);
 			// The cross product sign gives positive for lines east of north and negative west, so
-			// the range is -PI to PI; due south or a zero vector gives zero.
+			// the range is -PI to PI; due south gives PI and a zero vector gives zero.
 			var mulitplier = Math.Sign(lineVector.X * northVect.Y - lineVector.Y * northVect.X);
-			return angle * mulitplier;
+			return mulitplier == 0 ? angle : angle * mulitplier;
 		}
 
 		/// <summary>
@@ -387,10 +391,10 @@ namespace RoadDataModel.Common
 		public static double OrientedAngleBetweenVect(SpaceXYZ Vect1, SpaceXYZ Vect2)
 		{
 			var angle = AngleBetweenVect(Vect1, Vect2);
-			// The sign is zero for collinear vectors, so an opposite direction returns 0 instead
-			// of PI.
+			// The sign is zero for collinear vectors, so the unsigned angle is returned: 0 or
+			// PI.
 			var multiply = Math.Sign(Vect2.X * Vect1.Y - Vect2.Y * Vect1.X);
-			return multiply * angle;
+			return multiply == 0 ? angle : multiply * angle;
 		}
 
 		/// <summary>
