@@ -709,8 +709,6 @@ namespace RoadDataModel.Common
             else                    
             {
                 // General length checks
-                double alignmentStart = this.Roads[trimDesc.RoadId].Alignments[trimDesc.AlignmentId].Start;
-                double alignmentEnd = this.Roads[trimDesc.RoadId].Alignments[trimDesc.AlignmentId].Start + this.Roads[trimDesc.RoadId].Alignments[trimDesc.AlignmentId].Length;
                 // A trim of near-zero length is rejected. The tolerance is
                 // DeltaInDoubleComparsion.
                 if (Math.Abs((double)trimDesc.StartLength - (double)trimDesc.EndLength) < Constants.DeltaInDoubleComparsion)
@@ -720,7 +718,7 @@ namespace RoadDataModel.Common
                     result = false;
                 }
 
-                if (alignmentStart > alignmentEnd)
+                if ((double)trimDesc.StartLength > (double)trimDesc.EndLength)
                 {
                     UserMessage msg = new UserMessage(Texts.ER_StartLargerThanEnd, new MessageParam(this.Roads[trimDesc.RoadId].Name), new MessageParam(this.Roads[trimDesc.RoadId].Alignments[trimDesc.AlignmentId].Name));
                     errors.Add(msg);
