@@ -234,11 +234,11 @@ namespace RoadDataModel.Common
         /// </summary>
         private Indexes CompareSelectedAlignmentPart(LandXMLProject newProject, LandXMLProject oldProject)
         {
-            // When oldProject has no selected alignment parts, all indexes stay 0 and Exist()
+            // When oldProject has no selected road parts, all indexes stay 0 and Exist()
             // returns true.
             Indexes result = new Indexes();
 
-            if (oldProject.SelectedAlignmentParts.Count > 0)
+            if (oldProject.SelectedRoadParts.Count > 0)
             {
                 AlignmentPart currentPart = oldProject.SelectedRoadParts[0].ParentAlignment;
                 result.RoadIndex = -1;
@@ -266,11 +266,10 @@ namespace RoadDataModel.Common
                                 string nameProfileBottomElement = string.Empty;
                                 if (currentPart.TopologyProfileIndex != -1 && currentPart.TopologyGroupIndex != -1)
                                 {
-                                    // The bottom names are read through the same vertical indexes
-                                    // as the top ones, so bottom matches the same profile when the
-                                    // topology indexes are set.
-                                    nameProfileBottomAlign = currentPart.ParentAlignment.VerticalProfile[currentPart.VerticalGroupIndex].Name;
-                                    nameProfileBottomElement = currentPart.ParentAlignment.VerticalProfile[currentPart.VerticalGroupIndex].ProfileAlignments[currentPart.VerticalProfileIndex].Name;
+                                    // The bottom names are read through the part's topology group
+                                    // and profile indexes when they are set.
+                                    nameProfileBottomAlign = currentPart.ParentAlignment.VerticalProfile[currentPart.TopologyGroupIndex].Name;
+                                    nameProfileBottomElement = currentPart.ParentAlignment.VerticalProfile[currentPart.TopologyGroupIndex].ProfileAlignments[currentPart.TopologyProfileIndex].Name;
                                 }
 
                                 for (int k = 0; k < alignToChange.VerticalProfile.Count; k++)
