@@ -187,7 +187,7 @@ namespace RoadDataModel.Curves.Horizontal
             else
             {
                 // Without a point ahead, as at the very end, a point a small step back is tried
-                // instead, with the comparison reversed.
+                // instead, with the check line drawn from that point towards this one.
                 clothoidPointLength = point.Length - CommonDataModel.Constants.DeltaClothoidTangent - StartLength;
 
                 ctrCoords =
@@ -197,9 +197,9 @@ namespace RoadDataModel.Curves.Horizontal
                 {
                     checkTangent = CommonDataModel.GeomUtility.GetLineBetween2Points(ctrCoords, point);
 
-                    if (checkTangent[0] * tangent[0] > 0 ||
-                        checkTangent[1] * tangent[1] > 0 ||
-                        checkTangent[2] * tangent[2] > 0
+                    if (checkTangent[0] * tangent[0] < 0 ||
+                        checkTangent[1] * tangent[1] < 0 ||
+                        checkTangent[2] * tangent[2] < 0
                         )
                     {
                         tangent[0] *= -1;
