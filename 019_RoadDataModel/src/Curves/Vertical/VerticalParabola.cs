@@ -212,11 +212,9 @@ namespace RoadDataModel.Curves.Vertical
 
         public double FindZMoveFactorForThickness(double thickness, double length)
         {
-            double _z = GetZCoordinate(length);
-
-            // Unlike the arc and the line, this returns the lowered elevation itself, not an
-            // offset.
-            return _z - thickness;
+            // Like the arc and the line, this returns an offset from the elevation, not the
+            // lowered elevation itself.
+            return -thickness;
         }
 
         #endregion
