@@ -832,8 +832,8 @@ namespace RoadDataModel.Road
         }
 
         /// <summary>
-        /// Extends the last horizontal element to the given length. Start is taken from the last
-        /// element, so End becomes that element's start plus newLength.
+        /// Extends the last horizontal element so that the span from the first start reaches the
+        /// given length, so End becomes the first element's start plus newLength.
         /// </summary>
         private void ExtendHorizontalProfile(double newLength)
         {
@@ -844,7 +844,7 @@ namespace RoadDataModel.Road
 
                 double startLength = lastElement.StartLength;
                 double length = lastElement.Length;
-                double diff = newLength;
+                double diff = newLength - (startLength - HorizontalProfile[0].StartLength);
                 
                 if (lastElement is HorizontalArc)
                 {
@@ -925,7 +925,7 @@ namespace RoadDataModel.Road
                 int oldLastIndex = HorizontalProfile.Count;
 
                 element = null;
-                startLength = HorizontalProfile[0].StartLength;
+                startLength = 0;
                 for (int i = 0; i < HorizontalProfile.Count; i++)
                 {
                     element = HorizontalProfile[i];
@@ -937,16 +937,15 @@ namespace RoadDataModel.Road
                     }
                 }
 
-                double endElementOldStart = element.StartLength;
                 double endElementOldLength = element.Length;
-                double diff = trimto - element.StartLength;
+                double diff = trimto - (element.StartLength - HorizontalProfile[0].StartLength);
                 ((Curves.Common.IModifyable)element).Trim(diff, true);
                 int index = startIdx + 1;
                 // Everything after the cut element is removed. oldLastIndex is the count before
                 // the loop, and Trim does not change the count.
                 HorizontalProfile.RemoveRange(index, oldLastIndex - index);
                 this.Length = trimto;
-                this.End = endElementOldStart + trimto;
+                this.End = HorizontalProfile[0].StartLength + trimto;
             }
         }
         #endregion
