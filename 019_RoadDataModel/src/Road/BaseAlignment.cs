@@ -157,7 +157,7 @@ namespace RoadDataModel.Road
                 outPoint = element.GetCenterCoordinates(toEndOfElement);
             }
             //Calculating z coordinate if vertical profile specified
-            if (verticalProfile != null)
+            if (verticalProfile != null && outPoint != null)
             {
                 // Z starts as null so that the fallback after the loop can tell whether any
                 // vertical element set it.
