@@ -276,7 +276,7 @@ namespace RoadDataModel.Road
         public double LeftWidth
         {
             // Reading goes through LeftOffset, but writing sets the field directly and raises the
-            // change under LeftSlopeProperty rather than LeftWidthProperty.
+            // change under LeftWidthProperty.
             get
             {
                 return this.LeftOffset;
@@ -286,7 +286,7 @@ namespace RoadDataModel.Road
                 if (Math.Abs(this.m_LeftWidth - value) > Constants.DeltaInDoubleComparsionDoublePrecision)
                 {
                     this.m_LeftWidth = Math.Abs(value);
-                    this.RaisePropertyChanged(LeftSlopeProperty);
+                    this.RaisePropertyChanged(LeftWidthProperty);
                 }
             }
         }
@@ -307,7 +307,7 @@ namespace RoadDataModel.Road
                 if (Math.Abs(this.m_RightWidth - value) > Constants.DeltaInDoubleComparsionDoublePrecision)
                 {
                     this.m_RightWidth = Math.Abs(value);
-                    this.RaisePropertyChanged(RightSlopeProperty);
+                    this.RaisePropertyChanged(RightWidthProperty);
                 }
             }
         }
@@ -576,9 +576,8 @@ namespace RoadDataModel.Road
                 }
 
             }
-            else if (p.FullCrossSections.Count > 1)
+            else
             {
-                CrossSection prevCS = csCollection[p.FullCrossSections.Count-2];
                 SpaceXYZ prevSta = p.GetPointAtLength(this.Sta - 0.05, p.VerticalProfile);
                 HorizontalLine prevLine = new HorizontalLine(this.CenterPoint, prevSta, 0);
                 double[] parameters = prevLine.GetTangentParameters(this.CenterPoint);
