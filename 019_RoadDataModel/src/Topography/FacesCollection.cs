@@ -16,7 +16,7 @@ namespace RoadDataModel.Topography
     public Face GetNeighbour(Face face, TopographyPoint commonEdge1, TopographyPoint commonEdge2)
     {
       // A face with no neighbour data or without three corners gives null instead of a lookup.
-      if (face.Neighbours.Length == 0 || face.EdgePoints.Count != 3)
+      if (face.Neighbours == null || face.Neighbours.Length == 0 || face.EdgePoints.Count != 3)
       {
         return null;
       }
