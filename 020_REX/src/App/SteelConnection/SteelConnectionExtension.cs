@@ -524,8 +524,8 @@ namespace App.SteelConnection
 					else if ((string)command.CommandObject == "RASS:CodeChanged")
 					{
 						this.model.InitializeJoint();
-                        // This list has no EURO2004_ESP, unlike the other code switches, so a
-                        // change to that code returns false without rebuilding the dialogs.
+                        // The dialogs are rebuilt only for the codes listed here; a change to any
+                        // other code returns false without rebuilding the dialogs.
                         switch (model.GetCodeNumber())
                         {
                             case Data.JointCodeNumber.PN03200:
@@ -533,6 +533,7 @@ namespace App.SteelConnection
                             case Data.JointCodeNumber.CM66:
                             case Data.JointCodeNumber.EURO2004:
                             case Data.JointCodeNumber.EURO2004_POL:
+                            case Data.JointCodeNumber.EURO2004_ESP:
                             case Data.JointCodeNumber.EURO2004_FRA:
                                 this.SetAllDialogs();
                                 this.UpdateDialogsForCode();
