@@ -310,7 +310,7 @@ namespace ConnectionSelection
 			{
 				// Seat with plates: 0 is right only, 1 is left only, 2 is both, following the
 				// combo order built in RefreshOptions.
-				switch (positionIndex)
+				switch (selection.symmetrical ? 2 : positionIndex)
 				{
 					case 0:
 					{
@@ -334,7 +334,7 @@ namespace ConnectionSelection
 			}
 			if (selection.seat && selection.angle && selection.beamExistLeft)
 			{
-				switch (positionIndex)
+				switch (selection.symmetrical ? 2 : positionIndex)
 				{
 					case 0:
 					{
