@@ -613,6 +613,7 @@ namespace REX.DSteelConnBeamData
 
 			public void Copy(SeatsParams par)
 			{
+				seatType = par.seatType;
 				upper.Copy(par.upper);
 				lower.Copy(par.lower);
 			}
