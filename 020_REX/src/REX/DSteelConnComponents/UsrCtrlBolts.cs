@@ -330,9 +330,19 @@ namespace REX.DSteelConnComponents
             if (setDialogActive)
                 return;
 
-            // The column count only affects whether the column pitch is enabled. No end distance
-            // is recomputed here, even when e2 is centred on columns.
+            // The column count decides whether the column pitch is enabled, and it changes e2 when
+            // e2 is centred on columns.
             ThisBolts.cols = (int)DFM.GetDataBase(kEditBox);
+
+            if ((ThisData.Global.code == DSteelConnBeamData.Data.JointCodeNumber.EURO2004 ||
+                ThisData.Global.code == DSteelConnBeamData.Data.JointCodeNumber.EURO2004_POL ||
+                ThisData.Global.code == DSteelConnBeamData.Data.JointCodeNumber.EURO2004_FRA ||
+                ThisData.Global.code == DSteelConnBeamData.Data.JointCodeNumber.PN03200) &&
+                dialogType == DSteelConnBeamData.Data.DialogType.seat_bolts &&
+                DSteelConnBeamData.Data.Side.main == side)
+            {
+                SetDist_e2();
+            }
             SetDistEnable();
         }
 
