@@ -311,7 +311,7 @@ namespace REX.DSteelConnComponents
 				m_DFM.SetDataBase(lsEditBox, m_seatParams.length.val);
 				PositionComboBoxImage.SelectedIndex = (int)m_seatParams.position == 0 ? 0 : 1;
 				ucProfile.sectionButton.Text = m_SeatProfile.Section;
-				ucProfile.materialCombo.SelectedText = m_SeatProfile.Material;
+				ucProfile.materialCombo.Text = m_SeatProfile.Material;
 			}
 			
 			Disable();
