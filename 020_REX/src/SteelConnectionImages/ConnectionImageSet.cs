@@ -71,22 +71,28 @@ namespace SteelConnectionImages
 			// side, and 4 and 5 follow both.
 			RotateFlipType rotateFlipType = (this.isDown ? RotateFlipType.RotateNoneFlipY : RotateFlipType.RotateNoneFlipNone);
 			RotateFlipType rotateFlipType1 = (this.isLeft ? RotateFlipType.RotateNoneFlipX : RotateFlipType.RotateNoneFlipNone);
-			// The thumbnail is copied into a new Bitmap and stored back in the list before
-			// RotateFlip is called on it.
-			this.Thumbnails.Images[0] = new Bitmap(this.Thumbnails.Images[0]);
-			this.Thumbnails.Images[0].RotateFlip(rotateFlipType);
-			this.Thumbnails.Images[1] = new Bitmap(this.Thumbnails.Images[1]);
-			this.Thumbnails.Images[1].RotateFlip(rotateFlipType);
-			this.Thumbnails.Images[2] = new Bitmap(this.Thumbnails.Images[2]);
-			this.Thumbnails.Images[2].RotateFlip(rotateFlipType1);
-			this.Thumbnails.Images[3] = new Bitmap(this.Thumbnails.Images[3]);
-			this.Thumbnails.Images[3].RotateFlip(rotateFlipType1);
-			this.Thumbnails.Images[4] = new Bitmap(this.Thumbnails.Images[4]);
-			this.Thumbnails.Images[4].RotateFlip(rotateFlipType);
-			this.Thumbnails.Images[4].RotateFlip(rotateFlipType1);
-			this.Thumbnails.Images[5] = new Bitmap(this.Thumbnails.Images[5]);
-			this.Thumbnails.Images[5].RotateFlip(rotateFlipType);
-			this.Thumbnails.Images[5].RotateFlip(rotateFlipType1);
+			// The thumbnail is copied into a new Bitmap, RotateFlip is called on the copy, and
+			// the copy is then stored back in the list.
+			Bitmap bitmap0 = new Bitmap(this.Thumbnails.Images[0]);
+			bitmap0.RotateFlip(rotateFlipType);
+			this.Thumbnails.Images[0] = bitmap0;
+			Bitmap bitmap1 = new Bitmap(this.Thumbnails.Images[1]);
+			bitmap1.RotateFlip(rotateFlipType);
+			this.Thumbnails.Images[1] = bitmap1;
+			Bitmap bitmap2 = new Bitmap(this.Thumbnails.Images[2]);
+			bitmap2.RotateFlip(rotateFlipType1);
+			this.Thumbnails.Images[2] = bitmap2;
+			Bitmap bitmap3 = new Bitmap(this.Thumbnails.Images[3]);
+			bitmap3.RotateFlip(rotateFlipType1);
+			this.Thumbnails.Images[3] = bitmap3;
+			Bitmap bitmap4 = new Bitmap(this.Thumbnails.Images[4]);
+			bitmap4.RotateFlip(rotateFlipType);
+			bitmap4.RotateFlip(rotateFlipType1);
+			this.Thumbnails.Images[4] = bitmap4;
+			Bitmap bitmap5 = new Bitmap(this.Thumbnails.Images[5]);
+			bitmap5.RotateFlip(rotateFlipType);
+			bitmap5.RotateFlip(rotateFlipType1);
+			this.Thumbnails.Images[5] = bitmap5;
 			firstCombo.Items.Clear();
 			// Each combo shows two variants. Item 0 and item 1 point at the first and second
 			// images added to that combo's own list.
