@@ -844,12 +844,18 @@ namespace App.ColumnSynchronization
 		}
 
 		/// <summary>
-		/// The start node is used as the base and the end node as the top. The column is placed at
+		/// The lower node is used as the base and the higher node as the top. The column is placed at
 		/// the base node's coordinates with rotation always 0.
 		/// </summary>
 		internal RefColumn CreateColumn(List<RefLevel> A_Levels, int A_ID, RefModelBuilder.NodeData A_NodeBot, RefModelBuilder.NodeData A_NodeTop, REXFamilyType_Material A_MaterialType, REXFamilyType_Section A_SectionType)
 		{
 			RefColumn el = null;
+			if (A_NodeBot.Z > A_NodeTop.Z)
+			{
+				RefModelBuilder.NodeData tmpNode = A_NodeBot;
+				A_NodeBot = A_NodeTop;
+				A_NodeTop = tmpNode;
+			}
 			RefLevel levelBot;
 			double offsetBot;
 			// Each end is matched to a level plus an offset from that level. If either lookup
