@@ -43,9 +43,9 @@ namespace MaterialConversion
         internal string GetMaterialName(IRobotBar bar)
         {
             IRobotBarSectionData sectionData = null;
-            // The section data is read only when the bar carries a material label; with no such
+            // The section data is read only when the bar carries a section label; with no such
             // label the result is null.
-            if (bar.HasLabel(IRobotLabelType.I_LT_MATERIAL) != 0)
+            if (bar.HasLabel(IRobotLabelType.I_LT_BAR_SECTION) != 0)
             {
                 // The label data is cast directly, so data of another type throws
                 // InvalidCastException here.
@@ -59,7 +59,7 @@ namespace MaterialConversion
             }
 
             string materialName = sectionData.MaterialName;
-            string labelName = bar.GetLabel(IRobotLabelType.I_LT_MATERIAL).Name;
+            string labelName = bar.HasLabel(IRobotLabelType.I_LT_MATERIAL) != 0 ? bar.GetLabel(IRobotLabelType.I_LT_MATERIAL).Name : null;
             return materialName;
         }
 
