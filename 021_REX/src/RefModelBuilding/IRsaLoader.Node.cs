@@ -275,7 +275,18 @@ namespace RefModelBuilding
                     if (IsVariableSection(bar))
                         continue;
 
-                    flag &= AddFamilyInstance(A_NodeMap, A_LevelLst, bar);
+                    bool added = AddFamilyInstance(A_NodeMap, A_LevelLst, bar);
+                    flag &= added;
+                    if (added)
+                    {
+                        RobotSelection parts = bar.GetSimpleBars();
+                        for (int j = 1; j <= parts.Count; ++j)
+                        {
+                            IRobotBar part = (IRobotBar)barServer.Get(parts.Get(j));
+                            if (part != null)
+                                A_PBL.Add(part.UniqueId);
+                        }
+                    }
                 }
                 catch (Exception exc)
                 {
