@@ -55,9 +55,11 @@ namespace AssemblyResolution
                 //Add paths of Application shared folder!
                 pathsList.AddRange(AssemblyLoader.ProbePaths);
 
-                // This throws if the Shared module folder does not exist, since GetDirectories
-                // needs an existing directory.
-                pathsList.AddRange(System.IO.Directory.GetDirectories(wksEnv.GetModulePath(REXEnvironment.PathType.UserCommon, "Shared")));
+                // GetDirectories needs an existing directory, so the subfolders are listed only
+                // when the Shared module folder exists.
+                string sharedPath = wksEnv.GetModulePath(REXEnvironment.PathType.UserCommon, "Shared");
+                if (System.IO.Directory.Exists(sharedPath))
+                    pathsList.AddRange(System.IO.Directory.GetDirectories(sharedPath));
 
                 string AppData = wksEnv.GetPath(REXEnvironment.PathType.UserCommon);
                 pathsList.Add(AppData);
