@@ -236,13 +236,15 @@ namespace BarPlacement.Ui
 			{
 				if (m_UC_BarProp.SpanBarCounts[m_iSpan] == 0)
 					m_UC_BarProp.SpanBarCounts[m_iSpan] = step;
-				// Rounds the count down to a whole multiple of step, with at least one step.
+				// Rounds the count down to a whole multiple of step, with at least one step and at
+				// most fifty steps.
 				// Example: with step 4 and a count of 10, q = 2.5 and d = 2, so the count becomes
 				// 8. With a count of 3, d = 0 becomes 1, so the count becomes 4. A count of 0 has
 				// already been replaced by step above.
 				double q = (double)m_UC_BarProp.SpanBarCounts[m_iSpan] / step;
 				int d = (int)q;
 				if (d == 0) d = 1;
+				if (d > 50) d = 50;
 				if (d != q)
 					m_UC_BarProp.SpanBarCounts[m_iSpan] = d * step;
 				if (m_UC_BarProp.BottomBarCounts[m_iSpan] == 0)
@@ -250,6 +252,7 @@ namespace BarPlacement.Ui
 				q = (double)m_UC_BarProp.BottomBarCounts[m_iSpan] / step;
 				d = (int)q;
 				if (d == 0) d = 1;
+				if (d > 50) d = 50;
 				if (d != q)
 					m_UC_BarProp.BottomBarCounts[m_iSpan] = d * step;
 			}
@@ -787,9 +790,11 @@ namespace BarPlacement.Ui
 					chkRightBar.Checked = true;
 				}
 			}
-			// Only the stored index is restored. The spinner and the displayed span stay on the
-			// last span visited.
+			// The stored index, the spinner and the displayed span are restored to the span that
+			// was selected before the loop.
+			SelectSpan(tempSpan - 1);
 			m_iCurrentSpan = tempSpan;
+			ApplySpanChange();
 		}
 
 		private void OnParameterValueChanged(object sender, System.Int32 bEvent, System.String strValue)
@@ -1033,9 +1038,8 @@ namespace BarPlacement.Ui
 				{
 					m_UC_BarProp.SpanBarStyles[Index] = cboLeftBarMaterial.SelectedIndex;
 					m_UC_BarProp.SpanStirrupSets[Index] = GetSelectedLeftMaterial(Index);
-					// The material change is pushed to the next span, even on the left end, which
-					// CopyToPrevious would normally handle.
-					CopyToNext(Index);
+					// The left-end material change is pushed to the previous span.
+					CopyToPrevious(Index);
 				}
 			}
 		}
