@@ -892,6 +892,12 @@ return false;
 if(Math.Abs(left.BottomCoords[i] - right.BottomCoords[i]) > ValueTolerance) {
 return false;
 }
+if(Math.Abs(left.Depths[i] - right.Depths[i]) > ValueTolerance) {
+return false;
+}
+if(left.Kinds[i] != right.Kinds[i]) {
+return false;
+}
 if(left.BarNames[i] != right.BarNames[i]) {
 return false;
 }
