@@ -180,7 +180,7 @@ namespace BeamDesign
 					case BarKinds.BarKind.Plain:
 					case BarKinds.BarKind.TwoSided:
 					{
-						b = num - 2.0 * this.owner.DefaultUnitFactor;
+						b = num * 0.5 - 2.0 * this.owner.DefaultUnitFactor;
 						c = num * 0.5;
 						d = num * 0.5;
 						e = num * 0.5 - 2.0 * this.owner.DefaultUnitFactor;
