@@ -96,10 +96,13 @@ namespace BeamDetailing
 			double robotHeight = 0d;
 			double robotWidth = 0d;
 			bool proceed = false;
-			// Without a UI the geometry check and the confirmation prompt are skipped and the
+			// Without a UI the dimensions are still read, but a mismatch is ignored and the
 			// import always proceeds. Otherwise a mismatch needs the user to answer Yes.
 			if (extension.ExtensionContext.Control.NoUI)
+			{
+				session.MatchGeometry(ref beam, outlineY, outlineZ, height, width, out robotHeight, out robotWidth);
 				proceed = true;
+			}
 			else if (session.MatchGeometry(ref beam, outlineY, outlineZ, height, width, out robotHeight, out robotWidth))
 				proceed = true;
 			else if (MessageBox.Show(Texts.MsgGometryChanged(), Texts.ProgressImportFromRobot(), MessageBoxButtons.YesNo) == DialogResult.Yes)
@@ -107,7 +110,7 @@ namespace BeamDetailing
 			if (!proceed)
 				return false;
 
-			int savedLoadCount = extension.GetBeamData().LoadCount = 0;
+			int savedLoadCount = extension.GetBeamData().LoadCount;
 			extension.GetBeamData().LoadCount = 0;
 			RobotOM.IRConcrBeam concreteBeam = (RobotOM.IRConcrBeam)beam;
 			butl.RCReinforcement reinforcement = (butl.RCReinforcement)((bbm.IRCBeam)beam).Reinforcement;
