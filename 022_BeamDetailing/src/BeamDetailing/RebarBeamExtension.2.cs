@@ -583,8 +583,8 @@ namespace BeamDetailing
             ShrinkageParams rebarsBottomData = default(ShrinkageParams);
 
             // Without overrides the load cases are switched back on, which undoes any earlier
-            // disable for this run, including the formwork-only one.
-            if (!ext.GetBeamData().HasOverrides)
+            // disable for this run, except the formwork-only one.
+            if (!ext.GetBeamData().HasOverrides && !formworkOnly)
             {
                 ext.GetBeamData().LoadCases.SetEnabled(true);
             }
