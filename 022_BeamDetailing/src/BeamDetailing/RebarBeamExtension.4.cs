@@ -88,7 +88,7 @@ namespace BeamDetailing
       if (mp.GetBeamData().SourceProgram == REX.DReinfBeam.eSourceProgram.RST)
       { tr.Origin = new double[] { 0.5 * (bb[0] + bb[3]), 0, 0.5 * mp.GetBeamData().SpanGeometry.GeomSupp[0] - paramSec.transformFace.Origin.X }; }
       else
-      { tr.Origin = new double[] { 0, -bb[4], 0.5 * mp.GetBeamData().SpanGeometry.GeomSupp[0] - paramSec.transformFace.Origin.X }; }
+      { tr.Origin = new double[] { 0, -bb[1], 0.5 * mp.GetBeamData().SpanGeometry.GeomSupp[0] - paramSec.transformFace.Origin.X }; }
       try
       {
         ReinforcementCount = CountReinforcementBars(reinforcement);
