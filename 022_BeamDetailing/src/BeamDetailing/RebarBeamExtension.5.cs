@@ -65,18 +65,18 @@ namespace BeamDetailing
 				endCondition = EndConditions.EndCondition.Start;
 			}
 
-			REX.Common.Geometry.REXGeomUtilityBase.UnitVector(placement.Direction);
+			double[] unitPlacement = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(placement.Direction);
 
-			// Only the passed direction is normalized before the comparison. placement.Direction
-			// is compared in the form it already holds.
+			// Both the placement direction and the passed direction are normalized before the
+			// comparison.
 			double[] unitDirection = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(direction);
 
 			// The directions count as the same only if every component is within 0.001. For
 			// example, (1,0,0) against (0.9995,0.03,0) differs in Y by 0.03, so both conditions
 			// are swapped.
-			if (Math.Abs(placement.Direction[0]-unitDirection[0])>0.001||
-				Math.Abs(placement.Direction[1]-unitDirection[1])>0.001||
-				Math.Abs(placement.Direction[2]-unitDirection[2])>0.001)
+			if (Math.Abs(unitPlacement[0]-unitDirection[0])>0.001||
+				Math.Abs(unitPlacement[1]-unitDirection[1])>0.001||
+				Math.Abs(unitPlacement[2]-unitDirection[2])>0.001)
 			{
 				if (startCondition == EndConditions.EndCondition.End)
 				{
