@@ -436,7 +436,7 @@ namespace BeamDetailing
     var barType=BarLookup.FindBarType(barItem);
     startHookType=BarLookup.FindHookType(startHookItem,RebarStyle.Standard);
     endHookType=BarLookup.FindHookType(endHookItem,RebarStyle.Standard);
-    updated.BarId=FindOrAddBar(ref steel,ref bars,barName,RebarStyle.Standard,barType,endHookType,startHookType);
+    updated.BarId=FindOrAddBar(ref steel,ref bars,barName,RebarStyle.Standard,barType,startHookType,endHookType);
     rebuiltHooks.Add(updated);
     }
     foreach(var placement in placements){
@@ -459,7 +459,7 @@ namespace BeamDetailing
     var barType=BarLookup.FindBarType(barItem);
     startHookType=BarLookup.FindHookType(startHookItem,RebarStyle.Standard);
     endHookType=BarLookup.FindHookType(endHookItem,RebarStyle.Standard);
-    updated.BarId=FindOrAddBar(ref steel,ref bars,barName,RebarStyle.Standard,barType,endHookType,startHookType);
+    updated.BarId=FindOrAddBar(ref steel,ref bars,barName,RebarStyle.Standard,barType,startHookType,endHookType);
     rebuiltPlacements.Add(updated);
     }
     // The lists are cleared and refilled with the rebuilt entries, so the same list objects now
