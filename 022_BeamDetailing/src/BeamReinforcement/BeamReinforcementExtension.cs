@@ -270,11 +270,11 @@ namespace BeamReinforcement
             if (a && (GetBeamData().SpanGeometry.Section == REX.DReinfBeam.eBeamSection.Rectangular))
             {
                 SetTorsionEnabled(true);
-                // The torsion page is added only when the control is first created. Removing the
-                // page does not clear torsionControl.
-                if (torsionControl == null)
+                // The control is created only once. Removing the page does not clear
+                // torsionControl, so the page is added again whenever it is missing.
+                if (torsionControl == null) torsionControl = new TorsionControl(this);
+                if (Layout.GetItem("L9") == null)
                 {
-                    torsionControl = new TorsionControl(this);
                     Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L9", "", REX.DReinfBeam.Resources.Strings.Texts.ListType10(), 4L, sectionDrawPanel, torsionControl, 9));
                     Layout.Setup();
                 }
