@@ -1205,7 +1205,7 @@ namespace BeamReinforcement2
 		private RCADBoundary SecDescPlaceBoundary(double a)
 		{
 			RCADSymbolSection sec_temp = CreateSectionSymbol(
-				sectionCutPoints[mainSectionIndex], sections[mainSectionIndex], 0, 0,
+				sectionCutPoints[mainSectionIndex], sections[mainSectionIndex], mainSectionIndex, 0,
 				sections[mainSectionIndex].GetHeight(), a, false);
 			RCADBoundary viewBound = rcad.Tool.Boundary(rcad.Trash.GetIdsByName("VIEW"));
 			// The temporary symbol exists only to measure the view extent including its height,
@@ -1274,7 +1274,7 @@ namespace BeamReinforcement2
 				arBarParam.Add("UPRIGHT", fw_bnd.Max.Y);
 				arBarParam.Add("LOWRIGHT", fw_bnd.Min.Y);
 				arBarParam.Add("XLEFT", fw_bnd.Min.X);
-				arBarParam.Add("UPLEFT", fw_bnd.Min.Y);
+				arBarParam.Add("UPLEFT", fw_bnd.Max.Y);
 				arBarParam.Add("LOWLEFT", fw_bnd.Min.Y);
 				arValStatis[i] = rcad.Rcad.DescriptionManager(arBarParam, "SECT" + i.ToString());
 			}
@@ -1582,6 +1582,7 @@ namespace BeamReinforcement2
 			bool continuous;
 			for (int i = 0; i < arRnfBarTop.Length; i++)
 			{
+				if (arRnfBarTop[i] == null) continue;
 				arBarParam.Clear();
 				arBarParam.Add("ID", arRnfBarTop[i].ID);
 				// The segment label goes only on the first top group, and only when its entry in
@@ -1604,12 +1605,14 @@ namespace BeamReinforcement2
 			continuous = arRnfBarTop.Length == 1 && arParBeam.Length > 1;
 			for (int j = 0; j < arParBeam.Length; j++)
 			{
+				if (arRnfBarTop[continuous ? 0 : j] == null) continue;
 				arParBeam[j].BarId[0] = (int)arRnfBarTop[continuous ? 0 : j].ID;
 				arParBeam[j].BarContinuous[0] = continuous;
 			}
 			segmentPosition = 0.9;
 			for (int i = 0; i < arRnfBarBot.Length; i++)
 			{
+				if (arRnfBarBot[i] == null) continue;
 				arBarParam.Clear();
 				arBarParam.Add("ID", arRnfBarBot[i].ID);
 				// The segment label goes only on the last bottom group, and only when its entry in
@@ -1629,6 +1632,7 @@ namespace BeamReinforcement2
 			continuous = arRnfBarBot.Length == 1 && arParBeam.Length > 1;
 			for (int j = 0; j < arParBeam.Length; j++)
 			{
+				if (arRnfBarBot[continuous ? 0 : j] == null) continue;
 				arParBeam[j].BarId[1] = (int)arRnfBarBot[continuous ? 0 : j].ID;
 				arParBeam[j].BarContinuous[1] = continuous;
 			}
