@@ -762,10 +762,11 @@ namespace BeamReinforcement3
             // solradex is overwritten here and becomes the reference direction for the rotation angles.
             // Its earlier value is only used to build the shape.
             solradex = new RCADVector(pnow[0], pnow[1]);
+            RCADPointArray pnowM = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(diph[index].SkZqs7Jkb, Unit, MassUnit), LocalTransform));
             ROGeLib.ROGeVector3d zl = new ROGeLib.ROGeVector3d();
             zl.SetXYZ(1, 0, 0);
             ROGeLib.ROGePoint3d zlp = new ROGeLib.ROGePoint3d();
-            zlp.SetXYZ(pnow[0].X, pnow[0].Y, pnow[0].Z);
+            zlp.SetXYZ(pnowM[0].X, pnowM[0].Y, pnowM[0].Z);
             
 
             for (int i = 0; i < diph.Length; i++)
@@ -777,13 +778,13 @@ namespace BeamReinforcement3
                 stirrups[i].ShapeIdx = shp;
                 stirrups[i].DistributionIdx = (dist != 0) ? dist : -1;
 
-                // Note that pnow is not unit-converted while pomera is. Offsets are differences
+                // Both pnowM and pomera are unit-converted. Offsets are differences
                 // between the two.
                 RCADPointArray pomera = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(diph[i].SkZqs7Jkb, Unit, MassUnit), LocalTransform) );
                 RCADVector novo = new RCADVector(pomera[0], pomera[1]);
                 double ugao = RCADVector.Angle(solradex, novo);
 
-                RCADVector ump = new RCADVector(pnow[0], pomera[0]);
+                RCADVector ump = new RCADVector(pnowM[0], pomera[0]);
                 ROGeLib.ROGeVector3d pomerza = new ROGeLib.ROGeVector3d();
                 pomerza.SetXYZ(ump.X, ump.Y, ump.Z);
 
@@ -824,7 +825,7 @@ namespace BeamReinforcement3
             AREXRO3dShapeData[] rshp = null;
             RCADPointArray rpar1 = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(bcs_1.SkZqs7Jkb, LocalTransform));
 
-            if (!ClassifyBarPosition(rpar1, out spans, out potype))
+            if (!ClassifyBarPosition(new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(bcs_1.SkZqs7Jkb, Unit, MassUnit), LocalTransform)), out spans, out potype))
             {//default
                 spans = new int[] { 1 };
             }
@@ -1112,7 +1113,7 @@ namespace BeamReinforcement3
             {
                 if (distr[i] != null)
                 {
-                    int shpn = CreateReinfShapeWithStirrup(rshp, first.gsUE9OLJM, first.xEx8nlQ3u, first.jbspHMLw5 != 0 && first.QDMWQDanu > 0, first.EjqDPSdW5 != 0 && first.GSYekgkro > 0, false, stType);
+                    int shpn = CreateReinfShapeWithStirrup((AREXRO3dShapeData[])rshp.Clone(), first.gsUE9OLJM, first.xEx8nlQ3u, first.jbspHMLw5 != 0 && first.QDMWQDanu > 0, first.EjqDPSdW5 != 0 && first.GSYekgkro > 0, false, stType);
 
                     //distribution
                     int distrn;
@@ -1198,7 +1199,6 @@ namespace BeamReinforcement3
             cb = null; spans = null;
             RebarPlacement dph = dph1;
 
-            dph.LYKVC0rCp(LocalTransform);
             return AddStirrupsFromShape(new RebarPlacement[1] { dph }, out cb, out spans);
         }
 
@@ -1208,17 +1208,16 @@ namespace BeamReinforcement3
             spans = null;
             potype = EROReBarPositionType.Normal;
             BarHookData dwt = dwt1;
-            dwt.LYKVC0rCp(LocalTransform);
             BarHookData[] arr = new BarHookData[1] { dwt };
 
-            if (!ClassifyBarPosition(new RCADPointArray(dwt.SkZqs7Jkb), out spans, out potype))
+            if (!ClassifyBarPosition(new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(dwt.SkZqs7Jkb, Unit, MassUnit), LocalTransform)), out spans, out potype))
             {//default
                 spans = new int[] { 1 };
             }
             #region pozicioniranje
 
-            // The original dwt1 is passed on, but it is the same object that was already
-            // transformed. The spans found above are returned, while the item's own classification
+            // The original dwt1 is passed on untransformed, and is moved to local axes by the
+            // called method. The spans found above are returned, while the item's own classification
             // result is discarded.
             AddBarElement(new BarHookData[] { dwt1 }, out cb);
 
