@@ -44,8 +44,8 @@ namespace ComboBoxCells
 
       {
 
-        // Returns a fresh cell, so values and state of the source cell are not copied.
-        return new ComboBoxEditCell();
+        // Returns a copy of the cell, keeping items, data source and style of the source cell.
+        return base.Clone();
 
       }
 
