@@ -1669,14 +1669,14 @@ namespace DrawControl
 			
 			int Xe1=X1;
 			int Ye1=Y+OED;
-			// OFD/|OFD| is the sign of the offset, so the extension line ends half a mark past the
-			// dimension line. A scaled OffDimLine that truncates to 0 causes a
-			// DivideByZeroException.
-			int Ye2=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			// Math.Sign(OFD) is the sign of the offset, so the extension line ends half a mark past the
+			// dimension line. A scaled OffDimLine that truncates to 0 gives sign 0, so the
+			// extension line ends on the dimension line.
+			int Ye2=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			
 			int Xe2=X2;
 			int Ye4=Y+OED;
-			int Ye3=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye3=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 
 			// в начале выносной линии
 
@@ -1777,11 +1777,11 @@ namespace DrawControl
 			
 			int Xe1=X1;
 			int Ye1=Y+OED;
-			int Ye2=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye2=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			
 			int Xe2=X2;
 			int Ye4=Y+OED;
-			int Ye3=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye3=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 
 			// в начале выносной линии
 
@@ -1859,11 +1859,11 @@ namespace DrawControl
 			
 			int Xe1=X1;
 			int Ye1=Y+OED;
-			int Ye2=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye2=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			
 			int Xe2=X2;
 			int Ye4=Y+OED;
-			int Ye3=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye3=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 
 			// в начале выносной линии
 
@@ -1941,11 +1941,11 @@ namespace DrawControl
 			
 			int Xe1=X1;
 			int Ye1=Y+OED;
-			int Ye2=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye2=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			
 			int Xe2=X2;
 			int Ye4=Y+OED;
-			int Ye3=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye3=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 
 			// в начале выносной линии
 
@@ -2024,11 +2024,11 @@ namespace DrawControl
 			
 			int Xe1=X1;
 			int Ye1=Y+OED;
-			int Ye2=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye2=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			
 			int Xe2=X3;
 			int Ye3=Y+OED;
-			int Ye4=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye4=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 
 			// в начале выносной линии
 
@@ -2149,11 +2149,11 @@ namespace DrawControl
 			
 			int Xe1=X1;
 			int Ye1=Y+OED;
-			int Ye2=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye2=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			
 			int Xe2=X2;
 			int Ye4=Y+OED;
-			int Ye3=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye3=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 
 			// в начале выносной линии
 
@@ -2279,11 +2279,11 @@ namespace DrawControl
 			
 			int Xe1=X1;
 			int Ye1=Y+OED;
-			int Ye2=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye2=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			
 			int Xe2=X2;
 			int Ye4=Y+OED;
-			int Ye3=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye3=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 
 			// в начале выносной линии
 
@@ -2382,11 +2382,11 @@ namespace DrawControl
 			
 			int Xe1=X1;
 			int Ye1=Y+OED;
-			int Ye2=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye2=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			
 			int Xe2=X2;
 			int Ye4=Y+OED;
-			int Ye3=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye3=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 
 			// в начале выносной линии
 
@@ -2484,11 +2484,11 @@ namespace DrawControl
 			
 			int Xe1=X1;
 			int Ye1=Y+OED;
-			int Ye2=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye2=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			
 			int Xe2=X2;
 			int Ye4=Y+OED;
-			int Ye3=Y1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Ye3=Y1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 
 			// в начале выносной линии
 
@@ -2593,12 +2593,12 @@ namespace DrawControl
 			
 			int Xe1=X+OED;
 			int Ye1=Y1;
-			// Sign of OFD, as in the horizontal version; a scaled offset of 0 also divides by zero
+			// Sign of OFD, as in the horizontal version; a scaled offset of 0 also gives sign 0
 			// here.
-			int Xe2=X1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Xe2=X1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			
 			int Ye3=Y2;
-			int Xe3=X1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Xe3=X1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			int Xe4=X+OED;
 
 			// в начале выносной линии
@@ -2701,10 +2701,10 @@ namespace DrawControl
 			
 			int Xe1=X+OED;
 			int Ye1=Y1;
-			int Xe2=X1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Xe2=X1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			
 			int Ye3=Y2;
-			int Xe3=X1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Xe3=X1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			int Xe4=X+OED;
 
 			// в начале выносной линии
@@ -2783,10 +2783,10 @@ namespace DrawControl
 			
 			int Xe1=X+OED;
 			int Ye1=Y1;
-			int Xe2=X1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Xe2=X1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			
 			int Ye3=Y2;
-			int Xe3=X1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Xe3=X1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			int Xe4=X+OED;
 
 			// в начале выносной линии
@@ -2865,10 +2865,10 @@ namespace DrawControl
 			
 			int Xe1=X+OED;
 			int Ye1=Y1;
-			int Xe2=X1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Xe2=X1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			
 			int Ye3=Y2;
-			int Xe3=X1+(OFD/Math.Abs(OFD))*dimeStyle.MarkHeight/2;
+			int Xe3=X1+Math.Sign(OFD)*dimeStyle.MarkHeight/2;
 			int Xe4=X+OED;
 
 			// в начале выносной линии
