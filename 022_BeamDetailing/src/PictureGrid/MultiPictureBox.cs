@@ -301,20 +301,20 @@ namespace PictureGrid
                     {
                         // Cells draw through a fresh CreateGraphics surface, not through
                         // e.Graphics.
-                        M.UHpq26DMC(this.CreateGraphics());
+                        DrawCell(M);
                     }
                     foreach (PictureCell M in multiPointsList)
                     {
                         if (M.YnQJs9btu())
                         {
-                            M.UHpq26DMC(this.CreateGraphics());
+                            DrawCell(M);
                         }
                     }
                     foreach (PictureCell M in multiPointsList)
                     {
                         if (M.w8fsre4eu())
                         {
-                            M.UHpq26DMC(this.CreateGraphics());
+                            DrawCell(M);
                         }
                     }
                 }
@@ -425,8 +425,16 @@ namespace PictureGrid
                 // OverflowException here.
                 if (System.Convert.ToInt16(M.DiOZMApeR) == multiID)
                 {
-                    M.UHpq26DMC(this.CreateGraphics());
+                    DrawCell(M);
                 }
+            }
+        }
+
+        private void DrawCell(PictureCell cell)
+        {
+            using (Graphics g = this.CreateGraphics())
+            {
+                cell.UHpq26DMC(g);
             }
         }
 
@@ -441,7 +449,7 @@ namespace PictureGrid
                 if (MP.w8fsre4eu())
                 {
                     MP.I6NPU4fti(false);
-                    MP.UHpq26DMC(this.CreateGraphics());
+                    DrawCell(MP);
                 }
             }
 
@@ -452,7 +460,7 @@ namespace PictureGrid
                     MP.I6NPU4fti(true);
                     // A freshly selected cell loses its hover state so it is drawn as selected.
                     MP.EQ0HvlbNm(false);
-                    MP.UHpq26DMC(this.CreateGraphics());
+                    DrawCell(MP);
                 }
             }
             this.lastPressedMulti = multiID;
@@ -470,14 +478,14 @@ namespace PictureGrid
                 {
                     MP.EQ0HvlbNm(false);
                 }
-                MP.UHpq26DMC(this.CreateGraphics());
+                DrawCell(MP);
             }
 
             foreach (PictureCell MP in multiPointsList)
             {
                 if (MP.w8fsre4eu())
                 {
-                    MP.UHpq26DMC(this.CreateGraphics());
+                    DrawCell(MP);
                 }
             }
 
@@ -486,7 +494,7 @@ namespace PictureGrid
                 if (MP.DiOZMApeR == multiID)
                 {
                     MP.EQ0HvlbNm(true);
-                    MP.UHpq26DMC(this.CreateGraphics());
+                    DrawCell(MP);
                 }
             }
             this.lastOverMulti = multiID;
@@ -531,7 +539,7 @@ namespace PictureGrid
                                 if (MP.w8fsre4eu())
                                 {
                                     MP.I6NPU4fti(false);
-                                    MP.UHpq26DMC(this.CreateGraphics());
+                                    DrawCell(MP);
                                 }
                             }
 
@@ -541,7 +549,7 @@ namespace PictureGrid
                                 {
                                     MP.I6NPU4fti(true);
                                     MP.EQ0HvlbNm(false);
-                                    MP.UHpq26DMC(this.CreateGraphics());
+                                    DrawCell(MP);
                                 }
                             }
                             this.lastPressedMulti = M.DiOZMApeR;
@@ -553,7 +561,7 @@ namespace PictureGrid
                                 if (MP.w8fsre4eu())
                                 {
                                     MP.EQ0HvlbNm(false);
-                                    MP.UHpq26DMC(this.CreateGraphics());
+                                    DrawCell(MP);
                                 }
                             }
                         }
@@ -590,13 +598,13 @@ namespace PictureGrid
                                 {
                                     MP.EQ0HvlbNm(false);
                                 }
-                                MP.UHpq26DMC(this.CreateGraphics());
+                                DrawCell(MP);
                             }
                             foreach (PictureCell MP in multiPointsList)
                             {
                                 if (MP.w8fsre4eu())
                                 {
-                                    MP.UHpq26DMC(this.CreateGraphics());
+                                    DrawCell(MP);
                                 }
                             }
 
@@ -605,7 +613,7 @@ namespace PictureGrid
                                 if (MP.DiOZMApeR == M.DiOZMApeR)
                                 {
                                     MP.EQ0HvlbNm(true);
-                                    MP.UHpq26DMC(this.CreateGraphics());
+                                    DrawCell(MP);
                                 }
                             }
                             this.lastOverMulti = M.DiOZMApeR;
@@ -622,13 +630,13 @@ namespace PictureGrid
                         foreach (PictureCell MP in multiPointsList)
                         {
                             MP.EQ0HvlbNm(false);
-                            MP.UHpq26DMC(this.CreateGraphics());
+                            DrawCell(MP);
                         }
                         foreach (PictureCell MP in multiPointsList)
                         {
                             if (MP.w8fsre4eu())
                             {
-                                MP.UHpq26DMC(this.CreateGraphics());
+                                DrawCell(MP);
                             }
                         }
                         this.lastOverMulti = -1;
@@ -645,13 +653,13 @@ namespace PictureGrid
             foreach (PictureCell MP in multiPointsList)
             {
                 MP.EQ0HvlbNm(false);
-                MP.UHpq26DMC(this.CreateGraphics());
+                DrawCell(MP);
             }
             foreach (PictureCell MP in multiPointsList)
             {
                 if (MP.w8fsre4eu())
                 {
-                    MP.UHpq26DMC(this.CreateGraphics());
+                    DrawCell(MP);
                 }
             }
             this.lastOverMulti = -1;
