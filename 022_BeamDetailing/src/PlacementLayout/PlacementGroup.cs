@@ -44,13 +44,14 @@ namespace PlacementLayout {
             this.totalWidth = 0.0;
             if (this.Items().Count > 0) {
                 // sort the sections by global y
-                System.Collections.Generic.SortedList<double, int> dict = new System.Collections.Generic.SortedList<double, int>();
+                List<KeyValuePair<double, int>> dict = new List<KeyValuePair<double, int>>();
                 for (int i = 0; i < this.Items().Count; i++) {
-                    dict.Add(Items()[i].Center(), i);
+                    dict.Add(new KeyValuePair<double, int>(Items()[i].Center(), i));
                 }
+                dict.Sort((a, b) => a.Key != b.Key ? a.Key.CompareTo(b.Key) : a.Value.CompareTo(b.Value));
                 int[] order = new int[this.Items().Count];
                 for (int i = 0; i < this.Items().Count; i++) {
-                    order[i] = dict.Values[i];
+                    order[i] = dict[i].Value;
                 }
 
                 // go through all sections
@@ -98,11 +99,11 @@ namespace PlacementLayout {
                         if (group > this.totalWidth) this.totalWidth = group;
                     }
                     else {
-                        current.Force = Position;
+                        if (!reset) current.Force = Position;
                         next.Force = Position;
                         reset = false;
-                        // Non-overlapping neighbours both return to Position and need only the
-                        // larger diameter.
+                        // Non-overlapping neighbours return to Position unless the first was shifted
+                        // by its predecessor, and need only the larger diameter.
                         group = Math.Max(current.Diameter, next.Diameter);
                         if (group > this.totalWidth) this.totalWidth = group;
                     }
