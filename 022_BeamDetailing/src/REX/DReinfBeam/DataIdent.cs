@@ -207,8 +207,18 @@ namespace REX.DReinfBeam
             if ((object)cntr1 != null && (object)cntr2 == null) return false;
             if ((object)cntr2 != null && (object)cntr1 == null) return false;
 
+            if ((object)cntr1 == null) return true;
+
             // the same
-            return true;
+            return cntr1.Name == cntr2.Name &&
+                cntr1.Position == cntr2.Position &&
+                cntr1.Count == cntr2.Count &&
+                cntr1.AddElement == cntr2.AddElement &&
+                cntr1.AddReinf == cntr2.AddReinf &&
+                cntr1.AddPulledReinf == cntr2.AddPulledReinf &&
+                cntr1.RevitID == cntr2.RevitID &&
+                cntr1.RobotID == cntr2.RobotID &&
+                cntr1.SolradexID == cntr2.SolradexID;
         }
         /// <summary>
         /// Comparison of two DataIdent.
@@ -220,7 +230,7 @@ namespace REX.DReinfBeam
         {
             // not identical
             if (cntr1 == cntr2) return false;
-            // This delegates to ==, so != is true only when exactly one operand is null.
+            // This delegates to ==, so != is true whenever the two containers differ.
             return true;
         }
     }
