@@ -152,6 +152,7 @@ namespace REX.DReinfBeam.Resources.Dialogs
             // the dialog is ready.
             dialogReady = true;
             eventsEnabled = true;
+            UpdateView();
         }
         /// <summary>
         /// set layout
