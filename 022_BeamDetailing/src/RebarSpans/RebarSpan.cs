@@ -62,8 +62,7 @@ namespace RebarSpans
 
       this.Stress = 0;
 
-      // The constructor argument _ID is not stored; Id always starts at -1.
-      this.Id = -1;
+      this.Id = _ID;
 
     }
 
