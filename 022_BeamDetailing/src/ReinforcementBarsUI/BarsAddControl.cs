@@ -1283,9 +1283,9 @@ namespace ReinforcementBarsUI
 
             if (TryGetCurrentIndex(out iIndex))
             {
-                updnMiddleBar.Value = steelConfig.SideBarCounts[iIndex];
-                updnLeftBar.Value = steelConfig.SpanBarCounts[iIndex];
-                updnRightBar.Value = steelConfig.BottomBarCounts[iIndex];
+                updnMiddleBar.Value = Math.Min(updnMiddleBar.Maximum, (decimal)steelConfig.SideBarCounts[iIndex]);
+                updnLeftBar.Value = Math.Min(updnLeftBar.Maximum, (decimal)steelConfig.SpanBarCounts[iIndex]);
+                updnRightBar.Value = Math.Min(updnRightBar.Maximum, (decimal)steelConfig.BottomBarCounts[iIndex]);
             }
         }
 
@@ -2065,7 +2065,7 @@ namespace ReinforcementBarsUI
             {
                 steelConfig.SpanBarStyles[iIndex] = cboLeftBarMaterial.SelectedIndex;
                 steelConfig.SpanStirrupSets[iIndex] = GetLeftBarMaterial(iIndex);
-                UpdateSelectedByPosition(iIndex);
+                BarListUpdate(iIndex);
             }
         }
 
