@@ -243,6 +243,7 @@ namespace REX.API.Reinforcement.FootingSpread
 			this.yc = 0.0;
 			this.thickness = 0.0;
 			this.thicknessAdditional = 0.0;
+			this.angleColumn = 0.0;
 		}
 	}
 }
