@@ -112,11 +112,11 @@ namespace BoltConnection.Controls
 			}
 			DFM.SetComplexDataBase((Autodesk.REX.Controls.Common.IUnitObject)verSpacEdit, ThisData.Bolts.verSpac);
 
-			// Order matters here. Bolts per row must follow the new row count before the vertical
-			// pass, because that pass can still cut rows that do not fit in dimY. h1 is recomputed
-			// last, from the final spacings.
-			SetBoltsInRowsValue();
+			// Order matters here. Bolts per row must follow the final row count, so they are rebuilt
+			// after the vertical pass, because that pass can still cut rows that do not fit in dimY.
+			// h1 is recomputed last, from the final spacings.
 			LabelVerticalSpacingTextChanged(rowsEdit, null);
+			SetBoltsInRowsValue();
 			SetH1Value();
 		}
 
@@ -347,6 +347,9 @@ namespace BoltConnection.Controls
 
 			System.Collections.Generic.List<double> _valueList = new System.Collections.Generic.List<double>();
 			_valueList = DFM.GetComplexDataBase((Autodesk.REX.Controls.Common.IUnitObject)horSpacEdit);
+			// A placeholder keeps the index reads below in range when the box is empty.
+			if (_valueList.Count == 0)
+				_valueList.Add(0.1);
 
 			int amountOfCols = 0;
 			double sum_spacing = 0;
