@@ -1289,10 +1289,10 @@ namespace SteelConnection.Welds
 
 		protected override void InitializeControl_Common()
 		{
-			// All nine weld fields are registered with the MeasureStress unit kind and the same
+			// All nine weld fields are registered with the SectionDimension unit kind and the same
 			// third argument. Their display conversion and the minimum set below act on base
 			// values.
-			REX.Common.REXUnits.EnumUnits enumUnits = REX.Common.REXUnits.EnumUnits.MeasureStress;
+			REX.Common.REXUnits.EnumUnits enumUnits = REX.Common.REXUnits.EnumUnits.SectionDimension;
 			base.DFM.AddUnitObject(this.flangeEdit, enumUnits, 1);
 			base.DFM.AddUnitObject(this.webEdit, enumUnits, 1);
 			base.DFM.AddUnitObject(this.stiffEdit, enumUnits, 1);
