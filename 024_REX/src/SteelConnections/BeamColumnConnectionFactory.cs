@@ -285,7 +285,7 @@ namespace SteelConnections
             // Values near plus or minus 1 are rejected as parallel members, which only works if
             // the product behaves like a cosine. Two parallel unit vectors give a dot of 1.0 and
             // are reported as not connected.
-            double dot = beamVector.DotProduct(columnVector);
+            double dot = beamVector.GetUnitVector().DotProduct(columnVector.GetUnitVector());
 
             if (Math.Abs(Math.Abs(dot) - 1.0) < REXGeomUtilityBase.Epsilon)
             {
