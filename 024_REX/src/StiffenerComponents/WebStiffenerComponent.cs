@@ -128,22 +128,24 @@ namespace StiffenerComponents
             if (WebStiffener.type == StiffenersParams.AdditionalOnColumn.Type.plate)
             {
                 var plateX = new REXxyz(0, 0, 1);
-                var plateY = new REXxyz(0, 1, 0);
+                var plateY = new REXxyz(0, -1, 0);
                 var plateZ = new REXxyz(1, 0, 0);
                 var mZ = (Xmax + Xmin) / 2;
                 // The plate is centred at lZ and at mid-depth between the flanges, and starts at
-                // the web face -tw/2.
+                // the web face -tw/2, its thickness away from the web.
                 var orP = new REXxyz(lZ - WebStiffener.Plate.Dimens.dimY / 2, -tw/2, mZ - WebStiffener.Plate.Dimens.dimX / 2);
                 var repl = new RectanglePlate(plateX, plateZ, plateY, orP, WebStiffener.Plate.Dimens.dimX, WebStiffener.Plate.Dimens.dimY, WebStiffener.Plate.Dimens.thick);
                 repl.Material = GetMaterial(true);
                 cs.AddSolid(repl.GetSolid());
-                // The bilateral copy keeps the same origin and flips only the Y axis, so it
-                // extends to the other side.
+                // The bilateral copy is mirrored to the far web face +tw/2 and flips the Y axis,
+                // so it extends to the other side.
                 if (WebStiffener.Plate.bilateral)
                 {
-                    plateY = new REXxyz(0, -1, 0);
-                    // This second plate is never given a material, unlike the first.
-                    repl = new RectanglePlate(plateX, plateZ, plateY, orP, WebStiffener.Plate.Dimens.dimX, WebStiffener.Plate.Dimens.dimY, WebStiffener.Plate.Dimens.thick);
+                    plateY = new REXxyz(0, 1, 0);
+                    var orP2 = new REXxyz(orP.x, tw/2, orP.z);
+                    // This second plate gets the same material as the first.
+                    repl = new RectanglePlate(plateX, plateZ, plateY, orP2, WebStiffener.Plate.Dimens.dimX, WebStiffener.Plate.Dimens.dimY, WebStiffener.Plate.Dimens.thick);
+                    repl.Material = GetMaterial(true);
                     cs.AddSolid(repl.GetSolid());
                 }
             }
