@@ -882,7 +882,8 @@ namespace StiffenersUi
       #endregion
       // Selecting the item for the stored type fires Add_WebStiff_Type_Combo, so the data, the
       // preview and the enabled state are all refreshed from this point. A diagonal type outside
-      // left, right and dbl leaves the selection unchanged.
+      // left, right and dbl, or a plate where the code offers no plate item, leaves the selection
+      // unchanged.
       switch( this.ThisData.Stiffeners.AddClmnWeb.type )
       {
         case StiffenersParams.AdditionalOnColumn.Type.none:
@@ -903,7 +904,8 @@ namespace StiffenersUi
           }
           break;
         case StiffenersParams.AdditionalOnColumn.Type.plate:
-          comboBoxAddStiff.SelectedIndex = 4;
+          if( comboBoxAddStiff.Items.Count > 4 )
+            comboBoxAddStiff.SelectedIndex = 4;
           break;
       }
     }
