@@ -179,6 +179,9 @@ namespace Win32
                                 if (form != null && form.CancelButton != null)
                                 {
                                     form.CancelButton.PerformClick();
+                                    Marshal.WriteInt32(e.lParam, (int)Marshal.OffsetOf(typeof(User32.MSG), "Msg"), 0);
+                                    Marshal.WriteInt32(e.lParam, (int)Marshal.OffsetOf(typeof(User32.MSG), "wParam"), 0);
+                                    Marshal.WriteInt32(e.lParam, (int)Marshal.OffsetOf(typeof(User32.MSG), "lParam"), 0);
                                     return;
                                 }
                             }
