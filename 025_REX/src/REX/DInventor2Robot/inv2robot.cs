@@ -1176,8 +1176,18 @@ namespace REX.DInventor2Robot
                             getRobot().Project.New(IRobotProjectType.I_PT_FRAME_3D);
                             if (useMergeOnOpen)
                             {
-                                ret = addStrUsingMerge(fileDialog.FileName, ref mainFormRef, ref prg, ref pi,true);
-                                if (!ret) { canceledParams = true; }
+                                try
+                                {
+                                    ret = addStrUsingMerge(fileDialog.FileName, ref mainFormRef, ref prg, ref pi,true);
+                                    if (!ret) { canceledParams = true; }
+                                }
+                                catch
+                                {
+                                    ret = false;
+                                    Add2Log(
+                                    REX.DInventor2Robot.Resources.Strings.Texts.ErrorMessage(),
+                                    REXErrorLevel.REX_MESSAGE_ERROR);
+                                }
                             }
                             else
                             {
