@@ -111,7 +111,7 @@ namespace DRevitTestDump
       var dumpQuery = new DumpQuery();
       using( XmlReader reader = XmlReader.Create( filePath ) )
       {
-        reader.Read();
+        reader.MoveToContent();
         // The root element name must exactly match a DumpKind member name. Any other name throws
         // here, and the query is skipped by the caller.
         dumpQuery.Kind = ( DumpQuery.DumpKind )Enum.Parse( typeof( DumpQuery.DumpKind ),
@@ -130,7 +130,7 @@ namespace DRevitTestDump
 
       using( XmlReader reader = XmlReader.Create( filePath ) )
       {
-        reader.Read();
+        reader.MoveToContent();
         serializedQuery = reader.ReadOuterXml();
       }
       return dumpQuery;
