@@ -223,7 +223,7 @@ namespace DRevitTestDump.Dumpers
                 // Parameters whose string value is null, or whose storage type is None, write
                 // nothing.
                 if (value != null)
-                    _writer.WriteElementString(parameterNameProvider(parameter), value);
+                    _writer.WriteElementString(XmlConvert.EncodeLocalName(parameterNameProvider(parameter)), value);
             }
         }
 
