@@ -1,5 +1,6 @@
 using Autodesk.Revit.DB;
 using System.Collections.Generic;
+using System.Xml;
 
 namespace DRevitTestDump.Dumpers
 {
@@ -15,9 +16,9 @@ namespace DRevitTestDump.Dumpers
                 {
                     Level level = element as Level;
 
-                    // Only spaces are replaced, so other characters in a level name go into the
-                    // tag unchanged; a name that is not a valid XML name makes the writer throw.
-                    _writer.WriteStartElement("Level_" + element.Name.Replace(" ", "_"));
+                    // Spaces are replaced, and any other character in a level name that is not
+                    // valid in an XML name is encoded before it goes into the tag.
+                    _writer.WriteStartElement(XmlConvert.EncodeLocalName("Level_" + element.Name.Replace(" ", "_")));
                     try
                     {
                         if (_dumpQuery.UnstableValues)
