@@ -1,5 +1,6 @@
 using System;
 using System.Collections.Generic;
+using System.Xml;
 using Autodesk.Revit.DB;
 using ElementDumping;
 
@@ -8,7 +9,7 @@ namespace LevelDumpers
 {
   /// <summary>
   /// Level element names come from the level name with spaces replaced by underscores. Other
-  /// characters are written as they are.
+  /// characters not allowed in XML names are encoded.
   /// </summary>
   class LevelDumper : ElementDumper
   {
@@ -22,7 +23,7 @@ namespace LevelDumpers
           Level level = element as Level;
           // Two levels whose names differ only by space versus underscore get the same element
           // name.
-          XmlOutput.WriteStartElement( "Level_" + element.Name.Replace( " ", "_" ) );
+          XmlOutput.WriteStartElement( XmlConvert.EncodeLocalName( "Level_" + element.Name.Replace( " ", "_" ) ) );
           try
           {
             // Unstable mode writes only the ignored parameters.
