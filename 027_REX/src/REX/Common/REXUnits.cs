@@ -210,13 +210,14 @@ namespace REX.Common
 				return DisplayValue.ToString();
 		}
 		/// <summary>
-		/// DispText is reassigned right after its first assignment, so only FormatDisplayValue's
-		/// result is used. This overload does not check UnitsBase for null before calling
-		/// DisplayType.
+		/// With UnitsBase set, DispText is reassigned right after its first assignment, so only
+		/// FormatDisplayValue's result is used. Without it, the plain value is returned.
 		/// </summary>
 		public string DisplayText(double DisplayValue, string UnitName, int Power, bool Unit)
 		{
 			string DispText = DisplayValue.ToString();
+			if (UnitsBase == null)
+				return DispText;
 			UnitsBase.DisplayType(UnitName);
 			DispText = FormatDisplayValue(UnitName, DisplayValue, Power);
 			// The unit follows the number after a single space, e.g. "12.5 kN".
@@ -504,9 +505,9 @@ namespace REX.Common
 		{
 			if (em == null)
 				return UnitName;
-			// The direct cast throws if the provider does not implement IREXUnits2, so the null
-			// check below only catches a null reference.
-			IREXUnits2 em2 = (IREXUnits2)em;
+			// The cast yields null if the provider does not implement IREXUnits2, which the
+			// check below handles.
+			IREXUnits2 em2 = em as IREXUnits2;
 			if (em2 == null)
 				return UnitName;
 			return em2.DisplayName(UnitName, ForceReturn);
@@ -515,7 +516,7 @@ namespace REX.Common
 		{
 			if (em == null)
 				return UnitName;
-			IREXUnits2 em2 = (IREXUnits2)em;
+			IREXUnits2 em2 = em as IREXUnits2;
 			if (em2 == null)
 				return UnitName;
 			return em2.DisplayName(UnitName, Power, ForceReturn);
@@ -535,7 +536,7 @@ namespace REX.Common
 		{
 			if (em == null)
 				return REXUnitsSystemType.UNITS_SYSTEM_NONE;
-			IREXUnits2 em2 = (IREXUnits2)em;
+			IREXUnits2 em2 = em as IREXUnits2;
 			if (em2 == null)
 				return REXUnitsSystemType.UNITS_SYSTEM_NONE;
 			return em2.DisplayUnitSystem(UnitName);
