@@ -29,7 +29,7 @@ namespace REX.Common
 		
 		public void StartThread()
 		{
-			Browser.Navigate(URL);
+			Browser.BeginInvoke(new MethodInvoker(delegate { Browser.Navigate(URL); }));
 		}
 	}
 }
