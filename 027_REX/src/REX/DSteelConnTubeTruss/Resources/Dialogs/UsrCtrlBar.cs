@@ -435,7 +435,8 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
             this.rIndexLabel.Enabled = Value;
             this.LIndexLabel.Enabled = Value;
             this.BarPanel.Enabled = Value;
-            this.m_CtrlRobotElem.Enable(Value);
+            if (!(Autodesk.REX.Common.REXInterfaceType.OnlyModel == this.ThisExtension.ThisApplication.Context2.Product.Type))
+                this.m_CtrlRobotElem.Enable(Value);
             if (Value)
             {
                 this.hEditBox.OnDisableAction = Autodesk.REX.Controls.Common.EOnDisable.SHOWCOLORBACKGROUND;
@@ -464,7 +465,8 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
         public void ShowInfoControlSection(bool isShow)
         {
 
-            this.m_CtrlRobotElem.Enable(isShow);            
+            if (!(Autodesk.REX.Common.REXInterfaceType.OnlyModel == this.ThisExtension.ThisApplication.Context2.Product.Type))
+                this.m_CtrlRobotElem.Enable(isShow);
       
         }
 
