@@ -900,9 +900,9 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
                     // reads global.tubeType.
                     m_dialogData.global.tubeType = m_JointType;
                     SteelTubeTruss.TubeTrussConnectionExtension robotConnector = ((SteelConnExtension.TubeTrussExtension)base.ThisExtension).GetRobotConnector();
-                    // The post group is enabled only for N, KT or no type. For T, Y, X and K it
+                    // The post group is enabled only for T, N, KT or no type. For Y, X and K it
                     // stays disabled.
-                    bool flag = m_JointType == Data.TubeType.tube_NONE || m_JointType == Data.TubeType.tube_KT || m_JointType == Data.TubeType.tube_N;
+                    bool flag = m_JointType == Data.TubeType.tube_NONE || m_JointType == Data.TubeType.tube_KT || m_JointType == Data.TubeType.tube_N || m_JointType == Data.TubeType.tube_T;
                     PostGroupBox.Enabled = flag;
                     PostUsrCtrlBar.SetEnabled(flag);
                     ((SteelConnExtension.TubeTrussExtension)base.ThisExtension).GetDiagonalsControl().JointType = m_JointType;
