@@ -256,6 +256,7 @@ namespace BeamSynchronization
 			if (!placeComponentSuccessful)
 			{
 				this.iSolradexErrorStatus.AddError(SolradexErrorStatus.ErrorCodes.UnableToConvertGeometryFromRefModelToSolradex);
+				CommonUtil.EraseFormworkElement(this.iIdGenerator.GetUniqueIdForElement(solradexObjectId), this.iSolradex, this.iIdGenerator, this.iDbEditSrv, eRBCX_OBJ.solradexIdd_BEAM);
 				return 0;
 			}
 			return solradexObjectId;
