@@ -348,6 +348,23 @@ namespace REX.Tests
         }
 
         [Fact]
+        public void FormworkMetalMaterialIsNotReadAsConcrete()
+        {
+            string path = Path.GetTempFileName();
+            File.WriteAllLines(path, File.ReadAllLines(Sample("sync-formwork.model").FileName).Select(l => l.Replace("C30 type=REINFORCED_CONCRETE", "Metal1 type=METAL").Replace("Id=C30", "Id=Metal1")));
+            ModelFile drawing = ModelFile.Read(path);
+            File.Delete(path);
+            ISynchronizationModule module = new REX.ModelSynch.SolradexFrm.SynchronizationModule();
+            SyncHost.Attach("formwork", drawing, module);
+            ReferenceModel model = new ReferenceModel();
+            Assert.True(module.LoadRefModel(ref model, new Progress(), EnumSynchAppType.BIM));
+
+            REXFamilyType material = Member<RefColumn>(model, 0).MaterialFT.ft;
+            Assert.Equal("Metal1", material.TypeName);
+            Assert.Equal(EMaterial.Other, material.Material);
+        }
+
+        [Fact]
         public void FormworkColumnTakesANewMaterial()
         {
             ISynchronizationModule module = new REX.ModelSynch.SolradexFrm.SynchronizationModule();

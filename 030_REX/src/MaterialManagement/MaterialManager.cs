@@ -54,7 +54,7 @@ namespace MaterialManagement {
                     rexMat = EMaterial.Ceramic;
                     break;
                 case Autodesk.SOLRADEX.Formwork.Enums.MaterialType.METAL:
-                    rexMat = EMaterial.Concrete;
+                    rexMat = EMaterial.Other;
                     break;
                 case Autodesk.SOLRADEX.Formwork.Enums.MaterialType.OTHER:
                     rexMat = EMaterial.Other;
