@@ -195,9 +195,10 @@ namespace REX.ModelSynch.SolradexFrm
 
                 m_ADocs = AutoCAD.Documents;
                 m_FPath = FilePath;
+                m_OpenFailed = false;
                 DoCommand_OpenAcadDoc();
 
-                return true;
+                return !m_OpenFailed;
             }
             catch (Exception)
             {
@@ -217,6 +218,7 @@ namespace REX.ModelSynch.SolradexFrm
         private String  m_FPath;
         private IRbctDotAcadDocument m_ADoc;
         private IRbctDotAcadDocuments m_ADocs;
+        private bool m_OpenFailed = false;
 
         internal bool commandPending = false;
         private static REXAsyncCommand m_RAC = null;
@@ -241,7 +243,7 @@ namespace REX.ModelSynch.SolradexFrm
                 if (CommandName == "OpenAcadDoc")
                 {
                     try { m_ADocs.Open(m_FPath, null, null); }
-                    catch (System.Exception ex) { };
+                    catch (System.Exception ex) { m_OpenFailed = true; };
 
                     commandPending = false;
                 }
