@@ -57,7 +57,7 @@ internal class UnitConverter {
     }
 
     public double WorkUnitsToInternal(WorkUnits A_Val) {
-        return FromInternal((double)A_Val);
+        return ToInternal((double)A_Val);
     }
 
     public WorkUnits InternalToWorkUnits(double A_Val) {
