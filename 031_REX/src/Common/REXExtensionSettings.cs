@@ -249,7 +249,7 @@ namespace REX.Common
 				{
 					if (!string.IsNullOrEmpty(osDis))
 					{
-						string[] items = osDis.Split(new char[] { ' ' });
+						string[] items = osDis.Split(new char[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
 						Version ver = Environment.OSVersion.Version;
 						string arch = "";
 						string compare = "=";
