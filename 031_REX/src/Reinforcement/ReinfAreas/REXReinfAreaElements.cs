@@ -127,8 +127,8 @@ namespace REX.Reinforcement.ReinfAreas
         /// <returns>True if the data are loaded, else false.</returns>
         internal virtual bool Load(ref BinaryReader Data)
         {
-            // Reads the trailing version. Subclass records are read before this line, so they
-            // receive the VersionLoad value that was current before this read.
+            // Reads the trailing version. Subclass records are read before this line, using the
+            // VersionLoad value that OnLoad took from the same trailing bytes.
             VersionLoad = Data.ReadDouble();
             return true;
         }
@@ -142,8 +142,15 @@ namespace REX.Reinforcement.ReinfAreas
         /// <returns>True if the data are loaded, else false.</returns>
         public bool OnLoad(ref BinaryReader Data)
         {
-            // Entry point used by the serialization helper. It dispatches to the subclass
-            // override.
+            // Entry point used by the serialization helper. It takes the trailing version first,
+            // then dispatches to the subclass override.
+            if (Data.BaseStream.CanSeek)
+            {
+                long start = Data.BaseStream.Position;
+                Data.BaseStream.Seek(-sizeof(double), SeekOrigin.End);
+                VersionLoad = Data.ReadDouble();
+                Data.BaseStream.Position = start;
+            }
             return Load(ref Data);
         }
 
