@@ -624,9 +624,9 @@ namespace ColumnReinforcement3
             converter.Settings.DatabaseAccess = EDBAccess.REX_GENERATOR_DBACCESS_TEMPORARY_FILE;
             REXRebarBarTypeDescription desc1 = new REXRebarBarTypeDescription(label);
             desc1.Directory = path;
-            // If the name is empty or the directory is shorter than 8 characters, nothing is
-            // placed and AddedBars stays empty.
-            if (name == "" || desc1.Directory.Length < 8)
+            // If the name is empty or the directory is missing or shorter than 8 characters,
+            // nothing is placed and AddedBars stays empty.
+            if (name == "" || desc1.Directory == null || desc1.Directory.Length < 8)
             {
                 return false;
             }
