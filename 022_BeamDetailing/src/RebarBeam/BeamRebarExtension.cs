@@ -768,8 +768,8 @@ namespace RebarBeam
             typeDescriptor.Directory = longBarSteelGrade;
 
             // The calculation is skipped, returning false, when the stirrup grade is empty or the
-            // directory string is shorter than 8 characters.
-            if (typeDescriptor == null || stirrupsSteelGrade == "" || typeDescriptor.Directory.Length < 8)
+            // directory string is missing or shorter than 8 characters.
+            if (typeDescriptor == null || stirrupsSteelGrade == "" || typeDescriptor.Directory == null || typeDescriptor.Directory.Length < 8)
             {
                 return false;
             }
