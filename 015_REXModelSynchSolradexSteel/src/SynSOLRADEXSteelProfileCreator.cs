@@ -33,6 +33,18 @@ namespace REX.ModelSynch.SolradexSteel
             steelTools = (RBCTCOMSERVERLib.IRbCSTools)m_rcad.GetSteelTools();
         }
         /// <summary>
+        /// Closes and releases the editor of the last call, if it was created.
+        /// </summary>
+        private void CloseEditor()
+        {
+            if (m_dbEditor != null)
+            {
+                m_dbEditor.Close();
+                Marshal.ReleaseComObject(m_dbEditor);
+                m_dbEditor = null;
+            }
+        }
+        /// <summary>
         /// m_bend chooses between the straight and the curved creation path.
         /// </summary>
         public bool Create(ref SynSOLRADEXSteelProfile profile)
@@ -92,8 +104,7 @@ namespace REX.ModelSynch.SolradexSteel
             {
             }
 
-            m_dbEditor.Close();
-            Marshal.ReleaseComObject(m_dbEditor);
+            CloseEditor();
 
             return true;
         }
@@ -149,8 +160,7 @@ namespace REX.ModelSynch.SolradexSteel
             {
             }
 
-            m_dbEditor.Close();
-            Marshal.ReleaseComObject(m_dbEditor);
+            CloseEditor();
 
             return true;
         }
@@ -173,8 +183,7 @@ namespace REX.ModelSynch.SolradexSteel
             catch (Exception)
             {
             }
-            m_dbEditor.Close();
-            Marshal.ReleaseComObject(m_dbEditor);
+            CloseEditor();
         }
         /// <summary>
         /// Writes DX, the value that creation takes from m_offsetY.
@@ -193,8 +202,7 @@ namespace REX.ModelSynch.SolradexSteel
             catch (Exception)
             {
             }
-            m_dbEditor.Close();
-            Marshal.ReleaseComObject(m_dbEditor);
+            CloseEditor();
         }
         /// <summary>
         /// Writes DY, the value that creation takes from m_offsetZ.
@@ -213,8 +221,7 @@ namespace REX.ModelSynch.SolradexSteel
             catch (Exception)
             {
             }
-            m_dbEditor.Close();
-            Marshal.ReleaseComObject(m_dbEditor);
+            CloseEditor();
         }
 
         public void Material(int id, string mat)
@@ -231,8 +238,7 @@ namespace REX.ModelSynch.SolradexSteel
             catch (Exception)
             {
             }
-            m_dbEditor.Close();
-            Marshal.ReleaseComObject(m_dbEditor);
+            CloseEditor();
         }
         public void Section(int id, string sec)
         {
@@ -248,8 +254,7 @@ namespace REX.ModelSynch.SolradexSteel
             catch (Exception)
             {
             }
-            m_dbEditor.Close();
-            Marshal.ReleaseComObject(m_dbEditor);
+            CloseEditor();
         }
 
         public void Erase(int id)
@@ -259,13 +264,11 @@ namespace REX.ModelSynch.SolradexSteel
                 m_dbEditor = m_dbEditService.CreateSteelEditor(RBCTCOMSERVERLib.eRbCSObjectType.rbCST_PROFILE, RBCTCOMSERVERLib.eRbCSEditorType.CreateENV);
                 m_dbEditor.SetId(id);
                 m_dbEditor.Erase();
-                m_dbEditor.Close();
-                Marshal.ReleaseComObject(m_dbEditor);
+                CloseEditor();
             }
             catch (Exception)
             {
-                m_dbEditor.Close();
-                Marshal.ReleaseComObject(m_dbEditor);
+                CloseEditor();
             }
         }
 
@@ -357,14 +360,12 @@ namespace REX.ModelSynch.SolradexSteel
                     else
                         profile.id = id;
                 }
-                m_dbEditor.Close();
-                Marshal.ReleaseComObject(m_dbEditor);
+                CloseEditor();
                 return true;
             }
             catch (Exception)
             {
-                m_dbEditor.Close();
-                Marshal.ReleaseComObject(m_dbEditor);
+                CloseEditor();
                 return false;
             }
         }
