@@ -72,5 +72,20 @@ namespace REX.Tests
                 Assert.Equal(REXSectionType.TT_SECTION, section.Params.type);
             }
         }
+
+        // A rectangle 0.3 x 0.5 m turned by 30 degrees is measured upright: its tilt is undone before
+        // its width and height are taken.
+        [Fact]
+        public void ATiltedRectangleIsMeasuredUpright()
+        {
+            double c = System.Math.Cos(System.Math.PI / 6), s = System.Math.Sin(System.Math.PI / 6);
+            List<REXxyz> outline = new List<REXxyz> { new REXxyz(0, 0, 0), new REXxyz(0.3 * c, 0.3 * s, 0),
+                new REXxyz(0.3 * c - 0.5 * s, 0.3 * s + 0.5 * c, 0), new REXxyz(-0.5 * s, 0.5 * c, 0) };
+            REXSectionGeometry section = new REXSectionGeometry();
+            Assert.True(section.Analyse(outline, REXAnalizeType.ONLY_LINE));
+            Assert.Equal(REXSectionType.RECTANGLE, section.Params.type);
+            Assert.Equal(0.3, section.Params.Dimens.b, 6);
+            Assert.Equal(0.5, section.Params.Dimens.h, 6);
+        }
     }
 }

@@ -1050,7 +1050,7 @@ namespace REX.Common.Geometry
                         PVec1.z = 0;
                         PVec1 = UnitVector(PVec1);
                         REXxyz horizon = new REXxyz(1, 0, 0);
-                        ang = Math.Acos(PVec1.x * horizon.z + PVec1.y * horizon.y + PVec1.z * horizon.z);
+                        ang = Math.Acos(PVec1.x * horizon.x + PVec1.y * horizon.y + PVec1.z * horizon.z);
                         // Angles past a quarter of π are shifted by a quarter turn, so the section
                         // is turned by the smaller amount.
                         if (ang > Math.PI / 4)
@@ -1060,7 +1060,7 @@ namespace REX.Common.Geometry
                     {
                         REXxyz pVec = UnitVector(SubXYZ(points[count2], points[count]));
                         REXxyz horizon = new REXxyz(1, 0, 0);
-                        ang = Math.Acos(pVec.x * horizon.z + pVec.y * horizon.y + pVec.z * horizon.z);
+                        ang = Math.Acos(pVec.x * horizon.x + pVec.y * horizon.y + pVec.z * horizon.z);
                         if (ang > Math.PI / 4)
                             ang -= Math.PI / 2;
                     }
