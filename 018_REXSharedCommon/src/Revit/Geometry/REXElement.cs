@@ -606,9 +606,10 @@ namespace REX.Shared.Common.Revit.Geometry
                             if ((Revit.Geometry.REXGeomUtility.CheckTheSamePoint(ptExistFirst, ptEnd) && Revit.Geometry.REXGeomUtility.CheckTheSamePoint(ptExistEnd, ptFirst)) ||
                                 (Revit.Geometry.REXGeomUtility.CheckTheSamePoint(ptExistFirst, ptFirst) && Revit.Geometry.REXGeomUtility.CheckTheSamePoint(ptExistEnd, ptEnd)))
                             {
+                                bool reverse = Revit.Geometry.REXGeomUtility.CheckTheSamePoint(ptExistFirst, ptFirst) && Revit.Geometry.REXGeomUtility.CheckTheSamePoint(ptExistEnd, ptEnd);
                                 for (int k = 1; k < arr.Size; k++)
                                 {
-                                    XYZ pt = arr.get_Item(k);
+                                    XYZ pt = arr.get_Item(reverse ? arr.Size - 1 - k : k);
                                     AddPt(pt, section, false);
                                 }
 
