@@ -92,16 +92,16 @@ namespace REX.Tests
         }
 
         [Fact]
-        public void LoadOfACorruptFileEndsTheRunAsFailed()
+        public void LoadOfACorruptFileIsReportedAndLeavesTheProgramInteractive()
         {
-            // the new-model branch of the load leaves the file's error to its caller: the run ends, reported, the model stays empty
+            // the new-model branch of the load reports the file's error in the log: the run ends as a run does, the model stays empty
             MechanicalHost.Load(Model(Portal.Where(l => !l.StartsWith("robot.")).ToArray()), "portal-corrupt");
             File.WriteAllText(MechanicalHost.TransferFile, "not a file of the analysis program");
 
-            Assert.Equal(1, Run(typeof(REX.DInventor2Robot.ExtensionModule), "load", "portal-corrupt"));
+            Assert.Equal(0, Run(typeof(REX.DInventor2Robot.ExtensionModule), "load", "portal-corrupt"));
             Assert.Empty(Bars());
-            // the module's shared transfer interface keeps the program the failed run left non-interactive: a new host process starts without it
-            ((REX.DInventor2Robot.inv2robot)typeof(REX.DInventor2Robot.ExtensionModule).Assembly.GetType("Extension.RobotExtension").GetField("RobotInterface").GetValue(null)).reset();
+            // the program is interactive again
+            Assert.Equal(1, new RobotApplicationClass().Interactive);
         }
 
         [Fact]
