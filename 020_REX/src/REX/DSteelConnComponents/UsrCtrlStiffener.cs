@@ -77,20 +77,24 @@ namespace REX.DSteelConnComponents
             imageList.ColorDepth = ColorDepth.Depth24Bit;
             imageList.ImageSize = new Size(55, 55);
 
-            // The four combo images are copied into Bitmaps so that RotateFlip mirrors this
-            // panel's copy only. The left-side panel is mirrored horizontally so it matches its
-            // side of the connection. The combos array needs at least four resource names.
-            imageList.Images.Add(new Bitmap((Image)ResourceManager.GetObject(combos[0])));
-            imageList.Images[0].RotateFlip(isLeft ? RotateFlipType.RotateNoneFlipX : RotateFlipType.RotateNoneFlipNone);
+            // The four combo images are copied into Bitmaps, and each copy is mirrored before it is
+            // added, since the list hands out copies. The left-side panel is mirrored horizontally so
+            // it matches its side of the connection. The combos array needs at least four resource names.
+            Bitmap bitmap0 = new Bitmap((Image)ResourceManager.GetObject(combos[0]));
+            bitmap0.RotateFlip(isLeft ? RotateFlipType.RotateNoneFlipX : RotateFlipType.RotateNoneFlipNone);
+            imageList.Images.Add(bitmap0);
 
-            imageList.Images.Add(new Bitmap((Image)ResourceManager.GetObject(combos[1])));
-            imageList.Images[1].RotateFlip(isLeft ? RotateFlipType.RotateNoneFlipX : RotateFlipType.RotateNoneFlipNone);
+            Bitmap bitmap1 = new Bitmap((Image)ResourceManager.GetObject(combos[1]));
+            bitmap1.RotateFlip(isLeft ? RotateFlipType.RotateNoneFlipX : RotateFlipType.RotateNoneFlipNone);
+            imageList.Images.Add(bitmap1);
 
-            imageList.Images.Add(new Bitmap((Image)ResourceManager.GetObject(combos[2])));
-            imageList.Images[2].RotateFlip(isLeft ? RotateFlipType.RotateNoneFlipX : RotateFlipType.RotateNoneFlipNone);
+            Bitmap bitmap2 = new Bitmap((Image)ResourceManager.GetObject(combos[2]));
+            bitmap2.RotateFlip(isLeft ? RotateFlipType.RotateNoneFlipX : RotateFlipType.RotateNoneFlipNone);
+            imageList.Images.Add(bitmap2);
 
-            imageList.Images.Add(new Bitmap((Image)ResourceManager.GetObject(combos[3])));
-            imageList.Images[3].RotateFlip(isLeft ? RotateFlipType.RotateNoneFlipX : RotateFlipType.RotateNoneFlipNone);
+            Bitmap bitmap3 = new Bitmap((Image)ResourceManager.GetObject(combos[3]));
+            bitmap3.RotateFlip(isLeft ? RotateFlipType.RotateNoneFlipX : RotateFlipType.RotateNoneFlipNone);
+            imageList.Images.Add(bitmap3);
         }
 
         /// <summary>
