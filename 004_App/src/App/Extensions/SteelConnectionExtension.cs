@@ -589,6 +589,7 @@ namespace App.Extensions
 						case Data.JointCodeNumber.CM66:
 						case Data.JointCodeNumber.EURO2004:
 						case Data.JointCodeNumber.EURO2004_POL:
+						case Data.JointCodeNumber.EURO2004_ESP:
 						case Data.JointCodeNumber.EURO2004_FRA:
 							break;
 						
