@@ -34,9 +34,11 @@ namespace REX.Tests
         }
 
         /// <summary>The module attached to the host holding the sample, and the host's model read by it.</summary>
-        private static ReferenceModel Load(string host, string sample, ISynchronizationModule module)
+        private static ReferenceModel Load(string host, string sample, ISynchronizationModule module) { return Load(host, Sample(sample), module); }
+
+        private static ReferenceModel Load(string host, ModelFile sample, ISynchronizationModule module)
         {
-            SyncHost.Attach(host, Sample(sample), module);
+            SyncHost.Attach(host, sample, module);
             ReferenceModel model = new ReferenceModel();
             Assert.True(module.LoadRefModel(ref model, new Progress(), EnumSynchAppType.BIM));
             return model;
@@ -146,6 +148,47 @@ namespace REX.Tests
             Assert.Equal(6.0, ((DataLocationPoint)column.location).Point.x, 3);
             Assert.Equal(3.5, column.topLevel.Offset, 3);
             Assert.Equal("HEB 200", Member<RefColumn>(model, 3).SectionFT.ft.TypeName);
+        }
+
+        // A vertical bar drawn downwards (its start node the upper one) is a column standing on its lower node.
+        [Fact]
+        public void AColumnDrawnDownwardsStandsOnItsLowerNode()
+        {
+            ModelFile frame = Sample("sync-frame.model");
+            frame.Lines.Single(l => l.Kind == "bar" && l.Name == "2").Values["nodes"] = "4,3";
+
+            RefColumn column = Member<RefColumn>(Load("robot", frame, new REX.ModelSynch.Rsa.SynchronizationModule()), 1);
+
+            Assert.Equal(0.0, ((DataLocationPoint)column.location).Point.z, 3);
+            Assert.Equal(0.0, column.baseLevel.Offset, 3);
+            Assert.Equal(3.5, column.topLevel.Offset, 3);
+        }
+
+        // A bar with a section label but no material label of its own is of the material its section names.
+        [Fact]
+        public void ABarWithoutAMaterialLabelIsOfItsSectionsMaterial()
+        {
+            ModelFile frame = Sample("sync-frame.model");
+            frame.Lines.Single(l => l.Kind == "bar" && l.Name == "3").Values.Remove("material");
+            frame.Lines.Single(l => l.Kind == "section" && l.Name == "HEB200").Values["MaterialName"] = "S355";
+
+            Assert.Equal("S355", Member<RefColumn>(Load("robot", frame, new REX.ModelSynch.Rsa.SynchronizationModule()), 2).MaterialFT.ft.TypeName);
+        }
+
+        // A super-bar (the column at 0,0 of bar 1 and a bar 5 on it, 7 m high) is one column: its own bars are
+        // not read again as columns.
+        [Fact]
+        public void TheBarsOfASuperBarAreNotReadAgain()
+        {
+            ISynchronizationModule module = SyncHost.Attach("robot", Sample("sync-frame.model"), new REX.ModelSynch.Rsa.SynchronizationModule());
+            RobotOM.RobotHost.AddNode(9, 0, 0, 7);
+            RobotOM.RobotHost.AddBar(5, 2, 9, "HEA200", "S235");
+            ((RobotOM.RobotBarClass)RobotOM.RobotHost.AddBar(6, 1, 9, "HEA200", "S235")).SetSimpleBars(1, 5);
+            ReferenceModel model = new ReferenceModel();
+            Assert.True(module.LoadRefModel(ref model, new Progress(), EnumSynchAppType.BIM));
+
+            Assert.Equal(4, model.SizeFamInst());
+            Assert.Equal(7.0, Member<RefColumn>(model, 0).topLevel.Offset, 3);
         }
 
         [Fact]
