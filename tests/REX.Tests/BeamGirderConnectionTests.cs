@@ -1,5 +1,6 @@
 using System.Collections.Generic;
 using System.Windows.Forms;
+using Autodesk.REX.Common;
 using RobotOM;
 using Xunit;
 
@@ -40,6 +41,28 @@ namespace REX.Tests
             RJointBeamGirder joint = (RJointBeamGirder)JointDialogUser.Joint(1);
             Assert.True(joint.IsSymetric);
             Assert.Equal(IRJointElementType.I_ET_4_STIFF_SHORT_S, joint.ElementType);
+        }
+
+        // The program's steel-joint code switched to the Spanish annex while the dialog is open: its notice
+        // rebuilds the dialog for that code, whose name the title shows.
+        [Fact]
+        public void TheSpanishAnnexChosenInTheProgramIsTakenUp()
+        {
+            Host.AnalysisHost.Load(Samples.Sample("beamgirder.model"));
+
+            string title = null;
+            Assert.True(JointDialogUser.Run(() => new REX.DSteelConnB2G.ExtensionModule().Run(), form =>
+            {
+                RobotProjectPreferencesClass preferences = (RobotProjectPreferencesClass)RobotHost.Application.Project.Preferences;
+                preferences.SetActiveCode(IRobotCodeType.I_CT_STEEL_JOINT, "EN 1993-1-8:2005/AN ES");
+                preferences.SetActiveCodeNumber(IRobotCodeType.I_CT_STEEL_JOINT, (int)REX.DSteelConnBeamData.Data.JointCodeNumber.EURO2004_ESP);
+                REX.Common.REXExtension module = ((REX.Common.REXExtensionForm)form).ThisExtension;
+                REXCommand command = new REXCommand(REXCommandType.CSC, "RASS:CodeChanged");
+                module.Command(ref command);
+                title = form.Text;
+            }, new List<string>()));
+
+            Assert.EndsWith(" - EN 1993-1-8:2005/AN ES", title);
         }
 
         // The sample's joint takes its girder (IPE 300 of the installed catalogue) and beam from its bars:
