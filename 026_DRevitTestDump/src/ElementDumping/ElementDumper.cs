@@ -179,9 +179,9 @@ namespace ElementDumping
 					}
 					if (value != null)
 					{
-                        // The key is computed again here and must be a valid XML name, or the
-                        // writer throws.
-                        XmlOutput.WriteElementString (keySelector (sorted), value);
+                        // The key is computed again here; a character not allowed in an XML
+                        // name is encoded.
+                        XmlOutput.WriteElementString (XmlConvert.EncodeLocalName (keySelector (sorted)), value);
 					}    
                 }
         }
