@@ -29,6 +29,23 @@ namespace REX.Tests
         }
 
         [Fact]
+        public void SettingsWithAnOsRuleOfTwoSpacesLoad()
+        {
+            REXContext context;
+            FixtureApplication.Start(out context);
+            string dir = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName());
+            Directory.CreateDirectory(dir);
+            File.WriteAllText(Path.Combine(dir, "settings.xml"), "<ROXML><settings><control><context name=\"Robot\" supported=\"1\" os.disable=\"&lt;  1.0\"/></control></settings></ROXML>");
+            REXExtensionBaseSettings settings = new REXExtensionBaseSettings(context);
+
+            bool loaded = settings.LoadSettings(dir);
+            Directory.Delete(dir, true);
+
+            Assert.True(loaded);
+            Assert.True(settings.FindContext("Robot").Supported);
+        }
+
+        [Fact]
         public void DataRoundTripsThroughFileStringsAndStack()
         {
             REXContext context;

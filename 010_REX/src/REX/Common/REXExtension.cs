@@ -140,7 +140,7 @@ namespace REX.Common
         foreach (string entry in osDisable.Split(';')) {
           if (string.IsNullOrEmpty(entry))
             continue;
-          string[] parts = entry.Split(' ');
+          string[] parts = entry.Split(new char[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
           string architecture = "";
           string comparison = "=";
           if (parts.Length > 0)
