@@ -210,7 +210,7 @@ namespace REX.Shared.Common
                 {
                     if (!string.IsNullOrEmpty(condition))
                     {
-                        string[] exp = condition.Split(' ');
+                        string[] exp = condition.Split(new char[] { ' ' }, StringSplitOptions.RemoveEmptyEntries);
                         Version OSVersion = Environment.OSVersion.Version;
                         string CheckArchitecture = "";
 
