@@ -37,9 +37,10 @@ namespace App.Resolving
                 searchPaths.Add(System.IO.Path.Combine(modulePath, "AssemblyCache"));
                 searchPaths.Add(System.IO.Path.GetDirectoryName(thisAssembly.Location));
                 searchPaths.AddRange(extraSearchPaths);
-                // Every subfolder of the shared module folder is searched. This throws if that
-                // folder is missing, since only the module root is checked for existence.
-                searchPaths.AddRange(System.IO.Directory.GetDirectories(re.GetModulePath(Autodesk.REX.Common.REXEnvironment.PathType.Module, "Shared")));
+                // Every subfolder of the shared module folder is searched, when that folder exists.
+                string sharedPath = re.GetModulePath(Autodesk.REX.Common.REXEnvironment.PathType.Module, "Shared");
+                if (System.IO.Directory.Exists(sharedPath))
+                    searchPaths.AddRange(System.IO.Directory.GetDirectories(sharedPath));
                 searchPaths.Add(re.GetPath(Autodesk.REX.Common.REXEnvironment.PathType.Module));
                 foreach (string directory in searchPaths)
                 {
