@@ -381,8 +381,11 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
             }
             ChordUsrCtrlBar.SetLayout();
             PostUsrCtrlBar.SetLayout();
-            ChordUsrCtrlBar.m_CtrlRobotElem.usrCtrlProfile.sectionButton.Click += new EventHandler(Profile_SectionButtonClicked);
-            PostUsrCtrlBar.m_CtrlRobotElem.usrCtrlProfile.sectionButton.Click += new EventHandler(Profile_SectionButtonClicked);
+            if (base.ThisExtension.ThisApplication.Context2.Product.Type != REXInterfaceType.OnlyModel)
+            {
+                ChordUsrCtrlBar.m_CtrlRobotElem.usrCtrlProfile.sectionButton.Click += new EventHandler(Profile_SectionButtonClicked);
+                PostUsrCtrlBar.m_CtrlRobotElem.usrCtrlProfile.sectionButton.Click += new EventHandler(Profile_SectionButtonClicked);
+            }
         }
 
         public void SetDialog(RobotOM.RJointConnectionInfo jointInfo, RobotOM.RJointProfile chord, RobotOM.RJointProfile post)
