@@ -66,7 +66,8 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
             gIndexLabel.Text = ("g{" + m_Index.ToString() + "} =");
             bIndexLabel.Text = ("h{" + m_Index.ToString() + "} =");
 
-            m_CtrlRobotElem.usrCtrlProfile.sectionButton.Click += new EventHandler(CtrlProfile_SectionButtonClick);
+            if (!(Autodesk.REX.Common.REXInterfaceType.OnlyModel == this.ThisExtension.ThisApplication.Context2.Product.Type))
+                m_CtrlRobotElem.usrCtrlProfile.sectionButton.Click += new EventHandler(CtrlProfile_SectionButtonClick);
         }
 
         /// <summary>
@@ -113,7 +114,8 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
         public void SetDiagonalParams(Data.DiagonalParams diagonal, RobotOM.RJointConnectionInfo jointInfo, RobotOM.RJointProfile profile)
         {
             diagonalParams = diagonal;
-            m_CtrlRobotElem.usrCtrlProfile.Section = diagonal.bar.section;
+            if (!(Autodesk.REX.Common.REXInterfaceType.OnlyModel == this.ThisExtension.ThisApplication.Context2.Product.Type))
+                m_CtrlRobotElem.usrCtrlProfile.Section = diagonal.bar.section;
             m_Bar = diagonal.bar;
             SetDialog(jointInfo, profile);
         }
