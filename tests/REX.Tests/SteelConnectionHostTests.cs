@@ -148,6 +148,59 @@ namespace REX.Tests
             Assert.Equal(1, joint.Plate.Exist);
         }
 
+        // 024 in the analysis program (knee.model): a knee with 6 rows of 2 bolts, 100 mm apart, the first
+        // 50 mm from the plate's top, on a plate 400 mm high: the rows that do not fit are cut (4 are left),
+        // and the joint holds the bolts of those 4 rows.
+        [Fact]
+        public void KneeBoltRowsCutToThePlateKeepTheirBoltsPerRow()
+        {
+            RobotApplicationClass.StopRunning();
+            ModelFile model = Sample("knee.model");
+            ModelFile.Line knee = model.Lines.Single(l => l.Kind == "joint");
+            knee.Values["Bolts.Rows"] = "6";
+            knee.Values["Bolts.Cols"] = "2";
+            knee.Values["Bolts.SpacingV"] = "0.1,0.1,0.1,0.1,0.1";
+            knee.Values["Bolts.SpacingH"] = "0.1";
+            knee.Values["Bolts.QuantityH"] = "2,2,2,2,2,2";
+            knee.Values["Bolts.Height1"] = "0.05";
+            knee.Values["Plate.Width"] = "0.2";
+            AnalysisHost.Load(model);
+
+            AutoOk.Arm();
+            bool result = new REX.DSteelConnB2CEP.ExtensionModule().Run();
+
+            Assert.True(result);
+            RJointKnee joint = (RJointKnee)JointDialogUser.Joint(1);
+            Assert.Equal(4, joint.Bolts.Rows);
+            Assert.Equal(new[] { 2.0, 2, 2, 2 }, Enumerable.Range(1, joint.Bolts.QuantityH.Count).Select(i => joint.Bolts.QuantityH.Get(i)));
+        }
+
+        // 024 in the analysis program (knee.model): the knee's flange weld, 6 mm in the joint, shows as 6
+        // on the weld page (lengths in mm), and 8 typed there is an 8 mm weld in the joint.
+        [Fact]
+        public void KneeWeldPageShowsAndWritesTheFlangeWeldInMillimetres()
+        {
+            RobotApplicationClass.StopRunning();
+            AnalysisHost.Load(Sample("knee.model"));
+            ((RJointKnee)JointDialogUser.Joint(1)).WeldFlange.Thick = 0.006;
+            string shown = null;
+
+            bool result = JointDialogUser.Run(() => new REX.DSteelConnB2CEP.ExtensionModule().Run(), form =>
+            {
+                HostToolbox toolbox = JointDialogUser.Find<HostToolbox>(form, "Toolbox");
+                foreach (var page in toolbox.Items.Cast<Toolbox.Item>().Concat(toolbox.Categories.Cast<Toolbox.Tab>().SelectMany(c => c.Items.Cast<Toolbox.Item>())))
+                    if (form.Controls.Find("flangeEdit", true).Length == 0)
+                        page.Select(); // to the welds page
+                Autodesk.REX.Controls.REXEditBox flange = JointDialogUser.Find<Autodesk.REX.Controls.REXEditBox>(form, "flangeEdit");
+                shown = flange.Text;
+                flange.SetValue("8");
+            }, new System.Collections.Generic.List<string>());
+
+            Assert.True(result);
+            Assert.Equal("6", shown);
+            Assert.Equal(0.008, ((RJointKnee)JointDialogUser.Joint(1)).WeldFlange.Thick, 6);
+        }
+
         // (e) 024, end plate, in the detailing host: the create command of stubs/Host/samples/
         // endplate-drawing.model picks the column HEA300 (face at x 145 mm) and the beam IPE300 (at
         // z 3500), its screen is answered OK, and the bolted connection is built in the drawing: an end

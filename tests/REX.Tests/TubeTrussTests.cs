@@ -118,6 +118,23 @@ namespace REX.Tests
             Assert.Equal(0.094 - 0.0889 / (2 * Math.Sin(Math.PI / 4)), joint.DiagRightUpper.Gap, 6);
         }
 
+        // The sample's joint made a T joint, whose only brace is its post: the post's group on the geometry
+        // page can be edited.
+        [Fact]
+        public void TheTJointsPostCanBeEditedOnTheGeometryPage()
+        {
+            Host.ModelFile model = Samples.Sample("tubetruss.model");
+            model.Lines.Find(l => l.Kind == "joint").Values["TubeType"] = "T_Joint_tube_type";
+            Host.AnalysisHost.Load(model);
+            bool postEnabled = false;
+
+            bool result = JointDialogUser.Run(() => new REX.DSteelConnTubeTruss.ExtensionModule().Run(), form =>
+                postEnabled = JointDialogUser.Find<System.Windows.Forms.GroupBox>(form, "PostGroupBox").Enabled, new List<string>());
+
+            Assert.True(result);
+            Assert.True(postEnabled);
+        }
+
         /// <summary>A notice of the program to the open module (a command with its text).</summary>
         private static void Notice(REX.Common.REXExtension module, string text)
         {
