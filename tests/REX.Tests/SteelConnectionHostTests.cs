@@ -175,6 +175,25 @@ namespace REX.Tests
             Assert.Equal(new[] { 2.0, 2, 2, 2 }, Enumerable.Range(1, joint.Bolts.QuantityH.Count).Select(i => joint.Bolts.QuantityH.Get(i)));
         }
 
+        // 024 in the analysis program (knee.model) under joint code 514, whose stiffener page offers no web
+        // plate: the knee's web plate stiffener does not stop its screen from filling and showing, and OK
+        // keeps it.
+        [Fact]
+        public void KneeWebPlateUnderACodeThatOffersNoneIsShownAndKept()
+        {
+            RobotApplicationClass.StopRunning();
+            AnalysisHost.Load(Sample("knee.model"));
+            RobotHost.Application.Project.Preferences.SetActiveCodeNumber(IRobotCodeType.I_CT_STEEL_JOINT, 514);
+            ((RJointKnee)JointDialogUser.Joint(1)).WebStiffType = 1; // a plate
+            System.Collections.Generic.List<string> answered = new System.Collections.Generic.List<string>();
+
+            bool result = JointDialogUser.Run(() => new REX.DSteelConnB2CEP.ExtensionModule().Run(), null, answered);
+
+            Assert.True(result);
+            Assert.Equal(new[] { "MainForm" }, answered);
+            Assert.Equal(1, ((RJointKnee)JointDialogUser.Joint(1)).WebStiffType);
+        }
+
         // 024 in the analysis program (knee.model): the knee's flange weld, 6 mm in the joint, shows as 6
         // on the weld page (lengths in mm), and 8 typed there is an 8 mm weld in the joint.
         [Fact]
