@@ -83,6 +83,48 @@ namespace REX.Tests
             Assert.Equal(1.312 / 2, column.get_Parameter(BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM).AsDouble(), 6);
         }
 
+        // 024, end plate, in the BIM host (endplate.model): a bilateral plate web stiffener chosen on the
+        // stiffeners page is two plates, one on each face of the column's web, each thickened away from it.
+        [Fact]
+        public void BilateralWebPlateLiesOnBothFacesOfTheColumnWeb()
+        {
+            UIApplication ui = BimHost.Load(Sample("endplate.model"));
+            Document doc = ui.ActiveUIDocument.Document;
+            FamilyInstance[] members = doc.AllElements.OfType<FamilyInstance>().ToArray();
+            string message = "";
+
+            AutoOk.Answer = form =>
+            {
+                if (form.GetType().Name != "MainForm")
+                    return;
+                HostToolbox toolbox = JointDialogUser.Find<HostToolbox>(form, "Toolbox");
+                foreach (var page in toolbox.Items.Cast<Toolbox.Item>().Concat(toolbox.Categories.Cast<Toolbox.Tab>().SelectMany(c => c.Items.Cast<Toolbox.Item>())))
+                    if (form.Controls.Find("addWebStiffTypeCombo", true).Length == 0)
+                        page.Select(); // to the stiffeners page
+                JointDialogUser.Find<System.Windows.Forms.ComboBox>(form, "addWebStiffTypeCombo").SelectedIndex = 4;
+                JointDialogUser.Find<System.Windows.Forms.CheckBox>(form, "bilateralCheck").Checked = true;
+            };
+            AutoOk.Arm();
+            Result result;
+            try { result = BimHost.Execute(new REX.DSteelConnB2CEP.DirectRevitAccess(), ui, ref message); }
+            finally { AutoOk.Answer = null; }
+
+            Assert.Equal(Result.Succeeded, result);
+            FamilyInstance connection = doc.AllElements.OfType<FamilyInstance>().Single(e => !members.Contains(e));
+            System.Reflection.BindingFlags inner = System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic;
+            // the web plates: square, 0.7 of the web's clear depth (0.951 - 2 x 0.046 ft) a side
+            Plane[] plates = connection.Symbol.Family.FamilyDocument.AllElements.OfType<Extrusion>().Where(e =>
+            {
+                XYZ[] points = ((CurveArrArray)typeof(Extrusion).GetProperty("Sketch", inner).GetValue(e)).get_Item(0).Cast<Curve>().Select(c => c.get_EndPoint(0)).ToArray();
+                Func<Func<XYZ, double>, double> size = axis => points.Max(axis) - points.Min(axis);
+                return new[] { size(p => p.X), size(p => p.Y), size(p => p.Z) }.Count(d => Math.Abs(d - 0.7 * (0.951 - 2 * 0.046)) < 1e-6) == 2;
+            }).Select(e => ((SketchPlane)typeof(GenericForm).GetProperty("SketchPlane", inner).GetValue(e)).Plane).ToArray();
+            Assert.Equal(2, plates.Length);
+            // each on a face of the web (0.028 ft thick), thickened away from the other face
+            Assert.Equal(0.028, (plates[1].Origin - plates[0].Origin).DotProduct(plates[1].Normal), 6);
+            Assert.Equal(0.028, (plates[0].Origin - plates[1].Origin).DotProduct(plates[0].Normal), 6);
+        }
+
         // (b) 003, column base, in the analysis program (its ExtensionModule, as the program starts it): on
         // the open fixed column-base joint (HEA300 on node 1, a 20 mm base plate, the program's anchor bolt
         // classes) the module reads the joint,
