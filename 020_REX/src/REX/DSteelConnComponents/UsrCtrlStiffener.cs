@@ -80,21 +80,12 @@ namespace REX.DSteelConnComponents
             // The four combo images are copied into Bitmaps, and each copy is mirrored before it is
             // added, since the list hands out copies. The left-side panel is mirrored horizontally so
             // it matches its side of the connection. The combos array needs at least four resource names.
-            Bitmap bitmap0 = new Bitmap((Image)ResourceManager.GetObject(combos[0]));
-            bitmap0.RotateFlip(isLeft ? RotateFlipType.RotateNoneFlipX : RotateFlipType.RotateNoneFlipNone);
-            imageList.Images.Add(bitmap0);
-
-            Bitmap bitmap1 = new Bitmap((Image)ResourceManager.GetObject(combos[1]));
-            bitmap1.RotateFlip(isLeft ? RotateFlipType.RotateNoneFlipX : RotateFlipType.RotateNoneFlipNone);
-            imageList.Images.Add(bitmap1);
-
-            Bitmap bitmap2 = new Bitmap((Image)ResourceManager.GetObject(combos[2]));
-            bitmap2.RotateFlip(isLeft ? RotateFlipType.RotateNoneFlipX : RotateFlipType.RotateNoneFlipNone);
-            imageList.Images.Add(bitmap2);
-
-            Bitmap bitmap3 = new Bitmap((Image)ResourceManager.GetObject(combos[3]));
-            bitmap3.RotateFlip(isLeft ? RotateFlipType.RotateNoneFlipX : RotateFlipType.RotateNoneFlipNone);
-            imageList.Images.Add(bitmap3);
+            for (int i = 0; i < 4; i++)
+            {
+                Bitmap bitmap = new Bitmap((Image)ResourceManager.GetObject(combos[i]));
+                bitmap.RotateFlip(isLeft ? RotateFlipType.RotateNoneFlipX : RotateFlipType.RotateNoneFlipNone);
+                imageList.Images.Add(bitmap);
+            }
         }
 
         /// <summary>
