@@ -2,6 +2,7 @@ using System;
 using System.Collections.Generic;
 using System.Linq;
 using System.Windows.Forms;
+using Autodesk.REX.Controls.CREXToolbox;
 using RobotOM;
 
 namespace REX.Tests
@@ -72,6 +73,15 @@ namespace REX.Tests
         public static T Find<T>(Form form, string name) where T : Control
         {
             return form.Controls.Find(name, true).OfType<T>().First();
+        }
+
+        /// <summary>Selects the pages of the form's toolbox in turn until the named control is on the one shown.</summary>
+        public static void ShowPageWith(Form form, string name)
+        {
+            HostToolbox toolbox = Find<HostToolbox>(form, "Toolbox");
+            foreach (var page in toolbox.Items.Cast<Toolbox.Item>().Concat(toolbox.Categories.Cast<Toolbox.Tab>().SelectMany(c => c.Items.Cast<Toolbox.Item>())))
+                if (form.Controls.Find(name, true).Length == 0)
+                    page.Select();
         }
 
         private static IEnumerable<Button> Buttons(Control parent)

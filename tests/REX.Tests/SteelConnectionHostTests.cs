@@ -97,10 +97,7 @@ namespace REX.Tests
             {
                 if (form.GetType().Name != "MainForm")
                     return;
-                HostToolbox toolbox = JointDialogUser.Find<HostToolbox>(form, "Toolbox");
-                foreach (var page in toolbox.Items.Cast<Toolbox.Item>().Concat(toolbox.Categories.Cast<Toolbox.Tab>().SelectMany(c => c.Items.Cast<Toolbox.Item>())))
-                    if (form.Controls.Find("addWebStiffTypeCombo", true).Length == 0)
-                        page.Select(); // to the stiffeners page
+                JointDialogUser.ShowPageWith(form, "addWebStiffTypeCombo"); // to the stiffeners page
                 JointDialogUser.Find<System.Windows.Forms.ComboBox>(form, "addWebStiffTypeCombo").SelectedIndex = 4;
                 JointDialogUser.Find<System.Windows.Forms.CheckBox>(form, "bilateralCheck").Checked = true;
             };
@@ -248,10 +245,7 @@ namespace REX.Tests
 
             bool result = JointDialogUser.Run(() => new REX.DSteelConnB2CEP.ExtensionModule().Run(), form =>
             {
-                HostToolbox toolbox = JointDialogUser.Find<HostToolbox>(form, "Toolbox");
-                foreach (var page in toolbox.Items.Cast<Toolbox.Item>().Concat(toolbox.Categories.Cast<Toolbox.Tab>().SelectMany(c => c.Items.Cast<Toolbox.Item>())))
-                    if (form.Controls.Find("flangeEdit", true).Length == 0)
-                        page.Select(); // to the welds page
+                JointDialogUser.ShowPageWith(form, "flangeEdit"); // to the welds page
                 Autodesk.REX.Controls.REXEditBox flange = JointDialogUser.Find<Autodesk.REX.Controls.REXEditBox>(form, "flangeEdit");
                 shown = flange.Text;
                 flange.SetValue("8");
@@ -498,10 +492,7 @@ namespace REX.Tests
 
             bool result = JointDialogUser.Run(() => new REX.DSteelConnB2C.ExtensionModule().Run(), form =>
             {
-                HostToolbox toolbox = JointDialogUser.Find<HostToolbox>(form, "Toolbox");
-                foreach (var page in toolbox.Items.Cast<Toolbox.Item>().Concat(toolbox.Categories.Cast<Toolbox.Tab>().SelectMany(c => c.Items.Cast<Toolbox.Item>())))
-                    if (form.Controls.Find("ButtWeldRadioButton", true).Length == 0)
-                        page.Select(); // to the welds page
+                JointDialogUser.ShowPageWith(form, "ButtWeldRadioButton"); // to the welds page
                 buttShown = JointDialogUser.Find<System.Windows.Forms.RadioButton>(form, "ButtWeldRadioButton").Checked;
                 JointDialogUser.Find<System.Windows.Forms.RadioButton>(form, "FilletWeldRadioButton").Checked = true;
             }, new System.Collections.Generic.List<string>());
