@@ -11,7 +11,7 @@ using static REX.Tests.Samples;
 
 namespace REX.Tests
 {
-    // 022, beam reinforcement (issue 10), started as its hosts start it (stubs/Host): the main form
+    // 022, beam reinforcement, started as its hosts start it (stubs/Host): the main form
     // is answered OK by the Host's auto-OK, then the host model is read back.
     public class BeamReinforcementTests
     {

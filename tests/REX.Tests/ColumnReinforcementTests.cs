@@ -13,7 +13,7 @@ using static REX.Tests.Samples;
 
 namespace REX.Tests
 {
-    // 010, column reinforcement (issue 9), started as its host starts it (stubs/Host): the main form
+    // 010, column reinforcement, started as its host starts it (stubs/Host): the main form
     // is answered OK by the Host's auto-OK, then the host model is read back.
     public class ColumnReinforcementTests
     {

@@ -11,7 +11,7 @@ using static REX.Tests.Samples;
 
 namespace REX.Tests
 {
-    // 014, spread-footing reinforcement (issue 11), started as the BIM host and the detailing host start it (stubs/Host).
+    // 014, spread-footing reinforcement, started as the BIM host and the detailing host start it (stubs/Host).
     public class FootingTests
     {
         // (a) The steps of the start DirectRevitAccess.Execute up to its window: the context is filled

@@ -11,7 +11,7 @@ using static REX.Tests.Samples;
 
 namespace REX.Tests
 {
-    // Issue 22: what a module writes into its host is in the host's own units and of the host's
+    // What a module writes into its host is in the host's own units and of the host's
     // own data (the engine's interface spellings give the side their callers read and write).
     public class HostUnitsTests
     {
@@ -67,7 +67,7 @@ namespace REX.Tests
             Assert.All(bars, b => Assert.InRange(b.Diameter, 0.010 - 1e-9, 0.016 + 1e-9));
         }
 
-        // Issue 33. 003 in the analysis program (columnbase-robot.model, no anchor plate in the
+        // 003 in the analysis program (columnbase-robot.model, no anchor plate in the
         // joint): the plate it places is written in metres, 0.1 x 0.1 x 0.01.
         [Fact]
         public void ColumnBaseWritesItsAnchorPlateInMetres()

@@ -10,7 +10,7 @@ using static REX.Tests.Samples;
 
 namespace REX.Tests
 {
-    // The texts that the modules show or compare (issue 23), read from their resource sets.
+    // The texts that the modules show or compare, read from their resource sets.
     public class ModuleTextTests
     {
         // 022's "none" hook entry has a label of its own, so it no longer matches the empty default

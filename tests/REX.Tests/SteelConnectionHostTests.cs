@@ -13,7 +13,7 @@ using static REX.Tests.Samples;
 
 namespace REX.Tests
 {
-    // 002/003/024/011, the steel connections of issue 12, started as their hosts start them (stubs/Host):
+    // 002/003/024/011, the steel connections, started as their hosts start them (stubs/Host):
     // each module's screen is answered OK by the Host's auto-OK, then the host model is read back.
     public class SteelConnectionHostTests
     {

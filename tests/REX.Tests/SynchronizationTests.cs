@@ -18,7 +18,7 @@ using Fw = Autodesk.SOLRADEX.Formwork.Enums;
 
 namespace REX.Tests
 {
-    // Issue 16: the synchronization modules, attached to their hosts as stubs/Host attaches them (the
+    // The synchronization modules, attached to their hosts as stubs/Host attaches them (the
     // samples stubs/Host/samples/sync-*.model), read the host's model into the reference model (001 the
     // BIM host, 021 the analysis program, 015 the steel drawing, 030 the formwork drawing) and write a
     // changed one back (001, 015, 030); the analysis program's model goes into an empty BIM document; and
