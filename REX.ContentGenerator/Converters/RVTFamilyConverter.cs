@@ -199,8 +199,7 @@ namespace REX.ContentGenerator.Converters
                 Parameter hp = material.get_Parameter(p.Name);
                 if (hp != null) p.SetValue(c, hp.AsDouble(), null);
             }
-            REXFamilyType_Material ft = REXFamilyConverter.MaterialFamily(d, EElementType.Material);
-            return ft;
+            return REXFamilyConverter.MaterialFamily(d, EElementType.Material);
         }
 
         private REXFamilyType_RebarBarType ReadRebarBarType(RebarBarType type)

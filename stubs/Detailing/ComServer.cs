@@ -215,7 +215,7 @@ namespace RBCTCOMSERVERLib
             get
             {
                 DrawingEntity e = Doc.Db.Get(Entity.Members[Convert.ToInt32(index, CultureInfo.InvariantCulture) - 1]);
-                return e == null ? null : IRbctAcadObject.Wrap(Doc, e) as IRbctAcadEntity;
+                return e == null ? null : IRbctAcadObject.Wrap(Doc, e);
             }
         }
 
@@ -294,7 +294,7 @@ namespace RBCTCOMSERVERLib
             get
             {
                 DrawingEntity e = doc.Db.Get(ids[Convert.ToInt32(index, CultureInfo.InvariantCulture) - 1]);
-                return e == null ? null : IRbctAcadObject.Wrap(doc, e) as IRbctAcadEntity;
+                return e == null ? null : IRbctAcadObject.Wrap(doc, e);
             }
         }
 

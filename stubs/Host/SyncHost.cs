@@ -310,7 +310,7 @@ namespace Host
         {
             IEnumerable<Type> enums = typeof(DetailingHost).Assembly.GetTypes().Where(t => t.IsEnum && t.Name.EndsWith(suffix) && Enum.IsDefined(t, name));
             Type found = enums.OrderBy(t => t.Name.IndexOf(drawingModule, StringComparison.OrdinalIgnoreCase) >= 0 ? 0 : 1).FirstOrDefault();
-            return found != null ? Enum.Parse(found, name) : (object)name;
+            return found != null ? Enum.Parse(found, name) : name;
         }
 
         private static object Value(string text, bool com)

@@ -188,7 +188,7 @@ namespace RobotOM
             {
                 if (profiles[i] == null) continue;
                 // the profile of each member that the joint joins carries its bar's section and material
-                var bar = (RobotBar)Structure.Bars.Get(bars[i]);
+                var bar = Structure.Bars.Get(bars[i]);
                 profiles[i].BarNumber = bars[i];
                 profiles[i].Section = bar.GetLabelName(IRobotLabelType.I_LT_BAR_SECTION);
                 profiles[i].Material = bar.GetLabelName(IRobotLabelType.I_LT_MATERIAL);
@@ -203,7 +203,7 @@ namespace RobotOM
         /// <summary>The bar's length, from its start node to its end node.</summary>
         private static double Length(int bar)
         {
-            var b = (RobotBar)Structure.Bars.Get(bar);
+            var b = Structure.Bars.Get(bar);
             RobotNode from = Structure.Nodes.Get(b.StartNode), to = Structure.Nodes.Get(b.EndNode);
             return Math.Sqrt((to.X - from.X) * (to.X - from.X) + (to.Y - from.Y) * (to.Y - from.Y) + (to.Z - from.Z) * (to.Z - from.Z));
         }
@@ -211,7 +211,7 @@ namespace RobotOM
         /// <summary>The unit direction of the bar from the node to its other end.</summary>
         private static double[] Away(int bar, int node)
         {
-            var b = (RobotBar)Structure.Bars.Get(bar);
+            var b = Structure.Bars.Get(bar);
             RobotNode from = Structure.Nodes.Get(node), to = Structure.Nodes.Get(b.StartNode == node ? b.EndNode : b.StartNode);
             double[] d = { to.X - from.X, to.Y - from.Y, to.Z - from.Z };
             double length = Math.Sqrt(d[0] * d[0] + d[1] * d[1] + d[2] * d[2]);
