@@ -1,7 +1,7 @@
 // Stand-in for the COM server library of the detailing host (RBCTCOMSERVERLib: the application objects
 // RbctRcad/RbctAutoCAD, documents, entities, groups, selection sets, object editors and data of the steel and
 // reinforcement modules, element editors, iterators, units and paths). The COM interfaces are plain classes
-// here (but the steel object editor, a COM object: Sync2.cs); COM booleans are ints (1 = true), as the
+// here (but the steel object editor, a COM object: SteelObjectEditor.cs); COM booleans are ints (1 = true), as the
 // callers compare them.
 using System;
 using System.Collections.Generic;
@@ -375,7 +375,7 @@ namespace RBCTCOMSERVERLib
 
     /// <summary>
     /// Opens (SetId) or starts (Create) a steel object; Accept keeps it and gives its id. A COM interface:
-    /// the server hands out COM objects (RbCSDbEditor in Sync2.cs), which the callers release.
+    /// the server hands out COM objects (RbCSDbEditor in SteelObjectEditor.cs), which the callers release.
     /// </summary>
     [System.Runtime.InteropServices.ComImport, System.Runtime.InteropServices.Guid("0d56364f-8748-4142-ac15-fc5c3a698d82")]
     [System.Runtime.InteropServices.InterfaceType(System.Runtime.InteropServices.ComInterfaceType.InterfaceIsIUnknown)]
