@@ -74,7 +74,7 @@ namespace Host
             return project.GenerateRoads(errors, warnings) ? project.SelectedRoadParts[0] : null;
         }
 
-        /// <summary>(a) The road part at every 20 m and at its end: the axis point and the cross-section's edges.</summary>
+        /// <summary>The road part at every 20 m and at its end: the axis point and the cross-section's edges.</summary>
         private static int PrintRoad()
         {
             BridgeExtension extension = BridgeApplication.Start(REXInterfaceType.Common);
@@ -102,7 +102,7 @@ namespace Host
             return errors.Count == 0 ? 0 : 1;
         }
 
-        /// <summary>(b) The bridge on the road: its elements, calculated, and BElementValidator2's result over them.</summary>
+        /// <summary>The bridge on the road: its elements, calculated, and BElementValidator2's result over them.</summary>
         private static int PrintBridge()
         {
             BridgeExtension extension = BridgeApplication.Start(REXInterfaceType.Common);
@@ -131,7 +131,7 @@ namespace Host
         }
 
         /// <summary>
-        /// (c) In the BIM host with an empty project: the road created by 006's factory, the tool started with its window and run (OK on it),
+        /// In the BIM host with an empty project: the road created by 006's factory, the tool started with its window and run (OK on it),
         /// the project's instances printed; then the tool started again on the model, its road and bridge read
         /// back from the data stored on the road's instance, and the data of the deck's instance read back.
         /// </summary>
@@ -189,7 +189,7 @@ namespace Host
         }
 
         /// <summary>
-        /// (d) The tool's own window in the BIM host with the bridge loaded: its controls printed, the more-parameters
+        /// The tool's own window in the BIM host with the bridge loaded: its controls printed, the more-parameters
         /// window of the pier (its family and type) opened and answered OK, the tool's window answered OK.
         /// </summary>
         private static int OpenWindow()

@@ -1,6 +1,6 @@
 // The civil-design host's part of the start: the model file's alignments, profiles and corridors read into the
 // CAD host's stand-in (stubs/AutoCAD) as the active drawing; 006's bridge extension started in that host (006 has
-// no product start of its own: the host's is the short one below, as BridgeTests job (d) has it); the road part
+// no product start of its own: the host's is the short one below, as BridgeTests' run in the civil-design host has it); the road part
 // of each corridor's first baseline region made by the start class (006's CivilRoadBuilder) and printed by its
 // stations; the drawing's objects printed after.
 using System;

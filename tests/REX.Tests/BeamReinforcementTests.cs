@@ -15,7 +15,7 @@ namespace REX.Tests
     // is answered OK by the Host's auto-OK, then the host model is read back.
     public class BeamReinforcementTests
     {
-        // (a) in the BIM host: on the selected concrete beam its main form opens; OK creates the
+        // in the BIM host: on the selected concrete beam its main form opens; OK creates the
         // beam's stirrups and longitudinal bars as Rebar elements hosted by the beam, of the
         // document's bar types.
         [Fact]
@@ -135,7 +135,7 @@ namespace REX.Tests
             Assert.All(rebars.SelectMany(r => r.Curves.Cast<Curve>()), c => Assert.InRange(c.get_EndPoint(0).X, 0.164, 45.931 - 0.164));
         }
 
-        // (b) automation: a program that scripts the BIM host takes the module's API on the selected
+        // automation: a program that scripts the BIM host takes the module's API on the selected
         // beam (no window) and has it generate the beam's rebars from a template (saved first as the
         // user saves one from the module).
         [Fact]
@@ -155,7 +155,7 @@ namespace REX.Tests
             Assert.All(rebars, r => Assert.Same(beam, r.Host));
         }
 
-        // (d) in the detailing host, its drawing command on an empty reinforcement drawing (stubs/Host/
+        // in the detailing host, its drawing command on an empty reinforcement drawing (stubs/Host/
         // samples/beam-drawing.model): the main form opens on the module's default beam; OK draws the
         // beam's elevation with its top and bottom bars and its stirrups in their zone, each bar with
         // its description (placed by the bar as read back from the drawing), and the beam element.
@@ -186,7 +186,7 @@ namespace REX.Tests
             Assert.InRange(xRight, 0, h.Database.Entities.Where(e => e.Kind == "AcDbPolyline").SelectMany(e => e.Points).Max(p => p[0]));
         }
 
-        // (d) its 3D command (SOLRADEXCreate3d) on the same drawing: the beam's 3D reinforcement model,
+        // its 3D command (SOLRADEXCreate3d) on the same drawing: the beam's 3D reinforcement model,
         // every bar point within the 3.6 x 0.4 x 0.6 m beam (X along it, Y across, Z up from its bottom; the
         // legs' length below is the module's saved setting): the top bar bent down at both ends was folded
         // up to 1.07 m, its plane's normal along its hooks
@@ -223,7 +223,7 @@ namespace REX.Tests
                         Collect(f.GetValue(o), points, seen);
         }
 
-        // (c) in the analysis program: on the RC beam open in its RC beam module (two spans, stubs/Host/
+        // in the analysis program: on the RC beam open in its RC beam module (two spans, stubs/Host/
         // samples/rcbeam.model) the main form opens; OK writes the designed bars back into the beam:
         // its longitudinal bars and the transversal ones of both spans, each span's from end to end
         // (along the beam, the beam's X, from the outer face of its first support: the first span's

@@ -17,7 +17,7 @@ namespace REX.Tests
     // is answered OK by the Host's auto-OK, then the host model is read back.
     public class ColumnReinforcementTests
     {
-        // (a) in the BIM host: on the selected concrete column its main form opens, with its
+        // in the BIM host: on the selected concrete column its main form opens, with its
         // mounting-parts page since the model holds a mounting-part family; OK creates the column's
         // Rebar elements, hosted by the column, and no mounting part while none is chosen on that page.
         [Fact]
@@ -37,7 +37,7 @@ namespace REX.Tests
             Assert.DoesNotContain(doc.AllElements.OfType<FamilyInstance>(), e => e.Symbol.Family.Name == "Anchor-Plates");
         }
 
-        // (d) automation: a program that scripts the BIM host takes the module's API and executes it on
+        // automation: a program that scripts the BIM host takes the module's API and executes it on
         // the selected column with a template file (saved from the module first): the column gets its
         // rebars, the error list is empty; a file that is no template, or a column not of concrete, gives
         // the error list and no rebar.
@@ -68,7 +68,7 @@ namespace REX.Tests
             File.Delete(other);
         }
 
-        // (c) in the detailing host, its section-drawing command: the main form opens on the column's
+        // in the detailing host, its section-drawing command: the main form opens on the column's
         // defaults (40x60 cm); OK draws the section and the side view, the bars and the stirrup with
         // their distributions (the stirrups' zone with its count and spacing) and descriptions (the
         // section's moved with it), its dimensions, and the column element.
@@ -97,7 +97,7 @@ namespace REX.Tests
             Assert.Equal(60, ((double[])h.Database.Entities.First(e => e.Data.AttributeKeys.Contains("DIMENSION")).Data.Attribute("DIMENSION").Get("VECTOR"))[1], 6);
         }
 
-        // (c) its shape-layout 3D command (SOLRADEXCreate3dShape): the column's bar and its stirrup as
+        // its shape-layout 3D command (SOLRADEXCreate3dShape): the column's bar and its stirrup as
         // shapes of the 3D reinforcement model, both ordinary reinforcement (the stirrup was prestress)
         [Fact]
         public void ColumnInTheDetailingHostGetsIts3dShapes()
@@ -112,7 +112,7 @@ namespace REX.Tests
             Assert.All(bars, b => Assert.Equal(RO3dDataLib.EROBarType.eBarTypeReinforcement, b.BarType));
         }
 
-        // (c) its formwork command (SOLRADEXFormwork): the column's outline without bars, so with no
+        // its formwork command (SOLRADEXFormwork): the column's outline without bars, so with no
         // bar table; the layers are still arranged: the section moved to just below the side view.
         [Fact]
         public void ColumnFormworkInTheDetailingHostIsArrangedWithoutATable()
@@ -141,7 +141,7 @@ namespace REX.Tests
             Assert.Equal(2, turned[0].Y, 6);
         }
 
-        // (b) in the analysis program: on the RC column open in its RC column module (40x40 cm, its
+        // in the analysis program: on the RC column open in its RC column module (40x40 cm, its
         // steels and bar standard) the main form opens; OK writes the bars into the column: the four
         // corner bars and the stirrups, of the standard's diameters, placed in the section.
         [Fact]

@@ -14,7 +14,7 @@ namespace REX.Tests
     // 014, spread-footing reinforcement, started as the BIM host and the detailing host start it (stubs/Host).
     public class FootingTests
     {
-        // (a) The steps of the start DirectRevitAccess.Execute up to its window: the context is filled
+        // The steps of the start DirectRevitAccess.Execute up to its window: the context is filled
         // from the command and the selected footing (a rectangular concrete column on a rectangular
         // concrete footing), the engine is loaded and the module's Application created: the footing
         // handler takes the footing and its section analysis, and the licence stand-in answers Demo
@@ -43,7 +43,7 @@ namespace REX.Tests
             Assert.Empty(doc.AllElements.OfType<Rebar>());
         }
 
-        // (a) The run after OK, from the host's start: the main form is answered OK (the Host's
+        // The run after OK, from the host's start: the main form is answered OK (the Host's
         // auto-OK), the calculation lays out the mat, the dowels and the pier stirrup, and the run
         // creates them as Rebar elements hosted by the selected footing, with the model's bar type
         // and, on the stirrup, the model's stirrup hook type; the run ends without errors and the
@@ -110,7 +110,7 @@ namespace REX.Tests
             });
         }
 
-        // (a) The run on two selected footings away from the origin (footing-offset.model: 3.0 x 2.4 m,
+        // The run on two selected footings away from the origin (footing-offset.model: 3.0 x 2.4 m,
         // 3.0 m along X, at (10,5) and (20,5) m, each with its column 0.5 m along X and 0.3 m along Y
         // off its centre), run twice: each footing holds one set of bars (the second run replaces the
         // first one's), in that footing's frame: the mat and the sets it is laid out to within the
@@ -162,7 +162,7 @@ namespace REX.Tests
             }
         }
 
-        // (a) Footings selected together take the first one's calculation: one whose column stands
+        // Footings selected together take the first one's calculation: one whose column stands
         // elsewhere on it (footing-offset.model's C2 0.5 m along X nearer its centre) is named, and
         // no bars are created (its dowels stood at the first footing's column)
         [Fact]
@@ -177,7 +177,7 @@ namespace REX.Tests
             Assert.Empty(doc.AllElements.OfType<Rebar>());
         }
 
-        // (a) Run for the analysis program, from the Host's start (revit-robot: the module's run in the
+        // Run for the analysis program, from the Host's start (revit-robot: the module's run in the
         // BIM host first, then its run in the "Robot" run context, the analysis program running, the
         // caller asking for the bars): the first selected footing of footing-offset.model (3.0 x 2.4 x
         // 0.6 m), reinforced by the first run, is exported into the RC footing open in the analysis
@@ -240,7 +240,7 @@ namespace REX.Tests
             return System.Math.Sqrt((a.X - b.X) * (a.X - b.X) + (a.Y - b.Y) * (a.Y - b.Y) + (a.Z - b.Z) * (a.Z - b.Z));
         }
 
-        // (b) The detailing host's command SOLRADEXCreate on a reinforcement drawing (the Host's detailing
+        // The detailing host's command SOLRADEXCreate on a reinforcement drawing (the Host's detailing
         // mode): the module opens with a new footing (a 2 m square footing under a 0.4 m square column),
         // OK runs the calculation with the drawing's bar norm, registers the bar families and draws the
         // footing: an element of the drawing's 3D reinforcement model with the footing's and the

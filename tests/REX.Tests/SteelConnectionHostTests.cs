@@ -17,7 +17,7 @@ namespace REX.Tests
     // each module's screen is answered OK by the Host's auto-OK, then the host model is read back.
     public class SteelConnectionHostTests
     {
-        // (a) 003, column base, in the BIM host: on the selected column its main form opens; OK
+        // 003, column base, in the BIM host: on the selected column its main form opens; OK
         // generates the connection's family and places one instance of it at the column's base; a second
         // run on the column edits that connection and leaves one.
         [Fact]
@@ -52,7 +52,7 @@ namespace REX.Tests
             Assert.Single(doc.AllElements.OfType<FamilyInstance>(), e => e != column);
         }
 
-        // (c) 024, end plate, in the BIM host: on the selected steel column and beam (I sections) the
+        // 024, end plate, in the BIM host: on the selected steel column and beam (I sections) the
         // beam-to-column factory analyses the two members and, on OK (and Yes to extending the column),
         // generates the end-plate connection's family and places one instance of it. The beam frames
         // into the column's flange: the column turned 90 degrees (its h along X), the beam along X, its
@@ -122,7 +122,7 @@ namespace REX.Tests
             Assert.Equal(0.028, (plates[0].Origin - plates[1].Origin).DotProduct(plates[0].Normal), 6);
         }
 
-        // (b) 003, column base, in the analysis program (its ExtensionModule, as the program starts it): on
+        // 003, column base, in the analysis program (its ExtensionModule, as the program starts it): on
         // the open fixed column-base joint (HEA300 on node 1, a 20 mm base plate, the program's anchor bolt
         // classes) the module reads the joint,
         // shows it, and on OK writes it back: the base plate and the column section as read, and the
@@ -166,7 +166,7 @@ namespace REX.Tests
             Assert.Equal(IRJointFootPlateType.FootPlate_TypeWeld, joint.FootPlate.Type);
         }
 
-        // (d) 024, end plate, in the analysis program (its ExtensionModule): on the open knee joint of stubs/Host/samples/
+        // 024, end plate, in the analysis program (its ExtensionModule): on the open knee joint of stubs/Host/samples/
         // knee.model (column bar 1, beam bar 2 at node 2) the knee factory reads the joint, shows it,
         // and on OK writes it back with its bolt rows, bolted, with its end plate.
         [Fact]
@@ -256,7 +256,7 @@ namespace REX.Tests
             Assert.Equal(0.008, ((RJointKnee)JointDialogUser.Joint(1)).WeldFlange.Thick, 6);
         }
 
-        // (e) 024, end plate, in the detailing host: the create command of stubs/Host/samples/
+        // 024, end plate, in the detailing host: the create command of stubs/Host/samples/
         // endplate-drawing.model picks the column HEA300 (face at x 145 mm) and the beam IPE300 (at
         // z 3500), its screen is answered OK, and the bolted connection is built in the drawing: an end
         // plate as thick as the column flange and as wide as the beam flange against the column's face,
@@ -325,7 +325,7 @@ namespace REX.Tests
                 && new Autodesk.SOLRADEX.Steel.IRbCSDotAttribute(e.Data.Attribute("RBCS_WELD_A_DEFINE")).GetObjectIdValue("RBCS_WELD_P_SLAVE") == named("C1").Id));
         }
 
-        // (f) 002 as a library, its short example (Host steel-export, stubs/Host/samples/steel-export.model):
+        // 002 as a library, its short example (Host steel-export, stubs/Host/samples/steel-export.model):
         // the BIM model (column C1, beam B1) is sent to the analysis program, a knee joint with 3 rows of
         // 2 bolts is defined on the bars they became, and the manager, with 016's converter and mapper,
         // loads the end-plate module from the engine's Modules folder (as the build lays it out), reads the
@@ -357,7 +357,7 @@ namespace REX.Tests
             Assert.NotEmpty(connection.Symbol.Family.FamilyDocument.AllElements.OfType<Extrusion>());
         }
 
-        // (g) 011, templates, its short example (Host templates, stubs/Host/samples/templates.model): the
+        // 011, templates, its short example (Host templates, stubs/Host/samples/templates.model): the
         // connection's parameter set created through the library's accessor, saved as a template under a
         // name typed in its save window (in the host's data folder), changed, and the template chosen again:
         // the saved values are back.
@@ -376,7 +376,7 @@ namespace REX.Tests
             Directory.Delete(folder, true);
         }
 
-        // (h) 011, a grate of the steel detailing library written into the detailing host's drawing
+        // 011, a grate of the steel detailing library written into the detailing host's drawing
         // (stubs/Host/samples/endplate-drawing.model) and read back: its thickness, insert side, sub-part
         // flag and Dy, Dr come back as they were written.
         [Fact]
@@ -403,7 +403,7 @@ namespace REX.Tests
             Assert.Equal(7.0, read.Dr, 6);
         }
 
-        // (i) 011, a plate of the steel detailing library cut by a polyline (a 10 mm chord with an arc, bulge
+        // 011, a plate of the steel detailing library cut by a polyline (a 10 mm chord with an arc, bulge
         // 0.5) whose side faces away from its course: the polyline is written reversed, end to start, and
         // its arc, walked the other way, keeps bowing to the same side (bulge -0.5).
         [Fact]
