@@ -54,7 +54,7 @@ namespace REX.Tests
         }
 
         [Fact]
-        public void A_LandXmlRoadPartIsGeneratedWithPositionsAndCrossSections()
+        public void LandXmlRoadPartIsGeneratedWithPositionsAndCrossSections()
         {
             REXContext context;
             List<UserMessage> errors = new List<UserMessage>();
@@ -90,7 +90,7 @@ namespace REX.Tests
         }
     
         [Fact]
-        public void B_BridgeOnTheRoadIsPositionedAndValidated()
+        public void BridgeOnTheRoadIsPositionedAndValidated()
         {
             BridgeExtension extension = BridgeApplication.Start(REXInterfaceType.Common);
             SampleBridge bridge = (SampleBridge)extension.Bridge;
@@ -137,7 +137,7 @@ namespace REX.Tests
         }
 
         [Fact]
-        public void D_Civil3DCorridorGivesTheRoadPartAndTheRunEndsAtTheExpiry()
+        public void Civil3DCorridorGivesTheRoadPartAndTheRunEndsAtTheExpiry()
         {
             // the drawing: an alignment of one line (easting 1000..1200 at northing 500), its grade profile, and a
             // corridor whose baseline region carries an assembly 6 m to either side (code ETW) at stations 0, 100, 200
@@ -228,7 +228,7 @@ namespace REX.Tests
         }
 
         [Fact]
-        public void C_InTheBimHostTheRoadAndTheBridgeAreCreatedFromTheShippedFamilies()
+        public void InTheBimHostTheRoadAndTheBridgeAreCreatedFromTheShippedFamilies()
         {
             // the BIM host with an empty project open
             Autodesk.Revit.ApplicationServices.Application host = new Autodesk.Revit.ApplicationServices.Application { VersionBuild = "20110309_2315" };
@@ -314,7 +314,7 @@ namespace REX.Tests
         }
 
         [Fact]
-        public void E_ScreensOpenWithTheBridgeAndRoadLoaded()
+        public void ScreensOpenWithTheBridgeAndRoadLoaded()
         {
             BridgeExtension extension = BridgeApplication.Start(REXInterfaceType.Common);
             SampleBridge bridge = (SampleBridge)extension.Bridge;
@@ -351,7 +351,7 @@ namespace REX.Tests
         }
 
         [Fact]
-        public void F_ARoadFileThatIsNotThereEndsTheStartWithTheModulesMessage()
+        public void ARoadFileThatIsNotThereEndsTheStartWithTheModulesMessage()
         {
             string file = BridgeExtension.RoadFile;
             BridgeExtension.RoadFile = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".xml");
@@ -372,7 +372,7 @@ namespace REX.Tests
         // The civil host's start on a corridor whose axis turns left (its arc written clockwise=0, about 8140,5770,
         // radius 250, from 90 degrees): 40 m into the arc the axis is 0.16 rad further on.
         [Fact]
-        public void G_CivilCorridorOnALeftArcRunsRoundTheArc()
+        public void CivilCorridorOnALeftArcRunsRoundTheArc()
         {
             string path = Path.Combine(Path.GetTempPath(), Path.GetRandomFileName() + ".model");
             File.WriteAllLines(path, new[] { "alignment Axis start=1200", "line L1 from=8240,6020 to=8140,6020",
@@ -389,7 +389,7 @@ namespace REX.Tests
 
         // Girders between the sample's abutments: the girder type view and a girder set list their dimensions.
         [Fact]
-        public void H_GirderTypeViewAndGirderSetListTheirDimensions()
+        public void GirderTypeViewAndGirderSetListTheirDimensions()
         {
             SampleBridge bridge = (SampleBridge)BridgeApplication.Start(REXInterfaceType.Common).Bridge;
 
@@ -404,7 +404,7 @@ namespace REX.Tests
         // A one-bent bearing group on the sample's pier (road 6 m either side, outer offsets 1.2 m, 4 bearings 3.2 m apart)
         // turned from one set into two, back, and into two again.
         [Fact]
-        public void I_BearingGroupIsDividedIntoTwoSetsAndJoinedAgain()
+        public void BearingGroupIsDividedIntoTwoSetsAndJoinedAgain()
         {
             SampleBridge bridge = (SampleBridge)BridgeApplication.Start(REXInterfaceType.Common).Bridge;
             BOneBentBearingGroup group = new BOneBentBearingGroup(bridge, bridge.Piers[0], BElementSetCount.One);
@@ -432,7 +432,7 @@ namespace REX.Tests
 
         // A new bearing set's pedestal width is its pedestals' width, both halves (0.7 m each by default).
         [Fact]
-        public void J_BearingSetStartsWithTheFullPedestalWidth()
+        public void BearingSetStartsWithTheFullPedestalWidth()
         {
             SampleBridge bridge = (SampleBridge)BridgeApplication.Start(REXInterfaceType.Common).Bridge;
             BBearingSet set = new BBearingSet(bridge.Piers[0], BElementSide.Both);
