@@ -1,6 +1,6 @@
 using System;
 
-namespace LryJXHBevYku0VWUWBA
+namespace BarAngles
 {
     /// <summary>Angle conversions for the bar records, which keep hook angles in whole degrees.</summary>
     internal static class AngleUtils

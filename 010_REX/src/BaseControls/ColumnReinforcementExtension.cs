@@ -60,7 +60,7 @@ namespace BaseControls
 
         void App.Dialogs.IDialogHandler.OnCreate()
         {
-            ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension;
             // A data set that still has the INIT source is treated as coming from the analysis
             // model. OnDataLoaded and OnRun branch on this value.
             if (extension.GetExtensionData().SourceProgram == REX.DReinfColumn.eSourceProgram.NotSet)
@@ -100,7 +100,7 @@ namespace BaseControls
         /// </summary>
         private void WriteGeometryToColumn(RobotOM.IRConcrColumn column)
         {
-            ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension;
             ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
             if (column != null)
             {
@@ -202,9 +202,9 @@ namespace BaseControls
         /// AddedBars. The bar type, steel and hooks are resolved only for the first item of each
         /// group, and every later item in that group reuses them. This method always returns true.
         /// </summary>
-        private bool StoreHostBars(SectionModels.SectionData reinforcement, RebarData3.BarLayout layout, string directory, string databaseName, string shapeLibraryName)
+        private bool StoreHostBars(SectionModels.SectionData reinforcement, RebarData.BarLayout layout, string directory, string databaseName, string shapeLibraryName)
         {
-            ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension;
             ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
 
             REXFamilyConverter converter = new REXFamilyConverter();
@@ -405,7 +405,7 @@ namespace BaseControls
             // The wait cursor is restored on every exit, including the early returns.
             using (WaitCursor cursor = new WaitCursor())
             {
-                ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
+                ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension;
                 RobotRebarExport.RobotRebarExporter exporter = new RobotRebarExport.RobotRebarExporter((RobotOM.RobotApplication)ThisExtension.Robot.RobotApplication, reinfSettings);
 
                 string codeName = "";
@@ -452,13 +452,13 @@ namespace BaseControls
                         int barStarts = 0;
 
                         // Calculation object
-                        iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder reinforcementCalculator = new iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder();
+                        ColumnReinforcement.ColumnReinforcementBuilder reinforcementCalculator = new ColumnReinforcement.ColumnReinforcementBuilder();
 
                         // Physical sizes of the column
                         Sections.SectionData sectionData = new Sections.SectionData();
 
                         // Table for reinforcement
-                        RebarData3.BarLayout layout = new RebarData3.BarLayout();
+                        RebarData.BarLayout layout = new RebarData.BarLayout();
                         // Three records, one for each bar group, indexed by the constants at the
                         // top of the class.
                         layout.Segments = new ParameterValues.ParameterRecord[] { new ParameterValues.ParameterRecord(), new ParameterValues.ParameterRecord(), new ParameterValues.ParameterRecord() };
@@ -549,7 +549,7 @@ namespace BaseControls
                         List<RebarShapeLoad.RebarShape2> hostBars = new List<RebarShapeLoad.RebarShape2>();
                         List<RebarShapeLoad.RebarShape2> hostTrans = new List<RebarShapeLoad.RebarShape2>();
 
-                        ReinforcedColumn.ColumnReinforcementData.AddedReinforcement addedBars = ((ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension).GetExtensionData().AddedBars;
+                        ReinforcedColumn.ColumnReinforcementData.AddedReinforcement addedBars = ((ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension).GetExtensionData().AddedBars;
 
                         // Host longitudinal bars
                         if (result.NodeCount > 0)
@@ -626,7 +626,7 @@ namespace BaseControls
                             List<RebarShapeLoad.RebarShape2> bars = new List<RebarShapeLoad.RebarShape2>();
                             List<RebarShapeLoad.RebarShape2> stirrups = new List<RebarShapeLoad.RebarShape2>();
 
-                            ReinforcedColumn.ColumnReinforcementData.ReinforcementSet secondaryReinf = ((ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension).GetExtensionData().SecondaryReinf;
+                            ReinforcedColumn.ColumnReinforcementData.ReinforcementSet secondaryReinf = ((ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension).GetExtensionData().SecondaryReinf;
                             
                             //For all bars
                             if (secondaryReinf.Bars().Count > 0)
@@ -688,7 +688,7 @@ namespace BaseControls
         /// </summary>
         void App.Dialogs.IDialogHandler.OnSetDialogs()
         {
-            ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension;
             ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
             RobotRebarExport.RobotRebarExporter exporter = new RobotRebarExport.RobotRebarExporter();
 
@@ -746,9 +746,9 @@ namespace BaseControls
         /// every other kind. The bend and hook lengths are looked up with the diameter and the
         /// rounded hook angles in degrees.
         /// </summary>
-        private void SetSecondaryBars(ref Sections.SectionData sectionData, ref RebarData3.BarLayout layout, RebarBendCalc.BendDiameterCalculator calculator, bool ribbed)
+        private void SetSecondaryBars(ref Sections.SectionData sectionData, ref RebarData.BarLayout layout, RebarBendCalc.BendDiameterCalculator calculator, bool ribbed)
         {
-            ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension;
             ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
             data.SectionParams.BottomBarSelected.GetMaterial();
             sectionData.Shape = (App.Roles.RoleKind)data.SectionParams.BarShape;
@@ -766,8 +766,8 @@ namespace BaseControls
 
             ParameterValues.ParameterRecord[] records = layout.Segments;
             records[1].LowerBound = data.SectionParams.BottomDiameter.Diameter();
-            records[1].Precision = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.SectionParams.MountPreset.GetAngle());
-            records[1].Order = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.SectionParams.TiePreset.GetAngle());
+            records[1].Precision = BarAngles.AngleUtils.ToDegreesRounded(data.SectionParams.MountPreset.GetAngle());
+            records[1].Order = BarAngles.AngleUtils.ToDegreesRounded(data.SectionParams.TiePreset.GetAngle());
             records[1].Name = data.SectionParams.BottomBarSelected.GetMaterial().GetName();
             records[1].DefaultValue = data.SectionParams.BottomDiameter;
             records[1].CurrentValue = data.SectionParams.MountPreset;
@@ -783,9 +783,9 @@ namespace BaseControls
         /// Geometry, which were set by SetLongitudinalBars. UpperBound and Tolerance both receive
         /// the same stirrup bend length.
         /// </summary>
-        private void SetStirrups(ref Sections.SectionData sectionData, ref RebarData3.BarLayout layout, RebarBendCalc.BendDiameterCalculator calculator, bool ribbed)
+        private void SetStirrups(ref Sections.SectionData sectionData, ref RebarData.BarLayout layout, RebarBendCalc.BendDiameterCalculator calculator, bool ribbed)
         {
-            ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension;
             ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
             data.BarLayout.MainBar.GetMaterial();
             sectionData.Orientation = (App.Steps.StepKind)data.BarLayout.LayoutType;
@@ -803,8 +803,8 @@ namespace BaseControls
 
             ParameterValues.ParameterRecord[] records = layout.Segments;
             records[2].LowerBound = data.BarLayout.MainBarSet.Diameter();
-            records[2].Precision = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.BarLayout.FirstStirrupHook.GetAngle());
-            records[2].Order = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.BarLayout.SecondStirrupHook.GetAngle());
+            records[2].Precision = BarAngles.AngleUtils.ToDegreesRounded(data.BarLayout.FirstStirrupHook.GetAngle());
+            records[2].Order = BarAngles.AngleUtils.ToDegreesRounded(data.BarLayout.SecondStirrupHook.GetAngle());
             records[2].Name = data.BarLayout.MainBar.GetMaterial().GetName();
             records[2].DefaultValue = data.BarLayout.MainBarSet;
             records[2].CurrentValue = data.BarLayout.GetFirstHook();
@@ -820,9 +820,9 @@ namespace BaseControls
         /// section uses four sides in the order H, B, H, B, with at least 2 bars on each side. For
         /// example, BarCountB 1 and BarCountH 3 give {3, 2, 3, 2}.
         /// </summary>
-        private void SetLongitudinalBars(ref Sections.SectionData sectionData, ref RebarData3.BarLayout layout, RebarBendCalc.BendDiameterCalculator calculator, bool ribbed)
+        private void SetLongitudinalBars(ref Sections.SectionData sectionData, ref RebarData.BarLayout layout, RebarBendCalc.BendDiameterCalculator calculator, bool ribbed)
         {
-            ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension;
             ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
             sectionData.Orientation = App.Steps.StepKind.Basic;
             sectionData.Geometry = App.SortOrders.SortOrder.Ascending;
@@ -841,8 +841,8 @@ namespace BaseControls
 
             ParameterValues.ParameterRecord[] records = layout.Segments;
             records[0].LowerBound = data.SectionParams.TopDiameter.Diameter();
-            records[0].Precision = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.SectionParams.TopBarPreset.GetAngle());
-            records[0].Order = LryJXHBevYku0VWUWBA.AngleUtils.ToDegreesRounded(data.SectionParams.StirrupPreset.GetAngle());
+            records[0].Precision = BarAngles.AngleUtils.ToDegreesRounded(data.SectionParams.TopBarPreset.GetAngle());
+            records[0].Order = BarAngles.AngleUtils.ToDegreesRounded(data.SectionParams.StirrupPreset.GetAngle());
             records[0].Name = data.SectionParams.TopBarSelected.GetMaterial().GetName();
             records[0].DefaultValue = data.SectionParams.TopDiameter;
             records[0].CurrentValue = data.SectionParams.TopBarPreset;
@@ -860,7 +860,7 @@ namespace BaseControls
         /// </summary>
         private void SetSectionGeometry(ref Sections.SectionData sectionData)
         {
-            ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension;
             ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
             sectionData.SectionType = (REXSectionType)data.Geometry.SectType;
             sectionData.StrainValues = data.Geometry.Section;
@@ -927,7 +927,7 @@ namespace BaseControls
         /// </summary>
         bool App.Dialogs.IDialogHandler.OnDataLoaded(bool read)
         {
-            ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension;
             if (!read)
             {
                 extension.ReportError(REX.DReinfColumn.Resources.Strings.Texts.ErrorLoadFilesData(), Autodesk.REX.Common.REXErrorLevel.Warning);
@@ -1036,7 +1036,7 @@ namespace BaseControls
         /// returns true, only in the RCad context. The progress display stays visible until the
         /// caller hides it.
         /// </summary>
-        private bool RunInRCad(Sections.SectionData sectionData, RobotReinfSettings settings, SectionModels.SectionData reinforcement, ColumnReinforcement4.ColumnReinforcementExtension extension)
+        private bool RunInRCad(Sections.SectionData sectionData, RobotReinfSettings settings, SectionModels.SectionData reinforcement, ColumnReinforcement.Calculation.ColumnReinforcementExtension extension)
         {
             if (extension.ExtensionContext.Control.RunContext == "RCad")
             {
@@ -1060,7 +1060,7 @@ namespace BaseControls
         /// Writes the bar database name, the shape database name, the code and the object state
         /// into the shared context for RCad. Outside RCad it does nothing and returns false.
         /// </summary>
-        private bool WriteRCadSettings(ColumnReinforcement4.ColumnReinforcementExtension extension)
+        private bool WriteRCadSettings(ColumnReinforcement.Calculation.ColumnReinforcementExtension extension)
         {
             if (extension.ExtensionContext.Control.RunContext == "RCad")
             {

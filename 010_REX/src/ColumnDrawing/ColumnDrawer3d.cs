@@ -12,7 +12,7 @@ using RO3dDataLib;
 using App.Steps;
 using BarShapes;
 using BarZoning;
-using ColumnReinforcement4;
+using ColumnReinforcement.Calculation;
 using GeometryModel;
 using Primitives;
 using ProgressReporting;

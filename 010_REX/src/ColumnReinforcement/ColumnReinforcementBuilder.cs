@@ -9,9 +9,9 @@ using Rcad.Common;
 using RebarGeometry;
 using RebarShapes;
 using REX.Reinforcement;
-using VectorMath2;
+using VectorMath;
 
-namespace iYV6FZjyGcvQI8I5Lf1
+namespace ColumnReinforcement
 {
 	internal class ColumnReinforcementBuilder
 	{
@@ -28,7 +28,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 		/// and L), then builds ties, zones and bars into a new result. T and L sections whose start
 		/// vertex is not found return a result with only SectionType set.
 		/// </summary>
-		public SectionModels.SectionData Calculate(ref Sections.SectionData input, RebarData3.BarLayout layout)
+		public SectionModels.SectionData Calculate(ref Sections.SectionData input, RebarData.BarLayout layout)
 		{
 			this.section = input;
 			this.barLayout = layout;
@@ -1094,7 +1094,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			sz = REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(sz, mult);
 			pt2 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(pt2, sz);
 			vectorOps.SetPoint(points, pointCount, pt2[0], pt2[1], pt2[2]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(points, pointCount, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(points, pointCount, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[0] = this.tieBuilder.GetData();
 			// The tie is given a +Z start direction.
 			this.result.Parts[0].StartPoint = new double[]
@@ -1114,7 +1114,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			{
 				vectorOps.SetPoint(points, i + 1, vectorOps.GetX(this.section.StrainValues, i + 1), vectorOps.GetY(this.section.StrainValues, i + 1), vectorOps.GetZ(this.section.StrainValues, i + 1));
 			}
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(points, this.section.StrainValues.Length / 3, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(points, this.section.StrainValues.Length / 3, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[0] = this.tieBuilder.GetData();
 		}
 
@@ -1137,7 +1137,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			{
 				vectorOps.SetPoint(points, position++, vectorOps.GetX(this.section.StrainValues, i + 1), vectorOps.GetY(this.section.StrainValues, i + 1), vectorOps.GetZ(this.section.StrainValues, i + 1));
 			}
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(points, this.section.StrainValues.Length / 3 + 2, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(points, this.section.StrainValues.Length / 3 + 2, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[0] = this.tieBuilder.GetData();
 		}
 
@@ -1171,7 +1171,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			tiePoints.Add(item2);
 			index = this.WrapIndex(this.StartIndex, 3, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints.ToArray(), 4, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 4, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[0] = this.tieBuilder.GetData();
 			tiePoints = new RCADPointArray();
 			tiePoints.Add(outline[this.StartIndex]);
@@ -1182,7 +1182,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			index = this.WrapIndex(this.StartIndex, 7, outline.Count);
 			tiePoints.Add(outline[index]);
 			tiePoints.Add(outline[this.StartIndex]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints.ToArray(), 4, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 4, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[1] = this.tieBuilder.GetData();
 		}
 
@@ -1213,7 +1213,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			tiePoints.Add(outline[index]);
 			index = this.WrapIndex(this.StartIndex, 4, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints.ToArray(), 6, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 6, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[0] = this.tieBuilder.GetData();
 			tiePoints = new RCADPointArray();
 			tiePoints.Add(outline[this.StartIndex]);
@@ -1226,7 +1226,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			tiePoints.Add(outline[this.StartIndex]);
 			index = this.WrapIndex(this.StartIndex, 1, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints.ToArray(), 6, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 6, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[1] = this.tieBuilder.GetData();
 		}
 
@@ -1254,7 +1254,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			tiePoints.Add(outline[this.StartIndex]);
 			index = this.WrapIndex(this.StartIndex, 1, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints.ToArray(), 4, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 4, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[0] = this.tieBuilder.GetData();
 			tiePoints = new RCADPointArray();
 			index = this.WrapIndex(this.StartIndex, 5, outline.Count);
@@ -1268,7 +1268,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			tiePoints.Add(outline[index]);
 			index = this.WrapIndex(this.StartIndex, 5, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints.ToArray(), 4, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 4, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[1] = this.tieBuilder.GetData();
 		}
 
@@ -1296,7 +1296,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			tiePoints.Add(outline[index]);
 			index = this.WrapIndex(this.StartIndex, 2, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints.ToArray(), 6, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 6, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[0] = this.tieBuilder.GetData();
 			tiePoints = new RCADPointArray();
 			index = this.WrapIndex(this.StartIndex, 4, outline.Count);
@@ -1312,7 +1312,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 			tiePoints.Add(outline[index]);
 			index = this.WrapIndex(this.StartIndex, 5, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints.ToArray(), 6, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 6, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[1] = this.tieBuilder.GetData();
 		}
 
@@ -1427,7 +1427,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 						vectorOps.SetPoint(tiePoints, cornerSlots[i][j], vectorOps.GetX(corner, 1), vectorOps.GetY(corner, 1), level);
 					}
 				}
-				this.tieBuilder = new w57puLBpp8Z7kKECh7Y.DeformedBar(tiePoints, tiePoints.Length / 3, this.section.Orientation == StepKind.DoubleClosed, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+				this.tieBuilder = new DeformedBars.DeformedBar(tiePoints, tiePoints.Length / 3, this.section.Orientation == StepKind.DoubleClosed, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 				this.result.Parts[i] = this.tieBuilder.GetData();
 			}
 		}
@@ -1638,7 +1638,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 
 		private Sections.SectionData section;
 
-		private RebarData3.BarLayout barLayout;
+		private RebarData.BarLayout barLayout;
 
 		private SectionModels.SectionData result;
 
@@ -1648,7 +1648,7 @@ namespace iYV6FZjyGcvQI8I5Lf1
 
 		private static SectionSolving.SectionSolver solver = new SectionSolving.SectionSolver();
 
-		private w57puLBpp8Z7kKECh7Y.DeformedBar tieBuilder;
+		private DeformedBars.DeformedBar tieBuilder;
 
 		private ZoneLayout zoneLayout;
 

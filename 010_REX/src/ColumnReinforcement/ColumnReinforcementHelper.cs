@@ -1,4 +1,4 @@
-namespace LryJXHBevYku0VWUWBA
+namespace BarAngles
 {
     using System;
 
@@ -399,7 +399,7 @@ namespace ColumnReinforcement
                             // 0.016 and 0.5 becomes 0.0127.
                             bar.Diameter(barNorm.GetSteelDiam(i, j) * (metric ? 0.001 : 0.0254));
 
-                            Materials2.Material2 type = new Materials2.Material2();
+                            Materials.Material2 type = new Materials.Material2();
                             type.SetName(barNorm.GetSteel(i));
 
                             GroupedUnitModel.RebarBend steel = new GroupedUnitModel.RebarBend(0, 0, 0, type);
@@ -429,8 +429,8 @@ namespace ColumnReinforcement
                     String s;
                     // The angle is passed in radians because the display conversion starts from
                     // base units.
-                    s = units.DisplayTextFromBase(LryJXHBevYku0VWUWBA.MathConstants.ToRadians(hookAngle), REX.Common.REXUnits.EnumUnits.Dimensions_Angle, true);
-                    lists.AddPoint(new PlainUnitModel.RebarHook(s, LryJXHBevYku0VWUWBA.MathConstants.ToRadians(hookAngle), 0));
+                    s = units.DisplayTextFromBase(BarAngles.MathConstants.ToRadians(hookAngle), REX.Common.REXUnits.EnumUnits.Dimensions_Angle, true);
+                    lists.AddPoint(new PlainUnitModel.RebarHook(s, BarAngles.MathConstants.ToRadians(hookAngle), 0));
                 }
             }
 

@@ -2,7 +2,7 @@ using System;
 using System.Windows.Forms;
 
 using REX.Common;
-using ColumnReinforcement4;
+using ColumnReinforcement.Calculation;
 using ReinforcedColumn;
 
 namespace ColumnSectionGeometry

@@ -12,7 +12,7 @@ namespace RebarExport {
       /// belongs with index k in the other. Both are passed by ref because a new, longer array
       /// replaces each one.
       /// </summary>
-      private int FindOrAddBar(ref RebarData3.BarLayout layout, ref RCAD_DB_Bar[] bars, bool isStirrup, RebarModel.BarSet barSet, GroupedUnitModel.RebarBend bend, PlainUnitModel.RebarHook startHook, PlainUnitModel.RebarHook endHook)
+      private int FindOrAddBar(ref RebarData.BarLayout layout, ref RCAD_DB_Bar[] bars, bool isStirrup, RebarModel.BarSet barSet, GroupedUnitModel.RebarBend bend, PlainUnitModel.RebarHook startHook, PlainUnitModel.RebarHook endHook)
       {
          double diameter = barSet.Diameter();
          double bendDiameter = 0.0;
@@ -143,7 +143,7 @@ namespace RebarExport {
          description = null;
          converter.Close();
       }
-      private bool WriteLayout(SectionModels.SectionData section, RebarData3.BarLayout layout)
+      private bool WriteLayout(SectionModels.SectionData section, RebarData.BarLayout layout)
       {
          return WriteLayoutNamed(section, layout, BarCatalog.BarLibraryName);
       }
@@ -151,9 +151,9 @@ namespace RebarExport {
       /// Main bars, stirrups and extra bars each take their type and hooks from the layout record
       /// chosen by their first element. Every later element in the same group reuses that type.
       /// </summary>
-      private bool WriteLayoutNamed(SectionModels.SectionData section, RebarData3.BarLayout layout, string libraryName)
+      private bool WriteLayoutNamed(SectionModels.SectionData section, RebarData.BarLayout layout, string libraryName)
       {
-         ColumnReinforcement4.ColumnReinforcementExtension extension = ThisExtension as ColumnReinforcement4.ColumnReinforcementExtension;
+         ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = ThisExtension as ColumnReinforcement.Calculation.ColumnReinforcementExtension;
          ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
          RebarPlacement.RebarPlacer placer = new RebarPlacement.RebarPlacer(libraryName, BarCatalog.HookAngles());
          REX.ContentGenerator.Families.REXFamilyType_RebarBarType barFamily = null;
@@ -233,9 +233,9 @@ namespace RebarExport {
       /// and the bend steel. Hook families are created empty here instead of being converted from
       /// Revit hook types.
       /// </summary>
-      private bool WriteLayoutFamilies(SectionModels.SectionData section, RebarData3.BarLayout layout, string libraryName)
+      private bool WriteLayoutFamilies(SectionModels.SectionData section, RebarData.BarLayout layout, string libraryName)
       {
-         ColumnReinforcement4.ColumnReinforcementExtension extension = ThisExtension as ColumnReinforcement4.ColumnReinforcementExtension;
+         ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = ThisExtension as ColumnReinforcement.Calculation.ColumnReinforcementExtension;
          ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
          RebarPlacement.RebarPlacer placer = new RebarPlacement.RebarPlacer(libraryName, BarCatalog.HookAngles());
          REX.ContentGenerator.Converters.REXFamilyConverter converter = new REX.ContentGenerator.Converters.REXFamilyConverter();
@@ -326,7 +326,7 @@ namespace RebarExport {
          placer.Release();
          return true;
       }
-      private bool UpdateLayout(RebarData3.BarLayout layout)
+      private bool UpdateLayout(RebarData.BarLayout layout)
       {
          return UpdateLayoutNamed(layout, BarCatalog.BarLibraryName);
       }
@@ -335,9 +335,9 @@ namespace RebarExport {
       /// a named shape. If no shape is found, it falls back to the layout record for its variant or
       /// kind.
       /// </summary>
-      private bool UpdateLayoutNamed(RebarData3.BarLayout layout, string libraryName)
+      private bool UpdateLayoutNamed(RebarData.BarLayout layout, string libraryName)
       {
-         ColumnReinforcement4.ColumnReinforcementExtension extension = ThisExtension as ColumnReinforcement4.ColumnReinforcementExtension;
+         ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = ThisExtension as ColumnReinforcement.Calculation.ColumnReinforcementExtension;
          ReinforcedColumn.ColumnReinforcementData data = extension.GetExtensionData();
          RebarPlacement.RebarPlacer placer = new RebarPlacement.RebarPlacer(libraryName, BarCatalog.HookAngles());
          REX.ContentGenerator.Converters.REXFamilyConverter converter = new REX.ContentGenerator.Converters.REXFamilyConverter();

@@ -19,8 +19,8 @@ using App.Views;
 using CoverModel;
 using Diagnostics;
 using Helpers;
-using Materials3;
-using Sections2;
+using Materials;
+using Sections;
 
 namespace ConcreteElements
 {

@@ -2,7 +2,7 @@ using Autodesk.REX.Common;
 using Autodesk.REX.Controls.Common;
 using REX.Common;
 
-namespace L6TGQeUycXCEQEATQf
+namespace DimensionEditing
 {
     /// <summary>
     /// The edit boxes of a page kept by number (0 to count - 1), each registered with the

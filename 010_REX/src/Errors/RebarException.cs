@@ -1,6 +1,6 @@
 using System;
 
-namespace Errors2
+namespace Errors
 {
 	/// <summary>
 	/// Error type raised for rebar processing failures.

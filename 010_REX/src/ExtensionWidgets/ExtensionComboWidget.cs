@@ -6,7 +6,7 @@ namespace ExtensionWidgets
     /// <summary>
     /// Placeholder класс для модели REX
     /// </summary>
-    internal class ExtensionComboWidget : BaseControls.ColumnReinforcementExtension, YxMnRFDBY30fQ1Yo6mR.IExtensionHost
+    internal class ExtensionComboWidget : BaseControls.ColumnReinforcementExtension, ExtensionWidgets.IExtensionHost
     {
         /// <summary>
         /// All behaviour comes from the base class; this type only joins it to the host interface.

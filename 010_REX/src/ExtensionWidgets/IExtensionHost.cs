@@ -1,4 +1,4 @@
-namespace YxMnRFDBY30fQ1Yo6mR
+namespace ExtensionWidgets
 {
     /// <summary>
     /// Marks the analysis program's handler that serves the extension's API context

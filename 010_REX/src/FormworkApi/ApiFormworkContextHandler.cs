@@ -2,9 +2,9 @@ namespace FormworkApi
 {
     /// <summary>
     /// The detailing-host handler in API context: the same work as
-    /// ColumnReinforcement3.ReinforcementExtension, which draws the column without the dialog.
+    /// ColumnReinforcement.Detailing.ReinforcementExtension, which draws the column without the dialog.
     /// </summary>
-    internal class ApiFormworkContextHandler : ColumnReinforcement3.ReinforcementExtension
+    internal class ApiFormworkContextHandler : ColumnReinforcement.Detailing.ReinforcementExtension
     {
         public ApiFormworkContextHandler(REX.Common.REXExtension Extension)
             : base(Extension)

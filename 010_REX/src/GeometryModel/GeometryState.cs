@@ -78,7 +78,7 @@ namespace GeometryModel
                     // Curves are flat x,y,z arrays; a 9-element array gives (9 + 1) / 3 = 3
                     // points.
                     int nPts = (a.PrimaryCurve.Length + 1) / 3;
-                    var helper = new VectorMath2.VectorOps();
+                    var helper = new VectorMath.VectorOps();
                     // Segment lengths are compared rather than coordinates, so two curves that
                     // differ only by a rigid move still compare equal.
                     for (int i = 0; i < nPts - 1; i++)   // The first point is the given point
@@ -94,7 +94,7 @@ namespace GeometryModel
                     if (a.SecondaryCurve.Length != b.SecondaryCurve.Length) return false;
 
                     int nPts = (a.SecondaryCurve.Length + 1) / 3;
-                    var helper = new VectorMath2.VectorOps();
+                    var helper = new VectorMath.VectorOps();
                     for (int i = 0; i < nPts - 1; i++)   // The first point is the given point
                     {
                         double d1 = helper.DistanceBetweenPoints(a.SecondaryCurve, i + 1, i + 2);

@@ -1,7 +1,5 @@
 using System;
 using Materials;
-using Materials2;
-using Materials3;
 using SteelData;
 
 namespace GroupedUnitModel {

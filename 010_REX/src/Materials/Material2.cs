@@ -1,7 +1,7 @@
 using System;
 using App.Families;
 
-namespace Materials2 {
+namespace Materials {
     /// <summary>
     /// Material record compared by value through == and !=; the five fields together define
     /// equality.

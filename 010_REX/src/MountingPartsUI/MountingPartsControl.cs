@@ -11,7 +11,7 @@ using REX.Common;
 using REX.Common.Geometry;
 
 using App.Lookups;
-using ColumnReinforcement4;
+using ColumnReinforcement.Calculation;
 using ControlHelpers;
 using GridCells;
 using RebarExport;

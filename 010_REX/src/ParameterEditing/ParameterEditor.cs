@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using App.MountParams;
 using Autodesk.REX.Controls;
 using Autodesk.REX.Controls.Common;
-using ColumnReinforcement4;
+using ColumnReinforcement.Calculation;
 using PropertyGridExtensions;
 using REX.Common.Revit.Concrete;
 using REX.DReinfColumn.Resources.Strings;

@@ -45,7 +45,7 @@ namespace RcadExport
 					// SortedList.Add throws if the key is already there, so a second Run with the
 					// same list ends in the catch below and nothing is drawn.
 					a.Add("DRAWINGDATA", rCADDrawingData);
-					ProgressReporting.ProgressReporter value = new RebarPlacement2.RebarLayoutPlacer(rcadSystem, a, Rcad.Common.EUnit.M, Rcad.Common.EUnit.KG, this, debugMode);
+					ProgressReporting.ProgressReporter value = new RebarPlacement.RebarLayoutPlacer(rcadSystem, a, Rcad.Common.EUnit.M, Rcad.Common.EUnit.KG, this, debugMode);
 					reporter = value;
 					rcadSystem.Tool.Activate();
 					if (debugMode && flag)

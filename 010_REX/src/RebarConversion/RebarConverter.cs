@@ -26,7 +26,7 @@ namespace RebarConversion
         eRobotRnfShapeCode shapeCode;
 
         Geometry.AngleMath angleMath;
-        VectorMath2.VectorOps vectorOps;
+        VectorMath.VectorOps vectorOps;
         REX.Common.Robot.RobotReinfSettings settings;
         TransformDbl transform = null;
 
@@ -41,7 +41,7 @@ namespace RebarConversion
             sectionHeight = _SectionH;
             shapeCode = _Code;
             angleMath = new Geometry.AngleMath();
-            vectorOps = new VectorMath2.VectorOps();
+            vectorOps = new VectorMath.VectorOps();
             settings = _Settings;
         }
 
@@ -53,7 +53,7 @@ namespace RebarConversion
             transform = _Tran;
             shapeCode = _Code;
             angleMath = new Geometry.AngleMath();
-            vectorOps = new VectorMath2.VectorOps();
+            vectorOps = new VectorMath.VectorOps();
             settings = _Settings;
         }
 

@@ -5,7 +5,7 @@ namespace RebarData
     /// <summary>
     /// Per-bar arrays are indexed in parallel by bar index.
     /// </summary>
-    internal class RebarBarData : RebarShapes2.RebarBase
+    internal class RebarBarData : RebarShapes.RebarBase
     {
         public RebarModel.BarSet[] Segments;
         public PlainUnitModel.RebarHook[] Bars;

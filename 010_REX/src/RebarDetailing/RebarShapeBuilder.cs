@@ -13,7 +13,7 @@ using RebarShapeLoad;
 using RebarShapeRules;
 using RobotGeometry;
 using Stirrups;
-using VectorMath2;
+using VectorMath;
 
 namespace RebarDetailing
 {

@@ -2,7 +2,7 @@ using System.Collections.Generic;
 using Autodesk.REX.Common;
 using REX.Common.Robot;
 using GeometryModel;
-using Materials3;
+using Materials;
 using Primitives;
 using RebarBars;
 using RebarGeometry;
@@ -57,7 +57,7 @@ namespace RebarExport
         /// The import of the analysis program's column bars into the section: its source is not in
         /// the project, so nothing is imported (false, empty lists).
         /// </summary>
-        private bool TryBuildReinforcement(Sections.SectionData section, iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder builder,
+        private bool TryBuildReinforcement(Sections.SectionData section, ColumnReinforcement.ColumnReinforcementBuilder builder,
             out List<PointPattern> patterns, out List<GeometryState> geometryStates, out List<List<ProfilePoint>> profiles,
             out List<SteelMaterial> steelMaterials, out MaterialData materialData, out List<RebarBar> robotBars,
             out List<StirrupShape> stirrups, out bool fromRst)

@@ -13,13 +13,13 @@ using REX.Common.Robot;
 using REX.DReinfColumn.Resources.Strings;
 using App.Dialogs;
 using App.Zoning;
-using RebarData3;
-using ColumnReinforcement4;
+using RebarData;
+using ColumnReinforcement.Calculation;
 using ConcreteElements;
 using GeometryModel;
-using iYV6FZjyGcvQI8I5Lf1;
+using ColumnReinforcement;
 using Logging;
-using Materials3;
+using Materials;
 using MountingParts;
 using Primitives;
 using RebarBars;
@@ -30,7 +30,7 @@ using ReinforcedColumn;
 using RobotRebarExport;
 using SteelData;
 using Stirrups;
-using VectorMath2;
+using VectorMath;
 
 using RevitUtility = REX.Common.Revit.Geometry.REXGeomUtility;
 using ParameterState = REX.Common.REXParameter.ParameterState;
@@ -54,7 +54,7 @@ namespace RebarExport
 
             // Binding para la creación de datos de muestra en el caso de solo querer armar pilares
             // No se realiza conexión con Robot ni se lleva a cabo el calculo de posiciones de armado.
-            iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder builder = new iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder();
+            ColumnReinforcement.ColumnReinforcementBuilder builder = new ColumnReinforcement.ColumnReinforcementBuilder();
 
             Rcad.Common.RCAD_DB_Bar[] bars = null;
 

@@ -13,7 +13,7 @@ using REX.Common.Geometry;
 using App.ItemKinds;
 using App.Roles;
 using Primitives;
-using ColumnReinforcement4;
+using ColumnReinforcement.Calculation;
 
 namespace RebarExport 
 {
@@ -41,13 +41,13 @@ namespace RebarExport
 
             for (int i = 0; i < barTypes.Count; i++)
             {
-                Materials2.Material2 material = this.BarCatalog.GetSteelMaterial(barTypes[i]);
+                Materials.Material2 material = this.BarCatalog.GetSteelMaterial(barTypes[i]);
 
                 // A missing or empty-named material is replaced with a placeholder material that
                 // carries a localized name.
                 if (material == null || material.GetName() == "")
                 {
-                    material = new Materials2.Material2();
+                    material = new Materials.Material2();
                     material.SetName(REX.DReinfColumn.Resources.Strings.Texts.FormTypeMaterialNull());
                 }
 
@@ -156,7 +156,7 @@ namespace RebarExport
         /// <param name="bars">bars of the column</param>
         /// <param name="extension">Extension</param>
         /// <param name="generateSecondary">If true the secondary reinforcement is generated too</param>
-        private void ReinforceBars(SectionModels.SectionData reinforcement, Sections.SectionData sectionParams, RebarData3.BarLayout layout, Rcad.Common.RCAD_DB_Bar[] bars, ColumnReinforcementExtension extension, bool generateSecondary )
+        private void ReinforceBars(SectionModels.SectionData reinforcement, Sections.SectionData sectionParams, RebarData.BarLayout layout, Rcad.Common.RCAD_DB_Bar[] bars, ColumnReinforcementExtension extension, bool generateSecondary )
         {                        
             // Post-generation correction is switched on only when ManagedRebars holds at least one
             // item. It is reset to false first so that a previous run does not carry the setting

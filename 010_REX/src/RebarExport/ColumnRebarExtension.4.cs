@@ -10,7 +10,7 @@ namespace RebarExport
         /// <summary>Задать основные параметры</summary>
         /// <param name="tPar">Возращаемые основные параметры армирования</param>
         /// <param name="column">Строительная конструкция</param>
-        private void SetBaseParameters(ref Sections.SectionData tPar, ColumnReinforcement4.ColumnReinforcementExtension column)
+        private void SetBaseParameters(ref Sections.SectionData tPar, ColumnReinforcement.Calculation.ColumnReinforcementExtension column)
         {
             double[] center = new double[3];
 
@@ -169,7 +169,7 @@ namespace RebarExport
         /// <param name="dv">Возращаемые параметры продольных стержней</param>
         /// <param name="rinf">Возращаемые параметры армирования</param>
         /// <param name="column">Строительная конструкция</param>
-        private void BuildStirrups(ref Sections.SectionData tPar, ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
+        private void BuildStirrups(ref Sections.SectionData tPar, ref RebarData.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement.Calculation.ColumnReinforcementExtension column)
         {
             ReinforcedColumn.ColumnReinforcementData oef = column.GetExtensionData();
 
@@ -198,7 +198,7 @@ namespace RebarExport
                 }
             }
 
-            Materials2.Material2 nd = cs.TopBarSelected.GetMaterial();
+            Materials.Material2 nd = cs.TopBarSelected.GetMaterial();
             if (tPar.SectionType != REXSectionType.REXST_Circle)
             {
                 // Four sides: 0 and 1 come from the side and top cover, and 2 and 3 repeat them
@@ -238,7 +238,7 @@ namespace RebarExport
         /// <param name="dv">Возращаемые параметры продольных стержней</param>
         /// <param name="rinf">Возращаемые параметры армирования</param>
         /// <param name="column">Строительная конструкция</param>
-        private void BuildColumnBars(ref Sections.SectionData tPar, ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
+        private void BuildColumnBars(ref Sections.SectionData tPar, ref RebarData.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement.Calculation.ColumnReinforcementExtension column)
         {
             ReinforcedColumn.ColumnReinforcementData oef = column.GetExtensionData();
 
@@ -290,7 +290,7 @@ namespace RebarExport
         /// <param name="dv">Возращаемые параметры продольных стержней</param>
         /// <param name="rinf">Возращаемые параметры армирования</param>
         /// <param name="column">Строительная конструкция</param>
-        private void BuildBeamBars(ref Sections.SectionData tPar, ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
+        private void BuildBeamBars(ref Sections.SectionData tPar, ref RebarData.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement.Calculation.ColumnReinforcementExtension column)
         {
             ReinforcedColumn.ColumnReinforcementData oef = column.GetExtensionData();
 
@@ -321,7 +321,7 @@ namespace RebarExport
         /// <param name="dv">Возращаемые параметры продольных стержней</param>
         /// <param name="rinf">Возращаемые параметры армирования</param>
         /// <param name="column">Строительная конструкция</param>
-        private void BuildSpanBars(ref Sections.SectionData tPar, ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
+        private void BuildSpanBars(ref Sections.SectionData tPar, ref RebarData.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement.Calculation.ColumnReinforcementExtension column)
         {
             ReinforcedColumn.ColumnReinforcementData oef = column.GetExtensionData();
 
@@ -392,7 +392,7 @@ namespace RebarExport
         /// <param name="cp">Слои арматуры</param>
         /// <param name="dv">Возращаемые параметры продольных стержней</param>
         /// <param name="rinf">Возращаемые параметры армирования</param>
-        private void ProcessBarLists(ref List<RebarGeometry.PointPattern> bd, ref List<GeometryModel.GeometryState> rn, ref List<SteelData.SteelMaterial> cp, ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf)
+        private void ProcessBarLists(ref List<RebarGeometry.PointPattern> bd, ref List<GeometryModel.GeometryState> rn, ref List<SteelData.SteelMaterial> cp, ref RebarData.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf)
         {
             // Updated items are collected in new lists and then written back into the same list
             // objects, so the caller's references see the changes. This works whether the items
@@ -454,7 +454,7 @@ namespace RebarExport
         /// <param name="dv">Возращаемые параметры продольных стержней</param>
         /// <param name="rinf">Возращаемые параметры армирования</param>
         /// <param name="column">Строительная конструкция</param>
-        private void BuildHookedBars(ref Sections.SectionData tPar, ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
+        private void BuildHookedBars(ref Sections.SectionData tPar, ref RebarData.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement.Calculation.ColumnReinforcementExtension column)
         {
             ReinforcedColumn.ColumnReinforcementData oef = column.GetExtensionData();
 
@@ -473,7 +473,7 @@ namespace RebarExport
                 rebEnd = this.BarCatalog.GetHookStyle(startHook);
             }
 
-            Materials2.Material2 nd = cs.BottomBarSelected.GetMaterial();
+            Materials.Material2 nd = cs.BottomBarSelected.GetMaterial();
 
             tPar.Shape = (App.Roles.RoleKind)cs.BarShape;
             tPar.Spacing = cs.SpacingStart;
@@ -498,7 +498,7 @@ namespace RebarExport
         /// <param name="dv">Возращаемые параметры продольных стержней</param>
         /// <param name="rinf">Возращаемые параметры армирования</param>
         /// <param name="column">Строительная конструкция</param>
-        private void BuildCrossBars(ref Sections.SectionData tPar, ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement4.ColumnReinforcementExtension column)
+        private void BuildCrossBars(ref Sections.SectionData tPar, ref RebarData.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, ColumnReinforcement.Calculation.ColumnReinforcementExtension column)
         {
             ReinforcedColumn.ColumnReinforcementData oef = column.GetExtensionData();
 
@@ -516,7 +516,7 @@ namespace RebarExport
                 rebEnd = this.BarCatalog.GetHookStyle(endHook);
             }
 
-            Materials2.Material2 nd = cs.MainBar.GetMaterial();
+            Materials.Material2 nd = cs.MainBar.GetMaterial();
 
             tPar.Orientation = (App.Steps.StepKind)cs.LayoutType;
 
@@ -578,7 +578,7 @@ namespace RebarExport
         /// <param name="cp">Слои арматуры</param>
         /// <param name="dv">Возращаемые параметры продольных стержней</param>
         /// <param name="rinf">Возращаемые параметры армирования</param>
-        private void ProcessHookedBarLists(ref List<RebarGeometry.PointPattern> bd, ref List<GeometryModel.GeometryState> rn, ref List<SteelData.SteelMaterial> cp, ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf)
+        private void ProcessHookedBarLists(ref List<RebarGeometry.PointPattern> bd, ref List<GeometryModel.GeometryState> rn, ref List<SteelData.SteelMaterial> cp, ref RebarData.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf)
         {
             Autodesk.Revit.DB.Structure.RebarBarType barType;
 
@@ -608,7 +608,7 @@ namespace RebarExport
 
                 // One bend is built from the item's width used for all three of its dimensions,
                 // with the material found by the layer name.
-                GroupedUnitModel.RebarBend parambd = new GroupedUnitModel.RebarBend(item.Width, item.Width, item.Width, (Materials2.Material2)layerStyle);
+                GroupedUnitModel.RebarBend parambd = new GroupedUnitModel.RebarBend(item.Width, item.Width, item.Width, (Materials.Material2)layerStyle);
 
                 string layerName = this.GetLocalizedDescription(item.Radius, layer);
 
@@ -653,7 +653,7 @@ namespace RebarExport
 
                 var layerStyle = this.FindItemByName(cp, layer);
 
-                GroupedUnitModel.RebarBend param = new GroupedUnitModel.RebarBend(item.OriginY, item.OriginY, item.OriginY, (Materials2.Material2)layerStyle);
+                GroupedUnitModel.RebarBend param = new GroupedUnitModel.RebarBend(item.OriginY, item.OriginY, item.OriginY, (Materials.Material2)layerStyle);
 
                 string layerName = this.GetLocalizedDescription(item.OriginX, layer);
 
@@ -697,7 +697,7 @@ namespace RebarExport
 
         /// <summary>Рассчитать и показать данные</summary>
         /// <param name="material">Параметры материала</param>
-        private void ExportAllSections(ref Materials3.MaterialData material)
+        private void ExportAllSections(ref Materials.MaterialData material)
         {
             // Applies the same concrete material to every entry in the model.
             for (int i = 0; i < this.ColumnModel.GetEntryCount(); i++)
@@ -715,7 +715,7 @@ namespace RebarExport
         /// <param name="startHook">Тип верхних крюков стержней</param>
         /// <param name="endHook">Тип нижних крюков стержней</param>
         /// <returns>Индекс стержней</returns>
-        private int FindOrAddBarEntry(ref RebarData3.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, string layer, Autodesk.Revit.DB.Structure.RebarStyle rebEnd, Autodesk.Revit.DB.Structure.RebarBarType barType, Autodesk.Revit.DB.Structure.RebarHookType startHook, Autodesk.Revit.DB.Structure.RebarHookType endHook)
+        private int FindOrAddBarEntry(ref RebarData.BarLayout dv, ref Rcad.Common.RCAD_DB_Bar[] rinf, string layer, Autodesk.Revit.DB.Structure.RebarStyle rebEnd, Autodesk.Revit.DB.Structure.RebarBarType barType, Autodesk.Revit.DB.Structure.RebarHookType startHook, Autodesk.Revit.DB.Structure.RebarHookType endHook)
         {
             // A placeholder material name is replaced by the bar type's own material. An empty
             // result then falls back to the localized empty-material text.

@@ -6,7 +6,7 @@ using REX.ContentGenerator.Geometry;
 using App.Dialogs;
 using App.ItemKinds;
 using App.Zoning;
-using ColumnReinforcement4;
+using ColumnReinforcement.Calculation;
 using GeometryModel;
 using GroupedUnitModel;
 using PlainUnitModel;
@@ -17,7 +17,7 @@ using RebarModel;
 using ReinforcedColumn;
 using SteelData;
 using Stirrups;
-using RebarData3;
+using RebarData;
 namespace RebarExport
 {
     internal partial class ColumnRebarExtension : REXExtensionObject, IDialogHandler

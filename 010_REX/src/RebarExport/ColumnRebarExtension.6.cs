@@ -27,8 +27,8 @@ using ParameterValues;
 using ReinforcedColumn;
 using GeometryModel;
 using RebarGeometry;
-using RebarData3;
-using ColumnReinforcement4;
+using RebarData;
+using ColumnReinforcement.Calculation;
 
 namespace RebarExport
 {
@@ -677,8 +677,8 @@ namespace RebarExport
 		{
 			ColumnReinforcementExtension extension = (ColumnReinforcementExtension)ThisExtension;
 			SectionModels.SectionData sectionModel = default(SectionModels.SectionData);
-			iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder calculator = new iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder();
-			VectorMath2.VectorOps vectorOps = new VectorMath2.VectorOps();
+			ColumnReinforcement.ColumnReinforcementBuilder calculator = new ColumnReinforcement.ColumnReinforcementBuilder();
+			VectorMath.VectorOps vectorOps = new VectorMath.VectorOps();
 			RCAD.RCAD_DB_Bar[] bars = null;
 			BarLayout layout = default(BarLayout);
 			// On the first call with extended data, the catalog and data are restored once;

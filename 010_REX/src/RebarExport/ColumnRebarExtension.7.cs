@@ -13,12 +13,11 @@ namespace RebarExport
 
 	using App.Dialogs;
 	using App.Levels;
-	using ColumnReinforcement4;
+	using ColumnReinforcement.Calculation;
 	using ReinforcedColumn;
 	using Sections;
-	using Sections2;
 	using Stirrups;
-	using iYV6FZjyGcvQI8I5Lf1;
+	using ColumnReinforcement;
 
 	using ParameterState = REX.Common.REXParameter.ParameterState;
 
@@ -672,7 +671,7 @@ namespace RebarExport
 		/// <param name="section">Данные сечения.</param>
 		/// <param name="calculator">Расчет размеров сечения.</param>
 		/// <returns>Успешно ли выполнена трансформация.</returns>
-		private bool TransformSectionGeometry(SectionData section, iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder calculator)
+		private bool TransformSectionGeometry(SectionData section, ColumnReinforcement.ColumnReinforcementBuilder calculator)
 		{
 			ColumnReinforcementExtension extension = (ColumnReinforcementExtension)ThisExtension;
 

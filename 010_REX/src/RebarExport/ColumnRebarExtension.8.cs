@@ -12,11 +12,11 @@ using REX.DReinfColumn;
 using REX.DReinfColumn.Resources;
 
 using App.Dialogs;
-using ColumnReinforcement4;
+using ColumnReinforcement.Calculation;
 using ConcreteElements;
 using GeometryModel;
-using iYV6FZjyGcvQI8I5Lf1;
-using Materials3;
+using ColumnReinforcement;
+using Materials;
 using RebarBars;
 using RebarDetailing;
 using RebarGenerator;
@@ -24,7 +24,7 @@ using RebarGeometry;
 using RebarLengths;
 using RebarShapeLoad;
 using ReinforcedColumn;
-using RebarData3;
+using RebarData;
 using RobotGeometry;
 using RobotRebarExport;
 using Stirrups;
@@ -41,7 +41,7 @@ namespace RebarExport
 		/// Bars are written only when writeReinforcement is set and either forceWrite is set or a
 		/// current column already exists.
 		/// </summary>
-		bool BuildRobotColumn(Sections.SectionData section, Rcad.Common.RCAD_DB_Bar[] bars, SectionModels.SectionData model, RebarData3.BarLayout layout, ColumnReinforcementExtension extension, bool writeReinforcement, bool forceWrite, MaterialData material, iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder calculator)
+		bool BuildRobotColumn(Sections.SectionData section, Rcad.Common.RCAD_DB_Bar[] bars, SectionModels.SectionData model, RebarData.BarLayout layout, ColumnReinforcementExtension extension, bool writeReinforcement, bool forceWrite, MaterialData material, ColumnReinforcement.ColumnReinforcementBuilder calculator)
 		{
 			// Reading RobotApplication can throw when Robot is not running, so any exception
 			// counts as "not available" rather than surfacing.

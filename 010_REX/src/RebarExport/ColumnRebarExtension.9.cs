@@ -14,8 +14,8 @@ using PlainUnitModel;
 using ReinforcedColumn;
 using GeometryModel;
 using RebarGeometry;
-using ColumnReinforcement4;
-using nVXcybVvWTGsy91tKen;
+using ColumnReinforcement.Calculation;
+using RebarGenerator;
 
 using Autodesk.RO.Ge.Interop;
 
@@ -34,7 +34,7 @@ namespace RebarExport
             REXFamilyConverter familyConverter = new REXFamilyConverter();
             familyConverter.Settings.DatabaseAccess = EDBAccess.Full;
             REXRebarBarTypeDescription desc = new REXRebarBarTypeDescription(comment);                
-            desc.Directory = ((nVXcybVvWTGsy91tKen.DirectoryProvider)BarCatalog).HookAngles();
+            desc.Directory = ((RebarGenerator.DirectoryProvider)BarCatalog).HookAngles();
 
             ColumnReinforcementData extensionData = ((ColumnReinforcementExtension)this.ThisExtension).GetExtensionData();
             ColumnReinforcementData.AddedReinforcement addedBars = extensionData.AddedBars;

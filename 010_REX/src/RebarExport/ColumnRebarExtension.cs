@@ -59,7 +59,7 @@ namespace RebarExport
 
         private bcl.RCColumn CurrentColumn;
 
-        private ColumnReinforcement4.ColumnReinforcementExtension Host;
+        private ColumnReinforcement.Calculation.ColumnReinforcementExtension Host;
 
         private bool IsModelChanged;
         private bool IsDialogShown;
@@ -92,12 +92,12 @@ namespace RebarExport
             
             ShowProgress = true;
 
-            Host = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
+            Host = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension;
         }
 
         public virtual void ShowValidationErrors()
         {
-            ColumnReinforcement4.ColumnReinforcementExtension rexext = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension rexext = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension;
             rexext.ExtensionContext.Control.ShowErrorsDialog = false;
             if (ValidateAndBuildRebar(rexext.ExtensionContext.Control.RunContext))
             {
@@ -112,7 +112,7 @@ namespace RebarExport
             string useresettings_culturename = "";
             bool skipToSettings = false;
 
-            ColumnReinforcement4.ColumnReinforcementExtension rexext = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension rexext = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension;
 
             ManagedRebars.Clear();
             ExistingRebars.Clear();
@@ -343,7 +343,7 @@ namespace RebarExport
                 Autodesk.REX.Common.REXContext context = ThisExtension.ThisApplication.Context2;
                 // Read before the settings are overwritten. An existing reinforcement object
                 // forces IsReinfObject to true even when no rebars were collected.
-                bool useLegacyLoad = (ThisExtension as ColumnReinforcement4.ColumnReinforcementExtension).GetExtensionData().HasReinfObject;
+                bool useLegacyLoad = (ThisExtension as ColumnReinforcement.Calculation.ColumnReinforcementExtension).GetExtensionData().HasReinfObject;
                 RobotSettings.Read(ref context);
                 {
                     RobotSettings.REXdiams = GetRebarDiameters();
@@ -402,7 +402,7 @@ namespace RebarExport
 
         public virtual bool OnDataLoaded(bool loaded)
         {
-            var rexext = (ColumnReinforcement4.ColumnReinforcementExtension)(ThisExtension);
+            var rexext = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)(ThisExtension);
 
             // Data that is not loaded, or whose geometry fails validation, gets the same
             // stop-level error and returns false.
@@ -460,7 +460,7 @@ namespace RebarExport
 
         public virtual void OnSetDialogs()
         {
-            ColumnReinforcement4.ColumnReinforcementExtension rexext = (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension rexext = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension;
             RefreshRebarModel(rexext.GetExtensionData());
         }
 

@@ -21,9 +21,9 @@ using PlainUnitModel;
 using Helpers;
 using SteelData;
 using App.ItemKinds;
-using RebarShapes2;
+using RebarShapes;
 
-namespace nVXcybVvWTGsy91tKen
+namespace RebarGenerator
 {
 	internal class DirectoryProvider : REXExtensionObject
 	{

@@ -22,7 +22,7 @@ using App.RevitGeometry;
 
 namespace RebarGenerator
 {
-  internal class RebarContentGenerator : nVXcybVvWTGsy91tKen.DirectoryProvider
+  internal class RebarContentGenerator : RebarGenerator.DirectoryProvider
   {
     const bool bTryArea = true;
 
@@ -1737,7 +1737,7 @@ namespace RebarGenerator
     /// This creates area reinforcement over a closed outline. Each top and bottom direction is
     /// given spacing, bar type and hook type, or switched off when its bar type is missing.
     /// </summary>
-    private bool CreateAreaReinforcement(RebarShapes2.RebarBase areaItem, double spacing1, double spacing2, int nDirection)
+    private bool CreateAreaReinforcement(RebarShapes.RebarBase areaItem, double spacing1, double spacing2, int nDirection)
     {
       CurveArray curves = new CurveArray();
       // The points are treated as a closed loop: the last point connects back to the first. Edges

@@ -128,8 +128,8 @@ namespace RebarGeometry
                     // Example: 9 values give (9+1)/3 = 3 points and 2 segment lengths to compare.
                     int pointCount = (a.Points.Length + 1) / 3;   // 点データの数
 
-                    VectorMath2.VectorOps vectorOps =
-                        new VectorMath2.VectorOps();
+                    VectorMath.VectorOps vectorOps =
+                        new VectorMath.VectorOps();
                     for (System.Int32 i = 0; i < pointCount - 1; i++)
                     {
                         // Segment indices start at 1, matching the point numbering used by

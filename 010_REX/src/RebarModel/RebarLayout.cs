@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Linq;
 using RobotGeometry;
 
-namespace RebarModel2
+namespace RebarModel
 {
     /// <summary>
     /// One set of identical bars: a single shape and set of properties placed at every point in

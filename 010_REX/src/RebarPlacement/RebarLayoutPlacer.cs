@@ -1,7 +1,7 @@
 using System;
 using System.Collections.Generic;
 
-namespace RebarPlacement2
+namespace RebarPlacement
 {
     internal class RebarLayoutPlacer : ColumnDrawing.ColumnDrawer3d
     {
@@ -26,7 +26,7 @@ namespace RebarPlacement2
 
         protected override void CreateReinforcement()
         {
-            data = ((ColumnReinforcement4.ColumnReinforcementExtension)this.HostExtension.ThisExtension).GetExtensionData();
+            data = ((ColumnReinforcement.Calculation.ColumnReinforcementExtension)this.HostExtension.ThisExtension).GetExtensionData();
             // Main, extra and added bars are built only when the added-bar set reports true and no
             // extra data is present; the secondary set below is handled on its own check.
             if (data.AddedBars.IsEnabled() && !data.HasExtraData)

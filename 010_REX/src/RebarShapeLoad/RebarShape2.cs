@@ -6,7 +6,7 @@ using REX.ContentGenerator.Families;
 
 namespace RebarShapeLoad
 {
-    class RebarShape2 : RebarModel2.RebarLayout
+    class RebarShape2 : RebarModel.RebarLayout
     {
         private const double RadToDeg = 57.2957795131;
         #region atributy
@@ -1072,7 +1072,7 @@ namespace RebarShapeLoad
         public static bool operator ==(RebarShape2 a, RebarShape2 b)
         {
             if(!ReferenceEquals(a, null) && !ReferenceEquals(b, null)
-               && a == (RebarModel2.RebarLayout)b && a.GetShapeCode2() == b.GetShapeCode2()
+               && a == (RebarModel.RebarLayout)b && a.GetShapeCode2() == b.GetShapeCode2()
                && a.GetDirectionX() == b.GetDirectionX() && a.GetDirectionY() == b.GetDirectionY()
                && a.GetDirectionZ() == b.GetDirectionZ() && a.GetPointGroup(0).Count == b.GetPointGroup(0).Count)
             {
@@ -1173,7 +1173,7 @@ namespace RebarShapeLoad
         public static bool IsSameGeometry(RebarShape2 a, RebarShape2 b)
         {
             if(!ReferenceEquals(a, null) && !ReferenceEquals(b, null)
-               && a == (RebarModel2.RebarLayout)b && a.GetShapeCode2() == b.GetShapeCode2()
+               && a == (RebarModel.RebarLayout)b && a.GetShapeCode2() == b.GetShapeCode2()
                && a.GetDirectionX() == b.GetDirectionX() && a.GetDirectionY() == b.GetDirectionY()
                && a.GetDirectionZ() == b.GetDirectionZ() && a.GetPointGroup(0).Count == b.GetPointGroup(0).Count)
             {

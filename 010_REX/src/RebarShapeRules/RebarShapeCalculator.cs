@@ -317,7 +317,7 @@ namespace RebarShapeRules
         public bool ComputeBarDimensions(RebarShapeLoad.RebarShape2 shape, out int startAngle, out int endAngle, out double startLength, out double endLength, out double bendRadius, out double[] startDirection, out double[] endDirection, out int pointGroup, out bool reversed)
         {
           Geometry.AngleMath angleMath = new Geometry.AngleMath();
-          new VectorMath2.VectorOps();
+          new VectorMath.VectorOps();
           // Every output gets a value before the switch, so the codes that only break (such as 0,
           // 20, 800 and 9930) still return true with zero angles and lengths and zero-length
           // direction arrays.

@@ -7,7 +7,7 @@ using Autodesk.Revit.DB.Structure;
 using REX.Common.Geometry;
 using Autodesk.Revit.DB.ExtensibleStorage;
 
-namespace RebarShapes2
+namespace RebarShapes
 {
 	//異形鉄筋作成及び登録用データ保持クラス
 	internal class RebarBase
@@ -58,7 +58,7 @@ namespace RebarShapes2
 	}
 
 }
-namespace w57puLBpp8Z7kKECh7Y
+namespace DeformedBars
 {
 	//異形鉄筋用処理クラス
 	class DeformedBar
@@ -267,7 +267,7 @@ namespace w57puLBpp8Z7kKECh7Y
 			}
 			ComputeOutlinePoints();
 		}
-		static VectorMath2.VectorOps vectorOps = new VectorMath2.VectorOps();
+		static VectorMath.VectorOps vectorOps = new VectorMath.VectorOps();
 		static Geometry.AngleMath angleMath = new Geometry.AngleMath();
 		// 異形鉄筋構造体の値を操作する。
 		// 起こし点⇒折れ点
@@ -445,7 +445,7 @@ namespace w57puLBpp8Z7kKECh7Y
 	}
 
 }
-namespace RebarData3
+namespace RebarData
 {
 	//鉄筋曲げDB用構造体
 	internal struct BarLayout

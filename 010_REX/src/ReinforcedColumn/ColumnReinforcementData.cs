@@ -1065,7 +1065,7 @@ namespace ReinforcedColumn
 		/// corner 0 of the boundary box. With move set, stored bars are shifted by old point minus
 		/// new point before the new point is stored.
 		/// </summary>
-		public bool ApplyBottomReference(ColumnReinforcement4.ColumnReinforcementExtension extension, SectionData section, bool move)
+		public bool ApplyBottomReference(ColumnReinforcement.Calculation.ColumnReinforcementExtension extension, SectionData section, bool move)
 		{
 			double[] point = new double[3];
 			if (section.SectionType == REXSectionType.Circle)

@@ -61,7 +61,7 @@ namespace ReinforcementBars
         private PlainUnitModel.RebarHook tiePreset;
         private int comboImages;
         private ReinforcedColumn.ColumnReinforcementData Rudsection;
-        private L6TGQeUycXCEQEATQf.DimensionManager edit_Boxes;
+        private DimensionEditing.DimensionManager edit_Boxes;
         private bool canSetValues;
         private bool isThisRevit;
     }

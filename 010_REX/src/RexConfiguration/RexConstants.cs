@@ -112,12 +112,12 @@ namespace RexConfiguration
 
         public static string GetProductKey()
         {
-            return App.Config2.ExtensionsConfig.GetCompatibleVersion();
+            return App.Config.ExtensionsConfig.GetCompatibleVersion();
         }
 
         public static string GetServiceName()
         {
-            return App.Config2.ExtensionsConfig.GetVersionName();
+            return App.Config.ExtensionsConfig.GetVersionName();
         }
 
         public static string GetCivil3DProgId()
@@ -137,7 +137,7 @@ namespace RexConfiguration
 
         public static string GetPortNumber()
         {
-            return App.Config2.ExtensionsConfig.GetSolradexConnection();
+            return App.Config.ExtensionsConfig.GetSolradexConnection();
         }
 
         public struct JournalingNames

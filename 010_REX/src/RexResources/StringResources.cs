@@ -3,7 +3,7 @@ using System.Collections.Generic;
 using System.Text;
 using System.Resources;
 
-namespace BD6XhDqrP7bvROURKZV
+namespace RexResources
 {
     static class StringResources
     {

@@ -3,8 +3,8 @@ using System.Windows.Forms;
 using REX.Common.Robot.Reinforcement;
 using App.Steps;
 using Geometry;
-using RebarModel2;
-using VectorMath2;
+using RebarModel;
+using VectorMath;
 
 namespace RobotPolicy
 {

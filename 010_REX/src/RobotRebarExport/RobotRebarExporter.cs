@@ -8,9 +8,9 @@ using bsf;
 using Autodesk.REX.Common;
 using REX.Common.Robot;
 using RebarShapeLoad;
-using RebarModel2;
+using RebarModel;
 using App.Labels;
-using Materials3;
+using Materials;
 
 
 namespace RobotRebarExport

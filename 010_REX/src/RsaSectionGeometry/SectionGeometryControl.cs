@@ -107,7 +107,7 @@ namespace RsaSectionGeometry
         private void UpdateEditStates(System.Windows.Forms.Control.ControlCollection controlCollection)
         {
             bool isGeometryDefinition;
-            isGeometryDefinition = ((ColumnReinforcement4.ColumnReinforcementExtension)(object)ThisExtension).IsGeometryDefinition();
+            isGeometryDefinition = ((ColumnReinforcement.Calculation.ColumnReinforcementExtension)(object)ThisExtension).IsGeometryDefinition();
 
             numElementCount.Enabled = isGeometryDefinition;
             cboimgSectionType.Enabled = isGeometryDefinition;
@@ -326,8 +326,8 @@ namespace RsaSectionGeometry
         /// </summary>
         private void UpdateControlsForSectionType()
         {
-            ColumnReinforcement4.ColumnReinforcementExtension columnExtension;
-            columnExtension = (ColumnReinforcement4.ColumnReinforcementExtension)(object)ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension columnExtension;
+            columnExtension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)(object)ThisExtension;
             columnExtension.IsGeometryDefinition();
 
             bool enabled;
@@ -1239,14 +1239,14 @@ namespace RsaSectionGeometry
         {
             isInitialized = false;
             InitializeComponent();
-            extension = (ColumnReinforcement4.ColumnReinforcementExtension)(object)ThisExtension;
+            extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)(object)ThisExtension;
             data = extension.GetExtensionData();
             ThisExtension.DFM.ControlUnitObjectOk += OnUnitObjectOk;
         }
 
 
         private bool isInitialized;
-        private ColumnReinforcement4.ColumnReinforcementExtension extension;
+        private ColumnReinforcement.Calculation.ColumnReinforcementExtension extension;
         private ReinforcedColumn.ColumnReinforcementData data;
         private REX.Common.Geometry.REXSectionType sectionType;
 

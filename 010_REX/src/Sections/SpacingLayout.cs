@@ -1,7 +1,7 @@
 using System.Collections.Generic;
 using Analyses;
 
-namespace Sections2
+namespace Sections
 {
     /// <summary>
     /// Spacings are measured between active section groups. Segment i is the length from group i to

@@ -1,4 +1,4 @@
-namespace VectorMath2
+namespace VectorMath
 {
     using System;
 

@@ -155,7 +155,7 @@ namespace ImportSessions
         /// </summary>
         public bool CreateTracker(double strength, bool imperial, out ProgressTracking.ProgressTracker tracker)
         {
-            Materials3.MaterialData material;
+            Materials.MaterialData material;
             bool created = exporter.CreateConcreteMaterial(strength, !imperial, out material);
             tracker = new ProgressTracking.ProgressTracker();
             tracker.Material = material;

@@ -9,6 +9,6 @@ namespace ProgressTracking
         /// <summary>
         /// The concrete material of the import (ImportSession.CreateTracker); null without one.
         /// </summary>
-        public Materials3.MaterialData Material;
+        public Materials.MaterialData Material;
     }
 }

@@ -4,7 +4,7 @@ using System.Xml.Serialization;
 
 using Autodesk.REX.Common;
 
-namespace App.Config2
+namespace App.Config
 {
     static class ExtensionsConfig
     {

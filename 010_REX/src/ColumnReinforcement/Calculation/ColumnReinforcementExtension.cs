@@ -22,7 +22,7 @@ using REX.DReinfColumn.Resources.Dialogs;
 using REX.DReinfColumn.Resources.Strings;
 using RexConfiguration;
 
-namespace ColumnReinforcement4
+namespace ColumnReinforcement.Calculation
 {
 	/// <summary>
 	/// Calculation model
@@ -179,7 +179,7 @@ namespace ColumnReinforcement4
 					// API contexts get handlers meant to run without the dialog. Interactive runs
 					// get the UI-bound ones. The same split repeats for every host below.
 					if (this.ExtensionContext.Control.APIContext)
-						this.extensionEvaluation = new ColumnReinforcement2.ColumnReinforcementExtension(this);
+						this.extensionEvaluation = new ColumnReinforcement.ElementHandling.ColumnReinforcementExtension(this);
 					else
 						this.extensionEvaluation = new ColumnRebarExtension(this);
 				}
@@ -209,7 +209,7 @@ namespace ColumnReinforcement4
 					if (this.ExtensionContext.Control.APIContext)
 						this.extensionEvaluation = new FormworkApi.ApiFormworkContextHandler(this);
 					else
-						this.extensionEvaluation = new ColumnReinforcement3.ReinforcementExtension(this);
+						this.extensionEvaluation = new ColumnReinforcement.Detailing.ReinforcementExtension(this);
 
 					this.SetHasArbitraryLayout(false);
 				}
@@ -595,7 +595,7 @@ namespace ColumnReinforcement4
 			// host system.
 			if (this.UsingInSolradex3Ext)
 			{
-				return ((ColumnReinforcement3.ReinforcementExtension)this.GetContextHandler()).AddElementToSystem();
+				return ((ColumnReinforcement.Detailing.ReinforcementExtension)this.GetContextHandler()).AddElementToSystem();
 			}
 			else
 			{

@@ -19,12 +19,12 @@ using App.Steps;
 using App.Zoning;
 using BarZoning;
 using ColumnDrawing;
-using ColumnReinforcement4;
+using ColumnReinforcement.Calculation;
 using Drawing;
 using GeometryModel;
 using GroupedUnitModel;
-using iYV6FZjyGcvQI8I5Lf1;
-using Materials2;
+using ColumnReinforcement;
+using Materials;
 using ParameterValues;
 using PlainUnitModel;
 using ProgressReporting;
@@ -33,13 +33,12 @@ using RebarBars;
 using RebarGeometry;
 using RebarModel;
 using RebarPlacement;
-using RebarPlacement2;
 using ReinforcedColumn;
 using ReinforcementColumnDrawing;
 using Stirrups;
-using RebarData3;
+using RebarData;
 
-namespace ColumnReinforcement3
+namespace ColumnReinforcement.Detailing
 {
     internal class ReinforcementExtension : REXExtensionObject, IDialogHandler
     {
@@ -144,7 +143,7 @@ namespace ColumnReinforcement3
             fillParPairColumn(ref spar, ref bpar, myExt);
             RebarsSettings(ref spar, ref bpar, myExt);
             bar.Step(Texts.ListType3());
-            iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder calculator = new iYV6FZjyGcvQI8I5Lf1.ColumnReinforcementBuilder();
+            ColumnReinforcement.ColumnReinforcementBuilder calculator = new ColumnReinforcement.ColumnReinforcementBuilder();
             SectionModels.SectionData r_a = calculator.Calculate(ref spar, bpar);
             string label, name, path;
             GetDatabaseTablePaths(out label, out name, out path);

@@ -1,4 +1,4 @@
-namespace ColumnReinforcement2
+namespace ColumnReinforcement.ElementHandling
 {
     using System;
     using System.Collections.Generic;
@@ -204,7 +204,7 @@ namespace ColumnReinforcement2
         /// </summary>
         public List<string> Execute(Autodesk.Revit.DB.Element element, string templatePath)
                 {
-            ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)this.ThisExtension;
             if (this.IsOwner(element) && BarCatalog.LoadBarTypes())
             {
                 // BeginUpdate is matched by EndUpdate in FinishExecution, which is reached on
@@ -260,7 +260,7 @@ namespace ColumnReinforcement2
         /// </summary>
         public List<string> Execute(List<object> elements, string templatePath, bool option)
                 {
-            ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)this.ThisExtension;
             if (this.IsOwner(elements) && BarCatalog.LoadBarTypes())
             {
                 ModelView.BeginUpdate();
@@ -310,7 +310,7 @@ namespace ColumnReinforcement2
         /// </summary>
         public bool IsValidTemplate(REX.API.REXElementData data, string templatePath)
                 {
-            ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)this.ThisExtension;
             extension.GetExtensionData().LoadCount = 0;
             if (extension.System.LoadFromFile(templatePath))
             {
@@ -341,7 +341,7 @@ namespace ColumnReinforcement2
         /// </summary>
         public override void OnCreate()
         {
-            ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)this.ThisExtension;
             // Data with no known source is marked as RST, so later code never sees Unknown.
             if (extension.GetExtensionData().SourceProgram == eSourceProgram.NotSet)
             {
@@ -462,7 +462,7 @@ namespace ColumnReinforcement2
         /// </summary>
         public override void OnRun()
         {
-            ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)this.ThisExtension;
             extension.GetExtensionData().SectionParams.CoverTop = extension.GetBars().NumberBarWidth;
             extension.GetExtensionData().SectionParams.CoverSide = extension.GetBars().NumberBarHeight;
             extension.GetExtensionData().SectionParams.CoverBottom = extension.GetBars().NumberBarCircular;
@@ -604,7 +604,7 @@ namespace ColumnReinforcement2
         /// </summary>
         private void OnRebarCreated(Autodesk.Revit.DB.Structure.Rebar rebar)
         {
-            ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension;
+            ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)this.ThisExtension;
             this.createdRebarCount++;
             // Uses == rather than >=, so the counter must start at zero. If RebarsPerStep is zero
             // or less, no step is ever taken, and CorrectProgress makes up the whole amount.
@@ -628,7 +628,7 @@ namespace ColumnReinforcement2
             if (this.progressStepCount != ColumnModel.GetEntryCount())
             {
                 int step = ColumnModel.GetEntryCount() - this.progressStepCount;
-                ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension;
+                ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)this.ThisExtension;
                 extension.System.SystemBase.Tools.Prograss.Position += step;
             }
             this.progressStepCount = 0;
@@ -685,16 +685,16 @@ namespace ColumnReinforcement2
                     // user. Because of the && short-circuit, the catalog is initialized only if
                     // validation passes.
                     bool result = ColumnModel.Validate(false, level) && BarCatalog.Initialize(false);
-                    ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).ReportErrors(ColumnModel.GetProblems());
-                    ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).ReportErrors(BarCatalog.Errors);
+                    ((ColumnReinforcement.Calculation.ColumnReinforcementExtension)this.ThisExtension).ReportErrors(ColumnModel.GetProblems());
+                    ((ColumnReinforcement.Calculation.ColumnReinforcementExtension)this.ThisExtension).ReportErrors(BarCatalog.Errors);
                     return result;
                 }
-                ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).ReportError(Texts.ErrorElement(), Autodesk.REX.Common.REXErrorLevel.Error);
+                ((ColumnReinforcement.Calculation.ColumnReinforcementExtension)this.ThisExtension).ReportError(Texts.ErrorElement(), Autodesk.REX.Common.REXErrorLevel.Error);
                 return false;
             }
             else
             {
-                ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).ReportError(Texts.ErrorSelectType(), Autodesk.REX.Common.REXErrorLevel.Error);
+                ((ColumnReinforcement.Calculation.ColumnReinforcementExtension)this.ThisExtension).ReportError(Texts.ErrorSelectType(), Autodesk.REX.Common.REXErrorLevel.Error);
                 return false;
             }
         }
@@ -704,7 +704,7 @@ namespace ColumnReinforcement2
         /// </summary>
         private void SynchronizeElements(List<object> elements)
 		{
-			ColumnReinforcement4.ColumnReinforcementExtension extension = (ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension;
+			ColumnReinforcement.Calculation.ColumnReinforcementExtension extension = (ColumnReinforcement.Calculation.ColumnReinforcementExtension)this.ThisExtension;
 			if(this.PrepareElements(elements))
 			{
 				// The parameter state of each valid column is recorded in model order and applied
@@ -733,7 +733,7 @@ namespace ColumnReinforcement2
         /// <summary>
         /// Sepsání znaku do hlášky.
         /// </summary>
-        private List<string> CollectErrorMessages(ColumnReinforcement4.ColumnReinforcementExtension extension)
+        private List<string> CollectErrorMessages(ColumnReinforcement.Calculation.ColumnReinforcementExtension extension)
         {
             // Catalog errors come before model errors. Collection stops at the first error that
             // TryGetErrorMessage marks as final, and that error's message is included.
@@ -866,13 +866,13 @@ namespace ColumnReinforcement2
                 // A cover found by name takes its distance and index from the catalog entry.
                 // Otherwise only the raw distance is kept, with an empty name and index -1. A null
                 // cover leaves all four outputs unchanged.
-                CoverModel.CoverDistance storedCover = ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).GetExtensionData().FindMountingPart(cover.Name, -1);
+                CoverModel.CoverDistance storedCover = ((ColumnReinforcement.Calculation.ColumnReinforcementExtension)this.ThisExtension).GetExtensionData().FindMountingPart(cover.Name, -1);
                 if (null != storedCover)
                 {
                     coverDistance = storedCover;
                     distance = storedCover.Distance;
                     name = storedCover.GetValue();
-                    index = ((ColumnReinforcement4.ColumnReinforcementExtension)this.ThisExtension).GetExtensionData().IndexOfMountingPart(storedCover.GetValue());
+                    index = ((ColumnReinforcement.Calculation.ColumnReinforcementExtension)this.ThisExtension).GetExtensionData().IndexOfMountingPart(storedCover.GetValue());
                 }
                 else
                 {

@@ -6,7 +6,7 @@ namespace REX.Common
 	using Autodesk.REX.Common;
 	using Localization;
 	using App.Resolving;
-	using App.Config2;
+	using App.Config;
 	using RexExtensionHelpers;
 	using Logging;
 

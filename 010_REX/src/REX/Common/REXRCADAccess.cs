@@ -4,7 +4,7 @@ using System.Collections.Generic;
 using Autodesk.REX.Common;
 using System.IO;
 using Microsoft.Win32;
-using App.Config2;
+using App.Config;
 using ArexAutomation;
 using AutodeskRegistry;
 using RexConfiguration;

@@ -5,16 +5,16 @@ namespace REX.DReinfColumn
 {
     /// <summary>
     /// Entry application object of the column reinforcement module: it creates the extension
-    /// (ColumnReinforcement4.ColumnReinforcementExtension) and hands the REX framework its
+    /// (ColumnReinforcement.Calculation.ColumnReinforcementExtension) and hands the REX framework its
     /// extension, texts and versions. DirectRevitAccess creates one and shows it.
     /// </summary>
     public class Application : REXApplication
     {
-        private readonly ColumnReinforcement4.ColumnReinforcementExtension extension;
+        private readonly ColumnReinforcement.Calculation.ColumnReinforcementExtension extension;
 
         public Application()
         {
-            extension = new ColumnReinforcement4.ColumnReinforcementExtension(this);
+            extension = new ColumnReinforcement.Calculation.ColumnReinforcementExtension(this);
         }
 
         public override REXExtension GetExtension()

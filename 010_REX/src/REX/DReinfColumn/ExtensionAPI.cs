@@ -9,7 +9,7 @@ using Autodesk.Revit.DB;
 using Autodesk.Revit.DB.Structure;
 
 using App.Elements;
-using ColumnReinforcement4;
+using ColumnReinforcement.Calculation;
 
 namespace REX.DReinfColumn
 {

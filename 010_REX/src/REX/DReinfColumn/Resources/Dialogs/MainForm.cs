@@ -7,7 +7,7 @@ using Autodesk.REX.Common;
 using REX.Common;
 using REX.DReinfColumn.Resources.Strings;
 using REX.Common.Revit;
-using ColumnReinforcement4;
+using ColumnReinforcement.Calculation;
 using ReinforcedColumn;
 
 namespace REX.DReinfColumn.Resources.Dialogs

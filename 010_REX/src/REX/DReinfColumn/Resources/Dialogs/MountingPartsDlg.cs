@@ -7,7 +7,7 @@ using REX.Common;
 using REX.Common.Revit;
 using REX.Common.Revit.Concrete;
 using REX.DReinfColumn.Resources.Strings;
-using ColumnReinforcement4;
+using ColumnReinforcement.Calculation;
 using ParameterEditing;
 using PropertyGridExtensions;
 using App.MountParams;

@@ -6,7 +6,7 @@ using System.Windows.Forms;
 using REX.Common;
 using REX.Common.Revit;
 using REX.DReinfColumn.Resources.Strings;
-using ColumnReinforcement4;
+using ColumnReinforcement.Calculation;
 using ReinforcedColumn;
 using ControlHelpers;
 

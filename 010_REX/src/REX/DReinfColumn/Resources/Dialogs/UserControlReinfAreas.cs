@@ -319,9 +319,9 @@ namespace REX.DReinfColumn.Resources.Dialogs
         /// Casts the extension to a ColumnReinforcementExtension object
         /// </summary>
         /// <returns></returns>
-        ColumnReinforcement4.ColumnReinforcementExtension CalcExt()
+        ColumnReinforcement.Calculation.ColumnReinforcementExtension CalcExt()
         {
-            return (ColumnReinforcement4.ColumnReinforcementExtension)ThisExtension;
+            return (ColumnReinforcement.Calculation.ColumnReinforcementExtension)ThisExtension;
         }
 
         /// <summary>
