@@ -31,7 +31,7 @@ namespace BarShapes
 			bool flag = !this.Initialize(bar.Points, bar.AxisVector, bar.StartDirection, bar.Radius, bar.Width, bar.WebThickness, 3.1415926535897931 * bar.StartIndex / 180.0, bar.StartAngle, 3.1415926535897931 * bar.EndIndex / 180.0, bar.EndAngle);
 			if (flag)
 			{
-				throw new Exception(RCADTXT.BsS5SJPWG());
+				throw new Exception(RCADTXT.BarShapeError());
 			}
 		}
 
@@ -40,7 +40,7 @@ namespace BarShapes
 			bool flag = !this.Initialize(bar.PrimaryCurve, bar.StartPoint, bar.StartTangents, bar.OriginX, bar.OriginY, bar.OriginZ, 3.1415926535897931 * bar.StartIndex / 180.0, bar.MinParameter, 3.1415926535897931 * bar.EndIndex / 180.0, bar.MaxParameter);
 			if (flag)
 			{
-				throw new Exception(RCADTXT.BsS5SJPWG());
+				throw new Exception(RCADTXT.BarShapeError());
 			}
 		}
 
@@ -49,7 +49,7 @@ namespace BarShapes
 			bool flag = !this.Initialize(points, normvec, hookvec, diam, bendDiam, hookBendDiam, hookStart, hookStartLen, hookEnd, hookEndLen);
 			if (flag)
 			{
-				throw new Exception(RCADTXT.BsS5SJPWG());
+				throw new Exception(RCADTXT.BarShapeError());
 			}
 		}
 

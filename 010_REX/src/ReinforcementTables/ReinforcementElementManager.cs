@@ -65,7 +65,7 @@ namespace ReinforcementTables
         {
             if (editService == null)
             {
-                throw new Exception(RCADTXT.Gt30hwR9F() + RCADTXT.HUjrRxHYu());
+                throw new Exception(RCADTXT.ErrorPrefix() + RCADTXT.ElementEditError());
             }
 
             // loop all the elements
@@ -129,7 +129,7 @@ namespace ReinforcementTables
             {
                 if (editService == null)
                 {
-                    throw new Exception(RCADTXT.Gt30hwR9F() + RCADTXT.HUjrRxHYu());
+                    throw new Exception(RCADTXT.ErrorPrefix() + RCADTXT.ElementEditError());
                 }
 
                 // create a new parameter element
@@ -153,7 +153,7 @@ namespace ReinforcementTables
             }
             catch (Exception ex)
             {
-                throw new Exception(RCADTXT.Gt30hwR9F() + RCADTXT.HUjrRxHYu(), ex);
+                throw new Exception(RCADTXT.ErrorPrefix() + RCADTXT.ElementEditError(), ex);
             }
         }
         /// <summary>
@@ -165,20 +165,20 @@ namespace ReinforcementTables
         {
             if (tableData == null)
             {
-                throw new Exception(RCADTXT.Gt30hwR9F() + RCADTXT.HUjrRxHYu());
+                throw new Exception(RCADTXT.ErrorPrefix() + RCADTXT.ElementEditError());
             }
             if (!tableData.ContainsKey("TYPE"))
             {
-                throw new Exception(RCADTXT.Gt30hwR9F() + RCADTXT.HUjrRxHYu());
+                throw new Exception(RCADTXT.ErrorPrefix() + RCADTXT.ElementEditError());
             }
             if (!tableData.ContainsKey("ADD_DATA"))
             {
-                throw new Exception(RCADTXT.Gt30hwR9F() + RCADTXT.HUjrRxHYu());
+                throw new Exception(RCADTXT.ErrorPrefix() + RCADTXT.ElementEditError());
             }
 
             if (editService == null)
             {
-                throw new Exception(RCADTXT.Gt30hwR9F() + RCADTXT.HUjrRxHYu());
+                throw new Exception(RCADTXT.ErrorPrefix() + RCADTXT.ElementEditError());
             }
 
             elementEditor = editService.CreateElementEditor(ERbcrElEditorType.RBCR_REBAR_PARAMETER);
@@ -422,7 +422,7 @@ namespace ReinforcementTables
         {
             if (editService == null)
             {
-                throw new Exception(RCADTXT.Gt30hwR9F() + RCADTXT.HUjrRxHYu());
+                throw new Exception(RCADTXT.ErrorPrefix() + RCADTXT.ElementEditError());
             }
 
             elementEditor = editService.CreateElementEditor(ERbcrElEditorType.RBCR_REBAR_PARAMETER);
@@ -462,13 +462,13 @@ namespace ReinforcementTables
         {
             if (editService == null)
             {
-                throw new Exception(RCADTXT.Gt30hwR9F() + RCADTXT.HUjrRxHYu());
+                throw new Exception(RCADTXT.ErrorPrefix() + RCADTXT.ElementEditError());
             }
 
             groupEditor = editService.CreateGroupEditor(ERbcrElEditorType.RBCR_REBAR_PARAMETER);
             if (groupEditor == null)
             {
-                throw new Exception(RCADTXT.Gt30hwR9F() + RCADTXT.fOLUSKDVX());
+                throw new Exception(RCADTXT.ErrorPrefix() + RCADTXT.GroupEditorError());
             }
 
             if (groupId == 0)

@@ -1751,8 +1751,8 @@ namespace BeamReinforcement2
 			try
 			{
 				if (txt1.Length > 0)			arBarParam.Add(txt1);
-				if (DrawingData.Position.Length > 0)         arBarParam.Add(RCADTXT.gk1QgCS0b() + DrawingData.Position);
-				if (DrawingData.ElementQuantity > 0)     arBarParam.Add(RCADTXT.Vocg6axsT() + (DrawingData.ElementQuantity).ToString());
+				if (DrawingData.Position.Length > 0)         arBarParam.Add(RCADTXT.PositionPrefix() + DrawingData.Position);
+				if (DrawingData.ElementQuantity > 0)     arBarParam.Add(RCADTXT.ElementQuantityPrefix() + (DrawingData.ElementQuantity).ToString());
 			}
 			catch
 			{

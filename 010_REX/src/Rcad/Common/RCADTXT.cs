@@ -47,7 +47,7 @@ namespace Rcad.Common
             get { return Get("BOUNDARY_ERROR"); }
         }
 
-        public static string BsS5SJPWG()
+        public static string BarShapeError()
         {
             return Get("BsS5SJPWG");
         }
@@ -172,12 +172,12 @@ namespace Rcad.Common
             return Get("GetErrorText");
         }
 
-        public static string Gt30hwR9F()
+        public static string ErrorPrefix()
         {
             return Get("Gt30hwR9F");
         }
 
-        public static string HUjrRxHYu()
+        public static string ElementEditError()
         {
             return Get("HUjrRxHYu");
         }
@@ -327,7 +327,7 @@ namespace Rcad.Common
             return Get("UoEZH0StT");
         }
 
-        public static string Vocg6axsT()
+        public static string ElementQuantityPrefix()
         {
             return Get("Vocg6axsT");
         }
@@ -357,17 +357,17 @@ namespace Rcad.Common
             return Get("e9uED99hZu");
         }
 
-        public static string fOLUSKDVX()
+        public static string GroupEditorError()
         {
             return Get("fOLUSKDVX");
         }
 
-        public static string fl6wrQfQv()
+        public static string ObjectNotDrawn()
         {
             return Get("fl6wrQfQv");
         }
 
-        public static string gk1QgCS0b()
+        public static string PositionPrefix()
         {
             return Get("gk1QgCS0b");
         }

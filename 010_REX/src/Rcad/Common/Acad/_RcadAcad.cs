@@ -51,7 +51,7 @@ namespace Rcad.Common.Acad
         //------
         public RCADPolyline Polyline(RCADPointArray _points)
         {
-            // Overloads without an area use the area name from rcSys.Trash.fOLUSKDVX(). The entity
+            // Overloads without an area use the area name from rcSys.Trash.GroupEditorError(). The entity
             // is only built here; it is drawn by a separate call to Draw.
             return Polyline(_points, rcSys.Trash.GetDefaultAreaName());
         }
@@ -164,8 +164,8 @@ namespace Rcad.Common.Acad
         protected internal void SetBoundary()
         {
             // The boundary can only be read after Draw has set a non-zero ID.
-            if (0 == ID) throw new Exception(RCADTXT.Gt30hwR9F() +
-                RCADTXT.fl6wrQfQv());
+            if (0 == ID) throw new Exception(RCADTXT.ErrorPrefix() +
+                RCADTXT.ObjectNotDrawn());
             objBound = rcSys.Tool.Boundary(ID);
         }
         internal RCADBoundary GetBoundary()
