@@ -483,17 +483,17 @@ namespace ColumnReinforcement
 			// same amount.
 			if (this.barLayout.Segments[this.section.RowCount].Precision != 0)
 			{
-				hookOffset = (double)this.barLayout.Segments[this.section.RowCount].UpperBound * 0.5;
-				length -= (double)this.barLayout.Segments[this.section.RowCount].UpperBound * 0.5;
+				hookOffset = this.barLayout.Segments[this.section.RowCount].UpperBound * 0.5;
+				length -= this.barLayout.Segments[this.section.RowCount].UpperBound * 0.5;
 			}
 			if (this.barLayout.Segments[this.section.RowCount].Order != 0 && this.section.Shape == RoleKind.Families)
 			{
-				length -= (double)this.barLayout.Segments[this.section.RowCount].UpperBound * 0.5;
+				length -= this.barLayout.Segments[this.section.RowCount].UpperBound * 0.5;
 			}
 			this.result.Cells = new ProfilePoint[this.result.PartCount][];
 			for (int i = 0; i < this.result.PartCount; i++)
 			{
-				this.zoneLayout = new ZoneLayout(length, this.section.OffsetX, this.section.OffsetZ, this.section.OffsetY, (int)this.section.Geometry, this.section.TorsionConstant + hookOffset + ((double)i + 0.5) * (double)this.barLayout.Segments[this.section.Priority].LowerBound);
+				this.zoneLayout = new ZoneLayout(length, this.section.OffsetX, this.section.OffsetZ, this.section.OffsetY, (int)this.section.Geometry, this.section.TorsionConstant + hookOffset + ((double)i + 0.5) * this.barLayout.Segments[this.section.Priority].LowerBound);
 				this.result.Cells[i] = this.zoneLayout.GetZones();
 			}
 			this.result.CellCount = (int)this.section.Geometry;
@@ -562,7 +562,7 @@ namespace ColumnReinforcement
 			double[] axis = new double[3];
 			axis[1] = 1.0;
 			double[] values = axis;
-			int count = solver.PlaceCircular(out coordinates, out directions, this.section.ThermalExpansion, values, this.section.ElasticModulus, this.result.Parts[0].Scale + this.result.Parts[0].OriginX, this.section.LayerIndices[0], (double)this.barLayout.Segments[this.section.RowCount].LowerBound, true);
+			int count = solver.PlaceCircular(out coordinates, out directions, this.section.ThermalExpansion, values, this.section.ElasticModulus, this.result.Parts[0].Scale + this.result.Parts[0].OriginX, this.section.LayerIndices[0], this.barLayout.Segments[this.section.RowCount].LowerBound, true);
 			this.CreateLongitudinalBars(coordinates, directions, count);
 		}
 
@@ -574,13 +574,13 @@ namespace ColumnReinforcement
 			switch (this.section.Orientation)
 			{
 			case StepKind.Single:
-				count = solver.PlaceClosed(out coordinates, out directions, this.result.Parts[0], this.section.LayerIndices, (double)this.barLayout.Segments[this.section.RowCount].LowerBound);
+				count = solver.PlaceClosed(out coordinates, out directions, this.result.Parts[0], this.section.LayerIndices, this.barLayout.Segments[this.section.RowCount].LowerBound);
 				break;
 			case StepKind.Lapped:
-				count = solver.PlaceOpen(out coordinates, out directions, this.result.Parts[0], this.section.LayerIndices, (double)this.barLayout.Segments[this.section.RowCount].LowerBound, true);
+				count = solver.PlaceOpen(out coordinates, out directions, this.result.Parts[0], this.section.LayerIndices, this.barLayout.Segments[this.section.RowCount].LowerBound, true);
 				break;
 			default:
-				count = solver.PlaceGeneral(out coordinates, out directions, this.result.Parts, this.section.Orientation, this.section.LayerIndices, this.section.Indices, (double)this.barLayout.Segments[this.section.RowCount].LowerBound);
+				count = solver.PlaceGeneral(out coordinates, out directions, this.result.Parts, this.section.Orientation, this.section.LayerIndices, this.section.Indices, this.barLayout.Segments[this.section.RowCount].LowerBound);
 				break;
 			}
 			this.CreateLongitudinalBars(coordinates, directions, count);
@@ -593,7 +593,7 @@ namespace ColumnReinforcement
 			List<RCADVector> directions = new List<RCADVector>();
 			List<RCADPoint> barPoints = new List<RCADPoint>();
 			int barCount = 0;
-			double diameter = (double)this.barLayout.Segments[this.section.RowCount].LowerBound;
+			double diameter = this.barLayout.Segments[this.section.RowCount].LowerBound;
 			double tieDiameter = this.result.Parts[0].OriginX;
 			double mandrel = this.result.Parts[0].OriginY;
 			switch (this.section.Orientation)
@@ -802,7 +802,7 @@ namespace ColumnReinforcement
 			List<RCADVector> directions = new List<RCADVector>();
 			List<RCADPoint> barPoints = new List<RCADPoint>();
 			int barCount = 0;
-			double diameter = (double)this.barLayout.Segments[this.section.RowCount].LowerBound;
+			double diameter = this.barLayout.Segments[this.section.RowCount].LowerBound;
 			double tieDiameter = this.result.Parts[0].OriginX;
 			double mandrel = this.result.Parts[0].OriginY;
 			switch (this.section.Orientation)
@@ -1040,16 +1040,16 @@ namespace ColumnReinforcement
 				{
 					vectorOps.SetPoint(shapePoints, 2, vectorOps.GetX(coordinates, i + 1), vectorOps.GetY(coordinates, i + 1), topLevel);
 				}
-				RebarShape2 shape = new RebarShape2(shapePoints, normal.ToArray(), direction.ToArray(), direction.ToArray(), pointCount, this.barLayout.Segments[this.section.RowCount].Precision, this.barLayout.Segments[this.section.RowCount].Order, (double)this.barLayout.Segments[this.section.RowCount].LowerBound, this.barLayout.Segments[this.section.RowCount].Name, this.barLayout.Segments[this.section.RowCount].Tolerance, (double)this.barLayout.Segments[this.section.RowCount].UpperBound, this.section.RowCount, this.barLayout.Segments[this.section.RowCount].Scale, this.barLayout.Segments[this.section.RowCount].Weight);
+				RebarShape2 shape = new RebarShape2(shapePoints, normal.ToArray(), direction.ToArray(), direction.ToArray(), pointCount, this.barLayout.Segments[this.section.RowCount].Precision, this.barLayout.Segments[this.section.RowCount].Order, this.barLayout.Segments[this.section.RowCount].LowerBound, this.barLayout.Segments[this.section.RowCount].Name, this.barLayout.Segments[this.section.RowCount].Tolerance, this.barLayout.Segments[this.section.RowCount].UpperBound, this.section.RowCount, this.barLayout.Segments[this.section.RowCount].Scale, this.barLayout.Segments[this.section.RowCount].Weight);
 				this.result.Nodes[i] = shape.GetShapeData();
 				if (hasSplices)
 				{
 					// The splice bar sits beside the main bar, along its direction, at half the
 					// sum of the two bar diameters, so the bars touch.
-					splicePoint = angleMath.Add(vectorOps.GetPoint(shapePoints, 1), angleMath.Scale(direction.ToArray(), 0.5 * ((double)this.barLayout.Segments[this.section.RowCount].LowerBound + (double)this.barLayout.Segments[this.section.ColumnCount].LowerBound)));
+					splicePoint = angleMath.Add(vectorOps.GetPoint(shapePoints, 1), angleMath.Scale(direction.ToArray(), 0.5 * (this.barLayout.Segments[this.section.RowCount].LowerBound + this.barLayout.Segments[this.section.ColumnCount].LowerBound)));
 					vectorOps.SetPoint(shapePoints, 1, vectorOps.GetX(splicePoint, 1), vectorOps.GetY(splicePoint, 1), spliceBottom);
 					vectorOps.SetPoint(shapePoints, 2, vectorOps.GetX(splicePoint, 1), vectorOps.GetY(splicePoint, 1), spliceTop);
-					shape = new RebarShape2(shapePoints, normal.ToArray(), direction.ToArray(), direction.ToArray(), 2, this.barLayout.Segments[this.section.ColumnCount].Precision, this.barLayout.Segments[this.section.ColumnCount].Order, (double)this.barLayout.Segments[this.section.ColumnCount].LowerBound, this.barLayout.Segments[this.section.ColumnCount].Name, this.barLayout.Segments[this.section.ColumnCount].Tolerance, (double)this.barLayout.Segments[this.section.ColumnCount].UpperBound, this.section.ColumnCount, this.barLayout.Segments[this.section.ColumnCount].Scale, this.barLayout.Segments[this.section.ColumnCount].Weight);
+					shape = new RebarShape2(shapePoints, normal.ToArray(), direction.ToArray(), direction.ToArray(), 2, this.barLayout.Segments[this.section.ColumnCount].Precision, this.barLayout.Segments[this.section.ColumnCount].Order, this.barLayout.Segments[this.section.ColumnCount].LowerBound, this.barLayout.Segments[this.section.ColumnCount].Name, this.barLayout.Segments[this.section.ColumnCount].Tolerance, this.barLayout.Segments[this.section.ColumnCount].UpperBound, this.section.ColumnCount, this.barLayout.Segments[this.section.ColumnCount].Scale, this.barLayout.Segments[this.section.ColumnCount].Weight);
 					this.result.Edges[i] = shape.GetShapeData();
 				}
 			}
@@ -1094,7 +1094,7 @@ namespace ColumnReinforcement
 			sz = REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(sz, mult);
 			pt2 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(pt2, sz);
 			vectorOps.SetPoint(points, pointCount, pt2[0], pt2[1], pt2[2]);
-			this.tieBuilder = new DeformedBars.DeformedBar(points, pointCount, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(points, pointCount, false, this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[0] = this.tieBuilder.GetData();
 			// The tie is given a +Z start direction.
 			this.result.Parts[0].StartPoint = new double[]
@@ -1114,7 +1114,7 @@ namespace ColumnReinforcement
 			{
 				vectorOps.SetPoint(points, i + 1, vectorOps.GetX(this.section.StrainValues, i + 1), vectorOps.GetY(this.section.StrainValues, i + 1), vectorOps.GetZ(this.section.StrainValues, i + 1));
 			}
-			this.tieBuilder = new DeformedBars.DeformedBar(points, this.section.StrainValues.Length / 3, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(points, this.section.StrainValues.Length / 3, true, this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[0] = this.tieBuilder.GetData();
 		}
 
@@ -1137,7 +1137,7 @@ namespace ColumnReinforcement
 			{
 				vectorOps.SetPoint(points, position++, vectorOps.GetX(this.section.StrainValues, i + 1), vectorOps.GetY(this.section.StrainValues, i + 1), vectorOps.GetZ(this.section.StrainValues, i + 1));
 			}
-			this.tieBuilder = new DeformedBars.DeformedBar(points, this.section.StrainValues.Length / 3 + 2, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(points, this.section.StrainValues.Length / 3 + 2, false, this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[0] = this.tieBuilder.GetData();
 		}
 
@@ -1171,7 +1171,7 @@ namespace ColumnReinforcement
 			tiePoints.Add(item2);
 			index = this.WrapIndex(this.StartIndex, 3, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 4, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 4, true, this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[0] = this.tieBuilder.GetData();
 			tiePoints = new RCADPointArray();
 			tiePoints.Add(outline[this.StartIndex]);
@@ -1182,7 +1182,7 @@ namespace ColumnReinforcement
 			index = this.WrapIndex(this.StartIndex, 7, outline.Count);
 			tiePoints.Add(outline[index]);
 			tiePoints.Add(outline[this.StartIndex]);
-			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 4, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 4, true, this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[1] = this.tieBuilder.GetData();
 		}
 
@@ -1213,7 +1213,7 @@ namespace ColumnReinforcement
 			tiePoints.Add(outline[index]);
 			index = this.WrapIndex(this.StartIndex, 4, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 6, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 6, false, this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[0] = this.tieBuilder.GetData();
 			tiePoints = new RCADPointArray();
 			tiePoints.Add(outline[this.StartIndex]);
@@ -1226,7 +1226,7 @@ namespace ColumnReinforcement
 			tiePoints.Add(outline[this.StartIndex]);
 			index = this.WrapIndex(this.StartIndex, 1, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 6, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 6, false, this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[1] = this.tieBuilder.GetData();
 		}
 
@@ -1254,7 +1254,7 @@ namespace ColumnReinforcement
 			tiePoints.Add(outline[this.StartIndex]);
 			index = this.WrapIndex(this.StartIndex, 1, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 4, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 4, true, this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[0] = this.tieBuilder.GetData();
 			tiePoints = new RCADPointArray();
 			index = this.WrapIndex(this.StartIndex, 5, outline.Count);
@@ -1268,7 +1268,7 @@ namespace ColumnReinforcement
 			tiePoints.Add(outline[index]);
 			index = this.WrapIndex(this.StartIndex, 5, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 4, true, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 4, true, this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[1] = this.tieBuilder.GetData();
 		}
 
@@ -1296,7 +1296,7 @@ namespace ColumnReinforcement
 			tiePoints.Add(outline[index]);
 			index = this.WrapIndex(this.StartIndex, 2, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 6, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 6, false, this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[0] = this.tieBuilder.GetData();
 			tiePoints = new RCADPointArray();
 			index = this.WrapIndex(this.StartIndex, 4, outline.Count);
@@ -1312,7 +1312,7 @@ namespace ColumnReinforcement
 			tiePoints.Add(outline[index]);
 			index = this.WrapIndex(this.StartIndex, 5, outline.Count);
 			tiePoints.Add(outline[index]);
-			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 6, false, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+			this.tieBuilder = new DeformedBars.DeformedBar(tiePoints.ToArray(), 6, false, this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 			this.result.Parts[1] = this.tieBuilder.GetData();
 		}
 
@@ -1406,7 +1406,7 @@ namespace ColumnReinforcement
 			this.PrepareDoubleTies(ref midpoints, ref edges, ref normals, ref vertexIndices, ref cornerSlots, count);
 			// Each tie stops short of the split line by half of ShearArea plus half a tie diameter
 			// plus Inertia.
-			double offset = 0.5 * this.section.ShearArea + 0.5 * (double)this.barLayout.Segments[this.section.Priority].LowerBound + this.section.Inertia;
+			double offset = 0.5 * this.section.ShearArea + 0.5 * this.barLayout.Segments[this.section.Priority].LowerBound + this.section.Inertia;
 			for (int i = 0; i < 2; i++)
 			{
 				double level = 0.0;
@@ -1427,7 +1427,7 @@ namespace ColumnReinforcement
 						vectorOps.SetPoint(tiePoints, cornerSlots[i][j], vectorOps.GetX(corner, 1), vectorOps.GetY(corner, 1), level);
 					}
 				}
-				this.tieBuilder = new DeformedBars.DeformedBar(tiePoints, tiePoints.Length / 3, this.section.Orientation == StepKind.DoubleClosed, (double)this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
+				this.tieBuilder = new DeformedBars.DeformedBar(tiePoints, tiePoints.Length / 3, this.section.Orientation == StepKind.DoubleClosed, this.barLayout.Segments[this.section.Priority].LowerBound, this.barLayout.Segments[this.section.Priority].Name, this.section.Inertia, this.barLayout.Segments[this.section.Priority].Tolerance, this.barLayout.Segments[this.section.Priority].UpperBound, this.barLayout.Segments[this.section.Priority].Precision, this.barLayout.Segments[this.section.Priority].Order, this.section.Priority, this.barLayout.Segments[this.section.Priority].Scale, this.barLayout.Segments[this.section.Priority].Weight);
 				this.result.Parts[i] = this.tieBuilder.GetData();
 			}
 		}

@@ -379,8 +379,8 @@ namespace RebarExport
                         }
 
                         // The stirrup's profile points are taken from the entry with the same
-                        // index in pU9c7rqOh, so that list must be at least as long as the stirrup
-                        // list.
+                        // index in the zone list, so that list must be at least as long as the
+                        // stirrup list.
                         ProfilePoint[] points = addedBars.Zones()[i].GetZones();
 
                         for (int j = 0; j < points.Length; j++)
