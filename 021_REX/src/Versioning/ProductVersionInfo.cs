@@ -5,7 +5,7 @@ using System.Windows.Forms;
 
 using Autodesk.REX.Common;
 
-namespace Zo6qg5yGS3JMC2SvhU
+namespace Versioning
 {
     internal static class ProductVersionInfo
     {

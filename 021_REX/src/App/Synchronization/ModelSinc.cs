@@ -1,4 +1,4 @@
-using Zo6qg5yGS3JMC2SvhU;
+using Versioning;
 using App.SectionLoading;
 using MaterialConversion;
 using ReferenceLevels;
