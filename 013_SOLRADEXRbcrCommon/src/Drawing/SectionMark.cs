@@ -165,7 +165,7 @@ namespace SOLRADEX.RbcrCommon.Drawing
                 IRbctDotAttribute loc = obj.GetAttribute("RBCT_ATT_SECTION_DESC", -1);
                 return loc.SetPoint3dValue(
                     eRBCT_PAR.eRBCT_PAR_LOCATION_P1,
-                    pt.dg(), -1);
+                    pt.asDotPoint3d(), -1);
             }
             catch { return false; }
         }

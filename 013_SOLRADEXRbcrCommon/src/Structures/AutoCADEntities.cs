@@ -699,7 +699,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 					// ustawienie numeru punktu w strufie danych objektu
 					IRbctDotAttribute a = data.GetAttribute(attrib, i);
 					// ustawienie pozycji punktu
-					ok &= a.SetPoint3dValue(eRBCT_PAR.RBCT_PAR_POSITION, pts[i].dg(), -1);
+					ok &= a.SetPoint3dValue(eRBCT_PAR.RBCT_PAR_POSITION, pts[i].asDotPoint3d(), -1);
 				}
 
 				return ok;
@@ -758,7 +758,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 					// ustawienie numeru punktu w strufie danych objektu
 					IRbctDotAttribute a = data.GetAttribute(attrib, i);
 					// ustawienie pozycji punktu
-					ok &= a.SetPoint3dValue(eRBCT_PAR.RBCT_PAR_POSITION, pts[i].dg(), -1);
+					ok &= a.SetPoint3dValue(eRBCT_PAR.RBCT_PAR_POSITION, pts[i].asDotPoint3d(), -1);
 				}
 
 				return ok;

@@ -369,7 +369,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 					if (i_pt >= pts.Count) break;
 					IRbcrDotAttribute pObjAtt = data.GetAttribute(attrib, i_pt);
 
-					resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._602, pts[i_pt].dg(), -1);
+					resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._602, pts[i_pt].asDotPoint3d(), -1);
 				}
 				return resOK;
 			}
@@ -403,8 +403,8 @@ namespace SOLRADEX.RbcrCommon.Structures
 				// The origin goes into parameter 882 and the LY direction into parameter 883, both
 				// on the same 2005 attribute.
 				IRbcrDotAttribute pObjAtt = data.GetAttribute(eRBCR_ATT._2005, -1);
-				resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._882, origin.dg(), -1);
-				resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._883, vector.dg(), -1);
+				resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._882, origin.asDotPoint3d(), -1);
+				resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._883, vector.asDotPoint3d(), -1);
 				return resOK;
 			}
 			catch(System.Exception ex)
@@ -513,13 +513,13 @@ namespace SOLRADEX.RbcrCommon.Structures
 				{
 					IRbcrDotAttribute pObjAtt = data.GetAttribute(eRBCR_ATT._515, i);
 					
-					resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._608, pts[i].dg(), -1);
+					resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._608, pts[i].asDotPoint3d(), -1);
 					// A bend center is written only for node indexes that are present in ptscrv.
 					// Keys outside 0 to Count-1 are never read. The result of this write is not
 					// added to resOK.
 					if (ptscrv.ContainsKey(i))
 					{
-						pObjAtt.SetPoint3dValue(eRBCR_PAR._609, ptscrv[i].dg(), -1);
+						pObjAtt.SetPoint3dValue(eRBCR_PAR._609, ptscrv[i].asDotPoint3d(), -1);
 					}
 					resOK &= pObjAtt.SetDoubleValue(eRBCR_PAR._615, cover[i], -1);
 					// As with stirrups, parameter 612 is written with 0 only for segments whose
@@ -650,9 +650,9 @@ namespace SOLRADEX.RbcrCommon.Structures
 				bool resOK = data.SetAttributeNumber(eRBCR_ATT._515, 1);
 				IRbcrDotAttribute pObjAtt = data.GetAttribute(eRBCR_ATT._515, 0);
 				
-				resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._608, pts[0].dg(), -1);
-				resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._609, pts[1].dg(), -1);
-				resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._610, pts[2].dg(), -1);
+				resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._608, pts[0].asDotPoint3d(), -1);
+				resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._609, pts[1].asDotPoint3d(), -1);
+				resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._610, pts[2].asDotPoint3d(), -1);
 				
 				resOK &= pObjAtt.SetDoubleValue(eRBCR_PAR._615, cover, -1);
 				// Parameter 612 is written with 0 only when the cover is switched off. When
@@ -935,7 +935,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 					// zone End, so zone ends must be given in rising order from the same start
 					// point.
 					CTY.RbcrPoint end = ptbeg + unit * zone[i].End;
-					resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._2401, end.dg(), -1);
+					resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._2401, end.asDotPoint3d(), -1);
 					resOK &= pObjAtt.SetDoubleValue(eRBCR_PAR._2400, zone[i].Space, -1);
 					
 					for (int j = 0; j < zone[i].Number; ++j)
@@ -977,7 +977,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 			{
 				// The base vector is written to the 509 attribute at index 0.
 				IRbcrDotAttribute pObjAtt = data.GetAttribute(eRBCR_ATT._509, 0);
-				return pObjAtt.SetPoint3dValue(eRBCR_PAR._602, vector.dg(), -1);
+				return pObjAtt.SetPoint3dValue(eRBCR_PAR._602, vector.asDotPoint3d(), -1);
 			}
 			catch (System.Exception ex)
 			{
@@ -1047,7 +1047,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 				for (int i = 0; i < 2; ++i)
 				{
 					IRbcrDotAttribute pObjAtt = data.GetAttribute(eRBCR_ATT._516, i);
-					resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._602, pts[i].dg(), -1);
+					resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._602, pts[i].asDotPoint3d(), -1);
 				}
 				return resOK;
 			}
@@ -1090,7 +1090,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 				IRbcrDotAttribute pObjAtt = data.GetAttribute(eRBCR_ATT._502, 0);
 				// The start point is stored in attribute 502 before the zones are written, so it
 				// is always the reference for the cumulative zone ends.
-				resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._602, ptbeg.dg(), -1);
+				resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._602, ptbeg.asDotPoint3d(), -1);
 
 				// The 207 count is reset to the number of zones. An empty zone array leaves no
 				// zones and an empty point list.
@@ -1114,7 +1114,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 					// and zone ends of 100 and 250, the second zone ends at (250,0,0), not at
 					// (350,0,0).
 					CTY.RbcrPoint end = ptbeg + unit * zone[i].End;
-					resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._829, end.dg(), -1);
+					resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._829, end.asDotPoint3d(), -1);
 					resOK &= pObjAtt.SetLongValue(eRBCR_PAR._832, zone[i].Number, -1);
 					resOK &= pObjAtt.SetDoubleValue(eRBCR_PAR._830, zone[i].Space, -1);
 					// Area per unit length is barArea divided by spacing. This guard skips
@@ -1175,7 +1175,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 			try
 			{
 				IRbcrDotAttribute pObjAtt = data.GetAttribute(eRBCR_ATT._218, -1);
-				return pObjAtt.SetPoint3dValue(eRBCR_PAR._602, viewvector.dg(), -1);
+				return pObjAtt.SetPoint3dValue(eRBCR_PAR._602, viewvector.asDotPoint3d(), -1);
 			}
 			catch (System.Exception ex)
 			{
@@ -1291,7 +1291,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 				{
 					IRbcrDotAttribute pObjAtt = data.GetAttribute(eRBCR_ATT._515, i);
 				
-					resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._608, pts[i].dg(), -1);
+					resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._608, pts[i].asDotPoint3d(), -1);
 					resOK &= pObjAtt.SetDoubleValue(eRBCR_PAR._615, cover[i], -1);
 				}
 				return resOK;
@@ -1357,7 +1357,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 				for (int i = 0; i < pts.Count; ++i)
 				{
 					IRbcrDotAttribute pObjAtt = data.GetAttribute(eRBCR_ATT._516, i);
-					resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._602, pts[i].dg(), -1);
+					resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._602, pts[i].asDotPoint3d(), -1);
 				}
 				return resOK;
 			}
@@ -1566,7 +1566,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 			try
 			{
 				IRbcrDotAttribute pObjAtt = data.GetAttribute(eRBCR_ATT._122, -1);
-				return pObjAtt.SetPoint3dValue(eRBCR_PAR._602, pt.dg(), -1);
+				return pObjAtt.SetPoint3dValue(eRBCR_PAR._602, pt.asDotPoint3d(), -1);
 			}
 			catch (System.Exception ex)
 			{
@@ -1874,7 +1874,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 				// The free offset is written to the 308 attribute at index 0. Its summary gives
 				// [0,0,0] as no offset.
 				IRbcrDotAttribute pObjAtt = data.GetAttribute(eRBCR_ATT._308, 0);
-				return pObjAtt.SetPoint3dValue(eRBCR_PAR._602, pt.dg(), -1);
+				return pObjAtt.SetPoint3dValue(eRBCR_PAR._602, pt.asDotPoint3d(), -1);
 			}
 			catch (System.Exception ex)
 			{
@@ -1909,7 +1909,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 				// 1236.
 				IRbcrDotAttribute pObjAtt = data.GetAttribute(eRBCR_ATT._301, -1);
 				
-				resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._602, pt.dg(), -1);
+				resOK &= pObjAtt.SetPoint3dValue(eRBCR_PAR._602, pt.asDotPoint3d(), -1);
 				resOK &= pObjAtt.SetDoubleValue(eRBCR_PAR._1236, angle, -1);
 
 				return resOK;

@@ -145,7 +145,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 				{
 					IRbctDotAttribute att = null;
 					att = data.GetAttribute(i == 0 ? eRBCT_ATT.RBCT_ATT_MLINE_PT_START : eRBCT_ATT.RBCT_ATT_MLINE_PT_END, -1);
-					ret &= att.SetPoint3dValue(eRBCT_PAR.RBCT_PAR_MARK_PT, points[i].dg());
+					ret &= att.SetPoint3dValue(eRBCT_PAR.RBCT_PAR_MARK_PT, points[i].asDotPoint3d());
 				}
 				return ret;
 			}

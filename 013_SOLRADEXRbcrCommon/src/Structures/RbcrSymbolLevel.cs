@@ -137,7 +137,7 @@ namespace SOLRADEX.RbcrCommon.Structures
 				for (int i = 0; i < points.Count; i++)
 				{
 					att = data.GetAttribute("RBCT_ATT_SINGLE_COTE", i);
-					ret &= att.SetPoint3dValue(eRBCT_PAR.RBCT_PAR_LEADER_PT, points[i].dg());
+					ret &= att.SetPoint3dValue(eRBCT_PAR.RBCT_PAR_LEADER_PT, points[i].asDotPoint3d());
 					// Only the first point carries the level value and is marked as the main cote.
 					// The other points are leader points only.
 					if (i == 0)

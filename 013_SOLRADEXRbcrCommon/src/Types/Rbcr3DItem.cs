@@ -117,7 +117,7 @@ namespace SOLRADEX.RbcrCommon.Types
 			return Set(pt3d.x, pt3d.y, pt3d.z);
 		}
 
-		internal RbctDotPoint3d dg()
+		internal RbctDotPoint3d asDotPoint3d()
 		{
 			return new RbctDotPoint3d(X, Y, Z);
 		}

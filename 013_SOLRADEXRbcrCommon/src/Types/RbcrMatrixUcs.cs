@@ -45,7 +45,7 @@ namespace SOLRADEX.RbcrCommon.Types
 				// If anything in this block throws, the error is only logged. The object is still
 				// created, and its elements keep the values written so far, which are all zero if
 				// nothing was copied.
-				Autodesk.SOLRADEX.Common.RbctDotMatrix3d ret = Autodesk.SOLRADEX.Common.RbctDotMatrix3d.AlignCoordinateSystem( origin.dg(),
+				Autodesk.SOLRADEX.Common.RbctDotMatrix3d ret = Autodesk.SOLRADEX.Common.RbctDotMatrix3d.AlignCoordinateSystem( origin.asDotPoint3d(),
 																													 versorX.asRbctDotVector3d(),
 																													 versorY.asRbctDotVector3d(),
 																													 versorZ.asRbctDotVector3d() );
