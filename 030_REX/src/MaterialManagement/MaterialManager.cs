@@ -22,7 +22,7 @@ namespace MaterialManagement {
         readonly UnitConverter uU;
 
         readonly IRbcxDotMaterialService matSrv;
-        readonly IRbcxDotDbObjectEditor de;
+        readonly IRbcxDotDbObjectEditor materialEditor;
 
         public MaterialManager(Main.SolradexErrorStatus A_ES, IRbctDotRcad A_Solradex, REXFamilyConverter A_RexFC, UnitConverter A_UU) {
             ES = A_ES;
@@ -33,7 +33,7 @@ namespace MaterialManagement {
             uU = A_UU;
 
             matSrv = fwService.GetMaterialService();
-            de = matSrv.GetMaterialEditor();
+            materialEditor = matSrv.GetMaterialEditor();
         }
 
         /// <summary>
