@@ -15,7 +15,7 @@ namespace UnitConversion
         /// <summary>
         /// Exact factor from international feet to metres.
         /// </summary>
-        const double eu = 0.3048;
+        const double metersPerFoot = 0.3048;
 
         #endregion
 
@@ -30,7 +30,7 @@ namespace UnitConversion
         /// <summary>
         /// Example: 10 ft becomes 3.048 m.
         /// </summary>
-        public static double FeetToMeters(double e) { return e = e * eu; }
+        public static double FeetToMeters(double e) { return e = e * metersPerFoot; }
         public static double ConvertLength(double e) { return FeetToMeters(e); }
 
         /// <summary>
@@ -39,7 +39,7 @@ namespace UnitConversion
         public static REX.Common.Geometry.REXxyz ToRexPoint(XYZ e)
         {
             REX.Common.Geometry.REXxyz m = new REX.Common.Geometry.REXxyz();
-            m.x = e.X * eu; m.y = e.Y * eu; m.z = e.Z * eu;
+            m.x = e.X * metersPerFoot; m.y = e.Y * metersPerFoot; m.z = e.Z * metersPerFoot;
             return m;
         }
 
