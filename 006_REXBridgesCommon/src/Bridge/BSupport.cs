@@ -902,9 +902,7 @@ namespace REX.Bridges.Common.Bridge
 
 		private bool LeftAbutmentWidthParameter_Validation(IBParameter parameter, double value)
 		{
-			bool valid = true;
-
-			return valid;
+			return true;
 		}
 
 		/// <summary>
@@ -946,9 +944,7 @@ namespace REX.Bridges.Common.Bridge
 
 		private bool RightAbutmentWidthParameter_Validation(IBParameter parameter, double value)
 		{
-			bool valid = true;
-
-			return valid;
+			return true;
 		}
 
 		/// <summary>
@@ -1621,8 +1617,7 @@ namespace REX.Bridges.Common.Bridge
 		/// <returns></returns>
 		protected virtual int OnValidatingBSupport(BElementMessages errorMessages)
 		{
-			int errors = 0;
-			return errors;
+			return 0;
 		}
 
 		private int ValidateGroundLevelOffset(BElementMessages validationMessages, BElement element)

@@ -51,9 +51,7 @@ namespace REX.Bridges.Common.Extension
         /// </summary>
         public virtual bool Create(string extensionModuleName, params object[] selectionItems)
         {
-            bool result = Create(extensionModuleName, (IEnumerable<object>)selectionItems);
-
-            return result;
+            return Create(extensionModuleName, (IEnumerable<object>)selectionItems);
         }
 
         public virtual bool Create(string extensionModuleName, IEnumerable<object> selectionItems)

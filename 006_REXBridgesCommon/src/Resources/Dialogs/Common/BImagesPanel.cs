@@ -235,8 +235,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Common
 
         public virtual string GetToolTipText(int index)
         {
-            string result = ToolTipTexts[index]; ;
-            return result;
+            return ToolTipTexts[index];
         }
 
         #endregion

@@ -679,7 +679,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Road
                 float dy = pointB.Y - pointA.Y;
                 // The squares are summed in float before the square root, so very large offsets
                 // lose precision first.
-                double distance = Math.Sqrt((double)(dx * dx + dy * dy));
+                double distance = Math.Sqrt(dx * dx + dy * dy);
                 return distance;
             }
         }
