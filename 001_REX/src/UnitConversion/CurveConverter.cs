@@ -30,7 +30,7 @@ namespace UnitConversion
         /// <summary>
         /// Example: 10 ft becomes 3.048 m.
         /// </summary>
-        public static double FeetToMeters(double e) { return e = e * metersPerFoot; }
+        public static double FeetToMeters(double e) { return e * metersPerFoot; }
         public static double ConvertLength(double e) { return FeetToMeters(e); }
 
         /// <summary>
