@@ -745,10 +745,10 @@ namespace SOLRADEX.RbcrCommon.Main
             const double footRange = inchRange * 12;
 
             // multipliers
-            double srcMultiplier = ADSK_PREF.Units.isImperial ? 1 / inchRange : (double)1;
+            double srcMultiplier = ADSK_PREF.Units.isImperial ? 1 / inchRange : 1.0;
             // The imperial starting values 1/25.4 and 25.4 always multiply to 1, so isImperial
             // never changes the result.
-            double dstMultiplier = ADSK_PREF.Units.isImperial ? inchRange : (double)1;
+            double dstMultiplier = ADSK_PREF.Units.isImperial ? inchRange : 1.0;
             
             // A source unit not listed here, such as millimetres, keeps a range of 1 and is
             // treated as millimetres.
@@ -783,10 +783,10 @@ namespace SOLRADEX.RbcrCommon.Main
             const double footRange = inchRange * 12;
 
             // multipliers
-            double srcMultiplier = ADSK_PREF.Units.isImperial ? Math.Pow(1 / inchRange, 2) : (double)1;
+            double srcMultiplier = ADSK_PREF.Units.isImperial ? Math.Pow(1 / inchRange, 2) : 1.0;
             // The imperial starting values, (1/25.4)² and 25.4², cancel, so isImperial does not
             // change the result.
-            double dstMultiplier = ADSK_PREF.Units.isImperial ? Math.Pow(inchRange, 2) : (double)1;
+            double dstMultiplier = ADSK_PREF.Units.isImperial ? Math.Pow(inchRange, 2) : 1.0;
             
             // An unlisted source unit counts as square millimetres. Example: M2 to CM2 = 1,000,000
             // / 100 = 10,000.
@@ -821,10 +821,10 @@ namespace SOLRADEX.RbcrCommon.Main
             const double USTONS = 907.2;
 
             // multipliers
-            double srcMultiplier = ADSK_PREF.Units.isImperial ? 1 / LB : (double)1;
+            double srcMultiplier = ADSK_PREF.Units.isImperial ? 1 / LB : 1.0;
             // The imperial starting values 1/LB and LB cancel, so isImperial does not change the
             // result.
-            double dstMultiplier = ADSK_PREF.Units.isImperial ? LB : (double)1;
+            double dstMultiplier = ADSK_PREF.Units.isImperial ? LB : 1.0;
             
             // Example: T to LB = 1000 / 0.4536 ≈ 2204.6.
             if (source == ERbcrUnit.T) srcMultiplier *= T;
@@ -847,10 +847,10 @@ namespace SOLRADEX.RbcrCommon.Main
             double LBF = 0.2248089431128759;
             
             // multipliers
-            double srcMultiplier = ADSK_PREF.Units.isImperial ? LBF : (double)1;
+            double srcMultiplier = ADSK_PREF.Units.isImperial ? LBF : 1.0;
             // The imperial starting values multiply to about 1, so isImperial has practically no
             // effect.
-            double dstMultiplier = ADSK_PREF.Units.isImperial ? 4.4482216150000005 : (double)1;
+            double dstMultiplier = ADSK_PREF.Units.isImperial ? 4.4482216150000005 : 1.0;
             
             // Only LBF is handled; any other force unit counts as the base unit, so source LBF
             // scales by about 4.448.
