@@ -1718,7 +1718,7 @@ namespace REX.Common.Geometry
                     // shorter than Epsilon.
                     if (Math.Abs(rad - radCer) > Epsilon && Math.Abs(len2) > Epsilon)
                     {
-                        return (double)0;
+                        return 0.0;
                     }
                     // koef counts consecutive edges of equal length. When a length changes, the
                     // new length becomes the reference for later edges.
@@ -1738,7 +1738,7 @@ namespace REX.Common.Geometry
                     return rad;
                 }
             }
-            return (double)0;
+            return 0.0;
         }
 
         /// <summary>
@@ -1758,7 +1758,7 @@ namespace REX.Common.Geometry
                 firstP = SubXYZ(firstP, center);
                 return GetLength(firstP);
             }
-            return (double)0;
+            return 0.0;
         }
         /// <summary>
         /// Знаковая площадь треугольника в XY-плоскости.
