@@ -746,8 +746,7 @@ namespace App.ColumnSynchronization
 
 		public int GetColumnOrder(RefColumn A_Column)
 		{
-			int returnVal = 0;
-			return returnVal;
+			return 0;
 		}
 
 		/// <summary>

@@ -1675,8 +1675,7 @@ namespace REX.DInventor2Robot
 
         protected bool update(RobotApplication str)
         {
-            bool ret = true;
-            return ret;
+            return true;
         }
 
         /// <summary>
