@@ -48,7 +48,7 @@ namespace SOLRADEX.GardeTro
 
 		private double clearance;
 
-		private double cornerAngle = 1.5707963267948966; //90.0 degrees
+		private double cornerAngle = Math.PI / 2; //90.0 degrees
 
 		private double edgeGap;
 
@@ -56,13 +56,13 @@ namespace SOLRADEX.GardeTro
 
 		private double slopeShift;
 
-		private double chamfAngle = 1.5707963267948966; //90.0 degrees
+		private double chamfAngle = Math.PI / 2; //90.0 degrees
 
 		private double rightHeight;
 
 		private double topWidth;
 
-		private double insertAngle = 1.5707963267948966; //90.0 degrees
+		private double insertAngle = Math.PI / 2; //90.0 degrees
 
 		private string material;
 
@@ -674,11 +674,11 @@ namespace SOLRADEX.GardeTro
 			this.insertAngle = normAngleVec.AngleBy(this.insertPlane);
 			// An exact 90 degree result counts as square, so there is no shift. An angle over 90
 			// degrees is folded back into the range 0 to 90.
-			if (this.insertAngle != 1.5707963267948966) //90.0 degrees
+			if (this.insertAngle != Math.PI / 2) //90.0 degrees
 			{
-				if (this.insertAngle > 1.5707963267948966)
+				if (this.insertAngle > Math.PI / 2)
 				{
-					this.insertAngle = 3.141592653589793 - this.insertAngle;
+					this.insertAngle = Math.PI - this.insertAngle;
 				}
 				this.isSloped = true;
 				// A plate of thickness t cut at angle a reaches t/2/tan(a) further along the top
@@ -757,7 +757,7 @@ namespace SOLRADEX.GardeTro
 			// The angle of the bottom edge against the third horizontal plane, measured from 180
 			// degrees. Width steps are divided by its cosine so they keep their length along
 			// sloped edges.
-			double bottomAngle = 3.1415926535897931 - this.rightBottomDir.AngleBy(this.profile.HPlanes[2]);
+			double bottomAngle = Math.PI - this.rightBottomDir.AngleBy(this.profile.HPlanes[2]);
 			double ribWidth;
 			double upperBulge;
 			double lowerBulge;

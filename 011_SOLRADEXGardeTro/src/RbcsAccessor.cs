@@ -395,7 +395,7 @@ namespace SOLRADEX.GardeTro
                                 {
                                     double num4 = rbcsCollection[j].Matrix.XVector.AngleBy(rbcsCollection2[k].Matrix.XVector);
                                     double num5 = rbcsCollection[j].Matrix.ZVector.AngleBy(rbcsCollection2[k].Matrix.ZVector);
-                                    if (num2 == num4 || 1.5707963267948966 - num2 == num4)
+                                    if (num2 == num4 || Math.PI / 2 - num2 == num4)
                                     {
                                         if (num3 == num5 || Math.PI - num3 == num5)
                                         {

@@ -182,7 +182,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     // along the same direction. For example, offsets 40 and -40 on opposite facing
                     // planes both count as 40.
                     num8 = plane[3];
-                    if (normal.AngleBy(plane) > 1.5707963267948966)
+                    if (normal.AngleBy(plane) > Math.PI / 2)
                     {
                         num8 = -num8;
                     }
@@ -222,7 +222,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 {
                     plane = new Plane((Plane)list6[num3]);
                     num8 = plane[3];
-                    if (normal.AngleBy(plane) > 1.5707963267948966)
+                    if (normal.AngleBy(plane) > Math.PI / 2)
                     {
                         num8 = -num8;
                     }
