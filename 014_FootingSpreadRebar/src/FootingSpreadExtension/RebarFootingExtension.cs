@@ -1011,9 +1011,9 @@ namespace FootingSpreadExtension
       System.Collections.ObjectModel.ReadOnlyCollection<PolarSegment> readOnlyCollection = data.Catalog.GetAngles();
       foreach (PolarSegment current in readOnlyCollection)
       {
-        // 57.29577951308232 is 180/π, so the stored radians are compared in degrees. For example,
+        // RadToDeg is 180/π, so the stored radians are compared in degrees. For example,
         // 1.5707963 rad gives 90. The placeholder entry matches an angle of 0.
-        if (System.Math.Abs(current.GetAngle() * 57.29577951308232 - angle) < 1E-05)
+        if (System.Math.Abs(current.GetAngle() * REX.Common.Math.REXConstData.RadToDeg - angle) < 1E-05)
         {
           return current;
         }

@@ -170,8 +170,8 @@ namespace FootingSpreadRebar {
             double hookBendDiameter = bendDiameter;
             // Hook angles are turned from radians into whole degrees, e.g. 1.5708 rad gives 90.
             // The rounding lets the duplicate check below compare them reliably.
-            int firstAngle = (int)System.Math.Round(Controller.GetHookAngle(firstHook) * 180 / 3.141592653589793);
-            int secondAngle = (int)System.Math.Round(Controller.GetHookAngle(secondHook) * 180 / 3.141592653589793);
+            int firstAngle = (int)System.Math.Round(Controller.GetHookAngle(firstHook) * 180 / System.Math.PI);
+            int secondAngle = (int)System.Math.Round(Controller.GetHookAngle(secondHook) * 180 / System.Math.PI);
             int index = -1;
             if (data.Segments != null) {
                 for (int existing = 0; existing < data.Segments.Length; existing++) {
@@ -244,11 +244,11 @@ namespace FootingSpreadRebar {
             // in the check below.
             int firstAngle = 0;
             if (firstSegment != null) {
-                firstAngle = (int)System.Math.Round(firstSegment.GetAngle() * 180 / 3.141592653589793);
+                firstAngle = (int)System.Math.Round(firstSegment.GetAngle() * 180 / System.Math.PI);
             }
             int secondAngle = 0;
             if (secondSegment != null) {
-                secondAngle = (int)System.Math.Round(secondSegment.GetAngle() * 180 / 3.141592653589793);
+                secondAngle = (int)System.Math.Round(secondSegment.GetAngle() * 180 / System.Math.PI);
             }
             int index = -1;
             if (data.Segments != null) {
@@ -316,7 +316,7 @@ namespace FootingSpreadRebar {
                 // Mass per unit length is density times the section area π·d²/4. For example, d =
                 // 0.02 gives an area of about 0.000314, and a density of 7850 then gives about
                 // 2.47 before unit conversion. Without a material the mass is 0.
-                double area = 3.141592653589793 * diameter * diameter / 4.0;
+                double area = System.Math.PI * diameter * diameter / 4.0;
                 bar.Mass = steel != null ? steel.GetDensity() : 0;
                 bar.Mass = GetSupportedUserConstant(bar.Mass * area, "UC_ForceDistLen");
                 // Hook lengths depend on the hook type passed in, which is the first hook or, if

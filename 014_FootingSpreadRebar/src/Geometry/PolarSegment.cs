@@ -35,7 +35,7 @@ namespace Geometry
 		{
 			this.SetName(name);
 			// Whole degrees become radians, e.g. 90 gives about 1.5708.
-			this.angle = (double)angle * 3.141592653589793 / 180.0;
+			this.angle = (double)angle * Math.PI / 180.0;
 			this.lengthFactor = lenFactory;
 		}
 
