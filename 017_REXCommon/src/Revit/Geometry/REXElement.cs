@@ -1187,7 +1187,7 @@ namespace REX.Common.Revit.Geometry
             XYZ origin = pt1;
             XYZ vecX = pt2.SubXYZ(pt1);
             vecX = vecX.UnitVector();
-            XYZ vecY = vecX.TransofrmSinglePtFlat2Global(1.5707963267948966);
+            XYZ vecY = vecX.TransofrmSinglePtFlat2Global(Math.PI / 2);
             vecY = new XYZ(vecY.X, vecY.Y, 0);
             XYZ vecZ = vecX.MultiplyVector(vecY);
             Arc arc = curve as Arc;
