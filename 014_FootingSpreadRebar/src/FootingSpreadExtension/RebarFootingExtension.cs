@@ -191,11 +191,11 @@ namespace FootingSpreadExtension
       data.HandleInterfaceChange((REXInterfaceType)3, this.ThisApplication.Context2.Engine.Units.UnitsSystem);
       data.Identity.SetDefault((REXInterfaceType)3, this.ThisApplication.Context2.Engine.Units.UnitsSystem);
       data.Geometry.SetDefault((REXInterfaceType)3, this.ThisApplication.Context2.Engine.Units.UnitsSystem);
-      string text = FilePathHelper.GetDataFilePath(this.ThisExtension, this.rcadSystem, this.ThisExtension.Context.Extension.Name);
+      string dataFilePath = FilePathHelper.GetDataFilePath(this.ThisExtension, this.rcadSystem, this.ThisExtension.Context.Extension.Name);
       // On a first run there is no data file, and the defaults stay in effect.
-      if (File.Exists(text))
+      if (File.Exists(dataFilePath))
       {
-        this.ThisExtension.System.LoadFromFile(text, REX.Common.REXSystem.DataOperationType.Data);
+        this.ThisExtension.System.LoadFromFile(dataFilePath, REX.Common.REXSystem.DataOperationType.Data);
       }
       this.RefreshData(data);
     }
@@ -234,22 +234,22 @@ namespace FootingSpreadExtension
     {
       // A null name list leaves the catalog empty. A name with no steel grades gets no shape, so
       // every shape in the catalog has at least one item.
-      List<string> list = this.rcadSystem.Database.GetBarDatabase().GetDiameterNames();
-      if (list != null)
+      List<string> diameterNames = this.rcadSystem.Database.GetBarDatabase().GetDiameterNames();
+      if (diameterNames != null)
       {
-        for (int i = 0; i < list.Count; i++)
+        for (int i = 0; i < diameterNames.Count; i++)
         {
-          string text = list[i];
-          List<string> list2 = this.rcadSystem.Database.GetBarDatabase().GetSteelNamesForDiameter(text);
-          if (list2 != null)
+          string diameterName = diameterNames[i];
+          List<string> steelNames = this.rcadSystem.Database.GetBarDatabase().GetSteelNamesForDiameter(diameterName);
+          if (steelNames != null)
           {
             // The diameter is converted from the working unit to metres. FindShape compares
             // diameters in this unit with a 1E-05 tolerance.
-            BarBendingShape shape = new BarBendingShape(text, this.rcadSystem.Pref.Convert(this.rcadSystem.Database.GetBarDatabase().GetDiameterFromName(text), this.rcadSystem.Pref.Unit.Work, EUnit.M));
-            for (int j = 0; j < list2.Count; j++)
+            BarBendingShape shape = new BarBendingShape(diameterName, this.rcadSystem.Pref.Convert(this.rcadSystem.Database.GetBarDatabase().GetDiameterFromName(diameterName), this.rcadSystem.Pref.Unit.Work, EUnit.M));
+            for (int j = 0; j < steelNames.Count; j++)
             {
               var barData = new RebarBarData();
-              barData.SetName(list2[j]);
+              barData.SetName(steelNames[j]);
               // Items carry only the steel name. Their zero values are placeholders for catalog
               // use.
               BarItem barItem = new BarItem(0.0, 0.0, 0.0, barData);
@@ -268,10 +268,10 @@ namespace FootingSpreadExtension
       PolarSegment value = 
         new PolarSegment(REX.DReinfFootingSpread.Resources.Strings.Texts.ComboNullText(), 0, 0.0);
       data.Catalog.AddAngle(value);
-      List<int> list = this.rcadSystem.Database.GetBarDatabase().GetHookAngles();
-      for (int i = 0; i < list.Count; i++)
+      List<int> hookAngles = this.rcadSystem.Database.GetBarDatabase().GetHookAngles();
+      for (int i = 0; i < hookAngles.Count; i++)
       {
-        value = new PolarSegment(list[i].ToString(), list[i], 0.0);
+        value = new PolarSegment(hookAngles[i].ToString(), hookAngles[i], 0.0);
         data.Catalog.AddAngle(value);
       }
     }
@@ -321,33 +321,33 @@ namespace FootingSpreadExtension
       CalculationResult reinfObj = 
         calculationRunner.Run();
       prograss.Step(REX.DReinfFootingSpread.Resources.Strings.Texts.ProgressHeaderText());
-      string strBar;
-      string str;
-      string str2;
-      this.GetBarDatabaseInfo(out strBar, out str, out str2);
+      string dbaseCode;
+      string dbaseName;
+      string dbasePath;
+      this.GetBarDatabaseInfo(out dbaseCode, out dbaseName, out dbasePath);
       // Families are exported only when bar sets are enabled. The old sets are reset first so the
       // lists are refilled, not appended to.
       if (host.GetData().BarSets.DataEnabled())
       {
         host.GetData().BarSets.Reset();
-        this.ExportBarFamilies(reinfObj, steelParam, strBar, str, str2);
+        this.ExportBarFamilies(reinfObj, steelParam, dbaseCode, dbaseName, dbasePath);
       }
       prograss.Step(REX.DReinfFootingSpread.Resources.Strings.Texts.ProgressHeaderText());
       if (host.GetData().SecondaryBars.DataEnabled())
       {
         // Existing secondary bar families are updated only when the bar database code or name
         // differs from the values stored with the data.
-        if (strBar != host.GetData().DesignCode || str != host.GetData().ProgramName)
+        if (dbaseCode != host.GetData().DesignCode || dbaseName != host.GetData().ProgramName)
         {
-          this.UpdateBarFamilies(strBar, str, str2);
+          this.UpdateBarFamilies(dbaseCode, dbaseName, dbasePath);
         }
       }
       // The current source and database are stored after the comparison above, so the next run
       // compares against this run.
       host.GetData().SourceProgram = eSourceProgram.SOLRADEX;
       host.GetData().SetNeedsRebarUpdate(true);
-      host.GetData().DesignCode = strBar;
-      host.GetData().ProgramName = str;
+      host.GetData().DesignCode = dbaseCode;
+      host.GetData().ProgramName = dbaseName;
       REX.Drawing.RCADDrawingData rCADDrawingData = RcadFootingHelper.CreateDrawingData(this.rcadSystem,
                                                      host.GetData().Identity.Name, 
                                                      host.GetData().Identity.Count, 
@@ -757,7 +757,7 @@ namespace FootingSpreadExtension
       BarItem barItem = null;
       if (result.MainBars != null)
       {
-        string text = "";
+        string previousBarLabel = "";
         for (int i = 0; i < result.MainBars.Length; i++)
         {
           var barEntry = new BarEntry(result.MainBars[i]);
@@ -811,12 +811,12 @@ namespace FootingSpreadExtension
           familyDatabase.SetHooks(barEntry, rEXFamilyType_RebarHook, rEXFamilyType_RebarHook2);
           // Each bar receives the previous bar's label, and the first one receives an empty
           // string.
-          familyDatabase.AddBar(barEntry, rEXFamilyType_RebarBarType, rEXFamilyType_RebarHook, rEXFamilyType_RebarHook2, text);
+          familyDatabase.AddBar(barEntry, rEXFamilyType_RebarBarType, rEXFamilyType_RebarHook, rEXFamilyType_RebarHook2, previousBarLabel);
           data.BarSets.MainItemsList().Add(barEntry);
-          text = barEntry.Label;
+          previousBarLabel = barEntry.Label;
         }
       }
-      string text2 = "";
+      string previousStirrupLabel = "";
       for (int j = 0; j < result.StirrupCount; j++)
       {
         var rebarBar = 
@@ -840,14 +840,14 @@ namespace FootingSpreadExtension
           rEXFamilyType_RebarHook2 = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
         }
         familyDatabase.SetStirrupHooks(rebarBar, rEXFamilyType_RebarHook, rEXFamilyType_RebarHook2);
-        familyDatabase.AddStirrup(rebarBar, rEXFamilyType_RebarBarType, rEXFamilyType_RebarHook, rEXFamilyType_RebarHook2, text2, true);
+        familyDatabase.AddStirrup(rebarBar, rEXFamilyType_RebarBarType, rEXFamilyType_RebarHook, rEXFamilyType_RebarHook2, previousStirrupLabel, true);
         data.BarSets.BarItemsList().Add(rebarBar);
-        text2 = rebarBar.Label;
+        previousStirrupLabel = rebarBar.Label;
       }
         
       if (result.DowelBars != null)
       {
-        string text3 = "";
+        string previousDowelLabel = "";
 
         for (int k = 0; k < result.DowelBars.Length; k++)
         {
@@ -870,9 +870,9 @@ namespace FootingSpreadExtension
             rEXFamilyType_RebarHook2 = new REX.ContentGenerator.Families.REXFamilyType_RebarHook();
           }
           familyDatabase.SetHooks(dowelEntry, rEXFamilyType_RebarHook, rEXFamilyType_RebarHook2);
-          familyDatabase.AddBar(dowelEntry, rEXFamilyType_RebarBarType, rEXFamilyType_RebarHook, rEXFamilyType_RebarHook2, text3);
+          familyDatabase.AddBar(dowelEntry, rEXFamilyType_RebarBarType, rEXFamilyType_RebarHook, rEXFamilyType_RebarHook2, previousDowelLabel);
           data.BarSets.DowelItemsList().Add(dowelEntry);
-          text3 = dowelEntry.Label;
+          previousDowelLabel = dowelEntry.Label;
         }
       }
       // The column outline goes to the hook items list, while column and extra curves go to their
