@@ -352,8 +352,8 @@ namespace SOLRADEX.GardeTro
                     {
                         return false;
                     }
-                    RbcsCollection<RbcsProfile> rbcsCollection = new RbcsCollection<RbcsProfile>();
-                    RbcsCollection<RbcsProfile> rbcsCollection2 = new RbcsCollection<RbcsProfile>();
+                    RbcsCollection<RbcsProfile> firstBaseCandidates = new RbcsCollection<RbcsProfile>();
+                    RbcsCollection<RbcsProfile> secondBaseCandidates = new RbcsCollection<RbcsProfile>();
                     // The loop walks backwards because parts of neither connected section type are
                     // removed from CopPartCollection during the loop. A part whose type matches
                     // both bases can land in both candidate lists, and the IDPart check below
@@ -364,15 +364,15 @@ namespace SOLRADEX.GardeTro
                         {
                             // A candidate for the first base must also lie along the same axis,
                             // parallel or reversed, so the angle must be exactly 0 or pi.
-                            double num = conn.BaseCollection[0].Matrix.XVector.AngleBy(CopPartCollection[j].Matrix.XVector);
-                            if (num == 0.0 || num == Math.PI)
+                            double axisAngle = conn.BaseCollection[0].Matrix.XVector.AngleBy(CopPartCollection[j].Matrix.XVector);
+                            if (axisAngle == 0.0 || axisAngle == Math.PI)
                             {
-                                rbcsCollection.Add(CopPartCollection[j]);
+                                firstBaseCandidates.Add(CopPartCollection[j]);
                             }
                         }
                         if (CopPartCollection[j].SecType == conn.BaseCollection[1].SecType)
                         {
-                            rbcsCollection2.Add(CopPartCollection[j]);
+                            secondBaseCandidates.Add(CopPartCollection[j]);
                         }
                         if (CopPartCollection[j].SecType != conn.BaseCollection[0].SecType && CopPartCollection[j].SecType != conn.BaseCollection[1].SecType)
                         {
@@ -382,32 +382,32 @@ namespace SOLRADEX.GardeTro
                     // These are the angles between the two original bases' X axes and Z axes.
                     // Every candidate pair must repeat them, allowing for a flipped member, before
                     // it is treated as the same kind of joint.
-                    double num2 = conn.BaseCollection[0].Matrix.XVector.AngleBy(conn.BaseCollection[1].Matrix.XVector);
-                    double num3 = conn.BaseCollection[0].Matrix.ZVector.AngleBy(conn.BaseCollection[1].Matrix.ZVector);
-                    RbcsCollection<RbcsProfile[]> rbcsCollection3 = new RbcsCollection<RbcsProfile[]>();
-                    for (int j = 0; j < rbcsCollection.Count; j++)
+                    double baseXAngle = conn.BaseCollection[0].Matrix.XVector.AngleBy(conn.BaseCollection[1].Matrix.XVector);
+                    double baseZAngle = conn.BaseCollection[0].Matrix.ZVector.AngleBy(conn.BaseCollection[1].Matrix.ZVector);
+                    RbcsCollection<RbcsProfile[]> matchedPairs = new RbcsCollection<RbcsProfile[]>();
+                    for (int j = 0; j < firstBaseCandidates.Count; j++)
                     {
-                        for (int k = 0; k < rbcsCollection2.Count; k++)
+                        for (int k = 0; k < secondBaseCandidates.Count; k++)
                         {
-                            if (rbcsCollection[j].IDPart != rbcsCollection2[k].IDPart)
+                            if (firstBaseCandidates[j].IDPart != secondBaseCandidates[k].IDPart)
                             {
-                                if (PartsAreClose(rbcsCollection[j], rbcsCollection2[k]))
+                                if (PartsAreClose(firstBaseCandidates[j], secondBaseCandidates[k]))
                                 {
-                                    double num4 = rbcsCollection[j].Matrix.XVector.AngleBy(rbcsCollection2[k].Matrix.XVector);
-                                    double num5 = rbcsCollection[j].Matrix.ZVector.AngleBy(rbcsCollection2[k].Matrix.ZVector);
-                                    if (num2 == num4 || Math.PI / 2 - num2 == num4)
+                                    double pairXAngle = firstBaseCandidates[j].Matrix.XVector.AngleBy(secondBaseCandidates[k].Matrix.XVector);
+                                    double pairZAngle = firstBaseCandidates[j].Matrix.ZVector.AngleBy(secondBaseCandidates[k].Matrix.ZVector);
+                                    if (baseXAngle == pairXAngle || Math.PI / 2 - baseXAngle == pairXAngle)
                                     {
-                                        if (num3 == num5 || Math.PI - num3 == num5)
+                                        if (baseZAngle == pairZAngle || Math.PI - baseZAngle == pairZAngle)
                                         {
                                             // A pair that already shares any connection id is
                                             // skipped, so the copy never adds a second connection
                                             // to the same joint.
-                                            if (HaveNoCommonConnection(rbcsCollection[j], rbcsCollection2[k]))
+                                            if (HaveNoCommonConnection(firstBaseCandidates[j], secondBaseCandidates[k]))
                                             {
-                                                RbcsProfile[] array = new RbcsProfile[2];
-                                                array[0] = rbcsCollection[j];
-                                                array[1] = rbcsCollection2[k];
-                                                rbcsCollection3.Add(array);
+                                                RbcsProfile[] profilePair = new RbcsProfile[2];
+                                                profilePair[0] = firstBaseCandidates[j];
+                                                profilePair[1] = secondBaseCandidates[k];
+                                                matchedPairs.Add(profilePair);
                                             }
                                         }
                                     }
@@ -415,20 +415,20 @@ namespace SOLRADEX.GardeTro
                             }
                         }
                     }
-                    if (rbcsCollection3.Count > 0)
+                    if (matchedPairs.Count > 0)
                     {
                         RbcsConnection rbcsConnection = new RbcsConnection();
                         // The first matched pair reuses the structure at index 0. Each further
                         // pair gets a clone whose id points at a new connection, so str_Collection
                         // grows by one entry per extra pair.
-                        rbcsConnection.BaseCollection.Add(rbcsCollection3[0][0]);
-                        rbcsConnection.BaseCollection.Add(rbcsCollection3[0][1]);
+                        rbcsConnection.BaseCollection.Add(matchedPairs[0][0]);
+                        rbcsConnection.BaseCollection.Add(matchedPairs[0][1]);
                         str_Collection[0].ObjectID = rbcsConnection.ObjectID;
-                        for (int j = 1; j < rbcsCollection3.Count; j++)
+                        for (int j = 1; j < matchedPairs.Count; j++)
                         {
                             rbcsConnection = new RbcsConnection();
-                            rbcsConnection.BaseCollection.Add(rbcsCollection3[j][0]);
-                            rbcsConnection.BaseCollection.Add(rbcsCollection3[j][1]);
+                            rbcsConnection.BaseCollection.Add(matchedPairs[j][0]);
+                            rbcsConnection.BaseCollection.Add(matchedPairs[j][1]);
                             RbcsStructure rbcsStructure = (RbcsStructure)str_Collection[0].Clone();
                             rbcsStructure.SetCloneId(rbcsConnection.ObjectID);
                             setRbcsStructure(rbcsStructure);
@@ -651,7 +651,7 @@ namespace SOLRADEX.GardeTro
             }
             else
             {
-                RbcsCollection<RbcsBoltParameters> rbcsCollection = new RbcsCollection<RbcsBoltParameters>();
+                RbcsCollection<RbcsBoltParameters> matchingBoltParameters = new RbcsCollection<RbcsBoltParameters>();
                 for (int j = 0; j < str_Collection.Count; j++)
                 {
                     for (int k = 0; k < str_Collection[j].BoltParameters.Count; k++)
@@ -659,22 +659,22 @@ namespace SOLRADEX.GardeTro
                         RbcsBoltParameters rbcsBoltParameters2 = str_Collection[j].BoltParameters[k];
                         if (idx == rbcsBoltParameters2.Index)
                         {
-                            rbcsCollection.Add(rbcsBoltParameters2);
+                            matchingBoltParameters.Add(rbcsBoltParameters2);
                         }
                     }
                 }
-                int[] array = new int[rbcsCollection.Count];
-                double[] array2 = new double[rbcsCollection.Count];
-                for (int l = 0; l < rbcsCollection.Count; l++)
+                int[] boltIds = new int[matchingBoltParameters.Count];
+                double[] gripLengths = new double[matchingBoltParameters.Count];
+                for (int l = 0; l < matchingBoltParameters.Count; l++)
                 {
-                    array[l] = rbcsCollection[l].BoltId;
-                    array2[l] = rbcsCollection[l].GripLength;
+                    boltIds[l] = matchingBoltParameters[l].BoltId;
+                    gripLengths[l] = matchingBoltParameters[l].GripLength;
                 }
-                if (GardeTro.SOLRADEXProcessor.BoltSettingDialogMulti(array, array2))
+                if (GardeTro.SOLRADEXProcessor.BoltSettingDialogMulti(boltIds, gripLengths))
                 {
-                    for (int m = 0; m < rbcsCollection.Count; m++)
+                    for (int m = 0; m < matchingBoltParameters.Count; m++)
                     {
-                        rbcsCollection[m].BoltUpdate();
+                        matchingBoltParameters[m].BoltUpdate();
                     }
                 }
             }
