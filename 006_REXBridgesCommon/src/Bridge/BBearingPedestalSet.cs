@@ -359,31 +359,31 @@ BParameter< REX.Bridges.Common.Geometry.IBLength>(this, "Bearings_BearingPedesta
 			// the elements keep the heights they already had.
 			if (Support.Categories.Contains(BElementCategory.Slope.Sub.TwoSlopes))
 			{
-				// flag is true when the left slope is steeper in magnitude than the right. The
+				// leftIsSteeper is true when the left slope is steeper in magnitude than the right. The
 				// steeper side decides the central height and the extra rise added to the flatter
 				// side.
-				bool flag = System.Math.Abs(bCrossSection.AngleLeft) > System.Math.Abs(bCrossSection.AngleRight);
-				// num and num2 are the height differences across the pedestal width for the left
+				bool leftIsSteeper = System.Math.Abs(bCrossSection.AngleLeft) > System.Math.Abs(bCrossSection.AngleRight);
+				// leftRise and rightRise are the height differences across the pedestal width for the left
 				// and right slopes. Worked example: width 1.0 with tan 0.04 on the left and 0.02
-				// on the right gives num 0.04 and num2 0.02.
-				double num = BearingPedestalWidth * System.Math.Tan(System.Math.Abs(bCrossSection.AngleLeft));
-				double num2 = BearingPedestalWidth * System.Math.Tan(System.Math.Abs(bCrossSection.AngleRight));
+				// on the right gives leftRise 0.04 and rightRise 0.02.
+				double leftRise = BearingPedestalWidth * System.Math.Tan(System.Math.Abs(bCrossSection.AngleLeft));
+				double rightRise = BearingPedestalWidth * System.Math.Tan(System.Math.Abs(bCrossSection.AngleRight));
 				// This is the difference between the steep and the flat rise, so it is never
 				// negative. With the numbers above it is 0.02 before halving.
-				double num3 = flag ? (num - num2) : (num2 - num);
-				num3 /= 2.0;
+				double halfRiseDifference = leftIsSteeper ? (leftRise - rightRise) : (rightRise - leftRise);
+				halfRiseDifference /= 2.0;
 				// The central height grows by half of the steeper rise. With the example it
 				// becomes min height + 0.02.
-				centralHeight += (flag ? num : num2) / 2.0;
+				centralHeight += (leftIsSteeper ? leftRise : rightRise) / 2.0;
 				// The flatter side's rise is raised by half the difference, so both sides meet the
-				// same central level. In the example num2 becomes 0.02 + 0.01 = 0.03.
-				if (flag)
+				// same central level. In the example rightRise becomes 0.02 + 0.01 = 0.03.
+				if (leftIsSteeper)
 				{
-					num2 += num3;
+					rightRise += halfRiseDifference;
 				}
 				else
 				{
-					num += num3;
+					leftRise += halfRiseDifference;
 				}
 				foreach (Bridge.BBearingPedestal2 current in Elements)
 				{
@@ -394,23 +394,23 @@ BParameter< REX.Bridges.Common.Geometry.IBLength>(this, "Bearings_BearingPedesta
 						// on H3 and H4.
 						if (bCrossSection.AngleLeft < 0.0)
 						{
-							current.H1 = BearingPedestalMinHeight + num;
+							current.H1 = BearingPedestalMinHeight + leftRise;
 							current.H3 = BearingPedestalMinHeight;
 							// The half difference goes on the low edge only when the left slope is
 							// the flatter one. This keeps the lowest corners of both sides level
 							// with each other.
-							if (!flag)
+							if (!leftIsSteeper)
 							{
-								current.H3 += num3;
+								current.H3 += halfRiseDifference;
 							}
 						}
 						else
 						{
 							current.H1 = BearingPedestalMinHeight;
-							current.H3 = BearingPedestalMinHeight + num;
-							if (!flag)
+							current.H3 = BearingPedestalMinHeight + leftRise;
+							if (!leftIsSteeper)
 							{
-								current.H1 += num3;
+								current.H1 += halfRiseDifference;
 							}
 						}
 						// Corner pairs share a height, so each pedestal is sloped in one direction
@@ -424,20 +424,20 @@ BParameter< REX.Bridges.Common.Geometry.IBLength>(this, "Bearings_BearingPedesta
 						// right angle raises H1 and H2.
 						if (bCrossSection.AngleRight > 0.0)
 						{
-							current.H1 = BearingPedestalMinHeight + num2;
+							current.H1 = BearingPedestalMinHeight + rightRise;
 							current.H3 = BearingPedestalMinHeight;
-							if (flag)
+							if (leftIsSteeper)
 							{
-								current.H3 += num3;
+								current.H3 += halfRiseDifference;
 							}
 						}
 						else
 						{
 							current.H1 = BearingPedestalMinHeight;
-							current.H3 = BearingPedestalMinHeight + num2;
-							if (flag)
+							current.H3 = BearingPedestalMinHeight + rightRise;
+							if (leftIsSteeper)
 							{
-								current.H1 += num3;
+								current.H1 += halfRiseDifference;
 							}
 						}
 						current.H4 = current.H3;

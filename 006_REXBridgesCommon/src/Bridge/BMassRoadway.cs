@@ -529,10 +529,9 @@ namespace REX.Bridges.Common.Bridge
     {
       List<BCurve> curves = new List<BCurve>();
 
-      // list1 holds the left edge points, list2 the right edge points, one each per cross section
-      // in order.
-      var list1 = new List<BXyz>();
-      var list2 = new List<BXyz>();
+      // One left and one right edge point per cross section, in order.
+      var leftEdgePoints = new List<BXyz>();
+      var rightEdgePoints = new List<BXyz>();
 
       foreach (BCrossSection crossSection in CrossSections)
       {
@@ -542,32 +541,32 @@ namespace REX.Bridges.Common.Bridge
         // y
         double distanceRight = crossSection.DistanceRight + RightAlignmentOffset;
 
-        list1.Add(crossSection.Transform(new BXyz(0, distanceLeft, 0)));
-        list2.Add(crossSection.Transform(new BXyz(0, -distanceRight, 0)));
+        leftEdgePoints.Add(crossSection.Transform(new BXyz(0, distanceLeft, 0)));
+        rightEdgePoints.Add(crossSection.Transform(new BXyz(0, -distanceRight, 0)));
       }
 
       {
         // The outline forms a closed loop: along the left edge, across the last section, back
         // along the right edge, and across the first section. With n sections this is 2n curves.
-        for (int i = 0; i < list1.Count - 1; i++)
+        for (int i = 0; i < leftEdgePoints.Count - 1; i++)
         {
-          curves.Add(new BLine(list1[i], list1[i + 1]));
+          curves.Add(new BLine(leftEdgePoints[i], leftEdgePoints[i + 1]));
         }
 
         // With no cross sections the outline is empty.
-        if (list1.Count == 0)
+        if (leftEdgePoints.Count == 0)
         {
           return curves.AsReadOnly();
         }
 
-        curves.Add(new BLine(list1[list1.Count - 1], list2[list2.Count - 1]));
+        curves.Add(new BLine(leftEdgePoints[leftEdgePoints.Count - 1], rightEdgePoints[rightEdgePoints.Count - 1]));
 
-        for (int i = list2.Count - 1; i > 0; i--)
+        for (int i = rightEdgePoints.Count - 1; i > 0; i--)
         {
-          curves.Add(new BLine(list2[i], list2[i - 1]));
+          curves.Add(new BLine(rightEdgePoints[i], rightEdgePoints[i - 1]));
         }
 
-        curves.Add(new BLine(list1[0], list2[0]));
+        curves.Add(new BLine(leftEdgePoints[0], rightEdgePoints[0]));
 
         return curves.AsReadOnly();
       }
