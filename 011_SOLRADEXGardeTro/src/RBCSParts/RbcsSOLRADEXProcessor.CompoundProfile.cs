@@ -15,23 +15,23 @@ namespace SOLRADEX.GardeTro.RBCSParts
         /// </summary>
         private void BuildCompoundProfile(ref RbcsProfile b)
         {
-            int num, num2;
-            Vector3d vectord;
-            Vector3d vectord2;
-            Vector3d vectord3;
-            Vector3d normal;
-            int num3;
+            int createdCount, createdId;
+            Vector3d firstAxis;
+            Vector3d thirdAxis;
+            Vector3d secondAxis;
+            Vector3d referenceAxis;
+            int index;
             Point3d point;
-            double num6;
-            double num7;
-            double num8;
+            double minOffset;
+            double maxOffset;
+            double offset;
             Plane plane;
-            Plane plane2;
-            Plane plane3;
-            ArrayList list = new ArrayList();
-            ArrayList list6 = new ArrayList();
-            ArrayList list7 = new ArrayList();
-            ArrayList list8 = new ArrayList();
+            Plane maxOffsetPlane;
+            Plane minOffsetPlane;
+            ArrayList memberIds = new ArrayList();
+            ArrayList horizontalPlanes = new ArrayList();
+            ArrayList verticalPlanes = new ArrayList();
+            ArrayList endPlanes = new ArrayList();
             try
             {
                 // A compound profile is always treated as a single straight segment; path points,
@@ -49,11 +49,11 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 // The connection parts attribute lists the object ids of the created members; the
                 // count read next sets how many ids the loop fetches.
                 this.SteelAttribute = this.pData.GetAttribute("RBCS_CONNECTION_A_PARTS", -1);
-                num = this.SteelAttribute.GetParamNum("RBCS_CONNECTION_P_CREATED");
+                createdCount = this.SteelAttribute.GetParamNum("RBCS_CONNECTION_P_CREATED");
                 this.SteelEditor.Close();
                 ((IDisposable)this.SteelEditor).Dispose();
                 RbcsProfile profile = null;
-                for (int i = 0; i < num; i++)
+                for (int i = 0; i < createdCount; i++)
                 {
                     // A fresh read editor is opened for each index and closed again before the
                     // filter call, so the filter and any nested editor use never run while this
@@ -62,22 +62,22 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     this.SteelEditor.SetId(b.IDPart);
                     this.pData = this.SteelEditor.GetData();
                     this.SteelAttribute = this.pData.GetAttribute("RBCS_CONNECTION_A_PARTS", -1);
-                    num2 = this.SteelAttribute.GetObjectIdValue("RBCS_CONNECTION_P_CREATED", i);
+                    createdId = this.SteelAttribute.GetObjectIdValue("RBCS_CONNECTION_P_CREATED", i);
                     this.SteelEditor.Close();
                     ((IDisposable)this.SteelEditor).Dispose();
                     // Ids that IsValidId rejects are skipped. Skipped members take no
                     // part in the planes, section values or machinings below.
-                    if (this.IsValidId(num2))
+                    if (this.IsValidId(createdId))
                     {
-                        list.Add(num2);
+                        memberIds.Add(createdId);
                     }
                 }
                 // stateFlag stays true only while member profiles are loaded and added, and is
                 // reset directly after.
                 this.stateFlag = true;
-                for (int j = 0; j < list.Count; j++)
+                for (int j = 0; j < memberIds.Count; j++)
                 {
-                    profile = this.GetProfile((int)list[j]);
+                    profile = this.GetProfile((int)memberIds[j]);
                     // Update(false) runs before AddPart, so each member is stored with its
                     // refreshed planes and matrix. The planes loop below reads HPlanes, VPlanes
                     // and EPlanes indices 0 to 3, so each member must hold at least four of each.
@@ -96,26 +96,26 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 b.SPoint = new Point3d((double)this.SteelAttribute.GetDoubleValue(2, -1), (double)this.SteelAttribute.GetDoubleValue(3, -1), (double)this.SteelAttribute.GetDoubleValue(4, -1));
                 b.EPoint = new Point3d((double)this.SteelAttribute.GetDoubleValue(5, -1), (double)this.SteelAttribute.GetDoubleValue(6, -1), (double)this.SteelAttribute.GetDoubleValue(7, -1));
                 b.MiddlePoint = new Point3d(b.SPoint.MiddlePoint(b.EPoint));
-                vectord = new Vector3d((double)this.SteelAttribute.GetDoubleValue(8, -1), (double)this.SteelAttribute.GetDoubleValue(9, -1), (double)this.SteelAttribute.GetDoubleValue(10, -1));
-                vectord3 = new Vector3d((double)this.SteelAttribute.GetDoubleValue(11, -1), (double)this.SteelAttribute.GetDoubleValue(12, -1), (double)this.SteelAttribute.GetDoubleValue(13, -1));
-                vectord2 = new Vector3d();
+                firstAxis = new Vector3d((double)this.SteelAttribute.GetDoubleValue(8, -1), (double)this.SteelAttribute.GetDoubleValue(9, -1), (double)this.SteelAttribute.GetDoubleValue(10, -1));
+                secondAxis = new Vector3d((double)this.SteelAttribute.GetDoubleValue(11, -1), (double)this.SteelAttribute.GetDoubleValue(12, -1), (double)this.SteelAttribute.GetDoubleValue(13, -1));
+                thirdAxis = new Vector3d();
                 // The third axis is the cross product of the first two. The matrix holds the three
                 // axes as columns 0, 1 and 2, and so it is orthonormal only if the stored vectors
                 // are unit length and perpendicular.
-                vectord2 = vectord.ProdVector(vectord3);
+                thirdAxis = firstAxis.ProdVector(secondAxis);
                 b.Matrix = new Matrix();
-                b.Matrix[0, 0] = vectord.X;
-                b.Matrix[1, 0] = vectord.Y;
-                b.Matrix[2, 0] = vectord.Z;
-                b.Matrix[0, 1] = vectord3.X;
-                b.Matrix[1, 1] = vectord3.Y;
-                b.Matrix[2, 1] = vectord3.Z;
-                b.Matrix[0, 2] = vectord2.X;
-                b.Matrix[1, 2] = vectord2.Y;
-                b.Matrix[2, 2] = vectord2.Z;
-                vectord = null;
-                vectord3 = null;
-                vectord2 = null;
+                b.Matrix[0, 0] = firstAxis.X;
+                b.Matrix[1, 0] = firstAxis.Y;
+                b.Matrix[2, 0] = firstAxis.Z;
+                b.Matrix[0, 1] = secondAxis.X;
+                b.Matrix[1, 1] = secondAxis.Y;
+                b.Matrix[2, 1] = secondAxis.Z;
+                b.Matrix[0, 2] = thirdAxis.X;
+                b.Matrix[1, 2] = thirdAxis.Y;
+                b.Matrix[2, 2] = thirdAxis.Z;
+                firstAxis = null;
+                secondAxis = null;
+                thirdAxis = null;
                 // The translation column is the start point taken into the frame of the first
                 // member. b.Get(0) throws when every created id was filtered out, and the catch
                 // then hides it.
@@ -155,97 +155,97 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 b.pathNormals.Add(new Vector3d(b.Matrix[0, 2], b.Matrix[1, 2], b.Matrix[2, 2]));
                 // The world Y axis is used only to decide which side a plane's offset is measured
                 // from when comparing vertical planes.
-                normal = new Vector3d(0.0, 1.0, 0.0);
-                for (int i = 0; i < list.Count; i++)
+                referenceAxis = new Vector3d(0.0, 1.0, 0.0);
+                for (int i = 0; i < memberIds.Count; i++)
                 {
                     profile = new RbcsProfile();
                     profile = (RbcsProfile)b.Get(i);
                     // Four planes of each kind are taken from every member into flat lists. The
-                    // end planes go into list8 and are never read again here.
+                    // end planes go into endPlanes and are never read again here.
                     for (int k = 0; k < 4; k++)
                     {
-                        list6.Add(profile.HPlanes[k]);
-                        list7.Add(profile.VPlanes[k]);
-                        list8.Add(profile.EPlanes[k]);
+                        horizontalPlanes.Add(profile.HPlanes[k]);
+                        verticalPlanes.Add(profile.VPlanes[k]);
+                        endPlanes.Add(profile.EPlanes[k]);
                     }
                 }
-                plane = new Plane((Plane)list7[1]);
-                num6 = 0.0;
-                num7 = 0.0;
-                plane3 = new Plane(0.0, 0.0, 0.0, 0.0);
-                plane2 = new Plane(0.0, 0.0, 0.0, 0.0);
-                for (num3 = 0; num3 < list7.Count; num3++)
+                plane = new Plane((Plane)verticalPlanes[1]);
+                minOffset = 0.0;
+                maxOffset = 0.0;
+                minOffsetPlane = new Plane(0.0, 0.0, 0.0, 0.0);
+                maxOffsetPlane = new Plane(0.0, 0.0, 0.0, 0.0);
+                for (index = 0; index < verticalPlanes.Count; index++)
                 {
-                    plane = new Plane((Plane)list7[num3]);
+                    plane = new Plane((Plane)verticalPlanes[index]);
                     // plane[3] is the offset term. When the plane's normal is more than 90 degrees
                     // from the reference axis its sign is flipped, so every offset is measured
                     // along the same direction. For example, offsets 40 and -40 on opposite facing
                     // planes both count as 40.
-                    num8 = plane[3];
-                    if (normal.AngleBy(plane) > Math.PI / 2)
+                    offset = plane[3];
+                    if (referenceAxis.AngleBy(plane) > Math.PI / 2)
                     {
-                        num8 = -num8;
+                        offset = -offset;
                     }
                     // The most negative and most positive signed offsets give the two outer planes
                     // of the whole compound. Both searches start at 0, so when every offset has
                     // the same sign one side keeps the all-zero plane made just before the loop.
-                    if (num8 < num6)
+                    if (offset < minOffset)
                     {
-                        num6 = num8;
-                        plane3.Set((Plane)list7[num3]);
+                        minOffset = offset;
+                        minOffsetPlane.Set((Plane)verticalPlanes[index]);
                     }
-                    if (num8 > num7)
+                    if (offset > maxOffset)
                     {
-                        num7 = num8;
-                        plane2.Set((Plane)list7[num3]);
+                        maxOffset = offset;
+                        maxOffsetPlane.Set((Plane)verticalPlanes[index]);
                     }
                 }
                 // Each outer plane is added twice to fill the four slots that member profiles also
                 // use, indices 0 and 1 for one side and 2 and 3 for the other.
-                b.vPlanes.Add(plane3);
-                b.vPlanes.Add(plane3);
-                b.vPlanes.Add(plane2);
-                b.vPlanes.Add(plane2);
-                normal = null;
+                b.vPlanes.Add(minOffsetPlane);
+                b.vPlanes.Add(minOffsetPlane);
+                b.vPlanes.Add(maxOffsetPlane);
+                b.vPlanes.Add(maxOffsetPlane);
+                referenceAxis = null;
                 plane = null;
-                plane3 = null;
-                plane2 = null;
-                list7.Clear();
+                minOffsetPlane = null;
+                maxOffsetPlane = null;
+                verticalPlanes.Clear();
                 // The horizontal planes use the same search, with world Z as the reference axis.
-                normal = new Vector3d(0.0, 0.0, 1.0);
-                plane = new Plane((Plane)list6[1]);
-                num6 = 0.0;
-                num7 = 0.0;
-                plane3 = new Plane(0.0, 0.0, 0.0, 0.0);
-                plane2 = new Plane(0.0, 0.0, 0.0, 0.0);
-                for (num3 = 0; num3 < list6.Count; num3++)
+                referenceAxis = new Vector3d(0.0, 0.0, 1.0);
+                plane = new Plane((Plane)horizontalPlanes[1]);
+                minOffset = 0.0;
+                maxOffset = 0.0;
+                minOffsetPlane = new Plane(0.0, 0.0, 0.0, 0.0);
+                maxOffsetPlane = new Plane(0.0, 0.0, 0.0, 0.0);
+                for (index = 0; index < horizontalPlanes.Count; index++)
                 {
-                    plane = new Plane((Plane)list6[num3]);
-                    num8 = plane[3];
-                    if (normal.AngleBy(plane) > Math.PI / 2)
+                    plane = new Plane((Plane)horizontalPlanes[index]);
+                    offset = plane[3];
+                    if (referenceAxis.AngleBy(plane) > Math.PI / 2)
                     {
-                        num8 = -num8;
+                        offset = -offset;
                     }
-                    if (num8 < num6)
+                    if (offset < minOffset)
                     {
-                        num6 = num8;
-                        plane3.Set((Plane)list6[num3]);
+                        minOffset = offset;
+                        minOffsetPlane.Set((Plane)horizontalPlanes[index]);
                     }
-                    if (num8 > num7)
+                    if (offset > maxOffset)
                     {
-                        num7 = num8;
-                        plane2.Set((Plane)list6[num3]);
+                        maxOffset = offset;
+                        maxOffsetPlane.Set((Plane)horizontalPlanes[index]);
                     }
                 }
-                b.hPlanes.Add(plane3);
-                b.hPlanes.Add(plane3);
-                b.hPlanes.Add(plane2);
-                b.hPlanes.Add(plane2);
-                normal = null;
+                b.hPlanes.Add(minOffsetPlane);
+                b.hPlanes.Add(minOffsetPlane);
+                b.hPlanes.Add(maxOffsetPlane);
+                b.hPlanes.Add(maxOffsetPlane);
+                referenceAxis = null;
                 plane = null;
-                plane3 = null;
-                plane2 = null;
-                list6.Clear();
+                minOffsetPlane = null;
+                maxOffsetPlane = null;
+                horizontalPlanes.Clear();
                 // The first member supplies the section values read below and the transform for
                 // the path points.
                 profile = new RbcsProfile();
@@ -428,13 +428,13 @@ namespace SOLRADEX.GardeTro.RBCSParts
                                 // follow, so indices 0 to Count-1 exist when they are written.
                                 this.SteelAttribute.SetParamNum("RBCS_DRILL_P_DISTROWS", machining2.DistRows.Count);
                                 this.SteelAttribute.SetParamNum("RBCS_DRILL_P_DISTCOLS", machining2.DistCols.Count);
-                                for (num3 = 0; num3 < machining2.DistRows.Count; num3++)
+                                for (index = 0; index < machining2.DistRows.Count; index++)
                                 {
-                                    this.SteelAttribute.SetDoubleValue("RBCS_DRILL_P_DISTROWS", machining2.DistRows[num3], num3);
+                                    this.SteelAttribute.SetDoubleValue("RBCS_DRILL_P_DISTROWS", machining2.DistRows[index], index);
                                 }
-                                for (num3 = 0; num3 < machining2.DistCols.Count; num3++)
+                                for (index = 0; index < machining2.DistCols.Count; index++)
                                 {
-                                    this.SteelAttribute.SetDoubleValue("RBCS_DRILL_P_DISTCOLS", machining2.DistCols[num3], num3);
+                                    this.SteelAttribute.SetDoubleValue("RBCS_DRILL_P_DISTCOLS", machining2.DistCols[index], index);
                                 }
                                 this.SteelAttribute.SetLongValue("RBCS_DRILL_P_TYPEMAP", machining2.TypeMap, -1);
                                 this.SteelAttribute.SetLongValue("RBCS_DRILL_P_ROW", machining2.Row, -1);
@@ -481,15 +481,15 @@ namespace SOLRADEX.GardeTro.RBCSParts
                                 // points and bulges are written under FITLINE names. Bulge must
                                 // have at least as many entries as StartPoint.
                                 this.SteelAttribute.SetParamNum("RBCS_FITPLINE_P_SPOINT", machining4.StartPoint.Count);
-                                for (num3 = 0; num3 < machining4.StartPoint.Count; num3++)
+                                for (index = 0; index < machining4.StartPoint.Count; index++)
                                 {
                                     // Each 2D point is copied into a new platform point type for
                                     // every index.
                                     Autodesk.SOLRADEX.Common.RbctDotPoint2d point3 = new Autodesk.SOLRADEX.Common.RbctDotPoint2d();
-                                    point3.x = machining4.StartPoint[num3].X;
-                                    point3.y = machining4.StartPoint[num3].Y;
-                                    this.SteelAttribute.SetPoint2dValue("RBCS_FITLINE_P_SPOINT", point3, num3);
-                                    this.SteelAttribute.SetDoubleValue("RBCS_FITLINE_P_BULGE", machining4.Bulge[num3], num3);
+                                    point3.x = machining4.StartPoint[index].X;
+                                    point3.y = machining4.StartPoint[index].Y;
+                                    this.SteelAttribute.SetPoint2dValue("RBCS_FITLINE_P_SPOINT", point3, index);
+                                    this.SteelAttribute.SetDoubleValue("RBCS_FITLINE_P_BULGE", machining4.Bulge[index], index);
                                 }
                                 this.SteelAttribute = null;
                             }
