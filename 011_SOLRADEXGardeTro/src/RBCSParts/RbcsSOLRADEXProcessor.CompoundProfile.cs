@@ -93,11 +93,11 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 // Indices 2 to 4 are read as the start point, 5 to 7 as the end point, 8 to 10 and
                 // 11 to 13 as two axis vectors.
                 this.SteelAttribute = this.pData.GetAttribute(0x65, -1);
-                b.SPoint = new Point3d((double)this.SteelAttribute.GetDoubleValue(2, -1), (double)this.SteelAttribute.GetDoubleValue(3, -1), (double)this.SteelAttribute.GetDoubleValue(4, -1));
-                b.EPoint = new Point3d((double)this.SteelAttribute.GetDoubleValue(5, -1), (double)this.SteelAttribute.GetDoubleValue(6, -1), (double)this.SteelAttribute.GetDoubleValue(7, -1));
+                b.SPoint = new Point3d(this.SteelAttribute.GetDoubleValue(2, -1), this.SteelAttribute.GetDoubleValue(3, -1), this.SteelAttribute.GetDoubleValue(4, -1));
+                b.EPoint = new Point3d(this.SteelAttribute.GetDoubleValue(5, -1), this.SteelAttribute.GetDoubleValue(6, -1), this.SteelAttribute.GetDoubleValue(7, -1));
                 b.MiddlePoint = new Point3d(b.SPoint.MiddlePoint(b.EPoint));
-                firstAxis = new Vector3d((double)this.SteelAttribute.GetDoubleValue(8, -1), (double)this.SteelAttribute.GetDoubleValue(9, -1), (double)this.SteelAttribute.GetDoubleValue(10, -1));
-                secondAxis = new Vector3d((double)this.SteelAttribute.GetDoubleValue(11, -1), (double)this.SteelAttribute.GetDoubleValue(12, -1), (double)this.SteelAttribute.GetDoubleValue(13, -1));
+                firstAxis = new Vector3d(this.SteelAttribute.GetDoubleValue(8, -1), this.SteelAttribute.GetDoubleValue(9, -1), this.SteelAttribute.GetDoubleValue(10, -1));
+                secondAxis = new Vector3d(this.SteelAttribute.GetDoubleValue(11, -1), this.SteelAttribute.GetDoubleValue(12, -1), this.SteelAttribute.GetDoubleValue(13, -1));
                 thirdAxis = new Vector3d();
                 // The third axis is the cross product of the first two. The matrix holds the three
                 // axes as columns 0, 1 and 2, and so it is orthonormal only if the stored vectors
