@@ -319,7 +319,7 @@ public class RbcsVBox
 	private bool CheckXParallelToWeb()
 	{
 		bool result = false;
-		double num = 0.0;
+		double angle = 0.0;
 		planeFound = false;
 		sideA = mainProfile.SPathPoint.DistTo(secondProfile.SPathPoint);
 		sideB = mainProfile.EPathPoint.DistTo(secondProfile.SPathPoint);
@@ -363,8 +363,8 @@ public class RbcsVBox
 			}
 			else
 			{
-				num = vector3d2.AngleBy(vector3d3);
-				result = ((num > 3.036872898470133 && num < 3.246312408709453) || (num > -0.10471975511965977 && num < 0.10471975511965977) ? true : false);
+				angle = vector3d2.AngleBy(vector3d3);
+				result = ((angle > 3.036872898470133 && angle < 3.246312408709453) || (angle > -0.10471975511965977 && angle < 0.10471975511965977) ? true : false);
 			}
 		}
 		workPlane = null;
@@ -378,7 +378,7 @@ public class RbcsVBox
 	private bool CheckXPerpendicularToWeb()
 	{
 		bool result = false;
-		double num = 0.0;
+		double angle = 0.0;
 		planeFound = false;
 		sideA = mainProfile.SPathPoint.DistTo(secondProfile.SPathPoint);
 		sideB = mainProfile.EPathPoint.DistTo(secondProfile.SPathPoint);
@@ -423,8 +423,8 @@ public class RbcsVBox
 			}
 			else
 			{
-				num = vector3d2.AngleBy(vector3d3);
-				result = ((num > 3.036872898470133 && num < 3.246312408709453) || (num > -0.10471975511965977 && num < 0.10471975511965977) ? true : false);
+				angle = vector3d2.AngleBy(vector3d3);
+				result = ((angle > 3.036872898470133 && angle < 3.246312408709453) || (angle > -0.10471975511965977 && angle < 0.10471975511965977) ? true : false);
 			}
 		}
 		workPlane = null;
@@ -434,7 +434,7 @@ public class RbcsVBox
 	private bool CheckParallelFlanges()
 	{
 		bool result = false;
-		double num = 0.0;
+		double angle = 0.0;
 		RBCSGeometry.Vector3d vector3d = new RBCSGeometry.Vector3d(mainZ);
 		RBCSGeometry.Vector3d vector = new RBCSGeometry.Vector3d(secondZ);
 		if ((vector.X == 0.0 && vector.Y == 0.0 && vector.Z == 0.0) || (vector3d.X == 0.0 && vector3d.Y == 0.0 && vector3d.Z == 0.0))
@@ -443,8 +443,8 @@ public class RbcsVBox
 		}
 		else
 		{
-			num = vector3d.AngleBy(vector);
-			result = ((num > 3.036872898470133 && num < 3.246312408709453) || (num > -0.10471975511965977 && num < 0.10471975511965977) ? true : false);
+			angle = vector3d.AngleBy(vector);
+			result = ((angle > 3.036872898470133 && angle < 3.246312408709453) || (angle > -0.10471975511965977 && angle < 0.10471975511965977) ? true : false);
 		}
 		return result;
 	}
@@ -452,7 +452,7 @@ public class RbcsVBox
 	private bool CheckParallelWebs()
 	{
 		bool result = false;
-		double num = 0.0;
+		double angle = 0.0;
 		RBCSGeometry.Vector3d vector3d = new RBCSGeometry.Vector3d(mainY);
 		RBCSGeometry.Vector3d vector = new RBCSGeometry.Vector3d(secondY);
 		if ((vector.X == 0.0 && vector.Y == 0.0 && vector.Z == 0.0) || (vector3d.X == 0.0 && vector3d.Y == 0.0 && vector3d.Z == 0.0))
@@ -461,8 +461,8 @@ public class RbcsVBox
 		}
 		else
 		{
-			num = vector3d.AngleBy(vector);
-			result = ((num > 3.036872898470133 && num < 3.246312408709453) || (num > -0.10471975511965977 && num < 0.10471975511965977) ? true : false);
+			angle = vector3d.AngleBy(vector);
+			result = ((angle > 3.036872898470133 && angle < 3.246312408709453) || (angle > -0.10471975511965977 && angle < 0.10471975511965977) ? true : false);
 		}
 		return result;
 	}
@@ -473,62 +473,62 @@ public class RbcsVBox
 	private bool CheckCoplanarWebs()
 	{
 		bool result = false;
-		double num = 0.0;
+		double angle = 0.0;
 		RBCSGeometry.Vector3d vector3d = new RBCSGeometry.Vector3d(mainY);
 		RBCSGeometry.Vector3d vector = new RBCSGeometry.Vector3d(secondY);
-		num = vector3d.AngleBy(vector);
-		result = ((num > 3.036872898470133 && num < 3.246312408709453) || (num > -0.10471975511965977 && num < 0.10471975511965977) ? true : false);
+		angle = vector3d.AngleBy(vector);
+		result = ((angle > 3.036872898470133 && angle < 3.246312408709453) || (angle > -0.10471975511965977 && angle < 0.10471975511965977) ? true : false);
 		return result;
 	}
 
 	/// <summary>
 	/// Angles are given in degrees and converted to radians. For example, a maxHorizontAngle of 30
-	/// gives num = 60 degrees = 1.047 rad, so the axis angle must be at least 60 degrees minus eps.
+	/// gives minAxesAngle = 60 degrees = 1.047 rad, so the axis angle must be at least 60 degrees minus eps.
 	/// </summary>
 	public bool VerifyGeomBBW(double maxHorizontAngle, double maxVerticAngle, double eps, bool rotIn2Planes)
 	{
-		double num = (90.0 - maxHorizontAngle) / 180.0 * Math.PI;
-		double num2 = (90.0 - maxVerticAngle) / 180.0 * Math.PI;
-		double num3 = eps / 180.0 * Math.PI;
-		bool flag = false;
-		bool flag2 = false;
-		// flag marks axes that are not near 90 degrees, and flag2 marks a second X that is not
-		// near 90 degrees to main Z. Both together mean the part is rotated in two planes, which
-		// is refused unless rotIn2Planes is set.
-		if (dAngleObjectsAxes < Math.PI / 2.0 - num3)
+		double minAxesAngle = (90.0 - maxHorizontAngle) / 180.0 * Math.PI;
+		double minVerticalAngle = (90.0 - maxVerticAngle) / 180.0 * Math.PI;
+		double epsAngle = eps / 180.0 * Math.PI;
+		bool axesNotPerpendicular = false;
+		bool secondXSkewed = false;
+		// axesNotPerpendicular marks axes that are not near 90 degrees, and secondXSkewed marks a
+		// second X that is not near 90 degrees to main Z. Both together mean the part is rotated
+		// in two planes, which is refused unless rotIn2Planes is set.
+		if (dAngleObjectsAxes < Math.PI / 2.0 - epsAngle)
 		{
-			flag = true;
+			axesNotPerpendicular = true;
 		}
-		double num4 = mainProfile.Matrix.ZVector.AngleBy(secondProfile.Matrix.XVector);
-		if (num4 < Math.PI / 2.0 - num3 || num4 > Math.PI / 2.0 + num3)
+		double zToXAngle = mainProfile.Matrix.ZVector.AngleBy(secondProfile.Matrix.XVector);
+		if (zToXAngle < Math.PI / 2.0 - epsAngle || zToXAngle > Math.PI / 2.0 + epsAngle)
 		{
-			flag2 = true;
+			secondXSkewed = true;
 		}
-		if (!rotIn2Planes && flag && flag2)
+		if (!rotIn2Planes && axesNotPerpendicular && secondXSkewed)
 		{
 			return false;
 		}
-		if (dAngleObjectsAxes < num - num3)
+		if (dAngleObjectsAxes < minAxesAngle - epsAngle)
 		{
 			return false;
 		}
 		// The angle is folded into 0 to 90 degrees before it is compared with the vertical limit.
-		if (num4 > Math.PI / 2.0)
+		if (zToXAngle > Math.PI / 2.0)
 		{
-			num4 = Math.PI - num4;
+			zToXAngle = Math.PI - zToXAngle;
 		}
-		if (num4 < num2 - num3)
+		if (zToXAngle < minVerticalAngle - epsAngle)
 		{
 			return false;
 		}
-		if (flag && flag2)
+		if (axesNotPerpendicular && secondXSkewed)
 		{
 			if (mainProfile.Matrix.XVector.AngleBy(secondProfile.Matrix.ZVector) < Math.PI / 2.0)
 			{
 				return false;
 			}
 		}
-		else if (mainProfile.Matrix.XVector.AngleBy(secondProfile.Matrix.ZVector) < Math.PI / 2.0 - num3 || mainProfile.Matrix.XVector.AngleBy(secondProfile.Matrix.ZVector) > Math.PI / 2.0 + num3)
+		else if (mainProfile.Matrix.XVector.AngleBy(secondProfile.Matrix.ZVector) < Math.PI / 2.0 - epsAngle || mainProfile.Matrix.XVector.AngleBy(secondProfile.Matrix.ZVector) > Math.PI / 2.0 + epsAngle)
 		{
 			return false;
 		}
