@@ -282,7 +282,7 @@ public class RbcsVBox
 		SortDescending(ref sideA, ref sideB, ref sideC);
 		if (sideB + sideC - sideA <= 0.0001)
 		{
-			result = ((!IsExcludedPartType()) ? true : false);
+			result = !IsExcludedPartType();
 		}
 		return result;
 	}
@@ -295,7 +295,7 @@ public class RbcsVBox
 		axesAngle = vector3d.AngleBy(vector);
 		// The tolerance is 0.10471975511965977 rad, which is 6 degrees, so the axes count as
 		// parallel from 0 to 6 degrees or from 174 to 186 degrees.
-		result = ((axesAngle > 3.036872898470133 && axesAngle < 3.246312408709453) || (axesAngle > -0.10471975511965977 && axesAngle < 0.10471975511965977) ? true : false);
+		result = (axesAngle > 3.036872898470133 && axesAngle < 3.246312408709453) || (axesAngle > -0.10471975511965977 && axesAngle < 0.10471975511965977);
 		return result;
 	}
 
@@ -307,7 +307,7 @@ public class RbcsVBox
 		axesAngle = vector3d.AngleBy(vector);
 		// The accepted band is 84 to 96 degrees; 4.71238898038469 is 3*pi/2 and is matched only by
 		// exact equality.
-		result = ((axesAngle > 1.4660765716752369 && axesAngle < 1.6755160819145563) || axesAngle == 4.71238898038469) ? true : false;
+		result = (axesAngle > 1.4660765716752369 && axesAngle < 1.6755160819145563) || axesAngle == 4.71238898038469;
 		return result;
 	}
 
@@ -364,7 +364,7 @@ public class RbcsVBox
 			else
 			{
 				angle = vector3d2.AngleBy(vector3d3);
-				result = ((angle > 3.036872898470133 && angle < 3.246312408709453) || (angle > -0.10471975511965977 && angle < 0.10471975511965977) ? true : false);
+				result = (angle > 3.036872898470133 && angle < 3.246312408709453) || (angle > -0.10471975511965977 && angle < 0.10471975511965977);
 			}
 		}
 		workPlane = null;
@@ -424,7 +424,7 @@ public class RbcsVBox
 			else
 			{
 				angle = vector3d2.AngleBy(vector3d3);
-				result = ((angle > 3.036872898470133 && angle < 3.246312408709453) || (angle > -0.10471975511965977 && angle < 0.10471975511965977) ? true : false);
+				result = (angle > 3.036872898470133 && angle < 3.246312408709453) || (angle > -0.10471975511965977 && angle < 0.10471975511965977);
 			}
 		}
 		workPlane = null;
@@ -444,7 +444,7 @@ public class RbcsVBox
 		else
 		{
 			angle = vector3d.AngleBy(vector);
-			result = ((angle > 3.036872898470133 && angle < 3.246312408709453) || (angle > -0.10471975511965977 && angle < 0.10471975511965977) ? true : false);
+			result = (angle > 3.036872898470133 && angle < 3.246312408709453) || (angle > -0.10471975511965977 && angle < 0.10471975511965977);
 		}
 		return result;
 	}
@@ -462,7 +462,7 @@ public class RbcsVBox
 		else
 		{
 			angle = vector3d.AngleBy(vector);
-			result = ((angle > 3.036872898470133 && angle < 3.246312408709453) || (angle > -0.10471975511965977 && angle < 0.10471975511965977) ? true : false);
+			result = (angle > 3.036872898470133 && angle < 3.246312408709453) || (angle > -0.10471975511965977 && angle < 0.10471975511965977);
 		}
 		return result;
 	}
@@ -477,7 +477,7 @@ public class RbcsVBox
 		RBCSGeometry.Vector3d vector3d = new RBCSGeometry.Vector3d(mainY);
 		RBCSGeometry.Vector3d vector = new RBCSGeometry.Vector3d(secondY);
 		angle = vector3d.AngleBy(vector);
-		result = ((angle > 3.036872898470133 && angle < 3.246312408709453) || (angle > -0.10471975511965977 && angle < 0.10471975511965977) ? true : false);
+		result = (angle > 3.036872898470133 && angle < 3.246312408709453) || (angle > -0.10471975511965977 && angle < 0.10471975511965977);
 		return result;
 	}
 
