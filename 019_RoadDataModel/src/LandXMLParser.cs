@@ -1258,7 +1258,7 @@ namespace RoadDataModel
                 // Faces are numbered from 1 in document order.
                 f.FaceNumber = ++num;
                 f.BreakLines = GetAttributeInt( GetSourceAttributeString( child, "b") );
-                f.IsInvisible = GetAttributeInt(GetSourceAttributeString(child, "i")) == 1? true : false;
+                f.IsInvisible = GetAttributeInt(GetSourceAttributeString(child, "i")) == 1;
                 f.Neighbours = NghBrMaterialsInterprete(GetSourceAttributeString(child, "n"));
 
                 int[] pts = NghBrMaterialsInterprete(child.InnerText);

@@ -74,7 +74,7 @@ namespace SOLRADEX.RbcrCommon.Structures
                     if (isglobal) { idtorefresh = item.ObjectID; break; }
                 }
                 selset.Delete();
-                return (idtorefresh != 0) ? true : false;
+                return idtorefresh != 0;
             }
             catch { return false; }
         }
