@@ -138,12 +138,12 @@ namespace ExtensionAccessor
             this.CurrentFactory.OnCreateLayout();
             // Tabs are added in the order L1, L4, L2, L3, L5, L6, and the last argument fixes
             // their display position, so plates show after bolts although they are added second.
-            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L1", String.Empty, Texts.EcfyQvhDR(), 2, this.GeneralControl, null, 0));
-            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L4", String.Empty, Texts.nV57yO6wv(), 2, this.platesControl, null, 3));
-            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L2", String.Empty, Texts.fa(), 2, this.bracketsControl, null, 1));
-            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L3", String.Empty, Texts.am0GlENdl(), 2, this.boltsControl, null, 2));
-            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L5", String.Empty, Texts.B3NK34UuF(), 2, this.stiffenersControl, null, 4));
-            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L6", String.Empty, Texts.N1oeG5kAd(), 2, this.weldsControl, null, 5));
+            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L1", String.Empty, Texts.GeneralTitle(), 2, this.GeneralControl, null, 0));
+            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L4", String.Empty, Texts.PlatesTitle(), 2, this.platesControl, null, 3));
+            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L2", String.Empty, Texts.BracketsTitle(), 2, this.bracketsControl, null, 1));
+            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L3", String.Empty, Texts.BoltsTitle(), 2, this.boltsControl, null, 2));
+            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L5", String.Empty, Texts.StiffenersTitle(), 2, this.stiffenersControl, null, 4));
+            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L6", String.Empty, Texts.WeldsTitle(), 2, this.weldsControl, null, 5));
             // The code-specific tab, L7, goes last, at position 6.
             this.AddJointLayout();
             return;
@@ -179,7 +179,7 @@ namespace ExtensionAccessor
 
         public override bool OnCanRun()
         {
-            return base.RunQuestion(Texts.fc(), Texts.KDLj41TK7());
+            return base.RunQuestion(Texts.RunQuestionCaption(), Texts.RunQuestionText());
         }
 
         public override void OnRun()
@@ -230,13 +230,13 @@ namespace ExtensionAccessor
             var text = "";
             if (key == "REX_ModuleDescription")
             {
-                text = Texts.OEHvmTk1pT();
+                text = Texts.ModuleCaption();
             }
             else
             {
                 if (key == "REX_VersionInfo")
                 {
-                    text = Texts.RkIvOYNyvs();
+                    text = Texts.VersionInfo();
                 }
                 else
                 {
@@ -365,7 +365,7 @@ namespace ExtensionAccessor
             else
             {
                 base.ThisData = base.ThisDataBufor;
-                MessageBox.Show(this.GetWindowForParent(), Texts.M3nvQvDLy3(), Texts.OEHvmTk1pT());
+                MessageBox.Show(this.GetWindowForParent(), Texts.LoadedDataNotFitting(), Texts.ModuleCaption());
             }
             base.OnDataLoaded(loaded);
             return;
@@ -396,7 +396,7 @@ namespace ExtensionAccessor
             base.System.SystemBase.Errors.AddError("MyError", message, null, level);
             if (level == (REXErrorLevel)4)
             {
-                MessageBox.Show(base.ThisApplication.GetExtension().GetWindowForParent(), message, Texts.OEHvmTk1pT(), MessageBoxButtons.OK);
+                MessageBox.Show(base.ThisApplication.GetExtension().GetWindowForParent(), message, Texts.ModuleCaption(), MessageBoxButtons.OK);
                 base.ExtensionContext.Control.ShowErrorsDialog = false;
             }
             return;
@@ -502,7 +502,7 @@ namespace ExtensionAccessor
                             return;
                         }
                         this.ec32Control.SetLayout();
-                        base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L7", "", Texts.Me9ZR028v(), 2, this.ec32Control, null, 6));
+                        base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L7", "", Texts.CodeParametersTitle(), 2, this.ec32Control, null, 6));
                         base.Layout.Setup();
                         // The tab active before the rebuild is selected again when there was one.
                         if (currentName.Length <= 0)
@@ -519,7 +519,7 @@ namespace ExtensionAccessor
                             return;
                         }
                         this.cm66Control.SetLayout();
-                        base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L7", "", Texts.Me9ZR028v(), 2, this.cm66Control, null, 6));
+                        base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L7", "", Texts.CodeParametersTitle(), 2, this.cm66Control, null, 6));
                         base.Layout.Setup();
                         if (currentName.Length <= 0)
                         {
@@ -535,7 +535,7 @@ namespace ExtensionAccessor
                             return;
                         }
                         this.pn90Control.SetLayout();
-                        base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L7", "", Texts.Me9ZR028v(), 2, this.pn90Control, null, 6));
+                        base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L7", "", Texts.CodeParametersTitle(), 2, this.pn90Control, null, 6));
                         base.Layout.Setup();
                         if (currentName.Length > 0)
                         {
@@ -561,11 +561,11 @@ namespace ExtensionAccessor
             }
             if (base.ThisData.Global.kneeType == Data.GlobalParams.Type.beam2column)
             {
-                this.mainForm.Text = Texts.Z4uvWc6Y2j();
+                this.mainForm.Text = Texts.BeamToColumnFormTitle();
             }
             else
             {
-                this.mainForm.Text = Texts.QPivTlHa13();
+                this.mainForm.Text = Texts.BeamToContinuousColumnFormTitle();
             }
             this.mainForm.Text = this.mainForm.Text + " - ";
             this.mainForm.Text = this.mainForm.Text + base.ThisData.Global.CodeName;

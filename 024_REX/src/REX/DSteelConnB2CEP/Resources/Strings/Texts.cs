@@ -2,8 +2,8 @@ namespace REX.DSteelConnB2CEP.Resources.Strings {
     /// <summary>
     ///   The texts of the end-plate joint module, looked up by name in the module's string
     ///   resources (REX.DSteelConnB2CEP.Resources.Strings.Texts), in the form its callers use:
-    ///   one method per text. The accessors whose names the obfuscator replaced keep those names;
-    ///   their resource keys are not known, and each looks up its own name.
+    ///   one method per text. The accessors from BoltsTitle on are named by their use; the keys
+    ///   they look up are the scrambled names they had, which the resources do not hold.
     /// </summary>
     public class Texts {
         private static global::System.Resources.ResourceManager resourceMan;
@@ -125,59 +125,59 @@ namespace REX.DSteelConnB2CEP.Resources.Strings {
             return ResourceManager.GetString("TooManyMembers", resourceCulture);
         }
         
-        internal static string am0GlENdl() {
+        internal static string BoltsTitle() {
             return ResourceManager.GetString("am0GlENdl", resourceCulture);
         }
         
-        internal static string B3NK34UuF() {
+        internal static string StiffenersTitle() {
             return ResourceManager.GetString("B3NK34UuF", resourceCulture);
         }
         
-        internal static string EcfyQvhDR() {
+        internal static string GeneralTitle() {
             return ResourceManager.GetString("EcfyQvhDR", resourceCulture);
         }
         
-        internal static string fa() {
+        internal static string BracketsTitle() {
             return ResourceManager.GetString("fa", resourceCulture);
         }
         
-        internal static string fc() {
+        internal static string RunQuestionCaption() {
             return ResourceManager.GetString("fc", resourceCulture);
         }
         
-        internal static string KDLj41TK7() {
+        internal static string RunQuestionText() {
             return ResourceManager.GetString("KDLj41TK7", resourceCulture);
         }
         
-        internal static string M3nvQvDLy3() {
+        internal static string LoadedDataNotFitting() {
             return ResourceManager.GetString("M3nvQvDLy3", resourceCulture);
         }
         
-        internal static string Me9ZR028v() {
+        internal static string CodeParametersTitle() {
             return ResourceManager.GetString("Me9ZR028v", resourceCulture);
         }
         
-        internal static string N1oeG5kAd() {
+        internal static string WeldsTitle() {
             return ResourceManager.GetString("N1oeG5kAd", resourceCulture);
         }
         
-        internal static string nV57yO6wv() {
+        internal static string PlatesTitle() {
             return ResourceManager.GetString("nV57yO6wv", resourceCulture);
         }
         
-        internal static string OEHvmTk1pT() {
+        internal static string ModuleCaption() {
             return ResourceManager.GetString("OEHvmTk1pT", resourceCulture);
         }
         
-        internal static string QPivTlHa13() {
+        internal static string BeamToContinuousColumnFormTitle() {
             return ResourceManager.GetString("QPivTlHa13", resourceCulture);
         }
         
-        internal static string RkIvOYNyvs() {
+        internal static string VersionInfo() {
             return ResourceManager.GetString("RkIvOYNyvs", resourceCulture);
         }
         
-        internal static string Z4uvWc6Y2j() {
+        internal static string BeamToColumnFormTitle() {
             return ResourceManager.GetString("Z4uvWc6Y2j", resourceCulture);
         }
     }
