@@ -21,19 +21,19 @@ namespace Autodesk.REX.Common
 		}
 
 		/// <summary>The engine's name for a module of the gusset bracing family (007).</summary>
-		public static string bw()
+		public static string GetGussetBracingEngineName()
 		{
 			return GetEngineVersionName();
 		}
 
 		/// <summary>The engine's name for a module of the column connection family (012).</summary>
-		public static string Rb9NchyW7()
+		public static string GetColumnConnectionEngineName()
 		{
 			return GetEngineVersionName();
 		}
 
-		/// <summary>The engine for a module of the tube truss family (027).</summary>
-		public static string GetEnginePath()
+		/// <summary>The engine's name for a module of the tube truss family (027).</summary>
+		public static string GetTubeTrussEngineName()
 		{
 			return GetEngineVersionName();
 		}
@@ -54,7 +54,7 @@ namespace Autodesk.REX.Common
 			return GetEngineVersionName();
 		}
 
-		public static string GetExtensionPath()
+		public static string GetBeamReinforcementEngineName()
 		{
 			return GetEngineVersionName();
 		}

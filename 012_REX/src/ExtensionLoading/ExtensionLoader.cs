@@ -26,7 +26,7 @@ namespace ExtensionLoading
 
 		public static string LoadResourceString(string moduleName, string resourceName, string key, bool fromResources)
 		{
-			REXEnvironment rexenvironment = new REXEnvironment(EngineLocator.Rb9NchyW7());
+			REXEnvironment rexenvironment = new REXEnvironment(EngineLocator.GetColumnConnectionEngineName());
 			string text;
 			if (fromResources)
 			{
@@ -89,7 +89,7 @@ namespace ExtensionLoading
 
 		public static bool IsExternalModule(string moduleName)
 		{
-			REXEnvironment rexenvironment = new REXEnvironment(EngineLocator.Rb9NchyW7());
+			REXEnvironment rexenvironment = new REXEnvironment(EngineLocator.GetColumnConnectionEngineName());
 			string path = rexenvironment.GetPath(REXEnvironment.PathType.MAINEXTENSIONS);
 			string modulePath = rexenvironment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName);
 			// A module counts as external only when both paths are known and its path does not
@@ -135,7 +135,7 @@ namespace ExtensionLoading
 
 		public static string FindIconPath(string moduleName, string iconName, bool small, bool checkExtensionIcon)
 		{
-			REXEnvironment rexenvironment = new REXEnvironment(EngineLocator.Rb9NchyW7());
+			REXEnvironment rexenvironment = new REXEnvironment(EngineLocator.GetColumnConnectionEngineName());
 			string text;
 			if (checkExtensionIcon)
 			{
@@ -218,7 +218,7 @@ namespace ExtensionLoading
 
 		public static Version GetModuleVersion(string moduleName)
 		{
-			REXEnvironment rexenvironment = new REXEnvironment(EngineLocator.Rb9NchyW7());
+			REXEnvironment rexenvironment = new REXEnvironment(EngineLocator.GetColumnConnectionEngineName());
 			string text = rexenvironment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName) + moduleName + ".dll";
 			Version result = null;
 			if (File.Exists(text))
@@ -243,7 +243,7 @@ namespace ExtensionLoading
 
 		public static REXApplicationInstance LoadApplicationInstance(string moduleName, string applicationName)
 		{
-			REXEnvironment rexenvironment = new REXEnvironment(EngineLocator.Rb9NchyW7());
+			REXEnvironment rexenvironment = new REXEnvironment(EngineLocator.GetColumnConnectionEngineName());
 			string modulePath = rexenvironment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName);
 			string text = modulePath + moduleName + ".dll";
 			if (File.Exists(text))

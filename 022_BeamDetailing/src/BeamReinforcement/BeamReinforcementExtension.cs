@@ -613,7 +613,7 @@ namespace BeamReinforcement
         public bool ImportFromFile()
         {
             string FileName;
-            Autodesk.REX.Common.REXEnvironment rexEnvironment = new Autodesk.REX.Common.REXEnvironment(Autodesk.REX.Common.EngineLocator.GetExtensionPath());
+            Autodesk.REX.Common.REXEnvironment rexEnvironment = new Autodesk.REX.Common.REXEnvironment(Autodesk.REX.Common.EngineLocator.GetBeamReinforcementEngineName());
             global::System.Windows.Forms.OpenFileDialog OpenFileDialog1 = new global::System.Windows.Forms.OpenFileDialog();
             OpenFileDialog1.Filter = REX.DReinfBeam.Resources.Strings.Texts.RexCsvFilter();
             OpenFileDialog1.InitialDirectory = rexEnvironment.GetDocumentsLocation();

@@ -78,7 +78,7 @@ namespace REX.DSteelConnGussBracing
                 context.Control.Parent = null;
                 // The engine has to load before Create, and the && means Create is skipped when it
                 // does not load.
-                if ((new REXEnvironment(EngineLocator.bw()).LoadEngine(ref context) && this.application.Create(ref context)))
+                if ((new REXEnvironment(EngineLocator.GetGussetBracingEngineName()).LoadEngine(ref context) && this.application.Create(ref context)))
                 {
                     this.application.Show();
                     return true;

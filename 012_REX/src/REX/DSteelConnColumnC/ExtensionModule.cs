@@ -26,7 +26,7 @@ namespace REX.DSteelConnColumnC
                 context.Control.Parent = null;
                 // The engine must load before Create, since Create takes the context that this
                 // call fills in.
-                if (!new REXEnvironment(EngineLocator.Rb9NchyW7()).LoadEngine(ref context))
+                if (!new REXEnvironment(EngineLocator.GetColumnConnectionEngineName()).LoadEngine(ref context))
                 {
                     return false;
                 }

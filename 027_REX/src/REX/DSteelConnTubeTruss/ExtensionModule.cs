@@ -39,8 +39,8 @@ namespace REX.DSteelConnTubeTruss
                 context.Control.Parent = null;
 
                 // Prepare the environment
-                string path = EngineLocator.GetEnginePath();
-                REXEnvironment environment = new REXEnvironment(path);
+                string engineName = EngineLocator.GetTubeTrussEngineName();
+                REXEnvironment environment = new REXEnvironment(engineName);
 
                 // Load the context
                 if (environment.LoadEngine(ref context) == false ||
