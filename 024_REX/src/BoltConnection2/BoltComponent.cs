@@ -9,7 +9,7 @@ using REX.Common.Revit.Steel.Connections;
 using ComponentModels;
 using ConnectionContracts;
 
-namespace BoltConnection2
+namespace BoltConnection
 {
     /// <summary>
     /// Реализует вычисления и отрисовку для болтового соединения

@@ -27,14 +27,14 @@ namespace ConnectionContracts
             // after construction.
             StiffenerBuilder      = new SteelConnectionModels.BeamConnectionPart(this);
             FrontPlateBuilder     = new ColumnConnection.FrontPlateComponent(this);
-            ConnectorBuilder      = new ConnectionPlates2.ConnectorComponent(this);
+            ConnectorBuilder      = new ConnectionPlates.ConnectorComponent(this);
             LowerPlateBuilder     = new ColumnPlates.ColumnPlateComponent(this, false);
             UpperPlateBuilder     = new ColumnPlates.ColumnPlateComponent(this, true);
             UpperFlangeBuilder    = new BracketGeometry.BracketSide(this, true);
             UpperWebBuilder       = new TensionPlates.TensionPlateComponent(this, true);
             LowerFlangeBuilder    = new BracketGeometry.BracketSide(this, false);
             LowerWebBuilder       = new TensionPlates.TensionPlateComponent(this, false);
-            BoltBuilder           = new BoltConnection2.BoltComponent(this);
+            BoltBuilder           = new BoltConnection.BoltComponent(this);
             ColumnBuilder         = new StiffenerSolids.ColumnStiffenerSolid(this);
             BeamBuilder           = new ConnectionStiffeners.BeamComponent(this);
             EndPlateBuilder       = new StiffenerComponents.WebStiffenerComponent(this);
@@ -60,7 +60,7 @@ namespace ConnectionContracts
         public SteelConnectionModels.BeamConnectionPart StiffenerBuilder;
         public ColumnConnection.FrontPlateComponent FrontPlateBuilder;
         public Autodesk.Revit.DB.FamilyInstance ConnectionInstance;
-        public ConnectionPlates2.ConnectorComponent ConnectorBuilder;
+        public ConnectionPlates.ConnectorComponent ConnectorBuilder;
         public ColumnPlates.ColumnPlateComponent UpperPlateBuilder;
         public ColumnPlates.ColumnPlateComponent LowerPlateBuilder;
         public BracketGeometry.BracketSide UpperFlangeBuilder;
@@ -70,7 +70,7 @@ namespace ConnectionContracts
         public StiffenerSolids.ColumnStiffenerSolid ColumnBuilder;
         public ConnectionStiffeners.BeamComponent BeamBuilder;
         public StiffenerComponents.WebStiffenerComponent EndPlateBuilder;
-        public BoltConnection2.BoltComponent BoltBuilder;
+        public BoltConnection.BoltComponent BoltBuilder;
         public Autodesk.Revit.DB.Face ContactFace;
         public REXxyz Origin;
 

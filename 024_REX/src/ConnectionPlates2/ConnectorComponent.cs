@@ -7,7 +7,7 @@ using static REX.DSteelConnB2CEP.Data;
 using ComponentModels;
 using ConnectionContracts;
 
-namespace ConnectionPlates2
+namespace ConnectionPlates
 {
     class ConnectorComponent : RevitSteelConnectionElement
     {

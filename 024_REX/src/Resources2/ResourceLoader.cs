@@ -4,7 +4,7 @@ using System.Runtime.CompilerServices;
 using System.Diagnostics.CodeAnalysis;
 
 using Autodesk.Common.AResourcesControl;
-namespace Resources2
+namespace ResourceLoading
 {
     [ComVisible(false)]
     class ResourceLoader
