@@ -201,15 +201,15 @@ namespace ColumnBaseJoint
             Layout.ConstOptions |= 1L;
             // The last argument orders the pages, from 0 for the column to 8 for the foot; the
             // code parameters page added later takes 9.
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Column", "", Texts.LayoutColumn(), 2L, columnDialog, null, 0));
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "EndPlate", "", Texts.LayoutEndPlate(), 2L, endPlate, null, 1));
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Stiffeners", "", Texts.LayoutStiffeners(), 2L, stiffeners, null, 2));
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Angles", "", Texts.LayoutAngles(), 2L, angles, null, 3));
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Anchorage", "", Texts.LayoutAnchorage(), 2L, anchorage, null, 4));
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Wedge", "", Texts.LayoutWedge(), 2L, wedge, null, 5));
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Bearning", "", Texts.LayoutBearning(), 2L, bearing, null, 6));
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Welds", "", Texts.LayoutWelds(), 2L, welds, null, 7));
-            Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "Foot", "", Texts.LayoutFoot(), 2L, foot, null, 8));
+            Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "Column", "", Texts.LayoutColumn(), 2L, columnDialog, null, 0));
+            Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "EndPlate", "", Texts.LayoutEndPlate(), 2L, endPlate, null, 1));
+            Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "Stiffeners", "", Texts.LayoutStiffeners(), 2L, stiffeners, null, 2));
+            Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "Angles", "", Texts.LayoutAngles(), 2L, angles, null, 3));
+            Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "Anchorage", "", Texts.LayoutAnchorage(), 2L, anchorage, null, 4));
+            Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "Wedge", "", Texts.LayoutWedge(), 2L, wedge, null, 5));
+            Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "Bearning", "", Texts.LayoutBearning(), 2L, bearing, null, 6));
+            Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "Welds", "", Texts.LayoutWelds(), 2L, welds, null, 7));
+            Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "Foot", "", Texts.LayoutFoot(), 2L, foot, null, 8));
             CurrentFactory.OnCreateLayout();
             // The foot page is always added above and then removed here outside interface type 4.
             if (!IsInterfaceType4)
@@ -244,7 +244,7 @@ namespace ColumnBaseJoint
             // In run context 7 outside interface type 4 the dialogs are not read back into the
             // data, so the stored data stays as it was.
             base.OnSetData();
-            if (!IsInterfaceType4 && ExtensionContext.Control.StandardRunContext == (REXExtensionContext.REXStandardRunContext)7)
+            if (!IsInterfaceType4 && ExtensionContext.Control.StandardRunContext == REXExtensionContext.REXStandardRunContext.OperationClear)
             {
                 return;
             }
@@ -280,7 +280,7 @@ namespace ColumnBaseJoint
         public override bool OnCanClose(REXCanCloseType closeType)
         {
             // Close types 0 and 1 are always allowed without asking the base class.
-            if ((REXCanCloseType)1 == closeType || closeType == (REXCanCloseType)0)
+            if (REXCanCloseType.OK == closeType || closeType == REXCanCloseType.Close)
             {
                 return true;
             }
@@ -456,7 +456,7 @@ namespace ColumnBaseJoint
             columnDialog.SetLayout();
             endPlate.SetLayout();
             foot.SetLayout();
-            if ((int)CodeNumber == 527)
+            if (CodeNumber == JointCodeNumber.UNKNOWN)
             {
                 return;
             }
@@ -479,13 +479,13 @@ namespace ColumnBaseJoint
             // is only updated and no page is added.
             switch (ThisData.Global.code)
             {
-                case (JointCodeNumber)523:
-                case (JointCodeNumber)524:
-                case (JointCodeNumber)526:
+                case JointCodeNumber.EURO2004:
+                case JointCodeNumber.EURO2004_POL:
+                case JointCodeNumber.EURO2004_FRA:
                     if (codeParams != null)
                     {
                         codeParams.SetLayout();
-                        Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "CodeParams", "", Texts.LayoutCodeParams(), 2L, codeParams, null, 9));
+                        Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "CodeParams", "", Texts.LayoutCodeParams(), 2L, codeParams, null, 9));
                         Layout.Setup();
                         if (currentName.Length > 0)
                         {
@@ -497,12 +497,12 @@ namespace ColumnBaseJoint
                         Layout.Update();
                     }
                     break;
-                case (JointCodeNumber)514:
-                case (JointCodeNumber)515:
+                case JointCodeNumber.EURO:
+                case JointCodeNumber.CM66:
                     if (codeParamsCM66 != null)
                     {
                         codeParamsCM66.SetLayout();
-                        Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "CodeParams", "", Texts.LayoutCodeParams(), 2L, codeParamsCM66, null, 9));
+                        Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "CodeParams", "", Texts.LayoutCodeParams(), 2L, codeParamsCM66, null, 9));
                         Layout.Setup();
                         if (currentName.Length > 0)
                         {
@@ -514,11 +514,11 @@ namespace ColumnBaseJoint
                         Layout.Update();
                     }
                     break;
-                case (JointCodeNumber)508:
+                case JointCodeNumber.PN03200:
                     if (codeParamsPN90 != null)
                     {
                         codeParamsPN90.SetLayout();
-                        Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "CodeParams", "", Texts.LayoutCodeParams(), 2L, codeParamsPN90, null, 9));
+                        Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "CodeParams", "", Texts.LayoutCodeParams(), 2L, codeParamsPN90, null, 9));
                         Layout.Setup();
                         if (currentName.Length > 0)
                         {
@@ -537,16 +537,16 @@ namespace ColumnBaseJoint
         {
             switch (CodeNumber)
             {
-                case (JointCodeNumber)523:
-                case (JointCodeNumber)524:
-                case (JointCodeNumber)526:
+                case JointCodeNumber.EURO2004:
+                case JointCodeNumber.EURO2004_POL:
+                case JointCodeNumber.EURO2004_FRA:
                     codeParams = new ColumnCodeParamsControl(this);
                     break;
-                case (JointCodeNumber)514:
-                case (JointCodeNumber)515:
+                case JointCodeNumber.EURO:
+                case JointCodeNumber.CM66:
                     codeParamsCM66 = new UsrCtrlCodeParamsCM66(this);
                     break;
-                case (JointCodeNumber)508:
+                case JointCodeNumber.PN03200:
                     codeParamsPN90 = new UsrCtrlCodeParamsPN90(this);
                     break;
             }
@@ -554,7 +554,7 @@ namespace ColumnBaseJoint
 
         public void UpdateTitleAndDialogs()
         {
-            if ((int)CodeNumber == 527)
+            if (CodeNumber == JointCodeNumber.UNKNOWN)
             {
                 return;
             }
@@ -576,22 +576,22 @@ namespace ColumnBaseJoint
             foot.SetDialog();
             switch (ThisData.Global.code)
             {
-                case (JointCodeNumber)523:
-                case (JointCodeNumber)524:
-                case (JointCodeNumber)526:
+                case JointCodeNumber.EURO2004:
+                case JointCodeNumber.EURO2004_POL:
+                case JointCodeNumber.EURO2004_FRA:
                     if (codeParams != null)
                     {
                         codeParams.SetDialog();
                     }
                     break;
-                case (JointCodeNumber)514:
-                case (JointCodeNumber)515:
+                case JointCodeNumber.EURO:
+                case JointCodeNumber.CM66:
                     if (codeParamsCM66 != null)
                     {
                         codeParamsCM66.SetDialog();
                     }
                     break;
-                case (JointCodeNumber)508:
+                case JointCodeNumber.PN03200:
                     if (codeParamsPN90 != null)
                     {
                         codeParamsPN90.SetDialog();
@@ -602,28 +602,28 @@ namespace ColumnBaseJoint
 
         public void ApplyCodeParamsData()
         {
-            if ((int)CodeNumber == 527)
+            if (CodeNumber == JointCodeNumber.UNKNOWN)
             {
                 return;
             }
             switch (ThisData.Global.code)
             {
-                case (JointCodeNumber)523:
-                case (JointCodeNumber)524:
-                case (JointCodeNumber)526:
+                case JointCodeNumber.EURO2004:
+                case JointCodeNumber.EURO2004_POL:
+                case JointCodeNumber.EURO2004_FRA:
                     if (codeParams != null)
                     {
                         codeParams.SetData();
                     }
                     break;
-                case (JointCodeNumber)514:
-                case (JointCodeNumber)515:
+                case JointCodeNumber.EURO:
+                case JointCodeNumber.CM66:
                     if (codeParamsCM66 != null)
                     {
                         codeParamsCM66.SetData();
                     }
                     break;
-                case (JointCodeNumber)508:
+                case JointCodeNumber.PN03200:
                     if (codeParamsPN90 != null)
                     {
                         codeParamsPN90.SetData();
@@ -636,9 +636,9 @@ namespace ColumnBaseJoint
         {
             switch (context)
             {
-                case (ESteelConnectionContext)0:
+                case ESteelConnectionContext.Revit:
                     return new ColumnBasePlateFactory(this);
-                case (ESteelConnectionContext)2:
+                case ESteelConnectionContext.Robot:
                     return new ColumnBaseConnection(this);
                 default:
                     return null;
