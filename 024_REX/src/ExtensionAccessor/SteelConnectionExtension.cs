@@ -138,12 +138,12 @@ namespace ExtensionAccessor
             this.CurrentFactory.OnCreateLayout();
             // Tabs are added in the order L1, L4, L2, L3, L5, L6, and the last argument fixes
             // their display position, so plates show after bolts although they are added second.
-            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L1", String.Empty, Texts.GeneralTitle(), 2, this.GeneralControl, null, 0));
-            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L4", String.Empty, Texts.PlatesTitle(), 2, this.platesControl, null, 3));
-            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L2", String.Empty, Texts.BracketsTitle(), 2, this.bracketsControl, null, 1));
-            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L3", String.Empty, Texts.BoltsTitle(), 2, this.boltsControl, null, 2));
-            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L5", String.Empty, Texts.StiffenersTitle(), 2, this.stiffenersControl, null, 4));
-            base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L6", String.Empty, Texts.WeldsTitle(), 2, this.weldsControl, null, 5));
+            base.Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L1", String.Empty, Texts.GeneralTitle(), 2, this.GeneralControl, null, 0));
+            base.Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L4", String.Empty, Texts.PlatesTitle(), 2, this.platesControl, null, 3));
+            base.Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L2", String.Empty, Texts.BracketsTitle(), 2, this.bracketsControl, null, 1));
+            base.Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L3", String.Empty, Texts.BoltsTitle(), 2, this.boltsControl, null, 2));
+            base.Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L5", String.Empty, Texts.StiffenersTitle(), 2, this.stiffenersControl, null, 4));
+            base.Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L6", String.Empty, Texts.WeldsTitle(), 2, this.weldsControl, null, 5));
             // The code-specific tab, L7, goes last, at position 6.
             this.AddJointLayout();
             return;
@@ -162,7 +162,7 @@ namespace ExtensionAccessor
         {
             base.OnSetData();
             // In this run context the dialog values are not read back into the data.
-            if (base.ExtensionContext.Control.StandardRunContext == (REXExtensionContext.REXStandardRunContext)7)
+            if (base.ExtensionContext.Control.StandardRunContext == REXExtensionContext.REXStandardRunContext.OperationClear)
             {
                 return;
             }
@@ -200,7 +200,7 @@ namespace ExtensionAccessor
         /// </summary>
         public override bool OnCanClose(REXCanCloseType closeType)
         {
-            if ((REXCanCloseType)1 == closeType || closeType == 0)
+            if (REXCanCloseType.OK == closeType || closeType == REXCanCloseType.Close)
             {
                 return true;
             }
@@ -248,9 +248,7 @@ namespace ExtensionAccessor
 
         public override bool Create()
         {
-            var created = base.Create();
-
-            return created;
+            return base.Create();
         }
 
         public override void Setup()
@@ -265,18 +263,13 @@ namespace ExtensionAccessor
         /// </summary>
         public override object OnCommand(ref REXCommand b)
         {
-            object loc1 = null;
-            loc1 = base.CurrentFactory.OnCommand(ref b);
-            var loc2 = loc1 != null ? loc1 : (b.Command == REXCommandType.GetAPIInterface && b.CommandObject.GetType().Equals(typeof(string)) && (string)b.CommandObject == "APIInterface" ? this : base.OnCommand(ref b));
-
-            return loc2;
+            object factoryAnswer = base.CurrentFactory.OnCommand(ref b);
+            return factoryAnswer != null ? factoryAnswer : (b.Command == REXCommandType.GetAPIInterface && b.CommandObject.GetType().Equals(typeof(string)) && (string)b.CommandObject == "APIInterface" ? this : base.OnCommand(ref b));
         }
 
         public override object Event(ref REXEvent b)
         {
-            var loc1 = base.Event(ref b);
-
-            return loc1;
+            return base.Event(ref b);
         }
 
         /// <summary>
@@ -427,9 +420,9 @@ namespace ExtensionAccessor
         {
             switch (base.CodeNumber)
             {
-                case (JointCodeNumber)523:
-                case (JointCodeNumber)524:
-                case (JointCodeNumber)526:
+                case JointCodeNumber.EURO2004:
+                case JointCodeNumber.EURO2004_POL:
+                case JointCodeNumber.EURO2004_FRA:
                     {
                         if (this.ec32Control != null)
                         {
@@ -438,7 +431,7 @@ namespace ExtensionAccessor
                         this.ec32Control = new SteelConnectionEC32Ui.CodeParamsEC32Control(this);
                         return;
                     }
-                case (JointCodeNumber)515:
+                case JointCodeNumber.CM66:
                     {
                         if (this.cm66Control != null)
                         {
@@ -447,7 +440,7 @@ namespace ExtensionAccessor
                         this.cm66Control = new SteelConnections.CodeParamsCM66.CodeParamsCM66Control(this);
                         return;
                     }
-                case (JointCodeNumber)508:
+                case JointCodeNumber.PN03200:
                     {
                         if (this.pn90Control != null)
                         {
@@ -464,12 +457,12 @@ namespace ExtensionAccessor
         }
 
         /// <summary>
-        /// Code 527 gets no L7 tab, only a caption refresh.
+        /// The UNKNOWN code gets no L7 tab, only a caption refresh.
         /// </summary>
         public void AddJointLayout()
         {
             var currentName = "";
-            if (base.CodeNumber == (JointCodeNumber)527)
+            if (base.CodeNumber == JointCodeNumber.UNKNOWN)
             {
                 base.System.SetCaption();
                 return;
@@ -487,22 +480,22 @@ namespace ExtensionAccessor
             }
             switch (base.CodeNumber)
             {
-                // Code 514 has no code tab; the general tab is selected instead.
-                case (JointCodeNumber)514:
+                // EURO has no code tab; the general tab is selected instead.
+                case JointCodeNumber.EURO:
                     {
                         base.Layout.SelectLayout("L1");
                         return;
                     }
-                case (JointCodeNumber)523:
-                case (JointCodeNumber)524:
-                case (JointCodeNumber)526:
+                case JointCodeNumber.EURO2004:
+                case JointCodeNumber.EURO2004_POL:
+                case JointCodeNumber.EURO2004_FRA:
                     {
                         if (this.ec32Control == null)
                         {
                             return;
                         }
                         this.ec32Control.SetLayout();
-                        base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L7", "", Texts.CodeParametersTitle(), 2, this.ec32Control, null, 6));
+                        base.Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L7", "", Texts.CodeParametersTitle(), 2, this.ec32Control, null, 6));
                         base.Layout.Setup();
                         // The tab active before the rebuild is selected again when there was one.
                         if (currentName.Length <= 0)
@@ -512,14 +505,14 @@ namespace ExtensionAccessor
                         base.Layout.SelectLayout(currentName);
                         return;
                     }
-                case (JointCodeNumber)515:
+                case JointCodeNumber.CM66:
                     {
                         if (this.cm66Control == null)
                         {
                             return;
                         }
                         this.cm66Control.SetLayout();
-                        base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L7", "", Texts.CodeParametersTitle(), 2, this.cm66Control, null, 6));
+                        base.Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L7", "", Texts.CodeParametersTitle(), 2, this.cm66Control, null, 6));
                         base.Layout.Setup();
                         if (currentName.Length <= 0)
                         {
@@ -528,14 +521,14 @@ namespace ExtensionAccessor
                         base.Layout.SelectLayout(currentName);
                         return;
                     }
-                case (JointCodeNumber)508:
+                case JointCodeNumber.PN03200:
                     {
                         if (this.pn90Control == null)
                         {
                             return;
                         }
                         this.pn90Control.SetLayout();
-                        base.Layout.AddLayout(new REXLayoutItem((REXLayoutItem.LayoutType)2, "L7", "", Texts.CodeParametersTitle(), 2, this.pn90Control, null, 6));
+                        base.Layout.AddLayout(new REXLayoutItem(REXLayoutItem.LayoutType.Layout, "L7", "", Texts.CodeParametersTitle(), 2, this.pn90Control, null, 6));
                         base.Layout.Setup();
                         if (currentName.Length > 0)
                         {
@@ -551,11 +544,11 @@ namespace ExtensionAccessor
         }
 
         /// <summary>
-        /// Depends on the form existing; for code 527 the title and panels are left as they are.
+        /// Depends on the form existing; for the UNKNOWN code the title and panels are left as they are.
         /// </summary>
         public void UpdateFormTitle()
         {
-            if (base.CodeNumber == (JointCodeNumber)527)
+            if (base.CodeNumber == JointCodeNumber.UNKNOWN)
             {
                 return;
             }
@@ -571,9 +564,9 @@ namespace ExtensionAccessor
             this.mainForm.Text = this.mainForm.Text + base.ThisData.Global.CodeName;
             switch (base.CodeNumber)
             {
-                case (JointCodeNumber)523:
-                case (JointCodeNumber)524:
-                case (JointCodeNumber)526:
+                case JointCodeNumber.EURO2004:
+                case JointCodeNumber.EURO2004_POL:
+                case JointCodeNumber.EURO2004_FRA:
                     {
                         if (this.ec32Control != null)
                         {
@@ -581,7 +574,7 @@ namespace ExtensionAccessor
                         }
                         break;
                     }
-                case (JointCodeNumber)515:
+                case JointCodeNumber.CM66:
                     {
                         if (this.cm66Control != null)
                         {
@@ -589,7 +582,7 @@ namespace ExtensionAccessor
                         }
                         break;
                     }
-                case (JointCodeNumber)508:
+                case JointCodeNumber.PN03200:
                     {
                         if (this.pn90Control != null)
                         {
@@ -612,9 +605,9 @@ namespace ExtensionAccessor
         {
             switch (base.CodeNumber)
             {
-                case (JointCodeNumber)523:
-                case (JointCodeNumber)524:
-                case (JointCodeNumber)526:
+                case JointCodeNumber.EURO2004:
+                case JointCodeNumber.EURO2004_POL:
+                case JointCodeNumber.EURO2004_FRA:
                     {
                         if (this.ec32Control == null)
                         {
@@ -623,7 +616,7 @@ namespace ExtensionAccessor
                         this.ec32Control.SetData();
                         return;
                     }
-                case (JointCodeNumber)515:
+                case JointCodeNumber.CM66:
                     {
                         if (this.cm66Control == null)
                         {
@@ -632,7 +625,7 @@ namespace ExtensionAccessor
                         this.cm66Control.SetData();
                         return;
                     }
-                case (JointCodeNumber)508:
+                case JointCodeNumber.PN03200:
                     {
                         if (this.pn90Control == null)
                         {
@@ -653,26 +646,19 @@ namespace ExtensionAccessor
         /// </summary>
         public override REXConnectionBaseFactory<Data, SteelConnectionExtension> InitFactory(ESteelConnectionContext connectionContext)
         {
-            ESteelConnectionContext context = connectionContext;
-            switch (context)
+            switch (connectionContext)
             {
-                case (ESteelConnectionContext)0:
+                case ESteelConnectionContext.Revit:
                     {
-                        var beamColumnFactory = new SteelConnections.BeamColumnConnectionFactory(this);
-
-                        return beamColumnFactory;
+                        return new SteelConnections.BeamColumnConnectionFactory(this);
                     }
-                case (ESteelConnectionContext)2:
+                case ESteelConnectionContext.Robot:
                     {
-                        var kneeFactory = new KneeConnection.KneeConnectionFactory(this);
-
-                        return kneeFactory;
+                        return new KneeConnection.KneeConnectionFactory(this);
                     }
-                case (ESteelConnectionContext)1:
+                case ESteelConnectionContext.SOLRADEX:
                     {
-                        var boltedFactory = new SteelBoltedConnections.BoltedConnectionFactory(this);
-
-                        return boltedFactory;
+                        return new SteelBoltedConnections.BoltedConnectionFactory(this);
                     }
             }
             return null;
@@ -680,9 +666,7 @@ namespace ExtensionAccessor
 
         public override Data CreateEmptyData()
         {
-            var data = new Data(this);
-
-            return data;
+            return new Data(this);
         }
     }
 }
