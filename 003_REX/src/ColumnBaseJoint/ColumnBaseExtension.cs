@@ -347,8 +347,7 @@ namespace ColumnBaseJoint
 
         public override bool Create()
         {
-            bool result = base.Create();
-            return result;
+            return base.Create();
         }
 
         public override void Setup()

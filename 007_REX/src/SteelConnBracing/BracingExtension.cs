@@ -414,8 +414,7 @@ namespace SteelConnBracing {
         }
 
         public override bool Create() {
-            bool createResult = base.Create();
-            return createResult;
+            return base.Create();
         }
 
         public override void Setup() {

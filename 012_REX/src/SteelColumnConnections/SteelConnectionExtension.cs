@@ -192,8 +192,7 @@ namespace SteelColumnConnections
 
 		public override bool Create()
 		{
-			bool result = base.Create();
-			return result;
+			return base.Create();
 		}
 
 		public override void Setup()

@@ -148,9 +148,7 @@ namespace ComponentTree {
         /// </summary>
         public int GetDepth()
         {
-            var result0 = this.Parent == null ? 0 : this.Parent.GetDepth() + 1;
-
-            return result0;
+            return this.Parent == null ? 0 : this.Parent.GetDepth() + 1;
         }
 
         /// <summary>
@@ -227,16 +225,12 @@ namespace ComponentTree {
 
         public IEnumerator<TreeNode> GetEnumerator()
         {
-            var result0 = this.children.Values.GetEnumerator();
-
-            return result0;
+            return this.children.Values.GetEnumerator();
         }
 
         IEnumerator IEnumerable.GetEnumerator()
         {
-            var result0 = (IEnumerator)this.children.Values.GetEnumerator();
-
-            return result0;
+            return this.children.Values.GetEnumerator();
         }
     }
 }

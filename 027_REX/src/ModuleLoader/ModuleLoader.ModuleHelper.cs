@@ -103,8 +103,7 @@ namespace ModuleLoader
 				// icon handle.
 				if (extension == ".ico")
 				{
-					Icon result2 = new Icon(iconPath);
-					return result2;
+					return new Icon(iconPath);
 				}
 				Bitmap bitmap = new Bitmap(iconPath);
 				if (bitmap != null)
@@ -116,8 +115,7 @@ namespace ModuleLoader
 						bitmap.MakeTransparent(Color.FromArgb(212, 208, 200));
 					}
 					IntPtr hicon = bitmap.GetHicon();
-					Icon result = Icon.FromHandle(hicon);
-					return result;
+					return Icon.FromHandle(hicon);
 				}
 			}
 			return null;

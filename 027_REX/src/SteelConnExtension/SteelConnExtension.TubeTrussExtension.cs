@@ -219,8 +219,7 @@ namespace SteelConnExtension
 
 		public override bool Create()
 		{
-			bool result = base.Create();
-			return result;
+			return base.Create();
 		}
 
 		public override void Setup()

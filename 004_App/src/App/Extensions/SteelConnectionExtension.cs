@@ -514,9 +514,7 @@ namespace App.Extensions
 		// Create User Dialogs
 		public override bool Create()
 		{
-			bool bRetC = base.Create();
-			
-			return bRetC;
+			return base.Create();
 		}
 		
 		// Setup user dialogs

@@ -454,8 +454,7 @@ namespace App.SteelConnection
 
         public override bool Create()
         {
-            bool created = base.Create();
-            return created;
+            return base.Create();
         }
 
         public override void Setup()
