@@ -39,41 +39,37 @@ namespace ExtensionAccessor
             this.resultsStore = new ResultsStorage.ResultsStore(this);
         }
 
-        /// <summary>
-        /// The getter names below do not match the controls they return; callers rely on the
-        /// returned type, not the name.
-        /// </summary>
         public JointGeometryDialogs.KneeGeometryControl GetGeneral()
         {
             return this.GeneralControl;
         }
 
-        public ConnectionPlates.PlatesControl GetBolts()
+        public ConnectionPlates.PlatesControl GetPlatesControl()
         {
             return this.platesControl;
         }
 
-        public Connections.Brackets.BracketsControl GetLoads()
+        public Connections.Brackets.BracketsControl GetBracketsControl()
         {
             return this.bracketsControl;
         }
 
-        public StiffenersUi.StiffenersControl GetWelds()
+        public StiffenersUi.StiffenersControl GetStiffenersControl()
         {
             return this.stiffenersControl;
         }
 
-        public SteelConnection.Welds.UserControlWelds GetNotes()
+        public SteelConnection.Welds.UserControlWelds GetWeldsControl()
         {
             return this.weldsControl;
         }
 
-        public BoltConnection.Controls.BoltsControl GetDetails()
+        public BoltConnection.Controls.BoltsControl GetBoltsControl()
         {
             return this.boltsControl;
         }
 
-        public SteelConnectionStiffeners.StiffenerDetailsControl GetSummary()
+        public SteelConnectionStiffeners.StiffenerDetailsControl GetStiffenerDetailsControl()
         {
             return this.stiffenerDetailsControl;
         }

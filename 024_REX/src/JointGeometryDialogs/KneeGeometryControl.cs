@@ -735,8 +735,8 @@ namespace JointGeometryDialogs
         /// </summary>
         private void UC_SectionButton_Click(object sender, EventArgs e)
         {
-            ((SteelConnectionExtension)ThisExtension).GetLoads().SyncBracketWidths();
-            ((SteelConnectionExtension)ThisExtension).GetBolts().UpdateFrontWidth();
+            ((SteelConnectionExtension)ThisExtension).GetBracketsControl().SyncBracketWidths();
+            ((SteelConnectionExtension)ThisExtension).GetPlatesControl().UpdateFrontWidth();
         }
 
         /// <summary>
@@ -838,9 +838,9 @@ namespace JointGeometryDialogs
             setDefaults_enable();
             if (ThisData.Global.isDefComponentMaterialSet)
             {
-                ((SteelConnectionExtension)ThisExtension).GetBolts().SelectMaterialIndex(elemsMaterCombo.SelectedIndex);
-                ((SteelConnectionExtension)ThisExtension).GetLoads().SetComboIndex(elemsMaterCombo.SelectedIndex);
-                ((SteelConnectionExtension)ThisExtension).GetWelds().SelectComboIndices(elemsMaterCombo.SelectedIndex);
+                ((SteelConnectionExtension)ThisExtension).GetPlatesControl().SelectMaterialIndex(elemsMaterCombo.SelectedIndex);
+                ((SteelConnectionExtension)ThisExtension).GetBracketsControl().SetComboIndex(elemsMaterCombo.SelectedIndex);
+                ((SteelConnectionExtension)ThisExtension).GetStiffenersControl().SelectComboIndices(elemsMaterCombo.SelectedIndex);
             }
         }
 
@@ -875,10 +875,10 @@ namespace JointGeometryDialogs
                     break;
             }
 
-            ((SteelConnectionExtension)ThisExtension).GetLoads().UpdateBracketImage();
-            ((SteelConnectionExtension)ThisExtension).GetNotes().DrawConnectionImage();
-            ((SteelConnectionExtension)ThisExtension).GetBolts().UpdatePreviewImage();
-            ((SteelConnectionExtension)ThisExtension).GetWelds().UpdatePreviewImage();
+            ((SteelConnectionExtension)ThisExtension).GetBracketsControl().UpdateBracketImage();
+            ((SteelConnectionExtension)ThisExtension).GetWeldsControl().DrawConnectionImage();
+            ((SteelConnectionExtension)ThisExtension).GetPlatesControl().UpdatePreviewImage();
+            ((SteelConnectionExtension)ThisExtension).GetStiffenersControl().UpdatePreviewImage();
         }
 
         /// <summary>

@@ -133,8 +133,8 @@ namespace KneeConnection
             Data mainData = mainExtension.ThisData;
 
             // Обновление размеров
-            ((SteelConnectionExtension)ThisExtension).GetLoads().ComputeBracketAngle(ref mainData.BracketUpper, mainData.Beam.angle, true);
-            ((SteelConnectionExtension)ThisExtension).GetLoads().ComputeBracketAngle(ref mainData.BracketLower, mainData.Beam.angle, false);
+            ((SteelConnectionExtension)ThisExtension).GetBracketsControl().ComputeBracketAngle(ref mainData.BracketUpper, mainData.Beam.angle, true);
+            ((SteelConnectionExtension)ThisExtension).GetBracketsControl().ComputeBracketAngle(ref mainData.BracketLower, mainData.Beam.angle, false);
 
             UpdatePlatePosition(ref mainData.Plates);
         }
@@ -828,7 +828,7 @@ namespace KneeConnection
 
             // GetBoltsHeight must already reflect the current bolt layout, which is why
             // UpdateBracketPositions calls this after the brackets are updated.
-            mainData.Front.posDown = mainData.Front.Params.Dimens.dimY - mainData.Front.posUp - mainExtension.GetBolts().GetTotalHeight();
+            mainData.Front.posDown = mainData.Front.Params.Dimens.dimY - mainData.Front.posUp - mainExtension.GetPlatesControl().GetTotalHeight();
         }
         #endregion
 
@@ -1404,8 +1404,8 @@ namespace KneeConnection
             // Обновление данных о расположении плит
             UpdateBracketPositions();
             ThisMainExtension.SetJointData();
-            ThisMainExtension.GetBolts().SetDialog();
-            ThisMainExtension.GetLoads().SetDialog();
+            ThisMainExtension.GetPlatesControl().SetDialog();
+            ThisMainExtension.GetBracketsControl().SetDialog();
         }
 
         /// <summary>

@@ -875,8 +875,8 @@ namespace SteelConnections
         {
             RevitData.OnRegionalSettingsChanged();
             RevitData.SetDatabasesToData(true);
-            ThisMainExtension.GetDetails().SetData();
-            ThisMainExtension.GetDetails().SetDialog();
+            ThisMainExtension.GetBoltsControl().SetData();
+            ThisMainExtension.GetBoltsControl().SetDialog();
         }
 
         /// <summary>

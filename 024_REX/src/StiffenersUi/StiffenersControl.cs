@@ -790,7 +790,7 @@ namespace StiffenersUi
         pictureBox.Image = bitmap;
         #endregion
       }
-      ( (SteelConnectionExtension)this.ThisExtension ).GetNotes().UpdateStiffenerEnabled();
+      ( (SteelConnectionExtension)this.ThisExtension ).GetWeldsControl().UpdateStiffenerEnabled();
     }
 
     /// <summary>
@@ -962,7 +962,7 @@ namespace StiffenersUi
       editBox30.OnDisableAction = editEnable;
       editBox4.OnDisableAction = vstiffEnable;
 
-      ( (SteelConnectionExtension)this.ThisExtension ).GetSummary().UpdateEnabledStates();
+      ( (SteelConnectionExtension)this.ThisExtension ).GetStiffenerDetailsControl().UpdateEnabledStates();
     }
 
     /// <summary>
@@ -1667,7 +1667,7 @@ namespace StiffenersUi
         UpdatePreviewImage();
       }
       UC_FormBehaviorMaterials();
-      ( (SteelConnectionExtension)this.ThisExtension ).GetSummary().UpdateEnabledStates();
+      ( (SteelConnectionExtension)this.ThisExtension ).GetStiffenerDetailsControl().UpdateEnabledStates();
     }
 
     /// <summary>
@@ -1707,7 +1707,7 @@ namespace StiffenersUi
         UpdatePreviewImage();
       }
       UC_FormBehaviorMaterials();
-      ( (SteelConnectionExtension)this.ThisExtension ).GetSummary().UpdateEnabledStates();
+      ( (SteelConnectionExtension)this.ThisExtension ).GetStiffenerDetailsControl().UpdateEnabledStates();
     }
 
     /// <summary>

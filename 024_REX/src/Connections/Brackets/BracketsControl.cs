@@ -397,7 +397,7 @@ namespace Connections.Brackets
                     downBracketMaterialLabel.Show();
                     break;
             }
-            ((SteelConnectionExtension)ThisExtension).GetSummary().LoadPictureBackground();
+            ((SteelConnectionExtension)ThisExtension).GetStiffenerDetailsControl().LoadPictureBackground();
         }
 
         private void Un_UpBracket(bool b)
@@ -551,13 +551,13 @@ namespace Connections.Brackets
         private void UpdateBoltsPanel()
         {
             SteelConnectionExtension ext = (SteelConnectionExtension)ThisExtension;
-            ext.GetBolts().UpdatePreviewImage();
+            ext.GetPlatesControl().UpdatePreviewImage();
         }
 
         private void UpdateDetailsPanel()
         {
             SteelConnectionExtension ext = (SteelConnectionExtension)ThisExtension;
-            ext.GetDetails().RefreshBoltLayout();
+            ext.GetBoltsControl().RefreshBoltLayout();
         }
 
         /// <summary>
@@ -896,9 +896,9 @@ namespace Connections.Brackets
                 UpdateBoltsPanel();
                 UpdateDetailsPanel();
             }
-            ((SteelConnectionExtension)ThisExtension).GetNotes().DrawConnectionImage();
-            ((SteelConnectionExtension)ThisExtension).GetBolts().UpdateFrontHeight();
-            ((SteelConnectionExtension)ThisExtension).GetWelds().UpdatePreviewImage();
+            ((SteelConnectionExtension)ThisExtension).GetWeldsControl().DrawConnectionImage();
+            ((SteelConnectionExtension)ThisExtension).GetPlatesControl().UpdateFrontHeight();
+            ((SteelConnectionExtension)ThisExtension).GetStiffenersControl().UpdatePreviewImage();
         }
 
         private void DownTypeChanged(object sender, System.EventArgs e)
@@ -951,9 +951,9 @@ namespace Connections.Brackets
                 UpdateBoltsPanel();
                 UpdateDetailsPanel();
             }
-            ((SteelConnectionExtension)ThisExtension).GetNotes().DrawConnectionImage();
-            ((SteelConnectionExtension)ThisExtension).GetBolts().UpdateFrontHeight();
-            ((SteelConnectionExtension)ThisExtension).GetWelds().UpdatePreviewImage();
+            ((SteelConnectionExtension)ThisExtension).GetWeldsControl().DrawConnectionImage();
+            ((SteelConnectionExtension)ThisExtension).GetPlatesControl().UpdateFrontHeight();
+            ((SteelConnectionExtension)ThisExtension).GetStiffenersControl().UpdatePreviewImage();
         }
 
         /// <summary>
