@@ -483,11 +483,10 @@ namespace RobotIntegration
         {
             REXUnits un = ThisExtension.Units;
 
-            // Despite its name, this flag is true for EN1993_1_8 as well as CM66.
-            bool isTypeCM66 = m_codeNumber == JointCodeNumber.EURO || m_codeNumber == JointCodeNumber.CM66;
+            bool isEuroOrCM66 = m_codeNumber == JointCodeNumber.EURO || m_codeNumber == JointCodeNumber.CM66;
             // && binds tighter than ||. The block runs for every fixed joint, and for a pinned
             // joint only when the code is neither EN1993_1_8 nor CM66 and pinnCompl is zero.
-            if ((m_type != JointKind.Pinned) || !isTypeCM66 && (int)ThisData.BaseStiffTypes.pinnCompl == 0)
+            if ((m_type != JointKind.Pinned) || !isEuroOrCM66 && (int)ThisData.BaseStiffTypes.pinnCompl == 0)
             {
                 ColumnBaseExtension Extension = (ColumnBaseExtension)ThisExtension;
                 Data d = Extension.ThisData;
@@ -1210,11 +1209,11 @@ namespace RobotIntegration
                 }
             }
 
-            bool isTypeCM66 = m_codeNumber == JointCodeNumber.EURO || m_codeNumber == JointCodeNumber.CM66;
+            bool isEuroOrCM66 = m_codeNumber == JointCodeNumber.EURO || m_codeNumber == JointCodeNumber.CM66;
             // Pinned joints under EN1993_1_8 or CM66, or with a complement (pinnCompl not zero),
             // skip the simple-to-trapezoid remapping below. This matches the condition used on
             // write.
-            if (m_type == JointKind.Pinned && (isTypeCM66 || (int)ThisData.BaseStiffTypes.pinnCompl != 0))
+            if (m_type == JointKind.Pinned && (isEuroOrCM66 || (int)ThisData.BaseStiffTypes.pinnCompl != 0))
             {
                 return;
             }
@@ -1227,7 +1226,7 @@ namespace RobotIntegration
                 && d.SectionShapeType.sectionShapeType != Data.SectionShapeTypeParams.SectionShapeType.O)
             {
                 if (d.SectionShapeType.sectionShapeType == Data.SectionShapeTypeParams.SectionShapeType.R
-                    || (isTypeCM66 ? (int)d.Stiffeners.simpleStiff.subType > 0 : false))
+                    || (isEuroOrCM66 ? (int)d.Stiffeners.simpleStiff.subType > 0 : false))
                 {
                     sp.trapezoidStiff.subType = sp.simpleStiff.subType;
                     sp.trapezoidStiff.length = sp.simpleStiff.length;
