@@ -50,81 +50,81 @@ namespace App.Logging
 
 		private static bool initialized;
 
-		private void WriteItem(Element b)
+		private void WriteItem(Element item)
 		{
 			// Item-based overloads always log at Error level.
-			WriteLog(LogLevel.Error, EYJXe1D3OxOXMscoTd.mhmAcGvDM93egZZojl.SaTr5uJJi(b), EYJXe1D3OxOXMscoTd.mhmAcGvDM93egZZojl.TaGeQF0Fj(b));
+			WriteLog(LogLevel.Error, EYJXe1D3OxOXMscoTd.mhmAcGvDM93egZZojl.SaTr5uJJi(item), EYJXe1D3OxOXMscoTd.mhmAcGvDM93egZZojl.TaGeQF0Fj(item));
 		}
 
-		private void WriteItemCategory(Element b, LogCategory e)
+		private void WriteItemCategory(Element item, LogCategory category)
 		{
-			WriteLog(LogLevel.Error, EYJXe1D3OxOXMscoTd.mhmAcGvDM93egZZojl.SaTr5uJJi(b), e);
+			WriteLog(LogLevel.Error, EYJXe1D3OxOXMscoTd.mhmAcGvDM93egZZojl.SaTr5uJJi(item), category);
 		}
 
-		private void WriteItemMessage(Element b, string e)
+		private void WriteItemMessage(Element item, string message)
 		{
-			WriteLog(LogLevel.Error, EYJXe1D3OxOXMscoTd.mhmAcGvDM93egZZojl.SaTr5uJJi(b) + " : " + e, EYJXe1D3OxOXMscoTd.mhmAcGvDM93egZZojl.TaGeQF0Fj(b));
+			WriteLog(LogLevel.Error, EYJXe1D3OxOXMscoTd.mhmAcGvDM93egZZojl.SaTr5uJJi(item) + " : " + message, EYJXe1D3OxOXMscoTd.mhmAcGvDM93egZZojl.TaGeQF0Fj(item));
 		}
 
-		private void WriteItemMessageCategory(Element b, string e, LogCategory h)
+		private void WriteItemMessageCategory(Element item, string message, LogCategory category)
 		{
-			WriteLog(LogLevel.Error, e, h);
+			WriteLog(LogLevel.Error, message, category);
 		}
 
-		public static void LogItem(Element b)
+		public static void LogItem(Element item)
 		{
-			GetInstance().WriteItem(b);
+			GetInstance().WriteItem(item);
 		}
 
-		public static void LogItemCategory(Element b, LogCategory e)
+		public static void LogItemCategory(Element item, LogCategory category)
 		{
-			GetInstance().WriteItemCategory(b, e);
+			GetInstance().WriteItemCategory(item, category);
 		}
 
-		public static void LogItemException(Element b, Exception e)
+		public static void LogItemException(Element item, Exception exception)
 		{
-			GetInstance().WriteItemMessage(b, FormatException(e));
+			GetInstance().WriteItemMessage(item, FormatException(exception));
 		}
 
-		public static void LogItemExceptionMessage(Element b, string e, Exception h)
+		public static void LogItemExceptionMessage(Element item, string message, Exception exception)
 		{
-			GetInstance().WriteItemMessage(b, e + " : " + FormatException(h));
+			GetInstance().WriteItemMessage(item, message + " : " + FormatException(exception));
 		}
 
-		public static void LogItemExceptionWithCategory(Element b, Exception e, LogCategory h)
+		public static void LogItemExceptionWithCategory(Element item, Exception exception, LogCategory category)
 		{
-			GetInstance().WriteItemMessageCategory(b, FormatException(e), h);
+			GetInstance().WriteItemMessageCategory(item, FormatException(exception), category);
 		}
 
-		public static void LogItemMessage(Element b, string e)
+		public static void LogItemMessage(Element item, string message)
 		{
-			GetInstance().WriteItemMessage(b, e);
+			GetInstance().WriteItemMessage(item, message);
 		}
 
-		public static void LogItemMessageWithCategory(Element b, string e, LogCategory h)
+		public static void LogItemMessageWithCategory(Element item, string message, LogCategory category)
 		{
-			GetInstance().WriteItemMessageCategory(b, e, h);
+			GetInstance().WriteItemMessageCategory(item, message, category);
 		}
 
-		private void WriteObject(Item b)
+		private void WriteObject(Item item)
 		{
 			// Object-based overloads always log at Warning level in the General category.
-			WriteLog(LogLevel.Warning, g.p.AbornTGat(b), LogCategory.General);
+			WriteLog(LogLevel.Warning, g.p.AbornTGat(item), LogCategory.General);
 		}
 
-		private void WriteObjectMessage(Item b, string e)
+		private void WriteObjectMessage(Item item, string message)
 		{
-			WriteLog(LogLevel.Warning, g.p.AbornTGat(b) + " : " + e, LogCategory.General);
+			WriteLog(LogLevel.Warning, g.p.AbornTGat(item) + " : " + message, LogCategory.General);
 		}
 
-		public static void LogObject(Item b)
+		public static void LogObject(Item item)
 		{
-			GetInstance().WriteObject(b);
+			GetInstance().WriteObject(item);
 		}
 
-		public static void LogObjectWithMessage(Item b, string e)
+		public static void LogObjectWithMessage(Item item, string message)
 		{
-			GetInstance().WriteObjectMessage(b, e);
+			GetInstance().WriteObjectMessage(item, message);
 		}
 
 		public LogLevel Level
@@ -180,73 +180,73 @@ namespace App.Logging
 			return instance;
 		}
 
-		public static void StartLogging(string b)
+		public static void StartLogging(string source)
 		{
 			GetInstance().Configure();
-			GetInstance().SetSourceName(b);
+			GetInstance().SetSourceName(source);
 		}
 
-		public static void StartLoggingWithFile(string b, string e)
+		public static void StartLoggingWithFile(string source, string filePath)
 		{
 			GetInstance().Configure();
 			// An empty path, the default, turns off file output and leaves only the event log.
-			GetInstance().logFilePath = e;
-			GetInstance().SetSourceName(b);
+			GetInstance().logFilePath = filePath;
+			GetInstance().SetSourceName(source);
 		}
 
-		public static void StartLoggingWithFormat(string b, string e, string h)
+		public static void StartLoggingWithFormat(string source, string filePath, string format)
 		{
 			GetInstance().Configure();
-			GetInstance().logFilePath = e;
-			GetInstance().Format = h;
-			GetInstance().SetSourceName(b);
+			GetInstance().logFilePath = filePath;
+			GetInstance().Format = format;
+			GetInstance().SetSourceName(source);
 		}
 
-		public static void StartLoggingFull(string b, string e, string h, LogLevel i)
+		public static void StartLoggingFull(string source, string filePath, string format, LogLevel level)
 		{
 			GetInstance().Configure();
-			GetInstance().logFilePath = e;
-			GetInstance().Format = h;
-			GetInstance().Level = i;
-			GetInstance().SetSourceName(b);
+			GetInstance().logFilePath = filePath;
+			GetInstance().Format = format;
+			GetInstance().Level = level;
+			GetInstance().SetSourceName(source);
 		}
 
-		public static string FormatException(Exception b)
+		public static string FormatException(Exception exception)
 		{
-			return b.Message + "; StackTrace: " + b.StackTrace;
+			return exception.Message + "; StackTrace: " + exception.StackTrace;
 		}
 
-		public static void LogMessage(string b)
+		public static void LogMessage(string message)
 		{
-			GetInstance().WriteDefault(b);
+			GetInstance().WriteDefault(message);
 		}
 
-		public static void LogMessageWithException(string b, Exception e)
+		public static void LogMessageWithException(string message, Exception exception)
 		{
-			GetInstance().WriteDefault(b + ": " + FormatException(e));
+			GetInstance().WriteDefault(message + ": " + FormatException(exception));
 		}
 
-		public static void LogAtLevel(LogLevel b, string e)
+		public static void LogAtLevel(LogLevel level, string message)
 		{
-			GetInstance().WriteLog(b, e, LogCategory.General);
+			GetInstance().WriteLog(level, message, LogCategory.General);
 		}
 
-		public static void LogAtLevelWithCategory(LogLevel b, string e, LogCategory h)
+		public static void LogAtLevelWithCategory(LogLevel level, string message, LogCategory category)
 		{
-			GetInstance().WriteLog(b, e, h);
+			GetInstance().WriteLog(level, message, category);
 		}
 
-		public static void LogAtLevelException(LogLevel b, string e, Exception h)
+		public static void LogAtLevelException(LogLevel level, string message, Exception exception)
 		{
-			GetInstance().WriteLog(b, e + ": " + FormatException(h), LogCategory.General);
+			GetInstance().WriteLog(level, message + ": " + FormatException(exception), LogCategory.General);
 		}
 
-		public static void LogAtLevelExceptionWithCategory(LogLevel b, string e, Exception h, LogCategory i)
+		public static void LogAtLevelExceptionWithCategory(LogLevel level, string message, Exception exception, LogCategory category)
 		{
-			GetInstance().WriteLog(b, e + ": " + FormatException(h), i);
+			GetInstance().WriteLog(level, message + ": " + FormatException(exception), category);
 		}
 
-		protected void WriteLog(LogLevel b, string e, LogCategory h)
+		protected void WriteLog(LogLevel level, string message, LogCategory category)
 		{
 			// Falls back to the executing assembly name so entries never go out with an empty
 			// source.
@@ -259,13 +259,13 @@ namespace App.Logging
 				bool flag = true;
 				// Fatal through Notice always go to the event log regardless of Level; Verbose and
 				// Debug never do.
-				if (b <= LogLevel.Notice)
+				if (level <= LogLevel.Notice)
 				{
-					flag = WriteEventLog(b, e, h);
+					flag = WriteEventLog(level, message, category);
 				}
 				// The level filter applies only after a successful event log write; if that write
 				// failed, the message goes to the file even when above Level, so it is not lost.
-				if (flag && b > Level)
+				if (flag && level > Level)
 				{
 					return;
 				}
@@ -277,8 +277,8 @@ namespace App.Logging
 					string text2 = DateTime.Now.ToShortTimeString();
 					format = format.Replace("{date}", text);
 					format = format.Replace("{time}", text2);
-					format = format.Replace("{level}", levelTags[b]);
-					format = format.Replace("{message}", e);
+					format = format.Replace("{level}", levelTags[level]);
+					format = format.Replace("{message}", message);
 					// The file is opened and closed for every message, keeping no handle between
 					// writes.
 					StreamWriter streamWriter = File.Exists(logFilePath) ? File.AppendText(logFilePath) : File.CreateText(logFilePath);
@@ -294,7 +294,7 @@ namespace App.Logging
 			}
 		}
 
-		protected bool WriteEventLog(LogLevel b, string e, LogCategory h)
+		protected bool WriteEventLog(LogLevel level, string message, LogCategory requestedCategory)
 		{
 			try
 			{
@@ -312,8 +312,8 @@ namespace App.Logging
 				val.Source = "AREX";
 				val.Log = LogName;
 				EventLogEntryType type = EventLogEntryType.Information;
-				LogCategory category = h;
-				switch (b)
+				LogCategory category = requestedCategory;
+				switch (level)
 				{
 				case LogLevel.Warning:
 					type = EventLogEntryType.Warning;
@@ -331,7 +331,7 @@ namespace App.Logging
 					category = LogCategory.Secondary;
 					break;
 				}
-				val.WriteEntry(sourceName + " - " + e, type, 0, (short)category);
+				val.WriteEntry(sourceName + " - " + message, type, 0, (short)category);
 				return true;
 			}
 			catch
@@ -340,20 +340,20 @@ namespace App.Logging
 			}
 		}
 
-		private void SetSourceName(string b)
+		private void SetSourceName(string name)
 		{
-			if (b == "")
+			if (name == "")
 			{
-				b = Assembly.GetExecutingAssembly().GetName().Name;
+				name = Assembly.GetExecutingAssembly().GetName().Name;
 			}
-			sourceName = "AREX." + b;
+			sourceName = "AREX." + name;
 		}
 
-		private void WriteDefault(string b)
+		private void WriteDefault(string message)
 		{
 			// Messages without a level use the current threshold, so they always pass the level
 			// filter.
-			WriteLog(currentLevel, b, LogCategory.General);
+			WriteLog(currentLevel, message, LogCategory.General);
 		}
 	}
 }
