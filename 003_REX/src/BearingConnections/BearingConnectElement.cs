@@ -28,9 +28,9 @@ namespace BearingConnections
         }
 
         [System.Runtime.CompilerServices.SpecialName]
-        public void SetBearing(BearingParams a)
+        public void SetBearing(BearingParams bearing)
         {
-            base.connection.ColumnData.Bearing = a;
+            base.connection.ColumnData.Bearing = bearing;
         }
 
         /// <summary>
@@ -70,9 +70,9 @@ namespace BearingConnections
         /// A false argument returns the material stored in the bearing parameters; true returns
         /// this element's fixed material name.
         /// </summary>
-        public override string GetMaterial(bool a)
+        public override string GetMaterial(bool isRevit)
         {
-            if (!a)
+            if (!isRevit)
             {
                 return this.GetBearing().materialName;
             }

@@ -178,13 +178,13 @@ namespace ColumnBaseTypeUi
 		public event LayoutChangedHandler LayoutChanged;
 		#endregion
 
-		protected override void Dispose(bool a)
+		protected override void Dispose(bool disposing)
 		{
-			if (a && (components != null))
+			if (disposing && (components != null))
 			{
 				components.Dispose();
 			}
-			base.Dispose(a);
+			base.Dispose(disposing);
 		}
 
 		/// <summary>
@@ -411,13 +411,13 @@ namespace ColumnBaseTypeUi
 		/// <summary>
 		/// Method to make additional operations when query can not be handled by UsrCtrlBase.Query
 		/// </summary>
-		/// <param name="a"></param>
-		/// <param name="b"></param>
+		/// <param name="query"></param>
+		/// <param name="args"></param>
 		/// <returns></returns>
-		protected override object Query_CodeIndependent(string a, params object[] b)
+		protected override object Query_CodeIndependent(string query, params object[] args)
 		{
 			// Unknown query names do nothing and return null.
-			switch (a)
+			switch (query)
 			{
 				case BaseTypePinnControl.FitLayoutsQuery:
 					this.FitLayouts_CodeIndependent();
@@ -429,9 +429,9 @@ namespace ColumnBaseTypeUi
 			return null;
 		}
 
-		protected override object Query_Robot(string a, params object[] b)
+		protected override object Query_Robot(string query, params object[] args)
 		{
-			switch (a)
+			switch (query)
 			{
 				case BaseTypePinnControl.FitLayoutsQuery:
 					this.FitLayouts_Robot();
@@ -571,9 +571,9 @@ namespace ColumnBaseTypeUi
 		/// The radio handlers ignore the button being unchecked. Each choice therefore runs
 		/// FitLayouts and the dependent refreshes only once.
 		/// </summary>
-		private void NoneRadioButton_CheckedChanged(object a, System.EventArgs b)
+		private void NoneRadioButton_CheckedChanged(object sender, System.EventArgs e)
 		{
-			RadioButton radioButton = (RadioButton)a;
+			RadioButton radioButton = (RadioButton)sender;
 			if (!radioButton.Checked)
 			{
 				return;
@@ -587,9 +587,9 @@ namespace ColumnBaseTypeUi
 		   extension.Anchorage.RefreshAll();
 		}
 
-		private void SimpleStiffenersRadioButton_CheckedChanged(object a, System.EventArgs b)
+		private void SimpleStiffenersRadioButton_CheckedChanged(object sender, System.EventArgs e)
 		{
-			RadioButton radioButton = (RadioButton)a;
+			RadioButton radioButton = (RadioButton)sender;
 			if (!radioButton.Checked)
 			{
 				return;
@@ -604,9 +604,9 @@ namespace ColumnBaseTypeUi
            extension.Anchorage.RefreshAll();
 		}
 
-		private void StiffenersWithPlateRadioButton_CheckedChanged(object a, System.EventArgs b)
+		private void StiffenersWithPlateRadioButton_CheckedChanged(object sender, System.EventArgs e)
 		{
-			RadioButton radioButton = (RadioButton)a;
+			RadioButton radioButton = (RadioButton)sender;
 			if (!radioButton.Checked)
 			{
 				return;
@@ -619,9 +619,9 @@ namespace ColumnBaseTypeUi
             extension.Anchorage.RefreshAll();
 		}
 
-		private void WeldsRadioButton_CheckedChanged(object a, System.EventArgs b)
+		private void WeldsRadioButton_CheckedChanged(object sender, System.EventArgs e)
 		{
-			RadioButton radioButton = (RadioButton)a;
+			RadioButton radioButton = (RadioButton)sender;
 			if (!radioButton.Checked)
 			{
 				return;
@@ -637,9 +637,9 @@ namespace ColumnBaseTypeUi
 			extension.Anchorage.RefreshAll();
 		}
 
-		private void AnglesRadioButton_CheckedChanged(object a, System.EventArgs b)
+		private void AnglesRadioButton_CheckedChanged(object sender, System.EventArgs e)
 		{
-			RadioButton radioButton = (RadioButton)a;
+			RadioButton radioButton = (RadioButton)sender;
 			if (!radioButton.Checked)
 			{
 				return;
@@ -667,7 +667,7 @@ namespace ColumnBaseTypeUi
 		/// Keeps Bearing.Exists and the "Bearning" page in step with the box. The "Column" fallback
 		/// stops a hidden page from remaining current.
 		/// </summary>
-		private void BearingCheckBox_CheckedChanged(object a, System.EventArgs b)
+		private void BearingCheckBox_CheckedChanged(object sender, System.EventArgs e)
 		{
 			ThisData.Bearing.Exists = bearingCheckBox.Checked;
 			this.ThisExtension.Layout.GetItem("Bearning").Visible = bearingCheckBox.Checked;

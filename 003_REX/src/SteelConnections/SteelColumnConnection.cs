@@ -100,15 +100,15 @@ namespace SteelConnections
         /// Reads exactly what OnSave writes for the same PartKind, one Int32 or nothing. PartKind
         /// must therefore be set to its saved value before loading, or the stream gets out of step.
         /// </summary>
-        public override bool OnLoad(ref System.IO.BinaryReader a, long b)
+        public override bool OnLoad(ref System.IO.BinaryReader reader, long version)
         {
             switch (PartKind)
             {
                 case ConnectionPartKind.Extension:
-                    ExtensionIndex = a.ReadInt32();
+                    ExtensionIndex = reader.ReadInt32();
                     break;
                 case ConnectionPartKind.Column:
-                    ColumnCount = a.ReadInt32();
+                    ColumnCount = reader.ReadInt32();
                     break;
             }
             return true;
@@ -118,15 +118,15 @@ namespace SteelConnections
         /// Writes one Int32 for Extension or Column and nothing for Section. The part objects are
         /// not written here.
         /// </summary>
-        public override bool OnSave(ref System.IO.BinaryWriter a, long b)
+        public override bool OnSave(ref System.IO.BinaryWriter writer, long version)
         {
             switch (PartKind)
             {
                 case ConnectionPartKind.Extension:
-                    a.Write(ExtensionIndex);
+                    writer.Write(ExtensionIndex);
                     break;
                 case ConnectionPartKind.Column:
-                    a.Write(ColumnCount);
+                    writer.Write(ColumnCount);
                     break;
             }
             return true;

@@ -300,11 +300,11 @@ namespace StiffenerConnections
 		/// With false the material comes from the Labels element; with true this element's fixed
 		/// name is returned.
 		/// </summary>
-		public override string GetMaterial(bool a)
+		public override string GetMaterial(bool isRevit)
 		{
-			if (!a)
+			if (!isRevit)
 			{
-				return base.connection.Labels.GetMaterial(a);
+				return base.connection.Labels.GetMaterial(isRevit);
 			}
 			return this.materialName;
 		}

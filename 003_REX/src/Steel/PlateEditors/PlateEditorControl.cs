@@ -67,13 +67,13 @@ namespace Steel.PlateEditors
 			InitializeComponent();
 		}
 
-		protected override void Dispose(bool a)
+		protected override void Dispose(bool disposing)
 		{
-			if (a && components != null)
+			if (disposing && components != null)
 			{
 				components.Dispose();
 			}
-			base.Dispose(a);
+			base.Dispose(disposing);
 		}
 
 		private void InitializeComponent()
@@ -207,10 +207,10 @@ namespace Steel.PlateEditors
 		/// <summary>
 		/// Role must be set before InitializeControl, because layout and data loading switch on it.
 		/// </summary>
-		public void Attach(PlateRole a, REXExtension b)
+		public void Attach(PlateRole role, REXExtension extension)
 		{
-			plateRole = a;
-			base.ThisExtension = b;
+			plateRole = role;
+			base.ThisExtension = extension;
 			base.InitializeControl();
 		}
 
@@ -376,10 +376,10 @@ namespace Steel.PlateEditors
 		/// Handles the queries raised by this control; unknown or null query names are ignored and
 		/// the result is always null.
 		/// </summary>
-		protected override object Query_CodeIndependent(string a, params object[] b)
+		protected override object Query_CodeIndependent(string query, params object[] args)
 		{
 			string text;
-			if ((text = a) != null)
+			if ((text = query) != null)
 			{
 				if (text == ChangeLayoutQuery)
 				{
@@ -396,10 +396,10 @@ namespace Steel.PlateEditors
 		/// <summary>
 		/// Robot counterpart of Query_CodeIndependent with the same query names.
 		/// </summary>
-		protected override object Query_Robot(string a, params object[] b)
+		protected override object Query_Robot(string query, params object[] args)
 		{
 			string text;
-			if ((text = a) != null)
+			if ((text = query) != null)
 			{
 				if (text == ChangeLayoutQuery)
 				{
@@ -603,7 +603,7 @@ namespace Steel.PlateEditors
 		/// Raised both by the user and by code that sets the selection, so each programmatic change
 		/// also goes through the material query.
 		/// </summary>
-		private void MaterialComboBox_SelectedIndexChanged(object a, EventArgs b)
+		private void MaterialComboBox_SelectedIndexChanged(object sender, EventArgs e)
 		{
 			base.Query(MaterialChangedQuery);
 		}
