@@ -77,14 +77,14 @@ namespace ExtensionAccessor
         /// <summary>
         /// When the factory reports the clear as handled, the base clear is skipped.
         /// </summary>
-        public override bool OnClear(out bool b)
+        public override bool OnClear(out bool implemented)
         {
-            this.CurrentFactory.OnClear(out b);
-            if (b)
+            this.CurrentFactory.OnClear(out implemented);
+            if (implemented)
             {
                 return true;
             }
-            return base.OnClear(out b);
+            return base.OnClear(out implemented);
         }
         public override void OnCreate()
         {
@@ -257,15 +257,15 @@ namespace ExtensionAccessor
         /// The factory answers first; only an unanswered request for the string "APIInterface"
         /// returns this extension, and everything else goes to the base.
         /// </summary>
-        public override object OnCommand(ref REXCommand b)
+        public override object OnCommand(ref REXCommand command)
         {
-            object factoryAnswer = base.CurrentFactory.OnCommand(ref b);
-            return factoryAnswer != null ? factoryAnswer : (b.Command == REXCommandType.GetAPIInterface && b.CommandObject.GetType().Equals(typeof(string)) && (string)b.CommandObject == "APIInterface" ? this : base.OnCommand(ref b));
+            object factoryAnswer = base.CurrentFactory.OnCommand(ref command);
+            return factoryAnswer != null ? factoryAnswer : (command.Command == REXCommandType.GetAPIInterface && command.CommandObject.GetType().Equals(typeof(string)) && (string)command.CommandObject == "APIInterface" ? this : base.OnCommand(ref command));
         }
 
-        public override object Event(ref REXEvent b)
+        public override object Event(ref REXEvent rexEvent)
         {
-            return base.Event(ref b);
+            return base.Event(ref rexEvent);
         }
 
         /// <summary>
