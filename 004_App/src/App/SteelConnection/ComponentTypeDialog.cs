@@ -49,11 +49,11 @@ namespace App.SteelConnection
 			InitializeComponent();
 		}
 
-		public void Initialize(REXExtension b, SeatImageEditor e)
+		public void Initialize(REXExtension rexExtension, SeatImageEditor editor)
 		{
-			seatImageEditor = e;
-			ThisExtension = b;
-			e.SetComboBox(ref elementsComboBoxImage);
+			seatImageEditor = editor;
+			ThisExtension = rexExtension;
+			editor.SetComboBox(ref elementsComboBoxImage);
 		}
 
 		public void SetLayout()
@@ -120,12 +120,12 @@ namespace App.SteelConnection
 		/// Plate and angle exclude each other: checking one clears the other and flips the left and
 		/// right exist flags to match.
 		/// </summary>
-		private void PlateCheckBox_CheckedChanged(object b, EventArgs e)
+		private void PlateCheckBox_CheckedChanged(object sender, EventArgs e)
 		{
 			if (!updating)
 			{
 				updating = true;
-				CheckBox checkBox = b as CheckBox;
+				CheckBox checkBox = sender as CheckBox;
 				if (checkBox.Checked)
 				{
 					angleCheckBox.Checked = false;
@@ -146,12 +146,12 @@ namespace App.SteelConnection
 			}
 		}
 
-		private void AngleCheckBox_CheckedChanged(object b, EventArgs e)
+		private void AngleCheckBox_CheckedChanged(object sender, EventArgs e)
 		{
 			if (!updating)
 			{
 				updating = true;
-				CheckBox checkBox = b as CheckBox;
+				CheckBox checkBox = sender as CheckBox;
 				if (checkBox.Checked)
 				{
 					plateCheckBox.Checked = false;
@@ -175,12 +175,12 @@ namespace App.SteelConnection
 		/// <summary>
 		/// Stiffener and seat exclude each other, and a stiffener needs a plate or angle to sit on.
 		/// </summary>
-		private void StiffenerCheckBox_CheckedChanged(object b, EventArgs e)
+		private void StiffenerCheckBox_CheckedChanged(object sender, EventArgs e)
 		{
 			if (!updating)
 			{
 				updating = true;
-				CheckBox checkBox = b as CheckBox;
+				CheckBox checkBox = sender as CheckBox;
 				if (checkBox.Checked)
 				{
 					// With neither plate nor angle present the tick is reverted and the method
@@ -210,12 +210,12 @@ namespace App.SteelConnection
 			}
 		}
 
-		private void SeatsCheckBox_CheckedChanged(object b, EventArgs e)
+		private void SeatsCheckBox_CheckedChanged(object sender, EventArgs e)
 		{
 			if (!updating)
 			{
 				updating = true;
-				CheckBox checkBox = b as CheckBox;
+				CheckBox checkBox = sender as CheckBox;
 				if (checkBox.Checked)
 				{
 					stiffenerCheckBox.Checked = false;
@@ -232,7 +232,7 @@ namespace App.SteelConnection
 			}
 		}
 
-		private void ElementsComboBoxImage_SelectedIndexChanged(object b, EventArgs e)
+		private void ElementsComboBoxImage_SelectedIndexChanged(object sender, EventArgs e)
 		{
 			// ApplySelectedSeat may change the combo selection itself; the flag stops that from
 			// re-entering this handler.
