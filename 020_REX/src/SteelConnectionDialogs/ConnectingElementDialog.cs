@@ -69,13 +69,13 @@ namespace SteelConnectionDialogs
 			data = extension.GetJointData();
 		}
 
-		protected override void Dispose(bool b)
+		protected override void Dispose(bool disposing)
 		{
-			if (b && components != null)
+			if (disposing && components != null)
 			{
 				components.Dispose();
 			}
-			base.Dispose(b);
+			base.Dispose(disposing);
 		}
 
 		private void InitializeComponent()
@@ -354,12 +354,12 @@ namespace SteelConnectionDialogs
 		{
 		}
 
-		private void PlateCheckBox_CheckedChanged(object b, EventArgs e)
+		private void PlateCheckBox_CheckedChanged(object sender, EventArgs e)
 		{
 			if (!updatingChecks)
 			{
 				updatingChecks = true;
-				CheckBox checkBox = b as CheckBox;
+				CheckBox checkBox = sender as CheckBox;
 				// Plate excludes angle and stiffener and marks plates on both sides.
 				if (checkBox.Checked)
 				{
@@ -384,12 +384,12 @@ namespace SteelConnectionDialogs
 			}
 		}
 
-		private void AngleCheckBox_CheckedChanged(object b, EventArgs e)
+		private void AngleCheckBox_CheckedChanged(object sender, EventArgs e)
 		{
 			if (!updatingChecks)
 			{
 				updatingChecks = true;
-				CheckBox checkBox = b as CheckBox;
+				CheckBox checkBox = sender as CheckBox;
 				if (checkBox.Checked)
 				{
 					plateCheckBox.Checked = false;
@@ -411,12 +411,12 @@ namespace SteelConnectionDialogs
 			}
 		}
 
-		private void StiffenerCheckBox_CheckedChanged(object b, EventArgs e)
+		private void StiffenerCheckBox_CheckedChanged(object sender, EventArgs e)
 		{
 			if (!updatingChecks)
 			{
 				updatingChecks = true;
-				CheckBox checkBox = b as CheckBox;
+				CheckBox checkBox = sender as CheckBox;
 				// A stiffener is used on its own, so every other element and its exist flags are
 				// cleared.
 				if (checkBox.Checked)
@@ -443,12 +443,12 @@ namespace SteelConnectionDialogs
 			}
 		}
 
-		private void SeatsCheckBox_CheckedChanged(object b, EventArgs e)
+		private void SeatsCheckBox_CheckedChanged(object sender, EventArgs e)
 		{
 			if (!updatingChecks)
 			{
 				updatingChecks = true;
-				CheckBox checkBox = b as CheckBox;
+				CheckBox checkBox = sender as CheckBox;
 				if (checkBox.Checked)
 				{
 					stiffenerCheckBox.Checked = false;
@@ -465,7 +465,7 @@ namespace SteelConnectionDialogs
 			}
 		}
 
-		private void ElementsComboBoxImage_SelectedIndexChanged(object b, EventArgs e)
+		private void ElementsComboBoxImage_SelectedIndexChanged(object sender, EventArgs e)
 		{
 			if (!updatingCombo)
 			{

@@ -10,73 +10,73 @@ namespace SteelConnectionHelpers
 	internal class ControlStateHelper
 	{
 		/// <summary>
-		/// Enables or greys out a combo box while remembering its selection. With e false the
+		/// Enables or greys out a combo box while remembering its selection. With enable false the
 		/// current index is stashed in Tag and the box is cleared; when it is re-enabled, the
-		/// stashed index is restored, or the first item is picked if nothing was stored. h keeps
-		/// the box disabled even when e is true.
+		/// stashed index is restored, or the first item is picked if nothing was stored.
+		/// keepDisabled keeps the box disabled even when enable is true.
 		/// </summary>
-		public static void SetComboBoxState(ComboBox b, bool e, bool h)
+		public static void SetComboBoxState(ComboBox comboBox, bool enable, bool keepDisabled)
 		{
-			if (e && !b.Enabled)
+			if (enable && !comboBox.Enabled)
 			{
-				b.BackColor = SystemColors.Window;
-				if (b.Tag != null)
+				comboBox.BackColor = SystemColors.Window;
+				if (comboBox.Tag != null)
 				{
-					b.SelectedIndex = Convert.ToInt16(b.Tag);
+					comboBox.SelectedIndex = Convert.ToInt16(comboBox.Tag);
 				}
-				else if (b.Items.Count > 0)
+				else if (comboBox.Items.Count > 0)
 				{
-					b.SelectedIndex = 0;
+					comboBox.SelectedIndex = 0;
 				}
 			}
-			if (!e)
+			if (!enable)
 			{
 				// An index of -1 is not stored, so clearing an already empty box keeps the earlier
 				// remembered index.
-				if (b.SelectedIndex != -1)
+				if (comboBox.SelectedIndex != -1)
 				{
-					b.Tag = b.SelectedIndex;
+					comboBox.Tag = comboBox.SelectedIndex;
 				}
-				b.BackColor = SystemColors.Control;
-				b.SelectedIndex = -1;
+				comboBox.BackColor = SystemColors.Control;
+				comboBox.SelectedIndex = -1;
 			}
-			b.Enabled = (e && !h);
+			comboBox.Enabled = (enable && !keepDisabled);
 		}
 
-		public static void SetControlsEnabled(Control.ControlCollection b, bool e)
+		public static void SetControlsEnabled(Control.ControlCollection controls, bool enable)
 		{
-			foreach (Control item in b)
+			foreach (Control item in controls)
 			{
 				Autodesk.REX.Controls.REXEditBox rEXEditBox = item as Autodesk.REX.Controls.REXEditBox;
 				if (rEXEditBox != null)
 				{
-					rEXEditBox.Enabled = e;
+					rEXEditBox.Enabled = enable;
 				}
 				Label label = item as Label;
 				if (label != null)
 				{
-					label.ForeColor = ((!e) ? SystemColors.ControlDark : SystemColors.ControlText);
+					label.ForeColor = ((!enable) ? SystemColors.ControlDark : SystemColors.ControlText);
 				}
 				ImageComboBox imageComboBox = item as ImageComboBox;
 				if (imageComboBox != null)
 				{
-					imageComboBox.Enabled = e;
+					imageComboBox.Enabled = enable;
 				}
 				CheckBox checkBox = item as CheckBox;
 				if (checkBox != null)
 				{
-					checkBox.Enabled = e;
-					checkBox.ForeColor = ((!e) ? SystemColors.ControlDark : SystemColors.ControlText);
+					checkBox.Enabled = enable;
+					checkBox.ForeColor = ((!enable) ? SystemColors.ControlDark : SystemColors.ControlText);
 				}
 				GroupBox groupBox = item as GroupBox;
 				if (groupBox != null)
 				{
-					groupBox.Enabled = e;
+					groupBox.Enabled = enable;
 				}
 				// Recurses into every container, so nested controls are covered at any depth.
 				if (item.Controls.Count > 0)
 				{
-					SetControlsEnabled(item.Controls, e);
+					SetControlsEnabled(item.Controls, enable);
 				}
 			}
 		}

@@ -356,7 +356,7 @@ namespace REX.DSteelConnComponents
             button.Click += OnClick;
         }
 
-        private void OnClick(object b, EventArgs e)
+        private void OnClick(object sender, EventArgs e)
         {
             DistCenterChanged(param.center);
         }
@@ -425,11 +425,11 @@ namespace REX.DSteelConnComponents
         /// <summary>
         /// Nastavi EditBox pro vzdalenost horni nohy na zaklade zaskrtnuti checkboxu.
         /// </summary>
-        /// <param name="b">True, pokud je desky v centrum</param>
-        private void DistCenterChanged(bool b)
+        /// <param name="centered">True, pokud je desky v centrum</param>
+        private void DistCenterChanged(bool centered)
         {
-            distItem.Enabled = !b;
-            if (b)
+            distItem.Enabled = !centered;
+            if (centered)
             {
                 param.dist = ((isLeft ? euroData.BeamLeft.Dimens.h : euroData.BeamRight.Dimens.h) - param.height.val) / 2;
                 DFM.SetDataBase(distItem, param.dist);
@@ -439,29 +439,29 @@ namespace REX.DSteelConnComponents
 
         #region EventHandles
 
-        private void MyCheckBoxCheckedChanged(object b, EventArgs e)
+        private void MyCheckBoxCheckedChanged(object sender, EventArgs e)
         {
             if (loading)
                 return;
 
-            CheckBox box = b as CheckBox;
+            CheckBox box = sender as CheckBox;
             param.oneSided = box.Checked;
             ref_data.SetView();
         }
 
-        private void Conn2BeamComboBoxImageSelectedIndexChanged(object b, EventArgs e)
+        private void Conn2BeamComboBoxImageSelectedIndexChanged(object sender, EventArgs e)
         {
             if (loading)
                 return;
 
-            ImageComboBox box = b as ImageComboBox;
+            ImageComboBox box = sender as ImageComboBox;
             param.joint2beam = box.SelectedIndex == 0 ?
                                 Data.FixType.LEFT : Data.FixType.RIGHT;
             ref_data.SetView();
             ((RassExtensionInterface)this.ThisExtension).SetVisibleLayouts();
         }
 
-        private void UsrCtrlPlateVisibleChanged(object b, EventArgs e)
+        private void UsrCtrlPlateVisibleChanged(object sender, EventArgs e)
         {
             if (loading)
                 return;
