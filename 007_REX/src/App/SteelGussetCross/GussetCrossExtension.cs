@@ -35,226 +35,226 @@ namespace App.SteelGussetCross
 			this.ReadConnection();
 		}
 
-		private void SetBarExist(BarParams b, RJointGussetDiagonale d)
+		private void SetBarExist(BarParams bar, RJointGussetDiagonale diagonal)
 		{
-			d.Exist = b.exist;
+			diagonal.Exist = bar.exist;
 		}
-		private void ReadBarExist(ref BarParams b, RJointGussetDiagonale d)
+		private void ReadBarExist(ref BarParams bar, RJointGussetDiagonale diagonal)
 		{
-			b.exist = d.Exist; 
+			bar.exist = diagonal.Exist; 
 		}
-		private void ReadFixType(ref BarParams b, IRJointGussetFixType fType)
+		private void ReadFixType(ref BarParams bar, IRJointGussetFixType fType)
 		{
 			// Any fix type other than FIX is read as a hinge.
-			b.fixType = ( fType == IRJointGussetFixType.I_J_G_FT_FIX ? FixTypeParams.FIX : FixTypeParams.HINGE );
+			bar.fixType = ( fType == IRJointGussetFixType.I_J_G_FT_FIX ? FixTypeParams.FIX : FixTypeParams.HINGE );
 		}
-		private void ReadProfileCutting(ref GussetCrossParams b, IRJointGussetCrossProfileCutting val)
+		private void ReadProfileCutting(ref GussetCrossParams gussetCross, IRJointGussetCrossProfileCutting val)
 		{
 			// A value not listed here leaves profileCut unchanged. WriteToRobot uses the inverse
 			// mapping.
 			switch (val)
 			{
 			case IRJointGussetCrossProfileCutting.I_J_G_CC_LOWER_RIGHT:
-				b.profileCut = GussCrossProfCutParams.allCutted;
+				gussetCross.profileCut = GussCrossProfCutParams.allCutted;
 				break;
 			case IRJointGussetCrossProfileCutting.I_J_G_CC_LOWER_LEFT:
-				b.profileCut = GussCrossProfCutParams.LowerLeft_UperRight;
+				gussetCross.profileCut = GussCrossProfCutParams.LowerLeft_UperRight;
 				break;
 			case IRJointGussetCrossProfileCutting.I_J_G_CC_UPPER_LEFT:
-				b.profileCut = GussCrossProfCutParams.UperLeft_LowerRight;
+				gussetCross.profileCut = GussCrossProfCutParams.UperLeft_LowerRight;
 				break;
 			}
 		}
-		private void WritePlate(PlateParams b, RJointGussetCrossPlate d)
+		private void WritePlate(PlateParams plate, RJointGussetCrossPlate jointPlate)
 		{
 			REXUnits units = ThisExtension.Units;
-			d.Material = b.materialName;
-			d.Length = units.Interface(b.lp, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.Height = units.Interface(b.hp, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.Thick = units.Interface(b.tp, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.CutH1 = units.Interface(b.h1, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.CutH2 = units.Interface(b.h2, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.CutH3 = units.Interface(b.h3, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.CutH4 = units.Interface(b.h4, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.CutV1 = units.Interface(b.v1, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.CutV2 = units.Interface(b.v2, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.CutV3 = units.Interface(b.v3, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.CutV4 = units.Interface(b.v4, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.VOffset = units.Interface(b.ev, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.HOffset = units.Interface(b.eh, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			jointPlate.Material = plate.materialName;
+			jointPlate.Length = units.Interface(plate.lp, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			jointPlate.Height = units.Interface(plate.hp, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			jointPlate.Thick = units.Interface(plate.tp, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			jointPlate.CutH1 = units.Interface(plate.h1, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			jointPlate.CutH2 = units.Interface(plate.h2, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			jointPlate.CutH3 = units.Interface(plate.h3, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			jointPlate.CutH4 = units.Interface(plate.h4, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			jointPlate.CutV1 = units.Interface(plate.v1, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			jointPlate.CutV2 = units.Interface(plate.v2, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			jointPlate.CutV3 = units.Interface(plate.v3, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			jointPlate.CutV4 = units.Interface(plate.v4, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			jointPlate.VOffset = units.Interface(plate.ev, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			jointPlate.HOffset = units.Interface(plate.eh, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
 		}
-		private void ReadPlate(ref PlateParams b, RJointGussetCrossPlate d)
+		private void ReadPlate(ref PlateParams plate, RJointGussetCrossPlate jointPlate)
 		{
 			REXUnits units = ThisExtension.Units;
-			b.materialName = d.Material;
-			b.lp = units.BaseFromInterface(d.Length, this.ConnectionUnits);
-			b.hp = units.BaseFromInterface(d.Height, this.ConnectionUnits);
-			b.tp = units.BaseFromInterface(d.Thick, this.ConnectionUnits);
-			b.h1 = units.BaseFromInterface(d.CutH1, this.ConnectionUnits);
-			b.h2 = units.BaseFromInterface(d.CutH2, this.ConnectionUnits);
-			b.h3 = units.BaseFromInterface(d.CutH3, this.ConnectionUnits);
-			b.h4 = units.BaseFromInterface(d.CutH4, this.ConnectionUnits);
-			b.v1 = units.BaseFromInterface(d.CutV1, this.ConnectionUnits);
-			b.v2 = units.BaseFromInterface(d.CutV2, this.ConnectionUnits);
-			b.v3 = units.BaseFromInterface(d.CutV3, this.ConnectionUnits);
-			b.v4 = units.BaseFromInterface(d.CutV4, this.ConnectionUnits);
-			b.ev = units.BaseFromInterface(d.VOffset, this.ConnectionUnits);
-			b.eh = units.BaseFromInterface(d.HOffset, this.ConnectionUnits);
+			plate.materialName = jointPlate.Material;
+			plate.lp = units.BaseFromInterface(jointPlate.Length, this.ConnectionUnits);
+			plate.hp = units.BaseFromInterface(jointPlate.Height, this.ConnectionUnits);
+			plate.tp = units.BaseFromInterface(jointPlate.Thick, this.ConnectionUnits);
+			plate.h1 = units.BaseFromInterface(jointPlate.CutH1, this.ConnectionUnits);
+			plate.h2 = units.BaseFromInterface(jointPlate.CutH2, this.ConnectionUnits);
+			plate.h3 = units.BaseFromInterface(jointPlate.CutH3, this.ConnectionUnits);
+			plate.h4 = units.BaseFromInterface(jointPlate.CutH4, this.ConnectionUnits);
+			plate.v1 = units.BaseFromInterface(jointPlate.CutV1, this.ConnectionUnits);
+			plate.v2 = units.BaseFromInterface(jointPlate.CutV2, this.ConnectionUnits);
+			plate.v3 = units.BaseFromInterface(jointPlate.CutV3, this.ConnectionUnits);
+			plate.v4 = units.BaseFromInterface(jointPlate.CutV4, this.ConnectionUnits);
+			plate.ev = units.BaseFromInterface(jointPlate.VOffset, this.ConnectionUnits);
+			plate.eh = units.BaseFromInterface(jointPlate.HOffset, this.ConnectionUnits);
 		}
-		private void ReadDiagonal(ref DiagParams d, RJointGussetDiagonale v)
+		private void ReadDiagonal(ref DiagParams diagonal, RJointGussetDiagonale jointDiagonal)
 		{
-			d.ec = (ThisExtension as SteelConnBracing.BracingExtension).Units.BaseFromInterface(v.DistanceEC, this.ConnectionUnits);
-			RobotDataManagers.ReadSectionData(v.Profile, ref d.section, ActiveApplication, (ThisExtension as SteelConnBracing.BracingExtension).Units, this.connectionInfo.DefType);
-			bool flag = RobotDataManagers.IsChannelProfile(d.section);
+			diagonal.ec = (ThisExtension as SteelConnBracing.BracingExtension).Units.BaseFromInterface(jointDiagonal.DistanceEC, this.ConnectionUnits);
+			RobotDataManagers.ReadSectionData(jointDiagonal.Profile, ref diagonal.section, ActiveApplication, (ThisExtension as SteelConnBracing.BracingExtension).Units, this.connectionInfo.DefType);
+			bool flag = RobotDataManagers.IsChannelProfile(diagonal.section);
 			// A channel is excluded from the isosceles case, so at most one of the two flags is
 			// acted on. Within each case the channel test runs last and overrides the others.
-			bool flag2 = RobotDataManagers.IsIsoscelesProfile(d.section) && !flag;
+			bool flag2 = RobotDataManagers.IsIsoscelesProfile(diagonal.section) && !flag;
 			// The same joint position maps to different design positions depending on the profile
 			// shape. A channel on FLANGE reads as web, and a channel on PLATE reads as flange.
 			// WriteDiagonal reverses this, so the two switches must be changed together.
-			switch (v.Position)
+			switch (jointDiagonal.Position)
 			{
 			case IRJointGussetDiagonalePositionType.I_J_G_DP_FLANGE:
-				d.diagPosition = DiagPosition.long_arm;
+				diagonal.diagPosition = DiagPosition.long_arm;
 				if (flag2)
 				{
-					d.diagPosition = DiagPosition.isosceles;
+					diagonal.diagPosition = DiagPosition.isosceles;
 				}
 				if (flag)
 				{
-					d.diagPosition = DiagPosition.web;
+					diagonal.diagPosition = DiagPosition.web;
 				}
 				break;
 			case IRJointGussetDiagonalePositionType.I_J_G_DP_PLATE:
-				d.diagPosition = DiagPosition.short_arm;
+				diagonal.diagPosition = DiagPosition.short_arm;
 				if (flag2)
 				{
-					d.diagPosition = DiagPosition.isosceles;
+					diagonal.diagPosition = DiagPosition.isosceles;
 				}
 				if (flag)
 				{
-					d.diagPosition = DiagPosition.flange;
+					diagonal.diagPosition = DiagPosition.flange;
 				}
 				break;
 			case IRJointGussetDiagonalePositionType.I_J_G_DP_FLANGE_ROT:
-				d.diagPosition = DiagPosition.long_arm_rot;
+				diagonal.diagPosition = DiagPosition.long_arm_rot;
 				if (flag2)
 				{
-					d.diagPosition = DiagPosition.isosceles_rot;
+					diagonal.diagPosition = DiagPosition.isosceles_rot;
 				}
 				if (flag)
 				{
-					d.diagPosition = DiagPosition.flange_rot;
+					diagonal.diagPosition = DiagPosition.flange_rot;
 				}
 				break;
 			case IRJointGussetDiagonalePositionType.I_J_G_DP_PLATE_ROT:
 			// Any position value not listed above is treated like PLATE_ROT.
 			default:
-				d.diagPosition = DiagPosition.short_arm_rot;
+				diagonal.diagPosition = DiagPosition.short_arm_rot;
 				if (flag2)
 				{
-					d.diagPosition = DiagPosition.isosceles_rot;
+					diagonal.diagPosition = DiagPosition.isosceles_rot;
 				}
 				if (flag)
 				{
-					d.diagPosition = DiagPosition.flange_rot;
+					diagonal.diagPosition = DiagPosition.flange_rot;
 				}
 				break;
 			}
 		}
-		private void WriteDiagonal(DiagParams d, RJointGussetDiagonale v)
+		private void WriteDiagonal(DiagParams diagonal, RJointGussetDiagonale jointDiagonal)
 		{
-			v.DistanceEC = ThisExtension.Units.Interface(d.ec, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			v.Profile.Material = d.section.materialName;
+			jointDiagonal.DistanceEC = ThisExtension.Units.Interface(diagonal.ec, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			jointDiagonal.Profile.Material = diagonal.section.materialName;
 			// Several design positions collapse onto one joint position, for example long_arm,
 			// isosceles and web all become FLANGE. A round trip therefore keeps only what
 			// ReadDiagonal can rebuild from the profile shape. A value with no case leaves
 			// Position unchanged.
-			switch (d.diagPosition)
+			switch (diagonal.diagPosition)
 			{
 			case DiagPosition.long_arm:
-				v.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_FLANGE;
+				jointDiagonal.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_FLANGE;
 				break;
 			case DiagPosition.long_arm_rot:
-				v.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_FLANGE_ROT;
+				jointDiagonal.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_FLANGE_ROT;
 				break;
 			case DiagPosition.short_arm:
-				v.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_PLATE;
+				jointDiagonal.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_PLATE;
 				break;
 			case DiagPosition.short_arm_rot:
-				v.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_PLATE_ROT;
+				jointDiagonal.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_PLATE_ROT;
 				break;
 			case DiagPosition.isosceles:
-				v.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_FLANGE;
+				jointDiagonal.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_FLANGE;
 				break;
 			case DiagPosition.isosceles_rot:
-				v.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_FLANGE_ROT;
+				jointDiagonal.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_FLANGE_ROT;
 				break;
 			case DiagPosition.web:
-				v.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_FLANGE;
+				jointDiagonal.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_FLANGE;
 				break;
 			case DiagPosition.flange:
-				v.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_PLATE;
+				jointDiagonal.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_PLATE;
 				break;
 			case DiagPosition.flange_rot:
-				v.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_PLATE_ROT;
+				jointDiagonal.Position = IRJointGussetDiagonalePositionType.I_J_G_DP_PLATE_ROT;
 				break;
 			}
 		}
-		private void ReadConnector(ref ConnectorParams b, RJointGussetDiagonale diag)
+		private void ReadConnector(ref ConnectorParams connector, RJointGussetDiagonale diag)
 		{
 			// Spacing holds the gaps between bolts, so there is one fewer entry than Rows.
-			Converter.Convert(diag.BoltsDiag.Spacing, ref b.spacing, diag.BoltsDiag.Rows - 1, REXUnits.EnumUnits.Dimensions_ConnectionDim, ThisExtension);
-			b.DimensionA = ThisExtension.Units.BaseFromInterface(diag.WeldsDiag.ThickFlange, this.ConnectionUnits);
-			b.DimensionB = ThisExtension.Units.BaseFromInterface(diag.WeldsDiag.ThickCorner, this.ConnectionUnits);
+			Converter.Convert(diag.BoltsDiag.Spacing, ref connector.spacing, diag.BoltsDiag.Rows - 1, REXUnits.EnumUnits.Dimensions_ConnectionDim, ThisExtension);
+			connector.DimensionA = ThisExtension.Units.BaseFromInterface(diag.WeldsDiag.ThickFlange, this.ConnectionUnits);
+			connector.DimensionB = ThisExtension.Units.BaseFromInterface(diag.WeldsDiag.ThickCorner, this.ConnectionUnits);
 			// A corner weld thickness of zero or less means there is no corner weld. The flag
 			// remembers this, and the size is set to 0.003 in base units so the dialog always has
 			// a positive value to show.
-			b.b_weld_exist = (b.DimensionB > 0.0);
-			if (b.DimensionB <= 0.0)
+			connector.b_weld_exist = (connector.DimensionB > 0.0);
+			if (connector.DimensionB <= 0.0)
 			{
-				b.DimensionB = 0.003;
+				connector.DimensionB = 0.003;
 			}
-			b.l1 = ThisExtension.Units.BaseFromInterface(diag.WeldsDiag.Length1, this.ConnectionUnits);
-			b.l2 = ThisExtension.Units.BaseFromInterface(diag.WeldsDiag.Length2, this.ConnectionUnits);
-			b.nb = diag.BoltsDiag.Rows;
-			b.e1 = ThisExtension.Units.BaseFromInterface(diag.BoltsDiag.DistanceH1, this.ConnectionUnits);
-			b.e2 = ThisExtension.Units.BaseFromInterface(diag.BoltsDiag.BoltAxisShift, this.ConnectionUnits);
-			b.cls = diag.BoltsDiag.ClassName;
-			b.diameter = ThisExtension.Units.BaseFromInterface(diag.BoltsDiag.Diameter, this.ConnectionUnits);
+			connector.l1 = ThisExtension.Units.BaseFromInterface(diag.WeldsDiag.Length1, this.ConnectionUnits);
+			connector.l2 = ThisExtension.Units.BaseFromInterface(diag.WeldsDiag.Length2, this.ConnectionUnits);
+			connector.nb = diag.BoltsDiag.Rows;
+			connector.e1 = ThisExtension.Units.BaseFromInterface(diag.BoltsDiag.DistanceH1, this.ConnectionUnits);
+			connector.e2 = ThisExtension.Units.BaseFromInterface(diag.BoltsDiag.BoltAxisShift, this.ConnectionUnits);
+			connector.cls = diag.BoltsDiag.ClassName;
+			connector.diameter = ThisExtension.Units.BaseFromInterface(diag.BoltsDiag.Diameter, this.ConnectionUnits);
 			List<double> boltsDimensionsVector = (ThisExtension as SteelConnBracing.BracingExtension).GetConnectionData().globalParams.boltsDimensionsVector;
 			// The bolt diameter is matched against the loaded bolt-size list with a 1e-12
 			// tolerance. If nothing matches, the index stays 0, which is the first size in the
 			// list. ReadBoltVectors must run first, or the list may be empty or stale.
-			b.diam_idx = 0;
+			connector.diam_idx = 0;
 			for (int i = 0; i < boltsDimensionsVector.Count; i++)
 			{
-				if (Math.Abs(boltsDimensionsVector[i] - b.diameter) < 1E-12)
+				if (Math.Abs(boltsDimensionsVector[i] - connector.diameter) < 1E-12)
 				{
-					b.diam_idx = i;
+					connector.diam_idx = i;
 					break;
 				}
 			}
 		}
-		private void WriteConnector(ConnectorParams b, RJointGussetDiagonale d)
+		private void WriteConnector(ConnectorParams connector, RJointGussetDiagonale diagonal)
 		{
-			d.WeldsDiag.ThickFlange = ThisExtension.Units.Interface(b.DimensionA, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.WeldsDiag.ThickCorner = ThisExtension.Units.Interface(b.DimensionB, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.WeldsDiag.Length1 = ThisExtension.Units.Interface(b.l1, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.WeldsDiag.Length2 = ThisExtension.Units.Interface(b.l2, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			diagonal.WeldsDiag.ThickFlange = ThisExtension.Units.Interface(connector.DimensionA, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			diagonal.WeldsDiag.ThickCorner = ThisExtension.Units.Interface(connector.DimensionB, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			diagonal.WeldsDiag.Length1 = ThisExtension.Units.Interface(connector.l1, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			diagonal.WeldsDiag.Length2 = ThisExtension.Units.Interface(connector.l2, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
 			// Marks the corner weld as absent, overriding the placeholder size written just above.
-			if (!b.b_weld_exist)
+			if (!connector.b_weld_exist)
 			{
-				d.WeldsDiag.ThickCorner = -1.0;
+				diagonal.WeldsDiag.ThickCorner = -1.0;
 			}
-			d.BoltsDiag.Rows = b.nb;
-			d.BoltsDiag.DistanceH1 = ThisExtension.Units.Interface(b.e1, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.BoltsDiag.BoltAxisShift = ThisExtension.Units.Interface(b.e2, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
-			d.BoltsDiag.Diameter = ThisExtension.Units.Interface(b.diameter, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			diagonal.BoltsDiag.Rows = connector.nb;
+			diagonal.BoltsDiag.DistanceH1 = ThisExtension.Units.Interface(connector.e1, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			diagonal.BoltsDiag.BoltAxisShift = ThisExtension.Units.Interface(connector.e2, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
+			diagonal.BoltsDiag.Diameter = ThisExtension.Units.Interface(connector.diameter, this.ConnectionUnits, 1, REXInterfaceType.ToBaseUnits);
 			// Spacing is written after Rows is set, so the joint already has the new bolt count
 			// when the gaps are written.
-			Converter.Convert(b.spacing, d.BoltsDiag.Spacing, REXUnits.EnumUnits.Dimensions_ConnectionDim, ThisExtension);
-			d.BoltsDiag.ClassName = b.cls;
+			Converter.Convert(connector.spacing, diagonal.BoltsDiag.Spacing, REXUnits.EnumUnits.Dimensions_ConnectionDim, ThisExtension);
+			diagonal.BoltsDiag.ClassName = connector.cls;
 		}
 		public RJointGussetCross GetGussetCross()
 		{
