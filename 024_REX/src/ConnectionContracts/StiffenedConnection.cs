@@ -129,24 +129,24 @@ namespace ConnectionContracts
         /// The block read depends on Kind, which must match the Kind used when the block was saved,
         /// or the stream is read out of step.
         /// </summary>
-        public override bool OnLoad(ref System.IO.BinaryReader b, long d)
+        public override bool OnLoad(ref System.IO.BinaryReader reader, long version)
         {
             switch (Kind)
             {
                 case DataKind.Dimensions:
                     // FirstSetting is read before SecondSetting, the same order OnSave writes
                     // them.
-                    FirstSetting = b.ReadInt32();
-                    SecondSetting = b.ReadInt32();
+                    FirstSetting = reader.ReadInt32();
+                    SecondSetting = reader.ReadInt32();
                     break;
                 case DataKind.FrontPlateIdList:
 
-                    FrontPlateIds = REX.Common.Steel.Connections.REXSerializableObject.LoadIntList(ref b);
+                    FrontPlateIds = REX.Common.Steel.Connections.REXSerializableObject.LoadIntList(ref reader);
 
                     break;
                 case DataKind.StiffenerIdList:
 
-                    StiffenerIds = REX.Common.Steel.Connections.REXSerializableObject.LoadIntList(ref b);
+                    StiffenerIds = REX.Common.Steel.Connections.REXSerializableObject.LoadIntList(ref reader);
 
                     break;
             }
@@ -156,22 +156,22 @@ namespace ConnectionContracts
         /// <summary>
         /// Mirrors OnLoad; any change to the order or kinds here must be made there too.
         /// </summary>
-        public override bool OnSave(ref System.IO.BinaryWriter b, long d)
+        public override bool OnSave(ref System.IO.BinaryWriter writer, long version)
         {
             switch (Kind)
             {
                 case DataKind.Dimensions:
-                    b.Write(FirstSetting);
-                    b.Write(SecondSetting);
+                    writer.Write(FirstSetting);
+                    writer.Write(SecondSetting);
                     break;
                 case DataKind.FrontPlateIdList:
 
-                    REX.Common.Steel.Connections.REXSerializableObject.SaveIntList(FrontPlateIds, ref b);
+                    REX.Common.Steel.Connections.REXSerializableObject.SaveIntList(FrontPlateIds, ref writer);
 
                     break;
                 case DataKind.StiffenerIdList:
 
-                    REX.Common.Steel.Connections.REXSerializableObject.SaveIntList(StiffenerIds, ref b);
+                    REX.Common.Steel.Connections.REXSerializableObject.SaveIntList(StiffenerIds, ref writer);
 
                     break;
 

@@ -52,13 +52,13 @@ InitializeControl();
 /// <summary>
 /// Only the designer container is disposed here; the child controls are released by the base class.
 /// </summary>
-protected override void Dispose(bool b)
+protected override void Dispose(bool disposing)
 {
-if ( b && components != null )
+if ( disposing && components != null )
 {
 components.Dispose();
 }
-base.Dispose(b);
+base.Dispose(disposing);
 }
 
 private void InitializeComponent()
@@ -302,42 +302,42 @@ ResumeLayout(false);
 /// The click handlers write to the joint data at once, so a change takes effect before
 /// SetData_Common runs.
 /// </summary>
-private void FrameBraceRadioButton_Click(object b, System.EventArgs d)
+private void FrameBraceRadioButton_Click(object sender, System.EventArgs e)
 {
 ThisData.EC32Params.FrameType = ParamEC32.JointFrameType.braced;
 }
 
-private void SwayFrameRadioButton_Click(object b, System.EventArgs d)
+private void SwayFrameRadioButton_Click(object sender, System.EventArgs e)
 {
 ThisData.EC32Params.FrameType = ParamEC32.JointFrameType.sway;
 }
 
-private void ElasticRadioButton_Click(object b, System.EventArgs d)
+private void ElasticRadioButton_Click(object sender, System.EventArgs e)
 {
 ThisData.EC32Params.GlobAnalType = ParamEC32.GlobalAnalysisType.elastic;
 }
 
-private void ElasticPlasticRadioButton_Click(object b, System.EventArgs d)
+private void ElasticPlasticRadioButton_Click(object sender, System.EventArgs e)
 {
 ThisData.EC32Params.GlobAnalType = ParamEC32.GlobalAnalysisType.elastic_plastic;
 }
 
-private void PlasticRadioButton_Click(object b, System.EventArgs d)
+private void PlasticRadioButton_Click(object sender, System.EventArgs e)
 {
 ThisData.EC32Params.GlobAnalType = ParamEC32.GlobalAnalysisType.plastic;
 }
 
-private void CategoryOnShearComboBox_SelectedIndexChanged(object b, System.EventArgs d)
+private void CategoryOnShearComboBox_SelectedIndexChanged(object sender, System.EventArgs e)
 {
-var text = b as ComboBox;
+var comboBox = sender as ComboBox;
 // Only indexes 1 and 2 enable the shear factor inputs; index 0 and no selection (-1) disable them,
 // and a disabled box clears its text.
-var controlsEnabled = text.SelectedIndex > 0;
-if (text.SelectedIndex >= 0)
+var controlsEnabled = comboBox.SelectedIndex > 0;
+if (comboBox.SelectedIndex >= 0)
 {
 // The stored category is one-based text: index 0 gives "1", index 2 gives "3". A selection of -1
 // leaves the stored value unchanged.
-ThisData.EC32Params.ShearCtg = (text.SelectedIndex + 1).ToString();
+ThisData.EC32Params.ShearCtg = (comboBox.SelectedIndex + 1).ToString();
 }
 shearFactorLabel.Enabled = controlsEnabled;
 shearFactorEdit.Enabled = controlsEnabled;

@@ -675,9 +675,9 @@ namespace SteelConnections
         /// <summary>
         /// Removes the selected connections and their records from the connected members.
         /// </summary>
-        public override bool OnClear(out bool b)
+        public override bool OnClear(out bool implemented)
         {
-            b = true;
+            implemented = true;
             List<FamilyInstance> list=GetSelectedMembers();
             List<FamilyInstance> acceptedElements = new List<FamilyInstance>();
             List<int> connectionsIds = new List<int>();
@@ -891,7 +891,7 @@ namespace SteelConnections
         /// parameters, controls..., nothing else. Use SelectedElements property in order to get selected elements.
         /// </summary>
         /// If this methods throws an exception, connection generation will fail and this connection object will be destoryed.
-        public override void SetConnectionFromSelection(bool b)
+        public override void SetConnectionFromSelection(bool createNewIfNotExist)
         {
             List<FamilyInstance> elements = new List<FamilyInstance>();
             List<FamilyInstance> connEls = new List<FamilyInstance>();
@@ -1042,7 +1042,7 @@ namespace SteelConnections
                 }
 
                 // Without existing connection data, generation continues only when b is true.
-                if (!GetConnection().UseLegacyLayout && !b)
+                if (!GetConnection().UseLegacyLayout && !createNewIfNotExist)
                 {
                     throw new ConnectionGenerationException("Connection data failed");
                 }
@@ -1102,11 +1102,11 @@ namespace SteelConnections
         /// <summary>
         /// Sets the ready-made connection data.
         /// </summary>
-        /// <param name="b">Connection data to set.</param>
+        /// <param name="data">Connection data to set.</param>
         /// <returns>True if setting succeded, false when passed object is not connection data.</returns>
-        public override bool SetConnectionData(object b)
+        public override bool SetConnectionData(object data)
         {
-            Data con = b as Data;
+            Data con = data as Data;
 
             if (con != null)
             {

@@ -20,7 +20,7 @@ namespace StiffenerSolids
             }
         }
 
-        public double GetPlateLevel(bool b)
+        public double GetPlateLevel(bool upper)
         {
             double upperLevel = Connection.UpperFlangeBuilder.GetEdgeLevel(true);
             double lowerLevel = Connection.LowerFlangeBuilder.GetEdgeLevel(true);
@@ -32,7 +32,7 @@ namespace StiffenerSolids
                 lowerLevel -= HorizontalStiffener.downThick;
             }
 
-            if (b)
+            if (upper)
             {
                 return upperLevel;
             }
@@ -76,9 +76,9 @@ namespace StiffenerSolids
             compound.AddSolid(solid);
         }
 
-        public override string GetMaterial(bool b)
+        public override string GetMaterial(bool asParameterName)
         {
-            if (b)
+            if (asParameterName)
             {
                 return Connection.HorizontalStiffenerMaterial;
             }

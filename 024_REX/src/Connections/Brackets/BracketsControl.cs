@@ -400,9 +400,9 @@ namespace Connections.Brackets
             ((SteelConnectionExtension)ThisExtension).GetStiffenerDetailsControl().LoadPictureBackground();
         }
 
-        private void Un_UpBracket(bool b)
+        private void Un_UpBracket(bool show)
         {
-            if (b == true)
+            if (show == true)
             {
                 upHeightLabel.Show();
                 huIndexLabel.Show();
@@ -450,9 +450,9 @@ namespace Connections.Brackets
             }
         }
 
-        private void Un_DownBracket(bool b)
+        private void Un_DownBracket(bool show)
         {
-            if (b == true)
+            if (show == true)
             {
                 downHeightLabel.Show();
                 hdIndexLabel.Show();

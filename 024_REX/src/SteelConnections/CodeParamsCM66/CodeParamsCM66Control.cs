@@ -139,13 +139,13 @@ namespace SteelConnections.CodeParamsCM66
         /// The components container is disposed only on an explicit Dispose; the base class then
         /// releases the rest.
         /// </summary>
-        protected override void Dispose(bool b)
+        protected override void Dispose(bool disposing)
         {
-            if (b && components != null)
+            if (disposing && components != null)
             {
                 components.Dispose();
             }
-            base.Dispose(b);
+            base.Dispose(disposing);
         }
         #endregion
         #region Component Designer generated code
