@@ -189,10 +189,10 @@ namespace REX.DSteelConnGussComponents
 			plate2constructionGroupBox.SuspendLayout();
 			PlateParametersGroupBox.SuspendLayout();
 			SuspendLayout();
-			((Control)(object)pictureBox).BackColor = Color.White;
+			pictureBox.BackColor = Color.White;
 			((PictureBox)pictureBox).BorderStyle = BorderStyle.FixedSingle;
 			componentResourceManager.ApplyResources(pictureBox, "pictureBox");
-			((Control)(object)pictureBox).Name = "pictureBox";
+			pictureBox.Name = "pictureBox";
 			((PictureBox)pictureBox).TabStop = false;
 			plate2constructionGroupBox.Controls.Add((Control)typeComboBox);
 			plate2constructionGroupBox.Controls.Add((Control)rowsCheckBox);
@@ -263,7 +263,7 @@ namespace REX.DSteelConnGussComponents
 			componentResourceManager.ApplyResources(PlateParametersGroupBox, "PlateParametersGroupBox");
 			PlateParametersGroupBox.Name = "PlateParametersGroupBox";
 			PlateParametersGroupBox.TabStop = false;
-			((Control)(object)e0EditBox).BackColor = SystemColors.Window;
+			e0EditBox.BackColor = SystemColors.Window;
 			e0EditBox.ColorBackgroundDisabled = Color.LightGray;
 			e0EditBox.Complex = false;
 			e0EditBox.ComplexSpaceSeparator = false;
@@ -275,7 +275,7 @@ namespace REX.DSteelConnGussComponents
 			componentResourceManager.ApplyResources(e0EditBox, "e0EditBox");
 			e0EditBox.MaxTokens = 0;
 			e0EditBox.MinTokens = 0;
-			((Control)(object)e0EditBox).Name = "e0EditBox";
+			e0EditBox.Name = "e0EditBox";
 			e0EditBox.OnDisableAction = EOnDisable.oddSystem;
 			e0EditBox.OriginalTextOnEnter = true;
 			e0EditBox.RangeMax = 0.0;
@@ -296,7 +296,7 @@ namespace REX.DSteelConnGussComponents
 			rexIndexLabel2.IndexCoeff = 0.9;
 			rexIndexLabel2.LeftAlign = false;
 			rexIndexLabel2.Name = "rexIndexLabel2";
-			((Control)(object)v4EditBox).BackColor = Color.LightCoral;
+			v4EditBox.BackColor = Color.LightCoral;
 			v4EditBox.ColorBackgroundDisabled = SystemColors.Control;
 			v4EditBox.ColorBackgroundStandard = SystemColors.Window;
 			v4EditBox.Complex = false;
@@ -310,7 +310,7 @@ namespace REX.DSteelConnGussComponents
 			componentResourceManager.ApplyResources(v4EditBox, "v4EditBox");
 			v4EditBox.MaxTokens = 0;
 			v4EditBox.MinTokens = 0;
-			((Control)(object)v4EditBox).Name = "v4EditBox";
+			v4EditBox.Name = "v4EditBox";
 			v4EditBox.OnDisableAction = EOnDisable.oddSystem;
 			v4EditBox.OriginalTextOnEnter = true;
 			v4EditBox.RangeMax = 0.0;
@@ -319,7 +319,7 @@ namespace REX.DSteelConnGussComponents
 			v4EditBox.RoundingFractional = EFractialRound.frNone;
 			v4EditBox.RoundingIncrement = 1E-08;
 			v4EditBox.Separator = ".";
-			((Control)(object)h4EditBox).BackColor = Color.LightCoral;
+			h4EditBox.BackColor = Color.LightCoral;
 			h4EditBox.ColorBackgroundDisabled = SystemColors.Control;
 			h4EditBox.ColorBackgroundStandard = SystemColors.Window;
 			h4EditBox.Complex = false;
@@ -333,7 +333,7 @@ namespace REX.DSteelConnGussComponents
 			componentResourceManager.ApplyResources(h4EditBox, "h4EditBox");
 			h4EditBox.MaxTokens = 0;
 			h4EditBox.MinTokens = 0;
-			((Control)(object)h4EditBox).Name = "h4EditBox";
+			h4EditBox.Name = "h4EditBox";
 			h4EditBox.OnDisableAction = EOnDisable.oddSystem;
 			h4EditBox.OriginalTextOnEnter = true;
 			h4EditBox.RangeMax = 0.0;
@@ -350,7 +350,7 @@ namespace REX.DSteelConnGussComponents
 			h2IndexLabel.IndexCoeff = 0.9;
 			h2IndexLabel.LeftAlign = false;
 			h2IndexLabel.Name = "h2IndexLabel";
-			((Control)(object)v2EditBox).BackColor = Color.LightCoral;
+			v2EditBox.BackColor = Color.LightCoral;
 			v2EditBox.ColorBackgroundDisabled = SystemColors.Control;
 			v2EditBox.ColorBackgroundStandard = SystemColors.Window;
 			v2EditBox.Complex = false;
@@ -364,7 +364,7 @@ namespace REX.DSteelConnGussComponents
 			componentResourceManager.ApplyResources(v2EditBox, "v2EditBox");
 			v2EditBox.MaxTokens = 0;
 			v2EditBox.MinTokens = 0;
-			((Control)(object)v2EditBox).Name = "v2EditBox";
+			v2EditBox.Name = "v2EditBox";
 			v2EditBox.OnDisableAction = EOnDisable.oddSystem;
 			v2EditBox.OriginalTextOnEnter = true;
 			v2EditBox.RangeMax = 0.0;
@@ -373,7 +373,7 @@ namespace REX.DSteelConnGussComponents
 			v2EditBox.RoundingFractional = EFractialRound.frNone;
 			v2EditBox.RoundingIncrement = 1E-08;
 			v2EditBox.Separator = ".";
-			((Control)(object)h2EditBox).BackColor = Color.LightCoral;
+			h2EditBox.BackColor = Color.LightCoral;
 			h2EditBox.ColorBackgroundDisabled = SystemColors.Control;
 			h2EditBox.ColorBackgroundStandard = SystemColors.Window;
 			h2EditBox.Complex = false;
@@ -387,7 +387,7 @@ namespace REX.DSteelConnGussComponents
 			componentResourceManager.ApplyResources(h2EditBox, "h2EditBox");
 			h2EditBox.MaxTokens = 0;
 			h2EditBox.MinTokens = 0;
-			((Control)(object)h2EditBox).Name = "h2EditBox";
+			h2EditBox.Name = "h2EditBox";
 			h2EditBox.OnDisableAction = EOnDisable.oddSystem;
 			h2EditBox.OriginalTextOnEnter = true;
 			h2EditBox.RangeMax = 0.0;
@@ -404,7 +404,7 @@ namespace REX.DSteelConnGussComponents
 			rexIndexLabel5.IndexCoeff = 0.9;
 			rexIndexLabel5.LeftAlign = false;
 			rexIndexLabel5.Name = "rexIndexLabel5";
-			((Control)(object)evEditBox).BackColor = Color.LightCoral;
+			evEditBox.BackColor = Color.LightCoral;
 			evEditBox.ColorBackgroundDisabled = SystemColors.Control;
 			evEditBox.ColorBackgroundStandard = SystemColors.Window;
 			evEditBox.Complex = false;
@@ -418,7 +418,7 @@ namespace REX.DSteelConnGussComponents
 			componentResourceManager.ApplyResources(evEditBox, "evEditBox");
 			evEditBox.MaxTokens = 0;
 			evEditBox.MinTokens = 0;
-			((Control)(object)evEditBox).Name = "evEditBox";
+			evEditBox.Name = "evEditBox";
 			evEditBox.OnDisableAction = EOnDisable.oddSystem;
 			evEditBox.OriginalTextOnEnter = true;
 			evEditBox.RangeMax = 0.0;
@@ -427,7 +427,7 @@ namespace REX.DSteelConnGussComponents
 			evEditBox.RoundingFractional = EFractialRound.frNone;
 			evEditBox.RoundingIncrement = 1E-08;
 			evEditBox.Separator = ".";
-			((Control)(object)ehEditBox).BackColor = Color.LightCoral;
+			ehEditBox.BackColor = Color.LightCoral;
 			ehEditBox.ColorBackgroundDisabled = SystemColors.Control;
 			ehEditBox.ColorBackgroundStandard = SystemColors.Window;
 			ehEditBox.Complex = false;
@@ -441,7 +441,7 @@ namespace REX.DSteelConnGussComponents
 			componentResourceManager.ApplyResources(ehEditBox, "ehEditBox");
 			ehEditBox.MaxTokens = 0;
 			ehEditBox.MinTokens = 0;
-			((Control)(object)ehEditBox).Name = "ehEditBox";
+			ehEditBox.Name = "ehEditBox";
 			ehEditBox.OnDisableAction = EOnDisable.oddSystem;
 			ehEditBox.OriginalTextOnEnter = true;
 			ehEditBox.RangeMax = 0.0;
@@ -458,7 +458,7 @@ namespace REX.DSteelConnGussComponents
 			rexIndexLabel4.IndexCoeff = 0.9;
 			rexIndexLabel4.LeftAlign = false;
 			rexIndexLabel4.Name = "rexIndexLabel4";
-			((Control)(object)v3EditBox).BackColor = Color.LightCoral;
+			v3EditBox.BackColor = Color.LightCoral;
 			v3EditBox.ColorBackgroundDisabled = SystemColors.Control;
 			v3EditBox.ColorBackgroundStandard = SystemColors.Window;
 			v3EditBox.Complex = false;
@@ -472,7 +472,7 @@ namespace REX.DSteelConnGussComponents
 			componentResourceManager.ApplyResources(v3EditBox, "v3EditBox");
 			v3EditBox.MaxTokens = 0;
 			v3EditBox.MinTokens = 0;
-			((Control)(object)v3EditBox).Name = "v3EditBox";
+			v3EditBox.Name = "v3EditBox";
 			v3EditBox.OnDisableAction = EOnDisable.oddSystem;
 			v3EditBox.OriginalTextOnEnter = true;
 			v3EditBox.RangeMax = 0.0;
@@ -481,7 +481,7 @@ namespace REX.DSteelConnGussComponents
 			v3EditBox.RoundingFractional = EFractialRound.frNone;
 			v3EditBox.RoundingIncrement = 1E-08;
 			v3EditBox.Separator = ".";
-			((Control)(object)h3EditBox).BackColor = Color.LightCoral;
+			h3EditBox.BackColor = Color.LightCoral;
 			h3EditBox.ColorBackgroundDisabled = SystemColors.Control;
 			h3EditBox.ColorBackgroundStandard = SystemColors.Window;
 			h3EditBox.Complex = false;
@@ -495,7 +495,7 @@ namespace REX.DSteelConnGussComponents
 			componentResourceManager.ApplyResources(h3EditBox, "h3EditBox");
 			h3EditBox.MaxTokens = 0;
 			h3EditBox.MinTokens = 0;
-			((Control)(object)h3EditBox).Name = "h3EditBox";
+			h3EditBox.Name = "h3EditBox";
 			h3EditBox.OnDisableAction = EOnDisable.oddSystem;
 			h3EditBox.OriginalTextOnEnter = true;
 			h3EditBox.RangeMax = 0.0;
@@ -518,7 +518,7 @@ namespace REX.DSteelConnGussComponents
 			h1IndexLabel.Name = "h1IndexLabel";
 			componentResourceManager.ApplyResources(label5, "label5");
 			label5.Name = "label5";
-			((Control)(object)v1EditBox).BackColor = Color.LightCoral;
+			v1EditBox.BackColor = Color.LightCoral;
 			v1EditBox.ColorBackgroundDisabled = SystemColors.Control;
 			v1EditBox.ColorBackgroundStandard = SystemColors.Window;
 			v1EditBox.Complex = false;
@@ -532,7 +532,7 @@ namespace REX.DSteelConnGussComponents
 			componentResourceManager.ApplyResources(v1EditBox, "v1EditBox");
 			v1EditBox.MaxTokens = 0;
 			v1EditBox.MinTokens = 0;
-			((Control)(object)v1EditBox).Name = "v1EditBox";
+			v1EditBox.Name = "v1EditBox";
 			v1EditBox.OnDisableAction = EOnDisable.oddSystem;
 			v1EditBox.OriginalTextOnEnter = true;
 			v1EditBox.RangeMax = 0.0;
@@ -541,7 +541,7 @@ namespace REX.DSteelConnGussComponents
 			v1EditBox.RoundingFractional = EFractialRound.frNone;
 			v1EditBox.RoundingIncrement = 1E-08;
 			v1EditBox.Separator = ".";
-			((Control)(object)h1EditBox).BackColor = Color.LightCoral;
+			h1EditBox.BackColor = Color.LightCoral;
 			h1EditBox.ColorBackgroundDisabled = SystemColors.Control;
 			h1EditBox.ColorBackgroundStandard = SystemColors.Window;
 			h1EditBox.Complex = false;
@@ -555,7 +555,7 @@ namespace REX.DSteelConnGussComponents
 			componentResourceManager.ApplyResources(h1EditBox, "h1EditBox");
 			h1EditBox.MaxTokens = 0;
 			h1EditBox.MinTokens = 0;
-			((Control)(object)h1EditBox).Name = "h1EditBox";
+			h1EditBox.Name = "h1EditBox";
 			h1EditBox.OnDisableAction = EOnDisable.oddSystem;
 			h1EditBox.OriginalTextOnEnter = true;
 			h1EditBox.RangeMax = 0.0;
@@ -588,7 +588,7 @@ namespace REX.DSteelConnGussComponents
 			MaterialComboBox.Name = "MaterialComboBox";
 			componentResourceManager.ApplyResources(MaterialLabel, "MaterialLabel");
 			MaterialLabel.Name = "MaterialLabel";
-			((Control)(object)tpEditBox).BackColor = Color.LightCoral;
+			tpEditBox.BackColor = Color.LightCoral;
 			tpEditBox.ColorBackgroundDisabled = SystemColors.Control;
 			tpEditBox.ColorBackgroundStandard = SystemColors.Window;
 			tpEditBox.Complex = false;
@@ -602,7 +602,7 @@ namespace REX.DSteelConnGussComponents
 			componentResourceManager.ApplyResources(tpEditBox, "tpEditBox");
 			tpEditBox.MaxTokens = 0;
 			tpEditBox.MinTokens = 0;
-			((Control)(object)tpEditBox).Name = "tpEditBox";
+			tpEditBox.Name = "tpEditBox";
 			tpEditBox.OnDisableAction = EOnDisable.oddSystem;
 			tpEditBox.OriginalTextOnEnter = true;
 			tpEditBox.RangeMax = 0.0;
@@ -611,7 +611,7 @@ namespace REX.DSteelConnGussComponents
 			tpEditBox.RoundingFractional = EFractialRound.frNone;
 			tpEditBox.RoundingIncrement = 1E-08;
 			tpEditBox.Separator = ".";
-			((Control)(object)hpEditBox).BackColor = Color.LightCoral;
+			hpEditBox.BackColor = Color.LightCoral;
 			hpEditBox.ColorBackgroundDisabled = SystemColors.Control;
 			hpEditBox.ColorBackgroundStandard = SystemColors.Window;
 			hpEditBox.Complex = false;
@@ -625,7 +625,7 @@ namespace REX.DSteelConnGussComponents
 			componentResourceManager.ApplyResources(hpEditBox, "hpEditBox");
 			hpEditBox.MaxTokens = 0;
 			hpEditBox.MinTokens = 0;
-			((Control)(object)hpEditBox).Name = "hpEditBox";
+			hpEditBox.Name = "hpEditBox";
 			hpEditBox.OnDisableAction = EOnDisable.oddSystem;
 			hpEditBox.OriginalTextOnEnter = true;
 			hpEditBox.RangeMax = 0.0;
@@ -634,7 +634,7 @@ namespace REX.DSteelConnGussComponents
 			hpEditBox.RoundingFractional = EFractialRound.frNone;
 			hpEditBox.RoundingIncrement = 1E-08;
 			hpEditBox.Separator = ".";
-			((Control)(object)lpEditBox).BackColor = Color.LightCoral;
+			lpEditBox.BackColor = Color.LightCoral;
 			lpEditBox.ColorBackgroundDisabled = SystemColors.Control;
 			lpEditBox.ColorBackgroundStandard = SystemColors.Window;
 			lpEditBox.Complex = false;
@@ -648,7 +648,7 @@ namespace REX.DSteelConnGussComponents
 			componentResourceManager.ApplyResources(lpEditBox, "lpEditBox");
 			lpEditBox.MaxTokens = 0;
 			lpEditBox.MinTokens = 0;
-			((Control)(object)lpEditBox).Name = "lpEditBox";
+			lpEditBox.Name = "lpEditBox";
 			lpEditBox.OnDisableAction = EOnDisable.oddSystem;
 			lpEditBox.OriginalTextOnEnter = true;
 			lpEditBox.RangeMax = 0.0;
@@ -688,13 +688,13 @@ namespace REX.DSteelConnGussComponents
 			switch (connectionData.globalParams.connectionType)
 			{
 			case Data.GlobalParams.ConnectionType.simple:
-				((Control)(object)pictureBox).BackgroundImage = (Image)ResourceManager.GetObject(img[0]);
+				pictureBox.BackgroundImage = (Image)ResourceManager.GetObject(img[0]);
 				break;
 			case Data.GlobalParams.ConnectionType.cross:
-				((Control)(object)pictureBox).BackgroundImage = (Image)ResourceManager.GetObject(img[1]);
+				pictureBox.BackgroundImage = (Image)ResourceManager.GetObject(img[1]);
 				break;
 			case Data.GlobalParams.ConnectionType.flange:
-				((Control)(object)pictureBox).BackgroundImage = (Image)ResourceManager.GetObject(img[2]);
+				pictureBox.BackgroundImage = (Image)ResourceManager.GetObject(img[2]);
 				break;
 			}
 			// The order of the combo images is fixed: indices 0 and 1 are bolted, and indices 2 to
@@ -785,7 +785,7 @@ namespace REX.DSteelConnGussComponents
 			typeComboBox.Visible = flag;
 			e0DescriptionLabel.Visible = flag2;
 			e0label.Visible = flag2;
-			((Control)(object)e0EditBox).Visible = flag2;
+			e0EditBox.Visible = flag2;
 			// The rows option is always hidden here, whatever the fix type.
 			rowsCheckBox.Visible = false;
 			isLoading = false;

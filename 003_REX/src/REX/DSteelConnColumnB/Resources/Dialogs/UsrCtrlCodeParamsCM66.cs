@@ -70,8 +70,8 @@ namespace REX.DSteelConnColumnB.Resources.Dialogs
 			this.CoeffPunchingGroupBox.SuspendLayout();
 			this.CoeffSteelContreteGoupBox.SuspendLayout();
 			this.SuspendLayout();
-			this.CoeffPunchingGroupBox.Controls.Add((Control)(object)this.MethodBaelRadioButton);
-			this.CoeffPunchingGroupBox.Controls.Add((Control)(object)this.MethodLescouarchRadioButton);
+			this.CoeffPunchingGroupBox.Controls.Add(this.MethodBaelRadioButton);
+			this.CoeffPunchingGroupBox.Controls.Add(this.MethodLescouarchRadioButton);
 			componentResourceManager.ApplyResources(this.CoeffPunchingGroupBox, "CoeffPunchingGroupBox");
 			this.CoeffPunchingGroupBox.Name = "CoeffPunchingGroupBox";
 			this.CoeffPunchingGroupBox.TabStop = false;
@@ -83,9 +83,9 @@ namespace REX.DSteelConnColumnB.Resources.Dialogs
 			this.MethodLescouarchRadioButton.Name = "MethodLescouarchRadioButton";
 			this.MethodLescouarchRadioButton.TabStop = true;
 			this.MethodLescouarchRadioButton.UseVisualStyleBackColor = true;
-			this.CoeffSteelContreteGoupBox.Controls.Add((Control)(object)this.ManulRadioButton);
-			this.CoeffSteelContreteGoupBox.Controls.Add((Control)(object)this.ManualCoeffEditBox);
-			this.CoeffSteelContreteGoupBox.Controls.Add((Control)(object)this.AutomaticRadioButton);
+			this.CoeffSteelContreteGoupBox.Controls.Add(this.ManulRadioButton);
+			this.CoeffSteelContreteGoupBox.Controls.Add(this.ManualCoeffEditBox);
+			this.CoeffSteelContreteGoupBox.Controls.Add(this.AutomaticRadioButton);
 			componentResourceManager.ApplyResources(this.CoeffSteelContreteGoupBox, "CoeffSteelContreteGoupBox");
 			this.CoeffSteelContreteGoupBox.Name = "CoeffSteelContreteGoupBox";
 			this.CoeffSteelContreteGoupBox.TabStop = false;
@@ -122,8 +122,8 @@ namespace REX.DSteelConnColumnB.Resources.Dialogs
 			this.AutomaticRadioButton.CheckedChanged += new EventHandler(this.AutomaticRadioButton_CheckedChanged);
 			componentResourceManager.ApplyResources(this, "$this");
 			this.AutoScaleMode = AutoScaleMode.Font;
-			this.Controls.Add((Control)(object)this.CoeffSteelContreteGoupBox);
-			this.Controls.Add((Control)(object)this.CoeffPunchingGroupBox);
+			this.Controls.Add(this.CoeffSteelContreteGoupBox);
+			this.Controls.Add(this.CoeffPunchingGroupBox);
 			this.Name = "UsrCtrlCodeParamsCM66";
 			this.CoeffPunchingGroupBox.ResumeLayout(false);
 			this.CoeffPunchingGroupBox.PerformLayout();
