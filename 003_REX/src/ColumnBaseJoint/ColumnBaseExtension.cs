@@ -66,7 +66,7 @@ namespace ColumnBaseJoint
         /// </summary>
         public ColumnBaseConnection RobotFactoryAccess
         {
-            get { return (ColumnBaseConnection)(object)Factory_Robot; }
+            get { return (ColumnBaseConnection)Factory_Robot; }
         }
 
         /// <summary>
@@ -74,7 +74,7 @@ namespace ColumnBaseJoint
         /// </summary>
         public ColumnBasePlateFactory RevitFactoryAccess
         {
-            get { return (ColumnBasePlateFactory)(object)Factory_Revit; }
+            get { return (ColumnBasePlateFactory)Factory_Revit; }
         }
 
         public ColumnDialog Column

@@ -65,7 +65,7 @@ namespace App.SteelConnection
 
 		public void SetDialog()
 		{
-			extension = (App.Extensions.SteelConnectionExtension)(object)ThisExtension;
+			extension = (App.Extensions.SteelConnectionExtension)ThisExtension;
 			data = extension.GetBeamData();
 			// Checkbox writes below would fire the CheckedChanged handlers; the flag makes them
 			// return at once so loading data does not rewrite the selection.
