@@ -8,9 +8,7 @@ namespace BarComboControls
 {
     /// <summary>
     /// A drop-down list of bar sizes, hook types or bar materials on the bar and stirrup pages.
-    /// The list shows each entry's name; the selection is handed back as the entry itself. AF1qHs1K3, tUPIyd25v and oyfi0f9Ml are the names the
-    /// pages use for FillBars, FillHooks and FillMaterials; x0hHpooSn and sVxyBULnK for SelectItem
-    /// and GetSelectedItem.
+    /// The list shows each entry's name; the selection is handed back as the entry itself.
     /// </summary>
     internal class BarComboBox : ComboBox
     {
@@ -49,21 +47,6 @@ namespace BarComboControls
             Add(materials);
         }
 
-        public void AF1qHs1K3(IEnumerable<BarItem> bars)
-        {
-            FillBars(bars);
-        }
-
-        public void tUPIyd25v(IEnumerable<HookItem> hooks)
-        {
-            FillHooks(hooks);
-        }
-
-        public void oyfi0f9Ml(IEnumerable<MaterialItem> materials)
-        {
-            FillMaterials(materials);
-        }
-
         /// <summary>
         /// Selects the entry; an entry that is not in the list clears the selection.
         /// </summary>
@@ -77,11 +60,6 @@ namespace BarComboControls
             SelectItem(material);
         }
 
-        public void x0hHpooSn(object item)
-        {
-            SelectItem(item);
-        }
-
         /// <summary>
         /// The selected entry itself, or null when nothing is selected.
         /// </summary>
@@ -93,11 +71,6 @@ namespace BarComboControls
         public object SelectedObject()
         {
             return SelectedItem;
-        }
-
-        public object sVxyBULnK()
-        {
-            return GetSelectedItem();
         }
 
         protected override void OnFormat(ListControlConvertEventArgs e)

@@ -6,9 +6,7 @@ namespace BarItems
 {
     /// <summary>
     /// A bar size offered in the bar lists: its name, its key (the host bar type key), its
-    /// diameter and the material layers it comes in. pddVWRpbL, TwHO7XO0H, B94nSDER1, ta, tb, sz
-    /// and mIQqAVAaW are the names the pages and the analysis-program handler use for GetKey,
-    /// GetDiameter, SetDiameter, GetMaterialCount, GetMaterials, AddMaterial and IndexOfMaterial.
+    /// diameter and the material layers it comes in.
     /// </summary>
     internal class BarItem
     {
@@ -140,41 +138,6 @@ namespace BarItems
         {
             if (material != null && !layers.Contains(material))
                 layers.Add(material);
-        }
-
-        public string pddVWRpbL()
-        {
-            return GetKey();
-        }
-
-        public double TwHO7XO0H()
-        {
-            return GetDiameter();
-        }
-
-        public void B94nSDER1(double value)
-        {
-            SetDiameter(value);
-        }
-
-        public int ta()
-        {
-            return GetMaterialCount();
-        }
-
-        public IEnumerable<MaterialItem> tb()
-        {
-            return GetMaterials();
-        }
-
-        public void sz(MaterialItem material)
-        {
-            AddMaterial(material);
-        }
-
-        public int mIQqAVAaW(MaterialItem material)
-        {
-            return IndexOfMaterial(material);
         }
     }
 }

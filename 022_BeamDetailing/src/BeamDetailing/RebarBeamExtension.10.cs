@@ -159,13 +159,13 @@ namespace BeamDetailing
 
       foreach (BarItem i_rt in listBarTypes)
       {
-        if (Math.Abs(i_rt.TwHO7XO0H() - diam) < AngleTolerance)
+        if (Math.Abs(i_rt.GetDiameter() - diam) < AngleTolerance)
         {
-          foreach (RebarMaterials.MaterialItem i_rh in i_rt.tb())
+          foreach (RebarMaterials.MaterialItem i_rh in i_rt.GetMaterials())
           {
             if (i_rh.er().nm() == direction)
             {
-              return i_rt.pddVWRpbL();
+              return i_rt.GetKey();
             }
           }
         }
@@ -184,11 +184,11 @@ namespace BeamDetailing
       {
         if (Math.Abs(barItem.GetDiameter() - diameter) < 1e-05)
         {
-          foreach (RebarMaterials.MaterialItem material in barItem.tb())
+          foreach (RebarMaterials.MaterialItem material in barItem.GetMaterials())
           {
             if (material.er().nm() == steel)
             {
-              return barItem.pddVWRpbL();
+              return barItem.GetKey();
             }
           }
         }
@@ -210,9 +210,9 @@ namespace BeamDetailing
       ReadOnlyCollection<BarItem> listBarTypes = BarLookup.Mrx0ouiYY();
       foreach (BarItem i_rt in listBarTypes)
       {
-        if (i_rt.pddVWRpbL() == code)
+        if (i_rt.GetKey() == code)
         {
-          foreach (RebarMaterials.MaterialItem i_rh in i_rt.tb())
+          foreach (RebarMaterials.MaterialItem i_rh in i_rt.GetMaterials())
           {
             if (i_rh.er().nm() == direction)
             {
@@ -446,7 +446,7 @@ namespace BeamDetailing
       // Same rule as SmoothLineByBarTypeTensiled, with the diameter and radius taken from the bar
       // item instead of a Revit bar type.
       SwapPoints(ref points);
-      double usedDiamAsNoZero = barType.TwHO7XO0H();
+      double usedDiamAsNoZero = barType.GetDiameter();
       double barMinBendingR = 0.5 * barType.GetMaterial(0).GetBendDiameter();
 
       double[] p1 = new double[3];

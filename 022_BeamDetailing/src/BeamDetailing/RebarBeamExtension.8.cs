@@ -88,7 +88,7 @@ namespace BeamDetailing
 
                         // search for the REX family / type with the given bar properties
                         desc.Steel = standard.er().nm();
-                        desc.BarSize = barType.pddVWRpbL();
+                        desc.BarSize = barType.GetKey();
 
                         // GetFamily can return a type other than REXFamilyType_RebarBarType, in
                         // which case the as-cast leaves family null. That null is passed on to the
@@ -137,7 +137,7 @@ namespace BeamDetailing
 
                         // search for the REX family / type with the given bar properties
                         desc.Steel = standard.er().nm();
-                        desc.BarSize = barType.pddVWRpbL();
+                        desc.BarSize = barType.GetKey();
 
                         REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
                         family = tmp as REXFamilyType_RebarBarType;
@@ -179,7 +179,7 @@ namespace BeamDetailing
 
                             // search for the REX family / type with the given bar properties
                             desc.Steel = standard.er().nm();
-                            desc.BarSize = barType.pddVWRpbL();
+                            desc.BarSize = barType.GetKey();
 
                             REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
                             family = tmp as REXFamilyType_RebarBarType;
@@ -221,7 +221,7 @@ namespace BeamDetailing
 
                             // search for the REX family / type with the given bar properties
                             desc.Steel = standard.er().nm();
-                            desc.BarSize = barType.pddVWRpbL();
+                            desc.BarSize = barType.GetKey();
 
                             REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
                             family = tmp as REXFamilyType_RebarBarType;
@@ -267,7 +267,7 @@ namespace BeamDetailing
 
                             // search for the REX family / type with the given bar properties
                             desc.Steel = standard.er().nm();
-                            desc.BarSize = barType.pddVWRpbL();
+                            desc.BarSize = barType.GetKey();
 
                             REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
                             family = tmp as REXFamilyType_RebarBarType;
@@ -308,7 +308,7 @@ namespace BeamDetailing
 
                             // search for the REX family / type with the given bar properties
                             desc.Steel = standard.er().nm();
-                            desc.BarSize = barType.pddVWRpbL();
+                            desc.BarSize = barType.GetKey();
 
                             REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
                             family = tmp as REXFamilyType_RebarBarType;
@@ -346,7 +346,7 @@ namespace BeamDetailing
 
                         // search for the REX family / type with the given bar properties
                         desc.Steel = standard.er().nm();
-                        desc.BarSize = barType.pddVWRpbL();
+                        desc.BarSize = barType.GetKey();
 
                         REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
                         family = tmp as REXFamilyType_RebarBarType;
@@ -495,7 +495,7 @@ namespace BeamDetailing
                                 // standard is an out value of l3PAIeCTJj and is read only when
                                 // barType1 is non-null.
                                 desc.Steel = standard.er().nm();
-                                desc.BarSize = barType1.pddVWRpbL();
+                                desc.BarSize = barType1.GetKey();
 
                                 REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
                                 family = tmp as REXFamilyType_RebarBarType;
@@ -550,7 +550,7 @@ namespace BeamDetailing
                             if (barType1 != null)
                             {
                                 desc.Steel = standard.er().nm();
-                                desc.BarSize = barType1.pddVWRpbL();
+                                desc.BarSize = barType1.GetKey();
 
                                 REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
                                 family = tmp as REXFamilyType_RebarBarType;

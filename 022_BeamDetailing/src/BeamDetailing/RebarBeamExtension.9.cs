@@ -728,7 +728,7 @@ namespace BeamDetailing
         {
             // The same in-place y shift is applied as in ApplyRebarTypeOffset, but with the offset
             // taken from the cached item.
-            double halfDia3D = rebarType.TwHO7XO0H();
+            double halfDia3D = rebarType.GetDiameter();
             path[path.Length - 2] += halfDia3D; 
             path[1] -= halfDia3D;
             return path;

@@ -628,19 +628,19 @@ namespace ReinforcedBeamBars
 			// leaves the combo unselected, and the cached item stays as loaded.
 			if (comboBox1.Items.Count > 0)
 			{
-				comboBox1.x0hHpooSn(bottomHook);
+				comboBox1.SelectItem(bottomHook);
 			}
 			if (comboBox2.Items.Count > 0)
 			{
-				comboBox2.x0hHpooSn(bottomBar);
+				comboBox2.SelectItem(bottomBar);
 			}
 			if (comboBox7.Items.Count > 0)
 			{
-				comboBox7.x0hHpooSn(topBar);
+				comboBox7.SelectItem(topBar);
 			}
 			if (comboBox8.Items.Count > 0)
 			{
-				comboBox8.x0hHpooSn(topHook);
+				comboBox8.SelectItem(topHook);
 			}
 			// The minimums go back to 1 before the values are set. ClampCountMinimums may have
 			// raised them to 2 or 4, and a stored value below the Minimum would make NumericUpDown
@@ -675,10 +675,10 @@ namespace ReinforcedBeamBars
 				kPage.Kind = GetTopBarIndex();
 				kPage.Level = GetTopHookIndex();
 				kPage.Name = bottomHook.pddVWRpbL();
-				kPage.Material = bottomBar.pddVWRpbL();
+				kPage.Material = bottomBar.GetKey();
 				kPage.TopBarSize = bottomMaterial.er().nm();
 				kPage.BottomBarSize = topMaterial.er().nm();
-				kPage.BottomMaterial = topBar.pddVWRpbL();
+				kPage.BottomMaterial = topBar.GetKey();
 				kPage.Label = topHook.pddVWRpbL();
 				// This mirrors the reads in LoadFromDesignData. Keep the two in step, or a save
 				// followed by a load will swap the groups.
@@ -748,12 +748,12 @@ namespace ReinforcedBeamBars
 
 		private int GetTopMaterialIndex()
 		{
-			return topBar.mIQqAVAaW(topMaterial);
+			return topBar.IndexOfMaterial(topMaterial);
 		}
 
 		private int GetBottomMaterialIndex()
 		{
-			return bottomBar.mIQqAVAaW(bottomMaterial);
+			return bottomBar.IndexOfMaterial(bottomMaterial);
 		}
 
 		/// <summary>
@@ -800,7 +800,7 @@ namespace ReinforcedBeamBars
 			// This is the beam height minus twice the spacing, minus a diameter and a quarter of
 			// it. For example, 0.6 - 0.1 - 0.02 - 0.005 = 0.475. A shallow beam gives a negative
 			// result, which is floored at 0.
-			double num2 = designData.SpanGeometry.GeomHBeam - 2.0 * kItem.GetSpacingValue() - kItem.GetMainBarItem().TwHO7XO0H() - kItem.GetMainBarItem().TwHO7XO0H() / 4.0;
+			double num2 = designData.SpanGeometry.GeomHBeam - 2.0 * kItem.GetSpacingValue() - kItem.GetMainBarItem().GetDiameter() - kItem.GetMainBarItem().GetDiameter() / 4.0;
 			if (num2 < 0.0)
 			{
 				num2 = 0.0;
@@ -929,11 +929,11 @@ namespace ReinforcedBeamBars
 			comboBox4.BackColor = SystemColors.Window;
 			comboBox5.BackColor = SystemColors.Window;
 			ReadOnlyCollection<BarItem> sections = designData.Results.GetSections();
-			comboBox2.AF1qHs1K3(sections);
-			comboBox7.AF1qHs1K3(sections);
+			comboBox2.FillBars(sections);
+			comboBox7.FillBars(sections);
 			ReadOnlyCollection<HookItem> items = designData.Results.GetConnections();
-			comboBox1.tUPIyd25v(items);
-			comboBox8.tUPIyd25v(items);
+			comboBox1.FillHooks(items);
+			comboBox8.FillHooks(items);
 		}
 
 		private void SetPictures()
@@ -950,22 +950,22 @@ namespace ReinforcedBeamBars
 		/// </summary>
 		private void UpdateMaterialCombo(BarComboBox barCombo, BarComboBox materialCombo, MaterialItem material, int index)
 		{
-			BarItem barItem = barCombo.sVxyBULnK() as BarItem;
+			BarItem barItem = barCombo.GetSelectedItem() as BarItem;
 			materialCombo.Items.Clear();
 			if (barItem != null)
 			{
 				double num = 0.0;
 				if (designData.Results.SectionCount() > 0)
 				{
-					num = barItem.TwHO7XO0H();
-					materialCombo.oyfi0f9Ml(barItem.tb());
+					num = barItem.GetDiameter();
+					materialCombo.FillMaterials(barItem.GetMaterials());
 				}
 				binder.jh(index, num);
 				if (material != null && materialCombo.Items.Count > 0)
 				{
-					materialCombo.x0hHpooSn(material);
+					materialCombo.SelectItem(material);
 				}
-				if (materialCombo.sVxyBULnK() == null && materialCombo.Items.Count > 0)
+				if (materialCombo.GetSelectedItem() == null && materialCombo.Items.Count > 0)
 				{
 					materialCombo.SelectedIndex = 0;
 				}
@@ -1018,7 +1018,7 @@ namespace ReinforcedBeamBars
 		{
 			if (comboBox1.SelectedIndex >= 0)
 			{
-				bottomHook = comboBox1.sVxyBULnK() as HookItem;
+				bottomHook = comboBox1.GetSelectedItem() as HookItem;
 			}
 		}
 
@@ -1026,7 +1026,7 @@ namespace ReinforcedBeamBars
 		{
 			if (comboBox8.SelectedIndex >= 0)
 			{
-				topHook = comboBox8.sVxyBULnK() as HookItem;
+				topHook = comboBox8.GetSelectedItem() as HookItem;
 			}
 		}
 
@@ -1034,7 +1034,7 @@ namespace ReinforcedBeamBars
 		{
 			if (comboBox2.SelectedIndex >= 0)
 			{
-				bottomBar = comboBox2.sVxyBULnK() as BarItem;
+				bottomBar = comboBox2.GetSelectedItem() as BarItem;
 				UpdateMaterialCombo(comboBox2, comboBox4, bottomMaterial, 0);
 			}
 		}
@@ -1043,7 +1043,7 @@ namespace ReinforcedBeamBars
 		{
 			if (comboBox7.SelectedIndex >= 0)
 			{
-				topBar = comboBox7.sVxyBULnK() as BarItem;
+				topBar = comboBox7.GetSelectedItem() as BarItem;
 				UpdateMaterialCombo(comboBox7, comboBox5, topMaterial, 2);
 			}
 		}
@@ -1052,7 +1052,7 @@ namespace ReinforcedBeamBars
 		{
 			if (comboBox4.SelectedIndex >= 0)
 			{
-				bottomMaterial = comboBox4.sVxyBULnK() as MaterialItem;
+				bottomMaterial = comboBox4.GetSelectedItem() as MaterialItem;
 			}
 		}
 
@@ -1060,7 +1060,7 @@ namespace ReinforcedBeamBars
 		{
 			if (comboBox5.SelectedIndex >= 0)
 			{
-				topMaterial = comboBox5.sVxyBULnK() as MaterialItem;
+				topMaterial = comboBox5.GetSelectedItem() as MaterialItem;
 			}
 		}
 

@@ -1090,9 +1090,9 @@ namespace ReinforcementBarsUI
                     steelConfig.LinkKeys[j] = steelConfig.SideBarGroups[j].pddVWRpbL();
                     steelConfig.MiddleBarKeys[j] = steelConfig.BottomBarGroups[j].pddVWRpbL();
 
-                    steelConfig.SpanBarKeys[j] = steelConfig.SpanBarSets[j].pddVWRpbL();
-                    steelConfig.SideBarKeys[j] = steelConfig.SideBarSets[j].pddVWRpbL();
-                    steelConfig.BottomBarKeys[j] = steelConfig.BottomBarSets[j].pddVWRpbL();
+                    steelConfig.SpanBarKeys[j] = steelConfig.SpanBarSets[j].GetKey();
+                    steelConfig.SideBarKeys[j] = steelConfig.SideBarSets[j].GetKey();
+                    steelConfig.BottomBarKeys[j] = steelConfig.BottomBarSets[j].GetKey();
 
                     steelConfig.SpanBarSpecs[j] = steelConfig.SpanStirrupSets[j].er().nm();
                     steelConfig.SideBarSpecs[j] = steelConfig.SideStirrupSets[j].er().nm();
@@ -1135,11 +1135,11 @@ namespace ReinforcementBarsUI
         {
             HookItem pReo = null;
 
-            if (cboLeftBarHook.sVxyBULnK() != null)
+            if (cboLeftBarHook.GetSelectedItem() != null)
             {
                 BeamDesignData.SpanArrays steelConfig = m_ConfML.SpanData;
                 cboLeftBarHook.SelectedIndex = steelConfig.TopBarIndexes[nLvl];
-                pReo = cboLeftBarHook.sVxyBULnK() as HookItem;
+                pReo = cboLeftBarHook.GetSelectedItem() as HookItem;
             }
             return pReo;
         }
@@ -1148,11 +1148,11 @@ namespace ReinforcementBarsUI
         {
             HookItem pReo = null;
 
-            if (cboMiddleBarHook.sVxyBULnK() != null)
+            if (cboMiddleBarHook.GetSelectedItem() != null)
             {
                 BeamDesignData.SpanArrays steelConfig = m_ConfML.SpanData;
                 cboMiddleBarHook.SelectedIndex = steelConfig.LinkIndexes[nLvl];
-                pReo = cboMiddleBarHook.sVxyBULnK() as HookItem;
+                pReo = cboMiddleBarHook.GetSelectedItem() as HookItem;
             }
             return pReo;
         }
@@ -1161,11 +1161,11 @@ namespace ReinforcementBarsUI
         {
             HookItem pReo = null;
 
-            if (cboRightBarHook.sVxyBULnK() != null)
+            if (cboRightBarHook.GetSelectedItem() != null)
             {
                 BeamDesignData.SpanArrays steelConfig = m_ConfML.SpanData;
                 cboRightBarHook.SelectedIndex = steelConfig.MiddleBarIndexes[nLvl];
-                pReo = cboRightBarHook.sVxyBULnK() as HookItem;
+                pReo = cboRightBarHook.GetSelectedItem() as HookItem;
             }
             return pReo;
         }
@@ -1174,11 +1174,11 @@ namespace ReinforcementBarsUI
         {
             BarItem pReo = null;
 
-            if (cboLeftBar.sVxyBULnK() != null)
+            if (cboLeftBar.GetSelectedItem() != null)
             {
                 BeamDesignData.SpanArrays steelConfig = m_ConfML.SpanData;
                 ((System.Windows.Forms.ListControl)cboLeftBar).SelectedIndex = steelConfig.SpanBarIndexes[nLvl];
-                pReo = cboLeftBar.sVxyBULnK() as BarItem;
+                pReo = cboLeftBar.GetSelectedItem() as BarItem;
             }
             return pReo;
         }
@@ -1187,11 +1187,11 @@ namespace ReinforcementBarsUI
         {
             BarItem pReo = null;
 
-            if (cboMiddleBar.sVxyBULnK() != null)
+            if (cboMiddleBar.GetSelectedItem() != null)
             {
                 BeamDesignData.SpanArrays steelConfig = m_ConfML.SpanData;
                 ((System.Windows.Forms.ListControl)cboMiddleBar).SelectedIndex = steelConfig.SideBarIndexes[nLvl];
-                pReo = cboMiddleBar.sVxyBULnK() as BarItem;
+                pReo = cboMiddleBar.GetSelectedItem() as BarItem;
             }
             return pReo;
         }
@@ -1200,28 +1200,28 @@ namespace ReinforcementBarsUI
         {
             BarItem pReo = null;
 
-            if (cboRightBar.sVxyBULnK() != null)
+            if (cboRightBar.GetSelectedItem() != null)
             {
                 BeamDesignData.SpanArrays steelConfig = m_ConfML.SpanData;
                 ((System.Windows.Forms.ListControl)cboRightBar).SelectedIndex = steelConfig.BottomBarIndexes[nLvl];
-                pReo = cboRightBar.sVxyBULnK() as BarItem;
+                pReo = cboRightBar.GetSelectedItem() as BarItem;
             }
             return pReo;
         }
 
         MaterialItem GetLeftBarMaterial(int nLvl)
         {
-            return cboLeftBarMaterial.sVxyBULnK() as MaterialItem;
+            return cboLeftBarMaterial.GetSelectedItem() as MaterialItem;
         }
 
         MaterialItem GetMiddleBarMaterial(int nLvl)
         {
-            return cboMiddleBarMaterial.sVxyBULnK() as MaterialItem;
+            return cboMiddleBarMaterial.GetSelectedItem() as MaterialItem;
         }
 
         MaterialItem GetRightBarMaterial(int nLvl)
         {
-            return cboRightBarMaterial.sVxyBULnK() as MaterialItem;
+            return cboRightBarMaterial.GetSelectedItem() as MaterialItem;
         }
 
         /// <summary>
@@ -1490,14 +1490,14 @@ namespace ReinforcementBarsUI
             edDiam3.Enabled = false;
 
             System.Collections.ObjectModel.ReadOnlyCollection<BarItem> aMD = m_ConfML.Results.GetSections();
-            cboLeftBar.AF1qHs1K3(aMD);
-            cboMiddleBar.AF1qHs1K3(aMD);
-            cboRightBar.AF1qHs1K3(aMD);
+            cboLeftBar.FillBars(aMD);
+            cboMiddleBar.FillBars(aMD);
+            cboRightBar.FillBars(aMD);
 
             System.Collections.ObjectModel.ReadOnlyCollection<HookItem> hMD = m_ConfML.Results.GetConnections();
-            cboLeftBarHook.tUPIyd25v(hMD);
-            cboMiddleBarHook.tUPIyd25v(hMD);
-            cboRightBarHook.tUPIyd25v(hMD);
+            cboLeftBarHook.FillHooks(hMD);
+            cboMiddleBarHook.FillHooks(hMD);
+            cboRightBarHook.FillHooks(hMD);
         }
 
         /// <summary>
@@ -1823,7 +1823,7 @@ namespace ReinforcementBarsUI
         /// </summary>
         private void SelectedChangedMidSideBars(BarComboBox cbBar, BarComboBox cbMaterial, MaterialItem sMaterial, Int32 nLvl)
         {
-            BarItem rOItem0 = cbBar.sVxyBULnK() as BarItem;
+            BarItem rOItem0 = cbBar.GetSelectedItem() as BarItem;
             cbMaterial.Items.Clear();
 
             if (rOItem0 != null)
@@ -1831,17 +1831,17 @@ namespace ReinforcementBarsUI
                 double nTempDim = 0.0;
                 if (m_ConfML.Results.SectionCount() > 0)
                 {
-                    nTempDim = rOItem0.TwHO7XO0H();
-                    cbMaterial.oyfi0f9Ml(rOItem0.tb());
+                    nTempDim = rOItem0.GetDiameter();
+                    cbMaterial.FillMaterials(rOItem0.GetMaterials());
                 }
 
                 m_EditBoxList.jh(nLvl, nTempDim);
 
                 if (sMaterial != null && cbMaterial.Items.Count > 0)
                 {
-                    cbMaterial.x0hHpooSn(sMaterial);
+                    cbMaterial.SelectItem(sMaterial);
                 }
-                if (cbMaterial.sVxyBULnK() == null)
+                if (cbMaterial.GetSelectedItem() == null)
                 {
                     if (cbMaterial.Items.Count > 0)
                         ((System.Windows.Forms.ListControl)cbMaterial).SelectedIndex = 0;
@@ -1864,31 +1864,31 @@ namespace ReinforcementBarsUI
             steelConfig.BottomBarCounts[nLevelId] = 1;
 
             ((System.Windows.Forms.ListControl)cboLeftBar).SelectedIndex = steelConfig.SpanBarIndexes[nLevelId];
-            steelConfig.SpanBarSets[nLevelId] = cboLeftBar.sVxyBULnK() as BarItem;
+            steelConfig.SpanBarSets[nLevelId] = cboLeftBar.GetSelectedItem() as BarItem;
 
             ((System.Windows.Forms.ListControl)cboMiddleBar).SelectedIndex = steelConfig.SideBarIndexes[nLevelId];
-            steelConfig.SideBarSets[nLevelId] = cboMiddleBar.sVxyBULnK() as BarItem;
+            steelConfig.SideBarSets[nLevelId] = cboMiddleBar.GetSelectedItem() as BarItem;
 
             ((System.Windows.Forms.ListControl)cboRightBar).SelectedIndex = steelConfig.BottomBarIndexes[nLevelId];
-            steelConfig.BottomBarSets[nLevelId] = cboRightBar.sVxyBULnK() as BarItem;
+            steelConfig.BottomBarSets[nLevelId] = cboRightBar.GetSelectedItem() as BarItem;
 
             ((System.Windows.Forms.ListControl)cboLeftBarMaterial).SelectedIndex = steelConfig.SpanBarStyles[nLevelId];
-            steelConfig.SpanStirrupSets[nLevelId] = cboLeftBarMaterial.sVxyBULnK() as MaterialItem;
+            steelConfig.SpanStirrupSets[nLevelId] = cboLeftBarMaterial.GetSelectedItem() as MaterialItem;
 
             ((System.Windows.Forms.ListControl)cboMiddleBarMaterial).SelectedIndex = steelConfig.SideBarStyles[nLevelId];
-            steelConfig.SideStirrupSets[nLevelId] = cboMiddleBarMaterial.sVxyBULnK() as MaterialItem;
+            steelConfig.SideStirrupSets[nLevelId] = cboMiddleBarMaterial.GetSelectedItem() as MaterialItem;
 
             ((System.Windows.Forms.ListControl)cboRightBarMaterial).SelectedIndex = steelConfig.LinkStyles[nLevelId];
-            steelConfig.BottomStirrupSets[nLevelId] = cboRightBarMaterial.sVxyBULnK() as MaterialItem;
+            steelConfig.BottomStirrupSets[nLevelId] = cboRightBarMaterial.GetSelectedItem() as MaterialItem;
 
             ((System.Windows.Forms.ListControl)cboLeftBarHook).SelectedIndex = steelConfig.TopBarIndexes[nLevelId];
-            steelConfig.SpanBarGroups[nLevelId] = cboLeftBarHook.sVxyBULnK() as HookItem;
+            steelConfig.SpanBarGroups[nLevelId] = cboLeftBarHook.GetSelectedItem() as HookItem;
 
             ((System.Windows.Forms.ListControl)cboMiddleBarHook).SelectedIndex = steelConfig.LinkIndexes[nLevelId];
-            steelConfig.SideBarGroups[nLevelId] = cboMiddleBarHook.sVxyBULnK() as HookItem;
+            steelConfig.SideBarGroups[nLevelId] = cboMiddleBarHook.GetSelectedItem() as HookItem;
 
             ((System.Windows.Forms.ListControl)cboRightBarHook).SelectedIndex = steelConfig.MiddleBarIndexes[nLevelId];
-            steelConfig.BottomBarGroups[nLevelId] = cboRightBarHook.sVxyBULnK() as HookItem;
+            steelConfig.BottomBarGroups[nLevelId] = cboRightBarHook.GetSelectedItem() as HookItem;
 
             steelConfig.SetDesignSettingValues(nLevelId, m_ConfML.Concrete.MiddleSpacing, m_ConfML.Concrete.SpanBarSet);
         }

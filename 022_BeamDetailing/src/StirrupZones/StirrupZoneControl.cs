@@ -1178,11 +1178,11 @@ namespace StirrupZones
                 csc.ValidateSpan(ni);
 
                 // The lower limit for an end length at an outer support of zero position:
-                // h0y2gXgwf plus half of bTeLon8sj().TwHO7XO0H(), less 5E-06. For example, 0.05 +
+                // h0y2gXgwf plus half of bTeLon8sj().GetDiameter(), less 5E-06. For example, 0.05 +
                 // 0.5 * 0.02 - 0.000005 = 0.059995. The small margin lets a value equal to the
                 // limit pass the comparison.
                 double supportLimit = ((BeamReinforcementExtension)this.ThisExtension).GetBeamControl().GetSpacingValue() + 0.5 * 
-                              ((BeamReinforcementExtension)this.ThisExtension).GetBeamControl().GetMainBarItem().TwHO7XO0H() - 5E-06;
+                              ((BeamReinforcementExtension)this.ThisExtension).GetBeamControl().GetMainBarItem().GetDiameter() - 5E-06;
                 double startMin = 0.0;
                 double endMin = 0.0;
                 // Only the first span at a zero first support position gets a start minimum. The
@@ -1393,11 +1393,11 @@ namespace StirrupZones
                     DesignModes.DesignMode mode = extension.GetBeamControl().GetArrangement();
                     // Free length = span - start length - terms - half of each adjacent support.
                     // For example, 6.0 - 0.3 - 0.7 - 0.2 - 0.2 = 4.6. In these two design modes,
-                    // bTeLon8sj().TwHO7XO0H() is subtracted as well.
+                    // bTeLon8sj().GetDiameter() is subtracted as well.
                     if (mode == DesignModes.DesignMode.LYKVC0rCp || mode == DesignModes.DesignMode.Default2) {
                         sum = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                                 - total - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1] - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan]
-                                - extension.GetBeamControl().GetMainBarItem().TwHO7XO0H();
+                                - extension.GetBeamControl().GetMainBarItem().GetDiameter();
                     } else {
                         sum = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                                 - total - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1] - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan];
@@ -1405,10 +1405,10 @@ namespace StirrupZones
                     bool hasFlange = extension.GetBeamControl().IsStirrupUsed();
                     bool isSymmetric = extension.GetBeamControl().IsDifferentAddStirrup();
                     // When nOA9aQ73t() is true and mqSzG6P6p() is false, half the sum of the two
-                    // TwHO7XO0H() values is subtracted as well.
+                    // GetDiameter() values is subtracted as well.
                     if (hasFlange && !isSymmetric) {
-                        double correction = 0.5 * (extension.GetBeamControl().GetMainBarItem().TwHO7XO0H() + 
-                                  extension.GetBeamControl().GetSideBarItem().TwHO7XO0H());
+                        double correction = 0.5 * (extension.GetBeamControl().GetMainBarItem().GetDiameter() + 
+                                  extension.GetBeamControl().GetSideBarItem().GetDiameter());
                         sum -= correction;
                     }
                     return true;
@@ -1418,7 +1418,7 @@ namespace StirrupZones
                 if (mode == DesignModes.DesignMode.LYKVC0rCp || mode == DesignModes.DesignMode.Default2) {
                     sum = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                             - (0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1]) - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan]
-                            - extension.GetBeamControl().GetMainBarItem().TwHO7XO0H();
+                            - extension.GetBeamControl().GetMainBarItem().GetDiameter();
                 } else {
                     sum = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                             - (0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1]) - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan];
@@ -1426,8 +1426,8 @@ namespace StirrupZones
                 bool hasFlange = extension.GetBeamControl().IsStirrupUsed();
                 bool isSymmetric = extension.GetBeamControl().IsDifferentAddStirrup();
                 if (hasFlange && !isSymmetric) {
-                    double correction = 0.5 * (extension.GetBeamControl().GetMainBarItem().TwHO7XO0H() + 
-                              extension.GetBeamControl().GetSideBarItem().TwHO7XO0H());
+                    double correction = 0.5 * (extension.GetBeamControl().GetMainBarItem().GetDiameter() + 
+                              extension.GetBeamControl().GetSideBarItem().GetDiameter());
                     sum -= correction;
                 }
             }
@@ -1549,7 +1549,7 @@ namespace StirrupZones
                 {
                     remainder = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                             - d - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1] - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan]
-                            - extension.GetBeamControl().GetMainBarItem().TwHO7XO0H();
+                            - extension.GetBeamControl().GetMainBarItem().GetDiameter();
                 }
                 else
                 {
@@ -1560,8 +1560,8 @@ namespace StirrupZones
                 bool isSymmetric = extension.GetBeamControl().IsDifferentAddStirrup();
                 if (hasFlange && !isSymmetric)
                 {
-                    double correction = 0.5 * (extension.GetBeamControl().GetMainBarItem().TwHO7XO0H()
-                        + extension.GetBeamControl().GetSideBarItem().TwHO7XO0H());
+                    double correction = 0.5 * (extension.GetBeamControl().GetMainBarItem().GetDiameter()
+                        + extension.GetBeamControl().GetSideBarItem().GetDiameter());
                     remainder -= correction;
                 }
                 this.m_ObjZone.jh(1, remainder);
@@ -1578,7 +1578,7 @@ namespace StirrupZones
             {
                 emptyRemainder = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                         - (0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1]) - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan]
-                        - fm.GetBeamControl().GetMainBarItem().TwHO7XO0H();
+                        - fm.GetBeamControl().GetMainBarItem().GetDiameter();
             }
             else
             {
@@ -1589,8 +1589,8 @@ namespace StirrupZones
             bool symmetric = fm.GetBeamControl().IsDifferentAddStirrup();
             if (flange && !symmetric)
             {
-                double flangeCorrection = 0.5 * (fm.GetBeamControl().GetMainBarItem().TwHO7XO0H() 
-                        + fm.GetBeamControl().GetSideBarItem().TwHO7XO0H());
+                double flangeCorrection = 0.5 * (fm.GetBeamControl().GetMainBarItem().GetDiameter() 
+                        + fm.GetBeamControl().GetSideBarItem().GetDiameter());
                 emptyRemainder -= flangeCorrection;
             }
             this.m_ObjZone.jh(1, emptyRemainder);

@@ -143,11 +143,11 @@ namespace App.Host
                             // becomes 0.012 and a 0.5 in bar becomes 0.0127. This runs for every
                             // steel grade that lists the name, so the diameter of the last
                             // matching grade is the one kept.
-                            bar.B94nSDER1(access.GetSteelDiam(steel, diameter) * (isMetric ? 0.001 : 0.0254));
+                            bar.SetDiameter(access.GetSteelDiam(steel, diameter) * (isMetric ? 0.001 : 0.0254));
                             var barType = new BarTypes.BarTypeEntry();
                             barType.cRIhevV2s(access.GetSteel(steel));
                             var material = new RebarMaterials.MaterialItem(0d, 0d, 0d, barType);
-                            bar.sz(material);
+                            bar.AddMaterial(material);
                         }
                     }
                 }
@@ -155,7 +155,7 @@ namespace App.Host
                 // A bar name that never matched gets no section entry. With the current loops
                 // every collected name matches at least once, so this only filters bars whose
                 // diameter stays at zero or below.
-                if (bar.ta() > 0)
+                if (bar.GetMaterialCount() > 0)
                 {
                     results.AddSection(bar);
                 }
@@ -904,7 +904,7 @@ namespace App.Host
                                     barItem = steelParams.xJZV3yy27[hookData.FsuY0qLRk].rNLmb31dE as BarItems.BarItem;
                                     hook = steelParams.xJZV3yy27[hookData.FsuY0qLRk].Cl6MNZXno as RebarHooks.HookItem;
                                     description.Steel = material.er().nm();
-                                    description.BarSize = barItem.pddVWRpbL();
+                                    description.BarSize = barItem.GetKey();
                                     REXFamilyType family = converter.GetFamily(description, EElementType.I_ET_RebarBarType, EMaterial.I_MAT_REINFORCING_STEEL, ECategoryType.I_CT_REBAR);
                                     barType = family as REXFamilyType_RebarBarType;
                                     startHook = new REXFamilyType_RebarHook();
@@ -978,7 +978,7 @@ namespace App.Host
                             barItem = steelParams.xJZV3yy27[placement.mjGxX9gfX].rNLmb31dE as BarItems.BarItem;
                             hook = steelParams.xJZV3yy27[placement.mjGxX9gfX].Cl6MNZXno as RebarHooks.HookItem;
                             description.Steel = material.er().nm();
-                            description.BarSize = barItem.pddVWRpbL();
+                            description.BarSize = barItem.GetKey();
                             REXFamilyType family = converter.GetFamily(description, EElementType.I_ET_RebarBarType, EMaterial.I_MAT_REINFORCING_STEEL, ECategoryType.I_CT_REBAR);
                             barType = family as REXFamilyType_RebarBarType;
                             startHook = new REXFamilyType_RebarHook();
@@ -1224,8 +1224,8 @@ namespace App.Host
                 int count = GetDistributionCount(results, span, out counts, out values);
                 stirrupParams.U2ANcLx51[span] = new double[count];
                 stirrupParams.tUPIyd25v[span] = new double[count];
-                double startDiameter = material.SpanBarSet.TwHO7XO0H();
-                double endDiameter = material.EndBarSet.TwHO7XO0H();
+                double startDiameter = material.SpanBarSet.GetDiameter();
+                double endDiameter = material.EndBarSet.GetDiameter();
                 // Spans parsed from a bar-name expression use the parsed terms. Every other span
                 // uses up to three fixed result values.
                 stirrupParams.rTk3LnWeu[span] = results.Kinds[span] == BarKind.UoYhPEtV5;
@@ -1591,7 +1591,7 @@ namespace App.Host
         private BarNorms.BarNormResult CreateBarNormResult(string steelName, BarItems.BarItem bar, RebarHooks.HookItem startHook, RebarHooks.HookItem endHook, ref BarDatabases.BarDatabaseAccess database)
         {
             BarNorms.BarNormResult result = default(BarNorms.BarNormResult);
-            result.LYKVC0rCp = bar.TwHO7XO0H();
+            result.LYKVC0rCp = bar.GetDiameter();
             if (null != startHook)
             {
                 result.oieiDr9xW = AngleConversion.AngleConverter.ToDegrees(startHook.nt());
@@ -1799,13 +1799,13 @@ namespace App.Host
                         diameter = shape.xdQAH0pTv().C0ZNNIVp3;
                         foreach (BarItems.BarItem bar in data.Results.GetSections())
                         {
-                            if (Math.Abs(bar.TwHO7XO0H() - diameter) < 0.001)
+                            if (Math.Abs(bar.GetDiameter() - diameter) < 0.001)
                             {
-                                foreach (RebarMaterials.MaterialItem material in bar.tb())
+                                foreach (RebarMaterials.MaterialItem material in bar.GetMaterials())
                                 {
                                     if (material.er().nm() == steelName)
                                     {
-                                        entry.Category = bar.pddVWRpbL();
+                                        entry.Category = bar.GetKey();
                                         break;
                                     }
                                 }
@@ -1848,13 +1848,13 @@ namespace App.Host
                         diameter = detail.SkZqs7Jkb().xEx8nlQ3u;
                         foreach (BarItems.BarItem bar in data.Results.GetSections())
                         {
-                            if (Math.Abs(bar.TwHO7XO0H() - diameter) < 0.001)
+                            if (Math.Abs(bar.GetDiameter() - diameter) < 0.001)
                             {
-                                foreach (RebarMaterials.MaterialItem material in bar.tb())
+                                foreach (RebarMaterials.MaterialItem material in bar.GetMaterials())
                                 {
                                     if (material.er().nm() == steelName)
                                     {
-                                        entry.Category = bar.pddVWRpbL();
+                                        entry.Category = bar.GetKey();
                                         break;
                                     }
                                 }
