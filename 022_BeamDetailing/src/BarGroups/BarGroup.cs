@@ -3,31 +3,29 @@ namespace BarGroups
     /// <summary>
     /// One zone of equally spaced bars or stirrups along the beam: the offset of its first bar
     /// from the start of the distribution, its length (the spacings between its bars), the spacing
-    /// and the count of bars. Quantity and Weight feed the bar schedule. The obfuscated names are the
-    /// ones the drawers use: LYKVC0rCp (offset), SkZqs7Jkb (length), UoYhPEtV5 (spacing) and
-    /// oieiDr9xW (count); xdQAH0pTv sets all four. dOffsetBeg, dOffsetEnd, dSpace and nBar are the
-    /// names of the detailing-host zone export.
+    /// and the count of bars. Quantity and Weight feed the bar schedule. Set sets all four.
+    /// dOffsetBeg, dOffsetEnd, dSpace and nBar are the names of the detailing-host zone export.
     /// </summary>
     internal class BarGroup
     {
-        public double LYKVC0rCp;
-        public double SkZqs7Jkb;
-        public double UoYhPEtV5;
-        public int oieiDr9xW;
+        public double Offset;
+        public double Length;
+        public double Spacing;
+        public int BarCount;
         public double Weight;
 
-        public void xdQAH0pTv(double offset, double length, double spacing, int count)
+        public void Set(double offset, double length, double spacing, int count)
         {
-            LYKVC0rCp = offset;
-            SkZqs7Jkb = length;
-            UoYhPEtV5 = spacing;
-            oieiDr9xW = count;
+            Offset = offset;
+            Length = length;
+            Spacing = spacing;
+            BarCount = count;
         }
 
         public double Start
         {
-            get { return LYKVC0rCp; }
-            set { LYKVC0rCp = value; }
+            get { return Offset; }
+            set { Offset = value; }
         }
 
         /// <summary>
@@ -35,18 +33,18 @@ namespace BarGroups
         /// </summary>
         public double End
         {
-            get { return LYKVC0rCp + SkZqs7Jkb; }
+            get { return Offset + Length; }
         }
 
         public int Count
         {
-            get { return oieiDr9xW; }
-            set { oieiDr9xW = value; }
+            get { return BarCount; }
+            set { BarCount = value; }
         }
 
         public int Quantity
         {
-            get { return oieiDr9xW; }
+            get { return BarCount; }
         }
 
         public double dOffsetBeg
@@ -60,17 +58,17 @@ namespace BarGroups
         /// </summary>
         public double dOffsetEnd
         {
-            get { return SkZqs7Jkb; }
+            get { return Length; }
         }
 
         public double dSpace
         {
-            get { return UoYhPEtV5; }
+            get { return Spacing; }
         }
 
         public int nBar
         {
-            get { return oieiDr9xW; }
+            get { return BarCount; }
         }
     }
 }

@@ -262,7 +262,7 @@ namespace BeamDetailing
                         // The group is given the start offset, the count times geomLength,
                         // geomLength itself, and the count. For example, a geomLength of 0.2 and 5
                         // bars pass 1.0 as the second argument.
-                        body.xdQAH0pTv(
+                        body.Set(
                             at3_a, geomLength * cntBars, geomLength, cntBars);
                         var masBody = new[] { body };
                         var masterBody = new ContourSegments(masBody);
@@ -381,7 +381,7 @@ namespace BeamDetailing
                             at3_a = xyzMinMax[5] - crnr.SkZqs7Jkb[2];
                         }
 
-                        body.xdQAH0pTv(
+                        body.Set(
                             at3_a, geomLength * cntBars, geomLength, cntBars);
                         var masBody = new[] { body };
                         var masterBody = new ContourSegments(masBody);

@@ -648,9 +648,9 @@ namespace BeamReinforcement2
 				arParBeam[i].SpacingNum = new int[prRebarData.WhM8KlHE1[0][i + 1].Length];
 				for (int j = 0; j < arParBeam[i].StirSpacing.Length; j++)
 				{
-					arParBeam[i].StirSpacing[j] = rcad.Pref.Convert(prRebarData.WhM8KlHE1[0][i + 1][j].UoYhPEtV5, unit, outUnit);
+					arParBeam[i].StirSpacing[j] = rcad.Pref.Convert(prRebarData.WhM8KlHE1[0][i + 1][j].Spacing, unit, outUnit);
 					// Stores intervals, not bars. A zone with n stirrups has n - 1 spacings.
-					arParBeam[i].SpacingNum[j] = prRebarData.WhM8KlHE1[0][i + 1][j].oieiDr9xW - 1;
+					arParBeam[i].SpacingNum[j] = prRebarData.WhM8KlHE1[0][i + 1][j].BarCount - 1;
 				}
 			}
 		}

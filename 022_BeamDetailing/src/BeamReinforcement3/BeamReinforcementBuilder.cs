@@ -1271,11 +1271,11 @@ namespace BeamReinforcement3
                 double[] ptt = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(bck.EjqDPSdW5);
                 // The run length is the start offset plus the length of every group. The start
                 // point is also moved back by the start offset, so the run covers the groups only.
-                double vsi = olas[0].LYKVC0rCp;
+                double vsi = olas[0].Offset;
                 for (int i = 0; i < olas.Length; i++)
-                    vsi += olas[i].SkZqs7Jkb;
+                    vsi += olas[i].Length;
                 double[] ptO1 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(ptO, REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(ptt, vsi));
-                ptO = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(ptO, REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(ptt, -olas[0].LYKVC0rCp));
+                ptO = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(ptO, REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(ptt, -olas[0].Offset));
                 Reinforcement.GetRebarWriter().AddZoneDistribution(Element, new RCADPoint(ptO), new RCADPoint(ptO1), 0, rcZone, out ndistr);
                 return ndistr;
             }
@@ -1300,9 +1300,9 @@ namespace BeamReinforcement3
                 int ndistr;
                 double[] ptO = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(crn.SkZqs7Jkb, 0);
                 double[] ptt = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(crn.RjVu2Cc5d);
-                double vsi = grp[0].LYKVC0rCp;
+                double vsi = grp[0].Offset;
                 for (int i = 0; i < grp.Length; i++)
-                    vsi += grp[i].SkZqs7Jkb;
+                    vsi += grp[i].Length;
                 double[] ptO1 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(ptO, REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(ptt, vsi));
                 Reinforcement.GetRebarWriter().AddZoneDistribution(Element, new RCADPoint(ptO), new RCADPoint(ptO1), 0, rcZone, out ndistr);
 

@@ -65,7 +65,7 @@ namespace ExportItems
                 else if (kind == ElementKind.SkZqs7Jkb)
                     offset += zoneLength - length;
                 BarGroup group = new BarGroup();
-                group.xdQAH0pTv(offset, length, spacing, count);
+                group.Set(offset, length, spacing, count);
                 groups[k] = group;
             }
         }
@@ -105,10 +105,10 @@ namespace ExportItems
             writer.Write(groups.Length);
             foreach (BarGroup group in groups)
             {
-                writer.Write(group.LYKVC0rCp);
-                writer.Write(group.SkZqs7Jkb);
-                writer.Write(group.UoYhPEtV5);
-                writer.Write(group.oieiDr9xW);
+                writer.Write(group.Offset);
+                writer.Write(group.Length);
+                writer.Write(group.Spacing);
+                writer.Write(group.BarCount);
                 writer.Write(group.Weight);
             }
         }
@@ -122,10 +122,10 @@ namespace ExportItems
                 for (int i = 0; i < count; i++)
                 {
                     BarGroup group = new BarGroup();
-                    group.LYKVC0rCp = reader.ReadDouble();
-                    group.SkZqs7Jkb = reader.ReadDouble();
-                    group.UoYhPEtV5 = reader.ReadDouble();
-                    group.oieiDr9xW = reader.ReadInt32();
+                    group.Offset = reader.ReadDouble();
+                    group.Length = reader.ReadDouble();
+                    group.Spacing = reader.ReadDouble();
+                    group.BarCount = reader.ReadInt32();
                     group.Weight = reader.ReadDouble();
                     groups[i] = group;
                 }

@@ -208,16 +208,16 @@ namespace ImportSessions
             {
                 if (group == null)
                     continue;
-                for (int k = 0; k <= group.oieiDr9xW; k++)
+                for (int k = 0; k <= group.BarCount; k++)
                 {
-                    double offset = group.LYKVC0rCp + k * group.UoYhPEtV5;
-                    if (offset > group.LYKVC0rCp + group.SkZqs7Jkb + 1E-9)
+                    double offset = group.Offset + k * group.Spacing;
+                    if (offset > group.Offset + group.Length + 1E-9)
                         break;
                     if (!double.IsNaN(last) && Math.Abs(offset - last) < 1E-9)
                         continue;
                     bar.Positions.Add(Along(first, axis, offset));
                     last = offset;
-                    if (group.UoYhPEtV5 <= 0)
+                    if (group.Spacing <= 0)
                         break;
                 }
             }

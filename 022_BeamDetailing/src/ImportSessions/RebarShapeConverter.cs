@@ -102,7 +102,7 @@ namespace ImportSessions
             int count = Math.Max(1, positions.Count - 1);
             double length = Math.Abs(last - first);
             BarGroup zone = new BarGroup();
-            zone.xdQAH0pTv(Math.Min(first, last), length, positions.Count > 1 ? length / count : 0.0, count);
+            zone.Set(Math.Min(first, last), length, positions.Count > 1 ? length / count : 0.0, count);
             zones.Add(zone);
             return zones;
         }

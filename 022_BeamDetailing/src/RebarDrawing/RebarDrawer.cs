@@ -763,10 +763,10 @@ namespace RebarDrawing
                     stervdirx = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(_stiplanptc.Cl6MNZXno);
                 // The total length is the first group's offset plus every group's length. Example:
                 // an offset of 50 with lengths 200 and 300 gives 550.
-                double _distrint = _ce[0].LYKVC0rCp;
+                double _distrint = _ce[0].Offset;
                 for (int i = 0; i < _ce.Length; i++)
                 {
-                    _distrint += _ce[i].SkZqs7Jkb;
+                    _distrint += _ce[i].Length;
                 }
                 double[] distrPt2 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(revbssoffset,
                     REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(stervdirx, _distrint));
@@ -774,7 +774,7 @@ namespace RebarDrawing
                 RCADVector _lenvec = new RCADVector(stervdirx).Unitary;
                 // The span lookup uses the stretch that actually holds stirrups, with the leading
                 // offset and the last zone's end offset removed.
-                RCADPoint _ps = new RCADPoint(revbssoffset) + _ce[0].LYKVC0rCp * _lenvec;
+                RCADPoint _ps = new RCADPoint(revbssoffset) + _ce[0].Offset * _lenvec;
                 RCADPoint _pe = new RCADPoint(distrPt2) - _zne[_zne.Length - 1].dOffsetEnd * _lenvec;
                 int[] _indexs;
                 if (!FindSpanIndexes(_ps, _pe, out _indexs))
@@ -816,7 +816,7 @@ namespace RebarDrawing
                 {
                     // The first group's offset is cleared on the shared group array, which also
                     // changes the caller's data.
-                    _ce[0].LYKVC0rCp = 0;
+                    _ce[0].Offset = 0;
                 }
                 RCADDistrZone[] _zne = reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.BuildDistrZones(_ce, RcadSystem, 0.0, Unit, MassUnit);
                 int _DistrIndex = 0;
@@ -830,7 +830,7 @@ namespace RebarDrawing
                 double _distrint = 0.001;
                 for (int i = 0; i < _ce.Length; i++)
                 {
-                    _distrint += _ce[i].SkZqs7Jkb;
+                    _distrint += _ce[i].Length;
                 }
                 double[] distrPt2 = REX.Common.Geometry.REXGeomUtilityBase.AddXYZ(revbssoffset,
                     REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(stervdirx, _distrint));
@@ -901,10 +901,10 @@ namespace RebarDrawing
             // A single stirrup is modelled as one group with a count of 1 and a 1 mm length and
             // step, converted into model units. This lets it use the distributed path.
             BarGroups.BarGroup[] _ce = new BarGroups.BarGroup[] { new BarGroups.BarGroup() };
-            _ce[0].SkZqs7Jkb = RcadSystem.Pref.Convert(1, Rcad.Common.EUnit.MM, Unit);
-            _ce[0].UoYhPEtV5 = RcadSystem.Pref.Convert(1, Rcad.Common.EUnit.MM, Unit);
-            _ce[0].LYKVC0rCp = 0.0;
-            _ce[0].oieiDr9xW = 1;
+            _ce[0].Length = RcadSystem.Pref.Convert(1, Rcad.Common.EUnit.MM, Unit);
+            _ce[0].Spacing = RcadSystem.Pref.Convert(1, Rcad.Common.EUnit.MM, Unit);
+            _ce[0].Offset = 0.0;
+            _ce[0].BarCount = 1;
             ExportItems.ContourSegments _rebs = new ExportItems.ContourSegments(_ce);
             return AddDistributedStirrup(_collst, _rebs, out _stlst, out indexs);
         }

@@ -1818,10 +1818,10 @@ namespace App.Host
                             BarGroups.BarGroup[] barGroups = data.Anchorage.GetSupports()[item].RjVu2Cc5d();
                             for (int group = 0; group < data.Anchorage.GetSupports()[item].jbspHMLw5(); group++)
                             {
-                                entry.Priority += barGroups[group].oieiDr9xW;
+                                entry.Priority += barGroups[group].BarCount;
                             }
 
-                            entry.Weight = barGroups[0].UoYhPEtV5;
+                            entry.Weight = barGroups[0].Spacing;
                         }
                         else
                         {
@@ -1867,7 +1867,7 @@ namespace App.Host
                             BarGroups.BarGroup[] barGroups = data.Anchorage.GetElements()[item].RjVu2Cc5d();
                             for (int group = 0; group < data.Anchorage.GetElements()[item].jbspHMLw5(); group++)
                             {
-                                entry.Priority += barGroups[group].oieiDr9xW;
+                                entry.Priority += barGroups[group].BarCount;
                             }
 
                             int middle;
@@ -1880,7 +1880,7 @@ namespace App.Host
                                 middle = 0;
                             }
 
-                            entry.Weight = barGroups[middle].UoYhPEtV5;
+                            entry.Weight = barGroups[middle].Spacing;
                         }
                         else
                         {
