@@ -10,12 +10,12 @@ namespace BarLists
     /// </summary>
     internal struct SteelParameters // a value: its callers start it as default(SteelParameters) and fill it through ref
     {
-        public BarNorms.BarNormResult[] xJZV3yy27;
-        public BarNorms.BarNormResult[] Records { get { return xJZV3yy27; } set { xJZV3yy27 = value; } }
-        public BarNorms.BarNormResult[] Bars { get { return xJZV3yy27; } set { xJZV3yy27 = value; } }
-        public BarNorms.BarNormResult[] m_ArrayDistinctiveBarType { get { return xJZV3yy27; } set { xJZV3yy27 = value; } }
-        public int iMPAwmTou;
-        public int m_DistinctiveBarTypeCnt { get { return iMPAwmTou; } set { iMPAwmTou = value; } }
-        public int RecordCount { get { return iMPAwmTou; } set { iMPAwmTou = value; } }
+        public BarNorms.BarNormResult[] BarRecords;
+        public BarNorms.BarNormResult[] Records { get { return BarRecords; } set { BarRecords = value; } }
+        public BarNorms.BarNormResult[] Bars { get { return BarRecords; } set { BarRecords = value; } }
+        public BarNorms.BarNormResult[] m_ArrayDistinctiveBarType { get { return BarRecords; } set { BarRecords = value; } }
+        public int BarRecordCount;
+        public int m_DistinctiveBarTypeCnt { get { return BarRecordCount; } set { BarRecordCount = value; } }
+        public int RecordCount { get { return BarRecordCount; } set { BarRecordCount = value; } }
     }
 }

@@ -554,11 +554,11 @@ namespace App.Host
                 var steelParams = default(BarLists.SteelParameters);
                 // The diameter list is copied out by position. Because the sorted keys are 0..n-1
                 // in sequence, position equals key.
-                steelParams.iMPAwmTou = diameters.Count;
-                steelParams.xJZV3yy27 = new BarNorms.BarNormResult[steelParams.iMPAwmTou];
-                for (int diameter = 0; diameter < steelParams.iMPAwmTou; diameter++)
+                steelParams.BarRecordCount = diameters.Count;
+                steelParams.BarRecords = new BarNorms.BarNormResult[steelParams.BarRecordCount];
+                for (int diameter = 0; diameter < steelParams.BarRecordCount; diameter++)
                 {
-                    steelParams.xJZV3yy27[diameter] = diameters[diameter];
+                    steelParams.BarRecords[diameter] = diameters[diameter];
                 }
 
                 var calculator = new BeamSectionDesign.BeamReinforcementCalculator();
@@ -901,8 +901,8 @@ namespace App.Host
                                             }
                                     }
 
-                                    barItem = steelParams.xJZV3yy27[hookData.FsuY0qLRk].rNLmb31dE as BarItems.BarItem;
-                                    hook = steelParams.xJZV3yy27[hookData.FsuY0qLRk].Cl6MNZXno as RebarHooks.HookItem;
+                                    barItem = steelParams.BarRecords[hookData.FsuY0qLRk].rNLmb31dE as BarItems.BarItem;
+                                    hook = steelParams.BarRecords[hookData.FsuY0qLRk].Cl6MNZXno as RebarHooks.HookItem;
                                     description.Steel = material.er().nm();
                                     description.BarSize = barItem.GetKey();
                                     REXFamilyType family = converter.GetFamily(description, EElementType.I_ET_RebarBarType, EMaterial.I_MAT_REINFORCING_STEEL, ECategoryType.I_CT_REBAR);
@@ -975,8 +975,8 @@ namespace App.Host
                                     }
                             }
 
-                            barItem = steelParams.xJZV3yy27[placement.mjGxX9gfX].rNLmb31dE as BarItems.BarItem;
-                            hook = steelParams.xJZV3yy27[placement.mjGxX9gfX].Cl6MNZXno as RebarHooks.HookItem;
+                            barItem = steelParams.BarRecords[placement.mjGxX9gfX].rNLmb31dE as BarItems.BarItem;
+                            hook = steelParams.BarRecords[placement.mjGxX9gfX].Cl6MNZXno as RebarHooks.HookItem;
                             description.Steel = material.er().nm();
                             description.BarSize = barItem.GetKey();
                             REXFamilyType family = converter.GetFamily(description, EElementType.I_ET_RebarBarType, EMaterial.I_MAT_REINFORCING_STEEL, ECategoryType.I_CT_REBAR);
