@@ -82,9 +82,9 @@ namespace BeamDetailing
                         // barType and barShape are indexed by the bar's own mjGxX9gfX, so that
                         // index must be valid for REXReinfBeamLayout.xJZV3yy27. barShape is
                         // assigned in every group but never read afterwards in this method.
-                        barType = REXReinfBeamLayout.BarRecords[DMI.mjGxX9gfX].rNLmb31dE as BarItem;
+                        barType = REXReinfBeamLayout.BarRecords[DMI.mjGxX9gfX].Bar as BarItem;
                         standard = REXDocumentData.Concrete.SpanStirrups;
-                        barShape = REXReinfBeamLayout.BarRecords[DMI.mjGxX9gfX].Cl6MNZXno as HookItem;
+                        barShape = REXReinfBeamLayout.BarRecords[DMI.mjGxX9gfX].StartHookItem as HookItem;
 
                         // search for the REX family / type with the given bar properties
                         desc.Steel = standard.er().nm();
@@ -131,9 +131,9 @@ namespace BeamDetailing
                         // The second group reads its bar type from REXReinfBeamLayout.xJZV3yy27,
                         // the same array used for the first group, but takes its steel from
                         // EndStirrups instead of SpanStirrups.
-                        barType = REXReinfBeamLayout.BarRecords[DMI.mjGxX9gfX].rNLmb31dE as BarItem;
+                        barType = REXReinfBeamLayout.BarRecords[DMI.mjGxX9gfX].Bar as BarItem;
                         standard = REXDocumentData.Concrete.EndStirrups;
-                        barShape = REXReinfBeamLayout.BarRecords[DMI.mjGxX9gfX].Cl6MNZXno as HookItem;
+                        barShape = REXReinfBeamLayout.BarRecords[DMI.mjGxX9gfX].StartHookItem as HookItem;
 
                         // search for the REX family / type with the given bar properties
                         desc.Steel = standard.er().nm();
@@ -173,9 +173,9 @@ namespace BeamDetailing
 
                         if (j == 0)
                         {
-                            barType = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].rNLmb31dE as BarItem;
+                            barType = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].Bar as BarItem;
                             standard = REXDocumentData.Shear.BottomBarInfo;
-                            barShape = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].Cl6MNZXno as HookItem;
+                            barShape = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].StartHookItem as HookItem;
 
                             // search for the REX family / type with the given bar properties
                             desc.Steel = standard.er().nm();
@@ -215,9 +215,9 @@ namespace BeamDetailing
 
                         if (j == 0)
                         {
-                            barType = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].rNLmb31dE as BarItem;
+                            barType = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].Bar as BarItem;
                             standard = REXDocumentData.Shear.TopBarInfo;
-                            barShape = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].Cl6MNZXno as HookItem;
+                            barShape = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].StartHookItem as HookItem;
 
                             // search for the REX family / type with the given bar properties
                             desc.Steel = standard.er().nm();
@@ -262,8 +262,8 @@ namespace BeamDetailing
                             // The boolean is true here and false for the SpanData rows below.
                             REXDocumentData.AuxSpanData.GetDesignGeometryReinfData(i, true, out barType, out standard, out barShape);
 
-                            barType = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].rNLmb31dE as BarItem;
-                            barShape = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].Cl6MNZXno as HookItem;
+                            barType = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].Bar as BarItem;
+                            barShape = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].StartHookItem as HookItem;
 
                             // search for the REX family / type with the given bar properties
                             desc.Steel = standard.er().nm();
@@ -303,8 +303,8 @@ namespace BeamDetailing
                         {
                             REXDocumentData.SpanData.GetDesignGeometryReinfData(i, false, out barType, out standard, out barShape);
 
-                            barType = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].rNLmb31dE as BarItem;
-                            barShape = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].Cl6MNZXno as HookItem;
+                            barType = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].Bar as BarItem;
+                            barShape = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].StartHookItem as HookItem;
 
                             // search for the REX family / type with the given bar properties
                             desc.Steel = standard.er().nm();
@@ -340,9 +340,9 @@ namespace BeamDetailing
 
                     if (j == 0)
                     {
-                        barType = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].rNLmb31dE as BarItem;
+                        barType = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].Bar as BarItem;
                         standard = REXDocumentData.Concrete.MiddleStirrups;
-                        barShape = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].Cl6MNZXno as HookItem;
+                        barShape = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].StartHookItem as HookItem;
 
                         // search for the REX family / type with the given bar properties
                         desc.Steel = standard.er().nm();

@@ -416,7 +416,7 @@ namespace BeamSectionDesign
             double[] positions = new double[2];
             double[] spacings;
 
-            double diameter = this.steel.BarRecords[shrinkageParams.xJZV3yy27].LYKVC0rCp;
+            double diameter = this.steel.BarRecords[shrinkageParams.xJZV3yy27].BarDiameter;
 
             spacings = new double[1];
             spacings[0] = shrinkageParams.oyfi0f9Ml;
@@ -436,7 +436,7 @@ namespace BeamSectionDesign
             position += diameter;
 
             for (int i = 0; i < placementCount; i++)
-                position += steel.BarRecords[stirrupParams.xJZV3yy27].LYKVC0rCp;
+                position += steel.BarRecords[stirrupParams.xJZV3yy27].BarDiameter;
 
             if (geometry.ajs[0] > 0 && stirrupParams.vz > 0)
             {
@@ -504,10 +504,10 @@ namespace BeamSectionDesign
             diameters = new double[placementCount];
             for (k = 0; k < placementCount; k++)
             {
-                diameters[k] = steel.BarRecords[stirrupParams.xJZV3yy27].LYKVC0rCp;
+                diameters[k] = steel.BarRecords[stirrupParams.xJZV3yy27].BarDiameter;
             }
             if (shrinkageParams.iMPAwmTou & shrinkageParams.WhM8KlHE1)
-                diameters[diameters.Length - 1] = this.steel.BarRecords[shrinkageParams.AF1qHs1K3].LYKVC0rCp;
+                diameters[diameters.Length - 1] = this.steel.BarRecords[shrinkageParams.AF1qHs1K3].BarDiameter;
 
             result.WhM8KlHE1 = new BarGroup[placementCount][][];
             if (shrinkageParams.iMPAwmTou)
@@ -523,23 +523,23 @@ namespace BeamSectionDesign
             // Stirrups are then cut back so they stay clear of the bar hooks at the beam ends.
             if (barParams.oyfi0f9Ml[0] > 0.001)
             {
-                startInset = steel.BarRecords[barParams.AF1qHs1K3[0]].LYKVC0rCp + steel.BarRecords[barParams.AF1qHs1K3[0]].SkZqs7Jkb / 2;
+                startInset = steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter + steel.BarRecords[barParams.AF1qHs1K3[0]].BarBendDiameter / 2;
             }
             double topInset;
             if (barParams.tUPIyd25v[0] > 0.001)
             {
-                topInset = steel.BarRecords[barParams.WhM8KlHE1[0]].LYKVC0rCp + steel.BarRecords[barParams.WhM8KlHE1[0]].SkZqs7Jkb / 2;
+                topInset = steel.BarRecords[barParams.WhM8KlHE1[0]].BarDiameter + steel.BarRecords[barParams.WhM8KlHE1[0]].BarBendDiameter / 2;
                 if (startInset < topInset)
                     startInset = topInset;
             }
             double endInset = 0;
             if (barParams.NHFBIr390[0] > 0.001)
             {
-                endInset = steel.BarRecords[barParams.AF1qHs1K3[0]].LYKVC0rCp + steel.BarRecords[barParams.AF1qHs1K3[0]].SkZqs7Jkb / 2;
+                endInset = steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter + steel.BarRecords[barParams.AF1qHs1K3[0]].BarBendDiameter / 2;
             }
             if (barParams.U2ANcLx51[0] > 0.001)
             {
-                double topEndInset = steel.BarRecords[barParams.WhM8KlHE1[0]].LYKVC0rCp + steel.BarRecords[barParams.WhM8KlHE1[0]].SkZqs7Jkb / 2;
+                double topEndInset = steel.BarRecords[barParams.WhM8KlHE1[0]].BarDiameter + steel.BarRecords[barParams.WhM8KlHE1[0]].BarBendDiameter / 2;
                 if (endInset < topEndInset)
                     endInset = topEndInset;
             }
@@ -735,8 +735,8 @@ namespace BeamSectionDesign
         {
             double[] profileContour = new double[6 * 2 / 2];
 
-            double TempSectX = stirrupParams.AF1qHs1K3 + this.steel.BarRecords[stirrupParams.xJZV3yy27].LYKVC0rCp - this.steel.BarRecords[shrinkageParams.AF1qHs1K3].LYKVC0rCp;
-            double offset = 0.5 * (steel.BarRecords[shrinkageParams.AF1qHs1K3].SkZqs7Jkb + steel.BarRecords[shrinkageParams.AF1qHs1K3].LYKVC0rCp) + TempSectX;
+            double TempSectX = stirrupParams.AF1qHs1K3 + this.steel.BarRecords[stirrupParams.xJZV3yy27].BarDiameter - this.steel.BarRecords[shrinkageParams.AF1qHs1K3].BarDiameter;
+            double offset = 0.5 * (steel.BarRecords[shrinkageParams.AF1qHs1K3].BarBendDiameter + steel.BarRecords[shrinkageParams.AF1qHs1K3].BarDiameter) + TempSectX;
 
             var vertex = geometry.rTk3LnWeu;
 
@@ -762,11 +762,11 @@ namespace BeamSectionDesign
             coords.CopyPoint(profileContour, 2, vectors.Add(coords.GetPoint(geometry.iMPAwmTou, vertex), shift), 1);
 
             sectionPolygon = new SectionPolygon(profileContour, 2, false,
-                 steel.BarRecords[shrinkageParams.AF1qHs1K3].LYKVC0rCp, steel.BarRecords[shrinkageParams.AF1qHs1K3].xdQAH0pTv,
-                 TempSectX, steel.BarRecords[shrinkageParams.AF1qHs1K3].SkZqs7Jkb, steel.BarRecords[shrinkageParams.AF1qHs1K3].UoYhPEtV5, steel.BarRecords[shrinkageParams.AF1qHs1K3].oieiDr9xW, steel.BarRecords[shrinkageParams.AF1qHs1K3].lo,
+                 steel.BarRecords[shrinkageParams.AF1qHs1K3].BarDiameter, steel.BarRecords[shrinkageParams.AF1qHs1K3].SteelName,
+                 TempSectX, steel.BarRecords[shrinkageParams.AF1qHs1K3].BarBendDiameter, steel.BarRecords[shrinkageParams.AF1qHs1K3].BarHookBendDiameter, steel.BarRecords[shrinkageParams.AF1qHs1K3].StartHookDegrees, steel.BarRecords[shrinkageParams.AF1qHs1K3].EndHookDegrees,
                  shrinkageParams.AF1qHs1K3,
-                 steel.BarRecords[shrinkageParams.AF1qHs1K3].mxwHl4KSY,
-                 steel.BarRecords[shrinkageParams.AF1qHs1K3].C0ZNNIVp3);
+                 steel.BarRecords[shrinkageParams.AF1qHs1K3].StartHookLength,
+                 steel.BarRecords[shrinkageParams.AF1qHs1K3].EndHookLength);
 
             // The end section takes the slot of the last placement, which the contour builders
             // reserved by adding one to the count.
@@ -808,12 +808,12 @@ namespace BeamSectionDesign
             }
 
             sectionPolygon = new SectionPolygon(profileContour, geometry.iMPAwmTou.Length / 3 + 2, false,
-                this.steel.BarRecords[stirrupParams.xJZV3yy27].LYKVC0rCp, this.steel.BarRecords[stirrupParams.xJZV3yy27].xdQAH0pTv,
+                this.steel.BarRecords[stirrupParams.xJZV3yy27].BarDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].SteelName,
                 stirrupParams.AF1qHs1K3,
-                this.steel.BarRecords[stirrupParams.xJZV3yy27].SkZqs7Jkb, this.steel.BarRecords[stirrupParams.xJZV3yy27].UoYhPEtV5, this.steel.BarRecords[stirrupParams.xJZV3yy27].oieiDr9xW, this.steel.BarRecords[stirrupParams.xJZV3yy27].lo,
+                this.steel.BarRecords[stirrupParams.xJZV3yy27].BarBendDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].BarHookBendDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].StartHookDegrees, this.steel.BarRecords[stirrupParams.xJZV3yy27].EndHookDegrees,
                 stirrupParams.xJZV3yy27,
-                this.steel.BarRecords[stirrupParams.xJZV3yy27].mxwHl4KSY,
-                this.steel.BarRecords[stirrupParams.xJZV3yy27].C0ZNNIVp3);
+                this.steel.BarRecords[stirrupParams.xJZV3yy27].StartHookLength,
+                this.steel.BarRecords[stirrupParams.xJZV3yy27].EndHookLength);
 
             this.result.xJZV3yy27[0] = sectionPolygon.SkZqs7Jkb();
         }
@@ -835,12 +835,12 @@ namespace BeamSectionDesign
                 coords.CopyPoint(profileContour, i + 1, geometry.iMPAwmTou, i + 1);
             }
             sectionPolygon = new SectionPolygon(profileContour, geometry.iMPAwmTou.Length / 3, true,
-                this.steel.BarRecords[stirrupParams.xJZV3yy27].LYKVC0rCp, this.steel.BarRecords[stirrupParams.xJZV3yy27].xdQAH0pTv,
+                this.steel.BarRecords[stirrupParams.xJZV3yy27].BarDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].SteelName,
                 stirrupParams.AF1qHs1K3,
-                this.steel.BarRecords[stirrupParams.xJZV3yy27].SkZqs7Jkb, this.steel.BarRecords[stirrupParams.xJZV3yy27].UoYhPEtV5, this.steel.BarRecords[stirrupParams.xJZV3yy27].oieiDr9xW, this.steel.BarRecords[stirrupParams.xJZV3yy27].lo,
+                this.steel.BarRecords[stirrupParams.xJZV3yy27].BarBendDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].BarHookBendDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].StartHookDegrees, this.steel.BarRecords[stirrupParams.xJZV3yy27].EndHookDegrees,
                 stirrupParams.xJZV3yy27,
-                this.steel.BarRecords[stirrupParams.xJZV3yy27].mxwHl4KSY,
-                this.steel.BarRecords[stirrupParams.xJZV3yy27].C0ZNNIVp3);
+                this.steel.BarRecords[stirrupParams.xJZV3yy27].StartHookLength,
+                this.steel.BarRecords[stirrupParams.xJZV3yy27].EndHookLength);
 
             this.result.xJZV3yy27[0] = sectionPolygon.SkZqs7Jkb();
         }
@@ -890,7 +890,7 @@ namespace BeamSectionDesign
 
             // The shift puts the contour line half the given value plus half a stirrup diameter
             // plus cover away from the dividing edge.
-            iShift = 0.5 * stirrupParams.WhM8KlHE1 + 0.5 * steel.BarRecords[stirrupParams.xJZV3yy27].LYKVC0rCp
+            iShift = 0.5 * stirrupParams.WhM8KlHE1 + 0.5 * steel.BarRecords[stirrupParams.xJZV3yy27].BarDiameter
                      + stirrupParams.AF1qHs1K3;
 
             for (int n = 0; n < 2; n++)
@@ -919,12 +919,12 @@ namespace BeamSectionDesign
                 }
                 sectionPolygon = new SectionPolygon(profileContour, profileContour.Length / 3,
                     stirrupParams.iMPAwmTou == DesignMode.LYKVC0rCp,
-                    this.steel.BarRecords[stirrupParams.xJZV3yy27].LYKVC0rCp, this.steel.BarRecords[stirrupParams.xJZV3yy27].xdQAH0pTv,
+                    this.steel.BarRecords[stirrupParams.xJZV3yy27].BarDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].SteelName,
                     stirrupParams.AF1qHs1K3,
-                    this.steel.BarRecords[stirrupParams.xJZV3yy27].SkZqs7Jkb, this.steel.BarRecords[stirrupParams.xJZV3yy27].UoYhPEtV5, this.steel.BarRecords[stirrupParams.xJZV3yy27].oieiDr9xW, this.steel.BarRecords[stirrupParams.xJZV3yy27].lo,
+                    this.steel.BarRecords[stirrupParams.xJZV3yy27].BarBendDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].BarHookBendDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].StartHookDegrees, this.steel.BarRecords[stirrupParams.xJZV3yy27].EndHookDegrees,
                     stirrupParams.xJZV3yy27,
-                    this.steel.BarRecords[stirrupParams.xJZV3yy27].mxwHl4KSY,
-                    this.steel.BarRecords[stirrupParams.xJZV3yy27].C0ZNNIVp3);
+                    this.steel.BarRecords[stirrupParams.xJZV3yy27].StartHookLength,
+                    this.steel.BarRecords[stirrupParams.xJZV3yy27].EndHookLength);
 
                 this.result.xJZV3yy27[n] = sectionPolygon.SkZqs7Jkb();
             }
@@ -1068,18 +1068,18 @@ namespace BeamSectionDesign
                 case DesignMode.xdQAH0pTv:
                     num = solver.jbspHMLw5(ref startPoint, ref direction, ref normalVector,
                         ref leftVector, result.xJZV3yy27[0], barCounts,
-                      steel.BarRecords[barParams.AF1qHs1K3[0]].LYKVC0rCp);
+                      steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter);
                     break;
 
                 case DesignMode.UoYhPEtV5:
                     num = solver.EjqDPSdW5(ref startPoint, ref direction, ref normalVector,
                         ref leftVector, result.xJZV3yy27[0], barCounts,
-                        steel.BarRecords[barParams.AF1qHs1K3[0]].LYKVC0rCp, true);
+                        steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter, true);
                     break;
 
                 default:
                     num = solver.QDMWQDanu(ref startPoint, ref direction, ref normalVector, ref leftVector,
-                        ref groupNums, result.xJZV3yy27, stirrupParams.iMPAwmTou, barCounts, geometry.xqS5aOyWg, steel.BarRecords[barParams.AF1qHs1K3[0]].LYKVC0rCp);
+                        ref groupNums, result.xJZV3yy27, stirrupParams.iMPAwmTou, barCounts, geometry.xqS5aOyWg, steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter);
                     break;
             }
 
@@ -1136,7 +1136,7 @@ namespace BeamSectionDesign
             int[] barCounts = new int[] { 2 };
 
             solver.oieiDr9xW(ref points, ref directions, this.result.QsCcUMqw8[0],
-              barCounts, steel.BarRecords[shrinkageParams.xJZV3yy27].LYKVC0rCp);
+              barCounts, steel.BarRecords[shrinkageParams.xJZV3yy27].BarDiameter);
         }
 
         void BuildBars(double[][] startPoints, double[][] directions, double[][] firstPoints, double[][] firstDirections,
@@ -1176,23 +1176,23 @@ namespace BeamSectionDesign
 
             point = vectors.Add(coords.GetPoint(startPoints[travZ], startPoints[travZ].Length / 3),
               vectors.Scale(coords.GetPoint(directions[travZ], startPoints[travZ].Length / 3),
-              0.5 * (steel.BarRecords[barParams.WhM8KlHE1[0]].LYKVC0rCp - steel.BarRecords[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+              0.5 * (steel.BarRecords[barParams.WhM8KlHE1[0]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
             double topLastX = point[0];
 
             point = vectors.Add(coords.GetPoint(startPoints[travZ], 1),
               vectors.Scale(coords.GetPoint(directions[travZ], 1),
-              0.5 * (steel.BarRecords[barParams.WhM8KlHE1[0]].LYKVC0rCp - steel.BarRecords[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+              0.5 * (steel.BarRecords[barParams.WhM8KlHE1[0]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
             double topFirstX = point[0];
 
             ReinforcementPattern pattern = null;
 
             if (stirrupParams.iMPAwmTou == DesignMode.LYKVC0rCp)
             {
-                double bendSize = this.steel.BarRecords[barParams.WhM8KlHE1[0]].SkZqs7Jkb;
-                double diameter = this.steel.BarRecords[barParams.WhM8KlHE1[0]].LYKVC0rCp;
+                double bendSize = this.steel.BarRecords[barParams.WhM8KlHE1[0]].BarBendDiameter;
+                double diameter = this.steel.BarRecords[barParams.WhM8KlHE1[0]].BarDiameter;
                 // The inset is 0.9 times the top diameter plus the bend size, minus the bend size
                 // less the bottom diameter times cos 45°.
-                double inset = 0.9 * (diameter + bendSize - (bendSize - this.steel.BarRecords[barParams.AF1qHs1K3[0]].LYKVC0rCp) * Math.Cos(Math.PI / 4));
+                double inset = 0.9 * (diameter + bendSize - (bendSize - this.steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter) * Math.Cos(Math.PI / 4));
 
                 double[] leftLimits = new double[] { coords.MinX(result.xJZV3yy27[0].ls) + inset,
                                                      coords.MinX(result.xJZV3yy27[1].ls) + inset };
@@ -1318,12 +1318,12 @@ namespace BeamSectionDesign
 
                 point = vectors.Add(coords.GetPoint(startPoints[travZ], firstTop + 1),
                   vectors.Scale(coords.GetPoint(directions[travZ], firstTop + 1),
-                  0.5 * (steel.BarRecords[barParams.WhM8KlHE1[0]].LYKVC0rCp - steel.BarRecords[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                  0.5 * (steel.BarRecords[barParams.WhM8KlHE1[0]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
                 double topInnerFirstX = point[0];
 
                 point = vectors.Add(coords.GetPoint(startPoints[travZ], lastTop + 1),
                   vectors.Scale(coords.GetPoint(directions[travZ], lastTop + 1),
-                  0.5 * (steel.BarRecords[barParams.WhM8KlHE1[0]].LYKVC0rCp - steel.BarRecords[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                  0.5 * (steel.BarRecords[barParams.WhM8KlHE1[0]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
                 double topInnerLastX = point[0];
 
                 pattern = new ReinforcementPattern(
@@ -1354,8 +1354,8 @@ namespace BeamSectionDesign
             pattern.imKueV8TW = result.tUPIyd25v;
 
             pattern.d7Kpq8C2T(stirrupParams.AF1qHs1K3);
-            pattern.rc(steel.BarRecords[stirrupParams.xJZV3yy27].LYKVC0rCp);
-            pattern.BslSVTXOC(steel.BarRecords[stirrupParams.xJZV3yy27].SkZqs7Jkb);
+            pattern.rc(steel.BarRecords[stirrupParams.xJZV3yy27].BarDiameter);
+            pattern.BslSVTXOC(steel.BarRecords[stirrupParams.xJZV3yy27].BarBendDiameter);
 
             // longitudinal bars of every span
             for (int span = 0; span < spanCount; span++)
@@ -1383,7 +1383,7 @@ namespace BeamSectionDesign
                 {
                     if (span == 0)
                     {
-                        startOffset = 0.5 * steel.BarRecords[barParams.AF1qHs1K3[span]].LYKVC0rCp;
+                        startOffset = 0.5 * steel.BarRecords[barParams.AF1qHs1K3[span]].BarDiameter;
                     }
                     else
                     {
@@ -1394,7 +1394,7 @@ namespace BeamSectionDesign
                 {
                     if (span == spanCount - 1)
                     {
-                        endOffset = 0.5 * steel.BarRecords[barParams.AF1qHs1K3[span]].LYKVC0rCp;
+                        endOffset = 0.5 * steel.BarRecords[barParams.AF1qHs1K3[span]].BarDiameter;
                     }
                     else
                     {
@@ -1402,11 +1402,11 @@ namespace BeamSectionDesign
                     }
                 }
 
-                double barDiameter = steel.BarRecords[barParams.AF1qHs1K3[span]].LYKVC0rCp;
+                double barDiameter = steel.BarRecords[barParams.AF1qHs1K3[span]].BarDiameter;
 
                 pattern.xJZV3yy27(barDiameter, start + startOffset, end - endOffset);
                 // The top run is set one bar diameter shorter at both ends than the bottom run.
-                pattern.AF1qHs1K3(steel.BarRecords[barParams.WhM8KlHE1[span]].LYKVC0rCp, start + startOffset + barDiameter, end - endOffset - barDiameter);
+                pattern.AF1qHs1K3(steel.BarRecords[barParams.WhM8KlHE1[span]].BarDiameter, start + startOffset + barDiameter, end - endOffset - barDiameter);
             }
 
             // bars of the stirrup groups at the supports
@@ -1437,20 +1437,20 @@ namespace BeamSectionDesign
 
                     if (group == 0 && barParams.xqS5aOyWg[group] > 0)
                     {
-                        startOffset = 0.5 * steel.BarRecords[barParams.x0hHpooSn[group]].LYKVC0rCp;
+                        startOffset = 0.5 * steel.BarRecords[barParams.x0hHpooSn[group]].BarDiameter;
                     }
                     if (group == geometry.sVxyBULnK && barParams.bObOudlt4[group] > 0)
                     {
                         // At the last support this offset is a full diameter, while the second
                         // group below uses half.
-                        endOffset = steel.BarRecords[barParams.x0hHpooSn[group]].LYKVC0rCp;
+                        endOffset = steel.BarRecords[barParams.x0hHpooSn[group]].BarDiameter;
                     }
                     for (int bar = 0; bar < count; bar++)
                     {
                         direction = coords.GetPoint(firstDirections[group], bar + 1);
                         point = vectors.Add(coords.GetPoint(firstPoints[group], bar + 1),
-                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.x0hHpooSn[group]].LYKVC0rCp - steel.BarRecords[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
-                        pattern.oyfi0f9Ml(RebarType.x0hHpooSn, steel.BarRecords[barParams.x0hHpooSn[group]].LYKVC0rCp,
+                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.x0hHpooSn[group]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
+                        pattern.oyfi0f9Ml(RebarType.x0hHpooSn, steel.BarRecords[barParams.x0hHpooSn[group]].BarDiameter,
                           start + startOffset, end - endOffset, coords.GetPointX(point, 1), coords.GetPointY(point, 1));
                     }
                 }
@@ -1477,18 +1477,18 @@ namespace BeamSectionDesign
 
                     if (group == 0 && barParams.rTk3LnWeu[group] > 0)
                     {
-                        startOffset = 0.5 * steel.BarRecords[barParams.aix[group]].LYKVC0rCp;
+                        startOffset = 0.5 * steel.BarRecords[barParams.aix[group]].BarDiameter;
                     }
                     if (group == geometry.sVxyBULnK && barParams.bqnklV84m[group] > 0)
                     {
-                        endOffset = 0.5 * steel.BarRecords[barParams.aix[group]].LYKVC0rCp;
+                        endOffset = 0.5 * steel.BarRecords[barParams.aix[group]].BarDiameter;
                     }
                     for (int bar = 0; bar < count; bar++)
                     {
                         direction = coords.GetPoint(secondDirections[group], bar + 1);
                         point = vectors.Add(coords.GetPoint(secondPoints[group], bar + 1),
-                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.aix[group]].LYKVC0rCp - steel.BarRecords[barParams.WhM8KlHE1[0]].LYKVC0rCp)));
-                        pattern.WhM8KlHE1(RebarType.tUPIyd25v, steel.BarRecords[barParams.aix[group]].LYKVC0rCp,
+                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.aix[group]].BarDiameter - steel.BarRecords[barParams.WhM8KlHE1[0]].BarDiameter)));
+                        pattern.WhM8KlHE1(RebarType.tUPIyd25v, steel.BarRecords[barParams.aix[group]].BarDiameter,
                           start + startOffset, end - endOffset, coords.GetPointX(point, 1), coords.GetPointY(point, 1));
                     }
                 }
@@ -1510,9 +1510,9 @@ namespace BeamSectionDesign
                     {
                         direction = coords.GetPoint(middleDirections[intermediateStart + span], bar + 1);
                         point = vectors.Add(coords.GetPoint(middlePoints[intermediateStart + span], bar + 1),
-                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.aix[intermediateStart + span]].LYKVC0rCp
-                          - steel.BarRecords[barParams.aix[0]].LYKVC0rCp)));
-                        pattern.WhM8KlHE1(RebarType.NHFBIr390, steel.BarRecords[barParams.aix[intermediateStart + span]].LYKVC0rCp,
+                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.aix[intermediateStart + span]].BarDiameter
+                          - steel.BarRecords[barParams.aix[0]].BarDiameter)));
+                        pattern.WhM8KlHE1(RebarType.NHFBIr390, steel.BarRecords[barParams.aix[intermediateStart + span]].BarDiameter,
                           start, end, coords.GetPointX(point, 1), coords.GetPointY(point, 1));
                     }
                 }
@@ -1530,14 +1530,14 @@ namespace BeamSectionDesign
                 {
                     point = vectors.Add(coords.GetPoint(startPoints[travE], k + 1),
                       vectors.Scale(coords.GetPoint(directions[travE], k + 1),
-                      0.5 * (steel.BarRecords[barParams.AF1qHs1K3[span]].LYKVC0rCp - steel.BarRecords[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                      0.5 * (steel.BarRecords[barParams.AF1qHs1K3[span]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
                     coords.CopyPoint(startPoints[travE], k + 1, point, 1);
                 }
                 for (int k = 0; k < startPoints[travZ].Length / 3; k++)
                 {
                     point = vectors.Add(coords.GetPoint(startPoints[travZ], k + 1),
                       vectors.Scale(coords.GetPoint(directions[travZ], k + 1),
-                      0.5 * (steel.BarRecords[barParams.WhM8KlHE1[span]].LYKVC0rCp - steel.BarRecords[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                      0.5 * (steel.BarRecords[barParams.WhM8KlHE1[span]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
                     coords.CopyPoint(startPoints[travZ], k + 1, point, 1);
                 }
                 if (span > 0)
@@ -1571,7 +1571,7 @@ namespace BeamSectionDesign
                         shift = 1;
                         hasStart = true;
                         segment = new double[9];
-                        startOffset = 0.5 * steel.BarRecords[barParams.AF1qHs1K3[span]].LYKVC0rCp;
+                        startOffset = 0.5 * steel.BarRecords[barParams.AF1qHs1K3[span]].BarDiameter;
                     }
                     else
                     {
@@ -1584,7 +1584,7 @@ namespace BeamSectionDesign
                     {
                         hasEnd = true;
                         segment = new double[9];
-                        endOffset = 0.5 * steel.BarRecords[barParams.AF1qHs1K3[span]].LYKVC0rCp;
+                        endOffset = 0.5 * steel.BarRecords[barParams.AF1qHs1K3[span]].BarDiameter;
                     }
                     else
                     {
@@ -1634,11 +1634,11 @@ namespace BeamSectionDesign
                     }
                     segmentBuilder = new RebarSegmentBuilder(
                       segment, direction, startDirection, endDirection, 2 + (hasStart ? 1 : 0) + (hasEnd ? 1 : 0),
-                      steel.BarRecords[barParams.AF1qHs1K3[span]].oieiDr9xW, steel.BarRecords[barParams.AF1qHs1K3[span]].lo,
-                      steel.BarRecords[barParams.AF1qHs1K3[span]].LYKVC0rCp, steel.BarRecords[barParams.AF1qHs1K3[span]].xdQAH0pTv,
-                      steel.BarRecords[barParams.AF1qHs1K3[span]].SkZqs7Jkb, steel.BarRecords[barParams.AF1qHs1K3[span]].UoYhPEtV5, barParams.AF1qHs1K3[span],
-                      steel.BarRecords[barParams.AF1qHs1K3[span]].mxwHl4KSY,
-                      steel.BarRecords[barParams.AF1qHs1K3[span]].C0ZNNIVp3);
+                      steel.BarRecords[barParams.AF1qHs1K3[span]].StartHookDegrees, steel.BarRecords[barParams.AF1qHs1K3[span]].EndHookDegrees,
+                      steel.BarRecords[barParams.AF1qHs1K3[span]].BarDiameter, steel.BarRecords[barParams.AF1qHs1K3[span]].SteelName,
+                      steel.BarRecords[barParams.AF1qHs1K3[span]].BarBendDiameter, steel.BarRecords[barParams.AF1qHs1K3[span]].BarHookBendDiameter, barParams.AF1qHs1K3[span],
+                      steel.BarRecords[barParams.AF1qHs1K3[span]].StartHookLength,
+                      steel.BarRecords[barParams.AF1qHs1K3[span]].EndHookLength);
                     result.NHFBIr390[span][bar] = segmentBuilder.xdQAH0pTv();
                 }
 
@@ -1657,7 +1657,7 @@ namespace BeamSectionDesign
                         shift = 1;
                         hasEnd = true;
                         segment = new double[9];
-                        endOffset = 0.5 * steel.BarRecords[barParams.WhM8KlHE1[span]].LYKVC0rCp;
+                        endOffset = 0.5 * steel.BarRecords[barParams.WhM8KlHE1[span]].BarDiameter;
                     }
                     else
                     {
@@ -1670,7 +1670,7 @@ namespace BeamSectionDesign
                     {
                         hasStart = true;
                         segment = new double[9];
-                        startOffset = 0.5 * steel.BarRecords[barParams.WhM8KlHE1[span]].LYKVC0rCp;
+                        startOffset = 0.5 * steel.BarRecords[barParams.WhM8KlHE1[span]].BarDiameter;
                     }
                     else
                     {
@@ -1723,11 +1723,11 @@ namespace BeamSectionDesign
                     }
                     segmentBuilder = new RebarSegmentBuilder(
                       segment, direction, startDirection, endDirection, 2 + (hasStart ? 1 : 0) + (hasEnd ? 1 : 0),
-                      steel.BarRecords[barParams.WhM8KlHE1[span]].oieiDr9xW, steel.BarRecords[barParams.WhM8KlHE1[span]].lo,
-                      steel.BarRecords[barParams.WhM8KlHE1[span]].LYKVC0rCp, steel.BarRecords[barParams.WhM8KlHE1[span]].xdQAH0pTv,
-                      steel.BarRecords[barParams.WhM8KlHE1[span]].SkZqs7Jkb, steel.BarRecords[barParams.WhM8KlHE1[span]].UoYhPEtV5, barParams.WhM8KlHE1[span],
-                      steel.BarRecords[barParams.WhM8KlHE1[span]].mxwHl4KSY,
-                      steel.BarRecords[barParams.WhM8KlHE1[span]].C0ZNNIVp3);
+                      steel.BarRecords[barParams.WhM8KlHE1[span]].StartHookDegrees, steel.BarRecords[barParams.WhM8KlHE1[span]].EndHookDegrees,
+                      steel.BarRecords[barParams.WhM8KlHE1[span]].BarDiameter, steel.BarRecords[barParams.WhM8KlHE1[span]].SteelName,
+                      steel.BarRecords[barParams.WhM8KlHE1[span]].BarBendDiameter, steel.BarRecords[barParams.WhM8KlHE1[span]].BarHookBendDiameter, barParams.WhM8KlHE1[span],
+                      steel.BarRecords[barParams.WhM8KlHE1[span]].StartHookLength,
+                      steel.BarRecords[barParams.WhM8KlHE1[span]].EndHookLength);
                     result.U2ANcLx51[span][bar] = segmentBuilder.xdQAH0pTv();
                 }
             }
@@ -1747,7 +1747,7 @@ namespace BeamSectionDesign
                         coords.CopyPoint(otherDirections, otherCount, directions[side], k);
                         point = vectors.Add(coords.GetPoint(startPoints[side], k),
                           vectors.Scale(coords.GetPoint(directions[side], k),
-                          0.5 * (steel.BarRecords[barParams.D7E1l1TmC].LYKVC0rCp - steel.BarRecords[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                          0.5 * (steel.BarRecords[barParams.D7E1l1TmC].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
                         coords.CopyPoint(otherPoints, otherCount, point, 1);
                     }
                 }
@@ -1764,11 +1764,11 @@ namespace BeamSectionDesign
                     direction = coords.GetPoint(otherDirections, bar + 1);
                     segmentBuilder = new RebarSegmentBuilder(
                       segment, direction, direction, direction, 2,
-                      steel.BarRecords[barParams.D7E1l1TmC].oieiDr9xW, steel.BarRecords[barParams.D7E1l1TmC].lo,
-                      steel.BarRecords[barParams.D7E1l1TmC].LYKVC0rCp, steel.BarRecords[barParams.D7E1l1TmC].xdQAH0pTv,
-                      steel.BarRecords[barParams.D7E1l1TmC].SkZqs7Jkb, steel.BarRecords[barParams.D7E1l1TmC].UoYhPEtV5, barParams.D7E1l1TmC,
-                      steel.BarRecords[barParams.D7E1l1TmC].mxwHl4KSY,
-                      steel.BarRecords[barParams.D7E1l1TmC].C0ZNNIVp3);
+                      steel.BarRecords[barParams.D7E1l1TmC].StartHookDegrees, steel.BarRecords[barParams.D7E1l1TmC].EndHookDegrees,
+                      steel.BarRecords[barParams.D7E1l1TmC].BarDiameter, steel.BarRecords[barParams.D7E1l1TmC].SteelName,
+                      steel.BarRecords[barParams.D7E1l1TmC].BarBendDiameter, steel.BarRecords[barParams.D7E1l1TmC].BarHookBendDiameter, barParams.D7E1l1TmC,
+                      steel.BarRecords[barParams.D7E1l1TmC].StartHookLength,
+                      steel.BarRecords[barParams.D7E1l1TmC].EndHookLength);
                     result.x0hHpooSn[bar] = segmentBuilder.xdQAH0pTv();
                 }
             }
@@ -1787,11 +1787,11 @@ namespace BeamSectionDesign
                     direction = coords.GetPoint(endDirections, bar + 1);
                     segmentBuilder = new RebarSegmentBuilder(
                       segment, direction, direction, direction, 2,
-                      steel.BarRecords[shrinkageParams.xJZV3yy27].oieiDr9xW, steel.BarRecords[shrinkageParams.xJZV3yy27].lo,
-                      steel.BarRecords[shrinkageParams.xJZV3yy27].LYKVC0rCp, steel.BarRecords[shrinkageParams.xJZV3yy27].xdQAH0pTv,
-                      steel.BarRecords[shrinkageParams.xJZV3yy27].SkZqs7Jkb, steel.BarRecords[shrinkageParams.xJZV3yy27].UoYhPEtV5, shrinkageParams.xJZV3yy27,
-                      steel.BarRecords[shrinkageParams.xJZV3yy27].mxwHl4KSY,
-                      steel.BarRecords[shrinkageParams.xJZV3yy27].C0ZNNIVp3);
+                      steel.BarRecords[shrinkageParams.xJZV3yy27].StartHookDegrees, steel.BarRecords[shrinkageParams.xJZV3yy27].EndHookDegrees,
+                      steel.BarRecords[shrinkageParams.xJZV3yy27].BarDiameter, steel.BarRecords[shrinkageParams.xJZV3yy27].SteelName,
+                      steel.BarRecords[shrinkageParams.xJZV3yy27].BarBendDiameter, steel.BarRecords[shrinkageParams.xJZV3yy27].BarHookBendDiameter, shrinkageParams.xJZV3yy27,
+                      steel.BarRecords[shrinkageParams.xJZV3yy27].StartHookLength,
+                      steel.BarRecords[shrinkageParams.xJZV3yy27].EndHookLength);
                     result.D7E1l1TmC[bar] = segmentBuilder.xdQAH0pTv();
                 }
             }
@@ -1837,13 +1837,13 @@ namespace BeamSectionDesign
                         shift = 1;
                         hasHook = true;
                         hookLength = barParams.xqS5aOyWg[group];
-                        startOffset = 0.5 * steel.BarRecords[barParams.x0hHpooSn[group]].LYKVC0rCp;
+                        startOffset = 0.5 * steel.BarRecords[barParams.x0hHpooSn[group]].BarDiameter;
                     }
                     if (group == geometry.sVxyBULnK && barParams.bObOudlt4[group] > 0)
                     {
                         hasHook = true;
                         hookLength = barParams.bObOudlt4[group];
-                        endOffset = 0.5 * steel.BarRecords[barParams.x0hHpooSn[group]].LYKVC0rCp;
+                        endOffset = 0.5 * steel.BarRecords[barParams.x0hHpooSn[group]].BarDiameter;
                     }
 
                     if (hasHook)
@@ -1857,7 +1857,7 @@ namespace BeamSectionDesign
                         direction.CopyTo(endDirection, 0);
 
                         point = vectors.Add(coords.GetPoint(firstPoints[group], bar + 1),
-                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.x0hHpooSn[group]].LYKVC0rCp - steel.BarRecords[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.x0hHpooSn[group]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
                         coords.SetPoint(segment, 1 + shift, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
                                  baseZ + start + startOffset);
                         coords.SetPoint(segment, 2 + shift, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
@@ -1890,11 +1890,11 @@ namespace BeamSectionDesign
 
                         segmentBuilder = new RebarSegmentBuilder(
                           segment, direction, startDirection, endDirection, 2 + (hasHook ? 1 : 0),
-                          steel.BarRecords[barParams.x0hHpooSn[group]].oieiDr9xW, steel.BarRecords[barParams.x0hHpooSn[group]].lo,
-                          steel.BarRecords[barParams.x0hHpooSn[group]].LYKVC0rCp, steel.BarRecords[barParams.x0hHpooSn[group]].xdQAH0pTv,
-                          steel.BarRecords[barParams.x0hHpooSn[group]].SkZqs7Jkb, steel.BarRecords[barParams.x0hHpooSn[group]].UoYhPEtV5, barParams.x0hHpooSn[group],
-                          steel.BarRecords[barParams.x0hHpooSn[group]].mxwHl4KSY,
-                          steel.BarRecords[barParams.x0hHpooSn[group]].C0ZNNIVp3);
+                          steel.BarRecords[barParams.x0hHpooSn[group]].StartHookDegrees, steel.BarRecords[barParams.x0hHpooSn[group]].EndHookDegrees,
+                          steel.BarRecords[barParams.x0hHpooSn[group]].BarDiameter, steel.BarRecords[barParams.x0hHpooSn[group]].SteelName,
+                          steel.BarRecords[barParams.x0hHpooSn[group]].BarBendDiameter, steel.BarRecords[barParams.x0hHpooSn[group]].BarHookBendDiameter, barParams.x0hHpooSn[group],
+                          steel.BarRecords[barParams.x0hHpooSn[group]].StartHookLength,
+                          steel.BarRecords[barParams.x0hHpooSn[group]].EndHookLength);
 
                         result.xqS5aOyWg[group][bar] = segmentBuilder.xdQAH0pTv();
                     }
@@ -1930,13 +1930,13 @@ namespace BeamSectionDesign
                         shift = 1;
                         hasHook = true;
                         hookLength = barParams.rTk3LnWeu[group];
-                        startOffset = 0.5 * steel.BarRecords[barParams.aix[group]].LYKVC0rCp;
+                        startOffset = 0.5 * steel.BarRecords[barParams.aix[group]].BarDiameter;
                     }
                     if (group == geometry.sVxyBULnK && barParams.bqnklV84m[group] > 0)
                     {
                         hasHook = true;
                         hookLength = barParams.bqnklV84m[group];
-                        endOffset = 0.5 * steel.BarRecords[barParams.aix[group]].LYKVC0rCp;
+                        endOffset = 0.5 * steel.BarRecords[barParams.aix[group]].BarDiameter;
                     }
 
                     if (hasHook)
@@ -1950,7 +1950,7 @@ namespace BeamSectionDesign
                         direction.CopyTo(endDirection, 0);
 
                         point = vectors.Add(coords.GetPoint(secondPoints[group], bar + 1),
-                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.aix[group]].LYKVC0rCp - steel.BarRecords[barParams.AF1qHs1K3[0]].LYKVC0rCp)));
+                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.aix[group]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
                         coords.SetPoint(segment, 1 + shift, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
                                  baseZ + start + startOffset);
                         coords.SetPoint(segment, 2 + shift, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
@@ -1982,10 +1982,10 @@ namespace BeamSectionDesign
 
                         segmentBuilder = new RebarSegmentBuilder(
                           segment, direction, endDirection, startDirection, 2 + (hasHook ? 1 : 0),
-                          steel.BarRecords[barParams.aix[group]].lo, steel.BarRecords[barParams.aix[group]].oieiDr9xW,
-                          steel.BarRecords[barParams.aix[group]].LYKVC0rCp, steel.BarRecords[barParams.aix[group]].xdQAH0pTv,
-                          steel.BarRecords[barParams.aix[group]].SkZqs7Jkb, steel.BarRecords[barParams.aix[group]].UoYhPEtV5, barParams.aix[group],
-                          steel.BarRecords[barParams.aix[group]].C0ZNNIVp3, steel.BarRecords[barParams.aix[group]].mxwHl4KSY);
+                          steel.BarRecords[barParams.aix[group]].EndHookDegrees, steel.BarRecords[barParams.aix[group]].StartHookDegrees,
+                          steel.BarRecords[barParams.aix[group]].BarDiameter, steel.BarRecords[barParams.aix[group]].SteelName,
+                          steel.BarRecords[barParams.aix[group]].BarBendDiameter, steel.BarRecords[barParams.aix[group]].BarHookBendDiameter, barParams.aix[group],
+                          steel.BarRecords[barParams.aix[group]].EndHookLength, steel.BarRecords[barParams.aix[group]].StartHookLength);
 
                         result.bObOudlt4[group][bar] = segmentBuilder.xdQAH0pTv();
                     }
@@ -2008,8 +2008,8 @@ namespace BeamSectionDesign
                     {
                         direction = coords.GetPoint(middleDirections[intermediateStart + span], bar + 1);
                         point = vectors.Add(coords.GetPoint(middlePoints[intermediateStart + span], bar + 1),
-                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.aix[intermediateStart + span]].LYKVC0rCp
-                          - steel.BarRecords[barParams.aix[0]].LYKVC0rCp)));
+                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.aix[intermediateStart + span]].BarDiameter
+                          - steel.BarRecords[barParams.aix[0]].BarDiameter)));
                         coords.SetPoint(segment, 1, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
                                  baseZ + start);
                         coords.SetPoint(segment, 2, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
@@ -2024,11 +2024,11 @@ namespace BeamSectionDesign
 
                         segmentBuilder = new RebarSegmentBuilder(
                           segment, direction, direction, direction, 2,
-                          steel.BarRecords[barParams.aix[intermediateStart + span]].lo, steel.BarRecords[barParams.aix[intermediateStart + span]].oieiDr9xW,
-                          steel.BarRecords[barParams.aix[intermediateStart + span]].LYKVC0rCp, steel.BarRecords[barParams.aix[intermediateStart + span]].xdQAH0pTv,
-                          steel.BarRecords[barParams.aix[intermediateStart + span]].SkZqs7Jkb, steel.BarRecords[barParams.aix[intermediateStart + span]].UoYhPEtV5, barParams.aix[intermediateStart + span],
-                          steel.BarRecords[barParams.aix[intermediateStart + span]].C0ZNNIVp3,
-                          steel.BarRecords[barParams.aix[intermediateStart + span]].mxwHl4KSY);
+                          steel.BarRecords[barParams.aix[intermediateStart + span]].EndHookDegrees, steel.BarRecords[barParams.aix[intermediateStart + span]].StartHookDegrees,
+                          steel.BarRecords[barParams.aix[intermediateStart + span]].BarDiameter, steel.BarRecords[barParams.aix[intermediateStart + span]].SteelName,
+                          steel.BarRecords[barParams.aix[intermediateStart + span]].BarBendDiameter, steel.BarRecords[barParams.aix[intermediateStart + span]].BarHookBendDiameter, barParams.aix[intermediateStart + span],
+                          steel.BarRecords[barParams.aix[intermediateStart + span]].EndHookLength,
+                          steel.BarRecords[barParams.aix[intermediateStart + span]].StartHookLength);
 
                         result.bObOudlt4[intermediateStart + span][bar] = segmentBuilder.xdQAH0pTv();
                     }

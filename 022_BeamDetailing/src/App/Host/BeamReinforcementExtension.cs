@@ -901,8 +901,8 @@ namespace App.Host
                                             }
                                     }
 
-                                    barItem = steelParams.BarRecords[hookData.FsuY0qLRk].rNLmb31dE as BarItems.BarItem;
-                                    hook = steelParams.BarRecords[hookData.FsuY0qLRk].Cl6MNZXno as RebarHooks.HookItem;
+                                    barItem = steelParams.BarRecords[hookData.FsuY0qLRk].Bar as BarItems.BarItem;
+                                    hook = steelParams.BarRecords[hookData.FsuY0qLRk].StartHookItem as RebarHooks.HookItem;
                                     description.Steel = material.er().nm();
                                     description.BarSize = barItem.GetKey();
                                     REXFamilyType family = converter.GetFamily(description, EElementType.I_ET_RebarBarType, EMaterial.I_MAT_REINFORCING_STEEL, ECategoryType.I_CT_REBAR);
@@ -975,8 +975,8 @@ namespace App.Host
                                     }
                             }
 
-                            barItem = steelParams.BarRecords[placement.mjGxX9gfX].rNLmb31dE as BarItems.BarItem;
-                            hook = steelParams.BarRecords[placement.mjGxX9gfX].Cl6MNZXno as RebarHooks.HookItem;
+                            barItem = steelParams.BarRecords[placement.mjGxX9gfX].Bar as BarItems.BarItem;
+                            hook = steelParams.BarRecords[placement.mjGxX9gfX].StartHookItem as RebarHooks.HookItem;
                             description.Steel = material.er().nm();
                             description.BarSize = barItem.GetKey();
                             REXFamilyType family = converter.GetFamily(description, EElementType.I_ET_RebarBarType, EMaterial.I_MAT_REINFORCING_STEEL, ECategoryType.I_CT_REBAR);
@@ -1591,29 +1591,29 @@ namespace App.Host
         private BarNorms.BarNormResult CreateBarNormResult(string steelName, BarItems.BarItem bar, RebarHooks.HookItem startHook, RebarHooks.HookItem endHook, ref BarDatabases.BarDatabaseAccess database)
         {
             BarNorms.BarNormResult result = default(BarNorms.BarNormResult);
-            result.LYKVC0rCp = bar.GetDiameter();
+            result.BarDiameter = bar.GetDiameter();
             if (null != startHook)
             {
-                result.oieiDr9xW = AngleConversion.AngleConverter.ToDegrees(startHook.nt());
+                result.StartHookDegrees = AngleConversion.AngleConverter.ToDegrees(startHook.nt());
             }
 
             if (null != endHook)
             {
-                result.lo = AngleConversion.AngleConverter.ToDegrees(endHook.nt());
+                result.EndHookDegrees = AngleConversion.AngleConverter.ToDegrees(endHook.nt());
             }
 
-            result.xdQAH0pTv = steelName;
-            result.rNLmb31dE = bar;
-            result.Cl6MNZXno = startHook;
-            result.RjVu2Cc5d = endHook;
-            int steelIndex = FindSteelIndex(result.xdQAH0pTv, ref database);
+            result.SteelName = steelName;
+            result.Bar = bar;
+            result.StartHookItem = startHook;
+            result.EndHookItem = endHook;
+            int steelIndex = FindSteelIndex(result.SteelName, ref database);
             // The surface type is read from the first diameter of the grade, so every size of that
             // grade is assumed to share it.
             bool isRibbed = 0 == ((IBarNormDbAccess)database.SteelDb).GetSteelDiam_IsPlain(steelIndex, 0);
-            result.UoYhPEtV5 = database.GetBendLength(result.xdQAH0pTv, isRibbed, result.LYKVC0rCp, result.oieiDr9xW);
-            result.SkZqs7Jkb = database.GetBendLength(result.xdQAH0pTv, isRibbed, result.LYKVC0rCp, result.oieiDr9xW);
-            result.mxwHl4KSY = database.GetHookLength(result.xdQAH0pTv, isRibbed, result.LYKVC0rCp, result.oieiDr9xW);
-            result.C0ZNNIVp3 = database.GetHookLength(result.xdQAH0pTv, isRibbed, result.LYKVC0rCp, result.lo);
+            result.BarHookBendDiameter = database.GetBendLength(result.SteelName, isRibbed, result.BarDiameter, result.StartHookDegrees);
+            result.BarBendDiameter = database.GetBendLength(result.SteelName, isRibbed, result.BarDiameter, result.StartHookDegrees);
+            result.StartHookLength = database.GetHookLength(result.SteelName, isRibbed, result.BarDiameter, result.StartHookDegrees);
+            result.EndHookLength = database.GetHookLength(result.SteelName, isRibbed, result.BarDiameter, result.EndHookDegrees);
             return result;
         }
 
