@@ -1586,8 +1586,8 @@ namespace BeamReinforcement2
 				arBarParam.Clear();
 				arBarParam.Add("ID", arRnfBarTop[i].ID);
 				// The segment label goes only on the first top group, and only when its entry in
-				// arParBar.oyfi0f9Ml is positive.
-				segmentNumber = (i == 0 && arParBar.oyfi0f9Ml[i] > 0) ? 1 : 0;
+				// arParBar.BottomBarStartOffsets is positive.
+				segmentNumber = (i == 0 && arParBar.BottomBarStartOffsets[i] > 0) ? 1 : 0;
 				arBarParam.Add("SEGMENTNUMBER", segmentNumber);
 				arBarParam.Add("SEGMENTPOSITION", segmentPosition);
 				managerIndex = FindDescriptionManager(arRnfBarTop[i].ID, segmentPosition, segmentNumber, true, out side);
@@ -1616,8 +1616,8 @@ namespace BeamReinforcement2
 				arBarParam.Clear();
 				arBarParam.Add("ID", arRnfBarBot[i].ID);
 				// The segment label goes only on the last bottom group, and only when its entry in
-				// arParBar.U2ANcLx51 is positive.
-				segmentNumber = (i == arRnfBarBot.Length - 1 && arParBar.U2ANcLx51[i] > 0) ? 1 : 0;
+				// arParBar.TopBarEndOffsets is positive.
+				segmentNumber = (i == arRnfBarBot.Length - 1 && arParBar.TopBarEndOffsets[i] > 0) ? 1 : 0;
 				arBarParam.Add("SEGMENTNUMBER", segmentNumber);
 				arBarParam.Add("SEGMENTPOSITION", segmentPosition);
 				managerIndex = FindDescriptionManager(arRnfBarBot[i].ID, segmentPosition, segmentNumber, false, out side);
@@ -1659,7 +1659,7 @@ namespace BeamReinforcement2
 				{
 					arBarParam.Clear();
 					arBarParam.Add("ID", arParAdditionalRebarTop[i].ID);
-					segmentNumber = (i == 0 && arParBar.xqS5aOyWg[i] > 0) ? 1 : 0;
+					segmentNumber = (i == 0 && arParBar.AdditionalBottomBarStartOffsets[i] > 0) ? 1 : 0;
 					arBarParam.Add("SEGMENTNUMBER", segmentNumber);
 					segmentPosition = 0.75;
 					arBarParam.Add("SEGMENTPOSITION", segmentPosition);
@@ -1687,7 +1687,7 @@ namespace BeamReinforcement2
 					arBarParam.Add("ID", arParAdditionalRebarBot[i].ID);
 					// The segment label goes on the middle additional bottom bar, which is index
 					// (n - 1) / 2 with integer division. Example: n = 5 gives 2.
-					segmentNumber = (i == (arParAdditionalRebarBot.Length - 1) / 2 && arParBar.bqnklV84m[i] > 0) ? 1 : 0;
+					segmentNumber = (i == (arParAdditionalRebarBot.Length - 1) / 2 && arParBar.AdditionalTopBarEndOffsets[i] > 0) ? 1 : 0;
 					arBarParam.Add("SEGMENTNUMBER", segmentNumber);
 					segmentPosition = 0.75;
 					arBarParam.Add("SEGMENTPOSITION", segmentPosition);

@@ -543,11 +543,11 @@ namespace BeamReinforcement3
         protected virtual void AddBarsFromReinfObject()
         {
             BeamDesign.BeamDesignData a = ((BeamReinforcement.BeamReinforcementExtension)AppHost.ThisExtension).GetBeamData();
-            bool isLinear = BarParams.sVxyBULnK;
+            bool isLinear = BarParams.BarsPerSpan;
             // In linear mode there is one bar set per span, each tied to its own span. Otherwise a
             // single set is tied to all spans.
             int num_gekros = isLinear ? GeometryParams.sVxyBULnK : 1;
-            bool shlqRep = !BarParams.sVxyBULnK;
+            bool shlqRep = !BarParams.BarsPerSpan;
             IRO3dReItem a0 = null;
             #region Init
             int[] spanAll = new int[GeometryParams.sVxyBULnK];

@@ -100,7 +100,7 @@ namespace BeamSectionDesign
                     {
                         // Only the first group of this kind can start with a hook point, so its
                         // straight part begins at point 2 instead of point 1.
-                        if (group == 0 && !REXGeomUtilityBase.IsZero(barParams.oyfi0f9Ml[group]))
+                        if (group == 0 && !REXGeomUtilityBase.IsZero(barParams.BottomBarStartOffsets[group]))
                             firstIndex = 2;
                         else
                             firstIndex = 1;
@@ -134,10 +134,10 @@ namespace BeamSectionDesign
 
                     for (int group = 0; group < reinforcement.U2ANcLx51.Length; group++)
                     {
-                        // This test uses barParams.U2ANcLx51.Length while the loop runs over
+                        // This test uses barParams.TopBarEndOffsets.Length while the loop runs over
                         // reinforcement.U2ANcLx51. With the single group from SplitBars, the last
                         // group is group 0.
-                        if (group == barParams.U2ANcLx51.Length - 1 && !REXGeomUtilityBase.IsZero(barParams.U2ANcLx51[group]))
+                        if (group == barParams.TopBarEndOffsets.Length - 1 && !REXGeomUtilityBase.IsZero(barParams.TopBarEndOffsets[group]))
                             secondIndex = 2;
                         else
                             secondIndex = 1;
@@ -165,7 +165,7 @@ namespace BeamSectionDesign
 
                     for (int group = 0; group < reinforcement.ln.Length; group++)
                     {
-                        if (group == 0 && !REXGeomUtilityBase.IsZero(barParams.xqS5aOyWg[group]))
+                        if (group == 0 && !REXGeomUtilityBase.IsZero(barParams.AdditionalBottomBarStartOffsets[group]))
                             firstIndex = 2;
                         else
                             firstIndex = 1;
@@ -197,7 +197,7 @@ namespace BeamSectionDesign
                     {
                         // Only the group at index Length/2 gets a possible hook point first. For 2
                         // spans the array has 5 groups, so this is group 2.
-                        if (group == reinforcement.rTk3LnWeu.Length / 2 && !REXGeomUtilityBase.IsZero(barParams.bqnklV84m[group]))
+                        if (group == reinforcement.rTk3LnWeu.Length / 2 && !REXGeomUtilityBase.IsZero(barParams.AdditionalTopBarEndOffsets[group]))
                             secondIndex = 2;
                         else
                             secondIndex = 1;
@@ -521,25 +521,25 @@ namespace BeamSectionDesign
 
             // The start and end insets grow to the larger of the bottom and top hook settings.
             // Stirrups are then cut back so they stay clear of the bar hooks at the beam ends.
-            if (barParams.oyfi0f9Ml[0] > 0.001)
+            if (barParams.BottomBarStartOffsets[0] > 0.001)
             {
-                startInset = steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter + steel.BarRecords[barParams.AF1qHs1K3[0]].BarBendDiameter / 2;
+                startInset = steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter + steel.BarRecords[barParams.BottomBarIndexes[0]].BarBendDiameter / 2;
             }
             double topInset;
-            if (barParams.tUPIyd25v[0] > 0.001)
+            if (barParams.TopBarStartOffsets[0] > 0.001)
             {
-                topInset = steel.BarRecords[barParams.WhM8KlHE1[0]].BarDiameter + steel.BarRecords[barParams.WhM8KlHE1[0]].BarBendDiameter / 2;
+                topInset = steel.BarRecords[barParams.TopBarIndexes[0]].BarDiameter + steel.BarRecords[barParams.TopBarIndexes[0]].BarBendDiameter / 2;
                 if (startInset < topInset)
                     startInset = topInset;
             }
             double endInset = 0;
-            if (barParams.NHFBIr390[0] > 0.001)
+            if (barParams.BottomBarEndOffsets[0] > 0.001)
             {
-                endInset = steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter + steel.BarRecords[barParams.AF1qHs1K3[0]].BarBendDiameter / 2;
+                endInset = steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter + steel.BarRecords[barParams.BottomBarIndexes[0]].BarBendDiameter / 2;
             }
-            if (barParams.U2ANcLx51[0] > 0.001)
+            if (barParams.TopBarEndOffsets[0] > 0.001)
             {
-                double topEndInset = steel.BarRecords[barParams.WhM8KlHE1[0]].BarDiameter + steel.BarRecords[barParams.WhM8KlHE1[0]].BarBendDiameter / 2;
+                double topEndInset = steel.BarRecords[barParams.TopBarIndexes[0]].BarDiameter + steel.BarRecords[barParams.TopBarIndexes[0]].BarBendDiameter / 2;
                 if (endInset < topEndInset)
                     endInset = topEndInset;
             }
@@ -1051,11 +1051,11 @@ namespace BeamSectionDesign
             {
                 if (i == travE)
                 {
-                    barCounts[i] = barParams.iMPAwmTou;
+                    barCounts[i] = barParams.BottomBarCount;
                 }
                 else if (i == travZ)
                 {
-                    barCounts[i] = barParams.xJZV3yy27;
+                    barCounts[i] = barParams.TopBarCount;
                 }
                 else
                 {
@@ -1068,18 +1068,18 @@ namespace BeamSectionDesign
                 case DesignMode.xdQAH0pTv:
                     num = solver.jbspHMLw5(ref startPoint, ref direction, ref normalVector,
                         ref leftVector, result.xJZV3yy27[0], barCounts,
-                      steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter);
+                      steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter);
                     break;
 
                 case DesignMode.UoYhPEtV5:
                     num = solver.EjqDPSdW5(ref startPoint, ref direction, ref normalVector,
                         ref leftVector, result.xJZV3yy27[0], barCounts,
-                        steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter, true);
+                        steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter, true);
                     break;
 
                 default:
                     num = solver.QDMWQDanu(ref startPoint, ref direction, ref normalVector, ref leftVector,
-                        ref groupNums, result.xJZV3yy27, stirrupParams.iMPAwmTou, barCounts, geometry.xqS5aOyWg, steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter);
+                        ref groupNums, result.xJZV3yy27, stirrupParams.iMPAwmTou, barCounts, geometry.xqS5aOyWg, steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter);
                     break;
             }
 
@@ -1114,13 +1114,13 @@ namespace BeamSectionDesign
             }
 
             solver.GSYekgkro(ref firstPoints, ref firstDirections, normalVector[travE], leftVector[travE],
-              barParams.QsCcUMqw8, startPoint[travE], groupNums[travE]);
+              barParams.AdditionalBottomBarCounts, startPoint[travE], groupNums[travE]);
 
             solver.GSYekgkro(ref secondPoints, ref secondDirections, normalVector[travZ], leftVector[travZ],
-              barParams.aSWrUhpUh, startPoint[travZ], groupNums[travZ]);
+              barParams.AdditionalTopBarCounts, startPoint[travZ], groupNums[travZ]);
 
             solver.GSYekgkro(ref middlePoints, ref middleDirections, normalVector[travZ], leftVector[travZ],
-              barParams.aSWrUhpUh, startPoint[travZ], groupNums[travZ]);
+              barParams.AdditionalTopBarCounts, startPoint[travZ], groupNums[travZ]);
 
             if (shrinkageParams.iMPAwmTou)
             {
@@ -1167,7 +1167,7 @@ namespace BeamSectionDesign
             int travZ = geometry.bObOudlt4 - 1;
             // Bars are split per span only when the span option is set. Otherwise a single run
             // covers the whole beam.
-            int spanCount = barParams.sVxyBULnK ? geometry.sVxyBULnK : 1;
+            int spanCount = barParams.BarsPerSpan ? geometry.sVxyBULnK : 1;
 
             result.oyfi0f9Ml = startPoints[travE].Length / 3;
             result.NHFBIr390 = new BarHookData[spanCount][];
@@ -1176,23 +1176,23 @@ namespace BeamSectionDesign
 
             point = vectors.Add(coords.GetPoint(startPoints[travZ], startPoints[travZ].Length / 3),
               vectors.Scale(coords.GetPoint(directions[travZ], startPoints[travZ].Length / 3),
-              0.5 * (steel.BarRecords[barParams.WhM8KlHE1[0]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
+              0.5 * (steel.BarRecords[barParams.TopBarIndexes[0]].BarDiameter - steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter)));
             double topLastX = point[0];
 
             point = vectors.Add(coords.GetPoint(startPoints[travZ], 1),
               vectors.Scale(coords.GetPoint(directions[travZ], 1),
-              0.5 * (steel.BarRecords[barParams.WhM8KlHE1[0]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
+              0.5 * (steel.BarRecords[barParams.TopBarIndexes[0]].BarDiameter - steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter)));
             double topFirstX = point[0];
 
             ReinforcementPattern pattern = null;
 
             if (stirrupParams.iMPAwmTou == DesignMode.LYKVC0rCp)
             {
-                double bendSize = this.steel.BarRecords[barParams.WhM8KlHE1[0]].BarBendDiameter;
-                double diameter = this.steel.BarRecords[barParams.WhM8KlHE1[0]].BarDiameter;
+                double bendSize = this.steel.BarRecords[barParams.TopBarIndexes[0]].BarBendDiameter;
+                double diameter = this.steel.BarRecords[barParams.TopBarIndexes[0]].BarDiameter;
                 // The inset is 0.9 times the top diameter plus the bend size, minus the bend size
                 // less the bottom diameter times cos 45°.
-                double inset = 0.9 * (diameter + bendSize - (bendSize - this.steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter) * Math.Cos(Math.PI / 4));
+                double inset = 0.9 * (diameter + bendSize - (bendSize - this.steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter) * Math.Cos(Math.PI / 4));
 
                 double[] leftLimits = new double[] { coords.MinX(result.xJZV3yy27[0].ls) + inset,
                                                      coords.MinX(result.xJZV3yy27[1].ls) + inset };
@@ -1318,12 +1318,12 @@ namespace BeamSectionDesign
 
                 point = vectors.Add(coords.GetPoint(startPoints[travZ], firstTop + 1),
                   vectors.Scale(coords.GetPoint(directions[travZ], firstTop + 1),
-                  0.5 * (steel.BarRecords[barParams.WhM8KlHE1[0]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
+                  0.5 * (steel.BarRecords[barParams.TopBarIndexes[0]].BarDiameter - steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter)));
                 double topInnerFirstX = point[0];
 
                 point = vectors.Add(coords.GetPoint(startPoints[travZ], lastTop + 1),
                   vectors.Scale(coords.GetPoint(directions[travZ], lastTop + 1),
-                  0.5 * (steel.BarRecords[barParams.WhM8KlHE1[0]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
+                  0.5 * (steel.BarRecords[barParams.TopBarIndexes[0]].BarDiameter - steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter)));
                 double topInnerLastX = point[0];
 
                 pattern = new ReinforcementPattern(
@@ -1379,40 +1379,40 @@ namespace BeamSectionDesign
                 endOffset = 0;
                 // A nonzero hook length on a first span pulls the bar in by half its diameter. On
                 // inner spans the negative length extends the bar past the support.
-                if (Math.Abs(barParams.oyfi0f9Ml[span]) > 0)
+                if (Math.Abs(barParams.BottomBarStartOffsets[span]) > 0)
                 {
                     if (span == 0)
                     {
-                        startOffset = 0.5 * steel.BarRecords[barParams.AF1qHs1K3[span]].BarDiameter;
+                        startOffset = 0.5 * steel.BarRecords[barParams.BottomBarIndexes[span]].BarDiameter;
                     }
                     else
                     {
-                        startOffset = -barParams.oyfi0f9Ml[span];
+                        startOffset = -barParams.BottomBarStartOffsets[span];
                     }
                 }
-                if (Math.Abs(barParams.NHFBIr390[span]) > 0)
+                if (Math.Abs(barParams.BottomBarEndOffsets[span]) > 0)
                 {
                     if (span == spanCount - 1)
                     {
-                        endOffset = 0.5 * steel.BarRecords[barParams.AF1qHs1K3[span]].BarDiameter;
+                        endOffset = 0.5 * steel.BarRecords[barParams.BottomBarIndexes[span]].BarDiameter;
                     }
                     else
                     {
-                        endOffset = -barParams.NHFBIr390[span];
+                        endOffset = -barParams.BottomBarEndOffsets[span];
                     }
                 }
 
-                double barDiameter = steel.BarRecords[barParams.AF1qHs1K3[span]].BarDiameter;
+                double barDiameter = steel.BarRecords[barParams.BottomBarIndexes[span]].BarDiameter;
 
                 pattern.xJZV3yy27(barDiameter, start + startOffset, end - endOffset);
                 // The top run is set one bar diameter shorter at both ends than the bottom run.
-                pattern.AF1qHs1K3(steel.BarRecords[barParams.WhM8KlHE1[span]].BarDiameter, start + startOffset + barDiameter, end - endOffset - barDiameter);
+                pattern.AF1qHs1K3(steel.BarRecords[barParams.TopBarIndexes[span]].BarDiameter, start + startOffset + barDiameter, end - endOffset - barDiameter);
             }
 
             // bars of the stirrup groups at the supports
             for (int group = 0; group < geometry.sVxyBULnK + 1; group++)
             {
-                if (barParams.QsCcUMqw8[group] > 0)
+                if (barParams.AdditionalBottomBarCounts[group] > 0)
                 {
                     startOffset = 0;
                     endOffset = 0;
@@ -1421,74 +1421,74 @@ namespace BeamSectionDesign
                         start = geometry.x0hHpooSn[group] - geometry.ajs[group] / 2 + stirrupParams.AF1qHs1K3;
                         // The first support group starts inside the cover from the support edge
                         // and reaches the entered length into the span.
-                        end = start + barParams.bObOudlt4[group];
+                        end = start + barParams.AdditionalBottomBarEndOffsets[group];
                     }
                     else if (group == geometry.sVxyBULnK)
                     {
-                        start = geometry.x0hHpooSn[group] + geometry.ajs[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.xqS5aOyWg[group];
-                        end = start + barParams.xqS5aOyWg[group];
+                        start = geometry.x0hHpooSn[group] + geometry.ajs[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.AdditionalBottomBarStartOffsets[group];
+                        end = start + barParams.AdditionalBottomBarStartOffsets[group];
                     }
                     else
                     {
-                        start = geometry.x0hHpooSn[group] - barParams.xqS5aOyWg[group];
-                        end = start + barParams.xqS5aOyWg[group] + barParams.bObOudlt4[group];
+                        start = geometry.x0hHpooSn[group] - barParams.AdditionalBottomBarStartOffsets[group];
+                        end = start + barParams.AdditionalBottomBarStartOffsets[group] + barParams.AdditionalBottomBarEndOffsets[group];
                     }
                     int count = firstPoints[group].Length / 3;
 
-                    if (group == 0 && barParams.xqS5aOyWg[group] > 0)
+                    if (group == 0 && barParams.AdditionalBottomBarStartOffsets[group] > 0)
                     {
-                        startOffset = 0.5 * steel.BarRecords[barParams.x0hHpooSn[group]].BarDiameter;
+                        startOffset = 0.5 * steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].BarDiameter;
                     }
-                    if (group == geometry.sVxyBULnK && barParams.bObOudlt4[group] > 0)
+                    if (group == geometry.sVxyBULnK && barParams.AdditionalBottomBarEndOffsets[group] > 0)
                     {
                         // At the last support this offset is a full diameter, while the second
                         // group below uses half.
-                        endOffset = steel.BarRecords[barParams.x0hHpooSn[group]].BarDiameter;
+                        endOffset = steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].BarDiameter;
                     }
                     for (int bar = 0; bar < count; bar++)
                     {
                         direction = coords.GetPoint(firstDirections[group], bar + 1);
                         point = vectors.Add(coords.GetPoint(firstPoints[group], bar + 1),
-                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.x0hHpooSn[group]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
-                        pattern.oyfi0f9Ml(RebarType.x0hHpooSn, steel.BarRecords[barParams.x0hHpooSn[group]].BarDiameter,
+                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].BarDiameter - steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter)));
+                        pattern.oyfi0f9Ml(RebarType.x0hHpooSn, steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].BarDiameter,
                           start + startOffset, end - endOffset, coords.GetPointX(point, 1), coords.GetPointY(point, 1));
                     }
                 }
-                if (barParams.aSWrUhpUh[group] > 0)
+                if (barParams.AdditionalTopBarCounts[group] > 0)
                 {
                     startOffset = 0;
                     endOffset = 0;
                     if (group == 0)
                     {
                         start = geometry.x0hHpooSn[group] - geometry.ajs[group] / 2 + stirrupParams.AF1qHs1K3;
-                        end = start + barParams.bqnklV84m[group];
+                        end = start + barParams.AdditionalTopBarEndOffsets[group];
                     }
                     else if (group == geometry.sVxyBULnK)
                     {
-                        start = geometry.x0hHpooSn[group] + geometry.ajs[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.rTk3LnWeu[group];
-                        end = start + barParams.rTk3LnWeu[group];
+                        start = geometry.x0hHpooSn[group] + geometry.ajs[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.AdditionalTopBarStartOffsets[group];
+                        end = start + barParams.AdditionalTopBarStartOffsets[group];
                     }
                     else
                     {
-                        start = geometry.x0hHpooSn[group] - barParams.rTk3LnWeu[group];
-                        end = start + barParams.rTk3LnWeu[group] + barParams.bqnklV84m[group];
+                        start = geometry.x0hHpooSn[group] - barParams.AdditionalTopBarStartOffsets[group];
+                        end = start + barParams.AdditionalTopBarStartOffsets[group] + barParams.AdditionalTopBarEndOffsets[group];
                     }
                     int count = secondPoints[group].Length / 3;
 
-                    if (group == 0 && barParams.rTk3LnWeu[group] > 0)
+                    if (group == 0 && barParams.AdditionalTopBarStartOffsets[group] > 0)
                     {
-                        startOffset = 0.5 * steel.BarRecords[barParams.aix[group]].BarDiameter;
+                        startOffset = 0.5 * steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarDiameter;
                     }
-                    if (group == geometry.sVxyBULnK && barParams.bqnklV84m[group] > 0)
+                    if (group == geometry.sVxyBULnK && barParams.AdditionalTopBarEndOffsets[group] > 0)
                     {
-                        endOffset = 0.5 * steel.BarRecords[barParams.aix[group]].BarDiameter;
+                        endOffset = 0.5 * steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarDiameter;
                     }
                     for (int bar = 0; bar < count; bar++)
                     {
                         direction = coords.GetPoint(secondDirections[group], bar + 1);
                         point = vectors.Add(coords.GetPoint(secondPoints[group], bar + 1),
-                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.aix[group]].BarDiameter - steel.BarRecords[barParams.WhM8KlHE1[0]].BarDiameter)));
-                        pattern.WhM8KlHE1(RebarType.tUPIyd25v, steel.BarRecords[barParams.aix[group]].BarDiameter,
+                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarDiameter - steel.BarRecords[barParams.TopBarIndexes[0]].BarDiameter)));
+                        pattern.WhM8KlHE1(RebarType.tUPIyd25v, steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarDiameter,
                           start + startOffset, end - endOffset, coords.GetPointX(point, 1), coords.GetPointY(point, 1));
                     }
                 }
@@ -1498,21 +1498,21 @@ namespace BeamSectionDesign
             intermediateStart = geometry.sVxyBULnK + 1;
             for (int span = 0; span < geometry.sVxyBULnK; span++)
             {
-                if (barParams.aSWrUhpUh[intermediateStart + span] > 0)
+                if (barParams.AdditionalTopBarCounts[intermediateStart + span] > 0)
                 {
                     // Intermediate groups are centred on the clear span's midpoint minus the
                     // entered left length.
                     start = 0.5 * (geometry.x0hHpooSn[span] + geometry.ajs[span] / 2 + geometry.x0hHpooSn[span + 1] - geometry.ajs[span + 1] / 2)
-                        - barParams.rTk3LnWeu[intermediateStart + span];
-                    end = start + barParams.rTk3LnWeu[intermediateStart + span] + barParams.bqnklV84m[intermediateStart + span];
+                        - barParams.AdditionalTopBarStartOffsets[intermediateStart + span];
+                    end = start + barParams.AdditionalTopBarStartOffsets[intermediateStart + span] + barParams.AdditionalTopBarEndOffsets[intermediateStart + span];
                     int count = middlePoints[intermediateStart + span].Length / 3;
                     for (int bar = 0; bar < count; bar++)
                     {
                         direction = coords.GetPoint(middleDirections[intermediateStart + span], bar + 1);
                         point = vectors.Add(coords.GetPoint(middlePoints[intermediateStart + span], bar + 1),
-                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.aix[intermediateStart + span]].BarDiameter
-                          - steel.BarRecords[barParams.aix[0]].BarDiameter)));
-                        pattern.WhM8KlHE1(RebarType.NHFBIr390, steel.BarRecords[barParams.aix[intermediateStart + span]].BarDiameter,
+                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].BarDiameter
+                          - steel.BarRecords[barParams.AdditionalTopBarIndexes[0]].BarDiameter)));
+                        pattern.WhM8KlHE1(RebarType.NHFBIr390, steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].BarDiameter,
                           start, end, coords.GetPointX(point, 1), coords.GetPointY(point, 1));
                     }
                 }
@@ -1530,14 +1530,14 @@ namespace BeamSectionDesign
                 {
                     point = vectors.Add(coords.GetPoint(startPoints[travE], k + 1),
                       vectors.Scale(coords.GetPoint(directions[travE], k + 1),
-                      0.5 * (steel.BarRecords[barParams.AF1qHs1K3[span]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
+                      0.5 * (steel.BarRecords[barParams.BottomBarIndexes[span]].BarDiameter - steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter)));
                     coords.CopyPoint(startPoints[travE], k + 1, point, 1);
                 }
                 for (int k = 0; k < startPoints[travZ].Length / 3; k++)
                 {
                     point = vectors.Add(coords.GetPoint(startPoints[travZ], k + 1),
                       vectors.Scale(coords.GetPoint(directions[travZ], k + 1),
-                      0.5 * (steel.BarRecords[barParams.WhM8KlHE1[span]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
+                      0.5 * (steel.BarRecords[barParams.TopBarIndexes[span]].BarDiameter - steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter)));
                     coords.CopyPoint(startPoints[travZ], k + 1, point, 1);
                 }
                 if (span > 0)
@@ -1561,7 +1561,7 @@ namespace BeamSectionDesign
                 result.NHFBIr390[span] = new BarHookData[result.oyfi0f9Ml];
                 startOffset = 0;
                 endOffset = 0;
-                if (Math.Abs(barParams.oyfi0f9Ml[span]) > 0)
+                if (Math.Abs(barParams.BottomBarStartOffsets[span]) > 0)
                 {
                     if (span == 0)
                     {
@@ -1571,24 +1571,24 @@ namespace BeamSectionDesign
                         shift = 1;
                         hasStart = true;
                         segment = new double[9];
-                        startOffset = 0.5 * steel.BarRecords[barParams.AF1qHs1K3[span]].BarDiameter;
+                        startOffset = 0.5 * steel.BarRecords[barParams.BottomBarIndexes[span]].BarDiameter;
                     }
                     else
                     {
-                        startOffset = -barParams.oyfi0f9Ml[span];
+                        startOffset = -barParams.BottomBarStartOffsets[span];
                     }
                 }
-                if (Math.Abs(barParams.NHFBIr390[span]) > 0)
+                if (Math.Abs(barParams.BottomBarEndOffsets[span]) > 0)
                 {
                     if (span == spanCount - 1)
                     {
                         hasEnd = true;
                         segment = new double[9];
-                        endOffset = 0.5 * steel.BarRecords[barParams.AF1qHs1K3[span]].BarDiameter;
+                        endOffset = 0.5 * steel.BarRecords[barParams.BottomBarIndexes[span]].BarDiameter;
                     }
                     else
                     {
-                        endOffset = -barParams.NHFBIr390[span];
+                        endOffset = -barParams.BottomBarEndOffsets[span];
                     }
                 }
                 if (hasStart && hasEnd)
@@ -1607,7 +1607,7 @@ namespace BeamSectionDesign
                     coords.SetPoint(segment, 2 + shift, coords.GetPointX(startPoints[travE], bar + 1), coords.GetPointY(startPoints[travE], bar + 1), end - endOffset);
                     if (hasStart)
                     {
-                        point = vectors.Add(coords.GetPoint(segment, 2), vectors.Scale(sideDirection, barParams.oyfi0f9Ml[span]));
+                        point = vectors.Add(coords.GetPoint(segment, 2), vectors.Scale(sideDirection, barParams.BottomBarStartOffsets[span]));
                         coords.CopyPoint(segment, 1, point, 1);
                         coords.SetPoint(startDirection, 1, 0, 0, 1);
                         if (!hasEnd)
@@ -1617,7 +1617,7 @@ namespace BeamSectionDesign
                     }
                     if (hasEnd)
                     {
-                        point = vectors.Add(coords.GetPoint(segment, 2 + shift), vectors.Scale(sideDirection, barParams.NHFBIr390[span]));
+                        point = vectors.Add(coords.GetPoint(segment, 2 + shift), vectors.Scale(sideDirection, barParams.BottomBarEndOffsets[span]));
                         coords.CopyPoint(segment, 3 + shift, point, 1);
                         coords.SetPoint(endDirection, 1, 0, 0, -1);
                         if (!hasStart)
@@ -1634,11 +1634,11 @@ namespace BeamSectionDesign
                     }
                     segmentBuilder = new RebarSegmentBuilder(
                       segment, direction, startDirection, endDirection, 2 + (hasStart ? 1 : 0) + (hasEnd ? 1 : 0),
-                      steel.BarRecords[barParams.AF1qHs1K3[span]].StartHookDegrees, steel.BarRecords[barParams.AF1qHs1K3[span]].EndHookDegrees,
-                      steel.BarRecords[barParams.AF1qHs1K3[span]].BarDiameter, steel.BarRecords[barParams.AF1qHs1K3[span]].SteelName,
-                      steel.BarRecords[barParams.AF1qHs1K3[span]].BarBendDiameter, steel.BarRecords[barParams.AF1qHs1K3[span]].BarHookBendDiameter, barParams.AF1qHs1K3[span],
-                      steel.BarRecords[barParams.AF1qHs1K3[span]].StartHookLength,
-                      steel.BarRecords[barParams.AF1qHs1K3[span]].EndHookLength);
+                      steel.BarRecords[barParams.BottomBarIndexes[span]].StartHookDegrees, steel.BarRecords[barParams.BottomBarIndexes[span]].EndHookDegrees,
+                      steel.BarRecords[barParams.BottomBarIndexes[span]].BarDiameter, steel.BarRecords[barParams.BottomBarIndexes[span]].SteelName,
+                      steel.BarRecords[barParams.BottomBarIndexes[span]].BarBendDiameter, steel.BarRecords[barParams.BottomBarIndexes[span]].BarHookBendDiameter, barParams.BottomBarIndexes[span],
+                      steel.BarRecords[barParams.BottomBarIndexes[span]].StartHookLength,
+                      steel.BarRecords[barParams.BottomBarIndexes[span]].EndHookLength);
                     result.NHFBIr390[span][bar] = segmentBuilder.xdQAH0pTv();
                 }
 
@@ -1650,31 +1650,31 @@ namespace BeamSectionDesign
                 result.U2ANcLx51[span] = new BarHookData[result.tUPIyd25v];
                 startOffset = 0;
                 endOffset = 0;
-                if (Math.Abs(barParams.U2ANcLx51[span]) > 0)
+                if (Math.Abs(barParams.TopBarEndOffsets[span]) > 0)
                 {
                     if (span == spanCount - 1)
                     {
                         shift = 1;
                         hasEnd = true;
                         segment = new double[9];
-                        endOffset = 0.5 * steel.BarRecords[barParams.WhM8KlHE1[span]].BarDiameter;
+                        endOffset = 0.5 * steel.BarRecords[barParams.TopBarIndexes[span]].BarDiameter;
                     }
                     else
                     {
-                        endOffset = -barParams.U2ANcLx51[span];
+                        endOffset = -barParams.TopBarEndOffsets[span];
                     }
                 }
-                if (Math.Abs(barParams.tUPIyd25v[span]) > 0)
+                if (Math.Abs(barParams.TopBarStartOffsets[span]) > 0)
                 {
                     if (span == 0)
                     {
                         hasStart = true;
                         segment = new double[9];
-                        startOffset = 0.5 * steel.BarRecords[barParams.WhM8KlHE1[span]].BarDiameter;
+                        startOffset = 0.5 * steel.BarRecords[barParams.TopBarIndexes[span]].BarDiameter;
                     }
                     else
                     {
-                        startOffset = -barParams.tUPIyd25v[span];
+                        startOffset = -barParams.TopBarStartOffsets[span];
                     }
                 }
                 if (hasStart && hasEnd)
@@ -1696,7 +1696,7 @@ namespace BeamSectionDesign
                     coords.SetPoint(segment, 2 + shift, coords.GetPointX(startPoints[travZ], bar + 1), coords.GetPointY(startPoints[travZ], bar + 1), start + startOffset + barOffset);
                     if (hasEnd)
                     {
-                        point = vectors.Add(coords.GetPoint(segment, 2), vectors.Scale(sideDirection, barParams.U2ANcLx51[span]));
+                        point = vectors.Add(coords.GetPoint(segment, 2), vectors.Scale(sideDirection, barParams.TopBarEndOffsets[span]));
                         coords.CopyPoint(segment, 1, point, 1);
                         coords.SetPoint(startDirection, 1, 0, 0, -1);
                         if (!hasStart)
@@ -1706,7 +1706,7 @@ namespace BeamSectionDesign
                     }
                     if (hasStart)
                     {
-                        point = vectors.Add(coords.GetPoint(segment, 2 + shift), vectors.Scale(sideDirection, barParams.tUPIyd25v[span]));
+                        point = vectors.Add(coords.GetPoint(segment, 2 + shift), vectors.Scale(sideDirection, barParams.TopBarStartOffsets[span]));
                         coords.CopyPoint(segment, 3 + shift, point, 1);
                         coords.SetPoint(endDirection, 1, 0, 0, 1);
                         if (!hasEnd)
@@ -1723,11 +1723,11 @@ namespace BeamSectionDesign
                     }
                     segmentBuilder = new RebarSegmentBuilder(
                       segment, direction, startDirection, endDirection, 2 + (hasStart ? 1 : 0) + (hasEnd ? 1 : 0),
-                      steel.BarRecords[barParams.WhM8KlHE1[span]].StartHookDegrees, steel.BarRecords[barParams.WhM8KlHE1[span]].EndHookDegrees,
-                      steel.BarRecords[barParams.WhM8KlHE1[span]].BarDiameter, steel.BarRecords[barParams.WhM8KlHE1[span]].SteelName,
-                      steel.BarRecords[barParams.WhM8KlHE1[span]].BarBendDiameter, steel.BarRecords[barParams.WhM8KlHE1[span]].BarHookBendDiameter, barParams.WhM8KlHE1[span],
-                      steel.BarRecords[barParams.WhM8KlHE1[span]].StartHookLength,
-                      steel.BarRecords[barParams.WhM8KlHE1[span]].EndHookLength);
+                      steel.BarRecords[barParams.TopBarIndexes[span]].StartHookDegrees, steel.BarRecords[barParams.TopBarIndexes[span]].EndHookDegrees,
+                      steel.BarRecords[barParams.TopBarIndexes[span]].BarDiameter, steel.BarRecords[barParams.TopBarIndexes[span]].SteelName,
+                      steel.BarRecords[barParams.TopBarIndexes[span]].BarBendDiameter, steel.BarRecords[barParams.TopBarIndexes[span]].BarHookBendDiameter, barParams.TopBarIndexes[span],
+                      steel.BarRecords[barParams.TopBarIndexes[span]].StartHookLength,
+                      steel.BarRecords[barParams.TopBarIndexes[span]].EndHookLength);
                     result.U2ANcLx51[span][bar] = segmentBuilder.xdQAH0pTv();
                 }
             }
@@ -1747,7 +1747,7 @@ namespace BeamSectionDesign
                         coords.CopyPoint(otherDirections, otherCount, directions[side], k);
                         point = vectors.Add(coords.GetPoint(startPoints[side], k),
                           vectors.Scale(coords.GetPoint(directions[side], k),
-                          0.5 * (steel.BarRecords[barParams.D7E1l1TmC].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
+                          0.5 * (steel.BarRecords[barParams.SideBarIndex].BarDiameter - steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter)));
                         coords.CopyPoint(otherPoints, otherCount, point, 1);
                     }
                 }
@@ -1764,11 +1764,11 @@ namespace BeamSectionDesign
                     direction = coords.GetPoint(otherDirections, bar + 1);
                     segmentBuilder = new RebarSegmentBuilder(
                       segment, direction, direction, direction, 2,
-                      steel.BarRecords[barParams.D7E1l1TmC].StartHookDegrees, steel.BarRecords[barParams.D7E1l1TmC].EndHookDegrees,
-                      steel.BarRecords[barParams.D7E1l1TmC].BarDiameter, steel.BarRecords[barParams.D7E1l1TmC].SteelName,
-                      steel.BarRecords[barParams.D7E1l1TmC].BarBendDiameter, steel.BarRecords[barParams.D7E1l1TmC].BarHookBendDiameter, barParams.D7E1l1TmC,
-                      steel.BarRecords[barParams.D7E1l1TmC].StartHookLength,
-                      steel.BarRecords[barParams.D7E1l1TmC].EndHookLength);
+                      steel.BarRecords[barParams.SideBarIndex].StartHookDegrees, steel.BarRecords[barParams.SideBarIndex].EndHookDegrees,
+                      steel.BarRecords[barParams.SideBarIndex].BarDiameter, steel.BarRecords[barParams.SideBarIndex].SteelName,
+                      steel.BarRecords[barParams.SideBarIndex].BarBendDiameter, steel.BarRecords[barParams.SideBarIndex].BarHookBendDiameter, barParams.SideBarIndex,
+                      steel.BarRecords[barParams.SideBarIndex].StartHookLength,
+                      steel.BarRecords[barParams.SideBarIndex].EndHookLength);
                     result.x0hHpooSn[bar] = segmentBuilder.xdQAH0pTv();
                 }
             }
@@ -1806,7 +1806,7 @@ namespace BeamSectionDesign
             result.bObOudlt4 = new BarHookData[geometry.sVxyBULnK + 1 + geometry.sVxyBULnK][];
             for (int group = 0; group < geometry.sVxyBULnK + 1; group++)
             {
-                if (barParams.QsCcUMqw8[group] > 0)
+                if (barParams.AdditionalBottomBarCounts[group] > 0)
                 {
                     startOffset = 0;
                     endOffset = 0;
@@ -1817,33 +1817,33 @@ namespace BeamSectionDesign
                     if (group == 0)
                     {
                         start = geometry.x0hHpooSn[group] - geometry.ajs[group] / 2 + stirrupParams.AF1qHs1K3;
-                        end = start + barParams.bObOudlt4[group];
+                        end = start + barParams.AdditionalBottomBarEndOffsets[group];
                     }
                     else if (group == geometry.sVxyBULnK)
                     {
-                        start = geometry.x0hHpooSn[group] + geometry.ajs[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.xqS5aOyWg[group];
-                        end = start + barParams.xqS5aOyWg[group];
+                        start = geometry.x0hHpooSn[group] + geometry.ajs[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.AdditionalBottomBarStartOffsets[group];
+                        end = start + barParams.AdditionalBottomBarStartOffsets[group];
                     }
                     else
                     {
-                        start = geometry.x0hHpooSn[group] - barParams.xqS5aOyWg[group];
-                        end = start + barParams.xqS5aOyWg[group] + barParams.bObOudlt4[group];
+                        start = geometry.x0hHpooSn[group] - barParams.AdditionalBottomBarStartOffsets[group];
+                        end = start + barParams.AdditionalBottomBarStartOffsets[group] + barParams.AdditionalBottomBarEndOffsets[group];
                     }
                     result.ln[group] = firstPoints[group].Length / 3;
                     result.xqS5aOyWg[group] = new BarHookData[result.ln[group]];
 
-                    if (group == 0 && barParams.xqS5aOyWg[group] > 0)
+                    if (group == 0 && barParams.AdditionalBottomBarStartOffsets[group] > 0)
                     {
                         shift = 1;
                         hasHook = true;
-                        hookLength = barParams.xqS5aOyWg[group];
-                        startOffset = 0.5 * steel.BarRecords[barParams.x0hHpooSn[group]].BarDiameter;
+                        hookLength = barParams.AdditionalBottomBarStartOffsets[group];
+                        startOffset = 0.5 * steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].BarDiameter;
                     }
-                    if (group == geometry.sVxyBULnK && barParams.bObOudlt4[group] > 0)
+                    if (group == geometry.sVxyBULnK && barParams.AdditionalBottomBarEndOffsets[group] > 0)
                     {
                         hasHook = true;
-                        hookLength = barParams.bObOudlt4[group];
-                        endOffset = 0.5 * steel.BarRecords[barParams.x0hHpooSn[group]].BarDiameter;
+                        hookLength = barParams.AdditionalBottomBarEndOffsets[group];
+                        endOffset = 0.5 * steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].BarDiameter;
                     }
 
                     if (hasHook)
@@ -1857,7 +1857,7 @@ namespace BeamSectionDesign
                         direction.CopyTo(endDirection, 0);
 
                         point = vectors.Add(coords.GetPoint(firstPoints[group], bar + 1),
-                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.x0hHpooSn[group]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
+                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].BarDiameter - steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter)));
                         coords.SetPoint(segment, 1 + shift, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
                                  baseZ + start + startOffset);
                         coords.SetPoint(segment, 2 + shift, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
@@ -1890,16 +1890,16 @@ namespace BeamSectionDesign
 
                         segmentBuilder = new RebarSegmentBuilder(
                           segment, direction, startDirection, endDirection, 2 + (hasHook ? 1 : 0),
-                          steel.BarRecords[barParams.x0hHpooSn[group]].StartHookDegrees, steel.BarRecords[barParams.x0hHpooSn[group]].EndHookDegrees,
-                          steel.BarRecords[barParams.x0hHpooSn[group]].BarDiameter, steel.BarRecords[barParams.x0hHpooSn[group]].SteelName,
-                          steel.BarRecords[barParams.x0hHpooSn[group]].BarBendDiameter, steel.BarRecords[barParams.x0hHpooSn[group]].BarHookBendDiameter, barParams.x0hHpooSn[group],
-                          steel.BarRecords[barParams.x0hHpooSn[group]].StartHookLength,
-                          steel.BarRecords[barParams.x0hHpooSn[group]].EndHookLength);
+                          steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].StartHookDegrees, steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].EndHookDegrees,
+                          steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].BarDiameter, steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].SteelName,
+                          steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].BarBendDiameter, steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].BarHookBendDiameter, barParams.AdditionalBottomBarIndexes[group],
+                          steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].StartHookLength,
+                          steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].EndHookLength);
 
                         result.xqS5aOyWg[group][bar] = segmentBuilder.xdQAH0pTv();
                     }
                 }
-                if (barParams.aSWrUhpUh[group] > 0)
+                if (barParams.AdditionalTopBarCounts[group] > 0)
                 {
                     segment = new double[6];
                     hasHook = false;
@@ -1910,33 +1910,33 @@ namespace BeamSectionDesign
                     if (group == 0)
                     {
                         start = geometry.x0hHpooSn[group] - geometry.ajs[group] / 2 + stirrupParams.AF1qHs1K3;
-                        end = start + barParams.bqnklV84m[group];
+                        end = start + barParams.AdditionalTopBarEndOffsets[group];
                     }
                     else if (group == geometry.sVxyBULnK)
                     {
-                        start = geometry.x0hHpooSn[group] + geometry.ajs[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.rTk3LnWeu[group];
-                        end = start + barParams.rTk3LnWeu[group];
+                        start = geometry.x0hHpooSn[group] + geometry.ajs[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.AdditionalTopBarStartOffsets[group];
+                        end = start + barParams.AdditionalTopBarStartOffsets[group];
                     }
                     else
                     {
-                        start = geometry.x0hHpooSn[group] - barParams.rTk3LnWeu[group];
-                        end = start + barParams.rTk3LnWeu[group] + barParams.bqnklV84m[group];
+                        start = geometry.x0hHpooSn[group] - barParams.AdditionalTopBarStartOffsets[group];
+                        end = start + barParams.AdditionalTopBarStartOffsets[group] + barParams.AdditionalTopBarEndOffsets[group];
                     }
                     result.rTk3LnWeu[group] = secondPoints[group].Length / 3;
                     result.bObOudlt4[group] = new BarHookData[result.rTk3LnWeu[group]];
 
-                    if (group == 0 && barParams.rTk3LnWeu[group] > 0)
+                    if (group == 0 && barParams.AdditionalTopBarStartOffsets[group] > 0)
                     {
                         shift = 1;
                         hasHook = true;
-                        hookLength = barParams.rTk3LnWeu[group];
-                        startOffset = 0.5 * steel.BarRecords[barParams.aix[group]].BarDiameter;
+                        hookLength = barParams.AdditionalTopBarStartOffsets[group];
+                        startOffset = 0.5 * steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarDiameter;
                     }
-                    if (group == geometry.sVxyBULnK && barParams.bqnklV84m[group] > 0)
+                    if (group == geometry.sVxyBULnK && barParams.AdditionalTopBarEndOffsets[group] > 0)
                     {
                         hasHook = true;
-                        hookLength = barParams.bqnklV84m[group];
-                        endOffset = 0.5 * steel.BarRecords[barParams.aix[group]].BarDiameter;
+                        hookLength = barParams.AdditionalTopBarEndOffsets[group];
+                        endOffset = 0.5 * steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarDiameter;
                     }
 
                     if (hasHook)
@@ -1950,7 +1950,7 @@ namespace BeamSectionDesign
                         direction.CopyTo(endDirection, 0);
 
                         point = vectors.Add(coords.GetPoint(secondPoints[group], bar + 1),
-                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.aix[group]].BarDiameter - steel.BarRecords[barParams.AF1qHs1K3[0]].BarDiameter)));
+                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarDiameter - steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter)));
                         coords.SetPoint(segment, 1 + shift, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
                                  baseZ + start + startOffset);
                         coords.SetPoint(segment, 2 + shift, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
@@ -1982,10 +1982,10 @@ namespace BeamSectionDesign
 
                         segmentBuilder = new RebarSegmentBuilder(
                           segment, direction, endDirection, startDirection, 2 + (hasHook ? 1 : 0),
-                          steel.BarRecords[barParams.aix[group]].EndHookDegrees, steel.BarRecords[barParams.aix[group]].StartHookDegrees,
-                          steel.BarRecords[barParams.aix[group]].BarDiameter, steel.BarRecords[barParams.aix[group]].SteelName,
-                          steel.BarRecords[barParams.aix[group]].BarBendDiameter, steel.BarRecords[barParams.aix[group]].BarHookBendDiameter, barParams.aix[group],
-                          steel.BarRecords[barParams.aix[group]].EndHookLength, steel.BarRecords[barParams.aix[group]].StartHookLength);
+                          steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].EndHookDegrees, steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].StartHookDegrees,
+                          steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarDiameter, steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].SteelName,
+                          steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarBendDiameter, steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarHookBendDiameter, barParams.AdditionalTopBarIndexes[group],
+                          steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].EndHookLength, steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].StartHookLength);
 
                         result.bObOudlt4[group][bar] = segmentBuilder.xdQAH0pTv();
                     }
@@ -1997,19 +1997,19 @@ namespace BeamSectionDesign
             intermediateStart = geometry.sVxyBULnK + 1;
             for (int span = 0; span < geometry.sVxyBULnK; span++)
             {
-                if (barParams.aSWrUhpUh[intermediateStart + span] > 0)
+                if (barParams.AdditionalTopBarCounts[intermediateStart + span] > 0)
                 {
                     start = 0.5 * (geometry.x0hHpooSn[span] + geometry.ajs[span] / 2 + geometry.x0hHpooSn[span + 1] - geometry.ajs[span + 1] / 2)
-                        - barParams.rTk3LnWeu[intermediateStart + span];
-                    end = start + barParams.rTk3LnWeu[intermediateStart + span] + barParams.bqnklV84m[intermediateStart + span];
+                        - barParams.AdditionalTopBarStartOffsets[intermediateStart + span];
+                    end = start + barParams.AdditionalTopBarStartOffsets[intermediateStart + span] + barParams.AdditionalTopBarEndOffsets[intermediateStart + span];
                     result.rTk3LnWeu[intermediateStart + span] = middlePoints[intermediateStart + span].Length / 3;
                     result.bObOudlt4[intermediateStart + span] = new BarHookData[result.rTk3LnWeu[intermediateStart + span]];
                     for (int bar = 0; bar < result.rTk3LnWeu[intermediateStart + span]; bar++)
                     {
                         direction = coords.GetPoint(middleDirections[intermediateStart + span], bar + 1);
                         point = vectors.Add(coords.GetPoint(middlePoints[intermediateStart + span], bar + 1),
-                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.aix[intermediateStart + span]].BarDiameter
-                          - steel.BarRecords[barParams.aix[0]].BarDiameter)));
+                          vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].BarDiameter
+                          - steel.BarRecords[barParams.AdditionalTopBarIndexes[0]].BarDiameter)));
                         coords.SetPoint(segment, 1, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
                                  baseZ + start);
                         coords.SetPoint(segment, 2, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
@@ -2024,11 +2024,11 @@ namespace BeamSectionDesign
 
                         segmentBuilder = new RebarSegmentBuilder(
                           segment, direction, direction, direction, 2,
-                          steel.BarRecords[barParams.aix[intermediateStart + span]].EndHookDegrees, steel.BarRecords[barParams.aix[intermediateStart + span]].StartHookDegrees,
-                          steel.BarRecords[barParams.aix[intermediateStart + span]].BarDiameter, steel.BarRecords[barParams.aix[intermediateStart + span]].SteelName,
-                          steel.BarRecords[barParams.aix[intermediateStart + span]].BarBendDiameter, steel.BarRecords[barParams.aix[intermediateStart + span]].BarHookBendDiameter, barParams.aix[intermediateStart + span],
-                          steel.BarRecords[barParams.aix[intermediateStart + span]].EndHookLength,
-                          steel.BarRecords[barParams.aix[intermediateStart + span]].StartHookLength);
+                          steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].EndHookDegrees, steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].StartHookDegrees,
+                          steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].BarDiameter, steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].SteelName,
+                          steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].BarBendDiameter, steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].BarHookBendDiameter, barParams.AdditionalTopBarIndexes[intermediateStart + span],
+                          steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].EndHookLength,
+                          steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].StartHookLength);
 
                         result.bObOudlt4[intermediateStart + span][bar] = segmentBuilder.xdQAH0pTv();
                     }

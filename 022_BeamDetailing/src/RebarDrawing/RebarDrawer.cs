@@ -33,7 +33,7 @@ namespace RebarDrawing
 			BeamDesign.BeamDesignData.DataStore _SL = beamData.LoadCases;
 			// When this flag is set, each span gets its own top and bottom item, tagged with that
 			// span's index alone; otherwise one item is made and tagged with every span.
-			bool _typemulti = BarParams.sVxyBULnK;
+			bool _typemulti = BarParams.BarsPerSpan;
 			RO3dDataLib.IRO3dReItem _item = null;
 			RO3dDataLib.IRO3dReItem[] _stitem = null;
 			if (_SL.GetEnabled() && !beamData.HasOverrides)

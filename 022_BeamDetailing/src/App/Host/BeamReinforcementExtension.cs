@@ -549,7 +549,7 @@ namespace App.Host
                 FillTopBarParameters(ref barParams, ref diameters, geometryParams, extension, ref database, ref index);
                 FillSideBarParameters(ref barParams, ref diameters, geometryParams, extension, ref database, ref index);
                 // The side-bar slot takes the second shrinkage index.
-                barParams.D7E1l1TmC = shrinkageParams.xJZV3yy27;
+                barParams.SideBarIndex = shrinkageParams.xJZV3yy27;
 
                 var steelParams = default(BarLists.SteelParameters);
                 // The diameter list is copied out by position. Because the sorted keys are 0..n-1
@@ -578,7 +578,7 @@ namespace App.Host
 
                 // The longitudinal groups are repeated per span only in per-span mode. Otherwise
                 // there is a single group.
-                int spanGroups = barParams.sVxyBULnK ? geometryParams.sVxyBULnK : 1;
+                int spanGroups = barParams.BarsPerSpan ? geometryParams.sVxyBULnK : 1;
 
                 var store = ((BeamReinforcement.BeamReinforcementExtension)ThisExtension).GetBeamData().LoadCases;
                 var longitudinalBars = new List<RebarShapeLoad.RebarShape2>();
@@ -1386,86 +1386,86 @@ namespace App.Host
             BeamDesignData data = extension.GetBeamData();
             // The bars are laid out per span only when stirrups exist and there is more than one
             // span. Otherwise there is one entry covering the whole beam.
-            barParams.sVxyBULnK = section.HasStirrups && extension.GetBeamData().SpanGeometry.GeomNumberSpan > 1;
-            barParams.iMPAwmTou = section.Order;
+            barParams.BarsPerSpan = section.HasStirrups && extension.GetBeamData().SpanGeometry.GeomNumberSpan > 1;
+            barParams.BottomBarCount = section.Order;
 
             BarNorms.BarNormResult diameter;
-            if (barParams.sVxyBULnK)
+            if (barParams.BarsPerSpan)
             {
-                barParams.WhM8KlHE1 = new int[geometryParams.sVxyBULnK];
-                barParams.tUPIyd25v = new double[geometryParams.sVxyBULnK];
-                barParams.U2ANcLx51 = new double[geometryParams.sVxyBULnK];
+                barParams.TopBarIndexes = new int[geometryParams.sVxyBULnK];
+                barParams.TopBarStartOffsets = new double[geometryParams.sVxyBULnK];
+                barParams.TopBarEndOffsets = new double[geometryParams.sVxyBULnK];
                 // All spans share one diameter index, so only element [0] needs to be registered.
                 int first = index++;
                 for (int span = 0; span < geometryParams.sVxyBULnK; span++)
                 {
-                    barParams.WhM8KlHE1[span] = first;
+                    barParams.TopBarIndexes[span] = first;
                     if (span == 0)
                     {
-                        barParams.tUPIyd25v[span] = section.BottomStartOffset;
+                        barParams.TopBarStartOffsets[span] = section.BottomStartOffset;
                     }
                     else
                     {
-                        barParams.tUPIyd25v[span] = section.SpacingOffset;
+                        barParams.TopBarStartOffsets[span] = section.SpacingOffset;
                     }
 
                     if (span == geometryParams.sVxyBULnK - 1)
                     {
-                        barParams.U2ANcLx51[span] = section.BottomEndOffset;
+                        barParams.TopBarEndOffsets[span] = section.BottomEndOffset;
                     }
                     else
                     {
-                        barParams.U2ANcLx51[span] = section.SpacingOffset;
+                        barParams.TopBarEndOffsets[span] = section.SpacingOffset;
                     }
                 }
             }
             else
             {
-                barParams.WhM8KlHE1 = new int[] { index++ };
-                barParams.tUPIyd25v = new double[] { section.BottomStartOffset };
-                barParams.U2ANcLx51 = new double[] { section.BottomEndOffset };
+                barParams.TopBarIndexes = new int[] { index++ };
+                barParams.TopBarStartOffsets = new double[] { section.BottomStartOffset };
+                barParams.TopBarEndOffsets = new double[] { section.BottomEndOffset };
             }
 
             diameter = CreateBarNormResult(data.Shear.TopBarInfo.er().nm(), data.Shear.TopBarItem, data.Shear.TopSection, data.Shear.TopSection, ref database);
-            diameters.Add(barParams.WhM8KlHE1[0], diameter);
-            barParams.xJZV3yy27 = section.Index;
-            if (barParams.sVxyBULnK)
+            diameters.Add(barParams.TopBarIndexes[0], diameter);
+            barParams.TopBarCount = section.Index;
+            if (barParams.BarsPerSpan)
             {
-                barParams.AF1qHs1K3 = new int[geometryParams.sVxyBULnK];
-                barParams.oyfi0f9Ml = new double[geometryParams.sVxyBULnK];
-                barParams.NHFBIr390 = new double[geometryParams.sVxyBULnK];
+                barParams.BottomBarIndexes = new int[geometryParams.sVxyBULnK];
+                barParams.BottomBarStartOffsets = new double[geometryParams.sVxyBULnK];
+                barParams.BottomBarEndOffsets = new double[geometryParams.sVxyBULnK];
                 int first = index++;
                 for (int span = 0; span < geometryParams.sVxyBULnK; span++)
                 {
-                    barParams.AF1qHs1K3[span] = first;
+                    barParams.BottomBarIndexes[span] = first;
                     if (span == 0)
                     {
-                        barParams.oyfi0f9Ml[span] = section.TopStartOffset;
+                        barParams.BottomBarStartOffsets[span] = section.TopStartOffset;
                     }
                     else
                     {
-                        barParams.oyfi0f9Ml[span] = section.SpacingOffset;
+                        barParams.BottomBarStartOffsets[span] = section.SpacingOffset;
                     }
 
                     if (span == geometryParams.sVxyBULnK - 1)
                     {
-                        barParams.NHFBIr390[span] = section.Depth;
+                        barParams.BottomBarEndOffsets[span] = section.Depth;
                     }
                     else
                     {
-                        barParams.NHFBIr390[span] = section.SpacingOffset;
+                        barParams.BottomBarEndOffsets[span] = section.SpacingOffset;
                     }
                 }
             }
             else
             {
-                barParams.AF1qHs1K3 = new int[] { index++ };
-                barParams.oyfi0f9Ml = new double[] { section.TopStartOffset };
-                barParams.NHFBIr390 = new double[] { section.Depth };
+                barParams.BottomBarIndexes = new int[] { index++ };
+                barParams.BottomBarStartOffsets = new double[] { section.TopStartOffset };
+                barParams.BottomBarEndOffsets = new double[] { section.Depth };
             }
 
             diameter = CreateBarNormResult(data.Shear.BottomBarInfo.er().nm(), data.Shear.BottomBarItem, data.Shear.StirrupSection, data.Shear.StirrupSection, ref database);
-            diameters.Add(barParams.AF1qHs1K3[0], diameter);
+            diameters.Add(barParams.BottomBarIndexes[0], diameter);
         }
 
         private void FillSideBarParameters(ref BarModels.BarParameters barParams, ref SortedList<int, BarNorms.BarNormResult> diameters, GeometryParams geometryParams, BeamReinforcement.BeamReinforcementExtension extension, ref BarDatabases.BarDatabaseAccess database, ref int index)
@@ -1477,109 +1477,109 @@ namespace App.Host
             int spanCount = geometryParams.sVxyBULnK;
             // There is one slot per support (spanCount + 1). The second family also has spanCount
             // side slots appended after them.
-            barParams.xqS5aOyWg = new double[spanCount + 1];
-            barParams.bObOudlt4 = new double[spanCount + 1];
-            barParams.x0hHpooSn = new int[spanCount + 1];
-            barParams.QsCcUMqw8 = new int[spanCount + 1];
-            barParams.rTk3LnWeu = new double[spanCount + 1 + spanCount];
-            barParams.bqnklV84m = new double[spanCount + 1 + spanCount];
-            barParams.aix = new int[spanCount + 1 + spanCount];
-            barParams.aSWrUhpUh = new int[spanCount + 1 + spanCount];
+            barParams.AdditionalBottomBarStartOffsets = new double[spanCount + 1];
+            barParams.AdditionalBottomBarEndOffsets = new double[spanCount + 1];
+            barParams.AdditionalBottomBarIndexes = new int[spanCount + 1];
+            barParams.AdditionalBottomBarCounts = new int[spanCount + 1];
+            barParams.AdditionalTopBarStartOffsets = new double[spanCount + 1 + spanCount];
+            barParams.AdditionalTopBarEndOffsets = new double[spanCount + 1 + spanCount];
+            barParams.AdditionalTopBarIndexes = new int[spanCount + 1 + spanCount];
+            barParams.AdditionalTopBarCounts = new int[spanCount + 1 + spanCount];
             for (int item = 0; item < spanCount + 1; item++)
             {
                 if (item == 0)
                 {
-                    barParams.xqS5aOyWg[item] = auxSpans.GetOffsetSupportPlateSup2(item);
-                    barParams.bObOudlt4[item] = auxSpans.GetXWall(item) - material.MiddleSpacing;
+                    barParams.AdditionalBottomBarStartOffsets[item] = auxSpans.GetOffsetSupportPlateSup2(item);
+                    barParams.AdditionalBottomBarEndOffsets[item] = auxSpans.GetXWall(item) - material.MiddleSpacing;
                     // At the end supports, a negative extent is clamped to zero.
-                    if (barParams.xqS5aOyWg[item] < 0)
+                    if (barParams.AdditionalBottomBarStartOffsets[item] < 0)
                     {
-                        barParams.xqS5aOyWg[item] = 0;
+                        barParams.AdditionalBottomBarStartOffsets[item] = 0;
                     }
                 }
                 else if (item == spanCount)
                 {
-                    barParams.xqS5aOyWg[item] = auxSpans.GetXBeam(item) - material.MiddleSpacing;
-                    barParams.bObOudlt4[item] = auxSpans.Get_beamOffset(item);
-                    if (barParams.bObOudlt4[item] < 0)
+                    barParams.AdditionalBottomBarStartOffsets[item] = auxSpans.GetXBeam(item) - material.MiddleSpacing;
+                    barParams.AdditionalBottomBarEndOffsets[item] = auxSpans.Get_beamOffset(item);
+                    if (barParams.AdditionalBottomBarEndOffsets[item] < 0)
                     {
-                        barParams.bObOudlt4[item] = 0;
+                        barParams.AdditionalBottomBarEndOffsets[item] = 0;
                     }
                 }
                 else
                 {
-                    barParams.xqS5aOyWg[item] = auxSpans.GetXBeam(item);
-                    barParams.bObOudlt4[item] = auxSpans.GetXWall(item);
+                    barParams.AdditionalBottomBarStartOffsets[item] = auxSpans.GetXBeam(item);
+                    barParams.AdditionalBottomBarEndOffsets[item] = auxSpans.GetXWall(item);
                 }
 
-                barParams.x0hHpooSn[item] = index++;
+                barParams.AdditionalBottomBarIndexes[item] = index++;
                 if (item < spanCount)
                 {
                     // under span
                     BarNorms.BarNormResult diameter = CreateBarNormResult(auxSpans.SpanStirrupSets[item].er().nm(), auxSpans.SpanBarSets[item], auxSpans.SpanBarGroups[item], auxSpans.SpanBarGroups[item], ref database);
-                    diameters.Add(barParams.x0hHpooSn[item], diameter);
+                    diameters.Add(barParams.AdditionalBottomBarIndexes[item], diameter);
                     // Bar counts are divided by the bar count per layer minus one, using integer
                     // division. A layer count of 1 would divide by zero.
-                    barParams.QsCcUMqw8[item] = auxSpans.SpanHasBars[item] ? auxSpans.SpanBarCounts[item] / (barParams.iMPAwmTou - 1) : 0;
+                    barParams.AdditionalBottomBarCounts[item] = auxSpans.SpanHasBars[item] ? auxSpans.SpanBarCounts[item] / (barParams.BottomBarCount - 1) : 0;
                 }
                 else
                 {
                     // over support
                     BarNorms.BarNormResult diameter = CreateBarNormResult(auxSpans.BottomStirrupSets[item - 1].er().nm(), auxSpans.BottomBarSets[item - 1], auxSpans.BottomBarGroups[item - 1], auxSpans.BottomBarGroups[item - 1], ref database);
-                    diameters.Add(barParams.x0hHpooSn[item], diameter);
-                    barParams.QsCcUMqw8[item] = auxSpans.BottomHasBars[item - 1] ? auxSpans.BottomBarCounts[item - 1] / (barParams.iMPAwmTou - 1) : 0;
+                    diameters.Add(barParams.AdditionalBottomBarIndexes[item], diameter);
+                    barParams.AdditionalBottomBarCounts[item] = auxSpans.BottomHasBars[item - 1] ? auxSpans.BottomBarCounts[item - 1] / (barParams.BottomBarCount - 1) : 0;
                 }
 
                 if (item == 0)
                 {
-                    barParams.rTk3LnWeu[item] = spans.GetOffsetSupportPlateSup2(item);
-                    barParams.bqnklV84m[item] = spans.GetXWall(item) - material.MiddleSpacing;
-                    if (barParams.rTk3LnWeu[item] < 0)
+                    barParams.AdditionalTopBarStartOffsets[item] = spans.GetOffsetSupportPlateSup2(item);
+                    barParams.AdditionalTopBarEndOffsets[item] = spans.GetXWall(item) - material.MiddleSpacing;
+                    if (barParams.AdditionalTopBarStartOffsets[item] < 0)
                     {
-                        barParams.rTk3LnWeu[item] = 0;
+                        barParams.AdditionalTopBarStartOffsets[item] = 0;
                     }
                 }
                 else if (item == spanCount)
                 {
-                    barParams.rTk3LnWeu[item] = spans.GetXBeam(item) - material.MiddleSpacing;
-                    barParams.bqnklV84m[item] = spans.Get_beamOffset(item);
-                    if (barParams.bqnklV84m[item] < 0)
+                    barParams.AdditionalTopBarStartOffsets[item] = spans.GetXBeam(item) - material.MiddleSpacing;
+                    barParams.AdditionalTopBarEndOffsets[item] = spans.Get_beamOffset(item);
+                    if (barParams.AdditionalTopBarEndOffsets[item] < 0)
                     {
-                        barParams.bqnklV84m[item] = 0;
+                        barParams.AdditionalTopBarEndOffsets[item] = 0;
                     }
                 }
                 else
                 {
-                    barParams.rTk3LnWeu[item] = spans.GetXBeam(item);
-                    barParams.bqnklV84m[item] = spans.GetXWall(item);
+                    barParams.AdditionalTopBarStartOffsets[item] = spans.GetXBeam(item);
+                    barParams.AdditionalTopBarEndOffsets[item] = spans.GetXWall(item);
                 }
 
-                barParams.aix[item] = index++;
+                barParams.AdditionalTopBarIndexes[item] = index++;
                 if (item < spanCount)
                 {
                     // under span
                     BarNorms.BarNormResult diameter = CreateBarNormResult(spans.SpanStirrupSets[item].er().nm(), spans.SpanBarSets[item], spans.SpanBarGroups[item], spans.SpanBarGroups[item], ref database);
-                    diameters.Add(barParams.aix[item], diameter);
-                    barParams.aSWrUhpUh[item] = spans.SpanHasBars[item] ? spans.SpanBarCounts[item] / (barParams.xJZV3yy27 - 1) : 0;
+                    diameters.Add(barParams.AdditionalTopBarIndexes[item], diameter);
+                    barParams.AdditionalTopBarCounts[item] = spans.SpanHasBars[item] ? spans.SpanBarCounts[item] / (barParams.TopBarCount - 1) : 0;
                 }
                 else
                 {
                     // over support
                     BarNorms.BarNormResult diameter = CreateBarNormResult(spans.BottomStirrupSets[item - 1].er().nm(), spans.BottomBarSets[item - 1], spans.BottomBarGroups[item - 1], spans.BottomBarGroups[item - 1], ref database);
-                    diameters.Add(barParams.aix[item], diameter);
-                    barParams.aSWrUhpUh[item] = spans.BottomHasBars[item - 1] ? spans.BottomBarCounts[item - 1] / (barParams.xJZV3yy27 - 1) : 0;
+                    diameters.Add(barParams.AdditionalTopBarIndexes[item], diameter);
+                    barParams.AdditionalTopBarCounts[item] = spans.BottomHasBars[item - 1] ? spans.BottomBarCounts[item - 1] / (barParams.TopBarCount - 1) : 0;
                 }
             }
 
             int sideStart = spanCount + 1;
             for (int item = 0; item < spanCount; item++)
             {
-                barParams.rTk3LnWeu[sideStart + item] = spans.GetBeamOffsetLeft(item);
-                barParams.bqnklV84m[sideStart + item] = spans.GetBeamOffsetRight(item);
-                barParams.aix[sideStart + item] = index++;
+                barParams.AdditionalTopBarStartOffsets[sideStart + item] = spans.GetBeamOffsetLeft(item);
+                barParams.AdditionalTopBarEndOffsets[sideStart + item] = spans.GetBeamOffsetRight(item);
+                barParams.AdditionalTopBarIndexes[sideStart + item] = index++;
                 BarNorms.BarNormResult diameter = CreateBarNormResult(spans.BottomStirrupSets[item].er().nm(), spans.BottomBarSets[item], spans.BottomBarGroups[item], spans.BottomBarGroups[item], ref database);
-                diameters.Add(barParams.aix[sideStart + item], diameter);
-                barParams.aSWrUhpUh[sideStart + item] = spans.SideHasBars[item] ? spans.SideBarCounts[item] / (barParams.xJZV3yy27 - 1) : 0;
+                diameters.Add(barParams.AdditionalTopBarIndexes[sideStart + item], diameter);
+                barParams.AdditionalTopBarCounts[sideStart + item] = spans.SideHasBars[item] ? spans.SideBarCounts[item] / (barParams.TopBarCount - 1) : 0;
             }
         }
 
