@@ -2,11 +2,8 @@ namespace BarLists
 {
     /// <summary>
     /// The bar records (bar norm results) the calculator and the export build their bar lists from.
-    /// The fields carry the names their callers use: the short generated names come from the
-    /// calculator, the drawers and the analysis-program handler, the readable ones from the BIM-
-    /// host and detailing-host handlers; where two names stand for the same value
-    /// (the two writers fill the one the calculator reads), the readable name is a property over the
-    /// generated field.
+    /// The calculator, the drawers and the analysis-program handler use the fields; the BIM-host
+    /// and detailing-host handlers use the properties over them, under their own names.
     /// </summary>
     internal struct SteelParameters // a value: its callers start it as default(SteelParameters) and fill it through ref
     {

@@ -2,11 +2,9 @@ namespace BarNorms
 {
     /// <summary>
     /// One bar record of the bar norm for a bar kind: diameter, bend diameters, hook angles and
-    /// lengths, and the host types it maps to. The fields carry the names their callers use: the
-    /// short generated names come from the calculator, the drawers and the analysis-program
-    /// handler, the readable ones from the BIM-host and detailing-host handlers; where two names stand for the same value
-    /// (the two writers fill the one the calculator reads), the readable name is a property over the
-    /// generated field.
+    /// lengths, and the host types it maps to. The calculator, the drawers and the analysis-program
+    /// handler use the fields; the BIM-host and detailing-host handlers use the properties over
+    /// them, under their own names. The hook angles are in degrees.
     /// </summary>
     internal struct BarNormResult // a value: its callers fill fresh array slots and default(BarNormResult)
     {
