@@ -5,7 +5,7 @@ Imports FileChecks
 Imports Localization
 Imports ProgressState
 Imports RevitAxisSync
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports RevitSections
 Imports RobotUtilities
 
@@ -73,7 +73,7 @@ Module BackgroundExporter
             ' view.
             Dim ViewSet As New ViewSet()
             'Pobranie tel
-            RTBackgrounds = RevitRobotBridge3.RobotApp.Project.Backgrounds.GetAllNumbers
+            RTBackgrounds = ExchangeBridge.RobotApp.Project.Backgrounds.GetAllNumbers
             'Pobranie ilosci tel
             cntRTBackgrounds = RTBackgrounds.GetLength(0)
             'Ustawienie wskaznika usuniecia tla
@@ -137,7 +137,7 @@ Module BackgroundExporter
                                     FnamePath = PrefixPath & ViewName & ".pcp"
 
                                     'Dodanie nowego tla
-                                    MyBackground = RevitRobotBridge3.RobotApp.Project.Backgrounds.Create(Fname, adDrawBackgroundFromRevit)
+                                    MyBackground = ExchangeBridge.RobotApp.Project.Backgrounds.Create(Fname, adDrawBackgroundFromRevit)
 
 
                                     'Jesli dodanie tla sie powiodlo
@@ -231,7 +231,7 @@ Module BackgroundExporter
             For i = 0 To cntRTBackgrounds - 1 Step 1
                 ' Option Compare Text makes this match names that differ only in case. Each
                 ' existing background is fetched by number on every call.
-                If BackgroundName = RevitRobotBridge3.RobotApp.Project.Backgrounds.Get(RTBackgrounds(i)).Name Then
+                If BackgroundName = ExchangeBridge.RobotApp.Project.Backgrounds.Get(RTBackgrounds(i)).Name Then
                     cntRTRemoveBackground(i) = True
                 End If
             Next
@@ -245,7 +245,7 @@ Module BackgroundExporter
             'Usuniecie tel wirtualnych
             For i = cntRTBackgrounds - 1 To 0 Step -1
                 If cntRTRemoveBackground(i) Then
-                    RevitRobotBridge3.RobotApp.Project.Backgrounds.Remove(RTBackgrounds(i))
+                    ExchangeBridge.RobotApp.Project.Backgrounds.Remove(RTBackgrounds(i))
                 End If
             Next
         End Sub

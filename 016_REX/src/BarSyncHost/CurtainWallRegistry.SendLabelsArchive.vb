@@ -1,6 +1,6 @@
 Imports Autodesk.Revit.DB
 Imports REX.DRevit2Robot
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports RobotUtilities
 Imports R_o = RobotOM
 
@@ -41,11 +41,11 @@ Namespace BarSyncHost
                 Dim isArc As Object = False
                 Dim x1 As Object = 0.0, y1 As Object = 0.0, z1 As Object = 0.0, x2 As Object = 0.0, y2 As Object = 0.0, z2 As Object = 0.0
                 Dim cx As Object = 0.0, cy As Object = 0.0, cz As Object = 0.0, nx As Object = 0.0, ny As Object = 0.0, nz As Object = 0.0
-                RevitRobotBridge3.TransformCurve(location.Curve, isArc, x1, y1, z1, x2, y2, z2, cx, cy, cz, nx, ny, nz)
+                ExchangeBridge.TransformCurve(location.Curve, isArc, x1, y1, z1, x2, y2, z2, cx, cy, cz, nx, ny, nz)
                 Dim startNode As Integer, endNode As Integer, barNumber As Integer
                 Dim sectionName As String = ""
                 If mullion.Symbol IsNot Nothing Then sectionName = mullion.Symbol.Name
-                RevitRobotBridge3.AddMember(mullion, x1, y1, z1, x2, y2, z2, Nothing, options, sectionName, RevitRobotMaterials.MaterialLibrary.Steel, defaultLabel, _
+                ExchangeBridge.AddMember(mullion, x1, y1, z1, x2, y2, z2, Nothing, options, sectionName, RevitRobotMaterials.MaterialLibrary.Steel, defaultLabel, _
                                             0, 0, 0, False, cache, startNode, endNode, barNumber, mullion)
                 curtainWall.AddMullion(mullion, barNumber)
                 barCount += 1
@@ -63,8 +63,8 @@ Namespace BarSyncHost
             If CurtainWallCache Is Nothing Then Exit Sub
             For Each curtainWall As clCurtainWall In CurtainWallCache
                 For Each barNumber As Integer In curtainWall.RMMullions.Keys
-                    If RevitRobotBridge3.BarServer.Exist(barNumber) <> 0 Then
-                        AssignBarLabel(RevitRobotBridge3.BarServer.Get(barNumber), WallLabelMullions)
+                    If ExchangeBridge.BarServer.Exist(barNumber) <> 0 Then
+                        AssignBarLabel(ExchangeBridge.BarServer.Get(barNumber), WallLabelMullions)
                     End If
                 Next
             Next
@@ -77,8 +77,8 @@ Namespace BarSyncHost
             If CurtainWallCache Is Nothing Then Exit Sub
             For Each curtainWall As clCurtainWall In CurtainWallCache
                 For Each objectNumber As Integer In curtainWall.RMPanels.Keys
-                    If RevitRobotBridge3.ObjectServer.Exist(objectNumber) <> 0 Then
-                        AssignLabel(CType(RevitRobotBridge3.ObjectServer.Get(objectNumber), R_o.RobotObjObject), WallLabelPanels)
+                    If ExchangeBridge.ObjectServer.Exist(objectNumber) <> 0 Then
+                        AssignLabel(CType(ExchangeBridge.ObjectServer.Get(objectNumber), R_o.RobotObjObject), WallLabelPanels)
                     End If
                 Next
             Next
@@ -89,9 +89,9 @@ Namespace BarSyncHost
         ''' AssignLabel does for objects.
         ''' </summary>
         Private Sub AssignBarLabel(ByVal robotBar As R_o.RobotBar, ByVal labelName As String)
-            If Not RevitRobotBridge3.LabelServer.IsAvailable(CType(22, R_o.IRobotLabelType), labelName) Then
-                Dim label As R_o.RobotLabel = RevitRobotBridge3.LabelServer.Create(CType(22, R_o.IRobotLabelType), labelName)
-                If Not label Is Nothing Then RevitRobotBridge3.LabelServer.Store(label)
+            If Not ExchangeBridge.LabelServer.IsAvailable(CType(22, R_o.IRobotLabelType), labelName) Then
+                Dim label As R_o.RobotLabel = ExchangeBridge.LabelServer.Create(CType(22, R_o.IRobotLabelType), labelName)
+                If Not label Is Nothing Then ExchangeBridge.LabelServer.Store(label)
             End If
             robotBar.SetLabel(CType(22, R_o.IRobotLabelType), labelName)
         End Sub

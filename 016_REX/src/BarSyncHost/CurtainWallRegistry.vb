@@ -1,6 +1,6 @@
 Imports Autodesk.Revit.DB
 Imports REX.DRevit2Robot
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports RobotUtilities
 Imports R_o = RobotOM
 
@@ -173,7 +173,7 @@ Namespace BarSyncHost
             ' found on load.
             Dim data As String = ""
             SerializeCurtainWalls(data)
-            RevitRobotBridge3.ElementIdResolver.SetStringParam("Revit Curtain Walls", data)
+            ExchangeBridge.ElementIdResolver.SetStringParam("Revit Curtain Walls", data)
         End Sub
 
         ''' <summary>
@@ -182,7 +182,7 @@ Namespace BarSyncHost
         ''' <remarks></remarks>
         Public Sub LoadCache()
             Dim data As String = ""
-            data = RevitRobotBridge3.ElementIdResolver.GetStringParam("Revit Curtain Walls")
+            data = ExchangeBridge.ElementIdResolver.GetStringParam("Revit Curtain Walls")
             DeserializeCurtainWalls(data)
         End Sub
 
@@ -259,8 +259,8 @@ Namespace BarSyncHost
             ' The same label type value is used for this check, for the creation and for SetLabel
             ' below; they must stay identical or the object gets a label of another type than the
             ' one configured here.
-            If Not RevitRobotBridge3.LabelServer.IsAvailable(CType(22, R_o.IRobotLabelType), labelName) Then
-                Dim label As R_o.RobotLabel = RevitRobotBridge3.LabelServer.Create(CType(22, R_o.IRobotLabelType), labelName)
+            If Not ExchangeBridge.LabelServer.IsAvailable(CType(22, R_o.IRobotLabelType), labelName) Then
+                Dim label As R_o.RobotLabel = ExchangeBridge.LabelServer.Create(CType(22, R_o.IRobotLabelType), labelName)
                 ' Create can return Nothing; then nothing is stored, but SetLabel still runs with
                 ' the name.
                 If Not label Is Nothing Then
@@ -271,7 +271,7 @@ Namespace BarSyncHost
                     calcData.FinElemType = CType(0, R_o.IRobotPanelCalcModelFinElemType)
                     calcData.Diaphragm = CType(0, R_o.IRobotPanelCalcModelDiaphragm)
                     calcData.LoadTransfer = CType(2, R_o.IRobotPanelCalcModelLoadTransfer)
-                    RevitRobotBridge3.LabelServer.Store(label)
+                    ExchangeBridge.LabelServer.Store(label)
                 End If
             End If
             ' Runs in every case, whether the label was just created or already existed.

@@ -82,7 +82,7 @@ Module BoundaryConditionRegistry
         If Not found Then
 
             Dim tmp1 As String = CStr(tmp2.GetLabelName())
-            Call RevitRobotBridge2.RevitRobotBridge3.CreateSupportLabel(tmp1, tmp2, RobotOM.IRobotLabelType.I_LT_SUPPORT)
+            Call RevitRobotExchange.ExchangeBridge.CreateSupportLabel(tmp1, tmp2, RobotOM.IRobotLabelType.I_LT_SUPPORT)
             rbe.SetLabel(RobotOM.IRobotLabelType.I_LT_SUPPORT, tmp1)  ' Set Robot Labbel
             Call AppendCondition(LabelConditions, LabelConditionCount, rvtelem, usnum, steptime)
 
@@ -112,7 +112,7 @@ Module BoundaryConditionRegistry
         ' apart from the edge labels.
         If Not found Then
             Dim tmp1 As String = CStr(tmp2.GetLabelName())
-            Call RevitRobotBridge2.RevitRobotBridge3.CreateSupportLabel(tmp1, tmp2, RobotOM.IRobotLabelType.I_LT_SUPPORT)
+            Call RevitRobotExchange.ExchangeBridge.CreateSupportLabel(tmp1, tmp2, RobotOM.IRobotLabelType.I_LT_SUPPORT)
             rbe.SetLabel(RobotOM.IRobotLabelType.I_LT_SUPPORT, tmp1)  ' Set Robot Labbel
             Call AppendCondition(SupportConditions, SupportConditionCount, rvtelem, rbe.Number, steptime)
         End If
@@ -133,7 +133,7 @@ Module BoundaryConditionRegistry
 
             ' CType from Long throws OverflowException for a user number outside the Integer
             ' range.
-            rbNode = RevitRobotBridge2.RevitRobotBridge3.NodeServer.Get(CType(clb.RobotUserNumber, Integer))  ' node number
+            rbNode = RevitRobotExchange.ExchangeBridge.NodeServer.Get(CType(clb.RobotUserNumber, Integer))  ' node number
             If Not rbNode Is Nothing Then
                 Call RevitRobotBridge.ParameterSync.ApplyNodeLabel(rbNode, el)
                 If rbNode.HasLabel(RobotOM.IRobotLabelType.I_LT_SUPPORT) <> 0 Then bErr = True
@@ -190,7 +190,7 @@ Module BoundaryConditionRegistry
 
                         ' Create Robot Label
 
-                        Call RevitRobotBridge2.RevitRobotBridge3.CreateSupportLabel(sLabel2, bnext, RobotOM.IRobotLabelType.I_LT_SUPPORT)
+                        Call RevitRobotExchange.ExchangeBridge.CreateSupportLabel(sLabel2, bnext, RobotOM.IRobotLabelType.I_LT_SUPPORT)
 
                         sLab = Format(bnext.RobotUserNumber, "")    ' Starts list
 
@@ -205,7 +205,7 @@ Module BoundaryConditionRegistry
                                 sLab = sLab & " " & Format(obj2.RobotUserNumber, "") ' ends list
                             End If
                         Next k
-                        Call RevitRobotBridge2.RevitRobotBridge3.SetNodeLabel(sLabel2, sLab)
+                        Call RevitRobotExchange.ExchangeBridge.SetNodeLabel(sLabel2, sLab)
                     End If
                 End If
             End If ' done

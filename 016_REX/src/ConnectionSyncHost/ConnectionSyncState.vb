@@ -32,7 +32,7 @@ Module ConnectionSyncState
             If ids.Length > 0 Then ids.Append(" ")
             ids.Append(connection.Id.IntegerValue)
         Next
-        RevitRobotBridge2.RevitRobotBridge3.ElementIdResolver.SetStringParam(ConnectionsKey, ids.ToString())
+        RevitRobotExchange.ExchangeBridge.ElementIdResolver.SetStringParam(ConnectionsKey, ids.ToString())
     End Sub
 
     ''' <summary>
@@ -40,16 +40,16 @@ Module ConnectionSyncState
     ''' changed by the update, as missing when it is gone from the document.
     ''' </summary>
     Public Sub ProcessConnections(ByVal modelChanged As Boolean)
-        Dim stored As String = RevitRobotBridge2.RevitRobotBridge3.ElementIdResolver.GetStringParam(ConnectionsKey)
+        Dim stored As String = RevitRobotExchange.ExchangeBridge.ElementIdResolver.GetStringParam(ConnectionsKey)
         If stored Is Nothing OrElse Trim(stored) = "" Then Return
         For Each idText As String In stored.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
             Dim id As Integer = CInt(Val(idText))
             If id <= 0 Then Continue For
             Dim connection As Autodesk.Revit.DB.Element = RevitSections.SectionLoader.GetElement(New Autodesk.Revit.DB.ElementId(id))
             If connection Is Nothing Then
-                RevitRobotBridge2.RevitRobotBridge3.Logger2.WriteWarning(Localization.LocalizedStrings.ProgConnections() & ": " & idText, -1)
+                RevitRobotExchange.ExchangeBridge.Logger2.WriteWarning(Localization.LocalizedStrings.ProgConnections() & ": " & idText, -1)
             ElseIf modelChanged Then
-                RevitRobotBridge2.RevitRobotBridge3.Logger2.WriteMessage(Localization.LocalizedStrings.ProgConnections() & ": " & connection.Name, id)
+                RevitRobotExchange.ExchangeBridge.Logger2.WriteMessage(Localization.LocalizedStrings.ProgConnections() & ": " & connection.Name, id)
             End If
         Next
     End Sub

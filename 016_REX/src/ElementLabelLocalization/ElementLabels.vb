@@ -9,7 +9,7 @@ Module ElementLabels
 	''' application's language shows up on the next call.
 	''' </summary>
 	Function GetCurrentLanguage() As Integer
-		GetCurrentLanguage = RevitRobotBridge2.RevitRobotBridge3.RobotApp.Preferences.GetLanguage(2)
+		GetCurrentLanguage = RevitRobotExchange.ExchangeBridge.RobotApp.Preferences.GetLanguage(2)
 	End Function
 	''' <summary>
 	''' Any code not listed falls through to the English name, and the same holds for every name

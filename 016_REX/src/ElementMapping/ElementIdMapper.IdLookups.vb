@@ -8,7 +8,7 @@ Partial Class ElementIdMapper
     ''' id); 0 when none was sent.
     ''' </summary>
     Private Function RobotIdOf(ByVal revitId As Integer) As Integer
-        Dim map As App.IdMapping.IdMap = RevitRobotBridge2.RevitRobotBridge3.BarElementMap
+        Dim map As App.IdMapping.IdMap = RevitRobotExchange.ExchangeBridge.BarElementMap
         If map Is Nothing Then Return 0
         If Not map._reverseMap.Exists(revitId) Then Return 0
         Return Bars().FindWithId(CInt(map._reverseMap.Item(revitId)))
@@ -19,7 +19,7 @@ Partial Class ElementIdMapper
     ''' unique id); 0 when none.
     ''' </summary>
     Private Function RevitIdOf(ByVal robotId As Integer) As Integer
-        Dim map As App.IdMapping.IdMap = RevitRobotBridge2.RevitRobotBridge3.BarElementMap
+        Dim map As App.IdMapping.IdMap = RevitRobotExchange.ExchangeBridge.BarElementMap
         If map Is Nothing OrElse Bars().Exist(robotId) = 0 Then Return 0
         Dim uniqueId As Integer = Bars().Get(robotId).UniqueId
         If Not map._forwardMap.Exists(uniqueId) Then Return 0

@@ -2,7 +2,7 @@ Option Compare Text
 
 Imports System.Collections.Generic
 Imports RobotOM
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 
 Namespace LabelGrouping
 ''' <summary>
@@ -52,11 +52,11 @@ Class RobotLabelGroup
             Next
             If s <> "" Then
                 ' Names with no existing label of this type are skipped.
-                If RevitRobotBridge3.LabelServer.IsAvailable(_labelType, el.Value) Then
-                    Dim selection1 As RobotSelection = RevitRobotBridge3.RobotStructure.Selections.Create(IRobotObjectType.I_OT_BAR)
+                If ExchangeBridge.LabelServer.IsAvailable(_labelType, el.Value) Then
+                    Dim selection1 As RobotSelection = ExchangeBridge.RobotStructure.Selections.Create(IRobotObjectType.I_OT_BAR)
                     selection1.Clear()
                     selection1.FromText(s)
-                    RevitRobotBridge3.BarServer.SetLabel(selection1, _labelType, el.Value)
+                    ExchangeBridge.BarServer.SetLabel(selection1, _labelType, el.Value)
                 End If
             End If
 CONTINUE_F:

@@ -12,7 +12,7 @@ Partial Module LevelTable
     ''' The elevation (meters) of the bottom of the Robot storey with the given index (1-based).
     ''' </summary>
     Private Function GetStoreyBase(ByVal storeyIndex As Integer) As Double
-        Return RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Get(storeyIndex).Level
+        Return RevitRobotExchange.ExchangeBridge.RobotStructure.Storeys.Get(storeyIndex).Level
     End Function
 
     ''' <summary>
@@ -20,7 +20,7 @@ Partial Module LevelTable
     ''' level named after the storey stands there.
     ''' </summary>
     Private Function GetStoreyTop(ByVal storeyIndex As Integer) As Double
-        Dim storey As RobotOM.RobotStorey = RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Get(storeyIndex)
+        Dim storey As RobotOM.RobotStorey = RevitRobotExchange.ExchangeBridge.RobotStructure.Storeys.Get(storeyIndex)
         Return storey.Level + storey.Height
     End Function
 
@@ -29,7 +29,7 @@ Partial Module LevelTable
     ''' elevation (slot 0: "---" at the bottom of storey 1); those storeys need nothing.
     ''' </summary>
     Private Sub MarkMatchedStoreys(ByVal storeyFlags() As Integer)
-        Dim storeyTotal As Integer = RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Count
+        Dim storeyTotal As Integer = RevitRobotExchange.ExchangeBridge.RobotStructure.Storeys.Count
         Dim s As Integer, i As Integer
         For s = 0 To storeyTotal
             Dim name As String
@@ -39,7 +39,7 @@ Partial Module LevelTable
                 name = "---"
                 elevation = GetStoreyBase(1)
             Else
-                name = RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Get(s).Name
+                name = RevitRobotExchange.ExchangeBridge.RobotStructure.Storeys.Get(s).Name
                 elevation = GetStoreyTop(s)
             End If
             For i = 0 To levelCount - 1
@@ -72,7 +72,7 @@ Partial Module LevelTable
         If level Is Nothing Then Return
         level.Elevation = elevation / FeetToMeters
         levelElevations(levelIndex) = elevation
-        RevitRobotBridge2.RevitRobotBridge3.Logger2.WriteEntry(Localization.LocalizedStrings.LevelMoved() & " '" & levelNames(levelIndex) & "': " & Trim(Str(elevation)), -1, False, False, True)
+        RevitRobotExchange.ExchangeBridge.Logger2.WriteEntry(Localization.LocalizedStrings.LevelMoved() & " '" & levelNames(levelIndex) & "': " & Trim(Str(elevation)), -1, False, False, True)
     End Sub
 
     ''' <summary>
@@ -113,7 +113,7 @@ Partial Module LevelTable
         SortLevels()
         Dim i As Integer
         For i = 1 To levelCount - 1
-            Dim storey As RobotOM.RobotStorey = RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Create(levelNames(i))
+            Dim storey As RobotOM.RobotStorey = RevitRobotExchange.ExchangeBridge.RobotStructure.Storeys.Create(levelNames(i))
             If storey IsNot Nothing Then
                 storey.Level = levelElevations(i - 1)
                 storey.Height = levelElevations(i) - levelElevations(i - 1)

@@ -119,7 +119,7 @@ Partial Module LevelTable
         levelIds(levelCount - 1) = id
         ' Stored in meters. Example: 10 ft becomes 3.048 m.
         levelElevations(levelCount - 1) = elevation * FeetToMeters
-        RevitRobotBridge2.RevitRobotBridge3.Statistics.nLevels = RevitRobotBridge2.RevitRobotBridge3.Statistics.nLevels + 1
+        RevitRobotExchange.ExchangeBridge.Statistics.nLevels = RevitRobotExchange.ExchangeBridge.Statistics.nLevels + 1
     End Sub
 
     ''' <summary>
@@ -238,7 +238,7 @@ Partial Module LevelTable
         If index < 0 Then
             Dim newLevel As Autodesk.Revit.DB.Level = RevitSections.SectionLoader.CreateLevel(document, elevation, name)
             CreateLevelPlan(document, newLevel)
-            RevitRobotBridge2.RevitRobotBridge3.Logger2.WriteEntry(Localization.LocalizedStrings.LevelCreated() & " '" & name & "': " & Trim(Str(elevation)), -1, False, False, True)
+            RevitRobotExchange.ExchangeBridge.Logger2.WriteEntry(Localization.LocalizedStrings.LevelCreated() & " '" & name & "': " & Trim(Str(elevation)), -1, False, False, True)
             If newLevel IsNot Nothing Then
                 ' EnsureLevel takes the elevation in meters, while AddLevel expects feet and
                 ' multiplies by FeetToMeters. Dividing here makes the round trip exact: 3.048
@@ -271,12 +271,12 @@ Partial Module LevelTable
     ''' <remarks></remarks>
     Public Sub ImportStoreys(ByVal document As Autodesk.Revit.Creation.Document)
         Dim storeyIndex As Integer
-        For storeyIndex = 1 To RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Count
+        For storeyIndex = 1 To RevitRobotExchange.ExchangeBridge.RobotStructure.Storeys.Count
             If storeyIndex = 1 Then
                 ' The "---" level is ensured once, before storey 1.
                 EnsureLevel("---", GetStoreyBase(storeyIndex), document)
             End If
-            EnsureLevel(RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Get(storeyIndex).Name, GetStoreyTop(storeyIndex), document)
+            EnsureLevel(RevitRobotExchange.ExchangeBridge.RobotStructure.Storeys.Get(storeyIndex).Name, GetStoreyTop(storeyIndex), document)
         Next storeyIndex
     End Sub
 
@@ -332,7 +332,7 @@ Partial Module LevelTable
     ''' <remarks></remarks>
     Public Sub MapAllStoreyObjects()
         Dim storeyTotal As Object
-        storeyTotal = RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Count
+        storeyTotal = RevitRobotExchange.ExchangeBridge.RobotStructure.Storeys.Count
         ' storeyTotal is an Object, so this comparison and the loop bound are resolved by late
         ' binding.
         If storeyTotal > 0 Then
@@ -363,7 +363,7 @@ Partial Module LevelTable
         Next i
 
         ' Sort Robot levels by elevation
-        Dim storeyTotal As Object = RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Count
+        Dim storeyTotal As Object = RevitRobotExchange.ExchangeBridge.RobotStructure.Storeys.Count
         If storeyTotal > 0 Then
             ' Slot 0 stands for "---" and slots 1 to storeyTotal stand for the storeys. Only
             ' entries that MarkMatchedStoreys leaves at 0 are queued.
@@ -385,7 +385,7 @@ Partial Module LevelTable
                 End If
                 If storeyFlags(i) = 0 Then
                     QueueStoreyLevel(i, _
-                        RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Get(i).Name, GetStoreyTop(i), pendingStoreys, pendingCount)
+                        RevitRobotExchange.ExchangeBridge.RobotStructure.Storeys.Get(i).Name, GetStoreyTop(i), pendingStoreys, pendingCount)
                 End If
                 ' Objects are mapped for every storey, whether or not it was queued.
                 MapStoreyObjects(i)
@@ -425,7 +425,7 @@ Partial Module LevelTable
             If i = 0 Then
                 EnsureLevel("---", GetStoreyBase(1), document)
             Else
-                EnsureLevel(RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Get(i).Name, GetStoreyTop(i), document)
+                EnsureLevel(RevitRobotExchange.ExchangeBridge.RobotStructure.Storeys.Get(i).Name, GetStoreyTop(i), document)
             End If
         Next j
     End Sub
@@ -436,11 +436,11 @@ Partial Module LevelTable
     ''' <param name="storeyIndex"></param>
     ''' <remarks></remarks>
     Private Sub MapStoreyObjects(ByVal storeyIndex As Integer)
-        Dim storey As RobotOM.RobotStorey = RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Get(storeyIndex)
+        Dim storey As RobotOM.RobotStorey = RevitRobotExchange.ExchangeBridge.RobotStructure.Storeys.Get(storeyIndex)
         Dim objectList As String = storey.Objects
         ' A blank object list maps nothing and creates no selection.
         If Trim(objectList) <> "" Then
-            Dim selection As RobotOM.RobotSelection = RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Selections.Create(RobotOM.IRobotObjectType.I_OT_OBJECT)
+            Dim selection As RobotOM.RobotSelection = RevitRobotExchange.ExchangeBridge.RobotStructure.Selections.Create(RobotOM.IRobotObjectType.I_OT_OBJECT)
             If selection IsNot Nothing Then
                 selection.FromText(objectList)
                 Dim objectNumber As Integer
@@ -543,8 +543,8 @@ Partial Module LevelTable
             Dim targetLevel As Autodesk.Revit.DB.Level
             Dim s1 = bar.StartNode
             Dim s2 = bar.EndNode
-            Dim n1 As RobotOM.RobotNode = RevitRobotBridge2.RevitRobotBridge3.NodeServer.Get(s1)
-            Dim n2 As RobotOM.RobotNode = RevitRobotBridge2.RevitRobotBridge3.NodeServer.Get(s2)
+            Dim n1 As RobotOM.RobotNode = RevitRobotExchange.ExchangeBridge.NodeServer.Get(s1)
+            Dim n2 As RobotOM.RobotNode = RevitRobotExchange.ExchangeBridge.NodeServer.Get(s2)
             ' The reference level is set only for beams whose end nodes are level within 1e-6, so
             ' sloped beams keep theirs.
             If instance.StructuralType = Autodesk.Revit.DB.Structure.StructuralType.Beam _
@@ -590,10 +590,10 @@ Partial Module LevelTable
             ' The extra slot 0 holds the "---" elevation. Example: 4 storeys give storeyCount 5
             ' and filled slots 0 to 4. The array is built only while storeyCount is 0, so
             ' Initialize forces a rebuild.
-            storeyCount = RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Count + 1
+            storeyCount = RevitRobotExchange.ExchangeBridge.RobotStructure.Storeys.Count + 1
             ReDim storeyElevations(storeyCount)
             Dim i As Integer
-            For i = 1 To RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Storeys.Count
+            For i = 1 To RevitRobotExchange.ExchangeBridge.RobotStructure.Storeys.Count
                 If i = 1 Then
                     storeyElevations(0) = GetStoreyBase(i)
                 End If

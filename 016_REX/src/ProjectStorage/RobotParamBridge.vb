@@ -38,7 +38,7 @@ Partial Friend Class RobotParamBridge
     End Sub
 
     Private Sub ConnectParamServer()
-        Me.ParamServer = RevitRobotBridge2.RevitRobotBridge3.RobotStructure.ExtParams
+        Me.ParamServer = RevitRobotExchange.ExchangeBridge.RobotStructure.ExtParams
 
         If Not Me.ParamServer Is Nothing Then
             ' Project-wide values are kept under object id 0 in this schema.

@@ -28,7 +28,7 @@ Partial Module ReinforcementBridge
         _templateLevels.Clear()
         _templateNumbers.Clear()
         _templateCounts.Clear()
-        Dim manager As RobotProjectComponentMngr = RevitRobotBridge2.RevitRobotBridge3.RobotApp.Project.ComponentMngr
+        Dim manager As RobotProjectComponentMngr = RevitRobotExchange.ExchangeBridge.RobotApp.Project.ComponentMngr
         Dim baseName As String = GetTemplateBaseName(kind)
         Dim level As Integer
         For level = 1 To manager.LevelCount
@@ -61,7 +61,7 @@ Partial Module ReinforcementBridge
     ''' The Revit element sent as the Robot element of that unique id; Nothing when none was.
     ''' </summary>
     Private Function GetElementByRobotId(ByVal robotId As Integer) As Autodesk.Revit.DB.Element
-        Dim map As App.IdMapping.IdMap = RevitRobotBridge2.RevitRobotBridge3.BarElementMap
+        Dim map As App.IdMapping.IdMap = RevitRobotExchange.ExchangeBridge.BarElementMap
         If map Is Nothing OrElse Not map._forwardMap.Exists(robotId) Then Return Nothing
         Return RevitSections.SectionLoader.GetElement(New Autodesk.Revit.DB.ElementId(CInt(map._forwardMap.Item(robotId))))
     End Function

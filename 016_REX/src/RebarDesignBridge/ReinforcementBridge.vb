@@ -157,7 +157,7 @@ Partial Module ReinforcementBridge
     ''' </summary>
     Private Function IsElementReinforced(ByVal revitElement As Element, ByVal kind As ElementKind) As Boolean
         Dim result As Boolean = False
-        If RevitRobotBridge2.RevitRobotBridge3.CommonOptions.Reinforcement = False Then
+        If RevitRobotExchange.ExchangeBridge.CommonOptions.Reinforcement = False Then
             Return result
         End If
         If RevitSections.SectionLoader.IsReinforcedElement(revitElement) = False Then
@@ -248,13 +248,13 @@ Partial Module ReinforcementBridge
                 Dim obj As RobotOM.RobotObjObject = Nothing
 
                 If kind = ElementKind.Beam Or kind = ElementKind.Column Then
-                    bar = CType(CType(RevitRobotBridge2.RevitRobotBridge3.BarServer, RobotOM.IRobotBarServer).Get(number), RobotOM.RobotBar)
+                    bar = CType(CType(RevitRobotExchange.ExchangeBridge.BarServer, RobotOM.IRobotBarServer).Get(number), RobotOM.RobotBar)
                 End If
                 If kind = ElementKind.Foot Then
-                    node = CType(CType(RevitRobotBridge2.RevitRobotBridge3.NodeServer, RobotOM.IRobotNodeServer).Get(number), RobotOM.RobotNode)
+                    node = CType(CType(RevitRobotExchange.ExchangeBridge.NodeServer, RobotOM.IRobotNodeServer).Get(number), RobotOM.RobotNode)
                 End If
                 If kind = ElementKind.Slab Then
-                    obj = CType(CType(RevitRobotBridge2.RevitRobotBridge3.ObjectServer, RobotOM.IRobotObjObjectServer).Get(number), RobotOM.RobotObjObject)
+                    obj = CType(CType(RevitRobotExchange.ExchangeBridge.ObjectServer, RobotOM.IRobotObjObjectServer).Get(number), RobotOM.RobotObjObject)
                 End If
 
                 ' Numbers that resolve to nothing in the analysis model are skipped silently.
@@ -276,14 +276,14 @@ Partial Module ReinforcementBridge
                     End If
 
                     If kind = ElementKind.Foot Then
-                        revitElement = RevitRobotBridge2.RevitRobotBridge3.GetNodeElement(RevitSections.SectionLoader.ActiveDocument.Create, node)
+                        revitElement = RevitRobotExchange.ExchangeBridge.GetNodeElement(RevitSections.SectionLoader.ActiveDocument.Create, node)
                     End If
                     If kind = ElementKind.Slab Then
                         revitElement = GetElementByRobotId(id)
                     End If
                     ' CurrentElement is set even when no element is found. LogErrors and
                     ' CreateTemplate attach their messages to it.
-                    RevitRobotBridge2.RevitRobotBridge3.CurrentElement = revitElement
+                    RevitRobotExchange.ExchangeBridge.CurrentElement = revitElement
                     If Not revitElement Is Nothing Then
 
                         ' Progress counts templates, not elements, so several elements of one
@@ -385,7 +385,7 @@ Partial Module ReinforcementBridge
         For i = 0 To count - 1
 
             revitElement = RevitSections.SectionLoader.ActiveDocument.Element(ids(i))
-            RevitRobotBridge2.RevitRobotBridge3.CurrentElement = revitElement
+            RevitRobotExchange.ExchangeBridge.CurrentElement = revitElement
 
             ProgressState.ProgressContext.ReportStep(Localization.LocalizedStrings.ProgRCElem() & ": " & Format(i + 1, "") & "/" & Format(count, "") & " - " & revitElement.Category.Name, revitElement.Id.IntegerValue, True)
             '
@@ -408,7 +408,7 @@ Partial Module ReinforcementBridge
 
                 ' The standard level name is the default. An element level overrides it; otherwise
                 ' FindLevelName receives it as its starting value.
-                Dim levelName As String = RevitRobotBridge2.RevitRobotBridge3.RobotApp.Project.ComponentMngr.StdLevelName
+                Dim levelName As String = RevitRobotExchange.ExchangeBridge.RobotApp.Project.ComponentMngr.StdLevelName
 
                 If (revitElement.Level Is Nothing) = False Then
                     levelName = revitElement.Level.Name
@@ -476,13 +476,13 @@ Partial Module ReinforcementBridge
         Dim result As Integer = 0
         Dim data As Object = Nothing
         If kind = ElementKind.Beam Then
-            data = CType(RevitRobotBridge2.RevitRobotBridge3.RobotApp.Project.ComponentMngr.Create(CType(3, IRobotProjectComponentType), name, levelName).Data, Object)
+            data = CType(RevitRobotExchange.ExchangeBridge.RobotApp.Project.ComponentMngr.Create(CType(3, IRobotProjectComponentType), name, levelName).Data, Object)
         ElseIf kind = ElementKind.Column Then
-            data = CType(RevitRobotBridge2.RevitRobotBridge3.RobotApp.Project.ComponentMngr.Create(CType(4, IRobotProjectComponentType), name, levelName).Data, Object)
+            data = CType(RevitRobotExchange.ExchangeBridge.RobotApp.Project.ComponentMngr.Create(CType(4, IRobotProjectComponentType), name, levelName).Data, Object)
         ElseIf kind = ElementKind.Foot Then
-            data = CType(RevitRobotBridge2.RevitRobotBridge3.RobotApp.Project.ComponentMngr.Create(CType(5, IRobotProjectComponentType), name, levelName).Data, Object)
+            data = CType(RevitRobotExchange.ExchangeBridge.RobotApp.Project.ComponentMngr.Create(CType(5, IRobotProjectComponentType), name, levelName).Data, Object)
         ElseIf kind = ElementKind.Slab Then
-            data = CType(RevitRobotBridge2.RevitRobotBridge3.RobotApp.Project.ComponentMngr.Create(CType(9, IRobotProjectComponentType), name, levelName).Data, Object)
+            data = CType(RevitRobotExchange.ExchangeBridge.RobotApp.Project.ComponentMngr.Create(CType(9, IRobotProjectComponentType), name, levelName).Data, Object)
         End If
 
         ' created tells the two failures apart. True means a component came back but could not be
@@ -549,9 +549,9 @@ Partial Module ReinforcementBridge
 
             '
             If created = True Then
-                RevitRobotBridge2.RevitRobotBridge3.Logger2.AddMessage(String.Format(Localization.LocalizedStrings.WarnRCProjectdNotCreatedAlt(), name), RevitRobotBridge2.RevitRobotBridge3.CurrentElement.Id.IntegerValue)
+                RevitRobotExchange.ExchangeBridge.Logger2.AddMessage(String.Format(Localization.LocalizedStrings.WarnRCProjectdNotCreatedAlt(), name), RevitRobotExchange.ExchangeBridge.CurrentElement.Id.IntegerValue)
             Else
-                RevitRobotBridge2.RevitRobotBridge3.Logger2.AddMessage(String.Format(Localization.LocalizedStrings.WarnRCProjectdNotCreated(), name), RevitRobotBridge2.RevitRobotBridge3.CurrentElement.Id.IntegerValue)
+                RevitRobotExchange.ExchangeBridge.Logger2.AddMessage(String.Format(Localization.LocalizedStrings.WarnRCProjectdNotCreated(), name), RevitRobotExchange.ExchangeBridge.CurrentElement.Id.IntegerValue)
             End If
         End If
         '
@@ -664,7 +664,7 @@ Partial Module ReinforcementBridge
             If messages.Count > 0 Then
                 For Each message In messages
                     If Not Trim(message) = "" Then
-                        RevitRobotBridge2.RevitRobotBridge3.Logger2.AddMessage(message, RevitRobotBridge2.RevitRobotBridge3.CurrentElement.Id.IntegerValue)
+                        RevitRobotExchange.ExchangeBridge.Logger2.AddMessage(message, RevitRobotExchange.ExchangeBridge.CurrentElement.Id.IntegerValue)
                     End If
                 Next
             End If

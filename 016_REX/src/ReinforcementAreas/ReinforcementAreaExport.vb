@@ -2,7 +2,7 @@ Imports Autodesk.Revit.DB
 Imports REX.Reinforcement.ReinfAreas
 Imports R_o = RobotOM
 Imports App.Constants
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports RevitSections
 
 Namespace ReinforcementAreas
@@ -63,7 +63,7 @@ Namespace ReinforcementAreas
         Public Function SaveBarResults(ByVal famInst As Autodesk.Revit.DB.FamilyInstance, ByVal barNumber As Integer) As Boolean
             Dim ResAccess As R_o.RobotUniversalResultAccess
             Dim bSucc As Boolean = False
-            ResAccess = RevitRobotBridge3.RobotStructure.Results.Any
+            ResAccess = ExchangeBridge.RobotStructure.Results.Any
             ' Reset clears any panel, node or point filter left over from an earlier query on the
             ' shared result access.
             ResAccess.Reset()
@@ -166,11 +166,11 @@ Namespace ReinforcementAreas
         ''' <returns>Boolean (TRUE=Success)</returns>
         ''' <remarks></remarks>
         Public Function ExportSlabMesh(ByVal revitElem As Autodesk.Revit.DB.Element, ByVal objSurf As R_o.RobotObjObject) As Boolean
-            Dim ResAccess As R_o.RobotUniversalResultAccess = RevitRobotBridge3.RobotStructure.Results.Any
+            Dim ResAccess As R_o.RobotUniversalResultAccess = ExchangeBridge.RobotStructure.Results.Any
             Dim nt As String = objSurf.FiniteElems
-            Dim sele As R_o.RobotSelection = RevitRobotBridge3.RobotStructure.Selections.Create(R_o.IRobotObjectType.I_OT_FINITE_ELEMENT)
+            Dim sele As R_o.RobotSelection = ExchangeBridge.RobotStructure.Selections.Create(R_o.IRobotObjectType.I_OT_FINITE_ELEMENT)
             sele.FromText(nt)
-            Dim feColl As R_o.RobotCollection = RevitRobotBridge3.RobotStructure.FiniteElems.GetMany(sele)
+            Dim feColl As R_o.RobotCollection = ExchangeBridge.RobotStructure.FiniteElems.GetMany(sele)
             Dim nelems As Integer = feColl.Count
             Dim finElem As R_o.RobotFiniteElement
             Dim node As R_o.RobotNode
@@ -192,7 +192,7 @@ Namespace ReinforcementAreas
                 nn = nodeColl.Count
                 nodeColFe.Clear()
                 For j = 1 To nn
-                    node = RevitRobotBridge3.RobotStructure.Nodes.Get(nodeColl.Get(j))
+                    node = ExchangeBridge.RobotStructure.Nodes.Get(nodeColl.Get(j))
                     bToBeAdded = bFirstFElem
                     If Not bToBeAdded Then
                         If Not SlabReinfAreas.Structure.Nodes.ContainsKey(node.Number) Then

@@ -5,7 +5,7 @@ Imports Autodesk.Revit.Attributes
 Imports REX.DRevit2Robot
 Imports RobotOM
 Imports RevitSections
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports RobotVersionChecks
 Imports LevelSync
 
@@ -70,7 +70,7 @@ Partial Module AxisGridSyncTool
     ''' </summary>
     Public Function HasAxisGridsInProject() As Boolean
         If axisGridsChecked = False Then
-            Dim axisManager = RevitRobotBridge3.RobotApp.Project.AxisMngr
+            Dim axisManager = ExchangeBridge.RobotApp.Project.AxisMngr
             If Not axisManager Is Nothing Then
                 Dim axisCount = axisManager.Count
                 If axisCount Then
@@ -309,8 +309,8 @@ Partial Module AxisGridSyncTool
     End Sub
 
     Private Sub CreateAxes(ByVal CreDoc As Autodesk.Revit.Creation.Document)
-        Dim axisManager = RevitRobotBridge3.RobotApp.Project.AxisMngr
-        Dim storeys = RevitRobotBridge3.RobotStructure.Storeys
+        Dim axisManager = ExchangeBridge.RobotApp.Project.AxisMngr
+        Dim storeys = ExchangeBridge.RobotStructure.Storeys
         Dim gridCount As Integer
         Dim hasStoreys As Boolean = False
         If Not axisManager Is Nothing Then
@@ -384,7 +384,7 @@ Partial Module AxisGridSyncTool
     End Sub
 
     Private Sub SyncAxes()
-        Dim axisManager = RevitRobotBridge3.RobotApp.Project.AxisMngr
+        Dim axisManager = ExchangeBridge.RobotApp.Project.AxisMngr
         Dim indexMap As Dictionary(Of Integer, Integer)
         If Not axisManager Is Nothing Then
             ' New groups are added to those kept from earlier calls. Groups and their grids

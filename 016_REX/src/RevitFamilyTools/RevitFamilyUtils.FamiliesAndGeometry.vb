@@ -86,7 +86,7 @@ Partial Module RevitFamilyUtils
     ''' The Revit element of the change of that id in the changes dialog; Nothing when unknown.
     ''' </summary>
     Public Function GetElementByChangeId(ByVal changeId As Integer) As Autodesk.Revit.DB.Element
-        Dim collector As REX.DRevit2Robot.clChangesCollector = RevitRobotBridge2.RevitRobotBridge3.ChangesCollector
+        Dim collector As REX.DRevit2Robot.clChangesCollector = RevitRobotExchange.ExchangeBridge.ChangesCollector
         If collector Is Nothing OrElse Not collector.dChanges.ContainsKey(changeId) Then Return Nothing
         Return RevitSections.SectionLoader.GetElement(New Autodesk.Revit.DB.ElementId(collector.dChanges(changeId).RSTId))
     End Function
@@ -101,7 +101,7 @@ Partial Module RevitFamilyUtils
                 dThickness = SumStructuralThickness(revFloorType.CompoundStructure.Layers)
             End If
         Catch ex As Exception
-            RevitRobotBridge2.RevitRobotBridge3.Logger2.WriteEntry(Localization.LocalizedStrings.FloorType() & " " & revFloorType.Name & " - " & Localization.LocalizedStrings.WarnCalcThickness(), -1, False, False, True)
+            RevitRobotExchange.ExchangeBridge.Logger2.WriteEntry(Localization.LocalizedStrings.FloorType() & " " & revFloorType.Name & " - " & Localization.LocalizedStrings.WarnCalcThickness(), -1, False, False, True)
         End Try
         Return dThickness
     End Function

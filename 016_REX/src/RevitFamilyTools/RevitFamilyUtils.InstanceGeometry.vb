@@ -95,13 +95,13 @@ Partial Module RevitFamilyUtils
                         ' more than 1e-6. The parameter is looked up by name first, then by enum
                         ' with "Bottom Vertical Projection" as the fallback name.
                         If Math.Abs(startLevelOffset) > 0.000001 Then
-                            LevelParameterHost = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(revFamInstance, "Analytical Projection Plane Bottom")
+                            LevelParameterHost = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(revFamInstance, "Analytical Projection Plane Bottom")
                             If Not LevelParameterHost Is Nothing Then
                                 LevelParameterRefId = LevelParameterHost.AsElementId
                                 LevelParameterRefId = New Autodesk.Revit.DB.ElementId(-1)
                                 If LevelParameterHost.IsReadOnly = False Then LevelParameterHost.Set(LevelParameterRefId)
                             Else
-                                LevelParameterHost = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(revFamInstance, CType(-1001535, Autodesk.Revit.DB.BuiltInParameter), "Bottom Vertical Projection")
+                                LevelParameterHost = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(revFamInstance, CType(-1001535, Autodesk.Revit.DB.BuiltInParameter), "Bottom Vertical Projection")
                                 If Not LevelParameterHost Is Nothing Then
                                     LevelParameterRefId = LevelParameterHost.AsElementId
                                     LevelParameterRefId = New Autodesk.Revit.DB.ElementId(-2)
@@ -118,13 +118,13 @@ Partial Module RevitFamilyUtils
                         End If
                         ' Same rule for the top end, using its own parameter names.
                         If Math.Abs(endLevelOffset) > 0.000001 Then
-                            LevelParameterHost = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(revFamInstance, "Analytical Projection Plane Top")
+                            LevelParameterHost = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(revFamInstance, "Analytical Projection Plane Top")
                             If Not LevelParameterHost Is Nothing Then
                                 LevelParameterRefId = LevelParameterHost.AsElementId
                                 LevelParameterRefId = New Autodesk.Revit.DB.ElementId(-1)
                                 If LevelParameterHost.IsReadOnly = False Then LevelParameterHost.Set(LevelParameterRefId)
                             Else
-                                LevelParameterHost = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(revFamInstance, CType(-1001534, Autodesk.Revit.DB.BuiltInParameter), "Top Vertical Projection")
+                                LevelParameterHost = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(revFamInstance, CType(-1001534, Autodesk.Revit.DB.BuiltInParameter), "Top Vertical Projection")
                                 If Not LevelParameterHost Is Nothing Then
                                     LevelParameterRefId = LevelParameterHost.AsElementId
                                     LevelParameterRefId = New Autodesk.Revit.DB.ElementId(-2)
@@ -135,16 +135,16 @@ Partial Module RevitFamilyUtils
                     End If
                     ' These offsets were computed against the levels set just above, so the two
                     ' must stay paired.
-                    LevelParameterHost = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(revFamInstance, CType(-1001357, Autodesk.Revit.DB.BuiltInParameter), "Base Offset")
+                    LevelParameterHost = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(revFamInstance, CType(-1001357, Autodesk.Revit.DB.BuiltInParameter), "Base Offset")
                     If Not LevelParameterHost Is Nothing Then
                         If LevelParameterHost.IsReadOnly = False Then LevelParameterHost.Set(startLevelOffset)
                     End If
-                    LevelParameterHost = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(revFamInstance, CType(-1001358, Autodesk.Revit.DB.BuiltInParameter), "Top Offset")
+                    LevelParameterHost = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(revFamInstance, CType(-1001358, Autodesk.Revit.DB.BuiltInParameter), "Top Offset")
                     If Not LevelParameterHost Is Nothing Then
                         If LevelParameterHost.IsReadOnly = False Then LevelParameterHost.Set(endLevelOffset)
                     End If
                     'Column exactly vertical
-                    LevelParameterHost = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetRMIsReversedParameterByGUID(revFamInstance)
+                    LevelParameterHost = RevitRobotExchange.ExchangeBridge.RevitParameters.GetRMIsReversedParameterByGUID(revFamInstance)
                     If Not LevelParameterHost Is Nothing Then
                         Dim iisVert As Integer = 0
                         If bIsVerticalOrientation = True Then iisVert = 1
@@ -191,23 +191,23 @@ Partial Module RevitFamilyUtils
                     revLine2 = RevitSections.SectionLoader.RevitApplication.Create.NewLineBound(startCurvePoint, endCurvePoint)
                     revLocCurve.Curve = revLine2
                 End If
-                LevelParameterHost = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(revFamInstance, CType(-1001571, Autodesk.Revit.DB.BuiltInParameter), "Start Level Offset")
+                LevelParameterHost = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(revFamInstance, CType(-1001571, Autodesk.Revit.DB.BuiltInParameter), "Start Level Offset")
                 If Not LevelParameterHost Is Nothing Then
                     If LevelParameterHost.IsReadOnly = False Then LevelParameterHost.Set(revStartVal(2) - revStartLevel.Elevation)
                 End If
-                LevelParameterHost = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(revFamInstance, CType(-1001572, Autodesk.Revit.DB.BuiltInParameter), "End Level Offset")
+                LevelParameterHost = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(revFamInstance, CType(-1001572, Autodesk.Revit.DB.BuiltInParameter), "End Level Offset")
                 If Not LevelParameterHost Is Nothing Then
                     If LevelParameterHost.IsReadOnly = False Then LevelParameterHost.Set(revStartOrientation(2) - revStartLevel.Elevation)
                 End If
                 Dim ExtensionParameterValue As Double = 0#
                 ' Geometry Offset is reset to 0.
-                LevelParameterHost = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(revFamInstance, "Geometry Offset")
+                LevelParameterHost = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(revFamInstance, "Geometry Offset")
                 If Not LevelParameterHost Is Nothing Then
                     If LevelParameterHost.IsReadOnly = False Then LevelParameterHost.Set(ExtensionParameterValue)
                 End If
                 '
                 'Vertical projection
-                LevelParameterHost = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(revFamInstance, CType(-1001508, Autodesk.Revit.DB.BuiltInParameter), "Vertical Projection")
+                LevelParameterHost = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(revFamInstance, CType(-1001508, Autodesk.Revit.DB.BuiltInParameter), "Vertical Projection")
                 If Not LevelParameterHost Is Nothing Then
                     LevelParameterRefId = LevelParameterHost.AsElementId
                     LevelParameterRefId = New Autodesk.Revit.DB.ElementId(-2)

@@ -1,7 +1,7 @@
 Option Compare Text
 
 Imports Autodesk.Revit.DB
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 
 Namespace RevitRobotBridge
 Partial Module ParameterSync
@@ -23,7 +23,7 @@ Partial Module ParameterSync
     ''' The text of the element's parameter of that name; "" when it has none or it holds no text.
     ''' </summary>
     Public Function GetStringParameter(ByVal element As Element, ByVal name As String) As String
-        Dim opr As Autodesk.Revit.DB.Parameter = RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(element, name)
+        Dim opr As Autodesk.Revit.DB.Parameter = ExchangeBridge.RevitParameters.GetParameterByDefinitionName(element, name)
         If opr Is Nothing Then Return ""
         If opr.StorageType <> Autodesk.Revit.DB.StorageType.String Then Return ""
         Dim value As String = opr.AsString

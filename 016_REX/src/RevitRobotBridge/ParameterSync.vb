@@ -3,7 +3,7 @@ Option Compare Text
 Imports Autodesk.Revit.DB
 Imports RobotOM
 Imports REX.DRevit2Robot
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports RevitSections
 Imports LabelServices
 Imports RobotVersionChecks
@@ -130,7 +130,7 @@ Module ParameterSync
         'Create category sets
         Dim rsts As CategorySet
         rsts = SectionLoader.RevitApplication.Create.NewCategorySet
-        RevitRobotBridge3.RevitParameters.CreateCategorySet4IdValues(-2003101L, rsts)
+        ExchangeBridge.RevitParameters.CreateCategorySet4IdValues(-2003101L, rsts)
         '
         Dim rsts1 As CategorySet
         ' rsts1 covers the category of rsts plus the two categories of rsts2. The mesh keys
@@ -141,7 +141,7 @@ Module ParameterSync
         ids1(0) = -2003101L
         ids1(1) = -2000011L
         ids1(2) = -2000032L
-        RevitRobotBridge3.RevitParameters.CreateCategorySet4IdValues(ids1, 3, rsts1)
+        ExchangeBridge.RevitParameters.CreateCategorySet4IdValues(ids1, 3, rsts1)
         '
         Dim rstsBars As CategorySet
         Dim ids3() As Long
@@ -152,63 +152,63 @@ Module ParameterSync
         Dim ids2(2) As Long
         ids2(0) = -2000011L
         ids2(1) = -2000032L
-        RevitRobotBridge3.RevitParameters.CreateCategorySet4IdValues(ids2, 2, rsts2)
+        ExchangeBridge.RevitParameters.CreateCategorySet4IdValues(ids2, 2, rsts2)
         '
         rstsBars = SectionLoader.RevitApplication.Create.NewCategorySet
         ReDim ids3(2)
         ids3(0) = -2001330L
         ids3(1) = -2001320L
-        RevitRobotBridge3.RevitParameters.CreateCategorySet4IdValues(ids3, 2, rstsBars)
+        ExchangeBridge.RevitParameters.CreateCategorySet4IdValues(ids3, 2, rstsBars)
         '
         rstsFoundation = SectionLoader.RevitApplication.Create.NewCategorySet
         ReDim ids4(2)
         ids4(0) = -2001300L
         ids4(1) = -2005301L
-        RevitRobotBridge3.RevitParameters.CreateCategorySet4IdValues(ids4, 1, rstsFoundation)
+        ExchangeBridge.RevitParameters.CreateCategorySet4IdValues(ids4, 1, rstsFoundation)
         '
         'mesh preferences
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, MeshFlagKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, MeshAutoAdjustKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, MeshTypeKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, MeshFlagKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, MeshAutoAdjustKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, MeshTypeKey, ParameterType.Integer)
         ' Literal names in this method must equal the matching constants exactly (here
         ' CoonsForcingRatioKey), because reads and writes look parameters up by that text.
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, "RMPref.MeshParams.SurfaceParams.Coons.ForcingRatio", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, CoonsPanelDivisionTypeKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, DelaunayEmittersDefaultKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, DelaunayEmittersSmoothingKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, "RMPref.MeshParams.SurfaceParams.Delaunay.EmittersUser", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, "RMPref.MeshParams.SurfaceParams.Delaunay.H0", ParameterType.Number)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, "RMPref.MeshParams.SurfaceParams.Delaunay.H_max", ParameterType.Number)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, DelaunayQKey, ParameterType.Number)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, DelaunayTypeKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, FiniteElemsConversionCoeffKey, ParameterType.Number)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, "RMPref.MeshParams.SurfaceParams.FiniteElems.ForcingRatio", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, FiniteElemsTypeKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, GenerationDivision1Key, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, GenerationDivision2Key, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, "RMPref.MeshParams.SurfaceParams.Generation.ElementSize", ParameterType.Number)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, "RMPref.MeshParams.SurfaceParams.Generation.Type", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, MethodForcingRatioKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, "RMPref.MeshParams.SurfaceParams.Method.ImplementDegree", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts1, MethodMethodKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, "RMPref.MeshParams.SurfaceParams.Coons.ForcingRatio", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, CoonsPanelDivisionTypeKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, DelaunayEmittersDefaultKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, DelaunayEmittersSmoothingKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, "RMPref.MeshParams.SurfaceParams.Delaunay.EmittersUser", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, "RMPref.MeshParams.SurfaceParams.Delaunay.H0", ParameterType.Number)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, "RMPref.MeshParams.SurfaceParams.Delaunay.H_max", ParameterType.Number)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, DelaunayQKey, ParameterType.Number)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, DelaunayTypeKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, FiniteElemsConversionCoeffKey, ParameterType.Number)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, "RMPref.MeshParams.SurfaceParams.FiniteElems.ForcingRatio", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, FiniteElemsTypeKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, GenerationDivision1Key, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, GenerationDivision2Key, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, "RMPref.MeshParams.SurfaceParams.Generation.ElementSize", ParameterType.Number)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, "RMPref.MeshParams.SurfaceParams.Generation.Type", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, MethodForcingRatioKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, "RMPref.MeshParams.SurfaceParams.Method.ImplementDegree", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, MethodMethodKey, ParameterType.Integer)
         'materials and codes
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, MaterialAllKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, MaterialAluminiumKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "RMPref.Materials.I_MT_CONCRETE", ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, MaterialOtherKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, MaterialSteelKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, MaterialTimberKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, CodeSteelStructuresKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, CodeSteelConnectionsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, CodeTimberStructuresKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, CodeRcRealReinfKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, CodeRcTheoreticalReinfKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, CodeFoundationsDesignKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, CodeSnowWindLoadsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, CodeSeismicLoadsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, CodeMovingLoadsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, CodeCombinationsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, SectionsActiveKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, MaterialAllKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, MaterialAluminiumKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "RMPref.Materials.I_MT_CONCRETE", ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, MaterialOtherKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, MaterialSteelKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, MaterialTimberKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, CodeSteelStructuresKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, CodeSteelConnectionsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, CodeTimberStructuresKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, CodeRcRealReinfKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, CodeRcTheoreticalReinfKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, CodeFoundationsDesignKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, CodeSnowWindLoadsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, CodeSeismicLoadsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, CodeMovingLoadsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, CodeCombinationsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, SectionsActiveKey, ParameterType.Text)
         'units
         CreateUnitBindings(rsts, 1)
         CreateUnitBindings(rsts, 2)
@@ -228,106 +228,106 @@ Module ParameterSync
         CreateUnitBindings(rsts, 16)
         CreateUnitBindings(rsts, 17)
         'calculation parameters
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, AutoFreezeResultsKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, AutoGenerateModelKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, AutoBarMergingKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, AutoVerificationKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, DscAlgorithmKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, EquationSolvingMethodKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, FictitiousRigidityCoeffKey, ParameterType.Number)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, IgnoreWarningsKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, AggregationLevelsCountKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, AnalyseDiagonaleKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, AutoFreezeResultsKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, AutoGenerateModelKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, AutoBarMergingKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, AutoVerificationKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, DscAlgorithmKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, EquationSolvingMethodKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, FictitiousRigidityCoeffKey, ParameterType.Number)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, IgnoreWarningsKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, AggregationLevelsCountKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, AnalyseDiagonaleKey, ParameterType.Integer)
         ' Same rule as above: these literals must stay equal to CalcKMatrixKey and
         ' InternalIterationsCountKey.
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "RMCalc.AnalysisParams.IterativeParams.CalcKMatrix", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "RMCalc.AnalysisParams.IterativeParams.InternalIterationsCount", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, MemoryUsageKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, IterativeMethodKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "RMCalc.AnalysisParams.IterativeParams.Multilevel", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, PrediconditionerTypeKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, IterativeToleranceKey, ParameterType.Number)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "RMCalc.AnalysisParams.IterativeParams.CalcKMatrix", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "RMCalc.AnalysisParams.IterativeParams.InternalIterationsCount", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, MemoryUsageKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, IterativeMethodKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "RMCalc.AnalysisParams.IterativeParams.Multilevel", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, PrediconditionerTypeKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, IterativeToleranceKey, ParameterType.Number)
         ' ModalParticipationCoeff is bound as Integer. A fractional value passes through CInt on
         ' write and comes back as a whole number.
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, ModalParticipationCoeffKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, SparseMethodKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, AssemblingCaseKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "RMCalc.GenerationParams.GenerateNodes_BarsAndFiniteElems", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, GenerateNodesDiagonalBarsKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, GenerateNodesVertHorizBarsKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, MaxElementLengthKey, ParameterType.Number)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "RMCalc.GenerationParams.NeglectedBars", ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, NeglectedGeoObjectsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, ToleranceAutomaticKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "RMCalc.GenerationParams.ToleranceValue", ParameterType.Number)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, UseStatusWindowKey, ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, ProjectNameKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, LinkedFileNameKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, ModalParticipationCoeffKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, SparseMethodKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, AssemblingCaseKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "RMCalc.GenerationParams.GenerateNodes_BarsAndFiniteElems", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, GenerateNodesDiagonalBarsKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, GenerateNodesVertHorizBarsKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, MaxElementLengthKey, ParameterType.Number)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "RMCalc.GenerationParams.NeglectedBars", ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, NeglectedGeoObjectsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, ToleranceAutomaticKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "RMCalc.GenerationParams.ToleranceValue", ParameterType.Number)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, UseStatusWindowKey, ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, ProjectNameKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, LinkedFileNameKey, ParameterType.Text)
         'RM_R2R_OriginOffset XYZ
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, R2ROriginOffsetKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, R2ROriginOffsetKey, ParameterType.Text)
         '
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidBarsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidObjectsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidBarsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidObjectsKey, ParameterType.Text)
         '
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidLoadCasesKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidLoadCombinationsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidLoadsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidOpeningsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidCurtainWallsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidUpdateLoadCasesKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidUpdateLoadCombinationsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidUpdateLoadsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidUpdateOpeningsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidUpdateCurtainWallsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RsLoadsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidLoadCasesKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidLoadCombinationsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidLoadsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidOpeningsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidCurtainWallsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidUpdateLoadCasesKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidUpdateLoadCombinationsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidUpdateLoadsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidUpdateOpeningsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidUpdateCurtainWallsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RsLoadsKey, ParameterType.Text)
         '
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, SuperBarsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, GroupsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, SuperBarsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, GroupsKey, ParameterType.Text)
         'labels
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts2, ObjectLabelsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts2, ObjectLabelsKey, ParameterType.Text)
         ' Bar labels and node labels each get their own category set. On elements outside these
         ' sets, GetBarLabelValue and GetNodeLabelValue find no parameter and return "".
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rstsBars, BarLabelsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rstsFoundation, NodeLabelsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rstsBars, BarLabelsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rstsFoundation, NodeLabelsKey, ParameterType.Text)
     End Sub
     '
     Public Sub CreateUserReinforcementBindings()
         Dim rsts As CategorySet
         rsts = SectionLoader.RevitApplication.Create.NewCategorySet
-        RevitRobotBridge3.RevitParameters.CreateCategorySet4IdValues(-2003101L, rsts)
+        ExchangeBridge.RevitParameters.CreateCategorySet4IdValues(-2003101L, rsts)
         '
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "UOptReinforcement", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "UOptConnections", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "UOptReinforcement", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "UOptConnections", ParameterType.Integer)
     End Sub
     '
     Public Sub CreateSuperBarsOptionBindings()
         Dim rsts As CategorySet
         rsts = SectionLoader.RevitApplication.Create.NewCategorySet
-        RevitRobotBridge3.RevitParameters.CreateCategorySet4IdValues(-2003101L, rsts)
+        ExchangeBridge.RevitParameters.CreateCategorySet4IdValues(-2003101L, rsts)
         '
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "SOptRevitBuild", ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "SOptRevitName", ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "SOptRevitNumber", ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "SOptCorrection", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "SOptSelection", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "SOptMaterials", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "SOptReleases", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "SOptReleasesCnv", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "SOptOffsets", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "SOptViews", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "SOptDeadLoadCase", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "SOptCurtainWalls", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "SOptRevitBuild", ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "SOptRevitName", ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "SOptRevitNumber", ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "SOptCorrection", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "SOptSelection", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "SOptMaterials", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "SOptReleases", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "SOptReleasesCnv", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "SOptOffsets", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "SOptViews", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "SOptDeadLoadCase", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "SOptCurtainWalls", ParameterType.Integer)
     End Sub
     '
     Public Sub CreateUserSelectionBindings()
         Dim rsts As CategorySet
         rsts = SectionLoader.RevitApplication.Create.NewCategorySet
-        RevitRobotBridge3.RevitParameters.CreateCategorySet4IdValues(-2003101L, rsts)
+        ExchangeBridge.RevitParameters.CreateCategorySet4IdValues(-2003101L, rsts)
         '
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "UOptSelection", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "UOptShowModified", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "UOptReactions", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "UOptTheoreticalReinforcement", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "UOptSelection", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "UOptShowModified", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "UOptReactions", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "UOptTheoreticalReinforcement", ParameterType.Integer)
     End Sub
     '
     Public Sub CreateRuidBindings()
@@ -335,29 +335,29 @@ Module ParameterSync
         ' need to stay in step.
         Dim rsts As CategorySet
         rsts = SectionLoader.RevitApplication.Create.NewCategorySet
-        RevitRobotBridge3.RevitParameters.CreateCategorySet4IdValues(-2003101L, rsts)
+        ExchangeBridge.RevitParameters.CreateCategorySet4IdValues(-2003101L, rsts)
         '
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidBarsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidObjectsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidBarsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidObjectsKey, ParameterType.Text)
         '
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidLoadCasesKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidLoadCombinationsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidLoadsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidOpeningsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidCurtainWallsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidUpdateLoadCasesKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidUpdateLoadCombinationsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidUpdateLoadsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidUpdateOpeningsKey, ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, RuidUpdateCurtainWallsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidLoadCasesKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidLoadCombinationsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidLoadsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidOpeningsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidCurtainWallsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidUpdateLoadCasesKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidUpdateLoadCombinationsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidUpdateLoadsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidUpdateOpeningsKey, ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, RuidUpdateCurtainWallsKey, ParameterType.Text)
     End Sub
     '
     Public Sub CreateRsSuperBarsBinding()
         Dim rsts As CategorySet
         rsts = SectionLoader.RevitApplication.Create.NewCategorySet
-        RevitRobotBridge3.RevitParameters.CreateCategorySet4IdValues(-2003101L, rsts)
+        ExchangeBridge.RevitParameters.CreateCategorySet4IdValues(-2003101L, rsts)
         '
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(rsts, "RS_SuperBars", ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(rsts, "RS_SuperBars", ParameterType.Text)
     End Sub
     '
     Public Sub WriteProjectPreferencesToElement(ByVal Element As Element)
@@ -367,12 +367,12 @@ Module ParameterSync
         If Element Is Nothing Then
             Exit Sub
         End If
-        If RevitRobotBridge3.RobotApp Is Nothing Then
+        If ExchangeBridge.RobotApp Is Nothing Then
             Exit Sub
         End If
-        pp = RevitRobotBridge3.ProjectPreferences
+        pp = ExchangeBridge.ProjectPreferences
         Dim calcEngine As RobotCalcEngine
-        calcEngine = RevitRobotBridge3.RobotApp.Project.CalcEngine
+        calcEngine = ExchangeBridge.RobotApp.Project.CalcEngine
         '
         WriteParameterValue(MeshAutoAdjustKey, pp.MeshAutoAdjust, Element)
         If Not pp.MeshParams Is Nothing Then
@@ -404,37 +404,37 @@ Module ParameterSync
         End If
         '
         Dim prefsValue As String
-        prefsValue = RevitRobotBridge3.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_ALL)
+        prefsValue = ExchangeBridge.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_ALL)
         WriteParameterValue(MaterialAllKey, prefsValue, Element)
-        prefsValue = RevitRobotBridge3.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_ALUMINIUM)
+        prefsValue = ExchangeBridge.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_ALUMINIUM)
         WriteParameterValue(MaterialAluminiumKey, prefsValue, Element)
-        prefsValue = RevitRobotBridge3.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_CONCRETE)
+        prefsValue = ExchangeBridge.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_CONCRETE)
         WriteParameterValue(MaterialConcreteKey, prefsValue, Element)
-        prefsValue = RevitRobotBridge3.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_OTHER)
+        prefsValue = ExchangeBridge.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_OTHER)
         WriteParameterValue(MaterialOtherKey, prefsValue, Element)
-        prefsValue = RevitRobotBridge3.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_STEEL)
+        prefsValue = ExchangeBridge.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_STEEL)
         WriteParameterValue(MaterialSteelKey, prefsValue, Element)
-        prefsValue = RevitRobotBridge3.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_TIMBER)
+        prefsValue = ExchangeBridge.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_TIMBER)
         WriteParameterValue(MaterialTimberKey, prefsValue, Element)
-        prefsValue = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_STEEL_STRUCTURES)
+        prefsValue = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_STEEL_STRUCTURES)
         WriteParameterValue(CodeSteelStructuresKey, prefsValue, Element)
-        prefsValue = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_STEEL_CONNECTIONS)
+        prefsValue = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_STEEL_CONNECTIONS)
         WriteParameterValue(CodeSteelConnectionsKey, prefsValue, Element)
-        prefsValue = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_TIMBER_STRUCTURES)
+        prefsValue = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_TIMBER_STRUCTURES)
         WriteParameterValue(CodeTimberStructuresKey, prefsValue, Element)
-        prefsValue = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_RC_REAL_REINF)
+        prefsValue = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_RC_REAL_REINF)
         WriteParameterValue(CodeRcRealReinfKey, prefsValue, Element)
-        prefsValue = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_RC_THEORETICAL_REINF)
+        prefsValue = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_RC_THEORETICAL_REINF)
         WriteParameterValue(CodeRcTheoreticalReinfKey, prefsValue, Element)
-        prefsValue = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_FOUNDATIONS_DESIGN)
+        prefsValue = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_FOUNDATIONS_DESIGN)
         WriteParameterValue(CodeFoundationsDesignKey, prefsValue, Element)
-        prefsValue = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_SNOW_WIND_LOADS)
+        prefsValue = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_SNOW_WIND_LOADS)
         WriteParameterValue(CodeSnowWindLoadsKey, prefsValue, Element)
-        prefsValue = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_SEISMIC_LOADS)
+        prefsValue = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_SEISMIC_LOADS)
         WriteParameterValue(CodeSeismicLoadsKey, prefsValue, Element)
-        prefsValue = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_MOVING_LOADS)
+        prefsValue = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_MOVING_LOADS)
         WriteParameterValue(CodeMovingLoadsKey, prefsValue, Element)
-        prefsValue = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_CODE_COMBINATIONS)
+        prefsValue = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_CODE_COMBINATIONS)
         WriteParameterValue(CodeCombinationsKey, prefsValue, Element)
         ' Active sections are stored as one ";"-joined string, the format ApplyActiveSections
         ' splits again.
@@ -492,22 +492,22 @@ Module ParameterSync
 
         WriteParameterValue(UseStatusWindowKey, calcEngine.UseStatusWindow, Element)
         '
-        WriteParameterValue(ProjectNameKey, RevitRobotBridge3.RobotApp.Project.Name, Element)
+        WriteParameterValue(ProjectNameKey, ExchangeBridge.RobotApp.Project.Name, Element)
     End Sub
     '
     Public Sub SaveSuperBarsToProject()
         ' Stored on SectionLoader.SelectedElement, the same element LoadSuperBarsFromProject reads
         ' from.
         Dim buffer As String = Nothing
-        RevitRobotBridge3.RobotSuperBars.Store(buffer)
+        ExchangeBridge.RobotSuperBars.Store(buffer)
         WriteParameterValue(SuperBarsKey, buffer, SectionLoader.SelectedElement)
     End Sub
     '
     Public Sub SaveSuperBarsSetting()
         Dim buffer As String = Nothing
-        RevitRobotBridge3.RevitSuperBars.Store(buffer)
+        ExchangeBridge.RevitSuperBars.Store(buffer)
         ' LoadSuperBarsSetting uses the same key text, "Revit Super Bars".
-        RevitRobotBridge3.ElementIdResolver.SetStringParam("Revit Super Bars", buffer)
+        ExchangeBridge.ElementIdResolver.SetStringParam("Revit Super Bars", buffer)
     End Sub
     '
     Public Sub WriteRobotRuids(ByVal rs As REX.DRevit2Robot.clRobotRUIDs, ByVal name As String)
@@ -532,27 +532,27 @@ Module ParameterSync
     End Sub
     '
     Public Sub WriteRuidParameters()
-        WriteRobotRuids(RevitRobotBridge3.BarIds, RuidBarsKey)
-        WriteRobotRuids(RevitRobotBridge3.BarRuids, RuidObjectsKey)
+        WriteRobotRuids(ExchangeBridge.BarIds, RuidBarsKey)
+        WriteRobotRuids(ExchangeBridge.BarRuids, RuidObjectsKey)
     End Sub
     '
     Public Sub WriteElemRuidParameters()
         ' These writes go to the base keys, but ReadElemRuidParameters reads the Update keys. A
         ' value written here is read back only after CopyRuidParameters has run.
-        WriteRobotElemRuids(RevitRobotBridge3.ElemNodeRuids, RuidLoadCasesKey)
-        WriteRobotElemRuids(RevitRobotBridge3.ElemCombinationRuids, RuidLoadCombinationsKey)
+        WriteRobotElemRuids(ExchangeBridge.ElemNodeRuids, RuidLoadCasesKey)
+        WriteRobotElemRuids(ExchangeBridge.ElemCombinationRuids, RuidLoadCombinationsKey)
     End Sub
     '
     Public Sub WriteLoadRuidParameter()
-        WriteRobotRuids(RevitRobotBridge3.ObjectRuids, RuidLoadsKey)
+        WriteRobotRuids(ExchangeBridge.ObjectRuids, RuidLoadsKey)
     End Sub
     '
     Public Sub WriteOpeningRuidParameter()
-        WriteRobotRuids(RevitRobotBridge3.RobotUids, RuidOpeningsKey)
+        WriteRobotRuids(ExchangeBridge.RobotUids, RuidOpeningsKey)
     End Sub
     '
     Public Sub WriteCurtainWallRuidParameter()
-        WriteRobotRuids(RevitRobotBridge3.RuidsB, RuidCurtainWallsKey)
+        WriteRobotRuids(ExchangeBridge.RuidsB, RuidCurtainWallsKey)
     End Sub
     '
     Public Sub CopyRuidParameters()
@@ -577,20 +577,20 @@ Module ParameterSync
     Public Sub ClearLoadRuids()
         ' Clears the in-memory collection only. The stored parameters keep their values until
         ' written again.
-        RevitRobotBridge3.ObjectRuids.Clear()
+        ExchangeBridge.ObjectRuids.Clear()
     End Sub
     '
     Public Sub ClearOpeningRuids()
-        RevitRobotBridge3.RobotUids.Clear()
+        ExchangeBridge.RobotUids.Clear()
     End Sub
     '
     Public Sub ClearCurtainWallRuids()
-        RevitRobotBridge3.RuidsB.Clear()
+        ExchangeBridge.RuidsB.Clear()
     End Sub
     '
     Public Sub WriteRsLoadsParameter()
         Dim buffer As String = Nothing
-        RevitRobotBridge3.Loads.Store(buffer)
+        ExchangeBridge.Loads.Store(buffer)
         WriteParameterValue(RsLoadsKey, buffer, SectionLoader.SelectedElement)
     End Sub
     '
@@ -602,17 +602,17 @@ Module ParameterSync
         Dim buffer As String
         Dim result As String
         Dim materialDefault As String
-        materialDefault = RevitRobotBridge3.ProjectPreferences.Materials.GetDefault(enumValue)
+        materialDefault = ExchangeBridge.ProjectPreferences.Materials.GetDefault(enumValue)
         buffer = materialDefault
         ReadParameterValue(prefsName, buffer, Element)
         If (materialDefault <> buffer) And (Trim(buffer) <> "") Then
-            RevitRobotBridge3.ProjectPreferences.Materials.SetDefault(enumValue, buffer)
+            ExchangeBridge.ProjectPreferences.Materials.SetDefault(enumValue, buffer)
             ' The default is read back after SetDefault. If Robot reports something other than the
             ' requested name, the previous default is restored, so a name Robot does not keep
             ' leaves the setting as it was.
-            result = RevitRobotBridge3.ProjectPreferences.Materials.GetDefault(enumValue)
+            result = ExchangeBridge.ProjectPreferences.Materials.GetDefault(enumValue)
             If buffer <> result Then
-                RevitRobotBridge3.ProjectPreferences.Materials.SetDefault(enumValue, materialDefault)
+                ExchangeBridge.ProjectPreferences.Materials.SetDefault(enumValue, materialDefault)
             End If
         End If
     End Sub
@@ -625,27 +625,27 @@ Module ParameterSync
         If Element Is Nothing Then
             Exit Sub
         End If
-        If RevitRobotBridge3.RobotApp Is Nothing Then
+        If ExchangeBridge.RobotApp Is Nothing Then
             Exit Sub
         End If
-        pp = RevitRobotBridge3.ProjectPreferences
+        pp = ExchangeBridge.ProjectPreferences
         '
         Dim opr As Autodesk.Revit.DB.Parameter
         ' Whether the MeshFlagKey parameter exists decides if this element carries stored
         ' preferences at all. Without it nothing is read, and only the mesh size step in the Else
         ' branch runs.
-        opr = RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(Element, MeshFlagKey)
+        opr = ExchangeBridge.RevitParameters.GetParameterByDefinitionName(Element, MeshFlagKey)
         Dim calcEngine As RobotCalcEngine
         Dim buffer As String
         Dim buffer1 As String
         Dim num1 As Double
         If Not opr Is Nothing Then
             Dim preferencesValue As Object
-            calcEngine = RevitRobotBridge3.RobotApp.Project.CalcEngine
+            calcEngine = ExchangeBridge.RobotApp.Project.CalcEngine
             '
-            preferencesValue = RevitRobotBridge3.ProjectPreferences.MeshParams.Flag
+            preferencesValue = ExchangeBridge.ProjectPreferences.MeshParams.Flag
             ReadParameterValue(MeshFlagKey, preferencesValue, Element)
-            ReadParameterValue(MeshAutoAdjustKey, RevitRobotBridge3.ProjectPreferences.MeshAutoAdjust, Element)
+            ReadParameterValue(MeshAutoAdjustKey, ExchangeBridge.ProjectPreferences.MeshAutoAdjust, Element)
             ' Each Robot property passed ByRef is copied into a temporary, and after the call VB
             ' assigns the temporary back to the property. That is how these calls update Robot
             ' settings in place. The property is assigned even when the parameter is missing and
@@ -681,65 +681,65 @@ Module ParameterSync
             ' is applied only when the stored text differs and is not blank, so a blank parameter
             ' never clears a code. Unlike materials, the result is not read back after
             ' SetActiveCode.
-            buffer = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_STEEL_STRUCTURES)
+            buffer = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_STEEL_STRUCTURES)
             buffer1 = buffer
             ReadParameterValue(CodeSteelStructuresKey, buffer1, Element)
             If (buffer <> buffer1) And (Trim(buffer1) <> "") Then
-                RevitRobotBridge3.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_STEEL_STRUCTURES, buffer1)
+                ExchangeBridge.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_STEEL_STRUCTURES, buffer1)
             End If
-            buffer = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_STEEL_CONNECTIONS)
+            buffer = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_STEEL_CONNECTIONS)
             buffer1 = buffer
             ReadParameterValue(CodeSteelConnectionsKey, buffer1, Element)
             If (buffer <> buffer1) And (Trim(buffer1) <> "") Then
-                RevitRobotBridge3.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_STEEL_CONNECTIONS, buffer1)
+                ExchangeBridge.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_STEEL_CONNECTIONS, buffer1)
             End If
-            buffer = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_TIMBER_STRUCTURES)
+            buffer = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_TIMBER_STRUCTURES)
             buffer1 = buffer
             ReadParameterValue(CodeTimberStructuresKey, buffer1, Element)
             If (buffer <> buffer1) And (Trim(buffer1) <> "") Then
-                RevitRobotBridge3.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_TIMBER_STRUCTURES, buffer1)
+                ExchangeBridge.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_TIMBER_STRUCTURES, buffer1)
             End If
-            buffer = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_RC_REAL_REINF)
+            buffer = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_RC_REAL_REINF)
             buffer1 = buffer
             ReadParameterValue(CodeRcRealReinfKey, buffer1, Element)
             If (buffer <> buffer1) And (Trim(buffer1) <> "") Then
-                RevitRobotBridge3.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_RC_REAL_REINF, buffer1)
+                ExchangeBridge.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_RC_REAL_REINF, buffer1)
             End If
-            buffer = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_RC_THEORETICAL_REINF)
+            buffer = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_RC_THEORETICAL_REINF)
             buffer1 = buffer
             ReadParameterValue(CodeRcTheoreticalReinfKey, buffer1, Element)
             If (buffer <> buffer1) And (Trim(buffer1) <> "") Then
-                RevitRobotBridge3.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_RC_THEORETICAL_REINF, buffer1)
+                ExchangeBridge.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_RC_THEORETICAL_REINF, buffer1)
             End If
-            buffer = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_FOUNDATIONS_DESIGN)
+            buffer = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_FOUNDATIONS_DESIGN)
             buffer1 = buffer
             ReadParameterValue(CodeFoundationsDesignKey, buffer1, Element)
             If (buffer <> buffer1) And (Trim(buffer1) <> "") Then
-                RevitRobotBridge3.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_FOUNDATIONS_DESIGN, buffer1)
+                ExchangeBridge.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_FOUNDATIONS_DESIGN, buffer1)
             End If
-            buffer = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_SNOW_WIND_LOADS)
+            buffer = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_SNOW_WIND_LOADS)
             buffer1 = buffer
             ReadParameterValue(CodeSnowWindLoadsKey, buffer1, Element)
             If (buffer <> buffer1) And (Trim(buffer1) <> "") Then
-                RevitRobotBridge3.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_SNOW_WIND_LOADS, buffer1)
+                ExchangeBridge.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_SNOW_WIND_LOADS, buffer1)
             End If
-            buffer = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_SEISMIC_LOADS)
+            buffer = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_SEISMIC_LOADS)
             buffer1 = buffer
             ReadParameterValue(CodeSeismicLoadsKey, buffer1, Element)
             If (buffer <> buffer1) And (Trim(buffer1) <> "") Then
-                RevitRobotBridge3.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_SEISMIC_LOADS, buffer1)
+                ExchangeBridge.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_SEISMIC_LOADS, buffer1)
             End If
-            buffer = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_MOVING_LOADS)
+            buffer = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_MOVING_LOADS)
             buffer1 = buffer
             ReadParameterValue(CodeMovingLoadsKey, buffer1, Element)
             If (buffer <> buffer1) And (Trim(buffer1) <> "") Then
-                RevitRobotBridge3.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_MOVING_LOADS, buffer1)
+                ExchangeBridge.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_MOVING_LOADS, buffer1)
             End If
-            buffer = RevitRobotBridge3.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_CODE_COMBINATIONS)
+            buffer = ExchangeBridge.ProjectPreferences.GetActiveCode(IRobotCodeType.I_CT_CODE_COMBINATIONS)
             buffer1 = buffer
             ReadParameterValue(CodeCombinationsKey, buffer1, Element)
             If (buffer <> buffer1) And (Trim(buffer1) <> "") Then
-                RevitRobotBridge3.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_CODE_COMBINATIONS, buffer1)
+                ExchangeBridge.ProjectPreferences.SetActiveCode(IRobotCodeType.I_CT_CODE_COMBINATIONS, buffer1)
             End If
             ' Sections are compared as the joined text from GetActiveSectionsText. Only a
             ' difference triggers ApplyActiveSections, which reads the parameter again itself.
@@ -770,7 +770,7 @@ Module ParameterSync
             ApplyUnitParameters(17, Element)
             ' Refresh runs once, after all seventeen unit entries have been applied, not once per
             ' entry.
-            RevitRobotBridge3.ProjectPreferences.Units.Refresh()
+            ExchangeBridge.ProjectPreferences.Units.Refresh()
             ReadParameterValue(AutoFreezeResultsKey, calcEngine.AutoFreezeResults, Element)
             ReadParameterValue(AutoGenerateModelKey, calcEngine.AutoGenerateModel, Element)
             ReadParameterValue(AutoBarMergingKey, calcEngine.AnalysisParams.AutoBarMerging, Element)
@@ -803,13 +803,13 @@ Module ParameterSync
             ReadParameterValue(ToleranceAutomaticKey, calcEngine.GenerationParams.ToleranceAutomatic, Element)
             ReadParameterValue(ToleranceValueKey, calcEngine.GenerationParams.ToleranceValue, Element)
             ReadParameterValue(UseStatusWindowKey, calcEngine.UseStatusWindow, Element)
-            preferencesValue = RevitRobotBridge3.RobotApp.Project.Name
+            preferencesValue = ExchangeBridge.RobotApp.Project.Name
             ReadParameterValue(ProjectNameKey, preferencesValue, Element)
         Else
             ' Runs when the element has no stored preferences. A positive mesh step from
             ' GetMeshStepSize becomes the surface element size and sets Generation.Type to 3. A
             ' step of zero or less leaves the mesh preferences unchanged.
-            num1 = RevitRobotBridge3.GetMeshStepSize()
+            num1 = ExchangeBridge.GetMeshStepSize()
             If num1 > 0 Then
                 pp.MeshParams.SurfaceParams.Generation.ElementSize = num1
                 pp.MeshParams.SurfaceParams.Generation.Type = 3
@@ -823,19 +823,19 @@ Module ParameterSync
         ' Nothing. The same holds for the other Read* methods below.
         buffer = ""
         ReadParameterValue(SuperBarsKey, buffer, SectionLoader.SelectedElement)
-        RevitRobotBridge3.RobotSuperBars.Retrieve(buffer)
+        ExchangeBridge.RobotSuperBars.Retrieve(buffer)
     End Sub
 
     Public Sub LoadSuperBarsSetting()
         Dim buffer As String
         buffer = ""
-        buffer = RevitRobotBridge3.ElementIdResolver.GetStringParam("Revit Super Bars")
+        buffer = ExchangeBridge.ElementIdResolver.GetStringParam("Revit Super Bars")
         ' An empty result from the stored setting falls back to the RS_SuperBars parameter on
         ' SelectedElement.
         If buffer = "" Then
             ReadParameterValue(RsSuperBarsKey, buffer, SectionLoader.SelectedElement)
         End If
-        RevitRobotBridge3.RevitSuperBars.Retrieve(buffer)
+        ExchangeBridge.RevitSuperBars.Retrieve(buffer)
     End Sub
     '
     Public Sub ReadRobotRuids(ByVal rs As REX.DRevit2Robot.clRobotRUIDs, ByVal name As String)
@@ -853,32 +853,32 @@ Module ParameterSync
     End Sub
 
     Public Sub ReadRuidParameters()
-        ReadRobotRuids(RevitRobotBridge3.BarIds, RuidBarsKey)
-        ReadRobotRuids(RevitRobotBridge3.BarRuids, RuidObjectsKey)
+        ReadRobotRuids(ExchangeBridge.BarIds, RuidBarsKey)
+        ReadRobotRuids(ExchangeBridge.BarRuids, RuidObjectsKey)
     End Sub
     '
     Public Sub ReadElemRuidParameters()
-        ReadRobotElemRuids(RevitRobotBridge3.ElemNodeRuids, RuidUpdateLoadCasesKey)
-        ReadRobotElemRuids(RevitRobotBridge3.ElemCombinationRuids, RuidUpdateLoadCombinationsKey)
+        ReadRobotElemRuids(ExchangeBridge.ElemNodeRuids, RuidUpdateLoadCasesKey)
+        ReadRobotElemRuids(ExchangeBridge.ElemCombinationRuids, RuidUpdateLoadCombinationsKey)
     End Sub
     '
     Public Sub ReadLoadRuidParameter()
-        ReadRobotRuids(RevitRobotBridge3.ObjectRuids, RuidUpdateLoadsKey)
+        ReadRobotRuids(ExchangeBridge.ObjectRuids, RuidUpdateLoadsKey)
     End Sub
     '
     Public Sub ReadOpeningRuidParameter()
-        ReadRobotRuids(RevitRobotBridge3.RobotUids, RuidUpdateOpeningsKey)
+        ReadRobotRuids(ExchangeBridge.RobotUids, RuidUpdateOpeningsKey)
     End Sub
     '
     Public Sub ReadCurtainWallRuidParameter()
-        ReadRobotRuids(RevitRobotBridge3.RuidsB, RuidUpdateCurtainWallsKey)
+        ReadRobotRuids(ExchangeBridge.RuidsB, RuidUpdateCurtainWallsKey)
     End Sub
     '
     Public Sub ReadRsLoadsParameter()
         Dim buffer As String
         buffer = ""
         ReadParameterValue(RsLoadsKey, buffer, SectionLoader.SelectedElement)
-        RevitRobotBridge3.Loads.Retrieve(buffer)
+        ExchangeBridge.Loads.Retrieve(buffer)
     End Sub
     '
     Public Sub WriteMeshParamsToElement(ByVal Object1 As RobotObjObject, ByVal element As Element)
@@ -886,7 +886,7 @@ Module ParameterSync
         ' project-level mesh preferences. This only works on elements in the categories of rsts1.
         Dim robotParams As RobotMeshParams
         Dim pp As RobotProjectPreferences
-        pp = RevitRobotBridge3.ProjectPreferences
+        pp = ExchangeBridge.ProjectPreferences
         robotParams = Object1.Mesh.Params
         If Not robotParams Is Nothing Then
             WriteParameterValue(MeshFlagKey, robotParams.Flag, element)
@@ -924,7 +924,7 @@ Module ParameterSync
         ' result is False whatever the others hold.
         Dim opr As Autodesk.Revit.DB.Parameter
         HasMeshGenerationValue = False
-        opr = RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(element, GenerationDivision1Key)
+        opr = ExchangeBridge.RevitParameters.GetParameterByDefinitionName(element, GenerationDivision1Key)
         If Not opr Is Nothing Then
             Dim num1 As Double
             Dim num2 As Integer
@@ -936,14 +936,14 @@ Module ParameterSync
                 num2 = opr.AsInteger
             End If
             If num2 = 0 Then
-                opr = RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(element, GenerationDivision2Key)
+                opr = ExchangeBridge.RevitParameters.GetParameterByDefinitionName(element, GenerationDivision2Key)
                 If Not opr Is Nothing Then
                     If opr.StorageType = Autodesk.Revit.DB.StorageType.Integer Then
                         num3 = opr.AsInteger
                     End If
                 End If
                 If num3 = 0 Then
-                    opr = RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(element, GenerationElementSizeKey)
+                    opr = ExchangeBridge.RevitParameters.GetParameterByDefinitionName(element, GenerationElementSizeKey)
                     If Not opr Is Nothing Then
                         If opr.StorageType = Autodesk.Revit.DB.StorageType.Double Then
                             num1 = opr.AsDouble
@@ -961,7 +961,7 @@ Module ParameterSync
         ' Returns True only when the mesh flag parameter exists and reads as a non-zero integer.
         Dim opr As Autodesk.Revit.DB.Parameter
         HasMeshFlag = False
-        opr = RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(element, MeshFlagKey)
+        opr = ExchangeBridge.RevitParameters.GetParameterByDefinitionName(element, MeshFlagKey)
         If Not opr Is Nothing Then
             If opr.AsInteger <> 0 Then
                 HasMeshFlag = True
@@ -979,7 +979,7 @@ Module ParameterSync
         If Not HasMeshGenerationValue(element) Then
             Exit Sub
         End If
-        pp = RevitRobotBridge3.ProjectPreferences
+        pp = ExchangeBridge.ProjectPreferences
         robotParams = Object1.Mesh.Params
         flagValue = robotParams.Flag
         ReadParameterValue(MeshFlagKey, flagValue, element)
@@ -1049,7 +1049,7 @@ Module ParameterSync
         Dim result As String
         result = ""
         Dim LabelsParam As Autodesk.Revit.DB.Parameter
-        LabelsParam = RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(Element, ObjectLabelsKey)
+        LabelsParam = ExchangeBridge.RevitParameters.GetParameterByDefinitionName(Element, ObjectLabelsKey)
         If Not LabelsParam Is Nothing Then
             Dim buffer As String
             buffer = LabelsParam.AsString
@@ -1062,7 +1062,7 @@ Module ParameterSync
         Dim result As String
         result = ""
         Dim LabelsParam As Autodesk.Revit.DB.Parameter
-        LabelsParam = RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(Element, BarLabelsKey)
+        LabelsParam = ExchangeBridge.RevitParameters.GetParameterByDefinitionName(Element, BarLabelsKey)
         If Not LabelsParam Is Nothing Then
             Dim buffer As String
             buffer = LabelsParam.AsString
@@ -1075,7 +1075,7 @@ Module ParameterSync
         Dim result As String
         result = ""
         Dim LabelsParam As Autodesk.Revit.DB.Parameter
-        LabelsParam = RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(Element, NodeLabelsKey)
+        LabelsParam = ExchangeBridge.RevitParameters.GetParameterByDefinitionName(Element, NodeLabelsKey)
         If Not LabelsParam Is Nothing Then
             Dim buffer As String
             buffer = LabelsParam.AsString
@@ -1093,11 +1093,11 @@ Module ParameterSync
         Dim i As Integer
         Dim buffer As String
         buffer = ""
-        For i = 1 To RevitRobotBridge3.ProjectPreferences.SectionsActive.Count
+        For i = 1 To ExchangeBridge.ProjectPreferences.SectionsActive.Count
             If i > 1 Then
                 buffer = buffer + ";"
             End If
-            buffer = buffer + Trim(RevitRobotBridge3.ProjectPreferences.SectionsActive.Get(i))
+            buffer = buffer + Trim(ExchangeBridge.ProjectPreferences.SectionsActive.Get(i))
         Next
         result = buffer
         GetActiveSectionsText = result
@@ -1129,8 +1129,8 @@ Module ParameterSync
                 buffer2 = Trim(Mid(buffer, ind1, ind2 - ind1))
             End If
             If buffer2 <> "" Then
-                If Not RevitRobotBridge3.ProjectPreferences.SectionsActive.Find(buffer2) Then
-                    RevitRobotBridge3.ProjectPreferences.SectionsActive.Add(buffer2)
+                If Not ExchangeBridge.ProjectPreferences.SectionsActive.Find(buffer2) Then
+                    ExchangeBridge.ProjectPreferences.SectionsActive.Add(buffer2)
                 End If
             End If
             If ind2 <= 0 Then
@@ -1148,16 +1148,16 @@ Module ParameterSync
         ' Each unit index gets three parameters, named by the base key followed by the index in
         ' parentheses. WriteUnitParameters and ApplyUnitParameters build the same names, so the
         ' format must stay identical in all three methods.
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(CategorySet, UnitsNameKey + "(" + Format(index, "") + ")", ParameterType.Text)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(CategorySet, UnitsPrecisionKey + "(" + Format(index, "") + ")", ParameterType.Integer)
-        RevitRobotBridge3.RevitParameters.SetInstanceBinding(CategorySet, UnitsEKey + "(" + Format(index, "") + ")", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(CategorySet, UnitsNameKey + "(" + Format(index, "") + ")", ParameterType.Text)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(CategorySet, UnitsPrecisionKey + "(" + Format(index, "") + ")", ParameterType.Integer)
+        ExchangeBridge.RevitParameters.SetInstanceBinding(CategorySet, UnitsEKey + "(" + Format(index, "") + ")", ParameterType.Integer)
     End Sub
     '
     Public Sub WriteUnitParameters(ByVal Index As Integer, ByVal Element As Element)
         ' Writes one unit entry under the indexed names from CreateUnitBindings: the name as text,
         ' and precision and E as integers.
         Dim unitData As RobotUnitData
-        unitData = RevitRobotBridge3.ProjectPreferences.Units.Get(Index)
+        unitData = ExchangeBridge.ProjectPreferences.Units.Get(Index)
         WriteParameterValue(UnitsNameKey + "(" + Format(Index, "") + ")", unitData.Name, Element)
         WriteParameterValue(UnitsPrecisionKey + "(" + Format(Index, "") + ")", unitData.Precision, Element)
         WriteParameterValue(UnitsEKey + "(" + Format(Index, "") + ")", unitData.E, Element)
@@ -1170,8 +1170,8 @@ Module ParameterSync
         Dim precision As Integer
         Dim robotUnitDataNew As RobotUnitData
         Dim robotUnitDataOld As RobotUnitData
-        robotUnitDataOld = RevitRobotBridge3.ProjectPreferences.Units.Get(Index)
-        robotUnitDataNew = RevitRobotBridge3.ProjectPreferences.Units.Get(Index)
+        robotUnitDataOld = ExchangeBridge.ProjectPreferences.Units.Get(Index)
+        robotUnitDataNew = ExchangeBridge.ProjectPreferences.Units.Get(Index)
         ReadParameterValue(UnitsNameKey + "(" + Format(Index, "") + ")", robotUnitDataNew.Name, Element)
         ' Precision is read into a local Integer rather than through the property, then stored in
         ' robotUnitDataNew by the branch below.
@@ -1185,7 +1185,7 @@ Module ParameterSync
         End If
         ReadParameterValue(UnitsEKey + "(" + Format(Index, "") + ")", robotUnitDataNew.E, Element)
         If robotUnitDataOld.Name <> robotUnitDataNew.Name Or robotUnitDataOld.Precision <> robotUnitDataNew.Precision Or robotUnitDataOld.E <> robotUnitDataNew.E Then
-            RevitRobotBridge3.ProjectPreferences.Units.Set(Index, robotUnitDataNew)
+            ExchangeBridge.ProjectPreferences.Units.Set(Index, robotUnitDataNew)
         End If
     End Sub
     '
@@ -1199,7 +1199,7 @@ Module ParameterSync
         Dim flag As Boolean
 
         flag = False
-        opr = RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(element, prefsName)
+        opr = ExchangeBridge.RevitParameters.GetParameterByDefinitionName(element, prefsName)
         If Not opr Is Nothing Then
             If opr.StorageType = Autodesk.Revit.DB.StorageType.Double Then
                 Dim num1 As Double
@@ -1277,7 +1277,7 @@ Module ParameterSync
         ' leaves that setting unchanged. Reading a Double parameter into a Robot property of
         ' another type is converted on assignment.
         Dim opr As Autodesk.Revit.DB.Parameter
-        opr = RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(element, prefsName)
+        opr = ExchangeBridge.RevitParameters.GetParameterByDefinitionName(element, prefsName)
         If Not opr Is Nothing Then
             If (opr.StorageType = Autodesk.Revit.DB.StorageType.Double) Then
                 If (prefsValue <> opr.AsDouble) Then

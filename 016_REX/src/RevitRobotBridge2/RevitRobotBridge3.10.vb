@@ -13,8 +13,8 @@ Imports Autodesk.Revit.UI.Events
 Imports REX.Foundation
 Imports REX.Foundation.Geometry
 
-Namespace RevitRobotBridge2
-    Partial Module RevitRobotBridge3
+Namespace RevitRobotExchange
+    Partial Module ExchangeBridge
 
         '~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~~
         '' Global objects, used in different modules in the project

@@ -14,8 +14,8 @@ Imports App.Constants
 Imports App.RevitRobot
 Imports App.RuidMapping
 
-Namespace RevitRobotBridge2
-Partial Module RevitRobotBridge3
+Namespace RevitRobotExchange
+Partial Module ExchangeBridge
 
     Public RobotSelection As RobotOM.RobotSelection
 

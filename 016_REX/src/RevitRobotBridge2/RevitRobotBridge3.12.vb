@@ -24,8 +24,8 @@ Imports RobotSectionMapping
 Imports RobotVersionChecks
 Imports StructureGroups
 
-Namespace RevitRobotBridge2
-    Partial Friend Module RevitRobotBridge3
+Namespace RevitRobotExchange
+    Partial Friend Module ExchangeBridge
 
 #Region "Send"
 

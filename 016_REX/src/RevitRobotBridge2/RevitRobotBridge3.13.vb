@@ -12,8 +12,8 @@ Imports RobotVersionChecks
 Imports RevitSections
 
 
-Namespace RevitRobotBridge2
-Partial Module RevitRobotBridge3
+Namespace RevitRobotExchange
+Partial Module ExchangeBridge
 
 #Region " Transfer functionality "
     ''' <summary>

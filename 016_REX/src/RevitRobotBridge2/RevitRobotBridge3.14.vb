@@ -4,8 +4,8 @@ Imports Autodesk.Revit.DB
 Imports Autodesk.Revit.DB.Structure
 Imports REX.DRevit2Robot
 
-Namespace RevitRobotBridge2
-Partial Module RevitRobotBridge3
+Namespace RevitRobotExchange
+Partial Module ExchangeBridge
 
 #Region "Session"
     ''' <summary>

@@ -4,8 +4,8 @@ Imports REX.DRevit2Robot.REX.Common
 Imports REX.DRevit2Robot
 Imports Autodesk.Revit.DB
 
-Namespace RevitRobotBridge2
-Partial Friend Module RevitRobotBridge3
+Namespace RevitRobotExchange
+Partial Friend Module ExchangeBridge
 
         ''' <summary>
         ''' Label name given to new objects or edges as their support label.

@@ -2,8 +2,8 @@ Option Compare Text
 Option Strict Off
 Option Explicit On
 
-Namespace RevitRobotBridge2
-Partial Module RevitRobotBridge3
+Namespace RevitRobotExchange
+Partial Module ExchangeBridge
 
     Public Sub CreatePanelContours(ByVal element As Autodesk.Revit.DB.Element, ByVal curves As Autodesk.Revit.DB.CurveArray, ByRef objectNumber As Integer, Optional ByVal contoursOnly As Boolean = False)
         Dim elementNumber As Integer = 0

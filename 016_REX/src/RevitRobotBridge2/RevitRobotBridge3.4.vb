@@ -2,8 +2,8 @@ Option Compare Text
 
 Imports Autodesk.Revit.DB
 
-Namespace RevitRobotBridge2
-Partial Module RevitRobotBridge3
+Namespace RevitRobotExchange
+Partial Module ExchangeBridge
 
     ''' <summary>
     ''' Creates one Robot object per closed contour in curves. The first pass finds the contour with

@@ -18,8 +18,8 @@ Imports RevitSections
 Imports App.IdMapping
 Imports BarSyncHost
 
-Namespace RevitRobotBridge2
-Partial Module RevitRobotBridge3
+Namespace RevitRobotExchange
+Partial Module ExchangeBridge
 
 
 #Region "Declarations"

@@ -6,8 +6,8 @@ Imports REX.Geometry
 Imports Autodesk.Revit.DB.Structure
 Imports REX.Common.Steel.Connections
 
-Namespace RevitRobotBridge2
-Partial Friend Module RevitRobotBridge3
+Namespace RevitRobotExchange
+Partial Friend Module ExchangeBridge
 
     ''' <summary>
     ''' Exports elementIds(0) to elementIds(elementCount - 1) in order. exportedCount accumulates

@@ -22,8 +22,8 @@ Imports App.IdMapping
 Imports ProjectStorage
 
 
-Namespace RevitRobotBridge2
-Partial Module RevitRobotBridge3
+Namespace RevitRobotExchange
+Partial Module ExchangeBridge
 
     Public RobotSelectionSet As RobotSelection
 

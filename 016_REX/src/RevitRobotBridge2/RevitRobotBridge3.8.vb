@@ -5,8 +5,8 @@ Imports REX.DRevit2Robot
 
 Imports RobotOM
 
-Namespace RevitRobotBridge2
-Partial Module RevitRobotBridge3
+Namespace RevitRobotExchange
+Partial Module ExchangeBridge
 
 #Region "M Global Variables and Constants"
 

@@ -26,8 +26,8 @@ Imports RevitSections
 Imports RobotSectionMapping
 Imports RobotVersionChecks
 
-Namespace RevitRobotBridge2
-Partial Module RevitRobotBridge3
+Namespace RevitRobotExchange
+Partial Module ExchangeBridge
 
     ''' <summary>
     ''' The branches are checked in order and only the first match applies. Several of them set only

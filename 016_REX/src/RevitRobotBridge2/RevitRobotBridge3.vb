@@ -18,8 +18,8 @@ Imports Autodesk.Revit.DB.Architecture
 Imports REX.ContentGenerator.Converters
 
 
-Namespace RevitRobotBridge2
-Partial Module RevitRobotBridge3
+Namespace RevitRobotExchange
+Partial Module ExchangeBridge
     Public Const MajorVersion = 23
     Public Const MinorVersion = 0
     Public Const BuildDate = "20100330"

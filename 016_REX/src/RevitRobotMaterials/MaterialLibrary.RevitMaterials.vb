@@ -13,14 +13,14 @@ Namespace RevitRobotMaterials
         ''' missing or non-real parameter leaves the value as loaded.
         ''' </summary>
         Public Sub ApplyMaterialParameter(ByRef value As Double, ByVal in_material As Material, ByVal in_parameter As BuiltInParameter, ByVal in_factor As Double)
-            Dim param As Parameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(in_material, in_parameter)
+            Dim param As Parameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(in_material, in_parameter)
             If param Is Nothing Then Exit Sub
             If param.StorageType <> StorageType.Double Then Exit Sub
             value = param.AsDouble() * in_factor
         End Sub
 
         Private Function ReadMaterialValue(ByVal in_material As Material, ByVal in_parameter As Integer) As Double
-            Dim param As Parameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(in_material, CType(in_parameter, BuiltInParameter))
+            Dim param As Parameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(in_material, CType(in_parameter, BuiltInParameter))
             If param Is Nothing OrElse param.StorageType <> StorageType.Double Then Return 0.0
             Return param.AsDouble()
         End Function
@@ -45,7 +45,7 @@ Namespace RevitRobotMaterials
             shear_modulus = ReadMaterialValue(in_revit_material, -1140306)
             thermal_expansion = ReadMaterialValue(in_revit_material, -1140310)
             unit_weight = ReadMaterialValue(in_revit_material, -1140309)
-            Dim behaviorParam As Parameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(in_revit_material, CType(-1140322, BuiltInParameter))
+            Dim behaviorParam As Parameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(in_revit_material, CType(-1140322, BuiltInParameter))
             behavior = 0
             If behaviorParam IsNot Nothing AndAlso behaviorParam.StorageType = StorageType.Integer Then behavior = behaviorParam.AsInteger()
             concrete_re = ReadMaterialValue(in_revit_material, -1140314)
@@ -99,9 +99,9 @@ Namespace RevitRobotMaterials
             If in_instance.Symbol IsNot Nothing AndAlso App.Constants.CategoryConstants.IsCategory(in_instance.Symbol.Category, -2001330L) Then
                 parameterName = "Column Material"
             End If
-            Dim param As Parameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByTypeMaterial(in_instance, parameterName)
+            Dim param As Parameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByTypeMaterial(in_instance, parameterName)
             If param Is Nothing AndAlso in_instance.Symbol IsNot Nothing Then
-                param = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByTypeMaterial(in_instance.Symbol, parameterName)
+                param = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByTypeMaterial(in_instance.Symbol, parameterName)
             End If
             If param Is Nothing OrElse param.StorageType <> StorageType.ElementId Then Return Nothing
             Return TryCast(RevitSections.SectionLoader.GetElement(param.AsElementId), Material)

@@ -65,7 +65,7 @@ Namespace RevitRobotMaterials
             _materials_ids__revit(_materials_count - 1) = in_revit_material.Id
 
             ' The statistics counter rises once per recorded material.
-            RevitRobotBridge2.RevitRobotBridge3.Statistics.nMaterials += 1
+            RevitRobotExchange.ExchangeBridge.Statistics.nMaterials += 1
         End Sub
 
 #Region "Material from Duplication"
@@ -134,9 +134,9 @@ Namespace RevitRobotMaterials
             ' Label names are cut to 29 characters, so two Revit materials whose names share their
             ' first 29 characters resolve to one label. If that label already exists, its name is
             ' returned and nothing in it is changed.
-            If RevitRobotBridge2.RevitRobotBridge3.LabelServer.IsAvailable(IRobotLabelType.I_LT_MATERIAL, Left(in_material.Name, 29)) = False Then
+            If RevitRobotExchange.ExchangeBridge.LabelServer.IsAvailable(IRobotLabelType.I_LT_MATERIAL, Left(in_material.Name, 29)) = False Then
 
-                mat_label = RevitRobotBridge2.RevitRobotBridge3.LabelServer.Create(IRobotLabelType.I_LT_MATERIAL, Left(in_material.Name, 29))
+                mat_label = RevitRobotExchange.ExchangeBridge.LabelServer.Create(IRobotLabelType.I_LT_MATERIAL, Left(in_material.Name, 29))
 
                 If (mat_label Is Nothing) = False Then
                     cMat = mat_label.Data
@@ -165,11 +165,11 @@ Namespace RevitRobotMaterials
                     ' The label is stored before its data is saved to the database. The project
                     ' default for concrete is then set to the source database material, not to the
                     ' new label.
-                    RevitRobotBridge2.RevitRobotBridge3.LabelServer.Store(mat_label)
+                    RevitRobotExchange.ExchangeBridge.LabelServer.Store(mat_label)
                     cMat.SaveToDBase()
 
                     'Aktualizacia Default MATERIALU pre konstrukciu
-                    RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.Materials.SetDefault(IRobotMaterialType.I_MT_CONCRETE, in_robot_material_name)
+                    RevitRobotExchange.ExchangeBridge.ProjectPreferences.Materials.SetDefault(IRobotMaterialType.I_MT_CONCRETE, in_robot_material_name)
                     ' The result stays empty when Create returned Nothing, and the caller then
                     ' caches an empty name.
                     result = mat_label.Name
@@ -202,9 +202,9 @@ Namespace RevitRobotMaterials
             Dim cMat As RobotMaterialData = Nothing
 
             ' Same 29-character rule and early return as CreateConcreteLabel.
-            If RevitRobotBridge2.RevitRobotBridge3.LabelServer.IsAvailable(IRobotLabelType.I_LT_MATERIAL, Left(in_material.Name, 29)) = False Then
+            If RevitRobotExchange.ExchangeBridge.LabelServer.IsAvailable(IRobotLabelType.I_LT_MATERIAL, Left(in_material.Name, 29)) = False Then
 
-                mat_label = RevitRobotBridge2.RevitRobotBridge3.LabelServer.Create(IRobotLabelType.I_LT_MATERIAL, Left(in_material.Name, 29))
+                mat_label = RevitRobotExchange.ExchangeBridge.LabelServer.Create(IRobotLabelType.I_LT_MATERIAL, Left(in_material.Name, 29))
 
                 If (mat_label Is Nothing) = False Then
                     cMat = mat_label.Data
@@ -228,11 +228,11 @@ Namespace RevitRobotMaterials
                         ApplyMaterialParameter(.DumpCoef, in_material, CType(-1140313, BuiltInParameter), 1)
                     End With
 
-                    RevitRobotBridge2.RevitRobotBridge3.LabelServer.Store(mat_label)
+                    RevitRobotExchange.ExchangeBridge.LabelServer.Store(mat_label)
                     cMat.SaveToDBase()
 
                     'Aktualizacia Default MATERIALU pre konstrukciu
-                    RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.Materials.SetDefault(IRobotMaterialType.I_MT_STEEL, in_robot_material_name)
+                    RevitRobotExchange.ExchangeBridge.ProjectPreferences.Materials.SetDefault(IRobotMaterialType.I_MT_STEEL, in_robot_material_name)
 
                     result = mat_label.Name
 
@@ -261,9 +261,9 @@ Namespace RevitRobotMaterials
             Dim cMat As RobotMaterialData = Nothing
 
             ' Same 29-character rule and early return as CreateConcreteLabel.
-            If RevitRobotBridge2.RevitRobotBridge3.LabelServer.IsAvailable(IRobotLabelType.I_LT_MATERIAL, Left(in_material.Name, 29)) = False Then
+            If RevitRobotExchange.ExchangeBridge.LabelServer.IsAvailable(IRobotLabelType.I_LT_MATERIAL, Left(in_material.Name, 29)) = False Then
 
-                mat_label = RevitRobotBridge2.RevitRobotBridge3.LabelServer.Create(IRobotLabelType.I_LT_MATERIAL, Left(in_material.Name, 29))
+                mat_label = RevitRobotExchange.ExchangeBridge.LabelServer.Create(IRobotLabelType.I_LT_MATERIAL, Left(in_material.Name, 29))
 
                 If (mat_label Is Nothing) = False Then
                     cMat = mat_label.Data
@@ -297,11 +297,11 @@ Namespace RevitRobotMaterials
                         ApplyMaterialParameter(.GMean, in_material, CType(-1140306, BuiltInParameter), 3.280839895013123)
                     End With
 
-                    RevitRobotBridge2.RevitRobotBridge3.LabelServer.Store(mat_label)
+                    RevitRobotExchange.ExchangeBridge.LabelServer.Store(mat_label)
                     cMat.SaveToDBase()
 
                     'Aktualizacia Default MATERIALU pre konstrukciu
-                    RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.Materials.SetDefault(IRobotMaterialType.I_MT_TIMBER, in_robot_material_name)
+                    RevitRobotExchange.ExchangeBridge.ProjectPreferences.Materials.SetDefault(IRobotMaterialType.I_MT_TIMBER, in_robot_material_name)
 
                     result = mat_label.Name
 
@@ -330,9 +330,9 @@ Namespace RevitRobotMaterials
             Dim cMat As RobotMaterialData = Nothing
 
             ' Same 29-character rule and early return as CreateConcreteLabel.
-            If RevitRobotBridge2.RevitRobotBridge3.LabelServer.IsAvailable(IRobotLabelType.I_LT_MATERIAL, Left(in_material.Name, 29)) = False Then
+            If RevitRobotExchange.ExchangeBridge.LabelServer.IsAvailable(IRobotLabelType.I_LT_MATERIAL, Left(in_material.Name, 29)) = False Then
 
-                mat_label = RevitRobotBridge2.RevitRobotBridge3.LabelServer.Create(IRobotLabelType.I_LT_MATERIAL, Left(in_material.Name, 29))
+                mat_label = RevitRobotExchange.ExchangeBridge.LabelServer.Create(IRobotLabelType.I_LT_MATERIAL, Left(in_material.Name, 29))
 
                 If (mat_label Is Nothing) = False Then
                     cMat = mat_label.Data
@@ -356,11 +356,11 @@ Namespace RevitRobotMaterials
                         ApplyMaterialParameter(.DumpCoef, in_material, CType(-1140313, BuiltInParameter), 1)
                     End With
 
-                    RevitRobotBridge2.RevitRobotBridge3.LabelServer.Store(mat_label)
+                    RevitRobotExchange.ExchangeBridge.LabelServer.Store(mat_label)
                     cMat.SaveToDBase()
 
                     'Aktualizacia Default MATERIALU pre konstrukciu
-                    RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.Materials.SetDefault(IRobotMaterialType.I_MT_ALUMINIUM, in_robot_material_name)
+                    RevitRobotExchange.ExchangeBridge.ProjectPreferences.Materials.SetDefault(IRobotMaterialType.I_MT_ALUMINIUM, in_robot_material_name)
 
                     result = mat_label.Name
 
@@ -410,7 +410,7 @@ Namespace RevitRobotMaterials
                 'Konkretny material popisany v RVT, ktory sa duplikuje v DB ROBOTA
                 Dim currentIndex As Int32
                 Dim temp_label As String
-                Dim robot_mat_db As RobotMaterialDatabase = RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.Materials
+                Dim robot_mat_db As RobotMaterialDatabase = RevitRobotExchange.ExchangeBridge.ProjectPreferences.Materials
                 Dim robot_mat_db_name As String = robot_mat_db.Name
                 Dim robot_mat_list As RobotNamesArray = Nothing
 
@@ -453,13 +453,13 @@ Namespace RevitRobotMaterials
                 If result = "" Then
 
                     If IsConcreteType(in_robot_material_type) Then
-                        result = CreateConcreteLabel(RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_CONCRETE), in_revit_material)
+                        result = CreateConcreteLabel(RevitRobotExchange.ExchangeBridge.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_CONCRETE), in_revit_material)
 
                     ElseIf IsSteelType(in_robot_material_type) Then
-                        result = CreateSteelLabel(RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_STEEL), in_revit_material)
+                        result = CreateSteelLabel(RevitRobotExchange.ExchangeBridge.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_STEEL), in_revit_material)
 
                     ElseIf IsAluminiumType(in_robot_material_type) Then
-                        result = CreateTimberLabel(RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_TIMBER), in_revit_material)
+                        result = CreateTimberLabel(RevitRobotExchange.ExchangeBridge.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_TIMBER), in_revit_material)
 
                     End If
 
@@ -549,9 +549,9 @@ Namespace RevitRobotMaterials
         Public Function ResolveLabelMaterial(ByVal in_revit_material__robot_label_name As String, ByRef out_revit_material As Material) As String
             Dim result As String = ""
 
-            If RevitRobotBridge2.RevitRobotBridge3.LabelServer.IsAvailable(IRobotLabelType.I_LT_MATERIAL, in_revit_material__robot_label_name) Then
+            If RevitRobotExchange.ExchangeBridge.LabelServer.IsAvailable(IRobotLabelType.I_LT_MATERIAL, in_revit_material__robot_label_name) Then
 
-                Dim label As RobotLabel = RevitRobotBridge2.RevitRobotBridge3.LabelServer.Get(IRobotLabelType.I_LT_MATERIAL, in_revit_material__robot_label_name)
+                Dim label As RobotLabel = RevitRobotExchange.ExchangeBridge.LabelServer.Get(IRobotLabelType.I_LT_MATERIAL, in_revit_material__robot_label_name)
 
                 If (label Is Nothing) = False Then
 
@@ -600,7 +600,7 @@ Namespace RevitRobotMaterials
                     'Konkretny material popisany v RVT, ktory sa duplikuje v DB ROBOTA
                     Dim currentIndex As Int32
                     Dim temp_label As String
-                    Dim robot_mat_db As RobotMaterialDatabase = RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.Materials
+                    Dim robot_mat_db As RobotMaterialDatabase = RevitRobotExchange.ExchangeBridge.ProjectPreferences.Materials
                     Dim robot_mat_db_name As String = robot_mat_db.Name
                     Dim robot_mat_list As RobotNamesArray = Nothing
 
@@ -657,7 +657,7 @@ Namespace RevitRobotMaterials
 
                                     ' Each candidate's data is read through a label created under
                                     ' that candidate's name.
-                                    robot_mat = RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Labels.Create(IRobotLabelType.I_LT_MATERIAL, temp_label)
+                                    robot_mat = RevitRobotExchange.ExchangeBridge.RobotStructure.Labels.Create(IRobotLabelType.I_LT_MATERIAL, temp_label)
 
                                     If ((robot_mat Is Nothing) = False) Then
 
@@ -688,7 +688,7 @@ Namespace RevitRobotMaterials
                                         Dim robot_mat As RobotLabel = Nothing
                                         Dim temp_robot_mat As RobotMaterialData = Nothing
 
-                                        robot_mat = RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Labels.Create(IRobotLabelType.I_LT_MATERIAL, temp_label)
+                                        robot_mat = RevitRobotExchange.ExchangeBridge.RobotStructure.Labels.Create(IRobotLabelType.I_LT_MATERIAL, temp_label)
 
                                         If ((robot_mat Is Nothing) = False) Then
 
@@ -718,7 +718,7 @@ Namespace RevitRobotMaterials
                                             Dim robot_mat As RobotLabel = Nothing
                                             Dim temp_robot_mat As RobotMaterialData = Nothing
 
-                                            robot_mat = RevitRobotBridge2.RevitRobotBridge3.RobotStructure.Labels.Create(IRobotLabelType.I_LT_MATERIAL, temp_label)
+                                            robot_mat = RevitRobotExchange.ExchangeBridge.RobotStructure.Labels.Create(IRobotLabelType.I_LT_MATERIAL, temp_label)
 
                                             If ((robot_mat Is Nothing) = False) Then
 
@@ -771,9 +771,9 @@ Namespace RevitRobotMaterials
                 ' Elements whose symbol is in the category with this id get the Column Material
                 ' parameter, and every other element gets Beam Material.
                 If (App.Constants.CategoryConstants.IsCategory(in_revit_beam.Symbol.Category, -2001330L)) Then
-                    aMatParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByTypeMaterial(in_revit_beam, "Column Material")
+                    aMatParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByTypeMaterial(in_revit_beam, "Column Material")
                 Else
-                    aMatParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByTypeMaterial(in_revit_beam, "Beam Material")
+                    aMatParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByTypeMaterial(in_revit_beam, "Beam Material")
                 End If
 
                 If ((aMatParam Is Nothing) = False) Then
@@ -878,7 +878,7 @@ Namespace RevitRobotMaterials
 
                 If Not found Then
                     ' The converters are set up before a template is requested.
-                    RevitRobotBridge2.RevitRobotBridge3.InitializeConverters()
+                    RevitRobotExchange.ExchangeBridge.InitializeConverters()
 
                     ' Template defaults; the material kind is switched for the concrete and
                     ' Aluminium2 codes.
@@ -892,13 +892,13 @@ Namespace RevitRobotMaterials
                         material_kind = CType(2, EMaterial)
                     End If
 
-                    family_type = RevitRobotBridge2.RevitRobotBridge3.FamilyConverter.GetFamilyTemplate(element_type, material_kind, category_type)
+                    family_type = RevitRobotExchange.ExchangeBridge.FamilyConverter.GetFamilyTemplate(element_type, material_kind, category_type)
                     family_type_material = CType(family_type, REXFamilyType_Material)
 
                     ' A material is created only when the Robot values copy onto the template.
                     ' Otherwise the result stays Nothing.
                     If RobotRexBridge.SectionFamilyConverter.CopyMaterialParameters(in_robot_material, material_kind, family_type_material) Then
-                        created_element = RevitRobotBridge2.RevitRobotBridge3.ContentConverter.GetElement(family_type_material, CType(3, ECategoryType))
+                        created_element = RevitRobotExchange.ExchangeBridge.ContentConverter.GetElement(family_type_material, CType(3, ECategoryType))
 
                         If TypeOf created_element Is Material Then
                             result = CType(created_element, Material)
@@ -1073,9 +1073,9 @@ Namespace RevitRobotMaterials
         ''' All three outputs are always overwritten.
         ''' </summary>
         Public Sub GetDefaultMaterialNames(ByRef oSteelMat As String, ByRef oConcreteMat As String, ByRef oTimberMat As String)
-            oConcreteMat = RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_CONCRETE)
-            oSteelMat = RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_STEEL)
-            oTimberMat = RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_TIMBER)
+            oConcreteMat = RevitRobotExchange.ExchangeBridge.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_CONCRETE)
+            oSteelMat = RevitRobotExchange.ExchangeBridge.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_STEEL)
+            oTimberMat = RevitRobotExchange.ExchangeBridge.ProjectPreferences.Materials.GetDefault(IRobotMaterialType.I_MT_TIMBER)
 
             ' A blank or whitespace-only default is replaced by a fixed name; any other default is
             ' kept as it is.

@@ -59,8 +59,8 @@ Module BarOffsetLabels
 
                 ' When the server reports the name as available, nothing is created or stored
                 ' here. The text is still returned, so SetLabel uses that name.
-                If Not (RevitRobotBridge2.RevitRobotBridge3.LabelServer.IsAvailable(DirectCast(RobotOM.IRobotLabelType.I_LT_BAR_OFFSET, RobotOM.IRobotLabelType), my_out_txt)) Then
-                    offsetLabel = RevitRobotBridge2.RevitRobotBridge3.LabelServer.Create(DirectCast(RobotOM.IRobotLabelType.I_LT_BAR_OFFSET, RobotOM.IRobotLabelType), my_out_txt)
+                If Not (RevitRobotExchange.ExchangeBridge.LabelServer.IsAvailable(DirectCast(RobotOM.IRobotLabelType.I_LT_BAR_OFFSET, RobotOM.IRobotLabelType), my_out_txt)) Then
+                    offsetLabel = RevitRobotExchange.ExchangeBridge.LabelServer.Create(DirectCast(RobotOM.IRobotLabelType.I_LT_BAR_OFFSET, RobotOM.IRobotLabelType), my_out_txt)
                     If offsetLabel Is Nothing Then
                         my_out_txt = ""
                     End If
@@ -106,14 +106,14 @@ Module BarOffsetLabels
             Dim hostCurve As Autodesk.Revit.[DB].Curve = Nothing 'hosted element curve
 
             'z-Direction Justification
-            param = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(instance, CType(-1013413, Autodesk.Revit.[DB].BuiltInParameter), "z-Direction Justification")
+            param = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(instance, CType(-1013413, Autodesk.Revit.[DB].BuiltInParameter), "z-Direction Justification")
             If Not param Is Nothing Then
                 If param.StorageType = Autodesk.Revit.[DB].StorageType.Integer Then
                     ZJustification = param.AsInteger
                 End If
             End If
             'z-Direction Offset Value:
-            param = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(instance, CType(-1001574, Autodesk.Revit.[DB].BuiltInParameter), "z-Direction Offset Value")
+            param = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(instance, CType(-1001574, Autodesk.Revit.[DB].BuiltInParameter), "z-Direction Offset Value")
 
             If Not param Is Nothing Then
                 If param.StorageType = Autodesk.Revit.[DB].StorageType.[Double] Then
@@ -122,7 +122,7 @@ Module BarOffsetLabels
                 End If
             End If
             'Lateral Justification:
-            param = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(instance, CType(-1013414, Autodesk.Revit.[DB].BuiltInParameter), "Lateral Justification")
+            param = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(instance, CType(-1013414, Autodesk.Revit.[DB].BuiltInParameter), "Lateral Justification")
             If Not param Is Nothing Then
                 If param.StorageType = Autodesk.Revit.[DB].StorageType.Integer Then
                     LatJustification = param.AsInteger
@@ -131,7 +131,7 @@ Module BarOffsetLabels
             End If
 
             'Vertical Projection 1
-            param = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(instance, CType(-1001508, Autodesk.Revit.[DB].BuiltInParameter), "Vertical Projection 1")
+            param = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(instance, CType(-1001508, Autodesk.Revit.[DB].BuiltInParameter), "Vertical Projection 1")
             If Not param Is Nothing Then
                 If param.StorageType = Autodesk.Revit.[DB].StorageType.ElementId Then
                     verticalProjection = param.AsElementId.IntegerValue
@@ -171,8 +171,8 @@ Module BarOffsetLabels
             my_out_txt = BuildFramingLabel(XOffset, YOffset, analyticalCurve, hostCurve, ZJustification, ZOffset, LatJustification)
             If my_out_txt <> "" Then
 
-                If Not (RevitRobotBridge2.RevitRobotBridge3.LabelServer.IsAvailable(DirectCast(RobotOM.IRobotLabelType.I_LT_BAR_OFFSET, RobotOM.IRobotLabelType), my_out_txt)) Then
-                    offsetLabel = RevitRobotBridge2.RevitRobotBridge3.LabelServer.Create(DirectCast(RobotOM.IRobotLabelType.I_LT_BAR_OFFSET, RobotOM.IRobotLabelType), my_out_txt)
+                If Not (RevitRobotExchange.ExchangeBridge.LabelServer.IsAvailable(DirectCast(RobotOM.IRobotLabelType.I_LT_BAR_OFFSET, RobotOM.IRobotLabelType), my_out_txt)) Then
+                    offsetLabel = RevitRobotExchange.ExchangeBridge.LabelServer.Create(DirectCast(RobotOM.IRobotLabelType.I_LT_BAR_OFFSET, RobotOM.IRobotLabelType), my_out_txt)
                     If offsetLabel Is Nothing Then
                         my_out_txt = ""
                     End If
@@ -212,14 +212,14 @@ Module BarOffsetLabels
             Dim ZOffset As Double = 0.0
             Dim LatJustification As Integer = 0 'Center (Left to Right). Without subclause
             'Start Extension
-            param = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(instance, "Start Extension")
+            param = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(instance, "Start Extension")
             If Not param Is Nothing Then
                 If param.StorageType = Autodesk.Revit.[DB].StorageType.[Double] Then
                     XOffset = param.AsDouble
                 End If
             End If
             'End Extension
-            param = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(instance, "End Extension")
+            param = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(instance, "End Extension")
             If Not param Is Nothing Then
                 If param.StorageType = Autodesk.Revit.[DB].StorageType.[Double] Then
                     YOffset = param.AsDouble
@@ -230,8 +230,8 @@ Module BarOffsetLabels
             my_out_txt = BuildBeamLabel(XOffset, YOffset)
             If my_out_txt <> "" Then
 
-                If Not (RevitRobotBridge2.RevitRobotBridge3.LabelServer.IsAvailable(DirectCast(RobotOM.IRobotLabelType.I_LT_BAR_OFFSET, RobotOM.IRobotLabelType), my_out_txt)) Then
-                    offsetLabel = RevitRobotBridge2.RevitRobotBridge3.LabelServer.Create(DirectCast(RobotOM.IRobotLabelType.I_LT_BAR_OFFSET, RobotOM.IRobotLabelType), my_out_txt)
+                If Not (RevitRobotExchange.ExchangeBridge.LabelServer.IsAvailable(DirectCast(RobotOM.IRobotLabelType.I_LT_BAR_OFFSET, RobotOM.IRobotLabelType), my_out_txt)) Then
+                    offsetLabel = RevitRobotExchange.ExchangeBridge.LabelServer.Create(DirectCast(RobotOM.IRobotLabelType.I_LT_BAR_OFFSET, RobotOM.IRobotLabelType), my_out_txt)
                     If offsetLabel Is Nothing Then
                         my_out_txt = ""
                     End If
@@ -261,7 +261,7 @@ Module BarOffsetLabels
 
         If my_out_txt <> "" Then
             If Not offsetLabel Is Nothing Then
-                RevitRobotBridge2.RevitRobotBridge3.LabelServer.[Store](offsetLabel)
+                RevitRobotExchange.ExchangeBridge.LabelServer.[Store](offsetLabel)
 
             End If
         End If

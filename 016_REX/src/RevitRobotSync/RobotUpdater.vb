@@ -132,11 +132,11 @@ RepeatForm:
             Bar = True
             Call RExtension.Execute1(RevitSections.SectionLoader.RevitApplication, RevitSections.SectionLoader.ActiveDocument, ErrMessage, Nothing)      'Update Structure data
             Bar = False
-            If Bar AndAlso RevitRobotBridge2.RevitRobotBridge3.Journal.UserInteraction() Then
+            If Bar AndAlso RevitRobotExchange.ExchangeBridge.Journal.UserInteraction() Then
                 MsgBox(Localization.LocalizedStrings.GP())
             End If
         Catch
-            If Bar AndAlso RevitRobotBridge2.RevitRobotBridge3.Journal.UserInteraction() Then
+            If Bar AndAlso RevitRobotExchange.ExchangeBridge.Journal.UserInteraction() Then
                 MsgBox(Localization.LocalizedStrings.GP())
             End If
         End Try

@@ -3,7 +3,7 @@ Option Compare Text
 Imports Autodesk.Revit.DB
 Imports Autodesk.Revit.DB.Structure
 Imports REX.DRevit2Robot
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports Localization
 
 Namespace RevitSections
@@ -33,7 +33,7 @@ Partial Module SectionLoader
     ''' The list of host dialogs answered automatically starts empty.
     ''' </summary>
     Public Sub ResetModalDialogs()
-        RevitRobotBridge3.DialogLog = ""
+        ExchangeBridge.DialogLog = ""
     End Sub
 
     ''' <summary>
@@ -92,7 +92,7 @@ Partial Module SectionLoader
     ''' The level that the element's level parameter refers to; Nothing when it has none.
     ''' </summary>
     Public Function GetParameterLevel(ByVal element As Element, ByVal levelParameter As BuiltInParameter) As Level
-        Dim param As Parameter = RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, levelParameter)
+        Dim param As Parameter = ExchangeBridge.RevitParameters.GetParameterByEnum(element, levelParameter)
         If param Is Nothing OrElse param.StorageType <> StorageType.ElementId Then Return Nothing
         Return TryCast(GetElement(param.AsElementId), Level)
     End Function
@@ -126,9 +126,9 @@ Partial Module SectionLoader
     ''' </summary>
     Public Sub GetColumnOffsets(ByVal instance As FamilyInstance, ByRef baseOffset As Double, ByRef topOffset As Double)
         Dim param As Parameter
-        param = RevitRobotBridge3.RevitParameters.GetParameterByEnum(instance, BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM)
+        param = ExchangeBridge.RevitParameters.GetParameterByEnum(instance, BuiltInParameter.FAMILY_BASE_LEVEL_OFFSET_PARAM)
         If param IsNot Nothing AndAlso param.StorageType = StorageType.Double Then baseOffset = param.AsDouble
-        param = RevitRobotBridge3.RevitParameters.GetParameterByEnum(instance, BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM)
+        param = ExchangeBridge.RevitParameters.GetParameterByEnum(instance, BuiltInParameter.FAMILY_TOP_LEVEL_OFFSET_PARAM)
         If param IsNot Nothing AndAlso param.StorageType = StorageType.Double Then topOffset = param.AsDouble
     End Sub
 
@@ -155,9 +155,9 @@ Partial Module SectionLoader
     ''' takes global vectors to the bar's axes. Nothing when its nodes are missing.
     ''' </summary>
     Public Function GetBarTransform(ByVal bar As RobotOM.RobotBar, ByVal instance As FamilyInstance) As Transform
-        If bar Is Nothing OrElse RevitRobotBridge3.NodeServer Is Nothing Then Return Nothing
-        Dim n1 As RobotOM.RobotNode = RevitRobotBridge3.NodeServer.Get(bar.StartNode)
-        Dim n2 As RobotOM.RobotNode = RevitRobotBridge3.NodeServer.Get(bar.EndNode)
+        If bar Is Nothing OrElse ExchangeBridge.NodeServer Is Nothing Then Return Nothing
+        Dim n1 As RobotOM.RobotNode = ExchangeBridge.NodeServer.Get(bar.StartNode)
+        Dim n2 As RobotOM.RobotNode = ExchangeBridge.NodeServer.Get(bar.EndNode)
         If n1 Is Nothing OrElse n2 Is Nothing Then Return Nothing
         Dim along As New XYZ(n2.X - n1.X, n2.Y - n1.Y, n2.Z - n1.Z)
         If along.GetLength() < eps_mm1 Then Return Nothing
@@ -195,7 +195,7 @@ Partial Module SectionLoader
         If length - Math.Abs(point2(2) - point1(2)) < 0.01 * length Then structType = StructuralType.Column
         If symbol Is Nothing Then symbol = ResolveBarSymbol(bar, structType)
         If symbol Is Nothing Then
-            RevitRobotBridge3.Logger2.WriteWarning(LocalizedStrings.RMBarNumber() & " " & Trim(Str(barNumber)) & ": " & sectionName & ". " & LocalizedStrings.ErrNoSection(), -1)
+            ExchangeBridge.Logger2.WriteWarning(LocalizedStrings.RMBarNumber() & " " & Trim(Str(barNumber)) & ": " & sectionName & ". " & LocalizedStrings.ErrNoSection(), -1)
             Return Nothing
         End If
         Dim startPoint As New XYZ(point1(0), point1(1), point1(2))
@@ -211,7 +211,7 @@ Partial Module SectionLoader
             Dim axis As Line = RevitApplication.Create.NewLineBound(startPoint, endPoint)
             Return doc.NewFamilyInstance(axis, symbol, level, structType)
         Catch ex As System.Exception
-            RevitRobotBridge3.Logger2.WriteWarning(LocalizedStrings.RMBarNumber() & " " & Trim(Str(barNumber)) & ". " & LocalizedStrings.WarnRSElemCantCreate(), -1)
+            ExchangeBridge.Logger2.WriteWarning(LocalizedStrings.RMBarNumber() & " " & Trim(Str(barNumber)) & ". " & LocalizedStrings.WarnRSElemCantCreate(), -1)
             Return Nothing
         End Try
     End Function
@@ -224,13 +224,13 @@ Partial Module SectionLoader
     Public Function CreateBoundaryConditions(ByVal doc As Autodesk.Revit.Creation.Document, ByVal node As RobotOM.RobotNode, ByVal point() As Double) As BoundaryConditions
         If node.HasLabel(RobotOM.IRobotLabelType.I_LT_SUPPORT) = 0 Then Return Nothing
         Dim support As RobotOM.RobotNodeSupportData = TryCast(node.GetLabel(RobotOM.IRobotLabelType.I_LT_SUPPORT).Data, RobotOM.RobotNodeSupportData)
-        Dim map As App.IdMapping.IdMap = RevitRobotBridge3.BarElementMap
+        Dim map As App.IdMapping.IdMap = ExchangeBridge.BarElementMap
         If support Is Nothing OrElse map Is Nothing Then Return Nothing
         Dim uniqueId As Object
         For Each uniqueId In map._forwardMap.Keys
-            Dim barNumber As Integer = RevitRobotBridge3.BarServer.FindWithId(CInt(uniqueId))
+            Dim barNumber As Integer = ExchangeBridge.BarServer.FindWithId(CInt(uniqueId))
             If barNumber <= 0 Then Continue For
-            Dim bar As RobotOM.RobotBar = RevitRobotBridge3.BarServer.Get(barNumber)
+            Dim bar As RobotOM.RobotBar = ExchangeBridge.BarServer.Get(barNumber)
             Dim barEnd As Integer
             If bar.StartNode = node.Number Then
                 barEnd = 0
@@ -279,7 +279,7 @@ Partial Module SectionLoader
         Dim baseCurve As Curve = contour(0)
         Dim level As Level = NearestLevel(baseCurve.EndPoint(0).X, baseCurve.EndPoint(0).Y, baseZ)
         If wallType Is Nothing OrElse level Is Nothing Then
-            RevitRobotBridge3.Logger2.WriteWarning(LocalizedStrings.Wall() & " " & typeName & ". " & LocalizedStrings.WarnRSElemCantCreate(), -1)
+            ExchangeBridge.Logger2.WriteWarning(LocalizedStrings.Wall() & " " & typeName & ". " & LocalizedStrings.WarnRSElemCantCreate(), -1)
             Return Nothing
         End If
         Try
@@ -392,7 +392,7 @@ Partial Module SectionLoader
         Try
             ActiveDocument.Delete(element)
         Catch ex As System.Exception
-            RevitRobotBridge3.Logger2.WriteWarning(LocalizedStrings.WarnRSElemCantCreate(), id.IntegerValue)
+            ExchangeBridge.Logger2.WriteWarning(LocalizedStrings.WarnRSElemCantCreate(), id.IntegerValue)
         End Try
     End Sub
 

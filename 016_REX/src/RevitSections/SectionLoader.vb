@@ -2,7 +2,7 @@ Option Compare Text
 
 Imports REX.ContentGenerator.Families
 Imports REX.DRevit2Robot
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports Localization
 
 Namespace RevitSections
@@ -138,9 +138,9 @@ Partial Module SectionLoader
                 ' The limit is checked after that full walk. The warning only informs, and the
                 ' search goes on.
                 If PrimaryLibrary.LimitReached Then
-                    RevitRobotBridge3.Logger2.SaveContext()
-                    RevitRobotBridge3.Logger2.WriteWarning(LocalizedStrings.WarnCacheLimitExceeded(), -1)
-                    RevitRobotBridge3.Logger2.RestoreContext()
+                    ExchangeBridge.Logger2.SaveContext()
+                    ExchangeBridge.Logger2.WriteWarning(LocalizedStrings.WarnCacheLimitExceeded(), -1)
+                    ExchangeBridge.Logger2.RestoreContext()
                 End If
             End If
         End If
@@ -470,7 +470,7 @@ Partial Module SectionLoader
             If ft Is Nothing Then
                 ft = SectionsCommon.FindFloorTypeByThickness(dThickness, False)
                 If Not ft Is Nothing Then
-                    RevitRobotBridge3.Logger2.WriteWarning(LocalizedStrings.FloorType() & " " & sTypeName & ". " & String.Format(LocalizedStrings.NotFoundReplaced(), ft.Name), -1)
+                    ExchangeBridge.Logger2.WriteWarning(LocalizedStrings.FloorType() & " " & sTypeName & ". " & String.Format(LocalizedStrings.NotFoundReplaced(), ft.Name), -1)
                 End If
             End If
 
@@ -479,16 +479,16 @@ Partial Module SectionLoader
                 ' A failed floor of the chosen type falls back to the default floor with a
                 ' warning.
                 If flResult Is Nothing Then
-                    RevitRobotBridge3.Logger2.WriteWarning(String.Format(LocalizedStrings.FloorTypeFailed(), ft.Name), -1)
+                    ExchangeBridge.Logger2.WriteWarning(String.Format(LocalizedStrings.FloorTypeFailed(), ft.Name), -1)
                     flResult = CreateDefaultFloor(doc, curves)
                 End If
             Else
                 flResult = CreateDefaultFloor(doc, curves)
                 If ft Is Nothing Then
-                    RevitRobotBridge3.Logger2.WriteWarning(LocalizedStrings.FloorType() & " " & sTypeName & ". " & LocalizedStrings.WarnFloorDefault(), -1)
+                    ExchangeBridge.Logger2.WriteWarning(LocalizedStrings.FloorType() & " " & sTypeName & ". " & LocalizedStrings.WarnFloorDefault(), -1)
                 End If
                 If lvl Is Nothing Then
-                    RevitRobotBridge3.Logger2.WriteWarning(LocalizedStrings.WarnFloorLevel(), -1)
+                    ExchangeBridge.Logger2.WriteWarning(LocalizedStrings.WarnFloorLevel(), -1)
                 End If
             End If
         End If
@@ -543,7 +543,7 @@ Partial Module SectionLoader
         material = CType(1, EMaterial)
 
         ' Converters are initialized before any converter call below.
-        RevitRobotBridge3.InitializeConverters()
+        ExchangeBridge.InitializeConverters()
 
         If Not bConcrete And Not bCable Then
             material = RobotRexBridge.SectionFamilyConverter.ResolveMaterial(secData)
@@ -557,7 +557,7 @@ Partial Module SectionLoader
                 oAlias = sTypeName
             End If
 
-            dbFamily = CType(RevitRobotBridge3.FamilyConverter.GetEmptyFamilyOfAlias(elemType, CStr(oAlias), CType(2, ECategoryType)), REXFamilyType_DBSection)
+            dbFamily = CType(ExchangeBridge.FamilyConverter.GetEmptyFamilyOfAlias(elemType, CStr(oAlias), CType(2, ECategoryType)), REXFamilyType_DBSection)
             If Not dbFamily Is Nothing Then
                 Dim sDbName, sOldDbName As String
                 Dim descr As REXDBDescription = CType(dbFamily.Description, REXDBDescription)
@@ -568,26 +568,26 @@ Partial Module SectionLoader
                 End If
 
                 If Trim(descr.DBName) <> "" Then
-                    Dim dbList As List(Of REXDBDescription) = RevitRobotBridge3.FamilyConverter.GetDBList(dbFamily, CType(dbFamily.Parameters, REXDBDescription).DBName, GetRsaSetting(), CType(2, ECategoryType))
+                    Dim dbList As List(Of REXDBDescription) = ExchangeBridge.FamilyConverter.GetDBList(dbFamily, CType(dbFamily.Parameters, REXDBDescription).DBName, GetRsaSetting(), CType(2, ECategoryType))
                     ' If the database name taken from the section gives no entries, the earlier
                     ' name is restored and searched again. This happens only when that earlier
                     ' name was not empty and differs.
                     If dbList.Count = 0 AndAlso (sDbName <> sOldDbName And sOldDbName <> "") Then
                         descr.DBName = sOldDbName
-                        dbList = RevitRobotBridge3.FamilyConverter.GetDBList(dbFamily, CType(dbFamily.Parameters, REXDBDescription).DBName, GetRsaSetting(), CType(2, ECategoryType))
+                        dbList = ExchangeBridge.FamilyConverter.GetDBList(dbFamily, CType(dbFamily.Parameters, REXDBDescription).DBName, GetRsaSetting(), CType(2, ECategoryType))
                     End If
 
-                    Dim bMultiSearch As Boolean = RevitRobotBridge3.FamilyConverter.Settings.MultiSearch
+                    Dim bMultiSearch As Boolean = ExchangeBridge.FamilyConverter.Settings.MultiSearch
                     ' MultiSearch is switched off only around GetFamily, then the earlier setting
                     ' is restored.
-                    RevitRobotBridge3.FamilyConverter.Settings.MultiSearch = False
+                    ExchangeBridge.FamilyConverter.Settings.MultiSearch = False
                     If dbList.Count > 0 Then
                         ' Only the first database entry is used.
-                        dbFamily = CType(RevitRobotBridge3.FamilyConverter.GetFamily(dbList(0), elemType, material, CType(2, ECategoryType)), REXFamilyType_DBSection)
+                        dbFamily = CType(ExchangeBridge.FamilyConverter.GetFamily(dbList(0), elemType, material, CType(2, ECategoryType)), REXFamilyType_DBSection)
                         dbFamily.TypeName = sTypeName
                         famType = dbFamily
                     End If
-                    RevitRobotBridge3.FamilyConverter.Settings.MultiSearch = bMultiSearch
+                    ExchangeBridge.FamilyConverter.Settings.MultiSearch = bMultiSearch
                 End If
             End If
         End If
@@ -595,7 +595,7 @@ Partial Module SectionLoader
         If famType Is Nothing Then
             category = CType(1, ECategoryType)
             Dim paramFamily As REXFamilyType_ParamSection
-            Dim famTemplate As REXFamilyType = RevitRobotBridge3.FamilyConverter.GetFamilyTemplate(elemType, material, category)
+            Dim famTemplate As REXFamilyType = ExchangeBridge.FamilyConverter.GetFamilyTemplate(elemType, material, category)
             paramFamily = CType(famTemplate, REXFamilyType_ParamSection)
             If RobotRexBridge.SectionFamilyConverter.ImportSectionParameters(sTypeName, secData, bCable, lbl, paramFamily) Then
                 famType = paramFamily
@@ -639,7 +639,7 @@ Partial Module SectionLoader
         Dim famType As REXFamilyType = Nothing
         fi = FindFamilyInstance(fs)
         If Not fi Is Nothing Then
-            famType = RevitRobotBridge3.ContentConverter.GetFamily(fi, CType(1, ECategoryType))
+            famType = ExchangeBridge.ContentConverter.GetFamily(fi, CType(1, ECategoryType))
         End If
         Return famType
     End Function
@@ -727,9 +727,9 @@ Partial Module SectionLoader
                 ResolveFamilyTemplate(lblSection, bCable, structType, sSectionName, category, famType)
                 If Not famType Is Nothing Then
                     If category = CType(2, ECategoryType) Then
-                        fsResult = CType(RevitRobotBridge3.ContentConverter.GetElement(famType, CType(2, ECategoryType)), Autodesk.Revit.DB.FamilySymbol)
+                        fsResult = CType(ExchangeBridge.ContentConverter.GetElement(famType, CType(2, ECategoryType)), Autodesk.Revit.DB.FamilySymbol)
                     ElseIf category = CType(1, ECategoryType) Then
-                        fsResult = CType(RevitRobotBridge3.ContentConverter.GetElement(famType, CType(1, ECategoryType)), Autodesk.Revit.DB.FamilySymbol)
+                        fsResult = CType(ExchangeBridge.ContentConverter.GetElement(famType, CType(1, ECategoryType)), Autodesk.Revit.DB.FamilySymbol)
                     End If
                     If Not fsResult Is Nothing Then
                         SectionsCommon.AddFamilySymbol(fsResult)
@@ -1115,7 +1115,7 @@ Partial Module SectionLoader
     End Function
 
     Public Sub CreateGroupFromElements(ByVal elems As Autodesk.Revit.DB.ElementSet)
-        Dim grp As Autodesk.Revit.DB.Group = RevitRobotBridge3.GroupsScope.CreateGroup(elems)
+        Dim grp As Autodesk.Revit.DB.Group = ExchangeBridge.GroupsScope.CreateGroup(elems)
     End Sub
 
     ''' <summary>
@@ -1124,7 +1124,7 @@ Partial Module SectionLoader
     ''' </summary>
     Public Sub AddBarItem(ByVal colIds As Collection, ByVal bar As RobotOM.RobotBar)
         Dim i As Integer
-        Dim sbItem As clSuperBarItem = RevitRobotBridge3.RobotSuperBars.Add(bar.Number, bar.UniqueId)
+        Dim sbItem As clSuperBarItem = ExchangeBridge.RobotSuperBars.Add(bar.Number, bar.UniqueId)
         LabelServices.LabelStringCodec.ReadBarLabels(bar, sbItem.Labels)
         sbItem.ElementIds.Clear()
         For i = 1 To colIds.Count
@@ -1138,7 +1138,7 @@ Partial Module SectionLoader
     ''' </summary>
     Public Sub AddElementItem(ByVal colIds As Collection, ByVal elem As Autodesk.Revit.DB.Element)
         Dim i As Integer
-        Dim sbItem As clSuperBarItem = RevitRobotBridge3.RevitSuperBars.Add(elem.Id.IntegerValue, elem.Id.IntegerValue)
+        Dim sbItem As clSuperBarItem = ExchangeBridge.RevitSuperBars.Add(elem.Id.IntegerValue, elem.Id.IntegerValue)
         sbItem.Labels = ""
         sbItem.ElementIds.Clear()
         For i = 1 To colIds.Count
@@ -1155,7 +1155,7 @@ Partial Module SectionLoader
         Dim i As Integer
         Dim sbItem As clSuperBarItem
         For i = 0 To nCount - 1
-            sbItem = RevitRobotBridge3.RevitSuperBars.Item(ids(i).IntegerValue)
+            sbItem = ExchangeBridge.RevitSuperBars.Item(ids(i).IntegerValue)
             If sbItem IsNot Nothing Then
                 ids(i) = New Autodesk.Revit.DB.ElementId(0)
             End If
@@ -1172,7 +1172,7 @@ Partial Module SectionLoader
         Dim dlg As System.Windows.Forms.SaveFileDialog
         Dim sFileName As String
 
-        If RevitRobotBridge3.Journal.UserInteraction() Then
+        If ExchangeBridge.Journal.UserInteraction() Then
             dlg = New System.Windows.Forms.SaveFileDialog
             sFilePath = ""
             Dim sDocPath As String
@@ -1195,15 +1195,15 @@ Partial Module SectionLoader
                 End If
                 .FileName = sFileName
                 If .ShowDialog(RevitWindow) <> System.Windows.Forms.DialogResult.OK Then
-                    RevitRobotBridge3.Journal.StoreJournalItem("SetFilePath", "")
+                    ExchangeBridge.Journal.StoreJournalItem("SetFilePath", "")
                 Else
                     sFilePath = .FileName
                     bResult = True
-                    RevitRobotBridge3.Journal.StoreJournalItem("SetFilePath", sFilePath)
+                    ExchangeBridge.Journal.StoreJournalItem("SetFilePath", sFilePath)
                 End If
             End With
         Else
-            RevitRobotBridge3.Journal.RetrieveJournalItem("SetFilePath", sFilePath)
+            ExchangeBridge.Journal.RetrieveJournalItem("SetFilePath", sFilePath)
             If sFilePath <> "" Then
                 bResult = True
             End If
@@ -1218,7 +1218,7 @@ Partial Module SectionLoader
     Public Function PromptOpenFile(ByRef sFilePath As String) As Boolean
         Dim bResult As Boolean = False
 
-        If RevitRobotBridge3.Journal.UserInteraction() Then
+        If ExchangeBridge.Journal.UserInteraction() Then
             Dim dlg As New System.Windows.Forms.OpenFileDialog
             sFilePath = ""
             Dim sDocPath As String
@@ -1234,15 +1234,15 @@ Partial Module SectionLoader
                 .InitialDirectory = CType(FileChecks.FilePathHelper.GetFileSystem(), Scripting.IFileSystem3).GetParentFolderName(sDocPath)
                 .FileName = ""
                 If .ShowDialog(RevitWindow) <> System.Windows.Forms.DialogResult.OK Then
-                    RevitRobotBridge3.Journal.StoreJournalItem("SetOpenFilePath", "")
+                    ExchangeBridge.Journal.StoreJournalItem("SetOpenFilePath", "")
                 Else
                     sFilePath = .FileName
                     bResult = True
-                    RevitRobotBridge3.Journal.StoreJournalItem("SetOpenFilePath", sFilePath)
+                    ExchangeBridge.Journal.StoreJournalItem("SetOpenFilePath", sFilePath)
                 End If
             End With
         Else
-            RevitRobotBridge3.Journal.RetrieveJournalItem("SetOpenFilePath", sFilePath)
+            ExchangeBridge.Journal.RetrieveJournalItem("SetOpenFilePath", sFilePath)
             If sFilePath <> "" Then
                 bResult = True
             End If
@@ -1258,7 +1258,7 @@ Partial Module SectionLoader
     Public Function PromptOpenFamilies(ByRef sFiles() As String) As Boolean
         Dim bResult As Boolean = False
 
-        If RevitRobotBridge3.Journal.UserInteraction() Then
+        If ExchangeBridge.Journal.UserInteraction() Then
             Dim dlg As New System.Windows.Forms.OpenFileDialog
             Dim sDir, sPath As String
             Dim iter As System.Collections.IEnumerator
@@ -1311,8 +1311,8 @@ Partial Module SectionLoader
         Dim sName As String = "Project"
         Dim sDocPath As String = ActiveDocument.PathName
         Dim sDocTitle As String = ActiveDocument.Title
-        Dim sRobotFile As String = RevitRobotBridge3.RobotApp.Project.FileName
-        Dim sRobotName As String = RevitRobotBridge3.RobotApp.Project.Name
+        Dim sRobotFile As String = ExchangeBridge.RobotApp.Project.FileName
+        Dim sRobotName As String = ExchangeBridge.RobotApp.Project.Name
 
         ' EndsWith is case sensitive regardless of Option Compare Text, so only lowercase
         ' extensions are stripped.
@@ -1411,15 +1411,15 @@ Partial Module SectionLoader
     Public Sub ShowErrorDialog(ByVal sMessage As String)
         ' Errors take precedence over warnings, and warnings over the success text. Choosing Yes
         ' shows the log.
-        RevitRobotBridge3.Logger2.StartSummary()
+        ExchangeBridge.Logger2.StartSummary()
         Dim style As MsgBoxStyle = MsgBoxStyle.YesNo
         sMessage &= vbCr
-        If CBool(RevitRobotBridge3.Logger2.HasError()) Then
+        If CBool(ExchangeBridge.Logger2.HasError()) Then
             style = style Or MsgBoxStyle.Critical
             sMessage &= LocalizedStrings.FinishedMessage01()
             sMessage &= vbCr
             sMessage &= LocalizedStrings.FinishedMessage02()
-        ElseIf CBool(RevitRobotBridge3.Logger2.HasWarning()) Then
+        ElseIf CBool(ExchangeBridge.Logger2.HasWarning()) Then
             style = style Or MsgBoxStyle.Exclamation
             sMessage &= LocalizedStrings.FinishedMessage03()
             sMessage &= vbCr
@@ -1434,7 +1434,7 @@ Partial Module SectionLoader
             ' The handler is attached before ShowErrors so that errors it reports reach
             ' OnErrorsReported.
             AddHandler ProgressState.ProgressContext.Context.Engine.System.Errors.ErrorsEventHandler, AddressOf OnErrorsReported
-            RevitRobotBridge3.Logger2.ShowErrors()
+            ExchangeBridge.Logger2.ShowErrors()
         End If
     End Sub
 
@@ -1446,7 +1446,7 @@ Partial Module SectionLoader
         Try
             If Not elem Is Nothing Then
                 Dim par As Autodesk.Revit.DB.Parameter = Nothing
-                par = elem.Parameter(RevitRobotBridge3.RevitParameters.ParREXExtensionsGUID)
+                par = elem.Parameter(ExchangeBridge.RevitParameters.ParREXExtensionsGUID)
                 If Not par Is Nothing AndAlso par.StorageType = Autodesk.Revit.DB.StorageType.String Then
                     Dim sValue As String = par.AsString()
                     If InStr(sValue, "DReinfColumn", CompareMethod.Text) > 0 Then

@@ -2,7 +2,7 @@ Option Compare Text
 Imports LabelGrouping
 Imports System
 Imports REX.DRevit2Robot
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports RobotVersionChecks
 
 Namespace RigidLinkLabeling
@@ -74,9 +74,9 @@ Partial Module RigidLinkLabeler
         ' skipped too.
         If Not RobotVersionCache.GetVersionNumber() > 21.8 Then GoTo P99
 
-        RigidLinkServer = RevitRobotBridge3.RobotStructure.Nodes.RigidLinks
+        RigidLinkServer = ExchangeBridge.RobotStructure.Nodes.RigidLinks
         If RigidLinkServer Is Nothing Then GoTo P99
-        rLabel = RevitRobotBridge3.RobotStructure.Labels
+        rLabel = ExchangeBridge.RobotStructure.Labels
         rLabelStore = Nothing
 
         For Each Column As clRigidLinkColumn In ColumnLinks
@@ -188,12 +188,12 @@ P99:
 
             Dim NN As Integer
             ' The free number is read right before Create, so no other node takes it in between.
-            NN = RevitRobotBridge3.NodeServer.FreeNumber
+            NN = ExchangeBridge.NodeServer.FreeNumber
 
             ' Converts the point into Robot coordinates first. The result is late bound, so X, Y
             ' and Z are resolved at run time.
             Dim OBJECTrr As Object = clTransform.Instance.PointRST2RSA(FindEnd)
-            RevitRobotBridge3.NodeServer.Create(NN, OBJECTrr.X, OBJECTrr.Y, OBJECTrr.Z)
+            ExchangeBridge.NodeServer.Create(NN, OBJECTrr.X, OBJECTrr.Y, OBJECTrr.Z)
             Search_Beam_Through_Nodes = NN
 
         End If

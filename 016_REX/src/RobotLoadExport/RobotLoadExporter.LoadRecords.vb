@@ -4,7 +4,7 @@ Imports Autodesk.Revit.DB
 Imports Autodesk.Revit.DB.Structure
 Imports RobotOM
 Imports REX.DRevit2Robot
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports RevitSections
 
 Namespace RobotLoadExport
@@ -78,7 +78,7 @@ Namespace RobotLoadExport
         ''' changed is set when a load was made.
         ''' </summary>
         Public Sub ExportReactions(ByVal barLabels As RobotLabelCollection, ByVal bars() As RobotBar, ByRef changed As Boolean)
-            If bars Is Nothing OrElse RevitRobotBridge3.BarElementMap Is Nothing Then Exit Sub
+            If bars Is Nothing OrElse ExchangeBridge.BarElementMap Is Nothing Then Exit Sub
             DeleteExportedPointLoads()
 
             Dim loadCases As New List(Of LoadCase)
@@ -93,11 +93,11 @@ Namespace RobotLoadExport
             For i = 0 To UBound(bars)
                 Dim bar As RobotBar = bars(i)
                 If bar Is Nothing Then Continue For
-                If Not RevitRobotBridge3.BarElementMap._forwardMap.Exists(bar.UniqueId) Then Continue For
-                Dim instance As FamilyInstance = TryCast(SectionLoader.GetElement(New ElementId(CInt(RevitRobotBridge3.BarElementMap._forwardMap.Item(bar.UniqueId)))), FamilyInstance)
+                If Not ExchangeBridge.BarElementMap._forwardMap.Exists(bar.UniqueId) Then Continue For
+                Dim instance As FamilyInstance = TryCast(SectionLoader.GetElement(New ElementId(CInt(ExchangeBridge.BarElementMap._forwardMap.Item(bar.UniqueId)))), FamilyInstance)
                 If instance Is Nothing Then Continue For
                 For Each revitCase As LoadCase In loadCases
-                    If RevitRobotBridge3.CaseServer.Get(revitCase.Number) Is Nothing Then Continue For
+                    If ExchangeBridge.CaseServer.Get(revitCase.Number) Is Nothing Then Continue For
                     CreatePointLoadsFromBarForces(instance, bar, 0, revitCase, revitCase.Number, createdLoads)
                     CreatePointLoadsFromBarForces(instance, bar, 1, revitCase, revitCase.Number, createdLoads)
                 Next

@@ -5,7 +5,7 @@ Imports Autodesk.Revit.DB.Structure
 Imports RobotOM
 Imports REX.DRevit2Robot
 Imports RevitRobotBridge
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports RevitSections
 Imports RevitFamilyTools
 Imports RobotVersionChecks
@@ -65,18 +65,18 @@ Namespace RobotLoadExport
         Public Sub ExportLoads(ByVal server As RobotOM.RobotCaseServer)
             ' The id maps are rebuilt only when nothing is filtered or the whole project is sent.
             ' The other send modes leave them untouched.
-            If RevitRobotBridge3.Filter.NoFilter _
-                   Or RevitRobotBridge3.SendOptions.Selection = clSendOptions.SelectionEnum.EntireProject Then
-                RevitRobotBridge3.ElemLabelRuids = New clRobotElemRUIDs
-                RevitRobotBridge3.ElemCaseRuids = New clRobotElemRUIDs
-                RevitRobotBridge3.ElemObjectRuids = New clRobotElemRUIDs
-                RevitRobotBridge3.ElemRuids = New clRobotElemRUIDs
+            If ExchangeBridge.Filter.NoFilter _
+                   Or ExchangeBridge.SendOptions.Selection = clSendOptions.SelectionEnum.EntireProject Then
+                ExchangeBridge.ElemLabelRuids = New clRobotElemRUIDs
+                ExchangeBridge.ElemCaseRuids = New clRobotElemRUIDs
+                ExchangeBridge.ElemObjectRuids = New clRobotElemRUIDs
+                ExchangeBridge.ElemRuids = New clRobotElemRUIDs
 
                 ' While parameters are read, the node and combination slots share the label and
                 ' case map objects. At 116–117 they are repointed at the object and Ruids maps
                 ' before the write.
-                RevitRobotBridge3.ElemNodeRuids = RevitRobotBridge3.ElemLabelRuids
-                RevitRobotBridge3.ElemCombinationRuids = RevitRobotBridge3.ElemCaseRuids
+                ExchangeBridge.ElemNodeRuids = ExchangeBridge.ElemLabelRuids
+                ExchangeBridge.ElemCombinationRuids = ExchangeBridge.ElemCaseRuids
                 ParameterSync.ReadElemRuidParameters()
             End If
 
@@ -117,7 +117,7 @@ Namespace RobotLoadExport
                     ' Loads whose parameter reads nonzero are not sent. DeleteExportedPointLoads
                     ' removes point loads flagged by the same parameter. A load without the
                     ' parameter is sent.
-                    hiddenParameter = RevitRobotBridge3.RevitParameters.GetParameterByEnum(load, CType(-1015005, BuiltInParameter))
+                    hiddenParameter = ExchangeBridge.RevitParameters.GetParameterByEnum(load, CType(-1015005, BuiltInParameter))
                     shouldExport = True
                     If hiddenParameter IsNot Nothing Then
                         ' The integer is used as a Boolean, so any nonzero value counts as set.
@@ -135,19 +135,19 @@ Namespace RobotLoadExport
             ' This runs after every load record id has been added to Loads.
             ParameterSync.WriteRsLoadsParameter()
 
-            If RevitRobotBridge3.Filter.NoFilter _
-                    Or RevitRobotBridge3.SendOptions.Selection = clSendOptions.SelectionEnum.EntireProject Then
-                RevitRobotBridge3.ElemNodeRuids = RevitRobotBridge3.ElemObjectRuids
-                RevitRobotBridge3.ElemCombinationRuids = RevitRobotBridge3.ElemRuids
+            If ExchangeBridge.Filter.NoFilter _
+                    Or ExchangeBridge.SendOptions.Selection = clSendOptions.SelectionEnum.EntireProject Then
+                ExchangeBridge.ElemNodeRuids = ExchangeBridge.ElemObjectRuids
+                ExchangeBridge.ElemCombinationRuids = ExchangeBridge.ElemRuids
                 ParameterSync.WriteElemRuidParameters()
                 ' All six maps are released after the write, so the next export starts from fresh
                 ' maps.
-                RevitRobotBridge3.ElemObjectRuids = Nothing
-                RevitRobotBridge3.ElemRuids = Nothing
-                RevitRobotBridge3.ElemLabelRuids = Nothing
-                RevitRobotBridge3.ElemCaseRuids = Nothing
-                RevitRobotBridge3.ElemNodeRuids = Nothing
-                RevitRobotBridge3.ElemCombinationRuids = Nothing
+                ExchangeBridge.ElemObjectRuids = Nothing
+                ExchangeBridge.ElemRuids = Nothing
+                ExchangeBridge.ElemLabelRuids = Nothing
+                ExchangeBridge.ElemCaseRuids = Nothing
+                ExchangeBridge.ElemNodeRuids = Nothing
+                ExchangeBridge.ElemCombinationRuids = Nothing
             End If
 
         End Sub
@@ -189,28 +189,28 @@ Namespace RobotLoadExport
 
             If simpleCase IsNot Nothing Then
 
-                If RevitRobotBridge3.Filter.NoFilter _
-                    Or RevitRobotBridge3.SendOptions.Selection = clSendOptions.SelectionEnum.EntireProject Then
+                If ExchangeBridge.Filter.NoFilter _
+                    Or ExchangeBridge.SendOptions.Selection = clSendOptions.SelectionEnum.EntireProject Then
 
-                    If RevitRobotBridge3.RuidSynchronizer IsNot Nothing Then
+                    If ExchangeBridge.RuidSynchronizer IsNot Nothing Then
                         Dim oldRuid As Integer = 0
-                        If RevitRobotBridge3.ElemLabelRuids IsNot Nothing Then
-                            oldRuid = RevitRobotBridge3.ElemLabelRuids.GetRUID(exportedCase)
+                        If ExchangeBridge.ElemLabelRuids IsNot Nothing Then
+                            oldRuid = ExchangeBridge.ElemLabelRuids.GetRUID(exportedCase)
                         End If
-                        RevitRobotBridge3.RuidSynchronizer.SetOldRUID(exportedCase, oldRuid)
-                        RevitRobotBridge3.RuidSynchronizer.SetNewRUID(exportedCase.Id, simpleCase.UniqueId)
+                        ExchangeBridge.RuidSynchronizer.SetOldRUID(exportedCase, oldRuid)
+                        ExchangeBridge.RuidSynchronizer.SetNewRUID(exportedCase.Id, simpleCase.UniqueId)
                         ' Zero means no earlier id was stored, so only positive ids are collected.
-                        If oldRuid > 0 Then RevitRobotBridge3.LabelRuids.Add(oldRuid)
+                        If oldRuid > 0 Then ExchangeBridge.LabelRuids.Add(oldRuid)
                     End If
 
-                    RevitRobotBridge3.ElemObjectRuids.Add(exportedCase, simpleCase.UniqueId)
+                    ExchangeBridge.ElemObjectRuids.Add(exportedCase, simpleCase.UniqueId)
                 End If
 
-                If RevitRobotBridge3.SendOptions.DeadLoadCase > 0 Then
+                If ExchangeBridge.SendOptions.DeadLoadCase > 0 Then
                     If Not RuidMapper.HasNewerVersion() Then
                         ' The dead-load record goes only to the case whose 1-based export position
                         ' equals DeadLoadCase.
-                        If caseCount = RevitRobotBridge3.SendOptions.DeadLoadCase Then
+                        If caseCount = ExchangeBridge.SendOptions.DeadLoadCase Then
                             Dim recordIndex As Integer = simpleCase.Records.New( _
                             IRobotLoadRecordType.I_LRT_DEAD)
 
@@ -254,20 +254,20 @@ Namespace RobotLoadExport
 
             If robotCombination IsNot Nothing Then
                 Dim caseIndex, componentIndex, componentCount As Integer
-                If RevitRobotBridge3.Filter.NoFilter _
-                         Or RevitRobotBridge3.SendOptions.Selection = clSendOptions.SelectionEnum.EntireProject Then
+                If ExchangeBridge.Filter.NoFilter _
+                         Or ExchangeBridge.SendOptions.Selection = clSendOptions.SelectionEnum.EntireProject Then
 
-                    If RevitRobotBridge3.RuidSynchronizer IsNot Nothing Then
+                    If ExchangeBridge.RuidSynchronizer IsNot Nothing Then
                         Dim oldRuid As Integer = 0
-                        If RevitRobotBridge3.ElemCaseRuids IsNot Nothing Then
-                            oldRuid = RevitRobotBridge3.ElemCaseRuids.GetRUID(combination)
+                        If ExchangeBridge.ElemCaseRuids IsNot Nothing Then
+                            oldRuid = ExchangeBridge.ElemCaseRuids.GetRUID(combination)
                         End If
-                        RevitRobotBridge3.RuidSynchronizer.SetOldRUID(combination, oldRuid)
-                        RevitRobotBridge3.RuidSynchronizer.SetNewRUID(combination.Id, robotCombination.UniqueId)
-                        If oldRuid > 0 Then RevitRobotBridge3.CaseRuids.Add(oldRuid)
+                        ExchangeBridge.RuidSynchronizer.SetOldRUID(combination, oldRuid)
+                        ExchangeBridge.RuidSynchronizer.SetNewRUID(combination.Id, robotCombination.UniqueId)
+                        If oldRuid > 0 Then ExchangeBridge.CaseRuids.Add(oldRuid)
                     End If
 
-                    RevitRobotBridge3.ElemRuids.Add(combination, robotCombination.UniqueId)
+                    ExchangeBridge.ElemRuids.Add(combination, robotCombination.UniqueId)
                 End If
                 componentCount = combination.NumberOfComponents
                 For componentIndex = 0 To componentCount - 1
@@ -297,13 +297,13 @@ Namespace RobotLoadExport
             SetContourLoad = False
 
             record.Objects.Add( _
-                    RevitRobotBridge3.RobotStructure.Selections.CreateFull( _
+                    ExchangeBridge.RobotStructure.Selections.CreateFull( _
                         IRobotObjectType.I_OT_GEOMETRY))
             ' The record ids are registered before any geometry is written. They therefore stay in
             ' Loads and ObjectRuids when a later step, or an empty contour, ends the function with
             ' False.
-            RevitRobotBridge3.Loads.Add(record.UniqueId)
-            RevitRobotBridge3.ObjectRuids.Add(record.UniqueId)
+            ExchangeBridge.Loads.Add(record.UniqueId)
+            ExchangeBridge.ObjectRuids.Add(record.UniqueId)
 
             Dim currentCurve As Autodesk.Revit.DB.Curve
             Dim curves() As Autodesk.Revit.DB.Curve
@@ -459,8 +459,8 @@ Details2:
 
             ' Str puts a leading space before a positive number, so member 12 is passed as " 12".
             record.Objects.FromText(Str(memberNumber))
-            RevitRobotBridge3.Loads.Add(record.UniqueId)
-            RevitRobotBridge3.ObjectRuids.Add(record.UniqueId)
+            ExchangeBridge.Loads.Add(record.UniqueId)
+            ExchangeBridge.ObjectRuids.Add(record.UniqueId)
 
             ' Only Force(0) is used, so the load on the member is uniform.
             record.SetValue(0, load.Force(0).X * ForceFactor * FeetToMeters / 0.09290304)
@@ -487,8 +487,8 @@ Details1:
             If record IsNot Nothing Then
 
 
-                RevitRobotBridge3.Loads.Add(record.UniqueId)
-                RevitRobotBridge3.ObjectRuids.Add(record.UniqueId)
+                ExchangeBridge.Loads.Add(record.UniqueId)
+                ExchangeBridge.ObjectRuids.Add(record.UniqueId)
 
                 ' XYZ
                 record.SetValue(0, load.Force.X * ForceFactor * FeetToMeters)
@@ -532,8 +532,8 @@ Details1:
             If record IsNot Nothing Then
 
 
-                RevitRobotBridge3.Loads.Add(record.UniqueId)
-                RevitRobotBridge3.ObjectRuids.Add(record.UniqueId)
+                ExchangeBridge.Loads.Add(record.UniqueId)
+                ExchangeBridge.ObjectRuids.Add(record.UniqueId)
 
 
                 ' XYZ2  
@@ -567,8 +567,8 @@ Details1:
             If record IsNot Nothing Then
 
 
-                RevitRobotBridge3.Loads.Add(record.UniqueId)
-                RevitRobotBridge3.ObjectRuids.Add(record.UniqueId)
+                ExchangeBridge.Loads.Add(record.UniqueId)
+                ExchangeBridge.ObjectRuids.Add(record.UniqueId)
 
 
                 ' XYZ
@@ -604,14 +604,14 @@ Details1:
             Dim linearRecord As RobotLoadRecordLinear3D = simpleCase.Records.Get(recordIndex)
 
             linearRecord.Objects.Add( _
-                   RevitRobotBridge3.RobotStructure.Selections.CreateFull( _
+                   ExchangeBridge.RobotStructure.Selections.CreateFull( _
                        IRobotObjectType.I_OT_GEOMETRY))
 
             If linearRecord IsNot Nothing Then
 
 
-                RevitRobotBridge3.Loads.Add(linearRecord.UniqueId)
-                RevitRobotBridge3.ObjectRuids.Add(linearRecord.UniqueId)
+                ExchangeBridge.Loads.Add(linearRecord.UniqueId)
+                ExchangeBridge.ObjectRuids.Add(linearRecord.UniqueId)
 
                 Dim endPoint As Object
 
@@ -671,22 +671,22 @@ Details1:
             clTransform.Instance.PointRST2RSA(load.Point, loadPoint(0), loadPoint(1), loadPoint(2))
 
             ' loop over the bars
-            For idx As Integer = 0 To RevitRobotBridge3.ElementCount - 1
+            For idx As Integer = 0 To ExchangeBridge.ElementCount - 1
                 'bar start point
-                barStart(0) = RevitRobotBridge3.MemberX(idx)
-                barStart(1) = RevitRobotBridge3.MemberY(idx)
-                barStart(2) = RevitRobotBridge3.MemberZ(idx)
+                barStart(0) = ExchangeBridge.MemberX(idx)
+                barStart(1) = ExchangeBridge.MemberY(idx)
+                barStart(2) = ExchangeBridge.MemberZ(idx)
                 'bar end point
-                barEnd(0) = RevitRobotBridge3.Lengths(idx)
+                barEnd(0) = ExchangeBridge.Lengths(idx)
                 ' The end point is read from Lengths, MemberEndY and Heights at the same index as
                 ' the start.
-                barEnd(1) = RevitRobotBridge3.MemberEndY(idx)
-                barEnd(2) = RevitRobotBridge3.Heights(idx)
+                barEnd(1) = ExchangeBridge.MemberEndY(idx)
+                barEnd(2) = ExchangeBridge.Heights(idx)
 
                 ' The first bar in index order that holds the point wins, so a point at a shared
                 ' node goes to the lower-index bar.
                 If geom.test_point_on_segment(barStart, barEnd, loadPoint, Tolerance) Then
-                    barNumber = RevitRobotBridge3.ElementNumbers(idx)
+                    barNumber = ExchangeBridge.ElementNumbers(idx)
                     'distance from the start point to the load point
                     Dim barLength As Double = geom.PointsDistance(barStart, barEnd)
                     distance = geom.PointsDistance(barStart, loadPoint)
@@ -763,13 +763,13 @@ Details1:
             ' points.
             pieceEnds(0) = loadLength
 
-            For barIndex = 0 To RevitRobotBridge3.ElementCount - 1
-                barStart(0) = RevitRobotBridge3.MemberX(barIndex)
-                barStart(1) = RevitRobotBridge3.MemberY(barIndex)
-                barStart(2) = RevitRobotBridge3.MemberZ(barIndex)
-                barEnd(0) = RevitRobotBridge3.Lengths(barIndex)
-                barEnd(1) = RevitRobotBridge3.MemberEndY(barIndex)
-                barEnd(2) = RevitRobotBridge3.Heights(barIndex)
+            For barIndex = 0 To ExchangeBridge.ElementCount - 1
+                barStart(0) = ExchangeBridge.MemberX(barIndex)
+                barStart(1) = ExchangeBridge.MemberY(barIndex)
+                barStart(2) = ExchangeBridge.MemberZ(barIndex)
+                barEnd(0) = ExchangeBridge.Lengths(barIndex)
+                barEnd(1) = ExchangeBridge.MemberEndY(barIndex)
+                barEnd(2) = ExchangeBridge.Heights(barIndex)
                 ReDim barDirection(0 To 3)
                 geom.InitVect(barDirection, barEnd(0) - barStart(0), barEnd(1) - barStart(1), barEnd(2) - barStart(2))
 
@@ -793,12 +793,12 @@ Details1:
                     dotProduct = geom.scalar_prod(pieceDirection, barDirection)
                     If dotProduct < 0.0# Then
                         reversed = True
-                        barStart(0) = RevitRobotBridge3.Lengths(barIndex)
-                        barStart(1) = RevitRobotBridge3.MemberEndY(barIndex)
-                        barStart(2) = RevitRobotBridge3.Heights(barIndex)
-                        barEnd(0) = RevitRobotBridge3.MemberX(barIndex)
-                        barEnd(1) = RevitRobotBridge3.MemberY(barIndex)
-                        barEnd(2) = RevitRobotBridge3.MemberZ(barIndex)
+                        barStart(0) = ExchangeBridge.Lengths(barIndex)
+                        barStart(1) = ExchangeBridge.MemberEndY(barIndex)
+                        barStart(2) = ExchangeBridge.Heights(barIndex)
+                        barEnd(0) = ExchangeBridge.MemberX(barIndex)
+                        barEnd(1) = ExchangeBridge.MemberY(barIndex)
+                        barEnd(2) = ExchangeBridge.MemberZ(barIndex)
                     End If
 
                     barStartOnPiece = geom.test_point_on_segment(pieceStart, pieceEnd, barStart, Tolerance)
@@ -872,7 +872,7 @@ Details1:
                         ReDim Preserve startDistances(segmentCount)
                         ReDim Preserve endDistances(segmentCount)
                         barIndices(segmentCount - 1) = barIndex
-                        barNumbers(segmentCount - 1) = RevitRobotBridge3.ElementNumbers(barIndex)
+                        barNumbers(segmentCount - 1) = ExchangeBridge.ElementNumbers(barIndex)
                         reversedFlags(segmentCount - 1) = reversed
                         startDistances(segmentCount - 1) = startDistance
                         endDistances(segmentCount - 1) = endDistance
@@ -919,12 +919,12 @@ Details1:
                     recordIndex = simpleCase.Records.New(IRobotLoadRecordType.I_LRT_LINEAR_3D)
                     linearRecord = simpleCase.Records.Get(recordIndex)
                     linearRecord.Objects.Add( _
-                           RevitRobotBridge3.RobotStructure.Selections.CreateFull( _
+                           ExchangeBridge.RobotStructure.Selections.CreateFull( _
                                IRobotObjectType.I_OT_GEOMETRY))
 
                     If linearRecord IsNot Nothing Then
-                        RevitRobotBridge3.Loads.Add(linearRecord.UniqueId)
-                        RevitRobotBridge3.ObjectRuids.Add(linearRecord.UniqueId)
+                        ExchangeBridge.Loads.Add(linearRecord.UniqueId)
+                        ExchangeBridge.ObjectRuids.Add(linearRecord.UniqueId)
 
                         linearRecord.SetPoint(1, pieceStart(0), pieceStart(1), pieceStart(2))
                         linearRecord.SetPoint(2, pieceEnd(0), pieceEnd(1), pieceEnd(2))
@@ -963,15 +963,15 @@ Details1:
             For segmentIndex = 0 To segmentCount - 1
                 trapezoidRecordIndex = simpleCase.Records.New(IRobotLoadRecordType.I_LRT_BAR_TRAPEZOIDALE)
                 trapezoidRecord = simpleCase.Records.Get(trapezoidRecordIndex)
-                RevitRobotBridge3.Loads.Add(trapezoidRecord.UniqueId)
-                RevitRobotBridge3.ObjectRuids.Add(trapezoidRecord.UniqueId)
+                ExchangeBridge.Loads.Add(trapezoidRecord.UniqueId)
+                ExchangeBridge.ObjectRuids.Add(trapezoidRecord.UniqueId)
                 trapezoidRecord.Objects.FromText(Format(barNumbers(segmentIndex), ""))
 
                 segmentBar = barIndices(segmentIndex)
                 ReDim barStartPoint(0 To 3)
                 ReDim barEndPoint(0 To 3)
-                geom.InitPoint(barStartPoint, RevitRobotBridge3.MemberX(segmentBar), RevitRobotBridge3.MemberY(segmentBar), RevitRobotBridge3.MemberZ(segmentBar))
-                geom.InitPoint(barEndPoint, RevitRobotBridge3.Lengths(segmentBar), RevitRobotBridge3.MemberEndY(segmentBar), RevitRobotBridge3.Heights(segmentBar))
+                geom.InitPoint(barStartPoint, ExchangeBridge.MemberX(segmentBar), ExchangeBridge.MemberY(segmentBar), ExchangeBridge.MemberZ(segmentBar))
+                geom.InitPoint(barEndPoint, ExchangeBridge.Lengths(segmentBar), ExchangeBridge.MemberEndY(segmentBar), ExchangeBridge.Heights(segmentBar))
                 loadStartToBarStart = geom.PointsDistance(loadStart, barStartPoint)
                 loadEndToBarStart = geom.PointsDistance(loadEnd, barStartPoint)
                 ' The branch converts positions along the load into distances from the bar's
@@ -1018,7 +1018,7 @@ Details1:
 
                     Dim exportedLoad As PointLoad = currentElement
                     Dim hiddenParameter As Parameter = _
-                        RevitRobotBridge3.RevitParameters.GetParameterByEnum(exportedLoad, CType(-1015005, BuiltInParameter))
+                        ExchangeBridge.RevitParameters.GetParameterByEnum(exportedLoad, CType(-1015005, BuiltInParameter))
 
                     If hiddenParameter IsNot Nothing Then
                         If hiddenParameter.AsInteger Then
@@ -1051,7 +1051,7 @@ Details1:
                 sign = -1.0#
             End If
 
-            Dim forceData As RobotBarForceData = RevitRobotBridge3.RobotStructure.Results.Bars.Forces.Value(bar.Number, caseNumber, position)
+            Dim forceData As RobotBarForceData = ExchangeBridge.RobotStructure.Results.Bars.Forces.Value(bar.Number, caseNumber, position)
 
             Dim force As New Autodesk.Revit.DB.XYZ(sign * forceData.FX, sign * forceData.FY, sign * forceData.FZ)
             Dim moment As New Autodesk.Revit.DB.XYZ(sign * forceData.MX, sign * forceData.MY, sign * forceData.MZ)
@@ -1113,7 +1113,7 @@ Details1:
 
             If createdLoad IsNot Nothing Then
                 Dim loadParameter As Autodesk.Revit.DB.Parameter
-                loadParameter = RevitRobotBridge3.RevitParameters.GetParameterByEnum( _
+                loadParameter = ExchangeBridge.RevitParameters.GetParameterByEnum( _
                     createdLoad, CType(-1015000, BuiltInParameter))
                 If loadParameter IsNot Nothing Then
                     Dim previousCaseId As Autodesk.Revit.DB.ElementId
@@ -1124,7 +1124,7 @@ Details1:
                         loadParameter.Set(targetCase.Id)
                     End If
                 End If
-                loadParameter = RevitRobotBridge3.RevitParameters.GetParameterByEnum( _
+                loadParameter = ExchangeBridge.RevitParameters.GetParameterByEnum( _
                     createdLoad, CType(-1015001, BuiltInParameter))
                 If loadParameter IsNot Nothing Then
                     Dim flagValue As Integer
@@ -1137,7 +1137,7 @@ Details1:
                     End If
                 End If
 
-                loadParameter = RevitRobotBridge3.RevitParameters.GetParameterByEnum( _
+                loadParameter = ExchangeBridge.RevitParameters.GetParameterByEnum( _
                     createdLoad, CType(-1015002, BuiltInParameter))
                 If loadParameter IsNot Nothing Then
                     Dim otherFlagValue As Integer

@@ -1,6 +1,6 @@
 Option Compare Text
 
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 
 Namespace RobotSectionMapping
     Partial Module SectionMapper
@@ -9,11 +9,11 @@ Namespace RobotSectionMapping
         ''' Every label of the type goes into the mapping dialog.
         ''' </summary>
         Private Sub AddLabelsOfType(ByVal labelType As RobotOM.IRobotLabelType, ByVal isCable As Boolean)
-            Dim names As RobotOM.IRobotNamesArray = RevitRobotBridge3.LabelServer.GetAvailableNames(labelType)
+            Dim names As RobotOM.IRobotNamesArray = ExchangeBridge.LabelServer.GetAvailableNames(labelType)
             If names Is Nothing Then Exit Sub
             Dim i As Integer
             For i = 1 To names.Count
-                Dim label As RobotOM.RobotLabel = RevitRobotBridge3.LabelServer.Get(labelType, names.Get(i))
+                Dim label As RobotOM.RobotLabel = ExchangeBridge.LabelServer.Get(labelType, names.Get(i))
                 If label IsNot Nothing Then AddLabelToMapper(label, isCable)
             Next
         End Sub

@@ -2,7 +2,7 @@ Option Compare Text
 
 Imports System.Text.RegularExpressions
 Imports REX.ContentGenerator.Families
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports RevitSections
 Imports Localization
 Imports RobotRexBridge
@@ -76,11 +76,11 @@ Namespace RobotSectionMapping
         End Function
 
         Public Function IsBarLabelAvailable(ByVal labelName As String) As Boolean
-            IsBarLabelAvailable = RevitRobotBridge3.LabelServer.IsAvailable(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, labelName)
+            IsBarLabelAvailable = ExchangeBridge.LabelServer.IsAvailable(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, labelName)
         End Function
 
         Public Function IsCableLabelAvailable(ByVal labelName As String) As Boolean
-            IsCableLabelAvailable = RevitRobotBridge3.LabelServer.IsAvailable(RobotOM.IRobotLabelType.I_LT_BAR_CABLE, labelName)
+            IsCableLabelAvailable = ExchangeBridge.LabelServer.IsAvailable(RobotOM.IRobotLabelType.I_LT_BAR_CABLE, labelName)
         End Function
 
         ''' <summary>
@@ -89,7 +89,7 @@ Namespace RobotSectionMapping
         ''' </summary>
         Public Function GetLabelShapeType(ByVal mapping As REX.DRevit2Robot.SectionsCommon.SecRMFullDesc) As RobotOM.IRobotBarSectionShapeType
             Dim l_res As RobotOM.IRobotBarSectionShapeType = 0
-            Dim label As RobotOM.IRobotLabel = RevitRobotBridge3.LabelServer.Create(mapping.LabelType, mapping.LabelName)
+            Dim label As RobotOM.IRobotLabel = ExchangeBridge.LabelServer.Create(mapping.LabelType, mapping.LabelName)
             If Not label Is Nothing Then
                 Dim sectionData As RobotOM.IRobotBarSectionData = label.Data
                 If Not sectionData Is Nothing Then
@@ -207,7 +207,7 @@ Namespace RobotSectionMapping
                         ' The section type comes only from a parametric profile description. For
                         ' any other family it stays 0, and the section is treated as a bar section
                         ' rather than a cable.
-                        Dim l_RexFamily As REXFamilyType = RevitRobotBridge3.ContentConverter.GetFamily(GetSectionInstance(k), ECategoryType.Profile)
+                        Dim l_RexFamily As REXFamilyType = ExchangeBridge.ContentConverter.GetFamily(GetSectionInstance(k), ECategoryType.Profile)
                         Dim l_RexSectionType As ESectionType = 0
                         If Not l_RexFamily Is Nothing Then
                             If TypeOf l_RexFamily.Description Is REXSectionParamDescription Then
@@ -239,7 +239,7 @@ Namespace RobotSectionMapping
                             ' is cable. A candidate matches when its name, without prefix and
                             ' bracket suffix, equals the symbol name; under Option Compare Text
                             ' case is ignored.
-                            Dim matchingLabels As RobotOM.IRobotNamesArray = RevitRobotBridge3.LabelServer.GetAvailableNames(RobotOM.IRobotLabelType.I_LT_BAR_SECTION)
+                            Dim matchingLabels As RobotOM.IRobotNamesArray = ExchangeBridge.LabelServer.GetAvailableNames(RobotOM.IRobotLabelType.I_LT_BAR_SECTION)
 
                             ' The names array is read with indices 1 to Count.
                             For i As Integer = 1 To matchingLabels.Count
@@ -271,7 +271,7 @@ Namespace RobotSectionMapping
                             If l_LabelToCheckList.Count > 0 Then
                                 Dim l_Suffix As Object = " [" & GetSectionTypeName(l_RexSectionType) & "]"
                                 Dim l_NumIdx As Integer = 1
-                                While RevitRobotBridge3.LabelServer.IsAvailable(l_LabelTyp, l_SectionName + l_Suffix)
+                                While ExchangeBridge.LabelServer.IsAvailable(l_LabelTyp, l_SectionName + l_Suffix)
                                     l_NumIdx += 1
                                     l_Suffix = " [" & GetSectionTypeName(l_RexSectionType) & l_NumIdx.ToString() & "]"
                                 End While
@@ -328,9 +328,9 @@ Namespace RobotSectionMapping
                             ' The parametric profile label is tried only when no label was
                             ' acquired. It can replace l_LabelName only with a non-empty name.
                             If Not l_Label_Acquired Then
-                                Dim typedTypFamDes As REXFamilyType_ParamSection = RevitRobotBridge3.ContentConverter.GetFamily(l_matElem, ECategoryType.Profile)
+                                Dim typedTypFamDes As REXFamilyType_ParamSection = ExchangeBridge.ContentConverter.GetFamily(l_matElem, ECategoryType.Profile)
                                 If typedTypFamDes IsNot Nothing Then
-                                    l_matMatName = CreateParamSectionLabel(RevitRobotBridge3.LabelServer, typedTypFamDes, REX.DRevit2Robot.SectionsCommon.vSecMaterName(k), l_LabelName)
+                                    l_matMatName = CreateParamSectionLabel(ExchangeBridge.LabelServer, typedTypFamDes, REX.DRevit2Robot.SectionsCommon.vSecMaterName(k), l_LabelName)
                                 End If
                                 If l_matMatName <> "" Then
                                     l_LabelName = l_matMatName
@@ -392,7 +392,7 @@ Namespace RobotSectionMapping
                 If l_Created Then
                     l_Created = False
                     If loc_SectionsDefCount = REX.DRevit2Robot.SectionsCommon.nSecNotCreated Then
-                        CType(RevitRobotBridge3.ProjectPreferences.SectionsActive, RobotOM.IRobotSectionDatabaseList).Remove(loc_SelectedDatabaseId)
+                        CType(ExchangeBridge.ProjectPreferences.SectionsActive, RobotOM.IRobotSectionDatabaseList).Remove(loc_SelectedDatabaseId)
                     End If
                 End If
 
@@ -403,12 +403,12 @@ Namespace RobotSectionMapping
 
                 ' If the interaction is declined, the queue is cleared and the loop ends without
                 ' the dialog. Unresolved sections are still logged.
-                Dim returned As Boolean = RevitRobotBridge3.Journal.UserInteraction()
+                Dim returned As Boolean = ExchangeBridge.Journal.UserInteraction()
                 If returned Then
                     If Not l_DialogShown Then
                         l_DialogShown = True
-                        If Not RevitRobotBridge3.EngineLoader.EngineLoaded Then
-                            RevitRobotBridge3.EngineLoader.LoadEngine()
+                        If Not ExchangeBridge.EngineLoader.EngineLoaded Then
+                            ExchangeBridge.EngineLoader.LoadEngine()
                         End If
 
                         ' The active database names seed the dialog. The list the dialog returns
@@ -416,29 +416,29 @@ Namespace RobotSectionMapping
                         ' lookups.
                         Dim matching As List(Of String) = SectionListHelper.GetActiveSectionNames()
 
-                        RevitRobotBridge3.ContentConverter.ContentMapper.DialogSettings.Menu = True
-                        RevitRobotBridge3.ContentConverter.ContentMapper.DialogSettings.SectionSettings.LabelCategoryName = LocalizedStrings.RobotLabels()
-                        RevitRobotBridge3.ContentConverter.Settings.Labels = True
-                        RevitRobotBridge3.ContentConverter.ContentMapper.DialogSettings.SectionSettings.Visible = True
-                        RevitRobotBridge3.ContentConverter.ContentMapper.DialogSettings.MaterialSettings.Visible = False
-                        RevitRobotBridge3.ContentConverter.ContentMapper.DialogSettings.RebarTypeSettings.Visible = False
-                        RevitRobotBridge3.ContentConverter.ContentMapper.DialogSettings.SectionSettings.Databases = matching
+                        ExchangeBridge.ContentConverter.ContentMapper.DialogSettings.Menu = True
+                        ExchangeBridge.ContentConverter.ContentMapper.DialogSettings.SectionSettings.LabelCategoryName = LocalizedStrings.RobotLabels()
+                        ExchangeBridge.ContentConverter.Settings.Labels = True
+                        ExchangeBridge.ContentConverter.ContentMapper.DialogSettings.SectionSettings.Visible = True
+                        ExchangeBridge.ContentConverter.ContentMapper.DialogSettings.MaterialSettings.Visible = False
+                        ExchangeBridge.ContentConverter.ContentMapper.DialogSettings.RebarTypeSettings.Visible = False
+                        ExchangeBridge.ContentConverter.ContentMapper.DialogSettings.SectionSettings.Databases = matching
 
                         ' k is reused here. The section loop has finished, and the next pass
                         ' starts it again from 0.
                         For k = 0 To REX.DRevit2Robot.SectionsCommon.nSec4Mapping - 1
-                            RevitRobotBridge3.ContentConverter.ContentMapper.DialogSettings.SectionSettings.Elements.Add(REX.DRevit2Robot.SectionsCommon.vSec4MappingFS(k))
+                            ExchangeBridge.ContentConverter.ContentMapper.DialogSettings.SectionSettings.Elements.Add(REX.DRevit2Robot.SectionsCommon.vSec4MappingFS(k))
                         Next
 
                         ' Both bar-section and cable labels are offered in the dialog.
                         ConfigureLabelTypes()
 
-                        RevitRobotBridge3.ContentConverter.ContentMapper.DialogSettings.SectionSettings.AddMappedDatabases = True
-                        RevitRobotBridge3.ContentConverter.ContentMapper.DialogSettings.SectionSettings.AllowToAddDatabases = True
-                        RevitRobotBridge3.ContentConverter.ContentMapper.DialogSettings.SectionSettings.SetDefaultsForUnknown = False
+                        ExchangeBridge.ContentConverter.ContentMapper.DialogSettings.SectionSettings.AddMappedDatabases = True
+                        ExchangeBridge.ContentConverter.ContentMapper.DialogSettings.SectionSettings.AllowToAddDatabases = True
+                        ExchangeBridge.ContentConverter.ContentMapper.DialogSettings.SectionSettings.SetDefaultsForUnknown = False
 
-                        If RevitRobotBridge3.ContentConverter.ContentMapper.LaunchMapDialog(RevitRobotBridge3.EngineLoader.RevitContext) Then
-                            matching = RevitRobotBridge3.ContentConverter.ContentMapper.DialogSettings.SectionSettings.DatabasesResult
+                        If ExchangeBridge.ContentConverter.ContentMapper.LaunchMapDialog(ExchangeBridge.EngineLoader.RevitContext) Then
+                            matching = ExchangeBridge.ContentConverter.ContentMapper.DialogSettings.SectionSettings.DatabasesResult
                             SectionListHelper.AddSectionsFromNames(matching)
                         End If
                         ' Cleared so the retry pass decides alone. Since l_DialogShown is now
@@ -453,11 +453,11 @@ Namespace RobotSectionMapping
             Loop
 
             ' The log lists every section still without a label after the final pass.
-            RevitRobotBridge3.Logger2.BeginLog()
+            ExchangeBridge.Logger2.BeginLog()
             For k = 0 To REX.DRevit2Robot.SectionsCommon.nSecNotCreated - 1
-                RevitRobotBridge3.Logger2.AddMessage(LocalizedStrings.SectionLabelNotCreated() & " " & REX.DRevit2Robot.SectionsCommon.vSecNotCreated(k), -1)
+                ExchangeBridge.Logger2.AddMessage(LocalizedStrings.SectionLabelNotCreated() & " " & REX.DRevit2Robot.SectionsCommon.vSecNotCreated(k), -1)
             Next
-            RevitRobotBridge3.Logger2.ShowLog()
+            ExchangeBridge.Logger2.ShowLog()
         End Sub
 
         ''' <summary>
@@ -477,7 +477,7 @@ Namespace RobotSectionMapping
             Dim sRobotSelection As RobotOM.RobotSelection
             Dim l_Gamma As Double
 
-            sRobotSelection = RevitRobotBridge3.RobotStructure.Selections.Create(-2)
+            sRobotSelection = ExchangeBridge.RobotStructure.Selections.Create(-2)
             ' The bar list is plain numbers separated by spaces, as FromText reads it. Matches at
             ' 0 and 3 give "12 40"; a first match at index 2 gives " 12".
             sList = ""
@@ -491,9 +491,9 @@ Namespace RobotSectionMapping
             sRobotSelection.Clear()
             sRobotSelection.FromText(sList)
             If isCable Then
-                RevitRobotBridge3.BarServer.SetLabel(sRobotSelection, RobotOM.IRobotLabelType.I_LT_BAR_CABLE, labelName)
+                ExchangeBridge.BarServer.SetLabel(sRobotSelection, RobotOM.IRobotLabelType.I_LT_BAR_CABLE, labelName)
             Else
-                RevitRobotBridge3.BarServer.SetLabel(sRobotSelection, RobotOM.IRobotLabelType.I_LT_BAR_SECTION, labelName)
+                ExchangeBridge.BarServer.SetLabel(sRobotSelection, RobotOM.IRobotLabelType.I_LT_BAR_SECTION, labelName)
             End If
 
             ' The gamma offset and the reference material come from the first matching bar only
@@ -505,7 +505,7 @@ Namespace RobotSectionMapping
             For l_El = 0 To REX.DRevit2Robot.SectionsCommon.nSecElem - 1
                 If REX.DRevit2Robot.SectionsCommon.vElemSec(l_El) = sectionIndex And REX.DRevit2Robot.SectionsCommon.vElemNum(l_El) > 0 Then
                     If firstElem Then
-                        RobotBar = RevitRobotBridge3.BarServer.Get(REX.DRevit2Robot.SectionsCommon.vElemNum(l_El))
+                        RobotBar = ExchangeBridge.BarServer.Get(REX.DRevit2Robot.SectionsCommon.vElemNum(l_El))
                         sngOldGamma = RotationUtils.GetBarGamma(RobotBar)
                         ' For bar sections this reads the label SetLabel has just assigned, so the
                         ' reference material is that label's material.
@@ -522,7 +522,7 @@ Namespace RobotSectionMapping
                     ' A zero offset skips the per-bar read and write. Otherwise each bar's Gamma
                     ' is reduced by the offset: offset 0.5 and gamma 0.8 give 0.3.
                     If sngOldGamma <> 0 Then
-                        RobotBar = RevitRobotBridge3.BarServer.Get(REX.DRevit2Robot.SectionsCommon.vElemNum(l_El))
+                        RobotBar = ExchangeBridge.BarServer.Get(REX.DRevit2Robot.SectionsCommon.vElemNum(l_El))
                         l_Gamma = RobotBar.Gamma
                         RobotBar.Gamma = l_Gamma - sngOldGamma
                     End If
@@ -562,7 +562,7 @@ Namespace RobotSectionMapping
             If Not createdFamily Is Nothing Then
                 l_LabelFamDesc.Parameters.LabelFamilyDescription = createdFamily
             End If
-            RevitRobotBridge3.ContentConverter.ContentMapper.DialogSettings.Mapper.AddLabel(l_LabelFamDesc)
+            ExchangeBridge.ContentConverter.ContentMapper.DialogSettings.Mapper.AddLabel(l_LabelFamDesc)
         End Sub
 
         ''' <summary>
@@ -570,7 +570,7 @@ Namespace RobotSectionMapping
         ''' </summary>
         Public Function GetLabelFamilyName(ByVal instance As Autodesk.Revit.DB.FamilyInstance) As String
             GetLabelFamilyName = ""
-            Dim l_Family As REXFamilyType = RevitRobotBridge3.ContentConverter.GetFamily(instance, ECategoryType.Section)
+            Dim l_Family As REXFamilyType = ExchangeBridge.ContentConverter.GetFamily(instance, ECategoryType.Section)
             If TypeOf l_Family Is REXFamilyType_Label Then
                 Dim l_LabelFamily As REXFamilyType_Label = l_Family
                 GetLabelFamilyName = l_LabelFamily.Parameters.Name
@@ -583,21 +583,21 @@ Namespace RobotSectionMapping
         ''' built under labelName. Returns "" for any other category or a missing family.
         ''' </summary>
         Public Function ResolveSectionName(ByVal instance As Autodesk.Revit.DB.FamilyInstance, ByVal Material As String, ByVal labelName As String) As String
-            RevitRobotBridge3.InitializeConverters()
+            ExchangeBridge.InitializeConverters()
             Dim category As ECategoryType
             Dim l_Res As String = ""
 
-            category = RevitRobotBridge3.ContentConverter.GetCertifiedCategoryOfElement(instance)
+            category = ExchangeBridge.ContentConverter.GetCertifiedCategoryOfElement(instance)
 
             If category = ECategoryType.Section Then
-                Dim typedSecFamDes As REXFamilyType_Section = RevitRobotBridge3.ContentConverter.GetFamily(instance, ECategoryType.Section)
+                Dim typedSecFamDes As REXFamilyType_Section = ExchangeBridge.ContentConverter.GetFamily(instance, ECategoryType.Section)
                 If Not typedSecFamDes Is Nothing Then
-                    l_Res = CreateDbSectionLabel(RevitRobotBridge3.LabelServer, typedSecFamDes, Material)
+                    l_Res = CreateDbSectionLabel(ExchangeBridge.LabelServer, typedSecFamDes, Material)
                 End If
             ElseIf category = ECategoryType.Profile Then
-                Dim typedProfFamDes As REXFamilyType_ParamSection = RevitRobotBridge3.ContentConverter.GetFamily(instance, ECategoryType.Profile)
+                Dim typedProfFamDes As REXFamilyType_ParamSection = ExchangeBridge.ContentConverter.GetFamily(instance, ECategoryType.Profile)
                 If Not typedProfFamDes Is Nothing Then
-                    l_Res = CreateParamSectionLabel(RevitRobotBridge3.LabelServer, typedProfFamDes, Material, labelName)
+                    l_Res = CreateParamSectionLabel(ExchangeBridge.LabelServer, typedProfFamDes, Material, labelName)
                 End If
             End If
 
@@ -611,14 +611,14 @@ Namespace RobotSectionMapping
         Public Function ResolveDbSectionName(ByVal instance As Autodesk.Revit.DB.FamilyInstance, ByVal Material As String) As String
             ResolveDbSectionName = ""
 
-            Dim typedSecFamDes As REXFamilyType_DBSection = RevitRobotBridge3.ContentConverter.GetFamily(instance, ECategoryType.Section)
+            Dim typedSecFamDes As REXFamilyType_DBSection = ExchangeBridge.ContentConverter.GetFamily(instance, ECategoryType.Section)
 
             If Not typedSecFamDes Is Nothing Then
                 If typedSecFamDes.Parameters.Description.NAME_REVIT = "" Then
-                    typedSecFamDes.Parameters.Description.NAME_REVIT = RevitRobotBridge3.FamilyConverter.GetNameForAlias(typedSecFamDes.Parameters.GetName(), ECategoryType.Section)
+                    typedSecFamDes.Parameters.Description.NAME_REVIT = ExchangeBridge.FamilyConverter.GetNameForAlias(typedSecFamDes.Parameters.GetName(), ECategoryType.Section)
                 End If
 
-                ResolveDbSectionName = CreateDbSectionLabel(RevitRobotBridge3.LabelServer, typedSecFamDes, Material)
+                ResolveDbSectionName = CreateDbSectionLabel(ExchangeBridge.LabelServer, typedSecFamDes, Material)
             End If
         End Function
 
@@ -808,7 +808,7 @@ Namespace RobotSectionMapping
         ''' lengths by 0.3048 to get metres.
         ''' </summary>
         Private Function GetParameterDouble(ByVal symbol As Autodesk.Revit.DB.FamilySymbol, ByVal paramName As String) As Double
-            Dim oPar As Autodesk.Revit.DB.Parameter = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(symbol, paramName)
+            Dim oPar As Autodesk.Revit.DB.Parameter = ExchangeBridge.RevitParameters.GetParameterBySectionDim(symbol, paramName)
             GetParameterDouble = 0
             If Not oPar Is Nothing Then
                 If oPar.StorageType = Autodesk.Revit.DB.StorageType.Double Then
@@ -823,7 +823,7 @@ Namespace RobotSectionMapping
         ''' A missing or read-only parameter is left as it is, without an error.
         ''' </summary>
         Private Sub SetParameterString(ByVal symbol As Autodesk.Revit.DB.FamilySymbol, ByVal paramName As String, ByVal value As String)
-            Dim oPar As Autodesk.Revit.DB.Parameter = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(symbol, paramName)
+            Dim oPar As Autodesk.Revit.DB.Parameter = ExchangeBridge.RevitParameters.GetParameterBySectionDim(symbol, paramName)
             If Not oPar Is Nothing Then
                 If Not oPar.IsReadOnly Then
                     oPar.Set(value)
@@ -836,7 +836,7 @@ Namespace RobotSectionMapping
         ''' </summary>
         Private Function GetParameterString(ByVal symbol As Autodesk.Revit.DB.FamilySymbol, ByVal paramName As String) As String
             GetParameterString = ""
-            Dim oPar As Autodesk.Revit.DB.Parameter = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(symbol, paramName)
+            Dim oPar As Autodesk.Revit.DB.Parameter = ExchangeBridge.RevitParameters.GetParameterBySectionDim(symbol, paramName)
             If Not oPar Is Nothing Then
                 If oPar.StorageType = Autodesk.Revit.DB.StorageType.String Then
                     GetParameterString = oPar.AsString
@@ -963,13 +963,13 @@ Namespace RobotSectionMapping
                 ' 1.5.
                 If (Not l_StandardApplied Or l_SecProfAn.isSubstitute) AndAlso dimB = 0 Then
                     Dim l_V As Autodesk.Revit.DB.Parameter
-                    l_V = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(FS, "b")
+                    l_V = ExchangeBridge.RevitParameters.GetParameterBySectionDim(FS, "b")
                     If Not l_V Is Nothing Then
                         dimB = l_V.AsDouble
                     End If
 
                     If dimB = 0 Then
-                        l_V = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(FS, "Width")
+                        l_V = ExchangeBridge.RevitParameters.GetParameterBySectionDim(FS, "Width")
                         If Not l_V Is Nothing Then
                             dimB = l_V.AsDouble
                         End If
@@ -983,32 +983,32 @@ Namespace RobotSectionMapping
                     dimH = dimB
                     dimBf = dimB
 
-                    l_V = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(FS, "h")
+                    l_V = ExchangeBridge.RevitParameters.GetParameterBySectionDim(FS, "h")
                     If Not l_V Is Nothing Then
                         dimH = l_V.AsDouble
                     End If
 
                     ' When h1 exists it becomes the width, and the flange thickness becomes depth
                     ' minus h1.
-                    l_V = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(FS, "h1")
+                    l_V = ExchangeBridge.RevitParameters.GetParameterBySectionDim(FS, "h1")
                     If Not l_V Is Nothing Then
                         dimHf = l_V.AsDouble
                         dimB = dimHf
                         dimHf = dimH - dimHf
                     End If
 
-                    l_V = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(FS, "Depth")
+                    l_V = ExchangeBridge.RevitParameters.GetParameterBySectionDim(FS, "Depth")
                     If Not l_V Is Nothing Then
                         dimH = l_V.AsDouble
                     End If
 
-                    l_V = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(FS, "Slab Depth")
+                    l_V = ExchangeBridge.RevitParameters.GetParameterBySectionDim(FS, "Slab Depth")
                     If Not l_V Is Nothing Then
                         dimHf = l_V.AsDouble
                         dimB = dimHf
                     End If
 
-                    l_V = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(FS, "Stem Width")
+                    l_V = ExchangeBridge.RevitParameters.GetParameterBySectionDim(FS, "Stem Width")
                     If Not l_V Is Nothing Then
                         dimB = l_V.AsDouble
                         If dimHf = 0 Then dimHf = dimB
@@ -1016,18 +1016,18 @@ Namespace RobotSectionMapping
 
                     ' The width is the flange width less two seats: dimBf 2.0 and Seat 0.5 give
                     ' dimB 1.0.
-                    l_V = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(FS, "Seat")
+                    l_V = ExchangeBridge.RevitParameters.GetParameterBySectionDim(FS, "Seat")
                     If Not l_V Is Nothing Then
                         dimB = dimBf - 2 * l_V.AsDouble
                         If dimHf = 0 Then dimHf = dimB
                     End If
 
-                    l_V = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(FS, "Tee Width")
+                    l_V = ExchangeBridge.RevitParameters.GetParameterBySectionDim(FS, "Tee Width")
                     ' The section is still built. The warning is logged only the first time,
                     ' because mIsDoubleT stays set afterwards.
                     If Not l_V Is Nothing AndAlso l_V.AsDouble > 0 Then
                         If Not REX.DRevit2Robot.SectionsCommon.mIsDoubleT Then
-                            RevitRobotBridge3.Logger2.AddMessage(LocalizedStrings.WarnDoubleTee(), -1)
+                            ExchangeBridge.Logger2.AddMessage(LocalizedStrings.WarnDoubleTee(), -1)
                         End If
                         REX.DRevit2Robot.SectionsCommon.mIsDoubleT = True
                     End If
@@ -1091,7 +1091,7 @@ Namespace RobotSectionMapping
             ' when the plain name is missing.
             If l_Substitute Then
                 l_LabelData = labelServer.Create(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, WithLabelPrefix(labelName))
-                RevitRobotBridge3.Logger2.AddMessage(labelName & ": " & LocalizedStrings.WarnSubstWithRect(), -1)
+                ExchangeBridge.Logger2.AddMessage(labelName & ": " & LocalizedStrings.WarnSubstWithRect(), -1)
             Else
                 l_LabelData = labelServer.Create(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, labelName)
             End If
@@ -1636,7 +1636,7 @@ Namespace RobotSectionMapping
                 Dim l_V As Autodesk.Revit.DB.Parameter
 
                 If Not FS.Family Is Nothing Then
-                    l_V = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(FS, "b")
+                    l_V = ExchangeBridge.RevitParameters.GetParameterBySectionDim(FS, "b")
                     If Not l_V Is Nothing Then
                         dimB = l_V.AsDouble
                     End If
@@ -1645,7 +1645,7 @@ Namespace RobotSectionMapping
 
                     ' "d" overrides both size and depth. Without it, a depth already known from
                     ' analysis stays the size.
-                    l_V = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(FS, "d")
+                    l_V = ExchangeBridge.RevitParameters.GetParameterBySectionDim(FS, "d")
                     If Not l_V Is Nothing Then
                         l_Size = l_V.AsDouble
                         dimH = l_Size
@@ -1671,7 +1671,7 @@ Namespace RobotSectionMapping
 
                 If l_Substitute Then
                     l_LabelData = labelServer.Create(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, WithLabelPrefix(labelName))
-                    RevitRobotBridge3.Logger2.AddMessage(labelName & ": " & LocalizedStrings.WarnSubstWithRect(), -1)
+                    ExchangeBridge.Logger2.AddMessage(labelName & ": " & LocalizedStrings.WarnSubstWithRect(), -1)
                 Else
                     l_LabelData = labelServer.Create(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, labelName)
                 End If
@@ -1871,7 +1871,7 @@ Namespace RobotSectionMapping
 
                 If l_Substitute Then
                     l_LabelData = labelServer.Create(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, WithLabelPrefix(labelName))
-                    RevitRobotBridge3.Logger2.AddMessage(labelName & ": " & LocalizedStrings.WarnSubstWithRect(), -1)
+                    ExchangeBridge.Logger2.AddMessage(labelName & ": " & LocalizedStrings.WarnSubstWithRect(), -1)
                 Else
                     l_LabelData = labelServer.Create(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, labelName)
                 End If
@@ -2015,12 +2015,12 @@ Namespace RobotSectionMapping
             Else
                 Dim tempPar As Autodesk.Revit.DB.Parameter
                 Dim str As String = "Bottom " & paramName
-                tempPar = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(symbol, str)
+                tempPar = ExchangeBridge.RevitParameters.GetParameterBySectionDim(symbol, str)
                 If Not tempPar Is Nothing Then
                     startData.SetValue(valueType, GetParameterDouble(symbol, str) * 0.3048)
                 Else
                     str = "Start " & paramName
-                    tempPar = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(symbol, str)
+                    tempPar = ExchangeBridge.RevitParameters.GetParameterBySectionDim(symbol, str)
                     If Not tempPar Is Nothing Then
                         startData.SetValue(valueType, GetParameterDouble(symbol, str) * 0.3048)
                     Else
@@ -2029,12 +2029,12 @@ Namespace RobotSectionMapping
                 End If
 
                 str = "Top " & paramName
-                tempPar = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(symbol, str)
+                tempPar = ExchangeBridge.RevitParameters.GetParameterBySectionDim(symbol, str)
                 If Not tempPar Is Nothing Then
                     endData.SetValue(valueType, GetParameterDouble(symbol, str) * 0.3048)
                 Else
                     str = "End " & paramName
-                    tempPar = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(symbol, str)
+                    tempPar = ExchangeBridge.RevitParameters.GetParameterBySectionDim(symbol, str)
                     If Not tempPar Is Nothing Then
                         endData.SetValue(valueType, GetParameterDouble(symbol, str) * 0.3048)
                     Else

@@ -18,7 +18,7 @@ Namespace RobotSectionTools
         ''' </summary>
         Public Function GetDatabaseName(ByVal secData As RobotBarSectionData) As String
             If secData Is Nothing OrElse secData.NonstdCount > 0 Then Return ""
-            Dim active As Object = CType(RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences, IRobotProjectPreferences).SectionsActive
+            Dim active As Object = CType(RevitRobotExchange.ExchangeBridge.ProjectPreferences, IRobotProjectPreferences).SectionsActive
             If active.Count < 1 Then Return ""
             Return CStr(active.Get(1))
         End Function

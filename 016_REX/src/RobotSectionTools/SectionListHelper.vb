@@ -12,7 +12,7 @@ Namespace RobotSectionTools
     Friend Module SectionListHelper
 
         Public Function GetProgramVersion() As String
-            Dim S As String = RevitRobotBridge2.RevitRobotBridge3.RobotApp.ProgramVersion
+            Dim S As String = RevitRobotExchange.ExchangeBridge.RobotApp.ProgramVersion
             Return S
         End Function
 
@@ -39,9 +39,9 @@ Namespace RobotSectionTools
                     ctlList.Items.Add(sText)
                 Next i
             Else
-                nItems = CType(RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences, IRobotProjectPreferences).SectionsFound.Count
+                nItems = CType(RevitRobotExchange.ExchangeBridge.ProjectPreferences, IRobotProjectPreferences).SectionsFound.Count
                 For i = 1 To nItems
-                    sText = CType(RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences, IRobotProjectPreferences).SectionsFound.Get(i)
+                    sText = CType(RevitRobotExchange.ExchangeBridge.ProjectPreferences, IRobotProjectPreferences).SectionsFound.Get(i)
                     ctlList.Items.Add(sText)
                 Next i
             End If
@@ -56,11 +56,11 @@ Namespace RobotSectionTools
             Dim i As Integer
             Dim lSelectedMaterials As New List(Of String)
 
-            nIndex = CType(RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences, IRobotProjectPreferences).SectionsActive.Count
+            nIndex = CType(RevitRobotExchange.ExchangeBridge.ProjectPreferences, IRobotProjectPreferences).SectionsActive.Count
             sText = ""
 
             For i = 1 To nIndex
-                sText = CType(RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences, IRobotProjectPreferences).SectionsActive.[Get](i)
+                sText = CType(RevitRobotExchange.ExchangeBridge.ProjectPreferences, IRobotProjectPreferences).SectionsActive.[Get](i)
                 If sText = "SJI" Then
                     sText = sText & "Jst"
                 ElseIf (sText <> "") Then
@@ -107,9 +107,9 @@ Namespace RobotSectionTools
         Public Function AddSectionIfMissing(ByVal sRefAbbreviation As String) As Boolean
             Dim bReturn As Boolean = False
 
-            If Not CType(RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences, IRobotProjectPreferences).SectionsActive.Find(sRefAbbreviation) Then
+            If Not CType(RevitRobotExchange.ExchangeBridge.ProjectPreferences, IRobotProjectPreferences).SectionsActive.Find(sRefAbbreviation) Then
                 Dim j As Integer = 0
-                j = CType(RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences, IRobotProjectPreferences).SectionsActive.Add(sRefAbbreviation)
+                j = CType(RevitRobotExchange.ExchangeBridge.ProjectPreferences, IRobotProjectPreferences).SectionsActive.Add(sRefAbbreviation)
 
                 If j > 0 Then
                     bReturn = True
@@ -124,7 +124,7 @@ Namespace RobotSectionTools
 
             ' Index 1 is already first, so nothing moves and False is returned.
             If nStartIndex > 1 Then
-                CType(RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences, IRobotProjectPreferences).SectionsActive.ChangeIndex(nStartIndex, nStartIndex - 1)
+                CType(RevitRobotExchange.ExchangeBridge.ProjectPreferences, IRobotProjectPreferences).SectionsActive.ChangeIndex(nStartIndex, nStartIndex - 1)
                 bReturn = True
 
             End If
@@ -137,8 +137,8 @@ Namespace RobotSectionTools
             Dim bReturn As Boolean = False
 
             ' An index at or beyond Count is already last, so nothing moves.
-            If nStartIndex < CType(RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences, IRobotProjectPreferences).SectionsActive.Count Then
-                CType(RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences, IRobotProjectPreferences).SectionsActive.ChangeIndex(nStartIndex, nStartIndex + 1)
+            If nStartIndex < CType(RevitRobotExchange.ExchangeBridge.ProjectPreferences, IRobotProjectPreferences).SectionsActive.Count Then
+                CType(RevitRobotExchange.ExchangeBridge.ProjectPreferences, IRobotProjectPreferences).SectionsActive.ChangeIndex(nStartIndex, nStartIndex + 1)
                 bReturn = True
 
             End If

@@ -1,5 +1,5 @@
 Imports R_o = RobotOM
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 
 Namespace RobotUtilities
     Partial Module RobotModelUtils
@@ -27,11 +27,11 @@ Namespace RobotUtilities
         ''' exists.
         ''' </summary>
         Public Sub RemoveLabels(ByVal labelName As String, ByVal whenPresent As Boolean)
-            If RevitRobotBridge3.LabelServer Is Nothing Then Exit Sub
+            If ExchangeBridge.LabelServer Is Nothing Then Exit Sub
             Dim labelType As R_o.IRobotLabelType = CType(PanelCalcModelLabel, R_o.IRobotLabelType)
-            If whenPresent AndAlso Not RevitRobotBridge3.LabelServer.IsAvailable(labelType, labelName) Then Exit Sub
+            If whenPresent AndAlso Not ExchangeBridge.LabelServer.IsAvailable(labelType, labelName) Then Exit Sub
             ' late-bound: the label server's object answers Delete
-            Dim labels As Object = RevitRobotBridge3.LabelServer
+            Dim labels As Object = ExchangeBridge.LabelServer
             labels.Delete(labelType, labelName)
         End Sub
 
@@ -40,9 +40,9 @@ Namespace RobotUtilities
         ''' module code).
         ''' </summary>
         Public Sub DeleteTempGroup(ByVal moduleCode As String, ByVal allGroups As Boolean)
-            If RevitRobotBridge3.RobotStructure Is Nothing Then Exit Sub
+            If ExchangeBridge.RobotStructure Is Nothing Then Exit Sub
             ' late-bound: the group server's object answers Delete
-            Dim groups As Object = RevitRobotBridge3.RobotStructure.GroupObjects
+            Dim groups As Object = ExchangeBridge.RobotStructure.GroupObjects
             Dim toDelete As New List(Of Integer)
             Dim number As Integer = groups.FindFirst()
             While number > 0

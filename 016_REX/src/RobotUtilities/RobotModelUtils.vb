@@ -1,6 +1,6 @@
 Imports R_o = RobotOM
 Imports REX.DRevit2Robot
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 
 
 Namespace RobotUtilities
@@ -61,11 +61,11 @@ Namespace RobotUtilities
         ''' </summary>
         ''' <remarks></remarks>
         Public Sub CorrectGeometry(ByVal CorrectionStrategy As String, Optional ByVal Precision As Double = 0)
-            Dim ver As String = RevitRobotBridge3.RobotApp.ProgramVersion
+            Dim ver As String = ExchangeBridge.RobotApp.ProgramVersion
             ' Val reads the leading numeric part of the version string. At 15 or below, or when
             ' the string does not start with a number, the model is left unchanged without error.
             If Val(ver) > 15 Then
-                Dim geoAnaly As R_o.RobotStructureGeoAnalyser = CType(RevitRobotBridge3.RobotApp.CmpntFactory.Create(R_o.IRobotComponentType.I_CT_GEOMETRY_ANALYSER), R_o.RobotStructureGeoAnalyser)
+                Dim geoAnaly As R_o.RobotStructureGeoAnalyser = CType(ExchangeBridge.RobotApp.CmpntFactory.Create(R_o.IRobotComponentType.I_CT_GEOMETRY_ANALYSER), R_o.RobotStructureGeoAnalyser)
                 ' Bars may be extended to close gaps, but no rigid links are added.
                 geoAnaly.CanExtendBars = True
                 geoAnaly.CanUseRigidLinks = False
@@ -103,7 +103,7 @@ Namespace RobotUtilities
             Dim pntpos As Double()
             ReDim nodpos(3)
             ReDim pntpos(3)
-            nodeColl = RevitRobotBridge3.NodeServer.GetAll
+            nodeColl = ExchangeBridge.NodeServer.GetAll
             Dim iNode As Integer
             For iNode = 1 To nodeColl.Count
                 node = nodeColl.Get(iNode)
@@ -141,7 +141,7 @@ Namespace RobotUtilities
             ' Any exception from the calculation is caught and reported only as False.
             CalculateModel = True
             Try
-                RevitRobotBridge3.RobotApp.Project.CalcEngine.Calculate()
+                ExchangeBridge.RobotApp.Project.CalcEngine.Calculate()
             Catch ex As Exception
                 CalculateModel = False
             End Try
@@ -155,7 +155,7 @@ Namespace RobotUtilities
         Public Function GenerateModel2() As Boolean
             GenerateModel2 = True
             Try
-                RevitRobotBridge3.RobotApp.Project.CalcEngine.GenerateModel()
+                ExchangeBridge.RobotApp.Project.CalcEngine.GenerateModel()
             Catch ex As Exception
                 GenerateModel2 = False
             End Try

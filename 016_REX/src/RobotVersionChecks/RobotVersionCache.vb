@@ -41,7 +41,7 @@ Module RobotVersionCache
             If ver18Point1State > 0 Then IsVersion18Point1OrLater = True
         Else
             ' set RSA FLAG
-            mtst = RevitRobotBridge2.RevitRobotBridge3.RobotApp.ProgramVersion
+            mtst = RevitRobotExchange.ExchangeBridge.RobotApp.ProgramVersion
             ' Val stops at the second dot, so "18.1.2" reads as 18.1 and already passes here. Only
             ' "18.0..." or "18" reach the patch check.
             If Val(mtst) > 18 Then IsVersion18Point1OrLater = True
@@ -74,7 +74,7 @@ Module RobotVersionCache
             If above19State > 0 Then IsVersionAbove19 = True
         Else
             ' set RSA FLAG
-            msver = RevitRobotBridge2.RevitRobotBridge3.RobotApp.ProgramVersion
+            msver = RevitRobotExchange.ExchangeBridge.RobotApp.ProgramVersion
             ' Val must exceed 19, so "19.1" passes but "19.0.4" does not.
             If Val(msver) > 19 Then IsVersionAbove19 = True
             If IsVersionAbove19 Then above19State = 1 Else above19State = 0
@@ -86,7 +86,7 @@ Module RobotVersionCache
     ''' </summary>
     Function IsVersion19Point3OrLater() As Boolean
         Dim msver As String
-        msver = RevitRobotBridge2.RevitRobotBridge3.RobotApp.ProgramVersion
+        msver = RevitRobotExchange.ExchangeBridge.RobotApp.ProgramVersion
         IsVersion19Point3OrLater = False
         If Val(msver) >= 19.3 Then IsVersion19Point3OrLater = True
     End Function
@@ -102,7 +102,7 @@ Module RobotVersionCache
             If ver19Point3State > 0 Then IsVersion19Point3OrLaterCached = True
         Else
             ' set RSA FLAG
-            tmp = RevitRobotBridge2.RevitRobotBridge3.RobotApp.ProgramVersion
+            tmp = RevitRobotExchange.ExchangeBridge.RobotApp.ProgramVersion
             ' Example: "19.3.0" reads as 19.3 and passes.
             If Val(tmp) >= 19.3 Then IsVersion19Point3OrLaterCached = True
             If IsVersion19Point3OrLaterCached Then ver19Point3State = 1 Else ver19Point3State = 0
@@ -114,7 +114,7 @@ Module RobotVersionCache
     ''' </summary>
     Function IsVersionAbove18() As Boolean
         Dim tmp As String
-        tmp = RevitRobotBridge2.RevitRobotBridge3.RobotApp.ProgramVersion
+        tmp = RevitRobotExchange.ExchangeBridge.RobotApp.ProgramVersion
         IsVersionAbove18 = False
         If Val(tmp) > 18 Then IsVersionAbove18 = True
     End Function
@@ -133,7 +133,7 @@ Module RobotVersionCache
             If ver19Point5PlusState > 0 Then IsVersion19Point5Plus = True
         Else
             ' set RSA FLAG
-            mtst = RevitRobotBridge2.RevitRobotBridge3.RobotApp.ProgramVersion
+            mtst = RevitRobotExchange.ExchangeBridge.RobotApp.ProgramVersion
             If Val(mtst) > 19 Then IsVersion19Point5Plus = True
 
             If Val(mtst) = 19 Then
@@ -175,7 +175,7 @@ Module RobotVersionCache
             If ver19Point5State > 0 Then IsVersion19Point5OrNewer = True
         Else
             ' set RSA FLAG
-            mtst = RevitRobotBridge2.RevitRobotBridge3.RobotApp.ProgramVersion
+            mtst = RevitRobotExchange.ExchangeBridge.RobotApp.ProgramVersion
             If Val(mtst) > 19 Then IsVersion19Point5OrNewer = True
 
             If Val(mtst) = 19 Then
@@ -209,7 +209,7 @@ Module RobotVersionCache
             If ver20State > 0 Then IsVersion20OrLater = True
         Else
             ' set RSA FLAG
-            mtst = RevitRobotBridge2.RevitRobotBridge3.RobotApp.ProgramVersion
+            mtst = RevitRobotExchange.ExchangeBridge.RobotApp.ProgramVersion
             ' "20.0" and any version from 20 up pass.
             If Val(mtst) >= 20 Then IsVersion20OrLater = True
             If IsVersion20OrLater Then ver20State = 1 Else ver20State = 0
@@ -235,7 +235,7 @@ Module RobotVersionCache
             Exit Function
         End If
 
-        mtst = RevitRobotBridge2.RevitRobotBridge3.RobotApp.ProgramVersion
+        mtst = RevitRobotExchange.ExchangeBridge.RobotApp.ProgramVersion
         GetVersionNumber = Val(mtst)
         cachedVersion = GetVersionNumber
     End Function

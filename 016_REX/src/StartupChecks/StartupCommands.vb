@@ -1,6 +1,6 @@
 Imports REX.DRevit2Robot
 Imports RevitRobotBridge
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports App.RuidMapping
 Imports RevitFamilyTools
 
@@ -14,17 +14,17 @@ Namespace StartupChecks
         Public Sub RunStartupChecks()
             ' The section check runs only with user interaction and in a 32-bit process, where
             ' IntPtr.Size is 4.
-            If RevitRobotBridge3.Journal.UserInteraction() AndAlso IntPtr.Size = 4 Then Call SectionsCommon.AllSectionsFound()
+            If ExchangeBridge.Journal.UserInteraction() AndAlso IntPtr.Size = 4 Then Call SectionsCommon.AllSectionsFound()
 
             Call ParameterSync.SaveSuperBarsToProject()
 
             ' The whole project is mapped only when it is not yet synced and the update covers the
             ' entire project.
-            If Not RevitRobotBridge3.IsSynced AndAlso RevitRobotBridge3.UpdateOptions.Selection = clUpdateOptions.SelectionEnum.EntireProject Then
+            If Not ExchangeBridge.IsSynced AndAlso ExchangeBridge.UpdateOptions.Selection = clUpdateOptions.SelectionEnum.EntireProject Then
                 Call RuidMapper.MapEntireProject()
             End If
 
-            If RevitRobotBridge3.UpdateOptions.ShowModified Then
+            If ExchangeBridge.UpdateOptions.ShowModified Then
                 Call RevitFamilyUtils.SelectElementsInUi()
             End If
         End Sub

@@ -16,7 +16,7 @@ Namespace SteelContentConversion
         Public Sub AddConversionInfo(ByVal _level As Integer, ByVal _Mess As System.String) Implements REX.API.Steel.IContentConverter.AddConversionInfo
             ' The integer level is cast straight to the logger's Level enum, so callers' level
             ' numbers must match that enum's values.
-            RevitRobotBridge2.RevitRobotBridge3.Logger.Log(CType(_level, REX.DRevit2Robot.REX.Common.REXLogger.Level), _Mess)
+            RevitRobotExchange.ExchangeBridge.Logger.Log(CType(_level, REX.DRevit2Robot.REX.Common.REXLogger.Level), _Mess)
         End Sub
 
         Public Function ConvertContextToGeneral(ByVal contextOfContent As REX.API.Steel.ESteelConnectionContext, ByVal contentType As REX.API.Steel.EContentType, ByVal contentDescription As System.String, ByVal contentFileData As System.String) As System.Object Implements REX.API.Steel.IContentConverter.ConvertContextToGeneral

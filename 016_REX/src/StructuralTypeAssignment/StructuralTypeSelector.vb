@@ -14,10 +14,10 @@ Friend Class StructuralTypeSelector
 	End Sub
 	Public Sub ApplyStructuralTypes()
 		If BeamTypes <> "" Then
-			RevitRobotBridge2.RevitRobotBridge3.BarServer.SetStructuralType(BeamTypes, 1)
+			RevitRobotExchange.ExchangeBridge.BarServer.SetStructuralType(BeamTypes, 1)
 		End If
 		If ColumnTypes <> "" Then
-			RevitRobotBridge2.RevitRobotBridge3.BarServer.SetStructuralType(ColumnTypes, 2)
+			RevitRobotExchange.ExchangeBridge.BarServer.SetStructuralType(ColumnTypes, 2)
 		End If
 	End Sub
 	''' <summary>

@@ -1,5 +1,5 @@
 Imports Autodesk.Revit.DB
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports RevitSections
 Imports RobotUtilities
 
@@ -46,13 +46,13 @@ Partial Module StructureGroupScan
 
         ' The loop runs only while the group number is positive, so with no groups it does
         ' nothing.
-        GroupObjectNumber = RevitRobotBridge3.RobotStructure.GroupObjects.FindFirst()
+        GroupObjectNumber = ExchangeBridge.RobotStructure.GroupObjects.FindFirst()
         While GroupObjectNumber > 0
 
             'fill the variables
-            RevitRobotBridge3.RobotStructure.GroupObjects.GetContents(GroupObjectNumber, MyName, subname, mytypedescription)
+            ExchangeBridge.RobotStructure.GroupObjects.GetContents(GroupObjectNumber, MyName, subname, mytypedescription)
 
-            TempNumber = RevitRobotBridge3.RobotStructure.GroupObjects.FindNext(GroupObjectNumber)
+            TempNumber = ExchangeBridge.RobotStructure.GroupObjects.FindNext(GroupObjectNumber)
 
             ' Stops as soon as FindNext does not return a higher number, so the walk cannot
             ' revisit a group.

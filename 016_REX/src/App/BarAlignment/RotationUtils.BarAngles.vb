@@ -34,9 +34,9 @@ Namespace App.BarAlignment
         Public Function ComputeBarAngle(ByVal loElement As FamilyInstance, ByVal lbVertical As Boolean, ByVal liMaterialType As Integer, _
                                         Optional ByVal loMullion As Object = Nothing) As Double
             Dim lrGammaRad As Double = 0
-            Dim loParameter As Parameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(loElement, BuiltInParameter.STRUCTURAL_BEND_DIR_ANGLE, "Cross-Section Rotation")
+            Dim loParameter As Parameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(loElement, BuiltInParameter.STRUCTURAL_BEND_DIR_ANGLE, "Cross-Section Rotation")
             If loParameter Is Nothing Then
-                loParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(loElement, "Angle")
+                loParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(loElement, "Angle")
             End If
             If loParameter IsNot Nothing AndAlso loParameter.StorageType = StorageType.Double Then
                 lrGammaRad = -loParameter.AsDouble

@@ -45,16 +45,16 @@ Namespace App.BarAlignment
             Dim lrValue As Double
             ' Lookup order matters. Only a hit on the built-in parameter sets lbSingleParameter,
             ' which later makes the code zero the separate "Angle" parameter.
-            loParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(loElement, BuiltInParameter.STRUCTURAL_BEND_DIR_ANGLE, "Cross-Section Rotation")
+            loParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(loElement, BuiltInParameter.STRUCTURAL_BEND_DIR_ANGLE, "Cross-Section Rotation")
             lbSingleParameter = False
             If loParameter Is Nothing Then
-                loParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(loElement, "Angle")
+                loParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(loElement, "Angle")
             Else
                 lbSingleParameter = True
             End If
 
             If loParameter Is Nothing Then
-                loParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByTypeAngle(loElement, "Cross-Section Rotation")
+                loParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByTypeAngle(loElement, "Cross-Section Rotation")
             End If
 
             ' Any exception ends the alignment silently, even after a parameter has already been
@@ -78,7 +78,7 @@ Namespace App.BarAlignment
                         Exit Sub
                     End If
 
-                    loParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(loElement, "Angle")
+                    loParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(loElement, "Angle")
                     If Not (loParameter Is Nothing) Then
                         lrValue = loParameter.AsDouble
                         If AnglesEqual(lrValue, 0) = False Then
@@ -145,12 +145,12 @@ Namespace App.BarAlignment
 
                             ' Both end nodes must exist in the Robot model, otherwise nothing is
                             ' rotated.
-                            If RevitRobotBridge2.RevitRobotBridge3.NodeServer.Exist(liPoint1) And RevitRobotBridge2.RevitRobotBridge3.NodeServer.Exist(liPoint2) Then
+                            If RevitRobotExchange.ExchangeBridge.NodeServer.Exist(liPoint1) And RevitRobotExchange.ExchangeBridge.NodeServer.Exist(liPoint2) Then
 
-                                loRobotNode1 = RevitRobotBridge2.RevitRobotBridge3.NodeServer.Get(liPoint1)
+                                loRobotNode1 = RevitRobotExchange.ExchangeBridge.NodeServer.Get(liPoint1)
                                 clTransform.Instance.PointRSA2RST(loRobotNode1.X, loRobotNode1.Y, loRobotNode1.Z, lrT1(0), lrT1(1), lrT1(2))
 
-                                loRobotNode2 = RevitRobotBridge2.RevitRobotBridge3.NodeServer.Get(liPoint2)
+                                loRobotNode2 = RevitRobotExchange.ExchangeBridge.NodeServer.Get(liPoint2)
                                 clTransform.Instance.PointRSA2RST(loRobotNode2.X, loRobotNode2.Y, loRobotNode2.Z, lrT2(0), lrT2(1), lrT2(2))
 
                                 loPointStart = New Autodesk.Revit.DB.XYZ(lrT1(0), lrT1(1), lrT1(2))
@@ -181,7 +181,7 @@ Namespace App.BarAlignment
 
                                             ' Only the P and Q outputs are used, as start and end.
                                             ' The R and S outputs and the flag are ignored.
-                                            RevitRobotBridge2.RevitRobotBridge3.TransformCurve(llcurve, lbCurveFlag, lrPX, lrPY, lrPZ, lrQX, lrQY, lrQZ, lrRX, lrRY, lrRZ, lrSX, lrSY, lrSZ)
+                                            RevitRobotExchange.ExchangeBridge.TransformCurve(llcurve, lbCurveFlag, lrPX, lrPY, lrPZ, lrQX, lrQY, lrQZ, lrRX, lrRY, lrRZ, lrSX, lrSY, lrSZ)
 
                                             loPointStart = clTransform.Instance.PointRSA2RST(lrPX, lrPY, lrPZ)
                                             loPointQ = clTransform.Instance.PointRSA2RST(lrQX, lrQY, lrQZ)
@@ -257,11 +257,11 @@ Namespace App.BarAlignment
             Dim lrT11(3) As Double
             Dim lrT22(3) As Double
 
-            If RevitRobotBridge2.RevitRobotBridge3.NodeServer.Exist(liPoint1) And RevitRobotBridge2.RevitRobotBridge3.NodeServer.Exist(liPoint2) Then
+            If RevitRobotExchange.ExchangeBridge.NodeServer.Exist(liPoint1) And RevitRobotExchange.ExchangeBridge.NodeServer.Exist(liPoint2) Then
 
-                loRobotNode1 = RevitRobotBridge2.RevitRobotBridge3.NodeServer.Get(liPoint1)
+                loRobotNode1 = RevitRobotExchange.ExchangeBridge.NodeServer.Get(liPoint1)
                 clTransform.Instance.PointRSA2RST(loRobotNode1.X, loRobotNode1.Y, loRobotNode1.Z, lrT11(0), lrT11(1), lrT11(2))
-                loRobotNode2 = RevitRobotBridge2.RevitRobotBridge3.NodeServer.Get(liPoint2)
+                loRobotNode2 = RevitRobotExchange.ExchangeBridge.NodeServer.Get(liPoint2)
                 clTransform.Instance.PointRSA2RST(loRobotNode2.X, loRobotNode2.Y, loRobotNode2.Z, lrT22(0), lrT22(1), lrT22(2))
 
                 lbVertical = IsAlignedInPlan(lrT11(0), lrT22(0), lrT11(1), lrT22(1), lrT11(2), lrT22(2))

@@ -21,7 +21,7 @@ Partial Module BarReleaseHelper
         End If
 
         Dim labelName As String = ReleaseEndName(startType, startComponents) & " - " & ReleaseEndName(endType, endComponents)
-        Dim labelServer As RobotOM.RobotLabelServer = RevitRobotBridge2.RevitRobotBridge3.LabelServer
+        Dim labelServer As RobotOM.RobotLabelServer = RevitRobotExchange.ExchangeBridge.LabelServer
         If Not labelServer.IsAvailable(RobotOM.IRobotLabelType.I_LT_BAR_RELEASE, labelName) Then
             Dim label As RobotOM.RobotLabel = labelServer.Create(RobotOM.IRobotLabelType.I_LT_BAR_RELEASE, labelName)
             If label Is Nothing Then Return ""

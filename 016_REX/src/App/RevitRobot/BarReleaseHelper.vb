@@ -14,17 +14,17 @@ Partial Module BarReleaseHelper
             ' only by name.
             Select Case component
                 Case "Fx"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_START_RELEASE_FX)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_START_RELEASE_FX)
                 Case "Fy"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_START_RELEASE_FY)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_START_RELEASE_FY)
                 Case "Fz"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_START_RELEASE_FZ)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_START_RELEASE_FZ)
                 Case "Mx"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_START_RELEASE_MX)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_START_RELEASE_MX)
                 Case "My"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_START_RELEASE_MY)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_START_RELEASE_MY)
                 Case "Mz"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_START_RELEASE_MZ)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_START_RELEASE_MZ)
             End Select
         End If
         ' Bottom built-in parameters are tried only when no start parameter exists. The first
@@ -32,26 +32,26 @@ Partial Module BarReleaseHelper
         If oParam Is Nothing Then
             Select Case component
                 Case "Fx"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_FX)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_FX)
                 Case "Fy"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_FY)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_FY)
                 Case "Fz"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_FZ)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_FZ)
                 Case "Mx"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_MX)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_MX)
                 Case "My"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_MY)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_MY)
                 Case "Mz"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_MZ)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_MZ)
             End Select
         End If
         ' The name fallback tries "Bottom " before "Start ", the reverse of the built-in order
         ' above.
         If oParam Is Nothing Then
-            oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(element, "Bottom " & component)
+            oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(element, "Bottom " & component)
         End If
         If oParam Is Nothing Then
-            oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(element, "Start " & component)
+            oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(element, "Start " & component)
         End If
         FindStartParameter = oParam
 
@@ -63,41 +63,41 @@ Partial Module BarReleaseHelper
         If oParam Is Nothing Then
             Select Case component
                 Case "Fx"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_END_RELEASE_FX)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_END_RELEASE_FX)
                 Case "Fy"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_END_RELEASE_FY)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_END_RELEASE_FY)
                 Case "Fz"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_END_RELEASE_FZ)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_END_RELEASE_FZ)
                 Case "Mx"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_END_RELEASE_MX)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_END_RELEASE_MX)
                 Case "My"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_END_RELEASE_MY)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_END_RELEASE_MY)
                 Case "Mz"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_END_RELEASE_MZ)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_END_RELEASE_MZ)
             End Select
         End If
         If oParam Is Nothing Then
             Select Case component
                 Case "Fx"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_TOP_RELEASE_FX)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_TOP_RELEASE_FX)
                 Case "Fy"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_TOP_RELEASE_FY)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_TOP_RELEASE_FY)
                 Case "Fz"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_TOP_RELEASE_FZ)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_TOP_RELEASE_FZ)
                 Case "Mx"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_TOP_RELEASE_MX)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_TOP_RELEASE_MX)
                 Case "My"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_TOP_RELEASE_MY)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_TOP_RELEASE_MY)
                 Case "Mz"
-                    oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_TOP_RELEASE_MZ)
+                    oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(element, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_TOP_RELEASE_MZ)
             End Select
         End If
         ' As on the start side, "Top " is tried before "End ", the reverse of the built-in order.
         If oParam Is Nothing Then
-            oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(element, "Top " & component)
+            oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(element, "Top " & component)
         End If
         If oParam Is Nothing Then
-            oParam = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(element, "End " & component)
+            oParam = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(element, "End " & component)
         End If
         FindEndParameter = oParam
 
@@ -167,21 +167,21 @@ Partial Module BarReleaseHelper
         ' RlsBC starts as Nothing, so the start built-in lookup always runs first. Each later
         ' lookup runs only if all earlier ones found nothing.
         If RlsBC Is Nothing Then
-            RlsBC = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(DocEl, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_START_RELEASE_TYPE)
+            RlsBC = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(DocEl, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_START_RELEASE_TYPE)
         End If
 
         If RlsBC Is Nothing Then
-            RlsBC = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(DocEl, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_TYPE)
+            RlsBC = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(DocEl, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_TYPE)
         End If
 
         If RlsBC Is Nothing Then
             ' Unlike FindStartParameter, the name fallback here tries "Bottom Release" before
             ' "Start Release".
-            RlsBC = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(DocEl, "Bottom Release")
+            RlsBC = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(DocEl, "Bottom Release")
 
         End If
         If RlsBC Is Nothing Then
-            RlsBC = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(DocEl, "Start Release")
+            RlsBC = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(DocEl, "Start Release")
 
         End If
 
@@ -202,19 +202,19 @@ Partial Module BarReleaseHelper
         Dim RlsEC As Autodesk.Revit.DB.Parameter
 
         If RlsEC Is Nothing Then
-            RlsEC = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(DocEl, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_END_RELEASE_TYPE)
+            RlsEC = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(DocEl, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_END_RELEASE_TYPE)
         End If
 
         If RlsEC Is Nothing Then
-            RlsEC = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(DocEl, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_TOP_RELEASE_TYPE)
+            RlsEC = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(DocEl, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_TOP_RELEASE_TYPE)
         End If
 
         If RlsEC Is Nothing Then
-            RlsEC = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(DocEl, "Top Release")
+            RlsEC = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(DocEl, "Top Release")
 
         End If
         If RlsEC Is Nothing Then
-            RlsEC = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(DocEl, "End Release")
+            RlsEC = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(DocEl, "End Release")
 
         End If
 
@@ -235,19 +235,19 @@ Partial Module BarReleaseHelper
         Dim RlsBC As Autodesk.Revit.DB.Parameter
 
         If RlsBC Is Nothing Then
-            RlsBC = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(DocEl, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_START_RELEASE_TYPE)
+            RlsBC = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(DocEl, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_START_RELEASE_TYPE)
         End If
 
         If RlsBC Is Nothing Then
-            RlsBC = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(DocEl, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_TYPE)
+            RlsBC = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(DocEl, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BOTTOM_RELEASE_TYPE)
         End If
 
         If RlsBC Is Nothing Then
-            RlsBC = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(DocEl, "Bottom Release")
+            RlsBC = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(DocEl, "Bottom Release")
 
         End If
         If RlsBC Is Nothing Then
-            RlsBC = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(DocEl, "Start Release")
+            RlsBC = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(DocEl, "Start Release")
 
         End If
 
@@ -268,19 +268,19 @@ Partial Module BarReleaseHelper
         Dim RlsEC As Autodesk.Revit.DB.Parameter
 
         If RlsEC Is Nothing Then
-            RlsEC = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(DocEl, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_END_RELEASE_TYPE)
+            RlsEC = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(DocEl, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_END_RELEASE_TYPE)
         End If
 
         If RlsEC Is Nothing Then
-            RlsEC = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(DocEl, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_TOP_RELEASE_TYPE)
+            RlsEC = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(DocEl, Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_TOP_RELEASE_TYPE)
         End If
 
         If RlsEC Is Nothing Then
-            RlsEC = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(DocEl, "Top Release")
+            RlsEC = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(DocEl, "Top Release")
 
         End If
         If RlsEC Is Nothing Then
-            RlsEC = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(DocEl, "End Release")
+            RlsEC = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(DocEl, "End Release")
 
         End If
 
@@ -470,14 +470,14 @@ Partial Module BarReleaseHelper
         ' Bars pinned at both ends are rewritten to code 0 in Revit. This happens only when both
         ' this check and the ReleasesConvert option hold, and it runs before the Releases option
         ' check below, so it applies even when no label is sent.
-        If (revitReleasesFromBuiltInParams And RevitRobotBridge2.RevitRobotBridge3.SendOptions.ReleasesConvert) Then
+        If (revitReleasesFromBuiltInParams And RevitRobotExchange.ExchangeBridge.SendOptions.ReleasesConvert) Then
             If IsPinnedBothEnds(instance) Then
                 SetBottomRelease(instance, 0)
                 SetTopRelease(instance, 0)
             End If
         End If
         ' Labels are sent only when the option says to use Revit releases.
-        If RevitRobotBridge2.RevitRobotBridge3.SendOptions.Releases <> REX.DRevit2Robot.clSendOptions.ReleasesEnum.ReleasesUseRevit Then Exit Sub
+        If RevitRobotExchange.ExchangeBridge.SendOptions.Releases <> REX.DRevit2Robot.clSendOptions.ReleasesEnum.ReleasesUseRevit Then Exit Sub
 
         Dim hasReleaseLabel As Integer = robotBar.HasLabel(RobotOM.IRobotLabelType.I_LT_BAR_RELEASE)
         ' HasLabel's True is held here as -1, so Not gives 0 only in that case. The sub then

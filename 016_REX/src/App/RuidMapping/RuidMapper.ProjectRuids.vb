@@ -25,18 +25,18 @@ Namespace App.RuidMapping
         ''' Before the analysis program is attached its version is unknown: no mapping then.
         ''' </summary>
         Public Function IsMappingActive() As Boolean
-            Return RevitRobotBridge2.RevitRobotBridge3.RuidSynchronizer IsNot Nothing AndAlso RevitRobotBridge2.RevitRobotBridge3.RobotApp IsNot Nothing AndAlso HasNewerVersion()
+            Return RevitRobotExchange.ExchangeBridge.RuidSynchronizer IsNot Nothing AndAlso RevitRobotExchange.ExchangeBridge.RobotApp IsNot Nothing AndAlso HasNewerVersion()
         End Function
 
         Public Sub MapProjectRuids()
-            If RevitRobotBridge2.RevitRobotBridge3.RuidSynchronizer Is Nothing Then Exit Sub
-            RevitRobotBridge2.RevitRobotBridge3.BarIds = MappedRuids(RevitRobotBridge2.RevitRobotBridge3.BarIds)
-            RevitRobotBridge2.RevitRobotBridge3.BarRuids = MappedRuids(RevitRobotBridge2.RevitRobotBridge3.BarRuids)
-            RevitRobotBridge2.RevitRobotBridge3.LabelRuids = MappedRuids(RevitRobotBridge2.RevitRobotBridge3.LabelRuids)
-            RevitRobotBridge2.RevitRobotBridge3.CaseRuids = MappedRuids(RevitRobotBridge2.RevitRobotBridge3.CaseRuids)
-            If RevitRobotBridge2.RevitRobotBridge3.ObjectRuids IsNot Nothing Then RevitRobotBridge2.RevitRobotBridge3.ObjectRuids.Clear()
-            If RevitRobotBridge2.RevitRobotBridge3.RobotUids IsNot Nothing Then RevitRobotBridge2.RevitRobotBridge3.RobotUids.Clear()
-            If RevitRobotBridge2.RevitRobotBridge3.RuidsB IsNot Nothing Then RevitRobotBridge2.RevitRobotBridge3.RuidsB.Clear()
+            If RevitRobotExchange.ExchangeBridge.RuidSynchronizer Is Nothing Then Exit Sub
+            RevitRobotExchange.ExchangeBridge.BarIds = MappedRuids(RevitRobotExchange.ExchangeBridge.BarIds)
+            RevitRobotExchange.ExchangeBridge.BarRuids = MappedRuids(RevitRobotExchange.ExchangeBridge.BarRuids)
+            RevitRobotExchange.ExchangeBridge.LabelRuids = MappedRuids(RevitRobotExchange.ExchangeBridge.LabelRuids)
+            RevitRobotExchange.ExchangeBridge.CaseRuids = MappedRuids(RevitRobotExchange.ExchangeBridge.CaseRuids)
+            If RevitRobotExchange.ExchangeBridge.ObjectRuids IsNot Nothing Then RevitRobotExchange.ExchangeBridge.ObjectRuids.Clear()
+            If RevitRobotExchange.ExchangeBridge.RobotUids IsNot Nothing Then RevitRobotExchange.ExchangeBridge.RobotUids.Clear()
+            If RevitRobotExchange.ExchangeBridge.RuidsB IsNot Nothing Then RevitRobotExchange.ExchangeBridge.RuidsB.Clear()
         End Sub
 
         Public Sub MapEntireProject()
@@ -48,7 +48,7 @@ Namespace App.RuidMapping
         ''' </summary>
         Public Sub UpdateRuidMappings()
             MapProjectRuids()
-            If RevitRobotBridge2.RevitRobotBridge3.BarIds IsNot Nothing AndAlso RevitRobotBridge2.RevitRobotBridge3.BarRuids IsNot Nothing Then
+            If RevitRobotExchange.ExchangeBridge.BarIds IsNot Nothing AndAlso RevitRobotExchange.ExchangeBridge.BarRuids IsNot Nothing Then
                 RevitRobotBridge.ParameterSync.WriteRuidParameters()
             End If
         End Sub
@@ -58,7 +58,7 @@ Namespace App.RuidMapping
             Dim mapped As New REX.DRevit2Robot.clRobotRUIDs
             Dim id As Object
             For Each id In ruids.RUIDsCollection
-                mapped.Add(RevitRobotBridge2.RevitRobotBridge3.RuidSynchronizer.Old2New(CInt(id)))
+                mapped.Add(RevitRobotExchange.ExchangeBridge.RuidSynchronizer.Old2New(CInt(id)))
             Next
             Return mapped
         End Function

@@ -27,19 +27,19 @@ Namespace App.RuidMapping
         ''' an id held in both groups.
         ''' </summary>
         Public Sub MapAllRuids(ByVal loRobotDictionary As RobotOM.RobotNumbersDictionary)
-            MapRuids(RevitRobotBridge2.RevitRobotBridge3.BarIds, loRobotDictionary)
+            MapRuids(RevitRobotExchange.ExchangeBridge.BarIds, loRobotDictionary)
 
-            MapRuids(RevitRobotBridge2.RevitRobotBridge3.BarRuids, loRobotDictionary)
+            MapRuids(RevitRobotExchange.ExchangeBridge.BarRuids, loRobotDictionary)
 
-            MapRuids(RevitRobotBridge2.RevitRobotBridge3.LabelRuids, loRobotDictionary)
+            MapRuids(RevitRobotExchange.ExchangeBridge.LabelRuids, loRobotDictionary)
 
-            MapRuids(RevitRobotBridge2.RevitRobotBridge3.CaseRuids, loRobotDictionary)
+            MapRuids(RevitRobotExchange.ExchangeBridge.CaseRuids, loRobotDictionary)
 
-            ClearRuids(RevitRobotBridge2.RevitRobotBridge3.ObjectRuids, loRobotDictionary)
+            ClearRuids(RevitRobotExchange.ExchangeBridge.ObjectRuids, loRobotDictionary)
 
-            ClearRuids(RevitRobotBridge2.RevitRobotBridge3.RobotUids, loRobotDictionary)
+            ClearRuids(RevitRobotExchange.ExchangeBridge.RobotUids, loRobotDictionary)
 
-            ClearRuids(RevitRobotBridge2.RevitRobotBridge3.RuidsB, loRobotDictionary)
+            ClearRuids(RevitRobotExchange.ExchangeBridge.RuidsB, loRobotDictionary)
         End Sub
 
 
@@ -53,7 +53,7 @@ Namespace App.RuidMapping
             ' The collection is indexed from 1.
             For liIndex = 1 To loRobotRUIDs.RUIDsCollection.Count
                 liID = loRobotRUIDs.RUIDsCollection.Item(liIndex)
-                liRobotia1 = RevitRobotBridge2.RevitRobotBridge3.RuidSynchronizer.Old2New(liID)
+                liRobotia1 = RevitRobotExchange.ExchangeBridge.RuidSynchronizer.Old2New(liID)
                 loRobotDictionary.Set(liID, liRobotia1)
             Next
         End Sub

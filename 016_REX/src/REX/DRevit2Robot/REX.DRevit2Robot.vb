@@ -294,15 +294,15 @@ Partial Public Class clRevitParameters
         ' Columns and framing go to BarIds; foundations, walls and floors go to BarRuids. Any
         ' other category is not registered.
         If App.Constants.CategoryConstants.IsBuiltInCategory(catId, BuiltInCategory.OST_StructuralColumns) Then
-            RevitRobotBridge2.RevitRobotBridge3.BarIds.Add(iID)
+            RevitRobotExchange.ExchangeBridge.BarIds.Add(iID)
         ElseIf App.Constants.CategoryConstants.IsBuiltInCategory(catId, BuiltInCategory.OST_StructuralFraming) Then
-            RevitRobotBridge2.RevitRobotBridge3.BarIds.Add(iID)
+            RevitRobotExchange.ExchangeBridge.BarIds.Add(iID)
         ElseIf App.Constants.CategoryConstants.IsBuiltInCategory(catId, BuiltInCategory.OST_StructuralFoundation) Then
-            RevitRobotBridge2.RevitRobotBridge3.BarRuids.Add(iID)
+            RevitRobotExchange.ExchangeBridge.BarRuids.Add(iID)
         ElseIf App.Constants.CategoryConstants.IsBuiltInCategory(catId, BuiltInCategory.OST_Walls) Then
-            RevitRobotBridge2.RevitRobotBridge3.BarRuids.Add(iID)
+            RevitRobotExchange.ExchangeBridge.BarRuids.Add(iID)
         ElseIf App.Constants.CategoryConstants.IsBuiltInCategory(catId, BuiltInCategory.OST_Floors) Then
-            RevitRobotBridge2.RevitRobotBridge3.BarRuids.Add(iID)
+            RevitRobotExchange.ExchangeBridge.BarRuids.Add(iID)
         Else
             iID = oElement.Id.IntegerValue
         End If
@@ -319,10 +319,10 @@ Partial Public Class clRevitParameters
         If Not par Is Nothing Then SetIntValue(par, RM_UserNumber)
         par = GetUniqueIDParameterByGUID(Element)
         If Not par Is Nothing Then
-            If RevitRobotBridge2.RevitRobotBridge3.RuidSynchronizer Is Nothing = False Then
+            If RevitRobotExchange.ExchangeBridge.RuidSynchronizer Is Nothing = False Then
                 ' The synchronizer is given the new unique id before the parameters are
                 ' overwritten.
-                RevitRobotBridge2.RevitRobotBridge3.RuidSynchronizer.SetNewRUID(Element.Id, RM_UniqueID)
+                RevitRobotExchange.ExchangeBridge.RuidSynchronizer.SetNewRUID(Element.Id, RM_UniqueID)
             End If
             ' From Robot 19.5 on, the unique id is stored and used as the map key; earlier
             ' versions store and key by the user number.
@@ -339,7 +339,7 @@ Partial Public Class clRevitParameters
             End If
         End If
         ' In selection mode the update parameter and the bar id lists are left untouched.
-        If Not RevitRobotBridge2.RevitRobotBridge3.IsRevitSelectionMode Then
+        If Not RevitRobotExchange.ExchangeBridge.IsRevitSelectionMode Then
             par = GetUniqueIDUpdateParameterByGUID(Element)
             If Not par Is Nothing Then
                 If RobotVersionChecks.RobotVersionCache.IsVersion19Point5Plus() Then
@@ -354,7 +354,7 @@ Partial Public Class clRevitParameters
         ' Writing the element's own id here is what makes IsCopiedRevitElement return False for
         ' this element afterwards.
         If Not par Is Nothing Then SetIntValue(par, Element.Id.IntegerValue)
-        If Not RevitRobotBridge2.RevitRobotBridge3.IsRevitSelectionMode Then RegisterNewID(Element, RM_UniqueID)
+        If Not RevitRobotExchange.ExchangeBridge.IsRevitSelectionMode Then RegisterNewID(Element, RM_UniqueID)
     End Sub
 
     '
@@ -372,7 +372,7 @@ Partial Public Class clRevitParameters
             ' call for the same id changes nothing.
             If Not robotIdMap.Contains(Trim(Str(id))) Then
                 robotIdMap.Add(Element.Id, Trim(Str(id)))
-                If Not RevitRobotBridge2.RevitRobotBridge3.IsRevitSelectionMode Then
+                If Not RevitRobotExchange.ExchangeBridge.IsRevitSelectionMode Then
                     par = GetUniqueIDUpdateParameterByGUID(Element)
                     If Not par Is Nothing Then par.Set(id)
                     RegisterNewID(Element, id)
@@ -387,11 +387,11 @@ Partial Public Class clRevitParameters
     '
     Sub ResetIDParameters(Element As Element)
         ' Last System ID
-        If Not RevitRobotBridge2.RevitRobotBridge3.RuidSynchronizer Is Nothing Then
+        If Not RevitRobotExchange.ExchangeBridge.RuidSynchronizer Is Nothing Then
             ' The old id goes to the synchronizer before the resets below overwrite the
             ' parameters; copies are skipped.
             If IsCopiedRevitElement(Element) = False Then
-                RevitRobotBridge2.RevitRobotBridge3.RuidSynchronizer.SetOldRUID(Element)
+                RevitRobotExchange.ExchangeBridge.RuidSynchronizer.SetOldRUID(Element)
             End If
         End If
         ' Below 19.5 this zeroes both numbers and rewrites RS Unique Id to the element's own id,
@@ -569,7 +569,7 @@ Partial Public Class clRevitParameters
         Else
             ' A missing file is only traced; whatever shared parameter file Revit had stays
             ' active.
-            RevitRobotBridge2.RevitRobotBridge3.Logger.Trace("Shared Paremeters File not found: " & RM_Params)
+            RevitRobotExchange.ExchangeBridge.Logger.Trace("Shared Paremeters File not found: " & RM_Params)
         End If
     End Sub
 

@@ -14,9 +14,9 @@ Namespace REX.DRevit2Robot
             If Not AppInst Is Nothing Then
                 ' The engine loads only after the extension itself has loaded. AppInst is returned
                 ' even when the engine load or Create fails, leaving iRnfDesign unset.
-                RevitRobotBridge2.RevitRobotBridge3.EngineLoader.LoadEngine()
-                If RevitRobotBridge2.RevitRobotBridge3.EngineLoader.EngineLoaded Then
-                    If AppInst.Extension.Create(RevitRobotBridge2.RevitRobotBridge3.EngineLoader.RobotContext) Then
+                RevitRobotExchange.ExchangeBridge.EngineLoader.LoadEngine()
+                If RevitRobotExchange.ExchangeBridge.EngineLoader.EngineLoaded Then
+                    If AppInst.Extension.Create(RevitRobotExchange.ExchangeBridge.EngineLoader.RobotContext) Then
                         ' Option Compare Text makes this comparison case-insensitive.
                         If RexModuleName = "DReinfDesign" Then
                             Dim rex0 As Global.REX.API.IExtensionAPI = REXController.QueryAPIObject(AppInst.Extension)

@@ -6,7 +6,7 @@ Public Class RevitEventsScope
     ''' </summary>
     Public Sub New()
 
-        AddHandler RevitSections.SectionLoader.ExternalCommandData.Application.DialogBoxShowing, AddressOf RevitRobotBridge2.RevitRobotBridge3.OnDialogShowing
+        AddHandler RevitSections.SectionLoader.ExternalCommandData.Application.DialogBoxShowing, AddressOf RevitRobotExchange.ExchangeBridge.OnDialogShowing
 
     End Sub
 End Class

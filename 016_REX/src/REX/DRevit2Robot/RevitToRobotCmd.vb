@@ -16,16 +16,16 @@ Public Class RevitToRobotCmd
         Dim rexAss As New REX.Common.Engine.Support.REXAssemblies
         rexAss.Initialize()
 
-        RevitRobotBridge2.RevitRobotBridge3.Journal.SetCommandData(commandData)
+        RevitRobotExchange.ExchangeBridge.Journal.SetCommandData(commandData)
 
         ' The loggers are set before any dialog is shown, because the ShowDialog handlers below
         ' log through Logger.
-        RevitRobotBridge2.RevitRobotBridge3.Logger2 = New RevitRobotLogging.ErrorLogger()
-        RevitRobotBridge2.RevitRobotBridge3.Logger = New REX.Common.REXLogger
+        RevitRobotExchange.ExchangeBridge.Logger2 = New RevitRobotLogging.ErrorLogger()
+        RevitRobotExchange.ExchangeBridge.Logger = New REX.Common.REXLogger
 
         rawCmdsDlg = New RawRevitToRobotCmds()
 
-        RevitRobotBridge2.RevitRobotBridge3.SetCommandData(commandData)
+        RevitRobotExchange.ExchangeBridge.SetCommandData(commandData)
 
         Dim dlgResult As System.Windows.Forms.DialogResult
         Dim errorInShowDialog As Boolean
@@ -48,7 +48,7 @@ Public Class RevitToRobotCmd
                 message1 &= String.Format("CPName: {0};", System.Diagnostics.Process.GetCurrentProcess.ProcessName)
 
 
-                RevitRobotBridge2.RevitRobotBridge3.Logger.Log(REX.Common.REXLogger.Level.lvCRITICAL, _
+                RevitRobotExchange.ExchangeBridge.Logger.Log(REX.Common.REXLogger.Level.lvCRITICAL, _
                 message1, ex)
 
             End Try
@@ -67,7 +67,7 @@ Public Class RevitToRobotCmd
                     message2 &= String.Format("CPName: {0};", System.Diagnostics.Process.GetCurrentProcess.ProcessName)
 
 
-                    RevitRobotBridge2.RevitRobotBridge3.Logger.Log(REX.Common.REXLogger.Level.lvCRITICAL, _
+                    RevitRobotExchange.ExchangeBridge.Logger.Log(REX.Common.REXLogger.Level.lvCRITICAL, _
                     message2, ex)
 
                 End Try
@@ -101,7 +101,7 @@ Public Class RevitToRobotCmd
                             message3 &= String.Format("CtxWindowHandle: {0:X}; ", RevitSections.SectionLoader.RevitWindow.Handle)
                             message3 &= String.Format("CPWindowHandle: {0:X}; ", System.Diagnostics.Process.GetCurrentProcess.MainWindowHandle)
                             message3 &= String.Format("CPName: {0};", System.Diagnostics.Process.GetCurrentProcess.ProcessName)
-                            RevitRobotBridge2.RevitRobotBridge3.Logger.Log(REX.Common.REXLogger.Level.lvCRITICAL, _
+                            RevitRobotExchange.ExchangeBridge.Logger.Log(REX.Common.REXLogger.Level.lvCRITICAL, _
                             message3, ex)
 
                         End Try
@@ -116,7 +116,7 @@ Public Class RevitToRobotCmd
                                 message4 &= String.Format("CtxWindowHandle: {0:X};", RevitSections.SectionLoader.RevitWindow.Handle)
                                 message4 &= String.Format("CPWindowHandle: {0:X};", System.Diagnostics.Process.GetCurrentProcess.MainWindowHandle)
                                 message4 &= String.Format("CPName: {0};", System.Diagnostics.Process.GetCurrentProcess.ProcessName)
-                                RevitRobotBridge2.RevitRobotBridge3.Logger.Log(REX.Common.REXLogger.Level.lvCRITICAL, _
+                                RevitRobotExchange.ExchangeBridge.Logger.Log(REX.Common.REXLogger.Level.lvCRITICAL, _
                                 message4, ex)
                             End Try
 

@@ -1,6 +1,6 @@
 Option Compare Text
 
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports ProgressState
 Imports RevitSections
 Imports Localization
@@ -23,9 +23,9 @@ Namespace REX.DRevit2Robot
       If failed Then
         message = LocalizedStrings.GP()
       Else
-        message = RevitRobotBridge3.GetProjectName()
-        result = RevitRobotBridge3.GetExecutionResult()
-        If result = Autodesk.Revit.UI.Result.Succeeded AndAlso RevitRobotBridge3.Journal.UserInteraction() Then
+        message = ExchangeBridge.GetProjectName()
+        result = ExchangeBridge.GetExecutionResult()
+        If result = Autodesk.Revit.UI.Result.Succeeded AndAlso ExchangeBridge.Journal.UserInteraction() Then
           SectionLoader.ShowErrorDialog(LocalizedStrings.UpdateFinished())
         End If
       End If

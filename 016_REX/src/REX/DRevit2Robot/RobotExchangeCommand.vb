@@ -9,7 +9,7 @@ Imports REX.Foundation
 Imports REX.Foundation.Extension
 Imports REX.DRevit2Robot.Sections
 Imports REX.DRevit2Robot.REX.Common
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports ProgressState
 Imports RevitSections
 Imports Localization
@@ -28,23 +28,23 @@ Namespace REX.DRevit2Robot
       Dim CreatedUI As Boolean = True
       Dim RexApplicationClosed As Boolean = True
       Try
-        RevitRobotBridge3.CaptureSelection()
+        ExchangeBridge.CaptureSelection()
         If CreatedUI Then
           ProgressContext.Open()
           SectionLoader.ResetModalDialogs()
           ProgressContext.SetTitle(LocalizedStrings.Send())
-          RevitRobotBridge3.RevitParameters.PAR_Debug = False
+          ExchangeBridge.RevitParameters.PAR_Debug = False
           ProgressContext.SetText(LocalizedStrings.SendStructure())
           ' An empty file name sends the model straight to the analysis program; SendToRobotFile
           ' passes a path here instead.
-          RevitRobotBridge3.SendModelToRobot("")
+          ExchangeBridge.SendModelToRobot("")
           ' This is reached only if SendModelToRobot returns normally, so any exception leaves the
           ' flag True and the generic GP message is shown.
           RexApplicationClosed = False
         End If
       Catch ex As Exception
         message = LocalizedStrings.GP()
-        RevitRobotBridge3.Logger.Log(REXLogger.Level.lvERROR, message, ex)
+        ExchangeBridge.Logger.Log(REXLogger.Level.lvERROR, message, ex)
       End Try
       If CreatedUI Then
         ' Progress is closed on every path, including after an exception, before the result is
@@ -53,16 +53,16 @@ Namespace REX.DRevit2Robot
         If RexApplicationClosed Then
           message = LocalizedStrings.GP()
         Else
-          message = RevitRobotBridge3.GetProjectName()
-          Execute = RevitRobotBridge3.GetExecutionResult()
+          message = ExchangeBridge.GetProjectName()
+          Execute = ExchangeBridge.GetExecutionResult()
         End If
         ' Modal dialog state is reset both before and after the send.
         SectionLoader.ResetModalDialogs()
         If Execute = Autodesk.Revit.UI.Result.Succeeded Then
           ' The message box appears only when the journal reports user interaction.
-          If RevitRobotBridge3.Journal.UserInteraction() Then SectionLoader.ShowErrorDialog(LocalizedStrings.SendFinished())
+          If ExchangeBridge.Journal.UserInteraction() Then SectionLoader.ShowErrorDialog(LocalizedStrings.SendFinished())
           ' RexFinish is called only after a successful send.
-          RevitRobotBridge3.RexFinish()
+          ExchangeBridge.RexFinish()
         End If
       Else
         MsgBox(LocalizedStrings.StructureNotSent(), MsgBoxStyle.Exclamation, LocalizedStrings.Title())
@@ -81,7 +81,7 @@ Namespace REX.DRevit2Robot
 
       Dim FileName As String
       ' A preset name from ReportLog skips the save prompt.
-      FileName = RevitRobotBridge3.ReportLog
+      FileName = ExchangeBridge.ReportLog
 
       ' Trim makes a name of only spaces count as blank. Text compare mode makes the "" comparison
       ' case-insensitive, which has no effect on an empty string.
@@ -95,40 +95,40 @@ Namespace REX.DRevit2Robot
         Dim CreatedUI As Boolean = True
         Dim RexApplicationClosed As Boolean = True
         Try
-          RevitRobotBridge3.CaptureSelection()
+          ExchangeBridge.CaptureSelection()
           If CreatedUI Then
             ProgressContext.Open()
             SectionLoader.ResetModalDialogs()
             ProgressContext.SetTitle(LocalizedStrings.Send())
-            RevitRobotBridge3.RevitParameters.PAR_Debug = False
+            ExchangeBridge.RevitParameters.PAR_Debug = False
             ProgressContext.SetTitle(LocalizedStrings.Send())
             ProgressContext.SetText(LocalizedStrings.ExportFile())
-            RevitRobotBridge3.SendModelToRobot(FileName)
+            ExchangeBridge.SendModelToRobot(FileName)
 
             RexApplicationClosed = False
           End If
         Catch ex As Exception
           message = LocalizedStrings.GP()
-          RevitRobotBridge3.Logger.Log(REXLogger.Level.lvERROR, message, ex)
+          ExchangeBridge.Logger.Log(REXLogger.Level.lvERROR, message, ex)
         End Try
         If CreatedUI Then
           ProgressContext.Close()
           If RexApplicationClosed Then
             message = LocalizedStrings.GP()
           Else
-            message = RevitRobotBridge3.GetProjectName()
-            Execute = RevitRobotBridge3.GetExecutionResult()
-            If Execute = Autodesk.Revit.UI.Result.Succeeded AndAlso RevitRobotBridge3.Journal.UserInteraction() Then
+            message = ExchangeBridge.GetProjectName()
+            Execute = ExchangeBridge.GetExecutionResult()
+            If Execute = Autodesk.Revit.UI.Result.Succeeded AndAlso ExchangeBridge.Journal.UserInteraction() Then
               SectionLoader.ShowErrorDialog(LocalizedStrings.SendFinished())
             End If
           End If
         Else
-          If RevitRobotBridge3.Journal.UserInteraction() Then
+          If ExchangeBridge.Journal.UserInteraction() Then
             MsgBox(LocalizedStrings.FileNotSaved(), MsgBoxStyle.Exclamation, LocalizedStrings.Title())
           End If
         End If
       Else
-        If RevitRobotBridge3.Journal.UserInteraction() Then
+        If ExchangeBridge.Journal.UserInteraction() Then
           MsgBox(LocalizedStrings.FileNotSaved(), MsgBoxStyle.Exclamation, LocalizedStrings.Title())
         End If
       End If
@@ -151,21 +151,21 @@ Namespace REX.DRevit2Robot
       Execute1 = Autodesk.Revit.UI.Result.Failed
       Dim CreatedUI As Boolean = True
       Try
-        RevitRobotBridge3.CaptureSelection()
+        ExchangeBridge.CaptureSelection()
         ' Section data is initialised only for the update commands, before progress opens.
         SectionsCommon.SectionsInit()
         ProgressContext.Open()
         SectionLoader.ResetModalDialogs()
         ProgressContext.SetTitle(LocalizedStrings.Update())
-        RevitRobotBridge3.RevitParameters.PAR_Debug = False
+        ExchangeBridge.RevitParameters.PAR_Debug = False
         ProgressContext.SetText(LocalizedStrings.Update1())
-        RevitRobotBridge3.TransferAction("")
+        ExchangeBridge.TransferAction("")
         ' CreatedUI stays True if the update threw. Epilog receives it along with message and the
         ' current Failed result.
         CreatedUI = False
       Catch ex As Exception
         message = LocalizedStrings.GP()
-        RevitRobotBridge3.Logger.Log(REXLogger.Level.lvERROR, message, ex)
+        ExchangeBridge.Logger.Log(REXLogger.Level.lvERROR, message, ex)
       End Try
       Execute1 = Epilog(CreatedUI, message, Execute1)
     End Function
@@ -182,7 +182,7 @@ Namespace REX.DRevit2Robot
       app = commandData.Application.Application
 
       Dim FileName As String
-      FileName = RevitRobotBridge3.ReportLog
+      FileName = ExchangeBridge.ReportLog
 
       ' Only whitespace-free text counts as a name. Otherwise the open prompt is shown.
       If Trim(FileName) = "" Then ' indien nie in die config gestaan het nie
@@ -194,27 +194,27 @@ Namespace REX.DRevit2Robot
         If FileChecks.FilePathHelper.FileExists(FileName) Then
           Dim CreatedUI As Boolean = True
           Try
-            RevitRobotBridge3.CaptureSelection()
+            ExchangeBridge.CaptureSelection()
             SectionsCommon.SectionsInit()
             ProgressContext.Open()
             SectionLoader.ResetModalDialogs()
             ProgressContext.SetTitle(LocalizedStrings.Update())
-            RevitRobotBridge3.RevitParameters.PAR_Debug = False
+            ExchangeBridge.RevitParameters.PAR_Debug = False
             ProgressContext.SetText(LocalizedStrings.UpdateFile())
-            RevitRobotBridge3.TransferAction(FileName)
+            ExchangeBridge.TransferAction(FileName)
             CreatedUI = False
           Catch ex As Exception
             message = LocalizedStrings.GP()
-            RevitRobotBridge3.Logger.Log(REXLogger.Level.lvERROR, message, ex)
+            ExchangeBridge.Logger.Log(REXLogger.Level.lvERROR, message, ex)
           End Try
           Execute = Epilog(CreatedUI, message, Execute)
         Else
-          If RevitRobotBridge3.Journal.UserInteraction() Then
+          If ExchangeBridge.Journal.UserInteraction() Then
             MsgBox(LocalizedStrings.FileNotExist(), MsgBoxStyle.Exclamation, LocalizedStrings.Title())
           End If
         End If
       Else
-        If RevitRobotBridge3.Journal.UserInteraction() Then
+        If ExchangeBridge.Journal.UserInteraction() Then
           MsgBox(LocalizedStrings.FileNotSelected(), MsgBoxStyle.Exclamation, LocalizedStrings.Title())
         End If
       End If

@@ -4,7 +4,7 @@ Option Explicit On
 
 Imports Autodesk.Revit.DB
 Imports RevitSections
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 
 Namespace REX.DRevit2Robot
 Partial Public Module SectionsCommon
@@ -33,7 +33,7 @@ Partial Public Module SectionsCommon
         vFamilySymbolId(nFamilySymbol - 1) = symbol.Id
         vFamilySymbolCategory(nFamilySymbol - 1) = categoryName
         vFamilySymbolCategoryId(nFamilySymbol - 1) = categoryId
-        RevitRobotBridge3.Statistics.nFamilySymbols += 1
+        ExchangeBridge.Statistics.nFamilySymbols += 1
     End Sub
 
     ''' <summary>

@@ -8,7 +8,7 @@ Imports App.Constants
 Imports RevitSections
 Imports Localization
 Imports ProgressState
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 
 Namespace REX.DRevit2Robot
 Partial Public Module SectionsCommon
@@ -283,7 +283,7 @@ Partial Public Module SectionsCommon
                     Call ProgressContext.SetStatusLabel(LocalizedStrings.UpdateAfterLoadingFamily() & ". " & LocalizedStrings.Element() & " " & Trim(Format(m_nElemsUpdated, "")) & "/" & Trim(Format(m_nElemsToUpdate, "")))
                 End If
             Else
-                If (RevitRobotBridge3.ExportBarByNumber(vElemNum(pos), symbol)) Then
+                If (ExchangeBridge.ExportBarByNumber(vElemNum(pos), symbol)) Then
                     vSecLoaded(pos) = True
                     TryToLoadFamilySymbol = True
                     m_nElemsUpdated += 1
@@ -314,7 +314,7 @@ Partial Public Module SectionsCommon
                                 Call ProgressContext.SetStatusLabel(LocalizedStrings.UpdateAfterLoadingFamily() & ". " & LocalizedStrings.Element() & " " & Trim(Format(m_nElemsUpdated, "")) & "/" & Trim(Format(m_nElemsToUpdate, "")))
                             End If
                         Else
-                            If (RevitRobotBridge3.ExportBarByNumber(vElemNum(anothPos), symbol)) Then
+                            If (ExchangeBridge.ExportBarByNumber(vElemNum(anothPos), symbol)) Then
                                 vSecLoaded(anothPos) = True
                                 TryToLoadFamilySymbol = True
                                 m_nElemsUpdated += 1
@@ -453,7 +453,7 @@ Partial Public Module SectionsCommon
         ' An empty path means the folder has not been looked up yet; GetLoadedLibraryPath fills it
         ' on first use.
         vFamilyLibraryPath(nFamily - 1) = ""
-        RevitRobotBridge3.Statistics.nFamilies += 1
+        ExchangeBridge.Statistics.nFamilies += 1
     End Sub
     Public Function FindFamilySymbols(ByVal name As String, ByVal CategoryIdValue As Long) As List(Of Integer)
         Dim ind As Integer
@@ -608,7 +608,7 @@ Partial Public Module SectionsCommon
         vFootingName(nFooting) = name
         vFootingId(nFooting) = Footing.Id
         nFooting += 1
-        RevitRobotBridge3.Statistics.nFootings += 1
+        ExchangeBridge.Statistics.nFootings += 1
     End Sub
     Public Function GetFootingId(ByVal footingName As String, ByRef symbolId As ElementId) As Boolean
         Dim ind As Integer
@@ -640,7 +640,7 @@ Partial Public Module SectionsCommon
         vWallTypeName(nWallType - 1) = name
         vWallTypeId(nWallType - 1) = WallType.Id
         vWallTypeThickness(nWallType - 1) = RevitFamilyUtils.GetWallTypeThickness(WallType) * ftPerMeter
-        RevitRobotBridge3.Statistics.nWallTypes += 1
+        ExchangeBridge.Statistics.nWallTypes += 1
     End Sub
     Public Sub AddContFootType(ByVal ContFootType As ContFootingType)
         Dim name As String
@@ -650,7 +650,7 @@ Partial Public Module SectionsCommon
         vContFootTypeName(nContFootType - 1) = name
         vContFootTypeId(nContFootType - 1) = ContFootType.Id
         ' Counted in the same nFootings statistic as AddFooting.
-        RevitRobotBridge3.Statistics.nFootings += 1
+        ExchangeBridge.Statistics.nFootings += 1
     End Sub
     Public Sub AddFloorType(ByVal FloorType As FloorType)
         Dim name As String
@@ -660,7 +660,7 @@ Partial Public Module SectionsCommon
         vFloorTypeName(nFloorType - 1) = name
         vFloorTypeId(nFloorType - 1) = FloorType.Id
         vFloorTypeThickness(nFloorType - 1) = RevitFamilyUtils.GetFloorTypeThickness(FloorType) * ftPerMeter
-        RevitRobotBridge3.Statistics.nFloorTypes += 1
+        ExchangeBridge.Statistics.nFloorTypes += 1
     End Sub
     ''' <summary>
     ''' Compares without regard to case. An entry whose id no longer resolves to an element is
@@ -876,7 +876,7 @@ Partial Public Module SectionsCommon
     ''' </summary>
     Friend Sub SetSectionDimension(ByVal symbol As FamilySymbol, ByVal dimName As String, ByVal dimValue As Double)
         Dim param As Parameter
-        param = RevitRobotBridge3.RevitParameters.GetParameterBySectionDim(symbol, dimName)
+        param = ExchangeBridge.RevitParameters.GetParameterBySectionDim(symbol, dimName)
         If (Not param Is Nothing) Then
             If (Not param.IsReadOnly) Then
                 param.[Set](dimValue)

@@ -36,78 +36,78 @@ Public Class SendOptions
 
     Private Sub Send2Form()
         ' Reloads both option sets from the saved parameters so the form shows the stored values.
-        Call RevitRobotBridge2.RevitRobotBridge3.SendOptions.FromParams()
-        Call RevitRobotBridge2.RevitRobotBridge3.CommonOptions.FromParams()
+        Call RevitRobotExchange.ExchangeBridge.SendOptions.FromParams()
+        Call RevitRobotExchange.ExchangeBridge.CommonOptions.FromParams()
 
-        CheckBoxCorrection.Checked = RevitRobotBridge2.RevitRobotBridge3.SendOptions.Correction
+        CheckBoxCorrection.Checked = RevitRobotExchange.ExchangeBridge.SendOptions.Correction
 
         ' Each radio button is set from its own test, so a stored value matching none of them
         ' leaves the whole group unchecked.
-        If RevitRobotBridge2.RevitRobotBridge3.SendOptions.Selection = clSendOptions.SelectionEnum.CurrentSelection Then
+        If RevitRobotExchange.ExchangeBridge.SendOptions.Selection = clSendOptions.SelectionEnum.CurrentSelection Then
             RadioButtonSelCurrent.Checked = True
         Else
             RadioButtonSelCurrent.Checked = False
         End If
 
-        If RevitRobotBridge2.RevitRobotBridge3.SendOptions.Selection = clSendOptions.SelectionEnum.EntireProject Then
+        If RevitRobotExchange.ExchangeBridge.SendOptions.Selection = clSendOptions.SelectionEnum.EntireProject Then
             RadioButtonSelEntire.Checked = True
         Else
             RadioButtonSelEntire.Checked = False
         End If
 
-        If RevitRobotBridge2.RevitRobotBridge3.SendOptions.Materials = clSendOptions.MaterialsEnum.MaterialsCreate Then
+        If RevitRobotExchange.ExchangeBridge.SendOptions.Materials = clSendOptions.MaterialsEnum.MaterialsCreate Then
             RadioButtonMaterialsCreate.Checked = True
         Else
             RadioButtonMaterialsCreate.Checked = False
         End If
 
-        If RevitRobotBridge2.RevitRobotBridge3.SendOptions.Materials = clSendOptions.MaterialsEnum.MaterialsDefault Then
+        If RevitRobotExchange.ExchangeBridge.SendOptions.Materials = clSendOptions.MaterialsEnum.MaterialsDefault Then
             RadioButtonMaterialsDefault.Checked = True
         Else
             RadioButtonMaterialsDefault.Checked = False
         End If
 
-        If RevitRobotBridge2.RevitRobotBridge3.SendOptions.Materials = clSendOptions.MaterialsEnum.MaterialsMatch Then
+        If RevitRobotExchange.ExchangeBridge.SendOptions.Materials = clSendOptions.MaterialsEnum.MaterialsMatch Then
             RadioButtonMaterialsMatch.Checked = True
         Else
             RadioButtonMaterialsMatch.Checked = False
         End If
 
-        If RevitRobotBridge2.RevitRobotBridge3.SendOptions.Releases = clSendOptions.ReleasesEnum.ReleasesUseRevit Then
+        If RevitRobotExchange.ExchangeBridge.SendOptions.Releases = clSendOptions.ReleasesEnum.ReleasesUseRevit Then
             RadioButtonReleasesUse.Checked = True
         Else
             RadioButtonReleasesUse.Checked = False
         End If
 
-        If RevitRobotBridge2.RevitRobotBridge3.SendOptions.Releases = clSendOptions.ReleasesEnum.ReleasesDontUse Then
+        If RevitRobotExchange.ExchangeBridge.SendOptions.Releases = clSendOptions.ReleasesEnum.ReleasesDontUse Then
             RadioButtonReleasesDontUse.Checked = True
         Else
             RadioButtonReleasesDontUse.Checked = False
         End If
 
-        CheckBoxReleasesConvert.Checked = RevitRobotBridge2.RevitRobotBridge3.SendOptions.ReleasesConvert
+        CheckBoxReleasesConvert.Checked = RevitRobotExchange.ExchangeBridge.SendOptions.ReleasesConvert
 
-        CheckBoxOffsets.Checked = RevitRobotBridge2.RevitRobotBridge3.SendOptions.Offsets
-        Me.CheckBoxViews.Checked = RevitRobotBridge2.RevitRobotBridge3.SendOptions.Views
+        CheckBoxOffsets.Checked = RevitRobotExchange.ExchangeBridge.SendOptions.Offsets
+        Me.CheckBoxViews.Checked = RevitRobotExchange.ExchangeBridge.SendOptions.Views
 
-        CheckBoxReinforcement.Checked = RevitRobotBridge2.RevitRobotBridge3.CommonOptions.Reinforcement
+        CheckBoxReinforcement.Checked = RevitRobotExchange.ExchangeBridge.CommonOptions.Reinforcement
 
-        CheckBoxConnections.Checked = RevitRobotBridge2.RevitRobotBridge3.CommonOptions.Connections
+        CheckBoxConnections.Checked = RevitRobotExchange.ExchangeBridge.CommonOptions.Connections
 
         ' With no load cases, the stored case is forced to 0 and the dead case choice is disabled,
         ' so Form2Send leaves this 0 in place.
         If ComboBoxCases.Items.Count <= 0 Then
-            RevitRobotBridge2.RevitRobotBridge3.SendOptions.DeadLoadCase = 0
+            RevitRobotExchange.ExchangeBridge.SendOptions.DeadLoadCase = 0
             RadioButtonDeadCase.Enabled = False
         End If
 
         ' DeadLoadCase is 1-based and 0 means none. For example, 3 selects index 2, and a value
         ' above the item count falls back to the first item.
-        If RevitRobotBridge2.RevitRobotBridge3.SendOptions.DeadLoadCase > 0 Then
-            If RevitRobotBridge2.RevitRobotBridge3.SendOptions.DeadLoadCase <= ComboBoxCases.Items.Count Then
+        If RevitRobotExchange.ExchangeBridge.SendOptions.DeadLoadCase > 0 Then
+            If RevitRobotExchange.ExchangeBridge.SendOptions.DeadLoadCase <= ComboBoxCases.Items.Count Then
                 ' Setting SelectedIndex also fires ComboBoxCases_SelectedIndexChanged, which
                 ' checks the dead case button as well.
-                ComboBoxCases.SelectedIndex = RevitRobotBridge2.RevitRobotBridge3.SendOptions.DeadLoadCase - 1
+                ComboBoxCases.SelectedIndex = RevitRobotExchange.ExchangeBridge.SendOptions.DeadLoadCase - 1
             Else
                 ComboBoxCases.SelectedIndex = 0
             End If
@@ -118,19 +118,19 @@ Public Class SendOptions
             RadioButtonDeadCase.Checked = False
         End If
 
-        If RevitRobotBridge2.RevitRobotBridge3.SendOptions.CurtainWalls = clSendOptions.CurtainWallsEnum.Detailed Then
+        If RevitRobotExchange.ExchangeBridge.SendOptions.CurtainWalls = clSendOptions.CurtainWallsEnum.Detailed Then
             RadioButtonCurtainWallDetailed.Checked = True
         Else
             RadioButtonCurtainWallDetailed.Checked = False
         End If
 
-        If RevitRobotBridge2.RevitRobotBridge3.SendOptions.CurtainWalls = clSendOptions.CurtainWallsEnum.Simplified Then
+        If RevitRobotExchange.ExchangeBridge.SendOptions.CurtainWalls = clSendOptions.CurtainWallsEnum.Simplified Then
             RadioButtonCurtainWallSimplified.Checked = True
         Else
             RadioButtonCurtainWallSimplified.Checked = False
         End If
 
-        If RevitRobotBridge2.RevitRobotBridge3.SendOptions.CurtainWalls = clSendOptions.CurtainWallsEnum.Mixed Then
+        If RevitRobotExchange.ExchangeBridge.SendOptions.CurtainWalls = clSendOptions.CurtainWallsEnum.Mixed Then
             RadioButtonCurtainWallMixed.Checked = True
         Else
             RadioButtonCurtainWallMixed.Checked = False
@@ -141,46 +141,46 @@ Public Class SendOptions
     Private Sub Form2Send()
         ' Every value guarded by Enabled keeps its stored value while its control is disabled.
         If CheckBoxCorrection.Enabled Then
-            RevitRobotBridge2.RevitRobotBridge3.SendOptions.Correction = CheckBoxCorrection.Checked
+            RevitRobotExchange.ExchangeBridge.SendOptions.Correction = CheckBoxCorrection.Checked
         End If
 
         If RadioButtonSelCurrent.Enabled Then
             If RadioButtonSelCurrent.Checked Then
-                RevitRobotBridge2.RevitRobotBridge3.SendOptions.Selection = clSendOptions.SelectionEnum.CurrentSelection
+                RevitRobotExchange.ExchangeBridge.SendOptions.Selection = clSendOptions.SelectionEnum.CurrentSelection
             Else
                 ' Any state other than the current selection is saved as the entire project.
-                RevitRobotBridge2.RevitRobotBridge3.SendOptions.Selection = clSendOptions.SelectionEnum.EntireProject
+                RevitRobotExchange.ExchangeBridge.SendOptions.Selection = clSendOptions.SelectionEnum.EntireProject
             End If
         End If
 
         If RadioButtonMaterialsCreate.Enabled Then
             If RadioButtonMaterialsCreate.Checked Then
-                RevitRobotBridge2.RevitRobotBridge3.SendOptions.Materials = clSendOptions.MaterialsEnum.MaterialsCreate
+                RevitRobotExchange.ExchangeBridge.SendOptions.Materials = clSendOptions.MaterialsEnum.MaterialsCreate
             ElseIf RadioButtonMaterialsDefault.Checked Then
-                RevitRobotBridge2.RevitRobotBridge3.SendOptions.Materials = clSendOptions.MaterialsEnum.MaterialsDefault
+                RevitRobotExchange.ExchangeBridge.SendOptions.Materials = clSendOptions.MaterialsEnum.MaterialsDefault
             Else
-                RevitRobotBridge2.RevitRobotBridge3.SendOptions.Materials = clSendOptions.MaterialsEnum.MaterialsMatch
+                RevitRobotExchange.ExchangeBridge.SendOptions.Materials = clSendOptions.MaterialsEnum.MaterialsMatch
             End If
         End If
 
         If RadioButtonReleasesUse.Enabled Then
             If RadioButtonReleasesUse.Checked Then
-                RevitRobotBridge2.RevitRobotBridge3.SendOptions.Releases = clSendOptions.ReleasesEnum.ReleasesUseRevit
+                RevitRobotExchange.ExchangeBridge.SendOptions.Releases = clSendOptions.ReleasesEnum.ReleasesUseRevit
             Else
-                RevitRobotBridge2.RevitRobotBridge3.SendOptions.Releases = clSendOptions.ReleasesEnum.ReleasesDontUse
+                RevitRobotExchange.ExchangeBridge.SendOptions.Releases = clSendOptions.ReleasesEnum.ReleasesDontUse
             End If
         End If
 
         If CheckBoxReleasesConvert.Enabled Then
-            RevitRobotBridge2.RevitRobotBridge3.SendOptions.ReleasesConvert = CheckBoxReleasesConvert.Checked
+            RevitRobotExchange.ExchangeBridge.SendOptions.ReleasesConvert = CheckBoxReleasesConvert.Checked
         End If
 
-        RevitRobotBridge2.RevitRobotBridge3.SendOptions.Offsets = CheckBoxOffsets.Checked
-        RevitRobotBridge2.RevitRobotBridge3.SendOptions.Views = CheckBoxViews.Checked
+        RevitRobotExchange.ExchangeBridge.SendOptions.Offsets = CheckBoxOffsets.Checked
+        RevitRobotExchange.ExchangeBridge.SendOptions.Views = CheckBoxViews.Checked
 
-        RevitRobotBridge2.RevitRobotBridge3.CommonOptions.Reinforcement = CheckBoxReinforcement.Checked
+        RevitRobotExchange.ExchangeBridge.CommonOptions.Reinforcement = CheckBoxReinforcement.Checked
 
-        RevitRobotBridge2.RevitRobotBridge3.CommonOptions.Connections = CheckBoxConnections.Checked
+        RevitRobotExchange.ExchangeBridge.CommonOptions.Connections = CheckBoxConnections.Checked
 
         ' Disabled only when the case list is empty, so DeadLoadCase stays at the 0 set by
         ' Send2Form.
@@ -188,25 +188,25 @@ Public Class SendOptions
             If RadioButtonDeadCase.Checked Then
                 ' Index 0 is stored as case 1. With no item selected, SelectedIndex is -1 and this
                 ' stores 0, the same as no case.
-                RevitRobotBridge2.RevitRobotBridge3.SendOptions.DeadLoadCase = ComboBoxCases.SelectedIndex + 1
+                RevitRobotExchange.ExchangeBridge.SendOptions.DeadLoadCase = ComboBoxCases.SelectedIndex + 1
             Else
-                RevitRobotBridge2.RevitRobotBridge3.SendOptions.DeadLoadCase = 0
+                RevitRobotExchange.ExchangeBridge.SendOptions.DeadLoadCase = 0
             End If
         End If
 
         ' This group has no Enabled guard. Simplified is stored when neither other button is
         ' checked.
         If RadioButtonCurtainWallMixed.Checked Then
-            RevitRobotBridge2.RevitRobotBridge3.SendOptions.CurtainWalls = clSendOptions.CurtainWallsEnum.Mixed
+            RevitRobotExchange.ExchangeBridge.SendOptions.CurtainWalls = clSendOptions.CurtainWallsEnum.Mixed
         ElseIf RadioButtonCurtainWallDetailed.Checked Then
-            RevitRobotBridge2.RevitRobotBridge3.SendOptions.CurtainWalls = clSendOptions.CurtainWallsEnum.Detailed
+            RevitRobotExchange.ExchangeBridge.SendOptions.CurtainWalls = clSendOptions.CurtainWallsEnum.Detailed
         Else
-            RevitRobotBridge2.RevitRobotBridge3.SendOptions.CurtainWalls = clSendOptions.CurtainWallsEnum.Simplified
+            RevitRobotExchange.ExchangeBridge.SendOptions.CurtainWalls = clSendOptions.CurtainWallsEnum.Simplified
         End If
 
         ' Writes both option sets back to the parameters. Cancel skips this, so nothing is saved.
-        Call RevitRobotBridge2.RevitRobotBridge3.SendOptions.ToParams()
-        Call RevitRobotBridge2.RevitRobotBridge3.CommonOptions.ToParams()
+        Call RevitRobotExchange.ExchangeBridge.SendOptions.ToParams()
+        Call RevitRobotExchange.ExchangeBridge.CommonOptions.ToParams()
 
     End Sub
 

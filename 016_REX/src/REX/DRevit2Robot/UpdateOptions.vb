@@ -1,4 +1,4 @@
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports SharedUtilities
 
 Namespace REX.DRevit2Robot
@@ -40,9 +40,9 @@ Public Class UpdateOptions
     Private Sub NastavujDataDoVzhledu()
         ' Reload saved params first so the dialog shows persisted values, not stale in-memory
         ' ones.
-        RevitRobotBridge3.UpdateOptions.FromParams()
-        RevitRobotBridge3.CommonOptions.FromParams()
-        Dim sel As clUpdateOptions.SelectionEnum = RevitRobotBridge3.UpdateOptions.Selection
+        ExchangeBridge.UpdateOptions.FromParams()
+        ExchangeBridge.CommonOptions.FromParams()
+        Dim sel As clUpdateOptions.SelectionEnum = ExchangeBridge.UpdateOptions.Selection
         ' A saved selection whose radio button is disabled falls back to the entire project.
         If Not RadioButtonSelCurrentRevit.Enabled And sel = clUpdateOptions.SelectionEnum.CurrentRevitSelection Then
             sel = clUpdateOptions.SelectionEnum.EntireProject
@@ -57,12 +57,12 @@ Public Class UpdateOptions
         Else
             RadioButtonSelEntire.Checked = True
         End If
-        CheckBoxShowModified.Checked = RevitRobotBridge3.UpdateOptions.ShowModified
+        CheckBoxShowModified.Checked = ExchangeBridge.UpdateOptions.ShowModified
 
-        CheckBoxReactions.Checked = RevitRobotBridge3.UpdateOptions.Reactions
-        CheckBoxReinforcement.Checked = RevitRobotBridge3.CommonOptions.Reinforcement
-        CheckBoxTheoreticalReinforcement.Checked = RevitRobotBridge3.UpdateOptions.TheoreticalReinforcement
-        CheckBoxConnections.Checked = RevitRobotBridge3.CommonOptions.Connections
+        CheckBoxReactions.Checked = ExchangeBridge.UpdateOptions.Reactions
+        CheckBoxReinforcement.Checked = ExchangeBridge.CommonOptions.Reinforcement
+        CheckBoxTheoreticalReinforcement.Checked = ExchangeBridge.UpdateOptions.TheoreticalReinforcement
+        CheckBoxConnections.Checked = ExchangeBridge.CommonOptions.Connections
         CheckBoxReactions.Enabled = ResultsEnabled
         CheckBoxTheoreticalReinforcement.Enabled = ResultsEnabled
     End Sub
@@ -70,22 +70,22 @@ Public Class UpdateOptions
     Private Sub VlozDataDoParam()
         ' Any state with neither selection radio checked is stored as the entire project.
         If RadioButtonSelCurrentRobot.Checked = True Then
-            RevitRobotBridge3.UpdateOptions.Selection = clUpdateOptions.SelectionEnum.CurrentRobotSelection
+            ExchangeBridge.UpdateOptions.Selection = clUpdateOptions.SelectionEnum.CurrentRobotSelection
         ElseIf RadioButtonSelCurrentRevit.Checked = True Then
-            RevitRobotBridge3.UpdateOptions.Selection = clUpdateOptions.SelectionEnum.CurrentRevitSelection
+            ExchangeBridge.UpdateOptions.Selection = clUpdateOptions.SelectionEnum.CurrentRevitSelection
         Else
-            RevitRobotBridge3.UpdateOptions.Selection = clUpdateOptions.SelectionEnum.EntireProject
+            ExchangeBridge.UpdateOptions.Selection = clUpdateOptions.SelectionEnum.EntireProject
         End If
-        RevitRobotBridge3.UpdateOptions.ShowModified = CheckBoxShowModified.Checked
+        ExchangeBridge.UpdateOptions.ShowModified = CheckBoxShowModified.Checked
         ' Disabling a check box keeps its Checked value, so that value is still saved.
-        RevitRobotBridge3.UpdateOptions.Reactions = CheckBoxReactions.Checked
-        RevitRobotBridge3.CommonOptions.Reinforcement = CheckBoxReinforcement.Checked
-        RevitRobotBridge3.UpdateOptions.TheoreticalReinforcement = CheckBoxTheoreticalReinforcement.Checked
-        RevitRobotBridge3.CommonOptions.Connections = CheckBoxConnections.Checked
+        ExchangeBridge.UpdateOptions.Reactions = CheckBoxReactions.Checked
+        ExchangeBridge.CommonOptions.Reinforcement = CheckBoxReinforcement.Checked
+        ExchangeBridge.UpdateOptions.TheoreticalReinforcement = CheckBoxTheoreticalReinforcement.Checked
+        ExchangeBridge.CommonOptions.Connections = CheckBoxConnections.Checked
 
         ' Reinforcement and Connections live in CommonOptions, so both sets are written back.
-        RevitRobotBridge3.UpdateOptions.ToParams()
-        RevitRobotBridge3.CommonOptions.ToParams()
+        ExchangeBridge.UpdateOptions.ToParams()
+        ExchangeBridge.CommonOptions.ToParams()
     End Sub
 
     Private Sub LinkLabelAbout_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabelAbout.LinkClicked

@@ -56,7 +56,7 @@ Public Class AddSectionDatabase
     ''' position. Entries whose database is Nothing get no row.
     ''' </summary>
     Private Sub InitProjectPreferencesActiveDatabases(ByRef datagridview As DataGridView, Optional Backup As Boolean = False)
-        Dim NbSecActives As Integer = RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.SectionsActive.Count
+        Dim NbSecActives As Integer = RevitRobotExchange.ExchangeBridge.ProjectPreferences.SectionsActive.Count
         Dim iSec As Integer
         Dim VarDatabase As RobotOM.RobotSectionDatabase
         Dim DBRevitInternalName As String
@@ -72,7 +72,7 @@ Public Class AddSectionDatabase
         datagridview.Rows.Clear()
 
         For iSec = 1 To NbSecActives
-            VarDatabase = RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.SectionsActive.GetDatabase(iSec)
+            VarDatabase = RevitRobotExchange.ExchangeBridge.ProjectPreferences.SectionsActive.GetDatabase(iSec)
             DBRevitInternalName = ""
             If VarDatabase IsNot Nothing Then
                 DBRevitInternalName += VarDatabase.FullName
@@ -212,10 +212,10 @@ Public Class AddSectionDatabase
 
         SelIndex = GetSelectedDBActiveRow()
         If Not SelIndex < 0 Then
-            If RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.SectionsActive.Count > 0 Then
+            If RevitRobotExchange.ExchangeBridge.ProjectPreferences.SectionsActive.Count > 0 Then
                 ' SelIndex + 1 converts the 0-based grid row to the 1-based list index used by
                 ' SectionsActive.
-                RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.SectionsActive.Remove(SelIndex + 1)
+                RevitRobotExchange.ExchangeBridge.ProjectPreferences.SectionsActive.Remove(SelIndex + 1)
                 InitProjectPreferencesActiveDatabases(DataGridViewDBActive)
                 SetSelectedDBActive(DataGridViewDBActive.Rows.Count - 1)
                 ' After removal the same index is selected if it still exists, otherwise the one
@@ -234,12 +234,12 @@ Public Class AddSectionDatabase
         Dim SelecDBComboBox As String = ComboBoxDBAvailable.Text
         Dim res As Integer
 
-        res = RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.SectionsActive.Find(SelecDBComboBox)
+        res = RevitRobotExchange.ExchangeBridge.ProjectPreferences.SectionsActive.Find(SelecDBComboBox)
         ' A name is added only when Find returns 0 or less (not in the list) or the list is empty.
         ' It is then moved to position 1, so the newest entry is always first.
-        If (res <= 0) Or RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.SectionsActive.Count = 0 Then     'not found or no selected adding at the beginning
-            RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.SectionsActive.Add(SelecDBComboBox)
-            res = RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.SectionsActive.Find(SelecDBComboBox)
+        If (res <= 0) Or RevitRobotExchange.ExchangeBridge.ProjectPreferences.SectionsActive.Count = 0 Then     'not found or no selected adding at the beginning
+            RevitRobotExchange.ExchangeBridge.ProjectPreferences.SectionsActive.Add(SelecDBComboBox)
+            res = RevitRobotExchange.ExchangeBridge.ProjectPreferences.SectionsActive.Find(SelecDBComboBox)
             If res > 1 Then                                             'ReOrder if SectionsActive > 1
                 RobotSectionTools.SectionListHelper.MoveSectionToStart(res)
             End If
@@ -255,11 +255,11 @@ Public Class AddSectionDatabase
     Private Sub ComboBoxDBAvailable_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBoxDBAvailable.SelectedIndexChanged
         Dim SectionFoundIndex As Integer
 
-        SectionFoundIndex = RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.SectionsFound.Find(ComboBoxDBAvailable.Text)
+        SectionFoundIndex = RevitRobotExchange.ExchangeBridge.ProjectPreferences.SectionsFound.Find(ComboBoxDBAvailable.Text)
         ' If the name is not in SectionsFound, the text box keeps its previous content.
         If SectionFoundIndex > 0 Then
             Dim RevitDisplayName As String = ""
-            Dim Database As RobotOM.RobotSectionDatabase = RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.SectionsFound.GetDatabase(SectionFoundIndex)
+            Dim Database As RobotOM.RobotSectionDatabase = RevitRobotExchange.ExchangeBridge.ProjectPreferences.SectionsFound.GetDatabase(SectionFoundIndex)
             RevitDisplayName = Database.FullName
             If RobotVersionChecks.RobotVersionCache.IsVersion19Point3OrLaterCached() Then
                 RevitDisplayName += " (" & Database.Description & ")"
@@ -299,18 +299,18 @@ Public Class AddSectionDatabase
     ''' unchanged. Names are then added back in backup row order.
     ''' </summary>
     Private Sub ReorderProjectPreferencesActiveDatabases()
-        Dim NbSecActives As Integer = RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.SectionsActive.Count
+        Dim NbSecActives As Integer = RevitRobotExchange.ExchangeBridge.ProjectPreferences.SectionsActive.Count
         Dim DBRevitInternalName As String
         Dim iSec As Integer
         Dim i As Integer
 
         For i = NbSecActives To 1 Step -1
-            RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.SectionsActive.Remove(i)
+            RevitRobotExchange.ExchangeBridge.ProjectPreferences.SectionsActive.Remove(i)
         Next i
 
         For iSec = 0 To DataGridViewDBActiveBackup.Rows.Count - 1
             DBRevitInternalName = CStr(DataGridViewDBActiveBackup.Rows(iSec).Cells("ColumnDBNameBackup").Value)
-            RevitRobotBridge2.RevitRobotBridge3.ProjectPreferences.SectionsActive.Add(DBRevitInternalName)
+            RevitRobotExchange.ExchangeBridge.ProjectPreferences.SectionsActive.Add(DBRevitInternalName)
         Next
     End Sub
 

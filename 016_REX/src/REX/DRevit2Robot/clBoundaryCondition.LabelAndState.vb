@@ -35,7 +35,7 @@ Partial Public Class clBoundaryCondition
     ''' Writes a state into the element's built-in parameter.
     ''' </summary>
     Public Sub SetStateParameter(ByVal parEnum As BuiltInParameter, ByVal stateValue As Integer)
-        SetStateParameter(RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(RevitSections.SectionLoader.GetElement(RevitElemId), parEnum), stateValue)
+        SetStateParameter(RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(RevitSections.SectionLoader.GetElement(RevitElemId), parEnum), stateValue)
     End Sub
 
 End Class

@@ -101,43 +101,43 @@ Partial Public Class clBoundaryCondition
         RobotUserNumber = RM_UserNumber
         RobotUniqueId = RM_UniqueId
 
-        Dim myParameter As Parameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(Elem, "RMNode_Labels")
+        Dim myParameter As Parameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(Elem, "RMNode_Labels")
         If Not (myParameter Is Nothing) Then
             Name = myParameter.AsString
         End If
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_CONDITIONS_TYPE)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_CONDITIONS_TYPE)
         If Not (myParameter Is Nothing) Then
             [Type] = myParameter.AsInteger
         End If
 
         clTransform.Instance.PointRST2RSA(Elem.Point.X, Elem.Point.Y, Elem.Point.Z, X, Y, Z)
 
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_PARAM_PRESET)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_PARAM_PRESET)
         If Not (myParameter Is Nothing) Then
             State = myParameter.AsInteger
         End If
 
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_DIRECTION_X)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_DIRECTION_X)
         If Not (myParameter Is Nothing) Then
             UXState = myParameter.AsInteger
         End If
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_DIRECTION_Y)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_DIRECTION_Y)
         If Not (myParameter Is Nothing) Then
             UYState = myParameter.AsInteger
         End If
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_DIRECTION_Z)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_DIRECTION_Z)
         If Not (myParameter Is Nothing) Then
             UZState = myParameter.AsInteger
         End If
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_DIRECTION_ROT_X)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_DIRECTION_ROT_X)
         If Not (myParameter Is Nothing) Then
             RXState = myParameter.AsInteger
         End If
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_DIRECTION_ROT_Y)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_DIRECTION_ROT_Y)
         If Not (myParameter Is Nothing) Then
             RYState = myParameter.AsInteger
         End If
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_DIRECTION_ROT_Z)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_DIRECTION_ROT_Z)
         If Not (myParameter Is Nothing) Then
             RZState = myParameter.AsInteger
         End If
@@ -152,65 +152,65 @@ Partial Public Class clBoundaryCondition
         RY = 0.0
         RZ = 0.0
 
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_AREA_RESTRAINT_X)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_AREA_RESTRAINT_X)
         If Not (myParameter Is Nothing) Then
             ' Area stiffness is divided by 0.09290304, which is 0.3048 squared, so 1.0 becomes
             ' about 10.764.
             UX = myParameter.AsDouble / 0.09290304
         End If
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_AREA_RESTRAINT_Y)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_AREA_RESTRAINT_Y)
         If Not (myParameter Is Nothing) Then
             UY = myParameter.AsDouble / 0.09290304
         End If
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_AREA_RESTRAINT_Z)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_AREA_RESTRAINT_Z)
         If Not (myParameter Is Nothing) Then
             UZ = myParameter.AsDouble / 0.09290304
         End If
 
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_LINEAR_RESTRAINT_X)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_LINEAR_RESTRAINT_X)
         If Not (myParameter Is Nothing) Then
             ' Divided by 0.3048, so 1.0 becomes about 3.281. This group reads only RX as a
             ' rotational value; RY and RZ keep 0 from it.
             UX = myParameter.AsDouble / 0.3048
         End If
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_LINEAR_RESTRAINT_Y)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_LINEAR_RESTRAINT_Y)
         If Not (myParameter Is Nothing) Then
             UY = myParameter.AsDouble / 0.3048
         End If
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_LINEAR_RESTRAINT_Z)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_LINEAR_RESTRAINT_Z)
         If Not (myParameter Is Nothing) Then
             UZ = myParameter.AsDouble / 0.3048
         End If
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_LINEAR_RESTRAINT_ROT_X)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_LINEAR_RESTRAINT_ROT_X)
         If Not (myParameter Is Nothing) Then
             ' Multiplied by 0.3048 and converted from radians to degrees, so 1.0 becomes about
             ' 17.46.
             RX = myParameter.AsDouble * 0.3048 * 180.0 / 3.141592653589793
         End If
 
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_RESTRAINT_X)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_RESTRAINT_X)
         If Not (myParameter Is Nothing) Then
             ' Point translational stiffness is taken without conversion.
             UX = myParameter.AsDouble
         End If
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_RESTRAINT_Y)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_RESTRAINT_Y)
         If Not (myParameter Is Nothing) Then
             UY = myParameter.AsDouble
         End If
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_RESTRAINT_Z)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_RESTRAINT_Z)
         If Not (myParameter Is Nothing) Then
             UZ = myParameter.AsDouble
         End If
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_RESTRAINT_ROT_X)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_RESTRAINT_ROT_X)
         If Not (myParameter Is Nothing) Then
             ' Multiplied by 0.3048 squared and by 180/pi, so 1.0 becomes about 5.323.
             RX = myParameter.AsDouble * 0.3048 * 0.3048 * 180.0 / 3.141592653589793
         End If
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_RESTRAINT_ROT_Y)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_RESTRAINT_ROT_Y)
         If Not (myParameter Is Nothing) Then
             RY = myParameter.AsDouble * 0.3048 * 0.3048 * 180.0 / 3.141592653589793
         End If
-        myParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_RESTRAINT_ROT_Z)
+        myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_RESTRAINT_ROT_Z)
         If Not (myParameter Is Nothing) Then
             RZ = myParameter.AsDouble * 0.3048 * 0.3048 * 180.0 / 3.141592653589793
         End If

@@ -215,7 +215,7 @@ Public Class clChangesCollector
             ' this order so the column never gets sloped end points while still marked vertical.
             If Change.CMPType = clChangeItem.CMPTypes.CMPColumn2Slanted Then
                 Dim mColumn As FamilyInstance = FamInstWrapper
-                Dim mParam0 As Parameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(FamInstWrapper, "Column Style")
+                Dim mParam0 As Parameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(FamInstWrapper, "Column Style")
                 ' The style changes only if the parameter exists and stores an integer. Otherwise
                 ' the move still happens with the old style.
                 If Not mParam0 Is Nothing Then
@@ -242,7 +242,7 @@ Public Class clChangesCollector
 
             If Change.CMPType = clChangeItem.CMPTypes.CMPSlantedColumn2Vertical Then
                 Dim mColumn1 As FamilyInstance = FamInstWrapper
-                Dim mParam As Parameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(FamInstWrapper, "Column Style")
+                Dim mParam As Parameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(FamInstWrapper, "Column Style")
                 If Not mParam Is Nothing Then
                     If mParam.StorageType = StorageType.Integer Then
                         Dim mVal1 As Integer = mParam.AsInteger

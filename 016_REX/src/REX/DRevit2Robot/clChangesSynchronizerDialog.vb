@@ -2,7 +2,7 @@ Option Compare Text
 Imports RobotOM
 Imports REX.DRevit2Robot.clChangeItem
 Imports Localization
-Imports RevitRobotBridge2
+Imports RevitRobotExchange
 Imports SharedUtilities
 Imports RevitSections
 
@@ -54,7 +54,7 @@ Public Class clChangesSynchronizerDialog
         ' the grid until FromGrid stores them. Rows on other tabs were already stored when the tab
         ' changed.
         Me.FromGrid()
-        CopyChanges(dChangesCurrent, RevitRobotBridge3.ChangesCollector.dChanges)
+        CopyChanges(dChangesCurrent, ExchangeBridge.ChangesCollector.dChanges)
         Me.DialogResult = DialogResult.OK
         Me.Close()
     End Sub
@@ -86,7 +86,7 @@ Public Class clChangesSynchronizerDialog
         dChangesCurrent.Clear()
         ' The grid edits this working copy; the collector only receives the chosen actions when OK
         ' runs CopyChanges back.
-        CopyChanges(RevitRobotBridge3.ChangesCollector.dChanges, dChangesCurrent)
+        CopyChanges(ExchangeBridge.ChangesCollector.dChanges, dChangesCurrent)
 
         CSMenuHandlers.DataGridView.AllowUserToAddRows = False
         CSMenuHandlers.DataGridView.AllowUserToDeleteRows = False
@@ -498,7 +498,7 @@ Public Class clChangesSynchronizerDialog
         Dim ioRow, iRowsSelected As Integer
 
 
-        CurrentAnalyticalSelection = RevitRobotBridge3.RobotStructure.Selections.Get(CType(-2, IRobotObjectType))
+        CurrentAnalyticalSelection = ExchangeBridge.RobotStructure.Selections.Get(CType(-2, IRobotObjectType))
         If Not (CurrentAnalyticalSelection Is Nothing) Then
             iRowsSelected = CSMenuHandlers.DataGridView.SelectedRows.Count()
 
@@ -514,8 +514,8 @@ Public Class clChangesSynchronizerDialog
         End If
 
         ' Runs even when no selection object was returned.
-        Call RevitRobotBridge3.ShowSelection()
-        RevitRobotBridge3.RobotApp.Project.ViewMngr.GetView(1).Redraw(0)
+        Call ExchangeBridge.ShowSelection()
+        ExchangeBridge.RobotApp.Project.ViewMngr.GetView(1).Redraw(0)
     End Sub
 
     Private Sub LinkLabelHelp_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles LinkLabelHelp.LinkClicked

@@ -68,7 +68,7 @@ Public Class clOptions
         ' With no selected element every lookup is Nothing, so getters return defaults and setters
         ' do nothing.
         If Not RevitSections.SectionLoader.SelectedElement Is Nothing Then
-            Param = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(RevitSections.SectionLoader.SelectedElement, ParamName)
+            Param = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(RevitSections.SectionLoader.SelectedElement, ParamName)
         End If
     End Function
 
@@ -88,14 +88,14 @@ Public Class clOptions
     End Sub
     Public Sub SetJournal(ByVal PrefixName As String, ByVal ParamName As String, ByVal val As String)
         Dim archive As String
-        RevitRobotBridge2.RevitRobotBridge3.Journal.RetrieveJournalItem(PrefixName, archive)
+        RevitRobotExchange.ExchangeBridge.Journal.RetrieveJournalItem(PrefixName, archive)
         ' Appends to the existing entry, e.g. "UOptReinforcement|1|UOptConnections|0"; a name
         ' stored again is not replaced, and reading finds its first copy.
         If archive <> "" Then archive += "|"
         archive += ParamName
         archive += "|"
         archive += val
-        RevitRobotBridge2.RevitRobotBridge3.Journal.StoreJournalItem(PrefixName, archive)
+        RevitRobotExchange.ExchangeBridge.Journal.StoreJournalItem(PrefixName, archive)
     End Sub
 
     ' Get Journal()
@@ -133,7 +133,7 @@ Public Class clOptions
     Public Function GetTextFromJournal(ByVal PrefixName As String, ByVal ParamName As String, ByVal DefaultVal As String) As String
         GetTextFromJournal = DefaultVal
         Dim archive As String
-        RevitRobotBridge2.RevitRobotBridge3.Journal.RetrieveJournalItem(PrefixName, archive)
+        RevitRobotExchange.ExchangeBridge.Journal.RetrieveJournalItem(PrefixName, archive)
         Dim TextVal As String
         GetFromString(archive, ParamName, TextVal)
         ' An empty stored value counts as absent and yields the default.

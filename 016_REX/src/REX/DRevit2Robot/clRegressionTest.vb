@@ -87,8 +87,8 @@ Namespace REX.DRevit2Robot
         End Sub
 
         Private Sub UpdateRobotApplication()
-            If Not RevitRobotBridge2.RevitRobotBridge3.RobotApp Is Nothing Then
-                RevitRobotBridge2.RevitRobotBridge3.RobotApp.Project.CalcEngine.GenerateModel()
+            If Not RevitRobotExchange.ExchangeBridge.RobotApp Is Nothing Then
+                RevitRobotExchange.ExchangeBridge.RobotApp.Project.CalcEngine.GenerateModel()
             End If
         End Sub
 
@@ -102,12 +102,12 @@ Namespace REX.DRevit2Robot
                 sPrjName = sTitle
             End If
             sDumpFile = GetRobotModelDumpFileName(sPrjName)
-            If Not RevitRobotBridge2.RevitRobotBridge3.RobotApp Is Nothing Then
+            If Not RevitRobotExchange.ExchangeBridge.RobotApp Is Nothing Then
                 ' An existing file is deleted first so the save starts from no file.
                 If FileChecks.FilePathHelper.FileExists(sDumpFile) Then
                     FileChecks.FilePathHelper.GetFileSystem().DeleteFile(sDumpFile, False)
                 End If
-                RevitRobotBridge2.RevitRobotBridge3.RobotApp.Project.SaveToFormat(2, sDumpFile)
+                RevitRobotExchange.ExchangeBridge.RobotApp.Project.SaveToFormat(2, sDumpFile)
             End If
         End Sub
 

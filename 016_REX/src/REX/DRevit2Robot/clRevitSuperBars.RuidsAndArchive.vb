@@ -19,8 +19,8 @@ Partial Public Class clRevitSuperBars
 			Dim ruids As New Collection
 			Dim number As Object
 			For Each number In clsItem.ElementIds
-				If RevitRobotBridge2.RevitRobotBridge3.BarServer.Exist(CInt(number)) <> 0 Then
-					ruids.Add(RevitRobotBridge2.RevitRobotBridge3.BarServer.Get(CInt(number)).UniqueId)
+				If RevitRobotExchange.ExchangeBridge.BarServer.Exist(CInt(number)) <> 0 Then
+					ruids.Add(RevitRobotExchange.ExchangeBridge.BarServer.Get(CInt(number)).UniqueId)
 				Else
 					ruids.Add(number)
 				End If

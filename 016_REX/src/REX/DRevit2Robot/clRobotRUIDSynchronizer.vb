@@ -59,7 +59,7 @@ Partial Public Class clRobotRUIDSynchronizer
 	Private Function getUniqueIdOfElement(Elem As Autodesk.Revit.DB.Element) As Integer
 		Dim RobotUniqueIdParameter As Autodesk.Revit.DB.Parameter
 		getUniqueIdOfElement = 0
-		RobotUniqueIdParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetUniqueIDParameterByGUID(Elem)
+		RobotUniqueIdParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetUniqueIDParameterByGUID(Elem)
 		If Not RobotUniqueIdParameter Is Nothing Then
 			getUniqueIdOfElement = RobotUniqueIdParameter.AsInteger
 		End If
@@ -67,7 +67,7 @@ Partial Public Class clRobotRUIDSynchronizer
 	Private Function getUniqueIdUpdateParameterOfElement(Elem As Autodesk.Revit.DB.Element) As Integer
 		Dim RobotUniqueIdParameter As Autodesk.Revit.DB.Parameter
 		getUniqueIdUpdateParameterOfElement = 0
-		RobotUniqueIdParameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetUniqueIDUpdateParameterByGUID(Elem)
+		RobotUniqueIdParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetUniqueIDUpdateParameterByGUID(Elem)
 		If Not RobotUniqueIdParameter Is Nothing Then
 			getUniqueIdUpdateParameterOfElement = RobotUniqueIdParameter.AsInteger
 		End If

@@ -14,22 +14,22 @@ Partial Public Class clRobotSuperBars
 		Dim points As New List(Of RobotOM.RobotNode)
 		Dim barNumber As Object
 		For Each barNumber In clsItem.ElementIds
-			If RevitRobotBridge2.RevitRobotBridge3.BarServer.Exist(CInt(barNumber)) <> 0 Then
-				Dim bar As RobotOM.RobotBar = RevitRobotBridge2.RevitRobotBridge3.BarServer.Get(CInt(barNumber))
-				If points.Count = 0 Then points.Add(RevitRobotBridge2.RevitRobotBridge3.NodeServer.Get(bar.StartNode))
-				points.Add(RevitRobotBridge2.RevitRobotBridge3.NodeServer.Get(bar.EndNode))
+			If RevitRobotExchange.ExchangeBridge.BarServer.Exist(CInt(barNumber)) <> 0 Then
+				Dim bar As RobotOM.RobotBar = RevitRobotExchange.ExchangeBridge.BarServer.Get(CInt(barNumber))
+				If points.Count = 0 Then points.Add(RevitRobotExchange.ExchangeBridge.NodeServer.Get(bar.StartNode))
+				points.Add(RevitRobotExchange.ExchangeBridge.NodeServer.Get(bar.EndNode))
 			End If
 		Next
 		If points.Count < 2 Then Exit Sub
-		Dim pointsArray As RobotOM.RobotPointsArray = RevitRobotBridge2.RevitRobotBridge3.PointsArray
+		Dim pointsArray As RobotOM.RobotPointsArray = RevitRobotExchange.ExchangeBridge.PointsArray
 		pointsArray.SetSize(points.Count)
 		Dim i As Integer
 		For i = 0 To points.Count - 1
 			pointsArray.Set(i + 1, points(i).X, points(i).Y, points(i).Z)
 		Next
-		RevitRobotBridge2.RevitRobotBridge3.ObjectServer.CreatePolyline(clsItem.Number, pointsArray)
+		RevitRobotExchange.ExchangeBridge.ObjectServer.CreatePolyline(clsItem.Number, pointsArray)
 		If Trim(clsItem.Labels) <> "" Then
-			LabelServices.LabelStringCodec.ApplyObjectLabels(RevitRobotBridge2.RevitRobotBridge3.ObjectServer.Get(clsItem.Number), clsItem.Labels)
+			LabelServices.LabelStringCodec.ApplyObjectLabels(RevitRobotExchange.ExchangeBridge.ObjectServer.Get(clsItem.Number), clsItem.Labels)
 		End If
 	End Sub
 

@@ -24,7 +24,7 @@ Partial Public Class clRobotSuperBars
 		Dim clsItem As clSuperBarItem
 		For nItem = FIRST_ITEM To mcolSuperBars.Count
 			clsItem = mcolSuperBars(nItem)
-			If (RevitRobotBridge2.RevitRobotBridge3.BarServer.Exist(clsItem.Number) Or RevitRobotBridge2.RevitRobotBridge3.ObjectServer.Exist(clsItem.Number)) Then
+			If (RevitRobotExchange.ExchangeBridge.BarServer.Exist(clsItem.Number) Or RevitRobotExchange.ExchangeBridge.ObjectServer.Exist(clsItem.Number)) Then
 				colNumbers.Add(nItem)
 			Else
 				importSuperBarToRM(clsItem)
@@ -35,7 +35,7 @@ Partial Public Class clRobotSuperBars
 			clsItem = mcolSuperBars(colNumbers(nItem))
 			If Not clsItem Is Nothing Then
 				' FreeNumber is read again for each item, after the previous item's import.
-				clsItem.Number = RevitRobotBridge2.RevitRobotBridge3.BarServer.FreeNumber
+				clsItem.Number = RevitRobotExchange.ExchangeBridge.BarServer.FreeNumber
 				importSuperBarToRM(clsItem)
 			End If
 		Next

@@ -196,7 +196,7 @@ Public Class clSectionPRS
    Public Function PRSTypSec(ByVal Symbol As FamilySymbol) As Integer
       Dim retVal As Integer = 0
       Dim parameter As Parameter = Nothing
-      parameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(Symbol, "Shape Type")
+      parameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(Symbol, "Shape Type")
       If parameter IsNot Nothing Then
          If parameter.StorageType = StorageType.Integer Then
             retVal = parameter.AsInteger
@@ -214,7 +214,7 @@ Public Class clSectionPRS
    Public Function IsCable(ByVal Symbol As FamilySymbol) As Boolean
       Dim retVal As Boolean = False
       Dim parameter As Parameter = Nothing
-      parameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(Symbol, "Cable Material")
+      parameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(Symbol, "Cable Material")
       If parameter IsNot Nothing Then
          If parameter.StorageType = StorageType.String Then
             Dim cableMat As String = parameter.AsString
@@ -231,7 +231,7 @@ Public Class clSectionPRS
    Public Function IsTapered(ByVal Symbol As FamilySymbol) As Boolean
       Dim retVal As Boolean = False
       Dim parameter As Parameter = Nothing
-      parameter = RevitRobotBridge2.RevitRobotBridge3.RevitParameters.GetParameterByDefinitionName(Symbol, "Tapered")
+      parameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByDefinitionName(Symbol, "Tapered")
       If parameter IsNot Nothing Then
          If parameter.StorageType = StorageType.Integer Then
             Dim tap As Integer = parameter.AsInteger
