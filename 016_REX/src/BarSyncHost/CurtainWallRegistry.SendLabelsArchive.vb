@@ -59,7 +59,7 @@ Namespace BarSyncHost
         ''' The bars sent as mullions carry the mullion label, so that they are known again on an
         ''' update.
         ''' </summary>
-        Private Sub F2_ProcessPanelAPI_4_0()
+        Private Sub LabelMullionBars()
             If CurtainWallCache Is Nothing Then Exit Sub
             For Each curtainWall As clCurtainWall In CurtainWallCache
                 For Each barNumber As Integer In curtainWall.RMMullions.Keys
@@ -73,7 +73,7 @@ Namespace BarSyncHost
         ''' <summary>
         ''' The objects sent as panels get the panels' calculation model label.
         ''' </summary>
-        Private Sub F4_SetStructurePanelLabelCalcModel_4_0()
+        Private Sub LabelPanelObjects()
             If CurtainWallCache Is Nothing Then Exit Sub
             For Each curtainWall As clCurtainWall In CurtainWallCache
                 For Each objectNumber As Integer In curtainWall.RMPanels.Keys

@@ -153,7 +153,7 @@ Namespace BarSyncHost
         ''' </summary>
         ''' <remarks></remarks>
         Public Sub RebuildPanels()
-            F2_ProcessPanelAPI_4_0()
+            LabelMullionBars()
         End Sub
 
         ''' <summary>
@@ -161,7 +161,7 @@ Namespace BarSyncHost
         ''' </summary>
         ''' <remarks></remarks>
         Public Sub RebuildMullions()
-            F4_SetStructurePanelLabelCalcModel_4_0()
+            LabelPanelObjects()
         End Sub
 
         ''' <summary>

@@ -58,7 +58,7 @@ Partial Module ProgressContext
     ''' <summary>
     ''' RestoreProgressState shows the window again before it puts the saved values back.
     ''' </summary>
-    Private Sub fs()
+    Private Sub ShowIfClosed()
         If Not isOpen Then Open()
     End Sub
 

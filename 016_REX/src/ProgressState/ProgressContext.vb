@@ -37,7 +37,7 @@ Partial Module ProgressContext
         savedSteps = Progress.Steps
     End Sub
     Sub RestoreProgressState()
-        Call fs()
+        Call ShowIfClosed()
 
         Progress.Header = savedHeader
         Progress.Text = savedText

@@ -10,7 +10,7 @@ Partial Friend Module ExchangeBridge
         ''' <summary>
         ''' Label name given to new objects or edges as their support label.
         ''' </summary>
-        Public Const qo5i1uLjap As String = "Revit footing"
+        Public Const FootingSupportLabel As String = "Revit footing"
         ''' <summary>
         ''' An arc contributes only its two end points here, so it becomes a straight edge. Gaps
         ''' between curves are bridged by edges that get no support label.
@@ -220,7 +220,7 @@ Partial Friend Module ExchangeBridge
                     If Not creBase Is Nothing Then
 
                         If support_cond Then
-                            creBase.SetLabel(RobotOM.IRobotLabelType.I_LT_SUPPORT, qo5i1uLjap)
+                            creBase.SetLabel(RobotOM.IRobotLabelType.I_LT_SUPPORT, FootingSupportLabel)
                         Else
 
                             Dim revenEls As RobotOM.RobotObjEdgeCollection = CType(creBase.Main.Edges, RobotOM.RobotObjEdgeCollection)
@@ -234,7 +234,7 @@ Partial Friend Module ExchangeBridge
                                 ' the new object's edges following the order the points were set
                                 ' in.
                                 If Lvl_s(ii - 1) Then
-                                    Strudov_Edge.SetLabel(RobotOM.IRobotLabelType.I_LT_SUPPORT, qo5i1uLjap)
+                                    Strudov_Edge.SetLabel(RobotOM.IRobotLabelType.I_LT_SUPPORT, FootingSupportLabel)
                                 End If
 
                             Next ii
@@ -420,7 +420,7 @@ Partial Friend Module ExchangeBridge
                     If Not newBase Is Nothing Then
 
                         If support_cond Then
-                            newBase.SetLabel(RobotOM.IRobotLabelType.I_LT_SUPPORT, qo5i1uLjap)
+                            newBase.SetLabel(RobotOM.IRobotLabelType.I_LT_SUPPORT, FootingSupportLabel)
                         Else
 
                             edges = CType(newBase.Main.Edges, RobotOM.RobotObjEdgeCollection)
@@ -432,7 +432,7 @@ Partial Friend Module ExchangeBridge
 
                                 ' Every edge gets the label, unlike CreateFootingFromCurves, which
                                 ' skips gap edges.
-                                Strudov_Edge.SetLabel(RobotOM.IRobotLabelType.I_LT_SUPPORT, qo5i1uLjap)
+                                Strudov_Edge.SetLabel(RobotOM.IRobotLabelType.I_LT_SUPPORT, FootingSupportLabel)
                             Next ii
                         End If
 
