@@ -11,9 +11,9 @@ Partial Module ReinforcementBridge
     ''' </summary>
     Private Function GetComponentType(ByVal kind As ElementKind) As IRobotProjectComponentType
         Select Case kind
-            Case ElementKind.Beam : Return CType(3, IRobotProjectComponentType)
-            Case ElementKind.Column : Return CType(4, IRobotProjectComponentType)
-            Case ElementKind.Foot : Return CType(5, IRobotProjectComponentType)
+            Case ElementKind.Beam : Return IRobotProjectComponentType.I_PCT_RCBEAM
+            Case ElementKind.Column : Return IRobotProjectComponentType.I_PCT_RCCOLUMN
+            Case ElementKind.Foot : Return IRobotProjectComponentType.I_PCT_RCFOOT
             Case Else : Return CType(9, IRobotProjectComponentType)
         End Select
     End Function

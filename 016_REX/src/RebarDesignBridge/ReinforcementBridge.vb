@@ -476,13 +476,13 @@ Partial Module ReinforcementBridge
         Dim result As Integer = 0
         Dim data As Object = Nothing
         If kind = ElementKind.Beam Then
-            data = CType(RevitRobotExchange.ExchangeBridge.RobotApp.Project.ComponentMngr.Create(CType(3, IRobotProjectComponentType), name, levelName).Data, Object)
+            data = RevitRobotExchange.ExchangeBridge.RobotApp.Project.ComponentMngr.Create(IRobotProjectComponentType.I_PCT_RCBEAM, name, levelName).Data
         ElseIf kind = ElementKind.Column Then
-            data = CType(RevitRobotExchange.ExchangeBridge.RobotApp.Project.ComponentMngr.Create(CType(4, IRobotProjectComponentType), name, levelName).Data, Object)
+            data = RevitRobotExchange.ExchangeBridge.RobotApp.Project.ComponentMngr.Create(IRobotProjectComponentType.I_PCT_RCCOLUMN, name, levelName).Data
         ElseIf kind = ElementKind.Foot Then
-            data = CType(RevitRobotExchange.ExchangeBridge.RobotApp.Project.ComponentMngr.Create(CType(5, IRobotProjectComponentType), name, levelName).Data, Object)
+            data = RevitRobotExchange.ExchangeBridge.RobotApp.Project.ComponentMngr.Create(IRobotProjectComponentType.I_PCT_RCFOOT, name, levelName).Data
         ElseIf kind = ElementKind.Slab Then
-            data = CType(RevitRobotExchange.ExchangeBridge.RobotApp.Project.ComponentMngr.Create(CType(9, IRobotProjectComponentType), name, levelName).Data, Object)
+            data = RevitRobotExchange.ExchangeBridge.RobotApp.Project.ComponentMngr.Create(CType(9, IRobotProjectComponentType), name, levelName).Data
         End If
 
         ' created tells the two failures apart. True means a component came back but could not be

@@ -144,11 +144,11 @@ Partial Module ExchangeBridge
             If TypeOf elem Is Floor Then
                 floorElem = DirectCast(elem, Floor)
                 analModel = floorElem.GetAnalyticalModel()
-                BaseDimension = RevitFamilyUtils.GetFloorThickness(floorElem)
+                PanelThickness = RevitFamilyUtils.GetFloorThickness(floorElem)
                 ' If no thickness is found, it is derived as volume / area. For example, 50 ft³
                 ' over 100 ft² gives 0.5 ft, which becomes 0.1524 m below. With zero area the
                 ' thickness stays 0.
-                If BaseDimension = 0 Then
+                If PanelThickness = 0 Then
                     floorvolume = 0
                     prm = RevitParameters.GetParameterByDefinitionName(floorElem, "Volume")
                     If Not prm Is Nothing Then
@@ -159,12 +159,12 @@ Partial Module ExchangeBridge
                     If Not prm Is Nothing Then
                         floorarea = prm.AsDouble
                     End If
-                    If floorarea <> 0 Then BaseDimension = floorvolume / floorarea
+                    If floorarea <> 0 Then PanelThickness = floorvolume / floorarea
                 End If
-                FileNameTemplate = GetElementLabel()
+                ThicknessLabelName = GetElementLabel()
                 ' The conversion comes after the fallback so both thickness sources are scaled
                 ' exactly once.
-                BaseDimension = BaseDimension * FeetToMeters
+                PanelThickness = PanelThickness * FeetToMeters
                 GroupName = groupLabel
                 ' ID parameters are reset only when the whole project is sent or no filter
                 ' applies.
@@ -183,12 +183,12 @@ Partial Module ExchangeBridge
                     CurtainWallRegistry.RegisterCurtainWall(wallElem)
                 Else
                     analModel = wallElem.GetAnalyticalModel()
-                    BaseDimension = RevitFamilyUtils.GetWallThickness(wallElem)
-                    If BaseDimension = 0 Then
-                        BaseDimension = wallElem.Width
+                    PanelThickness = RevitFamilyUtils.GetWallThickness(wallElem)
+                    If PanelThickness = 0 Then
+                        PanelThickness = wallElem.Width
                     End If
-                    FileNameTemplate = GetElementLabel()
-                    BaseDimension = BaseDimension * FeetToMeters
+                    ThicknessLabelName = GetElementLabel()
+                    PanelThickness = PanelThickness * FeetToMeters
                     GroupName = groupLabel
                     If Filter.NoFilter Or SendOptions.Selection = clSendOptions.SelectionEnum.EntireProject Then
                         RevitParameters.ResetIDParameters(elem)

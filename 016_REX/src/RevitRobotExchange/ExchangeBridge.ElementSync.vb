@@ -279,12 +279,12 @@ Partial Module ExchangeBridge
 
                         ' Structural type, usage and analyze-as are all parsed from the name of
                         ' this label. An analyze-as value of -1 means the name gave none.
-                        If robotBar.HasLabel(CType(16, IRobotLabelType)) Then
+                        If robotBar.HasLabel(IRobotLabelType.I_LT_MEMBER_TYPE) Then
                             Dim FamilyFromRobotStructureType As StructuralType = StructuralType.NonStructural
                             Dim FamilyFromRobotStructureUsage As StructuralInstanceUsage = StructuralInstanceUsage.Undefined
                             Dim FamilyFromRobotAnalyzeAs As Int32 = -1
 
-                            RevitRobotDesignHelpers.ParseFamilyName(robotBar.GetLabelName(CType(16, IRobotLabelType)), FamilyFromRobotStructureType, FamilyFromRobotStructureUsage, FamilyFromRobotAnalyzeAs)
+                            RevitRobotDesignHelpers.ParseFamilyName(robotBar.GetLabelName(IRobotLabelType.I_LT_MEMBER_TYPE), FamilyFromRobotStructureType, FamilyFromRobotStructureUsage, FamilyFromRobotAnalyzeAs)
 
                             ' Usage and analyze-as are applied only when the label's structural
                             ' type matches the instance's. This keeps, for example, a column label

@@ -47,7 +47,7 @@ Partial Module ExchangeBridge
         Dim objbar As RobotBar
         Dim labelGroup As LabelGrouping.RobotLabelGroup
         Dim typeSelector As New StructuralTypeAssignment.StructuralTypeSelector
-        labelGroup = New LabelGrouping.RobotLabelGroup(CType(16, RobotOM.IRobotLabelType))
+        labelGroup = New LabelGrouping.RobotLabelGroup(RobotOM.IRobotLabelType.I_LT_MEMBER_TYPE)
 
         ' The arrays were sized before filtering, so barUniqueIds is widened to count + 1 slots to
         ' keep every index i in the loop below valid.
@@ -522,7 +522,7 @@ Partial Module ExchangeBridge
     ''' <summary>
     ''' Reads CurrentElement, which ProcessElements sets for each element. Floors and walls use
     ''' their type name. Otherwise, or when the name is blank, a thickness label is built from
-    ''' BaseDimension.
+    ''' PanelThickness.
     ''' </summary>
     Public Function GetElementLabel() As String
         Dim retval As String
@@ -582,7 +582,7 @@ Partial Module ExchangeBridge
         Dim retval As String
         Dim labelText As String
 
-        Dim thicknessFeet As Double = BaseDimension
+        Dim thicknessFeet As Double = PanelThickness
 
         Dim feetText As String, inchText As String
 
@@ -623,10 +623,10 @@ Partial Module ExchangeBridge
         Dim retval As String
         Dim labelText As String
 
-        ' BaseDimension is in feet. It is converted to metres and divided by metres per display
+        ' PanelThickness is in feet. It is converted to metres and divided by metres per display
         ' unit. For example, 0.5 ft is 0.1524 m, which with a coefficient of 0.01 gives Revit
         ' TH_15.24.
-        Dim thicknessMeters As Double = BaseDimension * FeetToMeters
+        Dim thicknessMeters As Double = PanelThickness * FeetToMeters
 
         Dim unitText As String
 
@@ -658,7 +658,7 @@ Partial Module ExchangeBridge
         ' 18, and nothing happens at 15 or below.
         If Val(programVersion) > 15 Then
             geoAnalyser = RobotApp.CmpntFactory.Create(
-                CType(43, IRobotComponentType))
+                IRobotComponentType.I_CT_GEOMETRY_ANALYSER)
             With geoAnalyser
 
                 .CanExtendBars = True

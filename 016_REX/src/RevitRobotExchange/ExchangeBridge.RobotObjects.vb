@@ -298,7 +298,7 @@ Partial Module ExchangeBridge
                 End If
                 uniqueId = objectUid
                 robotObject.Main.Attribs.Meshed = -1
-                CreateThicknessLabel(FileNameTemplate, BaseDimension, GroupName, revitElement.Category)
+                CreateThicknessLabel(ThicknessLabelName, PanelThickness, GroupName, revitElement.Category)
                 If TypeOf revitElement Is Wall Then
                     If RevitFamilyTools.RevitFamilyUtils.IsCurtainWall(CType(revitElement, Wall)) AndAlso RobotVersionChecks.RobotVersionCache.GetVersionNumber() >= 22.8 Then
                         Dim labelName As String = "RevitCurtainWall"
@@ -314,7 +314,7 @@ Partial Module ExchangeBridge
                     SetFloorObjectType(robotObject)
                 End If
                 If robotObject.PartsCount <> 0 Then
-                    robotObject.GetPart(1).Attribs.SetLabel(CType(11, RobotOM.IRobotLabelType), FileNameTemplate)
+                    robotObject.GetPart(1).Attribs.SetLabel(RobotOM.IRobotLabelType.I_LT_PANEL_THICKNESS, ThicknessLabelName)
                 End If
                 robotObject.Update()
                 If RevitRobotBridge.ParameterSync.HasMeshGenerationValue(revitElement) Then

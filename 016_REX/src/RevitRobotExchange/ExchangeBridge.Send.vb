@@ -636,7 +636,7 @@ Namespace RevitRobotExchange
 
                 If robotView IsNot Nothing Then
                     robotView.Visible = -1
-                    robotView.Projection = CType(3, RobotOM.IRobotViewProjection)
+                    robotView.Projection = RobotOM.IRobotViewProjection.I_VP_3DXYZ
                     ' The local and global axis display flags read by OpenRobotViews are written
                     ' back only when it reported display settings.
                     If robotDisplay Then

@@ -144,7 +144,7 @@ Partial Module ExchangeBridge
     Public PointsArray As RobotOM.RobotPointsArray
 
     Public EndPoints As RobotOM.RobotPointsArray
-    Public BaseDimension As Double
+    Public PanelThickness As Double
     Public BarRotation As Double
     Public BarChangeSeen As Boolean
 
@@ -159,7 +159,7 @@ Partial Module ExchangeBridge
     Dim PendingCount As Integer
 
 
-    Public FileNameTemplate As String
+    Public ThicknessLabelName As String
     Public GroupName As String
 
 
