@@ -54,8 +54,8 @@ Partial Module ExchangeBridge
     Public Const FootingType = StructuralType.Footing
     Public Const NonStructuralType = StructuralType.NonStructural
     Public Const IntegerParameterType = ParameterType.Integer
-    Public Const StringParameterType = ParameterType.Number
-    Public Const DoubleParameterType = ParameterType.Text
+    Public Const NumberParameterType = ParameterType.Number
+    Public Const TextParameterType = ParameterType.Text
     Public Journal As New clRevitJournal
     Public RegressionTester As New clRegressionTest
     Public ReportLog As String = ""
