@@ -7,7 +7,6 @@ Namespace ElementMapping
 Friend Partial Class ElementIdMapper
     Implements REX.Common.Steel.Connections.IElementMapper
     Public Function MapElements(contextFrom As REX.API.Steel.ESteelConnectionContext, contextTo As REX.API.Steel.ESteelConnectionContext, elementsFrom() As Object) As Object() Implements REX.Common.Steel.Connections.IElementMapper.MapElements
-        Dim mapped As Object() = Nothing
         Dim it As Integer
         Dim id As Integer = 0
         Dim e As Autodesk.Revit.DB.Element
@@ -28,8 +27,7 @@ Friend Partial Class ElementIdMapper
             If id = 0 Then Return Nothing
             m_result(it) = id
         Next
-        mapped = m_result
-        Return mapped
+        Return m_result
     End Function
 End Class
 End Namespace

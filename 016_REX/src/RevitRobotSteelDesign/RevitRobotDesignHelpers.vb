@@ -75,8 +75,7 @@ Namespace RevitRobotSteelDesign
         Public Function StructuralTypeToString(ByVal elementType As Autodesk.Revit.DB.Structure.StructuralType, ByVal usage As Autodesk.Revit.DB.Structure.StructuralInstanceUsage, Optional ByVal memberKind As Integer = 1) As String
             Dim e As String = StructuralTypeName(elementType)
             'Найдем этатип по типу семейства
-            Dim k As String = e
-            Return k
+            Return e
         End Function
         ''' <summary>
         ''' Builds a family name from usage first and element type second. Because usage is tested

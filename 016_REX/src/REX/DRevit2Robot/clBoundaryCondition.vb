@@ -410,8 +410,7 @@ Partial Public Class clBoundaryCondition
     ''' Always False, so no surface condition is ever reported as fixed.
     ''' </summary>
     Public Function IsFixedSurBoundaryCondition() As Boolean
-        Dim ReturnValue As Boolean = False
-        Return ReturnValue
+        Return False
     End Function
 
     ''' <summary>
@@ -426,13 +425,11 @@ Partial Public Class clBoundaryCondition
     End Function
 
     Public Function IsUserDefinedLinBoundaryCondition() As Boolean
-        Dim ReturnValue As Boolean = IsUserDefinedBoundaryCondition()
-        Return ReturnValue
+        Return IsUserDefinedBoundaryCondition()
     End Function
 
     Public Function IsUserDefinedSurBoundaryCondition() As Boolean
-        Dim ReturnValue As Boolean = IsUserDefinedBoundaryCondition()
-        Return ReturnValue
+        Return IsUserDefinedBoundaryCondition()
     End Function
 End Class
 End Namespace

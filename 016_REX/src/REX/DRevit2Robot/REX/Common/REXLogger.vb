@@ -576,8 +576,7 @@ Public Class REXLogger
     ''' <returns></returns>
     ''' <remarks></remarks>
     Public Function FormatTrace() As String
-        Dim strBuilder As String = GetInstance().BuildTrace()
-        Return strBuilder
+        Return GetInstance().BuildTrace()
     End Function
 #End Region
 
