@@ -28,7 +28,7 @@ Module NativeMethods
     Public Const FlagBitOne As Short = 1
     Public Const ResultError As Short = -1
     Public Const ResultCancel As Short = -2
-    Public Const ShowNormal As Short = 1
+    Public Const RegistryTypeString As Short = 1
     Public Const ShowMinimized As Short = 2
     Public Const FlagValue4 As Short = 4
     Public Const FlagValue10 As Short = 10
@@ -108,7 +108,7 @@ Module NativeMethods
     Public Const IconCode32643 As Short = 32643
     Public Const IconCode32644 As Short = 32644
     Public Const IconCode32645 As Short = 32645
-    Public Const HookTypeZero As Integer = 0
+    Public Const RegistryReserved As Integer = 0
     Public Const HookTypeOne As Integer = 1
     Public Const HookTypeTwo As Integer = 2
     Public Const HookTypeThree As Integer = 3
@@ -118,7 +118,7 @@ Module NativeMethods
     Public Const ModeThirtyTwo As Integer = 32
     Public Const ModeFortyEight As Integer = 48
     Public Const ModeSixtyFour As Integer = 64
-    Public Const ModeOneTwentyEight As Integer = 128
+    Public Const KeyDownBit As Integer = 128
     Public Const MaskFortyEight As Integer = 48
     Public Const MaskSixteen As Integer = 16
     Public Const MaskSixtyFour As Integer = 64
@@ -213,7 +213,7 @@ Module NativeMethods
     Public Const ModifierTwentyC As Short = 20
     Public Const ModifierFive As Short = 5
     Public Const ReturnOne As Integer = 1
-    Public Const ReturnFour As Integer = 4
+    Public Const RegistryTypeDword As Integer = 4
     Public Const ReturnMinInt As Integer = -2147483648
     Public Const ReturnMinIntPlusOne As Integer = -2147483647
     Public Const ReturnMinIntPlusTwo As Integer = -2147483646
@@ -412,20 +412,18 @@ Module NativeMethods
         Dim text As String
         Dim number As Integer
         Select Case valueType
-            ' ShowNormal is 1, and it is reused here as the text value type, as the comment notes.
-            Case ShowNormal 'REG_SZ
+            Case RegistryTypeString 'REG_SZ
                 ' The terminating null is added so that it is stored with the text. For example,
                 ' "abc" becomes four characters and Len reports 4 as the data size.
                 text = value & Chr(0)
-                result = RegSetValueExA(keyHandle, valueName, HookTypeZero, valueType, text, Len(text))
-            ' ReturnFour is 4, and it is reused here as the 32-bit number type.
-            Case ReturnFour 'REG_DWORD
+                result = RegSetValueExA(keyHandle, valueName, RegistryReserved, valueType, text, Len(text))
+            Case RegistryTypeDword 'REG_DWORD
                 ' CInt throws if the value is not numeric or does not fit in an Integer, so no
                 ' write happens in that case.
                 number = CInt(value)
                 ' This passes number ByRef, which selects the Integer overload so the address of
                 ' the four bytes is sent. The size must stay 4 to match.
-                result = RegSetValueExA(keyHandle, valueName, HookTypeZero, valueType, number, 4)
+                result = RegSetValueExA(keyHandle, valueName, RegistryReserved, valueType, number, 4)
         End Select
         SetRegistryValue = result
     End Function
@@ -440,8 +438,8 @@ Module NativeMethods
         ' Only the low byte of the return is read, and this keeps its top bit (128). The lowest
         ' bit is the toggle state, so masking it out means a toggled but released key reads as not
         ' down. For example, 129 gives 128 (True) and 1 gives 0 (False).
-        state = GetKeyState(virtualKey) And ModeOneTwentyEight
-        If state = ModeOneTwentyEight Then
+        state = GetKeyState(virtualKey) And KeyDownBit
+        If state = KeyDownBit Then
             IsKeyDown = True
             Exit Function
         End If
