@@ -43,7 +43,7 @@ Partial Public Module SectionsCommon
     Public Function FindFloorTypeByThickness(ByVal thickness As Double, ByVal exact As Boolean) As FloorType
         Dim ind As Integer, best As Integer = -1
         Dim bestDistance As Double = Double.MaxValue
-        For ind = 0 To CInt(nFloorType) - 1
+        For ind = 0 To nFloorType - 1
             Dim distance As Double = Math.Abs(vFloorTypeThickness(ind) - thickness)
             If distance < bestDistance Then
                 bestDistance = distance

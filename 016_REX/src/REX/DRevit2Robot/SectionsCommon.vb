@@ -482,7 +482,7 @@ Partial Public Module SectionsCommon
     Public Function FindFamilySymbol(ByVal name As String, ByVal familyName As String, ByVal CategoryIdValue As Long) As Integer
         Dim ind As Integer
         Dim stringUtl As New clStringUtl
-        For ind = 0 To CInt(nFamilySymbol) - 1
+        For ind = 0 To nFamilySymbol - 1
             ' Both the symbol name and the family name must match once spaces are removed, under
             ' the same category rule as FindFamilySymbols. The first hit wins; no hit gives -1.
             If stringUtl.NoSpaces(vFamilySymbolName(ind).FamilySymbolName) = stringUtl.NoSpaces(name) And stringUtl.NoSpaces(vFamilySymbolName(ind).FamilyName) = stringUtl.NoSpaces(familyName) And (CategoryConstants.AreEqualIds(vFamilySymbolCategoryId(ind), CategoryIdValue) Or CategoryIdValue >= 0) Then
@@ -506,7 +506,7 @@ Partial Public Module SectionsCommon
     End Function
     Public Function FindFamily(ByVal name As String, ByVal CategoryIdValue As Long) As Integer
         Dim ind As Integer
-        For ind = 0 To CInt(nFamily) - 1
+        For ind = 0 To nFamily - 1
             ' Same category rule as FindFamilySymbols, but here the names must match exactly apart
             ' from case, because spaces are not removed.
             If vFamilyName(ind) = name And (CategoryConstants.AreEqualIds(vFamilyCategoryId(ind), CategoryIdValue) Or CategoryIdValue >= 0) Then
@@ -613,7 +613,7 @@ Partial Public Module SectionsCommon
     Public Function GetFootingId(ByVal footingName As String, ByRef symbolId As ElementId) As Boolean
         Dim ind As Integer
         GetFootingId = False
-        For ind = 0 To CInt(nFooting) - 1
+        For ind = 0 To nFooting - 1
             If UCase(vFootingName(ind)) = UCase(footingName) Then
                 symbolId = vFootingId(ind)
                 GetFootingId = True
@@ -670,7 +670,7 @@ Partial Public Module SectionsCommon
     Public Function FindWallTypeByName(ByVal WallName As String) As WallType
         Dim ind As Integer
         FindWallTypeByName = Nothing
-        For ind = 0 To CInt(nWallType) - 1
+        For ind = 0 To nWallType - 1
             If UCase(vWallTypeName(ind)) = UCase(WallName) Then
                 FindWallTypeByName = SectionLoader.ActiveDocument.Element(vWallTypeId(ind))
                 If Not FindWallTypeByName Is Nothing Then
@@ -682,7 +682,7 @@ Partial Public Module SectionsCommon
     Public Function FindFloorTypeByName(ByVal FloorName As String) As FloorType
         Dim ind As Integer
         FindFloorTypeByName = Nothing
-        For ind = 0 To CInt(nFloorType) - 1
+        For ind = 0 To nFloorType - 1
             If UCase(vFloorTypeName(ind)) = UCase(FloorName) Then
                 FindFloorTypeByName = SectionLoader.ActiveDocument.Element(vFloorTypeId(ind))
                 If Not FindFloorTypeByName Is Nothing Then
