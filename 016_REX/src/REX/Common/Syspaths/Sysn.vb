@@ -1,6 +1,6 @@
 Option Compare Text
 
-' The engine's entry to the system-path library (REX.Common.Syspaths.Sysn), missing from the files:
+' The engine's entry to the system-path library (REX.Common.Syspaths.Sysn):
 ' it makes the library's entry object, whose interface SyspathsBootstrap sets up.
 Namespace Global.REX.Common.Syspaths
 
