@@ -47,9 +47,9 @@ Module ConnectionSyncState
             If id <= 0 Then Continue For
             Dim connection As Autodesk.Revit.DB.Element = RevitSections.SectionLoader.GetElement(New Autodesk.Revit.DB.ElementId(id))
             If connection Is Nothing Then
-                RevitRobotExchange.ExchangeBridge.Logger2.WriteWarning(Localization.LocalizedStrings.ProgConnections() & ": " & idText, -1)
+                RevitRobotExchange.ExchangeBridge.ErrorLog.WriteWarning(Localization.LocalizedStrings.ProgConnections() & ": " & idText, -1)
             ElseIf modelChanged Then
-                RevitRobotExchange.ExchangeBridge.Logger2.WriteMessage(Localization.LocalizedStrings.ProgConnections() & ": " & connection.Name, id)
+                RevitRobotExchange.ExchangeBridge.ErrorLog.WriteMessage(Localization.LocalizedStrings.ProgConnections() & ": " & connection.Name, id)
             End If
         Next
     End Sub

@@ -72,7 +72,7 @@ Partial Module LevelTable
         If level Is Nothing Then Return
         level.Elevation = elevation / FeetToMeters
         levelElevations(levelIndex) = elevation
-        RevitRobotExchange.ExchangeBridge.Logger2.WriteEntry(Localization.LocalizedStrings.LevelMoved() & " '" & levelNames(levelIndex) & "': " & Trim(Str(elevation)), -1, False, False, True)
+        RevitRobotExchange.ExchangeBridge.ErrorLog.WriteEntry(Localization.LocalizedStrings.LevelMoved() & " '" & levelNames(levelIndex) & "': " & Trim(Str(elevation)), -1, False, False, True)
     End Sub
 
     ''' <summary>

@@ -238,7 +238,7 @@ Partial Module LevelTable
         If index < 0 Then
             Dim newLevel As Autodesk.Revit.DB.Level = RevitSections.SectionLoader.CreateLevel(document, elevation, name)
             CreateLevelPlan(document, newLevel)
-            RevitRobotExchange.ExchangeBridge.Logger2.WriteEntry(Localization.LocalizedStrings.LevelCreated() & " '" & name & "': " & Trim(Str(elevation)), -1, False, False, True)
+            RevitRobotExchange.ExchangeBridge.ErrorLog.WriteEntry(Localization.LocalizedStrings.LevelCreated() & " '" & name & "': " & Trim(Str(elevation)), -1, False, False, True)
             If newLevel IsNot Nothing Then
                 ' EnsureLevel takes the elevation in meters, while AddLevel expects feet and
                 ' multiplies by FeetToMeters. Dividing here makes the round trip exact: 3.048

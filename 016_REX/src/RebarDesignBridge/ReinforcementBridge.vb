@@ -549,9 +549,9 @@ Partial Module ReinforcementBridge
 
             '
             If created = True Then
-                RevitRobotExchange.ExchangeBridge.Logger2.AddMessage(String.Format(Localization.LocalizedStrings.WarnRCProjectdNotCreatedAlt(), name), RevitRobotExchange.ExchangeBridge.CurrentElement.Id.IntegerValue)
+                RevitRobotExchange.ExchangeBridge.ErrorLog.AddMessage(String.Format(Localization.LocalizedStrings.WarnRCProjectdNotCreatedAlt(), name), RevitRobotExchange.ExchangeBridge.CurrentElement.Id.IntegerValue)
             Else
-                RevitRobotExchange.ExchangeBridge.Logger2.AddMessage(String.Format(Localization.LocalizedStrings.WarnRCProjectdNotCreated(), name), RevitRobotExchange.ExchangeBridge.CurrentElement.Id.IntegerValue)
+                RevitRobotExchange.ExchangeBridge.ErrorLog.AddMessage(String.Format(Localization.LocalizedStrings.WarnRCProjectdNotCreated(), name), RevitRobotExchange.ExchangeBridge.CurrentElement.Id.IntegerValue)
             End If
         End If
         '
@@ -664,7 +664,7 @@ Partial Module ReinforcementBridge
             If messages.Count > 0 Then
                 For Each message In messages
                     If Not Trim(message) = "" Then
-                        RevitRobotExchange.ExchangeBridge.Logger2.AddMessage(message, RevitRobotExchange.ExchangeBridge.CurrentElement.Id.IntegerValue)
+                        RevitRobotExchange.ExchangeBridge.ErrorLog.AddMessage(message, RevitRobotExchange.ExchangeBridge.CurrentElement.Id.IntegerValue)
                     End If
                 Next
             End If

@@ -101,7 +101,7 @@ Partial Module RevitFamilyUtils
                 dThickness = SumStructuralThickness(revFloorType.CompoundStructure.Layers)
             End If
         Catch ex As Exception
-            RevitRobotExchange.ExchangeBridge.Logger2.WriteEntry(Localization.LocalizedStrings.FloorType() & " " & revFloorType.Name & " - " & Localization.LocalizedStrings.WarnCalcThickness(), -1, False, False, True)
+            RevitRobotExchange.ExchangeBridge.ErrorLog.WriteEntry(Localization.LocalizedStrings.FloorType() & " " & revFloorType.Name & " - " & Localization.LocalizedStrings.WarnCalcThickness(), -1, False, False, True)
         End Try
         Return dThickness
     End Function

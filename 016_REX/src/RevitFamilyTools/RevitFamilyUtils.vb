@@ -152,7 +152,7 @@ Partial Module RevitFamilyUtils
         Catch ex As Exception
             ' The error is logged, not rethrown, so the caller gets 0 and carries on. A type with
             ' no CompoundStructure ends up here.
-            RevitRobotExchange.ExchangeBridge.Logger2.WriteEntry(Localization.LocalizedStrings.WallType() & " " & revWallType.Name & " - " & Localization.LocalizedStrings.WarnCalcThickness(), -1, False, False, True)
+            RevitRobotExchange.ExchangeBridge.ErrorLog.WriteEntry(Localization.LocalizedStrings.WallType() & " " & revWallType.Name & " - " & Localization.LocalizedStrings.WarnCalcThickness(), -1, False, False, True)
         End Try
 
         Return dThickness

@@ -459,7 +459,7 @@ Partial Module ExchangeBridge
 
         ' Coinciding end nodes are only logged. The bar is still added below.
         If endNode = startNode Then
-            Logger2.WriteWarning(LocalizedStrings.RSElemId & ": " & Trim(Str(famInst.Id.IntegerValue)) & ". " & LocalizedStrings.WarnDegeneratedAnalyticalModel, famInst.Id.IntegerValue)
+            ErrorLog.WriteWarning(LocalizedStrings.RSElemId & ": " & Trim(Str(famInst.Id.IntegerValue)) & ". " & LocalizedStrings.WarnDegeneratedAnalyticalModel, famInst.Id.IntegerValue)
         End If
 
         linkParam = Nothing

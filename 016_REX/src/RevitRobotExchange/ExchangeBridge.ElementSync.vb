@@ -167,7 +167,7 @@ Partial Module ExchangeBridge
                         ' The object was renumbered in the analysis model. The new number is
                         ' logged and written back so the next update finds it directly.
                         If robotObjectNumber <> BarCount Then
-                            Logger2.WriteEntry(LocalizedStrings.InfoObjUserNumberChanged() + ": " + Trim$(Str(BarCount)) + " -> " + Trim$(Str(robotObjectNumber)), currentElt.Id.IntegerValue, False, False, True)
+                            ErrorLog.WriteEntry(LocalizedStrings.InfoObjUserNumberChanged() + ": " + Trim$(Str(BarCount)) + " -> " + Trim$(Str(robotObjectNumber)), currentElt.Id.IntegerValue, False, False, True)
                             BarCount = robotObjectNumber
                             RevitParameters.SetIDParameters(currentElt, BarCount, ErrorCount)
                         End If
@@ -241,7 +241,7 @@ Partial Module ExchangeBridge
 
                     If resolveIds = False Then
                         If robotBarNumber <> BarCount Then
-                            Logger2.WriteEntry(LocalizedStrings.InfoBarUserNumberChanged() + ": " + Trim$(Str(BarCount)) + " -> " + Trim$(Str(robotBarNumber)), currentElt.Id.IntegerValue, False, False, True)
+                            ErrorLog.WriteEntry(LocalizedStrings.InfoBarUserNumberChanged() + ": " + Trim$(Str(BarCount)) + " -> " + Trim$(Str(robotBarNumber)), currentElt.Id.IntegerValue, False, False, True)
                             BarCount = robotBarNumber
                             RevitParameters.SetIDParameters(currentElt, BarCount, ErrorCount)
                         End If
@@ -298,7 +298,7 @@ Partial Module ExchangeBridge
                                 ' unchanged.
                                 If (FamilyFromRobotStructureUsage <> StructuralInstanceUsage.Undefined) And (FamilyFromRobotStructureUsage <> StructuralInstanceUsage.Other) Then
                                     If FamilyFromRobotStructureUsage <> RevitStructuralInstanceUsage Then
-                                        Logger2.WriteEntry(LocalizedStrings.InfoStructuralUsageChanged() + " " + Trim(Str(BarCount)), currentElt.Id.IntegerValue, False, False, True)
+                                        ErrorLog.WriteEntry(LocalizedStrings.InfoStructuralUsageChanged() + " " + Trim(Str(BarCount)), currentElt.Id.IntegerValue, False, False, True)
 
                                         param = RevitParameters.GetParameterByEnum(familyInst, CType(-1001335, BuiltInParameter), "Structural usage")
                                         If param IsNot Nothing Then
@@ -322,7 +322,7 @@ Partial Module ExchangeBridge
                                     param = RevitParameters.GetParameterByEnum(familyInst, CType(-1001576, BuiltInParameter), "Analyze as")
                                     If param IsNot Nothing Then
                                         If Not (param.AsInteger = FamilyFromRobotAnalyzeAs) Then
-                                            Logger2.WriteEntry((LocalizedStrings.InfoAnalyzeAsChanged() + " " + Trim(Str(BarCount))), currentElt.Id.IntegerValue, False, False, True)
+                                            ErrorLog.WriteEntry((LocalizedStrings.InfoAnalyzeAsChanged() + " " + Trim(Str(BarCount))), currentElt.Id.IntegerValue, False, False, True)
                                             If Not param.IsReadOnly Then
                                                 param.Set(FamilyFromRobotAnalyzeAs)
 
@@ -444,13 +444,13 @@ Partial Module ExchangeBridge
 
                                 RevitFamilyUtils.AddToSelection(familyInst)
 
-                                Logger2.WriteEntry((LocalizedStrings.InfoSectionChanged() + " " + Trim(Str(BarCount)) + ": " + oldName + " -> " + nameText), currentElt.Id.IntegerValue, False, False, True)
+                                ErrorLog.WriteEntry((LocalizedStrings.InfoSectionChanged() + " " + Trim(Str(BarCount)) + ": " + oldName + " -> " + nameText), currentElt.Id.IntegerValue, False, False, True)
 
                                 REX.DRevit2Robot.SectionsCommon.SectionsAddName(BarCount, familyInst.Id, nameText, nameText, oldName, True, False)
 
                                 modifiedCount = modifiedCount + 1
                             Else
-                                Logger2.WriteWarning(CStr(LocalizedStrings.WarnSectionChangeFailed() + " " + Trim(Str(BarCount)) + ". " + LocalizedStrings.SectionName() & ": " + BarLabelName), currentElt.Id.IntegerValue)
+                                ErrorLog.WriteWarning(CStr(LocalizedStrings.WarnSectionChangeFailed() + " " + Trim(Str(BarCount)) + ". " + LocalizedStrings.SectionName() & ": " + BarLabelName), currentElt.Id.IntegerValue)
                                 ' Marks that at least one section could not be matched for this
                                 ' update.
                                 HasMissingBars = True

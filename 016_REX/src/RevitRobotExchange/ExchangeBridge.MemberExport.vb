@@ -179,7 +179,7 @@ Partial Friend Module ExchangeBridge
                         ' A beam, column or brace with neither a usable curve nor an active curve
                         ' array is only logged, under its element id.
                         Dim logger As RevitRobotLogging.ErrorLogger
-                        logger = Logger2
+                        logger = ErrorLog
                         logger.WriteEntry(Localization.LocalizedStrings.RSElemId() & ": " & Trim(Str(instance.Id.IntegerValue)) & ". " & Localization.LocalizedStrings.WarnNoModelCurve(), instance.Id.IntegerValue, False, False, True)
                     End If
                 ElseIf Not RevitFamilyTools.RevitFamilyUtils.GetAnalyticalCurveArray(analyticalModel, Autodesk.Revit.DB.Structure.AnalyticalCurveType.ActiveCurves) Is Nothing Then

@@ -83,7 +83,7 @@ Namespace RevitRobotExchange
                                     If Not skipIdParameters Then
                                         RevitParameters.SetIDParameters(newElement, robotObj.Number, robotObj.UniqueId)
                                     End If
-                                    Logger2.SetContext(Localization.LocalizedStrings.ProgCreateElem() & ": " & Format(nProgress + 1, "") & " (" & Localization.LocalizedStrings.RMObjectNumber() & " " & Trim(Format(robotObj.Number, "")) & "). " & Localization.LocalizedStrings.Item() & " " & Trim(Format(nCurrent, "")) & "/" & Trim(Format(nTotal, "")) & " - " & Localization.LocalizedStrings.Floor() & " - " & sLabelName, newElement.Id.IntegerValue)
+                                    ErrorLog.SetContext(Localization.LocalizedStrings.ProgCreateElem() & ": " & Format(nProgress + 1, "") & " (" & Localization.LocalizedStrings.RMObjectNumber() & " " & Trim(Format(robotObj.Number, "")) & "). " & Localization.LocalizedStrings.Item() & " " & Trim(Format(nCurrent, "")) & "/" & Trim(Format(nTotal, "")) & " - " & Localization.LocalizedStrings.Floor() & " - " & sLabelName, newElement.Id.IntegerValue)
                                 End If
                             ElseIf GetWallContour(robotObj, mainPart, contour, baseZ, height, baseOffset, topOffset) Then
                                 ' A wall needs levels at both its base and its top. With baseZ 10
@@ -99,7 +99,7 @@ Namespace RevitRobotExchange
                                     If Not skipIdParameters Then
                                         RevitParameters.SetIDParameters(newElement, robotObj.Number, robotObj.UniqueId)
                                     End If
-                                    Logger2.SetContext(Localization.LocalizedStrings.ProgCreateElem() & ": " & Format(nProgress + 1, "") & " (" & Localization.LocalizedStrings.RMObjectNumber() & " " & Trim(Format(robotObj.Number, "")) & "). " & Localization.LocalizedStrings.Item() & " " & Trim(Format(nCurrent, "")) & "/" & Trim(Format(nTotal, "")) & " - " & Localization.LocalizedStrings.Wall() & " - " & sLabelName, newElement.Id.IntegerValue)
+                                    ErrorLog.SetContext(Localization.LocalizedStrings.ProgCreateElem() & ": " & Format(nProgress + 1, "") & " (" & Localization.LocalizedStrings.RMObjectNumber() & " " & Trim(Format(robotObj.Number, "")) & "). " & Localization.LocalizedStrings.Item() & " " & Trim(Format(nCurrent, "")) & "/" & Trim(Format(nTotal, "")) & " - " & Localization.LocalizedStrings.Wall() & " - " & sLabelName, newElement.Id.IntegerValue)
                                 End If
                             End If
                         Else
@@ -139,11 +139,11 @@ Namespace RevitRobotExchange
                         nProgress = nProgress + 1
                     ElseIf bValid Then
                         If bFloorWarning Then
-                            Logger2.WriteError(Localization.LocalizedStrings.RMObjectNumber() & " " & Trim(Str(robotObj.Number)) & ": " & Localization.LocalizedStrings.WarnCreateFloorAlt(), -1)
+                            ErrorLog.WriteError(Localization.LocalizedStrings.RMObjectNumber() & " " & Trim(Str(robotObj.Number)) & ": " & Localization.LocalizedStrings.WarnCreateFloorAlt(), -1)
                         ElseIf bWallWarning Then
-                            Logger2.WriteError(Localization.LocalizedStrings.RMObjectNumber() & " " & Trim(Str(robotObj.Number)) & ": " & Localization.LocalizedStrings.WarnCreateWall(), -1)
+                            ErrorLog.WriteError(Localization.LocalizedStrings.RMObjectNumber() & " " & Trim(Str(robotObj.Number)) & ": " & Localization.LocalizedStrings.WarnCreateWall(), -1)
                         Else
-                            Logger2.WriteEntry(String.Format(Localization.LocalizedStrings.NotFloorNotWall(), Trim(Str(robotObj.Number))), -1, False, False, True)
+                            ErrorLog.WriteEntry(String.Format(Localization.LocalizedStrings.NotFloorNotWall(), Trim(Str(robotObj.Number))), -1, False, False, True)
                         End If
                     End If
                 End If

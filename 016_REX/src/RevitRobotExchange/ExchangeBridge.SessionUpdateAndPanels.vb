@@ -63,7 +63,7 @@ Partial Module ExchangeBridge
                 RobotApp = New RobotOM.RobotApplicationClass
             Catch ex As System.Exception
                 RobotApp = Nothing
-                If Logger2 IsNot Nothing Then Logger2.WriteError(Localization.LocalizedStrings.GP() & " " & ex.Message, -1)
+                If ErrorLog IsNot Nothing Then ErrorLog.WriteError(Localization.LocalizedStrings.GP() & " " & ex.Message, -1)
             End Try
         End If
         If RobotApp IsNot Nothing Then
@@ -134,7 +134,7 @@ Partial Module ExchangeBridge
     End Sub
 
     Private Sub ReportNoChanges()
-        If Logger2 IsNot Nothing Then Logger2.WriteNote(Localization.LocalizedStrings.LogInfoNoUpdate(), -1)
+        If ErrorLog IsNot Nothing Then ErrorLog.WriteNote(Localization.LocalizedStrings.LogInfoNoUpdate(), -1)
     End Sub
 
     ''' <summary>

@@ -280,7 +280,7 @@ Partial Module ExchangeBridge
             clTransform.Instance.PointRSA2RST([end].X, [end].Y, [end].Z, BeamPoint2(0), BeamPoint2(1), BeamPoint2(2))
             ' Ends closer than Tolerance in model coordinates would give a zero-length element.
             If wRSA_Geom.PointsDistance(BeamPoint1, BeamPoint2) < Tolerance Then
-                Logger2.WriteWarning(LocalizedStrings.RMBarNumber() + _
+                ErrorLog.WriteWarning(LocalizedStrings.RMBarNumber() + _
                                         " " + Trim(Str(RsaBar.Number)) + ": " + LocalizedStrings.Degenerated() + ". " + LocalizedStrings.WarnRSElemCantCreate(), -1)
 
             Else
@@ -301,7 +301,7 @@ Partial Module ExchangeBridge
                         If Not skipIdParameters Then RevitParameters.SetIDParameters(instance, RsaBar.Number, RsaBar.UniqueId)
                         ' This pair lets later lookups by bar unique ID find the instance.
                         BarElementMap.TryAddPair(RsaBar.UniqueId, instance.Id.IntegerValue)
-                        Logger2.SetContext(LocalizedStrings.ProgCreateElem() + ": " + Format(kInstancePlacedCount + 1, "") + " (" + LocalizedStrings.BarNumber() + " " + Trim(Format(RsaBar.Number, "")) + "). " + LocalizedStrings.Item() + " " + Trim(Format(nBarsCreated, "")) + "/" + Trim(Format(totalBars, "")) + " - " + SectionAlias, instance.Id.IntegerValue)
+                        ErrorLog.SetContext(LocalizedStrings.ProgCreateElem() + ": " + Format(kInstancePlacedCount + 1, "") + " (" + LocalizedStrings.BarNumber() + " " + Trim(Format(RsaBar.Number, "")) + "). " + LocalizedStrings.Item() + " " + Trim(Format(nBarsCreated, "")) + "/" + Trim(Format(totalBars, "")) + " - " + SectionAlias, instance.Id.IntegerValue)
                     End If
                     Dim revitAlias As String = SectionAlias
                     Dim sectionLabel As RobotLabel = Nothing
@@ -368,7 +368,7 @@ Partial Module ExchangeBridge
                         End If
                     End If
                 Else
-                    Logger2.WriteWarning(LocalizedStrings.RMBarNumber() + " " + Trim(Str(RsaBar.Number)) + ". " + LocalizedStrings.ErrNoSection(), -1)
+                    ErrorLog.WriteWarning(LocalizedStrings.RMBarNumber() + " " + Trim(Str(RsaBar.Number)) + ". " + LocalizedStrings.ErrNoSection(), -1)
                 End If
             End If
         End If

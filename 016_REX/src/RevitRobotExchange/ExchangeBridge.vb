@@ -67,7 +67,7 @@ Partial Module ExchangeBridge
     Public MinSpan As Double
     Public Filter As clFilter
     Public MaxSpan As Double
-    Public Logger2 As RevitRobotLogging.ErrorLogger
+    Public ErrorLog As RevitRobotLogging.ErrorLogger
     Public Logger As REX.DRevit2Robot.REX.Common.REXLogger
     Public ElementCount As Integer
 

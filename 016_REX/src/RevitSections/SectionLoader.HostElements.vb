@@ -195,7 +195,7 @@ Partial Module SectionLoader
         If length - Math.Abs(point2(2) - point1(2)) < 0.01 * length Then structType = StructuralType.Column
         If symbol Is Nothing Then symbol = ResolveBarSymbol(bar, structType)
         If symbol Is Nothing Then
-            ExchangeBridge.Logger2.WriteWarning(LocalizedStrings.RMBarNumber() & " " & Trim(Str(barNumber)) & ": " & sectionName & ". " & LocalizedStrings.ErrNoSection(), -1)
+            ExchangeBridge.ErrorLog.WriteWarning(LocalizedStrings.RMBarNumber() & " " & Trim(Str(barNumber)) & ": " & sectionName & ". " & LocalizedStrings.ErrNoSection(), -1)
             Return Nothing
         End If
         Dim startPoint As New XYZ(point1(0), point1(1), point1(2))
@@ -211,7 +211,7 @@ Partial Module SectionLoader
             Dim axis As Line = RevitApplication.Create.NewLineBound(startPoint, endPoint)
             Return doc.NewFamilyInstance(axis, symbol, level, structType)
         Catch ex As System.Exception
-            ExchangeBridge.Logger2.WriteWarning(LocalizedStrings.RMBarNumber() & " " & Trim(Str(barNumber)) & ". " & LocalizedStrings.WarnRSElemCantCreate(), -1)
+            ExchangeBridge.ErrorLog.WriteWarning(LocalizedStrings.RMBarNumber() & " " & Trim(Str(barNumber)) & ". " & LocalizedStrings.WarnRSElemCantCreate(), -1)
             Return Nothing
         End Try
     End Function
@@ -279,7 +279,7 @@ Partial Module SectionLoader
         Dim baseCurve As Curve = contour(0)
         Dim level As Level = NearestLevel(baseCurve.EndPoint(0).X, baseCurve.EndPoint(0).Y, baseZ)
         If wallType Is Nothing OrElse level Is Nothing Then
-            ExchangeBridge.Logger2.WriteWarning(LocalizedStrings.Wall() & " " & typeName & ". " & LocalizedStrings.WarnRSElemCantCreate(), -1)
+            ExchangeBridge.ErrorLog.WriteWarning(LocalizedStrings.Wall() & " " & typeName & ". " & LocalizedStrings.WarnRSElemCantCreate(), -1)
             Return Nothing
         End If
         Try
@@ -392,7 +392,7 @@ Partial Module SectionLoader
         Try
             ActiveDocument.Delete(element)
         Catch ex As System.Exception
-            ExchangeBridge.Logger2.WriteWarning(LocalizedStrings.WarnRSElemCantCreate(), id.IntegerValue)
+            ExchangeBridge.ErrorLog.WriteWarning(LocalizedStrings.WarnRSElemCantCreate(), id.IntegerValue)
         End Try
     End Sub
 

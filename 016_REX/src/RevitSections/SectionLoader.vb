@@ -138,9 +138,9 @@ Partial Module SectionLoader
                 ' The limit is checked after that full walk. The warning only informs, and the
                 ' search goes on.
                 If PrimaryLibrary.LimitReached Then
-                    ExchangeBridge.Logger2.SaveContext()
-                    ExchangeBridge.Logger2.WriteWarning(LocalizedStrings.WarnCacheLimitExceeded(), -1)
-                    ExchangeBridge.Logger2.RestoreContext()
+                    ExchangeBridge.ErrorLog.SaveContext()
+                    ExchangeBridge.ErrorLog.WriteWarning(LocalizedStrings.WarnCacheLimitExceeded(), -1)
+                    ExchangeBridge.ErrorLog.RestoreContext()
                 End If
             End If
         End If
@@ -470,7 +470,7 @@ Partial Module SectionLoader
             If ft Is Nothing Then
                 ft = SectionsCommon.FindFloorTypeByThickness(dThickness, False)
                 If Not ft Is Nothing Then
-                    ExchangeBridge.Logger2.WriteWarning(LocalizedStrings.FloorType() & " " & sTypeName & ". " & String.Format(LocalizedStrings.NotFoundReplaced(), ft.Name), -1)
+                    ExchangeBridge.ErrorLog.WriteWarning(LocalizedStrings.FloorType() & " " & sTypeName & ". " & String.Format(LocalizedStrings.NotFoundReplaced(), ft.Name), -1)
                 End If
             End If
 
@@ -479,16 +479,16 @@ Partial Module SectionLoader
                 ' A failed floor of the chosen type falls back to the default floor with a
                 ' warning.
                 If flResult Is Nothing Then
-                    ExchangeBridge.Logger2.WriteWarning(String.Format(LocalizedStrings.FloorTypeFailed(), ft.Name), -1)
+                    ExchangeBridge.ErrorLog.WriteWarning(String.Format(LocalizedStrings.FloorTypeFailed(), ft.Name), -1)
                     flResult = CreateDefaultFloor(doc, curves)
                 End If
             Else
                 flResult = CreateDefaultFloor(doc, curves)
                 If ft Is Nothing Then
-                    ExchangeBridge.Logger2.WriteWarning(LocalizedStrings.FloorType() & " " & sTypeName & ". " & LocalizedStrings.WarnFloorDefault(), -1)
+                    ExchangeBridge.ErrorLog.WriteWarning(LocalizedStrings.FloorType() & " " & sTypeName & ". " & LocalizedStrings.WarnFloorDefault(), -1)
                 End If
                 If lvl Is Nothing Then
-                    ExchangeBridge.Logger2.WriteWarning(LocalizedStrings.WarnFloorLevel(), -1)
+                    ExchangeBridge.ErrorLog.WriteWarning(LocalizedStrings.WarnFloorLevel(), -1)
                 End If
             End If
         End If
@@ -1411,15 +1411,15 @@ Partial Module SectionLoader
     Public Sub ShowErrorDialog(ByVal sMessage As String)
         ' Errors take precedence over warnings, and warnings over the success text. Choosing Yes
         ' shows the log.
-        ExchangeBridge.Logger2.StartSummary()
+        ExchangeBridge.ErrorLog.StartSummary()
         Dim style As MsgBoxStyle = MsgBoxStyle.YesNo
         sMessage &= vbCr
-        If CBool(ExchangeBridge.Logger2.HasError()) Then
+        If CBool(ExchangeBridge.ErrorLog.HasError()) Then
             style = style Or MsgBoxStyle.Critical
             sMessage &= LocalizedStrings.FinishedMessage01()
             sMessage &= vbCr
             sMessage &= LocalizedStrings.FinishedMessage02()
-        ElseIf CBool(ExchangeBridge.Logger2.HasWarning()) Then
+        ElseIf CBool(ExchangeBridge.ErrorLog.HasWarning()) Then
             style = style Or MsgBoxStyle.Exclamation
             sMessage &= LocalizedStrings.FinishedMessage03()
             sMessage &= vbCr
@@ -1434,7 +1434,7 @@ Partial Module SectionLoader
             ' The handler is attached before ShowErrors so that errors it reports reach
             ' OnErrorsReported.
             AddHandler ProgressState.ProgressContext.Context.Engine.System.Errors.ErrorsEventHandler, AddressOf OnErrorsReported
-            ExchangeBridge.Logger2.ShowErrors()
+            ExchangeBridge.ErrorLog.ShowErrors()
         End If
     End Sub
 

@@ -453,11 +453,11 @@ Namespace RobotSectionMapping
             Loop
 
             ' The log lists every section still without a label after the final pass.
-            ExchangeBridge.Logger2.BeginLog()
+            ExchangeBridge.ErrorLog.BeginLog()
             For k = 0 To REX.DRevit2Robot.SectionsCommon.nSecNotCreated - 1
-                ExchangeBridge.Logger2.AddMessage(LocalizedStrings.SectionLabelNotCreated() & " " & REX.DRevit2Robot.SectionsCommon.vSecNotCreated(k), -1)
+                ExchangeBridge.ErrorLog.AddMessage(LocalizedStrings.SectionLabelNotCreated() & " " & REX.DRevit2Robot.SectionsCommon.vSecNotCreated(k), -1)
             Next
-            ExchangeBridge.Logger2.ShowLog()
+            ExchangeBridge.ErrorLog.ShowLog()
         End Sub
 
         ''' <summary>
@@ -1027,7 +1027,7 @@ Namespace RobotSectionMapping
                     ' because mIsDoubleT stays set afterwards.
                     If Not l_V Is Nothing AndAlso l_V.AsDouble > 0 Then
                         If Not REX.DRevit2Robot.SectionsCommon.mIsDoubleT Then
-                            ExchangeBridge.Logger2.AddMessage(LocalizedStrings.WarnDoubleTee(), -1)
+                            ExchangeBridge.ErrorLog.AddMessage(LocalizedStrings.WarnDoubleTee(), -1)
                         End If
                         REX.DRevit2Robot.SectionsCommon.mIsDoubleT = True
                     End If
@@ -1091,7 +1091,7 @@ Namespace RobotSectionMapping
             ' when the plain name is missing.
             If l_Substitute Then
                 l_LabelData = labelServer.Create(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, WithLabelPrefix(labelName))
-                ExchangeBridge.Logger2.AddMessage(labelName & ": " & LocalizedStrings.WarnSubstWithRect(), -1)
+                ExchangeBridge.ErrorLog.AddMessage(labelName & ": " & LocalizedStrings.WarnSubstWithRect(), -1)
             Else
                 l_LabelData = labelServer.Create(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, labelName)
             End If
@@ -1671,7 +1671,7 @@ Namespace RobotSectionMapping
 
                 If l_Substitute Then
                     l_LabelData = labelServer.Create(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, WithLabelPrefix(labelName))
-                    ExchangeBridge.Logger2.AddMessage(labelName & ": " & LocalizedStrings.WarnSubstWithRect(), -1)
+                    ExchangeBridge.ErrorLog.AddMessage(labelName & ": " & LocalizedStrings.WarnSubstWithRect(), -1)
                 Else
                     l_LabelData = labelServer.Create(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, labelName)
                 End If
@@ -1871,7 +1871,7 @@ Namespace RobotSectionMapping
 
                 If l_Substitute Then
                     l_LabelData = labelServer.Create(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, WithLabelPrefix(labelName))
-                    ExchangeBridge.Logger2.AddMessage(labelName & ": " & LocalizedStrings.WarnSubstWithRect(), -1)
+                    ExchangeBridge.ErrorLog.AddMessage(labelName & ": " & LocalizedStrings.WarnSubstWithRect(), -1)
                 Else
                     l_LabelData = labelServer.Create(RobotOM.IRobotLabelType.I_LT_BAR_SECTION, labelName)
                 End If

@@ -20,7 +20,7 @@ Public Class RevitToRobotCmd
 
         ' The loggers are set before any dialog is shown, because the ShowDialog handlers below
         ' log through Logger.
-        RevitRobotExchange.ExchangeBridge.Logger2 = New RevitRobotLogging.ErrorLogger()
+        RevitRobotExchange.ExchangeBridge.ErrorLog = New RevitRobotLogging.ErrorLogger()
         RevitRobotExchange.ExchangeBridge.Logger = New REX.Common.REXLogger
 
         rawCmdsDlg = New RawRevitToRobotCmds()

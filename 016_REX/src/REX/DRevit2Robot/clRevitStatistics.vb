@@ -50,9 +50,9 @@ Namespace REX.DRevit2Robot
 			' gives "Grids: " followed by the multi-value text with 3.
 			If a_nItemValue > 1 Then
 				' Str leaves a leading blank for non-negative numbers, so Trim turns 3 into "3".
-				RevitRobotExchange.ExchangeBridge.Logger2.LogMsg(a_sItemName & ": " & [String].Format(Localization.LocalizedStrings.StatisticsItemMultiValue(), Trim(Str(a_nItemValue))), -1)
+				RevitRobotExchange.ExchangeBridge.ErrorLog.LogMsg(a_sItemName & ": " & [String].Format(Localization.LocalizedStrings.StatisticsItemMultiValue(), Trim(Str(a_nItemValue))), -1)
 			ElseIf a_nItemValue > 0 Then
-				RevitRobotExchange.ExchangeBridge.Logger2.LogMsg(a_sItemName & ": " & [String].Format(Localization.LocalizedStrings.InstanceRegistered(), Trim(Str(a_nItemValue))), -1)
+				RevitRobotExchange.ExchangeBridge.ErrorLog.LogMsg(a_sItemName & ": " & [String].Format(Localization.LocalizedStrings.InstanceRegistered(), Trim(Str(a_nItemValue))), -1)
 			End If
 		End Sub
 
