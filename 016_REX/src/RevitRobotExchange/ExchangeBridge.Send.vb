@@ -579,7 +579,7 @@ Namespace RevitRobotExchange
                     ' here instead. modelCalculated is set even when generation fails, so it is
                     ' tried only once.
                     If Not modelCalculated Then
-                        If RobotUtilities.RobotModelUtils.GenerateModel2() Then
+                        If RobotUtilities.RobotModelUtils.TryGenerateModel() Then
                             connectionsReady = True
                         End If
                         modelCalculated = True

@@ -152,12 +152,12 @@ Namespace RobotUtilities
         ''' </summary>
         ''' <returns>TRUE=Success</returns>
         ''' <remarks></remarks>
-        Public Function GenerateModel2() As Boolean
-            GenerateModel2 = True
+        Public Function TryGenerateModel() As Boolean
+            TryGenerateModel = True
             Try
                 ExchangeBridge.RobotApp.Project.CalcEngine.GenerateModel()
             Catch ex As Exception
-                GenerateModel2 = False
+                TryGenerateModel = False
             End Try
         End Function
 
