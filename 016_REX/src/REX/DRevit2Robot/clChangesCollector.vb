@@ -156,22 +156,22 @@ Public Class clChangesCollector
 
         For Each ChangeEntry As KeyValuePair(Of Integer, clChangeItem) In dChanges
             If ChangeEntry.Value.nPoints = 0 Then
-                RevitDelete(ChangeEntry.Key, ChangeEntry.Value)
+                ApplyBarChange(ChangeEntry.Key, ChangeEntry.Value)
             Else
-                RevitNew(ChangeEntry.Key, ChangeEntry.Value)
+                ApplyPanelChange(ChangeEntry.Key, ChangeEntry.Value)
             End If
         Next
 
     End Sub
 
-    Private Sub RevitDelete(ChangeID As Integer, Change As clChangeItem)
+    Private Sub ApplyBarChange(ChangeID As Integer, Change As clChangeItem)
 
         Dim mFamInst As Element = Nothing
 
         If Change.CMPAction = clChangeItem.CMPActions.CMPPhysicalModelChange Then
             ' mFamInst is passed ByRef so UpdateSelection receives the found element. For
             ' analytical changes it stays Nothing.
-            RevitDelete1(ChangeID, mFamInst, Change)
+            MoveBarElement(ChangeID, mFamInst, Change)
         ElseIf Change.CMPAction = clChangeItem.CMPActions.CMPAnalyticalModelChange Then
         End If
 
@@ -180,12 +180,12 @@ Public Class clChangesCollector
 
     End Sub
 
-    Private Sub RevitNew(ChangeID As Integer, Change As clChangeItem)
+    Private Sub ApplyPanelChange(ChangeID As Integer, Change As clChangeItem)
 
         Dim mFamInst As Element = Nothing
 
         If Change.CMPAction = clChangeItem.CMPActions.CMPPhysicalModelChange Then
-            RevitNew1(ChangeID, mFamInst, Change)
+            FindPanelElement(ChangeID, mFamInst, Change)
         ElseIf Change.CMPAction = clChangeItem.CMPActions.CMPAnalyticalModelChange Then
         End If
 
@@ -203,7 +203,7 @@ Public Class clChangesCollector
     ''' <param name="FamInstWrapper">Element which is being changed</param>
     ''' <param name="Change">Change which is being applied in Revit</param>
     ''' <remarks></remarks>
-    Private Sub RevitDelete1(ChangeId As Integer, ByRef FamInstWrapper As Element, Change As clChangeItem)
+    Private Sub MoveBarElement(ChangeId As Integer, ByRef FamInstWrapper As Element, Change As clChangeItem)
 
         ' Looked up only when the caller passed none. If the lookup fails, the whole change is
         ' skipped.
@@ -262,7 +262,7 @@ Public Class clChangesCollector
     ''' <param name="FamInstWrapper">Element of the change</param>
     ''' <param name="Change">Change which is being applied in Revit</param>
     ''' <remarks></remarks>
-    Private Sub RevitNew1(ChangeID As Integer, ByRef FamInstWrapper As Element, Change As clChangeItem)
+    Private Sub FindPanelElement(ChangeID As Integer, ByRef FamInstWrapper As Element, Change As clChangeItem)
 
         If FamInstWrapper Is Nothing Then FamInstWrapper = RevitFamilyTools.RevitFamilyUtils.GetElementByChangeId(ChangeID)
 
