@@ -103,7 +103,7 @@ Partial Module SectionLoader
     Public Function CreateLevel(ByVal document As Autodesk.Revit.Creation.Document, ByVal elevation As Double, ByVal name As String) As Level
         Dim newLevel As Level = Nothing
         Try
-            newLevel = document.NewLevel(elevation / FtInMM)
+            newLevel = document.NewLevel(elevation / MetersPerFoot)
             If newLevel IsNot Nothing AndAlso Trim(name) <> "" Then newLevel.Name = name
         Catch ex As System.Exception
             ' A level of that name exists already: the level keeps the name the host gave it.
@@ -368,7 +368,7 @@ Partial Module SectionLoader
         If curves Is Nothing Then Return
         Dim i As Integer = curves.Size - 1
         While i >= 0
-            If curves(i).EndPoint(0).DistanceTo(curves(i).EndPoint(1)) < eps_mm1 / FtInMM Then
+            If curves(i).EndPoint(0).DistanceTo(curves(i).EndPoint(1)) < eps_mm1 / MetersPerFoot Then
                 Dim kept As New CurveArray
                 Dim j As Integer
                 For j = 0 To curves.Size - 1

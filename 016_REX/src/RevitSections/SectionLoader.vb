@@ -8,7 +8,7 @@ Imports Localization
 Namespace RevitSections
 Partial Module SectionLoader
     Private Const Pi As Double = 3.14159265358979
-    Private Const FtInMM As Double = 0.3048
+    Private Const MetersPerFoot As Double = 0.3048
     Private Const eps_mm1 As Double = 0.000001
     Private Const eps_mm2 As Double = 0.0001
     Private Const eps_mm3 As Double = 100.0#

@@ -103,7 +103,7 @@ Partial Public Module SectionsCommon
     ''' Multiplying by this factor turns feet into meters, so a thickness of 0.5 is stored as
     ''' 0.1524.
     ''' </summary>
-    Private Const ftPerMeter As Double = 0.3048#
+    Private Const MetersPerFoot As Double = 0.3048#
 
     Public vFootingName() As String
     Public vFootingId() As ElementId
@@ -639,7 +639,7 @@ Partial Public Module SectionsCommon
         ReDim Preserve vWallTypeName(nWallType), vWallTypeId(nWallType), vWallTypeThickness(nWallType)
         vWallTypeName(nWallType - 1) = name
         vWallTypeId(nWallType - 1) = WallType.Id
-        vWallTypeThickness(nWallType - 1) = RevitFamilyUtils.GetWallTypeThickness(WallType) * ftPerMeter
+        vWallTypeThickness(nWallType - 1) = RevitFamilyUtils.GetWallTypeThickness(WallType) * MetersPerFoot
         ExchangeBridge.Statistics.nWallTypes += 1
     End Sub
     Public Sub AddContFootType(ByVal ContFootType As ContFootingType)
@@ -659,7 +659,7 @@ Partial Public Module SectionsCommon
         ReDim Preserve vFloorTypeName(nFloorType), vFloorTypeId(nFloorType), vFloorTypeThickness(nFloorType)
         vFloorTypeName(nFloorType - 1) = name
         vFloorTypeId(nFloorType - 1) = FloorType.Id
-        vFloorTypeThickness(nFloorType - 1) = RevitFamilyUtils.GetFloorTypeThickness(FloorType) * ftPerMeter
+        vFloorTypeThickness(nFloorType - 1) = RevitFamilyUtils.GetFloorTypeThickness(FloorType) * MetersPerFoot
         ExchangeBridge.Statistics.nFloorTypes += 1
     End Sub
     ''' <summary>
