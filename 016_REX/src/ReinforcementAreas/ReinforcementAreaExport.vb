@@ -295,7 +295,7 @@ Namespace ReinforcementAreas
                     ' Robot coordinates are mapped to the Revit frame, then scaled by 0.3048 from
                     ' feet to metres, e.g. 10 becomes 3.048.
                     Dim nodeRSA As Autodesk.Revit.DB.XYZ = REX.DRevit2Robot.clTransform.Instance.PointRSA2RST(Node.X, Node.Y, Node.Z)
-                    nodeRSA *= 0.3048
+                    nodeRSA *= ExchangeBridge.FeetToMeters
                     nodeCalc = New REX.Reinforcement.ReinfAreas.CalculationPoints.Node(Node.Number, nodeRSA.X, nodeRSA.Y, nodeRSA.Z)
                     ' Keyed by node number; ExportSlabMesh checks ContainsKey before calling for
                     ' any node but the first.

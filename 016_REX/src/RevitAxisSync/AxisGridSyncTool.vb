@@ -252,11 +252,11 @@ Partial Module AxisGridSyncTool
                     ' Revit elevations are in feet; 0.3048 turns them into meters for the key, so
                     ' spans of 10 ft and 20 ft give "between 3.048..6.096". Str always uses a
                     ' period and pads positive numbers with a leading space, which Trim removes.
-                    groupKey = RangeBetween & " " & Trim(Str(minElevation * 0.3048)) & ".." & Trim(Str(maxElevation * 0.3048))
+                    groupKey = RangeBetween & " " & Trim(Str(minElevation * ExchangeBridge.FeetToMeters)) & ".." & Trim(Str(maxElevation * ExchangeBridge.FeetToMeters))
                 ElseIf hasUpperLevel = False Then
-                    groupKey = RangeBelow & " " & Trim(Str(minElevation * 0.3048)) & ".." & Trim(Str(maxElevation * 0.3048))
+                    groupKey = RangeBelow & " " & Trim(Str(minElevation * ExchangeBridge.FeetToMeters)) & ".." & Trim(Str(maxElevation * ExchangeBridge.FeetToMeters))
                 ElseIf hasLowerLevel = False Then
-                    groupKey = RangeAbove & " " & Trim(Str(minElevation * 0.3048)) & ".." & Trim(Str(maxElevation * 0.3048))
+                    groupKey = RangeAbove & " " & Trim(Str(minElevation * ExchangeBridge.FeetToMeters)) & ".." & Trim(Str(maxElevation * ExchangeBridge.FeetToMeters))
                 Else
                     ' Grids spanning the same levels share one key, the lower level name, then
                     ' "..", then the upper name. Only one name is used when both ends hit the same

@@ -973,7 +973,7 @@ Namespace RevitRobotMaterials
             ' transversal compression. Any other code, including Timber and Unspecified, returns
             ' False.
             If IsConcreteType(in_robot_material_type) Then
-                difference = concrete_re / 0.3048
+                difference = concrete_re / RevitRobotExchange.ExchangeBridge.FeetToMeters
                 difference -= in_robot_material.RE
                 If Math.Abs(difference) < tolerance Then
                     result = True
@@ -981,10 +981,10 @@ Namespace RevitRobotMaterials
             End If
 
             If IsSteelType(in_robot_material_type) Then
-                difference = steel_re / 0.3048 - in_robot_material.RE
+                difference = steel_re / RevitRobotExchange.ExchangeBridge.FeetToMeters - in_robot_material.RE
                 If Math.Abs(difference) < tolerance Then
                     Dim tensile_tolerance As Double = in_precision * in_robot_material.RT
-                    difference = steel_rt / 0.3048 - in_robot_material.RT
+                    difference = steel_rt / RevitRobotExchange.ExchangeBridge.FeetToMeters - in_robot_material.RT
                     If Math.Abs(difference) < tensile_tolerance Then
                         result = True
                     End If
@@ -993,13 +993,13 @@ Namespace RevitRobotMaterials
 
             If IsAluminiumType(in_robot_material_type) Then
                 Dim bending_tolerance As Double = in_precision * in_robot_material.RE_Bending
-                difference = timber_re_bending / 0.3048 - in_robot_material.RE_Bending
+                difference = timber_re_bending / RevitRobotExchange.ExchangeBridge.FeetToMeters - in_robot_material.RE_Bending
                 If Math.Abs(difference) < bending_tolerance Then
                     Dim axial_tolerance As Double = in_precision * in_robot_material.RE_AxCompr
-                    difference = timber_re_axcompr / 0.3048 - in_robot_material.RE_AxCompr
+                    difference = timber_re_axcompr / RevitRobotExchange.ExchangeBridge.FeetToMeters - in_robot_material.RE_AxCompr
                     If Math.Abs(difference) < axial_tolerance Then
                         Dim transversal_tolerance As Double = in_precision * in_robot_material.RE_TrCompr
-                        difference = timber_re_trcompr / 0.3048 - in_robot_material.RE_TrCompr
+                        difference = timber_re_trcompr / RevitRobotExchange.ExchangeBridge.FeetToMeters - in_robot_material.RE_TrCompr
                         If Math.Abs(difference) < transversal_tolerance Then
                             result = True
                         End If

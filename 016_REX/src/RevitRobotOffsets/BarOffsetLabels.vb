@@ -78,8 +78,8 @@ Module BarOffsetLabels
                         ' Column offsets go along global Z, start in UZ of Start and end in UZ of
                         ' End. For example, 0.5 ft gives 0.1524 m.
                         offsetData.CoordinateSystem = RobotOM.IRobotGeoCoordinateSystem.I_GCS_GLOBAL
-                        offsetData.Start.UZ = XOffset * 0.3048
-                        offsetData.[End].UZ = YOffset * 0.3048
+                        offsetData.Start.UZ = XOffset * RevitRobotExchange.ExchangeBridge.FeetToMeters
+                        offsetData.[End].UZ = YOffset * RevitRobotExchange.ExchangeBridge.FeetToMeters
                     Else
                         my_out_txt = ""
                     End If
@@ -188,10 +188,10 @@ Module BarOffsetLabels
 
                     If Not offsetData Is Nothing Then
                         offsetData.CoordinateSystem = RobotOM.IRobotGeoCoordinateSystem.I_GCS_LOCAL
-                        offsetData.Start.UX = XOffset * 0.3048
+                        offsetData.Start.UX = XOffset * RevitRobotExchange.ExchangeBridge.FeetToMeters
                         ' The end value is negated, the same as the X= part of the label, so the
                         ' name matches the stored data.
-                        offsetData.[End].UX = -YOffset * 0.3048
+                        offsetData.[End].UX = -YOffset * RevitRobotExchange.ExchangeBridge.FeetToMeters
 
                         SetAutoPosition(offsetData, analyticalCurve, hostCurve, ZJustification, ZOffset, LatJustification)
                     Else
@@ -247,8 +247,8 @@ Module BarOffsetLabels
 
                     If Not offsetData Is Nothing Then
                         offsetData.CoordinateSystem = RobotOM.IRobotGeoCoordinateSystem.I_GCS_LOCAL
-                        offsetData.Start.UX = XOffset * 0.3048
-                        offsetData.[End].UX = -YOffset * 0.3048
+                        offsetData.Start.UX = XOffset * RevitRobotExchange.ExchangeBridge.FeetToMeters
+                        offsetData.[End].UX = -YOffset * RevitRobotExchange.ExchangeBridge.FeetToMeters
                     Else
                         my_out_txt = ""
                     End If
@@ -310,8 +310,8 @@ Module BarOffsetLabels
 
         ' For example, zOffset = 1 ft gives UZ = -0.3048 m at start and end, which matches the
         ' "Z=" part of the label.
-        data.Start.UZ = -zOffset * 0.3048
-        data.[End].UZ = -zOffset * 0.3048
+        data.Start.UZ = -zOffset * RevitRobotExchange.ExchangeBridge.FeetToMeters
+        data.[End].UZ = -zOffset * RevitRobotExchange.ExchangeBridge.FeetToMeters
     End Sub
 
     ''' <summary>
@@ -324,7 +324,7 @@ Module BarOffsetLabels
 
         If startOffset <> 0.0 Or endOffset <> 0.0 Then
 
-            my_out_text = "RevitOffset " + Trim(Str(startOffset * 0.3048)) + "/" + Trim(Str(endOffset * 0.3048))
+            my_out_text = "RevitOffset " + Trim(Str(startOffset * RevitRobotExchange.ExchangeBridge.FeetToMeters)) + "/" + Trim(Str(endOffset * RevitRobotExchange.ExchangeBridge.FeetToMeters))
 
         End If
 
@@ -368,8 +368,8 @@ Module BarOffsetLabels
                 myLabelName = myLabelName + ","
             End If
 
-            myLabelName = myLabelName + " X=" + Trim(Str(startOffset * 0.3048)) + "/" _
-                        + Trim(Str(-endOffset * 0.3048))
+            myLabelName = myLabelName + " X=" + Trim(Str(startOffset * RevitRobotExchange.ExchangeBridge.FeetToMeters)) + "/" _
+                        + Trim(Str(-endOffset * RevitRobotExchange.ExchangeBridge.FeetToMeters))
         End If
 
         ' With only zOffset = 1 ft, the result is "RevitOffset Loc Z=-0.3048".
@@ -385,7 +385,7 @@ Module BarOffsetLabels
                 myLabelName += ","
             End If
 
-            myLabelName += " Z=" + Trim(Str(-zOffset * 0.3048))
+            myLabelName += " Z=" + Trim(Str(-zOffset * RevitRobotExchange.ExchangeBridge.FeetToMeters))
         End If
 
 
@@ -415,7 +415,7 @@ Module BarOffsetLabels
 
             End If
 
-            myLabelName += " X=" + Trim(Str(startOffset * 0.3048)) + "/" + Trim(Str(-endOffset * 0.3048))
+            myLabelName += " X=" + Trim(Str(startOffset * RevitRobotExchange.ExchangeBridge.FeetToMeters)) + "/" + Trim(Str(-endOffset * RevitRobotExchange.ExchangeBridge.FeetToMeters))
 
 
         End If

@@ -36,8 +36,8 @@ Namespace RobotSectionMapping
             If symbol Is Nothing OrElse sectionData Is Nothing Then Exit Sub
             If sectionData.IsConcrete Then
                 Dim concrete As Object = sectionData.Concrete
-                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h", concrete.GetValue(0) / 0.3048)
-                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", concrete.GetValue(1) / 0.3048)
+                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h", concrete.GetValue(0) / ExchangeBridge.FeetToMeters)
+                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", concrete.GetValue(1) / ExchangeBridge.FeetToMeters)
                 Exit Sub
             End If
             If sectionData.NonstdCount < 1 Then Exit Sub
@@ -65,10 +65,10 @@ Namespace RobotSectionMapping
             Dim i As Integer
             For i = 0 To names.Length - 1
                 If endData Is Nothing Then
-                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, names(i), startData.GetValue(values(i)) / 0.3048)
+                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, names(i), startData.GetValue(values(i)) / ExchangeBridge.FeetToMeters)
                 Else
-                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start " & names(i), startData.GetValue(values(i)) / 0.3048)
-                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End " & names(i), endData.GetValue(values(i)) / 0.3048)
+                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start " & names(i), startData.GetValue(values(i)) / ExchangeBridge.FeetToMeters)
+                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End " & names(i), endData.GetValue(values(i)) / ExchangeBridge.FeetToMeters)
                 End If
             Next
         End Sub

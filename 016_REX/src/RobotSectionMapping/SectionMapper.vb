@@ -1139,52 +1139,52 @@ Namespace RobotSectionMapping
             If l_Dim Then
                 Select Case l_SH
                     Case -103
-                        bsC.SetValue(6, GetParameterDouble(FS, "de") * 0.3048)
+                        bsC.SetValue(6, GetParameterDouble(FS, "de") * ExchangeBridge.FeetToMeters)
                         ' The stored value is written back to the family, so the family shows the
                         ' value the section holds. 1.0 ft goes out as 0.3048 m and comes back as
                         ' 1.0.
-                        REX.DRevit2Robot.SectionsCommon.SetSectionDimension(FS, "de", bsC.GetValue(6) / 0.3048)
+                        REX.DRevit2Robot.SectionsCommon.SetSectionDimension(FS, "de", bsC.GetValue(6) / ExchangeBridge.FeetToMeters)
                     Case -102
-                        bsC.SetValue(6, GetParameterDouble(FS, "de") * 0.3048)
+                        bsC.SetValue(6, GetParameterDouble(FS, "de") * ExchangeBridge.FeetToMeters)
                     Case -101
-                        bsC.SetValue(6, GetParameterDouble(FS, "de") * 0.3048)
+                        bsC.SetValue(6, GetParameterDouble(FS, "de") * ExchangeBridge.FeetToMeters)
                     Case -108
-                        bsC.SetValue(1, GetParameterDouble(FS, "b") * 0.3048)
-                        bsC.SetValue(0, GetParameterDouble(FS, "h") * 0.3048)
+                        bsC.SetValue(1, GetParameterDouble(FS, "b") * ExchangeBridge.FeetToMeters)
+                        bsC.SetValue(0, GetParameterDouble(FS, "h") * ExchangeBridge.FeetToMeters)
                     Case -106
-                        bsC.SetValue(1, GetParameterDouble(FS, "b") * 0.3048)
-                        bsC.SetValue(0, GetParameterDouble(FS, "h") * 0.3048)
-                        bsC.SetValue(3, GetParameterDouble(FS, "l1") * 0.3048)
-                        bsC.SetValue(2, GetParameterDouble(FS, "h1") * 0.3048)
+                        bsC.SetValue(1, GetParameterDouble(FS, "b") * ExchangeBridge.FeetToMeters)
+                        bsC.SetValue(0, GetParameterDouble(FS, "h") * ExchangeBridge.FeetToMeters)
+                        bsC.SetValue(3, GetParameterDouble(FS, "l1") * ExchangeBridge.FeetToMeters)
+                        bsC.SetValue(2, GetParameterDouble(FS, "h1") * ExchangeBridge.FeetToMeters)
                     Case -104
-                        bsC.SetValue(6, GetParameterDouble(FS, "de") * 0.3048)
+                        bsC.SetValue(6, GetParameterDouble(FS, "de") * ExchangeBridge.FeetToMeters)
                         bsC.SetValue(7, GetParameterDouble(FS, "n"))
                     Case -107
-                        bsC.SetValue(1, GetParameterDouble(FS, "b") * 0.3048)
-                        bsC.SetValue(0, GetParameterDouble(FS, "h") * 0.3048)
-                        bsC.SetValue(3, GetParameterDouble(FS, "l1") * 0.3048)
-                        bsC.SetValue(2, GetParameterDouble(FS, "h1") * 0.3048)
-                        bsC.SetValue(5, GetParameterDouble(FS, "l2") * 0.3048)
-                        bsC.SetValue(4, GetParameterDouble(FS, "h2") * 0.3048)
+                        bsC.SetValue(1, GetParameterDouble(FS, "b") * ExchangeBridge.FeetToMeters)
+                        bsC.SetValue(0, GetParameterDouble(FS, "h") * ExchangeBridge.FeetToMeters)
+                        bsC.SetValue(3, GetParameterDouble(FS, "l1") * ExchangeBridge.FeetToMeters)
+                        bsC.SetValue(2, GetParameterDouble(FS, "h1") * ExchangeBridge.FeetToMeters)
+                        bsC.SetValue(5, GetParameterDouble(FS, "l2") * ExchangeBridge.FeetToMeters)
+                        bsC.SetValue(4, GetParameterDouble(FS, "h2") * ExchangeBridge.FeetToMeters)
                     Case -105
-                        bsC.SetValue(1, GetParameterDouble(FS, "b") * 0.3048)
-                        bsC.SetValue(0, GetParameterDouble(FS, "h") * 0.3048)
-                        bsC.SetValue(3, GetParameterDouble(FS, "l1") * 0.3048)
-                        bsC.SetValue(2, GetParameterDouble(FS, "h1") * 0.3048)
-                        bsC.SetValue(5, GetParameterDouble(FS, "l2") * 0.3048)
-                        bsC.SetValue(4, GetParameterDouble(FS, "h2") * 0.3048)
+                        bsC.SetValue(1, GetParameterDouble(FS, "b") * ExchangeBridge.FeetToMeters)
+                        bsC.SetValue(0, GetParameterDouble(FS, "h") * ExchangeBridge.FeetToMeters)
+                        bsC.SetValue(3, GetParameterDouble(FS, "l1") * ExchangeBridge.FeetToMeters)
+                        bsC.SetValue(2, GetParameterDouble(FS, "h1") * ExchangeBridge.FeetToMeters)
+                        bsC.SetValue(5, GetParameterDouble(FS, "l2") * ExchangeBridge.FeetToMeters)
+                        bsC.SetValue(4, GetParameterDouble(FS, "h2") * ExchangeBridge.FeetToMeters)
                     Case -2
                         If Not l_Tapered Then
-                            bsC.SetValue(1, GetParameterDouble(FS, "b") * 0.3048)
-                            bsC.SetValue(0, GetParameterDouble(FS, "h") * 0.3048)
-                            bsC.SetValue(101, GetParameterDouble(FS, "bf") * 0.3048)
-                            bsC.SetValue(100, GetParameterDouble(FS, "hf") * 0.3048)
+                            bsC.SetValue(1, GetParameterDouble(FS, "b") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(0, GetParameterDouble(FS, "h") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(101, GetParameterDouble(FS, "bf") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(100, GetParameterDouble(FS, "hf") * ExchangeBridge.FeetToMeters)
                         Else
-                            bsC.SetValue(1, GetParameterDouble(FS, "Start b") * 0.3048)
-                            bsC.SetValue(0, GetParameterDouble(FS, "Start h") * 0.3048)
-                            bsC.SetValue(101, GetParameterDouble(FS, "Start bf") * 0.3048)
-                            bsC.SetValue(100, GetParameterDouble(FS, "Start hf") * 0.3048)
-                            bsC.SetTapered(GetParameterDouble(FS, "End h") * 0.3048)
+                            bsC.SetValue(1, GetParameterDouble(FS, "Start b") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(0, GetParameterDouble(FS, "Start h") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(101, GetParameterDouble(FS, "Start bf") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(100, GetParameterDouble(FS, "Start hf") * ExchangeBridge.FeetToMeters)
+                            bsC.SetTapered(GetParameterDouble(FS, "End h") * ExchangeBridge.FeetToMeters)
                         End If
                         ' The family's "gamma" goes through RadiansToDegrees before being stored
                         ' as value 24.
@@ -1200,31 +1200,31 @@ Namespace RobotSectionMapping
 
                         If Not l_SpecialHandlingApplied Then
                             If Not l_Tapered Then
-                                bsC.SetValue(1, GetParameterDouble(FS, "b") * 0.3048)
-                                bsC.SetValue(0, GetParameterDouble(FS, "h") * 0.3048)
+                                bsC.SetValue(1, GetParameterDouble(FS, "b") * ExchangeBridge.FeetToMeters)
+                                bsC.SetValue(0, GetParameterDouble(FS, "h") * ExchangeBridge.FeetToMeters)
                             Else
-                                bsC.SetValue(1, GetParameterDouble(FS, "Start b") * 0.3048)
-                                bsC.SetValue(0, GetParameterDouble(FS, "Start h") * 0.3048)
-                                bsC.SetTapered(GetParameterDouble(FS, "End h") * 0.3048)
+                                bsC.SetValue(1, GetParameterDouble(FS, "Start b") * ExchangeBridge.FeetToMeters)
+                                bsC.SetValue(0, GetParameterDouble(FS, "Start h") * ExchangeBridge.FeetToMeters)
+                                bsC.SetTapered(GetParameterDouble(FS, "End h") * ExchangeBridge.FeetToMeters)
                             End If
                         End If
                 End Select
             ElseIf l_IsT Then
                 ' T from analysis: web width, depth, flange width, flange thickness.
-                bsC.SetValue(1, dimB * 0.3048)
-                bsC.SetValue(0, dimH * 0.3048)
-                bsC.SetValue(101, dimBf * 0.3048)
-                bsC.SetValue(100, dimHf * 0.3048)
+                bsC.SetValue(1, dimB * ExchangeBridge.FeetToMeters)
+                bsC.SetValue(0, dimH * ExchangeBridge.FeetToMeters)
+                bsC.SetValue(101, dimBf * ExchangeBridge.FeetToMeters)
+                bsC.SetValue(100, dimHf * ExchangeBridge.FeetToMeters)
             ElseIf l_IsL Then
                 ' L from analysis: overall width, depth, and leg sizes as differences. dimBf 2.0,
                 ' dimB 0.5, dimH 3.0 and dimHf 1.0 give 2.0, 3.0, 1.5 and 2.0 ft, which are
                 ' 0.6096, 0.9144, 0.4572 and 0.6096 m.
-                bsC.SetValue(1, dimBf * 0.3048)
-                bsC.SetValue(0, dimH * 0.3048)
-                bsC.SetValue(3, (dimBf - dimB) * 0.3048)
-                bsC.SetValue(2, (dimH - dimHf) * 0.3048)
+                bsC.SetValue(1, dimBf * ExchangeBridge.FeetToMeters)
+                bsC.SetValue(0, dimH * ExchangeBridge.FeetToMeters)
+                bsC.SetValue(3, (dimBf - dimB) * ExchangeBridge.FeetToMeters)
+                bsC.SetValue(2, (dimH - dimHf) * ExchangeBridge.FeetToMeters)
             ElseIf l_IsRound Then
-                bsC.SetValue(6, dimB * 0.3048)
+                bsC.SetValue(6, dimB * ExchangeBridge.FeetToMeters)
             Else
                 Dim l_SpecialHandlingApplied As Boolean = False
                 If l_IsI And l_IsBeam And RobotVersionCache.GetVersionNumber() >= 20.6 Then
@@ -1234,11 +1234,11 @@ Namespace RobotSectionMapping
 
                 If Not l_SpecialHandlingApplied Then
                     If Not l_IsColumn Then
-                        bsC.SetValue(1, dimB * 0.3048)
-                        bsC.SetValue(0, dimH * 0.3048)
+                        bsC.SetValue(1, dimB * ExchangeBridge.FeetToMeters)
+                        bsC.SetValue(0, dimH * ExchangeBridge.FeetToMeters)
                     Else
-                        bsC.SetValue(1, dimB * 0.3048)
-                        bsC.SetValue(0, dimH * 0.3048)
+                        bsC.SetValue(1, dimB * ExchangeBridge.FeetToMeters)
+                        bsC.SetValue(0, dimH * ExchangeBridge.FeetToMeters)
                     End If
                 End If
             End If
@@ -1293,51 +1293,51 @@ Namespace RobotSectionMapping
 
                     Select Case l_SH
                         Case -103
-                            bsC.SetValue(6, GetParameterDouble(FS, "de") * 0.3048)
+                            bsC.SetValue(6, GetParameterDouble(FS, "de") * ExchangeBridge.FeetToMeters)
                             ' The stored diameter is written back to the family "de", as in
                             ' BuildConcreteSection.
-                            REX.DRevit2Robot.SectionsCommon.SetSectionDimension(FS, "de", bsC.GetValue(6) / 0.3048)
+                            REX.DRevit2Robot.SectionsCommon.SetSectionDimension(FS, "de", bsC.GetValue(6) / ExchangeBridge.FeetToMeters)
                         Case -102
-                            bsC.SetValue(6, GetParameterDouble(FS, "de") * 0.3048)
+                            bsC.SetValue(6, GetParameterDouble(FS, "de") * ExchangeBridge.FeetToMeters)
                         Case -101
-                            bsC.SetValue(6, GetParameterDouble(FS, "de") * 0.3048)
+                            bsC.SetValue(6, GetParameterDouble(FS, "de") * ExchangeBridge.FeetToMeters)
                         Case -108
-                            bsC.SetValue(1, GetParameterDouble(FS, "b") * 0.3048)
-                            bsC.SetValue(0, GetParameterDouble(FS, "h") * 0.3048)
+                            bsC.SetValue(1, GetParameterDouble(FS, "b") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(0, GetParameterDouble(FS, "h") * ExchangeBridge.FeetToMeters)
                         Case -106
-                            bsC.SetValue(1, GetParameterDouble(FS, "b") * 0.3048)
-                            bsC.SetValue(0, GetParameterDouble(FS, "h") * 0.3048)
-                            bsC.SetValue(3, GetParameterDouble(FS, "l1") * 0.3048)
-                            bsC.SetValue(2, GetParameterDouble(FS, "h1") * 0.3048)
+                            bsC.SetValue(1, GetParameterDouble(FS, "b") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(0, GetParameterDouble(FS, "h") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(3, GetParameterDouble(FS, "l1") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(2, GetParameterDouble(FS, "h1") * ExchangeBridge.FeetToMeters)
                         Case -104
-                            bsC.SetValue(6, GetParameterDouble(FS, "de") * 0.3048)
+                            bsC.SetValue(6, GetParameterDouble(FS, "de") * ExchangeBridge.FeetToMeters)
                             bsC.SetValue(7, GetParameterDouble(FS, "n"))
                         Case -107
-                            bsC.SetValue(1, GetParameterDouble(FS, "b") * 0.3048)
-                            bsC.SetValue(0, GetParameterDouble(FS, "h") * 0.3048)
-                            bsC.SetValue(3, GetParameterDouble(FS, "l1") * 0.3048)
-                            bsC.SetValue(2, GetParameterDouble(FS, "h1") * 0.3048)
-                            bsC.SetValue(5, GetParameterDouble(FS, "l2") * 0.3048)
-                            bsC.SetValue(4, GetParameterDouble(FS, "h2") * 0.3048)
+                            bsC.SetValue(1, GetParameterDouble(FS, "b") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(0, GetParameterDouble(FS, "h") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(3, GetParameterDouble(FS, "l1") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(2, GetParameterDouble(FS, "h1") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(5, GetParameterDouble(FS, "l2") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(4, GetParameterDouble(FS, "h2") * ExchangeBridge.FeetToMeters)
                         Case -105
-                            bsC.SetValue(1, GetParameterDouble(FS, "b") * 0.3048)
-                            bsC.SetValue(0, GetParameterDouble(FS, "h") * 0.3048)
-                            bsC.SetValue(3, GetParameterDouble(FS, "l1") * 0.3048)
-                            bsC.SetValue(2, GetParameterDouble(FS, "h1") * 0.3048)
-                            bsC.SetValue(5, GetParameterDouble(FS, "l2") * 0.3048)
-                            bsC.SetValue(4, GetParameterDouble(FS, "h2") * 0.3048)
+                            bsC.SetValue(1, GetParameterDouble(FS, "b") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(0, GetParameterDouble(FS, "h") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(3, GetParameterDouble(FS, "l1") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(2, GetParameterDouble(FS, "h1") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(5, GetParameterDouble(FS, "l2") * ExchangeBridge.FeetToMeters)
+                            bsC.SetValue(4, GetParameterDouble(FS, "h2") * ExchangeBridge.FeetToMeters)
                         Case -2
                             If Not l_Tapered Then
-                                bsC.SetValue(1, GetParameterDouble(FS, "b") * 0.3048)
-                                bsC.SetValue(0, GetParameterDouble(FS, "h") * 0.3048)
-                                bsC.SetValue(101, GetParameterDouble(FS, "bf") * 0.3048)
-                                bsC.SetValue(100, GetParameterDouble(FS, "hf") * 0.3048)
+                                bsC.SetValue(1, GetParameterDouble(FS, "b") * ExchangeBridge.FeetToMeters)
+                                bsC.SetValue(0, GetParameterDouble(FS, "h") * ExchangeBridge.FeetToMeters)
+                                bsC.SetValue(101, GetParameterDouble(FS, "bf") * ExchangeBridge.FeetToMeters)
+                                bsC.SetValue(100, GetParameterDouble(FS, "hf") * ExchangeBridge.FeetToMeters)
                             Else
-                                bsC.SetValue(1, GetParameterDouble(FS, "Start b") * 0.3048)
-                                bsC.SetValue(0, GetParameterDouble(FS, "Start h") * 0.3048)
-                                bsC.SetValue(101, GetParameterDouble(FS, "Start bf") * 0.3048)
-                                bsC.SetValue(100, GetParameterDouble(FS, "Start hf") * 0.3048)
-                                bsC.SetTapered(GetParameterDouble(FS, "End h") * 0.3048)
+                                bsC.SetValue(1, GetParameterDouble(FS, "Start b") * ExchangeBridge.FeetToMeters)
+                                bsC.SetValue(0, GetParameterDouble(FS, "Start h") * ExchangeBridge.FeetToMeters)
+                                bsC.SetValue(101, GetParameterDouble(FS, "Start bf") * ExchangeBridge.FeetToMeters)
+                                bsC.SetValue(100, GetParameterDouble(FS, "Start hf") * ExchangeBridge.FeetToMeters)
+                                bsC.SetTapered(GetParameterDouble(FS, "End h") * ExchangeBridge.FeetToMeters)
                             End If
                             BarSectionData.SetValue(24, RotationUtils.RadiansToDegrees(GetParameterDouble(FS, "gamma")))
                         Case Else
@@ -1348,12 +1348,12 @@ Namespace RobotSectionMapping
 
                             If Not l_SpecialHandlingApplied Then
                                 If Not l_Tapered Then
-                                    bsC.SetValue(1, GetParameterDouble(FS, "b") * 0.3048)
-                                    bsC.SetValue(0, GetParameterDouble(FS, "h") * 0.3048)
+                                    bsC.SetValue(1, GetParameterDouble(FS, "b") * ExchangeBridge.FeetToMeters)
+                                    bsC.SetValue(0, GetParameterDouble(FS, "h") * ExchangeBridge.FeetToMeters)
                                 Else
-                                    bsC.SetValue(1, GetParameterDouble(FS, "Start b") * 0.3048)
-                                    bsC.SetValue(0, GetParameterDouble(FS, "Start h") * 0.3048)
-                                    bsC.SetTapered(GetParameterDouble(FS, "End h") * 0.3048)
+                                    bsC.SetValue(1, GetParameterDouble(FS, "Start b") * ExchangeBridge.FeetToMeters)
+                                    bsC.SetValue(0, GetParameterDouble(FS, "Start h") * ExchangeBridge.FeetToMeters)
+                                    bsC.SetTapered(GetParameterDouble(FS, "End h") * ExchangeBridge.FeetToMeters)
                                 End If
                             End If
                     End Select
@@ -1422,7 +1422,7 @@ Namespace RobotSectionMapping
                 ' and l set, parameter 3 with l is used.
                 If GetParameterDouble(FS, "dl") <> 0 Then
                     l_CableData.AssemblingParam = 5
-                    l_CableData.AssemblingParamValue = GetParameterDouble(FS, "dl") * 0.3048
+                    l_CableData.AssemblingParamValue = GetParameterDouble(FS, "dl") * ExchangeBridge.FeetToMeters
                 End If
                 If GetParameterDouble(FS, "dlrel") <> 0 Then
                     l_CableData.AssemblingParam = 4
@@ -1431,17 +1431,17 @@ Namespace RobotSectionMapping
                 End If
                 If GetParameterDouble(FS, "fo") <> 0 Then
                     l_CableData.AssemblingParam = 2
-                    l_CableData.AssemblingParamValue = GetParameterDouble(FS, "fo") * m_LengthConvert * 0.3048
+                    l_CableData.AssemblingParamValue = GetParameterDouble(FS, "fo") * m_LengthConvert * ExchangeBridge.FeetToMeters
                 End If
                 If GetParameterDouble(FS, "l") <> 0 Then
                     l_CableData.AssemblingParam = 3
-                    l_CableData.AssemblingParamValue = GetParameterDouble(FS, "l") * 0.3048
+                    l_CableData.AssemblingParamValue = GetParameterDouble(FS, "l") * ExchangeBridge.FeetToMeters
                 End If
                 If GetParameterDouble(FS, "stress") <> 0 Then
                     l_CableData.AssemblingParam = 1
                     ' With m_LengthConvert 1, stress is divided by 0.3048: 100 becomes about
                     ' 328.08. ExportCableParams multiplies it back.
-                    l_CableData.AssemblingParamValue = GetParameterDouble(FS, "stress") * m_LengthConvert / 0.3048
+                    l_CableData.AssemblingParamValue = GetParameterDouble(FS, "stress") * m_LengthConvert / ExchangeBridge.FeetToMeters
                 End If
 
                 ' The cable material comes from the family's string parameter, "" if missing, not
@@ -1544,17 +1544,17 @@ Namespace RobotSectionMapping
                         Dim l_N As Integer = CInt(GetParameterDouble(FS, "n"))
                         If Not l_Tapered Then
                             Dim l_D As Double = GetParameterDouble(FS, "d")
-                            l_Start.SetValue(1, SideFromApothem(l_D, l_N) * 0.3048)
-                            l_Start.SetValue(2, GetParameterDouble(FS, "t") * 0.3048)
+                            l_Start.SetValue(1, SideFromApothem(l_D, l_N) * ExchangeBridge.FeetToMeters)
+                            l_Start.SetValue(2, GetParameterDouble(FS, "t") * ExchangeBridge.FeetToMeters)
                             l_Start.SetValue(0, l_N)
                         Else
                             Dim l_StartD As Double = GetParameterDouble(FS, "Start d")
-                            l_Start.SetValue(1, SideFromApothem(l_StartD, l_N) * 0.3048)
-                            l_Start.SetValue(2, GetParameterDouble(FS, "Start t") * 0.3048)
+                            l_Start.SetValue(1, SideFromApothem(l_StartD, l_N) * ExchangeBridge.FeetToMeters)
+                            l_Start.SetValue(2, GetParameterDouble(FS, "Start t") * ExchangeBridge.FeetToMeters)
                             l_Start.SetValue(0, l_N)
                             Dim l_EndD As Double = GetParameterDouble(FS, "End d")
-                            l_End.SetValue(1, SideFromApothem(l_EndD, l_N) * 0.3048)
-                            l_End.SetValue(2, GetParameterDouble(FS, "End t") * 0.3048)
+                            l_End.SetValue(1, SideFromApothem(l_EndD, l_N) * ExchangeBridge.FeetToMeters)
+                            l_End.SetValue(2, GetParameterDouble(FS, "End t") * ExchangeBridge.FeetToMeters)
                             l_End.SetValue(0, l_N)
                         End If
                 End Select
@@ -1696,22 +1696,22 @@ Namespace RobotSectionMapping
                 BarNonStdData = BarSectionData.CreateNonstd(0)
 
                 If l_Rod Then
-                    BarNonStdData.SetValue(0, l_Size * 0.3048)
+                    BarNonStdData.SetValue(0, l_Size * ExchangeBridge.FeetToMeters)
                 ElseIf l_IsI Then
-                    BarNonStdData.SetValue(1, dimB * 0.3048)
+                    BarNonStdData.SetValue(1, dimB * ExchangeBridge.FeetToMeters)
                     ' Value 0 is the depth less two flange thicknesses. dimH 1.0 and dimHf 0.1
                     ' give 0.8 ft, which is 0.24384 m.
-                    BarNonStdData.SetValue(0, (dimH - 2 * dimHf) * 0.3048)
-                    BarNonStdData.SetValue(3, dimBf * 0.3048)
-                    BarNonStdData.SetValue(2, dimHf * 0.3048)
+                    BarNonStdData.SetValue(0, (dimH - 2 * dimHf) * ExchangeBridge.FeetToMeters)
+                    BarNonStdData.SetValue(3, dimBf * ExchangeBridge.FeetToMeters)
+                    BarNonStdData.SetValue(2, dimHf * ExchangeBridge.FeetToMeters)
                 ElseIf l_Chan Then
-                    BarNonStdData.SetValue(1, dimB * 0.3048)
-                    BarNonStdData.SetValue(0, dimH * 0.3048)
-                    BarNonStdData.SetValue(3, dimBf * 0.3048)
-                    BarNonStdData.SetValue(2, dimHf * 0.3048)
+                    BarNonStdData.SetValue(1, dimB * ExchangeBridge.FeetToMeters)
+                    BarNonStdData.SetValue(0, dimH * ExchangeBridge.FeetToMeters)
+                    BarNonStdData.SetValue(3, dimBf * ExchangeBridge.FeetToMeters)
+                    BarNonStdData.SetValue(2, dimHf * ExchangeBridge.FeetToMeters)
                 Else
-                    BarNonStdData.SetValue(0, dimB * 0.3048)
-                    BarNonStdData.SetValue(1, l_Size * 0.3048)
+                    BarNonStdData.SetValue(0, dimB * ExchangeBridge.FeetToMeters)
+                    BarNonStdData.SetValue(1, l_Size * ExchangeBridge.FeetToMeters)
                 End If
 
                 BarSectionData.CalcNonstdGeometry()
@@ -1777,14 +1777,14 @@ Namespace RobotSectionMapping
 
                 Select Case l_SH
                     Case 41
-                        l_New.SetValue(0, GetParameterDouble(FS, "b") * 0.3048)
-                        l_New.SetValue(1, GetParameterDouble(FS, "h") * 0.3048)
+                        l_New.SetValue(0, GetParameterDouble(FS, "b") * ExchangeBridge.FeetToMeters)
+                        l_New.SetValue(1, GetParameterDouble(FS, "h") * ExchangeBridge.FeetToMeters)
                     Case 99
-                        l_New.SetValue(0, GetParameterDouble(FS, "b") * 0.3048)
-                        l_New.SetValue(1, GetParameterDouble(FS, "h") * 0.3048)
-                        l_New.SetValue(2, GetParameterDouble(FS, "d") * 0.3048)
+                        l_New.SetValue(0, GetParameterDouble(FS, "b") * ExchangeBridge.FeetToMeters)
+                        l_New.SetValue(1, GetParameterDouble(FS, "h") * ExchangeBridge.FeetToMeters)
+                        l_New.SetValue(2, GetParameterDouble(FS, "d") * ExchangeBridge.FeetToMeters)
                     Case 100
-                        l_New.SetValue(0, GetParameterDouble(FS, "de") * 0.3048)
+                        l_New.SetValue(0, GetParameterDouble(FS, "de") * ExchangeBridge.FeetToMeters)
                 End Select
 
                 l_LabelData.CalcNonstdGeometry()
@@ -1893,14 +1893,14 @@ Namespace RobotSectionMapping
                 BarNonStdData = BarSectionData.CreateNonstd(0)
 
                 If l_Rod Then
-                    BarNonStdData.SetValue(0, l_Size * 0.3048)
+                    BarNonStdData.SetValue(0, l_Size * ExchangeBridge.FeetToMeters)
                 ElseIf l_DoubleRect Then
-                    BarNonStdData.SetValue(0, dimB * 0.3048)
-                    BarNonStdData.SetValue(1, l_Size * 0.3048)
-                    BarNonStdData.SetValue(2, dimBf * 0.3048)
+                    BarNonStdData.SetValue(0, dimB * ExchangeBridge.FeetToMeters)
+                    BarNonStdData.SetValue(1, l_Size * ExchangeBridge.FeetToMeters)
+                    BarNonStdData.SetValue(2, dimBf * ExchangeBridge.FeetToMeters)
                 Else
-                    BarNonStdData.SetValue(0, dimB * 0.3048)
-                    BarNonStdData.SetValue(1, l_Size * 0.3048)
+                    BarNonStdData.SetValue(0, dimB * ExchangeBridge.FeetToMeters)
+                    BarNonStdData.SetValue(1, l_Size * ExchangeBridge.FeetToMeters)
                 End If
 
                 BarSectionData.CalcNonstdGeometry()
@@ -1925,12 +1925,12 @@ Namespace RobotSectionMapping
         Public Sub SetConcreteDimensions(ByVal sectionData As RobotOM.RobotBarSectionData, ByVal dimB As Double, ByVal dimH As Double, ByVal dimBf As Double, ByVal dimHf As Double)
             Dim bsC As RobotOM.RobotBarSectionConcreteData = sectionData.Concrete
 
-            bsC.SetValue(1, dimBf * 0.3048)
-            bsC.SetValue(11, dimB * 0.3048)
-            bsC.SetValue(13, dimB * 0.3048)
-            bsC.SetValue(0, dimH * 0.3048)
-            bsC.SetValue(10, dimHf * 0.3048)
-            bsC.SetValue(12, dimHf * 0.3048)
+            bsC.SetValue(1, dimBf * ExchangeBridge.FeetToMeters)
+            bsC.SetValue(11, dimB * ExchangeBridge.FeetToMeters)
+            bsC.SetValue(13, dimB * ExchangeBridge.FeetToMeters)
+            bsC.SetValue(0, dimH * ExchangeBridge.FeetToMeters)
+            bsC.SetValue(10, dimHf * ExchangeBridge.FeetToMeters)
+            bsC.SetValue(12, dimHf * ExchangeBridge.FeetToMeters)
         End Sub
 
         ''' <summary>
@@ -1944,20 +1944,20 @@ Namespace RobotSectionMapping
             Dim bsC As RobotOM.RobotBarSectionConcreteData = sectionData.Concrete
 
             If Not tapered Then
-                bsC.SetValue(1, GetParameterDouble(symbol, "b") * 0.3048)
-                bsC.SetValue(11, GetParameterDouble(symbol, "b1") * 0.3048)
-                bsC.SetValue(13, GetParameterDouble(symbol, "b2") * 0.3048)
-                bsC.SetValue(0, GetParameterDouble(symbol, "h") * 0.3048)
-                bsC.SetValue(10, GetParameterDouble(symbol, "hf1") * 0.3048)
-                bsC.SetValue(12, GetParameterDouble(symbol, "hf2") * 0.3048)
+                bsC.SetValue(1, GetParameterDouble(symbol, "b") * ExchangeBridge.FeetToMeters)
+                bsC.SetValue(11, GetParameterDouble(symbol, "b1") * ExchangeBridge.FeetToMeters)
+                bsC.SetValue(13, GetParameterDouble(symbol, "b2") * ExchangeBridge.FeetToMeters)
+                bsC.SetValue(0, GetParameterDouble(symbol, "h") * ExchangeBridge.FeetToMeters)
+                bsC.SetValue(10, GetParameterDouble(symbol, "hf1") * ExchangeBridge.FeetToMeters)
+                bsC.SetValue(12, GetParameterDouble(symbol, "hf2") * ExchangeBridge.FeetToMeters)
             Else
-                bsC.SetValue(1, GetParameterDouble(symbol, "Start b") * 0.3048)
-                bsC.SetValue(11, GetParameterDouble(symbol, "Start b1") * 0.3048)
-                bsC.SetValue(13, GetParameterDouble(symbol, "Start b2") * 0.3048)
-                bsC.SetValue(0, GetParameterDouble(symbol, "Start h") * 0.3048)
-                bsC.SetValue(10, GetParameterDouble(symbol, "Start hf1") * 0.3048)
-                bsC.SetValue(12, GetParameterDouble(symbol, "Start hf2") * 0.3048)
-                bsC.SetTapered(GetParameterDouble(symbol, "End h") * 0.3048)
+                bsC.SetValue(1, GetParameterDouble(symbol, "Start b") * ExchangeBridge.FeetToMeters)
+                bsC.SetValue(11, GetParameterDouble(symbol, "Start b1") * ExchangeBridge.FeetToMeters)
+                bsC.SetValue(13, GetParameterDouble(symbol, "Start b2") * ExchangeBridge.FeetToMeters)
+                bsC.SetValue(0, GetParameterDouble(symbol, "Start h") * ExchangeBridge.FeetToMeters)
+                bsC.SetValue(10, GetParameterDouble(symbol, "Start hf1") * ExchangeBridge.FeetToMeters)
+                bsC.SetValue(12, GetParameterDouble(symbol, "Start hf2") * ExchangeBridge.FeetToMeters)
+                bsC.SetTapered(GetParameterDouble(symbol, "End h") * ExchangeBridge.FeetToMeters)
             End If
 
             TrySetTaperedConcrete = True
@@ -1972,12 +1972,12 @@ Namespace RobotSectionMapping
             If shapeType <> -4 Then Exit Function
 
             Dim bsC As RobotOM.RobotBarSectionConcreteData = sectionData.Concrete
-            Dim b As Double = bsC.GetValue(1) / 0.3048
-            Dim h As Double = bsC.GetValue(0) / 0.3048
-            Dim b1 As Double = bsC.GetValue(11) / 0.3048
-            Dim b2 As Double = bsC.GetValue(13) / 0.3048
-            Dim hf1 As Double = bsC.GetValue(10) / 0.3048
-            Dim hf2 As Double = bsC.GetValue(12) / 0.3048
+            Dim b As Double = bsC.GetValue(1) / ExchangeBridge.FeetToMeters
+            Dim h As Double = bsC.GetValue(0) / ExchangeBridge.FeetToMeters
+            Dim b1 As Double = bsC.GetValue(11) / ExchangeBridge.FeetToMeters
+            Dim b2 As Double = bsC.GetValue(13) / ExchangeBridge.FeetToMeters
+            Dim hf1 As Double = bsC.GetValue(10) / ExchangeBridge.FeetToMeters
+            Dim hf2 As Double = bsC.GetValue(12) / ExchangeBridge.FeetToMeters
 
             If Not tapered Then
                 REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", b)
@@ -1994,7 +1994,7 @@ Namespace RobotSectionMapping
                 REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start hf1", hf1)
                 REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start hf2", hf2)
                 REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End b", b)
-                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End h", endHeight / 0.3048)
+                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End h", endHeight / ExchangeBridge.FeetToMeters)
                 REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End b1", b1)
                 REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End b2", b2)
                 REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End hf1", hf1)
@@ -2011,18 +2011,18 @@ Namespace RobotSectionMapping
         ''' </summary>
         Private Sub SetNonstdValue(ByVal startData As RobotOM.RobotBarSectionNonstdData, ByVal endData As RobotOM.RobotBarSectionNonstdData, ByVal tapered As Boolean, ByVal valueType As RobotOM.IRobotBarSectionNonstdDataValue, ByVal symbol As Autodesk.Revit.DB.FamilySymbol, ByVal paramName As String)
             If Not tapered Then
-                startData.SetValue(valueType, GetParameterDouble(symbol, paramName) * 0.3048)
+                startData.SetValue(valueType, GetParameterDouble(symbol, paramName) * ExchangeBridge.FeetToMeters)
             Else
                 Dim tempPar As Autodesk.Revit.DB.Parameter
                 Dim str As String = "Bottom " & paramName
                 tempPar = ExchangeBridge.RevitParameters.GetParameterBySectionDim(symbol, str)
                 If Not tempPar Is Nothing Then
-                    startData.SetValue(valueType, GetParameterDouble(symbol, str) * 0.3048)
+                    startData.SetValue(valueType, GetParameterDouble(symbol, str) * ExchangeBridge.FeetToMeters)
                 Else
                     str = "Start " & paramName
                     tempPar = ExchangeBridge.RevitParameters.GetParameterBySectionDim(symbol, str)
                     If Not tempPar Is Nothing Then
-                        startData.SetValue(valueType, GetParameterDouble(symbol, str) * 0.3048)
+                        startData.SetValue(valueType, GetParameterDouble(symbol, str) * ExchangeBridge.FeetToMeters)
                     Else
                         str = "Neither Bottom nor Start parameter found for " & paramName
                     End If
@@ -2031,12 +2031,12 @@ Namespace RobotSectionMapping
                 str = "Top " & paramName
                 tempPar = ExchangeBridge.RevitParameters.GetParameterBySectionDim(symbol, str)
                 If Not tempPar Is Nothing Then
-                    endData.SetValue(valueType, GetParameterDouble(symbol, str) * 0.3048)
+                    endData.SetValue(valueType, GetParameterDouble(symbol, str) * ExchangeBridge.FeetToMeters)
                 Else
                     str = "End " & paramName
                     tempPar = ExchangeBridge.RevitParameters.GetParameterBySectionDim(symbol, str)
                     If Not tempPar Is Nothing Then
-                        endData.SetValue(valueType, GetParameterDouble(symbol, str) * 0.3048)
+                        endData.SetValue(valueType, GetParameterDouble(symbol, str) * ExchangeBridge.FeetToMeters)
                     Else
                         str = "Neither Top nor End parameter found for " & paramName
                     End If
@@ -2050,12 +2050,12 @@ Namespace RobotSectionMapping
         ''' </summary>
         Private Sub WriteNonstdValue(ByVal symbol As Autodesk.Revit.DB.FamilySymbol, ByVal paramName As String, ByVal startData As RobotOM.RobotBarSectionNonstdData, ByVal endData As RobotOM.RobotBarSectionNonstdData, ByVal valueType As RobotOM.IRobotBarSectionNonstdDataValue, ByVal hasEnd As Boolean)
             If Not hasEnd Then
-                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, paramName, startData.GetValue(valueType) / 0.3048)
+                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, paramName, startData.GetValue(valueType) / ExchangeBridge.FeetToMeters)
             Else
-                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Bottom " & paramName, startData.GetValue(valueType) / 0.3048)
-                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start " & paramName, startData.GetValue(valueType) / 0.3048)
-                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Top " & paramName, endData.GetValue(valueType) / 0.3048)
-                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End " & paramName, endData.GetValue(valueType) / 0.3048)
+                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Bottom " & paramName, startData.GetValue(valueType) / ExchangeBridge.FeetToMeters)
+                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start " & paramName, startData.GetValue(valueType) / ExchangeBridge.FeetToMeters)
+                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Top " & paramName, endData.GetValue(valueType) / ExchangeBridge.FeetToMeters)
+                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End " & paramName, endData.GetValue(valueType) / ExchangeBridge.FeetToMeters)
             End If
         End Sub
 
@@ -2087,59 +2087,59 @@ Namespace RobotSectionMapping
                     If CategoryConstants.IsCategory(symbol.Category, -2001330) Then
                         Select Case l_Shape
                             Case -103
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "de", bsC.GetValue(6) / 0.3048)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "de", bsC.GetValue(6) / ExchangeBridge.FeetToMeters)
                             Case -102
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "de", bsC.GetValue(6) / 0.3048)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "de", bsC.GetValue(6) / ExchangeBridge.FeetToMeters)
                             Case -101
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "de", bsC.GetValue(6) / 0.3048)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "de", bsC.GetValue(6) / ExchangeBridge.FeetToMeters)
                             Case -108
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", bsC.GetValue(1) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h", bsC.GetValue(0) / 0.3048)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", bsC.GetValue(1) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h", bsC.GetValue(0) / ExchangeBridge.FeetToMeters)
                             Case -106
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", bsC.GetValue(1) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h", bsC.GetValue(0) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "l1", bsC.GetValue(3) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h1", bsC.GetValue(2) / 0.3048)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", bsC.GetValue(1) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h", bsC.GetValue(0) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "l1", bsC.GetValue(3) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h1", bsC.GetValue(2) / ExchangeBridge.FeetToMeters)
                             Case -104
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "de", bsC.GetValue(6) / 0.3048)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "de", bsC.GetValue(6) / ExchangeBridge.FeetToMeters)
                                 REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "n", bsC.GetValue(7))
                             Case -107
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", bsC.GetValue(1) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h", bsC.GetValue(0) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "l1", bsC.GetValue(3) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "l2", bsC.GetValue(5) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h1", bsC.GetValue(2) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h2", bsC.GetValue(4) / 0.3048)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", bsC.GetValue(1) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h", bsC.GetValue(0) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "l1", bsC.GetValue(3) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "l2", bsC.GetValue(5) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h1", bsC.GetValue(2) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h2", bsC.GetValue(4) / ExchangeBridge.FeetToMeters)
                             Case -105
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", bsC.GetValue(1) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h", bsC.GetValue(0) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "l1", bsC.GetValue(3) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "l2", bsC.GetValue(5) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h1", bsC.GetValue(2) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h2", bsC.GetValue(4) / 0.3048)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", bsC.GetValue(1) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h", bsC.GetValue(0) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "l1", bsC.GetValue(3) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "l2", bsC.GetValue(5) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h1", bsC.GetValue(2) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h2", bsC.GetValue(4) / ExchangeBridge.FeetToMeters)
                         End Select
                     ElseIf CategoryConstants.IsCategory(symbol.Category, -2001320) Then
                         Select Case l_Shape
                             Case -106
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", bsC.GetValue(1) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h", bsC.GetValue(0) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "l1", bsC.GetValue(3) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h1", bsC.GetValue(2) / 0.3048)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", bsC.GetValue(1) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h", bsC.GetValue(0) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "l1", bsC.GetValue(3) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h1", bsC.GetValue(2) / ExchangeBridge.FeetToMeters)
                             Case -2
                                 If Not l_Tapered Then
-                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", bsC.GetValue(1) / 0.3048)
-                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h", bsC.GetValue(0) / 0.3048)
-                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "bf", bsC.GetValue(101) / 0.3048)
-                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "hf", bsC.GetValue(100) / 0.3048)
+                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", bsC.GetValue(1) / ExchangeBridge.FeetToMeters)
+                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h", bsC.GetValue(0) / ExchangeBridge.FeetToMeters)
+                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "bf", bsC.GetValue(101) / ExchangeBridge.FeetToMeters)
+                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "hf", bsC.GetValue(100) / ExchangeBridge.FeetToMeters)
                                 Else
-                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start b", bsC.GetValue(1) / 0.3048)
-                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start h", bsC.GetValue(0) / 0.3048)
-                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start bf", bsC.GetValue(101) / 0.3048)
-                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start hf", bsC.GetValue(100) / 0.3048)
-                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End b", bsC.GetValue(1) / 0.3048)
-                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End h", l_EndH / 0.3048)
-                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End bf", bsC.GetValue(101) / 0.3048)
-                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End hf", bsC.GetValue(100) / 0.3048)
+                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start b", bsC.GetValue(1) / ExchangeBridge.FeetToMeters)
+                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start h", bsC.GetValue(0) / ExchangeBridge.FeetToMeters)
+                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start bf", bsC.GetValue(101) / ExchangeBridge.FeetToMeters)
+                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start hf", bsC.GetValue(100) / ExchangeBridge.FeetToMeters)
+                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End b", bsC.GetValue(1) / ExchangeBridge.FeetToMeters)
+                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End h", l_EndH / ExchangeBridge.FeetToMeters)
+                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End bf", bsC.GetValue(101) / ExchangeBridge.FeetToMeters)
+                                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End hf", bsC.GetValue(100) / ExchangeBridge.FeetToMeters)
                                 End If
                             Case Else
                                 Dim l_SpecialHandlingApplied As Boolean = False
@@ -2148,13 +2148,13 @@ Namespace RobotSectionMapping
                                 End If
                                 If Not l_SpecialHandlingApplied Then
                                     If Not l_Tapered Then
-                                        REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", bsC.GetValue(1) / 0.3048)
-                                        REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h", bsC.GetValue(0) / 0.3048)
+                                        REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "b", bsC.GetValue(1) / ExchangeBridge.FeetToMeters)
+                                        REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "h", bsC.GetValue(0) / ExchangeBridge.FeetToMeters)
                                     Else
-                                        REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start b", bsC.GetValue(1) / 0.3048)
-                                        REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start h", bsC.GetValue(0) / 0.3048)
-                                        REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End b", bsC.GetValue(1) / 0.3048)
-                                        REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End h", l_EndH / 0.3048)
+                                        REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start b", bsC.GetValue(1) / ExchangeBridge.FeetToMeters)
+                                        REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start h", bsC.GetValue(0) / ExchangeBridge.FeetToMeters)
+                                        REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End b", bsC.GetValue(1) / ExchangeBridge.FeetToMeters)
+                                        REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End h", l_EndH / ExchangeBridge.FeetToMeters)
                                     End If
                                 End If
                         End Select
@@ -2223,15 +2223,15 @@ Namespace RobotSectionMapping
                             REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "n", l_Start.GetValue(0))
                             If Not l_HasEnd Then
                                 Dim l_Side As Double = l_Start.GetValue(1)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "d", ApothemFromSide(l_Side, l_N) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "t", l_Start.GetValue(2) / 0.3048)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "d", ApothemFromSide(l_Side, l_N) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "t", l_Start.GetValue(2) / ExchangeBridge.FeetToMeters)
                             Else
                                 Dim l_StartSide As Double = l_Start.GetValue(1)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start d", ApothemFromSide(l_StartSide, l_N) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start t", l_Start.GetValue(2) / 0.3048)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start d", ApothemFromSide(l_StartSide, l_N) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "Start t", l_Start.GetValue(2) / ExchangeBridge.FeetToMeters)
                                 Dim l_EndSide As Double = l_End.GetValue(1)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End d", ApothemFromSide(l_EndSide, l_N) / 0.3048)
-                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End t", l_End.GetValue(2) / 0.3048)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End d", ApothemFromSide(l_EndSide, l_N) / ExchangeBridge.FeetToMeters)
+                                REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "End t", l_End.GetValue(2) / ExchangeBridge.FeetToMeters)
                             End If
                         Case 100
                             WriteNonstdValue(symbol, "de", l_Start, l_End, 0, l_HasEnd)
@@ -2247,7 +2247,7 @@ Namespace RobotSectionMapping
                     ' Without nonstd data only code 101 is written, from section value 12.
                     Select Case l_Shape
                         Case 101
-                            REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "d", sectionData.GetValue(12) / 0.3048)
+                            REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "d", sectionData.GetValue(12) / ExchangeBridge.FeetToMeters)
                     End Select
                 End If
             End If
@@ -2267,16 +2267,16 @@ Namespace RobotSectionMapping
                 REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "stress", 0)
 
                 If cableData.AssemblingParam = 5 Then
-                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "dl", cableData.AssemblingParamValue / 0.3048)
+                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "dl", cableData.AssemblingParamValue / ExchangeBridge.FeetToMeters)
                 End If
                 If cableData.AssemblingParam = 4 Then
                     REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "dlrel", cableData.AssemblingParamValue)
                 End If
                 If cableData.AssemblingParam = 2 Then
-                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "fo", cableData.AssemblingParamValue / 0.3048)
+                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "fo", cableData.AssemblingParamValue / ExchangeBridge.FeetToMeters)
                 End If
                 If cableData.AssemblingParam = 3 Then
-                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "l", cableData.AssemblingParamValue / 0.3048)
+                    REX.DRevit2Robot.SectionsCommon.SetSectionDimension(symbol, "l", cableData.AssemblingParamValue / ExchangeBridge.FeetToMeters)
                 End If
                 If cableData.AssemblingParam = 1 Then
                     ' 3.280839895013123 is 1 / 0.3048, so this reverses the division in
@@ -2368,7 +2368,7 @@ Namespace RobotSectionMapping
                 sideCount = 3
             End If
             Dim l_N As Double = sideCount
-            ApothemFromSide = side * Math.Cos(3.14159265358979 / l_N)
+            ApothemFromSide = side * Math.Cos(ExchangeBridge.PiValue / l_N)
         End Function
 
         Public Function SideFromApothem(ByVal apothem As Double, ByVal sideCount As Integer) As Double
@@ -2376,7 +2376,7 @@ Namespace RobotSectionMapping
                 sideCount = 3
             End If
             Dim l_N As Double = sideCount
-            SideFromApothem = apothem / Math.Cos(3.14159265358979 / l_N)
+            SideFromApothem = apothem / Math.Cos(ExchangeBridge.PiValue / l_N)
         End Function
 
     End Module

@@ -94,9 +94,9 @@ Namespace App.BarAlignment
                 ' These quarter-turn corrections apply only when no parameter exists, and use a
                 ' literal pi. Vertical bars take -3pi/2; structural type codes 2 and 5 take +pi/2.
                 If IsVerticalBar(loBar) = True Then
-                    lrGammaRad = lrGammaRad - 3 * 3.14159265358979 / 2
+                    lrGammaRad = lrGammaRad - 3 * RevitRobotExchange.ExchangeBridge.PiValue / 2
                 ElseIf RevitRobotMaterials.MaterialLibrary.GetStructuralTypeCode(loElement) = 2 Or RevitRobotMaterials.MaterialLibrary.GetStructuralTypeCode(loElement) = 5 Then
-                    lrGammaRad = lrGammaRad + 3.14159265358979 / 2
+                    lrGammaRad = lrGammaRad + RevitRobotExchange.ExchangeBridge.PiValue / 2
                 End If
 
                 ' With the mirror check on, angles within 0.1 rad of zero are left alone.
@@ -311,7 +311,7 @@ Namespace App.BarAlignment
             lrDif = Math.Abs(lrAngle1 - lrAngle2)
 
             While (lrDif > Tolerance)
-                lrDif = lrDif - 2 * 3.14159265358979
+                lrDif = lrDif - 2 * RevitRobotExchange.ExchangeBridge.PiValue
             End While
 
             AnglesEqual = False

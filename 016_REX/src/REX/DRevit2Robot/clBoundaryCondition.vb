@@ -171,21 +171,21 @@ Partial Public Class clBoundaryCondition
         If Not (myParameter Is Nothing) Then
             ' Divided by 0.3048, so 1.0 becomes about 3.281. This group reads only RX as a
             ' rotational value; RY and RZ keep 0 from it.
-            UX = myParameter.AsDouble / 0.3048
+            UX = myParameter.AsDouble / RevitRobotExchange.ExchangeBridge.FeetToMeters
         End If
         myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_LINEAR_RESTRAINT_Y)
         If Not (myParameter Is Nothing) Then
-            UY = myParameter.AsDouble / 0.3048
+            UY = myParameter.AsDouble / RevitRobotExchange.ExchangeBridge.FeetToMeters
         End If
         myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_LINEAR_RESTRAINT_Z)
         If Not (myParameter Is Nothing) Then
-            UZ = myParameter.AsDouble / 0.3048
+            UZ = myParameter.AsDouble / RevitRobotExchange.ExchangeBridge.FeetToMeters
         End If
         myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_LINEAR_RESTRAINT_ROT_X)
         If Not (myParameter Is Nothing) Then
             ' Multiplied by 0.3048 and converted from radians to degrees, so 1.0 becomes about
             ' 17.46.
-            RX = myParameter.AsDouble * 0.3048 * 180.0 / 3.141592653589793
+            RX = myParameter.AsDouble * RevitRobotExchange.ExchangeBridge.FeetToMeters * 180.0 / Math.PI
         End If
 
         myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_RESTRAINT_X)
@@ -204,15 +204,15 @@ Partial Public Class clBoundaryCondition
         myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_RESTRAINT_ROT_X)
         If Not (myParameter Is Nothing) Then
             ' Multiplied by 0.3048 squared and by 180/pi, so 1.0 becomes about 5.323.
-            RX = myParameter.AsDouble * 0.3048 * 0.3048 * 180.0 / 3.141592653589793
+            RX = myParameter.AsDouble * RevitRobotExchange.ExchangeBridge.FeetToMeters * RevitRobotExchange.ExchangeBridge.FeetToMeters * 180.0 / Math.PI
         End If
         myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_RESTRAINT_ROT_Y)
         If Not (myParameter Is Nothing) Then
-            RY = myParameter.AsDouble * 0.3048 * 0.3048 * 180.0 / 3.141592653589793
+            RY = myParameter.AsDouble * RevitRobotExchange.ExchangeBridge.FeetToMeters * RevitRobotExchange.ExchangeBridge.FeetToMeters * 180.0 / Math.PI
         End If
         myParameter = RevitRobotExchange.ExchangeBridge.RevitParameters.GetParameterByEnum(Elem, BuiltInParameter.BOUNDARY_RESTRAINT_ROT_Z)
         If Not (myParameter Is Nothing) Then
-            RZ = myParameter.AsDouble * 0.3048 * 0.3048 * 180.0 / 3.141592653589793
+            RZ = myParameter.AsDouble * RevitRobotExchange.ExchangeBridge.FeetToMeters * RevitRobotExchange.ExchangeBridge.FeetToMeters * 180.0 / Math.PI
         End If
 
         'Surface

@@ -21,7 +21,7 @@ Public Class clChangesSynchronizerDialog
     ''' metres, the unit used by every threshold here; a 1 ft tolerance gives 0.3048 m, shown on the
     ''' tab as "304.8 (mm)".
     ''' </summary>
-    Public RST_AMEpsilon As Double = Autodesk.Revit.DB.Structure.StructuralSettings.GetStructuralSettings(SectionLoader.ActiveDocument).AnalyticalModelAdjustmentTolerance * 0.3048
+    Public RST_AMEpsilon As Double = Autodesk.Revit.DB.Structure.StructuralSettings.GetStructuralSettings(SectionLoader.ActiveDocument).AnalyticalModelAdjustmentTolerance * ExchangeBridge.FeetToMeters
     Public RSA_ModelGenerationEpsilon As Double = 0
 
     ''' <summary>
