@@ -304,7 +304,7 @@ Partial Module LevelTable
                 ' storey's elevation, and the storey is not queued. Option Compare Text makes this
                 ' name test case-insensitive. A same-named level already at the elevation falls
                 ' through to the check below.
-                If System.Math.Abs(levelElevations(i) - elevation) > 0.000001 Then
+                If System.Math.Abs(levelElevations(i) - elevation) > SameElevation Then
                     storeyForLevel(i) = storeyIndex
                     Return
                 End If
@@ -314,7 +314,7 @@ Partial Module LevelTable
         For i = 0 To levelCount - 1
             ' Any level within 1e-6 m of the storey elevation satisfies the storey, whatever its
             ' name, so nothing is queued.
-            If System.Math.Abs(levelElevations(i) - elevation) < 0.000001 Then
+            If System.Math.Abs(levelElevations(i) - elevation) < SameElevation Then
                 Return
             End If
         Next
@@ -548,7 +548,7 @@ Partial Module LevelTable
             ' The reference level is set only for beams whose end nodes are level within 1e-6, so
             ' sloped beams keep theirs.
             If instance.StructuralType = Autodesk.Revit.DB.Structure.StructuralType.Beam _
-                AndAlso System.Math.Abs(n1.Z - n2.Z) < 0.000001 Then
+                AndAlso System.Math.Abs(n1.Z - n2.Z) < SameElevation Then
                 ' For beams Set Reference Level to the level corresponding to the bar elevation
 
                 targetLevel = RevitSections.SectionLoader.GetParameterLevel(instance, Autodesk.Revit.DB.BuiltInParameter.INSTANCE_REFERENCE_LEVEL_PARAM)
