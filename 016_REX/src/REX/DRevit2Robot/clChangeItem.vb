@@ -555,7 +555,7 @@ Public Class clChangeItem
 
     Private Sub CompareWallMoved()
         Dim cmptype As CMPTypes = CMPTypes.CMPWallMoved
-        CompareElementMoved2(cmptype)
+        CompareElementTranslated(cmptype)
     End Sub
 
     Private Sub CompareWallTop()
@@ -598,7 +598,7 @@ Public Class clChangeItem
 
     Private Sub CompareFloorMoved()
         Dim cmptype As CMPTypes = CMPTypes.CMPFloorMoved
-        CompareElementMoved2(cmptype)
+        CompareElementTranslated(cmptype)
     End Sub
 
     ''' <summary>
@@ -608,7 +608,7 @@ Public Class clChangeItem
     ''' </summary>
     Private Sub CompareFloorOneEdge()
         Dim cmptype As CMPTypes = CMPTypes.CMPFloorOneEdge
-        Select Case CompareFloorVertices2()
+        Select Case CountMovedFloorVertices()
             Case 2
                 Dim ip1 As Integer = FloorFirstVertexIndex()
                 Dim ip2 As Integer = ip1 + 1
@@ -625,7 +625,7 @@ Public Class clChangeItem
 
     Private Sub CompareFloorOneVertex()
         Dim cmptype As CMPTypes = CMPTypes.CMPFloorOneVertex
-        Select Case CompareFloorVertices2()
+        Select Case CountMovedFloorVertices()
             Case 1
                 DefineChange(cmptype)
         End Select
@@ -644,7 +644,7 @@ Public Class clChangeItem
         CompareElementDirection(CMPType, False, True)
     End Sub
 
-    Private Sub CompareElementMoved2(ByVal CMPType As CMPTypes)
+    Private Sub CompareElementTranslated(ByVal CMPType As CMPTypes)
         CompareElementDirection(CMPType, False, False)
     End Sub
 
@@ -712,15 +712,15 @@ Public Class clChangeItem
         If bTop Then
             ElementTopBottomIndex(True, ip1, ip2)
             If ip1 >= 0 And ip2 >= 0 Then
-                If CompareFloorVertex2(ip1) = False Then Exit Sub
-                If CompareFloorVertex2(ip2) = False Then Exit Sub
+                If IsFloorVertexKeptInPlan(ip1) = False Then Exit Sub
+                If IsFloorVertexKeptInPlan(ip2) = False Then Exit Sub
             End If
         End If
         If bBottom Then
             ElementTopBottomIndex(False, ip3, ip4)
             If ip3 >= 0 And ip4 >= 0 Then
-                If CompareFloorVertex2(ip3) = False Then Exit Sub
-                If CompareFloorVertex2(ip4) = False Then Exit Sub
+                If IsFloorVertexKeptInPlan(ip3) = False Then Exit Sub
+                If IsFloorVertexKeptInPlan(ip4) = False Then Exit Sub
             End If
         End If
 
@@ -797,7 +797,7 @@ Public Class clChangeItem
     ''' <summary>
     ''' Counts vertices whose RSA and RST positions differ beyond the tolerance.
     ''' </summary>
-    Private Function CompareFloorVertices2() As Integer
+    Private Function CountMovedFloorVertices() As Integer
         Dim rv As Integer
 
         Dim n1 As Integer = 0
@@ -819,7 +819,7 @@ Public Class clChangeItem
     End Function
 
     ''' <summary>
-    ''' Returns True when the vertex differs, the opposite sense to CompareFloorVertex2. An index
+    ''' Returns True when the vertex differs, the opposite sense to IsFloorVertexKeptInPlan. An index
     ''' outside 0 to nPoints - 1 returns False, so ip1 + 1 = nPoints simply fails.
     ''' </summary>
     Private Function CompareFloorVertex(ByVal i As Object) As Boolean
@@ -839,7 +839,7 @@ Public Class clChangeItem
     ''' <summary>
     ''' Returns True when the vertex kept its X and Y; Z may differ. A negative index returns False.
     ''' </summary>
-    Private Function CompareFloorVertex2(ByVal i As Object) As Boolean
+    Private Function IsFloorVertexKeptInPlan(ByVal i As Object) As Boolean
         Dim rv As Boolean = False
         If i >= 0 Then
             RSAPoint1(0) = RSAPoints(0)(i)
