@@ -130,7 +130,7 @@ RepeatForm:
         Dim Bar As Boolean
         Try
             Bar = True
-            Call RExtension.Execute1(RevitSections.SectionLoader.RevitApplication, RevitSections.SectionLoader.ActiveDocument, ErrMessage, Nothing)      'Update Structure data
+            Call RExtension.ExecuteOnDocument(RevitSections.SectionLoader.RevitApplication, RevitSections.SectionLoader.ActiveDocument, ErrMessage, Nothing)      'Update Structure data
             Bar = False
             If Bar AndAlso RevitRobotExchange.ExchangeBridge.Journal.UserInteraction() Then
                 MsgBox(Localization.LocalizedStrings.GP())

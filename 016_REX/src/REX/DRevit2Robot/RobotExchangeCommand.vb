@@ -142,13 +142,13 @@ Namespace REX.DRevit2Robot
       ' Revit application
       Dim app As Autodesk.Revit.ApplicationServices.Application = commandData.Application.Application
 
-      ' The active document is passed on, so Execute1 can also be called with an explicit
+      ' The active document is passed on, so ExecuteOnDocument can also be called with an explicit
       ' application and document.
-      Execute = Execute1(app, commandData.Application.ActiveUIDocument.Document, message, Elements)
+      Execute = ExecuteOnDocument(app, commandData.Application.ActiveUIDocument.Document, message, Elements)
     End Function
 
-    Public Function Execute1(ByVal application As Autodesk.Revit.ApplicationServices.Application, ByVal document As Autodesk.Revit.DB.Document, ByRef message As System.String, ByVal Elements As Autodesk.Revit.DB.ElementSet) As Autodesk.Revit.UI.Result
-      Execute1 = Autodesk.Revit.UI.Result.Failed
+    Public Function ExecuteOnDocument(ByVal application As Autodesk.Revit.ApplicationServices.Application, ByVal document As Autodesk.Revit.DB.Document, ByRef message As System.String, ByVal Elements As Autodesk.Revit.DB.ElementSet) As Autodesk.Revit.UI.Result
+      ExecuteOnDocument = Autodesk.Revit.UI.Result.Failed
       Dim CreatedUI As Boolean = True
       Try
         ExchangeBridge.CaptureSelection()
@@ -167,7 +167,7 @@ Namespace REX.DRevit2Robot
         message = LocalizedStrings.GP()
         ExchangeBridge.Logger.Log(REXLogger.Level.lvERROR, message, ex)
       End Try
-      Execute1 = Epilog(CreatedUI, message, Execute1)
+      ExecuteOnDocument = Epilog(CreatedUI, message, ExecuteOnDocument)
     End Function
 
   End Class
