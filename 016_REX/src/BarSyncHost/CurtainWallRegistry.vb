@@ -149,10 +149,10 @@ Namespace BarSyncHost
 
 #Region "Simplified"
         ''' <summary>
-        ''' Process slab and wall panels
+        ''' Gives the bars sent as mullions the mullion label
         ''' </summary>
         ''' <remarks></remarks>
-        Public Sub RebuildPanels()
+        Public Sub RelabelMullionBars()
             LabelMullionBars()
         End Sub
 
@@ -160,7 +160,7 @@ Namespace BarSyncHost
         ''' Sets the structure panel label calculation model
         ''' </summary>
         ''' <remarks></remarks>
-        Public Sub RebuildMullions()
+        Public Sub RelabelPanelObjects()
             LabelPanelObjects()
         End Sub
 

@@ -502,7 +502,7 @@ Namespace RevitRobotExchange
                 ParameterSync.ReadCurtainWallRuidParameter()
                 RuidsB = localRuidsB
 
-                BarSyncHost.CurtainWallRegistry.RebuildMullions()
+                BarSyncHost.CurtainWallRegistry.RelabelPanelObjects()
 
                 ' Whole-project sends write the RUID parameters from the project sets and then
                 ' restore the local sets. Selection sends store per-element results instead.

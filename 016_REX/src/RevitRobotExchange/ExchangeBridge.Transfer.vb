@@ -897,7 +897,7 @@ Partial Module ExchangeBridge
 
                     StructureGroups.StructureGroupScan.Execute()
 
-                    BarSyncHost.CurtainWallRegistry.RebuildPanels()
+                    BarSyncHost.CurtainWallRegistry.RelabelMullionBars()
 
                     ' reinforcement
                     If CommonOptions.Reinforcement Then
