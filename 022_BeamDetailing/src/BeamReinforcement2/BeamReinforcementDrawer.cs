@@ -13,7 +13,7 @@ using StirrupModels;
 using TPT					= Rcad.Common.RCADPoint;
 using TPA					= Rcad.Common.RCADPointArray;
 
-namespace BeamReinforcement2
+namespace BeamDrawing
 {
     using PlacementModels;
 	internal class BeamReinforcementDrawer : DrawingView
@@ -635,7 +635,7 @@ namespace BeamReinforcement2
 				// secondary ones. The order matches arRnfStrMain.
 				if (i < prRebarData.WhM8KlHE1.Length) zoneGroups = prRebarData.WhM8KlHE1[i];
 				else zoneGroups = prRebarData.P3DD2xq4W[i - prRebarData.WhM8KlHE1.Length];
-				RCADDistrZone[] zonArray = reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.BuildDistrZonesFromGroups(zoneGroups, rcad, startX, unit, outUnit);
+				RCADDistrZone[] zonArray = RcadConversion.REXAbsBeamReinforcement.BuildDistrZonesFromGroups(zoneGroups, rcad, startX, unit, outUnit);
 				arStirrupParam.Add("ZONE", zonArray);
 				stirrupZones[i] = rcad.Rcad.DistrLinearZone(arStirrupParam, "VIEW");
 				stirrupZones[i].Draw();

@@ -21,7 +21,7 @@ using ShrinkageModels;
 using StirrupModels;
 using DesignModes;
 
-namespace BeamReinforcement3
+namespace BeamModel3d
 {
     using PlacementModels;
     /// <summary>
@@ -321,7 +321,7 @@ namespace BeamReinforcement3
 
         protected bool IsSpanIndexFlagged(int index)
         {
-            return BeamReinforcement2.BeamReinforcementDrawer.IsFlagSet(GeometryParams.aSWrUhpUh, index);
+            return BeamDrawing.BeamReinforcementDrawer.IsFlagSet(GeometryParams.aSWrUhpUh, index);
         }
 
         #region BARS GENERATING METHODS
@@ -439,7 +439,7 @@ namespace BeamReinforcement3
                 SectionWidth = RcadSystem.Pref.Convert(GeometryParams.tUPIyd25v, Unit, MassUnit);
                 SectionFlangeHeight = RcadSystem.Pref.Convert(GeometryParams.U2ANcLx51, Unit, MassUnit);
                 SectionWebWidth = RcadSystem.Pref.Convert(GeometryParams.NHFBIr390, Unit, MassUnit);
-                BeamReinforcement2.BeamReinforcementDrawer.BuildFlangedOutline(ref SectionOutline, SectionWidth, SectionFlangeHeight, SectionWebWidth);
+                BeamDrawing.BeamReinforcementDrawer.BuildFlangedOutline(ref SectionOutline, SectionWidth, SectionFlangeHeight, SectionWebWidth);
             }
 
             LocalTransform = new TransformDbl();
@@ -1152,7 +1152,7 @@ namespace BeamReinforcement3
         {
             try
             {
-                RCADDistrZone[] rcZone = reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.BuildDistrZonesFromGroups(olas, RcadSystem, 0,
+                RCADDistrZone[] rcZone = RcadConversion.REXAbsBeamReinforcement.BuildDistrZonesFromGroups(olas, RcadSystem, 0,
                    Unit, MassUnit);
                 int ndistr;
 
@@ -1264,7 +1264,7 @@ namespace BeamReinforcement3
         {
             try
             {
-                RCADDistrZone[] rcZone = reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.BuildDistrZones(olas, RcadSystem, 0,
+                RCADDistrZone[] rcZone = RcadConversion.REXAbsBeamReinforcement.BuildDistrZones(olas, RcadSystem, 0,
                    Unit, MassUnit);
                 int ndistr;
                 double[] ptO = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(bck.SkZqs7Jkb, 0);
@@ -1292,7 +1292,7 @@ namespace BeamReinforcement3
             {
                 RCADDistrZone[] rcZone;
 
-                rcZone = reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.BuildDistrZones(grp, RcadSystem, 0,
+                rcZone = RcadConversion.REXAbsBeamReinforcement.BuildDistrZones(grp, RcadSystem, 0,
                    Unit, MassUnit);
                 // The first zone starts exactly at the bar, with no leading offset.
                 rcZone[0].dOffsetBeg = 0;

@@ -2,7 +2,7 @@ using System;
 using REX.Common.Reinforcement;
 using HookModels;
 
-namespace BeamReinforcement3
+namespace BeamModel3d
 {
     /// <summary>
     /// The segments (straight parts, bends and hooks) of one computed bar or stirrup for the 3D

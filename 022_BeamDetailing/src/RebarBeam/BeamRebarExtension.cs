@@ -207,14 +207,14 @@ namespace RebarBeam
             inputParameters.Add("SHRINKPARAM", xDimAndNumbParams);
             inputParameters.Add("STEELPARAM", steelParams);
             inputParameters.Add("STIRPARAM", stirParams);
-            inputParameters.Add("BARDBASE", reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.ToRcadBars(steelParams.m_ArrayDistinctiveBarType));
+            inputParameters.Add("BARDBASE", RcadConversion.REXAbsBeamReinforcement.ToRcadBars(steelParams.m_ArrayDistinctiveBarType));
             inputParameters.Add("DRAWINGDATA", SOLRADEXDrawingData);
             DrawingViews.DrawingView result = null;
             // The run context chosen in the constructor picks the output: a 3D builder, a shape
             // drawing, or a 2D drawing.
             if (createEC3)
             {
-                result = new BeamReinforcement3.BeamReinforcementBuilder(this.rbcr, inputParameters, Rcad.Common.EUnit.M, Rcad.Common.EUnit.KG, this);
+                result = new BeamModel3d.BeamReinforcementBuilder(this.rbcr, inputParameters, Rcad.Common.EUnit.M, Rcad.Common.EUnit.KG, this);
             }
             else if (lineExtension)
             {
@@ -222,7 +222,7 @@ namespace RebarBeam
             }
             else
             {
-                result = new BeamReinforcement2.BeamReinforcementDrawer(this.rbcr, inputParameters, Rcad.Common.EUnit.M, Rcad.Common.EUnit.KG, this);
+                result = new BeamDrawing.BeamReinforcementDrawer(this.rbcr, inputParameters, Rcad.Common.EUnit.M, Rcad.Common.EUnit.KG, this);
             }
 
             DrawingTools.DrawingHelper.PrepareView(result, rbcr, SOLRADEXDrawingData.UserPositioning);
@@ -268,7 +268,7 @@ namespace RebarBeam
             // Only the first element's id is registered. With several spans every element holds
             // the same id, so one bar type serves all spans.
             completeReinfSet.Add(barParams.BarCntArrayBasic[0],
-                reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, longBarData.BottomBarInfo.GetBarType().GetName(), longBarData.BottomBarItem, longBarData.StirrupSection, longBarData.StirrupSection, false));
+                RcadConversion.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, longBarData.BottomBarInfo.GetBarType().GetName(), longBarData.BottomBarItem, longBarData.StirrupSection, longBarData.StirrupSection, false));
 
             barParams.BarCntRectTop = longBarData.Index;
             if (barParams.UseGeometryParameters)
@@ -298,7 +298,7 @@ namespace RebarBeam
                 barParams.XEndRectTop = new double[1] { longBarData.BottomEndOffset };
             }
             completeReinfSet.Add(barParams.BarCntArrayRectTop[0],
-                reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, longBarData.TopBarInfo.GetBarType().GetName(), longBarData.TopBarItem, longBarData.TopSection, longBarData.TopSection, false));
+                RcadConversion.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, longBarData.TopBarInfo.GetBarType().GetName(), longBarData.TopBarItem, longBarData.TopSection, longBarData.TopSection, false));
         }
 
         private void LoadBarAdditionParameters(ref BarModels.BarParameters barParams, ref SortedList<int, BarNorms.BarNormResult> completeReinfSet, GeometryModels.GeometryParams geomParams, BeamReinforcement.BeamReinforcementExtension extension, ref int lineId)
@@ -354,14 +354,14 @@ namespace RebarBeam
 
                 if (i < nI)
                 {
-                    completeReinfSet.Add(barParams.StirCnt[i], reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, stirrups.SpanStirrupSets[i].GetBarType().GetName(), stirrups.SpanBarSets[i], stirrups.SpanBarGroups[i], stirrups.SpanBarGroups[i], false));
+                    completeReinfSet.Add(barParams.StirCnt[i], RcadConversion.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, stirrups.SpanStirrupSets[i].GetBarType().GetName(), stirrups.SpanBarSets[i], stirrups.SpanBarGroups[i], stirrups.SpanBarGroups[i], false));
                     // Integer division drops the remainder. For example, 10 bars over BarCntBasic
                     // = 4 gives 10 / 3 = 3. A span without bars gets 0.
                     barParams.StirDist[i] = stirrups.SpanHasBars[i] ? stirrups.SpanBarCounts[i] / (barParams.BarCntBasic - 1) : 0;
                 }
                 else
                 {
-                    completeReinfSet.Add(barParams.StirCnt[i], reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, stirrups.BottomStirrupSets[i - 1].GetBarType().GetName(), stirrups.BottomBarSets[i - 1], stirrups.BottomBarGroups[i - 1], stirrups.BottomBarGroups[i - 1], false));
+                    completeReinfSet.Add(barParams.StirCnt[i], RcadConversion.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, stirrups.BottomStirrupSets[i - 1].GetBarType().GetName(), stirrups.BottomBarSets[i - 1], stirrups.BottomBarGroups[i - 1], stirrups.BottomBarGroups[i - 1], false));
                     barParams.StirDist[i] = stirrups.BottomHasBars[i - 1] ? stirrups.BottomBarCounts[i - 1] / (barParams.BarCntBasic - 1) : 0;
                 }
 
@@ -388,14 +388,14 @@ namespace RebarBeam
 
                 if (i < nI)
                 {
-                    completeReinfSet.Add(barParams.StirCntind[i], reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, stirrupsOpen.SpanStirrupSets[i].GetBarType().GetName(), stirrupsOpen.SpanBarSets[i], stirrupsOpen.SpanBarGroups[i], stirrupsOpen.SpanBarGroups[i], false));
+                    completeReinfSet.Add(barParams.StirCntind[i], RcadConversion.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, stirrupsOpen.SpanStirrupSets[i].GetBarType().GetName(), stirrupsOpen.SpanBarSets[i], stirrupsOpen.SpanBarGroups[i], stirrupsOpen.SpanBarGroups[i], false));
                     // Open stirrups divide by BarCntRectTop, not BarCntBasic. This matches the
                     // top/rect bar count set in LoadBarParameters, which must therefore run first.
                     barParams.StirDistind[i] = stirrupsOpen.SpanHasBars[i] ? stirrupsOpen.SpanBarCounts[i] / (barParams.BarCntRectTop - 1) : 0;
                 }
                 else
                 {
-                    completeReinfSet.Add(barParams.StirCntind[i], reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, stirrupsOpen.BottomStirrupSets[i - 1].GetBarType().GetName(), stirrupsOpen.BottomBarSets[i - 1], stirrupsOpen.BottomBarGroups[i - 1], stirrupsOpen.BottomBarGroups[i - 1], false));
+                    completeReinfSet.Add(barParams.StirCntind[i], RcadConversion.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, stirrupsOpen.BottomStirrupSets[i - 1].GetBarType().GetName(), stirrupsOpen.BottomBarSets[i - 1], stirrupsOpen.BottomBarGroups[i - 1], stirrupsOpen.BottomBarGroups[i - 1], false));
                     barParams.StirDistind[i] = stirrupsOpen.BottomHasBars[i - 1] ? stirrupsOpen.BottomBarCounts[i - 1] / (barParams.BarCntRectTop - 1) : 0;
                 }
             }
@@ -408,7 +408,7 @@ namespace RebarBeam
                 barParams.XBegind[nJ + i] = stirrupsOpen.GetBeamOffsetLeft(i);
                 barParams.XEndind[nJ + i] = stirrupsOpen.GetBeamOffsetRight(i);
                 barParams.StirCntind[nJ + i] = lineId++;
-                completeReinfSet.Add(barParams.StirCntind[nJ + i], reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, stirrupsOpen.SideStirrupSets[i].GetBarType().GetName(), stirrupsOpen.SideBarSets[i], stirrupsOpen.SideBarGroups[i], stirrupsOpen.SideBarGroups[i], false));
+                completeReinfSet.Add(barParams.StirCntind[nJ + i], RcadConversion.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, stirrupsOpen.SideStirrupSets[i].GetBarType().GetName(), stirrupsOpen.SideBarSets[i], stirrupsOpen.SideBarGroups[i], stirrupsOpen.SideBarGroups[i], false));
                 barParams.StirDistind[nJ + i] = stirrupsOpen.SideHasBars[i] ? stirrupsOpen.SideBarCounts[i] / (barParams.BarCntRectTop - 1) : 0;
             }
         }
@@ -425,9 +425,9 @@ namespace RebarBeam
             // numbering bar is registered with null groups and false for the last argument, unlike
             // the end stirrups.
             xDimAndNumbParams.StirCntNumber = lineId++;
-            completeReinfSet.Add(xDimAndNumbParams.StirCntNumber, reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, data.EndStirrups.GetBarType().GetName(), data.EndBarSet, data.TopBarGroup, data.TopBarGroup, true));
+            completeReinfSet.Add(xDimAndNumbParams.StirCntNumber, RcadConversion.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, data.EndStirrups.GetBarType().GetName(), data.EndBarSet, data.TopBarGroup, data.TopBarGroup, true));
             xDimAndNumbParams.NumberingBarId = lineId++;
-            completeReinfSet.Add(xDimAndNumbParams.NumberingBarId, reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, data.MiddleStirrups.GetBarType().GetName(), data.MiddleBarSet, null, null, false));
+            completeReinfSet.Add(xDimAndNumbParams.NumberingBarId, RcadConversion.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, data.MiddleStirrups.GetBarType().GetName(), data.MiddleBarSet, null, null, false));
         }
 
         private void LoadStirrupParameters(ref StirrupModels.StirrupParameters stirParams, ref SortedList<int, BarNorms.BarNormResult> completeReinfSet, BeamReinforcement.BeamReinforcementExtension extension, ref int lineId)
@@ -442,11 +442,11 @@ namespace RebarBeam
             stirParams.BarTypeId = lineId++;
             if (settings.LayoutKind == DesignModes.DesignMode.Default2)
             {
-                completeReinfSet.Add(stirParams.BarTypeId, reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, settings.SpanStirrups.GetBarType().GetName(), settings.SpanBarSet, settings.BottomGroup, settings.BottomSideGroup, true));
+                completeReinfSet.Add(stirParams.BarTypeId, RcadConversion.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, settings.SpanStirrups.GetBarType().GetName(), settings.SpanBarSet, settings.BottomGroup, settings.BottomSideGroup, true));
             }
             else
             {
-                completeReinfSet.Add(stirParams.BarTypeId, reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, settings.SpanStirrups.GetBarType().GetName(), settings.SpanBarSet, settings.TopGroup, settings.SideGroup, true));
+                completeReinfSet.Add(stirParams.BarTypeId, RcadConversion.REXAbsBeamReinforcement.CreateBarNorm(this.rbcr, settings.SpanStirrups.GetBarType().GetName(), settings.SpanBarSet, settings.TopGroup, settings.SideGroup, true));
             }
 
             BeamDesign.BeamDesignData.BeamResultSet results = extension.GetBeamData().ResultSet;

@@ -11,7 +11,7 @@ namespace RebarDrawing
 	/// Builds beam reinforcement items from the designed bar data; only the bar-adding step is
 	/// overridden, and the rest of the build runs in the base builder.
 	/// </summary>
-	internal class RebarDrawer : BeamReinforcement3.BeamReinforcementBuilder
+	internal class RebarDrawer : BeamModel3d.BeamReinforcementBuilder
 	{
 		private BeamDesign.BeamDesignData beamData;
 		public RebarDrawer(Rcad.Common.RCADSystem _sys, System.Collections.SortedList _param
@@ -688,7 +688,7 @@ namespace RebarDrawing
                     else
                         _ce[i] = null;
                 }
-                RCADDistrZone[] _zne = reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.BuildDistrZonesFromGroups(_ce, RcadSystem, 0.0, Unit, MassUnit);
+                RCADDistrZone[] _zne = RcadConversion.REXAbsBeamReinforcement.BuildDistrZonesFromGroups(_ce, RcadSystem, 0.0, Unit, MassUnit);
                 int _DistrIndex = 0;
                 // The zones run along the beam axis from the first reference point to a point
                 // BeamLength further along x.
@@ -744,7 +744,7 @@ namespace RebarDrawing
                 }
                 int _shapeIndex = CreateStirrupShape(_collst, RO3dDataLib.EROStirrupType.RO3D_STIRRUP_WALLPIECE);
                 BarGroups.BarGroup[] _ce = _rebs.RjVu2Cc5d();
-                RCADDistrZone[] _zne = reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.BuildDistrZones(_ce, RcadSystem, 0.0, Unit, MassUnit);
+                RCADDistrZone[] _zne = RcadConversion.REXAbsBeamReinforcement.BuildDistrZones(_ce, RcadSystem, 0.0, Unit, MassUnit);
                 // The first zone's starting offset is cleared so the distribution begins right at
                 // the stirrup base point. The call throws on an empty zone array, and the catch
                 // turns that into false.
@@ -818,7 +818,7 @@ namespace RebarDrawing
                     // changes the caller's data.
                     _ce[0].Offset = 0;
                 }
-                RCADDistrZone[] _zne = reXfN1ZrPSuvUJe1Jx.REXAbsBeamReinforcement.BuildDistrZones(_ce, RcadSystem, 0.0, Unit, MassUnit);
+                RCADDistrZone[] _zne = RcadConversion.REXAbsBeamReinforcement.BuildDistrZones(_ce, RcadSystem, 0.0, Unit, MassUnit);
                 int _DistrIndex = 0;
                 CurvedShapes.CurvedRebarShape _templtemp = new CurvedShapes.CurvedRebarShape(_templ);
                 _templtemp.__n4d35023547cab0761c3b2192(LocalTransform);

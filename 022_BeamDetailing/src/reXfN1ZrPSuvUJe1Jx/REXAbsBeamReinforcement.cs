@@ -7,7 +7,7 @@ using BarItems;
 using BarNorms;
 using RebarHooks;
 
-namespace reXfN1ZrPSuvUJe1Jx
+namespace RcadConversion
 {
     internal static class REXAbsBeamReinforcement
     {
