@@ -1,5 +1,5 @@
 // Stands in for the beam handlers' geometry and bar calculator of the analysis-program import
-// path; written from how the handlers call it (RebarBeamExtension.11/.12, App/Host
+// path; written from how the handlers call it (RebarBeamExtension.AnalysisExport/.AnalysisImport, App/Host
 // BeamReinforcementExtension), doing plain in-memory work.
 using System;
 using System.Collections.Generic;

@@ -1,5 +1,5 @@
 // Stands in for the beam handlers' converter of bars read from the analysis program back into
-// design items; written from how the handlers call it (RebarBeamExtension.12, App/Host
+// design items; written from how the handlers call it (RebarBeamExtension.AnalysisImport, App/Host
 // BeamReinforcementExtension), doing plain in-memory work.
 using System;
 using System.Collections.Generic;
