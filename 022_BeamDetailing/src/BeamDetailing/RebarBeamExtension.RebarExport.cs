@@ -141,25 +141,25 @@ namespace BeamDetailing
                 {
                     var crnr = new RebarPlacement();
 
-                    crnr.xEx8nlQ3u = BarLookup.jbspHMLw5(rebarType);
-                    crnr.oieiDr9xW = false;
-                    crnr.ispStMuOT = 0;
-                    crnr.jX05R5X9y = BarLookup.GetMinBendRadius(rebarType);
-                    crnr.FyUy9rSRq = crnr.jX05R5X9y;
+                    crnr.ShapeDiameter = BarLookup.jbspHMLw5(rebarType);
+                    crnr.Closed = false;
+                    crnr.Cover = 0;
+                    crnr.ShapeBendDiameter = BarLookup.GetMinBendRadius(rebarType);
+                    crnr.ShapeHookBendDiameter = crnr.ShapeBendDiameter;
                     // The hook angle is turned from radians into whole degrees. For example, π/2
                     // gives 90 and 3π/4 gives 135.
-                    crnr.EjqDPSdW5 = (int)Math.Round((BarLookup.ispStMuOT(hookTypeRevitStart) * 180) / Math.PI);
+                    crnr.ShapeEndHookAngle = (int)Math.Round((BarLookup.ispStMuOT(hookTypeRevitStart) * 180) / Math.PI);
                     // The start hook length is the hook lookup result multiplied by the value
-                    // stored in xEx8nlQ3u on the line above. The end hook on the lines that follow
+                    // stored in ShapeDiameter on the line above. The end hook on the lines that follow
                     // uses the same rule.
-                    crnr.GSYekgkro = BarLookup.jX05R5X9y(hookTypeRevitStart) * crnr.xEx8nlQ3u;
-                    crnr.jbspHMLw5 = (int)Math.Round((BarLookup.ispStMuOT(hookTypeRevitEnd) * 180) / Math.PI);
-                    crnr.QDMWQDanu = BarLookup.jX05R5X9y(hookTypeRevitEnd) * crnr.xEx8nlQ3u;
-                    crnr.gsUE9OLJM = BarLookup.mjGxX9gfX(rebarType);
+                    crnr.ShapeEndHookLength = BarLookup.jX05R5X9y(hookTypeRevitStart) * crnr.ShapeDiameter;
+                    crnr.ShapeStartHookAngle = (int)Math.Round((BarLookup.ispStMuOT(hookTypeRevitEnd) * 180) / Math.PI);
+                    crnr.ShapeStartHookLength = BarLookup.jX05R5X9y(hookTypeRevitEnd) * crnr.ShapeDiameter;
+                    crnr.SteelGrade = BarLookup.mjGxX9gfX(rebarType);
                     if (rebarPathNormal != null)
                     {
-                        crnr.Cl6MNZXno = rebarPathNormal.getDblArray();
-                        crnr.Cl6MNZXno = REXGeomUtilityBase.TransformVector2Local(crnr.Cl6MNZXno, insertTransform);
+                        crnr.Normal = rebarPathNormal.getDblArray();
+                        crnr.Normal = REXGeomUtilityBase.TransformVector2Local(crnr.Normal, insertTransform);
                     }
 
                     // The coordinate line is preferred as the distribution direction. The path
@@ -167,28 +167,28 @@ namespace BeamDetailing
                     // direction stays unset.
                     if (rebarCoordinateLine != null)
                     {
-                        crnr.RjVu2Cc5d = REXGeomUtilityBase.UnitVector(rebarCoordinateLine.getDblArray());
+                        crnr.DistributionDirection = REXGeomUtilityBase.UnitVector(rebarCoordinateLine.getDblArray());
                     }
                     else if (rebarPathNormal != null)
                     {
-                        crnr.RjVu2Cc5d = REXGeomUtilityBase.UnitVector(rebarPathNormal.getDblArray());
+                        crnr.DistributionDirection = REXGeomUtilityBase.UnitVector(rebarPathNormal.getDblArray());
                     }
 
-                    if (crnr.RjVu2Cc5d != null)
+                    if (crnr.DistributionDirection != null)
                     {
-                        crnr.RjVu2Cc5d = REXGeomUtilityBase.TransformVector2Local(crnr.RjVu2Cc5d, insertTransform);
+                        crnr.DistributionDirection = REXGeomUtilityBase.TransformVector2Local(crnr.DistributionDirection, insertTransform);
                     }
 
                     // FindOrAddBar takes both arrays by ref, so session and barInRailAttributes
                     // may be grown or replaced by this call. Later iterations see those changes.
-                    crnr.mjGxX9gfX = FindOrAddBar
-                        (ref session, ref barInRailAttributes, crnr.gsUE9OLJM, 
+                    crnr.BarRecordIndex = FindOrAddBar
+                        (ref session, ref barInRailAttributes, crnr.SteelGrade, 
                         RebarStyle.StirrupTie, rebarType, hookTypeRevitStart, hookTypeRevitEnd);
                     var centralLine = contour.GetPointList(true);
-                    crnr.UoYhPEtV5 = centralLine.Count;
-                    crnr.mxwHl4KSY = crnr.UoYhPEtV5;
-                    crnr.SkZqs7Jkb = new double[crnr.UoYhPEtV5 * 3];
-                    crnr.ls = new double[crnr.UoYhPEtV5 * 3];
+                    crnr.PointCount = centralLine.Count;
+                    crnr.mxwHl4KSY = crnr.PointCount;
+                    crnr.Points = new double[crnr.PointCount * 3];
+                    crnr.ls = new double[crnr.PointCount * 3];
                     // Points are written in reverse order of the central line and flattened into
                     // x, y, z triples. For example, 4 points give 12 doubles, with the last
                     // contour point stored first.
@@ -202,13 +202,13 @@ namespace BeamDetailing
                             pt = REXGeomUtilityBase.TransformSinglePt2Local(pt, insertTransform);
                         }
 
-                        crnr.SkZqs7Jkb[ind * 3] = pt[0];
-                        crnr.SkZqs7Jkb[(ind * 3) + 1] = pt[1];
-                        crnr.SkZqs7Jkb[(ind * 3) + 2] = pt[2];
+                        crnr.Points[ind * 3] = pt[0];
+                        crnr.Points[(ind * 3) + 1] = pt[1];
+                        crnr.Points[(ind * 3) + 2] = pt[2];
                     }
 
                     // The second array starts as an exact copy of the same coordinates.
-                    crnr.SkZqs7Jkb.CopyTo(crnr.ls, 0);
+                    crnr.Points.CopyTo(crnr.ls, 0);
                     var bar = new DetailInfo(crnr);
                     bar.LYKVC0rCp();
                     bar.transformBar(rebarTransform);
@@ -228,35 +228,35 @@ namespace BeamDetailing
                         // an x or y branch. The offset is measured from the box face the direction
                         // points away from. For example, a direction of +x, a first point at x 0.3
                         // and a min x of 0.1 give 0.2.
-                        if (Math.Abs(crnr.RjVu2Cc5d[0]) == 1)
+                        if (Math.Abs(crnr.DistributionDirection[0]) == 1)
                         {
-                            if (crnr.RjVu2Cc5d[0] == 1)
+                            if (crnr.DistributionDirection[0] == 1)
                             {
-                                at3_a = crnr.SkZqs7Jkb[0] - xyzMinMax[0];
+                                at3_a = crnr.Points[0] - xyzMinMax[0];
                             }
                             else
                             {
-                                at3_a = xyzMinMax[3] - crnr.SkZqs7Jkb[0];
+                                at3_a = xyzMinMax[3] - crnr.Points[0];
                             }
                         }
-                        else if (Math.Abs(crnr.RjVu2Cc5d[1]) == 1)
+                        else if (Math.Abs(crnr.DistributionDirection[1]) == 1)
                         {
-                            if (crnr.RjVu2Cc5d[1] == 1)
+                            if (crnr.DistributionDirection[1] == 1)
                             {
-                                at3_a = crnr.SkZqs7Jkb[1] - xyzMinMax[1];
+                                at3_a = crnr.Points[1] - xyzMinMax[1];
                             }
                             else
                             {
-                                at3_a = xyzMinMax[4] - crnr.SkZqs7Jkb[1];
+                                at3_a = xyzMinMax[4] - crnr.Points[1];
                             }
                         }
-                        else if (crnr.RjVu2Cc5d[2] == 1)
+                        else if (crnr.DistributionDirection[2] == 1)
                         {
-                            at3_a = crnr.SkZqs7Jkb[2] - xyzMinMax[2];
+                            at3_a = crnr.Points[2] - xyzMinMax[2];
                         }
                         else
                         {
-                            at3_a = xyzMinMax[5] - crnr.SkZqs7Jkb[2];
+                            at3_a = xyzMinMax[5] - crnr.Points[2];
                         }
 
                         // The group is given the start offset, the count times geomLength,
@@ -277,52 +277,52 @@ namespace BeamDetailing
                 else
                 {
                     var crnr = new BarHookData();
-                    crnr.C0ZNNIVp3 = BarLookup.jbspHMLw5(rebarType);
-                    crnr.ispStMuOT = BarLookup.GetMinBendRadius(rebarType);
-                    crnr.jX05R5X9y = crnr.ispStMuOT;
-                    // For this kind of bar GSYekgkro is always zero, unlike the other branch.
-                    crnr.GSYekgkro = 0;
-                    crnr.Cl6MNZXno = (int)Math.Round((BarLookup.ispStMuOT(hookTypeRevitStart) * 180) / Math.PI);
-                    // The hook length is the hook lookup value times the value in C0ZNNIVp3, with
+                    crnr.ShapeDiameter = BarLookup.jbspHMLw5(rebarType);
+                    crnr.ShapeBendDiameter = BarLookup.GetMinBendRadius(rebarType);
+                    crnr.ShapeHookBendDiameter = crnr.ShapeBendDiameter;
+                    // For this kind of bar Cover is always zero, unlike the other branch.
+                    crnr.Cover = 0;
+                    crnr.ShapeEndHookAngle = (int)Math.Round((BarLookup.ispStMuOT(hookTypeRevitStart) * 180) / Math.PI);
+                    // The hook length is the hook lookup value times the value in ShapeDiameter, with
                     // the same rule as the other branch.
-                    crnr.gsUE9OLJM = BarLookup.jX05R5X9y(hookTypeRevitStart) * crnr.C0ZNNIVp3;
-                    crnr.rNLmb31dE = (int)Math.Round((BarLookup.ispStMuOT(hookTypeRevitEnd) * 180) / Math.PI);
-                    crnr.RjVu2Cc5d = BarLookup.jX05R5X9y(hookTypeRevitEnd) * crnr.C0ZNNIVp3;
+                    crnr.ShapeEndHookLength = BarLookup.jX05R5X9y(hookTypeRevitStart) * crnr.ShapeDiameter;
+                    crnr.ShapeStartHookAngle = (int)Math.Round((BarLookup.ispStMuOT(hookTypeRevitEnd) * 180) / Math.PI);
+                    crnr.ShapeStartHookLength = BarLookup.jX05R5X9y(hookTypeRevitEnd) * crnr.ShapeDiameter;
                     if (rebarPathNormal != null)
                     {
-                        crnr.QDMWQDanu = rebarPathNormal.getDblArray();
-                        crnr.QDMWQDanu = REXGeomUtilityBase.TransformVector2Local(crnr.QDMWQDanu, insertTransform);
+                        crnr.Normal = rebarPathNormal.getDblArray();
+                        crnr.Normal = REXGeomUtilityBase.TransformVector2Local(crnr.Normal, insertTransform);
                     }
 
                     // The coordinate line is preferred, with the path normal as the fallback, as
                     // in the other branch.
                     if (rebarCoordinateLine != null)
                     {
-                        crnr.EjqDPSdW5 = REXGeomUtilityBase.UnitVector(rebarCoordinateLine.getDblArray());
+                        crnr.Directions = REXGeomUtilityBase.UnitVector(rebarCoordinateLine.getDblArray());
                     }
                     else if (rebarPathNormal != null)
                     {
-                        crnr.EjqDPSdW5 = REXGeomUtilityBase.UnitVector(rebarPathNormal.getDblArray());
+                        crnr.Directions = REXGeomUtilityBase.UnitVector(rebarPathNormal.getDblArray());
                     }
 
-                    if (crnr.EjqDPSdW5 != null)
+                    if (crnr.Directions != null)
                     {
-                        crnr.EjqDPSdW5 = REXGeomUtilityBase.TransformVector2Local(crnr.EjqDPSdW5, insertTransform);
+                        crnr.Directions = REXGeomUtilityBase.TransformVector2Local(crnr.Directions, insertTransform);
                     }
 
-                    crnr.mxwHl4KSY = BarLookup.mjGxX9gfX(rebarType);
+                    crnr.SteelGrade = BarLookup.mjGxX9gfX(rebarType);
                     // The bar is registered as Standard. The ref arrays may be extended, as in the
                     // other branch.
-                    crnr.FsuY0qLRk = FindOrAddBar(
+                    crnr.BarRecordIndex = FindOrAddBar(
                         ref session, ref barInRailAttributes, 
-                        crnr.mxwHl4KSY, RebarStyle.Standard, 
+                        crnr.SteelGrade, RebarStyle.Standard, 
                         rebarType, hookTypeRevitStart, hookTypeRevitEnd);
 
                     var centralLine = contour.GetPointList(true);
-                    crnr.UoYhPEtV5 = centralLine.Count;
-                    crnr.tl = crnr.UoYhPEtV5;
-                    crnr.SkZqs7Jkb = new double[crnr.UoYhPEtV5 * 3];
-                    crnr.oieiDr9xW = new double[crnr.UoYhPEtV5 * 3];
+                    crnr.PointCount = centralLine.Count;
+                    crnr.tl = crnr.PointCount;
+                    crnr.BarPoints = new double[crnr.PointCount * 3];
+                    crnr.EndHookDirection = new double[crnr.PointCount * 3];
                     // Points are reversed and flattened into triples here too, so both bar kinds
                     // store their vertices in the same order.
                     for (int ind = 0; ind < centralLine.Count; ind++)
@@ -333,12 +333,12 @@ namespace BeamDetailing
                             pt = REXGeomUtilityBase.TransformSinglePt2Local(pt, insertTransform);
                         }
 
-                        crnr.SkZqs7Jkb[ind * 3] = pt[0];
-                        crnr.SkZqs7Jkb[(ind * 3) + 1] = pt[1];
-                        crnr.SkZqs7Jkb[(ind * 3) + 2] = pt[2];
+                        crnr.BarPoints[ind * 3] = pt[0];
+                        crnr.BarPoints[(ind * 3) + 1] = pt[1];
+                        crnr.BarPoints[(ind * 3) + 2] = pt[2];
                     }
 
-                    crnr.SkZqs7Jkb.CopyTo(crnr.oieiDr9xW, 0);
+                    crnr.BarPoints.CopyTo(crnr.EndHookDirection, 0);
                     // These bars go to FFptoGeBO, and their spacing goes to the supports list
                     // rather than the elements list.
                     var stirrup = new CurvedRebarShape(crnr);
@@ -350,35 +350,35 @@ namespace BeamDetailing
                     if (cntBars > 1)
                     {
                         double at3_a = 0;
-                        if (Math.Abs(crnr.EjqDPSdW5[0]) == 1)
+                        if (Math.Abs(crnr.Directions[0]) == 1)
                         {
-                            if (crnr.EjqDPSdW5[0] == 1)
+                            if (crnr.Directions[0] == 1)
                             {
-                                at3_a = crnr.SkZqs7Jkb[0] - xyzMinMax[0];
+                                at3_a = crnr.BarPoints[0] - xyzMinMax[0];
                             }
                             else
                             {
-                                at3_a = xyzMinMax[3] - crnr.SkZqs7Jkb[0];
+                                at3_a = xyzMinMax[3] - crnr.BarPoints[0];
                             }
                         }
-                        else if (Math.Abs(crnr.EjqDPSdW5[1]) == 1)
+                        else if (Math.Abs(crnr.Directions[1]) == 1)
                         {
-                            if (crnr.EjqDPSdW5[1] == 1)
+                            if (crnr.Directions[1] == 1)
                             {
-                                at3_a = crnr.SkZqs7Jkb[1] - xyzMinMax[1];
+                                at3_a = crnr.BarPoints[1] - xyzMinMax[1];
                             }
                             else
                             {
-                                at3_a = xyzMinMax[4] - crnr.SkZqs7Jkb[1];
+                                at3_a = xyzMinMax[4] - crnr.BarPoints[1];
                             }
                         }
-                        else if (crnr.EjqDPSdW5[2] == 1)
+                        else if (crnr.Directions[2] == 1)
                         {
-                            at3_a = crnr.SkZqs7Jkb[2] - xyzMinMax[2];
+                            at3_a = crnr.BarPoints[2] - xyzMinMax[2];
                         }
                         else
                         {
-                            at3_a = xyzMinMax[5] - crnr.SkZqs7Jkb[2];
+                            at3_a = xyzMinMax[5] - crnr.BarPoints[2];
                         }
 
                         body.Set(

@@ -125,19 +125,19 @@ namespace BeamDetailing
           {
             var hangerItem = armNet.GetRecords()[i1];
             var hanger = hangerItem.GetPlacement();
-            hanger.LYKVC0rCp(tr);
+            hanger.Transform(tr);
 
             #region stirrupsPosition
             if (mp.GetBeamData().GetLocked())
             {
               // A shape with no matching bar item is skipped without clearing the flag, so it
               // produces no warning.
-              barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.xEx8nlQ3u, hanger.SteelName), hanger.SteelName, out material);
+              barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.ShapeDiameter, hanger.SteelName), hanger.SteelName, out material);
               if (barItem == null)
                 continue;
 
-              hookBottom = SetStayPadType(hanger.EjqDPSdW5);
-              hookTop = SetStayPadType(hanger.jbspHMLw5);
+              hookBottom = SetStayPadType(hanger.ShapeEndHookAngle);
+              hookTop = SetStayPadType(hanger.ShapeStartHookAngle);
             }
             else
             {
@@ -152,13 +152,13 @@ namespace BeamDetailing
             #region rebarShape geometry
             // dblSide refers to the same array that ConvertUnits receives by reference. The
             // converted values are what the create calls receive.
-            dblSide = hanger.Cl6MNZXno;
+            dblSide = hanger.Normal;
             SwapPoints(ref dblSide);
 
             if (mp.GetBeamData().GetLocked())
-            { SmoothLineByBarTypeNonTensiled(ref hanger.SkZqs7Jkb, barItem); }
+            { SmoothLineByBarTypeNonTensiled(ref hanger.Points, barItem); }
             else
-            { SmoothLineByBarTypeTensiled(ref hanger.SkZqs7Jkb, revitBarType); }
+            { SmoothLineByBarTypeTensiled(ref hanger.Points, revitBarType); }
 
             // Stirrups take their end conditions from the supports, while longitudinal bars use
             // GetEndSigns.
@@ -172,20 +172,20 @@ namespace BeamDetailing
             {
               if (mp.GetBeamData().GetLocked())
               {
-                resultRebar = BarLookup.CreateShapedStirrups(ApplyShapeOffset(hanger.SkZqs7Jkb, barItem), dblSide, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement);
+                resultRebar = BarLookup.CreateShapedStirrups(ApplyShapeOffset(hanger.Points, barItem), dblSide, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement);
               }
               else
               {
-                resultRebar = BarLookup.CreateStirrups(ApplyRebarTypeOffset(hanger.SkZqs7Jkb, revitBarType), dblSide, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el);
+                resultRebar = BarLookup.CreateStirrups(ApplyRebarTypeOffset(hanger.Points, revitBarType), dblSide, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el);
               }
             }
             else if (mp.GetBeamData().GetLocked())
             {
-              resultRebar = BarLookup.CreateShapedStirrups(hanger.SkZqs7Jkb, dblSide, barItem, hookBottom, hookTop, er, el, material, dblSide, hangerItem.Arrangement);
+              resultRebar = BarLookup.CreateShapedStirrups(hanger.Points, dblSide, barItem, hookBottom, hookTop, er, el, material, dblSide, hangerItem.Arrangement);
             }
             else
             {
-              resultRebar = BarLookup.CreateStirrups(hanger.SkZqs7Jkb, dblSide, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el);
+              resultRebar = BarLookup.CreateStirrups(hanger.Points, dblSide, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el);
             }
 
             // Grids are matched to records by the same index, so grid i1 spreads the stirrup
@@ -237,17 +237,17 @@ namespace BeamDetailing
           {
             var hangerItem = armNet.GetExtraRecords()[i1];
             var hanger = hangerItem.GetPlacement();
-            hanger.LYKVC0rCp(tr);
+            hanger.Transform(tr);
 
             #region stirrupsPosition
             if (mp.GetBeamData().GetLocked())
             {
-              barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.xEx8nlQ3u, hanger.SteelName), hanger.SteelName, out material);
+              barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.ShapeDiameter, hanger.SteelName), hanger.SteelName, out material);
               if (barItem == null)
                 continue;
 
-              hookBottom = SetStayPadType(hanger.EjqDPSdW5);
-              hookTop = SetStayPadType(hanger.jbspHMLw5);
+              hookBottom = SetStayPadType(hanger.ShapeEndHookAngle);
+              hookTop = SetStayPadType(hanger.ShapeStartHookAngle);
             }
             else
             {
@@ -258,26 +258,26 @@ namespace BeamDetailing
             #endregion
 
             #region rebarShape geometry
-            dblSide = hanger.Cl6MNZXno;
+            dblSide = hanger.Normal;
             SwapPoints(ref dblSide);
             // Extra stirrups use a fixed top direction along X.
             dblTop = new double[] { 1, 0, 0 };
 
             if (mp.GetBeamData().GetLocked())
-            { SwapPoints(ref hanger.SkZqs7Jkb); }
+            { SwapPoints(ref hanger.Points); }
             else
-            { SmoothLineByBarTypeTensiled(ref hanger.SkZqs7Jkb, revitBarType); }
+            { SmoothLineByBarTypeTensiled(ref hanger.Points, revitBarType); }
 
             GetSupportSigns(hanger, out er, out el);
             #endregion
 
             if (mp.GetBeamData().GetLocked())
             {
-              resultRebar = BarLookup.CreateShapedStirrups(hanger.SkZqs7Jkb, dblSide, barItem, hookBottom, hookTop, er, el, material, dblTop, hangerItem.Arrangement);
+              resultRebar = BarLookup.CreateShapedStirrups(hanger.Points, dblSide, barItem, hookBottom, hookTop, er, el, material, dblTop, hangerItem.Arrangement);
             }
             else
             {
-              resultRebar = BarLookup.CreateStirrups(hanger.SkZqs7Jkb, dblSide, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el, dblTop);
+              resultRebar = BarLookup.CreateStirrups(hanger.Points, dblSide, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el, dblTop);
             }
 
             if (armNet.GetExtraGrids() != null && armNet.GetExtraGrids().Count > i1 && armNet.GetExtraGrids()[i1] != null)
@@ -328,17 +328,17 @@ namespace BeamDetailing
             {
               var hangerItem = armNet.GetGroups()[i1][i2];
               var hanger = hangerItem.GetBarData();
-              hanger.LYKVC0rCp(tr);
+              hanger.Transform(tr);
 
               #region stirrupsPosition
               if (mp.GetBeamData().GetLocked())
               {
-                barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.C0ZNNIVp3, hanger.SteelName), hanger.SteelName, out material);
+                barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.ShapeDiameter, hanger.SteelName), hanger.SteelName, out material);
                 if (barItem == null)
                   continue;
 
-                hookBottom = SetStayPadType(hanger.Cl6MNZXno);
-                hookTop = SetStayPadType(hanger.rNLmb31dE);
+                hookBottom = SetStayPadType(hanger.ShapeEndHookAngle);
+                hookTop = SetStayPadType(hanger.ShapeStartHookAngle);
               }
               else
               {
@@ -351,13 +351,13 @@ namespace BeamDetailing
               #region rebarShape geometry
               // Here dblSide is read before hanger.Sides is converted. Both names refer to the
               // same array, so the create calls still get converted values.
-              dblSide = hanger.QDMWQDanu;
-              SwapPoints(ref hanger.QDMWQDanu);
+              dblSide = hanger.Normal;
+              SwapPoints(ref hanger.Normal);
 
               if (mp.GetBeamData().GetLocked())
-              { SmoothLineByBarTypeNonTensiled(ref hanger.SkZqs7Jkb, barItem); }
+              { SmoothLineByBarTypeNonTensiled(ref hanger.BarPoints, barItem); }
               else
-              { SmoothLineByBarTypeTensiled(ref hanger.SkZqs7Jkb, revitBarType); }
+              { SmoothLineByBarTypeTensiled(ref hanger.BarPoints, revitBarType); }
 
               GetEndSigns(hanger, out er, out el);
               #endregion
@@ -366,12 +366,12 @@ namespace BeamDetailing
               {
                 // Longitudinal bars are created directly with an offset of 0. A false return marks
                 // the category as failed.
-                if (!BarLookup.CreateShapedBars(hanger.SkZqs7Jkb, dblSide, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
+                if (!BarLookup.CreateShapedBars(hanger.BarPoints, dblSide, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
                   isExceptionNotNull = false;
               }
               else
               {
-                if (!BarLookup.CreateBars(hanger.SkZqs7Jkb, dblSide, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
+                if (!BarLookup.CreateBars(hanger.BarPoints, dblSide, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
                   isExceptionNotNull = false;
               }
             }
@@ -394,17 +394,17 @@ namespace BeamDetailing
             {
               var hangerItem = armNet.GetSecondaryGroups()[i1][i2];
               var hanger = hangerItem.GetBarData();
-              hanger.LYKVC0rCp(tr);
+              hanger.Transform(tr);
 
               #region stirrupsPosition
               if (mp.GetBeamData().GetLocked())
               {
-                barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.C0ZNNIVp3, hanger.SteelName), hanger.SteelName, out material);
+                barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.ShapeDiameter, hanger.SteelName), hanger.SteelName, out material);
                 if (barItem == null)
                   continue;
 
-                hookBottom = SetStayPadType(hanger.Cl6MNZXno);
-                hookTop = SetStayPadType(hanger.rNLmb31dE);
+                hookBottom = SetStayPadType(hanger.ShapeEndHookAngle);
+                hookTop = SetStayPadType(hanger.ShapeStartHookAngle);
               }
               else
               {
@@ -415,25 +415,25 @@ namespace BeamDetailing
               #endregion
 
               #region rebarShape geometry
-              dblSide = hanger.QDMWQDanu;
-              SwapPoints(ref hanger.QDMWQDanu);
+              dblSide = hanger.Normal;
+              SwapPoints(ref hanger.Normal);
 
               if (mp.GetBeamData().GetLocked())
-              { SmoothLineByBarTypeNonTensiled(ref hanger.SkZqs7Jkb, barItem); }
+              { SmoothLineByBarTypeNonTensiled(ref hanger.BarPoints, barItem); }
               else
-              { SmoothLineByBarTypeTensiled(ref hanger.SkZqs7Jkb, revitBarType); }
+              { SmoothLineByBarTypeTensiled(ref hanger.BarPoints, revitBarType); }
 
               GetEndSigns(hanger, out er, out el);
               #endregion
 
               if (mp.GetBeamData().GetLocked())
               {
-                if (!BarLookup.CreateShapedBars(hanger.SkZqs7Jkb, dblSide, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
+                if (!BarLookup.CreateShapedBars(hanger.BarPoints, dblSide, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
                   isExceptionNotNull = false;
               }
               else
               {
-                if (!BarLookup.CreateBars(hanger.SkZqs7Jkb, dblSide, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
+                if (!BarLookup.CreateBars(hanger.BarPoints, dblSide, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
                   isExceptionNotNull = false;
               }
             }
@@ -457,17 +457,17 @@ namespace BeamDetailing
               {
                 var hangerItem = armNet.GetRows()[i1][i2];
                 var hanger = hangerItem.GetBarData();
-                hanger.LYKVC0rCp(tr);
+                hanger.Transform(tr);
 
                 #region stirrupsPosition
                 if (mp.GetBeamData().GetLocked())
                 {
-                  barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.C0ZNNIVp3, hanger.SteelName), hanger.SteelName, out material);
+                  barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.ShapeDiameter, hanger.SteelName), hanger.SteelName, out material);
                   if (barItem == null)
                     continue;
 
-                  hookBottom = SetStayPadType(hanger.Cl6MNZXno);
-                  hookTop = SetStayPadType(hanger.rNLmb31dE);
+                  hookBottom = SetStayPadType(hanger.ShapeEndHookAngle);
+                  hookTop = SetStayPadType(hanger.ShapeStartHookAngle);
                 }
                 else
                 {
@@ -478,25 +478,25 @@ namespace BeamDetailing
                 #endregion
 
                 #region rebarShape geometry
-                dblSide = hanger.QDMWQDanu;
-                SwapPoints(ref hanger.QDMWQDanu);
+                dblSide = hanger.Normal;
+                SwapPoints(ref hanger.Normal);
 
                 if (mp.GetBeamData().GetLocked())
-                { SmoothLineByBarTypeNonTensiled(ref hanger.SkZqs7Jkb, barItem); }
+                { SmoothLineByBarTypeNonTensiled(ref hanger.BarPoints, barItem); }
                 else
-                { SmoothLineByBarTypeTensiled(ref hanger.SkZqs7Jkb, revitBarType); }
+                { SmoothLineByBarTypeTensiled(ref hanger.BarPoints, revitBarType); }
 
                 GetEndSigns(hanger, out er, out el);
                 #endregion
 
                 if (mp.GetBeamData().GetLocked())
                 {
-                  if (!BarLookup.CreateShapedBars(hanger.SkZqs7Jkb, dblSide, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
+                  if (!BarLookup.CreateShapedBars(hanger.BarPoints, dblSide, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
                     isExceptionNotNull = false;
                 }
                 else
                 {
-                  if (!BarLookup.CreateBars(hanger.SkZqs7Jkb, dblSide, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
+                  if (!BarLookup.CreateBars(hanger.BarPoints, dblSide, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
                     isExceptionNotNull = false;
                 }
               }
@@ -521,17 +521,17 @@ namespace BeamDetailing
               {
                 var hangerItem = armNet.GetColumns()[i1][i2];
                 var hanger = hangerItem.GetBarData();
-                hanger.LYKVC0rCp(tr);
+                hanger.Transform(tr);
 
                 #region stirrupsPosition
                 if (mp.GetBeamData().GetLocked())
                 {
-                  barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.C0ZNNIVp3, hanger.SteelName), hanger.SteelName, out material);
+                  barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.ShapeDiameter, hanger.SteelName), hanger.SteelName, out material);
                   if (barItem == null)
                     continue;
 
-                  hookBottom = SetStayPadType(hanger.Cl6MNZXno);
-                  hookTop = SetStayPadType(hanger.rNLmb31dE);
+                  hookBottom = SetStayPadType(hanger.ShapeEndHookAngle);
+                  hookTop = SetStayPadType(hanger.ShapeStartHookAngle);
                 }
                 else
                 {
@@ -542,25 +542,25 @@ namespace BeamDetailing
                 #endregion
 
                 #region rebarShape geometry
-                dblSide = hanger.QDMWQDanu;
-                SwapPoints(ref hanger.QDMWQDanu);
+                dblSide = hanger.Normal;
+                SwapPoints(ref hanger.Normal);
 
                 if (mp.GetBeamData().GetLocked())
-                { SmoothLineByBarTypeNonTensiled(ref hanger.SkZqs7Jkb, barItem); }
+                { SmoothLineByBarTypeNonTensiled(ref hanger.BarPoints, barItem); }
                 else
-                { SmoothLineByBarTypeTensiled(ref hanger.SkZqs7Jkb, revitBarType); }
+                { SmoothLineByBarTypeTensiled(ref hanger.BarPoints, revitBarType); }
 
                 GetEndSigns(hanger, out er, out el);
                 #endregion
 
                 if (mp.GetBeamData().GetLocked())
                 {
-                  if (!BarLookup.CreateShapedBars(hanger.SkZqs7Jkb, dblSide, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
+                  if (!BarLookup.CreateShapedBars(hanger.BarPoints, dblSide, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
                     isExceptionNotNull = false;
                 }
                 else
                 {
-                  if (!BarLookup.CreateBars(hanger.SkZqs7Jkb, dblSide, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
+                  if (!BarLookup.CreateBars(hanger.BarPoints, dblSide, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
                     isExceptionNotNull = false;
                 }
               }
@@ -582,17 +582,17 @@ namespace BeamDetailing
           {
             var hangerItem = armNet.GetSingles()[i1];
             var hanger = hangerItem.GetBarData();
-            hanger.LYKVC0rCp(tr);
+            hanger.Transform(tr);
 
             #region stirrupsPosition
             if (mp.GetBeamData().GetLocked())
             {
-              barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.C0ZNNIVp3, hanger.SteelName), hanger.SteelName, out material);
+              barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.ShapeDiameter, hanger.SteelName), hanger.SteelName, out material);
               if (barItem == null)
                 continue;
 
-              hookBottom = SetStayPadType(hanger.Cl6MNZXno);
-              hookTop = SetStayPadType(hanger.rNLmb31dE);
+              hookBottom = SetStayPadType(hanger.ShapeEndHookAngle);
+              hookTop = SetStayPadType(hanger.ShapeStartHookAngle);
             }
             else
             {
@@ -603,23 +603,23 @@ namespace BeamDetailing
             #endregion
 
             #region rebarShape geometry
-            SwapPoints(ref hanger.QDMWQDanu);
+            SwapPoints(ref hanger.Normal);
 
             if (mp.GetBeamData().GetLocked())
-            { SmoothLineByBarTypeNonTensiled(ref hanger.SkZqs7Jkb, barItem); }
+            { SmoothLineByBarTypeNonTensiled(ref hanger.BarPoints, barItem); }
             else
-            { SmoothLineByBarTypeTensiled(ref hanger.SkZqs7Jkb, revitBarType); }
+            { SmoothLineByBarTypeTensiled(ref hanger.BarPoints, revitBarType); }
 
             GetEndSigns(hanger, out er, out el);
             #endregion
 
             if (mp.GetBeamData().GetLocked())
             {
-              BarLookup.CreateShapedBars(hanger.SkZqs7Jkb, hanger.QDMWQDanu, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement);
+              BarLookup.CreateShapedBars(hanger.BarPoints, hanger.Normal, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement);
             }
             else
             {
-              BarLookup.CreateBars(hanger.SkZqs7Jkb, hanger.QDMWQDanu, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el);
+              BarLookup.CreateBars(hanger.BarPoints, hanger.Normal, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el);
             }
           }
           #endregion
@@ -636,17 +636,17 @@ namespace BeamDetailing
           {
             var hangerItem = anchorage.GetLoads()[i1];
             var hanger = hangerItem.GetBarData();
-            hanger.LYKVC0rCp(tr);
+            hanger.Transform(tr);
 
             #region stirrupsPosition
             if (mp.GetBeamData().GetLocked())
             {
-              barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.C0ZNNIVp3, hanger.SteelName), hanger.SteelName, out material);
+              barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.ShapeDiameter, hanger.SteelName), hanger.SteelName, out material);
               if (barItem == null)
                 continue;
 
-              hookBottom = SetStayPadType(hanger.Cl6MNZXno);
-              hookTop = SetStayPadType(hanger.rNLmb31dE);
+              hookBottom = SetStayPadType(hanger.ShapeEndHookAngle);
+              hookTop = SetStayPadType(hanger.ShapeStartHookAngle);
             }
             else
             {
@@ -657,24 +657,24 @@ namespace BeamDetailing
             #endregion
 
             #region rebarShape geometry
-            SwapPoints(ref hanger.QDMWQDanu);
+            SwapPoints(ref hanger.Normal);
 
             if (mp.GetBeamData().GetLocked())
-            { SmoothLineByBarTypeNonTensiled(ref hanger.SkZqs7Jkb, barItem); }
+            { SmoothLineByBarTypeNonTensiled(ref hanger.BarPoints, barItem); }
             else
-            { SmoothLineByBarTypeTensiled(ref hanger.SkZqs7Jkb, revitBarType); }
+            { SmoothLineByBarTypeTensiled(ref hanger.BarPoints, revitBarType); }
 
             GetEndSigns(hanger, out er, out el);
             #endregion
 
             if (mp.GetBeamData().GetLocked())
             {
-              if (!BarLookup.CreateShapedBars(hanger.SkZqs7Jkb, hanger.QDMWQDanu, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
+              if (!BarLookup.CreateShapedBars(hanger.BarPoints, hanger.Normal, 0, barItem, hookBottom, hookTop, er, el, material, hangerItem.Arrangement))
                 isExceptionNotNull = false;
             }
             else
             {
-              if (!BarLookup.CreateBars(hanger.SkZqs7Jkb, hanger.QDMWQDanu, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
+              if (!BarLookup.CreateBars(hanger.BarPoints, hanger.Normal, 0, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el))
                 isExceptionNotNull = false;
             }
           }
@@ -693,17 +693,17 @@ namespace BeamDetailing
           {
             var hangerItem = anchorage.GetNodes()[i1];
             var hanger = hangerItem.GetPlacement();
-            hanger.LYKVC0rCp(tr);
+            hanger.Transform(tr);
 
             #region stirrupsPosition
             if (mp.GetBeamData().GetLocked())
             {
-              barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.xEx8nlQ3u, hanger.SteelName), hanger.SteelName, out material);
+              barItem = GetRebarShapeByDir(GetRebarShapeNameByDir(hanger.ShapeDiameter, hanger.SteelName), hanger.SteelName, out material);
               if (barItem == null)
                 continue;
 
-              hookBottom = SetStayPadType(hanger.EjqDPSdW5);
-              hookTop = SetStayPadType(hanger.jbspHMLw5);
+              hookBottom = SetStayPadType(hanger.ShapeEndHookAngle);
+              hookTop = SetStayPadType(hanger.ShapeStartHookAngle);
             }
             else
             {
@@ -716,20 +716,20 @@ namespace BeamDetailing
             #region rebarShape geometry
             // Anchorage stirrups convert their sides, points and top vector explicitly, because
             // they are not adjusted for a bar type.
-            SwapPoints(ref hanger.Cl6MNZXno);
-            SwapPoints(ref hanger.SkZqs7Jkb);
-            SwapPoints(ref hanger.RjVu2Cc5d);
+            SwapPoints(ref hanger.Normal);
+            SwapPoints(ref hanger.Points);
+            SwapPoints(ref hanger.DistributionDirection);
 
             GetSupportSigns(hanger, out er, out el);
             #endregion
 
             if (mp.GetBeamData().GetLocked())
             {
-              resultRebar = BarLookup.CreateShapedStirrups(hanger.SkZqs7Jkb, hanger.Cl6MNZXno, barItem, hookBottom, hookTop, er, el, material, hanger.RjVu2Cc5d, hangerItem.Arrangement);
+              resultRebar = BarLookup.CreateShapedStirrups(hanger.Points, hanger.Normal, barItem, hookBottom, hookTop, er, el, material, hanger.DistributionDirection, hangerItem.Arrangement);
             }
             else
             {
-              resultRebar = BarLookup.CreateStirrups(hanger.SkZqs7Jkb, hanger.Cl6MNZXno, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el, hanger.RjVu2Cc5d);
+              resultRebar = BarLookup.CreateStirrups(hanger.Points, hanger.Normal, revitBarType, revitRebarHookStart, revitRebarHookEnd, er, el, hanger.DistributionDirection);
             }
 
             // Elements and nodes are paired by index, so GetElements must hold at least as many

@@ -82,9 +82,9 @@ namespace BeamDetailing
                         // barType and barShape are indexed by the bar's own mjGxX9gfX, so that
                         // index must be valid for REXReinfBeamLayout.xJZV3yy27. barShape is
                         // assigned in every group but never read afterwards in this method.
-                        barType = REXReinfBeamLayout.BarRecords[DMI.mjGxX9gfX].Bar as BarItem;
+                        barType = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].Bar as BarItem;
                         standard = REXDocumentData.Concrete.SpanStirrups;
-                        barShape = REXReinfBeamLayout.BarRecords[DMI.mjGxX9gfX].StartHookItem as HookItem;
+                        barShape = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].StartHookItem as HookItem;
 
                         // search for the REX family / type with the given bar properties
                         desc.Steel = standard.er().nm();
@@ -131,9 +131,9 @@ namespace BeamDetailing
                         // The second group reads its bar type from REXReinfBeamLayout.xJZV3yy27,
                         // the same array used for the first group, but takes its steel from
                         // EndStirrups instead of SpanStirrups.
-                        barType = REXReinfBeamLayout.BarRecords[DMI.mjGxX9gfX].Bar as BarItem;
+                        barType = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].Bar as BarItem;
                         standard = REXDocumentData.Concrete.EndStirrups;
-                        barShape = REXReinfBeamLayout.BarRecords[DMI.mjGxX9gfX].StartHookItem as HookItem;
+                        barShape = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].StartHookItem as HookItem;
 
                         // search for the REX family / type with the given bar properties
                         desc.Steel = standard.er().nm();
@@ -173,9 +173,9 @@ namespace BeamDetailing
 
                         if (j == 0)
                         {
-                            barType = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].Bar as BarItem;
+                            barType = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].Bar as BarItem;
                             standard = REXDocumentData.Shear.BottomBarInfo;
-                            barShape = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].StartHookItem as HookItem;
+                            barShape = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].StartHookItem as HookItem;
 
                             // search for the REX family / type with the given bar properties
                             desc.Steel = standard.er().nm();
@@ -215,9 +215,9 @@ namespace BeamDetailing
 
                         if (j == 0)
                         {
-                            barType = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].Bar as BarItem;
+                            barType = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].Bar as BarItem;
                             standard = REXDocumentData.Shear.TopBarInfo;
-                            barShape = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].StartHookItem as HookItem;
+                            barShape = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].StartHookItem as HookItem;
 
                             // search for the REX family / type with the given bar properties
                             desc.Steel = standard.er().nm();
@@ -262,8 +262,8 @@ namespace BeamDetailing
                             // The boolean is true here and false for the SpanData rows below.
                             REXDocumentData.AuxSpanData.GetDesignGeometryReinfData(i, true, out barType, out standard, out barShape);
 
-                            barType = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].Bar as BarItem;
-                            barShape = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].StartHookItem as HookItem;
+                            barType = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].Bar as BarItem;
+                            barShape = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].StartHookItem as HookItem;
 
                             // search for the REX family / type with the given bar properties
                             desc.Steel = standard.er().nm();
@@ -303,8 +303,8 @@ namespace BeamDetailing
                         {
                             REXDocumentData.SpanData.GetDesignGeometryReinfData(i, false, out barType, out standard, out barShape);
 
-                            barType = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].Bar as BarItem;
-                            barShape = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].StartHookItem as HookItem;
+                            barType = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].Bar as BarItem;
+                            barShape = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].StartHookItem as HookItem;
 
                             // search for the REX family / type with the given bar properties
                             desc.Steel = standard.er().nm();
@@ -340,9 +340,9 @@ namespace BeamDetailing
 
                     if (j == 0)
                     {
-                        barType = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].Bar as BarItem;
+                        barType = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].Bar as BarItem;
                         standard = REXDocumentData.Concrete.MiddleStirrups;
-                        barShape = REXReinfBeamLayout.BarRecords[DMI.FsuY0qLRk].StartHookItem as HookItem;
+                        barShape = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].StartHookItem as HookItem;
 
                         // search for the REX family / type with the given bar properties
                         desc.Steel = standard.er().nm();
@@ -485,8 +485,8 @@ namespace BeamDetailing
                         if (REXDocumentData.GetLocked())
                         {
                             barType1 = GetRebarShapeByDir(
-                                ResolveBarSize(MyBarIn.C0ZNNIVp3, MyBarIn.mxwHl4KSY),
-                                MyBarIn.mxwHl4KSY,
+                                ResolveBarSize(MyBarIn.ShapeDiameter, MyBarIn.SteelGrade),
+                                MyBarIn.SteelGrade,
                                 out standard);
 
                             // search for the REX family / type with the given bar properties
@@ -507,9 +507,9 @@ namespace BeamDetailing
                         // get original type
                         if (barType1 == null)
                         {
-                            barType = REXReinfBeamLayout.BarRecords[MyBarIn.FsuY0qLRk].revitRebarBarType as Autodesk.Revit.DB.Structure.RebarBarType;
-                            barShapeStart = REXReinfBeamLayout.BarRecords[MyBarIn.FsuY0qLRk].revitRebarHookType_StartPoint as Autodesk.Revit.DB.Structure.RebarHookType;
-                            barShapeEnd = REXReinfBeamLayout.BarRecords[MyBarIn.FsuY0qLRk].revitRebarHookType_EndPoint as Autodesk.Revit.DB.Structure.RebarHookType;
+                            barType = REXReinfBeamLayout.BarRecords[MyBarIn.BarRecordIndex].revitRebarBarType as Autodesk.Revit.DB.Structure.RebarBarType;
+                            barShapeStart = REXReinfBeamLayout.BarRecords[MyBarIn.BarRecordIndex].revitRebarHookType_StartPoint as Autodesk.Revit.DB.Structure.RebarHookType;
+                            barShapeEnd = REXReinfBeamLayout.BarRecords[MyBarIn.BarRecordIndex].revitRebarHookType_EndPoint as Autodesk.Revit.DB.Structure.RebarHookType;
                             
                             // get REX families
                             BarLookup.GetFamilyTypes(
@@ -542,8 +542,8 @@ namespace BeamDetailing
                         if (REXDocumentData.GetLocked())
                         {
                             barType1 = GetRebarShapeByDir(
-                                ResolveBarSize(MyBarIn.xEx8nlQ3u, MyBarIn.gsUE9OLJM),
-                                MyBarIn.gsUE9OLJM,
+                                ResolveBarSize(MyBarIn.ShapeDiameter, MyBarIn.SteelGrade),
+                                MyBarIn.SteelGrade,
                                 out standard);
 
                             // search for the REX family / type with the given bar properties
@@ -562,11 +562,11 @@ namespace BeamDetailing
                         // get original type
                         if (barType1 == null)
                         {
-                            // Placement bars use mjGxX9gfX as their index into xJZV3yy27, while
-                            // the curved shapes above use FsuY0qLRk.
-                            barType = REXReinfBeamLayout.BarRecords[MyBarIn.mjGxX9gfX].revitRebarBarType as Autodesk.Revit.DB.Structure.RebarBarType;
-                            barShapeStart = REXReinfBeamLayout.BarRecords[MyBarIn.mjGxX9gfX].revitRebarHookType_StartPoint as Autodesk.Revit.DB.Structure.RebarHookType;
-                            barShapeEnd = REXReinfBeamLayout.BarRecords[MyBarIn.mjGxX9gfX].revitRebarHookType_EndPoint as Autodesk.Revit.DB.Structure.RebarHookType;
+                            // Placement bars use RebarPlacement.BarRecordIndex as their index into BarRecords, while
+                            // the curved shapes above use BarHookData.BarRecordIndex.
+                            barType = REXReinfBeamLayout.BarRecords[MyBarIn.BarRecordIndex].revitRebarBarType as Autodesk.Revit.DB.Structure.RebarBarType;
+                            barShapeStart = REXReinfBeamLayout.BarRecords[MyBarIn.BarRecordIndex].revitRebarHookType_StartPoint as Autodesk.Revit.DB.Structure.RebarHookType;
+                            barShapeEnd = REXReinfBeamLayout.BarRecords[MyBarIn.BarRecordIndex].revitRebarHookType_EndPoint as Autodesk.Revit.DB.Structure.RebarHookType;
 
                             // get REX families
                             BarLookup.GetFamilyTypes(

@@ -290,12 +290,12 @@ namespace BeamDrawing
 		{
 			// With no geometry or a zero count, no bar is created. Callers must handle the null
 			// that is returned.
-			if (arBarBar.mxwHl4KSY == null || arBarBar.C0ZNNIVp3 == 0)
+			if (arBarBar.SteelGrade == null || arBarBar.ShapeDiameter == 0)
 			{
 				return null;
 			}
 			SortedList arBarParam = new SortedList();
-			TPA pt = new TPA(rcad.Pref.Convert(arBarBar.SkZqs7Jkb, unit, outUnit));
+			TPA pt = new TPA(rcad.Pref.Convert(arBarBar.BarPoints, unit, outUnit));
 			// The bar is drawn in the elevation, so the longitudinal Z coordinate becomes the view
 			// X. Z is then flattened so that every point lies in the drawing plane.
 			for (int i = 0; i < pt.Count; i++) pt[i].X = pt[i].Z;
@@ -306,11 +306,11 @@ namespace BeamDrawing
 			if (arDescHook == true) pt.Reverse();
 			arBarParam.Add("POINTS",		pt);
 			arBarParam.Add("ONAXIS",		true);
-			arBarParam.Add("DIAMETER",		rcad.Pref.Convert(DbBars[arBarBar.FsuY0qLRk].Diameter, EUnit.MM, outUnit));// diameter
-			arBarParam.Add("COVER",			rcad.Pref.Convert(arBarBar.GSYekgkro, unit, outUnit));	// защитный слой
-			arBarParam.Add("STEEL",			DbBars[arBarBar.FsuY0qLRk].Steel);
-			if (arDescHook == true) arBarParam.Add("HOOKANGLES", new int[] {arBarBar.Cl6MNZXno, arBarBar.rNLmb31dE});
-			else arBarParam.Add("HOOKANGLES", new int[] {arBarBar.rNLmb31dE, arBarBar.Cl6MNZXno});
+			arBarParam.Add("DIAMETER",		rcad.Pref.Convert(DbBars[arBarBar.BarRecordIndex].Diameter, EUnit.MM, outUnit));// diameter
+			arBarParam.Add("COVER",			rcad.Pref.Convert(arBarBar.Cover, unit, outUnit));	// защитный слой
+			arBarParam.Add("STEEL",			DbBars[arBarBar.BarRecordIndex].Steel);
+			if (arDescHook == true) arBarParam.Add("HOOKANGLES", new int[] {arBarBar.ShapeEndHookAngle, arBarBar.ShapeStartHookAngle});
+			else arBarParam.Add("HOOKANGLES", new int[] {arBarBar.ShapeStartHookAngle, arBarBar.ShapeEndHookAngle});
 			//
 			RCADRnfBar bar = rcad.Rcad.Bar(arBarParam, "SECT");
 			bar.Draw();
@@ -512,12 +512,12 @@ namespace BeamDrawing
 			{
 				// The coordinates are laid out flat as X, Y, Z triplets. arPointIndex is 1-based,
 				// so index 2 reads elements 3 to 5.
-				p_cn = new TPT(arLabLoc[i].SkZqs7Jkb[(arPointIndex - 1) * 3], arLabLoc[i].SkZqs7Jkb[(arPointIndex - 1) * 3 + 1], arLabLoc[i].SkZqs7Jkb[(arPointIndex - 1) * 3 + 2]);
+				p_cn = new TPT(arLabLoc[i].BarPoints[(arPointIndex - 1) * 3], arLabLoc[i].BarPoints[(arPointIndex - 1) * 3 + 1], arLabLoc[i].BarPoints[(arPointIndex - 1) * 3 + 2]);
 				p_cn.Z = 0;
 				// Pushes the point outward along the bar direction vector by half the difference
 				// between the drawn point diameter and the real diameter. The dot then touches the
 				// stirrup instead of overlapping it.
-				if (arBndValue != 0) p_cn = p_cn + new TPT(arLabLoc[i].EjqDPSdW5) * arBndValue;
+				if (arBndValue != 0) p_cn = p_cn + new TPT(arLabLoc[i].Directions) * arBndValue;
 				temppt.Add(rcad.Pref.Convert(p_cn, unit, outUnit));
 			}
 			//
@@ -546,13 +546,13 @@ namespace BeamDrawing
 		{
 			SortedList arStirrupParam = new SortedList();
 			//
-			int idf = arhStirrupSetup.mjGxX9gfX;
+			int idf = arhStirrupSetup.BarRecordIndex;
 			double dia = rcad.Pref.Convert(DbBars[idf].Diameter, EUnit.MM, outUnit);
 			arStirrupParam.Add("DIAMETER", dia);															// reinforcement diameter
-			double cover = rcad.Pref.Convert(arhStirrupSetup.ispStMuOT, unit, outUnit);
+			double cover = rcad.Pref.Convert(arhStirrupSetup.Cover, unit, outUnit);
 			arStirrupParam.Add("COVER", cover);																// защитный слой
 			arStirrupParam.Add("STEEL", DbBars[idf].Steel);											// steel class
-			arStirrupParam.Add("HOOKANGLES", new int[] {arhStirrupSetup.jbspHMLw5, arhStirrupSetup.EjqDPSdW5});
+			arStirrupParam.Add("HOOKANGLES", new int[] {arhStirrupSetup.ShapeStartHookAngle, arhStirrupSetup.ShapeEndHookAngle});
 			arStirrupParam.Add("ISCLOSED", false);
 			TPA pt = new TPA(rcad.Pref.Convert(arhStirrupSetup.ls, unit, outUnit));
 			//

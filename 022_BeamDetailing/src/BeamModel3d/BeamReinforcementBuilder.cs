@@ -730,18 +730,18 @@ namespace BeamModel3d
 
             stirrups = new RO3dDataLib.IRO3dReItem[diph.Length];
 
-            RCADPointArray pnow = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(diph[index].SkZqs7Jkb, LocalTransform));
+            RCADPointArray pnow = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(diph[index].Points, LocalTransform));
 
             RCADVector solradex = null;
             RCADVector y1 = null;
 
-            if (diph[index].Cl6MNZXno != null)
+            if (diph[index].Normal != null)
             {
-                y1 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(diph[index].Cl6MNZXno, LocalTransform));
+                y1 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(diph[index].Normal, LocalTransform));
             }
-            if (diph[index].C0ZNNIVp3 != null)
+            if (diph[index].HookVector != null)
             {
-                solradex = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(diph[index].C0ZNNIVp3, LocalTransform));
+                solradex = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(diph[index].HookVector, LocalTransform));
             }
             else if (pnow.Count < 3)
             {
@@ -750,19 +750,19 @@ namespace BeamModel3d
             }
             
 
-            RebarShapeBuilder ksakjd = new RebarShapeBuilder(pnow.ToArray(), y1 != null ? y1.ToArray() : null, solradex != null ? solradex.ToArray() : null, diph[index].xEx8nlQ3u, diph[index].jX05R5X9y, diph[index].FyUy9rSRq, Math.PI * diph[index].jbspHMLw5 / 180.0, diph[index].QDMWQDanu, Math.PI * diph[index].EjqDPSdW5 / 180.0, diph[index].GSYekgkro);
+            RebarShapeBuilder ksakjd = new RebarShapeBuilder(pnow.ToArray(), y1 != null ? y1.ToArray() : null, solradex != null ? solradex.ToArray() : null, diph[index].ShapeDiameter, diph[index].ShapeBendDiameter, diph[index].ShapeHookBendDiameter, Math.PI * diph[index].ShapeStartHookAngle / 180.0, diph[index].ShapeStartHookLength, Math.PI * diph[index].ShapeEndHookAngle / 180.0, diph[index].ShapeEndHookLength);
             ksakjd.HasNodeCover(pnow.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv || 
                                                 StirrupParams.iMPAwmTou == DesignMode.Default2));
             AREXRO3dShapeData[] shapedata = null;
             if (!ksakjd.TryGetShapes(out shapedata))
                 return;
 
-            int shp = CreateReinfShapeWithStirrup(shapedata, diph[index].gsUE9OLJM, diph[index].xEx8nlQ3u, diph[index].jbspHMLw5 != 0 && diph[index].QDMWQDanu > 0, diph[index].EjqDPSdW5 != 0 && diph[index].GSYekgkro > 0, false, stType);
+            int shp = CreateReinfShapeWithStirrup(shapedata, diph[index].SteelGrade, diph[index].ShapeDiameter, diph[index].ShapeStartHookAngle != 0 && diph[index].ShapeStartHookLength > 0, diph[index].ShapeEndHookAngle != 0 && diph[index].ShapeEndHookLength > 0, false, stType);
 
             // solradex is overwritten here and becomes the reference direction for the rotation angles.
             // Its earlier value is only used to build the shape.
             solradex = new RCADVector(pnow[0], pnow[1]);
-            RCADPointArray pnowM = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(diph[index].SkZqs7Jkb, Unit, MassUnit), LocalTransform));
+            RCADPointArray pnowM = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(diph[index].Points, Unit, MassUnit), LocalTransform));
             ROGeLib.ROGeVector3d zl = new ROGeLib.ROGeVector3d();
             zl.SetXYZ(1, 0, 0);
             ROGeLib.ROGePoint3d zlp = new ROGeLib.ROGePoint3d();
@@ -780,7 +780,7 @@ namespace BeamModel3d
 
                 // Both pnowM and pomera are unit-converted. Offsets are differences
                 // between the two.
-                RCADPointArray pomera = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(diph[i].SkZqs7Jkb, Unit, MassUnit), LocalTransform) );
+                RCADPointArray pomera = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(diph[i].Points, Unit, MassUnit), LocalTransform) );
                 RCADVector novo = new RCADVector(pomera[0], pomera[1]);
                 double ugao = RCADVector.Angle(solradex, novo);
 
@@ -823,23 +823,23 @@ namespace BeamModel3d
             BarHookData bcs_1 = bcas[0];
 
             AREXRO3dShapeData[] rshp = null;
-            RCADPointArray rpar1 = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(bcs_1.SkZqs7Jkb, LocalTransform));
+            RCADPointArray rpar1 = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(bcs_1.BarPoints, LocalTransform));
 
-            if (!ClassifyBarPosition(new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(bcs_1.SkZqs7Jkb, Unit, MassUnit), LocalTransform)), out spans, out potype))
+            if (!ClassifyBarPosition(new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(bcs_1.BarPoints, Unit, MassUnit), LocalTransform)), out spans, out potype))
             {//default
                 spans = new int[] { 1 };
             }
 
-            RCADVector vr1 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(bcs_1.QDMWQDanu.ToArray(), LocalTransform));
-            RCADVector vr2 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(bcs_1.xEx8nlQ3u.ToArray(), LocalTransform));
+            RCADVector vr1 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(bcs_1.Normal.ToArray(), LocalTransform));
+            RCADVector vr2 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(bcs_1.StartHookDirection.ToArray(), LocalTransform));
 
-            RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr1.ToArray(), vr2.ToArray(), bcs_1.C0ZNNIVp3, bcs_1.ispStMuOT, bcs_1.jX05R5X9y, Math.PI * bcs_1.rNLmb31dE / 180.0, bcs_1.RjVu2Cc5d, Math.PI * bcs_1.Cl6MNZXno / 180.0, bcs_1.gsUE9OLJM);
+            RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr1.ToArray(), vr2.ToArray(), bcs_1.ShapeDiameter, bcs_1.ShapeBendDiameter, bcs_1.ShapeHookBendDiameter, Math.PI * bcs_1.ShapeStartHookAngle / 180.0, bcs_1.ShapeStartHookLength, Math.PI * bcs_1.ShapeEndHookAngle / 180.0, bcs_1.ShapeEndHookLength);
 
             if (!ksakjd.TryGetShapes(out rshp))
                 return false;
             
             // The sixth argument is true here, unlike in the stirrup path.
-            int shpn = CreateReinfShape(rshp, bcs_1.mxwHl4KSY, bcs_1.C0ZNNIVp3, bcs_1.rNLmb31dE != 0 && bcs_1.RjVu2Cc5d > 0, bcs_1.Cl6MNZXno != 0 && bcs_1.gsUE9OLJM > 0, true);
+            int shpn = CreateReinfShape(rshp, bcs_1.SteelGrade, bcs_1.ShapeDiameter, bcs_1.ShapeStartHookAngle != 0 && bcs_1.ShapeStartHookLength > 0, bcs_1.ShapeEndHookAngle != 0 && bcs_1.ShapeEndHookLength > 0, true);
             
             //distribution
             int distrn = CreateFanBars(bcs_1, bcas);
@@ -863,7 +863,7 @@ namespace BeamModel3d
             RebarPlacement a1 = a[0];
 
             AREXRO3dShapeData[] rshp = null;
-            RCADPointArray rpar1 = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(a1.SkZqs7Jkb, LocalTransform));
+            RCADPointArray rpar1 = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(a1.Points, LocalTransform));
             
             #region spans
 
@@ -878,15 +878,15 @@ namespace BeamModel3d
             #endregion
             spans = new int[] { span };
 
-            RCADVector vr1 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(a1.Cl6MNZXno.ToArray(), LocalTransform));
-            RCADVector vr2 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(a1.C0ZNNIVp3.ToArray(), LocalTransform));
+            RCADVector vr1 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(a1.Normal.ToArray(), LocalTransform));
+            RCADVector vr2 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(a1.HookVector.ToArray(), LocalTransform));
 
-            RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr1.ToArray(), vr2.ToArray(), a1.xEx8nlQ3u, a1.jX05R5X9y, a1.FyUy9rSRq, Math.PI * a1.jbspHMLw5 / 180.0, a1.QDMWQDanu, Math.PI * a1.EjqDPSdW5 / 180.0, a1.GSYekgkro);
+            RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr1.ToArray(), vr2.ToArray(), a1.ShapeDiameter, a1.ShapeBendDiameter, a1.ShapeHookBendDiameter, Math.PI * a1.ShapeStartHookAngle / 180.0, a1.ShapeStartHookLength, Math.PI * a1.ShapeEndHookAngle / 180.0, a1.ShapeEndHookLength);
 
             if (!ksakjd.TryGetShapes(out rshp))
                 return false;
 
-            int shpn = CreateReinfShape(rshp, a1.gsUE9OLJM, a1.xEx8nlQ3u, a1.jbspHMLw5 != 0 && a1.QDMWQDanu > 0, a1.EjqDPSdW5 != 0 && a1.GSYekgkro > 0, true);
+            int shpn = CreateReinfShape(rshp, a1.SteelGrade, a1.ShapeDiameter, a1.ShapeStartHookAngle != 0 && a1.ShapeStartHookLength > 0, a1.ShapeEndHookAngle != 0 && a1.ShapeEndHookLength > 0, true);
 
             //distribution
             int distrn = CreateFanStirrups(a1, a);
@@ -939,18 +939,18 @@ namespace BeamModel3d
         {
             try
             {
-                RCADPointArray mainParr = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(main.SkZqs7Jkb, Unit, MassUnit), LocalTransform));
-                RCADVector mainVec = new RCADVector(main.QDMWQDanu);
+                RCADPointArray mainParr = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(main.BarPoints, Unit, MassUnit), LocalTransform));
+                RCADVector mainVec = new RCADVector(main.Normal);
 
                 RCADVector[] distrVecs = new RCADVector[distributed.Length];
                 double[] angles = new double[distributed.Length];
 
                 for (int i = 0; i < distributed.Length; i++)
                 {
-                    RCADPointArray itdistr = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(distributed[i].SkZqs7Jkb, Unit, MassUnit), LocalTransform));
+                    RCADPointArray itdistr = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(distributed[i].BarPoints, Unit, MassUnit), LocalTransform));
 
                     distrVecs[i] = new RCADVector(mainParr[0], itdistr[0]);
-                    RCADVector distvec = new RCADVector(distributed[i].QDMWQDanu.ToArray());
+                    RCADVector distvec = new RCADVector(distributed[i].Normal.ToArray());
                     angles[i] = RCADVector.Angle(mainVec, distvec);
                 }
 
@@ -974,18 +974,18 @@ namespace BeamModel3d
         {
             try
             {
-                RCADPointArray mainParr = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(main.SkZqs7Jkb, Unit, MassUnit), LocalTransform));
-                RCADVector mainVec = new RCADVector(main.Cl6MNZXno);
+                RCADPointArray mainParr = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(main.Points, Unit, MassUnit), LocalTransform));
+                RCADVector mainVec = new RCADVector(main.Normal);
 
                 RCADVector[] distrVecs = new RCADVector[distributed.Length];
                 double[] angles = new double[distributed.Length];
 
                 for (int i = 0; i < distributed.Length; i++)
                 {
-                    RCADPointArray itdistr = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(distributed[i].SkZqs7Jkb, Unit, MassUnit), LocalTransform));
+                    RCADPointArray itdistr = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(distributed[i].Points, Unit, MassUnit), LocalTransform));
 
                     distrVecs[i] = new RCADVector(mainParr[0], itdistr[0]);
-                    RCADVector distvec = new RCADVector(distributed[i].Cl6MNZXno.ToArray());
+                    RCADVector distvec = new RCADVector(distributed[i].Normal.ToArray());
                     angles[i] = RCADVector.Angle(mainVec, distvec);
                 }
 
@@ -1026,17 +1026,17 @@ namespace BeamModel3d
             for (int i = 0; i < diph.Length; i++)
             {
                 AREXRO3dShapeData[] rshp = null;
-                RCADPointArray rpar1 = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(diph[i].SkZqs7Jkb, LocalTransform));
+                RCADPointArray rpar1 = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(diph[i].Points, LocalTransform));
 
                 RCADVector vr1 = null;
                 RCADVector vr2 = null;
-                if (diph[i].Cl6MNZXno != null)
+                if (diph[i].Normal != null)
                 {
-                    vr2 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(diph[i].Cl6MNZXno, LocalTransform));
+                    vr2 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(diph[i].Normal, LocalTransform));
                 }
-                if (diph[i].C0ZNNIVp3 != null)
+                if (diph[i].HookVector != null)
                 {
-                    vr1 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(diph[i].C0ZNNIVp3, LocalTransform));
+                    vr1 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(diph[i].HookVector, LocalTransform));
                 }
                 else if (rpar1.Count < 3)
                 {
@@ -1045,14 +1045,14 @@ namespace BeamModel3d
                 }
 
 
-                RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr2 != null ? vr2.ToArray() : null, vr1 != null ? vr1.ToArray() : null, diph[i].xEx8nlQ3u, diph[i].jX05R5X9y, diph[i].FyUy9rSRq, Math.PI * diph[i].jbspHMLw5 / 180.0, diph[i].QDMWQDanu, Math.PI * diph[i].EjqDPSdW5 / 180.0, diph[i].GSYekgkro);
+                RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr2 != null ? vr2.ToArray() : null, vr1 != null ? vr1.ToArray() : null, diph[i].ShapeDiameter, diph[i].ShapeBendDiameter, diph[i].ShapeHookBendDiameter, Math.PI * diph[i].ShapeStartHookAngle / 180.0, diph[i].ShapeStartHookLength, Math.PI * diph[i].ShapeEndHookAngle / 180.0, diph[i].ShapeEndHookLength);
                 ksakjd.HasNodeCover(rpar1.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv ||
                                                     StirrupParams.iMPAwmTou == DesignMode.Default2));
 
                 if (!ksakjd.TryGetShapes(out rshp))
                     continue;
 
-                int shpn = CreateReinfShapeWithStirrup(rshp, diph[i].gsUE9OLJM, diph[i].xEx8nlQ3u, diph[i].jbspHMLw5 != 0 && diph[i].QDMWQDanu > 0, diph[i].EjqDPSdW5 != 0 && diph[i].GSYekgkro > 0, false, stType);
+                int shpn = CreateReinfShapeWithStirrup(rshp, diph[i].SteelGrade, diph[i].ShapeDiameter, diph[i].ShapeStartHookAngle != 0 && diph[i].ShapeStartHookLength > 0, diph[i].ShapeEndHookAngle != 0 && diph[i].ShapeEndHookLength > 0, false, stType);
 
 
                 //distribution
@@ -1079,17 +1079,17 @@ namespace BeamModel3d
             sps = null;
 
             AREXRO3dShapeData[] rshp = null;
-            RCADPointArray rpar1 = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(first.SkZqs7Jkb, LocalTransform));
+            RCADPointArray rpar1 = new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(first.Points, LocalTransform));
 
             RCADVector vr1 = null;
             RCADVector vr2 = null;
-            if (first.Cl6MNZXno != null)
+            if (first.Normal != null)
             {
-                vr2 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(first.Cl6MNZXno, LocalTransform));
+                vr2 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(first.Normal, LocalTransform));
             }
-            if (first.C0ZNNIVp3 != null)
+            if (first.HookVector != null)
             {
-                vr1 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(first.C0ZNNIVp3, LocalTransform));
+                vr1 = new RCADVector(REX.Common.Geometry.REXGeomUtilityBase.TransformVector2Local(first.HookVector, LocalTransform));
             }
             else if (rpar1.Count < 3)
             {
@@ -1098,8 +1098,8 @@ namespace BeamModel3d
             }
 
 
-            RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr2 != null ? vr2.ToArray() : null, vr1 != null ? vr1.ToArray() : null, first.xEx8nlQ3u, first.jX05R5X9y, first.FyUy9rSRq, Math.PI * first.jbspHMLw5 / 180.0, 
-               first.QDMWQDanu, Math.PI * first.EjqDPSdW5 / 180.0, first.GSYekgkro);
+            RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr2 != null ? vr2.ToArray() : null, vr1 != null ? vr1.ToArray() : null, first.ShapeDiameter, first.ShapeBendDiameter, first.ShapeHookBendDiameter, Math.PI * first.ShapeStartHookAngle / 180.0, 
+               first.ShapeStartHookLength, Math.PI * first.ShapeEndHookAngle / 180.0, first.ShapeEndHookLength);
             ksakjd.HasNodeCover(rpar1.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv ||
                                                  StirrupParams.iMPAwmTou == DesignMode.Default2));
 
@@ -1113,7 +1113,7 @@ namespace BeamModel3d
             {
                 if (distr[i] != null)
                 {
-                    int shpn = CreateReinfShapeWithStirrup((AREXRO3dShapeData[])rshp.Clone(), first.gsUE9OLJM, first.xEx8nlQ3u, first.jbspHMLw5 != 0 && first.QDMWQDanu > 0, first.EjqDPSdW5 != 0 && first.GSYekgkro > 0, false, stType);
+                    int shpn = CreateReinfShapeWithStirrup((AREXRO3dShapeData[])rshp.Clone(), first.SteelGrade, first.ShapeDiameter, first.ShapeStartHookAngle != 0 && first.ShapeStartHookLength > 0, first.ShapeEndHookAngle != 0 && first.ShapeEndHookLength > 0, false, stType);
 
                     //distribution
                     int distrn;
@@ -1172,7 +1172,7 @@ namespace BeamModel3d
             // This is an alias, not a copy. The transform below changes the caller's placement.
             RebarPlacement crn = crn1;
 
-            crn.LYKVC0rCp(LocalTransform);
+            crn.Transform(LocalTransform);
 
             AREXRO3dShapeData[] rshp = null;
             RebarShapeBuilder ksakjd = new RebarShapeBuilder(crn);
@@ -1180,7 +1180,7 @@ namespace BeamModel3d
             if (!ksakjd.TryGetShapes(out rshp))
                 return false;
 
-            int shpn = CreateReinfShape(rshp, crn.gsUE9OLJM, crn.xEx8nlQ3u, crn.jbspHMLw5 != 0 && crn.QDMWQDanu > 0, crn.EjqDPSdW5 != 0 && crn.GSYekgkro > 0, false);
+            int shpn = CreateReinfShape(rshp, crn.SteelGrade, crn.ShapeDiameter, crn.ShapeStartHookAngle != 0 && crn.ShapeStartHookLength > 0, crn.ShapeEndHookAngle != 0 && crn.ShapeEndHookLength > 0, false);
 
             //distribution
             int distrn = CreateGroupDistribution(crn, ty1, out spans);
@@ -1210,7 +1210,7 @@ namespace BeamModel3d
             BarHookData dwt = dwt1;
             BarHookData[] arr = new BarHookData[1] { dwt };
 
-            if (!ClassifyBarPosition(new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(dwt.SkZqs7Jkb, Unit, MassUnit), LocalTransform)), out spans, out potype))
+            if (!ClassifyBarPosition(new RCADPointArray(REX.Common.Geometry.REXGeomUtilityBase.TransformManyPt2Local(RcadSystem.Pref.Convert(dwt.BarPoints, Unit, MassUnit), LocalTransform)), out spans, out potype))
             {//default
                 spans = new int[] { 1 };
             }
@@ -1230,7 +1230,7 @@ namespace BeamModel3d
             cb = null; spans = null; potype = EROReBarPositionType.Normal;
             BarHookData dwt = dwt1;
 
-            dwt.LYKVC0rCp(LocalTransform);
+            dwt.Transform(LocalTransform);
 
             AREXRO3dShapeData[] rshp = null;
             RebarShapeBuilder ksakjd = new RebarShapeBuilder(dwt);
@@ -1239,11 +1239,11 @@ namespace BeamModel3d
                 return false;
 
             #region shape
-            int shpn = CreateReinfShape(rshp, dwt.mxwHl4KSY, dwt.C0ZNNIVp3, dwt.rNLmb31dE != 0 && dwt.RjVu2Cc5d > 0, dwt.Cl6MNZXno != 0 && dwt.gsUE9OLJM > 0, false);
+            int shpn = CreateReinfShape(rshp, dwt.SteelGrade, dwt.ShapeDiameter, dwt.ShapeStartHookAngle != 0 && dwt.ShapeStartHookLength > 0, dwt.ShapeEndHookAngle != 0 && dwt.ShapeEndHookLength > 0, false);
 
             #endregion
             #region distribucija
-            if (!ClassifyBarPosition(new RCADPointArray(dwt.SkZqs7Jkb), out spans, out potype))
+            if (!ClassifyBarPosition(new RCADPointArray(dwt.BarPoints), out spans, out potype))
             {//default
                 spans = new int[] { 1 };
             }
@@ -1267,8 +1267,8 @@ namespace BeamModel3d
                 RCADDistrZone[] rcZone = RcadConversion.REXAbsBeamReinforcement.BuildDistrZones(olas, RcadSystem, 0,
                    Unit, MassUnit);
                 int ndistr;
-                double[] ptO = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(bck.SkZqs7Jkb, 0);
-                double[] ptt = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(bck.EjqDPSdW5);
+                double[] ptO = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(bck.BarPoints, 0);
+                double[] ptt = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(bck.Directions);
                 // The run length is the start offset plus the length of every group. The start
                 // point is also moved back by the start offset, so the run covers the groups only.
                 double vsi = olas[0].Offset;
@@ -1298,8 +1298,8 @@ namespace BeamModel3d
                 rcZone[0].dOffsetBeg = 0;
 
                 int ndistr;
-                double[] ptO = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(crn.SkZqs7Jkb, 0);
-                double[] ptt = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(crn.RjVu2Cc5d);
+                double[] ptO = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(crn.Points, 0);
+                double[] ptt = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(crn.DistributionDirection);
                 double vsi = grp[0].Offset;
                 for (int i = 0; i < grp.Length; i++)
                     vsi += grp[i].Length;

@@ -22,8 +22,8 @@ namespace BeamModel3d
         /// and its two hooks (angle in degrees and length).
         /// </summary>
         public RebarShapeBuilder(PlacementModels.RebarPlacement placement)
-            : this(placement.SkZqs7Jkb, placement.Cl6MNZXno, placement.C0ZNNIVp3, placement.xEx8nlQ3u, placement.jX05R5X9y, placement.FyUy9rSRq,
-                  Math.PI * placement.jbspHMLw5 / 180.0, placement.QDMWQDanu, Math.PI * placement.EjqDPSdW5 / 180.0, placement.GSYekgkro)
+            : this(placement.Points, placement.Normal, placement.HookVector, placement.ShapeDiameter, placement.ShapeBendDiameter, placement.ShapeHookBendDiameter,
+                  Math.PI * placement.ShapeStartHookAngle / 180.0, placement.ShapeStartHookLength, Math.PI * placement.ShapeEndHookAngle / 180.0, placement.ShapeEndHookLength)
         {
         }
 
@@ -32,8 +32,8 @@ namespace BeamModel3d
         /// and its two hooks (angle in degrees and length).
         /// </summary>
         public RebarShapeBuilder(BarHookData bar)
-            : this(bar.SkZqs7Jkb, bar.QDMWQDanu, bar.xEx8nlQ3u, bar.C0ZNNIVp3, bar.ispStMuOT, bar.jX05R5X9y,
-                  Math.PI * bar.rNLmb31dE / 180.0, bar.RjVu2Cc5d, Math.PI * bar.Cl6MNZXno / 180.0, bar.gsUE9OLJM)
+            : this(bar.BarPoints, bar.Normal, bar.StartHookDirection, bar.ShapeDiameter, bar.ShapeBendDiameter, bar.ShapeHookBendDiameter,
+                  Math.PI * bar.ShapeStartHookAngle / 180.0, bar.ShapeStartHookLength, Math.PI * bar.ShapeEndHookAngle / 180.0, bar.ShapeEndHookLength)
         {
         }
     }

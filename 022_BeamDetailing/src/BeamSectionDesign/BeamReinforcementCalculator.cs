@@ -107,8 +107,8 @@ namespace BeamSectionDesign
 
                         for (int bar = 0; bar < reinforcement.NHFBIr390[group].Length; bar++)
                         {
-                            var prevPoint = coords.GetPoint(reinforcement.NHFBIr390[group][bar].SkZqs7Jkb, firstIndex);
-                            var nextPoint = coords.GetPoint(reinforcement.NHFBIr390[group][bar].SkZqs7Jkb, firstIndex + nStep);
+                            var prevPoint = coords.GetPoint(reinforcement.NHFBIr390[group][bar].BarPoints, firstIndex);
+                            var nextPoint = coords.GetPoint(reinforcement.NHFBIr390[group][bar].BarPoints, firstIndex + nStep);
 
                             // The probe point keeps the bar's XY and moves Z to the area position
                             // plus offset. The bar counts only if its straight segment passes
@@ -122,11 +122,11 @@ namespace BeamSectionDesign
                                     // Adds the circular bar area π·(d/2)². A 20 mm bar adds about
                                     // 314.16 mm². One bar can count toward both faces if it lies
                                     // in both bands.
-                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.NHFBIr390[group][bar].C0ZNNIVp3 / 2, 2);
+                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.NHFBIr390[group][bar].ShapeDiameter / 2, 2);
                                 }
                                 if (REXGeomUtilityBase.InsideObjectXY(bottom, reinfLinePoint))
                                 {
-                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.NHFBIr390[group][bar].C0ZNNIVp3 / 2, 2);
+                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.NHFBIr390[group][bar].ShapeDiameter / 2, 2);
                                 }
                             }
                         }
@@ -144,8 +144,8 @@ namespace BeamSectionDesign
 
                         for (int bar = 0; bar < reinforcement.U2ANcLx51[group].Length; bar++)
                         {
-                            var prevPoint = coords.GetPoint(reinforcement.U2ANcLx51[group][bar].SkZqs7Jkb, secondIndex);
-                            var nextPoint = coords.GetPoint(reinforcement.U2ANcLx51[group][bar].SkZqs7Jkb, secondIndex + nStep);
+                            var prevPoint = coords.GetPoint(reinforcement.U2ANcLx51[group][bar].BarPoints, secondIndex);
+                            var nextPoint = coords.GetPoint(reinforcement.U2ANcLx51[group][bar].BarPoints, secondIndex + nStep);
 
                             double[] reinfLinePoint = new double[] { prevPoint[0], prevPoint[1], newDr.Position + offset };
 
@@ -153,11 +153,11 @@ namespace BeamSectionDesign
                             {
                                 if (REXGeomUtilityBase.InsideObjectXY(top, reinfLinePoint))
                                 {
-                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.U2ANcLx51[group][bar].C0ZNNIVp3 / 2, 2);
+                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.U2ANcLx51[group][bar].ShapeDiameter / 2, 2);
                                 }
                                 if (REXGeomUtilityBase.InsideObjectXY(bottom, reinfLinePoint))
                                 {
-                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.U2ANcLx51[group][bar].C0ZNNIVp3 / 2, 2);
+                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.U2ANcLx51[group][bar].ShapeDiameter / 2, 2);
                                 }
                             }
                         }
@@ -174,8 +174,8 @@ namespace BeamSectionDesign
                         // while the bars come from xqS5aOyWg.
                         for (int bar = 0; bar < reinforcement.ln[group]; bar++)
                         {
-                            var prevPoint = coords.GetPoint(reinforcement.xqS5aOyWg[group][bar].SkZqs7Jkb, firstIndex);
-                            var nextPoint = coords.GetPoint(reinforcement.xqS5aOyWg[group][bar].SkZqs7Jkb, firstIndex + nStep);
+                            var prevPoint = coords.GetPoint(reinforcement.xqS5aOyWg[group][bar].BarPoints, firstIndex);
+                            var nextPoint = coords.GetPoint(reinforcement.xqS5aOyWg[group][bar].BarPoints, firstIndex + nStep);
 
                             double[] reinfLinePoint = new double[] { prevPoint[0], prevPoint[1], newDr.Position + offset };
 
@@ -183,11 +183,11 @@ namespace BeamSectionDesign
                             {
                                 if (REXGeomUtilityBase.InsideObjectXY(top, reinfLinePoint))
                                 {
-                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.xqS5aOyWg[group][bar].C0ZNNIVp3 / 2, 2);
+                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.xqS5aOyWg[group][bar].ShapeDiameter / 2, 2);
                                 }
                                 if (REXGeomUtilityBase.InsideObjectXY(bottom, reinfLinePoint))
                                 {
-                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.xqS5aOyWg[group][bar].C0ZNNIVp3 / 2, 2);
+                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.xqS5aOyWg[group][bar].ShapeDiameter / 2, 2);
                                 }
                             }
                         }
@@ -206,8 +206,8 @@ namespace BeamSectionDesign
                         // arrays must stay sized together, as BuildBars creates them.
                         for (int bar = 0; bar < reinforcement.rTk3LnWeu[group]; bar++)
                         {
-                            var prevPoint = coords.GetPoint(reinforcement.bObOudlt4[group][bar].SkZqs7Jkb, secondIndex);
-                            var nextPoint = coords.GetPoint(reinforcement.bObOudlt4[group][bar].SkZqs7Jkb, secondIndex + nStep);
+                            var prevPoint = coords.GetPoint(reinforcement.bObOudlt4[group][bar].BarPoints, secondIndex);
+                            var nextPoint = coords.GetPoint(reinforcement.bObOudlt4[group][bar].BarPoints, secondIndex + nStep);
 
                             double[] reinfLinePoint = new double[] { prevPoint[0], prevPoint[1], newDr.Position + offset };
 
@@ -215,11 +215,11 @@ namespace BeamSectionDesign
                             {
                                 if (REXGeomUtilityBase.InsideObjectXY(top, reinfLinePoint))
                                 {
-                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.bObOudlt4[group][bar].C0ZNNIVp3 / 2, 2);
+                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.bObOudlt4[group][bar].ShapeDiameter / 2, 2);
                                 }
                                 if (REXGeomUtilityBase.InsideObjectXY(bottom, reinfLinePoint))
                                 {
-                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.bObOudlt4[group][bar].C0ZNNIVp3 / 2, 2);
+                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.bObOudlt4[group][bar].ShapeDiameter / 2, 2);
                                 }
                             }
                         }
@@ -279,7 +279,7 @@ namespace BeamSectionDesign
         }
 
         /// <summary>
-        /// The sign of the second component of each bar's EjqDPSdW5 decides the side: positive goes
+        /// The sign of the second component of each bar's Directions decides the side: positive goes
         /// to the U2ANcLx51 list and negative to the NHFBIr390 list. Bars where it is exactly zero
         /// are dropped.
         /// </summary>
@@ -293,11 +293,11 @@ namespace BeamSectionDesign
             {
                 for (int i = 0; i < bars.Count; i++)
                 {
-                    if (bars[i].EjqDPSdW5[1] > 0)
+                    if (bars[i].Directions[1] > 0)
                     {
                         upperBars.Add(bars[i]);
                     }
-                    else if (bars[i].EjqDPSdW5[1] < 0)
+                    else if (bars[i].Directions[1] < 0)
                     {
                         lowerBars.Add(bars[i]);
                     }
@@ -1684,7 +1684,7 @@ namespace BeamSectionDesign
                 sideDirection = vectors.Normalize(vectors.Add(coords.GetPoint(directions[travZ], 1), coords.GetPoint(directions[travZ], result.tUPIyd25v)));
                 // Top bars are moved in along the beam by the first bottom bar's value, so both
                 // ends clear the bottom bars.
-                double barOffset = result.NHFBIr390[0][0].C0ZNNIVp3;
+                double barOffset = result.NHFBIr390[0][0].ShapeDiameter;
                 for (int bar = 0; bar < result.tUPIyd25v; bar++)
                 {
                     direction = coords.GetPoint(directions[travZ], bar + 1);

@@ -26,29 +26,29 @@ namespace BeamSectionDesign
             Array.Copy(endDirection, 0, ends, 3, 3);
 
             bar = new BarHookData();
-            bar.SkZqs7Jkb = barPoints;
-            bar.EjqDPSdW5 = ends;
+            bar.BarPoints = barPoints;
+            bar.Directions = ends;
             // the normal of the bar's plane (as the 3D model and the host's bars read it): across the
             // direction its hooks bend to and the beam's axis (z)
-            bar.QDMWQDanu = new double[] { direction[1], -direction[0], 0 };
-            bar.xEx8nlQ3u = (double[])startDirection.Clone();
-            bar.oieiDr9xW = (double[])endDirection.Clone();
-            bar.C0ZNNIVp3 = diameter;
+            bar.Normal = new double[] { direction[1], -direction[0], 0 };
+            bar.StartHookDirection = (double[])startDirection.Clone();
+            bar.EndHookDirection = (double[])endDirection.Clone();
+            bar.ShapeDiameter = diameter;
             bar.BarDiameter = diameter;
             bar.Diameter = diameter;
-            bar.ispStMuOT = bendDiameter;
+            bar.ShapeBendDiameter = bendDiameter;
             bar.BendDiameter = bendDiameter;
-            bar.jX05R5X9y = hookBendDiameter;
+            bar.ShapeHookBendDiameter = hookBendDiameter;
             bar.HookBendDiameter = hookBendDiameter;
-            bar.rNLmb31dE = (int)Math.Round(startHookAngle);
-            bar.StartHookAngle = bar.rNLmb31dE;
-            bar.RjVu2Cc5d = startHookLength;
+            bar.ShapeStartHookAngle = (int)Math.Round(startHookAngle);
+            bar.StartHookAngle = bar.ShapeStartHookAngle;
+            bar.ShapeStartHookLength = startHookLength;
             bar.StartHookLength = startHookLength;
-            bar.Cl6MNZXno = (int)Math.Round(endHookAngle);
-            bar.EndHookAngle = bar.Cl6MNZXno;
-            bar.gsUE9OLJM = endHookLength;
+            bar.ShapeEndHookAngle = (int)Math.Round(endHookAngle);
+            bar.EndHookAngle = bar.ShapeEndHookAngle;
+            bar.ShapeEndHookLength = endHookLength;
             bar.EndHookLength = endHookLength;
-            bar.mxwHl4KSY = steel;
+            bar.SteelGrade = steel;
             bar.Steel = steel;
             bar.SteelName = steel;
             bar.Material = steel;

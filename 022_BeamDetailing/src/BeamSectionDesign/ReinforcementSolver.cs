@@ -44,12 +44,12 @@ namespace BeamSectionDesign
             RebarPlacement stirrup = stirrups[0];
             foreach (RebarPlacement candidate in stirrups)
             {
-                if (candidate.SkZqs7Jkb != null && (stirrup.SkZqs7Jkb == null || candidate.SkZqs7Jkb.Length > stirrup.SkZqs7Jkb.Length))
+                if (candidate.Points != null && (stirrup.Points == null || candidate.Points.Length > stirrup.Points.Length))
                     stirrup = candidate;
             }
             if (groupNums == null || groupNums.Length != barCounts.Length)
                 groupNums = new int[barCounts.Length][];
-            return LayOut(ref startPoint, ref direction, ref normalVector, ref leftVector, groupNums, stirrup, barCounts, diameter, stirrup.oieiDr9xW);
+            return LayOut(ref startPoint, ref direction, ref normalVector, ref leftVector, groupNums, stirrup, barCounts, diameter, stirrup.Closed);
         }
 
         /// <summary>
@@ -94,14 +94,14 @@ namespace BeamSectionDesign
         /// </summary>
         public void oieiDr9xW(ref double[] points, ref double[] directions, RebarPlacement link, int[] barCounts, double diameter)
         {
-            double[] line = link.SkZqs7Jkb;
+            double[] line = link.Points;
             int n = barCounts.Length > 0 ? Math.Max(0, barCounts[0]) : 0;
             points = new double[3 * n];
             directions = new double[3 * n];
             if (line == null || line.Length < 6 || n == 0)
                 return;
             double[] normal = SectionPolygon.LeftNormal(line, 0, 1);
-            double shift = 0.5 * (link.xEx8nlQ3u + diameter);
+            double shift = 0.5 * (link.ShapeDiameter + diameter);
             for (int k = 0; k < n; k++)
             {
                 double t = n == 1 ? 0.5 : (double)k / (n - 1);
@@ -125,12 +125,12 @@ namespace BeamSectionDesign
             direction = new double[sides][];
             normalVector = new double[sides][];
             leftVector = new double[sides][];
-            double[] outline = stirrup.SkZqs7Jkb ?? new double[0];
+            double[] outline = stirrup.Points ?? new double[0];
             int corners = outline.Length / 3;
             if (corners > 2 && outline[0] == outline[3 * corners - 3] && outline[1] == outline[3 * corners - 2])
                 corners--;
             double[] inner = corners == 0 ? outline
-                : SectionPolygon.OffsetInwards(outline, corners, closed || corners > 2, 0.5 * (stirrup.xEx8nlQ3u + diameter));
+                : SectionPolygon.OffsetInwards(outline, corners, closed || corners > 2, 0.5 * (stirrup.ShapeDiameter + diameter));
             double sense = SectionPolygon.SignedArea(outline, corners) < 0 ? -1.0 : 1.0;
             int total = 0;
             for (int i = 0; i < sides; i++)

@@ -42,31 +42,31 @@ namespace BeamSectionDesign
             }
 
             placement = new RebarPlacement();
-            placement.SkZqs7Jkb = points;
+            placement.Points = points;
             placement.ls = (double[])points.Clone();
-            placement.Cl6MNZXno = new double[] { 0, 0, 1 };
-            placement.C0ZNNIVp3 = null;
-            placement.xEx8nlQ3u = diameter;
+            placement.Normal = new double[] { 0, 0, 1 };
+            placement.HookVector = null;
+            placement.ShapeDiameter = diameter;
             placement.BarDiameter = diameter;
             placement.Diameter = diameter;
-            placement.jX05R5X9y = bendDiameter;
+            placement.ShapeBendDiameter = bendDiameter;
             placement.BendDiameter = bendDiameter;
-            placement.FyUy9rSRq = hookBendDiameter;
+            placement.ShapeHookBendDiameter = hookBendDiameter;
             placement.HookBendDiameter = hookBendDiameter;
-            placement.jbspHMLw5 = (int)Math.Round(startHookAngle);
-            placement.StartHookAngle = placement.jbspHMLw5;
-            placement.QDMWQDanu = startHookLength;
+            placement.ShapeStartHookAngle = (int)Math.Round(startHookAngle);
+            placement.StartHookAngle = placement.ShapeStartHookAngle;
+            placement.ShapeStartHookLength = startHookLength;
             placement.StartHookLength = startHookLength;
-            placement.EjqDPSdW5 = (int)Math.Round(endHookAngle);
-            placement.EndHookAngle = placement.EjqDPSdW5;
-            placement.GSYekgkro = endHookLength;
+            placement.ShapeEndHookAngle = (int)Math.Round(endHookAngle);
+            placement.EndHookAngle = placement.ShapeEndHookAngle;
+            placement.ShapeEndHookLength = endHookLength;
             placement.EndHookLength = endHookLength;
-            placement.gsUE9OLJM = steel;
+            placement.SteelGrade = steel;
             placement.Steel = steel;
             placement.SteelName = steel;
             placement.mxwHl4KSY = record;
             placement.RecordIndex = record;
-            placement.oieiDr9xW = closed;
+            placement.Closed = closed;
         }
 
         /// <summary>

@@ -36,8 +36,8 @@ namespace CurvedShapes
         public CurvedRebarShape(CurvedRebarShape source)
         {
             bar = source.bar;
-            if (source.bar.SkZqs7Jkb != null) bar.SkZqs7Jkb = (double[])source.bar.SkZqs7Jkb.Clone();
-            if (source.bar.EjqDPSdW5 != null) bar.EjqDPSdW5 = (double[])source.bar.EjqDPSdW5.Clone();
+            if (source.bar.BarPoints != null) bar.BarPoints = (double[])source.bar.BarPoints.Clone();
+            if (source.bar.Directions != null) bar.Directions = (double[])source.bar.Directions.Clone();
             Cl6MNZXno = source.Cl6MNZXno;
             Name = source.Name;
             TypeName = source.TypeName;
@@ -81,8 +81,8 @@ namespace CurvedShapes
         /// </summary>
         public void transformBar(TransformDbl transform)
         {
-            bar.SkZqs7Jkb = ShapeStorage.TransformPoints(bar.SkZqs7Jkb, transform);
-            bar.EjqDPSdW5 = ShapeStorage.TransformVectors(bar.EjqDPSdW5, transform);
+            bar.BarPoints = ShapeStorage.TransformPoints(bar.BarPoints, transform);
+            bar.Directions = ShapeStorage.TransformVectors(bar.Directions, transform);
             xEx8nlQ3u = Combine(transform, xEx8nlQ3u);
         }
 
@@ -96,7 +96,7 @@ namespace CurvedShapes
         /// </summary>
         public void mxwHl4KSY(out SortedList<string, double> parameters)
         {
-            parameters = ShapeStorage.SegmentLengths(bar.SkZqs7Jkb);
+            parameters = ShapeStorage.SegmentLengths(bar.BarPoints);
         }
 
         /// <summary>
@@ -107,8 +107,8 @@ namespace CurvedShapes
         {
             if (other == null || System.Math.Abs(other.bar.Diameter - bar.Diameter) > 1E-6)
                 return false;
-            SortedList<string, double> mine = ShapeStorage.SegmentLengths(bar.SkZqs7Jkb);
-            SortedList<string, double> theirs = ShapeStorage.SegmentLengths(other.bar.SkZqs7Jkb);
+            SortedList<string, double> mine = ShapeStorage.SegmentLengths(bar.BarPoints);
+            SortedList<string, double> theirs = ShapeStorage.SegmentLengths(other.bar.BarPoints);
             if (mine.Count != theirs.Count)
                 return false;
             for (int i = 0; i < mine.Count; i++)

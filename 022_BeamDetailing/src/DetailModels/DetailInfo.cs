@@ -36,7 +36,7 @@ namespace DetailModels
         public DetailInfo(DetailInfo source)
         {
             placement = source.placement;
-            if (source.placement.SkZqs7Jkb != null) placement.SkZqs7Jkb = (double[])source.placement.SkZqs7Jkb.Clone();
+            if (source.placement.Points != null) placement.Points = (double[])source.placement.Points.Clone();
             if (source.placement.ls != null) placement.ls = (double[])source.placement.ls.Clone();
             Cl6MNZXno = source.Cl6MNZXno;
             Name = source.Name;
@@ -83,7 +83,7 @@ namespace DetailModels
         public void LYKVC0rCp()
         {
             xEx8nlQ3u = new TransformDbl();
-            double[] points = placement.SkZqs7Jkb;
+            double[] points = placement.Points;
             if (points != null && points.Length >= 3)
                 xEx8nlQ3u.Origin = new double[] { points[0], points[1], points[2] };
         }
@@ -93,7 +93,7 @@ namespace DetailModels
         /// </summary>
         public void transformBar(TransformDbl transform)
         {
-            placement.SkZqs7Jkb = ShapeStorage.TransformPoints(placement.SkZqs7Jkb, transform);
+            placement.Points = ShapeStorage.TransformPoints(placement.Points, transform);
             placement.ls = ShapeStorage.TransformPoints(placement.ls, transform);
             xEx8nlQ3u = CurvedRebarShape.Combine(transform, xEx8nlQ3u);
         }
@@ -108,7 +108,7 @@ namespace DetailModels
         /// </summary>
         public void mxwHl4KSY(out SortedList<string, double> parameters)
         {
-            parameters = ShapeStorage.SegmentLengths(placement.SkZqs7Jkb);
+            parameters = ShapeStorage.SegmentLengths(placement.Points);
         }
 
         public void Write(ref BinaryWriter writer)

@@ -3,37 +3,37 @@ namespace PlacementModels
     /// <summary>
     /// One stirrup or link of the computed layout: its outline points, diameter, hooks and the
     /// record it uses. A value type: callers copy it, change the copy and store it back. The fields
-    /// carry the names their callers use: the short generated names come from the calculator, the
-    /// drawers and the analysis-program handler, the readable ones from the BIM-host and detailing-
-    /// host handlers; where two names stand for the same value (the index of the record the bar
-    /// uses, which the builders write and the handlers and drawers read), the readable names are
-    /// properties over the generated field.
+    /// carry the names their callers use: the shape values (Points, Normal, Shape...) come from the calculator,
+    /// the drawers and the analysis-program handler, the others from the BIM-host and detailing-host
+    /// handlers; where two names stand for the same value
+    /// (the index of the record the bar uses, which the builders write and the handlers and drawers read),
+    /// RecordIndex, HookTypeIndex, BarIndex and BarId are properties over the BarRecordIndex field.
     /// </summary>
     internal struct RebarPlacement
     {
-        public double[] SkZqs7Jkb;
+        public double[] Points;
         public double BarDiameter;
-        public double[] RjVu2Cc5d;
-        public double xEx8nlQ3u;
-        public double[] Cl6MNZXno;
-        public int EjqDPSdW5;
-        public int jbspHMLw5;
-        public double GSYekgkro;
-        public int mjGxX9gfX;
-        public double QDMWQDanu;
+        public double[] DistributionDirection;
+        public double ShapeDiameter;
+        public double[] Normal;
+        public int ShapeEndHookAngle;
+        public int ShapeStartHookAngle;
+        public double ShapeEndHookLength;
+        public int BarRecordIndex;
+        public double ShapeStartHookLength;
         public double Diameter;
-        public string gsUE9OLJM;
+        public string SteelGrade;
         public string Steel;
-        public double[] C0ZNNIVp3;
+        public double[] HookVector;
         public double EndHookLength;
         public double[] ls;
-        public int RecordIndex { get { return mjGxX9gfX; } set { mjGxX9gfX = value; } }
+        public int RecordIndex { get { return BarRecordIndex; } set { BarRecordIndex = value; } }
         public double StartHookLength;
-        public int HookTypeIndex { get { return mjGxX9gfX; } set { mjGxX9gfX = value; } }
-        public double jX05R5X9y;
-        public double FyUy9rSRq;
+        public int HookTypeIndex { get { return BarRecordIndex; } set { BarRecordIndex = value; } }
+        public double ShapeBendDiameter;
+        public double ShapeHookBendDiameter;
         public double[] Direction;
-        public int UoYhPEtV5;
+        public int PointCount;
         public double BendDiameter;
         public int EndHook;
         public int EndHookAngle;
@@ -41,26 +41,26 @@ namespace PlacementModels
         public double HookBendDiameter;
         public int StartHook;
         public int StartHookAngle;
-        public int BarIndex { get { return mjGxX9gfX; } set { mjGxX9gfX = value; } }
+        public int BarIndex { get { return BarRecordIndex; } set { BarRecordIndex = value; } }
         public int EndDirection;
-        public double ispStMuOT;
+        public double Cover;
         public int StartDirection;
-        public int BarId { get { return mjGxX9gfX; } set { mjGxX9gfX = value; } }
+        public int BarId { get { return BarRecordIndex; } set { BarRecordIndex = value; } }
         public int EndAngle;
         public int mxwHl4KSY;
         public string Name;
-        public bool oieiDr9xW;
+        public bool Closed;
         public int StartAngle;
         public string SteelName;
         public string ShapeName;
 
         /// <summary>
-        /// The outline points as x, y, z triples (the same array as SkZqs7Jkb).
+        /// The outline points as x, y, z triples (the same array as Points).
         /// </summary>
         public double[] Coordinates
         {
-            get { return SkZqs7Jkb; }
-            set { SkZqs7Jkb = value; }
+            get { return Points; }
+            set { Points = value; }
         }
 
         public int HookStart
@@ -79,12 +79,12 @@ namespace PlacementModels
         /// Moves the outline points and the direction vectors by the transform (see
         /// CurvedShapes.ShapeStorage.TransformPoints).
         /// </summary>
-        public void LYKVC0rCp(REX.Common.Geometry.TransformDbl transform)
+        public void Transform(REX.Common.Geometry.TransformDbl transform)
         {
-            SkZqs7Jkb = CurvedShapes.ShapeStorage.TransformPoints(SkZqs7Jkb, transform);
+            Points = CurvedShapes.ShapeStorage.TransformPoints(Points, transform);
             ls = CurvedShapes.ShapeStorage.TransformPoints(ls, transform);
-            RjVu2Cc5d = CurvedShapes.ShapeStorage.TransformVectors(RjVu2Cc5d, transform);
-            Cl6MNZXno = CurvedShapes.ShapeStorage.TransformVectors(Cl6MNZXno, transform);
+            DistributionDirection = CurvedShapes.ShapeStorage.TransformVectors(DistributionDirection, transform);
+            Normal = CurvedShapes.ShapeStorage.TransformVectors(Normal, transform);
         }
     }
 }

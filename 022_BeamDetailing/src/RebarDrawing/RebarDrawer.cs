@@ -519,7 +519,7 @@ namespace RebarDrawing
 				_templtemp.__n4d35023547cab0761c3b2192(LocalTransform);
 				// If the bar's position cannot be classified, it falls back to span 1, with the
 				// position type set by the classifier's out value.
-				if (!ClassifyBarPosition(new RCADPointArray(_templtemp.xdQAH0pTv().SkZqs7Jkb), out indexs, out _erobp))
+				if (!ClassifyBarPosition(new RCADPointArray(_templtemp.xdQAH0pTv().BarPoints), out indexs, out _erobp))
 					indexs = new int[] { 1 };
 				RCADPoint _pos = RcadSystem.Pref.Convert(ShapePlacement.GetOrigin(_templtemp),
 					Unit, MassUnit);
@@ -565,9 +565,9 @@ namespace RebarDrawing
 				vec[2] = new Rcad.Common.RCADVector(0, 0, 1);
 
 				Reinforcement.GetRebarWriter().AddParameterBar(Element, _templ.Cl6MNZXno
-				   , _g.mxwHl4KSY, RcadSystem.Pref.Convert(_g.C0ZNNIVp3, Unit, MassUnit), _asl, from, vec,
-			 _g.rNLmb31dE, _g.Cl6MNZXno, RcadSystem.Pref.Convert(_g.RjVu2Cc5d, Unit,
-					MassUnit), RcadSystem.Pref.Convert(_g.gsUE9OLJM, Unit, MassUnit), true, out _shapeIndex);
+				   , _g.SteelGrade, RcadSystem.Pref.Convert(_g.ShapeDiameter, Unit, MassUnit), _asl, from, vec,
+			 _g.ShapeStartHookAngle, _g.ShapeEndHookAngle, RcadSystem.Pref.Convert(_g.ShapeStartHookLength, Unit,
+					MassUnit), RcadSystem.Pref.Convert(_g.ShapeEndHookLength, Unit, MassUnit), true, out _shapeIndex);
 				return _shapeIndex;
 			}
 			catch
@@ -599,10 +599,10 @@ namespace RebarDrawing
                 vec[1] = new Rcad.Common.RCADVector(0, 1, 0);
                 vec[2] = new Rcad.Common.RCADVector(0, 0, 1);
                 RO3dDataLib.IRO3dReBar strebar;
-                Reinforcement.GetRebarWriter().AddParameterBarDetailed(Element, _sti.Cl6MNZXno, _g.gsUE9OLJM,
-                    RcadSystem.Pref.Convert(_g.xEx8nlQ3u, Unit, MassUnit), _asl, from, vec,
-                    _g.jbspHMLw5, _g.EjqDPSdW5, RcadSystem.Pref.Convert(_g.QDMWQDanu, Unit,
-                    MassUnit), RcadSystem.Pref.Convert(_g.GSYekgkro, Unit, MassUnit), false, out _shapeIndex, out strebar);
+                Reinforcement.GetRebarWriter().AddParameterBarDetailed(Element, _sti.Cl6MNZXno, _g.SteelGrade,
+                    RcadSystem.Pref.Convert(_g.ShapeDiameter, Unit, MassUnit), _asl, from, vec,
+                    _g.ShapeStartHookAngle, _g.ShapeEndHookAngle, RcadSystem.Pref.Convert(_g.ShapeStartHookLength, Unit,
+                    MassUnit), RcadSystem.Pref.Convert(_g.ShapeEndHookLength, Unit, MassUnit), false, out _shapeIndex, out strebar);
                 // If creation returned no bar object, this throws, and the catch turns that into
                 // 0.
                 strebar.StirrupType = _stype;
@@ -651,7 +651,7 @@ namespace RebarDrawing
                 _thiscollect.__n4d35023547cab0761c3b2192(LocalTransform);
 
                 RCADPoint pThis = new RCADPoint(RcadSystem.Pref.Convert(_thiscollect.xEx8nlQ3u.Origin, Unit, MassUnit));
-                RCADVector vThis = new RCADVector(_thiscollect.xdQAH0pTv().QDMWQDanu);
+                RCADVector vThis = new RCADVector(_thiscollect.xdQAH0pTv().Normal);
                 RCADVector[] vecs = new RCADVector[vec.Length];
                 double[] _pangle = new double[vec.Length];
                 for (int i = 0; i < vec.Length; i++)
@@ -660,7 +660,7 @@ namespace RebarDrawing
                     _tempcolleacc.__n4d35023547cab0761c3b2192(LocalTransform);
                     RCADPoint pColl = new RCADPoint(RcadSystem.Pref.Convert(_tempcolleacc.xEx8nlQ3u.Origin, Unit, MassUnit));
                     vecs[i] = new RCADVector(pThis, pColl);
-                    RCADVector vColl = new RCADVector(_tempcolleacc.xdQAH0pTv().QDMWQDanu);
+                    RCADVector vColl = new RCADVector(_tempcolleacc.xdQAH0pTv().Normal);
                     // Bars also record the angle between their direction and the reference bar's
                     // direction.
                     _pangle[i] = RCADVector.Angle(vThis, vColl);
@@ -755,12 +755,12 @@ namespace RebarDrawing
                 PlacementModels.RebarPlacement _stiplanptc = _sti.SkZqs7Jkb();
                 // The distribution runs from the stirrup base point along its first direction, or
                 // along the fallback direction when the first is null.
-                double[] revbssoffset = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(_stiplanptc.SkZqs7Jkb, 0);
+                double[] revbssoffset = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(_stiplanptc.Points, 0);
                 double[] stervdirx = null;
-                if (_stiplanptc.RjVu2Cc5d != null)
-                    stervdirx = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(_stiplanptc.RjVu2Cc5d);
+                if (_stiplanptc.DistributionDirection != null)
+                    stervdirx = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(_stiplanptc.DistributionDirection);
                 else
-                    stervdirx = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(_stiplanptc.Cl6MNZXno);
+                    stervdirx = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(_stiplanptc.Normal);
                 // The total length is the first group's offset plus every group's length. Example:
                 // an offset of 50 with lengths 200 and 300 gives 550.
                 double _distrint = _ce[0].Offset;
@@ -823,8 +823,8 @@ namespace RebarDrawing
                 CurvedShapes.CurvedRebarShape _templtemp = new CurvedShapes.CurvedRebarShape(_templ);
                 _templtemp.__n4d35023547cab0761c3b2192(LocalTransform);
                 HookModels.BarHookData _g = _templtemp.xdQAH0pTv();
-                double[] revbssoffset = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(_g.SkZqs7Jkb, 0);
-                double[] stervdirx = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(_g.EjqDPSdW5);
+                double[] revbssoffset = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(_g.BarPoints, 0);
+                double[] stervdirx = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(_g.Directions);
                 // The small start value keeps the end point clear of the start when the lengths
                 // add up to zero. Example: lengths of 0.2 and 0.3 give 0.501.
                 double _distrint = 0.001;
@@ -836,7 +836,7 @@ namespace RebarDrawing
                     REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(stervdirx, _distrint));
                 Reinforcement.GetRebarWriter().AddZoneDistribution(Element, new Rcad.Common.RCADPoint(revbssoffset), new RCADPoint(distrPt2), 0.0, _zne, out _DistrIndex);
                 int[] _indexs;
-                if (!ClassifyBarPosition(new RCADPointArray(_g.SkZqs7Jkb), out _indexs, out _erobp))
+                if (!ClassifyBarPosition(new RCADPointArray(_g.BarPoints), out _indexs, out _erobp))
                     _indexs = new int[] { 1 };
                 indexs = _indexs;
                 if (shapeIndex > 0)
@@ -879,7 +879,7 @@ namespace RebarDrawing
                 RCADVector[] _vec = ShapePlacement.GetAxes(_templtemp);
                 Reinforcement.GetElementWriter().SetShapeCoordSystem(_item, _pos, _vec);
                 int[] _indexs;
-                if (!ClassifyBarPosition(new RCADPointArray(_templtemp.xdQAH0pTv().SkZqs7Jkb), out _indexs, out _erobp))
+                if (!ClassifyBarPosition(new RCADPointArray(_templtemp.xdQAH0pTv().BarPoints), out _indexs, out _erobp))
                     _indexs = new int[] { 1 };
                 _indexe = _indexs;
                 // A single bar still gets a one-element distribution made from itself, so its

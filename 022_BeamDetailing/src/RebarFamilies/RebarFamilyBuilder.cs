@@ -76,8 +76,8 @@ namespace RebarFamilies
         public void ApplyStirrupHooks(DetailInfo stirrup, REXFamilyType_RebarHook startHook, REXFamilyType_RebarHook endHook)
         {
             PlacementModels.RebarPlacement placement = stirrup.GetPlacement();
-            FillHook(startHook, placement.EjqDPSdW5, true);
-            FillHook(endHook, placement.jbspHMLw5, true);
+            FillHook(startHook, placement.ShapeEndHookAngle, true);
+            FillHook(endHook, placement.ShapeStartHookAngle, true);
         }
 
         /// <summary>
@@ -86,8 +86,8 @@ namespace RebarFamilies
         public void ApplyBarHooks(CurvedRebarShape bar, REXFamilyType_RebarHook startHook, REXFamilyType_RebarHook endHook)
         {
             BarHookData data = bar.GetBarData();
-            FillHook(startHook, data.Cl6MNZXno, false);
-            FillHook(endHook, data.rNLmb31dE, false);
+            FillHook(startHook, data.ShapeEndHookAngle, false);
+            FillHook(endHook, data.ShapeStartHookAngle, false);
         }
 
         #endregion

@@ -901,8 +901,8 @@ namespace App.Host
                                             }
                                     }
 
-                                    barItem = steelParams.BarRecords[hookData.FsuY0qLRk].Bar as BarItems.BarItem;
-                                    hook = steelParams.BarRecords[hookData.FsuY0qLRk].StartHookItem as RebarHooks.HookItem;
+                                    barItem = steelParams.BarRecords[hookData.BarRecordIndex].Bar as BarItems.BarItem;
+                                    hook = steelParams.BarRecords[hookData.BarRecordIndex].StartHookItem as RebarHooks.HookItem;
                                     description.Steel = material.er().nm();
                                     description.BarSize = barItem.GetKey();
                                     REXFamilyType family = converter.GetFamily(description, EElementType.I_ET_RebarBarType, EMaterial.I_MAT_REINFORCING_STEEL, ECategoryType.I_CT_REBAR);
@@ -975,8 +975,8 @@ namespace App.Host
                                     }
                             }
 
-                            barItem = steelParams.BarRecords[placement.mjGxX9gfX].Bar as BarItems.BarItem;
-                            hook = steelParams.BarRecords[placement.mjGxX9gfX].StartHookItem as RebarHooks.HookItem;
+                            barItem = steelParams.BarRecords[placement.BarRecordIndex].Bar as BarItems.BarItem;
+                            hook = steelParams.BarRecords[placement.BarRecordIndex].StartHookItem as RebarHooks.HookItem;
                             description.Steel = material.er().nm();
                             description.BarSize = barItem.GetKey();
                             REXFamilyType family = converter.GetFamily(description, EElementType.I_ET_RebarBarType, EMaterial.I_MAT_REINFORCING_STEEL, ECategoryType.I_CT_REBAR);
@@ -1264,7 +1264,7 @@ namespace App.Host
         /// </summary>
         private int GetSpanIndex(GeometryParams geometryParams, CurvedShapes.CurvedRebarShape shape)
         {
-            double[] box = REXGeomUtilityBase.GetBoundaryBox(shape.xdQAH0pTv().SkZqs7Jkb);
+            double[] box = REXGeomUtilityBase.GetBoundaryBox(shape.xdQAH0pTv().BarPoints);
             double center = 0.5 * (box[2] + box[5]);
             for (int span = 0; span < geometryParams.sVxyBULnK; span++)
             {
@@ -1753,7 +1753,7 @@ namespace App.Host
                             1
                         };
                         // Every placement's direction is set to global Z.
-                        placement.RjVu2Cc5d = direction;
+                        placement.DistributionDirection = direction;
                         anchorage.GetNodes()[item].UoYhPEtV5(placement);
                     }
                 }
@@ -1793,10 +1793,10 @@ namespace App.Host
                         // The category first shows the diameter in millimetres (0.012 becomes
                         // "12"). It is replaced by the table name when a bar within 0.001 m has a
                         // grade of the same name.
-                        double diameter = shape.xdQAH0pTv().C0ZNNIVp3 * 1000;
+                        double diameter = shape.xdQAH0pTv().ShapeDiameter * 1000;
                         entry.Category = diameter.ToString();
-                        string steelName = shape.xdQAH0pTv().mxwHl4KSY;
-                        diameter = shape.xdQAH0pTv().C0ZNNIVp3;
+                        string steelName = shape.xdQAH0pTv().SteelGrade;
+                        diameter = shape.xdQAH0pTv().ShapeDiameter;
                         foreach (BarItems.BarItem bar in data.Results.GetSections())
                         {
                             if (Math.Abs(bar.GetDiameter() - diameter) < 0.001)
@@ -1842,10 +1842,10 @@ namespace App.Host
                         var entry = new BeamDesignData.Descriptor();
                         entry.Value = detail.Cl6MNZXno;
                         entry.Label = stirrupLabel;
-                        double diameter = detail.SkZqs7Jkb().xEx8nlQ3u * 1000;
+                        double diameter = detail.SkZqs7Jkb().ShapeDiameter * 1000;
                         entry.Category = diameter.ToString();
-                        string steelName = detail.SkZqs7Jkb().gsUE9OLJM;
-                        diameter = detail.SkZqs7Jkb().xEx8nlQ3u;
+                        string steelName = detail.SkZqs7Jkb().SteelGrade;
+                        diameter = detail.SkZqs7Jkb().ShapeDiameter;
                         foreach (BarItems.BarItem bar in data.Results.GetSections())
                         {
                             if (Math.Abs(bar.GetDiameter() - diameter) < 0.001)
