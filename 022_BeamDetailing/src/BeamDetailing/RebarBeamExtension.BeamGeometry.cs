@@ -284,7 +284,7 @@ namespace BeamDetailing
                 BarTypeEntry ABarNorm = ((IOperationGuard)BarLookup).GetBarNorm(rebarBarType[i]);
                 // A bar with no norm or an empty norm name gets a blank norm under a placeholder
                 // name, so every bar type still appears.
-                if (null == ABarNorm || ABarNorm.nm() == "")
+                if (null == ABarNorm || ABarNorm.GetName() == "")
                 {
                     ABarNorm = new BarTypeEntry();
                     ABarNorm.SetName(Texts.FormTypeMaterialNull());

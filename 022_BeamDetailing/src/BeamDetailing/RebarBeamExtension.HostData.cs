@@ -155,7 +155,7 @@ namespace BeamDetailing
     /// <returns></returns>
     private String GetRebarShapeNameByDir(double diam, String direction)
     {
-      ReadOnlyCollection<BarItem> listBarTypes = BarLookup.Mrx0ouiYY();
+      ReadOnlyCollection<BarItem> listBarTypes = BarLookup.GetStoredBars();
 
       foreach (BarItem i_rt in listBarTypes)
       {
@@ -163,7 +163,7 @@ namespace BeamDetailing
         {
           foreach (RebarMaterials.MaterialItem i_rh in i_rt.GetMaterials())
           {
-            if (i_rh.er().nm() == direction)
+            if (i_rh.er().GetName() == direction)
             {
               return i_rt.GetKey();
             }
@@ -180,13 +180,13 @@ namespace BeamDetailing
     /// </summary>
     private string ResolveBarSize(double diameter, string steel)
     {
-      foreach (BarItem barItem in BarLookup.Mrx0ouiYY())
+      foreach (BarItem barItem in BarLookup.GetStoredBars())
       {
         if (Math.Abs(barItem.GetDiameter() - diameter) < 1e-05)
         {
           foreach (RebarMaterials.MaterialItem material in barItem.GetMaterials())
           {
-            if (material.er().nm() == steel)
+            if (material.er().GetName() == steel)
             {
               return barItem.GetKey();
             }
@@ -207,14 +207,14 @@ namespace BeamDetailing
     {
       // position stays null whenever the method returns null.
       position = null;
-      ReadOnlyCollection<BarItem> listBarTypes = BarLookup.Mrx0ouiYY();
+      ReadOnlyCollection<BarItem> listBarTypes = BarLookup.GetStoredBars();
       foreach (BarItem i_rt in listBarTypes)
       {
         if (i_rt.GetKey() == code)
         {
           foreach (RebarMaterials.MaterialItem i_rh in i_rt.GetMaterials())
           {
-            if (i_rh.er().nm() == direction)
+            if (i_rh.er().GetName() == direction)
             {
               position = i_rh;
               return i_rt;
@@ -232,7 +232,7 @@ namespace BeamDetailing
     /// <returns></returns>
     private HookItem SetStayPadType(int angle)
     {
-      ReadOnlyCollection<HookItem> listStayPads = BarLookup.LZwvkyNhs();
+      ReadOnlyCollection<HookItem> listStayPads = BarLookup.GetStoredHooks();
 
       foreach (HookItem i_st in listStayPads)
       {
@@ -257,10 +257,10 @@ namespace BeamDetailing
       // The first pass accepts only a bar type matching both the diameter, within 0.001, and the
       // material name. The second pass takes the first with the diameter alone, and null is
       // returned if neither pass matches.
-      ReadOnlyCollection<RebarBarType> barTypes = BarLookup.U1pzKAEow();
+      ReadOnlyCollection<RebarBarType> barTypes = BarLookup.GetRebarBarTypes();
       foreach (RebarBarType barType in barTypes)
       {
-        if (Math.Abs(BarLookup.jbspHMLw5(barType) - diameter) < 0.001)
+        if (Math.Abs(BarLookup.GetBarDiameter(barType) - diameter) < 0.001)
         {
           MaterialSteel material = BarLookup.GetSteel(barType);
           if (material != null && ((Element)material).Name == materialName)
@@ -271,7 +271,7 @@ namespace BeamDetailing
       }
       foreach (RebarBarType barType in barTypes)
       {
-        if (Math.Abs(BarLookup.jbspHMLw5(barType) - diameter) < 0.001)
+        if (Math.Abs(BarLookup.GetBarDiameter(barType) - diameter) < 0.001)
         {
           return barType;
         }
@@ -288,7 +288,7 @@ namespace BeamDetailing
     {
       // The cached list is searched first. The document's bar types are searched only when the
       // list has no match.
-      ReadOnlyCollection<RebarBarType> barTypes = BarLookup.U1pzKAEow();
+      ReadOnlyCollection<RebarBarType> barTypes = BarLookup.GetRebarBarTypes();
       if (barTypes.Count > 0)
       {
         foreach (RebarBarType barType in barTypes)
@@ -395,7 +395,7 @@ namespace BeamDetailing
       // return.
       SwapPoints(ref points);
 
-      double usedDiamAsNoZero = BarLookup.jbspHMLw5(barType);
+      double usedDiamAsNoZero = BarLookup.GetBarDiameter(barType);
       double barMinBendingR = BarLookup.GetMinBendRadius(barType);
       double[] p1 = new double[3];
       double[] p2 = new double[3];
@@ -807,8 +807,8 @@ namespace BeamDetailing
         if (rbt != null)
         {
           descriptor.Category = ((Autodesk.Revit.DB.Element)rbt).Name;
-          descriptor.Scale = BarLookup.jbspHMLw5(rbt);
-          descriptor.Key = BarLookup.mjGxX9gfX(rbt);
+          descriptor.Scale = BarLookup.GetBarDiameter(rbt);
+          descriptor.Key = BarLookup.GetBarKey(rbt);
         }
         Autodesk.Revit.DB.Parameter param = ((Autodesk.Revit.DB.Element)transverseRebars[i]).get_Parameter(Autodesk.Revit.DB.BuiltInParameter.REBAR_ELEM_QUANTITY_OF_BARS);
         if (param != null)

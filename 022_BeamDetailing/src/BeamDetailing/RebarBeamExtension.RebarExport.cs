@@ -141,21 +141,21 @@ namespace BeamDetailing
                 {
                     var crnr = new RebarPlacement();
 
-                    crnr.ShapeDiameter = BarLookup.jbspHMLw5(rebarType);
+                    crnr.ShapeDiameter = BarLookup.GetBarDiameter(rebarType);
                     crnr.Closed = false;
                     crnr.Cover = 0;
                     crnr.ShapeBendDiameter = BarLookup.GetMinBendRadius(rebarType);
                     crnr.ShapeHookBendDiameter = crnr.ShapeBendDiameter;
                     // The hook angle is turned from radians into whole degrees. For example, π/2
                     // gives 90 and 3π/4 gives 135.
-                    crnr.ShapeEndHookAngle = (int)Math.Round((BarLookup.ispStMuOT(hookTypeRevitStart) * 180) / Math.PI);
+                    crnr.ShapeEndHookAngle = (int)Math.Round((BarLookup.GetHookAngle(hookTypeRevitStart) * 180) / Math.PI);
                     // The start hook length is the hook lookup result multiplied by the value
                     // stored in ShapeDiameter on the line above. The end hook on the lines that follow
                     // uses the same rule.
-                    crnr.ShapeEndHookLength = BarLookup.jX05R5X9y(hookTypeRevitStart) * crnr.ShapeDiameter;
-                    crnr.ShapeStartHookAngle = (int)Math.Round((BarLookup.ispStMuOT(hookTypeRevitEnd) * 180) / Math.PI);
-                    crnr.ShapeStartHookLength = BarLookup.jX05R5X9y(hookTypeRevitEnd) * crnr.ShapeDiameter;
-                    crnr.SteelGrade = BarLookup.mjGxX9gfX(rebarType);
+                    crnr.ShapeEndHookLength = BarLookup.GetHookLengthFactor(hookTypeRevitStart) * crnr.ShapeDiameter;
+                    crnr.ShapeStartHookAngle = (int)Math.Round((BarLookup.GetHookAngle(hookTypeRevitEnd) * 180) / Math.PI);
+                    crnr.ShapeStartHookLength = BarLookup.GetHookLengthFactor(hookTypeRevitEnd) * crnr.ShapeDiameter;
+                    crnr.SteelGrade = BarLookup.GetBarKey(rebarType);
                     if (rebarPathNormal != null)
                     {
                         crnr.Normal = rebarPathNormal.getDblArray();
@@ -277,17 +277,17 @@ namespace BeamDetailing
                 else
                 {
                     var crnr = new BarHookData();
-                    crnr.ShapeDiameter = BarLookup.jbspHMLw5(rebarType);
+                    crnr.ShapeDiameter = BarLookup.GetBarDiameter(rebarType);
                     crnr.ShapeBendDiameter = BarLookup.GetMinBendRadius(rebarType);
                     crnr.ShapeHookBendDiameter = crnr.ShapeBendDiameter;
                     // For this kind of bar Cover is always zero, unlike the other branch.
                     crnr.Cover = 0;
-                    crnr.ShapeEndHookAngle = (int)Math.Round((BarLookup.ispStMuOT(hookTypeRevitStart) * 180) / Math.PI);
+                    crnr.ShapeEndHookAngle = (int)Math.Round((BarLookup.GetHookAngle(hookTypeRevitStart) * 180) / Math.PI);
                     // The hook length is the hook lookup value times the value in ShapeDiameter, with
                     // the same rule as the other branch.
-                    crnr.ShapeEndHookLength = BarLookup.jX05R5X9y(hookTypeRevitStart) * crnr.ShapeDiameter;
-                    crnr.ShapeStartHookAngle = (int)Math.Round((BarLookup.ispStMuOT(hookTypeRevitEnd) * 180) / Math.PI);
-                    crnr.ShapeStartHookLength = BarLookup.jX05R5X9y(hookTypeRevitEnd) * crnr.ShapeDiameter;
+                    crnr.ShapeEndHookLength = BarLookup.GetHookLengthFactor(hookTypeRevitStart) * crnr.ShapeDiameter;
+                    crnr.ShapeStartHookAngle = (int)Math.Round((BarLookup.GetHookAngle(hookTypeRevitEnd) * 180) / Math.PI);
+                    crnr.ShapeStartHookLength = BarLookup.GetHookLengthFactor(hookTypeRevitEnd) * crnr.ShapeDiameter;
                     if (rebarPathNormal != null)
                     {
                         crnr.Normal = rebarPathNormal.getDblArray();
@@ -310,7 +310,7 @@ namespace BeamDetailing
                         crnr.Directions = REXGeomUtilityBase.TransformVector2Local(crnr.Directions, insertTransform);
                     }
 
-                    crnr.SteelGrade = BarLookup.mjGxX9gfX(rebarType);
+                    crnr.SteelGrade = BarLookup.GetBarKey(rebarType);
                     // The bar is registered as Standard. The ref arrays may be extended, as in the
                     // other branch.
                     crnr.BarRecordIndex = FindOrAddBar(
@@ -434,21 +434,21 @@ namespace BeamDetailing
             // collection search.
             if (hookType is RebarHookType)
             {
-                double angle = BarLookup.ispStMuOT(hookType);
+                double angle = BarLookup.GetHookAngle(hookType);
                 if (Math.Abs(angle - a3_1) < AngleTolerance)
                 {
-                    return BarLookup.FyUy9rSRq(rebarType, hookType) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBarType(rebarType, hookType) * hookLenKoef;
                 }
             }
 
             // The collection order decides which hook is chosen when several match.
-            ReadOnlyCollection<RebarHookType> hookcoll = BarLookup.JREAA8N1x3();
+            ReadOnlyCollection<RebarHookType> hookcoll = BarLookup.GetRebarHookTypes();
             foreach (RebarHookType hookcollItem in hookcoll)
             {
-                double angle2 = BarLookup.ispStMuOT(hookcollItem);
+                double angle2 = BarLookup.GetHookAngle(hookcollItem);
                 if (Math.Abs(angle2 - a3_1) < AngleTolerance)
                 {
-                    return BarLookup.FyUy9rSRq(rebarType, hookcollItem) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBarType(rebarType, hookcollItem) * hookLenKoef;
                 }
             }
 
@@ -469,33 +469,33 @@ namespace BeamDetailing
             double a3_1 = Math.PI * 0.25;
             if (hookType is RebarHookType)
             {
-                double angle = BarLookup.ispStMuOT(hookType);
+                double angle = BarLookup.GetHookAngle(hookType);
                 if (Math.Abs(angle - a3_1) < AngleTolerance)
                 {
-                    return BarLookup.FyUy9rSRq(rebarType, hookType) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBarType(rebarType, hookType) * hookLenKoef;
                 }
 
                 a3_1 = Math.PI * 0.25 + Math.PI * 0.5;
                 if (Math.Abs(angle - a3_1) < AngleTolerance)
                 {
-                    return BarLookup.FyUy9rSRq(rebarType, hookType) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBarType(rebarType, hookType) * hookLenKoef;
                 }
             }
 
-            ReadOnlyCollection<RebarHookType> hookcoll = BarLookup.JREAA8N1x3();
+            ReadOnlyCollection<RebarHookType> hookcoll = BarLookup.GetRebarHookTypes();
             foreach (RebarHookType hookcollItem in hookcoll)
             {
                 double a3_2 = Math.PI * 0.25;
-                double angle2 = BarLookup.ispStMuOT(hookcollItem);
+                double angle2 = BarLookup.GetHookAngle(hookcollItem);
                 if (Math.Abs(angle2 - a3_2) < AngleTolerance)
                 {
-                    return BarLookup.FyUy9rSRq(rebarType, hookcollItem) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBarType(rebarType, hookcollItem) * hookLenKoef;
                 }
 
                 a3_2 = Math.PI * 0.5 + Math.PI * 0.25;
                 if (Math.Abs(angle2 - a3_2) < AngleTolerance)
                 {
-                    return BarLookup.FyUy9rSRq(rebarType, hookcollItem) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBarType(rebarType, hookcollItem) * hookLenKoef;
                 }
             }
 
@@ -516,33 +516,33 @@ namespace BeamDetailing
             double a3_1 = Math.PI * 0.5;
             if (hookType is RebarHookType)
             {
-                double angle = BarLookup.ispStMuOT(hookType);
+                double angle = BarLookup.GetHookAngle(hookType);
                 if (Math.Abs(angle - a3_1) < AngleTolerance)
                 {
-                    return BarLookup.FyUy9rSRq(rebarType, hookType) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBarType(rebarType, hookType) * hookLenKoef;
                 }
 
                 a3_1 = Math.PI * 0.5 + Math.PI;
                 if (Math.Abs(angle - a3_1) < AngleTolerance)
                 {
-                    return BarLookup.FyUy9rSRq(rebarType, hookType) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBarType(rebarType, hookType) * hookLenKoef;
                 }
             }
 
-            ReadOnlyCollection<RebarHookType> hookcoll = BarLookup.JREAA8N1x3();
+            ReadOnlyCollection<RebarHookType> hookcoll = BarLookup.GetRebarHookTypes();
             foreach (RebarHookType hookcollItem in hookcoll)
             {
                 double a3_2 = Math.PI * 0.5;
-                double angle2 = BarLookup.ispStMuOT(hookcollItem);
+                double angle2 = BarLookup.GetHookAngle(hookcollItem);
                 if (Math.Abs(angle2 - a3_2) < AngleTolerance)
                 {
-                    return BarLookup.FyUy9rSRq(rebarType, hookcollItem) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBarType(rebarType, hookcollItem) * hookLenKoef;
                 }
 
                 a3_2 = Math.PI * 0.5 + Math.PI;
                 if (Math.Abs(angle2 - a3_2) < AngleTolerance)
                 {
-                    return BarLookup.FyUy9rSRq(rebarType, hookcollItem) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBarType(rebarType, hookcollItem) * hookLenKoef;
                 }
             }
 
@@ -567,17 +567,17 @@ namespace BeamDetailing
                 double angle = hookType.nt();
                 if (Math.Abs(angle - a3_1) < AngleTolerance)
                 {
-                    return BarLookup.wh(rebarType, hookType) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBar(rebarType, hookType) * hookLenKoef;
                 }
             }
 
-            ReadOnlyCollection<HookItem> hookcoll = BarLookup.LZwvkyNhs();
+            ReadOnlyCollection<HookItem> hookcoll = BarLookup.GetStoredHooks();
             foreach (HookItem hookcollItem in hookcoll)
             {
                 double angle2 = hookcollItem.nt();
                 if (Math.Abs(angle2 - a3_1) < AngleTolerance)
                 {
-                    return BarLookup.wh(rebarType, hookcollItem) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBar(rebarType, hookcollItem) * hookLenKoef;
                 }
             }
 
@@ -601,30 +601,30 @@ namespace BeamDetailing
                 double angle = hookType.nt();
                 if (Math.Abs(angle - a3_1) < AngleTolerance)
                 {
-                    return BarLookup.wh(rebarType, hookType) * hookLenKoef; 
+                    return BarLookup.GetHookLengthOnBar(rebarType, hookType) * hookLenKoef; 
                 }
 
                 a3_1 = Math.PI * 0.25 + Math.PI * 0.5;
                 if (Math.Abs(angle - a3_1) < AngleTolerance)
                 {
-                    return BarLookup.wh(rebarType, hookType) * hookLenKoef; 
+                    return BarLookup.GetHookLengthOnBar(rebarType, hookType) * hookLenKoef; 
                 }
             }
 
-            ReadOnlyCollection<HookItem> hookcoll = BarLookup.LZwvkyNhs();
+            ReadOnlyCollection<HookItem> hookcoll = BarLookup.GetStoredHooks();
             foreach (HookItem hookcollItem in hookcoll)
             {
                 double a3_2 = Math.PI * 0.25;
                 double angle2 = hookcollItem.nt();
                 if (Math.Abs(angle2 - a3_2) < AngleTolerance)
                 {
-                    return BarLookup.wh(rebarType, hookcollItem) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBar(rebarType, hookcollItem) * hookLenKoef;
                 }
 
                 a3_2 = Math.PI * 0.5 + Math.PI * 0.25;
                 if (Math.Abs(angle2 - a3_2) < AngleTolerance)
                 {
-                    return BarLookup.wh(rebarType, hookcollItem) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBar(rebarType, hookcollItem) * hookLenKoef;
                 }
             }
 
@@ -648,30 +648,30 @@ namespace BeamDetailing
                 double angle = hookType.nt();
                 if (Math.Abs(angle - a3_1) < AngleTolerance)
                 {
-                    return BarLookup.wh(rebarType, hookType) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBar(rebarType, hookType) * hookLenKoef;
                 }
 
                 a3_1 = Math.PI * 0.5 + Math.PI;
                 if (Math.Abs(angle - a3_1) < AngleTolerance)
                 {
-                    return BarLookup.wh(rebarType, hookType) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBar(rebarType, hookType) * hookLenKoef;
                 }
             }
 
-            ReadOnlyCollection<HookItem> hookcoll = BarLookup.LZwvkyNhs();
+            ReadOnlyCollection<HookItem> hookcoll = BarLookup.GetStoredHooks();
             foreach (HookItem hookcollItem in hookcoll)
             {
                 double a3_2 = Math.PI * 0.5;
                 double angle2 = hookcollItem.nt();
                 if (Math.Abs(angle2 - a3_2) < AngleTolerance)
                 {
-                    return BarLookup.wh(rebarType, hookcollItem) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBar(rebarType, hookcollItem) * hookLenKoef;
                 }
 
                 a3_2 = Math.PI * 0.5 + Math.PI;
                 if (Math.Abs(angle2 - a3_2) < AngleTolerance)
                 {
-                    return BarLookup.wh(rebarType, hookcollItem) * hookLenKoef;
+                    return BarLookup.GetHookLengthOnBar(rebarType, hookcollItem) * hookLenKoef;
                 }
             }
 
@@ -690,7 +690,7 @@ namespace BeamDetailing
             // equality. An empty list or no match gives null.
             for (int ind = 0; ind < attributes.Count; ind++)
             {
-                if (attributes[ind].nm() == name)
+                if (attributes[ind].GetName() == name)
                 {
                     return attributes[ind];
                 }
@@ -709,7 +709,7 @@ namespace BeamDetailing
         {
             // The array is changed in place and the same array is returned. It must hold whole x,
             // y, z triples with at least one point.
-            double halfDia3D = BarLookup.jbspHMLw5(rebarType);
+            double halfDia3D = BarLookup.GetBarDiameter(rebarType);
             // Index Length-2 is the y of the last vertex and index 1 is the y of the first. For
             // example, with both at 0.5 and an offset of 0.01, the first becomes 0.49 and the last
             // becomes 0.51.

@@ -114,7 +114,7 @@ namespace BeamDrawing
 		{
 			// 13 base steps plus one each for pulled bars and element registration. This must
 			// match the ReportProgress calls made in Draw.
-			umsVsepTj(REX.DReinfBeam.Resources.Strings.Texts.ProgressHeader(), 13 + ((DrawingData.DrawPulledBars) ? 1 : 0) + ((DrawingData.AddElem) ? 1 : 0));
+			StartProgress(REX.DReinfBeam.Resources.Strings.Texts.ProgressHeader(), 13 + ((DrawingData.DrawPulledBars) ? 1 : 0) + ((DrawingData.AddElem) ? 1 : 0));
 		}
 
 		/// <summary>
@@ -125,24 +125,24 @@ namespace BeamDrawing
 		{
 			try
 			{
-				if (num_Step == 1) UHpq26DMC().Step(RCADTXT.Qy2AMuO0sj());
-				else if (num_Step == 2) UHpq26DMC().Step(RCADTXT.M8nASJCXSP());
-				else if (num_Step == 3) UHpq26DMC().Step(RCADTXT.ye());
-				else if (num_Step == 4) UHpq26DMC().Step(RCADTXT.yd());
-				else if (num_Step == 5) UHpq26DMC().Step(RCADTXT.UoEZH0StT());
-				else if (num_Step == 6) UHpq26DMC().Step(RCADTXT.xMjAh96ELZ());
-				else if (num_Step == 7) UHpq26DMC().Step(RCADTXT.wZiAV40Vn6());
-				else if (num_Step == 8) UHpq26DMC().Step(RCADTXT.VrMAEe9K7m());
-				else if (num_Step == 9) UHpq26DMC().Step(RCADTXT.F4IAGPH1KL());
-				else if (num_Step == 10) UHpq26DMC().Step(RCADTXT.YXeAyQmkkC());
-				else if (num_Step == 11) UHpq26DMC().Step(RCADTXT.GYqFF0YY9());
-				else if (num_Step == 12) UHpq26DMC().Step(RCADTXT.mLsApq1jWy());
-				else if (num_Step == 13) UHpq26DMC().Step(RCADTXT.s92AWaw6RW());
-				else if (num_Step == 14) UHpq26DMC().Step(RCADTXT.r0eANDwkUi());
+				if (num_Step == 1) GetProgress().Step(RCADTXT.Qy2AMuO0sj());
+				else if (num_Step == 2) GetProgress().Step(RCADTXT.M8nASJCXSP());
+				else if (num_Step == 3) GetProgress().Step(RCADTXT.ye());
+				else if (num_Step == 4) GetProgress().Step(RCADTXT.yd());
+				else if (num_Step == 5) GetProgress().Step(RCADTXT.UoEZH0StT());
+				else if (num_Step == 6) GetProgress().Step(RCADTXT.xMjAh96ELZ());
+				else if (num_Step == 7) GetProgress().Step(RCADTXT.wZiAV40Vn6());
+				else if (num_Step == 8) GetProgress().Step(RCADTXT.VrMAEe9K7m());
+				else if (num_Step == 9) GetProgress().Step(RCADTXT.F4IAGPH1KL());
+				else if (num_Step == 10) GetProgress().Step(RCADTXT.YXeAyQmkkC());
+				else if (num_Step == 11) GetProgress().Step(RCADTXT.GYqFF0YY9());
+				else if (num_Step == 12) GetProgress().Step(RCADTXT.mLsApq1jWy());
+				else if (num_Step == 13) GetProgress().Step(RCADTXT.s92AWaw6RW());
+				else if (num_Step == 14) GetProgress().Step(RCADTXT.r0eANDwkUi());
 			}
 			catch
 			{
-				UHpq26DMC().Step("Resources error!");
+				GetProgress().Step("Resources error!");
 			}
 		}
 		#endregion
@@ -228,7 +228,7 @@ namespace BeamDrawing
 				CreateRnfTable(labl, posnInit, arRnfNum, arMainCntRnf);
 			}
 			ReportProgress(12);
-			UHpq26DMC().Hide();
+			GetProgress().Hide();
 		}
 
 		/// <summary>

@@ -120,7 +120,7 @@ namespace BeamModel3d
             // Total passed to the progress header. ShowStatus accepts indices 1 to 14, so the step
             // count and the indices used are not tied together.
             int stepCount = 6;
-            umsVsepTj(Strings.Texts.ProgressHeader(), stepCount);
+            StartProgress(Strings.Texts.ProgressHeader(), stepCount);
         }
 
         #region PROGRESS
@@ -133,24 +133,24 @@ namespace BeamModel3d
         {
             try
             {
-                if (stepIndex == 1) this.UHpq26DMC().Step(RCADTXT.Qy2AMuO0sj());
-                else if (stepIndex == 2) this.UHpq26DMC().Step(RCADTXT.M8nASJCXSP());
-                else if (stepIndex == 3) this.UHpq26DMC().Step(RCADTXT.ye());
-                else if (stepIndex == 4) this.UHpq26DMC().Step(RCADTXT.yd());
-                else if (stepIndex == 5) this.UHpq26DMC().Step(RCADTXT.UoEZH0StT());
-                else if (stepIndex == 6) this.UHpq26DMC().Step(RCADTXT.xMjAh96ELZ());
-                else if (stepIndex == 7) this.UHpq26DMC().Step(RCADTXT.wZiAV40Vn6());
-                else if (stepIndex == 8) this.UHpq26DMC().Step(RCADTXT.VrMAEe9K7m());
-                else if (stepIndex == 9) this.UHpq26DMC().Step(RCADTXT.F4IAGPH1KL());
-                else if (stepIndex == 10) this.UHpq26DMC().Step(RCADTXT.YXeAyQmkkC());
-                else if (stepIndex == 11) this.UHpq26DMC().Step(RCADTXT.GYqFF0YY9());
-                else if (stepIndex == 12) this.UHpq26DMC().Step(RCADTXT.mLsApq1jWy());
-                else if (stepIndex == 13) this.UHpq26DMC().Step(RCADTXT.s92AWaw6RW());
-                else if (stepIndex == 14) this.UHpq26DMC().Step(RCADTXT.r0eANDwkUi());
+                if (stepIndex == 1) this.GetProgress().Step(RCADTXT.Qy2AMuO0sj());
+                else if (stepIndex == 2) this.GetProgress().Step(RCADTXT.M8nASJCXSP());
+                else if (stepIndex == 3) this.GetProgress().Step(RCADTXT.ye());
+                else if (stepIndex == 4) this.GetProgress().Step(RCADTXT.yd());
+                else if (stepIndex == 5) this.GetProgress().Step(RCADTXT.UoEZH0StT());
+                else if (stepIndex == 6) this.GetProgress().Step(RCADTXT.xMjAh96ELZ());
+                else if (stepIndex == 7) this.GetProgress().Step(RCADTXT.wZiAV40Vn6());
+                else if (stepIndex == 8) this.GetProgress().Step(RCADTXT.VrMAEe9K7m());
+                else if (stepIndex == 9) this.GetProgress().Step(RCADTXT.F4IAGPH1KL());
+                else if (stepIndex == 10) this.GetProgress().Step(RCADTXT.YXeAyQmkkC());
+                else if (stepIndex == 11) this.GetProgress().Step(RCADTXT.GYqFF0YY9());
+                else if (stepIndex == 12) this.GetProgress().Step(RCADTXT.mLsApq1jWy());
+                else if (stepIndex == 13) this.GetProgress().Step(RCADTXT.s92AWaw6RW());
+                else if (stepIndex == 14) this.GetProgress().Step(RCADTXT.r0eANDwkUi());
             }
             catch
             {
-                this.UHpq26DMC().Step("Resources error!");
+                this.GetProgress().Step("Resources error!");
             }
         }
 
@@ -177,7 +177,7 @@ namespace BeamModel3d
             CopyRo3dData();
             ShowStatus(11);
             GenerateDrawings();
-            UHpq26DMC().Hide();
+            GetProgress().Hide();
         }
 
   

@@ -12,9 +12,6 @@ namespace BeamParameters
     /// box in a slot (Bind), then writes and reads values by slot in base units and sets the
     /// allowed range per slot. It reports a changed value (CellValueChanged, with the box text)
     /// and a box left after editing (CellEdited) by slot number.
-    /// The obfuscated names are the ones the pages use: UoYhPEtV5 for Bind, jh for SetValue,
-    /// dgNLP0hq5 for GetValue, gsUE9OLJM for SetMaxValue, FyUy9rSRq for SetMinValue, and
-    /// mLsApq1jWy / M8nASJCXSP for the two events.
     /// </summary>
     internal class ParameterBinder : UnitObjectManager
     {
@@ -34,19 +31,7 @@ namespace BeamParameters
             remove { CellValueChanged -= value; }
         }
 
-        public event CellValueChangedHandler mLsApq1jWy
-        {
-            add { CellValueChanged += value; }
-            remove { CellValueChanged -= value; }
-        }
-
         public event CellEditedHandler Edited
-        {
-            add { CellEdited += value; }
-            remove { CellEdited -= value; }
-        }
-
-        public event CellEditedHandler M8nASJCXSP
         {
             add { CellEdited += value; }
             remove { CellEdited -= value; }
@@ -82,30 +67,15 @@ namespace BeamParameters
             Bind(index, box);
         }
 
-        public void UoYhPEtV5(int index, CREXEditbox.EditBox box)
-        {
-            Bind(index, box);
-        }
-
         public void SetValue(int index, double value)
         {
             if (boxes[index] != null)
                 SetDataBase(boxes[index], value);
         }
 
-        public void jh(int index, double value)
-        {
-            SetValue(index, value);
-        }
-
         public double GetValue(int index)
         {
             return boxes[index] == null ? 0.0 : GetDataBase(boxes[index]);
-        }
-
-        public double dgNLP0hq5(int index)
-        {
-            return GetValue(index);
         }
 
         public double GetEditValue(CREXEditbox.EditBox box)
@@ -135,16 +105,6 @@ namespace BeamParameters
         {
             if (boxes[index] != null)
                 SetBaseMinValue(boxes[index], check, value);
-        }
-
-        public void gsUE9OLJM(int index, bool check, double value)
-        {
-            SetMaxValue(index, check, value);
-        }
-
-        public void FyUy9rSRq(int index, bool check, double value)
-        {
-            SetMinValue(index, check, value);
         }
 
         public void SetLowerLimit(int index, bool check, double value)

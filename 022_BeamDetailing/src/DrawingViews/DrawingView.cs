@@ -7,8 +7,8 @@ namespace DrawingViews
     /// Base of the beam reinforcement outputs in the detailing host (the 3D builder and the 2D
     /// drawer). Execute produces the output; by default it runs Draw, which a 2D drawer
     /// overrides, while the 3D builder overrides Execute itself. The output reports its steps on
-    /// the engine's progress window: umsVsepTj (StartProgress) opens it with a header and a step
-    /// count, and UHpq26DMC (GetProgress) gives the steps.
+    /// the engine's progress window: StartProgress opens it with a header and a step count, and
+    /// GetProgress gives the steps.
     /// </summary>
     internal class DrawingView
     {
@@ -50,16 +50,6 @@ namespace DrawingViews
             if (progress == null)
                 progress = new DrawingProgress(appHost.ThisExtension.System.SystemBase.Tools.Prograss);
             return progress;
-        }
-
-        public void umsVsepTj(string header, int steps)
-        {
-            StartProgress(header, steps);
-        }
-
-        public DrawingProgress UHpq26DMC()
-        {
-            return GetProgress();
         }
     }
 

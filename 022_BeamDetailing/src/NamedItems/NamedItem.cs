@@ -2,8 +2,7 @@ namespace NamedItems
 {
     /// <summary>
     /// A named entry read from the host or the bar database (a steel grade, a bar norm entry, a
-    /// material): its name and the material properties the handlers copy to the host. nm() and
-    /// cRIhevV2s(...) are the names the analysis-program handler uses for GetName and SetName.
+    /// material): its name and the material properties the handlers copy to the host.
     /// </summary>
     internal class NamedItem
     {
@@ -13,7 +12,7 @@ namespace NamedItems
         private double thermalExpansionCoeff;
 
         public double Strength;
-        public double mIQqAVAaW;
+        public double SteelStrength;
         public double YoungModulus;
         public double ShearModulus;
         public double DampingRatio;
@@ -29,16 +28,6 @@ namespace NamedItems
         public void SetName(string value)
         {
             name = value ?? "";
-        }
-
-        public string nm()
-        {
-            return GetName();
-        }
-
-        public void cRIhevV2s(string value)
-        {
-            SetName(value);
         }
 
         public double GetUnitWeight()

@@ -25,7 +25,7 @@ namespace PictureGrid
         /// </summary>
         private Bitmap mapaBackup, multiBitBackup, overlayBackup;
         /// <summary>
-        /// Id (DiOZMApeR) of the cell last selected by click or SelectCell; -1 until the first
+        /// Id (PictureCell.Id) of the cell last selected by click or SelectCell; -1 until the first
         /// selection.
         /// </summary>
         private int lastPressedMulti;
@@ -200,13 +200,13 @@ namespace PictureGrid
             // RebuildBitmaps or RestoreBitmaps still point at the disposed ones; those methods
             // clear or rebind the cells for that reason.
             multiPointsList.Add(new PictureCell(this.multiBit, this.mapa, overlay));
-            this.multiPointsList[this.multiPointsList.Count - 1].h9fW2QIXO = x;
-            this.multiPointsList[this.multiPointsList.Count - 1].ylAU47Jk7 = y;
-            this.multiPointsList[this.multiPointsList.Count - 1].nf = multiID;
-            this.multiPointsList[this.multiPointsList.Count - 1].YuRIBy9wa = colorId;
+            this.multiPointsList[this.multiPointsList.Count - 1].AnchorX = x;
+            this.multiPointsList[this.multiPointsList.Count - 1].AnchorY = y;
+            this.multiPointsList[this.multiPointsList.Count - 1].GroupId = multiID;
+            this.multiPointsList[this.multiPointsList.Count - 1].ColorId = colorId;
             // The id is the list position, so ids run 0, 1, 2 only while no cell is added with
             // AddCellAt.
-            this.multiPointsList[this.multiPointsList.Count - 1].DiOZMApeR = this.multiPointsList.Count - 1;
+            this.multiPointsList[this.multiPointsList.Count - 1].Id = this.multiPointsList.Count - 1;
             return this.multiPointsList[this.multiPointsList.Count - 1];
         }
 
@@ -217,11 +217,11 @@ namespace PictureGrid
         public PictureCell AddCellAt(int id, int multiID, int colorId, int x, int y)
         {
             multiPointsList.Add(new PictureCell(this.multiBit, this.mapa, overlay));
-            this.multiPointsList[this.multiPointsList.Count - 1].h9fW2QIXO = x;
-            this.multiPointsList[this.multiPointsList.Count - 1].ylAU47Jk7 = y;
-            this.multiPointsList[this.multiPointsList.Count - 1].nf = multiID;
-            this.multiPointsList[this.multiPointsList.Count - 1].YuRIBy9wa = colorId;
-            this.multiPointsList[this.multiPointsList.Count - 1].DiOZMApeR = id;
+            this.multiPointsList[this.multiPointsList.Count - 1].AnchorX = x;
+            this.multiPointsList[this.multiPointsList.Count - 1].AnchorY = y;
+            this.multiPointsList[this.multiPointsList.Count - 1].GroupId = multiID;
+            this.multiPointsList[this.multiPointsList.Count - 1].ColorId = colorId;
+            this.multiPointsList[this.multiPointsList.Count - 1].Id = id;
             return this.multiPointsList[this.multiPointsList.Count - 1];
         }
 
@@ -294,8 +294,8 @@ namespace PictureGrid
 
                 if (Interactive)
                 {
-                    // Three passes fix the stacking: all cells, then hovered ones (YnQJs9btu) on
-                    // top, then selected ones (w8fsre4eu) last, so the selection is never covered
+                    // Three passes fix the stacking: all cells, then hovered ones (IsHovered) on
+                    // top, then selected ones (IsSelected) last, so the selection is never covered
                     // by a hover.
                     foreach (PictureCell M in multiPointsList)
                     {
@@ -305,14 +305,14 @@ namespace PictureGrid
                     }
                     foreach (PictureCell M in multiPointsList)
                     {
-                        if (M.YnQJs9btu())
+                        if (M.IsHovered())
                         {
                             DrawCell(M);
                         }
                     }
                     foreach (PictureCell M in multiPointsList)
                     {
-                        if (M.w8fsre4eu())
+                        if (M.IsSelected())
                         {
                             DrawCell(M);
                         }
@@ -413,7 +413,7 @@ namespace PictureGrid
             // above.
             foreach (PictureCell M in multiPointsList)
             {
-                M.umsVsepTj(mapa, multiBit, overlay);
+                M.SetBitmaps(mapa, multiBit, overlay);
             }
         }
 
@@ -423,7 +423,7 @@ namespace PictureGrid
             {
                 // The id is narrowed to Int16, so an id outside -32768..32767 throws an
                 // OverflowException here.
-                if (System.Convert.ToInt16(M.DiOZMApeR) == multiID)
+                if (System.Convert.ToInt16(M.Id) == multiID)
                 {
                     DrawCell(M);
                 }
@@ -434,7 +434,7 @@ namespace PictureGrid
         {
             using (Graphics g = this.CreateGraphics())
             {
-                cell.UHpq26DMC(g);
+                cell.Render(g);
             }
         }
 
@@ -446,20 +446,20 @@ namespace PictureGrid
         {
             foreach (PictureCell MP in multiPointsList)
             {
-                if (MP.w8fsre4eu())
+                if (MP.IsSelected())
                 {
-                    MP.I6NPU4fti(false);
+                    MP.SetSelected(false);
                     DrawCell(MP);
                 }
             }
 
             foreach (PictureCell MP in multiPointsList)
             {
-                if (MP.DiOZMApeR == multiID)
+                if (MP.Id == multiID)
                 {
-                    MP.I6NPU4fti(true);
+                    MP.SetSelected(true);
                     // A freshly selected cell loses its hover state so it is drawn as selected.
-                    MP.EQ0HvlbNm(false);
+                    MP.SetHovered(false);
                     DrawCell(MP);
                 }
             }
@@ -474,16 +474,16 @@ namespace PictureGrid
         {
             foreach (PictureCell MP in multiPointsList)
             {
-                if (MP.YnQJs9btu())
+                if (MP.IsHovered())
                 {
-                    MP.EQ0HvlbNm(false);
+                    MP.SetHovered(false);
                 }
                 DrawCell(MP);
             }
 
             foreach (PictureCell MP in multiPointsList)
             {
-                if (MP.w8fsre4eu())
+                if (MP.IsSelected())
                 {
                     DrawCell(MP);
                 }
@@ -491,9 +491,9 @@ namespace PictureGrid
 
             foreach (PictureCell MP in multiPointsList)
             {
-                if (MP.DiOZMApeR == multiID)
+                if (MP.Id == multiID)
                 {
-                    MP.EQ0HvlbNm(true);
+                    MP.SetHovered(true);
                     DrawCell(MP);
                 }
             }
@@ -530,44 +530,44 @@ namespace PictureGrid
             {
                 foreach (PictureCell M in multiPointsList)
                 {
-                    if (M.eQ2iAFS7R(e.X, e.Y))
+                    if (M.Contains(e.X, e.Y))
                     {
-                        if (M.DiOZMApeR != this.lastPressedMulti)
+                        if (M.Id != this.lastPressedMulti)
                         {
                             foreach (PictureCell MP in multiPointsList)
                             {
-                                if (MP.w8fsre4eu())
+                                if (MP.IsSelected())
                                 {
-                                    MP.I6NPU4fti(false);
+                                    MP.SetSelected(false);
                                     DrawCell(MP);
                                 }
                             }
 
                             foreach (PictureCell MP in multiPointsList)
                             {
-                                if (MP.DiOZMApeR == M.DiOZMApeR)
+                                if (MP.Id == M.Id)
                                 {
-                                    MP.I6NPU4fti(true);
-                                    MP.EQ0HvlbNm(false);
+                                    MP.SetSelected(true);
+                                    MP.SetHovered(false);
                                     DrawCell(MP);
                                 }
                             }
-                            this.lastPressedMulti = M.DiOZMApeR;
+                            this.lastPressedMulti = M.Id;
                         }
                         else
                         {
                             foreach (PictureCell MP in multiPointsList)
                             {
-                                if (MP.w8fsre4eu())
+                                if (MP.IsSelected())
                                 {
-                                    MP.EQ0HvlbNm(false);
+                                    MP.SetHovered(false);
                                     DrawCell(MP);
                                 }
                             }
                         }
                         if (SelectionChanged != null)
                         {
-                            SelectionChanged(M.DiOZMApeR);
+                            SelectionChanged(M.Id);
                         }
                         break;
                     }
@@ -587,22 +587,22 @@ namespace PictureGrid
             {
                 foreach (PictureCell M in multiPointsList)
                 {
-                    if (M.eQ2iAFS7R(e.X, e.Y))
+                    if (M.Contains(e.X, e.Y))
                     {
                         wasOver = true;
-                        if (M.DiOZMApeR != this.lastOverMulti)
+                        if (M.Id != this.lastOverMulti)
                         {
                             foreach (PictureCell MP in multiPointsList)
                             {
-                                if (MP.YnQJs9btu())
+                                if (MP.IsHovered())
                                 {
-                                    MP.EQ0HvlbNm(false);
+                                    MP.SetHovered(false);
                                 }
                                 DrawCell(MP);
                             }
                             foreach (PictureCell MP in multiPointsList)
                             {
-                                if (MP.w8fsre4eu())
+                                if (MP.IsSelected())
                                 {
                                     DrawCell(MP);
                                 }
@@ -610,13 +610,13 @@ namespace PictureGrid
 
                             foreach (PictureCell MP in multiPointsList)
                             {
-                                if (MP.DiOZMApeR == M.DiOZMApeR)
+                                if (MP.Id == M.Id)
                                 {
-                                    MP.EQ0HvlbNm(true);
+                                    MP.SetHovered(true);
                                     DrawCell(MP);
                                 }
                             }
-                            this.lastOverMulti = M.DiOZMApeR;
+                            this.lastOverMulti = M.Id;
                         }
                         break;
                     }
@@ -629,12 +629,12 @@ namespace PictureGrid
                     {
                         foreach (PictureCell MP in multiPointsList)
                         {
-                            MP.EQ0HvlbNm(false);
+                            MP.SetHovered(false);
                             DrawCell(MP);
                         }
                         foreach (PictureCell MP in multiPointsList)
                         {
-                            if (MP.w8fsre4eu())
+                            if (MP.IsSelected())
                             {
                                 DrawCell(MP);
                             }
@@ -652,12 +652,12 @@ namespace PictureGrid
         {
             foreach (PictureCell MP in multiPointsList)
             {
-                MP.EQ0HvlbNm(false);
+                MP.SetHovered(false);
                 DrawCell(MP);
             }
             foreach (PictureCell MP in multiPointsList)
             {
-                if (MP.w8fsre4eu())
+                if (MP.IsSelected())
                 {
                     DrawCell(MP);
                 }

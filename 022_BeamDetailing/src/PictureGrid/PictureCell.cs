@@ -7,10 +7,7 @@ namespace PictureGrid
     /// One clickable region of a MultiPictureBox. The region is the set of pixels of the mask
     /// bitmap whose color equals the cell's color id (an ARGB value); the cell shows the base
     /// picture there, the pressed picture when it is selected, and an even mix of both when the
-    /// mouse is over it. The obfuscated names are the ones MultiPictureBox uses:
-    /// h9fW2QIXO/ylAU47Jk7 (anchor point), nf (group id), YuRIBy9wa (color id), DiOZMApeR (cell
-    /// id), EQ0HvlbNm/YnQJs9btu (set/get hovered), I6NPU4fti/w8fsre4eu (set/get selected),
-    /// eQ2iAFS7R (hit test), UHpq26DMC (Render) and umsVsepTj (rebind the bitmaps).
+    /// mouse is over it.
     /// </summary>
     internal class PictureCell
     {
@@ -21,18 +18,18 @@ namespace PictureGrid
         private bool selected;
         private List<Point> region;
 
-        public int h9fW2QIXO;
-        public int ylAU47Jk7;
-        public int nf;
-        public int YuRIBy9wa;
-        public int DiOZMApeR;
+        public int AnchorX;
+        public int AnchorY;
+        public int GroupId;
+        public int ColorId;
+        public int Id;
 
         public PictureCell(Bitmap pressed, Bitmap basePicture, Bitmap mask)
         {
-            umsVsepTj(pressed, basePicture, mask);
+            SetBitmaps(pressed, basePicture, mask);
         }
 
-        public void umsVsepTj(Bitmap pressed, Bitmap basePicture, Bitmap mask)
+        public void SetBitmaps(Bitmap pressed, Bitmap basePicture, Bitmap mask)
         {
             this.pressed = pressed;
             this.basePicture = basePicture;
@@ -40,22 +37,22 @@ namespace PictureGrid
             region = null;
         }
 
-        public void EQ0HvlbNm(bool value)
+        public void SetHovered(bool value)
         {
             hovered = value;
         }
 
-        public bool YnQJs9btu()
+        public bool IsHovered()
         {
             return hovered;
         }
 
-        public void I6NPU4fti(bool value)
+        public void SetSelected(bool value)
         {
             selected = value;
         }
 
-        public bool w8fsre4eu()
+        public bool IsSelected()
         {
             return selected;
         }
@@ -63,16 +60,11 @@ namespace PictureGrid
         /// <summary>
         /// True when the point lies on the cell's region of the mask.
         /// </summary>
-        public bool eQ2iAFS7R(int x, int y)
+        public bool Contains(int x, int y)
         {
             if (mask == null || x < 0 || y < 0 || x >= mask.Width || y >= mask.Height)
                 return false;
-            return mask.GetPixel(x, y).ToArgb() == YuRIBy9wa;
-        }
-
-        public void UHpq26DMC(Graphics graphics)
-        {
-            Render(graphics);
+            return mask.GetPixel(x, y).ToArgb() == ColorId;
         }
 
         public void Render(Graphics graphics)
@@ -106,7 +98,7 @@ namespace PictureGrid
             {
                 for (int x = 0; x < mask.Width; x++)
                 {
-                    if (mask.GetPixel(x, y).ToArgb() == YuRIBy9wa)
+                    if (mask.GetPixel(x, y).ToArgb() == ColorId)
                         region.Add(new Point(x, y));
                 }
             }

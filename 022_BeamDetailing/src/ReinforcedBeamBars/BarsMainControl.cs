@@ -587,31 +587,31 @@ namespace ReinforcedBeamBars
 			binder = new ParameterBinder(obj, 9, obj.ThisApplication.Context2.Product.Type);
 			BeamDesignData.SectionData kPage = designData.Shear;
 			sectionCount = kPage.Count;
-			binder.UoYhPEtV5(0, edBottomFi);
-			binder.UoYhPEtV5(1, edBottomL);
-			binder.UoYhPEtV5(2, edTopFi);
-			binder.UoYhPEtV5(3, edTopL);
-			binder.UoYhPEtV5(4, edTopLa);
-			binder.UoYhPEtV5(5, edTopLb);
-			binder.UoYhPEtV5(6, edBottomLa);
-			binder.UoYhPEtV5(7, edBottomLb);
-			binder.UoYhPEtV5(8, edSupLen);
-			binder.gsUE9OLJM(4, true, kPage.TopMaxOffset());
-			binder.gsUE9OLJM(5, true, kPage.BottomMaxOffset());
-			binder.FyUy9rSRq(4, true, kPage.MinimumClearance());
-			binder.FyUy9rSRq(5, true, kPage.ExtraClearance());
-			binder.gsUE9OLJM(6, true, kPage.ClearWebDepth());
-			binder.gsUE9OLJM(7, true, kPage.NetWebDepth());
-			binder.FyUy9rSRq(6, true, kPage.MinimumClearance());
-			binder.FyUy9rSRq(7, true, kPage.ExtraClearance());
-			binder.FyUy9rSRq(8, true, 0.0);
-			binder.jh(1, designData.SpanGeometry.GeomLength - 2.0 * designData.Concrete.MiddleSpacing);
-			binder.jh(3, designData.SpanGeometry.GeomLength - 2.0 * designData.Concrete.MiddleSpacing);
-			binder.jh(4, kPage.TopStartOffset);
-			binder.jh(5, kPage.Depth);
-			binder.jh(6, kPage.BottomStartOffset);
-			binder.jh(7, kPage.BottomEndOffset);
-			binder.jh(8, kPage.SpacingOffset);
+			binder.Bind(0, edBottomFi);
+			binder.Bind(1, edBottomL);
+			binder.Bind(2, edTopFi);
+			binder.Bind(3, edTopL);
+			binder.Bind(4, edTopLa);
+			binder.Bind(5, edTopLb);
+			binder.Bind(6, edBottomLa);
+			binder.Bind(7, edBottomLb);
+			binder.Bind(8, edSupLen);
+			binder.SetMaxValue(4, true, kPage.TopMaxOffset());
+			binder.SetMaxValue(5, true, kPage.BottomMaxOffset());
+			binder.SetMinValue(4, true, kPage.MinimumClearance());
+			binder.SetMinValue(5, true, kPage.ExtraClearance());
+			binder.SetMaxValue(6, true, kPage.ClearWebDepth());
+			binder.SetMaxValue(7, true, kPage.NetWebDepth());
+			binder.SetMinValue(6, true, kPage.MinimumClearance());
+			binder.SetMinValue(7, true, kPage.ExtraClearance());
+			binder.SetMinValue(8, true, 0.0);
+			binder.SetValue(1, designData.SpanGeometry.GeomLength - 2.0 * designData.Concrete.MiddleSpacing);
+			binder.SetValue(3, designData.SpanGeometry.GeomLength - 2.0 * designData.Concrete.MiddleSpacing);
+			binder.SetValue(4, kPage.TopStartOffset);
+			binder.SetValue(5, kPage.Depth);
+			binder.SetValue(6, kPage.BottomStartOffset);
+			binder.SetValue(7, kPage.BottomEndOffset);
+			binder.SetValue(8, kPage.SpacingOffset);
 			chkDivision.Checked = kPage.HasStirrups;
 			FillControls();
 			SetPictures();
@@ -656,8 +656,8 @@ namespace ReinforcedBeamBars
 			// label colours could be left stale. Since isLoaded is still false here, no layout
 			// refresh happens.
 			chkDivision_CheckedChanged(this, new EventArgs());
-			binder.mLsApq1jWy += Binder_CellValueChanged;
-			binder.M8nASJCXSP += Binder_CellEdited;
+			binder.CellValueChanged += Binder_CellValueChanged;
+			binder.CellEdited += Binder_CellEdited;
 			isLoaded = true;
 		}
 
@@ -676,8 +676,8 @@ namespace ReinforcedBeamBars
 				kPage.Level = GetTopHookIndex();
 				kPage.Name = bottomHook.pddVWRpbL();
 				kPage.Material = bottomBar.GetKey();
-				kPage.TopBarSize = bottomMaterial.er().nm();
-				kPage.BottomBarSize = topMaterial.er().nm();
+				kPage.TopBarSize = bottomMaterial.er().GetName();
+				kPage.BottomBarSize = topMaterial.er().GetName();
 				kPage.BottomMaterial = topBar.GetKey();
 				kPage.Label = topHook.pddVWRpbL();
 				// This mirrors the reads in LoadFromDesignData. Keep the two in step, or a save
@@ -691,12 +691,12 @@ namespace ReinforcedBeamBars
 				kPage.Count = sectionCount;
 				kPage.Index = (int)numericUpDown1.Value;
 				kPage.Order = (int)numericUpDown2.Value;
-				kPage.TopStartOffset = binder.dgNLP0hq5(4);
-				kPage.Depth = binder.dgNLP0hq5(5);
+				kPage.TopStartOffset = binder.GetValue(4);
+				kPage.Depth = binder.GetValue(5);
 				kPage.HasStirrups = chkDivision.Checked;
-				kPage.BottomStartOffset = binder.dgNLP0hq5(6);
-				kPage.BottomEndOffset = binder.dgNLP0hq5(7);
-				kPage.SpacingOffset = binder.dgNLP0hq5(8);
+				kPage.BottomStartOffset = binder.GetValue(6);
+				kPage.BottomEndOffset = binder.GetValue(7);
+				kPage.SpacingOffset = binder.GetValue(8);
 			}
 		}
 
@@ -805,38 +805,38 @@ namespace ReinforcedBeamBars
 			{
 				num2 = 0.0;
 			}
-			binder.jh(1, num);
-			binder.jh(3, num);
+			binder.SetValue(1, num);
+			binder.SetValue(3, num);
 			// The end-length limits apply only at a separated support: slots 4 and 6 at the first
 			// support, 5 and 7 at the last. The current value is lowered before the maximum is
 			// set, so it never sits above the new limit.
 			if (designData.IsSupportSeparated(0))
 			{
-				if (binder.dgNLP0hq5(4) > num2)
+				if (binder.GetValue(4) > num2)
 				{
-					binder.jh(4, num2);
+					binder.SetValue(4, num2);
 				}
-				binder.gsUE9OLJM(4, true, num2);
-				if (binder.dgNLP0hq5(6) > num2)
+				binder.SetMaxValue(4, true, num2);
+				if (binder.GetValue(6) > num2)
 				{
-					binder.jh(6, num2);
+					binder.SetValue(6, num2);
 				}
-				binder.gsUE9OLJM(6, true, num2);
+				binder.SetMaxValue(6, true, num2);
 			}
 			if (designData.IsSupportSeparated(designData.SpanGeometry.GeomNumberSupp - 1))
 			{
-				if (binder.dgNLP0hq5(5) > num2)
+				if (binder.GetValue(5) > num2)
 				{
-					binder.jh(5, num2);
+					binder.SetValue(5, num2);
 				}
-				binder.gsUE9OLJM(5, true, num2);
-				if (binder.dgNLP0hq5(7) > num2)
+				binder.SetMaxValue(5, true, num2);
+				if (binder.GetValue(7) > num2)
 				{
-					binder.jh(7, num2);
+					binder.SetValue(7, num2);
 				}
-				binder.gsUE9OLJM(7, true, num2);
+				binder.SetMaxValue(7, true, num2);
 			}
-			binder.gsUE9OLJM(8, true, designData.Shear.MinSpanLength());
+			binder.SetMaxValue(8, true, designData.Shear.MinSpanLength());
 		}
 
 		public bool IsDataLoaded()
@@ -861,7 +861,7 @@ namespace ReinforcedBeamBars
 		{
 			if (binder != null)
 			{
-				return binder.dgNLP0hq5(4);
+				return binder.GetValue(4);
 			}
 			return 0.0;
 		}
@@ -870,7 +870,7 @@ namespace ReinforcedBeamBars
 		{
 			if (binder != null)
 			{
-				return binder.dgNLP0hq5(5);
+				return binder.GetValue(5);
 			}
 			return 0.0;
 		}
@@ -879,7 +879,7 @@ namespace ReinforcedBeamBars
 		{
 			if (binder != null)
 			{
-				return binder.dgNLP0hq5(6);
+				return binder.GetValue(6);
 			}
 			return 0.0;
 		}
@@ -888,7 +888,7 @@ namespace ReinforcedBeamBars
 		{
 			if (binder != null)
 			{
-				return binder.dgNLP0hq5(7);
+				return binder.GetValue(7);
 			}
 			return 0.0;
 		}
@@ -897,7 +897,7 @@ namespace ReinforcedBeamBars
 		{
 			if (binder != null)
 			{
-				return binder.dgNLP0hq5(8);
+				return binder.GetValue(8);
 			}
 			return 0.0;
 		}
@@ -960,7 +960,7 @@ namespace ReinforcedBeamBars
 					num = barItem.GetDiameter();
 					materialCombo.FillMaterials(barItem.GetMaterials());
 				}
-				binder.jh(index, num);
+				binder.SetValue(index, num);
 				if (material != null && materialCombo.Items.Count > 0)
 				{
 					materialCombo.SelectItem(material);

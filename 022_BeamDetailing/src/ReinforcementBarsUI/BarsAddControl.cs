@@ -1042,16 +1042,16 @@ namespace ReinforcementBarsUI
             // The slot numbers here are the ids that m_EditBoxList_TextChanged,
             // m_EditBoxList_FocusLost and UpdateSpanParameters switch on. Renumbering must change
             // all of them together.
-            m_EditBoxList.UoYhPEtV5(0, edLl1);
-            m_EditBoxList.UoYhPEtV5(1, edLr1);
-            m_EditBoxList.UoYhPEtV5(2, edLr2);
-            m_EditBoxList.UoYhPEtV5(3, edLl3);
-            m_EditBoxList.UoYhPEtV5(4, edLr3);
-            m_EditBoxList.UoYhPEtV5(5, edSpanLen);
-            m_EditBoxList.UoYhPEtV5(6, edDiam1);
-            m_EditBoxList.UoYhPEtV5(7, edDiam2);
-            m_EditBoxList.UoYhPEtV5(8, edDiam3);
-            m_EditBoxList.UoYhPEtV5(9, edLl2);
+            m_EditBoxList.Bind(0, edLl1);
+            m_EditBoxList.Bind(1, edLr1);
+            m_EditBoxList.Bind(2, edLr2);
+            m_EditBoxList.Bind(3, edLl3);
+            m_EditBoxList.Bind(4, edLr3);
+            m_EditBoxList.Bind(5, edSpanLen);
+            m_EditBoxList.Bind(6, edDiam1);
+            m_EditBoxList.Bind(7, edDiam2);
+            m_EditBoxList.Bind(8, edDiam3);
+            m_EditBoxList.Bind(9, edLl2);
 
             DimAndImageLoad();
             // UpdateParameters clamps m_nLevel to at least 1 before the next lines index with
@@ -1066,8 +1066,8 @@ namespace ReinforcementBarsUI
             ParemetersEnabledUpdate(groupBox2.Controls, chkMiddleBar.Checked);
             ParemetersEnabledUpdate(groupBox3.Controls, chkRightBar.Checked);
 
-            m_EditBoxList.mLsApq1jWy += new ParameterBinder.CellValueChangedHandler(m_EditBoxList_TextChanged);
-            m_EditBoxList.M8nASJCXSP += new ParameterBinder.CellEditedHandler(m_EditBoxList_FocusLost);
+            m_EditBoxList.CellValueChanged += new ParameterBinder.CellValueChangedHandler(m_EditBoxList_TextChanged);
+            m_EditBoxList.CellEdited += new ParameterBinder.CellEditedHandler(m_EditBoxList_FocusLost);
 
             m_bLoad = true;
         }
@@ -1094,9 +1094,9 @@ namespace ReinforcementBarsUI
                     steelConfig.SideBarKeys[j] = steelConfig.SideBarSets[j].GetKey();
                     steelConfig.BottomBarKeys[j] = steelConfig.BottomBarSets[j].GetKey();
 
-                    steelConfig.SpanBarSpecs[j] = steelConfig.SpanStirrupSets[j].er().nm();
-                    steelConfig.SideBarSpecs[j] = steelConfig.SideStirrupSets[j].er().nm();
-                    steelConfig.BottomBarSpecs[j] = steelConfig.BottomStirrupSets[j].er().nm();
+                    steelConfig.SpanBarSpecs[j] = steelConfig.SpanStirrupSets[j].er().GetName();
+                    steelConfig.SideBarSpecs[j] = steelConfig.SideStirrupSets[j].er().GetName();
+                    steelConfig.BottomBarSpecs[j] = steelConfig.BottomStirrupSets[j].er().GetName();
                 }
             }
         }
@@ -1835,7 +1835,7 @@ namespace ReinforcementBarsUI
                     cbMaterial.FillMaterials(rOItem0.GetMaterials());
                 }
 
-                m_EditBoxList.jh(nLvl, nTempDim);
+                m_EditBoxList.SetValue(nLvl, nTempDim);
 
                 if (sMaterial != null && cbMaterial.Items.Count > 0)
                 {
@@ -1894,7 +1894,7 @@ namespace ReinforcementBarsUI
         }
 
         /// <summary>
-        /// Stores an edited offset into the current span. iID is the slot passed to UoYhPEtV5 in
+        /// Stores an edited offset into the current span. iID is the slot passed to Bind in
         /// LoadModel: 0 edLl1, 1 edLr1, 2 edLr2, 3 edLl3, 4 edLr3, 9 edLl2. The slots for the span
         /// length and the diameters (5 to 8) store nothing. m_bMaterialLoad records that a stored
         /// value changed, so the following focus-lost event knows whether to redraw.
@@ -1910,7 +1910,7 @@ namespace ReinforcementBarsUI
                 switch (iID)
                 {
                     case 0:
-                        steelConfig.SpanLeftCover[nIndex] = m_EditBoxList.dgNLP0hq5(iID);
+                        steelConfig.SpanLeftCover[nIndex] = m_EditBoxList.GetValue(iID);
                         BarListUpdate(nIndex);
                         m_bMaterialLoad = true;
                         // The right group of the previous span and the left group of this span sit
@@ -1919,26 +1919,26 @@ namespace ReinforcementBarsUI
                         // support would drift apart.
                         break;
                     case 1:
-                        steelConfig.SpanRightCover[nIndex] = m_EditBoxList.dgNLP0hq5(iID);
+                        steelConfig.SpanRightCover[nIndex] = m_EditBoxList.GetValue(iID);
                         BarListUpdate(nIndex);
                         m_bMaterialLoad = true;
                         break;
                     case 2:
-                        steelConfig.SideRightCover[nIndex] = m_EditBoxList.dgNLP0hq5(iID);
+                        steelConfig.SideRightCover[nIndex] = m_EditBoxList.GetValue(iID);
                         m_bMaterialLoad = true;
                         break;
                     case 3:
-                        steelConfig.BottomLeftCover[nIndex] = m_EditBoxList.dgNLP0hq5(iID);
+                        steelConfig.BottomLeftCover[nIndex] = m_EditBoxList.GetValue(iID);
                         UpdateSelectedByPosition(nIndex);
                         m_bMaterialLoad = true;
                         break;
                     case 4:
-                        steelConfig.BottomRightCover[nIndex] = m_EditBoxList.dgNLP0hq5(iID);
+                        steelConfig.BottomRightCover[nIndex] = m_EditBoxList.GetValue(iID);
                         UpdateSelectedByPosition(nIndex);
                         m_bMaterialLoad = true;
                         break;
                     case 9:
-                        steelConfig.SideLeftCover[nIndex] = m_EditBoxList.dgNLP0hq5(iID);
+                        steelConfig.SideLeftCover[nIndex] = m_EditBoxList.GetValue(iID);
                         m_bMaterialLoad = true;
                         break;
                     default:
@@ -2246,43 +2246,43 @@ namespace ReinforcementBarsUI
                 // A limit is passed on for a slot only when the computed pair is in order (first
                 // value below second). Otherwise that edit box keeps its previous limit.
                 if (nDistSup < nDistInf)
-                    m_EditBoxList.FyUy9rSRq(0, true, nDistSup);
+                    m_EditBoxList.SetMinValue(0, true, nDistSup);
                 nDistSup = steelConfig.GetMaximalPocketOffsetRight(nIndex, nDefMinDist);
                 nDistInf = steelConfig.GetMaximalPocketOffsetLeft(nIndex, nDefMinDist, defConfig.GetMainBarItem());
                 if (nDistSup < nDistInf)
                 {
-                    m_EditBoxList.FyUy9rSRq(1, true, nDistSup);
-                    m_EditBoxList.gsUE9OLJM(1, true, nDistInf);
+                    m_EditBoxList.SetMinValue(1, true, nDistSup);
+                    m_EditBoxList.SetMaxValue(1, true, nDistInf);
                 }
                 nDistSup = steelConfig.Get_minMaxOffsetSupportPlateSup1(nIndex, nDefMinDist);
                 nDistInf = steelConfig.Get_xMinimalLengthLeft(nIndex, nDefMinDist);
                 if (nDistSup < nDistInf)
-                    m_EditBoxList.FyUy9rSRq(9, true, nDistSup);
+                    m_EditBoxList.SetMinValue(9, true, nDistSup);
                 nDistSup = steelConfig.GetMinOffsetSupportPlateSup2(nIndex, nDefMinDist);
                 nDistInf = steelConfig.Get_xLengthRight(nIndex, nDefMinDist);
                 if (nDistSup < nDistInf)
-                    m_EditBoxList.FyUy9rSRq(2, true, nDistSup);
+                    m_EditBoxList.SetMinValue(2, true, nDistSup);
                 nDistSup = steelConfig.GetMaxOffsetPlateSup1(nIndex, nDefMinDist);
                 nDistInf = steelConfig.Get_xLengthSpan(nIndex, nDefMinDist);
                 if (nDistSup < nDistInf)
-                    m_EditBoxList.FyUy9rSRq(3, true, nDistSup);
+                    m_EditBoxList.SetMinValue(3, true, nDistSup);
                 nDistSup = steelConfig.GetMaxOffsetPocketSup2(nIndex, nDefMinDist);
                 nDistInf = steelConfig.Get_xMinimalLengthRight(nIndex, nDefMinDist, defConfig.GetMainBarItem());
                 if (nDistSup < nDistInf)
                 {
-                    m_EditBoxList.FyUy9rSRq(4, true, nDistSup);
-                    m_EditBoxList.gsUE9OLJM(4, true, nDistInf);
+                    m_EditBoxList.SetMinValue(4, true, nDistSup);
+                    m_EditBoxList.SetMaxValue(4, true, nDistInf);
                 }
 
-                m_EditBoxList.jh(0, steelConfig.SpanLeftCover[nIndex]);
-                m_EditBoxList.jh(1, steelConfig.SpanRightCover[nIndex]);
-                m_EditBoxList.jh(2, steelConfig.SideRightCover[nIndex]);
-                m_EditBoxList.jh(3, steelConfig.BottomLeftCover[nIndex]);
-                m_EditBoxList.jh(4, steelConfig.BottomRightCover[nIndex]);
+                m_EditBoxList.SetValue(0, steelConfig.SpanLeftCover[nIndex]);
+                m_EditBoxList.SetValue(1, steelConfig.SpanRightCover[nIndex]);
+                m_EditBoxList.SetValue(2, steelConfig.SideRightCover[nIndex]);
+                m_EditBoxList.SetValue(3, steelConfig.BottomLeftCover[nIndex]);
+                m_EditBoxList.SetValue(4, steelConfig.BottomRightCover[nIndex]);
                 // Slot 5, the span length, shows a value from the geometry rather than from the
                 // span arrays. It is read-only; UpdateParameters disables it.
-                m_EditBoxList.jh(5, m_ConfML.GetSpanSupportValue(nIndex));
-                m_EditBoxList.jh(9, steelConfig.SideLeftCover[nIndex]);
+                m_EditBoxList.SetValue(5, m_ConfML.GetSpanSupportValue(nIndex));
+                m_EditBoxList.SetValue(9, steelConfig.SideLeftCover[nIndex]);
 
                 UpdateBarSelection(1);
                 UpdateBarSelection(2);

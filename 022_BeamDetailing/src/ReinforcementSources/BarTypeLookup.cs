@@ -15,10 +15,6 @@ namespace ReinforcementSources
     /// of the bar diameter) and a hook item per hook type after the empty "none" entry (its
     /// angle, and its straight length in bar diameters as stored with the bar types). Lists are
     /// read once and kept until ClearAll.
-    /// The obfuscated names are the ones the handlers use: U1pzKAEow/JREAA8N1x3 (the host
-    /// types), Mrx0ouiYY/LZwvkyNhs (the bar and hook items), jbspHMLw5 (bar diameter),
-    /// mjGxX9gfX (bar key), ispStMuOT (hook angle in radians), FyUy9rSRq and wh (hook length for
-    /// a host bar type and for a bar item).
     /// </summary>
     internal partial class BarTypeLookup : ProgramSources.ProgramSource, SourceAdapters.IOperationGuard
     {
@@ -94,24 +90,9 @@ namespace ReinforcementSources
             return hookTypes.AsReadOnly();
         }
 
-        public ReadOnlyCollection<RebarBarType> U1pzKAEow()
-        {
-            return GetRebarBarTypes();
-        }
-
-        public ReadOnlyCollection<RebarHookType> JREAA8N1x3()
-        {
-            return GetRebarHookTypes();
-        }
-
         public double GetBarDiameter(RebarBarType barType)
         {
             return barType == null ? 0.0 : barType.BarDiameter * MetresPerFoot;
-        }
-
-        public double jbspHMLw5(RebarBarType barType)
-        {
-            return GetBarDiameter(barType);
         }
 
         /// <summary>
@@ -122,28 +103,18 @@ namespace ReinforcementSources
             return barType == null ? "" : barType.Name;
         }
 
-        public string mjGxX9gfX(RebarBarType barType)
-        {
-            return GetBarKey(barType);
-        }
-
         /// <summary>
         /// The bend angle of a hook type in radians; 0 for no hook.
         /// </summary>
-        public double ispStMuOT(RebarHookType hookType)
-        {
-            return hookType == null ? 0.0 : hookType.HookAngle;
-        }
-
         public double GetHookAngle(RebarHookType hookType)
         {
-            return ispStMuOT(hookType);
+            return hookType == null ? 0.0 : hookType.HookAngle;
         }
 
         /// <summary>
         /// The straight length of the hook on a bar of this type, as stored with the bar type.
         /// </summary>
-        public double FyUy9rSRq(RebarBarType barType, RebarHookType hookType)
+        public double GetHookLengthOnBarType(RebarBarType barType, RebarHookType hookType)
         {
             if (barType == null || hookType == null)
                 return 0.0;
@@ -154,7 +125,7 @@ namespace ReinforcementSources
         /// The straight length of the hook on a bar of this size: the hook's length in bar
         /// diameters times the bar diameter.
         /// </summary>
-        public double wh(BarItem bar, HookItem hook)
+        public double GetHookLengthOnBar(BarItem bar, HookItem hook)
         {
             if (bar == null || hook == null)
                 return 0.0;
@@ -179,11 +150,6 @@ namespace ReinforcementSources
         }
 
         public double GetHookLength(RebarHookType hookType)
-        {
-            return GetHookLengthFactor(hookType);
-        }
-
-        public double jX05R5X9y(RebarHookType hookType)
         {
             return GetHookLengthFactor(hookType);
         }
@@ -283,11 +249,6 @@ namespace ReinforcementSources
             return GetStoredBars();
         }
 
-        public ReadOnlyCollection<BarItem> Mrx0ouiYY()
-        {
-            return GetStoredBars();
-        }
-
         /// <summary>
         /// The empty "none" hook followed by a hook item per host hook type.
         /// </summary>
@@ -298,17 +259,12 @@ namespace ReinforcementSources
                 hookItems = new List<HookItem>();
                 hookItems.Add(new HookItem(REX.DReinfBeam.Resources.Strings.Texts.ComboNull(), 0.0, 0.0));
                 foreach (RebarHookType hookType in GetRebarHookTypes())
-                    hookItems.Add(new HookItem(hookType.Name, ispStMuOT(hookType), GetHookLengthFactor(hookType)));
+                    hookItems.Add(new HookItem(hookType.Name, GetHookAngle(hookType), GetHookLengthFactor(hookType)));
             }
             return hookItems.AsReadOnly();
         }
 
         public ReadOnlyCollection<HookItem> GetHookItems()
-        {
-            return GetStoredHooks();
-        }
-
-        public ReadOnlyCollection<HookItem> LZwvkyNhs()
         {
             return GetStoredHooks();
         }

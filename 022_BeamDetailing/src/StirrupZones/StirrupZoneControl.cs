@@ -158,20 +158,20 @@ namespace StirrupZones
             this.m_ObjZone = new ParameterBinder((REXExtension)fm, 14, fm.ThisApplication.Context2.Product.Type);
             BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             this.m_iSpan = csc.StartSpan;
-            this.m_ObjZone.UoYhPEtV5(0, this.edDl);
-            this.m_ObjZone.UoYhPEtV5(1, this.edDr);
-            this.m_ObjZone.UoYhPEtV5(2, this.edS1);
-            this.m_ObjZone.UoYhPEtV5(3, this.edL1);
-            this.m_ObjZone.UoYhPEtV5(4, this.edS2);
-            this.m_ObjZone.UoYhPEtV5(5, this.edL2);
-            this.m_ObjZone.UoYhPEtV5(6, this.edS3);
-            this.m_ObjZone.UoYhPEtV5(7, this.edL3);
-            this.m_ObjZone.UoYhPEtV5(8, this.edSl);
-            this.m_ObjZone.UoYhPEtV5(9, this.edAl);
-            this.m_ObjZone.UoYhPEtV5(10, this.edSr);
-            this.m_ObjZone.UoYhPEtV5(11, this.edAr);
-            this.m_ObjZone.UoYhPEtV5(12, this.edSpanLen);
-            this.m_ObjZone.UoYhPEtV5(13, this.edS);
+            this.m_ObjZone.Bind(0, this.edDl);
+            this.m_ObjZone.Bind(1, this.edDr);
+            this.m_ObjZone.Bind(2, this.edS1);
+            this.m_ObjZone.Bind(3, this.edL1);
+            this.m_ObjZone.Bind(4, this.edS2);
+            this.m_ObjZone.Bind(5, this.edL2);
+            this.m_ObjZone.Bind(6, this.edS3);
+            this.m_ObjZone.Bind(7, this.edL3);
+            this.m_ObjZone.Bind(8, this.edSl);
+            this.m_ObjZone.Bind(9, this.edAl);
+            this.m_ObjZone.Bind(10, this.edSr);
+            this.m_ObjZone.Bind(11, this.edAr);
+            this.m_ObjZone.Bind(12, this.edSpanLen);
+            this.m_ObjZone.Bind(13, this.edS);
 
 
             // redStmp is never shown to the user. It serves only to convert spacing text to a base
@@ -181,14 +181,14 @@ namespace StirrupZones
             this.redStmp.UnitSymbol = "";
             // Initial limits for the end-zone boxes in slots 8..11. UpdateZone recomputes them for
             // each span.
-            this.m_ObjZone.gsUE9OLJM(8, true, csc.MaxWidth());
-            this.m_ObjZone.gsUE9OLJM(9, true, csc.NetWidth());
-            this.m_ObjZone.gsUE9OLJM(10, true, csc.MaxHeight());
-            this.m_ObjZone.gsUE9OLJM(11, true, csc.NetHeight());
-            this.m_ObjZone.FyUy9rSRq(8, true, csc.MinWidth());
-            this.m_ObjZone.FyUy9rSRq(9, true, csc.MinStartDepth());
-            this.m_ObjZone.FyUy9rSRq(10, true, csc.MinHeight());
-            this.m_ObjZone.FyUy9rSRq(11, true, csc.MinEndDepth());
+            this.m_ObjZone.SetMaxValue(8, true, csc.MaxWidth());
+            this.m_ObjZone.SetMaxValue(9, true, csc.NetWidth());
+            this.m_ObjZone.SetMaxValue(10, true, csc.MaxHeight());
+            this.m_ObjZone.SetMaxValue(11, true, csc.NetHeight());
+            this.m_ObjZone.SetMinValue(8, true, csc.MinWidth());
+            this.m_ObjZone.SetMinValue(9, true, csc.MinStartDepth());
+            this.m_ObjZone.SetMinValue(10, true, csc.MinHeight());
+            this.m_ObjZone.SetMinValue(11, true, csc.MinEndDepth());
             this.ThisExtension.DFM.SetBaseMinValue(this.redStmp, true, 0.0);
 
             this.FillTypeCombo();
@@ -200,8 +200,8 @@ namespace StirrupZones
             // Subscribed only after the initial values are pushed, so the start-up writes do not
             // reach OnValueChanged. Each call to InitializeLayout attaches these handlers again,
             // so repeated calls add further subscriptions.
-            this.m_ObjZone.mLsApq1jWy += new ParameterBinder.CellValueChangedHandler(this.OnValueChanged);
-            this.m_ObjZone.M8nASJCXSP += new ParameterBinder.CellEditedHandler(this.OnValueEdited);
+            this.m_ObjZone.CellValueChanged += new ParameterBinder.CellValueChangedHandler(this.OnValueChanged);
+            this.m_ObjZone.CellEdited += new ParameterBinder.CellEditedHandler(this.OnValueEdited);
 
             ((BeamReinforcementExtension)this.ThisExtension).GetLayoutHost().RebuildDrawing();
 
@@ -830,7 +830,7 @@ namespace StirrupZones
                         {
                             // Slot 0 is the start-end length. The free length of a custom formula
                             // depends on it, so the formula text is rebuilt to recompute slot 1.
-                            csc.Offsets[ni] = this.m_ObjZone.dgNLP0hq5(index);
+                            csc.Offsets[ni] = this.m_ObjZone.GetValue(index);
                             this.m_bDataModified = true;
                             if (csc.Kinds[ni] == BarKinds.BarKind.UoYhPEtV5)
                             {
@@ -842,7 +842,7 @@ namespace StirrupZones
                     // overwritten with the computed remainder.
                     case 1:
                         {
-                            csc.BottomCoords[ni] = this.m_ObjZone.dgNLP0hq5(index);
+                            csc.BottomCoords[ni] = this.m_ObjZone.GetValue(index);
                             this.m_bDataModified = true;
                             break;
                         }
@@ -853,18 +853,18 @@ namespace StirrupZones
                             // reads it back with the same split.
                             if (this.GetBarKind(ni) == BarKinds.BarKind.xdQAH0pTv)
                             {
-                                csc.PrimaryArea[ni] = this.m_ObjZone.dgNLP0hq5(index);
+                                csc.PrimaryArea[ni] = this.m_ObjZone.GetValue(index);
                             }
                             else
                             {
-                                csc.Ratios[ni] = this.m_ObjZone.dgNLP0hq5(index);
+                                csc.Ratios[ni] = this.m_ObjZone.GetValue(index);
                             }
                             this.m_bDataModified = true;
                             break;
                         }
                     case 3:
                         {
-                            csc.Flanges[ni] = this.m_ObjZone.dgNLP0hq5(index);
+                            csc.Flanges[ni] = this.m_ObjZone.GetValue(index);
                             // Changing the slot 3 value changes the derived depth, so Depths and
                             // its box are refreshed straight away.
                             this.UpdateDepth();
@@ -879,7 +879,7 @@ namespace StirrupZones
                             // would overwrite it.
                             if (this.GetBarKind(ni) != BarKinds.BarKind.xdQAH0pTv)
                             {
-                                csc.PrimaryArea[ni] = this.m_ObjZone.dgNLP0hq5(index);
+                                csc.PrimaryArea[ni] = this.m_ObjZone.GetValue(index);
                                 this.m_bDataModified = true;
                             }
                             break;
@@ -888,20 +888,20 @@ namespace StirrupZones
                         {
                             if (this.GetBarKind(ni) != BarKinds.BarKind.xdQAH0pTv)
                             {
-                                csc.Depths[ni] = this.m_ObjZone.dgNLP0hq5(index);
+                                csc.Depths[ni] = this.m_ObjZone.GetValue(index);
                                 this.m_bDataModified = true;
                             }
                             break;
                         }
                     case 6:
                         {
-                            csc.ExtraArea[ni] = this.m_ObjZone.dgNLP0hq5(index);
+                            csc.ExtraArea[ni] = this.m_ObjZone.GetValue(index);
                             this.m_bDataModified = true;
                             break;
                         }
                     case 7:
                         {
-                            csc.Pitch[ni] = this.m_ObjZone.dgNLP0hq5(index);
+                            csc.Pitch[ni] = this.m_ObjZone.GetValue(index);
                             // Changing the slot 7 value changes the derived depth, so Depths and
                             // its box are refreshed straight away.
                             this.UpdateDepth();
@@ -911,25 +911,25 @@ namespace StirrupZones
                         }
                     case 8:
                         {
-                            csc.MidDepth = this.m_ObjZone.dgNLP0hq5(index);
+                            csc.MidDepth = this.m_ObjZone.GetValue(index);
                             this.m_bDataModified = true;
                             break;
                         }
                     case 9:
                         {
-                            csc.StartDepth = this.m_ObjZone.dgNLP0hq5(index);
+                            csc.StartDepth = this.m_ObjZone.GetValue(index);
                             this.m_bDataModified = true;
                             break;
                         }
                     case 10:
                         {
-                            csc.CoverAdjust = this.m_ObjZone.dgNLP0hq5(index);
+                            csc.CoverAdjust = this.m_ObjZone.GetValue(index);
                             this.m_bDataModified = true;
                             break;
                         }
                     case 11:
                         {
-                            csc.EndDepth = this.m_ObjZone.dgNLP0hq5(index);
+                            csc.EndDepth = this.m_ObjZone.GetValue(index);
                             this.m_bDataModified = true;
                             break;
                         }
@@ -944,12 +944,12 @@ namespace StirrupZones
                             string text;
                             if (this.TryParseSpacingText(out text, out remainder))
                             {
-                                this.m_ObjZone.jh(1, remainder);
+                                this.m_ObjZone.SetValue(1, remainder);
                                 if (remainder >= 0.0)
                                 {
                                     csc.BarNames[ni] = text;
                                     this.edS.BackColor = System.Drawing.Color.LightGreen;
-                                    this.m_ObjZone.jh(1, remainder);
+                                    this.m_ObjZone.SetValue(1, remainder);
                                     csc.BottomCoords[ni] = remainder;
                                 }
                                 else
@@ -960,7 +960,7 @@ namespace StirrupZones
                             else if (csc.Kinds[ni] == BarKinds.BarKind.UoYhPEtV5)
                             {
                                 this.edS.BackColor = System.Drawing.Color.LightCoral;
-                                this.m_ObjZone.jh(1, remainder);
+                                this.m_ObjZone.SetValue(1, remainder);
                                 csc.BottomCoords[ni] = remainder;
                             }
                             this.m_bDataModified = true;
@@ -1032,7 +1032,7 @@ namespace StirrupZones
                                     }
                                     else if (csc.Kinds[ni] == BarKinds.BarKind.UoYhPEtV5)
                                     {
-                                        this.m_ObjZone.jh(1, remainder);
+                                        this.m_ObjZone.SetValue(1, remainder);
                                         csc.BottomCoords[ni] = remainder;
                                     }
                                 }
@@ -1158,11 +1158,11 @@ namespace StirrupZones
                 csc.Depths[ni] = csc.NetSpanValue(ni);
                 if (this.GetBarKind(ni) == BarKinds.BarKind.xdQAH0pTv)
                 {
-                    this.m_ObjZone.jh(3, csc.Depths[ni]);
+                    this.m_ObjZone.SetValue(3, csc.Depths[ni]);
                 }
                 else
                 {
-                    this.m_ObjZone.jh(5, csc.Depths[ni]);
+                    this.m_ObjZone.SetValue(5, csc.Depths[ni]);
                 }
             }
         }
@@ -1196,14 +1196,14 @@ namespace StirrupZones
                     endMin = supportLimit;
                 }
 
-                this.m_ObjZone.FyUy9rSRq(0, true, startMin);
-                this.m_ObjZone.FyUy9rSRq(1, true, endMin);
-                this.m_ObjZone.FyUy9rSRq(2, true, csc.GetMaxSpacing(ni));
-                this.m_ObjZone.FyUy9rSRq(3, true, csc.GetMinAnchorLength(ni));
-                this.m_ObjZone.FyUy9rSRq(4, true, csc.GetMinSpacing(ni));
-                this.m_ObjZone.FyUy9rSRq(5, true, csc.GetMinAnchorLength(ni));
-                this.m_ObjZone.FyUy9rSRq(6, true, csc.GetMinPitch(ni));
-                this.m_ObjZone.FyUy9rSRq(7, true, csc.GetMinOffset(ni));
+                this.m_ObjZone.SetMinValue(0, true, startMin);
+                this.m_ObjZone.SetMinValue(1, true, endMin);
+                this.m_ObjZone.SetMinValue(2, true, csc.GetMaxSpacing(ni));
+                this.m_ObjZone.SetMinValue(3, true, csc.GetMinAnchorLength(ni));
+                this.m_ObjZone.SetMinValue(4, true, csc.GetMinSpacing(ni));
+                this.m_ObjZone.SetMinValue(5, true, csc.GetMinAnchorLength(ni));
+                this.m_ObjZone.SetMinValue(6, true, csc.GetMinPitch(ni));
+                this.m_ObjZone.SetMinValue(7, true, csc.GetMinOffset(ni));
                 // The upper limit is raised to the minimum when needed, so the allowed range is
                 // never inverted.
                 double upper = csc.GetSpanDepth(ni);
@@ -1212,43 +1212,43 @@ namespace StirrupZones
                 {
                     upper = startMin;
                 }
-                this.m_ObjZone.gsUE9OLJM(0, true, upper);
+                this.m_ObjZone.SetMaxValue(0, true, upper);
                 upper = csc.GetSpanWidth(ni);
                 if (upper < endMin)
                 {
                     upper = endMin;
                 }
-                this.m_ObjZone.gsUE9OLJM(1, true, upper);
+                this.m_ObjZone.SetMaxValue(1, true, upper);
 
                 if (this.GetBarKind(ni) == BarKinds.BarKind.xdQAH0pTv)
                 {
                     // For xdQAH0pTv only slots 2 and 3 get limits, because that kind has no second
                     // zone.
-                    this.m_ObjZone.gsUE9OLJM(2, true, csc.GetLeftCover(ni));
-                    this.m_ObjZone.gsUE9OLJM(3, false, csc.GetRightCover(ni));
+                    this.m_ObjZone.SetMaxValue(2, true, csc.GetLeftCover(ni));
+                    this.m_ObjZone.SetMaxValue(3, false, csc.GetRightCover(ni));
                 }
                 else
                 {
-                    this.m_ObjZone.gsUE9OLJM(2, true, csc.GetTopCover(ni));
-                    this.m_ObjZone.gsUE9OLJM(3, true, csc.GetRightCover(ni));
-                    this.m_ObjZone.gsUE9OLJM(4, true, csc.GetLeftCover(ni));
-                    this.m_ObjZone.gsUE9OLJM(5, false, csc.GetRightCover(ni));
-                    this.m_ObjZone.gsUE9OLJM(6, true, csc.GetBottomCover(ni));
-                    this.m_ObjZone.gsUE9OLJM(7, true, csc.GetSideCover(ni));
+                    this.m_ObjZone.SetMaxValue(2, true, csc.GetTopCover(ni));
+                    this.m_ObjZone.SetMaxValue(3, true, csc.GetRightCover(ni));
+                    this.m_ObjZone.SetMaxValue(4, true, csc.GetLeftCover(ni));
+                    this.m_ObjZone.SetMaxValue(5, false, csc.GetRightCover(ni));
+                    this.m_ObjZone.SetMaxValue(6, true, csc.GetBottomCover(ni));
+                    this.m_ObjZone.SetMaxValue(7, true, csc.GetSideCover(ni));
                 }
                 if (this.GetBarKind(ni) == BarKinds.BarKind.xdQAH0pTv)
                 {
-                    this.m_ObjZone.jh(2, csc.PrimaryArea[ni]);
-                    this.m_ObjZone.jh(3, csc.Depths[ni]);
+                    this.m_ObjZone.SetValue(2, csc.PrimaryArea[ni]);
+                    this.m_ObjZone.SetValue(3, csc.Depths[ni]);
                 }
                 else
                 {
-                    this.m_ObjZone.jh(2, csc.Ratios[ni]);
-                    this.m_ObjZone.jh(3, csc.Flanges[ni]);
-                    this.m_ObjZone.jh(4, csc.PrimaryArea[ni]);
-                    this.m_ObjZone.jh(5, csc.Depths[ni]);
-                    this.m_ObjZone.jh(6, csc.ExtraArea[ni]);
-                    this.m_ObjZone.jh(7, csc.Pitch[ni]);
+                    this.m_ObjZone.SetValue(2, csc.Ratios[ni]);
+                    this.m_ObjZone.SetValue(3, csc.Flanges[ni]);
+                    this.m_ObjZone.SetValue(4, csc.PrimaryArea[ni]);
+                    this.m_ObjZone.SetValue(5, csc.Depths[ni]);
+                    this.m_ObjZone.SetValue(6, csc.ExtraArea[ni]);
+                    this.m_ObjZone.SetValue(7, csc.Pitch[ni]);
                 }
                 // Stored lengths below the new minimum are raised to it before being shown, so the
                 // data agrees with the range.
@@ -1260,44 +1260,44 @@ namespace StirrupZones
                 {
                     csc.BottomCoords[ni] = endMin;
                 }
-                this.m_ObjZone.jh(0, csc.Offsets[ni]);
-                this.m_ObjZone.jh(1, csc.BottomCoords[ni]);
-                this.m_ObjZone.jh(12, this.m_gSC.GetSpanSupportValue(ni));
+                this.m_ObjZone.SetValue(0, csc.Offsets[ni]);
+                this.m_ObjZone.SetValue(1, csc.BottomCoords[ni]);
+                this.m_ObjZone.SetValue(12, this.m_gSC.GetSpanSupportValue(ni));
                 // Each end-zone slot first gets an effectively unbounded upper limit, then its
                 // lower limit. The real upper limit is applied only when it is above the lower
                 // one, so an inverted range is never set.
                 double unlimited = 9.999999999999E+11;
                 double lower = csc.MinWidth();
                 upper = csc.MaxWidth();
-                this.m_ObjZone.gsUE9OLJM(8, false, unlimited);
-                this.m_ObjZone.FyUy9rSRq(8, true, lower);
+                this.m_ObjZone.SetMaxValue(8, false, unlimited);
+                this.m_ObjZone.SetMinValue(8, true, lower);
                 if (upper > lower)
                 {
-                    this.m_ObjZone.gsUE9OLJM(8, true, csc.MaxWidth());
+                    this.m_ObjZone.SetMaxValue(8, true, csc.MaxWidth());
                 }
                 lower = startMin;
                 upper = csc.NetWidth();
-                this.m_ObjZone.gsUE9OLJM(9, false, unlimited);
-                this.m_ObjZone.FyUy9rSRq(9, true, lower);
+                this.m_ObjZone.SetMaxValue(9, false, unlimited);
+                this.m_ObjZone.SetMinValue(9, true, lower);
                 if (upper > lower)
                 {
-                    this.m_ObjZone.gsUE9OLJM(9, true, upper);
+                    this.m_ObjZone.SetMaxValue(9, true, upper);
                 }
                 lower = csc.MinHeight();
                 upper = csc.MaxHeight();
-                this.m_ObjZone.gsUE9OLJM(10, false, unlimited);
-                this.m_ObjZone.FyUy9rSRq(10, true, lower);
+                this.m_ObjZone.SetMaxValue(10, false, unlimited);
+                this.m_ObjZone.SetMinValue(10, true, lower);
                 if (upper > lower)
                 {
-                    this.m_ObjZone.gsUE9OLJM(10, true, upper);
+                    this.m_ObjZone.SetMaxValue(10, true, upper);
                 }
                 lower = endMin;
                 upper = csc.NetHeight();
-                this.m_ObjZone.gsUE9OLJM(11, false, unlimited);
-                this.m_ObjZone.FyUy9rSRq(11, true, lower);
+                this.m_ObjZone.SetMaxValue(11, false, unlimited);
+                this.m_ObjZone.SetMinValue(11, true, lower);
                 if (upper > lower)
                 {
-                    this.m_ObjZone.gsUE9OLJM(11, true, upper);
+                    this.m_ObjZone.SetMaxValue(11, true, upper);
                 }
                 // The start checkbox applies only to the first span with a non-zero first support
                 // position. In every other case it is cleared and locked, which raises
@@ -1309,8 +1309,8 @@ namespace StirrupZones
                 }
                 else
                 {
-                    this.m_ObjZone.jh(8, csc.MidDepth);
-                    this.m_ObjZone.jh(9, csc.StartDepth);
+                    this.m_ObjZone.SetValue(8, csc.MidDepth);
+                    this.m_ObjZone.SetValue(9, csc.StartDepth);
                     this.checkBox1.Enabled = true;
                     this.checkBox1.Checked = csc.IsContinuous;
                 }
@@ -1321,8 +1321,8 @@ namespace StirrupZones
                 }
                 else
                 {
-                    this.m_ObjZone.jh(10, csc.CoverAdjust);
-                    this.m_ObjZone.jh(11, csc.EndDepth);
+                    this.m_ObjZone.SetValue(10, csc.CoverAdjust);
+                    this.m_ObjZone.SetValue(11, csc.EndDepth);
                     this.checkBox2.Enabled = true;
                     this.checkBox2.Checked = csc.IsCantilever;
                 }
@@ -1564,7 +1564,7 @@ namespace StirrupZones
                         + extension.GetBeamControl().GetSideBarItem().GetDiameter());
                     remainder -= correction;
                 }
-                this.m_ObjZone.jh(1, remainder);
+                this.m_ObjZone.SetValue(1, remainder);
                 this.m_bParsing = false;
                 return true;
             }
@@ -1593,7 +1593,7 @@ namespace StirrupZones
                         + fm.GetBeamControl().GetSideBarItem().GetDiameter());
                 emptyRemainder -= flangeCorrection;
             }
-            this.m_ObjZone.jh(1, emptyRemainder);
+            this.m_ObjZone.SetValue(1, emptyRemainder);
             this.m_bParsing = false;
             return false;
         }

@@ -145,7 +145,7 @@ namespace App.Host
                             // matching grade is the one kept.
                             bar.SetDiameter(access.GetSteelDiam(steel, diameter) * (isMetric ? 0.001 : 0.0254));
                             var barType = new BarTypes.BarTypeEntry();
-                            barType.cRIhevV2s(access.GetSteel(steel));
+                            barType.SetName(access.GetSteel(steel));
                             var material = new RebarMaterials.MaterialItem(0d, 0d, 0d, barType);
                             bar.AddMaterial(material);
                         }
@@ -903,7 +903,7 @@ namespace App.Host
 
                                     barItem = steelParams.BarRecords[hookData.BarRecordIndex].Bar as BarItems.BarItem;
                                     hook = steelParams.BarRecords[hookData.BarRecordIndex].StartHookItem as RebarHooks.HookItem;
-                                    description.Steel = material.er().nm();
+                                    description.Steel = material.er().GetName();
                                     description.BarSize = barItem.GetKey();
                                     REXFamilyType family = converter.GetFamily(description, EElementType.I_ET_RebarBarType, EMaterial.I_MAT_REINFORCING_STEEL, ECategoryType.I_CT_REBAR);
                                     barType = family as REXFamilyType_RebarBarType;
@@ -977,7 +977,7 @@ namespace App.Host
 
                             barItem = steelParams.BarRecords[placement.BarRecordIndex].Bar as BarItems.BarItem;
                             hook = steelParams.BarRecords[placement.BarRecordIndex].StartHookItem as RebarHooks.HookItem;
-                            description.Steel = material.er().nm();
+                            description.Steel = material.er().GetName();
                             description.BarSize = barItem.GetKey();
                             REXFamilyType family = converter.GetFamily(description, EElementType.I_ET_RebarBarType, EMaterial.I_MAT_REINFORCING_STEEL, ECategoryType.I_CT_REBAR);
                             barType = family as REXFamilyType_RebarBarType;
@@ -1186,11 +1186,11 @@ namespace App.Host
             BarNorms.BarNormResult diameter;
             if (material.LayoutKind == DesignModes.DesignMode.Default2)
             {
-                diameter = CreateBarNormResult(data.Concrete.SpanStirrups.er().nm(), data.Concrete.SpanBarSet, data.Concrete.BottomGroup, data.Concrete.BottomSideGroup, ref database);
+                diameter = CreateBarNormResult(data.Concrete.SpanStirrups.er().GetName(), data.Concrete.SpanBarSet, data.Concrete.BottomGroup, data.Concrete.BottomSideGroup, ref database);
             }
             else
             {
-                diameter = CreateBarNormResult(data.Concrete.SpanStirrups.er().nm(), data.Concrete.SpanBarSet, data.Concrete.TopGroup, data.Concrete.SideGroup, ref database);
+                diameter = CreateBarNormResult(data.Concrete.SpanStirrups.er().GetName(), data.Concrete.SpanBarSet, data.Concrete.TopGroup, data.Concrete.SideGroup, ref database);
             }
 
             diameters.Add(stirrupParams.xJZV3yy27, diameter);
@@ -1312,10 +1312,10 @@ namespace App.Host
             shrinkageParams.oyfi0f9Ml = material.LinkSpacing;
             BarNorms.BarNormResult diameter;
             shrinkageParams.AF1qHs1K3 = index++;
-            diameter = CreateBarNormResult(material.EndStirrups.er().nm(), material.EndBarSet, material.TopBarGroup, material.TopBarGroup, ref database);
+            diameter = CreateBarNormResult(material.EndStirrups.er().GetName(), material.EndBarSet, material.TopBarGroup, material.TopBarGroup, ref database);
             diameters.Add(shrinkageParams.AF1qHs1K3, diameter);
             shrinkageParams.xJZV3yy27 = index++;
-            diameter = CreateBarNormResult(material.EndStirrups.er().nm(), material.EndBarSet, null, null, ref database);
+            diameter = CreateBarNormResult(material.EndStirrups.er().GetName(), material.EndBarSet, null, null, ref database);
             diameters.Add(shrinkageParams.xJZV3yy27, diameter);
         }
 
@@ -1426,7 +1426,7 @@ namespace App.Host
                 barParams.TopBarEndOffsets = new double[] { section.BottomEndOffset };
             }
 
-            diameter = CreateBarNormResult(data.Shear.TopBarInfo.er().nm(), data.Shear.TopBarItem, data.Shear.TopSection, data.Shear.TopSection, ref database);
+            diameter = CreateBarNormResult(data.Shear.TopBarInfo.er().GetName(), data.Shear.TopBarItem, data.Shear.TopSection, data.Shear.TopSection, ref database);
             diameters.Add(barParams.TopBarIndexes[0], diameter);
             barParams.TopBarCount = section.Index;
             if (barParams.BarsPerSpan)
@@ -1464,7 +1464,7 @@ namespace App.Host
                 barParams.BottomBarEndOffsets = new double[] { section.Depth };
             }
 
-            diameter = CreateBarNormResult(data.Shear.BottomBarInfo.er().nm(), data.Shear.BottomBarItem, data.Shear.StirrupSection, data.Shear.StirrupSection, ref database);
+            diameter = CreateBarNormResult(data.Shear.BottomBarInfo.er().GetName(), data.Shear.BottomBarItem, data.Shear.StirrupSection, data.Shear.StirrupSection, ref database);
             diameters.Add(barParams.BottomBarIndexes[0], diameter);
         }
 
@@ -1516,7 +1516,7 @@ namespace App.Host
                 if (item < spanCount)
                 {
                     // under span
-                    BarNorms.BarNormResult diameter = CreateBarNormResult(auxSpans.SpanStirrupSets[item].er().nm(), auxSpans.SpanBarSets[item], auxSpans.SpanBarGroups[item], auxSpans.SpanBarGroups[item], ref database);
+                    BarNorms.BarNormResult diameter = CreateBarNormResult(auxSpans.SpanStirrupSets[item].er().GetName(), auxSpans.SpanBarSets[item], auxSpans.SpanBarGroups[item], auxSpans.SpanBarGroups[item], ref database);
                     diameters.Add(barParams.AdditionalBottomBarIndexes[item], diameter);
                     // Bar counts are divided by the bar count per layer minus one, using integer
                     // division. A layer count of 1 would divide by zero.
@@ -1525,7 +1525,7 @@ namespace App.Host
                 else
                 {
                     // over support
-                    BarNorms.BarNormResult diameter = CreateBarNormResult(auxSpans.BottomStirrupSets[item - 1].er().nm(), auxSpans.BottomBarSets[item - 1], auxSpans.BottomBarGroups[item - 1], auxSpans.BottomBarGroups[item - 1], ref database);
+                    BarNorms.BarNormResult diameter = CreateBarNormResult(auxSpans.BottomStirrupSets[item - 1].er().GetName(), auxSpans.BottomBarSets[item - 1], auxSpans.BottomBarGroups[item - 1], auxSpans.BottomBarGroups[item - 1], ref database);
                     diameters.Add(barParams.AdditionalBottomBarIndexes[item], diameter);
                     barParams.AdditionalBottomBarCounts[item] = auxSpans.BottomHasBars[item - 1] ? auxSpans.BottomBarCounts[item - 1] / (barParams.BottomBarCount - 1) : 0;
                 }
@@ -1558,14 +1558,14 @@ namespace App.Host
                 if (item < spanCount)
                 {
                     // under span
-                    BarNorms.BarNormResult diameter = CreateBarNormResult(spans.SpanStirrupSets[item].er().nm(), spans.SpanBarSets[item], spans.SpanBarGroups[item], spans.SpanBarGroups[item], ref database);
+                    BarNorms.BarNormResult diameter = CreateBarNormResult(spans.SpanStirrupSets[item].er().GetName(), spans.SpanBarSets[item], spans.SpanBarGroups[item], spans.SpanBarGroups[item], ref database);
                     diameters.Add(barParams.AdditionalTopBarIndexes[item], diameter);
                     barParams.AdditionalTopBarCounts[item] = spans.SpanHasBars[item] ? spans.SpanBarCounts[item] / (barParams.TopBarCount - 1) : 0;
                 }
                 else
                 {
                     // over support
-                    BarNorms.BarNormResult diameter = CreateBarNormResult(spans.BottomStirrupSets[item - 1].er().nm(), spans.BottomBarSets[item - 1], spans.BottomBarGroups[item - 1], spans.BottomBarGroups[item - 1], ref database);
+                    BarNorms.BarNormResult diameter = CreateBarNormResult(spans.BottomStirrupSets[item - 1].er().GetName(), spans.BottomBarSets[item - 1], spans.BottomBarGroups[item - 1], spans.BottomBarGroups[item - 1], ref database);
                     diameters.Add(barParams.AdditionalTopBarIndexes[item], diameter);
                     barParams.AdditionalTopBarCounts[item] = spans.BottomHasBars[item - 1] ? spans.BottomBarCounts[item - 1] / (barParams.TopBarCount - 1) : 0;
                 }
@@ -1577,7 +1577,7 @@ namespace App.Host
                 barParams.AdditionalTopBarStartOffsets[sideStart + item] = spans.GetBeamOffsetLeft(item);
                 barParams.AdditionalTopBarEndOffsets[sideStart + item] = spans.GetBeamOffsetRight(item);
                 barParams.AdditionalTopBarIndexes[sideStart + item] = index++;
-                BarNorms.BarNormResult diameter = CreateBarNormResult(spans.BottomStirrupSets[item].er().nm(), spans.BottomBarSets[item], spans.BottomBarGroups[item], spans.BottomBarGroups[item], ref database);
+                BarNorms.BarNormResult diameter = CreateBarNormResult(spans.BottomStirrupSets[item].er().GetName(), spans.BottomBarSets[item], spans.BottomBarGroups[item], spans.BottomBarGroups[item], ref database);
                 diameters.Add(barParams.AdditionalTopBarIndexes[sideStart + item], diameter);
                 barParams.AdditionalTopBarCounts[sideStart + item] = spans.SideHasBars[item] ? spans.SideBarCounts[item] / (barParams.TopBarCount - 1) : 0;
             }
@@ -1678,12 +1678,12 @@ namespace App.Host
             {
                 extension.System.SystemBase.Tools.Prograss.Steps = bars.Count + 8;
                 var steelItem = new NamedItems.NamedItem();
-                steelItem.mIQqAVAaW = settings.TranSteelStrength;
-                steelItem.cRIhevV2s(settings.TranSteelName);
+                steelItem.SteelStrength = settings.TranSteelStrength;
+                steelItem.SetName(settings.TranSteelName);
                 materials.Add(steelItem);
                 steelItem = new NamedItems.NamedItem();
-                steelItem.mIQqAVAaW = settings.LongSteelStrength;
-                steelItem.cRIhevV2s(settings.LongSteelName);
+                steelItem.SteelStrength = settings.LongSteelStrength;
+                steelItem.SetName(settings.LongSteelName);
                 materials.Add(steelItem);
                 extension.System.SystemBase.Tools.Prograss.Step();
                 var groupBuilder = new RebarGrouping.RebarGroupBuilder();
@@ -1803,7 +1803,7 @@ namespace App.Host
                             {
                                 foreach (RebarMaterials.MaterialItem material in bar.GetMaterials())
                                 {
-                                    if (material.er().nm() == steelName)
+                                    if (material.er().GetName() == steelName)
                                     {
                                         entry.Category = bar.GetKey();
                                         break;
@@ -1852,7 +1852,7 @@ namespace App.Host
                             {
                                 foreach (RebarMaterials.MaterialItem material in bar.GetMaterials())
                                 {
-                                    if (material.er().nm() == steelName)
+                                    if (material.er().GetName() == steelName)
                                     {
                                         entry.Category = bar.GetKey();
                                         break;
