@@ -43,7 +43,7 @@ namespace BeamDesign
 				a.Write(Records.Count);
 				foreach (DetailInfo detail in Records)
 				{
-					detail.oieiDr9xW(ref a);
+					detail.Write(ref a);
 				}
 
 				a.Write(Grids.Count);
@@ -58,7 +58,7 @@ namespace BeamDesign
 						a.Write(!isNull);
 						if (!isNull)
 						{
-							segments[i].gsUE9OLJM(ref a);
+							segments[i].Write(ref a);
 						}
 					}
 				}
@@ -66,7 +66,7 @@ namespace BeamDesign
                 a.Write(ExtraRecords.Count);
                 foreach (DetailInfo detail in ExtraRecords)
                 {
-                    detail.oieiDr9xW(ref a);
+                    detail.Write(ref a);
                 }
 
                 a.Write(ExtraGrids.Count);
@@ -79,7 +79,7 @@ namespace BeamDesign
                         a.Write(!isNull);
                         if (!isNull)
                         {
-                            segments[i].gsUE9OLJM(ref a);
+                            segments[i].Write(ref a);
                         }
                     }
                 }
@@ -92,7 +92,7 @@ namespace BeamDesign
                     a.Write(shapes.Count);
                     foreach (CurvedRebarShape shape in shapes)
                     {
-                        shape.oieiDr9xW(ref a);
+                        shape.Write(ref a);
                     }
                 }
 
@@ -102,7 +102,7 @@ namespace BeamDesign
 					a.Write(shapes.Count);
 					foreach (CurvedRebarShape shape in shapes)
 					{
-						shape.oieiDr9xW(ref a);
+						shape.Write(ref a);
 					}
 				}
 
@@ -112,7 +112,7 @@ namespace BeamDesign
                     a.Write(shapes.Count);
                     foreach (CurvedRebarShape shape in shapes)
                     {
-                        shape.oieiDr9xW(ref a);
+                        shape.Write(ref a);
                     }
                 }
 
@@ -122,7 +122,7 @@ namespace BeamDesign
                     a.Write(shapes.Count);
                     foreach (CurvedRebarShape shape in shapes)
                     {
-                        shape.oieiDr9xW(ref a);
+                        shape.Write(ref a);
                     }
                 }
 
@@ -130,7 +130,7 @@ namespace BeamDesign
 				a.Write(Singles.Count);
 				foreach (CurvedRebarShape shape in Singles)
 				{
-					shape.oieiDr9xW(ref a);
+					shape.Write(ref a);
 				}
 			}
 			/// <summary>
@@ -151,7 +151,7 @@ namespace BeamDesign
 				for (int i = 0; i < count; i++)
 				{
 					DetailInfo detail = new DetailInfo();
-					if (detail.lq(ref a))
+					if (detail.Read(ref a))
 					{
 						Records.Add(detail);
 					}
@@ -169,7 +169,7 @@ namespace BeamDesign
 						if (a.ReadBoolean())
 						{
 							segment = new ContourSegments();
-							segment.xEx8nlQ3u(ref a);
+							segment.Read(ref a);
 						}
 						segments.Add(segment);
 					}
@@ -180,7 +180,7 @@ namespace BeamDesign
                 for (int i = 0; i < count; i++)
                 {
                     DetailInfo detail = new DetailInfo();
-                    if (detail.lq(ref a))
+                    if (detail.Read(ref a))
                     {
                         ExtraRecords.Add(detail);
                     }
@@ -196,7 +196,7 @@ namespace BeamDesign
                         if (a.ReadBoolean())
                         {
                             segment = new ContourSegments();
-                            segment.xEx8nlQ3u(ref a);
+                            segment.Read(ref a);
                         }
                         segments.Add(segment);
                     }
@@ -213,7 +213,7 @@ namespace BeamDesign
 					for (int j = 0; j < innerCount; j++)
 					{
 						CurvedRebarShape shape = new CurvedRebarShape();
-						if (shape.ep(ref a))
+						if (shape.Read(ref a))
 						{
 							shapes.Add(shape);
 						}
@@ -229,7 +229,7 @@ namespace BeamDesign
                     for (int j = 0; j < innerCount; j++)
                     {
                         CurvedRebarShape shape = new CurvedRebarShape();
-                        if (shape.ep(ref a))
+                        if (shape.Read(ref a))
                         {
                             shapes.Add(shape);
                         }
@@ -245,7 +245,7 @@ namespace BeamDesign
 					for (int j = 0; j < innerCount; j++)
 					{
 						CurvedRebarShape shape = new CurvedRebarShape();
-						if (shape.ep(ref a))
+						if (shape.Read(ref a))
 						{
 							shapes.Add(shape);
 						}
@@ -261,7 +261,7 @@ namespace BeamDesign
                     for (int j = 0; j < innerCount; j++)
                     {
                         CurvedRebarShape shape = new CurvedRebarShape();
-                        if (shape.ep(ref a))
+                        if (shape.Read(ref a))
                         {
                             shapes.Add(shape);
                         }
@@ -275,7 +275,7 @@ namespace BeamDesign
 				for (int i = 0; i < count; i++)
 				{
 					CurvedRebarShape shape = new CurvedRebarShape();
-					if (shape.ep(ref a))
+					if (shape.Read(ref a))
 					{
 						Singles.Add(shape);
 					}

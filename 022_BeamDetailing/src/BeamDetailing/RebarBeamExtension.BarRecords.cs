@@ -406,7 +406,7 @@ namespace BeamDetailing
                     // The last argument is true in every mode except Default2.
                     builder.BuildStirrup(stirrup, barFamily, startHookFamily, endHookFamily, previousStirrupName, !(extension.GetBeamData().Concrete.LayoutKind == DesignMode.Default2));
                     beamData.LoadCases.GetRecords().Add(stirrup);
-                    previousStirrupName = stirrup.Cl6MNZXno;
+                    previousStirrupName = stirrup.Identifier;
                 }
             }
             if (reinforcement.Links != null)
@@ -427,7 +427,7 @@ namespace BeamDetailing
                     builder.ApplyStirrupHooks(link, startHookFamily, endHookFamily);
                     builder.BuildLink(link, barFamily, startHookFamily, endHookFamily, previousLinkName);
                     beamData.LoadCases.GetExtraRecords().Add(link);
-                    previousLinkName = link.Cl6MNZXno;
+                    previousLinkName = link.Identifier;
                 }
             }
 
@@ -454,7 +454,7 @@ namespace BeamDetailing
                         builder.ApplyBarHooks(shape, startHookFamily, endHookFamily);
                         builder.BuildBar(shape, barFamily, startHookFamily, endHookFamily, previousBarName);
                         layerBars.Add(shape);
-                        previousBarName = shape.Cl6MNZXno;
+                        previousBarName = shape.Identifier;
                     }
                     beamData.LoadCases.GetGroups().Add(layerBars);
                 }
@@ -481,7 +481,7 @@ namespace BeamDetailing
                         builder.ApplyBarHooks(shape, startHookFamily, endHookFamily);
                         builder.BuildBar(shape, barFamily, startHookFamily, endHookFamily, previousBarName);
                         layerBars.Add(shape);
-                        previousBarName = shape.Cl6MNZXno;
+                        previousBarName = shape.Identifier;
                     }
                     beamData.LoadCases.GetSecondaryGroups().Add(layerBars);
                 }
@@ -508,7 +508,7 @@ namespace BeamDetailing
                         builder.ApplyBarHooks(shape, startHookFamily, endHookFamily);
                         builder.BuildBar(shape, barFamily, startHookFamily, endHookFamily, previousBarName);
                         layerBars.Add(shape);
-                        previousBarName = shape.Cl6MNZXno;
+                        previousBarName = shape.Identifier;
                     }
                     beamData.LoadCases.GetRows().Add(layerBars);
                 }
@@ -534,7 +534,7 @@ namespace BeamDetailing
                         builder.ApplyBarHooks(shape, startHookFamily, endHookFamily);
                         builder.BuildBar(shape, barFamily, startHookFamily, endHookFamily, previousBarName);
                         layerBars.Add(shape);
-                        previousBarName = shape.Cl6MNZXno;
+                        previousBarName = shape.Identifier;
                     }
                     beamData.LoadCases.GetColumns().Add(layerBars);
                 }
@@ -557,7 +557,7 @@ namespace BeamDetailing
                     builder.ApplyBarHooks(shape, startHookFamily, endHookFamily);
                     builder.BuildBar(shape, barFamily, startHookFamily, endHookFamily, previousLooseName);
                     beamData.LoadCases.GetSingles().Add(shape);
-                    previousLooseName = shape.Cl6MNZXno;
+                    previousLooseName = shape.Identifier;
                 }
             }
 

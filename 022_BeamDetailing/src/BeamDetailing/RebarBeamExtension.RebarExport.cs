@@ -210,13 +210,13 @@ namespace BeamDetailing
                     // The second array starts as an exact copy of the same coordinates.
                     crnr.Points.CopyTo(crnr.ls, 0);
                     var bar = new DetailInfo(crnr);
-                    bar.LYKVC0rCp();
+                    bar.PlaceLocalSystemAtStart();
                     bar.transformBar(rebarTransform);
                     data.GetNodes().Add(bar);
                     // crnr is read back from the detail after it has been transformed, so the
                     // spacing offsets below use the shifted coordinates and not the pre-transform
                     // ones.
-                    crnr = bar.SkZqs7Jkb();
+                    crnr = bar.GetPlacement();
                     BarGroup body = new BarGroup();
                     // A spacing group is built only for a set of more than one bar. A single bar
                     // still adds an empty ContourSegments, so this list keeps exactly one entry

@@ -64,7 +64,7 @@ namespace BeamDetailing
             // still gets the first bar's family.
             if (Elev.xJZV3yy27 != null)
             {
-                // FSUP holds the Cl6MNZXno value of the previous bar and is passed to the builder
+                // FSUP holds the Identifier value of the previous bar and is passed to the builder
                 // with the next one. The first bar gets an empty string. The chain restarts at
                 // every group, so bars are only ever linked to a predecessor in the same array.
                 string FSUP = "";
@@ -75,7 +75,7 @@ namespace BeamDetailing
                 for (int i = 0; i < Elev.iMPAwmTou; i++)
                 {
                     DetailInfo MyBarIn = new DetailInfo(Elev.xJZV3yy27[i]);
-                    RebarPlacement DMI = MyBarIn.SkZqs7Jkb();
+                    RebarPlacement DMI = MyBarIn.GetPlacement();
 
                     if (i == 0)
                     {
@@ -110,10 +110,10 @@ namespace BeamDetailing
                     // with no such flag.
                     tsk.BuildStirrup(MyBarIn, family, hookStart, hookEnd, FSUP, (rexExtension.GetBeamData().Concrete.LayoutKind != DesignMode.Default2));
                     // Bars are recorded in the design data only after the builder has processed
-                    // them. The recorded object therefore carries the identifier (Cl6MNZXno) that
+                    // them. The recorded object therefore carries the Identifier that
                     // the builder assigned.
                     REXDocumentData.LoadCases.GetRecords().Add(MyBarIn);
-                    FSUP = MyBarIn.Cl6MNZXno;
+                    FSUP = MyBarIn.Identifier;
                 }
             }
 
@@ -124,7 +124,7 @@ namespace BeamDetailing
                 for (int i = 0; i < Elev.bqnklV84m; i++)
                 {
                     DetailInfo MyBarIn = new DetailInfo(Elev.QsCcUMqw8[i]);
-                    RebarPlacement DMI = MyBarIn.SkZqs7Jkb();
+                    RebarPlacement DMI = MyBarIn.GetPlacement();
 
                     if (i == 0)
                     {
@@ -149,7 +149,7 @@ namespace BeamDetailing
 
                     tsk.BuildLink(MyBarIn, family, hookStart, hookEnd, FSUN);
                     REXDocumentData.LoadCases.GetExtraRecords().Add(MyBarIn);
-                    FSUN = MyBarIn.Cl6MNZXno;
+                    FSUN = MyBarIn.Identifier;
                 }
             }
 
@@ -169,7 +169,7 @@ namespace BeamDetailing
                     for (int j = 0; j < Elev.oyfi0f9Ml; j++)
                     {
                         CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.NHFBIr390[i][j]);
-                        BarHookData DMI = MyBarIn.xdQAH0pTv();
+                        BarHookData DMI = MyBarIn.GetBarData();
 
                         if (j == 0)
                         {
@@ -191,7 +191,7 @@ namespace BeamDetailing
 
                         tsk.BuildBar(MyBarIn, family, hookStart, hookEnd, ID);
                         barLayer.Add(MyBarIn);
-                        ID = MyBarIn.Cl6MNZXno;
+                        ID = MyBarIn.Identifier;
                     }
 
                     // Rows are added even when the inner count is zero, which records an empty
@@ -211,7 +211,7 @@ namespace BeamDetailing
                     for (int j = 0; j < Elev.tUPIyd25v; j++)
                     {
                         CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.U2ANcLx51[i][j]);
-                        BarHookData DMI = MyBarIn.xdQAH0pTv();
+                        BarHookData DMI = MyBarIn.GetBarData();
 
                         if (j == 0)
                         {
@@ -233,7 +233,7 @@ namespace BeamDetailing
 
                         tsk.BuildBar(MyBarIn, family, hookStart, hookEnd, ID);
                         barLayer.Add(MyBarIn);
-                        ID = MyBarIn.Cl6MNZXno;
+                        ID = MyBarIn.Identifier;
                     }
 
                     REXDocumentData.LoadCases.GetSecondaryGroups().Add(barLayer);
@@ -253,7 +253,7 @@ namespace BeamDetailing
                     for (int j = 0; j < Elev.ln[i]; j++)
                     {
                         CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.xqS5aOyWg[i][j]);
-                        BarHookData DMI = MyBarIn.xdQAH0pTv();
+                        BarHookData DMI = MyBarIn.GetBarData();
 
                         if (j == 0)
                         {
@@ -279,7 +279,7 @@ namespace BeamDetailing
 
                         tsk.BuildBar(MyBarIn, family, hookStart, hookEnd, ID);
                         barLayer.Add(MyBarIn);
-                        ID = MyBarIn.Cl6MNZXno;
+                        ID = MyBarIn.Identifier;
                     }
 
                     REXDocumentData.LoadCases.GetRows().Add(barLayer);
@@ -297,7 +297,7 @@ namespace BeamDetailing
                     for (int j = 0; j < Elev.rTk3LnWeu[i]; j++)
                     {
                         CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.bObOudlt4[i][j]);
-                        BarHookData DMI = MyBarIn.xdQAH0pTv();
+                        BarHookData DMI = MyBarIn.GetBarData();
 
                         if (j == 0)
                         {
@@ -320,7 +320,7 @@ namespace BeamDetailing
 
                         tsk.BuildBar(MyBarIn, family, hookStart, hookEnd, ID);
                         barLayer.Add(MyBarIn);
-                        ID = MyBarIn.Cl6MNZXno;
+                        ID = MyBarIn.Identifier;
                     }
 
                     REXDocumentData.LoadCases.GetColumns().Add(barLayer);
@@ -336,7 +336,7 @@ namespace BeamDetailing
                     // This group is a flat array, so its bars form a single ID chain and are
                     // recorded one by one rather than as lists.
                     CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.D7E1l1TmC[j]);
-                    BarHookData DMI = MyBarIn.xdQAH0pTv();
+                    BarHookData DMI = MyBarIn.GetBarData();
 
                     if (j == 0)
                     {
@@ -358,7 +358,7 @@ namespace BeamDetailing
 
                     tsk.BuildBar(MyBarIn, family, hookStart, hookEnd, ID);
                     REXDocumentData.LoadCases.GetSingles().Add(MyBarIn);
-                    ID = MyBarIn.Cl6MNZXno;
+                    ID = MyBarIn.Identifier;
                 }
             }
 
@@ -475,7 +475,7 @@ namespace BeamDetailing
                     for (int i = 0; i < sstirrup.GetLoads().Count; i++)
                     {
                         CurvedRebarShape barIn = sstirrup.GetLoads()[i];
-                        BarHookData MyBarIn = barIn.xdQAH0pTv();
+                        BarHookData MyBarIn = barIn.GetBarData();
 
                         // get portfolio type
                         barType1 = null;
@@ -535,7 +535,7 @@ namespace BeamDetailing
                     for (int i = 0; i < sstirrup.GetNodes().Count; i++)
                     {
                         DetailInfo barIn = sstirrup.GetNodes()[i];
-                        RebarPlacement MyBarIn = barIn.SkZqs7Jkb();
+                        RebarPlacement MyBarIn = barIn.GetPlacement();
 
                         // get portfolio type
                         barType1 = null;

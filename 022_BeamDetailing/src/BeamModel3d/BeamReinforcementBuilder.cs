@@ -664,10 +664,10 @@ namespace BeamModel3d
             {
                 for (int i = 0; i < a.Anchorage.GetNodes().Count; i++)
                 {
-                    RebarPlacement crn = a.Anchorage.GetNodes()[i].SkZqs7Jkb();
+                    RebarPlacement crn = a.Anchorage.GetNodes()[i].GetPlacement();
                     #region groups
-                    if (a.Anchorage.GetElements().Count > i && a.Anchorage.GetElements()[i].jbspHMLw5() > 0 &&
-                        AddSingleBar(crn, a.Anchorage.GetElements()[i].RjVu2Cc5d(), out a0, out y))
+                    if (a.Anchorage.GetElements().Count > i && a.Anchorage.GetElements()[i].GetCount() > 0 &&
+                        AddSingleBar(crn, a.Anchorage.GetElements()[i].GetGroups(), out a0, out y))
                     {
                         SetBarPosition(a0, EROReBarPositionType.Normal, y);
                     }
@@ -688,12 +688,12 @@ namespace BeamModel3d
             {
                 for (int i = 0; i < a.Anchorage.GetLoads().Count; i++)
                 {
-                    BarHookData bCasda = a.Anchorage.GetLoads()[i].xdQAH0pTv();
+                    BarHookData bCasda = a.Anchorage.GetLoads()[i].GetBarData();
                     EROReBarPositionType type;
                     #region groups
-                    if (a.Anchorage.GetSupports().Count > i && a.Anchorage.GetSupports()[i].jbspHMLw5() > 0)
+                    if (a.Anchorage.GetSupports().Count > i && a.Anchorage.GetSupports()[i].GetCount() > 0)
                     {
-                        if (AddBarAtPosition(bCasda, a.Anchorage.GetSupports()[i].RjVu2Cc5d(), out a0, out y, out type))
+                        if (AddBarAtPosition(bCasda, a.Anchorage.GetSupports()[i].GetGroups(), out a0, out y, out type))
                         {
                             SetBarPosition(a0, type, y);
                         }

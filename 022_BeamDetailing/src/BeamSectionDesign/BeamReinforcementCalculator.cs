@@ -447,7 +447,7 @@ namespace BeamSectionDesign
 
                 contourSegments = new ContourSegments(positions, spacings);
 
-                result.P3DD2xq4W[0][0] = contourSegments.RjVu2Cc5d();
+                result.P3DD2xq4W[0][0] = contourSegments.GetGroups();
             }
             for (int i = 0; i < geometry.sVxyBULnK; i++)
             {
@@ -461,7 +461,7 @@ namespace BeamSectionDesign
 
                 contourSegments = new ContourSegments(positions, spacings);
 
-                result.P3DD2xq4W[0][i + 1] = contourSegments.RjVu2Cc5d();
+                result.P3DD2xq4W[0][i + 1] = contourSegments.GetGroups();
             }
 
             if (geometry.ajs[geometry.sVxyBULnK] > 0 && stirrupParams.xqS5aOyWg > 0)
@@ -471,7 +471,7 @@ namespace BeamSectionDesign
 
                 contourSegments = new ContourSegments(positions, spacings);
 
-                result.P3DD2xq4W[0][geometry.sVxyBULnK + 1] = contourSegments.RjVu2Cc5d();
+                result.P3DD2xq4W[0][geometry.sVxyBULnK + 1] = contourSegments.GetGroups();
             }
         }
 
@@ -574,13 +574,13 @@ namespace BeamSectionDesign
                     double[] spacing = new double[1];
                     spacing[0] = stirrupParams.vz;
 
-                    contourSegments = new ContourSegments(positions, spacing, false, ContourSegments.ElementKind.LYKVC0rCp);
+                    contourSegments = new ContourSegments(positions, spacing, false, ContourSegments.ElementKind.FromStart);
 
-                    result.WhM8KlHE1[jj][0] = contourSegments.RjVu2Cc5d();
+                    result.WhM8KlHE1[jj][0] = contourSegments.GetGroups();
 
                     if (jj == placementCount - 1 && shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1)
                     {
-                        result.P3DD2xq4W[0][0] = contourSegments.RjVu2Cc5d();
+                        result.P3DD2xq4W[0][0] = contourSegments.GetGroups();
                     }
                 }
 
@@ -646,13 +646,13 @@ namespace BeamSectionDesign
                     position = nextPosition;
 
                     contourSegments = new ContourSegments(positions, spacings, false,
-                        stirrupParams.rTk3LnWeu[span] ? ContourSegments.ElementKind.LYKVC0rCp : ContourSegments.ElementKind.SkZqs7Jkb);
+                        stirrupParams.rTk3LnWeu[span] ? ContourSegments.ElementKind.FromStart : ContourSegments.ElementKind.FromEnd);
 
-                    result.WhM8KlHE1[jj][span + 1] = contourSegments.RjVu2Cc5d();
+                    result.WhM8KlHE1[jj][span + 1] = contourSegments.GetGroups();
 
                     if (jj == placementCount - 1 && shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1)
                     {
-                        result.P3DD2xq4W[0][span + 1] = contourSegments.RjVu2Cc5d();
+                        result.P3DD2xq4W[0][span + 1] = contourSegments.GetGroups();
                     }
                 }
                 if (geometry.ajs[geometry.sVxyBULnK] > 0 && stirrupParams.xqS5aOyWg > 0)
@@ -665,13 +665,13 @@ namespace BeamSectionDesign
                     endSpacing[0] = stirrupParams.xqS5aOyWg;
 
                     contourSegments = new ContourSegments(positions, endSpacing, false,
-                        ContourSegments.ElementKind.SkZqs7Jkb);
+                        ContourSegments.ElementKind.FromEnd);
 
-                    result.WhM8KlHE1[jj][geometry.sVxyBULnK + 1] = contourSegments.RjVu2Cc5d();
+                    result.WhM8KlHE1[jj][geometry.sVxyBULnK + 1] = contourSegments.GetGroups();
 
                     if (jj == placementCount - 1 && shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1)
                     {
-                        result.P3DD2xq4W[0][geometry.sVxyBULnK + 1] = contourSegments.RjVu2Cc5d();
+                        result.P3DD2xq4W[0][geometry.sVxyBULnK + 1] = contourSegments.GetGroups();
                     }
                 }
             }
@@ -771,10 +771,10 @@ namespace BeamSectionDesign
             // The end section takes the slot of the last placement, which the contour builders
             // reserved by adding one to the count.
             if (shrinkageParams.WhM8KlHE1) // replace the last placement with the end section
-                this.result.xJZV3yy27[result.iMPAwmTou - 1] = sectionPolygon.SkZqs7Jkb();
+                this.result.xJZV3yy27[result.iMPAwmTou - 1] = sectionPolygon.GetPlacement();
 
             result.bqnklV84m = 1;
-            result.QsCcUMqw8 = new RebarPlacement[1] { sectionPolygon.SkZqs7Jkb() };
+            result.QsCcUMqw8 = new RebarPlacement[1] { sectionPolygon.GetPlacement() };
         }
 
         #endregion
@@ -815,7 +815,7 @@ namespace BeamSectionDesign
                 this.steel.BarRecords[stirrupParams.xJZV3yy27].StartHookLength,
                 this.steel.BarRecords[stirrupParams.xJZV3yy27].EndHookLength);
 
-            this.result.xJZV3yy27[0] = sectionPolygon.SkZqs7Jkb();
+            this.result.xJZV3yy27[0] = sectionPolygon.GetPlacement();
         }
         //=============Тільки нижня арматура
         void CreateBottomContour()
@@ -842,7 +842,7 @@ namespace BeamSectionDesign
                 this.steel.BarRecords[stirrupParams.xJZV3yy27].StartHookLength,
                 this.steel.BarRecords[stirrupParams.xJZV3yy27].EndHookLength);
 
-            this.result.xJZV3yy27[0] = sectionPolygon.SkZqs7Jkb();
+            this.result.xJZV3yy27[0] = sectionPolygon.GetPlacement();
         }
         #endregion
 
@@ -926,7 +926,7 @@ namespace BeamSectionDesign
                     this.steel.BarRecords[stirrupParams.xJZV3yy27].StartHookLength,
                     this.steel.BarRecords[stirrupParams.xJZV3yy27].EndHookLength);
 
-                this.result.xJZV3yy27[n] = sectionPolygon.SkZqs7Jkb();
+                this.result.xJZV3yy27[n] = sectionPolygon.GetPlacement();
             }
         }
         void PrepareContourGroups(ref double[][] startPoint, ref double[][] direction,
@@ -1639,7 +1639,7 @@ namespace BeamSectionDesign
                       steel.BarRecords[barParams.BottomBarIndexes[span]].BarBendDiameter, steel.BarRecords[barParams.BottomBarIndexes[span]].BarHookBendDiameter, barParams.BottomBarIndexes[span],
                       steel.BarRecords[barParams.BottomBarIndexes[span]].StartHookLength,
                       steel.BarRecords[barParams.BottomBarIndexes[span]].EndHookLength);
-                    result.NHFBIr390[span][bar] = segmentBuilder.xdQAH0pTv();
+                    result.NHFBIr390[span][bar] = segmentBuilder.GetBar();
                 }
 
                 // top bars
@@ -1728,7 +1728,7 @@ namespace BeamSectionDesign
                       steel.BarRecords[barParams.TopBarIndexes[span]].BarBendDiameter, steel.BarRecords[barParams.TopBarIndexes[span]].BarHookBendDiameter, barParams.TopBarIndexes[span],
                       steel.BarRecords[barParams.TopBarIndexes[span]].StartHookLength,
                       steel.BarRecords[barParams.TopBarIndexes[span]].EndHookLength);
-                    result.U2ANcLx51[span][bar] = segmentBuilder.xdQAH0pTv();
+                    result.U2ANcLx51[span][bar] = segmentBuilder.GetBar();
                 }
             }
 
@@ -1769,7 +1769,7 @@ namespace BeamSectionDesign
                       steel.BarRecords[barParams.SideBarIndex].BarBendDiameter, steel.BarRecords[barParams.SideBarIndex].BarHookBendDiameter, barParams.SideBarIndex,
                       steel.BarRecords[barParams.SideBarIndex].StartHookLength,
                       steel.BarRecords[barParams.SideBarIndex].EndHookLength);
-                    result.x0hHpooSn[bar] = segmentBuilder.xdQAH0pTv();
+                    result.x0hHpooSn[bar] = segmentBuilder.GetBar();
                 }
             }
 
@@ -1792,7 +1792,7 @@ namespace BeamSectionDesign
                       steel.BarRecords[shrinkageParams.xJZV3yy27].BarBendDiameter, steel.BarRecords[shrinkageParams.xJZV3yy27].BarHookBendDiameter, shrinkageParams.xJZV3yy27,
                       steel.BarRecords[shrinkageParams.xJZV3yy27].StartHookLength,
                       steel.BarRecords[shrinkageParams.xJZV3yy27].EndHookLength);
-                    result.D7E1l1TmC[bar] = segmentBuilder.xdQAH0pTv();
+                    result.D7E1l1TmC[bar] = segmentBuilder.GetBar();
                 }
             }
 
@@ -1896,7 +1896,7 @@ namespace BeamSectionDesign
                           steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].StartHookLength,
                           steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].EndHookLength);
 
-                        result.xqS5aOyWg[group][bar] = segmentBuilder.xdQAH0pTv();
+                        result.xqS5aOyWg[group][bar] = segmentBuilder.GetBar();
                     }
                 }
                 if (barParams.AdditionalTopBarCounts[group] > 0)
@@ -1987,7 +1987,7 @@ namespace BeamSectionDesign
                           steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarBendDiameter, steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarHookBendDiameter, barParams.AdditionalTopBarIndexes[group],
                           steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].EndHookLength, steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].StartHookLength);
 
-                        result.bObOudlt4[group][bar] = segmentBuilder.xdQAH0pTv();
+                        result.bObOudlt4[group][bar] = segmentBuilder.GetBar();
                     }
                 }
             }
@@ -2030,7 +2030,7 @@ namespace BeamSectionDesign
                           steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].EndHookLength,
                           steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].StartHookLength);
 
-                        result.bObOudlt4[intermediateStart + span][bar] = segmentBuilder.xdQAH0pTv();
+                        result.bObOudlt4[intermediateStart + span][bar] = segmentBuilder.GetBar();
                     }
                 }
             }

@@ -8,7 +8,7 @@ namespace BeamSectionDesign
     /// direction across the section its hooks bend to (the normal of its plane kept), the
     /// directions of its start and end hooks, the
     /// bar data (diameter, steel, bend diameters, hook angles and lengths) and the bar record.
-    /// xdQAH0pTv gives the bar.
+    /// GetBar gives the bar.
     /// </summary>
     internal class RebarSegmentBuilder
     {
@@ -58,7 +58,7 @@ namespace BeamSectionDesign
         /// <summary>
         /// The bar.
         /// </summary>
-        public BarHookData xdQAH0pTv()
+        public BarHookData GetBar()
         {
             return bar;
         }

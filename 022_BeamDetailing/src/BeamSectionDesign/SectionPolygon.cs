@@ -8,7 +8,7 @@ namespace BeamSectionDesign
     /// A stirrup (or link) of the section: the outline of the concrete section (x, y, z triples in
     /// the section plane, z along the beam) moved inwards by the cover and half the bar diameter, so
     /// the points are the bar's centre line; closed for a closed stirrup, open for an open one or a
-    /// link of two points. SkZqs7Jkb gives the stirrup as a placement (points, diameter, bend
+    /// link of two points. GetPlacement gives the stirrup as a placement (points, diameter, bend
     /// diameters, hook angles and lengths, the bar record).
     /// </summary>
     internal class SectionPolygon
@@ -72,7 +72,7 @@ namespace BeamSectionDesign
         /// <summary>
         /// The stirrup as a placement.
         /// </summary>
-        public RebarPlacement SkZqs7Jkb()
+        public RebarPlacement GetPlacement()
         {
             return placement;
         }

@@ -9,20 +9,18 @@ namespace CurvedShapes
     /// The shape of one bent longitudinal bar: the computed bar (points, diameter, hooks) with
     /// its names and its local coordinate system. The handlers wrap each computed bar in one to
     /// store it, move it into the drawing system and hand its segment lengths to the detailing
-    /// host. xdQAH0pTv, ep and oieiDr9xW are the names the drawers and the design data use for
-    /// GetBarData, Read and Write; __n4d35023547cab0761c3b2192 is the drawers' name for
-    /// transformBar.
+    /// host.
     /// </summary>
     internal class CurvedRebarShape
     {
         private BarHookData bar;
 
-        public string Cl6MNZXno = "";
+        public string Identifier = "";
         public string Name = "";
         public string TypeName = "";
         public string Mark = "";
         public DesignModes.DesignMode Arrangement;
-        public TransformDbl xEx8nlQ3u = new TransformDbl();
+        public TransformDbl LocalSystem = new TransformDbl();
 
         public CurvedRebarShape()
         {
@@ -38,12 +36,12 @@ namespace CurvedShapes
             bar = source.bar;
             if (source.bar.BarPoints != null) bar.BarPoints = (double[])source.bar.BarPoints.Clone();
             if (source.bar.Directions != null) bar.Directions = (double[])source.bar.Directions.Clone();
-            Cl6MNZXno = source.Cl6MNZXno;
+            Identifier = source.Identifier;
             Name = source.Name;
             TypeName = source.TypeName;
             Mark = source.Mark;
             Arrangement = source.Arrangement;
-            xEx8nlQ3u = new TransformDbl(source.xEx8nlQ3u);
+            LocalSystem = new TransformDbl(source.LocalSystem);
         }
 
         public BarHookData GetBarData()
@@ -66,11 +64,6 @@ namespace CurvedShapes
             return bar;
         }
 
-        public BarHookData xdQAH0pTv()
-        {
-            return bar;
-        }
-
         public void SetBarInfo(BarHookData value)
         {
             bar = value;
@@ -83,18 +76,13 @@ namespace CurvedShapes
         {
             bar.BarPoints = ShapeStorage.TransformPoints(bar.BarPoints, transform);
             bar.Directions = ShapeStorage.TransformVectors(bar.Directions, transform);
-            xEx8nlQ3u = Combine(transform, xEx8nlQ3u);
-        }
-
-        public void __n4d35023547cab0761c3b2192(TransformDbl transform)
-        {
-            transformBar(transform);
+            LocalSystem = Combine(transform, LocalSystem);
         }
 
         /// <summary>
         /// The bar's segment lengths keyed A, B, C... in point order.
         /// </summary>
-        public void mxwHl4KSY(out SortedList<string, double> parameters)
+        public void GetSegmentLengths(out SortedList<string, double> parameters)
         {
             parameters = ShapeStorage.SegmentLengths(bar.BarPoints);
         }
@@ -103,7 +91,7 @@ namespace CurvedShapes
         /// True when the other shape has the same diameter and the same segment lengths (within
         /// 1E-6), so both bars can share one shape definition.
         /// </summary>
-        public bool LYKVC0rCp(CurvedRebarShape other)
+        public bool HasSameShape(CurvedRebarShape other)
         {
             if (other == null || System.Math.Abs(other.bar.Diameter - bar.Diameter) > 1E-6)
                 return false;
@@ -122,22 +110,22 @@ namespace CurvedShapes
         /// <summary>
         /// Same shape as the other bar and the same bar type name.
         /// </summary>
-        public bool SkZqs7Jkb(CurvedRebarShape other, string typeName)
+        public bool HasSameShapeAndType(CurvedRebarShape other, string typeName)
         {
-            return LYKVC0rCp(other) && TypeName == typeName;
+            return HasSameShape(other) && TypeName == typeName;
         }
 
         public void Write(ref BinaryWriter writer)
         {
-            writer.Write(Cl6MNZXno ?? "");
+            writer.Write(Identifier ?? "");
             writer.Write(Name ?? "");
             writer.Write(TypeName ?? "");
             writer.Write(Mark ?? "");
             writer.Write((int)Arrangement);
-            ShapeStorage.WriteArray(writer, xEx8nlQ3u.Origin);
-            ShapeStorage.WriteArray(writer, xEx8nlQ3u.BasisX);
-            ShapeStorage.WriteArray(writer, xEx8nlQ3u.BasisY);
-            ShapeStorage.WriteArray(writer, xEx8nlQ3u.BasisZ);
+            ShapeStorage.WriteArray(writer, LocalSystem.Origin);
+            ShapeStorage.WriteArray(writer, LocalSystem.BasisX);
+            ShapeStorage.WriteArray(writer, LocalSystem.BasisY);
+            ShapeStorage.WriteArray(writer, LocalSystem.BasisZ);
             ShapeStorage.WriteBar(writer, bar);
         }
 
@@ -145,16 +133,16 @@ namespace CurvedShapes
         {
             try
             {
-                Cl6MNZXno = reader.ReadString();
+                Identifier = reader.ReadString();
                 Name = reader.ReadString();
                 TypeName = reader.ReadString();
                 Mark = reader.ReadString();
                 Arrangement = (DesignModes.DesignMode)reader.ReadInt32();
-                xEx8nlQ3u = new TransformDbl();
-                xEx8nlQ3u.Origin = ShapeStorage.ReadArray(reader);
-                xEx8nlQ3u.BasisX = ShapeStorage.ReadArray(reader);
-                xEx8nlQ3u.BasisY = ShapeStorage.ReadArray(reader);
-                xEx8nlQ3u.BasisZ = ShapeStorage.ReadArray(reader);
+                LocalSystem = new TransformDbl();
+                LocalSystem.Origin = ShapeStorage.ReadArray(reader);
+                LocalSystem.BasisX = ShapeStorage.ReadArray(reader);
+                LocalSystem.BasisY = ShapeStorage.ReadArray(reader);
+                LocalSystem.BasisZ = ShapeStorage.ReadArray(reader);
                 bar = ShapeStorage.ReadBar(reader);
                 return true;
             }
@@ -162,16 +150,6 @@ namespace CurvedShapes
             {
                 return false;
             }
-        }
-
-        public void oieiDr9xW(ref BinaryWriter writer)
-        {
-            Write(ref writer);
-        }
-
-        public bool ep(ref BinaryReader reader)
-        {
-            return Read(ref reader);
         }
 
         /// <summary>

@@ -9,20 +9,18 @@ namespace DetailModels
     /// <summary>
     /// The shape of one stirrup or link: the computed placement (outline points, diameter,
     /// hooks) with its names and its local coordinate system, whose origin places the copy in a
-    /// distribution. SkZqs7Jkb, UoYhPEtV5, lq and oieiDr9xW are the names the drawers and the
-    /// design data use for GetPlacement, SetRBSGeneratorParam, Read and Write;
-    /// __n4d35023547cab0761c3b2192 is the drawers' name for transformBar.
+    /// distribution.
     /// </summary>
     internal class DetailInfo
     {
         private RebarPlacement placement;
 
-        public string Cl6MNZXno = "";
+        public string Identifier = "";
         public string Name = "";
         public string TypeName = "";
         public string Mark = "";
         public DesignModes.DesignMode Arrangement;
-        public TransformDbl xEx8nlQ3u = new TransformDbl();
+        public TransformDbl LocalSystem = new TransformDbl();
 
         public DetailInfo()
         {
@@ -38,12 +36,12 @@ namespace DetailModels
             placement = source.placement;
             if (source.placement.Points != null) placement.Points = (double[])source.placement.Points.Clone();
             if (source.placement.ls != null) placement.ls = (double[])source.placement.ls.Clone();
-            Cl6MNZXno = source.Cl6MNZXno;
+            Identifier = source.Identifier;
             Name = source.Name;
             TypeName = source.TypeName;
             Mark = source.Mark;
             Arrangement = source.Arrangement;
-            xEx8nlQ3u = new TransformDbl(source.xEx8nlQ3u);
+            LocalSystem = new TransformDbl(source.LocalSystem);
         }
 
         public RebarPlacement GetPlacement()
@@ -61,31 +59,21 @@ namespace DetailModels
             return placement;
         }
 
-        public RebarPlacement SkZqs7Jkb()
-        {
-            return placement;
-        }
-
         public void SetRBSGeneratorParam(RebarPlacement value)
         {
             placement = value;
-        }
-
-        public void UoYhPEtV5(RebarPlacement value)
-        {
-            SetRBSGeneratorParam(value);
         }
 
         /// <summary>
         /// Places the local system at the first outline point, with the axes of the outer
         /// system. The distribution drawers offset each copy by this origin.
         /// </summary>
-        public void LYKVC0rCp()
+        public void PlaceLocalSystemAtStart()
         {
-            xEx8nlQ3u = new TransformDbl();
+            LocalSystem = new TransformDbl();
             double[] points = placement.Points;
             if (points != null && points.Length >= 3)
-                xEx8nlQ3u.Origin = new double[] { points[0], points[1], points[2] };
+                LocalSystem.Origin = new double[] { points[0], points[1], points[2] };
         }
 
         /// <summary>
@@ -95,33 +83,28 @@ namespace DetailModels
         {
             placement.Points = ShapeStorage.TransformPoints(placement.Points, transform);
             placement.ls = ShapeStorage.TransformPoints(placement.ls, transform);
-            xEx8nlQ3u = CurvedRebarShape.Combine(transform, xEx8nlQ3u);
-        }
-
-        public void __n4d35023547cab0761c3b2192(TransformDbl transform)
-        {
-            transformBar(transform);
+            LocalSystem = CurvedRebarShape.Combine(transform, LocalSystem);
         }
 
         /// <summary>
         /// The outline's segment lengths keyed A, B, C... in point order.
         /// </summary>
-        public void mxwHl4KSY(out SortedList<string, double> parameters)
+        public void GetSegmentLengths(out SortedList<string, double> parameters)
         {
             parameters = ShapeStorage.SegmentLengths(placement.Points);
         }
 
         public void Write(ref BinaryWriter writer)
         {
-            writer.Write(Cl6MNZXno ?? "");
+            writer.Write(Identifier ?? "");
             writer.Write(Name ?? "");
             writer.Write(TypeName ?? "");
             writer.Write(Mark ?? "");
             writer.Write((int)Arrangement);
-            ShapeStorage.WriteArray(writer, xEx8nlQ3u.Origin);
-            ShapeStorage.WriteArray(writer, xEx8nlQ3u.BasisX);
-            ShapeStorage.WriteArray(writer, xEx8nlQ3u.BasisY);
-            ShapeStorage.WriteArray(writer, xEx8nlQ3u.BasisZ);
+            ShapeStorage.WriteArray(writer, LocalSystem.Origin);
+            ShapeStorage.WriteArray(writer, LocalSystem.BasisX);
+            ShapeStorage.WriteArray(writer, LocalSystem.BasisY);
+            ShapeStorage.WriteArray(writer, LocalSystem.BasisZ);
             ShapeStorage.WritePlacement(writer, placement);
         }
 
@@ -129,16 +112,16 @@ namespace DetailModels
         {
             try
             {
-                Cl6MNZXno = reader.ReadString();
+                Identifier = reader.ReadString();
                 Name = reader.ReadString();
                 TypeName = reader.ReadString();
                 Mark = reader.ReadString();
                 Arrangement = (DesignModes.DesignMode)reader.ReadInt32();
-                xEx8nlQ3u = new TransformDbl();
-                xEx8nlQ3u.Origin = ShapeStorage.ReadArray(reader);
-                xEx8nlQ3u.BasisX = ShapeStorage.ReadArray(reader);
-                xEx8nlQ3u.BasisY = ShapeStorage.ReadArray(reader);
-                xEx8nlQ3u.BasisZ = ShapeStorage.ReadArray(reader);
+                LocalSystem = new TransformDbl();
+                LocalSystem.Origin = ShapeStorage.ReadArray(reader);
+                LocalSystem.BasisX = ShapeStorage.ReadArray(reader);
+                LocalSystem.BasisY = ShapeStorage.ReadArray(reader);
+                LocalSystem.BasisZ = ShapeStorage.ReadArray(reader);
                 placement = ShapeStorage.ReadPlacement(reader);
                 return true;
             }
@@ -146,16 +129,6 @@ namespace DetailModels
             {
                 return false;
             }
-        }
-
-        public void oieiDr9xW(ref BinaryWriter writer)
-        {
-            Write(ref writer);
-        }
-
-        public bool lq(ref BinaryReader reader)
-        {
-            return Read(ref reader);
         }
     }
 }

@@ -6,21 +6,19 @@ namespace ExportItems
     /// <summary>
     /// The distribution of bars or stirrups along one stretch of the beam, as a list of zones
     /// (BarGroup) of equal spacing. The calculator builds it from the zone boundaries and their
-    /// spacings; the design data stores it and the drawers read its zones. RjVu2Cc5d and
-    /// jbspHMLw5 are the names the drawers use for GetGroups and GetCount; gsUE9OLJM and
-    /// xEx8nlQ3u are the design data's names for Write and Read.
+    /// spacings; the design data stores it and the drawers read its zones.
     /// </summary>
     internal class ContourSegments
     {
         /// <summary>
-        /// Which end of a zone its bars start from: the zone start (LYKVC0rCp) or the zone end
-        /// (SkZqs7Jkb), so that a zone that does not hold a whole number of spacings leaves its
+        /// Which end of a zone its bars start from: the zone start (FromStart) or the zone end
+        /// (FromEnd), so that a zone that does not hold a whole number of spacings leaves its
         /// remainder at the other end.
         /// </summary>
         public enum ElementKind
         {
-            SkZqs7Jkb = 0,
-            LYKVC0rCp = 1
+            FromEnd = 0,
+            FromStart = 1
         }
 
         private BarGroup[] groups;
@@ -39,7 +37,7 @@ namespace ExportItems
         /// One zone per pair of consecutive positions, anchored at the zone start.
         /// </summary>
         public ContourSegments(double[] positions, double[] spacings)
-            : this(positions, spacings, false, ElementKind.LYKVC0rCp)
+            : this(positions, spacings, false, ElementKind.FromStart)
         {
         }
 
@@ -62,7 +60,7 @@ namespace ExportItems
                 double offset = positions[k];
                 if (centred)
                     offset += 0.5 * (zoneLength - length);
-                else if (kind == ElementKind.SkZqs7Jkb)
+                else if (kind == ElementKind.FromEnd)
                     offset += zoneLength - length;
                 BarGroup group = new BarGroup();
                 group.Set(offset, length, spacing, count);
@@ -85,19 +83,9 @@ namespace ExportItems
             return groups;
         }
 
-        public BarGroup[] RjVu2Cc5d()
-        {
-            return groups;
-        }
-
         public int GetCount()
         {
             return groups.Length;
-        }
-
-        public int jbspHMLw5()
-        {
-            return GetCount();
         }
 
         public void Write(ref BinaryWriter writer)
@@ -135,16 +123,6 @@ namespace ExportItems
             {
                 return false;
             }
-        }
-
-        public void gsUE9OLJM(ref BinaryWriter writer)
-        {
-            Write(ref writer);
-        }
-
-        public void xEx8nlQ3u(ref BinaryReader reader)
-        {
-            Read(ref reader);
         }
     }
 }

@@ -54,7 +54,7 @@ namespace RebarDrawing
 						// A group whose first shape has an empty value here is taken as having no
 						// usable shape, so the matching bar element from the reinforcement object
 						// is added instead; the whole group is judged by its first entry.
-						if (_SL.GetSecondaryGroups()[i][0].Cl6MNZXno != "")
+						if (_SL.GetSecondaryGroups()[i][0].Identifier != "")
 							AddBarGroup(_SL.GetSecondaryGroups()[i].ToArray(), out _item);
 						else
 							AddBarElement(ReinfObject.U2ANcLx51[i], out _item);
@@ -69,7 +69,7 @@ namespace RebarDrawing
 				{
 					for (int i = 0; i < _count; i++)
 					{
-						if (_SL.GetGroups()[i][0].Cl6MNZXno != "")
+						if (_SL.GetGroups()[i][0].Identifier != "")
 							AddBarGroup(_SL.GetGroups()[i].ToArray(), out _item);
 						else
 							AddBarElement(ReinfObject.NHFBIr390[i], out _item);
@@ -87,7 +87,7 @@ namespace RebarDrawing
 					{
 						if (_SL.GetColumns()[i].Count > 0)
 						{
-							if (_SL.GetColumns()[i][0].Cl6MNZXno != "") AddBarGroup(_SL.GetColumns()[i].ToArray(), out _item);
+							if (_SL.GetColumns()[i][0].Identifier != "") AddBarGroup(_SL.GetColumns()[i].ToArray(), out _item);
 							else AddBarElement(ReinfObject.bObOudlt4[i], out _item);
 							// Every column entry is tagged as top, whichever branch sets its span
 							// index.
@@ -111,7 +111,7 @@ namespace RebarDrawing
 					{
 						if (_SL.GetRows()[i].Count > 0)
 						{
-							if (_SL.GetRows()[i][0].Cl6MNZXno != "")
+							if (_SL.GetRows()[i][0].Identifier != "")
 								AddBarGroup(_SL.GetRows()[i].ToArray(), out _item);
 							else AddBarElement(ReinfObject.xqS5aOyWg[i], out _item);
 							SetBarPosition(_item,
@@ -123,7 +123,7 @@ namespace RebarDrawing
 				}
 				if (_SL.GetSingles().Count > 0)
 				{
-					if (_SL.GetSingles()[0].Cl6MNZXno != "") AddBarGroup(_SL.GetSingles().ToArray(), out _item);
+					if (_SL.GetSingles()[0].Identifier != "") AddBarGroup(_SL.GetSingles().ToArray(), out _item);
 					else
 					{
 						AddBarElement(ReinfObject.D7E1l1TmC, out _item);
@@ -139,7 +139,7 @@ namespace RebarDrawing
 				_stitem = null;
 				for (int i = 0; i < _SL.GetRecords().Count; i++)
 				{
-					if (_SL.GetRecords()[i].Cl6MNZXno != "")
+					if (_SL.GetRecords()[i].Identifier != "")
 					{
 						// A grid is required for each stirrup record; records without a matching
 						// grid entry are skipped rather than failing.
@@ -174,7 +174,7 @@ namespace RebarDrawing
 				// stirrup type instead of the configured one.
 				for (int i = 0; i < _SL.GetExtraRecords().Count; i++)
 				{
-					if (_SL.GetExtraRecords()[i].Cl6MNZXno != "")
+					if (_SL.GetExtraRecords()[i].Identifier != "")
 					{
 						if (_SL.GetExtraGrids() != null && _SL.GetExtraGrids().Count > i)
 						{
@@ -211,23 +211,23 @@ namespace RebarDrawing
 					// A grid with a positive count gets a distributed stirrup; otherwise a single
 					// stirrup is placed. If the shaped variant is not taken or fails, the code
 					// falls back to the bar-data variant.
-					if (beamData.Anchorage.GetElements().Count > i && beamData.Anchorage.GetElements()[i].jbspHMLw5() > 0)
+					if (beamData.Anchorage.GetElements().Count > i && beamData.Anchorage.GetElements()[i].GetCount() > 0)
 					{
-						if (st.Cl6MNZXno != "" && AddDistributedStirrup(st, beamData.Anchorage.GetElements()[i], out _item, out indextemp))
+						if (st.Identifier != "" && AddDistributedStirrup(st, beamData.Anchorage.GetElements()[i], out _item, out indextemp))
 							SetBarPosition(_item,
 							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, indextemp);
 						else
-							if (AddSingleBar(st.SkZqs7Jkb(), beamData.Anchorage.GetElements()[i].RjVu2Cc5d(), out _item, out indextemp))
+							if (AddSingleBar(st.GetPlacement(), beamData.Anchorage.GetElements()[i].GetGroups(), out _item, out indextemp))
 							SetBarPosition(_item,
 							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, indextemp);
 					}
 					else
 					{
-						if (st.Cl6MNZXno != "" && AddSingleDistributedStirrup(st, out _item, out indextemp))
+						if (st.Identifier != "" && AddSingleDistributedStirrup(st, out _item, out indextemp))
 							SetBarPosition(_item,
 							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, indextemp);
 						else
-							if (AddSingleStirrup(st.SkZqs7Jkb(), out _item, out indextemp))
+							if (AddSingleStirrup(st.GetPlacement(), out _item, out indextemp))
 							SetBarPosition(_item,
 							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_NONE, indextemp);
 					}
@@ -254,10 +254,10 @@ namespace RebarDrawing
 									foreach (CurvedShapes.CurvedRebarShape _templ in _lb)
 									{
 										RO3dDataLib.EROReBarPositionType _erobp;
-										if (_templ.Cl6MNZXno != "" && AddDistributedBar(_templ, beamData.Anchorage.GetSupports()[_lstlbindex[m]], out _item, out indextemp, out _erobp))
+										if (_templ.Identifier != "" && AddDistributedBar(_templ, beamData.Anchorage.GetSupports()[_lstlbindex[m]], out _item, out indextemp, out _erobp))
 											SetBarPosition(_item, _erobp, indextemp);
 										else
-											if (AddBarAtPosition(_templ.xdQAH0pTv(), beamData.Anchorage.GetSupports()[_lstlbindex[m]].RjVu2Cc5d(), out _item, out indextemp, out _erobp))
+											if (AddBarAtPosition(_templ.GetBarData(), beamData.Anchorage.GetSupports()[_lstlbindex[m]].GetGroups(), out _item, out indextemp, out _erobp))
 											SetBarPosition(_item, _erobp, indextemp);
 										// m walks in step with _lstlbindex, which lists original
 										// indexes only for slot 0.
@@ -269,10 +269,10 @@ namespace RebarDrawing
 									foreach (CurvedShapes.CurvedRebarShape _templ in _lb)
 									{
 										RO3dDataLib.EROReBarPositionType _erobp;
-										if (_templ.Cl6MNZXno != "" && AddShapeBar(_templ, out _item, out indextemp, out _erobp))
+										if (_templ.Identifier != "" && AddShapeBar(_templ, out _item, out indextemp, out _erobp))
 											SetBarPosition(_item, _erobp, indextemp);
 										else
-											if (AddBarWithPosition(_templ.xdQAH0pTv(), out _item, out indextemp, out _erobp))
+											if (AddBarWithPosition(_templ.GetBarData(), out _item, out indextemp, out _erobp))
 											SetBarPosition(_item, _erobp, indextemp);
 									}
 								}
@@ -280,7 +280,7 @@ namespace RebarDrawing
 								{
 									// The whole group is judged by its first shape, as in the span
 									// loops above.
-									if (_lb[0].Cl6MNZXno != "")
+									if (_lb[0].Identifier != "")
 									{
 										RO3dDataLib.EROReBarPositionType _erobp;
 										if (AddShapeGroup(_lb.ToArray(), out _item, out indextemp, out _erobp))
@@ -291,7 +291,7 @@ namespace RebarDrawing
 										HookModels.BarHookData[] _lbs = new HookModels.BarHookData[_lb.Count];
 										for (int j = 0; j < _lb.Count; j++)
 										{
-											_lbs[j] = _lb[j].xdQAH0pTv();
+											_lbs[j] = _lb[j].GetBarData();
 										}
 										RO3dDataLib.EROReBarPositionType _erobp;
 										{if (AddBarsWithDistribution(_lbs, out _item, out indextemp, out _erobp))
@@ -311,22 +311,22 @@ namespace RebarDrawing
 						{
 							CurvedShapes.CurvedRebarShape _templ = beamData.Anchorage.GetLoads()[i];
 
-							if (beamData.Anchorage.GetSupports().Count > i && beamData.Anchorage.GetSupports()[i].jbspHMLw5() > 0)
+							if (beamData.Anchorage.GetSupports().Count > i && beamData.Anchorage.GetSupports()[i].GetCount() > 0)
 							{
 								RO3dDataLib.EROReBarPositionType _erobp;
-								if (_templ.Cl6MNZXno != "" && AddDistributedBar(_templ, beamData.Anchorage.GetSupports()[i], out _item, out indextemp, out _erobp))
+								if (_templ.Identifier != "" && AddDistributedBar(_templ, beamData.Anchorage.GetSupports()[i], out _item, out indextemp, out _erobp))
 									SetBarPosition(_item, _erobp, indextemp);
 								else
-									if (AddBarAtPosition(_templ.xdQAH0pTv(), beamData.Anchorage.GetSupports()[i].RjVu2Cc5d(), out _item, out indextemp, out _erobp))
+									if (AddBarAtPosition(_templ.GetBarData(), beamData.Anchorage.GetSupports()[i].GetGroups(), out _item, out indextemp, out _erobp))
 									SetBarPosition(_item, _erobp, indextemp);
 							}
 							else
 							{
 								RO3dDataLib.EROReBarPositionType _erobp;
-								if (_templ.Cl6MNZXno != "" && AddShapeBar(_templ, out _item, out indextemp, out _erobp))
+								if (_templ.Identifier != "" && AddShapeBar(_templ, out _item, out indextemp, out _erobp))
 									SetBarPosition(_item, _erobp, indextemp);
 								else
-									if (AddBarWithPosition(_templ.xdQAH0pTv(), out _item, out indextemp, out _erobp))
+									if (AddBarWithPosition(_templ.GetBarData(), out _item, out indextemp, out _erobp))
 									SetBarPosition(_item, _erobp, indextemp);
 							}
 						}
@@ -348,7 +348,7 @@ namespace RebarDrawing
 
 			for (int i = 0; i < _station.Length; i++)
 			{
-				if (_station[_statidx].Cl6MNZXno != _station[i].Cl6MNZXno)
+				if (_station[_statidx].Identifier != _station[i].Identifier)
 				{
 					return;
 				}
@@ -368,7 +368,7 @@ namespace RebarDrawing
 
 				int _distrIndex = CreateZoneDistribution(_REBprestation[i].ToArray());
 				DetailModels.DetailInfo _sti = new DetailModels.DetailInfo(_station[i]);
-				_sti.__n4d35023547cab0761c3b2192(LocalTransform);
+				_sti.transformBar(LocalTransform);
 				RCADPoint _pos = RcadSystem.Pref.Convert(ShapePlacement.GetOrigin(_sti), Unit, MassUnit);
 
 				Rcad.Common.RCADVector[] _vec = ShapePlacement.GetAxes(_sti);
@@ -395,7 +395,7 @@ namespace RebarDrawing
 				int _num = 0;
 				for (int i = 0; i < beamData.Anchorage.GetLoads().Count; i++)
 				{
-					if (beamData.Anchorage.GetSupports().Count > i && beamData.Anchorage.GetSupports()[i].jbspHMLw5() == 0)
+					if (beamData.Anchorage.GetSupports().Count > i && beamData.Anchorage.GetSupports()[i].GetCount() == 0)
 					{
 						_lcount[i] = -1;
 						_num++;
@@ -424,7 +424,7 @@ namespace RebarDrawing
 								{
 									// Pairing needs both the shape check and the check along "z"
 									// to pass.
-									if (_dl.LYKVC0rCp(_dl1) && _dl.SkZqs7Jkb(_dl1, "z"))
+									if (_dl.HasSameShape(_dl1) && _dl.HasSameShapeAndType(_dl1, "z"))
 									{
 										if (_lcount[_p] == -1)
 										{
@@ -516,10 +516,10 @@ namespace RebarDrawing
 				_item = Element.Reinforcement.Items.Append();
 				_item.ShapeIdx = shapeIndex;
 				CurvedShapes.CurvedRebarShape _templtemp = new CurvedShapes.CurvedRebarShape(_templ);
-				_templtemp.__n4d35023547cab0761c3b2192(LocalTransform);
+				_templtemp.transformBar(LocalTransform);
 				// If the bar's position cannot be classified, it falls back to span 1, with the
 				// position type set by the classifier's out value.
-				if (!ClassifyBarPosition(new RCADPointArray(_templtemp.xdQAH0pTv().BarPoints), out indexs, out _erobp))
+				if (!ClassifyBarPosition(new RCADPointArray(_templtemp.GetBarData().BarPoints), out indexs, out _erobp))
 					indexs = new int[] { 1 };
 				RCADPoint _pos = RcadSystem.Pref.Convert(ShapePlacement.GetOrigin(_templtemp),
 					Unit, MassUnit);
@@ -543,13 +543,13 @@ namespace RebarDrawing
 				CurvedShapes.CurvedRebarShape _templ = new CurvedShapes.CurvedRebarShape(_this);
 				// The shape is moved into local coordinates on a copy, so the caller's object is
 				// left unchanged.
-				_templ.__n4d35023547cab0761c3b2192(LocalTransform);
+				_templ.transformBar(LocalTransform);
 				int _shapeIndex = 0;
 
-				HookModels.BarHookData _g = _templ.xdQAH0pTv();
+				HookModels.BarHookData _g = _templ.GetBarData();
 
 				SortedList<string, double> _asl;
-				_templ.mxwHl4KSY(out _asl);
+				_templ.GetSegmentLengths(out _asl);
 				for (int i = 0; i < _asl.Values.Count; i++)
 				{
 					// Every dimension in the parameter list is converted into the output units
@@ -564,7 +564,7 @@ namespace RebarDrawing
 				vec[1] = new Rcad.Common.RCADVector(0, 1, 0);
 				vec[2] = new Rcad.Common.RCADVector(0, 0, 1);
 
-				Reinforcement.GetRebarWriter().AddParameterBar(Element, _templ.Cl6MNZXno
+				Reinforcement.GetRebarWriter().AddParameterBar(Element, _templ.Identifier
 				   , _g.SteelGrade, RcadSystem.Pref.Convert(_g.ShapeDiameter, Unit, MassUnit), _asl, from, vec,
 			 _g.ShapeStartHookAngle, _g.ShapeEndHookAngle, RcadSystem.Pref.Convert(_g.ShapeStartHookLength, Unit,
 					MassUnit), RcadSystem.Pref.Convert(_g.ShapeEndHookLength, Unit, MassUnit), true, out _shapeIndex);
@@ -582,13 +582,13 @@ namespace RebarDrawing
                 if (_this == null)
                     return 0;
                 DetailModels.DetailInfo _sti = new DetailModels.DetailInfo(_this);
-                _sti.__n4d35023547cab0761c3b2192(LocalTransform);
+                _sti.transformBar(LocalTransform);
                 int _shapeIndex = 0;
 
-                PlacementModels.RebarPlacement _g = _sti.SkZqs7Jkb();
+                PlacementModels.RebarPlacement _g = _sti.GetPlacement();
 
                 SortedList<string, double> _asl;
-                _sti.mxwHl4KSY(out _asl);
+                _sti.GetSegmentLengths(out _asl);
                 for (int i = 0; i < _asl.Values.Count; i++)
                 {
                     _asl[_asl.Keys[i]] = RcadSystem.Pref.Convert(_asl.Values[i], Unit, MassUnit);
@@ -599,7 +599,7 @@ namespace RebarDrawing
                 vec[1] = new Rcad.Common.RCADVector(0, 1, 0);
                 vec[2] = new Rcad.Common.RCADVector(0, 0, 1);
                 RO3dDataLib.IRO3dReBar strebar;
-                Reinforcement.GetRebarWriter().AddParameterBarDetailed(Element, _sti.Cl6MNZXno, _g.SteelGrade,
+                Reinforcement.GetRebarWriter().AddParameterBarDetailed(Element, _sti.Identifier, _g.SteelGrade,
                     RcadSystem.Pref.Convert(_g.ShapeDiameter, Unit, MassUnit), _asl, from, vec,
                     _g.ShapeStartHookAngle, _g.ShapeEndHookAngle, RcadSystem.Pref.Convert(_g.ShapeStartHookLength, Unit,
                     MassUnit), RcadSystem.Pref.Convert(_g.ShapeEndHookLength, Unit, MassUnit), false, out _shapeIndex, out strebar);
@@ -618,17 +618,17 @@ namespace RebarDrawing
             try
             {
                 DetailModels.DetailInfo _thiscollect = new DetailModels.DetailInfo(_this);
-                _thiscollect.__n4d35023547cab0761c3b2192(LocalTransform);
+                _thiscollect.transformBar(LocalTransform);
 
-                RCADPoint pThis = new RCADPoint(RcadSystem.Pref.Convert(_thiscollect.xEx8nlQ3u.Origin, Unit, MassUnit));
+                RCADPoint pThis = new RCADPoint(RcadSystem.Pref.Convert(_thiscollect.LocalSystem.Origin, Unit, MassUnit));
 
                 RCADVector[] vecs = new RCADVector[vec.Length];
                 double[] _pangle = new double[vec.Length];
                 for (int i = 0; i < vec.Length; i++)
                 {
                     DetailModels.DetailInfo _tempcolleacc = new DetailModels.DetailInfo(vec[i]);
-                    _tempcolleacc.__n4d35023547cab0761c3b2192(LocalTransform);
-                    RCADPoint pColl = new RCADPoint(RcadSystem.Pref.Convert(_tempcolleacc.xEx8nlQ3u.Origin, Unit, MassUnit));
+                    _tempcolleacc.transformBar(LocalTransform);
+                    RCADPoint pColl = new RCADPoint(RcadSystem.Pref.Convert(_tempcolleacc.LocalSystem.Origin, Unit, MassUnit));
                     // Each stirrup copy is placed by its offset from the reference origin.
                     // Stirrups get no rotation, so every angle is zero.
                     vecs[i] = new RCADVector(pThis, pColl);
@@ -648,19 +648,19 @@ namespace RebarDrawing
             try
             {
                 CurvedShapes.CurvedRebarShape _thiscollect = new CurvedShapes.CurvedRebarShape(_this);
-                _thiscollect.__n4d35023547cab0761c3b2192(LocalTransform);
+                _thiscollect.transformBar(LocalTransform);
 
-                RCADPoint pThis = new RCADPoint(RcadSystem.Pref.Convert(_thiscollect.xEx8nlQ3u.Origin, Unit, MassUnit));
-                RCADVector vThis = new RCADVector(_thiscollect.xdQAH0pTv().Normal);
+                RCADPoint pThis = new RCADPoint(RcadSystem.Pref.Convert(_thiscollect.LocalSystem.Origin, Unit, MassUnit));
+                RCADVector vThis = new RCADVector(_thiscollect.GetBarData().Normal);
                 RCADVector[] vecs = new RCADVector[vec.Length];
                 double[] _pangle = new double[vec.Length];
                 for (int i = 0; i < vec.Length; i++)
                 {
                     CurvedShapes.CurvedRebarShape _tempcolleacc = new CurvedShapes.CurvedRebarShape(vec[i]);
-                    _tempcolleacc.__n4d35023547cab0761c3b2192(LocalTransform);
-                    RCADPoint pColl = new RCADPoint(RcadSystem.Pref.Convert(_tempcolleacc.xEx8nlQ3u.Origin, Unit, MassUnit));
+                    _tempcolleacc.transformBar(LocalTransform);
+                    RCADPoint pColl = new RCADPoint(RcadSystem.Pref.Convert(_tempcolleacc.LocalSystem.Origin, Unit, MassUnit));
                     vecs[i] = new RCADVector(pThis, pColl);
-                    RCADVector vColl = new RCADVector(_tempcolleacc.xdQAH0pTv().Normal);
+                    RCADVector vColl = new RCADVector(_tempcolleacc.GetBarData().Normal);
                     // Bars also record the angle between their direction and the reference bar's
                     // direction.
                     _pangle[i] = RCADVector.Angle(vThis, vColl);
@@ -684,7 +684,7 @@ namespace RebarDrawing
                 for (int i = 0; i < _rebs.GetLength(0); i++)
                 {
                     if (_rebs[i] != null)
-                        _ce[i] = _rebs[i].RjVu2Cc5d();
+                        _ce[i] = _rebs[i].GetGroups();
                     else
                         _ce[i] = null;
                 }
@@ -723,7 +723,7 @@ namespace RebarDrawing
                 _stlst[0].ShapeIdx = _shapeIndex;
 
                 DetailModels.DetailInfo _sti = new DetailModels.DetailInfo(_collst);
-                _sti.__n4d35023547cab0761c3b2192(LocalTransform);
+                _sti.transformBar(LocalTransform);
                 RCADPoint _pos = RcadSystem.Pref.Convert(ShapePlacement.GetOrigin(_sti), Unit, MassUnit);
 
                 RCADVector[] _vec = ShapePlacement.GetAxes(_sti);
@@ -743,7 +743,7 @@ namespace RebarDrawing
                     return false;
                 }
                 int _shapeIndex = CreateStirrupShape(_collst, RO3dDataLib.EROStirrupType.RO3D_STIRRUP_WALLPIECE);
-                BarGroups.BarGroup[] _ce = _rebs.RjVu2Cc5d();
+                BarGroups.BarGroup[] _ce = _rebs.GetGroups();
                 RCADDistrZone[] _zne = RcadConversion.REXAbsBeamReinforcement.BuildDistrZones(_ce, RcadSystem, 0.0, Unit, MassUnit);
                 // The first zone's starting offset is cleared so the distribution begins right at
                 // the stirrup base point. The call throws on an empty zone array, and the catch
@@ -751,8 +751,8 @@ namespace RebarDrawing
                 _zne[0].dOffsetBeg = 0.0;
                 int _DistrIndex = 0;
                 DetailModels.DetailInfo _sti = new DetailModels.DetailInfo(_collst);
-                _sti.__n4d35023547cab0761c3b2192(LocalTransform);
-                PlacementModels.RebarPlacement _stiplanptc = _sti.SkZqs7Jkb();
+                _sti.transformBar(LocalTransform);
+                PlacementModels.RebarPlacement _stiplanptc = _sti.GetPlacement();
                 // The distribution runs from the stirrup base point along its first direction, or
                 // along the fallback direction when the first is null.
                 double[] revbssoffset = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(_stiplanptc.Points, 0);
@@ -811,7 +811,7 @@ namespace RebarDrawing
                     return false;
                 }
                 int shapeIndex = CreateBarShape(_templ);
-                BarGroups.BarGroup[] _ce = _rebs.RjVu2Cc5d();
+                BarGroups.BarGroup[] _ce = _rebs.GetGroups();
                 if (_ce.Length > 0)
                 {
                     // The first group's offset is cleared on the shared group array, which also
@@ -821,8 +821,8 @@ namespace RebarDrawing
                 RCADDistrZone[] _zne = RcadConversion.REXAbsBeamReinforcement.BuildDistrZones(_ce, RcadSystem, 0.0, Unit, MassUnit);
                 int _DistrIndex = 0;
                 CurvedShapes.CurvedRebarShape _templtemp = new CurvedShapes.CurvedRebarShape(_templ);
-                _templtemp.__n4d35023547cab0761c3b2192(LocalTransform);
-                HookModels.BarHookData _g = _templtemp.xdQAH0pTv();
+                _templtemp.transformBar(LocalTransform);
+                HookModels.BarHookData _g = _templtemp.GetBarData();
                 double[] revbssoffset = REX.Common.Geometry.REXGeomUtilityBase.GetXYZ(_g.BarPoints, 0);
                 double[] stervdirx = REX.Common.Geometry.REXGeomUtilityBase.UnitVector(_g.Directions);
                 // The small start value keeps the end point clear of the start when the lengths
@@ -873,13 +873,13 @@ namespace RebarDrawing
                 _item = Element.Reinforcement.Items.Append();
                 _item.ShapeIdx = shapeIndex;
                 CurvedShapes.CurvedRebarShape _templtemp = new CurvedShapes.CurvedRebarShape(_templ);
-                _templtemp.__n4d35023547cab0761c3b2192(LocalTransform);
+                _templtemp.transformBar(LocalTransform);
                 RCADPoint _pos = RcadSystem.Pref.Convert(ShapePlacement.GetOrigin(_templtemp),
                  Unit, MassUnit);
                 RCADVector[] _vec = ShapePlacement.GetAxes(_templtemp);
                 Reinforcement.GetElementWriter().SetShapeCoordSystem(_item, _pos, _vec);
                 int[] _indexs;
-                if (!ClassifyBarPosition(new RCADPointArray(_templtemp.xdQAH0pTv().BarPoints), out _indexs, out _erobp))
+                if (!ClassifyBarPosition(new RCADPointArray(_templtemp.GetBarData().BarPoints), out _indexs, out _erobp))
                     _indexs = new int[] { 1 };
                 _indexe = _indexs;
                 // A single bar still gets a one-element distribution made from itself, so its

@@ -11,7 +11,7 @@ namespace RebarFamilies
     /// Gives the computed bars and stirrups their rebar family types: fills the hook family
     /// types from a bar's hook angles, and names each bar after its bar family type. Bars of the
     /// same family type and the same outline (segment lengths) share one name; a bar that matches
-    /// the bar before it takes that bar's name. The name is the bar's identifier (Cl6MNZXno),
+    /// the bar before it takes that bar's name. The name is the bar's identifier (Identifier),
     /// which the drawers and the design data read; TypeName holds the bar family type's name.
     /// </summary>
     internal class RebarFamilyBuilder
@@ -145,10 +145,10 @@ namespace RebarFamilies
             string previousName, bool share)
         {
             SortedList<string, double> segments;
-            stirrup.mxwHl4KSY(out segments);
+            stirrup.GetSegmentLengths(out segments);
             string typeName = barFamily == null ? "" : barFamily.TypeName;
             stirrup.TypeName = typeName;
-            stirrup.Cl6MNZXno = NameFor(barFamily, ShapeKey(typeName, segments, startHook, endHook), previousName, share);
+            stirrup.Identifier = NameFor(barFamily, ShapeKey(typeName, segments, startHook, endHook), previousName, share);
             AddHooks(startHook, endHook);
         }
 
@@ -176,10 +176,10 @@ namespace RebarFamilies
             string previousName)
         {
             SortedList<string, double> segments;
-            bar.mxwHl4KSY(out segments);
+            bar.GetSegmentLengths(out segments);
             string typeName = barFamily == null ? "" : barFamily.TypeName;
             bar.TypeName = typeName;
-            bar.Cl6MNZXno = NameFor(barFamily, ShapeKey(typeName, segments, startHook, endHook), previousName, true);
+            bar.Identifier = NameFor(barFamily, ShapeKey(typeName, segments, startHook, endHook), previousName, true);
             AddHooks(startHook, endHook);
         }
 

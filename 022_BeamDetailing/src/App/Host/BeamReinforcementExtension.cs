@@ -759,7 +759,7 @@ namespace App.Host
                         foreach (DetailModels.DetailInfo detail in anchorage.GetNodes())
                         {
                             var bar = barCalculator.CreateStirrup(detail);
-                            barCalculator.ApplySpatialSpacing(detail.SkZqs7Jkb(), bar, anchorage.GetElements()[item].RjVu2Cc5d());
+                            barCalculator.ApplySpatialSpacing(detail.GetPlacement(), bar, anchorage.GetElements()[item].GetGroups());
                             userTransverse.Add(bar);
                             item++;
                         }
@@ -867,7 +867,7 @@ namespace App.Host
                             for (int column = 0; column < sources[row].Length; column++)
                             {
                                 var shape = new CurvedShapes.CurvedRebarShape(sources[row][column]);
-                                HookModels.BarHookData hookData = shape.xdQAH0pTv();
+                                HookModels.BarHookData hookData = shape.GetBarData();
                                 // The bar type and hooks are resolved once, from the first row,
                                 // and then reused for all later rows of the same stage.
                                 if (row == 0)
@@ -916,7 +916,7 @@ namespace App.Host
                                 groups[row].Add(shape);
                                 // Each shape is named with reference to the previous shape, so the
                                 // creation order within a row matters.
-                                previousName = shape.Cl6MNZXno;
+                                previousName = shape.Identifier;
                             }
                         }
                     }
@@ -958,7 +958,7 @@ namespace App.Host
                     for (int item = 0; item < placements.Length; item++)
                     {
                         var detail = new DetailModels.DetailInfo(placements[item]);
-                        PlacementModels.RebarPlacement placement = detail.SkZqs7Jkb();
+                        PlacementModels.RebarPlacement placement = detail.GetPlacement();
                         if (item == 0)
                         {
                             switch (stage)
@@ -988,7 +988,7 @@ namespace App.Host
                         familyBuilder.ApplyStirrupHooks(detail, startHook, endHook);
                         familyBuilder.BuildStirrup(detail, barType, startHook, endHook, previousName, extension.GetBeamData().Concrete.LayoutKind != DesignModes.DesignMode.Default2 && stage == ReinforcementStage.Stirrups);
                         details.Add(detail);
-                        previousName = detail.Cl6MNZXno;
+                        previousName = detail.Identifier;
                     }
                 }
             }
@@ -1264,7 +1264,7 @@ namespace App.Host
         /// </summary>
         private int GetSpanIndex(GeometryParams geometryParams, CurvedShapes.CurvedRebarShape shape)
         {
-            double[] box = REXGeomUtilityBase.GetBoundaryBox(shape.xdQAH0pTv().BarPoints);
+            double[] box = REXGeomUtilityBase.GetBoundaryBox(shape.GetBarData().BarPoints);
             double center = 0.5 * (box[2] + box[5]);
             for (int span = 0; span < geometryParams.sVxyBULnK; span++)
             {
@@ -1754,7 +1754,7 @@ namespace App.Host
                         };
                         // Every placement's direction is set to global Z.
                         placement.DistributionDirection = direction;
-                        anchorage.GetNodes()[item].UoYhPEtV5(placement);
+                        anchorage.GetNodes()[item].SetRBSGeneratorParam(placement);
                     }
                 }
             }
@@ -1788,15 +1788,15 @@ namespace App.Host
                     {
                         CurvedShapes.CurvedRebarShape shape = data.Anchorage.GetLoads()[item];
                         var entry = new BeamDesignData.Descriptor();
-                        entry.Value = shape.Cl6MNZXno;
+                        entry.Value = shape.Identifier;
                         entry.Label = barLabel;
                         // The category first shows the diameter in millimetres (0.012 becomes
                         // "12"). It is replaced by the table name when a bar within 0.001 m has a
                         // grade of the same name.
-                        double diameter = shape.xdQAH0pTv().ShapeDiameter * 1000;
+                        double diameter = shape.GetBarData().ShapeDiameter * 1000;
                         entry.Category = diameter.ToString();
-                        string steelName = shape.xdQAH0pTv().SteelGrade;
-                        diameter = shape.xdQAH0pTv().ShapeDiameter;
+                        string steelName = shape.GetBarData().SteelGrade;
+                        diameter = shape.GetBarData().ShapeDiameter;
                         foreach (BarItems.BarItem bar in data.Results.GetSections())
                         {
                             if (Math.Abs(bar.GetDiameter() - diameter) < 0.001)
@@ -1813,10 +1813,10 @@ namespace App.Host
                         }
 
                         entry.Key = steelName;
-                        if (item < data.Anchorage.GetSupports().Count && null != data.Anchorage.GetSupports()[item] && data.Anchorage.GetSupports()[item].jbspHMLw5() > 0)
+                        if (item < data.Anchorage.GetSupports().Count && null != data.Anchorage.GetSupports()[item] && data.Anchorage.GetSupports()[item].GetCount() > 0)
                         {
-                            BarGroups.BarGroup[] barGroups = data.Anchorage.GetSupports()[item].RjVu2Cc5d();
-                            for (int group = 0; group < data.Anchorage.GetSupports()[item].jbspHMLw5(); group++)
+                            BarGroups.BarGroup[] barGroups = data.Anchorage.GetSupports()[item].GetGroups();
+                            for (int group = 0; group < data.Anchorage.GetSupports()[item].GetCount(); group++)
                             {
                                 entry.Priority += barGroups[group].BarCount;
                             }
@@ -1840,12 +1840,12 @@ namespace App.Host
                     {
                         DetailModels.DetailInfo detail = data.Anchorage.GetNodes()[item];
                         var entry = new BeamDesignData.Descriptor();
-                        entry.Value = detail.Cl6MNZXno;
+                        entry.Value = detail.Identifier;
                         entry.Label = stirrupLabel;
-                        double diameter = detail.SkZqs7Jkb().ShapeDiameter * 1000;
+                        double diameter = detail.GetPlacement().ShapeDiameter * 1000;
                         entry.Category = diameter.ToString();
-                        string steelName = detail.SkZqs7Jkb().SteelGrade;
-                        diameter = detail.SkZqs7Jkb().ShapeDiameter;
+                        string steelName = detail.GetPlacement().SteelGrade;
+                        diameter = detail.GetPlacement().ShapeDiameter;
                         foreach (BarItems.BarItem bar in data.Results.GetSections())
                         {
                             if (Math.Abs(bar.GetDiameter() - diameter) < 0.001)
@@ -1862,10 +1862,10 @@ namespace App.Host
                         }
 
                         entry.Key = steelName;
-                        if (data.Anchorage.GetElements()[item] != null && data.Anchorage.GetElements()[item].jbspHMLw5() > 0)
+                        if (data.Anchorage.GetElements()[item] != null && data.Anchorage.GetElements()[item].GetCount() > 0)
                         {
-                            BarGroups.BarGroup[] barGroups = data.Anchorage.GetElements()[item].RjVu2Cc5d();
-                            for (int group = 0; group < data.Anchorage.GetElements()[item].jbspHMLw5(); group++)
+                            BarGroups.BarGroup[] barGroups = data.Anchorage.GetElements()[item].GetGroups();
+                            for (int group = 0; group < data.Anchorage.GetElements()[item].GetCount(); group++)
                             {
                                 entry.Priority += barGroups[group].BarCount;
                             }
