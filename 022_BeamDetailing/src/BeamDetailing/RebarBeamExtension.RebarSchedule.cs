@@ -62,19 +62,19 @@ namespace BeamDetailing
             // family and hook pair for every later bar in the group. This assumes all bars of one
             // group share bar size and steel. A bar of a different size later in the same group
             // still gets the first bar's family.
-            if (Elev.xJZV3yy27 != null)
+            if (Elev.StirrupPlacements != null)
             {
                 // FSUP holds the Identifier value of the previous bar and is passed to the builder
                 // with the next one. The first bar gets an empty string. The chain restarts at
                 // every group, so bars are only ever linked to a predecessor in the same array.
                 string FSUP = "";
 
-                // The loop runs to Elev.iMPAwmTou, not to the array length. A count larger than
-                // xJZV3yy27 throws IndexOutOfRangeException, and a smaller one silently skips the
+                // The loop runs to Elev.StirrupPlacementCount, not to the array length. A count larger than
+                // StirrupPlacements throws IndexOutOfRangeException, and a smaller one silently skips the
                 // trailing bars.
-                for (int i = 0; i < Elev.iMPAwmTou; i++)
+                for (int i = 0; i < Elev.StirrupPlacementCount; i++)
                 {
-                    DetailInfo MyBarIn = new DetailInfo(Elev.xJZV3yy27[i]);
+                    DetailInfo MyBarIn = new DetailInfo(Elev.StirrupPlacements[i]);
                     RebarPlacement DMI = MyBarIn.GetPlacement();
 
                     if (i == 0)
@@ -117,13 +117,13 @@ namespace BeamDetailing
                 }
             }
 
-            if (Elev.QsCcUMqw8 != null)
+            if (Elev.LinkPlacements != null)
             {
                 string FSUN = "";
 
-                for (int i = 0; i < Elev.bqnklV84m; i++)
+                for (int i = 0; i < Elev.LinkPlacementCount; i++)
                 {
-                    DetailInfo MyBarIn = new DetailInfo(Elev.QsCcUMqw8[i]);
+                    DetailInfo MyBarIn = new DetailInfo(Elev.LinkPlacements[i]);
                     RebarPlacement DMI = MyBarIn.GetPlacement();
 
                     if (i == 0)
@@ -153,12 +153,12 @@ namespace BeamDetailing
                 }
             }
 
-            if (Elev.NHFBIr390 != null)
+            if (Elev.BottomLayerBars != null)
             {
                 // For jagged groups, the outer count comes from the array itself, but the inner
-                // count is one shared field (oyfi0f9Ml here, tUPIyd25v below). Every row must hold
+                // count is one shared field (BottomLayerCount here, TopLayerCount below). Every row must hold
                 // at least that many bars.
-                for (int vi = Elev.NHFBIr390.GetLength(0), i = 0; i < vi; i++)
+                for (int vi = Elev.BottomLayerBars.GetLength(0), i = 0; i < vi; i++)
                 {
                     // Each row becomes one list, and the ID chain resets per row, so links between
                     // bars never cross rows.
@@ -166,9 +166,9 @@ namespace BeamDetailing
 
                     string ID = "";
 
-                    for (int j = 0; j < Elev.oyfi0f9Ml; j++)
+                    for (int j = 0; j < Elev.BottomLayerCount; j++)
                     {
-                        CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.NHFBIr390[i][j]);
+                        CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.BottomLayerBars[i][j]);
                         BarHookData DMI = MyBarIn.GetBarData();
 
                         if (j == 0)
@@ -200,17 +200,17 @@ namespace BeamDetailing
                 }
             }
 
-            if (Elev.U2ANcLx51 != null)
+            if (Elev.TopLayerBars != null)
             {
-                for (int vi = Elev.U2ANcLx51.GetLength(0), i = 0; i < vi; i++)
+                for (int vi = Elev.TopLayerBars.GetLength(0), i = 0; i < vi; i++)
                 {
                     List<CurvedRebarShape> barLayer = new List<CurvedRebarShape>();
 
                     string ID = "";
 
-                    for (int j = 0; j < Elev.tUPIyd25v; j++)
+                    for (int j = 0; j < Elev.TopLayerCount; j++)
                     {
-                        CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.U2ANcLx51[i][j]);
+                        CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.TopLayerBars[i][j]);
                         BarHookData DMI = MyBarIn.GetBarData();
 
                         if (j == 0)
@@ -240,19 +240,19 @@ namespace BeamDetailing
                 }
             }
 
-            if (Elev.xqS5aOyWg != null)
+            if (Elev.AdditionalTopBars != null)
             {
-                // Row count and per-row bar counts come from Elev.ln, not from xqS5aOyWg. Both
-                // must agree in length, and ln[i] must not exceed the row's length.
-                for (int i = 0; i < Elev.ln.Length; i++)
+                // Row count and per-row bar counts come from Elev.AdditionalTopBarCounts, not from AdditionalTopBars. Both
+                // must agree in length, and AdditionalTopBarCounts[i] must not exceed the row's length.
+                for (int i = 0; i < Elev.AdditionalTopBarCounts.Length; i++)
                 {
                     List<CurvedRebarShape> barLayer = new List<CurvedRebarShape>();
 
                     string ID = "";
 
-                    for (int j = 0; j < Elev.ln[i]; j++)
+                    for (int j = 0; j < Elev.AdditionalTopBarCounts[i]; j++)
                     {
-                        CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.xqS5aOyWg[i][j]);
+                        CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.AdditionalTopBars[i][j]);
                         BarHookData DMI = MyBarIn.GetBarData();
 
                         if (j == 0)
@@ -286,17 +286,17 @@ namespace BeamDetailing
                 }
             }
 
-            if (Elev.bObOudlt4 != null)
+            if (Elev.AdditionalBottomBars != null)
             {
-                for (int i = 0; i < Elev.rTk3LnWeu.Length; i++)
+                for (int i = 0; i < Elev.AdditionalBottomBarCounts.Length; i++)
                 {
                     List<CurvedRebarShape> barLayer = new List<CurvedRebarShape>();
 
                     string ID = "";
 
-                    for (int j = 0; j < Elev.rTk3LnWeu[i]; j++)
+                    for (int j = 0; j < Elev.AdditionalBottomBarCounts[i]; j++)
                     {
-                        CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.bObOudlt4[i][j]);
+                        CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.AdditionalBottomBars[i][j]);
                         BarHookData DMI = MyBarIn.GetBarData();
 
                         if (j == 0)
@@ -327,15 +327,15 @@ namespace BeamDetailing
                 }
             }
 
-            if (Elev.D7E1l1TmC != null)
+            if (Elev.EndSectionBars != null)
             {
                 string ID = "";
 
-                for (int j = 0; j < Elev.aSWrUhpUh; j++)
+                for (int j = 0; j < Elev.EndSectionBarCount; j++)
                 {
                     // This group is a flat array, so its bars form a single ID chain and are
                     // recorded one by one rather than as lists.
-                    CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.D7E1l1TmC[j]);
+                    CurvedRebarShape MyBarIn = new CurvedRebarShape(Elev.EndSectionBars[j]);
                     BarHookData DMI = MyBarIn.GetBarData();
 
                     if (j == 0)
@@ -365,21 +365,21 @@ namespace BeamDetailing
             // Contour groups are copied into the design data without passing through the builder.
             // Null rows are skipped entirely, while null entries inside a row are kept as null
             // placeholders, so positions within a row are preserved.
-            if (Elev.WhM8KlHE1 != null)
+            if (Elev.StirrupZones != null)
             {
-                for (int i = 0; i < Elev.WhM8KlHE1.Length; i++)
+                for (int i = 0; i < Elev.StirrupZones.Length; i++)
                 {
-                    if (Elev.WhM8KlHE1[i] != null)
+                    if (Elev.StirrupZones[i] != null)
                     {
                         List<ContourSegments> rebarLayer = new List<ContourSegments>();
 
-                        for (int j = 0; j < Elev.WhM8KlHE1[i].Length; j++)
+                        for (int j = 0; j < Elev.StirrupZones[i].Length; j++)
                         {
                             ContourSegments Rebar = null;
 
-                            if (Elev.WhM8KlHE1[i][j] != null)
+                            if (Elev.StirrupZones[i][j] != null)
                             {
-                                Rebar = new ContourSegments(Elev.WhM8KlHE1[i][j]);
+                                Rebar = new ContourSegments(Elev.StirrupZones[i][j]);
                             }
 
                             rebarLayer.Add(Rebar);
@@ -390,21 +390,21 @@ namespace BeamDetailing
                 }
             }
 
-            if (Elev.P3DD2xq4W != null)
+            if (Elev.LinkZones != null)
             {
-                for (int i = 0; i < Elev.P3DD2xq4W.Length; i++)
+                for (int i = 0; i < Elev.LinkZones.Length; i++)
                 {
-                    if (Elev.P3DD2xq4W[i] != null)
+                    if (Elev.LinkZones[i] != null)
                     {
                         List<ContourSegments> rebarLayer = new List<ContourSegments>();
 
-                        for (int j = 0; j < Elev.P3DD2xq4W[i].Length; j++)
+                        for (int j = 0; j < Elev.LinkZones[i].Length; j++)
                         {
                             ContourSegments Rebar = null;
 
-                            if (Elev.P3DD2xq4W[i][j] != null)
+                            if (Elev.LinkZones[i][j] != null)
                             {
-                                Rebar = new ContourSegments(Elev.P3DD2xq4W[i][j]);
+                                Rebar = new ContourSegments(Elev.LinkZones[i][j]);
                             }
 
                             rebarLayer.Add(Rebar);

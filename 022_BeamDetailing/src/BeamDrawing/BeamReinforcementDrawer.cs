@@ -323,46 +323,46 @@ namespace BeamDrawing
 		{
 			TPT arBarLab = new TPT(ptStart + new TPT(-sectionOutline.Min.Z, sectionOutline.LenY, 0));
 			//
-			barGroupCount = prRebarData.NHFBIr390.Length;
-			topBarCount = prRebarData.NHFBIr390[0].Length;
+			barGroupCount = prRebarData.BottomLayerBars.Length;
+			topBarCount = prRebarData.BottomLayerBars[0].Length;
 			//
 			arRnfBarTop = new RCADRnfBar[barGroupCount];
 			for (int i = 0; i < barGroupCount; i++)
 			{
-				arRnfBarTop[i] = BarCut(prRebarData.NHFBIr390[i][0], arBarLab);
+				arRnfBarTop[i] = BarCut(prRebarData.BottomLayerBars[i][0], arBarLab);
 			}
 			//
 			arRnfBarBot = new RCADRnfBar[barGroupCount];
-			bottomBarCount = prRebarData.U2ANcLx51[0].Length;
+			bottomBarCount = prRebarData.TopLayerBars[0].Length;
 			for (int i = 0; i < barGroupCount; i++)
 			{
-				arRnfBarBot[i] = BarCut(prRebarData.U2ANcLx51[i][0], arBarLab);
+				arRnfBarBot[i] = BarCut(prRebarData.TopLayerBars[i][0], arBarLab);
 			}
 			//
-			if (prRebarData.D7E1l1TmC != null)
+			if (prRebarData.EndSectionBars != null)
 			{
-				shrinkBarCount = prRebarData.D7E1l1TmC.Length;
-				shrinkBar = BarCut(prRebarData.D7E1l1TmC[0], arBarLab);
+				shrinkBarCount = prRebarData.EndSectionBars.Length;
+				shrinkBar = BarCut(prRebarData.EndSectionBars[0], arBarLab);
 			}
 			//
-			arParAdditionalRebarTop = new RCADRnfBar[prRebarData.xqS5aOyWg.Length];
-			addTopBarCounts = new int[prRebarData.xqS5aOyWg.Length];
+			arParAdditionalRebarTop = new RCADRnfBar[prRebarData.AdditionalTopBars.Length];
+			addTopBarCounts = new int[prRebarData.AdditionalTopBars.Length];
 			for (int i = 0; i < arParAdditionalRebarTop.Length; i++)
 			{
-				if (prRebarData.xqS5aOyWg[i] != null)
+				if (prRebarData.AdditionalTopBars[i] != null)
 				{
-					addTopBarCounts[i] = prRebarData.xqS5aOyWg[i].Length;
-					arParAdditionalRebarTop[i] = BarCut(prRebarData.xqS5aOyWg[i][0], arBarLab);
+					addTopBarCounts[i] = prRebarData.AdditionalTopBars[i].Length;
+					arParAdditionalRebarTop[i] = BarCut(prRebarData.AdditionalTopBars[i][0], arBarLab);
 				}
 			}
-			arParAdditionalRebarBot = new RCADRnfBar[prRebarData.bObOudlt4.Length];
-			addBottomBarCounts = new int[prRebarData.bObOudlt4.Length];
+			arParAdditionalRebarBot = new RCADRnfBar[prRebarData.AdditionalBottomBars.Length];
+			addBottomBarCounts = new int[prRebarData.AdditionalBottomBars.Length];
 			for (int i = 0; i < arParAdditionalRebarBot.Length; i++)
 			{
-				if (prRebarData.bObOudlt4[i] != null)
+				if (prRebarData.AdditionalBottomBars[i] != null)
 				{
-					addBottomBarCounts[i] = prRebarData.bObOudlt4[i].Length;
-					arParAdditionalRebarBot[i] = BarCut(prRebarData.bObOudlt4[i][0], arBarLab);
+					addBottomBarCounts[i] = prRebarData.AdditionalBottomBars[i].Length;
+					arParAdditionalRebarBot[i] = BarCut(prRebarData.AdditionalBottomBars[i][0], arBarLab);
 				}
 			}
 		}
@@ -399,7 +399,7 @@ namespace BeamDrawing
 						// bar. Example: for cut points at X = 1, 2, 3, a bar from 1.5 to 2.5 gives
 						// first = 1, last = 2, then last = 1, which is section 1 only.
 						if (first < last) last--;
-						topBarPoints[i] = BarPointDistributed(prRebarData.NHFBIr390[i], 2, first, last, arRnfBarTop[i].ID, shift);
+						topBarPoints[i] = BarPointDistributed(prRebarData.BottomLayerBars[i], 2, first, last, arRnfBarTop[i].ID, shift);
 					}
 				}
 			}
@@ -420,14 +420,14 @@ namespace BeamDrawing
 							if (arRnfBarBot[i].GetBoundary().Max.X < sectionCutPoints[last].X) break;
 						}
 						if (first < last) last--;
-						bottomBarPoints[i] = BarPointDistributed(prRebarData.U2ANcLx51[i], 2, first, last, arRnfBarBot[i].ID, shift);
+						bottomBarPoints[i] = BarPointDistributed(prRebarData.TopLayerBars[i], 2, first, last, arRnfBarBot[i].ID, shift);
 					}
 				}
 			}
 			if (shrinkBar != null)
 			{
 				shift = rcad.Pref.Convert(0.5 * (rcad.Rcad.RealPtDiameter(shrinkBar.Diameter) - shrinkBar.Diameter), outUnit, unit);
-				shrinkBarPoints = BarPointDistributed(prRebarData.D7E1l1TmC, 1, 0, sections.Length - 1, shrinkBar.ID, shift);
+				shrinkBarPoints = BarPointDistributed(prRebarData.EndSectionBars, 1, 0, sections.Length - 1, shrinkBar.ID, shift);
 			}
 			if (arParAdditionalRebarTop != null)
 			{
@@ -446,7 +446,7 @@ namespace BeamDrawing
 							if (arParAdditionalRebarTop[i].GetBoundary().Max.X < sectionCutPoints[last].X) break;
 						}
 						if (first < last) last--;
-						addTopBarPoints[i] = BarPointDistributed(prRebarData.xqS5aOyWg[i], 2, first, last, arParAdditionalRebarTop[i].ID, shift);
+						addTopBarPoints[i] = BarPointDistributed(prRebarData.AdditionalTopBars[i], 2, first, last, arParAdditionalRebarTop[i].ID, shift);
 					}
 				}
 			}
@@ -467,7 +467,7 @@ namespace BeamDrawing
 							if (arParAdditionalRebarBot[i].GetBoundary().Max.X < sectionCutPoints[last].X) break;
 						}
 						if (first < last) last--;
-						addBottomBarPoints[i] = BarPointDistributed(prRebarData.bObOudlt4[i], 2, first, last, arParAdditionalRebarBot[i].ID, shift);
+						addBottomBarPoints[i] = BarPointDistributed(prRebarData.AdditionalBottomBars[i], 2, first, last, arParAdditionalRebarBot[i].ID, shift);
 					}
 				}
 			}
@@ -595,14 +595,14 @@ namespace BeamDrawing
 		{
 			// Primary stirrups come first, then secondary ones, which always use the Default2
 			// shape.
-			arRnfStrMain = new RCADRnfStir[prRebarData.iMPAwmTou + prRebarData.bqnklV84m];
-			for (int i = 0; i < prRebarData.iMPAwmTou; i++)
+			arRnfStrMain = new RCADRnfStir[prRebarData.StirrupPlacementCount + prRebarData.LinkPlacementCount];
+			for (int i = 0; i < prRebarData.StirrupPlacementCount; i++)
 			{
-				arRnfStrMain[i] = CreateStirrup(prRebarData.xJZV3yy27[i], arParStirr.iMPAwmTou);
+				arRnfStrMain[i] = CreateStirrup(prRebarData.StirrupPlacements[i], arParStirr.StirrupLayoutMode);
 			}
-			for (int i = 0; i < prRebarData.bqnklV84m; i++)
+			for (int i = 0; i < prRebarData.LinkPlacementCount; i++)
 			{
-				arRnfStrMain[prRebarData.iMPAwmTou + i] = CreateStirrup(prRebarData.QsCcUMqw8[i], DesignMode.Default2);
+				arRnfStrMain[prRebarData.StirrupPlacementCount + i] = CreateStirrup(prRebarData.LinkPlacements[i], DesignMode.Default2);
 			}
 		}
 
@@ -633,8 +633,8 @@ namespace BeamDrawing
 				object zoneGroups = null;
 				// The first zone groups cover the primary stirrups and the rest cover the
 				// secondary ones. The order matches arRnfStrMain.
-				if (i < prRebarData.WhM8KlHE1.Length) zoneGroups = prRebarData.WhM8KlHE1[i];
-				else zoneGroups = prRebarData.P3DD2xq4W[i - prRebarData.WhM8KlHE1.Length];
+				if (i < prRebarData.StirrupZones.Length) zoneGroups = prRebarData.StirrupZones[i];
+				else zoneGroups = prRebarData.LinkZones[i - prRebarData.StirrupZones.Length];
 				RCADDistrZone[] zonArray = RcadConversion.REXAbsBeamReinforcement.BuildDistrZonesFromGroups(zoneGroups, rcad, startX, unit, outUnit);
 				arStirrupParam.Add("ZONE", zonArray);
 				stirrupZones[i] = rcad.Rcad.DistrLinearZone(arStirrupParam, "VIEW");
@@ -644,13 +644,13 @@ namespace BeamDrawing
 			{
 				// Spacing data is read from the first stirrup's zone groups only. Element i + 1
 				// belongs to span i, so element 0 is skipped.
-				arParBeam[i].StirSpacing = new double[prRebarData.WhM8KlHE1[0][i + 1].Length];
-				arParBeam[i].SpacingNum = new int[prRebarData.WhM8KlHE1[0][i + 1].Length];
+				arParBeam[i].StirSpacing = new double[prRebarData.StirrupZones[0][i + 1].Length];
+				arParBeam[i].SpacingNum = new int[prRebarData.StirrupZones[0][i + 1].Length];
 				for (int j = 0; j < arParBeam[i].StirSpacing.Length; j++)
 				{
-					arParBeam[i].StirSpacing[j] = rcad.Pref.Convert(prRebarData.WhM8KlHE1[0][i + 1][j].Spacing, unit, outUnit);
+					arParBeam[i].StirSpacing[j] = rcad.Pref.Convert(prRebarData.StirrupZones[0][i + 1][j].Spacing, unit, outUnit);
 					// Stores intervals, not bars. A zone with n stirrups has n - 1 spacings.
-					arParBeam[i].SpacingNum[j] = prRebarData.WhM8KlHE1[0][i + 1][j].BarCount - 1;
+					arParBeam[i].SpacingNum[j] = prRebarData.StirrupZones[0][i + 1][j].BarCount - 1;
 				}
 			}
 		}
@@ -774,7 +774,7 @@ namespace BeamDrawing
 				arBarParam.Add("BORDER", border);
 				arBarParam.Add("HAVENUMBER", true);
 				arBarParam.Add("BARCOUNT", stirrupZones[i].Count());
-				if (arParStirr.iMPAwmTou == DesignMode.Default2 || arParStirr.iMPAwmTou == DesignMode.LYKVC0rCp)
+				if (arParStirr.StirrupLayoutMode == DesignMode.Default2 || arParStirr.StirrupLayoutMode == DesignMode.LYKVC0rCp)
 				{
 					if (i == 0)
 					{
@@ -784,7 +784,7 @@ namespace BeamDrawing
 					else if (i == 1)
 					{
 						arBarParam["BYSIDE"] = false;
-						arBarParam.Add("OFFSET", new TPT(arParStirr.iMPAwmTou == DesignMode.Default2 ? 0.25 * arRnfStrMain[i].GetWidth() : 0d,
+						arBarParam.Add("OFFSET", new TPT(arParStirr.StirrupLayoutMode == DesignMode.Default2 ? 0.25 * arRnfStrMain[i].GetWidth() : 0d,
 							-(arRnfStrMain[i].GetBoundary().Min.Y - border.Min.Y + 0.5 * arRnfStrMain[i].GetHeight()), 0d));
 						// The second stirrup is pulled without side alignment and is counted
 						// twice.
@@ -1513,14 +1513,14 @@ namespace BeamDrawing
 					// When shrinkage reinforcement is on, the last stirrup entry gets its
 					// description on segment 0 at its midpoint. The mode-specific rules below are
 					// skipped for it.
-					if (arParShrink.iMPAwmTou && i == arRnfStrMain.Length - 1)
+					if (arParShrink.EndSectionOn && i == arRnfStrMain.Length - 1)
 					{
 						segmentNumber = 0;
 						segmentPosition = 0.5;
 					}
 					else
 					{
-						switch (arParStirr.iMPAwmTou)
+						switch (arParStirr.StirrupLayoutMode)
 						{
 							case DesignMode.LYKVC0rCp:
 								segmentPosition = (i == 0) ? 0.3 : 0.8;
@@ -1544,7 +1544,7 @@ namespace BeamDrawing
 							for (int j = 0; j < arParBeam.Length; j++)
 							{
 								arParBeam[j].StirId[0] = (int)MuRnflKey;
-								arParBeam[j].StirType[0] = (int)arParStirr.iMPAwmTou;
+								arParBeam[j].StirType[0] = (int)arParStirr.StirrupLayoutMode;
 							}
 						}
 					}

@@ -485,19 +485,19 @@ namespace BeamModel3d
            
             // Two design modes give closed stirrups. Any unlisted mode leaves the stirrup type as
             // None.
-            if (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv)
+            if (StirrupParams.StirrupLayoutMode == DesignMode.xdQAH0pTv)
             {
                 StirrupType = EROStirrupType.Closed;
             }
-            else if (StirrupParams.iMPAwmTou == DesignMode.LYKVC0rCp)
+            else if (StirrupParams.StirrupLayoutMode == DesignMode.LYKVC0rCp)
             {
                 StirrupType = EROStirrupType.Closed;
             }
-            else if (StirrupParams.iMPAwmTou == DesignMode.UoYhPEtV5)
+            else if (StirrupParams.StirrupLayoutMode == DesignMode.UoYhPEtV5)
             {
                 StirrupType = EROStirrupType.Pin;
             }
-            else if (StirrupParams.iMPAwmTou == DesignMode.Default2)
+            else if (StirrupParams.StirrupLayoutMode == DesignMode.Default2)
             {
                 StirrupType = EROStirrupType.Open;
             }
@@ -560,33 +560,33 @@ namespace BeamModel3d
             if (a.LoadCases.GetEnabled() && !a.HasOverrides)
             {
                 #region Top Long
-                if (ReinfObject.tUPIyd25v > 0)
+                if (ReinfObject.TopLayerCount > 0)
                 {
                     for (int i = 0; i < num_gekros; i++)
                     {
-                        AddBarElement(ReinfObject.U2ANcLx51[i], out a0);
+                        AddBarElement(ReinfObject.TopLayerBars[i], out a0);
                         SetBarPosition(a0, EROReBarPositionType.Longitudinal, shlqRep ? spanAll : new int[] { i + 1 });
                     }
                 }
                 #endregion
 
                 #region Bottom Long
-                if (ReinfObject.oyfi0f9Ml > 0)
+                if (ReinfObject.BottomLayerCount > 0)
                 {
                     for (int i = 0; i < num_gekros; i++)
                     {
-                        AddBarElement(ReinfObject.NHFBIr390[i], out a0);
+                        AddBarElement(ReinfObject.BottomLayerBars[i], out a0);
                         SetBarPosition(a0, EROReBarPositionType.MidSpan, shlqRep ? spanAll : new int[] { i + 1 });
                     }
                 }
                 #endregion
 
                 #region Middle longs
-                for (int j = 0; j < ReinfObject.rTk3LnWeu.GetLength(0); j++)
+                for (int j = 0; j < ReinfObject.AdditionalBottomBarCounts.GetLength(0); j++)
                 {
-                    if (ReinfObject.rTk3LnWeu[j] > 0)
+                    if (ReinfObject.AdditionalBottomBarCounts[j] > 0)
                     {
-                        AddBarElement(ReinfObject.bObOudlt4[j], out a0);
+                        AddBarElement(ReinfObject.AdditionalBottomBars[j], out a0);
                         if (j < GeometryParams.sVxyBULnK)
                         {
                             SetBarPosition(a0, EROReBarPositionType.Longitudinal, new int[] { j + 1 });
@@ -602,11 +602,11 @@ namespace BeamModel3d
                 #endregion
 
                 #region Bent up, down
-                for (int j = 0; j < ReinfObject.ln.GetLength(0); j++)
+                for (int j = 0; j < ReinfObject.AdditionalTopBarCounts.GetLength(0); j++)
                 {
-                    if (ReinfObject.ln[j] > 0)
+                    if (ReinfObject.AdditionalTopBarCounts[j] > 0)
                     {
-                        AddBarElement(ReinfObject.xqS5aOyWg[j], out a0);
+                        AddBarElement(ReinfObject.AdditionalTopBars[j], out a0);
                         // Index 0 is the left support of span 1. Index j > 0 is the right support
                         // of span j.
                         SetBarPosition(a0, j == 0 ? EROReBarPositionType.LeftSupport : EROReBarPositionType.RightSupport, new int[] { j > 0 ? j : j + 1 });
@@ -615,9 +615,9 @@ namespace BeamModel3d
                 #endregion
 
                 #region Torsional Longs
-                if (ReinfObject.D7E1l1TmC != null && ReinfObject.D7E1l1TmC.GetLength(0) > 0)
+                if (ReinfObject.EndSectionBars != null && ReinfObject.EndSectionBars.GetLength(0) > 0)
                 {
-                    AddBarElement(ReinfObject.D7E1l1TmC, out a0);
+                    AddBarElement(ReinfObject.EndSectionBars, out a0);
                     SetBarPosition(a0, EROReBarPositionType.Longitudinal, spanAll);
                 }
 
@@ -627,9 +627,9 @@ namespace BeamModel3d
                 ShowStatus(2);
                 #region Stirrups
 
-                if (ReinfObject.xJZV3yy27 != null && ReinfObject.xJZV3yy27.GetLength(0) > 0 && ReinfObject.WhM8KlHE1 != null)
+                if (ReinfObject.StirrupPlacements != null && ReinfObject.StirrupPlacements.GetLength(0) > 0 && ReinfObject.StirrupZones != null)
                 {
-                    AddStirrupsWithDistribution(ReinfObject.xJZV3yy27, ReinfObject.WhM8KlHE1, StirrupType, out uaO);
+                    AddStirrupsWithDistribution(ReinfObject.StirrupPlacements, ReinfObject.StirrupZones, StirrupType, out uaO);
                     if (uaO != null)
                     {
                         for (int i = 0; i < uaO.Length; i++)
@@ -639,9 +639,9 @@ namespace BeamModel3d
                     }
                 }
 
-                if (ReinfObject.QsCcUMqw8 != null && ReinfObject.QsCcUMqw8.GetLength(0) > 0 && ReinfObject.QsCcUMqw8 != null && ReinfObject.P3DD2xq4W != null)
+                if (ReinfObject.LinkPlacements != null && ReinfObject.LinkPlacements.GetLength(0) > 0 && ReinfObject.LinkPlacements != null && ReinfObject.LinkZones != null)
                 {
-                    AddStirrupsWithDistribution(ReinfObject.QsCcUMqw8, ReinfObject.P3DD2xq4W, EROStirrupType.Torsion, out uaO);
+                    AddStirrupsWithDistribution(ReinfObject.LinkPlacements, ReinfObject.LinkZones, EROStirrupType.Torsion, out uaO);
                     if (uaO != null)
                     {
                         for (int i = 0; i < uaO.Length; i++)
@@ -751,8 +751,8 @@ namespace BeamModel3d
             
 
             RebarShapeBuilder ksakjd = new RebarShapeBuilder(pnow.ToArray(), y1 != null ? y1.ToArray() : null, solradex != null ? solradex.ToArray() : null, diph[index].ShapeDiameter, diph[index].ShapeBendDiameter, diph[index].ShapeHookBendDiameter, Math.PI * diph[index].ShapeStartHookAngle / 180.0, diph[index].ShapeStartHookLength, Math.PI * diph[index].ShapeEndHookAngle / 180.0, diph[index].ShapeEndHookLength);
-            ksakjd.HasNodeCover(pnow.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv || 
-                                                StirrupParams.iMPAwmTou == DesignMode.Default2));
+            ksakjd.HasNodeCover(pnow.Count > 2 && (StirrupParams.StirrupLayoutMode == DesignMode.xdQAH0pTv || 
+                                                StirrupParams.StirrupLayoutMode == DesignMode.Default2));
             AREXRO3dShapeData[] shapedata = null;
             if (!ksakjd.TryGetShapes(out shapedata))
                 return;
@@ -1046,8 +1046,8 @@ namespace BeamModel3d
 
 
                 RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr2 != null ? vr2.ToArray() : null, vr1 != null ? vr1.ToArray() : null, diph[i].ShapeDiameter, diph[i].ShapeBendDiameter, diph[i].ShapeHookBendDiameter, Math.PI * diph[i].ShapeStartHookAngle / 180.0, diph[i].ShapeStartHookLength, Math.PI * diph[i].ShapeEndHookAngle / 180.0, diph[i].ShapeEndHookLength);
-                ksakjd.HasNodeCover(rpar1.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv ||
-                                                    StirrupParams.iMPAwmTou == DesignMode.Default2));
+                ksakjd.HasNodeCover(rpar1.Count > 2 && (StirrupParams.StirrupLayoutMode == DesignMode.xdQAH0pTv ||
+                                                    StirrupParams.StirrupLayoutMode == DesignMode.Default2));
 
                 if (!ksakjd.TryGetShapes(out rshp))
                     continue;
@@ -1100,8 +1100,8 @@ namespace BeamModel3d
 
             RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr2 != null ? vr2.ToArray() : null, vr1 != null ? vr1.ToArray() : null, first.ShapeDiameter, first.ShapeBendDiameter, first.ShapeHookBendDiameter, Math.PI * first.ShapeStartHookAngle / 180.0, 
                first.ShapeStartHookLength, Math.PI * first.ShapeEndHookAngle / 180.0, first.ShapeEndHookLength);
-            ksakjd.HasNodeCover(rpar1.Count > 2 && (StirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv ||
-                                                 StirrupParams.iMPAwmTou == DesignMode.Default2));
+            ksakjd.HasNodeCover(rpar1.Count > 2 && (StirrupParams.StirrupLayoutMode == DesignMode.xdQAH0pTv ||
+                                                 StirrupParams.StirrupLayoutMode == DesignMode.Default2));
 
             if (!ksakjd.TryGetShapes(out rshp))
                 return;

@@ -51,7 +51,7 @@ namespace BeamSectionDesign
             this.result = new ReinforcementObject();
             // The design mode is copied to the result before building, so later code that reads
             // the result sees which contour layout was used.
-            this.result.AF1qHs1K3 = this.stirrupParams.iMPAwmTou;
+            this.result.StirrupLayoutMode = this.stirrupParams.StirrupLayoutMode;
 
             BuildReinforcement();
 
@@ -96,7 +96,7 @@ namespace BeamSectionDesign
                     int secondIndex = 1;
                     int firstIndex = 1;
 
-                    for (int group = 0; group < reinforcement.NHFBIr390.Length; group++)
+                    for (int group = 0; group < reinforcement.BottomLayerBars.Length; group++)
                     {
                         // Only the first group of this kind can start with a hook point, so its
                         // straight part begins at point 2 instead of point 1.
@@ -105,10 +105,10 @@ namespace BeamSectionDesign
                         else
                             firstIndex = 1;
 
-                        for (int bar = 0; bar < reinforcement.NHFBIr390[group].Length; bar++)
+                        for (int bar = 0; bar < reinforcement.BottomLayerBars[group].Length; bar++)
                         {
-                            var prevPoint = coords.GetPoint(reinforcement.NHFBIr390[group][bar].BarPoints, firstIndex);
-                            var nextPoint = coords.GetPoint(reinforcement.NHFBIr390[group][bar].BarPoints, firstIndex + nStep);
+                            var prevPoint = coords.GetPoint(reinforcement.BottomLayerBars[group][bar].BarPoints, firstIndex);
+                            var nextPoint = coords.GetPoint(reinforcement.BottomLayerBars[group][bar].BarPoints, firstIndex + nStep);
 
                             // The probe point keeps the bar's XY and moves Z to the area position
                             // plus offset. The bar counts only if its straight segment passes
@@ -122,30 +122,30 @@ namespace BeamSectionDesign
                                     // Adds the circular bar area π·(d/2)². A 20 mm bar adds about
                                     // 314.16 mm². One bar can count toward both faces if it lies
                                     // in both bands.
-                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.NHFBIr390[group][bar].ShapeDiameter / 2, 2);
+                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.BottomLayerBars[group][bar].ShapeDiameter / 2, 2);
                                 }
                                 if (REXGeomUtilityBase.InsideObjectXY(bottom, reinfLinePoint))
                                 {
-                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.NHFBIr390[group][bar].ShapeDiameter / 2, 2);
+                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.BottomLayerBars[group][bar].ShapeDiameter / 2, 2);
                                 }
                             }
                         }
                     }
 
-                    for (int group = 0; group < reinforcement.U2ANcLx51.Length; group++)
+                    for (int group = 0; group < reinforcement.TopLayerBars.Length; group++)
                     {
                         // This test uses barParams.TopBarEndOffsets.Length while the loop runs over
-                        // reinforcement.U2ANcLx51. With the single group from SplitBars, the last
+                        // reinforcement.TopLayerBars. With the single group from SplitBars, the last
                         // group is group 0.
                         if (group == barParams.TopBarEndOffsets.Length - 1 && !REXGeomUtilityBase.IsZero(barParams.TopBarEndOffsets[group]))
                             secondIndex = 2;
                         else
                             secondIndex = 1;
 
-                        for (int bar = 0; bar < reinforcement.U2ANcLx51[group].Length; bar++)
+                        for (int bar = 0; bar < reinforcement.TopLayerBars[group].Length; bar++)
                         {
-                            var prevPoint = coords.GetPoint(reinforcement.U2ANcLx51[group][bar].BarPoints, secondIndex);
-                            var nextPoint = coords.GetPoint(reinforcement.U2ANcLx51[group][bar].BarPoints, secondIndex + nStep);
+                            var prevPoint = coords.GetPoint(reinforcement.TopLayerBars[group][bar].BarPoints, secondIndex);
+                            var nextPoint = coords.GetPoint(reinforcement.TopLayerBars[group][bar].BarPoints, secondIndex + nStep);
 
                             double[] reinfLinePoint = new double[] { prevPoint[0], prevPoint[1], newDr.Position + offset };
 
@@ -153,29 +153,29 @@ namespace BeamSectionDesign
                             {
                                 if (REXGeomUtilityBase.InsideObjectXY(top, reinfLinePoint))
                                 {
-                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.U2ANcLx51[group][bar].ShapeDiameter / 2, 2);
+                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.TopLayerBars[group][bar].ShapeDiameter / 2, 2);
                                 }
                                 if (REXGeomUtilityBase.InsideObjectXY(bottom, reinfLinePoint))
                                 {
-                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.U2ANcLx51[group][bar].ShapeDiameter / 2, 2);
+                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.TopLayerBars[group][bar].ShapeDiameter / 2, 2);
                                 }
                             }
                         }
                     }
 
-                    for (int group = 0; group < reinforcement.ln.Length; group++)
+                    for (int group = 0; group < reinforcement.AdditionalTopBarCounts.Length; group++)
                     {
                         if (group == 0 && !REXGeomUtilityBase.IsZero(barParams.AdditionalBottomBarStartOffsets[group]))
                             firstIndex = 2;
                         else
                             firstIndex = 1;
 
-                        // ln holds bar counts per group, not arrays. The loop bound comes from ln
-                        // while the bars come from xqS5aOyWg.
-                        for (int bar = 0; bar < reinforcement.ln[group]; bar++)
+                        // AdditionalTopBarCounts holds bar counts per group, not arrays. The loop bound comes from
+                        // AdditionalTopBarCounts while the bars come from AdditionalTopBars.
+                        for (int bar = 0; bar < reinforcement.AdditionalTopBarCounts[group]; bar++)
                         {
-                            var prevPoint = coords.GetPoint(reinforcement.xqS5aOyWg[group][bar].BarPoints, firstIndex);
-                            var nextPoint = coords.GetPoint(reinforcement.xqS5aOyWg[group][bar].BarPoints, firstIndex + nStep);
+                            var prevPoint = coords.GetPoint(reinforcement.AdditionalTopBars[group][bar].BarPoints, firstIndex);
+                            var nextPoint = coords.GetPoint(reinforcement.AdditionalTopBars[group][bar].BarPoints, firstIndex + nStep);
 
                             double[] reinfLinePoint = new double[] { prevPoint[0], prevPoint[1], newDr.Position + offset };
 
@@ -183,31 +183,31 @@ namespace BeamSectionDesign
                             {
                                 if (REXGeomUtilityBase.InsideObjectXY(top, reinfLinePoint))
                                 {
-                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.xqS5aOyWg[group][bar].ShapeDiameter / 2, 2);
+                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.AdditionalTopBars[group][bar].ShapeDiameter / 2, 2);
                                 }
                                 if (REXGeomUtilityBase.InsideObjectXY(bottom, reinfLinePoint))
                                 {
-                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.xqS5aOyWg[group][bar].ShapeDiameter / 2, 2);
+                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.AdditionalTopBars[group][bar].ShapeDiameter / 2, 2);
                                 }
                             }
                         }
                     }
 
-                    for (int group = 0; group < reinforcement.rTk3LnWeu.Length; group++)
+                    for (int group = 0; group < reinforcement.AdditionalBottomBarCounts.Length; group++)
                     {
                         // Only the group at index Length/2 gets a possible hook point first. For 2
                         // spans the array has 5 groups, so this is group 2.
-                        if (group == reinforcement.rTk3LnWeu.Length / 2 && !REXGeomUtilityBase.IsZero(barParams.AdditionalTopBarEndOffsets[group]))
+                        if (group == reinforcement.AdditionalBottomBarCounts.Length / 2 && !REXGeomUtilityBase.IsZero(barParams.AdditionalTopBarEndOffsets[group]))
                             secondIndex = 2;
                         else
                             secondIndex = 1;
 
-                        // The counts come from rTk3LnWeu and the bars from bObOudlt4. The two
+                        // The counts come from AdditionalBottomBarCounts and the bars from AdditionalBottomBars. The two
                         // arrays must stay sized together, as BuildBars creates them.
-                        for (int bar = 0; bar < reinforcement.rTk3LnWeu[group]; bar++)
+                        for (int bar = 0; bar < reinforcement.AdditionalBottomBarCounts[group]; bar++)
                         {
-                            var prevPoint = coords.GetPoint(reinforcement.bObOudlt4[group][bar].BarPoints, secondIndex);
-                            var nextPoint = coords.GetPoint(reinforcement.bObOudlt4[group][bar].BarPoints, secondIndex + nStep);
+                            var prevPoint = coords.GetPoint(reinforcement.AdditionalBottomBars[group][bar].BarPoints, secondIndex);
+                            var nextPoint = coords.GetPoint(reinforcement.AdditionalBottomBars[group][bar].BarPoints, secondIndex + nStep);
 
                             double[] reinfLinePoint = new double[] { prevPoint[0], prevPoint[1], newDr.Position + offset };
 
@@ -215,11 +215,11 @@ namespace BeamSectionDesign
                             {
                                 if (REXGeomUtilityBase.InsideObjectXY(top, reinfLinePoint))
                                 {
-                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.bObOudlt4[group][bar].ShapeDiameter / 2, 2);
+                                    newDr.ReinfAlongTop += Math.PI * Math.Pow(reinforcement.AdditionalBottomBars[group][bar].ShapeDiameter / 2, 2);
                                 }
                                 if (REXGeomUtilityBase.InsideObjectXY(bottom, reinfLinePoint))
                                 {
-                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.bObOudlt4[group][bar].ShapeDiameter / 2, 2);
+                                    newDr.ReinfAlongBottom += Math.PI * Math.Pow(reinforcement.AdditionalBottomBars[group][bar].ShapeDiameter / 2, 2);
                                 }
                             }
                         }
@@ -280,7 +280,7 @@ namespace BeamSectionDesign
 
         /// <summary>
         /// The sign of the second component of each bar's Directions decides the side: positive goes
-        /// to the U2ANcLx51 list and negative to the NHFBIr390 list. Bars where it is exactly zero
+        /// to the TopLayerBars list and negative to the BottomLayerBars list. Bars where it is exactly zero
         /// are dropped.
         /// </summary>
         void SplitBars(List<BarHookData> bars)
@@ -303,29 +303,29 @@ namespace BeamSectionDesign
                     }
                 }
 
-                result.oyfi0f9Ml = lowerBars.Count;
-                result.tUPIyd25v = upperBars.Count;
+                result.BottomLayerCount = lowerBars.Count;
+                result.TopLayerCount = upperBars.Count;
 
                 // Each side gets a single group. It stays null when that side has no bars, and
                 // CalculateReinfAreas would then fail on .Length.
-                result.U2ANcLx51 = new BarHookData[1][];
-                result.NHFBIr390 = new BarHookData[1][];
+                result.TopLayerBars = new BarHookData[1][];
+                result.BottomLayerBars = new BarHookData[1][];
 
                 if (upperBars.Count != 0)
                 {
-                    result.U2ANcLx51[0] = new BarHookData[upperBars.Count];
+                    result.TopLayerBars[0] = new BarHookData[upperBars.Count];
 
                     for (int j = 0; j < upperBars.Count; j++)
                     {
-                        result.U2ANcLx51[0][j] = upperBars[j];
+                        result.TopLayerBars[0][j] = upperBars[j];
                     }
                 }
                 if (lowerBars.Count != 0)
                 {
-                    result.NHFBIr390[0] = new BarHookData[lowerBars.Count];
+                    result.BottomLayerBars[0] = new BarHookData[lowerBars.Count];
                     for (int j = 0; j < lowerBars.Count; j++)
                     {
-                        result.NHFBIr390[0][j] = lowerBars[j];
+                        result.BottomLayerBars[0][j] = lowerBars[j];
                     }
                 }
             }
@@ -337,13 +337,13 @@ namespace BeamSectionDesign
             // result gets no stirrups at all.
             if (placements.Count != 0 && placements.Count == groups.Count)
             {
-                result.iMPAwmTou = placements.Count;
-                result.xJZV3yy27 = new RebarPlacement[placements.Count];
-                result.WhM8KlHE1 = new BarGroup[groups.Count][][];
+                result.StirrupPlacementCount = placements.Count;
+                result.StirrupPlacements = new RebarPlacement[placements.Count];
+                result.StirrupZones = new BarGroup[groups.Count][][];
 
                 for (int i = 0; i < placements.Count; i++)
                 {
-                    result.xJZV3yy27[i] = placements[i];
+                    result.StirrupPlacements[i] = placements[i];
                 }
 
                 for (int i = 0; i < groups.Count; i++)
@@ -353,13 +353,13 @@ namespace BeamSectionDesign
                     // empty array.
                     if (groupList.Count != 0)
                     {
-                        result.WhM8KlHE1[i] = new BarGroup[groupList.Count][];
+                        result.StirrupZones[i] = new BarGroup[groupList.Count][];
                         for (int j = 0; j < groupList.Count; j++)
                         {
                             // Each group is wrapped in a one-element array to match the shape that
                             // CreateStirrupGroups produces.
-                            result.WhM8KlHE1[i][j] = new BarGroup[1];
-                            result.WhM8KlHE1[i][j][0] = groupList[j];
+                            result.StirrupZones[i][j] = new BarGroup[1];
+                            result.StirrupZones[i][j][0] = groupList[j];
                         }
                     }
                 }
@@ -375,11 +375,11 @@ namespace BeamSectionDesign
                 ReverseContour();
             }
 
-            if (stirrupParams.iMPAwmTou == DesignMode.xdQAH0pTv) // use only bottom reinforcement
+            if (stirrupParams.StirrupLayoutMode == DesignMode.xdQAH0pTv) // use only bottom reinforcement
             {
                 CreateBottomContour();
             }
-            else if (stirrupParams.iMPAwmTou == DesignMode.UoYhPEtV5) // use only top reinforcement
+            else if (stirrupParams.StirrupLayoutMode == DesignMode.UoYhPEtV5) // use only top reinforcement
             {
                 CreateTopContour();
             }
@@ -388,21 +388,21 @@ namespace BeamSectionDesign
                 CreateBothContours();
             }
             // The temporary-support section must exist before CreateStirrupGroups runs. That
-            // method sizes its loops from result.iMPAwmTou, and this call can overwrite the last
-            // placement in result.xJZV3yy27.
-            if (shrinkageParams.iMPAwmTou)
+            // method sizes its loops from result.StirrupPlacementCount, and this call can overwrite the last
+            // placement in result.StirrupPlacements.
+            if (shrinkageParams.EndSectionOn)
             {
                 CreateTemporarySupportSection();
             }
 
             // Stirrup groups are built before the bars because BuildBars reads the stirrup
-            // contours in result.xJZV3yy27 for the bar limits. CreateStirrupGroups also trims the
+            // contours in result.StirrupPlacements for the bar limits. CreateStirrupGroups also trims the
             // extra placement that the end section added.
             CreateStirrupGroups();
             // Separate end-section links are placed only when the end section does not replace the
-            // last placement. When it does replace it, CreateStirrupGroups already fills P3DD2xq4W
+            // last placement. When it does replace it, CreateStirrupGroups already fills LinkZones
             // from the last placement.
-            if (shrinkageParams.iMPAwmTou && !shrinkageParams.WhM8KlHE1)
+            if (shrinkageParams.EndSectionOn && !shrinkageParams.SingleLayer)
                 PlaceEndSectionLinks(); // links check if using end section
             CreateBars();
         }
@@ -416,18 +416,18 @@ namespace BeamSectionDesign
             double[] positions = new double[2];
             double[] spacings;
 
-            double diameter = this.steel.BarRecords[shrinkageParams.xJZV3yy27].BarDiameter;
+            double diameter = this.steel.BarRecords[shrinkageParams.EndSectionBarRecord].BarDiameter;
 
             spacings = new double[1];
-            spacings[0] = shrinkageParams.oyfi0f9Ml;
+            spacings[0] = shrinkageParams.BarSpacing;
 
             double cover = stirrupParams.AF1qHs1K3;
-            int placementCount = this.result.iMPAwmTou;
+            int placementCount = this.result.StirrupPlacementCount;
 
-            result.P3DD2xq4W = new BarGroup[1][][];
+            result.LinkZones = new BarGroup[1][][];
             // Sized to spans + 2: index 0 is the first support, indexes 1..spans are the spans,
             // and the last index is the last support.
-            result.P3DD2xq4W[0] = new BarGroup[geometry.sVxyBULnK + 2][]; // first part + last part
+            result.LinkZones[0] = new BarGroup[geometry.sVxyBULnK + 2][]; // first part + last part
 
             double position = 0;
 
@@ -436,7 +436,7 @@ namespace BeamSectionDesign
             position += diameter;
 
             for (int i = 0; i < placementCount; i++)
-                position += steel.BarRecords[stirrupParams.xJZV3yy27].BarDiameter;
+                position += steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter;
 
             if (geometry.ajs[0] > 0 && stirrupParams.vz > 0)
             {
@@ -447,13 +447,13 @@ namespace BeamSectionDesign
 
                 contourSegments = new ContourSegments(positions, spacings);
 
-                result.P3DD2xq4W[0][0] = contourSegments.GetGroups();
+                result.LinkZones[0][0] = contourSegments.GetGroups();
             }
             for (int i = 0; i < geometry.sVxyBULnK; i++)
             {
                 position += geometry.ajs[i];
 
-                positions[0] = position + stirrupParams.oyfi0f9Ml[i];
+                positions[0] = position + stirrupParams.SpanOffsets[i];
                 // The position jumps to the face of the next support, which is its axis minus half
                 // its width, before the span's end distance is taken off.
                 position = geometry.x0hHpooSn[i + 1] - geometry.ajs[i + 1] / 2;
@@ -461,7 +461,7 @@ namespace BeamSectionDesign
 
                 contourSegments = new ContourSegments(positions, spacings);
 
-                result.P3DD2xq4W[0][i + 1] = contourSegments.GetGroups();
+                result.LinkZones[0][i + 1] = contourSegments.GetGroups();
             }
 
             if (geometry.ajs[geometry.sVxyBULnK] > 0 && stirrupParams.xqS5aOyWg > 0)
@@ -471,7 +471,7 @@ namespace BeamSectionDesign
 
                 contourSegments = new ContourSegments(positions, spacings);
 
-                result.P3DD2xq4W[0][geometry.sVxyBULnK + 1] = contourSegments.GetGroups();
+                result.LinkZones[0][geometry.sVxyBULnK + 1] = contourSegments.GetGroups();
             }
         }
 
@@ -493,7 +493,7 @@ namespace BeamSectionDesign
 
             double cover = stirrupParams.AF1qHs1K3;
 
-            int placementCount = result.iMPAwmTou;
+            int placementCount = result.StirrupPlacementCount;
 
             double[] diameters;
 
@@ -504,16 +504,16 @@ namespace BeamSectionDesign
             diameters = new double[placementCount];
             for (k = 0; k < placementCount; k++)
             {
-                diameters[k] = steel.BarRecords[stirrupParams.xJZV3yy27].BarDiameter;
+                diameters[k] = steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter;
             }
-            if (shrinkageParams.iMPAwmTou & shrinkageParams.WhM8KlHE1)
-                diameters[diameters.Length - 1] = this.steel.BarRecords[shrinkageParams.AF1qHs1K3].BarDiameter;
+            if (shrinkageParams.EndSectionOn & shrinkageParams.SingleLayer)
+                diameters[diameters.Length - 1] = this.steel.BarRecords[shrinkageParams.EndBarRecord].BarDiameter;
 
-            result.WhM8KlHE1 = new BarGroup[placementCount][][];
-            if (shrinkageParams.iMPAwmTou)
+            result.StirrupZones = new BarGroup[placementCount][][];
+            if (shrinkageParams.EndSectionOn)
             {
-                result.P3DD2xq4W = new BarGroup[1][][];
-                result.P3DD2xq4W[0] = new BarGroup[geometry.sVxyBULnK + 2][]; // first part + last part
+                result.LinkZones = new BarGroup[1][][];
+                result.LinkZones[0] = new BarGroup[geometry.sVxyBULnK + 2][]; // first part + last part
             }
 
             // ниже определяем смещения осей и внутреннего контура с разных сторон для отрезания части хомутов за торец!!
@@ -559,7 +559,7 @@ namespace BeamSectionDesign
                     dProfPos += 0.5 * (diameters[p] + diameters[p + 1]);
                 }
 
-                result.WhM8KlHE1[jj] = new BarGroup[geometry.sVxyBULnK + 2][];
+                result.StirrupZones[jj] = new BarGroup[geometry.sVxyBULnK + 2][];
 
                 if (geometry.ajs[0] > 0 && stirrupParams.vz > 0)
                 {
@@ -576,11 +576,11 @@ namespace BeamSectionDesign
 
                     contourSegments = new ContourSegments(positions, spacing, false, ContourSegments.ElementKind.FromStart);
 
-                    result.WhM8KlHE1[jj][0] = contourSegments.GetGroups();
+                    result.StirrupZones[jj][0] = contourSegments.GetGroups();
 
-                    if (jj == placementCount - 1 && shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1)
+                    if (jj == placementCount - 1 && shrinkageParams.EndSectionOn && shrinkageParams.SingleLayer)
                     {
-                        result.P3DD2xq4W[0][0] = contourSegments.GetGroups();
+                        result.LinkZones[0][0] = contourSegments.GetGroups();
                     }
                 }
 
@@ -588,13 +588,13 @@ namespace BeamSectionDesign
                 {
                     overlap = 0;
 
-                    spacings = new double[stirrupParams.U2ANcLx51[span].Length];
-                    stirrupParams.U2ANcLx51[span].CopyTo(spacings, 0);
+                    spacings = new double[stirrupParams.SpanZoneSpacings[span].Length];
+                    stirrupParams.SpanZoneSpacings[span].CopyTo(spacings, 0);
                     // With no spacing lengths given, one zero-length zone is used, which still
                     // gives two positions.
-                    spacingLengths = new double[stirrupParams.tUPIyd25v[span].Length > 0 ? stirrupParams.tUPIyd25v[span].Length : 1];
-                    stirrupParams.tUPIyd25v[span].CopyTo(spacingLengths, 0);
-                    positions = new double[stirrupParams.tUPIyd25v[span].Length > 0 ? stirrupParams.tUPIyd25v[span].Length + 1 : 2];
+                    spacingLengths = new double[stirrupParams.SpanZonePositions[span].Length > 0 ? stirrupParams.SpanZonePositions[span].Length : 1];
+                    stirrupParams.SpanZonePositions[span].CopyTo(spacingLengths, 0);
+                    positions = new double[stirrupParams.SpanZonePositions[span].Length > 0 ? stirrupParams.SpanZonePositions[span].Length + 1 : 2];
 
                     // The clear span runs from the face of the left support to the face of the
                     // right one. For axes 0 and 6000 and support widths 300 and 400, the span is
@@ -608,7 +608,7 @@ namespace BeamSectionDesign
                         // On the first span, the part of the hook inset and cover that reaches
                         // past the support width and start distance is taken off the first zone,
                         // so the stirrups start outside the hook.
-                        overlap = startInset + cover - geometry.ajs[span] - stirrupParams.oyfi0f9Ml[span];
+                        overlap = startInset + cover - geometry.ajs[span] - stirrupParams.SpanOffsets[span];
                     }
                     // Overlaps below the 0.001 tolerance count as zero, so tiny rounding
                     // differences never shorten a zone.
@@ -618,7 +618,7 @@ namespace BeamSectionDesign
                     if (overlap > 0.001)
                         spacingLengths[0] -= overlap;
 
-                    position += stirrupParams.oyfi0f9Ml[span] + overlap;
+                    position += stirrupParams.SpanOffsets[span] + overlap;
 
                     // The end overlap is computed only for the last span. Other spans reuse the
                     // start overlap value, which is zero after the first span.
@@ -646,13 +646,13 @@ namespace BeamSectionDesign
                     position = nextPosition;
 
                     contourSegments = new ContourSegments(positions, spacings, false,
-                        stirrupParams.rTk3LnWeu[span] ? ContourSegments.ElementKind.FromStart : ContourSegments.ElementKind.FromEnd);
+                        stirrupParams.SpanIsCustom[span] ? ContourSegments.ElementKind.FromStart : ContourSegments.ElementKind.FromEnd);
 
-                    result.WhM8KlHE1[jj][span + 1] = contourSegments.GetGroups();
+                    result.StirrupZones[jj][span + 1] = contourSegments.GetGroups();
 
-                    if (jj == placementCount - 1 && shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1)
+                    if (jj == placementCount - 1 && shrinkageParams.EndSectionOn && shrinkageParams.SingleLayer)
                     {
-                        result.P3DD2xq4W[0][span + 1] = contourSegments.GetGroups();
+                        result.LinkZones[0][span + 1] = contourSegments.GetGroups();
                     }
                 }
                 if (geometry.ajs[geometry.sVxyBULnK] > 0 && stirrupParams.xqS5aOyWg > 0)
@@ -667,22 +667,22 @@ namespace BeamSectionDesign
                     contourSegments = new ContourSegments(positions, endSpacing, false,
                         ContourSegments.ElementKind.FromEnd);
 
-                    result.WhM8KlHE1[jj][geometry.sVxyBULnK + 1] = contourSegments.GetGroups();
+                    result.StirrupZones[jj][geometry.sVxyBULnK + 1] = contourSegments.GetGroups();
 
-                    if (jj == placementCount - 1 && shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1)
+                    if (jj == placementCount - 1 && shrinkageParams.EndSectionOn && shrinkageParams.SingleLayer)
                     {
-                        result.P3DD2xq4W[0][geometry.sVxyBULnK + 1] = contourSegments.GetGroups();
+                        result.LinkZones[0][geometry.sVxyBULnK + 1] = contourSegments.GetGroups();
                     }
                 }
             }
 
             // The extra end-section placement added by the contour builders is removed after its
-            // stirrups were copied to P3DD2xq4W.
-            if (shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1) // remove last support
+            // stirrups were copied to LinkZones.
+            if (shrinkageParams.EndSectionOn && shrinkageParams.SingleLayer) // remove last support
             {
-                this.result.iMPAwmTou--;
-                this.result.xJZV3yy27 = RemoveLastPlacement(result.xJZV3yy27);
-                this.result.WhM8KlHE1 = RemoveLastGroup(result.WhM8KlHE1);
+                this.result.StirrupPlacementCount--;
+                this.result.StirrupPlacements = RemoveLastPlacement(result.StirrupPlacements);
+                this.result.StirrupZones = RemoveLastGroup(result.StirrupZones);
             }
         }
         /// <summary>
@@ -735,8 +735,8 @@ namespace BeamSectionDesign
         {
             double[] profileContour = new double[6 * 2 / 2];
 
-            double TempSectX = stirrupParams.AF1qHs1K3 + this.steel.BarRecords[stirrupParams.xJZV3yy27].BarDiameter - this.steel.BarRecords[shrinkageParams.AF1qHs1K3].BarDiameter;
-            double offset = 0.5 * (steel.BarRecords[shrinkageParams.AF1qHs1K3].BarBendDiameter + steel.BarRecords[shrinkageParams.AF1qHs1K3].BarDiameter) + TempSectX;
+            double TempSectX = stirrupParams.AF1qHs1K3 + this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter - this.steel.BarRecords[shrinkageParams.EndBarRecord].BarDiameter;
+            double offset = 0.5 * (steel.BarRecords[shrinkageParams.EndBarRecord].BarBendDiameter + steel.BarRecords[shrinkageParams.EndBarRecord].BarDiameter) + TempSectX;
 
             var vertex = geometry.rTk3LnWeu;
 
@@ -762,19 +762,19 @@ namespace BeamSectionDesign
             coords.CopyPoint(profileContour, 2, vectors.Add(coords.GetPoint(geometry.iMPAwmTou, vertex), shift), 1);
 
             sectionPolygon = new SectionPolygon(profileContour, 2, false,
-                 steel.BarRecords[shrinkageParams.AF1qHs1K3].BarDiameter, steel.BarRecords[shrinkageParams.AF1qHs1K3].SteelName,
-                 TempSectX, steel.BarRecords[shrinkageParams.AF1qHs1K3].BarBendDiameter, steel.BarRecords[shrinkageParams.AF1qHs1K3].BarHookBendDiameter, steel.BarRecords[shrinkageParams.AF1qHs1K3].StartHookDegrees, steel.BarRecords[shrinkageParams.AF1qHs1K3].EndHookDegrees,
-                 shrinkageParams.AF1qHs1K3,
-                 steel.BarRecords[shrinkageParams.AF1qHs1K3].StartHookLength,
-                 steel.BarRecords[shrinkageParams.AF1qHs1K3].EndHookLength);
+                 steel.BarRecords[shrinkageParams.EndBarRecord].BarDiameter, steel.BarRecords[shrinkageParams.EndBarRecord].SteelName,
+                 TempSectX, steel.BarRecords[shrinkageParams.EndBarRecord].BarBendDiameter, steel.BarRecords[shrinkageParams.EndBarRecord].BarHookBendDiameter, steel.BarRecords[shrinkageParams.EndBarRecord].StartHookDegrees, steel.BarRecords[shrinkageParams.EndBarRecord].EndHookDegrees,
+                 shrinkageParams.EndBarRecord,
+                 steel.BarRecords[shrinkageParams.EndBarRecord].StartHookLength,
+                 steel.BarRecords[shrinkageParams.EndBarRecord].EndHookLength);
 
             // The end section takes the slot of the last placement, which the contour builders
             // reserved by adding one to the count.
-            if (shrinkageParams.WhM8KlHE1) // replace the last placement with the end section
-                this.result.xJZV3yy27[result.iMPAwmTou - 1] = sectionPolygon.GetPlacement();
+            if (shrinkageParams.SingleLayer) // replace the last placement with the end section
+                this.result.StirrupPlacements[result.StirrupPlacementCount - 1] = sectionPolygon.GetPlacement();
 
-            result.bqnklV84m = 1;
-            result.QsCcUMqw8 = new RebarPlacement[1] { sectionPolygon.GetPlacement() };
+            result.LinkPlacementCount = 1;
+            result.LinkPlacements = new RebarPlacement[1] { sectionPolygon.GetPlacement() };
         }
 
         #endregion
@@ -787,11 +787,11 @@ namespace BeamSectionDesign
             // points than the section outline.
             double[] profileContour = new double[geometry.iMPAwmTou.Length + 6];
 
-            this.result.iMPAwmTou = 1;
-            if (shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1)
-                this.result.iMPAwmTou++;
+            this.result.StirrupPlacementCount = 1;
+            if (shrinkageParams.EndSectionOn && shrinkageParams.SingleLayer)
+                this.result.StirrupPlacementCount++;
 
-            this.result.xJZV3yy27 = new RebarPlacement[this.result.iMPAwmTou];
+            this.result.StirrupPlacements = new RebarPlacement[this.result.StirrupPlacementCount];
 
             int pointIndex = 1;
 
@@ -808,14 +808,14 @@ namespace BeamSectionDesign
             }
 
             sectionPolygon = new SectionPolygon(profileContour, geometry.iMPAwmTou.Length / 3 + 2, false,
-                this.steel.BarRecords[stirrupParams.xJZV3yy27].BarDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].SteelName,
+                this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].SteelName,
                 stirrupParams.AF1qHs1K3,
-                this.steel.BarRecords[stirrupParams.xJZV3yy27].BarBendDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].BarHookBendDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].StartHookDegrees, this.steel.BarRecords[stirrupParams.xJZV3yy27].EndHookDegrees,
-                stirrupParams.xJZV3yy27,
-                this.steel.BarRecords[stirrupParams.xJZV3yy27].StartHookLength,
-                this.steel.BarRecords[stirrupParams.xJZV3yy27].EndHookLength);
+                this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarHookBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].StartHookDegrees, this.steel.BarRecords[stirrupParams.StirrupBarRecord].EndHookDegrees,
+                stirrupParams.StirrupBarRecord,
+                this.steel.BarRecords[stirrupParams.StirrupBarRecord].StartHookLength,
+                this.steel.BarRecords[stirrupParams.StirrupBarRecord].EndHookLength);
 
-            this.result.xJZV3yy27[0] = sectionPolygon.GetPlacement();
+            this.result.StirrupPlacements[0] = sectionPolygon.GetPlacement();
         }
         //=============Тільки нижня арматура
         void CreateBottomContour()
@@ -824,25 +824,25 @@ namespace BeamSectionDesign
             // below.
             double[] profileContour = new double[geometry.iMPAwmTou.Length];
 
-            this.result.iMPAwmTou = 1;
-            if (shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1)
-                this.result.iMPAwmTou++;
+            this.result.StirrupPlacementCount = 1;
+            if (shrinkageParams.EndSectionOn && shrinkageParams.SingleLayer)
+                this.result.StirrupPlacementCount++;
 
-            this.result.xJZV3yy27 = new RebarPlacement[this.result.iMPAwmTou];
+            this.result.StirrupPlacements = new RebarPlacement[this.result.StirrupPlacementCount];
 
             for (int i = 0; i < geometry.iMPAwmTou.Length / 3; i++)
             {
                 coords.CopyPoint(profileContour, i + 1, geometry.iMPAwmTou, i + 1);
             }
             sectionPolygon = new SectionPolygon(profileContour, geometry.iMPAwmTou.Length / 3, true,
-                this.steel.BarRecords[stirrupParams.xJZV3yy27].BarDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].SteelName,
+                this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].SteelName,
                 stirrupParams.AF1qHs1K3,
-                this.steel.BarRecords[stirrupParams.xJZV3yy27].BarBendDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].BarHookBendDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].StartHookDegrees, this.steel.BarRecords[stirrupParams.xJZV3yy27].EndHookDegrees,
-                stirrupParams.xJZV3yy27,
-                this.steel.BarRecords[stirrupParams.xJZV3yy27].StartHookLength,
-                this.steel.BarRecords[stirrupParams.xJZV3yy27].EndHookLength);
+                this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarHookBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].StartHookDegrees, this.steel.BarRecords[stirrupParams.StirrupBarRecord].EndHookDegrees,
+                stirrupParams.StirrupBarRecord,
+                this.steel.BarRecords[stirrupParams.StirrupBarRecord].StartHookLength,
+                this.steel.BarRecords[stirrupParams.StirrupBarRecord].EndHookLength);
 
-            this.result.xJZV3yy27[0] = sectionPolygon.GetPlacement();
+            this.result.StirrupPlacements[0] = sectionPolygon.GetPlacement();
         }
         #endregion
 
@@ -867,11 +867,11 @@ namespace BeamSectionDesign
             int[][] groupNums = new int[2][];
             int[][] groupIndex = new int[2][];
 
-            this.result.iMPAwmTou = 2;
-            if (shrinkageParams.iMPAwmTou && shrinkageParams.WhM8KlHE1)
-                this.result.iMPAwmTou++;
+            this.result.StirrupPlacementCount = 2;
+            if (shrinkageParams.EndSectionOn && shrinkageParams.SingleLayer)
+                this.result.StirrupPlacementCount++;
 
-            this.result.xJZV3yy27 = new RebarPlacement[this.result.iMPAwmTou];
+            this.result.StirrupPlacements = new RebarPlacement[this.result.StirrupPlacementCount];
 
             // Both-face mode needs exactly two grouping indexes, at least 2 apart. Otherwise it
             // returns early and leaves the placements null.
@@ -890,7 +890,7 @@ namespace BeamSectionDesign
 
             // The shift puts the contour line half the given value plus half a stirrup diameter
             // plus cover away from the dividing edge.
-            iShift = 0.5 * stirrupParams.WhM8KlHE1 + 0.5 * steel.BarRecords[stirrupParams.xJZV3yy27].BarDiameter
+            iShift = 0.5 * stirrupParams.LinkSpacing + 0.5 * steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter
                      + stirrupParams.AF1qHs1K3;
 
             for (int n = 0; n < 2; n++)
@@ -918,15 +918,15 @@ namespace BeamSectionDesign
                     }
                 }
                 sectionPolygon = new SectionPolygon(profileContour, profileContour.Length / 3,
-                    stirrupParams.iMPAwmTou == DesignMode.LYKVC0rCp,
-                    this.steel.BarRecords[stirrupParams.xJZV3yy27].BarDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].SteelName,
+                    stirrupParams.StirrupLayoutMode == DesignMode.LYKVC0rCp,
+                    this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].SteelName,
                     stirrupParams.AF1qHs1K3,
-                    this.steel.BarRecords[stirrupParams.xJZV3yy27].BarBendDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].BarHookBendDiameter, this.steel.BarRecords[stirrupParams.xJZV3yy27].StartHookDegrees, this.steel.BarRecords[stirrupParams.xJZV3yy27].EndHookDegrees,
-                    stirrupParams.xJZV3yy27,
-                    this.steel.BarRecords[stirrupParams.xJZV3yy27].StartHookLength,
-                    this.steel.BarRecords[stirrupParams.xJZV3yy27].EndHookLength);
+                    this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarHookBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].StartHookDegrees, this.steel.BarRecords[stirrupParams.StirrupBarRecord].EndHookDegrees,
+                    stirrupParams.StirrupBarRecord,
+                    this.steel.BarRecords[stirrupParams.StirrupBarRecord].StartHookLength,
+                    this.steel.BarRecords[stirrupParams.StirrupBarRecord].EndHookLength);
 
-                this.result.xJZV3yy27[n] = sectionPolygon.GetPlacement();
+                this.result.StirrupPlacements[n] = sectionPolygon.GetPlacement();
             }
         }
         void PrepareContourGroups(ref double[][] startPoint, ref double[][] direction,
@@ -951,7 +951,7 @@ namespace BeamSectionDesign
 
                  groupNums[num1] = new int[numOfSteelPerSide[num1]];
 
-                 num = stirrupParams.iMPAwmTou == DesignMode.LYKVC0rCp ?
+                 num = stirrupParams.StirrupLayoutMode == DesignMode.LYKVC0rCp ?
                      geometry.xqS5aOyWg[0] : geometry.xqS5aOyWg[1 - num1];
 
                  for (num2 = 0; num2 < numOfSteelPerSide[num1]; num2++)
@@ -979,8 +979,8 @@ namespace BeamSectionDesign
             }
             // These are the 1-based slots in each group that the shifted split points overwrite.
             // They depend on the design mode.
-            groupIndex[0] = new int[2] { (stirrupParams.iMPAwmTou != DesignMode.LYKVC0rCp)
-                                          ? groupNums[0].Length : 2, (stirrupParams.iMPAwmTou != DesignMode.LYKVC0rCp) ? 1 : 3 };
+            groupIndex[0] = new int[2] { (stirrupParams.StirrupLayoutMode != DesignMode.LYKVC0rCp)
+                                          ? groupNums[0].Length : 2, (stirrupParams.StirrupLayoutMode != DesignMode.LYKVC0rCp) ? 1 : 3 };
             groupIndex[1] = new int[2] { 1, groupNums[1].Length };
         }
         #endregion
@@ -1063,23 +1063,23 @@ namespace BeamSectionDesign
                 }
             }
 
-            switch (stirrupParams.iMPAwmTou)
+            switch (stirrupParams.StirrupLayoutMode)
             {
                 case DesignMode.xdQAH0pTv:
                     num = solver.jbspHMLw5(ref startPoint, ref direction, ref normalVector,
-                        ref leftVector, result.xJZV3yy27[0], barCounts,
+                        ref leftVector, result.StirrupPlacements[0], barCounts,
                       steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter);
                     break;
 
                 case DesignMode.UoYhPEtV5:
                     num = solver.EjqDPSdW5(ref startPoint, ref direction, ref normalVector,
-                        ref leftVector, result.xJZV3yy27[0], barCounts,
+                        ref leftVector, result.StirrupPlacements[0], barCounts,
                         steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter, true);
                     break;
 
                 default:
                     num = solver.QDMWQDanu(ref startPoint, ref direction, ref normalVector, ref leftVector,
-                        ref groupNums, result.xJZV3yy27, stirrupParams.iMPAwmTou, barCounts, geometry.xqS5aOyWg, steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter);
+                        ref groupNums, result.StirrupPlacements, stirrupParams.StirrupLayoutMode, barCounts, geometry.xqS5aOyWg, steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter);
                     break;
             }
 
@@ -1122,7 +1122,7 @@ namespace BeamSectionDesign
             solver.GSYekgkro(ref middlePoints, ref middleDirections, normalVector[travZ], leftVector[travZ],
               barParams.AdditionalTopBarCounts, startPoint[travZ], groupNums[travZ]);
 
-            if (shrinkageParams.iMPAwmTou)
+            if (shrinkageParams.EndSectionOn)
             {
                 CreateEndSectionBars(ref endPoints, ref endDirections);
             }
@@ -1135,8 +1135,8 @@ namespace BeamSectionDesign
         {
             int[] barCounts = new int[] { 2 };
 
-            solver.oieiDr9xW(ref points, ref directions, this.result.QsCcUMqw8[0],
-              barCounts, steel.BarRecords[shrinkageParams.xJZV3yy27].BarDiameter);
+            solver.oieiDr9xW(ref points, ref directions, this.result.LinkPlacements[0],
+              barCounts, steel.BarRecords[shrinkageParams.EndSectionBarRecord].BarDiameter);
         }
 
         void BuildBars(double[][] startPoints, double[][] directions, double[][] firstPoints, double[][] firstDirections,
@@ -1169,10 +1169,10 @@ namespace BeamSectionDesign
             // covers the whole beam.
             int spanCount = barParams.BarsPerSpan ? geometry.sVxyBULnK : 1;
 
-            result.oyfi0f9Ml = startPoints[travE].Length / 3;
-            result.NHFBIr390 = new BarHookData[spanCount][];
-            result.tUPIyd25v = startPoints[travZ].Length / 3;
-            result.U2ANcLx51 = new BarHookData[spanCount][];
+            result.BottomLayerCount = startPoints[travE].Length / 3;
+            result.BottomLayerBars = new BarHookData[spanCount][];
+            result.TopLayerCount = startPoints[travZ].Length / 3;
+            result.TopLayerBars = new BarHookData[spanCount][];
 
             point = vectors.Add(coords.GetPoint(startPoints[travZ], startPoints[travZ].Length / 3),
               vectors.Scale(coords.GetPoint(directions[travZ], startPoints[travZ].Length / 3),
@@ -1186,7 +1186,7 @@ namespace BeamSectionDesign
 
             ReinforcementPattern pattern = null;
 
-            if (stirrupParams.iMPAwmTou == DesignMode.LYKVC0rCp)
+            if (stirrupParams.StirrupLayoutMode == DesignMode.LYKVC0rCp)
             {
                 double bendSize = this.steel.BarRecords[barParams.TopBarIndexes[0]].BarBendDiameter;
                 double diameter = this.steel.BarRecords[barParams.TopBarIndexes[0]].BarDiameter;
@@ -1194,11 +1194,11 @@ namespace BeamSectionDesign
                 // less the bottom diameter times cos 45°.
                 double inset = 0.9 * (diameter + bendSize - (bendSize - this.steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter) * Math.Cos(Math.PI / 4));
 
-                double[] leftLimits = new double[] { coords.MinX(result.xJZV3yy27[0].ls) + inset,
-                                                     coords.MinX(result.xJZV3yy27[1].ls) + inset };
+                double[] leftLimits = new double[] { coords.MinX(result.StirrupPlacements[0].ls) + inset,
+                                                     coords.MinX(result.StirrupPlacements[1].ls) + inset };
 
-                double[] rightLimits = new double[] { coords.MaxX(result.xJZV3yy27[0].ls) - inset,
-                                                      coords.MaxX(result.xJZV3yy27[1].ls) - inset };
+                double[] rightLimits = new double[] { coords.MaxX(result.StirrupPlacements[0].ls) - inset,
+                                                      coords.MaxX(result.StirrupPlacements[1].ls) - inset };
 
                 int firstBottom = 0;
                 int lastBottom = 0;
@@ -1210,17 +1210,17 @@ namespace BeamSectionDesign
                 // always leave a corner bar outside them.
                 if (firstBottom == 0) firstBottom = 1;
                 lastBottom = FindNearestByX(startPoints[travE], rightLimits[0]);
-                if (lastBottom == result.oyfi0f9Ml - 1) lastBottom = result.oyfi0f9Ml - 2;
+                if (lastBottom == result.BottomLayerCount - 1) lastBottom = result.BottomLayerCount - 2;
 
                 firstTop = FindNearestByX(startPoints[travZ], leftLimits[1]);
-                if (firstTop == result.tUPIyd25v - 1) firstTop = result.tUPIyd25v - 2;
+                if (firstTop == result.TopLayerCount - 1) firstTop = result.TopLayerCount - 2;
                 lastTop = FindNearestByX(startPoints[travZ], rightLimits[0]);
                 if (lastTop == 0) lastTop = 1;
 
                 int[] counts = new int[6];
                 // Inner bars are split in proportion to the three gaps only when a face has more
                 // than 4 bars. Otherwise all counts stay zero.
-                if (result.oyfi0f9Ml > 4 || result.tUPIyd25v > 4)
+                if (result.BottomLayerCount > 4 || result.TopLayerCount > 4)
                 {
                     double[] gaps = new double[3];
                     gaps[0] = Math.Abs(leftLimits[0] - leftLimits[1]);
@@ -1240,19 +1240,19 @@ namespace BeamSectionDesign
                     // Odd counts force an odd middle share so the layout stays symmetric. With 9
                     // bars and a middle ratio of 0.5, the middle gets round(3.5) = 4, then 5 after
                     // bumping to odd, and each side gets 0.
-                    if ((result.oyfi0f9Ml % 2) == 1)
+                    if ((result.BottomLayerCount % 2) == 1)
                     {
-                        counts[1] = (int)Math.Round(ratios[1] * result.oyfi0f9Ml - 1);
-                        if (counts[1] > (result.oyfi0f9Ml - 4)) counts[1] = result.oyfi0f9Ml - 4;
+                        counts[1] = (int)Math.Round(ratios[1] * result.BottomLayerCount - 1);
+                        if (counts[1] > (result.BottomLayerCount - 4)) counts[1] = result.BottomLayerCount - 4;
                         if (counts[1] % 2 == 0) counts[1]++;
                         if (counts[1] < 0) counts[1] = 1;
 
-                        counts[0] = (int)(0.5 * Math.Round(result.oyfi0f9Ml - 4d - counts[1]));
+                        counts[0] = (int)(0.5 * Math.Round(result.BottomLayerCount - 4d - counts[1]));
                         if (counts[0] < 0) counts[0] = 0;
-                        counts[2] = (int)(0.5 * Math.Round(result.oyfi0f9Ml - 4d - counts[1]));
+                        counts[2] = (int)(0.5 * Math.Round(result.BottomLayerCount - 4d - counts[1]));
                         if (counts[2] < 0) counts[2] = 0;
 
-                        if (result.oyfi0f9Ml - 4 - counts[1] - counts[0] - counts[2] != 0)
+                        if (result.BottomLayerCount - 4 - counts[1] - counts[0] - counts[2] != 0)
                         {
                             counts[0]++;
                             counts[2]++;
@@ -1262,30 +1262,30 @@ namespace BeamSectionDesign
                     {
                         // Even counts take the side shares from the ratios and give the middle the
                         // rest. When the middle comes out negative, both sides drop by one.
-                        counts[0] = (int)Math.Round(ratios[0] * result.oyfi0f9Ml - 1);
+                        counts[0] = (int)Math.Round(ratios[0] * result.BottomLayerCount - 1);
                         if (counts[0] < 0) counts[0] = 0;
-                        counts[2] = (int)Math.Round(ratios[2] * result.oyfi0f9Ml - 1);
+                        counts[2] = (int)Math.Round(ratios[2] * result.BottomLayerCount - 1);
                         if (counts[2] < 0) counts[2] = 0;
-                        counts[1] = result.oyfi0f9Ml - 4 - counts[0] - counts[2];
+                        counts[1] = result.BottomLayerCount - 4 - counts[0] - counts[2];
                         if (counts[1] < 0)
                         {
                             counts[0]--;
                             counts[2]--;
-                            counts[1] = result.oyfi0f9Ml - 4 - counts[0] - counts[2];
+                            counts[1] = result.BottomLayerCount - 4 - counts[0] - counts[2];
                         }
                     }
 
-                    if ((result.tUPIyd25v % 2) == 1)
+                    if ((result.TopLayerCount % 2) == 1)
                     {
-                        counts[4] = (int)Math.Round(ratios[1] * result.tUPIyd25v - 1);
-                        if (counts[4] > (result.tUPIyd25v - 4)) counts[4] = result.tUPIyd25v - 4;
+                        counts[4] = (int)Math.Round(ratios[1] * result.TopLayerCount - 1);
+                        if (counts[4] > (result.TopLayerCount - 4)) counts[4] = result.TopLayerCount - 4;
                         if (counts[4] % 2 == 0) counts[4]++;
                         if (counts[4] < 0) counts[4] = 1;
-                        counts[3] = (int)Math.Round(0.5 * (result.tUPIyd25v - 4 - counts[4]));
+                        counts[3] = (int)Math.Round(0.5 * (result.TopLayerCount - 4 - counts[4]));
                         if (counts[3] < 0) counts[3] = 0;
-                        counts[5] = (int)Math.Round(0.5 * (result.tUPIyd25v - 4 - counts[4]));
+                        counts[5] = (int)Math.Round(0.5 * (result.TopLayerCount - 4 - counts[4]));
                         if (counts[5] < 0) counts[5] = 0;
-                        if (result.tUPIyd25v - 4 - counts[4] - counts[3] - counts[5] != 0)
+                        if (result.TopLayerCount - 4 - counts[4] - counts[3] - counts[5] != 0)
                         {
                             counts[3]++;
                             counts[5]++;
@@ -1293,16 +1293,16 @@ namespace BeamSectionDesign
                     }
                     else
                     {
-                        counts[3] = (int)Math.Round(ratios[2] * result.tUPIyd25v - 1);
+                        counts[3] = (int)Math.Round(ratios[2] * result.TopLayerCount - 1);
                         if (counts[3] < 0) counts[3] = 0;
-                        counts[5] = (int)Math.Round(ratios[0] * result.tUPIyd25v - 1);
+                        counts[5] = (int)Math.Round(ratios[0] * result.TopLayerCount - 1);
                         if (counts[5] < 0) counts[5] = 0;
-                        counts[4] = result.tUPIyd25v - 4 - counts[3] - counts[5];
+                        counts[4] = result.TopLayerCount - 4 - counts[3] - counts[5];
                         if (counts[4] < 0)
                         {
                             counts[3]--;
                             counts[5]--;
-                            counts[4] = result.tUPIyd25v - 4 - counts[3] - counts[5];
+                            counts[4] = result.TopLayerCount - 4 - counts[3] - counts[5];
                         }
                     }
                 }
@@ -1350,12 +1350,12 @@ namespace BeamSectionDesign
             pattern.CP0nMIwyE(geometry.WhM8KlHE1);
             pattern.PC7d8ge3k(geometry.oyfi0f9Ml);
 
-            pattern.Z9dFAH1pp = result.oyfi0f9Ml;
-            pattern.imKueV8TW = result.tUPIyd25v;
+            pattern.Z9dFAH1pp = result.BottomLayerCount;
+            pattern.imKueV8TW = result.TopLayerCount;
 
             pattern.d7Kpq8C2T(stirrupParams.AF1qHs1K3);
-            pattern.rc(steel.BarRecords[stirrupParams.xJZV3yy27].BarDiameter);
-            pattern.BslSVTXOC(steel.BarRecords[stirrupParams.xJZV3yy27].BarBendDiameter);
+            pattern.rc(steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter);
+            pattern.BslSVTXOC(steel.BarRecords[stirrupParams.StirrupBarRecord].BarBendDiameter);
 
             // longitudinal bars of every span
             for (int span = 0; span < spanCount; span++)
@@ -1558,7 +1558,7 @@ namespace BeamSectionDesign
                 hasStart = false;
                 hasEnd = false;
                 shift = 0;
-                result.NHFBIr390[span] = new BarHookData[result.oyfi0f9Ml];
+                result.BottomLayerBars[span] = new BarHookData[result.BottomLayerCount];
                 startOffset = 0;
                 endOffset = 0;
                 if (Math.Abs(barParams.BottomBarStartOffsets[span]) > 0)
@@ -1597,8 +1597,8 @@ namespace BeamSectionDesign
                 }
                 // The hook leg follows the first and last bar directions (their sum, made a unit
                 // vector): across the face, as the X of every point is the bar's own below.
-                sideDirection = vectors.Normalize(vectors.Add(coords.GetPoint(directions[travE], 1), coords.GetPoint(directions[travE], result.oyfi0f9Ml)));
-                for (int bar = 0; bar < result.oyfi0f9Ml; bar++)
+                sideDirection = vectors.Normalize(vectors.Add(coords.GetPoint(directions[travE], 1), coords.GetPoint(directions[travE], result.BottomLayerCount)));
+                for (int bar = 0; bar < result.BottomLayerCount; bar++)
                 {
                     direction = coords.GetPoint(directions[travE], bar + 1);
                     direction.CopyTo(startDirection, 0);
@@ -1627,7 +1627,7 @@ namespace BeamSectionDesign
                     }
                     // X comes from the pattern's laid-out bottom positions, indexed per span as
                     // bar + span·count. This overrides the contour X on every point.
-                    xPosition = pattern.bObOudlt4()[bar + span * result.oyfi0f9Ml].aea;
+                    xPosition = pattern.bObOudlt4()[bar + span * result.BottomLayerCount].aea;
                     for (int k = 0; k < segment.GetLength(0) / 3; k++)
                     {
                         segment[k * 3] = xPosition;
@@ -1639,7 +1639,7 @@ namespace BeamSectionDesign
                       steel.BarRecords[barParams.BottomBarIndexes[span]].BarBendDiameter, steel.BarRecords[barParams.BottomBarIndexes[span]].BarHookBendDiameter, barParams.BottomBarIndexes[span],
                       steel.BarRecords[barParams.BottomBarIndexes[span]].StartHookLength,
                       steel.BarRecords[barParams.BottomBarIndexes[span]].EndHookLength);
-                    result.NHFBIr390[span][bar] = segmentBuilder.GetBar();
+                    result.BottomLayerBars[span][bar] = segmentBuilder.GetBar();
                 }
 
                 // top bars
@@ -1647,7 +1647,7 @@ namespace BeamSectionDesign
                 hasStart = false;
                 hasEnd = false;
                 shift = 0;
-                result.U2ANcLx51[span] = new BarHookData[result.tUPIyd25v];
+                result.TopLayerBars[span] = new BarHookData[result.TopLayerCount];
                 startOffset = 0;
                 endOffset = 0;
                 if (Math.Abs(barParams.TopBarEndOffsets[span]) > 0)
@@ -1681,11 +1681,11 @@ namespace BeamSectionDesign
                 {
                     segment = new double[12];
                 }
-                sideDirection = vectors.Normalize(vectors.Add(coords.GetPoint(directions[travZ], 1), coords.GetPoint(directions[travZ], result.tUPIyd25v)));
+                sideDirection = vectors.Normalize(vectors.Add(coords.GetPoint(directions[travZ], 1), coords.GetPoint(directions[travZ], result.TopLayerCount)));
                 // Top bars are moved in along the beam by the first bottom bar's value, so both
                 // ends clear the bottom bars.
-                double barOffset = result.NHFBIr390[0][0].ShapeDiameter;
-                for (int bar = 0; bar < result.tUPIyd25v; bar++)
+                double barOffset = result.BottomLayerBars[0][0].ShapeDiameter;
+                for (int bar = 0; bar < result.TopLayerCount; bar++)
                 {
                     direction = coords.GetPoint(directions[travZ], bar + 1);
                     direction.CopyTo(startDirection, 0);
@@ -1716,7 +1716,7 @@ namespace BeamSectionDesign
                     }
                     // Top X positions are taken in reverse bar order to match the reversed run
                     // direction.
-                    xPosition = pattern.QsCcUMqw8()[result.tUPIyd25v - bar - 1 + span * result.tUPIyd25v].aea;
+                    xPosition = pattern.QsCcUMqw8()[result.TopLayerCount - bar - 1 + span * result.TopLayerCount].aea;
                     for (int k = 0; k < segment.GetLength(0) / 3; k++)
                     {
                         segment[k * 3] = xPosition;
@@ -1728,7 +1728,7 @@ namespace BeamSectionDesign
                       steel.BarRecords[barParams.TopBarIndexes[span]].BarBendDiameter, steel.BarRecords[barParams.TopBarIndexes[span]].BarHookBendDiameter, barParams.TopBarIndexes[span],
                       steel.BarRecords[barParams.TopBarIndexes[span]].StartHookLength,
                       steel.BarRecords[barParams.TopBarIndexes[span]].EndHookLength);
-                    result.U2ANcLx51[span][bar] = segmentBuilder.GetBar();
+                    result.TopLayerBars[span][bar] = segmentBuilder.GetBar();
                 }
             }
 
@@ -1755,9 +1755,9 @@ namespace BeamSectionDesign
             segment = new double[6];
             if (otherCount > 0)
             {
-                result.sVxyBULnK = otherCount;
-                result.x0hHpooSn = new BarHookData[result.sVxyBULnK];
-                for (int bar = 0; bar < result.sVxyBULnK; bar++)
+                result.SideFaceBarCount = otherCount;
+                result.SideFaceBars = new BarHookData[result.SideFaceBarCount];
+                for (int bar = 0; bar < result.SideFaceBarCount; bar++)
                 {
                     coords.SetPoint(segment, 1, coords.GetPointX(otherPoints, bar + 1), coords.GetPointY(otherPoints, bar + 1), start);
                     coords.SetPoint(segment, 2, coords.GetPointX(otherPoints, bar + 1), coords.GetPointY(otherPoints, bar + 1), end);
@@ -1769,30 +1769,30 @@ namespace BeamSectionDesign
                       steel.BarRecords[barParams.SideBarIndex].BarBendDiameter, steel.BarRecords[barParams.SideBarIndex].BarHookBendDiameter, barParams.SideBarIndex,
                       steel.BarRecords[barParams.SideBarIndex].StartHookLength,
                       steel.BarRecords[barParams.SideBarIndex].EndHookLength);
-                    result.x0hHpooSn[bar] = segmentBuilder.GetBar();
+                    result.SideFaceBars[bar] = segmentBuilder.GetBar();
                 }
             }
 
             // end section bars
-            if (shrinkageParams.iMPAwmTou)
+            if (shrinkageParams.EndSectionOn)
             {
                 // End-section bars exist only when the end section is on. endPoints then comes
                 // from CreateEndSectionBars.
-                result.aSWrUhpUh = endPoints.Length / 3;
-                result.D7E1l1TmC = new BarHookData[result.aSWrUhpUh];
-                for (int bar = 0; bar < result.aSWrUhpUh; bar++)
+                result.EndSectionBarCount = endPoints.Length / 3;
+                result.EndSectionBars = new BarHookData[result.EndSectionBarCount];
+                for (int bar = 0; bar < result.EndSectionBarCount; bar++)
                 {
                     coords.SetPoint(segment, 1, coords.GetPointX(endPoints, bar + 1), coords.GetPointY(endPoints, bar + 1), start);
                     coords.SetPoint(segment, 2, coords.GetPointX(endPoints, bar + 1), coords.GetPointY(endPoints, bar + 1), end);
                     direction = coords.GetPoint(endDirections, bar + 1);
                     segmentBuilder = new RebarSegmentBuilder(
                       segment, direction, direction, direction, 2,
-                      steel.BarRecords[shrinkageParams.xJZV3yy27].StartHookDegrees, steel.BarRecords[shrinkageParams.xJZV3yy27].EndHookDegrees,
-                      steel.BarRecords[shrinkageParams.xJZV3yy27].BarDiameter, steel.BarRecords[shrinkageParams.xJZV3yy27].SteelName,
-                      steel.BarRecords[shrinkageParams.xJZV3yy27].BarBendDiameter, steel.BarRecords[shrinkageParams.xJZV3yy27].BarHookBendDiameter, shrinkageParams.xJZV3yy27,
-                      steel.BarRecords[shrinkageParams.xJZV3yy27].StartHookLength,
-                      steel.BarRecords[shrinkageParams.xJZV3yy27].EndHookLength);
-                    result.D7E1l1TmC[bar] = segmentBuilder.GetBar();
+                      steel.BarRecords[shrinkageParams.EndSectionBarRecord].StartHookDegrees, steel.BarRecords[shrinkageParams.EndSectionBarRecord].EndHookDegrees,
+                      steel.BarRecords[shrinkageParams.EndSectionBarRecord].BarDiameter, steel.BarRecords[shrinkageParams.EndSectionBarRecord].SteelName,
+                      steel.BarRecords[shrinkageParams.EndSectionBarRecord].BarBendDiameter, steel.BarRecords[shrinkageParams.EndSectionBarRecord].BarHookBendDiameter, shrinkageParams.EndSectionBarRecord,
+                      steel.BarRecords[shrinkageParams.EndSectionBarRecord].StartHookLength,
+                      steel.BarRecords[shrinkageParams.EndSectionBarRecord].EndHookLength);
+                    result.EndSectionBars[bar] = segmentBuilder.GetBar();
                 }
             }
 
@@ -1800,10 +1800,10 @@ namespace BeamSectionDesign
             double baseZ = coords.GetPointZ(geometry.iMPAwmTou, 1);
             int firstCounter = 0;
             int secondCounter = 0;
-            result.ln = new int[geometry.sVxyBULnK + 1];
-            result.xqS5aOyWg = new BarHookData[geometry.sVxyBULnK + 1][];
-            result.rTk3LnWeu = new int[geometry.sVxyBULnK + 1 + geometry.sVxyBULnK];
-            result.bObOudlt4 = new BarHookData[geometry.sVxyBULnK + 1 + geometry.sVxyBULnK][];
+            result.AdditionalTopBarCounts = new int[geometry.sVxyBULnK + 1];
+            result.AdditionalTopBars = new BarHookData[geometry.sVxyBULnK + 1][];
+            result.AdditionalBottomBarCounts = new int[geometry.sVxyBULnK + 1 + geometry.sVxyBULnK];
+            result.AdditionalBottomBars = new BarHookData[geometry.sVxyBULnK + 1 + geometry.sVxyBULnK][];
             for (int group = 0; group < geometry.sVxyBULnK + 1; group++)
             {
                 if (barParams.AdditionalBottomBarCounts[group] > 0)
@@ -1829,8 +1829,8 @@ namespace BeamSectionDesign
                         start = geometry.x0hHpooSn[group] - barParams.AdditionalBottomBarStartOffsets[group];
                         end = start + barParams.AdditionalBottomBarStartOffsets[group] + barParams.AdditionalBottomBarEndOffsets[group];
                     }
-                    result.ln[group] = firstPoints[group].Length / 3;
-                    result.xqS5aOyWg[group] = new BarHookData[result.ln[group]];
+                    result.AdditionalTopBarCounts[group] = firstPoints[group].Length / 3;
+                    result.AdditionalTopBars[group] = new BarHookData[result.AdditionalTopBarCounts[group]];
 
                     if (group == 0 && barParams.AdditionalBottomBarStartOffsets[group] > 0)
                     {
@@ -1850,7 +1850,7 @@ namespace BeamSectionDesign
                     {
                         segment = new double[9];
                     }
-                    for (int bar = 0; bar < result.ln[group]; bar++)
+                    for (int bar = 0; bar < result.AdditionalTopBarCounts[group]; bar++)
                     {
                         direction = coords.GetPoint(firstDirections[group], bar + 1);
                         direction.CopyTo(startDirection, 0);
@@ -1896,7 +1896,7 @@ namespace BeamSectionDesign
                           steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].StartHookLength,
                           steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].EndHookLength);
 
-                        result.xqS5aOyWg[group][bar] = segmentBuilder.GetBar();
+                        result.AdditionalTopBars[group][bar] = segmentBuilder.GetBar();
                     }
                 }
                 if (barParams.AdditionalTopBarCounts[group] > 0)
@@ -1922,8 +1922,8 @@ namespace BeamSectionDesign
                         start = geometry.x0hHpooSn[group] - barParams.AdditionalTopBarStartOffsets[group];
                         end = start + barParams.AdditionalTopBarStartOffsets[group] + barParams.AdditionalTopBarEndOffsets[group];
                     }
-                    result.rTk3LnWeu[group] = secondPoints[group].Length / 3;
-                    result.bObOudlt4[group] = new BarHookData[result.rTk3LnWeu[group]];
+                    result.AdditionalBottomBarCounts[group] = secondPoints[group].Length / 3;
+                    result.AdditionalBottomBars[group] = new BarHookData[result.AdditionalBottomBarCounts[group]];
 
                     if (group == 0 && barParams.AdditionalTopBarStartOffsets[group] > 0)
                     {
@@ -1943,7 +1943,7 @@ namespace BeamSectionDesign
                     {
                         segment = new double[9];
                     }
-                    for (int bar = 0; bar < result.rTk3LnWeu[group]; bar++)
+                    for (int bar = 0; bar < result.AdditionalBottomBarCounts[group]; bar++)
                     {
                         direction = coords.GetPoint(secondDirections[group], bar + 1);
                         direction.CopyTo(startDirection, 0);
@@ -1987,7 +1987,7 @@ namespace BeamSectionDesign
                           steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarBendDiameter, steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarHookBendDiameter, barParams.AdditionalTopBarIndexes[group],
                           steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].EndHookLength, steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].StartHookLength);
 
-                        result.bObOudlt4[group][bar] = segmentBuilder.GetBar();
+                        result.AdditionalBottomBars[group][bar] = segmentBuilder.GetBar();
                     }
                 }
             }
@@ -2002,9 +2002,9 @@ namespace BeamSectionDesign
                     start = 0.5 * (geometry.x0hHpooSn[span] + geometry.ajs[span] / 2 + geometry.x0hHpooSn[span + 1] - geometry.ajs[span + 1] / 2)
                         - barParams.AdditionalTopBarStartOffsets[intermediateStart + span];
                     end = start + barParams.AdditionalTopBarStartOffsets[intermediateStart + span] + barParams.AdditionalTopBarEndOffsets[intermediateStart + span];
-                    result.rTk3LnWeu[intermediateStart + span] = middlePoints[intermediateStart + span].Length / 3;
-                    result.bObOudlt4[intermediateStart + span] = new BarHookData[result.rTk3LnWeu[intermediateStart + span]];
-                    for (int bar = 0; bar < result.rTk3LnWeu[intermediateStart + span]; bar++)
+                    result.AdditionalBottomBarCounts[intermediateStart + span] = middlePoints[intermediateStart + span].Length / 3;
+                    result.AdditionalBottomBars[intermediateStart + span] = new BarHookData[result.AdditionalBottomBarCounts[intermediateStart + span]];
+                    for (int bar = 0; bar < result.AdditionalBottomBarCounts[intermediateStart + span]; bar++)
                     {
                         direction = coords.GetPoint(middleDirections[intermediateStart + span], bar + 1);
                         point = vectors.Add(coords.GetPoint(middlePoints[intermediateStart + span], bar + 1),
@@ -2030,7 +2030,7 @@ namespace BeamSectionDesign
                           steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].EndHookLength,
                           steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].StartHookLength);
 
-                        result.bObOudlt4[intermediateStart + span][bar] = segmentBuilder.GetBar();
+                        result.AdditionalBottomBars[intermediateStart + span][bar] = segmentBuilder.GetBar();
                     }
                 }
             }

@@ -57,7 +57,7 @@ namespace RebarDrawing
 						if (_SL.GetSecondaryGroups()[i][0].Identifier != "")
 							AddBarGroup(_SL.GetSecondaryGroups()[i].ToArray(), out _item);
 						else
-							AddBarElement(ReinfObject.U2ANcLx51[i], out _item);
+							AddBarElement(ReinfObject.TopLayerBars[i], out _item);
 						// If the item could not be created, _item may be null here, or still hold
 						// the item from the previous call, since AddShapeGroup reports success
 						// even when no shape was made.
@@ -72,7 +72,7 @@ namespace RebarDrawing
 						if (_SL.GetGroups()[i][0].Identifier != "")
 							AddBarGroup(_SL.GetGroups()[i].ToArray(), out _item);
 						else
-							AddBarElement(ReinfObject.NHFBIr390[i], out _item);
+							AddBarElement(ReinfObject.BottomLayerBars[i], out _item);
 						SetBarPosition(_item,
 							RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_BOTTOM, _typemulti ? new int[] { i + 1 } : indexUDL);
 					}
@@ -88,7 +88,7 @@ namespace RebarDrawing
 						if (_SL.GetColumns()[i].Count > 0)
 						{
 							if (_SL.GetColumns()[i][0].Identifier != "") AddBarGroup(_SL.GetColumns()[i].ToArray(), out _item);
-							else AddBarElement(ReinfObject.bObOudlt4[i], out _item);
+							else AddBarElement(ReinfObject.AdditionalBottomBars[i], out _item);
 							// Every column entry is tagged as top, whichever branch sets its span
 							// index.
 							if (i < GeometryParams.sVxyBULnK)
@@ -113,7 +113,7 @@ namespace RebarDrawing
 						{
 							if (_SL.GetRows()[i][0].Identifier != "")
 								AddBarGroup(_SL.GetRows()[i].ToArray(), out _item);
-							else AddBarElement(ReinfObject.xqS5aOyWg[i], out _item);
+							else AddBarElement(ReinfObject.AdditionalTopBars[i], out _item);
 							SetBarPosition(_item,
 								i == 0 ? RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_LEFT : RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_RIGHT,
 								new int[] { i > 0 ? i : i + 1 });
@@ -126,7 +126,7 @@ namespace RebarDrawing
 					if (_SL.GetSingles()[0].Identifier != "") AddBarGroup(_SL.GetSingles().ToArray(), out _item);
 					else
 					{
-						AddBarElement(ReinfObject.D7E1l1TmC, out _item);
+						AddBarElement(ReinfObject.EndSectionBars, out _item);
 					}
 					// Single bars form one item and are tagged with all span indexes, in both the
 					// single-span and multi-span modes.
@@ -151,12 +151,12 @@ namespace RebarDrawing
 					}
 					else
 					{
-						if (ReinfObject.xJZV3yy27 != null && ReinfObject.WhM8KlHE1 != null)
+						if (ReinfObject.StirrupPlacements != null && ReinfObject.StirrupZones != null)
 						{
 							// Index i into this array assumes it is at least as long as the record
 							// list.
-							PlacementModels.RebarPlacement[] stl = new PlacementModels.RebarPlacement[] { ReinfObject.xJZV3yy27[i] };
-							AddStirrupsWithDistribution(stl, ReinfObject.WhM8KlHE1, StirrupType, out _stitem);
+							PlacementModels.RebarPlacement[] stl = new PlacementModels.RebarPlacement[] { ReinfObject.StirrupPlacements[i] };
+							AddStirrupsWithDistribution(stl, ReinfObject.StirrupZones, StirrupType, out _stitem);
 						}
 					}
 					if (_stitem != null)
@@ -184,10 +184,10 @@ namespace RebarDrawing
 					}
 					else
 					{
-						if (ReinfObject.QsCcUMqw8 != null && ReinfObject.P3DD2xq4W != null)
+						if (ReinfObject.LinkPlacements != null && ReinfObject.LinkZones != null)
 						{
-							PlacementModels.RebarPlacement[] stl = new PlacementModels.RebarPlacement[] { ReinfObject.QsCcUMqw8[i] };
-							AddStirrupsWithDistribution(stl, ReinfObject.P3DD2xq4W, RO3dDataLib.EROStirrupType.RO3D_STIRRUP_BEAM, out _stitem);
+							PlacementModels.RebarPlacement[] stl = new PlacementModels.RebarPlacement[] { ReinfObject.LinkPlacements[i] };
+							AddStirrupsWithDistribution(stl, ReinfObject.LinkZones, RO3dDataLib.EROStirrupType.RO3D_STIRRUP_BEAM, out _stitem);
 						}
 					}
 					if (_stitem != null)

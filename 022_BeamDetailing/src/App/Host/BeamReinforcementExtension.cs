@@ -549,7 +549,7 @@ namespace App.Host
                 FillTopBarParameters(ref barParams, ref diameters, geometryParams, extension, ref database, ref index);
                 FillSideBarParameters(ref barParams, ref diameters, geometryParams, extension, ref database, ref index);
                 // The side-bar slot takes the second shrinkage index.
-                barParams.SideBarIndex = shrinkageParams.xJZV3yy27;
+                barParams.SideBarIndex = shrinkageParams.EndSectionBarRecord;
 
                 var steelParams = default(BarLists.SteelParameters);
                 // The diameter list is copied out by position. Because the sorted keys are 0..n-1
@@ -607,11 +607,11 @@ namespace App.Host
                 var barCalculator = new BeamGeometryCalculator(session.GetShapeCode(), transform);
 
                 // long bars
-                if (reinforcement.tUPIyd25v > 0)
+                if (reinforcement.TopLayerCount > 0)
                 {
                     for (int group = 0; group < spanGroups; group++)
                     {
-                        for (int item = 0; item < reinforcement.tUPIyd25v; item++)
+                        for (int item = 0; item < reinforcement.TopLayerCount; item++)
                         {
                             var bar = barCalculator.CreateBar(store.GetSecondaryGroups()[group][item]);
                             bar.SetType(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
@@ -623,11 +623,11 @@ namespace App.Host
                 }
 
                 // long bars over supports
-                if (reinforcement.oyfi0f9Ml > 0)
+                if (reinforcement.BottomLayerCount > 0)
                 {
                     for (int group = 0; group < spanGroups; group++)
                     {
-                        for (int item = 0; item < reinforcement.oyfi0f9Ml; item++)
+                        for (int item = 0; item < reinforcement.BottomLayerCount; item++)
                         {
                             var bar = barCalculator.CreateBar(store.GetGroups()[group][item]);
                             bar.SetType(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
@@ -638,11 +638,11 @@ namespace App.Host
                     }
                 }
 
-                for (int column = 0; column < reinforcement.rTk3LnWeu.GetLength(0); column++)
+                for (int column = 0; column < reinforcement.AdditionalBottomBarCounts.GetLength(0); column++)
                 {
-                    if (reinforcement.rTk3LnWeu[column] > 0)
+                    if (reinforcement.AdditionalBottomBarCounts[column] > 0)
                     {
-                        for (int item = 0; item < reinforcement.rTk3LnWeu[column]; item++)
+                        for (int item = 0; item < reinforcement.AdditionalBottomBarCounts[column]; item++)
                         {
                             var bar = barCalculator.CreateBar(store.GetColumns()[column][item]);
                             bar.SetType(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
@@ -653,11 +653,11 @@ namespace App.Host
                     }
                 }
 
-                for (int row = 0; row < reinforcement.ln.GetLength(0); row++)
+                for (int row = 0; row < reinforcement.AdditionalTopBarCounts.GetLength(0); row++)
                 {
-                    if (reinforcement.ln[row] > 0)
+                    if (reinforcement.AdditionalTopBarCounts[row] > 0)
                     {
-                        for (int item = 0; item < reinforcement.ln[row]; item++)
+                        for (int item = 0; item < reinforcement.AdditionalTopBarCounts[row]; item++)
                         {
                             var bar = barCalculator.CreateBar(store.GetRows()[row][item]);
                             bar.SetType(butl.IRCBarType.I_BT_LONGITUDINAL_STRAIGHT);
@@ -668,9 +668,9 @@ namespace App.Host
                     }
                 }
 
-                if (reinforcement.D7E1l1TmC != null && reinforcement.D7E1l1TmC.GetLength(0) > 0)
+                if (reinforcement.EndSectionBars != null && reinforcement.EndSectionBars.GetLength(0) > 0)
                 {
-                    for (int item = 0; item < reinforcement.D7E1l1TmC.GetLength(0); item++)
+                    for (int item = 0; item < reinforcement.EndSectionBars.GetLength(0); item++)
                     {
                         var bar = barCalculator.CreateBar(store.GetSingles()[item]);
                         bar.SetType(butl.IRCBarType.I_BT_L_USER);
@@ -681,28 +681,28 @@ namespace App.Host
                 }
 
                 // transverse bars
-                if (reinforcement.xJZV3yy27.GetLength(0) > 0)
+                if (reinforcement.StirrupPlacements.GetLength(0) > 0)
                 {
-                    for (int item = 0; item < reinforcement.xJZV3yy27.GetLength(0); item++)
+                    for (int item = 0; item < reinforcement.StirrupPlacements.GetLength(0); item++)
                     {
                         var bar = barCalculator.CreateStirrup(store.GetRecords()[item]);
                         bar.SetType(butl.IRCBarType.I_BT_TRANSVERSAL);
                         bar.SetSubType(butl.IRCBarSubType.I_BST_DEFAULT);
-                        barCalculator.UpdateBar(bar, reinforcement.WhM8KlHE1[item], false);
+                        barCalculator.UpdateBar(bar, reinforcement.StirrupZones[item], false);
                         transverseBars.Add(bar);
                     }
                 }
 
                 // stirrups
-                if (reinforcement.QsCcUMqw8 != null && reinforcement.QsCcUMqw8.GetLength(0) > 0)
+                if (reinforcement.LinkPlacements != null && reinforcement.LinkPlacements.GetLength(0) > 0)
                 {
-                    for (int item = 0; item < reinforcement.QsCcUMqw8.GetLength(0); item++)
+                    for (int item = 0; item < reinforcement.LinkPlacements.GetLength(0); item++)
                     {
                         var bar = barCalculator.CreateStirrup(store.GetExtraRecords()[item]);
                         bar.SetNumber(1);
                         bar.SetType(butl.IRCBarType.I_BT_STIRRUP);
                         bar.SetSubType(butl.IRCBarSubType.I_BST_DEFAULT);
-                        barCalculator.UpdateBar(bar, reinforcement.P3DD2xq4W[item], false);
+                        barCalculator.UpdateBar(bar, reinforcement.LinkZones[item], false);
                         transverseBars.Add(bar);
                     }
                 }
@@ -823,32 +823,32 @@ namespace App.Host
                     case ReinforcementStage.TopLongitudinal:
                         {
                             groups = data.LoadCases.GetSecondaryGroups();
-                            sources = reinforcement.U2ANcLx51;
+                            sources = reinforcement.TopLayerBars;
                             break;
                         }
                     case ReinforcementStage.BottomLongitudinal:
                         {
                             groups = data.LoadCases.GetGroups();
-                            sources = reinforcement.NHFBIr390;
+                            sources = reinforcement.BottomLayerBars;
                             break;
                         }
                     case ReinforcementStage.TopSupport:
                         {
                             groups = data.LoadCases.GetColumns();
-                            sources = reinforcement.bObOudlt4;
+                            sources = reinforcement.AdditionalBottomBars;
                             break;
                         }
                     case ReinforcementStage.BottomSupport:
                         {
                             groups = data.LoadCases.GetRows();
-                            sources = reinforcement.xqS5aOyWg;
+                            sources = reinforcement.AdditionalTopBars;
                             break;
                         }
                     case ReinforcementStage.SideBars:
                         {
                             groups = new List<List<CurvedShapes.CurvedRebarShape>>();
                             sources = new HookModels.BarHookData[1][];
-                            sources[0] = reinforcement.D7E1l1TmC;
+                            sources[0] = reinforcement.EndSectionBars;
                             break;
                         }
                 }
@@ -938,13 +938,13 @@ namespace App.Host
                 {
                     case ReinforcementStage.Stirrups:
                         {
-                            placements = reinforcement.xJZV3yy27;
+                            placements = reinforcement.StirrupPlacements;
                             details = data.LoadCases.GetRecords();
                             break;
                         }
                     case ReinforcementStage.Ties:
                         {
-                            placements = reinforcement.QsCcUMqw8;
+                            placements = reinforcement.LinkPlacements;
                             details = data.LoadCases.GetExtraRecords();
                             break;
                         }
@@ -993,19 +993,19 @@ namespace App.Host
                 }
             }
 
-            if (reinforcement.WhM8KlHE1 != null)
+            if (reinforcement.StirrupZones != null)
             {
-                for (int row = 0; row < reinforcement.WhM8KlHE1.Length; row++)
+                for (int row = 0; row < reinforcement.StirrupZones.Length; row++)
                 {
-                    if (reinforcement.WhM8KlHE1[row] != null)
+                    if (reinforcement.StirrupZones[row] != null)
                     {
                         var segments = new List<ExportItems.ContourSegments>();
-                        for (int column = 0; column < reinforcement.WhM8KlHE1[row].Length; column++)
+                        for (int column = 0; column < reinforcement.StirrupZones[row].Length; column++)
                         {
                             ExportItems.ContourSegments segment = null;
-                            if (reinforcement.WhM8KlHE1[row][column] != null)
+                            if (reinforcement.StirrupZones[row][column] != null)
                             {
-                                segment = new ExportItems.ContourSegments(reinforcement.WhM8KlHE1[row][column]);
+                                segment = new ExportItems.ContourSegments(reinforcement.StirrupZones[row][column]);
                             }
 
                             segments.Add(segment);
@@ -1016,19 +1016,19 @@ namespace App.Host
                 }
             }
 
-            if (reinforcement.P3DD2xq4W != null)
+            if (reinforcement.LinkZones != null)
             {
-                for (int row = 0; row < reinforcement.P3DD2xq4W.Length; row++)
+                for (int row = 0; row < reinforcement.LinkZones.Length; row++)
                 {
-                    if (reinforcement.P3DD2xq4W[row] != null)
+                    if (reinforcement.LinkZones[row] != null)
                     {
                         var segments = new List<ExportItems.ContourSegments>();
-                        for (int column = 0; column < reinforcement.P3DD2xq4W[row].Length; column++)
+                        for (int column = 0; column < reinforcement.LinkZones[row].Length; column++)
                         {
                             ExportItems.ContourSegments segment = null;
-                            if (reinforcement.P3DD2xq4W[row][column] != null)
+                            if (reinforcement.LinkZones[row][column] != null)
                             {
-                                segment = new ExportItems.ContourSegments(reinforcement.P3DD2xq4W[row][column]);
+                                segment = new ExportItems.ContourSegments(reinforcement.LinkZones[row][column]);
                             }
 
                             segments.Add(segment);
@@ -1178,10 +1178,10 @@ namespace App.Host
         private void FillStirrupParameters(ref StirrupModels.StirrupParameters stirrupParams, ref SortedList<int, BarNorms.BarNormResult> diameters, BeamReinforcement.BeamReinforcementExtension extension, ref BarDatabases.BarDatabaseAccess database, ref int index)
         {
             BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Concrete;
-            stirrupParams.iMPAwmTou = material.LayoutKind;
+            stirrupParams.StirrupLayoutMode = material.LayoutKind;
             stirrupParams.AF1qHs1K3 = material.MiddleSpacing;
-            stirrupParams.WhM8KlHE1 = material.LinkSpacing;
-            stirrupParams.xJZV3yy27 = index++;
+            stirrupParams.LinkSpacing = material.LinkSpacing;
+            stirrupParams.StirrupBarRecord = index++;
             BeamDesignData data = extension.GetBeamData();
             BarNorms.BarNormResult diameter;
             if (material.LayoutKind == DesignModes.DesignMode.Default2)
@@ -1193,15 +1193,15 @@ namespace App.Host
                 diameter = CreateBarNormResult(data.Concrete.SpanStirrups.er().GetName(), data.Concrete.SpanBarSet, data.Concrete.TopGroup, data.Concrete.SideGroup, ref database);
             }
 
-            diameters.Add(stirrupParams.xJZV3yy27, diameter);
+            diameters.Add(stirrupParams.StirrupBarRecord, diameter);
 
             BeamDesignData.BeamResultSet results = extension.GetBeamData().ResultSet;
 
-            stirrupParams.oyfi0f9Ml = new double[results.SpanCount()];
+            stirrupParams.SpanOffsets = new double[results.SpanCount()];
             stirrupParams.NHFBIr390 = new double[results.SpanCount()];
-            stirrupParams.U2ANcLx51 = new double[results.SpanCount()][];
-            stirrupParams.tUPIyd25v = new double[results.SpanCount()][];
-            stirrupParams.rTk3LnWeu = new bool[results.SpanCount()];
+            stirrupParams.SpanZoneSpacings = new double[results.SpanCount()][];
+            stirrupParams.SpanZonePositions = new double[results.SpanCount()][];
+            stirrupParams.SpanIsCustom = new bool[results.SpanCount()];
             if (results.IsContinuous == true)
             {
                 stirrupParams.sVxyBULnK = results.StartDepth;
@@ -1216,42 +1216,42 @@ namespace App.Host
 
             for (int span = 0; span < results.SpanCount(); span++)
             {
-                stirrupParams.oyfi0f9Ml[span] = results.GetOffset(span);
+                stirrupParams.SpanOffsets[span] = results.GetOffset(span);
                 stirrupParams.NHFBIr390[span] = results.GetLength(span);
 
                 List<int> counts;
                 List<double> values;
                 int count = GetDistributionCount(results, span, out counts, out values);
-                stirrupParams.U2ANcLx51[span] = new double[count];
-                stirrupParams.tUPIyd25v[span] = new double[count];
+                stirrupParams.SpanZoneSpacings[span] = new double[count];
+                stirrupParams.SpanZonePositions[span] = new double[count];
                 double startDiameter = material.SpanBarSet.GetDiameter();
                 double endDiameter = material.EndBarSet.GetDiameter();
                 // Spans parsed from a bar-name expression use the parsed terms. Every other span
                 // uses up to three fixed result values.
-                stirrupParams.rTk3LnWeu[span] = results.Kinds[span] == BarKind.UoYhPEtV5;
+                stirrupParams.SpanIsCustom[span] = results.Kinds[span] == BarKind.UoYhPEtV5;
                 for (int item = 0; item < count; item++)
                 {
                     if (results.Kinds[span] != BarKind.UoYhPEtV5)
                     {
-                        stirrupParams.U2ANcLx51[span][item] = GetDistributionValue(results, span, item);
-                        stirrupParams.tUPIyd25v[span][item] = GetDistributionPosition(results, span, item);
+                        stirrupParams.SpanZoneSpacings[span][item] = GetDistributionValue(results, span, item);
+                        stirrupParams.SpanZonePositions[span][item] = GetDistributionPosition(results, span, item);
                     }
                     else
                     {
-                        stirrupParams.U2ANcLx51[span][item] = values[item];
+                        stirrupParams.SpanZoneSpacings[span][item] = values[item];
                         // The position is count times spacing, moved by the start diameter in the
                         // two layout modes shown. When locked without a second layer, it is also
                         // moved by the average of the two diameters.
-                        stirrupParams.tUPIyd25v[span][item] = counts[item] * values[item];
+                        stirrupParams.SpanZonePositions[span][item] = counts[item] * values[item];
 
                         if (material.LayoutKind == DesignModes.DesignMode.LYKVC0rCp || material.LayoutKind == DesignModes.DesignMode.Default2)
                         {
-                            stirrupParams.tUPIyd25v[span][item] = stirrupParams.tUPIyd25v[span][item] + startDiameter;
+                            stirrupParams.SpanZonePositions[span][item] = stirrupParams.SpanZonePositions[span][item] + startDiameter;
                         }
 
                         if (material.IsLocked == true && material.HasSecondLayer == false)
                         {
-                            stirrupParams.tUPIyd25v[span][item] = stirrupParams.tUPIyd25v[span][item] + 0.5 * (endDiameter + startDiameter);
+                            stirrupParams.SpanZonePositions[span][item] = stirrupParams.SpanZonePositions[span][item] + 0.5 * (endDiameter + startDiameter);
                         }
                     }
                 }
@@ -1307,16 +1307,16 @@ namespace App.Host
         private void FillShrinkageParameters(ref ShrinkageModels.ShrinkageParams shrinkageParams, ref SortedList<int, BarNorms.BarNormResult> diameters, BeamReinforcement.BeamReinforcementExtension extension, ref BarDatabases.BarDatabaseAccess database, ref int index)
         {
             BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Concrete;
-            shrinkageParams.iMPAwmTou = material.IsLocked;
-            shrinkageParams.WhM8KlHE1 = !material.HasSecondLayer;
-            shrinkageParams.oyfi0f9Ml = material.LinkSpacing;
+            shrinkageParams.EndSectionOn = material.IsLocked;
+            shrinkageParams.SingleLayer = !material.HasSecondLayer;
+            shrinkageParams.BarSpacing = material.LinkSpacing;
             BarNorms.BarNormResult diameter;
-            shrinkageParams.AF1qHs1K3 = index++;
+            shrinkageParams.EndBarRecord = index++;
             diameter = CreateBarNormResult(material.EndStirrups.er().GetName(), material.EndBarSet, material.TopBarGroup, material.TopBarGroup, ref database);
-            diameters.Add(shrinkageParams.AF1qHs1K3, diameter);
-            shrinkageParams.xJZV3yy27 = index++;
+            diameters.Add(shrinkageParams.EndBarRecord, diameter);
+            shrinkageParams.EndSectionBarRecord = index++;
             diameter = CreateBarNormResult(material.EndStirrups.er().GetName(), material.EndBarSet, null, null, ref database);
-            diameters.Add(shrinkageParams.xJZV3yy27, diameter);
+            diameters.Add(shrinkageParams.EndSectionBarRecord, diameter);
         }
 
         private double GetDistributionValue(BeamDesignData.BeamResultSet results, int span, int item)
