@@ -238,7 +238,7 @@ namespace BeamDetailing
       {
         // The stored value is multiplied by 180 / π and compared with the absolute angle within
         // DiOA2CrK9Y, so -90 and 90 find the same hook. Returns null when none matches.
-        if (Math.Abs(i_st.nt() * (180 / System.Math.PI) - System.Math.Abs((double)angle)) < AngleTolerance)
+        if (Math.Abs(i_st.GetAngle() * (180 / System.Math.PI) - System.Math.Abs((double)angle)) < AngleTolerance)
         {
           return i_st;
         }
@@ -533,9 +533,9 @@ namespace BeamDetailing
 
       RebarEnumerator = RebarElements.GetEnumerator();
 
-      for (int i = 0; i < BarCollection.ERPAzigK8m(); i++)//for each BeamID , delete
+      for (int i = 0; i < BarCollection.GetCount(); i++)//for each BeamID , delete
       {
-        Element elementSync = BarCollection.ispStMuOT(i);
+        Element elementSync = BarCollection.GetElement(i);
 
         // The enumerator is shared by every host, so it must be rewound before each pass.
         RebarEnumerator.Reset();
@@ -607,9 +607,9 @@ namespace BeamDetailing
       ReadOnlyCollection<Rebar> rebars = BarLookup.GetCreatedRebars();
       ReadOnlyCollection<Element> hostedElements = GeometryBuilder.GetPlacedElements();
 
-      for (int i = 0; i < BarCollection.ERPAzigK8m(); i++)
+      for (int i = 0; i < BarCollection.GetCount(); i++)
       {
-        Element host = BarCollection.ispStMuOT(i);
+        Element host = BarCollection.GetElement(i);
         // Span and support ids are cleared for each host, so the ids saved with a host are only
         // those gathered in this pass.
         results.ClearSpanIds();
@@ -644,9 +644,9 @@ namespace BeamDetailing
     /// <param name="thisExt"></param>
     private void ClearAllHostBeamParameters(BeamReinforcementExtension thisExt)
     {
-      for (int i = 0; i < BarCollection.ERPAzigK8m(); i++)
+      for (int i = 0; i < BarCollection.GetCount(); i++)
       {
-        thisExt.Revit.Parameters.ClearHost(BarCollection.ispStMuOT(i));
+        thisExt.Revit.Parameters.ClearHost(BarCollection.GetElement(i));
       }
 
 
@@ -658,9 +658,9 @@ namespace BeamDetailing
     /// <param name="thisExt"></param>
     public void RemoveParametersFromHosts(BeamReinforcementExtension thisExt)
     {
-      for (int i = 0; i < BarCollection.ERPAzigK8m(); i++)
+      for (int i = 0; i < BarCollection.GetCount(); i++)
       {
-        thisExt.Revit.Parameters.RemoveFromHost(BarCollection.ispStMuOT(i));
+        thisExt.Revit.Parameters.RemoveFromHost(BarCollection.GetElement(i));
       }
 
 
@@ -832,7 +832,7 @@ namespace BeamDetailing
 
       // Returns true only with at least one rebar, exactly one host beam and a UI. Every other
       // case disables arbitrary mode.
-      if (transverseRebars.Count > 0 && BarCollection.ERPAzigK8m() == 1 && thisExt.ExtensionContext.Control.NoUI == false)
+      if (transverseRebars.Count > 0 && BarCollection.GetCount() == 1 && thisExt.ExtensionContext.Control.NoUI == false)
       {
         return true;
       }
@@ -858,8 +858,8 @@ namespace BeamDetailing
         return fi;
       }
 
-      BarCollection.xdQAH0pTv();
-      ElementSource.xdQAH0pTv();
+      BarCollection.Clear();
+      ElementSource.Clear();
 
 
       // Each selected object is tested against every kind below, not in an else chain. It reaches
@@ -959,7 +959,7 @@ namespace BeamDetailing
     {
       System.Windows.Forms.DialogResult result = System.Windows.Forms.DialogResult.Yes;
       ParameterState state = ParameterState.Ok;
-      for (int i = 0; i < BarCollection.ERPAzigK8m(); i++)
+      for (int i = 0; i < BarCollection.GetCount(); i++)
       {
         // A host whose state is the default value or Other marks the whole set as Missing. The
         // parameters array needs at least as many entries as there are hosts.

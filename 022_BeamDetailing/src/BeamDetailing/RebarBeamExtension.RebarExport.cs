@@ -564,7 +564,7 @@ namespace BeamDetailing
             // A null hook type skips straight to the cached list.
             if (null != hookType)
             {
-                double angle = hookType.nt();
+                double angle = hookType.GetAngle();
                 if (Math.Abs(angle - a3_1) < AngleTolerance)
                 {
                     return BarLookup.GetHookLengthOnBar(rebarType, hookType) * hookLenKoef;
@@ -574,7 +574,7 @@ namespace BeamDetailing
             ReadOnlyCollection<HookItem> hookcoll = BarLookup.GetStoredHooks();
             foreach (HookItem hookcollItem in hookcoll)
             {
-                double angle2 = hookcollItem.nt();
+                double angle2 = hookcollItem.GetAngle();
                 if (Math.Abs(angle2 - a3_1) < AngleTolerance)
                 {
                     return BarLookup.GetHookLengthOnBar(rebarType, hookcollItem) * hookLenKoef;
@@ -598,7 +598,7 @@ namespace BeamDetailing
             double a3_1 = Math.PI * 0.25;
             if (null != hookType)
             {
-                double angle = hookType.nt();
+                double angle = hookType.GetAngle();
                 if (Math.Abs(angle - a3_1) < AngleTolerance)
                 {
                     return BarLookup.GetHookLengthOnBar(rebarType, hookType) * hookLenKoef; 
@@ -615,7 +615,7 @@ namespace BeamDetailing
             foreach (HookItem hookcollItem in hookcoll)
             {
                 double a3_2 = Math.PI * 0.25;
-                double angle2 = hookcollItem.nt();
+                double angle2 = hookcollItem.GetAngle();
                 if (Math.Abs(angle2 - a3_2) < AngleTolerance)
                 {
                     return BarLookup.GetHookLengthOnBar(rebarType, hookcollItem) * hookLenKoef;
@@ -645,7 +645,7 @@ namespace BeamDetailing
             double a3_1 = Math.PI * 0.5;
             if (null != hookType)
             {
-                double angle = hookType.nt();
+                double angle = hookType.GetAngle();
                 if (Math.Abs(angle - a3_1) < AngleTolerance)
                 {
                     return BarLookup.GetHookLengthOnBar(rebarType, hookType) * hookLenKoef;
@@ -662,7 +662,7 @@ namespace BeamDetailing
             foreach (HookItem hookcollItem in hookcoll)
             {
                 double a3_2 = Math.PI * 0.5;
-                double angle2 = hookcollItem.nt();
+                double angle2 = hookcollItem.GetAngle();
                 if (Math.Abs(angle2 - a3_2) < AngleTolerance)
                 {
                     return BarLookup.GetHookLengthOnBar(rebarType, hookcollItem) * hookLenKoef;

@@ -5,9 +5,7 @@ namespace HostSets
 {
     /// <summary>
     /// The beams of the BIM host the handler works on: the selected beam elements in their order
-    /// along the first selected one's line, each at most once, and the errors found while reading them. ERPAzigK8m and
-    /// ispStMuOT are the names the generation code uses for GetCount and GetElement;
-    /// xdQAH0pTv is its name for Clear.
+    /// along the first selected one's line, each at most once, and the errors found while reading them.
     /// </summary>
     internal partial class BeamSourceService
     {
@@ -77,16 +75,6 @@ namespace HostSets
             return elements.Count > 0 ? elements[0] : null;
         }
 
-        public int ERPAzigK8m()
-        {
-            return GetCount();
-        }
-
-        public Element ispStMuOT(int index)
-        {
-            return GetElement(index);
-        }
-
         /// <summary>
         /// Drops the beams and the errors found for them.
         /// </summary>
@@ -99,11 +87,6 @@ namespace HostSets
         }
 
         public void Reset()
-        {
-            Clear();
-        }
-
-        public void xdQAH0pTv()
         {
             Clear();
         }

@@ -129,11 +129,11 @@ namespace RcadConversion
                 // This converts the hook value from radians to whole degrees, so GetBarHook can
                 // match 90, 135 or 180. A missing hook leaves the angle at 0, which selects a zero
                 // hook length.
-                zone.nAngleBeg = (int)System.Math.Round((180 * keyBeg.FdtRtohsGetValue() / System.Math.PI));
+                zone.nAngleBeg = (int)System.Math.Round((180 * keyBeg.GetAngle() / System.Math.PI));
             }
             if (null != keyEnd)
             {
-                zone.nAngleEnd = (int)System.Math.Round((180 * keyEnd.FdtRtohsGetValue() / System.Math.PI));
+                zone.nAngleEnd = (int)System.Math.Round((180 * keyEnd.GetAngle() / System.Math.PI));
             }
 
             zone.dHookLenBeg = rcadSystem.Pref.Convert(rcadSystem.Database.GetBarDatabase().ApplyHookGabaritCorrection(GetBarHook(data, zone.nAngleBeg, IsStirrup, IsSeis), steel, workLength, IsStirrup, zone.nAngleBeg), rcadSystem.Pref.Unit.Work, EUnit.M);

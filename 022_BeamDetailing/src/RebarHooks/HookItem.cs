@@ -3,8 +3,7 @@ namespace RebarHooks
     /// <summary>
     /// A hook type offered in the hook lists: its name (also its key), its bend angle in radians
     /// and its straight length in bar diameters. The first entry of a list is the empty "none"
-    /// hook with angle and length 0. nt, FdtRtohsGetValue and pddVWRpbL are the names the
-    /// handlers use for GetAngle and GetKey.
+    /// hook with angle and length 0.
     /// </summary>
     internal class HookItem
     {
@@ -42,21 +41,6 @@ namespace RebarHooks
         public double GetLengthFactor()
         {
             return lengthFactor;
-        }
-
-        public double nt()
-        {
-            return GetAngle();
-        }
-
-        public double FdtRtohsGetValue()
-        {
-            return GetAngle();
-        }
-
-        public string pddVWRpbL()
-        {
-            return GetKey();
         }
     }
 }

@@ -674,12 +674,12 @@ namespace ReinforcedBeamBars
 				kPage.LayerIndex = GetTopMaterialIndex();
 				kPage.Kind = GetTopBarIndex();
 				kPage.Level = GetTopHookIndex();
-				kPage.Name = bottomHook.pddVWRpbL();
+				kPage.Name = bottomHook.GetKey();
 				kPage.Material = bottomBar.GetKey();
 				kPage.TopBarSize = bottomMaterial.er().GetName();
 				kPage.BottomBarSize = topMaterial.er().GetName();
 				kPage.BottomMaterial = topBar.GetKey();
-				kPage.Label = topHook.pddVWRpbL();
+				kPage.Label = topHook.GetKey();
 				// This mirrors the reads in LoadFromDesignData. Keep the two in step, or a save
 				// followed by a load will swap the groups.
 				kPage.TopSection = bottomHook;

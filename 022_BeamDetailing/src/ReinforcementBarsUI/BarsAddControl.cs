@@ -1086,9 +1086,9 @@ namespace ReinforcementBarsUI
                 Int32 nBarNum = steelConfig.GetCount();
                 for (int j = 0; j < nBarNum; j++)
                 {
-                    steelConfig.TopBarKeys[j] = steelConfig.SpanBarGroups[j].pddVWRpbL();
-                    steelConfig.LinkKeys[j] = steelConfig.SideBarGroups[j].pddVWRpbL();
-                    steelConfig.MiddleBarKeys[j] = steelConfig.BottomBarGroups[j].pddVWRpbL();
+                    steelConfig.TopBarKeys[j] = steelConfig.SpanBarGroups[j].GetKey();
+                    steelConfig.LinkKeys[j] = steelConfig.SideBarGroups[j].GetKey();
+                    steelConfig.MiddleBarKeys[j] = steelConfig.BottomBarGroups[j].GetKey();
 
                     steelConfig.SpanBarKeys[j] = steelConfig.SpanBarSets[j].GetKey();
                     steelConfig.SideBarKeys[j] = steelConfig.SideBarSets[j].GetKey();

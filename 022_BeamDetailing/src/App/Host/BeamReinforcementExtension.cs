@@ -1594,12 +1594,12 @@ namespace App.Host
             result.BarDiameter = bar.GetDiameter();
             if (null != startHook)
             {
-                result.StartHookDegrees = AngleConversion.AngleConverter.ToDegrees(startHook.nt());
+                result.StartHookDegrees = AngleConversion.AngleConverter.ToDegrees(startHook.GetAngle());
             }
 
             if (null != endHook)
             {
-                result.EndHookDegrees = AngleConversion.AngleConverter.ToDegrees(endHook.nt());
+                result.EndHookDegrees = AngleConversion.AngleConverter.ToDegrees(endHook.GetAngle());
             }
 
             result.SteelName = steelName;
