@@ -102,7 +102,7 @@ namespace BeamDrawing
 			//
 			_mmInsert = AppHost.ThisApplication.Context2.Product.Type == (Autodesk.REX.Common.REXInterfaceType)3;
 			_createSelected = AppHost.ThisApplication.Context2.Product.Type == (Autodesk.REX.Common.REXInterfaceType)1;
-			_drawReinforcement = !arParGeom.D7E1l1TmC;
+			_drawReinforcement = !arParGeom.formworkOnly;
 			// Dimensions are always drawn when reinforcement is off. Otherwise the user preference
 			// decides.
 			_drawDimensions = !_drawReinforcement || rcad.Pref.RBCR.DrawDimensions;
@@ -238,7 +238,7 @@ namespace BeamDrawing
 		{
 			// One record per span. Each record holds seven bar slots and one stirrup slot. A bar
 			// ID of -1 marks an empty slot until the description pass fills it.
-			arParBeam = new sRnfTableBeamPar[arParGeom.sVxyBULnK];
+			arParBeam = new sRnfTableBeamPar[arParGeom.spanCount];
 			for (int i = 0; i < arParBeam.Length; i++)
 			{
 				arParBeam[i] = new sRnfTableBeamPar();
@@ -640,7 +640,7 @@ namespace BeamDrawing
 				stirrupZones[i] = rcad.Rcad.DistrLinearZone(arStirrupParam, "VIEW");
 				stirrupZones[i].Draw();
 			}
-			for (int i = 0; i < arParGeom.sVxyBULnK; i++)
+			for (int i = 0; i < arParGeom.spanCount; i++)
 			{
 				// Spacing data is read from the first stirrup's zone groups only. Element i + 1
 				// belongs to span i, so element 0 is skipped.
@@ -806,12 +806,12 @@ namespace BeamDrawing
 		/// </summary>
 		private void CreateSections()
 		{
-			sectionOutline = new TPA(rcad.Pref.Convert(arParGeom.iMPAwmTou, unit, outUnit));
-			if (arParGeom.AF1qHs1K3 != REX.DReinfBeam.eBeamSection.Rectangular)
+			sectionOutline = new TPA(rcad.Pref.Convert(arParGeom.outline, unit, outUnit));
+			if (arParGeom.section != REX.DReinfBeam.eBeamSection.Rectangular)
 			{
-				flangeWidthRight = rcad.Pref.Convert(arParGeom.tUPIyd25v, unit, outUnit);
-				flangeWidthLeft = rcad.Pref.Convert(arParGeom.U2ANcLx51, unit, outUnit);
-				flangeHeight = rcad.Pref.Convert(arParGeom.NHFBIr390, unit, outUnit);
+				flangeWidthRight = rcad.Pref.Convert(arParGeom.leftFlange, unit, outUnit);
+				flangeWidthLeft = rcad.Pref.Convert(arParGeom.rightFlange, unit, outUnit);
+				flangeHeight = rcad.Pref.Convert(arParGeom.flangeHeight, unit, outUnit);
 				BuildFlangedOutline(ref sectionOutline, flangeWidthRight, flangeWidthLeft, flangeHeight);
 			}
 			// Repeating the first point closes the outline polygon.
@@ -846,14 +846,14 @@ namespace BeamDrawing
 
 		private bool IsSectionVisible(int index)
 		{
-			return IsFlagSet(arParGeom.aSWrUhpUh, index);
+			return IsFlagSet(arParGeom.spanFlags, index);
 		}
 
 		private void CreateSectionPolylines(out RCADPolyline[] polylines, TPT offset, double spacing, double symbolSize)
 		{
 			// There are three cut sections per span: near the left support, at mid-span, and near
 			// the right support. Visibility flags use the same indexing.
-			polylines = new RCADPolyline[3 * arParGeom.sVxyBULnK];
+			polylines = new RCADPolyline[3 * arParGeom.spanCount];
 			TPA outline = sectionOutline + new TPT(ptStart.X - sectionOutline.Min.X + spacing, ptStart.Y - sectionOutline.Min.Y, 0);
 			outline += offset;
 			outline.Z = 0;
@@ -870,7 +870,7 @@ namespace BeamDrawing
 				}
 			}
 			sectionCutPoints = new TPA();
-			for (int i = 0; i < arParGeom.sVxyBULnK; i++)
+			for (int i = 0; i < arParGeom.spanCount; i++)
 			{
 				// Each cut sits one symbol size clear of the support face, so the symbol does not
 				// overlap the support.
@@ -884,23 +884,23 @@ namespace BeamDrawing
 
 		private void InitSectionFlags()
 		{
-			if (arParGeom.aSWrUhpUh == null)
+			if (arParGeom.spanFlags == null)
 			{
-				arParGeom.aSWrUhpUh = new bool[3 * arParGeom.sVxyBULnK];
-				for (int i = 0; i < arParGeom.aSWrUhpUh.Length; i++) arParGeom.aSWrUhpUh[i] = true;
+				arParGeom.spanFlags = new bool[3 * arParGeom.spanCount];
+				for (int i = 0; i < arParGeom.spanFlags.Length; i++) arParGeom.spanFlags[i] = true;
 				return;
 			}
 			bool found = false;
 			// The loop stops at the first visible section, so mainSectionIndex ends there. If no
 			// section is visible, section 0 is forced visible and becomes the main section.
-			for (int i = 0; i < arParGeom.aSWrUhpUh.Length && !found; i++)
+			for (int i = 0; i < arParGeom.spanFlags.Length && !found; i++)
 			{
-				found = arParGeom.aSWrUhpUh[i];
+				found = arParGeom.spanFlags[i];
 				mainSectionIndex = i;
 			}
 			if (!found)
 			{
-				arParGeom.aSWrUhpUh[0] = true;
+				arParGeom.spanFlags[0] = true;
 				mainSectionIndex = 0;
 			}
 		}
@@ -945,22 +945,22 @@ namespace BeamDrawing
 		{
 			fw = new RCADFormwork(rcad, "VIEW");
 			double height = sectionOutline.LenY;
-			REX.DReinfBeam.eBeamSupport[] supports = REX.DReinfBeam.SolradexBeamSupport.GetSupportTypeFromConnectionType((REX.DReinfBeam.TypeSupportConnect[])arParGeom.bqnklV84m);
+			REX.DReinfBeam.eBeamSupport[] supports = REX.DReinfBeam.SolradexBeamSupport.GetSupportTypeFromConnectionType((REX.DReinfBeam.TypeSupportConnect[])arParGeom.supportConnections);
 			TPT halfWidth = null;
 			double supportDepth = rcad.Tool.OnScreenLen(8);
-			spanLines = new TPA[arParGeom.sVxyBULnK];
+			spanLines = new TPA[arParGeom.spanCount];
 			supportAxes = new TPA();
-			supportWidths = new double[arParGeom.ajs.Length];
+			supportWidths = new double[arParGeom.supportWidths.Length];
 			TPA edge = new TPA();
 			TPT start = new TPT(origin);
 			edge.Add(start);
 			edge.Add(start + new TPT(0, height, 0));
 			fw.AddPolyline(edge);
 			int i = 0;
-			for (; i < arParGeom.x0hHpooSn.Length; i++)
+			for (; i < arParGeom.supportPositions.Length; i++)
 			{
-				supportAxes.Add(new TPT(rcad.Pref.Convert(arParGeom.x0hHpooSn[i], unit, outUnit), 0, 0));
-				supportWidths[i] = rcad.Pref.Convert(arParGeom.ajs[i], unit, outUnit);
+				supportAxes.Add(new TPT(rcad.Pref.Convert(arParGeom.supportPositions[i], unit, outUnit), 0, 0));
+				supportWidths[i] = rcad.Pref.Convert(arParGeom.supportWidths[i], unit, outUnit);
 				if (i > 0)
 				{
 					spanLines[i - 1] = new TPA();
@@ -976,7 +976,7 @@ namespace BeamDrawing
 					fw.AddPolyline(spanLines[i - 1]);
 					fw.AddPolyline(spanLines[i - 1] + new TPT(0, height, 0));
 				}
-				AddSupport(fw, supports[i], start + supportAxes[i], supportWidths[i], height, supportDepth, i, arParGeom.sVxyBULnK);
+				AddSupport(fw, supports[i], start + supportAxes[i], supportWidths[i], height, supportDepth, i, arParGeom.spanCount);
 			}
 			// After the loop, i equals the number of supports, and halfWidth belongs to the last
 			// support. ptEnd is therefore the outer face of the last support.
@@ -997,7 +997,7 @@ namespace BeamDrawing
 			for (int i = 0; i < axes.Count; i++)
 			{
 				// Supports with zero width get no axis line.
-				if (arParGeom.ajs[i] != 0)
+				if (arParGeom.supportWidths[i] != 0)
 				{
 					TPA axis = new TPA();
 					axis.Add(new TPT(axes[i].X, viewBound.Min.Y - overhang, axes[i].Z));
@@ -1100,7 +1100,7 @@ namespace BeamDrawing
 			SortedList arBarParam = new SortedList();
 			RCADBoundary fw_bnd = null; RCADVector ddd = null;
 			RCADDimension dimension = null;
-			bool flanged = arParGeom.AF1qHs1K3 != REX.DReinfBeam.eBeamSection.Rectangular;
+			bool flanged = arParGeom.section != REX.DReinfBeam.eBeamSection.Rectangular;
 			for (int kk = 0; kk < sections.Length; kk++)
 			{
 				if (sections[kk] != null)
@@ -1182,7 +1182,7 @@ namespace BeamDrawing
 					arBarParam.Add("VECTOR", ddd);
 
 					RCADDimension dimension = rcad.Acad.Dimension(arBarParam, "SECT" + i.ToString());		// create a new dimension
-					if (arParGeom.AF1qHs1K3 != REX.DReinfBeam.eBeamSection.Rectangular)
+					if (arParGeom.section != REX.DReinfBeam.eBeamSection.Rectangular)
 					{
 						dimension.Add(sec_bnd.Min + new TPT(0, flangeHeight, 0));
 						dimension.Add(sec_bnd.Max);
@@ -1849,7 +1849,7 @@ namespace BeamDrawing
 			if (elementId == 0) return elementId;
 			SortedList elementParam = new SortedList();
 			elementParam.Add("TYPE", ERnfTable.BEAM);
-			for (int i = 0; i < arParGeom.sVxyBULnK; i++)
+			for (int i = 0; i < arParGeom.spanCount; i++)
 			{
 				arParBeam[i].Name = txt2 + "." + (i + 1).ToString();
 				arParBeam[i].Quantity = DrawingData.ElementQuantity;

@@ -110,7 +110,7 @@ namespace BeamModel3d
             // With the flag set, AddBarsFromReinfObject is skipped, so only bodies, supports and
             // distribution bars are built. Dimensions are then always drawn; otherwise the
             // preference decides.
-            IsBarPlacementEnabled = !GeometryParams.D7E1l1TmC;
+            IsBarPlacementEnabled = !GeometryParams.formworkOnly;
             DrawDimensions = !IsBarPlacementEnabled || RcadSystem.Pref.RBCR.DrawDimensions;
             InitProgress();
         }
@@ -277,7 +277,7 @@ namespace BeamModel3d
             List<double> pointsX = new List<double>();
             List<double> posOffs = new List<double>();
 
-            for (int i = 0; i < GeometryParams.sVxyBULnK; i++)
+            for (int i = 0; i < GeometryParams.spanCount; i++)
             {
                 // dist is a quarter of the clear span. For a clear span of 4 m, dist = 1 m.
                 double dist = 0.25 * (SpanRegions[i][1].X - SpanRegions[i][0].X);
@@ -311,7 +311,7 @@ namespace BeamModel3d
         protected void BuildSegmentPoints(double gistEndOffs)
         {
             SegmentPoints = new RCADPointArray();
-            for (int i = 0; i < GeometryParams.sVxyBULnK; i++)
+            for (int i = 0; i < GeometryParams.spanCount; i++)
             {
                 SegmentPoints.Add(SpanNodePoints[i] + new RCADPoint(0.5 * SupportLengths[i] + gistEndOffs, 0, 0));//left support offset
                 SegmentPoints.Add(SpanRegions[i].Min + new RCADPoint(0.5 * SpanRegions[i].LenX, 0, 0));                               
@@ -321,7 +321,7 @@ namespace BeamModel3d
 
         protected bool IsSpanIndexFlagged(int index)
         {
-            return BeamDrawing.BeamReinforcementDrawer.IsFlagSet(GeometryParams.aSWrUhpUh, index);
+            return BeamDrawing.BeamReinforcementDrawer.IsFlagSet(GeometryParams.spanFlags, index);
         }
 
         #region BARS GENERATING METHODS
@@ -345,10 +345,10 @@ namespace BeamModel3d
             IROId nova;
 
 
-            for (int i = 0; i < GeometryParams.sVxyBULnK; i++)
+            for (int i = 0; i < GeometryParams.spanCount; i++)
             {
                 double p1x = SectionOutline[0].X + SpanNodePoints[i].X - (i == 0 ? 0.5 * SupportLengths[i] : 0);
-                double p2x = SectionOutline[0].X + SpanNodePoints[i + 1].X + (i == (GeometryParams.sVxyBULnK - 1) ? 0.5 * SupportLengths[i + 1] : 0);
+                double p2x = SectionOutline[0].X + SpanNodePoints[i + 1].X + (i == (GeometryParams.spanCount - 1) ? 0.5 * SupportLengths[i + 1] : 0);
 
                 RCADPointArray vAL1 = new RCADPointArray();
                 vAL1.Add(new RCADPoint(p1x, SectionOutline[0].Y, SectionOutline[0].Z));
@@ -379,9 +379,9 @@ namespace BeamModel3d
             SupportBarIds = new System.Collections.Generic.List<IROId>();
 
             double w = RcadSystem.Pref.Convert(1000, EUnit.MM, MassUnit);
-            for (int i = 0; i < GeometryParams.x0hHpooSn.Length; i++)
+            for (int i = 0; i < GeometryParams.supportPositions.Length; i++)
             {
-                AddSupportBars(GeometryParams.QsCcUMqw8[i], RcadSystem.Pref.Convert(GeometryParams.x0hHpooSn[i], Unit, MassUnit), RcadSystem.Pref.Convert(GeometryParams.ajs[i], Unit, MassUnit), w);
+                AddSupportBars(GeometryParams.supportTypes[i], RcadSystem.Pref.Convert(GeometryParams.supportPositions[i], Unit, MassUnit), RcadSystem.Pref.Convert(GeometryParams.supportWidths[i], Unit, MassUnit), w);
             }
         }
 
@@ -429,16 +429,16 @@ namespace BeamModel3d
         {
             // Width and height are taken from the outline before any flange is added. The outline
             // is then moved into local axes, where the beam runs along X.
-            SectionOutline = new RCADPointArray(RcadSystem.Pref.Convert(GeometryParams.iMPAwmTou, Unit, MassUnit));
+            SectionOutline = new RCADPointArray(RcadSystem.Pref.Convert(GeometryParams.outline, Unit, MassUnit));
             BeamWidth = SectionOutline.LenX;
             BeamHeight = SectionOutline.LenY;
 
             RCADPoint inkBMax = new RCADPoint(0.5 * (SectionOutline.Min.X + SectionOutline.Max.X), SectionOutline.Min.Y, SectionOutline.Min.Z);
-            if (GeometryParams.AF1qHs1K3 != eBeamSection.Rectangular)
+            if (GeometryParams.section != eBeamSection.Rectangular)
             {
-                SectionWidth = RcadSystem.Pref.Convert(GeometryParams.tUPIyd25v, Unit, MassUnit);
-                SectionFlangeHeight = RcadSystem.Pref.Convert(GeometryParams.U2ANcLx51, Unit, MassUnit);
-                SectionWebWidth = RcadSystem.Pref.Convert(GeometryParams.NHFBIr390, Unit, MassUnit);
+                SectionWidth = RcadSystem.Pref.Convert(GeometryParams.leftFlange, Unit, MassUnit);
+                SectionFlangeHeight = RcadSystem.Pref.Convert(GeometryParams.rightFlange, Unit, MassUnit);
+                SectionWebWidth = RcadSystem.Pref.Convert(GeometryParams.flangeHeight, Unit, MassUnit);
                 BeamDrawing.BeamReinforcementDrawer.BuildFlangedOutline(ref SectionOutline, SectionWidth, SectionFlangeHeight, SectionWebWidth);
             }
 
@@ -453,22 +453,22 @@ namespace BeamModel3d
 
             // The beam length runs to the last node plus half the last support. It is measured
             // from the first node, not from the outer face of the first support.
-            BeamLength = RcadSystem.Pref.Convert(GeometryParams.x0hHpooSn[GeometryParams.x0hHpooSn.Length - 1] + 0.5 * GeometryParams.ajs[GeometryParams.ajs.Length - 1], Unit, MassUnit);
+            BeamLength = RcadSystem.Pref.Convert(GeometryParams.supportPositions[GeometryParams.supportPositions.Length - 1] + 0.5 * GeometryParams.supportWidths[GeometryParams.supportWidths.Length - 1], Unit, MassUnit);
 
-            SpanRegions = new RCADPointArray[GeometryParams.sVxyBULnK];
+            SpanRegions = new RCADPointArray[GeometryParams.spanCount];
 
             SpanNodePoints = new RCADPointArray();
-            SupportLengths = new double[GeometryParams.ajs.Length];
+            SupportLengths = new double[GeometryParams.supportWidths.Length];
 
             RCADPoint tacka = new RCADPoint(0, 0, 0);//left
             RCADPoint prek = new RCADPoint(0, 0, 0);//left
             // For nodes i−1 and i, span i−1 runs from node i−1 plus half support i−1 to node i
             // minus half support i. This gives the clear span between the support faces. prek is
             // reassigned between the two adds so that each side uses its own support.
-            for (int i = 0; i < GeometryParams.x0hHpooSn.Length; i++)
+            for (int i = 0; i < GeometryParams.supportPositions.Length; i++)
             {
-                SpanNodePoints.Add(tacka + new RCADPoint(RcadSystem.Pref.Convert(GeometryParams.x0hHpooSn[i], Unit, MassUnit), 0, 0));
-                SupportLengths[i] = RcadSystem.Pref.Convert(GeometryParams.ajs[i], Unit, MassUnit);
+                SpanNodePoints.Add(tacka + new RCADPoint(RcadSystem.Pref.Convert(GeometryParams.supportPositions[i], Unit, MassUnit), 0, 0));
+                SupportLengths[i] = RcadSystem.Pref.Convert(GeometryParams.supportWidths[i], Unit, MassUnit);
                 if (i > 0)
                 {
                     SpanRegions[i-1] = new RCADPointArray();
@@ -546,11 +546,11 @@ namespace BeamModel3d
             bool isLinear = BarParams.BarsPerSpan;
             // In linear mode there is one bar set per span, each tied to its own span. Otherwise a
             // single set is tied to all spans.
-            int num_gekros = isLinear ? GeometryParams.sVxyBULnK : 1;
+            int num_gekros = isLinear ? GeometryParams.spanCount : 1;
             bool shlqRep = !BarParams.BarsPerSpan;
             IRO3dReItem a0 = null;
             #region Init
-            int[] spanAll = new int[GeometryParams.sVxyBULnK];
+            int[] spanAll = new int[GeometryParams.spanCount];
             for (int i = 0; i < spanAll.Length; i++) spanAll[i] = i + 1;
             #endregion
 
@@ -587,7 +587,7 @@ namespace BeamModel3d
                     if (ReinfObject.AdditionalBottomBarCounts[j] > 0)
                     {
                         AddBarElement(ReinfObject.AdditionalBottomBars[j], out a0);
-                        if (j < GeometryParams.sVxyBULnK)
+                        if (j < GeometryParams.spanCount)
                         {
                             SetBarPosition(a0, EROReBarPositionType.Longitudinal, new int[] { j + 1 });
                         }
@@ -595,7 +595,7 @@ namespace BeamModel3d
                         {
                             // Indices past the span count map back to spans: index sVxyBULnK goes
                             // to span 1, and later ones go to j − sVxyBULnK.
-                            SetBarPosition(a0, EROReBarPositionType.Longitudinal, new int[] { j == GeometryParams.sVxyBULnK ? 1 : j - GeometryParams.sVxyBULnK });
+                            SetBarPosition(a0, EROReBarPositionType.Longitudinal, new int[] { j == GeometryParams.spanCount ? 1 : j - GeometryParams.spanCount });
                         }
                     }
                 }

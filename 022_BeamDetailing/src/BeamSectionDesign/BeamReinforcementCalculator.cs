@@ -237,7 +237,7 @@ namespace BeamSectionDesign
         double[] GetFaceContour(GeometryParams geometryParams, double width, int side)
         {
             double[] faceVertex = null;
-            double[] box = REXGeomUtilityBase.GetBoundaryBox(geometryParams.iMPAwmTou);
+            double[] box = REXGeomUtilityBase.GetBoundaryBox(geometryParams.outline);
             if (box != null)
             {
                 faceVertex = new double[12];
@@ -369,8 +369,8 @@ namespace BeamSectionDesign
         void BuildReinforcement()
         {
             // The contour is reversed before any stirrup contour is built, because every builder
-            // below reads point order and stored indexes from geometry.iMPAwmTou.
-            if (!geometry.xJZV3yy27)
+            // below reads point order and stored indexes from geometry.outline.
+            if (!geometry.outlineInOrder)
             {
                 ReverseContour();
             }
@@ -427,7 +427,7 @@ namespace BeamSectionDesign
             result.LinkZones = new BarGroup[1][][];
             // Sized to spans + 2: index 0 is the first support, indexes 1..spans are the spans,
             // and the last index is the last support.
-            result.LinkZones[0] = new BarGroup[geometry.sVxyBULnK + 2][]; // first part + last part
+            result.LinkZones[0] = new BarGroup[geometry.spanCount + 2][]; // first part + last part
 
             double position = 0;
 
@@ -438,25 +438,25 @@ namespace BeamSectionDesign
             for (int i = 0; i < placementCount; i++)
                 position += steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter;
 
-            if (geometry.ajs[0] > 0 && stirrupParams.vz > 0)
+            if (geometry.supportWidths[0] > 0 && stirrupParams.vz > 0)
             {
                 // The start is held at least cover plus half a diameter from the first support
                 // face. The entered distance applies only when it is larger.
                 positions[0] = position + coords.Max(cover + diameter / 2, stirrupParams.sVxyBULnK);
-                positions[1] = position + geometry.ajs[0] - coords.Max(cover + diameter / 2, stirrupParams.vz);
+                positions[1] = position + geometry.supportWidths[0] - coords.Max(cover + diameter / 2, stirrupParams.vz);
 
                 contourSegments = new ContourSegments(positions, spacings);
 
                 result.LinkZones[0][0] = contourSegments.GetGroups();
             }
-            for (int i = 0; i < geometry.sVxyBULnK; i++)
+            for (int i = 0; i < geometry.spanCount; i++)
             {
-                position += geometry.ajs[i];
+                position += geometry.supportWidths[i];
 
                 positions[0] = position + stirrupParams.SpanOffsets[i];
                 // The position jumps to the face of the next support, which is its axis minus half
                 // its width, before the span's end distance is taken off.
-                position = geometry.x0hHpooSn[i + 1] - geometry.ajs[i + 1] / 2;
+                position = geometry.supportPositions[i + 1] - geometry.supportWidths[i + 1] / 2;
                 positions[1] = position - stirrupParams.NHFBIr390[i];
 
                 contourSegments = new ContourSegments(positions, spacings);
@@ -464,14 +464,14 @@ namespace BeamSectionDesign
                 result.LinkZones[0][i + 1] = contourSegments.GetGroups();
             }
 
-            if (geometry.ajs[geometry.sVxyBULnK] > 0 && stirrupParams.xqS5aOyWg > 0)
+            if (geometry.supportWidths[geometry.spanCount] > 0 && stirrupParams.xqS5aOyWg > 0)
             {
                 positions[0] = position + coords.Max(cover + diameter / 2, stirrupParams.xqS5aOyWg);
-                positions[1] = position + geometry.ajs[geometry.sVxyBULnK] - coords.Max(cover + diameter / 2, stirrupParams.x0hHpooSn);
+                positions[1] = position + geometry.supportWidths[geometry.spanCount] - coords.Max(cover + diameter / 2, stirrupParams.x0hHpooSn);
 
                 contourSegments = new ContourSegments(positions, spacings);
 
-                result.LinkZones[0][geometry.sVxyBULnK + 1] = contourSegments.GetGroups();
+                result.LinkZones[0][geometry.spanCount + 1] = contourSegments.GetGroups();
             }
         }
 
@@ -513,7 +513,7 @@ namespace BeamSectionDesign
             if (shrinkageParams.EndSectionOn)
             {
                 result.LinkZones = new BarGroup[1][][];
-                result.LinkZones[0] = new BarGroup[geometry.sVxyBULnK + 2][]; // first part + last part
+                result.LinkZones[0] = new BarGroup[geometry.spanCount + 2][]; // first part + last part
             }
 
             // ниже определяем смещения осей и внутреннего контура с разных сторон для отрезания части хомутов за торец!!
@@ -559,9 +559,9 @@ namespace BeamSectionDesign
                     dProfPos += 0.5 * (diameters[p] + diameters[p + 1]);
                 }
 
-                result.StirrupZones[jj] = new BarGroup[geometry.sVxyBULnK + 2][];
+                result.StirrupZones[jj] = new BarGroup[geometry.spanCount + 2][];
 
-                if (geometry.ajs[0] > 0 && stirrupParams.vz > 0)
+                if (geometry.supportWidths[0] > 0 && stirrupParams.vz > 0)
                 {
                     positions = new double[2];
 
@@ -569,7 +569,7 @@ namespace BeamSectionDesign
                     // diameter when there are no hooks. The entered start distance wins when it is
                     // larger.
                     positions[0] = position + coords.Max(cover + (startInset > 0 ? startInset : 0.5 * diameters[0]), stirrupParams.sVxyBULnK) + dProfPos;
-                    positions[1] = position + geometry.ajs[0] - (cover + diameters[0] / 2) + dProfPos;
+                    positions[1] = position + geometry.supportWidths[0] - (cover + diameters[0] / 2) + dProfPos;
 
                     double[] spacing = new double[1];
                     spacing[0] = stirrupParams.vz;
@@ -584,7 +584,7 @@ namespace BeamSectionDesign
                     }
                 }
 
-                for (int span = 0; span < geometry.sVxyBULnK; span++)
+                for (int span = 0; span < geometry.spanCount; span++)
                 {
                     overlap = 0;
 
@@ -599,8 +599,8 @@ namespace BeamSectionDesign
                     // The clear span runs from the face of the left support to the face of the
                     // right one. For axes 0 and 6000 and support widths 300 and 400, the span is
                     // 6000 - 200 - 0 - 150 = 5650.
-                    double spanLength = geometry.x0hHpooSn[span + 1] - geometry.ajs[span + 1] / 2 - geometry.x0hHpooSn[span] - geometry.ajs[span] / 2;
-                    position += geometry.ajs[span];
+                    double spanLength = geometry.supportPositions[span + 1] - geometry.supportWidths[span + 1] / 2 - geometry.supportPositions[span] - geometry.supportWidths[span] / 2;
+                    position += geometry.supportWidths[span];
                     nextPosition = position + spanLength;
 
                     if (span == 0)
@@ -608,7 +608,7 @@ namespace BeamSectionDesign
                         // On the first span, the part of the hook inset and cover that reaches
                         // past the support width and start distance is taken off the first zone,
                         // so the stirrups start outside the hook.
-                        overlap = startInset + cover - geometry.ajs[span] - stirrupParams.SpanOffsets[span];
+                        overlap = startInset + cover - geometry.supportWidths[span] - stirrupParams.SpanOffsets[span];
                     }
                     // Overlaps below the 0.001 tolerance count as zero, so tiny rounding
                     // differences never shorten a zone.
@@ -622,9 +622,9 @@ namespace BeamSectionDesign
 
                     // The end overlap is computed only for the last span. Other spans reuse the
                     // start overlap value, which is zero after the first span.
-                    if (span == geometry.sVxyBULnK - 1)
+                    if (span == geometry.spanCount - 1)
                     {
-                        overlap = endInset + cover - geometry.ajs[span + 1] - stirrupParams.NHFBIr390[span];
+                        overlap = endInset + cover - geometry.supportWidths[span + 1] - stirrupParams.NHFBIr390[span];
                     }
                     if (overlap < 0.001)
                         overlap = 0;
@@ -655,11 +655,11 @@ namespace BeamSectionDesign
                         result.LinkZones[0][span + 1] = contourSegments.GetGroups();
                     }
                 }
-                if (geometry.ajs[geometry.sVxyBULnK] > 0 && stirrupParams.xqS5aOyWg > 0)
+                if (geometry.supportWidths[geometry.spanCount] > 0 && stirrupParams.xqS5aOyWg > 0)
                 {
                     positions = new double[2];
                     positions[0] = position + cover + diameters[0] / 2 + dProfPos;
-                    positions[1] = position + geometry.ajs[geometry.sVxyBULnK] - coords.Max(cover + (endInset > 0 ? endInset : 0.5 * diameters[0]), stirrupParams.x0hHpooSn) + dProfPos;
+                    positions[1] = position + geometry.supportWidths[geometry.spanCount] - coords.Max(cover + (endInset > 0 ? endInset : 0.5 * diameters[0]), stirrupParams.x0hHpooSn) + dProfPos;
 
                     double[] endSpacing = new double[1];
                     endSpacing[0] = stirrupParams.xqS5aOyWg;
@@ -667,11 +667,11 @@ namespace BeamSectionDesign
                     contourSegments = new ContourSegments(positions, endSpacing, false,
                         ContourSegments.ElementKind.FromEnd);
 
-                    result.StirrupZones[jj][geometry.sVxyBULnK + 1] = contourSegments.GetGroups();
+                    result.StirrupZones[jj][geometry.spanCount + 1] = contourSegments.GetGroups();
 
                     if (jj == placementCount - 1 && shrinkageParams.EndSectionOn && shrinkageParams.SingleLayer)
                     {
-                        result.LinkZones[0][geometry.sVxyBULnK + 1] = contourSegments.GetGroups();
+                        result.LinkZones[0][geometry.spanCount + 1] = contourSegments.GetGroups();
                     }
                 }
             }
@@ -738,28 +738,28 @@ namespace BeamSectionDesign
             double TempSectX = stirrupParams.AF1qHs1K3 + this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter - this.steel.BarRecords[shrinkageParams.EndBarRecord].BarDiameter;
             double offset = 0.5 * (steel.BarRecords[shrinkageParams.EndBarRecord].BarBendDiameter + steel.BarRecords[shrinkageParams.EndBarRecord].BarDiameter) + TempSectX;
 
-            var vertex = geometry.rTk3LnWeu;
+            var vertex = geometry.bottomSide;
 
             // The previous vertex wraps to the last contour point when the stored vertex is point
             // 1.
-            int num = vertex - 1 == 0 ? geometry.iMPAwmTou.Length / 3 : vertex - 1;
-            double[] shift = vectors.Subtract(coords.GetPoint(geometry.iMPAwmTou, vertex), coords.GetPoint(geometry.iMPAwmTou, num));
+            int num = vertex - 1 == 0 ? geometry.outline.Length / 3 : vertex - 1;
+            double[] shift = vectors.Subtract(coords.GetPoint(geometry.outline, vertex), coords.GetPoint(geometry.outline, num));
 
             // The offset point is the middle of the edge moved back along the edge by the offset.
             shift = vectors.Add(vectors.Scale(shift, 0.5), vectors.Scale(vectors.Normalize(shift), -offset));
 
-            coords.CopyPoint(profileContour, 1, vectors.Add(coords.GetPoint(geometry.iMPAwmTou, vertex), shift), 1);
+            coords.CopyPoint(profileContour, 1, vectors.Add(coords.GetPoint(geometry.outline, vertex), shift), 1);
 
             // The following vertex and the one after it both wrap back to point 1 past the end of
             // the contour.
-            vertex = geometry.rTk3LnWeu + 1 > geometry.iMPAwmTou.Length / 3 ? 1 : geometry.rTk3LnWeu + 1;
-            num = vertex + 1 > geometry.iMPAwmTou.Length / 3 ? 1 : vertex + 1;
+            vertex = geometry.bottomSide + 1 > geometry.outline.Length / 3 ? 1 : geometry.bottomSide + 1;
+            num = vertex + 1 > geometry.outline.Length / 3 ? 1 : vertex + 1;
 
-            shift = vectors.Subtract(coords.GetPoint(geometry.iMPAwmTou, vertex), coords.GetPoint(geometry.iMPAwmTou, num));
+            shift = vectors.Subtract(coords.GetPoint(geometry.outline, vertex), coords.GetPoint(geometry.outline, num));
 
             shift = vectors.Add(vectors.Scale(shift, 0.5), vectors.Scale(vectors.Normalize(shift), -offset));
 
-            coords.CopyPoint(profileContour, 2, vectors.Add(coords.GetPoint(geometry.iMPAwmTou, vertex), shift), 1);
+            coords.CopyPoint(profileContour, 2, vectors.Add(coords.GetPoint(geometry.outline, vertex), shift), 1);
 
             sectionPolygon = new SectionPolygon(profileContour, 2, false,
                  steel.BarRecords[shrinkageParams.EndBarRecord].BarDiameter, steel.BarRecords[shrinkageParams.EndBarRecord].SteelName,
@@ -785,7 +785,7 @@ namespace BeamSectionDesign
         {
             // The open top contour repeats points around the grouping index, so it holds two more
             // points than the section outline.
-            double[] profileContour = new double[geometry.iMPAwmTou.Length + 6];
+            double[] profileContour = new double[geometry.outline.Length + 6];
 
             this.result.StirrupPlacementCount = 1;
             if (shrinkageParams.EndSectionOn && shrinkageParams.SingleLayer)
@@ -797,17 +797,17 @@ namespace BeamSectionDesign
 
             // Starts the walk at the point before xqS5aOyWg[0], runs to the end of the outline,
             // then wraps from point 1 to xqS5aOyWg[0]+1. This gives an open path of n+2 points.
-            for (int i = geometry.xqS5aOyWg[0] - 1; i < geometry.iMPAwmTou.Length / 3; i++)
+            for (int i = geometry.cornerIndices[0] - 1; i < geometry.outline.Length / 3; i++)
             {
-                coords.SetPoint(profileContour, pointIndex++, coords.GetPointX(geometry.iMPAwmTou, i + 1), coords.GetPointY(geometry.iMPAwmTou, i + 1), coords.GetPointZ(geometry.iMPAwmTou, i + 1));
+                coords.SetPoint(profileContour, pointIndex++, coords.GetPointX(geometry.outline, i + 1), coords.GetPointY(geometry.outline, i + 1), coords.GetPointZ(geometry.outline, i + 1));
             }
 
-            for (int i = 0; i < geometry.xqS5aOyWg[0] + 1; i++)
+            for (int i = 0; i < geometry.cornerIndices[0] + 1; i++)
             {
-                coords.SetPoint(profileContour, pointIndex++, coords.GetPointX(geometry.iMPAwmTou, i + 1), coords.GetPointY(geometry.iMPAwmTou, i + 1), coords.GetPointZ(geometry.iMPAwmTou, i + 1));
+                coords.SetPoint(profileContour, pointIndex++, coords.GetPointX(geometry.outline, i + 1), coords.GetPointY(geometry.outline, i + 1), coords.GetPointZ(geometry.outline, i + 1));
             }
 
-            sectionPolygon = new SectionPolygon(profileContour, geometry.iMPAwmTou.Length / 3 + 2, false,
+            sectionPolygon = new SectionPolygon(profileContour, geometry.outline.Length / 3 + 2, false,
                 this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].SteelName,
                 stirrupParams.AF1qHs1K3,
                 this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarHookBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].StartHookDegrees, this.steel.BarRecords[stirrupParams.StirrupBarRecord].EndHookDegrees,
@@ -822,7 +822,7 @@ namespace BeamSectionDesign
         {
             // The bottom contour is the closed outline itself, which is the true flag passed
             // below.
-            double[] profileContour = new double[geometry.iMPAwmTou.Length];
+            double[] profileContour = new double[geometry.outline.Length];
 
             this.result.StirrupPlacementCount = 1;
             if (shrinkageParams.EndSectionOn && shrinkageParams.SingleLayer)
@@ -830,11 +830,11 @@ namespace BeamSectionDesign
 
             this.result.StirrupPlacements = new RebarPlacement[this.result.StirrupPlacementCount];
 
-            for (int i = 0; i < geometry.iMPAwmTou.Length / 3; i++)
+            for (int i = 0; i < geometry.outline.Length / 3; i++)
             {
-                coords.CopyPoint(profileContour, i + 1, geometry.iMPAwmTou, i + 1);
+                coords.CopyPoint(profileContour, i + 1, geometry.outline, i + 1);
             }
-            sectionPolygon = new SectionPolygon(profileContour, geometry.iMPAwmTou.Length / 3, true,
+            sectionPolygon = new SectionPolygon(profileContour, geometry.outline.Length / 3, true,
                 this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].SteelName,
                 stirrupParams.AF1qHs1K3,
                 this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarHookBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].StartHookDegrees, this.steel.BarRecords[stirrupParams.StirrupBarRecord].EndHookDegrees,
@@ -862,7 +862,7 @@ namespace BeamSectionDesign
 
             int num1;
 
-            int numS = geometry.iMPAwmTou.Length / 3;
+            int numS = geometry.outline.Length / 3;
 
             int[][] groupNums = new int[2][];
             int[][] groupIndex = new int[2][];
@@ -875,16 +875,16 @@ namespace BeamSectionDesign
 
             // Both-face mode needs exactly two grouping indexes, at least 2 apart. Otherwise it
             // returns early and leaves the placements null.
-            if (geometry.xqS5aOyWg.Length != 2) // wrong settings of bars grouping
+            if (geometry.cornerIndices.Length != 2) // wrong settings of bars grouping
                 return;
 
-            if (Math.Abs(geometry.xqS5aOyWg[0] - geometry.xqS5aOyWg[1]) < 2) // too small number of bars in a group
+            if (Math.Abs(geometry.cornerIndices[0] - geometry.cornerIndices[1]) < 2) // too small number of bars in a group
                 return;
 
             // Reorders the two indexes so the first is the smaller, as PrepareContourGroups
             // expects.
-            if (geometry.xqS5aOyWg[1] < geometry.xqS5aOyWg[0])
-                coords.ReverseArray(ref geometry.xqS5aOyWg);
+            if (geometry.cornerIndices[1] < geometry.cornerIndices[0])
+                coords.ReverseArray(ref geometry.cornerIndices);
 
             PrepareContourGroups(ref startPoint, ref direction, ref cornerPoint, ref groupNums, ref groupIndex, numS);
 
@@ -895,13 +895,13 @@ namespace BeamSectionDesign
 
             for (int n = 0; n < 2; n++)
             {
-                contourZ = coords.GetPointZ(geometry.iMPAwmTou, 1);
+                contourZ = coords.GetPointZ(geometry.outline, 1);
 
                 profileContour = new double[groupNums[n].Length * 3];
 
                 for (num1 = 0; num1 < groupNums[n].Length; num1++)
                 {
-                    coords.CopyPoint(profileContour, num1 + 1, geometry.iMPAwmTou, groupNums[n][num1]);
+                    coords.CopyPoint(profileContour, num1 + 1, geometry.outline, groupNums[n][num1]);
                 }
                 for (num1 = 0; num1 < 2; num1++)
                 {
@@ -936,23 +936,23 @@ namespace BeamSectionDesign
             // The two groups split the n outline points at the grouping indexes, and each gets 2
             // shared end points. With n = 8 and indexes {2,5}, the counts are 8-5+2+2 = 7 and
             // 5-2+2 = 5.
-            numOfSteelPerSide[0] = numS - geometry.xqS5aOyWg[1] + geometry.xqS5aOyWg[0] + 2;
-            numOfSteelPerSide[1] = geometry.xqS5aOyWg[1] - geometry.xqS5aOyWg[0] + 2;
+            numOfSteelPerSide[0] = numS - geometry.cornerIndices[1] + geometry.cornerIndices[0] + 2;
+            numOfSteelPerSide[1] = geometry.cornerIndices[1] - geometry.cornerIndices[0] + 2;
 
             int num, num1, num2, num3;
 
             for (num1 = 0; num1 < 2; num1++)
             {
-                 direction[num1] = vectors.Subtract(coords.GetPoint(geometry.iMPAwmTou, geometry.xqS5aOyWg[num1]),
-                      coords.GetPoint(geometry.iMPAwmTou, (geometry.xqS5aOyWg[num1] + 1) > numS ? 1 : geometry.xqS5aOyWg[num1] + 1));
+                 direction[num1] = vectors.Subtract(coords.GetPoint(geometry.outline, geometry.cornerIndices[num1]),
+                      coords.GetPoint(geometry.outline, (geometry.cornerIndices[num1] + 1) > numS ? 1 : geometry.cornerIndices[num1] + 1));
 
-                 startPoint[num1] = vectors.Add(coords.GetPoint(geometry.iMPAwmTou, geometry.xqS5aOyWg[num1]),
+                 startPoint[num1] = vectors.Add(coords.GetPoint(geometry.outline, geometry.cornerIndices[num1]),
                        vectors.Scale(direction[num1], 0.5));
 
                  groupNums[num1] = new int[numOfSteelPerSide[num1]];
 
                  num = stirrupParams.StirrupLayoutMode == DesignMode.LYKVC0rCp ?
-                     geometry.xqS5aOyWg[0] : geometry.xqS5aOyWg[1 - num1];
+                     geometry.cornerIndices[0] : geometry.cornerIndices[1 - num1];
 
                  for (num2 = 0; num2 < numOfSteelPerSide[num1]; num2++)
                  {
@@ -960,9 +960,9 @@ namespace BeamSectionDesign
 
                      // After reaching the point past its own index, the walk jumps to the other
                      // index and wraps back to 1 past n.
-                     if (num == geometry.xqS5aOyWg[num1] + 1)
+                     if (num == geometry.cornerIndices[num1] + 1)
                      {
-                         num = geometry.xqS5aOyWg[1 - num1] - 1;
+                         num = geometry.cornerIndices[1 - num1] - 1;
                      }
 
                      num++;
@@ -993,33 +993,33 @@ namespace BeamSectionDesign
         void ReverseContour()
         {
             double[] temp = new double[3];
-            int num = geometry.iMPAwmTou.Length / 3;
+            int num = geometry.outline.Length / 3;
 
             // Point 1 stays in place and points 2..num swap in mirror pairs. With num = 5 the loop
             // runs for i = 2 and 3 and swaps 2↔5 and 3↔4, giving the order 1,5,4,3,2. The rounding
             // of num/2 includes the middle pair when num is odd.
             for (int i = 2; i <= (int)(num / 2d + 0.5); i++)
             {
-                coords.CopyPoint(temp, 1, geometry.iMPAwmTou, i);
-                coords.CopyPoint(geometry.iMPAwmTou, i, geometry.iMPAwmTou, num - i + 2);
-                coords.CopyPoint(geometry.iMPAwmTou, num - i + 2, temp, 1);
+                coords.CopyPoint(temp, 1, geometry.outline, i);
+                coords.CopyPoint(geometry.outline, i, geometry.outline, num - i + 2);
+                coords.CopyPoint(geometry.outline, num - i + 2, temp, 1);
             }
 
-            if (geometry.xqS5aOyWg.Length > 1)
+            if (geometry.cornerIndices.Length > 1)
             {
                 // The two grouping indexes are mirrored and also swap places, so xqS5aOyWg[0]
                 // stays the smaller one. With num = 6 and {2,4}, the new values are {6-4+1, 6-2+1}
                 // = {3,5}.
-                int first = geometry.xqS5aOyWg[0];
-                geometry.xqS5aOyWg[0] = num - geometry.xqS5aOyWg[1] + 1;
-                geometry.xqS5aOyWg[1] = num - first + 1;
+                int first = geometry.cornerIndices[0];
+                geometry.cornerIndices[0] = num - geometry.cornerIndices[1] + 1;
+                geometry.cornerIndices[1] = num - first + 1;
             }
 
             // The remap uses num - i + 1, which differs from the mirror used in the swap above
             // (num - i + 2). Any change to the reversal must keep these stored indexes consistent
             // with it.
-            geometry.rTk3LnWeu = num - geometry.rTk3LnWeu + 1;
-            geometry.bObOudlt4 = num - geometry.bObOudlt4 + 1;
+            geometry.bottomSide = num - geometry.bottomSide + 1;
+            geometry.topSide = num - geometry.topSide + 1;
         }
 
         void CreateBars()
@@ -1038,15 +1038,15 @@ namespace BeamSectionDesign
             double[] endDirections = null;
             // There is one count per outline side. The two stored sides take the entered bar
             // counts and every other side takes 2.
-            int[] barCounts = new int[geometry.iMPAwmTou.Length / 3];
+            int[] barCounts = new int[geometry.outline.Length / 3];
             int[][] groupNums = null;
 
             groupNums = new int[barCounts.Length][];
 
             int num = 0;
 
-            int travE = geometry.rTk3LnWeu - 1;
-            int travZ = geometry.bObOudlt4 - 1;
+            int travE = geometry.bottomSide - 1;
+            int travZ = geometry.topSide - 1;
             for (int i = 0; i < barCounts.Length; i++)
             {
                 if (i == travE)
@@ -1079,7 +1079,7 @@ namespace BeamSectionDesign
 
                 default:
                     num = solver.QDMWQDanu(ref startPoint, ref direction, ref normalVector, ref leftVector,
-                        ref groupNums, result.StirrupPlacements, stirrupParams.StirrupLayoutMode, barCounts, geometry.xqS5aOyWg, steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter);
+                        ref groupNums, result.StirrupPlacements, stirrupParams.StirrupLayoutMode, barCounts, geometry.cornerIndices, steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter);
                     break;
             }
 
@@ -1143,8 +1143,8 @@ namespace BeamSectionDesign
           double[][] secondPoints, double[][] secondDirections, double[][] middlePoints, double[][] middleDirections,
           double[] endPoints, double[] endDirections, int pointCount)
         {
-            double start = coords.GetPointZ(geometry.iMPAwmTou, 1) + stirrupParams.AF1qHs1K3;
-            double end = coords.GetPointZ(geometry.iMPAwmTou, 1) + geometry.x0hHpooSn[geometry.sVxyBULnK] + geometry.ajs[geometry.sVxyBULnK] / 2 - stirrupParams.AF1qHs1K3;
+            double start = coords.GetPointZ(geometry.outline, 1) + stirrupParams.AF1qHs1K3;
+            double end = coords.GetPointZ(geometry.outline, 1) + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.AF1qHs1K3;
             double[] segment = new double[6];
             double[] point;
             double[] otherPoints = new double[3 * pointCount];
@@ -1163,11 +1163,11 @@ namespace BeamSectionDesign
             double endOffset;
             double xPosition;
             int intermediateStart;
-            int travE = geometry.rTk3LnWeu - 1;
-            int travZ = geometry.bObOudlt4 - 1;
+            int travE = geometry.bottomSide - 1;
+            int travZ = geometry.topSide - 1;
             // Bars are split per span only when the span option is set. Otherwise a single run
             // covers the whole beam.
-            int spanCount = barParams.BarsPerSpan ? geometry.sVxyBULnK : 1;
+            int spanCount = barParams.BarsPerSpan ? geometry.spanCount : 1;
 
             result.BottomLayerCount = startPoints[travE].Length / 3;
             result.BottomLayerBars = new BarHookData[spanCount][];
@@ -1347,8 +1347,8 @@ namespace BeamSectionDesign
             }
 
             pattern.pg9g1kRRT(0);
-            pattern.CP0nMIwyE(geometry.WhM8KlHE1);
-            pattern.PC7d8ge3k(geometry.oyfi0f9Ml);
+            pattern.CP0nMIwyE(geometry.width);
+            pattern.PC7d8ge3k(geometry.height);
 
             pattern.Z9dFAH1pp = result.BottomLayerCount;
             pattern.imKueV8TW = result.TopLayerCount;
@@ -1362,18 +1362,18 @@ namespace BeamSectionDesign
             {
                 if (span > 0)
                 {
-                    start = coords.GetPointZ(geometry.iMPAwmTou, 1)
-                               + geometry.x0hHpooSn[span] + geometry.ajs[span] / 2;
+                    start = coords.GetPointZ(geometry.outline, 1)
+                               + geometry.supportPositions[span] + geometry.supportWidths[span] / 2;
                 }
                 if (span < spanCount - 1)
                 {
-                    end = coords.GetPointZ(geometry.iMPAwmTou, 1)
-                               + geometry.x0hHpooSn[span + 1] - geometry.ajs[span + 1] / 2;
+                    end = coords.GetPointZ(geometry.outline, 1)
+                               + geometry.supportPositions[span + 1] - geometry.supportWidths[span + 1] / 2;
                 }
                 if (span == spanCount - 1)
                 {
-                    end = coords.GetPointZ(geometry.iMPAwmTou, 1)
-                               + geometry.x0hHpooSn[geometry.sVxyBULnK] + geometry.ajs[geometry.sVxyBULnK] / 2 - stirrupParams.AF1qHs1K3;
+                    end = coords.GetPointZ(geometry.outline, 1)
+                               + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.AF1qHs1K3;
                 }
                 startOffset = 0;
                 endOffset = 0;
@@ -1410,7 +1410,7 @@ namespace BeamSectionDesign
             }
 
             // bars of the stirrup groups at the supports
-            for (int group = 0; group < geometry.sVxyBULnK + 1; group++)
+            for (int group = 0; group < geometry.spanCount + 1; group++)
             {
                 if (barParams.AdditionalBottomBarCounts[group] > 0)
                 {
@@ -1418,19 +1418,19 @@ namespace BeamSectionDesign
                     endOffset = 0;
                     if (group == 0)
                     {
-                        start = geometry.x0hHpooSn[group] - geometry.ajs[group] / 2 + stirrupParams.AF1qHs1K3;
+                        start = geometry.supportPositions[group] - geometry.supportWidths[group] / 2 + stirrupParams.AF1qHs1K3;
                         // The first support group starts inside the cover from the support edge
                         // and reaches the entered length into the span.
                         end = start + barParams.AdditionalBottomBarEndOffsets[group];
                     }
-                    else if (group == geometry.sVxyBULnK)
+                    else if (group == geometry.spanCount)
                     {
-                        start = geometry.x0hHpooSn[group] + geometry.ajs[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.AdditionalBottomBarStartOffsets[group];
+                        start = geometry.supportPositions[group] + geometry.supportWidths[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.AdditionalBottomBarStartOffsets[group];
                         end = start + barParams.AdditionalBottomBarStartOffsets[group];
                     }
                     else
                     {
-                        start = geometry.x0hHpooSn[group] - barParams.AdditionalBottomBarStartOffsets[group];
+                        start = geometry.supportPositions[group] - barParams.AdditionalBottomBarStartOffsets[group];
                         end = start + barParams.AdditionalBottomBarStartOffsets[group] + barParams.AdditionalBottomBarEndOffsets[group];
                     }
                     int count = firstPoints[group].Length / 3;
@@ -1439,7 +1439,7 @@ namespace BeamSectionDesign
                     {
                         startOffset = 0.5 * steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].BarDiameter;
                     }
-                    if (group == geometry.sVxyBULnK && barParams.AdditionalBottomBarEndOffsets[group] > 0)
+                    if (group == geometry.spanCount && barParams.AdditionalBottomBarEndOffsets[group] > 0)
                     {
                         // At the last support this offset is a full diameter, while the second
                         // group below uses half.
@@ -1460,17 +1460,17 @@ namespace BeamSectionDesign
                     endOffset = 0;
                     if (group == 0)
                     {
-                        start = geometry.x0hHpooSn[group] - geometry.ajs[group] / 2 + stirrupParams.AF1qHs1K3;
+                        start = geometry.supportPositions[group] - geometry.supportWidths[group] / 2 + stirrupParams.AF1qHs1K3;
                         end = start + barParams.AdditionalTopBarEndOffsets[group];
                     }
-                    else if (group == geometry.sVxyBULnK)
+                    else if (group == geometry.spanCount)
                     {
-                        start = geometry.x0hHpooSn[group] + geometry.ajs[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.AdditionalTopBarStartOffsets[group];
+                        start = geometry.supportPositions[group] + geometry.supportWidths[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.AdditionalTopBarStartOffsets[group];
                         end = start + barParams.AdditionalTopBarStartOffsets[group];
                     }
                     else
                     {
-                        start = geometry.x0hHpooSn[group] - barParams.AdditionalTopBarStartOffsets[group];
+                        start = geometry.supportPositions[group] - barParams.AdditionalTopBarStartOffsets[group];
                         end = start + barParams.AdditionalTopBarStartOffsets[group] + barParams.AdditionalTopBarEndOffsets[group];
                     }
                     int count = secondPoints[group].Length / 3;
@@ -1479,7 +1479,7 @@ namespace BeamSectionDesign
                     {
                         startOffset = 0.5 * steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarDiameter;
                     }
-                    if (group == geometry.sVxyBULnK && barParams.AdditionalTopBarEndOffsets[group] > 0)
+                    if (group == geometry.spanCount && barParams.AdditionalTopBarEndOffsets[group] > 0)
                     {
                         endOffset = 0.5 * steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarDiameter;
                     }
@@ -1495,14 +1495,14 @@ namespace BeamSectionDesign
             }
 
             // bars of the intermediate stirrup groups
-            intermediateStart = geometry.sVxyBULnK + 1;
-            for (int span = 0; span < geometry.sVxyBULnK; span++)
+            intermediateStart = geometry.spanCount + 1;
+            for (int span = 0; span < geometry.spanCount; span++)
             {
                 if (barParams.AdditionalTopBarCounts[intermediateStart + span] > 0)
                 {
                     // Intermediate groups are centred on the clear span's midpoint minus the
                     // entered left length.
-                    start = 0.5 * (geometry.x0hHpooSn[span] + geometry.ajs[span] / 2 + geometry.x0hHpooSn[span + 1] - geometry.ajs[span + 1] / 2)
+                    start = 0.5 * (geometry.supportPositions[span] + geometry.supportWidths[span] / 2 + geometry.supportPositions[span + 1] - geometry.supportWidths[span + 1] / 2)
                         - barParams.AdditionalTopBarStartOffsets[intermediateStart + span];
                     end = start + barParams.AdditionalTopBarStartOffsets[intermediateStart + span] + barParams.AdditionalTopBarEndOffsets[intermediateStart + span];
                     int count = middlePoints[intermediateStart + span].Length / 3;
@@ -1519,8 +1519,8 @@ namespace BeamSectionDesign
             }
             pattern.NHFBIr390();
 
-            start = coords.GetPointZ(geometry.iMPAwmTou, 1) + stirrupParams.AF1qHs1K3;
-            end = coords.GetPointZ(geometry.iMPAwmTou, 1) + geometry.x0hHpooSn[geometry.sVxyBULnK] + geometry.ajs[geometry.sVxyBULnK] / 2 - stirrupParams.AF1qHs1K3;
+            start = coords.GetPointZ(geometry.outline, 1) + stirrupParams.AF1qHs1K3;
+            end = coords.GetPointZ(geometry.outline, 1) + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.AF1qHs1K3;
 
             // Bar positions are re-offset by each span's diameter difference on every pass. The
             // shifts build up in place from span to span.
@@ -1542,15 +1542,15 @@ namespace BeamSectionDesign
                 }
                 if (span > 0)
                 {
-                    start = coords.GetPointZ(geometry.iMPAwmTou, 1) + geometry.x0hHpooSn[span] + geometry.ajs[span] / 2;
+                    start = coords.GetPointZ(geometry.outline, 1) + geometry.supportPositions[span] + geometry.supportWidths[span] / 2;
                 }
                 if (span < spanCount - 1)
                 {
-                    end = coords.GetPointZ(geometry.iMPAwmTou, 1) + geometry.x0hHpooSn[span + 1] - geometry.ajs[span + 1] / 2;
+                    end = coords.GetPointZ(geometry.outline, 1) + geometry.supportPositions[span + 1] - geometry.supportWidths[span + 1] / 2;
                 }
                 if (span == spanCount - 1)
                 {
-                    end = coords.GetPointZ(geometry.iMPAwmTou, 1) + geometry.x0hHpooSn[geometry.sVxyBULnK] + geometry.ajs[geometry.sVxyBULnK] / 2 - stirrupParams.AF1qHs1K3;
+                    end = coords.GetPointZ(geometry.outline, 1) + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.AF1qHs1K3;
                 }
 
                 // bottom bars
@@ -1733,8 +1733,8 @@ namespace BeamSectionDesign
             }
 
             // side bars
-            start = coords.GetPointZ(geometry.iMPAwmTou, 1) + stirrupParams.AF1qHs1K3;
-            end = coords.GetPointZ(geometry.iMPAwmTou, 1) + geometry.x0hHpooSn[geometry.sVxyBULnK] + geometry.ajs[geometry.sVxyBULnK] / 2 - stirrupParams.AF1qHs1K3;
+            start = coords.GetPointZ(geometry.outline, 1) + stirrupParams.AF1qHs1K3;
+            end = coords.GetPointZ(geometry.outline, 1) + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.AF1qHs1K3;
             for (int side = 0; side < startPoints.Length; side++)
             {
                 if (side != travE && side != travZ)
@@ -1797,14 +1797,14 @@ namespace BeamSectionDesign
             }
 
             // bars of the stirrup groups
-            double baseZ = coords.GetPointZ(geometry.iMPAwmTou, 1);
+            double baseZ = coords.GetPointZ(geometry.outline, 1);
             int firstCounter = 0;
             int secondCounter = 0;
-            result.AdditionalTopBarCounts = new int[geometry.sVxyBULnK + 1];
-            result.AdditionalTopBars = new BarHookData[geometry.sVxyBULnK + 1][];
-            result.AdditionalBottomBarCounts = new int[geometry.sVxyBULnK + 1 + geometry.sVxyBULnK];
-            result.AdditionalBottomBars = new BarHookData[geometry.sVxyBULnK + 1 + geometry.sVxyBULnK][];
-            for (int group = 0; group < geometry.sVxyBULnK + 1; group++)
+            result.AdditionalTopBarCounts = new int[geometry.spanCount + 1];
+            result.AdditionalTopBars = new BarHookData[geometry.spanCount + 1][];
+            result.AdditionalBottomBarCounts = new int[geometry.spanCount + 1 + geometry.spanCount];
+            result.AdditionalBottomBars = new BarHookData[geometry.spanCount + 1 + geometry.spanCount][];
+            for (int group = 0; group < geometry.spanCount + 1; group++)
             {
                 if (barParams.AdditionalBottomBarCounts[group] > 0)
                 {
@@ -1816,17 +1816,17 @@ namespace BeamSectionDesign
                     hookLength = 0;
                     if (group == 0)
                     {
-                        start = geometry.x0hHpooSn[group] - geometry.ajs[group] / 2 + stirrupParams.AF1qHs1K3;
+                        start = geometry.supportPositions[group] - geometry.supportWidths[group] / 2 + stirrupParams.AF1qHs1K3;
                         end = start + barParams.AdditionalBottomBarEndOffsets[group];
                     }
-                    else if (group == geometry.sVxyBULnK)
+                    else if (group == geometry.spanCount)
                     {
-                        start = geometry.x0hHpooSn[group] + geometry.ajs[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.AdditionalBottomBarStartOffsets[group];
+                        start = geometry.supportPositions[group] + geometry.supportWidths[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.AdditionalBottomBarStartOffsets[group];
                         end = start + barParams.AdditionalBottomBarStartOffsets[group];
                     }
                     else
                     {
-                        start = geometry.x0hHpooSn[group] - barParams.AdditionalBottomBarStartOffsets[group];
+                        start = geometry.supportPositions[group] - barParams.AdditionalBottomBarStartOffsets[group];
                         end = start + barParams.AdditionalBottomBarStartOffsets[group] + barParams.AdditionalBottomBarEndOffsets[group];
                     }
                     result.AdditionalTopBarCounts[group] = firstPoints[group].Length / 3;
@@ -1839,7 +1839,7 @@ namespace BeamSectionDesign
                         hookLength = barParams.AdditionalBottomBarStartOffsets[group];
                         startOffset = 0.5 * steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].BarDiameter;
                     }
-                    if (group == geometry.sVxyBULnK && barParams.AdditionalBottomBarEndOffsets[group] > 0)
+                    if (group == geometry.spanCount && barParams.AdditionalBottomBarEndOffsets[group] > 0)
                     {
                         hasHook = true;
                         hookLength = barParams.AdditionalBottomBarEndOffsets[group];
@@ -1909,17 +1909,17 @@ namespace BeamSectionDesign
                     hookLength = 0;
                     if (group == 0)
                     {
-                        start = geometry.x0hHpooSn[group] - geometry.ajs[group] / 2 + stirrupParams.AF1qHs1K3;
+                        start = geometry.supportPositions[group] - geometry.supportWidths[group] / 2 + stirrupParams.AF1qHs1K3;
                         end = start + barParams.AdditionalTopBarEndOffsets[group];
                     }
-                    else if (group == geometry.sVxyBULnK)
+                    else if (group == geometry.spanCount)
                     {
-                        start = geometry.x0hHpooSn[group] + geometry.ajs[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.AdditionalTopBarStartOffsets[group];
+                        start = geometry.supportPositions[group] + geometry.supportWidths[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.AdditionalTopBarStartOffsets[group];
                         end = start + barParams.AdditionalTopBarStartOffsets[group];
                     }
                     else
                     {
-                        start = geometry.x0hHpooSn[group] - barParams.AdditionalTopBarStartOffsets[group];
+                        start = geometry.supportPositions[group] - barParams.AdditionalTopBarStartOffsets[group];
                         end = start + barParams.AdditionalTopBarStartOffsets[group] + barParams.AdditionalTopBarEndOffsets[group];
                     }
                     result.AdditionalBottomBarCounts[group] = secondPoints[group].Length / 3;
@@ -1932,7 +1932,7 @@ namespace BeamSectionDesign
                         hookLength = barParams.AdditionalTopBarStartOffsets[group];
                         startOffset = 0.5 * steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarDiameter;
                     }
-                    if (group == geometry.sVxyBULnK && barParams.AdditionalTopBarEndOffsets[group] > 0)
+                    if (group == geometry.spanCount && barParams.AdditionalTopBarEndOffsets[group] > 0)
                     {
                         hasHook = true;
                         hookLength = barParams.AdditionalTopBarEndOffsets[group];
@@ -1994,12 +1994,12 @@ namespace BeamSectionDesign
 
             // bars of the intermediate stirrup groups
             segment = new double[6];
-            intermediateStart = geometry.sVxyBULnK + 1;
-            for (int span = 0; span < geometry.sVxyBULnK; span++)
+            intermediateStart = geometry.spanCount + 1;
+            for (int span = 0; span < geometry.spanCount; span++)
             {
                 if (barParams.AdditionalTopBarCounts[intermediateStart + span] > 0)
                 {
-                    start = 0.5 * (geometry.x0hHpooSn[span] + geometry.ajs[span] / 2 + geometry.x0hHpooSn[span + 1] - geometry.ajs[span + 1] / 2)
+                    start = 0.5 * (geometry.supportPositions[span] + geometry.supportWidths[span] / 2 + geometry.supportPositions[span + 1] - geometry.supportWidths[span + 1] / 2)
                         - barParams.AdditionalTopBarStartOffsets[intermediateStart + span];
                     end = start + barParams.AdditionalTopBarStartOffsets[intermediateStart + span] + barParams.AdditionalTopBarEndOffsets[intermediateStart + span];
                     result.AdditionalBottomBarCounts[intermediateStart + span] = middlePoints[intermediateStart + span].Length / 3;

@@ -39,14 +39,14 @@ namespace RebarDrawing
 			if (_SL.GetEnabled() && !beamData.HasOverrides)
 			{
 				// Span indexes are one-based: with 3 spans this holds {1, 2, 3}.
-				int[] indexUDL = new int[GeometryParams.sVxyBULnK];
+				int[] indexUDL = new int[GeometryParams.spanCount];
 				for (int j = 0; j < indexUDL.Length; j++)
 				{
 					indexUDL[j] = j + 1;
 				}
 				// The loops index the group lists by span, so in multi mode each list must hold at
 				// least one entry per span, or the indexer throws.
-				int _count = _typemulti ? GeometryParams.sVxyBULnK : 1;
+				int _count = _typemulti ? GeometryParams.spanCount : 1;
 				if (_SL.GetSecondaryGroups().Count > 0)
 				{
 					for (int i = 0; i < _count; i++)
@@ -91,12 +91,12 @@ namespace RebarDrawing
 							else AddBarElement(ReinfObject.AdditionalBottomBars[i], out _item);
 							// Every column entry is tagged as top, whichever branch sets its span
 							// index.
-							if (i < GeometryParams.sVxyBULnK)
+							if (i < GeometryParams.spanCount)
 								SetBarPosition(_item,
 									RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_TOP, new int[] { i + 1 });
 							else
 								SetBarPosition(_item, RO3dDataLib.EROReBarPositionType.RO3D_POSITION_TYPE_TOP,
-									new int[] { i == GeometryParams.sVxyBULnK ? 1 : i - GeometryParams.sVxyBULnK });
+									new int[] { i == GeometryParams.spanCount ? 1 : i - GeometryParams.spanCount });
 						}
 
 					}

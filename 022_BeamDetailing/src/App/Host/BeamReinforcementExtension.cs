@@ -359,7 +359,7 @@ namespace App.Host
             }
 
             ProgressTracking.ProgressTracker progress = null;
-            calculator.ComputeContour(geometry.GeomNumberSpan, geometryParams.iMPAwmTou, positions, geometry.GeomSupp, geometryParams.rTk3LnWeu, geometryParams.bObOudlt4, out startValue, out endValue, out startPositions, out endPositions);
+            calculator.ComputeContour(geometry.GeomNumberSpan, geometryParams.outline, positions, geometry.GeomSupp, geometryParams.bottomSide, geometryParams.topSide, out startValue, out endValue, out startPositions, out endPositions);
             session.BuildBeamGeometry(ref beam, startPositions, endPositions, supportKinds, startValue, endValue, progress);
         }
 
@@ -578,7 +578,7 @@ namespace App.Host
 
                 // The longitudinal groups are repeated per span only in per-span mode. Otherwise
                 // there is a single group.
-                int spanGroups = barParams.BarsPerSpan ? geometryParams.sVxyBULnK : 1;
+                int spanGroups = barParams.BarsPerSpan ? geometryParams.spanCount : 1;
 
                 var store = ((BeamReinforcement.BeamReinforcementExtension)ThisExtension).GetBeamData().LoadCases;
                 var longitudinalBars = new List<RebarShapeLoad.RebarShape2>();
@@ -587,16 +587,16 @@ namespace App.Host
                 var coordinates = new CoordinateArrays.CoordinateArrayHelper();
                 int pointCount = 0;
                 // One point is added when the flag is set. With the default of 3 this gives 4.
-                if (geometryParams.xJZV3yy27)
+                if (geometryParams.outlineInOrder)
                 {
-                    pointCount = geometryParams.bObOudlt4 + 1;
+                    pointCount = geometryParams.topSide + 1;
                 }
                 else
                 {
-                    pointCount = geometryParams.bObOudlt4;
+                    pointCount = geometryParams.topSide;
                 }
 
-                coordinates.CopyPoint(origin, 1, geometryParams.iMPAwmTou, pointCount);
+                coordinates.CopyPoint(origin, 1, geometryParams.outline, pointCount);
                 // This frame maps local axes onto the beam: local X goes to global Z (along the
                 // beam), local Y goes to global X, and local Z goes to global Y.
                 TransformDbl transform = new TransformDbl();
@@ -1073,76 +1073,76 @@ namespace App.Host
         {
             GeometryParams geometryParams = default(GeometryParams);
             double tolerance = 0.00001;
-            geometryParams.AF1qHs1K3 = extension.GetBeamData().SpanGeometry.Section;
-            geometryParams.WhM8KlHE1 = extension.GetBeamData().SpanGeometry.GeomBBeam;
-            geometryParams.oyfi0f9Ml = extension.GetBeamData().SpanGeometry.GeomHBeam;
-            if (geometryParams.AF1qHs1K3 != REX.DReinfBeam.eBeamSection.Rectangular)
+            geometryParams.section = extension.GetBeamData().SpanGeometry.Section;
+            geometryParams.width = extension.GetBeamData().SpanGeometry.GeomBBeam;
+            geometryParams.height = extension.GetBeamData().SpanGeometry.GeomHBeam;
+            if (geometryParams.section != REX.DReinfBeam.eBeamSection.Rectangular)
             {
-                geometryParams.NHFBIr390 = extension.GetBeamData().SpanGeometry.GeomH1;
-                geometryParams.tUPIyd25v = extension.GetBeamData().SpanGeometry.GeomL1;
+                geometryParams.flangeHeight = extension.GetBeamData().SpanGeometry.GeomH1;
+                geometryParams.leftFlange = extension.GetBeamData().SpanGeometry.GeomL1;
                 // A flange width below 1e-5 is treated as missing. A missing left flange marks the
                 // section LshapeLeft, and a missing right flange marks it LshapeRight. If both are
                 // missing, the right-flange check runs last, so its value is the one kept.
-                if (geometryParams.tUPIyd25v < tolerance)
+                if (geometryParams.leftFlange < tolerance)
                 {
-                    geometryParams.AF1qHs1K3 = REX.DReinfBeam.eBeamSection.LshapeLeft;
+                    geometryParams.section = REX.DReinfBeam.eBeamSection.LshapeLeft;
                 }
 
-                geometryParams.U2ANcLx51 = extension.GetBeamData().SpanGeometry.GeomL2;
-                if (geometryParams.U2ANcLx51 < tolerance)
+                geometryParams.rightFlange = extension.GetBeamData().SpanGeometry.GeomL2;
+                if (geometryParams.rightFlange < tolerance)
                 {
-                    geometryParams.AF1qHs1K3 = REX.DReinfBeam.eBeamSection.LshapeRight;
+                    geometryParams.section = REX.DReinfBeam.eBeamSection.LshapeRight;
                 }
             }
 
             // Here the outline runs counter to the one in ReadGeometry: top-left, top-right,
             // bottom-right, bottom-left.
-            geometryParams.iMPAwmTou = new double[] {
-                -0.5 * geometryParams.WhM8KlHE1,
+            geometryParams.outline = new double[] {
+                -0.5 * geometryParams.width,
                 0,
                 0,
-                0.5 * geometryParams.WhM8KlHE1,
+                0.5 * geometryParams.width,
                 0,
                 0,
-                0.5 * geometryParams.WhM8KlHE1,
-                -geometryParams.oyfi0f9Ml,
+                0.5 * geometryParams.width,
+                -geometryParams.height,
                 0,
-                -0.5 * geometryParams.WhM8KlHE1,
-                -geometryParams.oyfi0f9Ml,
+                -0.5 * geometryParams.width,
+                -geometryParams.height,
                 0
             };
-            geometryParams.xJZV3yy27 = true;
-            geometryParams.rTk3LnWeu = 1;
-            geometryParams.bObOudlt4 = 3;
+            geometryParams.outlineInOrder = true;
+            geometryParams.bottomSide = 1;
+            geometryParams.topSide = 3;
             // Any layout mode not listed leaves this array unset.
             if (extension.GetBeamData().Concrete.LayoutKind == DesignModes.DesignMode.LYKVC0rCp)
             {
-                geometryParams.xqS5aOyWg = new int[] { 1, 3 };
+                geometryParams.cornerIndices = new int[] { 1, 3 };
             }
             else if (extension.GetBeamData().Concrete.LayoutKind == DesignModes.DesignMode.UoYhPEtV5)
             {
-                geometryParams.xqS5aOyWg = new int[] { 1 };
+                geometryParams.cornerIndices = new int[] { 1 };
             }
             else if (extension.GetBeamData().Concrete.LayoutKind == DesignModes.DesignMode.Default2)
             {
-                geometryParams.xqS5aOyWg = new int[] { 2, 4 };
+                geometryParams.cornerIndices = new int[] { 2, 4 };
             }
 
-            geometryParams.sVxyBULnK = extension.GetBeamData().SpanGeometry.GeomSpan.Length;
-            geometryParams.x0hHpooSn = new double[extension.GetBeamData().SpanGeometry.GeomSupp.Length];
-            geometryParams.ajs = new double[extension.GetBeamData().SpanGeometry.GeomSupp.Length];
-            geometryParams.QsCcUMqw8 = REX.DReinfBeam.SolradexBeamSupport.GetSupportTypeFromConnectionType(extension.GetBeamData().SpanGeometry.GeomSuppConnect);
-            geometryParams.bqnklV84m = extension.GetBeamData().SpanGeometry.GeomSuppConnect;
+            geometryParams.spanCount = extension.GetBeamData().SpanGeometry.GeomSpan.Length;
+            geometryParams.supportPositions = new double[extension.GetBeamData().SpanGeometry.GeomSupp.Length];
+            geometryParams.supportWidths = new double[extension.GetBeamData().SpanGeometry.GeomSupp.Length];
+            geometryParams.supportTypes = REX.DReinfBeam.SolradexBeamSupport.GetSupportTypeFromConnectionType(extension.GetBeamData().SpanGeometry.GeomSuppConnect);
+            geometryParams.supportConnections = extension.GetBeamData().SpanGeometry.GeomSuppConnect;
             double position;
             // Support axes are positioned along the beam. The first axis is at half the first
             // support width. Each following axis adds half the previous width, the clear span, and
             // half the next width. For example, widths 0.4, 0.3 and a span of 5.0 give axes at 0.2
             // and 0.2 + 0.2 + 5.0 + 0.15 = 5.55.
             position = 0.5 * extension.GetBeamData().SpanGeometry.GeomSupp[0];
-            for (int support = 0; support < geometryParams.x0hHpooSn.Length; support++)
+            for (int support = 0; support < geometryParams.supportPositions.Length; support++)
             {
-                geometryParams.x0hHpooSn[support] = position;
-                geometryParams.ajs[support] = extension.GetBeamData().SpanGeometry.GeomSupp[support];
+                geometryParams.supportPositions[support] = position;
+                geometryParams.supportWidths[support] = extension.GetBeamData().SpanGeometry.GeomSupp[support];
                 position = position + 0.5 * extension.GetBeamData().SpanGeometry.GeomSupp[support];
                 if (support < extension.GetBeamData().SpanGeometry.GeomSpanSupp.Length)
                 {
@@ -1151,9 +1151,9 @@ namespace App.Host
                 }
             }
 
-            geometryParams.aSWrUhpUh = new bool[extension.GetBeamData().CrossSection.SpanFlags.Length];
-            extension.GetBeamData().CrossSection.SpanFlags.CopyTo(geometryParams.aSWrUhpUh, 0);
-            geometryParams.D7E1l1TmC = (extension.ExtensionContext.Control.RunContext == "SOLRADEXFormwork");
+            geometryParams.spanFlags = new bool[extension.GetBeamData().CrossSection.SpanFlags.Length];
+            extension.GetBeamData().CrossSection.SpanFlags.CopyTo(geometryParams.spanFlags, 0);
+            geometryParams.formworkOnly = (extension.ExtensionContext.Control.RunContext == "SOLRADEXFormwork");
             return geometryParams;
         }
 
@@ -1266,12 +1266,12 @@ namespace App.Host
         {
             double[] box = REXGeomUtilityBase.GetBoundaryBox(shape.GetBarData().BarPoints);
             double center = 0.5 * (box[2] + box[5]);
-            for (int span = 0; span < geometryParams.sVxyBULnK; span++)
+            for (int span = 0; span < geometryParams.spanCount; span++)
             {
                 // The intervals are half-open, so a point exactly on an axis belongs to the span
                 // on its right. Index span+1 is valid because there is one more support than
                 // spans.
-                if (center >= geometryParams.x0hHpooSn[span] && center < geometryParams.x0hHpooSn[span + 1])
+                if (center >= geometryParams.supportPositions[span] && center < geometryParams.supportPositions[span + 1])
                 {
                     return span + 1;
                 }
@@ -1291,9 +1291,9 @@ namespace App.Host
             {
                 double[] point = bar.AsReadOnlyPositions()[item].ToArray();
                 point = REXGeomUtilityBase.TransformSinglePt2Global(point, transform);
-                for (int span = 0; span < geometryParams.sVxyBULnK; span++)
+                for (int span = 0; span < geometryParams.spanCount; span++)
                 {
-                    if (point[2] >= geometryParams.x0hHpooSn[span] && point[2] < geometryParams.x0hHpooSn[span + 1])
+                    if (point[2] >= geometryParams.supportPositions[span] && point[2] < geometryParams.supportPositions[span + 1])
                     {
                         spans.Add((short)(span + 1));
                         break;
@@ -1392,12 +1392,12 @@ namespace App.Host
             BarNorms.BarNormResult diameter;
             if (barParams.BarsPerSpan)
             {
-                barParams.TopBarIndexes = new int[geometryParams.sVxyBULnK];
-                barParams.TopBarStartOffsets = new double[geometryParams.sVxyBULnK];
-                barParams.TopBarEndOffsets = new double[geometryParams.sVxyBULnK];
+                barParams.TopBarIndexes = new int[geometryParams.spanCount];
+                barParams.TopBarStartOffsets = new double[geometryParams.spanCount];
+                barParams.TopBarEndOffsets = new double[geometryParams.spanCount];
                 // All spans share one diameter index, so only element [0] needs to be registered.
                 int first = index++;
-                for (int span = 0; span < geometryParams.sVxyBULnK; span++)
+                for (int span = 0; span < geometryParams.spanCount; span++)
                 {
                     barParams.TopBarIndexes[span] = first;
                     if (span == 0)
@@ -1409,7 +1409,7 @@ namespace App.Host
                         barParams.TopBarStartOffsets[span] = section.SpacingOffset;
                     }
 
-                    if (span == geometryParams.sVxyBULnK - 1)
+                    if (span == geometryParams.spanCount - 1)
                     {
                         barParams.TopBarEndOffsets[span] = section.BottomEndOffset;
                     }
@@ -1431,11 +1431,11 @@ namespace App.Host
             barParams.TopBarCount = section.Index;
             if (barParams.BarsPerSpan)
             {
-                barParams.BottomBarIndexes = new int[geometryParams.sVxyBULnK];
-                barParams.BottomBarStartOffsets = new double[geometryParams.sVxyBULnK];
-                barParams.BottomBarEndOffsets = new double[geometryParams.sVxyBULnK];
+                barParams.BottomBarIndexes = new int[geometryParams.spanCount];
+                barParams.BottomBarStartOffsets = new double[geometryParams.spanCount];
+                barParams.BottomBarEndOffsets = new double[geometryParams.spanCount];
                 int first = index++;
-                for (int span = 0; span < geometryParams.sVxyBULnK; span++)
+                for (int span = 0; span < geometryParams.spanCount; span++)
                 {
                     barParams.BottomBarIndexes[span] = first;
                     if (span == 0)
@@ -1447,7 +1447,7 @@ namespace App.Host
                         barParams.BottomBarStartOffsets[span] = section.SpacingOffset;
                     }
 
-                    if (span == geometryParams.sVxyBULnK - 1)
+                    if (span == geometryParams.spanCount - 1)
                     {
                         barParams.BottomBarEndOffsets[span] = section.Depth;
                     }
@@ -1474,7 +1474,7 @@ namespace App.Host
             BeamDesignData.SpanArrays spans = extension.GetBeamData().SpanData;
             BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Concrete;
 
-            int spanCount = geometryParams.sVxyBULnK;
+            int spanCount = geometryParams.spanCount;
             // There is one slot per support (spanCount + 1). The second family also has spanCount
             // side slots appended after them.
             barParams.AdditionalBottomBarStartOffsets = new double[spanCount + 1];
@@ -1637,20 +1637,20 @@ namespace App.Host
             };
             // Unless the first support has the flagged connection, the frame origin is moved back
             // by the outline's third coordinate.
-            if (((SupportTypes.SupportConnectFlags[])geometryParams.bqnklV84m)[0] != SupportTypes.SupportConnectFlags.SkZqs7Jkb)
+            if (((SupportTypes.SupportConnectFlags[])geometryParams.supportConnections)[0] != SupportTypes.SupportConnectFlags.SkZqs7Jkb)
             {
                 transform.Origin = new double[] {
                     -geometry.OutlineContur[2],
-                    0.5 * geometryParams.WhM8KlHE1,
-                    geometryParams.oyfi0f9Ml
+                    0.5 * geometryParams.width,
+                    geometryParams.height
                 };
             }
             else
             {
                 transform.Origin = new double[] {
                     0,
-                    0.5 * geometryParams.WhM8KlHE1,
-                    geometryParams.oyfi0f9Ml
+                    0.5 * geometryParams.width,
+                    geometryParams.height
                 };
             }
 
@@ -1945,7 +1945,7 @@ namespace App.Host
                 REXContext context = ThisExtension.ThisApplication.Context2;
                 settings.Read(ref context);
                 var parameters = new SortedList();
-                geometryParams.D7E1l1TmC = settings.FormworkOnly;
+                geometryParams.formworkOnly = settings.FormworkOnly;
                 parameters.Add("GEOMPARAM", geometryParams);
                 parameters.Add("STIRPARAM", stirrupParams);
                 parameters.Add("BARPARAM", barParams);
