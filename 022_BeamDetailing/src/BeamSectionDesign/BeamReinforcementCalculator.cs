@@ -1066,19 +1066,19 @@ namespace BeamSectionDesign
             switch (stirrupParams.StirrupLayoutMode)
             {
                 case DesignMode.xdQAH0pTv:
-                    num = solver.jbspHMLw5(ref startPoint, ref direction, ref normalVector,
+                    num = solver.LayOutInClosedStirrup(ref startPoint, ref direction, ref normalVector,
                         ref leftVector, result.StirrupPlacements[0], barCounts,
                       steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter);
                     break;
 
                 case DesignMode.UoYhPEtV5:
-                    num = solver.EjqDPSdW5(ref startPoint, ref direction, ref normalVector,
+                    num = solver.LayOutInStirrup(ref startPoint, ref direction, ref normalVector,
                         ref leftVector, result.StirrupPlacements[0], barCounts,
                         steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter, true);
                     break;
 
                 default:
-                    num = solver.QDMWQDanu(ref startPoint, ref direction, ref normalVector, ref leftVector,
+                    num = solver.LayOutInWidestStirrup(ref startPoint, ref direction, ref normalVector, ref leftVector,
                         ref groupNums, result.StirrupPlacements, stirrupParams.StirrupLayoutMode, barCounts, geometry.cornerIndices, steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter);
                     break;
             }
@@ -1113,13 +1113,13 @@ namespace BeamSectionDesign
                 }
             }
 
-            solver.GSYekgkro(ref firstPoints, ref firstDirections, normalVector[travE], leftVector[travE],
+            solver.LayOutGroupBars(ref firstPoints, ref firstDirections, normalVector[travE], leftVector[travE],
               barParams.AdditionalBottomBarCounts, startPoint[travE], groupNums[travE]);
 
-            solver.GSYekgkro(ref secondPoints, ref secondDirections, normalVector[travZ], leftVector[travZ],
+            solver.LayOutGroupBars(ref secondPoints, ref secondDirections, normalVector[travZ], leftVector[travZ],
               barParams.AdditionalTopBarCounts, startPoint[travZ], groupNums[travZ]);
 
-            solver.GSYekgkro(ref middlePoints, ref middleDirections, normalVector[travZ], leftVector[travZ],
+            solver.LayOutGroupBars(ref middlePoints, ref middleDirections, normalVector[travZ], leftVector[travZ],
               barParams.AdditionalTopBarCounts, startPoint[travZ], groupNums[travZ]);
 
             if (shrinkageParams.EndSectionOn)
@@ -1135,7 +1135,7 @@ namespace BeamSectionDesign
         {
             int[] barCounts = new int[] { 2 };
 
-            solver.oieiDr9xW(ref points, ref directions, this.result.LinkPlacements[0],
+            solver.LayOutAlongLink(ref points, ref directions, this.result.LinkPlacements[0],
               barCounts, steel.BarRecords[shrinkageParams.EndSectionBarRecord].BarDiameter);
         }
 
@@ -1346,16 +1346,16 @@ namespace BeamSectionDesign
                   topFirstX);
             }
 
-            pattern.pg9g1kRRT(0);
-            pattern.CP0nMIwyE(geometry.width);
-            pattern.PC7d8ge3k(geometry.height);
+            pattern.SetStartSpan(0);
+            pattern.SetWidth(geometry.width);
+            pattern.SetHeight(geometry.height);
 
-            pattern.Z9dFAH1pp = result.BottomLayerCount;
-            pattern.imKueV8TW = result.TopLayerCount;
+            pattern.BottomBarCount = result.BottomLayerCount;
+            pattern.TopBarCount = result.TopLayerCount;
 
-            pattern.d7Kpq8C2T(stirrupParams.AF1qHs1K3);
-            pattern.rc(steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter);
-            pattern.BslSVTXOC(steel.BarRecords[stirrupParams.StirrupBarRecord].BarBendDiameter);
+            pattern.SetCover(stirrupParams.AF1qHs1K3);
+            pattern.SetStirrupDiameter(steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter);
+            pattern.SetStirrupBendDiameter(steel.BarRecords[stirrupParams.StirrupBarRecord].BarBendDiameter);
 
             // longitudinal bars of every span
             for (int span = 0; span < spanCount; span++)
@@ -1404,9 +1404,9 @@ namespace BeamSectionDesign
 
                 double barDiameter = steel.BarRecords[barParams.BottomBarIndexes[span]].BarDiameter;
 
-                pattern.xJZV3yy27(barDiameter, start + startOffset, end - endOffset);
+                pattern.AddBottomRun(barDiameter, start + startOffset, end - endOffset);
                 // The top run is set one bar diameter shorter at both ends than the bottom run.
-                pattern.AF1qHs1K3(steel.BarRecords[barParams.TopBarIndexes[span]].BarDiameter, start + startOffset + barDiameter, end - endOffset - barDiameter);
+                pattern.AddTopRun(steel.BarRecords[barParams.TopBarIndexes[span]].BarDiameter, start + startOffset + barDiameter, end - endOffset - barDiameter);
             }
 
             // bars of the stirrup groups at the supports
@@ -1450,7 +1450,7 @@ namespace BeamSectionDesign
                         direction = coords.GetPoint(firstDirections[group], bar + 1);
                         point = vectors.Add(coords.GetPoint(firstPoints[group], bar + 1),
                           vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].BarDiameter - steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter)));
-                        pattern.oyfi0f9Ml(RebarType.x0hHpooSn, steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].BarDiameter,
+                        pattern.AddFirstGroupBar(RebarType.FirstGroup, steel.BarRecords[barParams.AdditionalBottomBarIndexes[group]].BarDiameter,
                           start + startOffset, end - endOffset, coords.GetPointX(point, 1), coords.GetPointY(point, 1));
                     }
                 }
@@ -1488,7 +1488,7 @@ namespace BeamSectionDesign
                         direction = coords.GetPoint(secondDirections[group], bar + 1);
                         point = vectors.Add(coords.GetPoint(secondPoints[group], bar + 1),
                           vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarDiameter - steel.BarRecords[barParams.TopBarIndexes[0]].BarDiameter)));
-                        pattern.WhM8KlHE1(RebarType.tUPIyd25v, steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarDiameter,
+                        pattern.AddOtherGroupBar(RebarType.SecondGroup, steel.BarRecords[barParams.AdditionalTopBarIndexes[group]].BarDiameter,
                           start + startOffset, end - endOffset, coords.GetPointX(point, 1), coords.GetPointY(point, 1));
                     }
                 }
@@ -1512,12 +1512,12 @@ namespace BeamSectionDesign
                         point = vectors.Add(coords.GetPoint(middlePoints[intermediateStart + span], bar + 1),
                           vectors.Scale(direction, 0.5 * (steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].BarDiameter
                           - steel.BarRecords[barParams.AdditionalTopBarIndexes[0]].BarDiameter)));
-                        pattern.WhM8KlHE1(RebarType.NHFBIr390, steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].BarDiameter,
+                        pattern.AddOtherGroupBar(RebarType.Intermediate, steel.BarRecords[barParams.AdditionalTopBarIndexes[intermediateStart + span]].BarDiameter,
                           start, end, coords.GetPointX(point, 1), coords.GetPointY(point, 1));
                     }
                 }
             }
-            pattern.NHFBIr390();
+            pattern.LayOutBars();
 
             start = coords.GetPointZ(geometry.outline, 1) + stirrupParams.AF1qHs1K3;
             end = coords.GetPointZ(geometry.outline, 1) + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.AF1qHs1K3;
@@ -1627,7 +1627,7 @@ namespace BeamSectionDesign
                     }
                     // X comes from the pattern's laid-out bottom positions, indexed per span as
                     // bar + span·count. This overrides the contour X on every point.
-                    xPosition = pattern.bObOudlt4()[bar + span * result.BottomLayerCount].aea;
+                    xPosition = pattern.GetBottomBars()[bar + span * result.BottomLayerCount].X;
                     for (int k = 0; k < segment.GetLength(0) / 3; k++)
                     {
                         segment[k * 3] = xPosition;
@@ -1716,7 +1716,7 @@ namespace BeamSectionDesign
                     }
                     // Top X positions are taken in reverse bar order to match the reversed run
                     // direction.
-                    xPosition = pattern.QsCcUMqw8()[result.TopLayerCount - bar - 1 + span * result.TopLayerCount].aea;
+                    xPosition = pattern.GetTopBars()[result.TopLayerCount - bar - 1 + span * result.TopLayerCount].X;
                     for (int k = 0; k < segment.GetLength(0) / 3; k++)
                     {
                         segment[k * 3] = xPosition;
@@ -1882,7 +1882,7 @@ namespace BeamSectionDesign
 
                         // The counters run across all groups in the same order the pattern
                         // received them above. The two loops must stay in step.
-                        xPosition = pattern.MAlRN5782()[firstCounter++].aea;
+                        xPosition = pattern.GetFirstGroupBars()[firstCounter++].X;
                         for (int k = 0; k < segment.GetLength(0) / 3; k++)
                         {
                             segment[k * 3] = xPosition;
@@ -1971,7 +1971,7 @@ namespace BeamSectionDesign
                             }
                         }
 
-                        xPosition = pattern.D7E1l1TmC()[secondCounter++].aea;
+                        xPosition = pattern.GetOtherGroupBars()[secondCounter++].X;
                         for (int k = 0; k < segment.GetLength(0) / 3; k++)
                         {
                             segment[k * 3] = xPosition;
@@ -2015,7 +2015,7 @@ namespace BeamSectionDesign
                         coords.SetPoint(segment, 2, coords.GetPointX(point, 1), coords.GetPointY(point, 1),
                                  baseZ + end);
 
-                        xPosition = pattern.D7E1l1TmC()[secondCounter++].aea;
+                        xPosition = pattern.GetOtherGroupBars()[secondCounter++].X;
                         for (int k = 0; k < segment.GetLength(0) / 3; k++)
                         {
                             segment[k * 3] = xPosition;

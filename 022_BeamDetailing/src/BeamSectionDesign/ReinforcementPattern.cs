@@ -10,18 +10,18 @@ namespace BeamSectionDesign
     /// top corner, evenly spaced. With inner limits (a flanged layout) the four outer and inner
     /// bars of a face keep their places and counts gives how many bars lie in each of the three
     /// zones between them (bottom: counts[0..2], top: counts[3..5]). The bars of the stirrup groups
-    /// keep the x they are given. NHFBIr390 works the positions out from the runs added; the
+    /// keep the x they are given. LayOutBars works the positions out from the runs added; the
     /// element lists then give them (bottom, top, first groups, other groups) in the order laid out.
     /// </summary>
     internal class ReinforcementPattern
     {
         /// <summary>
-        /// One bar of the pattern: its x across the section (aea), its diameter, its run along the
+        /// One bar of the pattern: its x across the section (X), its diameter, its run along the
         /// beam and its y.
         /// </summary>
         internal class PatternBar
         {
-            public double aea;
+            public double X;
             public double Diameter;
             public double Start;
             public double End;
@@ -40,13 +40,13 @@ namespace BeamSectionDesign
         private readonly List<PatternBar> otherGroups = new List<PatternBar>();
 
         /// <summary>The number of bottom bars of a span.</summary>
-        public int Z9dFAH1pp;
+        public int BottomBarCount;
         /// <summary>The number of top bars of a span.</summary>
-        public int imKueV8TW;
+        public int TopBarCount;
 
         private int startSpan;
-        private double height;
         private double width;
+        private double height;
         private double cover;
         private double stirrupDiameter;
         private double stirrupBend;
@@ -66,66 +66,66 @@ namespace BeamSectionDesign
         }
 
         /// <summary>The first span laid out.</summary>
-        public void pg9g1kRRT(int span) { startSpan = span; }
-        /// <summary>The section height.</summary>
-        public void CP0nMIwyE(double value) { height = value; }
+        public void SetStartSpan(int span) { startSpan = span; }
         /// <summary>The section width.</summary>
-        public void PC7d8ge3k(double value) { width = value; }
+        public void SetWidth(double value) { width = value; }
+        /// <summary>The section height.</summary>
+        public void SetHeight(double value) { height = value; }
         /// <summary>The concrete cover.</summary>
-        public void d7Kpq8C2T(double value) { cover = value; }
+        public void SetCover(double value) { cover = value; }
         /// <summary>The stirrup diameter.</summary>
-        public void rc(double value) { stirrupDiameter = value; }
+        public void SetStirrupDiameter(double value) { stirrupDiameter = value; }
         /// <summary>The stirrup bend diameter.</summary>
-        public void BslSVTXOC(double value) { stirrupBend = value; }
+        public void SetStirrupBendDiameter(double value) { stirrupBend = value; }
 
         /// <summary>The bottom bars of a span: their diameter and their run along the beam.</summary>
-        public void xJZV3yy27(double diameter, double start, double end)
+        public void AddBottomRun(double diameter, double start, double end)
         {
             bottomRuns.Add(new PatternBar { Diameter = diameter, Start = start, End = end });
         }
 
         /// <summary>The top bars of a span: their diameter and their run along the beam.</summary>
-        public void AF1qHs1K3(double diameter, double start, double end)
+        public void AddTopRun(double diameter, double start, double end)
         {
             topRuns.Add(new PatternBar { Diameter = diameter, Start = start, End = end });
         }
 
         /// <summary>A bar of the first stirrup groups, at x, y.</summary>
-        public void oyfi0f9Ml(RebarType type, double diameter, double start, double end, double x, double y)
+        public void AddFirstGroupBar(RebarType type, double diameter, double start, double end, double x, double y)
         {
-            firstGroups.Add(new PatternBar { Type = type, Diameter = diameter, Start = start, End = end, aea = x, Y = y });
+            firstGroups.Add(new PatternBar { Type = type, Diameter = diameter, Start = start, End = end, X = x, Y = y });
         }
 
         /// <summary>A bar of the other stirrup groups, at x, y.</summary>
-        public void WhM8KlHE1(RebarType type, double diameter, double start, double end, double x, double y)
+        public void AddOtherGroupBar(RebarType type, double diameter, double start, double end, double x, double y)
         {
-            otherGroups.Add(new PatternBar { Type = type, Diameter = diameter, Start = start, End = end, aea = x, Y = y });
+            otherGroups.Add(new PatternBar { Type = type, Diameter = diameter, Start = start, End = end, X = x, Y = y });
         }
 
         /// <summary>
         /// Lays out the bottom and top bars of every span added.
         /// </summary>
-        public void NHFBIr390()
+        public void LayOutBars()
         {
             bottom.Clear();
             top.Clear();
-            double[] bottomX = Positions(bottomLimits, Z9dFAH1pp, 0);
-            double[] topX = Positions(topLimits, imKueV8TW, 3);
+            double[] bottomX = Positions(bottomLimits, BottomBarCount, 0);
+            double[] topX = Positions(topLimits, TopBarCount, 3);
             foreach (PatternBar run in bottomRuns)
                 foreach (double x in bottomX)
-                    bottom.Add(new PatternBar { aea = x, Diameter = run.Diameter, Start = run.Start, End = run.End, Type = RebarType.NHFBIr390 });
+                    bottom.Add(new PatternBar { X = x, Diameter = run.Diameter, Start = run.Start, End = run.End, Type = RebarType.Intermediate });
             foreach (PatternBar run in topRuns)
                 foreach (double x in topX)
-                    top.Add(new PatternBar { aea = x, Diameter = run.Diameter, Start = run.Start, End = run.End, Type = RebarType.tUPIyd25v });
+                    top.Add(new PatternBar { X = x, Diameter = run.Diameter, Start = run.Start, End = run.End, Type = RebarType.SecondGroup });
         }
 
-        public List<PatternBar> bObOudlt4() { return bottom; }
+        public List<PatternBar> GetBottomBars() { return bottom; }
 
-        public List<PatternBar> QsCcUMqw8() { return top; }
+        public List<PatternBar> GetTopBars() { return top; }
 
-        public List<PatternBar> MAlRN5782() { return firstGroups; }
+        public List<PatternBar> GetFirstGroupBars() { return firstGroups; }
 
-        public List<PatternBar> D7E1l1TmC() { return otherGroups; }
+        public List<PatternBar> GetOtherGroupBars() { return otherGroups; }
 
         /// <summary>
         /// count positions from the first limit to the last: with the inner limits and zone counts

@@ -18,7 +18,7 @@ namespace BeamSectionDesign
         /// <summary>
         /// The bars inside one closed stirrup; returns the number of bars laid out over all sides.
         /// </summary>
-        public int jbspHMLw5(ref double[][] startPoint, ref double[][] direction, ref double[][] normalVector,
+        public int LayOutInClosedStirrup(ref double[][] startPoint, ref double[][] direction, ref double[][] normalVector,
             ref double[][] leftVector, RebarPlacement stirrup, int[] barCounts, double diameter)
         {
             return LayOut(ref startPoint, ref direction, ref normalVector, ref leftVector, null, stirrup, barCounts, diameter, true);
@@ -27,7 +27,7 @@ namespace BeamSectionDesign
         /// <summary>
         /// The bars inside one stirrup, closed or open.
         /// </summary>
-        public int EjqDPSdW5(ref double[][] startPoint, ref double[][] direction, ref double[][] normalVector,
+        public int LayOutInStirrup(ref double[][] startPoint, ref double[][] direction, ref double[][] normalVector,
             ref double[][] leftVector, RebarPlacement stirrup, int[] barCounts, double diameter, bool closed)
         {
             return LayOut(ref startPoint, ref direction, ref normalVector, ref leftVector, null, stirrup, barCounts, diameter, closed);
@@ -37,7 +37,7 @@ namespace BeamSectionDesign
         /// The bars inside the stirrups of the section (the widest, the one of most points, carries
         /// them); groupNums gets for each side the numbers (from 1) of its bars.
         /// </summary>
-        public int QDMWQDanu(ref double[][] startPoint, ref double[][] direction, ref double[][] normalVector,
+        public int LayOutInWidestStirrup(ref double[][] startPoint, ref double[][] direction, ref double[][] normalVector,
             ref double[][] leftVector, ref int[][] groupNums, RebarPlacement[] stirrups, DesignMode mode, int[] barCounts,
             int[] groupIndexes, double diameter)
         {
@@ -57,7 +57,7 @@ namespace BeamSectionDesign
         /// g, counts[g] bars in the gaps between the side's bars (the middle of each gap in turn,
         /// from the first), each pointing along the side's normal; a group without bars gets none.
         /// </summary>
-        public void GSYekgkro(ref double[][] points, ref double[][] directions, double[] normal, double[] left,
+        public void LayOutGroupBars(ref double[][] points, ref double[][] directions, double[] normal, double[] left,
             int[] counts, double[] sidePoints, int[] sideBars)
         {
             points = new double[counts.Length][];
@@ -92,7 +92,7 @@ namespace BeamSectionDesign
         /// The bars along a link (a stirrup of two points): barCounts[0] bars from one end to the
         /// other, on the side of the link's left normal, each pointing along it.
         /// </summary>
-        public void oieiDr9xW(ref double[] points, ref double[] directions, RebarPlacement link, int[] barCounts, double diameter)
+        public void LayOutAlongLink(ref double[] points, ref double[] directions, RebarPlacement link, int[] barCounts, double diameter)
         {
             double[] line = link.Points;
             int n = barCounts.Length > 0 ? Math.Max(0, barCounts[0]) : 0;
