@@ -571,7 +571,7 @@ namespace BeamDrawing
 					{
 						// One stirrup object is created in every visible section. Only the first
 						// one is returned, and it stands for the set.
-						str_out = (stirrupMode == DesignMode.Default2 || stirrupMode == DesignMode.UoYhPEtV5) ? rcad.Rcad.Stirrup(arStirrupParam, "SECT" + i.ToString()) :
+						str_out = (stirrupMode == DesignMode.Default2 || stirrupMode == DesignMode.PinStirrup) ? rcad.Rcad.Stirrup(arStirrupParam, "SECT" + i.ToString()) :
 							rcad.Rcad.StirrupRectangular(arStirrupParam, "SECT" + i.ToString());
 						str_out.Draw();
 						atype = true;
@@ -579,7 +579,7 @@ namespace BeamDrawing
 					else
 					{
 						RCADRnfStir temp_str = (stirrupMode == DesignMode.Default2 ||
-							stirrupMode == DesignMode.UoYhPEtV5) ? rcad.Rcad.Stirrup(arStirrupParam, "SECT" + i.ToString()) :
+							stirrupMode == DesignMode.PinStirrup) ? rcad.Rcad.Stirrup(arStirrupParam, "SECT" + i.ToString()) :
 							rcad.Rcad.StirrupRectangular(arStirrupParam, "SECT" + i.ToString());
 						temp_str.Draw();
 					}
@@ -774,7 +774,7 @@ namespace BeamDrawing
 				arBarParam.Add("BORDER", border);
 				arBarParam.Add("HAVENUMBER", true);
 				arBarParam.Add("BARCOUNT", stirrupZones[i].Count());
-				if (arParStirr.StirrupLayoutMode == DesignMode.Default2 || arParStirr.StirrupLayoutMode == DesignMode.LYKVC0rCp)
+				if (arParStirr.StirrupLayoutMode == DesignMode.Default2 || arParStirr.StirrupLayoutMode == DesignMode.ClosedStirrupGroups)
 				{
 					if (i == 0)
 					{
@@ -1522,7 +1522,7 @@ namespace BeamDrawing
 					{
 						switch (arParStirr.StirrupLayoutMode)
 						{
-							case DesignMode.LYKVC0rCp:
+							case DesignMode.ClosedStirrupGroups:
 								segmentPosition = (i == 0) ? 0.3 : 0.8;
 								// In this mode the first stirrup does not advance the counter, so
 								// the first two stirrups share one position number.

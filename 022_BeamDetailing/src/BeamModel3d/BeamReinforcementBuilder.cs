@@ -485,15 +485,15 @@ namespace BeamModel3d
            
             // Two design modes give closed stirrups. Any unlisted mode leaves the stirrup type as
             // None.
-            if (StirrupParams.StirrupLayoutMode == DesignMode.xdQAH0pTv)
+            if (StirrupParams.StirrupLayoutMode == DesignMode.ClosedStirrup)
             {
                 StirrupType = EROStirrupType.Closed;
             }
-            else if (StirrupParams.StirrupLayoutMode == DesignMode.LYKVC0rCp)
+            else if (StirrupParams.StirrupLayoutMode == DesignMode.ClosedStirrupGroups)
             {
                 StirrupType = EROStirrupType.Closed;
             }
-            else if (StirrupParams.StirrupLayoutMode == DesignMode.UoYhPEtV5)
+            else if (StirrupParams.StirrupLayoutMode == DesignMode.PinStirrup)
             {
                 StirrupType = EROStirrupType.Pin;
             }
@@ -751,7 +751,7 @@ namespace BeamModel3d
             
 
             RebarShapeBuilder ksakjd = new RebarShapeBuilder(pnow.ToArray(), y1 != null ? y1.ToArray() : null, solradex != null ? solradex.ToArray() : null, diph[index].ShapeDiameter, diph[index].ShapeBendDiameter, diph[index].ShapeHookBendDiameter, Math.PI * diph[index].ShapeStartHookAngle / 180.0, diph[index].ShapeStartHookLength, Math.PI * diph[index].ShapeEndHookAngle / 180.0, diph[index].ShapeEndHookLength);
-            ksakjd.HasNodeCover(pnow.Count > 2 && (StirrupParams.StirrupLayoutMode == DesignMode.xdQAH0pTv || 
+            ksakjd.HasNodeCover(pnow.Count > 2 && (StirrupParams.StirrupLayoutMode == DesignMode.ClosedStirrup || 
                                                 StirrupParams.StirrupLayoutMode == DesignMode.Default2));
             AREXRO3dShapeData[] shapedata = null;
             if (!ksakjd.TryGetShapes(out shapedata))
@@ -1046,7 +1046,7 @@ namespace BeamModel3d
 
 
                 RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr2 != null ? vr2.ToArray() : null, vr1 != null ? vr1.ToArray() : null, diph[i].ShapeDiameter, diph[i].ShapeBendDiameter, diph[i].ShapeHookBendDiameter, Math.PI * diph[i].ShapeStartHookAngle / 180.0, diph[i].ShapeStartHookLength, Math.PI * diph[i].ShapeEndHookAngle / 180.0, diph[i].ShapeEndHookLength);
-                ksakjd.HasNodeCover(rpar1.Count > 2 && (StirrupParams.StirrupLayoutMode == DesignMode.xdQAH0pTv ||
+                ksakjd.HasNodeCover(rpar1.Count > 2 && (StirrupParams.StirrupLayoutMode == DesignMode.ClosedStirrup ||
                                                     StirrupParams.StirrupLayoutMode == DesignMode.Default2));
 
                 if (!ksakjd.TryGetShapes(out rshp))
@@ -1100,7 +1100,7 @@ namespace BeamModel3d
 
             RebarShapeBuilder ksakjd = new RebarShapeBuilder(rpar1.ToArray(), vr2 != null ? vr2.ToArray() : null, vr1 != null ? vr1.ToArray() : null, first.ShapeDiameter, first.ShapeBendDiameter, first.ShapeHookBendDiameter, Math.PI * first.ShapeStartHookAngle / 180.0, 
                first.ShapeStartHookLength, Math.PI * first.ShapeEndHookAngle / 180.0, first.ShapeEndHookLength);
-            ksakjd.HasNodeCover(rpar1.Count > 2 && (StirrupParams.StirrupLayoutMode == DesignMode.xdQAH0pTv ||
+            ksakjd.HasNodeCover(rpar1.Count > 2 && (StirrupParams.StirrupLayoutMode == DesignMode.ClosedStirrup ||
                                                  StirrupParams.StirrupLayoutMode == DesignMode.Default2));
 
             if (!ksakjd.TryGetShapes(out rshp))

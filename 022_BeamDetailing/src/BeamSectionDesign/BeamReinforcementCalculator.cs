@@ -375,11 +375,11 @@ namespace BeamSectionDesign
                 ReverseContour();
             }
 
-            if (stirrupParams.StirrupLayoutMode == DesignMode.xdQAH0pTv) // use only bottom reinforcement
+            if (stirrupParams.StirrupLayoutMode == DesignMode.ClosedStirrup) // use only bottom reinforcement
             {
                 CreateBottomContour();
             }
-            else if (stirrupParams.StirrupLayoutMode == DesignMode.UoYhPEtV5) // use only top reinforcement
+            else if (stirrupParams.StirrupLayoutMode == DesignMode.PinStirrup) // use only top reinforcement
             {
                 CreateTopContour();
             }
@@ -918,7 +918,7 @@ namespace BeamSectionDesign
                     }
                 }
                 sectionPolygon = new SectionPolygon(profileContour, profileContour.Length / 3,
-                    stirrupParams.StirrupLayoutMode == DesignMode.LYKVC0rCp,
+                    stirrupParams.StirrupLayoutMode == DesignMode.ClosedStirrupGroups,
                     this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].SteelName,
                     stirrupParams.AF1qHs1K3,
                     this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarHookBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].StartHookDegrees, this.steel.BarRecords[stirrupParams.StirrupBarRecord].EndHookDegrees,
@@ -951,7 +951,7 @@ namespace BeamSectionDesign
 
                  groupNums[num1] = new int[numOfSteelPerSide[num1]];
 
-                 num = stirrupParams.StirrupLayoutMode == DesignMode.LYKVC0rCp ?
+                 num = stirrupParams.StirrupLayoutMode == DesignMode.ClosedStirrupGroups ?
                      geometry.cornerIndices[0] : geometry.cornerIndices[1 - num1];
 
                  for (num2 = 0; num2 < numOfSteelPerSide[num1]; num2++)
@@ -979,8 +979,8 @@ namespace BeamSectionDesign
             }
             // These are the 1-based slots in each group that the shifted split points overwrite.
             // They depend on the design mode.
-            groupIndex[0] = new int[2] { (stirrupParams.StirrupLayoutMode != DesignMode.LYKVC0rCp)
-                                          ? groupNums[0].Length : 2, (stirrupParams.StirrupLayoutMode != DesignMode.LYKVC0rCp) ? 1 : 3 };
+            groupIndex[0] = new int[2] { (stirrupParams.StirrupLayoutMode != DesignMode.ClosedStirrupGroups)
+                                          ? groupNums[0].Length : 2, (stirrupParams.StirrupLayoutMode != DesignMode.ClosedStirrupGroups) ? 1 : 3 };
             groupIndex[1] = new int[2] { 1, groupNums[1].Length };
         }
         #endregion
@@ -1065,13 +1065,13 @@ namespace BeamSectionDesign
 
             switch (stirrupParams.StirrupLayoutMode)
             {
-                case DesignMode.xdQAH0pTv:
+                case DesignMode.ClosedStirrup:
                     num = solver.LayOutInClosedStirrup(ref startPoint, ref direction, ref normalVector,
                         ref leftVector, result.StirrupPlacements[0], barCounts,
                       steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter);
                     break;
 
-                case DesignMode.UoYhPEtV5:
+                case DesignMode.PinStirrup:
                     num = solver.LayOutInStirrup(ref startPoint, ref direction, ref normalVector,
                         ref leftVector, result.StirrupPlacements[0], barCounts,
                         steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter, true);
@@ -1186,7 +1186,7 @@ namespace BeamSectionDesign
 
             ReinforcementPattern pattern = null;
 
-            if (stirrupParams.StirrupLayoutMode == DesignMode.LYKVC0rCp)
+            if (stirrupParams.StirrupLayoutMode == DesignMode.ClosedStirrupGroups)
             {
                 double bendSize = this.steel.BarRecords[barParams.TopBarIndexes[0]].BarBendDiameter;
                 double diameter = this.steel.BarRecords[barParams.TopBarIndexes[0]].BarDiameter;

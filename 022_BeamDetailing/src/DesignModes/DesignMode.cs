@@ -20,8 +20,8 @@ namespace DesignModes
         Single = Default3,
         Offset = Default2,
 
-        xdQAH0pTv = Default0,
-        LYKVC0rCp = Default1,
-        UoYhPEtV5 = Default3
+        ClosedStirrup = Default0,
+        ClosedStirrupGroups = Default1,
+        PinStirrup = Default3
     }
 }

@@ -769,7 +769,7 @@ namespace ReinforcedBeamBars
 			decimal d2 = new decimal(0);
 			switch (kItem.GetArrangement())
 			{
-			case DesignModes.DesignMode.LYKVC0rCp:
+			case DesignModes.DesignMode.ClosedStirrupGroups:
 				d = new decimal(4);
 				d2 = new decimal(4);
 				break;

@@ -302,7 +302,7 @@ namespace StirrupZones
 
             // Only the custom-formula type keeps its spacing text in BarNames. The other types
             // have no edS content to rebuild.
-            if (this.GetBarKind(i) == BarKinds.BarKind.UoYhPEtV5)
+            if (this.GetBarKind(i) == BarKinds.BarKind.Custom)
             {
                 this.ApplySpacingText(this.m_gSC.ResultSet.GetBarName(i));
             }
@@ -310,7 +310,7 @@ namespace StirrupZones
 
         /// <summary>
         /// Maps the stored zone-type number, which is the combo index, to a bar kind: 0, 1 and 3
-        /// map to their own kinds, and 2 or any other value maps to LYKVC0rCp. A span index at or
+        /// map to their own kinds, and 2 or any other value maps to Two. A span index at or
         /// past SpanCount gives the kind used for 0. Only the upper bound is checked.
         /// </summary>
         public BarKinds.BarKind GetBarKind(int a_iSpan)
@@ -321,19 +321,19 @@ namespace StirrupZones
                 switch (csc.BarNumbers[a_iSpan])
                 {
                     case 0:
-                        return BarKinds.BarKind.xdQAH0pTv;
+                        return BarKinds.BarKind.One;
                     case 1:
-                        return BarKinds.BarKind.SkZqs7Jkb;
+                        return BarKinds.BarKind.Three;
                     case 3:
-                        return BarKinds.BarKind.UoYhPEtV5;
+                        return BarKinds.BarKind.Custom;
                     default:
-                        return BarKinds.BarKind.LYKVC0rCp;
+                        return BarKinds.BarKind.Two;
                 }
             }
-            return BarKinds.BarKind.xdQAH0pTv;
+            return BarKinds.BarKind.One;
         }
         /// <summary>
-        /// The value shown in slot 2. The xdQAH0pTv kind keeps it in PrimaryArea; every other kind
+        /// The value shown in slot 2. The One kind keeps it in PrimaryArea; every other kind
         /// keeps it in Ratios, matching the split in OnValueChanged case 2.
         /// </summary>
         public double GetDisplayValue(int a_iSpan)
@@ -341,7 +341,7 @@ namespace StirrupZones
             BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
-                if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.xdQAH0pTv)
+                if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.One)
                 {
                     return csc.PrimaryArea[a_iSpan];
                 }
@@ -372,7 +372,7 @@ namespace StirrupZones
             return 0.0;
         }
         /// <summary>
-        /// For xdQAH0pTv: Depths - Offsets - BottomCoords, for example 5.0 - 0.3 - 0.2 = 4.5. Other
+        /// For One: Depths - Offsets - BottomCoords, for example 5.0 - 0.3 - 0.2 = 4.5. Other
         /// kinds: Flanges - Offsets. Offsets and BottomCoords are the slot 0 and slot 1 values.
         /// </summary>
         public double GetNetLength(int a_iSpan)
@@ -380,7 +380,7 @@ namespace StirrupZones
             BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
-                if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.xdQAH0pTv)
+                if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.One)
                 {
                     return csc.Depths[a_iSpan] - csc.Offsets[a_iSpan] - csc.BottomCoords[a_iSpan];
                 }
@@ -389,14 +389,14 @@ namespace StirrupZones
             return 0.0;
         }
         /// <summary>
-        /// Only LYKVC0rCp subtracts the slot 1 value from Depths.
+        /// Only Two subtracts the slot 1 value from Depths.
         /// </summary>
         public double GetReducedLength(int a_iSpan)
         {
             BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
-                if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.LYKVC0rCp)
+                if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.Two)
                 {
                     return csc.Depths[a_iSpan] - csc.BottomCoords[a_iSpan];
                 }
@@ -498,7 +498,7 @@ namespace StirrupZones
             BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
             if (a_iSpan < csc.SpanCount())
             {
-                if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.xdQAH0pTv)
+                if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.One)
                 {
                     return csc.Depths[a_iSpan];
                 }
@@ -701,7 +701,7 @@ namespace StirrupZones
             this.label5.ForeColor = System.Drawing.SystemColors.ControlText;
             this.label13.ForeColor = System.Drawing.SystemColors.ControlText;
             this.edS.Enabled = true;
-            if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.xdQAH0pTv)
+            if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.One)
             {
                 this.edL1.Enabled = false;
                 this.edS2.Enabled = false;
@@ -735,7 +735,7 @@ namespace StirrupZones
                 this.edS.OnDisableAction = EditBox.EOnDisable.Clear;
                 this.pictureBox2.BackgroundImage = Images.SpanStirr1();
             }
-            else if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.SkZqs7Jkb)
+            else if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.Three)
             {
                 this.edS1.OnDisableAction = EditBox.EOnDisable.Default;
                 this.edL2.Enabled = false;
@@ -746,7 +746,7 @@ namespace StirrupZones
                 this.edS.OnDisableAction = EditBox.EOnDisable.Clear;
                 this.edS.Enabled = false;
             }
-            else if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.UoYhPEtV5)
+            else if (this.GetBarKind(a_iSpan) == BarKinds.BarKind.Custom)
             {
                 // The custom-formula kind. All the S/L boxes and edDr are disabled and edS stays
                 // enabled, because here the slot 1 value is derived from the formula as the
@@ -832,7 +832,7 @@ namespace StirrupZones
                             // depends on it, so the formula text is rebuilt to recompute slot 1.
                             csc.Offsets[ni] = this.m_ObjZone.GetValue(index);
                             this.m_bDataModified = true;
-                            if (csc.Kinds[ni] == BarKinds.BarKind.UoYhPEtV5)
+                            if (csc.Kinds[ni] == BarKinds.BarKind.Custom)
                             {
                                 this.ApplySpacingText(csc.BarNames[ni]);
                             }
@@ -849,9 +849,9 @@ namespace StirrupZones
                     case 2:
                         {
                             // Slot 2 writes to a different array depending on the kind:
-                            // PrimaryArea for xdQAH0pTv, Ratios for the others. GetDisplayValue
+                            // PrimaryArea for One, Ratios for the others. GetDisplayValue
                             // reads it back with the same split.
-                            if (this.GetBarKind(ni) == BarKinds.BarKind.xdQAH0pTv)
+                            if (this.GetBarKind(ni) == BarKinds.BarKind.One)
                             {
                                 csc.PrimaryArea[ni] = this.m_ObjZone.GetValue(index);
                             }
@@ -874,10 +874,10 @@ namespace StirrupZones
                         }
                     case 4:
                         {
-                            // Slots 4 and 5 belong to the second zone, which xdQAH0pTv does not
+                            // Slots 4 and 5 belong to the second zone, which One does not
                             // use. For that kind slot 3 already displays Depths, so storing these
                             // would overwrite it.
-                            if (this.GetBarKind(ni) != BarKinds.BarKind.xdQAH0pTv)
+                            if (this.GetBarKind(ni) != BarKinds.BarKind.One)
                             {
                                 csc.PrimaryArea[ni] = this.m_ObjZone.GetValue(index);
                                 this.m_bDataModified = true;
@@ -886,7 +886,7 @@ namespace StirrupZones
                         }
                     case 5:
                         {
-                            if (this.GetBarKind(ni) != BarKinds.BarKind.xdQAH0pTv)
+                            if (this.GetBarKind(ni) != BarKinds.BarKind.One)
                             {
                                 csc.Depths[ni] = this.m_ObjZone.GetValue(index);
                                 this.m_bDataModified = true;
@@ -957,7 +957,7 @@ namespace StirrupZones
                                     this.edS.BackColor = System.Drawing.Color.LightCoral;
                                 }
                             }
-                            else if (csc.Kinds[ni] == BarKinds.BarKind.UoYhPEtV5)
+                            else if (csc.Kinds[ni] == BarKinds.BarKind.Custom)
                             {
                                 this.edS.BackColor = System.Drawing.Color.LightCoral;
                                 this.m_ObjZone.SetValue(1, remainder);
@@ -1030,7 +1030,7 @@ namespace StirrupZones
                                         this.ApplySpacingText(text);
                                         this.m_bDataModified = true;
                                     }
-                                    else if (csc.Kinds[ni] == BarKinds.BarKind.UoYhPEtV5)
+                                    else if (csc.Kinds[ni] == BarKinds.BarKind.Custom)
                                     {
                                         this.m_ObjZone.SetValue(1, remainder);
                                         csc.BottomCoords[ni] = remainder;
@@ -1146,7 +1146,7 @@ namespace StirrupZones
         }
 
         /// <summary>
-        /// Recomputes the depth from the span data and shows it. The box is slot 3 for xdQAH0pTv
+        /// Recomputes the depth from the span data and shows it. The box is slot 3 for One
         /// and slot 5 for the other kinds, which matches the slots UpdateZone uses for Depths.
         /// </summary>
         private void UpdateDepth()
@@ -1156,7 +1156,7 @@ namespace StirrupZones
             {
                 BeamDesignData.BeamResultSet csc = this.m_gSC.ResultSet;
                 csc.Depths[ni] = csc.NetSpanValue(ni);
-                if (this.GetBarKind(ni) == BarKinds.BarKind.xdQAH0pTv)
+                if (this.GetBarKind(ni) == BarKinds.BarKind.One)
                 {
                     this.m_ObjZone.SetValue(3, csc.Depths[ni]);
                 }
@@ -1220,9 +1220,9 @@ namespace StirrupZones
                 }
                 this.m_ObjZone.SetMaxValue(1, true, upper);
 
-                if (this.GetBarKind(ni) == BarKinds.BarKind.xdQAH0pTv)
+                if (this.GetBarKind(ni) == BarKinds.BarKind.One)
                 {
-                    // For xdQAH0pTv only slots 2 and 3 get limits, because that kind has no second
+                    // For One only slots 2 and 3 get limits, because that kind has no second
                     // zone.
                     this.m_ObjZone.SetMaxValue(2, true, csc.GetLeftCover(ni));
                     this.m_ObjZone.SetMaxValue(3, false, csc.GetRightCover(ni));
@@ -1236,7 +1236,7 @@ namespace StirrupZones
                     this.m_ObjZone.SetMaxValue(6, true, csc.GetBottomCover(ni));
                     this.m_ObjZone.SetMaxValue(7, true, csc.GetSideCover(ni));
                 }
-                if (this.GetBarKind(ni) == BarKinds.BarKind.xdQAH0pTv)
+                if (this.GetBarKind(ni) == BarKinds.BarKind.One)
                 {
                     this.m_ObjZone.SetValue(2, csc.PrimaryArea[ni]);
                     this.m_ObjZone.SetValue(3, csc.Depths[ni]);
@@ -1332,7 +1332,7 @@ namespace StirrupZones
                 {
                     this.comboBoxImage1.SelectedIndex = csc.BarNumbers[ni];
                 }
-                if (csc.Kinds[ni] == BarKinds.BarKind.UoYhPEtV5) {
+                if (csc.Kinds[ni] == BarKinds.BarKind.Custom) {
                     this.ApplySpacingText(csc.BarNames[ni]);
                 }
             }
@@ -1394,7 +1394,7 @@ namespace StirrupZones
                     // Free length = span - start length - terms - half of each adjacent support.
                     // For example, 6.0 - 0.3 - 0.7 - 0.2 - 0.2 = 4.6. In these two design modes,
                     // bTeLon8sj().GetDiameter() is subtracted as well.
-                    if (mode == DesignModes.DesignMode.LYKVC0rCp || mode == DesignModes.DesignMode.Default2) {
+                    if (mode == DesignModes.DesignMode.ClosedStirrupGroups || mode == DesignModes.DesignMode.Default2) {
                         sum = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                                 - total - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1] - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan]
                                 - extension.GetBeamControl().GetMainBarItem().GetDiameter();
@@ -1415,7 +1415,7 @@ namespace StirrupZones
                 }
             } else {
                 DesignModes.DesignMode mode = extension.GetBeamControl().GetArrangement();
-                if (mode == DesignModes.DesignMode.LYKVC0rCp || mode == DesignModes.DesignMode.Default2) {
+                if (mode == DesignModes.DesignMode.ClosedStirrupGroups || mode == DesignModes.DesignMode.Default2) {
                     sum = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                             - (0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1]) - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan]
                             - extension.GetBeamControl().GetMainBarItem().GetDiameter();
@@ -1544,7 +1544,7 @@ namespace StirrupZones
                 BeamReinforcementExtension extension = (BeamReinforcementExtension)this.ThisExtension;
                 DesignModes.DesignMode mode = extension.GetBeamControl().GetArrangement();
                 double remainder;
-                if (mode == DesignModes.DesignMode.LYKVC0rCp ||
+                if (mode == DesignModes.DesignMode.ClosedStirrupGroups ||
                     mode == DesignModes.DesignMode.Default2)
                 {
                     remainder = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
@@ -1573,7 +1573,7 @@ namespace StirrupZones
             BeamReinforcementExtension fm = (BeamReinforcementExtension)this.ThisExtension;
             DesignModes.DesignMode designMode = fm.GetBeamControl().GetArrangement();
             double emptyRemainder;
-            if (designMode == DesignModes.DesignMode.LYKVC0rCp ||
+            if (designMode == DesignModes.DesignMode.ClosedStirrupGroups ||
                 designMode == DesignModes.DesignMode.Default2)
             {
                 emptyRemainder = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])

@@ -1115,11 +1115,11 @@ namespace App.Host
             geometryParams.bottomSide = 1;
             geometryParams.topSide = 3;
             // Any layout mode not listed leaves this array unset.
-            if (extension.GetBeamData().Concrete.LayoutKind == DesignModes.DesignMode.LYKVC0rCp)
+            if (extension.GetBeamData().Concrete.LayoutKind == DesignModes.DesignMode.ClosedStirrupGroups)
             {
                 geometryParams.cornerIndices = new int[] { 1, 3 };
             }
-            else if (extension.GetBeamData().Concrete.LayoutKind == DesignModes.DesignMode.UoYhPEtV5)
+            else if (extension.GetBeamData().Concrete.LayoutKind == DesignModes.DesignMode.PinStirrup)
             {
                 geometryParams.cornerIndices = new int[] { 1 };
             }
@@ -1228,10 +1228,10 @@ namespace App.Host
                 double endDiameter = material.EndBarSet.GetDiameter();
                 // Spans parsed from a bar-name expression use the parsed terms. Every other span
                 // uses up to three fixed result values.
-                stirrupParams.SpanIsCustom[span] = results.Kinds[span] == BarKind.UoYhPEtV5;
+                stirrupParams.SpanIsCustom[span] = results.Kinds[span] == BarKind.Custom;
                 for (int item = 0; item < count; item++)
                 {
-                    if (results.Kinds[span] != BarKind.UoYhPEtV5)
+                    if (results.Kinds[span] != BarKind.Custom)
                     {
                         stirrupParams.SpanZoneSpacings[span][item] = GetDistributionValue(results, span, item);
                         stirrupParams.SpanZonePositions[span][item] = GetDistributionPosition(results, span, item);
@@ -1244,7 +1244,7 @@ namespace App.Host
                         // moved by the average of the two diameters.
                         stirrupParams.SpanZonePositions[span][item] = counts[item] * values[item];
 
-                        if (material.LayoutKind == DesignModes.DesignMode.LYKVC0rCp || material.LayoutKind == DesignModes.DesignMode.Default2)
+                        if (material.LayoutKind == DesignModes.DesignMode.ClosedStirrupGroups || material.LayoutKind == DesignModes.DesignMode.Default2)
                         {
                             stirrupParams.SpanZonePositions[span][item] = stirrupParams.SpanZonePositions[span][item] + startDiameter;
                         }
@@ -1359,13 +1359,13 @@ namespace App.Host
             values = new List<double>();
             switch (results.Kinds[span])
             {
-                case BarKind.xdQAH0pTv:
+                case BarKind.One:
                     return 1;
-                case BarKind.LYKVC0rCp:
+                case BarKind.Two:
                     return 2;
-                case BarKind.SkZqs7Jkb:
+                case BarKind.Three:
                     return 3;
-                case BarKind.UoYhPEtV5:
+                case BarKind.Custom:
                     if (results.TryParseTerms(results.BarNames[span], out counts, out values))
                     {
                         return counts.Count;
@@ -1637,7 +1637,7 @@ namespace App.Host
             };
             // Unless the first support has the flagged connection, the frame origin is moved back
             // by the outline's third coordinate.
-            if (((SupportTypes.SupportConnectFlags[])geometryParams.supportConnections)[0] != SupportTypes.SupportConnectFlags.SkZqs7Jkb)
+            if (((SupportTypes.SupportConnectFlags[])geometryParams.supportConnections)[0] != SupportTypes.SupportConnectFlags.None)
             {
                 transform.Origin = new double[] {
                     -geometry.OutlineContur[2],
