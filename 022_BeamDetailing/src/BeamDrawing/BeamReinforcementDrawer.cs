@@ -622,7 +622,7 @@ namespace BeamDrawing
 				TPA hathpoint = new TPA();
 				long stirId = arRnfStrMain[i].ID;
 				TPT anotherPT = new TPT(ptStart.X, ptStart.Y, ptStart.Z);
-				anotherPT.AddVal(0, arRnfStrMain[i].GetBoundary().Max.Y + rcad.Pref.Convert(arParStirr.AF1qHs1K3, unit, outUnit), 0);
+				anotherPT.AddVal(0, arRnfStrMain[i].GetBoundary().Max.Y + rcad.Pref.Convert(arParStirr.ConcreteCover, unit, outUnit), 0);
 				hathpoint.Add(new TPT(anotherPT));
 				anotherPT.AddVal(arMlLen, 0d, 0d);
 				hathpoint.Add(new TPT(anotherPT));

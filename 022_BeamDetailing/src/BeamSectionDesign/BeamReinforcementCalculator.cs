@@ -421,7 +421,7 @@ namespace BeamSectionDesign
             spacings = new double[1];
             spacings[0] = shrinkageParams.BarSpacing;
 
-            double cover = stirrupParams.AF1qHs1K3;
+            double cover = stirrupParams.ConcreteCover;
             int placementCount = this.result.StirrupPlacementCount;
 
             result.LinkZones = new BarGroup[1][][];
@@ -442,7 +442,7 @@ namespace BeamSectionDesign
             {
                 // The start is held at least cover plus half a diameter from the first support
                 // face. The entered distance applies only when it is larger.
-                positions[0] = position + coords.Max(cover + diameter / 2, stirrupParams.sVxyBULnK);
+                positions[0] = position + coords.Max(cover + diameter / 2, stirrupParams.StartDistance);
                 positions[1] = position + geometry.supportWidths[0] - coords.Max(cover + diameter / 2, stirrupParams.vz);
 
                 contourSegments = new ContourSegments(positions, spacings);
@@ -457,7 +457,7 @@ namespace BeamSectionDesign
                 // The position jumps to the face of the next support, which is its axis minus half
                 // its width, before the span's end distance is taken off.
                 position = geometry.supportPositions[i + 1] - geometry.supportWidths[i + 1] / 2;
-                positions[1] = position - stirrupParams.NHFBIr390[i];
+                positions[1] = position - stirrupParams.SpanEndOffsets[i];
 
                 contourSegments = new ContourSegments(positions, spacings);
 
@@ -467,7 +467,7 @@ namespace BeamSectionDesign
             if (geometry.supportWidths[geometry.spanCount] > 0 && stirrupParams.xqS5aOyWg > 0)
             {
                 positions[0] = position + coords.Max(cover + diameter / 2, stirrupParams.xqS5aOyWg);
-                positions[1] = position + geometry.supportWidths[geometry.spanCount] - coords.Max(cover + diameter / 2, stirrupParams.x0hHpooSn);
+                positions[1] = position + geometry.supportWidths[geometry.spanCount] - coords.Max(cover + diameter / 2, stirrupParams.EndDistance);
 
                 contourSegments = new ContourSegments(positions, spacings);
 
@@ -491,7 +491,7 @@ namespace BeamSectionDesign
 
             double overlap;
 
-            double cover = stirrupParams.AF1qHs1K3;
+            double cover = stirrupParams.ConcreteCover;
 
             int placementCount = result.StirrupPlacementCount;
 
@@ -568,7 +568,7 @@ namespace BeamSectionDesign
                     // The first stirrup sits at cover plus the hook inset, or half a stirrup
                     // diameter when there are no hooks. The entered start distance wins when it is
                     // larger.
-                    positions[0] = position + coords.Max(cover + (startInset > 0 ? startInset : 0.5 * diameters[0]), stirrupParams.sVxyBULnK) + dProfPos;
+                    positions[0] = position + coords.Max(cover + (startInset > 0 ? startInset : 0.5 * diameters[0]), stirrupParams.StartDistance) + dProfPos;
                     positions[1] = position + geometry.supportWidths[0] - (cover + diameters[0] / 2) + dProfPos;
 
                     double[] spacing = new double[1];
@@ -624,7 +624,7 @@ namespace BeamSectionDesign
                     // start overlap value, which is zero after the first span.
                     if (span == geometry.spanCount - 1)
                     {
-                        overlap = endInset + cover - geometry.supportWidths[span + 1] - stirrupParams.NHFBIr390[span];
+                        overlap = endInset + cover - geometry.supportWidths[span + 1] - stirrupParams.SpanEndOffsets[span];
                     }
                     if (overlap < 0.001)
                         overlap = 0;
@@ -659,7 +659,7 @@ namespace BeamSectionDesign
                 {
                     positions = new double[2];
                     positions[0] = position + cover + diameters[0] / 2 + dProfPos;
-                    positions[1] = position + geometry.supportWidths[geometry.spanCount] - coords.Max(cover + (endInset > 0 ? endInset : 0.5 * diameters[0]), stirrupParams.x0hHpooSn) + dProfPos;
+                    positions[1] = position + geometry.supportWidths[geometry.spanCount] - coords.Max(cover + (endInset > 0 ? endInset : 0.5 * diameters[0]), stirrupParams.EndDistance) + dProfPos;
 
                     double[] endSpacing = new double[1];
                     endSpacing[0] = stirrupParams.xqS5aOyWg;
@@ -735,7 +735,7 @@ namespace BeamSectionDesign
         {
             double[] profileContour = new double[6 * 2 / 2];
 
-            double TempSectX = stirrupParams.AF1qHs1K3 + this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter - this.steel.BarRecords[shrinkageParams.EndBarRecord].BarDiameter;
+            double TempSectX = stirrupParams.ConcreteCover + this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter - this.steel.BarRecords[shrinkageParams.EndBarRecord].BarDiameter;
             double offset = 0.5 * (steel.BarRecords[shrinkageParams.EndBarRecord].BarBendDiameter + steel.BarRecords[shrinkageParams.EndBarRecord].BarDiameter) + TempSectX;
 
             var vertex = geometry.bottomSide;
@@ -809,7 +809,7 @@ namespace BeamSectionDesign
 
             sectionPolygon = new SectionPolygon(profileContour, geometry.outline.Length / 3 + 2, false,
                 this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].SteelName,
-                stirrupParams.AF1qHs1K3,
+                stirrupParams.ConcreteCover,
                 this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarHookBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].StartHookDegrees, this.steel.BarRecords[stirrupParams.StirrupBarRecord].EndHookDegrees,
                 stirrupParams.StirrupBarRecord,
                 this.steel.BarRecords[stirrupParams.StirrupBarRecord].StartHookLength,
@@ -836,7 +836,7 @@ namespace BeamSectionDesign
             }
             sectionPolygon = new SectionPolygon(profileContour, geometry.outline.Length / 3, true,
                 this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].SteelName,
-                stirrupParams.AF1qHs1K3,
+                stirrupParams.ConcreteCover,
                 this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarHookBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].StartHookDegrees, this.steel.BarRecords[stirrupParams.StirrupBarRecord].EndHookDegrees,
                 stirrupParams.StirrupBarRecord,
                 this.steel.BarRecords[stirrupParams.StirrupBarRecord].StartHookLength,
@@ -891,7 +891,7 @@ namespace BeamSectionDesign
             // The shift puts the contour line half the given value plus half a stirrup diameter
             // plus cover away from the dividing edge.
             iShift = 0.5 * stirrupParams.LinkSpacing + 0.5 * steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter
-                     + stirrupParams.AF1qHs1K3;
+                     + stirrupParams.ConcreteCover;
 
             for (int n = 0; n < 2; n++)
             {
@@ -920,7 +920,7 @@ namespace BeamSectionDesign
                 sectionPolygon = new SectionPolygon(profileContour, profileContour.Length / 3,
                     stirrupParams.StirrupLayoutMode == DesignMode.ClosedStirrupGroups,
                     this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].SteelName,
-                    stirrupParams.AF1qHs1K3,
+                    stirrupParams.ConcreteCover,
                     this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].BarHookBendDiameter, this.steel.BarRecords[stirrupParams.StirrupBarRecord].StartHookDegrees, this.steel.BarRecords[stirrupParams.StirrupBarRecord].EndHookDegrees,
                     stirrupParams.StirrupBarRecord,
                     this.steel.BarRecords[stirrupParams.StirrupBarRecord].StartHookLength,
@@ -1143,8 +1143,8 @@ namespace BeamSectionDesign
           double[][] secondPoints, double[][] secondDirections, double[][] middlePoints, double[][] middleDirections,
           double[] endPoints, double[] endDirections, int pointCount)
         {
-            double start = coords.GetPointZ(geometry.outline, 1) + stirrupParams.AF1qHs1K3;
-            double end = coords.GetPointZ(geometry.outline, 1) + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.AF1qHs1K3;
+            double start = coords.GetPointZ(geometry.outline, 1) + stirrupParams.ConcreteCover;
+            double end = coords.GetPointZ(geometry.outline, 1) + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.ConcreteCover;
             double[] segment = new double[6];
             double[] point;
             double[] otherPoints = new double[3 * pointCount];
@@ -1353,7 +1353,7 @@ namespace BeamSectionDesign
             pattern.BottomBarCount = result.BottomLayerCount;
             pattern.TopBarCount = result.TopLayerCount;
 
-            pattern.SetCover(stirrupParams.AF1qHs1K3);
+            pattern.SetCover(stirrupParams.ConcreteCover);
             pattern.SetStirrupDiameter(steel.BarRecords[stirrupParams.StirrupBarRecord].BarDiameter);
             pattern.SetStirrupBendDiameter(steel.BarRecords[stirrupParams.StirrupBarRecord].BarBendDiameter);
 
@@ -1373,7 +1373,7 @@ namespace BeamSectionDesign
                 if (span == spanCount - 1)
                 {
                     end = coords.GetPointZ(geometry.outline, 1)
-                               + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.AF1qHs1K3;
+                               + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.ConcreteCover;
                 }
                 startOffset = 0;
                 endOffset = 0;
@@ -1418,14 +1418,14 @@ namespace BeamSectionDesign
                     endOffset = 0;
                     if (group == 0)
                     {
-                        start = geometry.supportPositions[group] - geometry.supportWidths[group] / 2 + stirrupParams.AF1qHs1K3;
+                        start = geometry.supportPositions[group] - geometry.supportWidths[group] / 2 + stirrupParams.ConcreteCover;
                         // The first support group starts inside the cover from the support edge
                         // and reaches the entered length into the span.
                         end = start + barParams.AdditionalBottomBarEndOffsets[group];
                     }
                     else if (group == geometry.spanCount)
                     {
-                        start = geometry.supportPositions[group] + geometry.supportWidths[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.AdditionalBottomBarStartOffsets[group];
+                        start = geometry.supportPositions[group] + geometry.supportWidths[group] / 2 - stirrupParams.ConcreteCover - barParams.AdditionalBottomBarStartOffsets[group];
                         end = start + barParams.AdditionalBottomBarStartOffsets[group];
                     }
                     else
@@ -1460,12 +1460,12 @@ namespace BeamSectionDesign
                     endOffset = 0;
                     if (group == 0)
                     {
-                        start = geometry.supportPositions[group] - geometry.supportWidths[group] / 2 + stirrupParams.AF1qHs1K3;
+                        start = geometry.supportPositions[group] - geometry.supportWidths[group] / 2 + stirrupParams.ConcreteCover;
                         end = start + barParams.AdditionalTopBarEndOffsets[group];
                     }
                     else if (group == geometry.spanCount)
                     {
-                        start = geometry.supportPositions[group] + geometry.supportWidths[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.AdditionalTopBarStartOffsets[group];
+                        start = geometry.supportPositions[group] + geometry.supportWidths[group] / 2 - stirrupParams.ConcreteCover - barParams.AdditionalTopBarStartOffsets[group];
                         end = start + barParams.AdditionalTopBarStartOffsets[group];
                     }
                     else
@@ -1519,8 +1519,8 @@ namespace BeamSectionDesign
             }
             pattern.LayOutBars();
 
-            start = coords.GetPointZ(geometry.outline, 1) + stirrupParams.AF1qHs1K3;
-            end = coords.GetPointZ(geometry.outline, 1) + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.AF1qHs1K3;
+            start = coords.GetPointZ(geometry.outline, 1) + stirrupParams.ConcreteCover;
+            end = coords.GetPointZ(geometry.outline, 1) + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.ConcreteCover;
 
             // Bar positions are re-offset by each span's diameter difference on every pass. The
             // shifts build up in place from span to span.
@@ -1550,7 +1550,7 @@ namespace BeamSectionDesign
                 }
                 if (span == spanCount - 1)
                 {
-                    end = coords.GetPointZ(geometry.outline, 1) + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.AF1qHs1K3;
+                    end = coords.GetPointZ(geometry.outline, 1) + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.ConcreteCover;
                 }
 
                 // bottom bars
@@ -1733,8 +1733,8 @@ namespace BeamSectionDesign
             }
 
             // side bars
-            start = coords.GetPointZ(geometry.outline, 1) + stirrupParams.AF1qHs1K3;
-            end = coords.GetPointZ(geometry.outline, 1) + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.AF1qHs1K3;
+            start = coords.GetPointZ(geometry.outline, 1) + stirrupParams.ConcreteCover;
+            end = coords.GetPointZ(geometry.outline, 1) + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.ConcreteCover;
             for (int side = 0; side < startPoints.Length; side++)
             {
                 if (side != travE && side != travZ)
@@ -1816,12 +1816,12 @@ namespace BeamSectionDesign
                     hookLength = 0;
                     if (group == 0)
                     {
-                        start = geometry.supportPositions[group] - geometry.supportWidths[group] / 2 + stirrupParams.AF1qHs1K3;
+                        start = geometry.supportPositions[group] - geometry.supportWidths[group] / 2 + stirrupParams.ConcreteCover;
                         end = start + barParams.AdditionalBottomBarEndOffsets[group];
                     }
                     else if (group == geometry.spanCount)
                     {
-                        start = geometry.supportPositions[group] + geometry.supportWidths[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.AdditionalBottomBarStartOffsets[group];
+                        start = geometry.supportPositions[group] + geometry.supportWidths[group] / 2 - stirrupParams.ConcreteCover - barParams.AdditionalBottomBarStartOffsets[group];
                         end = start + barParams.AdditionalBottomBarStartOffsets[group];
                     }
                     else
@@ -1909,12 +1909,12 @@ namespace BeamSectionDesign
                     hookLength = 0;
                     if (group == 0)
                     {
-                        start = geometry.supportPositions[group] - geometry.supportWidths[group] / 2 + stirrupParams.AF1qHs1K3;
+                        start = geometry.supportPositions[group] - geometry.supportWidths[group] / 2 + stirrupParams.ConcreteCover;
                         end = start + barParams.AdditionalTopBarEndOffsets[group];
                     }
                     else if (group == geometry.spanCount)
                     {
-                        start = geometry.supportPositions[group] + geometry.supportWidths[group] / 2 - stirrupParams.AF1qHs1K3 - barParams.AdditionalTopBarStartOffsets[group];
+                        start = geometry.supportPositions[group] + geometry.supportWidths[group] / 2 - stirrupParams.ConcreteCover - barParams.AdditionalTopBarStartOffsets[group];
                         end = start + barParams.AdditionalTopBarStartOffsets[group];
                     }
                     else

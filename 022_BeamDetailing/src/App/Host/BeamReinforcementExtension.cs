@@ -1179,7 +1179,7 @@ namespace App.Host
         {
             BeamDesignData.ConcreteMaterial material = extension.GetBeamData().Concrete;
             stirrupParams.StirrupLayoutMode = material.LayoutKind;
-            stirrupParams.AF1qHs1K3 = material.MiddleSpacing;
+            stirrupParams.ConcreteCover = material.MiddleSpacing;
             stirrupParams.LinkSpacing = material.LinkSpacing;
             stirrupParams.StirrupBarRecord = index++;
             BeamDesignData data = extension.GetBeamData();
@@ -1198,26 +1198,26 @@ namespace App.Host
             BeamDesignData.BeamResultSet results = extension.GetBeamData().ResultSet;
 
             stirrupParams.SpanOffsets = new double[results.SpanCount()];
-            stirrupParams.NHFBIr390 = new double[results.SpanCount()];
+            stirrupParams.SpanEndOffsets = new double[results.SpanCount()];
             stirrupParams.SpanZoneSpacings = new double[results.SpanCount()][];
             stirrupParams.SpanZonePositions = new double[results.SpanCount()][];
             stirrupParams.SpanIsCustom = new bool[results.SpanCount()];
             if (results.IsContinuous == true)
             {
-                stirrupParams.sVxyBULnK = results.StartDepth;
+                stirrupParams.StartDistance = results.StartDepth;
                 stirrupParams.vz = results.MidDepth;
             }
 
             if (results.IsCantilever == true)
             {
-                stirrupParams.x0hHpooSn = results.EndDepth;
+                stirrupParams.EndDistance = results.EndDepth;
                 stirrupParams.xqS5aOyWg = results.CoverAdjust;
             }
 
             for (int span = 0; span < results.SpanCount(); span++)
             {
                 stirrupParams.SpanOffsets[span] = results.GetOffset(span);
-                stirrupParams.NHFBIr390[span] = results.GetLength(span);
+                stirrupParams.SpanEndOffsets[span] = results.GetLength(span);
 
                 List<int> counts;
                 List<double> values;
