@@ -163,7 +163,7 @@ namespace BeamDetailing
         {
           foreach (RebarMaterials.MaterialItem i_rh in i_rt.GetMaterials())
           {
-            if (i_rh.er().GetName() == direction)
+            if (i_rh.GetEntry().GetName() == direction)
             {
               return i_rt.GetKey();
             }
@@ -186,7 +186,7 @@ namespace BeamDetailing
         {
           foreach (RebarMaterials.MaterialItem material in barItem.GetMaterials())
           {
-            if (material.er().GetName() == steel)
+            if (material.GetEntry().GetName() == steel)
             {
               return barItem.GetKey();
             }
@@ -214,7 +214,7 @@ namespace BeamDetailing
         {
           foreach (RebarMaterials.MaterialItem i_rh in i_rt.GetMaterials())
           {
-            if (i_rh.er().GetName() == direction)
+            if (i_rh.GetEntry().GetName() == direction)
             {
               position = i_rh;
               return i_rt;

@@ -87,7 +87,7 @@ namespace BeamDetailing
                         barShape = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].StartHookItem as HookItem;
 
                         // search for the REX family / type with the given bar properties
-                        desc.Steel = standard.er().GetName();
+                        desc.Steel = standard.GetEntry().GetName();
                         desc.BarSize = barType.GetKey();
 
                         // GetFamily can return a type other than REXFamilyType_RebarBarType, in
@@ -136,7 +136,7 @@ namespace BeamDetailing
                         barShape = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].StartHookItem as HookItem;
 
                         // search for the REX family / type with the given bar properties
-                        desc.Steel = standard.er().GetName();
+                        desc.Steel = standard.GetEntry().GetName();
                         desc.BarSize = barType.GetKey();
 
                         REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
@@ -178,7 +178,7 @@ namespace BeamDetailing
                             barShape = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].StartHookItem as HookItem;
 
                             // search for the REX family / type with the given bar properties
-                            desc.Steel = standard.er().GetName();
+                            desc.Steel = standard.GetEntry().GetName();
                             desc.BarSize = barType.GetKey();
 
                             REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
@@ -220,7 +220,7 @@ namespace BeamDetailing
                             barShape = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].StartHookItem as HookItem;
 
                             // search for the REX family / type with the given bar properties
-                            desc.Steel = standard.er().GetName();
+                            desc.Steel = standard.GetEntry().GetName();
                             desc.BarSize = barType.GetKey();
 
                             REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
@@ -266,7 +266,7 @@ namespace BeamDetailing
                             barShape = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].StartHookItem as HookItem;
 
                             // search for the REX family / type with the given bar properties
-                            desc.Steel = standard.er().GetName();
+                            desc.Steel = standard.GetEntry().GetName();
                             desc.BarSize = barType.GetKey();
 
                             REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
@@ -307,7 +307,7 @@ namespace BeamDetailing
                             barShape = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].StartHookItem as HookItem;
 
                             // search for the REX family / type with the given bar properties
-                            desc.Steel = standard.er().GetName();
+                            desc.Steel = standard.GetEntry().GetName();
                             desc.BarSize = barType.GetKey();
 
                             REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
@@ -345,7 +345,7 @@ namespace BeamDetailing
                         barShape = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].StartHookItem as HookItem;
 
                         // search for the REX family / type with the given bar properties
-                        desc.Steel = standard.er().GetName();
+                        desc.Steel = standard.GetEntry().GetName();
                         desc.BarSize = barType.GetKey();
 
                         REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
@@ -494,7 +494,7 @@ namespace BeamDetailing
                             {
                                 // standard is an out value of l3PAIeCTJj and is read only when
                                 // barType1 is non-null.
-                                desc.Steel = standard.er().GetName();
+                                desc.Steel = standard.GetEntry().GetName();
                                 desc.BarSize = barType1.GetKey();
 
                                 REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
@@ -549,7 +549,7 @@ namespace BeamDetailing
                             // search for the REX family / type with the given bar properties
                             if (barType1 != null)
                             {
-                                desc.Steel = standard.er().GetName();
+                                desc.Steel = standard.GetEntry().GetName();
                                 desc.BarSize = barType1.GetKey();
 
                                 REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);

@@ -57,11 +57,6 @@ namespace RebarMaterials
             return entry;
         }
 
-        public BarTypeEntry er()
-        {
-            return entry;
-        }
-
         public double GetBarBendDiameter()
         {
             return barBendDiameter;

@@ -676,8 +676,8 @@ namespace ReinforcedBeamBars
 				kPage.Level = GetTopHookIndex();
 				kPage.Name = bottomHook.GetKey();
 				kPage.Material = bottomBar.GetKey();
-				kPage.TopBarSize = bottomMaterial.er().GetName();
-				kPage.BottomBarSize = topMaterial.er().GetName();
+				kPage.TopBarSize = bottomMaterial.GetEntry().GetName();
+				kPage.BottomBarSize = topMaterial.GetEntry().GetName();
 				kPage.BottomMaterial = topBar.GetKey();
 				kPage.Label = topHook.GetKey();
 				// This mirrors the reads in LoadFromDesignData. Keep the two in step, or a save

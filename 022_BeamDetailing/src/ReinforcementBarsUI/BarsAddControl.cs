@@ -1094,9 +1094,9 @@ namespace ReinforcementBarsUI
                     steelConfig.SideBarKeys[j] = steelConfig.SideBarSets[j].GetKey();
                     steelConfig.BottomBarKeys[j] = steelConfig.BottomBarSets[j].GetKey();
 
-                    steelConfig.SpanBarSpecs[j] = steelConfig.SpanStirrupSets[j].er().GetName();
-                    steelConfig.SideBarSpecs[j] = steelConfig.SideStirrupSets[j].er().GetName();
-                    steelConfig.BottomBarSpecs[j] = steelConfig.BottomStirrupSets[j].er().GetName();
+                    steelConfig.SpanBarSpecs[j] = steelConfig.SpanStirrupSets[j].GetEntry().GetName();
+                    steelConfig.SideBarSpecs[j] = steelConfig.SideStirrupSets[j].GetEntry().GetName();
+                    steelConfig.BottomBarSpecs[j] = steelConfig.BottomStirrupSets[j].GetEntry().GetName();
                 }
             }
         }

@@ -903,7 +903,7 @@ namespace App.Host
 
                                     barItem = steelParams.BarRecords[hookData.BarRecordIndex].Bar as BarItems.BarItem;
                                     hook = steelParams.BarRecords[hookData.BarRecordIndex].StartHookItem as RebarHooks.HookItem;
-                                    description.Steel = material.er().GetName();
+                                    description.Steel = material.GetEntry().GetName();
                                     description.BarSize = barItem.GetKey();
                                     REXFamilyType family = converter.GetFamily(description, EElementType.I_ET_RebarBarType, EMaterial.I_MAT_REINFORCING_STEEL, ECategoryType.I_CT_REBAR);
                                     barType = family as REXFamilyType_RebarBarType;
@@ -977,7 +977,7 @@ namespace App.Host
 
                             barItem = steelParams.BarRecords[placement.BarRecordIndex].Bar as BarItems.BarItem;
                             hook = steelParams.BarRecords[placement.BarRecordIndex].StartHookItem as RebarHooks.HookItem;
-                            description.Steel = material.er().GetName();
+                            description.Steel = material.GetEntry().GetName();
                             description.BarSize = barItem.GetKey();
                             REXFamilyType family = converter.GetFamily(description, EElementType.I_ET_RebarBarType, EMaterial.I_MAT_REINFORCING_STEEL, ECategoryType.I_CT_REBAR);
                             barType = family as REXFamilyType_RebarBarType;
@@ -1186,11 +1186,11 @@ namespace App.Host
             BarNorms.BarNormResult diameter;
             if (material.LayoutKind == DesignModes.DesignMode.Default2)
             {
-                diameter = CreateBarNormResult(data.Concrete.SpanStirrups.er().GetName(), data.Concrete.SpanBarSet, data.Concrete.BottomGroup, data.Concrete.BottomSideGroup, ref database);
+                diameter = CreateBarNormResult(data.Concrete.SpanStirrups.GetEntry().GetName(), data.Concrete.SpanBarSet, data.Concrete.BottomGroup, data.Concrete.BottomSideGroup, ref database);
             }
             else
             {
-                diameter = CreateBarNormResult(data.Concrete.SpanStirrups.er().GetName(), data.Concrete.SpanBarSet, data.Concrete.TopGroup, data.Concrete.SideGroup, ref database);
+                diameter = CreateBarNormResult(data.Concrete.SpanStirrups.GetEntry().GetName(), data.Concrete.SpanBarSet, data.Concrete.TopGroup, data.Concrete.SideGroup, ref database);
             }
 
             diameters.Add(stirrupParams.StirrupBarRecord, diameter);
@@ -1312,10 +1312,10 @@ namespace App.Host
             shrinkageParams.BarSpacing = material.LinkSpacing;
             BarNorms.BarNormResult diameter;
             shrinkageParams.EndBarRecord = index++;
-            diameter = CreateBarNormResult(material.EndStirrups.er().GetName(), material.EndBarSet, material.TopBarGroup, material.TopBarGroup, ref database);
+            diameter = CreateBarNormResult(material.EndStirrups.GetEntry().GetName(), material.EndBarSet, material.TopBarGroup, material.TopBarGroup, ref database);
             diameters.Add(shrinkageParams.EndBarRecord, diameter);
             shrinkageParams.EndSectionBarRecord = index++;
-            diameter = CreateBarNormResult(material.EndStirrups.er().GetName(), material.EndBarSet, null, null, ref database);
+            diameter = CreateBarNormResult(material.EndStirrups.GetEntry().GetName(), material.EndBarSet, null, null, ref database);
             diameters.Add(shrinkageParams.EndSectionBarRecord, diameter);
         }
 
@@ -1426,7 +1426,7 @@ namespace App.Host
                 barParams.TopBarEndOffsets = new double[] { section.BottomEndOffset };
             }
 
-            diameter = CreateBarNormResult(data.Shear.TopBarInfo.er().GetName(), data.Shear.TopBarItem, data.Shear.TopSection, data.Shear.TopSection, ref database);
+            diameter = CreateBarNormResult(data.Shear.TopBarInfo.GetEntry().GetName(), data.Shear.TopBarItem, data.Shear.TopSection, data.Shear.TopSection, ref database);
             diameters.Add(barParams.TopBarIndexes[0], diameter);
             barParams.TopBarCount = section.Index;
             if (barParams.BarsPerSpan)
@@ -1464,7 +1464,7 @@ namespace App.Host
                 barParams.BottomBarEndOffsets = new double[] { section.Depth };
             }
 
-            diameter = CreateBarNormResult(data.Shear.BottomBarInfo.er().GetName(), data.Shear.BottomBarItem, data.Shear.StirrupSection, data.Shear.StirrupSection, ref database);
+            diameter = CreateBarNormResult(data.Shear.BottomBarInfo.GetEntry().GetName(), data.Shear.BottomBarItem, data.Shear.StirrupSection, data.Shear.StirrupSection, ref database);
             diameters.Add(barParams.BottomBarIndexes[0], diameter);
         }
 
@@ -1516,7 +1516,7 @@ namespace App.Host
                 if (item < spanCount)
                 {
                     // under span
-                    BarNorms.BarNormResult diameter = CreateBarNormResult(auxSpans.SpanStirrupSets[item].er().GetName(), auxSpans.SpanBarSets[item], auxSpans.SpanBarGroups[item], auxSpans.SpanBarGroups[item], ref database);
+                    BarNorms.BarNormResult diameter = CreateBarNormResult(auxSpans.SpanStirrupSets[item].GetEntry().GetName(), auxSpans.SpanBarSets[item], auxSpans.SpanBarGroups[item], auxSpans.SpanBarGroups[item], ref database);
                     diameters.Add(barParams.AdditionalBottomBarIndexes[item], diameter);
                     // Bar counts are divided by the bar count per layer minus one, using integer
                     // division. A layer count of 1 would divide by zero.
@@ -1525,7 +1525,7 @@ namespace App.Host
                 else
                 {
                     // over support
-                    BarNorms.BarNormResult diameter = CreateBarNormResult(auxSpans.BottomStirrupSets[item - 1].er().GetName(), auxSpans.BottomBarSets[item - 1], auxSpans.BottomBarGroups[item - 1], auxSpans.BottomBarGroups[item - 1], ref database);
+                    BarNorms.BarNormResult diameter = CreateBarNormResult(auxSpans.BottomStirrupSets[item - 1].GetEntry().GetName(), auxSpans.BottomBarSets[item - 1], auxSpans.BottomBarGroups[item - 1], auxSpans.BottomBarGroups[item - 1], ref database);
                     diameters.Add(barParams.AdditionalBottomBarIndexes[item], diameter);
                     barParams.AdditionalBottomBarCounts[item] = auxSpans.BottomHasBars[item - 1] ? auxSpans.BottomBarCounts[item - 1] / (barParams.BottomBarCount - 1) : 0;
                 }
@@ -1558,14 +1558,14 @@ namespace App.Host
                 if (item < spanCount)
                 {
                     // under span
-                    BarNorms.BarNormResult diameter = CreateBarNormResult(spans.SpanStirrupSets[item].er().GetName(), spans.SpanBarSets[item], spans.SpanBarGroups[item], spans.SpanBarGroups[item], ref database);
+                    BarNorms.BarNormResult diameter = CreateBarNormResult(spans.SpanStirrupSets[item].GetEntry().GetName(), spans.SpanBarSets[item], spans.SpanBarGroups[item], spans.SpanBarGroups[item], ref database);
                     diameters.Add(barParams.AdditionalTopBarIndexes[item], diameter);
                     barParams.AdditionalTopBarCounts[item] = spans.SpanHasBars[item] ? spans.SpanBarCounts[item] / (barParams.TopBarCount - 1) : 0;
                 }
                 else
                 {
                     // over support
-                    BarNorms.BarNormResult diameter = CreateBarNormResult(spans.BottomStirrupSets[item - 1].er().GetName(), spans.BottomBarSets[item - 1], spans.BottomBarGroups[item - 1], spans.BottomBarGroups[item - 1], ref database);
+                    BarNorms.BarNormResult diameter = CreateBarNormResult(spans.BottomStirrupSets[item - 1].GetEntry().GetName(), spans.BottomBarSets[item - 1], spans.BottomBarGroups[item - 1], spans.BottomBarGroups[item - 1], ref database);
                     diameters.Add(barParams.AdditionalTopBarIndexes[item], diameter);
                     barParams.AdditionalTopBarCounts[item] = spans.BottomHasBars[item - 1] ? spans.BottomBarCounts[item - 1] / (barParams.TopBarCount - 1) : 0;
                 }
@@ -1577,7 +1577,7 @@ namespace App.Host
                 barParams.AdditionalTopBarStartOffsets[sideStart + item] = spans.GetBeamOffsetLeft(item);
                 barParams.AdditionalTopBarEndOffsets[sideStart + item] = spans.GetBeamOffsetRight(item);
                 barParams.AdditionalTopBarIndexes[sideStart + item] = index++;
-                BarNorms.BarNormResult diameter = CreateBarNormResult(spans.BottomStirrupSets[item].er().GetName(), spans.BottomBarSets[item], spans.BottomBarGroups[item], spans.BottomBarGroups[item], ref database);
+                BarNorms.BarNormResult diameter = CreateBarNormResult(spans.BottomStirrupSets[item].GetEntry().GetName(), spans.BottomBarSets[item], spans.BottomBarGroups[item], spans.BottomBarGroups[item], ref database);
                 diameters.Add(barParams.AdditionalTopBarIndexes[sideStart + item], diameter);
                 barParams.AdditionalTopBarCounts[sideStart + item] = spans.SideHasBars[item] ? spans.SideBarCounts[item] / (barParams.TopBarCount - 1) : 0;
             }
@@ -1803,7 +1803,7 @@ namespace App.Host
                             {
                                 foreach (RebarMaterials.MaterialItem material in bar.GetMaterials())
                                 {
-                                    if (material.er().GetName() == steelName)
+                                    if (material.GetEntry().GetName() == steelName)
                                     {
                                         entry.Category = bar.GetKey();
                                         break;
@@ -1852,7 +1852,7 @@ namespace App.Host
                             {
                                 foreach (RebarMaterials.MaterialItem material in bar.GetMaterials())
                                 {
-                                    if (material.er().GetName() == steelName)
+                                    if (material.GetEntry().GetName() == steelName)
                                     {
                                         entry.Category = bar.GetKey();
                                         break;
