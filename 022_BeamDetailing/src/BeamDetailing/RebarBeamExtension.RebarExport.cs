@@ -188,7 +188,7 @@ namespace BeamDetailing
                     crnr.PointCount = centralLine.Count;
                     crnr.mxwHl4KSY = crnr.PointCount;
                     crnr.Points = new double[crnr.PointCount * 3];
-                    crnr.ls = new double[crnr.PointCount * 3];
+                    crnr.OutlinePoints = new double[crnr.PointCount * 3];
                     // Points are written in reverse order of the central line and flattened into
                     // x, y, z triples. For example, 4 points give 12 doubles, with the last
                     // contour point stored first.
@@ -208,7 +208,7 @@ namespace BeamDetailing
                     }
 
                     // The second array starts as an exact copy of the same coordinates.
-                    crnr.Points.CopyTo(crnr.ls, 0);
+                    crnr.Points.CopyTo(crnr.OutlinePoints, 0);
                     var bar = new DetailInfo(crnr);
                     bar.PlaceLocalSystemAtStart();
                     bar.transformBar(rebarTransform);

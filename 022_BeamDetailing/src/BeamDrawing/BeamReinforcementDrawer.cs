@@ -554,7 +554,7 @@ namespace BeamDrawing
 			arStirrupParam.Add("STEEL", DbBars[idf].Steel);											// steel class
 			arStirrupParam.Add("HOOKANGLES", new int[] {arhStirrupSetup.ShapeStartHookAngle, arhStirrupSetup.ShapeEndHookAngle});
 			arStirrupParam.Add("ISCLOSED", false);
-			TPA pt = new TPA(rcad.Pref.Convert(arhStirrupSetup.ls, unit, outUnit));
+			TPA pt = new TPA(rcad.Pref.Convert(arhStirrupSetup.OutlinePoints, unit, outUnit));
 			//
 			RCADRnfStir str_out = null;
 			bool atype = false;

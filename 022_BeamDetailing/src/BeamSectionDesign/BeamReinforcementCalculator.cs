@@ -1194,11 +1194,11 @@ namespace BeamSectionDesign
                 // less the bottom diameter times cos 45°.
                 double inset = 0.9 * (diameter + bendSize - (bendSize - this.steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter) * Math.Cos(Math.PI / 4));
 
-                double[] leftLimits = new double[] { coords.MinX(result.StirrupPlacements[0].ls) + inset,
-                                                     coords.MinX(result.StirrupPlacements[1].ls) + inset };
+                double[] leftLimits = new double[] { coords.MinX(result.StirrupPlacements[0].OutlinePoints) + inset,
+                                                     coords.MinX(result.StirrupPlacements[1].OutlinePoints) + inset };
 
-                double[] rightLimits = new double[] { coords.MaxX(result.StirrupPlacements[0].ls) - inset,
-                                                      coords.MaxX(result.StirrupPlacements[1].ls) - inset };
+                double[] rightLimits = new double[] { coords.MaxX(result.StirrupPlacements[0].OutlinePoints) - inset,
+                                                      coords.MaxX(result.StirrupPlacements[1].OutlinePoints) - inset };
 
                 int firstBottom = 0;
                 int lastBottom = 0;

@@ -43,7 +43,7 @@ namespace BeamSectionDesign
 
             placement = new RebarPlacement();
             placement.Points = points;
-            placement.ls = (double[])points.Clone();
+            placement.OutlinePoints = (double[])points.Clone();
             placement.Normal = new double[] { 0, 0, 1 };
             placement.HookVector = null;
             placement.ShapeDiameter = diameter;

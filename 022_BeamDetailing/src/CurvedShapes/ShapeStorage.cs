@@ -157,7 +157,7 @@ namespace CurvedShapes
             writer.Write(data.Steel ?? "");
             WriteArray(writer, data.HookVector);
             writer.Write(data.EndHookLength);
-            WriteArray(writer, data.ls);
+            WriteArray(writer, data.OutlinePoints);
             writer.Write(data.RecordIndex);
             writer.Write(data.StartHookLength);
             writer.Write(data.HookTypeIndex);
@@ -204,7 +204,7 @@ namespace CurvedShapes
             data.Steel = reader.ReadString();
             data.HookVector = ReadArray(reader);
             data.EndHookLength = reader.ReadDouble();
-            data.ls = ReadArray(reader);
+            data.OutlinePoints = ReadArray(reader);
             data.RecordIndex = reader.ReadInt32();
             data.StartHookLength = reader.ReadDouble();
             data.HookTypeIndex = reader.ReadInt32();

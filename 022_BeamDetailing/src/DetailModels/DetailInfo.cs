@@ -35,7 +35,7 @@ namespace DetailModels
         {
             placement = source.placement;
             if (source.placement.Points != null) placement.Points = (double[])source.placement.Points.Clone();
-            if (source.placement.ls != null) placement.ls = (double[])source.placement.ls.Clone();
+            if (source.placement.OutlinePoints != null) placement.OutlinePoints = (double[])source.placement.OutlinePoints.Clone();
             Identifier = source.Identifier;
             Name = source.Name;
             TypeName = source.TypeName;
@@ -82,7 +82,7 @@ namespace DetailModels
         public void transformBar(TransformDbl transform)
         {
             placement.Points = ShapeStorage.TransformPoints(placement.Points, transform);
-            placement.ls = ShapeStorage.TransformPoints(placement.ls, transform);
+            placement.OutlinePoints = ShapeStorage.TransformPoints(placement.OutlinePoints, transform);
             LocalSystem = CurvedRebarShape.Combine(transform, LocalSystem);
         }
 

@@ -26,7 +26,7 @@ namespace PlacementModels
         public string Steel;
         public double[] HookVector;
         public double EndHookLength;
-        public double[] ls;
+        public double[] OutlinePoints;
         public int RecordIndex { get { return BarRecordIndex; } set { BarRecordIndex = value; } }
         public double StartHookLength;
         public int HookTypeIndex { get { return BarRecordIndex; } set { BarRecordIndex = value; } }
@@ -82,7 +82,7 @@ namespace PlacementModels
         public void Transform(REX.Common.Geometry.TransformDbl transform)
         {
             Points = CurvedShapes.ShapeStorage.TransformPoints(Points, transform);
-            ls = CurvedShapes.ShapeStorage.TransformPoints(ls, transform);
+            OutlinePoints = CurvedShapes.ShapeStorage.TransformPoints(OutlinePoints, transform);
             DistributionDirection = CurvedShapes.ShapeStorage.TransformVectors(DistributionDirection, transform);
             Normal = CurvedShapes.ShapeStorage.TransformVectors(Normal, transform);
         }
