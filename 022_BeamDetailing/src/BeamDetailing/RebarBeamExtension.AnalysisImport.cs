@@ -328,7 +328,7 @@ namespace BeamDetailing
 		List<double> GetDistinctBarDiameters()
 		{
 			List<double> list = new List<double>();
-			// The result stays empty when MainRebars is empty, even if O46VifuBTg holds bars.
+			// The result stays empty when MainRebars is empty, even if transverseRebars holds bars.
 			if (MainRebars.Count > 0) {
 				double curD;
 				foreach (Rebar val in MainRebars)

@@ -237,7 +237,7 @@ namespace BeamDetailing
       foreach (HookItem i_st in listStayPads)
       {
         // The stored value is multiplied by 180 / π and compared with the absolute angle within
-        // DiOA2CrK9Y, so -90 and 90 find the same hook. Returns null when none matches.
+        // AngleTolerance, so -90 and 90 find the same hook. Returns null when none matches.
         if (Math.Abs(i_st.GetAngle() * (180 / System.Math.PI) - System.Math.Abs((double)angle)) < AngleTolerance)
         {
           return i_st;
@@ -776,7 +776,7 @@ namespace BeamDetailing
     public bool ExportRebarData()
     {
       BeamReinforcementExtension thisExt = ThisExtension as BeamReinforcementExtension;
-      // The IOperationGuard call here and BarLookup.xdQAH0pTv(false) at the end both depend on
+      // The IOperationGuard call here and BarLookup.Reset(false) at the end both depend on
       // GetLocked, so the locked state must not change in between.
       if (thisExt.GetBeamData().GetLocked())
       {
@@ -863,7 +863,7 @@ namespace BeamDetailing
 
 
       // Each selected object is tested against every kind below, not in an else chain. It reaches
-      // bObOudlt4 only through a structural beam: itself, a group member, a rebar host or a stored
+      // AddUniqueFamilyInstance only through a structural beam: itself, a group member, a rebar host or a stored
       // host id.
       System.Collections.IEnumerator e = SelectedElements.GetEnumerator();
       while (e.MoveNext())

@@ -626,12 +626,12 @@ namespace BeamDetailing
                 rebarBeamData = calculator.Calculate(beam, rebarBeamSections, rebarsTopData, rebarsBottomData, steelParameters);
             }
 
-            // Side bars go out when the source is RST and there are stored O46VifuBTg entries, or
+            // Side bars go out when the source is RST and there are stored transverseRebars entries, or
             // when the source is not RST and the run comes from RCad or from Robot without nodes.
             // Formwork-only runs never export them.
             bool exportSideBars = !formworkOnly && ((ext.GetBeamData().SourceProgram == eSourceProgram.RST && transverseRebars.Count > 0) || (ext.GetBeamData().SourceProgram != eSourceProgram.RST && (runFromRCad || (runFromRobot && !runWithNodes))));
             // Even when exportSideBars holds for a non-RST source, the element export below needs
-            // a non-empty O46VifuBTg. The family export later in the run needs only
+            // a non-empty transverseRebars. The family export later in the run needs only
             // exportSideBars.
             if (exportSideBars && transverseRebars.Count > 0)
             {

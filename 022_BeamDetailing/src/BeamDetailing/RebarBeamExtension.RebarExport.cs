@@ -339,14 +339,14 @@ namespace BeamDetailing
                     }
 
                     crnr.BarPoints.CopyTo(crnr.EndHookDirection, 0);
-                    // These bars go to FFptoGeBO, and their spacing goes to the supports list
+                    // These bars go to GetLoads(), and their spacing goes to the supports list
                     // rather than the elements list.
                     var stirrup = new CurvedRebarShape(crnr);
                     stirrup.transformBar(rebarTransform);
                     data.GetLoads().Add(stirrup);
                     BarGroup body = new BarGroup();
                     // Only sets of more than one bar get a group. Single bars add an empty entry
-                    // so the supports list stays aligned with FFptoGeBO.
+                    // so the supports list stays aligned with GetLoads().
                     if (cntBars > 1)
                     {
                         double at3_a = 0;

@@ -40,7 +40,7 @@ namespace BeamDetailing
     /// </summary>
     private void GenerateRebar(ReinforcementObject reinforcement, SteelParameters rcadBarTypes, RCAD_DB_Bar[] rcadMaterialParams, BeamReinforcementExtension mp, bool AdditionalRods)
     {
-      // Post-generate correction is switched on only when O46VifuBTg holds at least one entry. It
+      // Post-generate correction is switched on only when transverseRebars holds at least one entry. It
       // is reset first so a value from an earlier run never carries over.
       BarLookup.GetRebarTools().Settings.RebarPostGenerateCorrection = false;
 

@@ -36,7 +36,7 @@ namespace BeamDetailing
             string GUID)
         {
             // Both export methods follow the same pattern: one builder per call, many bars created
-            // through it, then a single tsk.xdQAH0pTv() at the end. Any early return between
+            // through it, then a single tsk.Finish() at the end. Any early return between
             // creating the builder and that final call would skip it.
             BeamReinforcementExtension rexExtension = (BeamReinforcementExtension)ThisExtension;
 
@@ -79,8 +79,8 @@ namespace BeamDetailing
 
                     if (i == 0)
                     {
-                        // barType and barShape are indexed by the bar's own mjGxX9gfX, so that
-                        // index must be valid for REXReinfBeamLayout.xJZV3yy27. barShape is
+                        // barType and barShape are indexed by the bar's own BarRecordIndex, so that
+                        // index must be valid for REXReinfBeamLayout.BarRecords. barShape is
                         // assigned in every group but never read afterwards in this method.
                         barType = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].Bar as BarItem;
                         standard = REXDocumentData.Concrete.SpanStirrups;
@@ -96,7 +96,7 @@ namespace BeamDetailing
                         REXFamilyType tmp = converter.GetFamily(desc, EElementType.Single, EMaterial.Reinforcement, ECategoryType.Reinforcement);
                         family = tmp as REXFamilyType_RebarBarType;
                         // Fresh, empty hook objects are created per group and filled by the
-                        // builder (QDMWQDanu / EjqDPSdW5) before each bar is created. Because they
+                        // builder (ApplyStirrupHooks / ApplyBarHooks) before each bar is created. Because they
                         // are shared, the hooks set for one bar are the starting state for the
                         // next bar in the same group.
                         hookStart = new REXFamilyType_RebarHook();
@@ -106,7 +106,7 @@ namespace BeamDetailing
                     tsk.ApplyStirrupHooks(MyBarIn, hookStart, hookEnd);
 
                     // Only this group passes a flag, which is true whenever the design mode is
-                    // anything other than DesignMode.Default2. The second group uses UoYhPEtV5
+                    // anything other than DesignMode.Default2. The second group uses BuildLink
                     // with no such flag.
                     tsk.BuildStirrup(MyBarIn, family, hookStart, hookEnd, FSUP, (rexExtension.GetBeamData().Concrete.LayoutKind != DesignMode.Default2));
                     // Bars are recorded in the design data only after the builder has processed
@@ -128,7 +128,7 @@ namespace BeamDetailing
 
                     if (i == 0)
                     {
-                        // The second group reads its bar type from REXReinfBeamLayout.xJZV3yy27,
+                        // The second group reads its bar type from REXReinfBeamLayout.BarRecords,
                         // the same array used for the first group, but takes its steel from
                         // EndStirrups instead of SpanStirrups.
                         barType = REXReinfBeamLayout.BarRecords[DMI.BarRecordIndex].Bar as BarItem;
@@ -480,7 +480,7 @@ namespace BeamDetailing
                         // get portfolio type
                         barType1 = null;
                         // Preset (portfolio) types are tried only when the design data is locked.
-                        // When l3PAIeCTJj finds nothing, barType1 stays null and the model types
+                        // When GetRebarShapeByDir finds nothing, barType1 stays null and the model types
                         // are used below.
                         if (REXDocumentData.GetLocked())
                         {
@@ -492,7 +492,7 @@ namespace BeamDetailing
                             // search for the REX family / type with the given bar properties
                             if (barType1 != null)
                             {
-                                // standard is an out value of l3PAIeCTJj and is read only when
+                                // standard is an out value of GetRebarShapeByDir and is read only when
                                 // barType1 is non-null.
                                 desc.Steel = standard.GetEntry().GetName();
                                 desc.BarSize = barType1.GetKey();
@@ -578,9 +578,9 @@ namespace BeamDetailing
                                 out hookEnd);
                         }
 
-                        // Placement bars go through QDMWQDanu and SkZqs7Jkb, the same hook step
+                        // Placement bars go through ApplyStirrupHooks and BuildStirrup, the same hook step
                         // used for the first two groups of ExportRebarSchedule. Curved shapes use
-                        // EjqDPSdW5 and rNLmb31dE instead.
+                        // ApplyBarHooks and BuildBar instead.
                         tsk.ApplyStirrupHooks(barIn, hookStart, hookEnd);
 
                         tsk.BuildStirrup(barIn, family, hookStart, hookEnd);

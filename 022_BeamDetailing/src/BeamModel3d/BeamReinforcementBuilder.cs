@@ -593,8 +593,8 @@ namespace BeamModel3d
                         }
                         else
                         {
-                            // Indices past the span count map back to spans: index sVxyBULnK goes
-                            // to span 1, and later ones go to j − sVxyBULnK.
+                            // Indices past the span count map back to spans: index spanCount goes
+                            // to span 1, and later ones go to j − spanCount.
                             SetBarPosition(a0, EROReBarPositionType.Longitudinal, new int[] { j == GeometryParams.spanCount ? 1 : j - GeometryParams.spanCount });
                         }
                     }

@@ -795,8 +795,8 @@ namespace BeamSectionDesign
 
             int pointIndex = 1;
 
-            // Starts the walk at the point before xqS5aOyWg[0], runs to the end of the outline,
-            // then wraps from point 1 to xqS5aOyWg[0]+1. This gives an open path of n+2 points.
+            // Starts the walk at the point before cornerIndices[0], runs to the end of the outline,
+            // then wraps from point 1 to cornerIndices[0]+1. This gives an open path of n+2 points.
             for (int i = geometry.cornerIndices[0] - 1; i < geometry.outline.Length / 3; i++)
             {
                 coords.SetPoint(profileContour, pointIndex++, coords.GetPointX(geometry.outline, i + 1), coords.GetPointY(geometry.outline, i + 1), coords.GetPointZ(geometry.outline, i + 1));
@@ -1007,7 +1007,7 @@ namespace BeamSectionDesign
 
             if (geometry.cornerIndices.Length > 1)
             {
-                // The two grouping indexes are mirrored and also swap places, so xqS5aOyWg[0]
+                // The two grouping indexes are mirrored and also swap places, so cornerIndices[0]
                 // stays the smaller one. With num = 6 and {2,4}, the new values are {6-4+1, 6-2+1}
                 // = {3,5}.
                 int first = geometry.cornerIndices[0];

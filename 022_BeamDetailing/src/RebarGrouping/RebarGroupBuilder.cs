@@ -9,7 +9,7 @@ namespace RebarGrouping
 
     /// <summary>
     /// Collects Robot reinforcing bars into RebarShapeLoad.RebarShape2 objects and then merges groups, either those
-    /// that compare equal with == or those CeiIW4gGX calls compatible.
+    /// that compare equal with == or those IsSameGeometry calls compatible.
     /// </summary>
     internal class RebarGroupBuilder
     {
@@ -175,7 +175,7 @@ namespace RebarGrouping
         }
 
         /// <summary>
-        /// No editor-id reuse: each bar is read on its own, and bars for which B94nSDER1 returns
+        /// No editor-id reuse: each bar is read on its own, and bars for which ReadBarData returns
         /// false are left out. Parametric bars are not filtered here.
         /// </summary>
         public List<RebarShapeLoad.RebarShape2> GroupBarsSimple(RCReinforcement reinforcement, RCReinforcingBars rebars)
@@ -386,7 +386,7 @@ namespace RebarGrouping
         }
 
         /// <summary>
-        /// Same pass-and-restart merge as MergeEqualGroups, with RebarShapeLoad.RebarShape2.CeiIW4gGX as the match
+        /// Same pass-and-restart merge as MergeEqualGroups, with RebarShapeLoad.RebarShape2.IsSameGeometry as the match
         /// test.
         /// </summary>
         public bool MergeCompatibleGroups(ref List<RebarShapeLoad.RebarShape2> table)

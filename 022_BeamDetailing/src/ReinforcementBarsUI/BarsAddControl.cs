@@ -1074,7 +1074,7 @@ namespace ReinforcementBarsUI
 
         /// <summary>
         /// Copies the objects selected for each span back into the key and spec arrays, for every
-        /// index up to the count returned by MrpBuHOAT. The selected span is stored too. Nothing
+        /// index up to the count returned by GetCount. The selected span is stored too. Nothing
         /// happens before a load has set m_ConfML.
         /// </summary>
         public void SaveModel()
@@ -1818,7 +1818,7 @@ namespace ReinforcementBarsUI
         /// Refills the material combo for the chosen bar and writes the bar's diameter into
         /// edit-box slot nLvl (6, 7 or 8). The previously stored material is kept when it is still
         /// offered; otherwise the first entry is selected. With no bar selected the material list
-        /// is left empty. The diameter stays 0.0 unless xhaQqxfrW on the results returns more than
+        /// is left empty. The diameter stays 0.0 unless SectionCount on the results returns more than
         /// zero.
         /// </summary>
         private void SelectedChangedMidSideBars(BarComboBox cbBar, BarComboBox cbMaterial, MaterialItem sMaterial, Int32 nLvl)
@@ -2409,7 +2409,7 @@ namespace ReinforcementBarsUI
         /// <summary>
         /// Mirror of BarListUpdate going the other way. The right-group fields of span Index are
         /// copied into the left-group fields of span Index+1. This only happens while Index+1 is
-        /// still below the bound returned by MrpBuHOAT, so the last span never writes past its
+        /// still below the bound returned by GetCount, so the last span never writes past its
         /// neighbour.
         /// </summary>
         private void UpdateSelectedByPosition(int Index)

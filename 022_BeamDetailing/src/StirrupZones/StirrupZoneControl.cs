@@ -1178,7 +1178,7 @@ namespace StirrupZones
                 csc.ValidateSpan(ni);
 
                 // The lower limit for an end length at an outer support of zero position:
-                // h0y2gXgwf plus half of bTeLon8sj().GetDiameter(), less 5E-06. For example, 0.05 +
+                // GetSpacingValue() plus half of GetMainBarItem().GetDiameter(), less 5E-06. For example, 0.05 +
                 // 0.5 * 0.02 - 0.000005 = 0.059995. The small margin lets a value equal to the
                 // limit pass the comparison.
                 double supportLimit = ((BeamReinforcementExtension)this.ThisExtension).GetBeamControl().GetSpacingValue() + 0.5 * 
@@ -1393,7 +1393,7 @@ namespace StirrupZones
                     DesignModes.DesignMode mode = extension.GetBeamControl().GetArrangement();
                     // Free length = span - start length - terms - half of each adjacent support.
                     // For example, 6.0 - 0.3 - 0.7 - 0.2 - 0.2 = 4.6. In these two design modes,
-                    // bTeLon8sj().GetDiameter() is subtracted as well.
+                    // GetMainBarItem().GetDiameter() is subtracted as well.
                     if (mode == DesignModes.DesignMode.ClosedStirrupGroups || mode == DesignModes.DesignMode.Default2) {
                         sum = this.m_gSC.SpanGeometry.GeomSpan[this.m_iSpan - 1] - (this.m_gSC.ResultSet.Offsets[this.m_iSpan - 1])
                                 - total - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan - 1] - 0.5 * this.m_gSC.SpanGeometry.GeomSupp[this.m_iSpan]
@@ -1404,7 +1404,7 @@ namespace StirrupZones
                     }
                     bool hasFlange = extension.GetBeamControl().IsStirrupUsed();
                     bool isSymmetric = extension.GetBeamControl().IsDifferentAddStirrup();
-                    // When nOA9aQ73t() is true and mqSzG6P6p() is false, half the sum of the two
+                    // When IsStirrupUsed() is true and IsDifferentAddStirrup() is false, half the sum of the two
                     // GetDiameter() values is subtracted as well.
                     if (hasFlange && !isSymmetric) {
                         double correction = 0.5 * (extension.GetBeamControl().GetMainBarItem().GetDiameter() + 
