@@ -51,7 +51,7 @@ namespace Rcad.Common.Acad
         //------
         public RCADPolyline Polyline(RCADPointArray _points)
         {
-            // Overloads without an area use the area name from rcSys.Trash.GroupEditorError(). The entity
+            // Overloads without an area use the area name from rcSys.Trash.GetDefaultAreaName(). The entity
             // is only built here; it is drawn by a separate call to Draw.
             return Polyline(_points, rcSys.Trash.GetDefaultAreaName());
         }
