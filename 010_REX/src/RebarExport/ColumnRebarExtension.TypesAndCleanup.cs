@@ -667,7 +667,7 @@ namespace RebarExport
 			}
 		}
 
-		private void ApplyParameterStates2(ParameterState[] states)
+		private void ApplyParameterStatesWithoutConfirm(ParameterState[] states)
 		{
 			ColumnReinforcementExtension extension = (ColumnReinforcementExtension)ThisExtension;
 			ProcessParameterStates(states, extension);

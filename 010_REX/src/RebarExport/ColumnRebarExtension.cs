@@ -327,7 +327,7 @@ namespace RebarExport
                     }
                     else if (rexext.ExtensionContext.Control.RunContext == "Robot")
                     {
-                        ApplyParameterStates2(parameterStates);
+                        ApplyParameterStatesWithoutConfirm(parameterStates);
                     }
                     else
                     {
