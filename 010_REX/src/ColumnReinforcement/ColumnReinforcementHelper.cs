@@ -328,7 +328,7 @@ namespace ColumnReinforcement
                             // 0.016 and 0.5 becomes 0.0127.
                             bar.Diameter(barNorm.GetSteelDiam(i, j) * (metric ? 0.001 : 0.0254));
 
-                            Materials.Material2 type = new Materials.Material2();
+                            Materials.MaterialRecord type = new Materials.MaterialRecord();
                             type.SetName(barNorm.GetSteel(i));
 
                             GroupedUnitModel.RebarBend steel = new GroupedUnitModel.RebarBend(0, 0, 0, type);

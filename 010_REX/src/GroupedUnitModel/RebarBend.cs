@@ -13,13 +13,13 @@ namespace GroupedUnitModel {
 
         private double stirrupDiameter;
 
-        private Material2 material;
+        private MaterialRecord material;
 
         public RebarBend() {
             bendDiameter = 0.0;
             bendHookDiameter = 0.0;
             stirrupDiameter = 0.0;
-            material = new Material2();
+            material = new MaterialRecord();
         }
 
         /// <summary>
@@ -41,8 +41,8 @@ namespace GroupedUnitModel {
             } else if (null != a) {
                 material = new ReinforcementMaterial(a);
             } else {
-                // A null material gives a Material2 with default fields, not a null material.
-                material = new Material2(BarParam.GetMaterial());
+                // A null material gives a MaterialRecord with default fields, not a null material.
+                material = new MaterialRecord(BarParam.GetMaterial());
             }
         }
 
@@ -50,18 +50,18 @@ namespace GroupedUnitModel {
         /// The material is stored by reference, so changes made to it through the caller's
         /// reference show up in this bend.
         /// </summary>
-        public RebarBend(double bendDiam, double bendHookDiam, double bendStirrupDiameter, Material2 material) {
+        public RebarBend(double bendDiam, double bendHookDiam, double bendStirrupDiameter, MaterialRecord material) {
             bendDiameter = bendDiam;
             bendHookDiameter = bendHookDiam;
             stirrupDiameter = bendStirrupDiameter;
             this.material = material;
         }
 
-        public Material2 GetMaterial() {
+        public MaterialRecord GetMaterial() {
             return material;
         }
 
-        public void SetMaterial(Material2 value) {
+        public void SetMaterial(MaterialRecord value) {
             material = value;
         }
 
@@ -100,7 +100,7 @@ namespace GroupedUnitModel {
                     return false;
                 }
 
-                // Uses Material2's equality operator, which compares names by prefix and numbers
+                // Uses MaterialRecord's equality operator, which compares names by prefix and numbers
                 // within 1e-5.
                 if (a.GetMaterial() != b.GetMaterial()) {
                     return false;

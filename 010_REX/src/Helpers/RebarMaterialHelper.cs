@@ -169,10 +169,10 @@ namespace Helpers
 
         /// <summary>
         /// Concrete is checked before steel. The result is null when the element is null or its
-        /// material is neither type. ReadMaterialParamsFromMaterial returns an empty Material2 in
+        /// material is neither type. ReadMaterialParamsFromMaterial returns an empty MaterialRecord in
         /// that case, so callers must handle the two methods differently.
         /// </summary>
-        public static Material2 ReadMaterialParams(Autodesk.Revit.DB.Document document, Autodesk.Revit.DB.Element element)
+        public static MaterialRecord ReadMaterialParams(Autodesk.Revit.DB.Document document, Autodesk.Revit.DB.Element element)
         {
             if (null != element)
             {
@@ -228,7 +228,7 @@ namespace Helpers
         /// Same mapping as ReadMaterialParams, but it starts from a material, so no document lookup
         /// is needed.
         /// </summary>
-        public static Material2 ReadMaterialParamsFromMaterial(Autodesk.Revit.DB.Material material)
+        public static MaterialRecord ReadMaterialParamsFromMaterial(Autodesk.Revit.DB.Material material)
         {
             if (null != material)
             {
@@ -271,8 +271,8 @@ namespace Helpers
             }
 
             // A null material, or one that is neither concrete nor steel, gives a default
-            // Material2 rather than null.
-            return new Material2();
+            // MaterialRecord rather than null.
+            return new MaterialRecord();
         }
 
         /// <summary>
@@ -415,7 +415,7 @@ namespace Helpers
         /// Creates concrete or steel from the edited values, depending on the material type. A null
         /// material, or a null or empty name, returns null without creating anything.
         /// </summary>
-        public static Autodesk.Revit.DB.Material CreateMaterial(Autodesk.Revit.DB.Document document, Material2 material)
+        public static Autodesk.Revit.DB.Material CreateMaterial(Autodesk.Revit.DB.Document document, MaterialRecord material)
         {
             if (null != material)
             {

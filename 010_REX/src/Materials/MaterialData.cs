@@ -4,11 +4,11 @@ namespace Materials
 {
     /// <summary>
     /// A concrete material as the BIM host and the analysis program describe it. Besides the
-    /// common values of <see cref="Materials.Material2"/> it keeps four host parameters under
+    /// common values of <see cref="Materials.MaterialRecord"/> it keeps four host parameters under
     /// the names the callers use: height holds the characteristic strength fck (Pa), depth the
     /// elastic modulus, width the host's width parameter and cover the strength parameter.
     /// </summary>
-    internal class MaterialData : Materials.Material2
+    internal class MaterialData : Materials.MaterialRecord
     {
         public double height;
         public double depth;
@@ -40,12 +40,12 @@ namespace Materials
         }
 
         /// <summary>
-        /// Equal when the common values are equal (<see cref="Materials.Material2"/>) and the
+        /// Equal when the common values are equal (<see cref="Materials.MaterialRecord"/>) and the
         /// four parameters match within 1e-5; two nulls are equal.
         /// </summary>
         public static bool operator ==(MaterialData a, MaterialData b)
         {
-            if ((Materials.Material2)a != (Materials.Material2)b) return false;
+            if ((Materials.MaterialRecord)a != (Materials.MaterialRecord)b) return false;
             if (null == (object)a) return true;
             return Math.Abs(a.height - b.height) <= 1.0E-5
                 && Math.Abs(a.depth - b.depth) <= 1.0E-5

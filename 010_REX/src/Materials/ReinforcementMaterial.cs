@@ -2,7 +2,7 @@ using System;
 
 namespace Materials
 {
-	internal class ReinforcementMaterial : Materials.Material2
+	internal class ReinforcementMaterial : Materials.MaterialRecord
 	{
 		public double Damping;
 
@@ -80,7 +80,7 @@ namespace Materials
 			{
 				// The casts send the comparison to the base class operator and avoid a recursive
 				// call to this one.
-				if ((Materials.Material2)left != (Materials.Material2)right)
+				if ((Materials.MaterialRecord)left != (Materials.MaterialRecord)right)
 				{
 					return false;
 				}

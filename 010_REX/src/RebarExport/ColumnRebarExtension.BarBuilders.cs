@@ -198,7 +198,7 @@ namespace RebarExport
                 }
             }
 
-            Materials.Material2 nd = cs.TopBarSelected.GetMaterial();
+            Materials.MaterialRecord nd = cs.TopBarSelected.GetMaterial();
             if (tPar.SectionType != REXSectionType.REXST_Circle)
             {
                 // Four sides: 0 and 1 come from the side and top cover, and 2 and 3 repeat them
@@ -473,7 +473,7 @@ namespace RebarExport
                 rebEnd = this.BarCatalog.GetHookStyle(startHook);
             }
 
-            Materials.Material2 nd = cs.BottomBarSelected.GetMaterial();
+            Materials.MaterialRecord nd = cs.BottomBarSelected.GetMaterial();
 
             tPar.Shape = (App.Roles.RoleKind)cs.BarShape;
             tPar.Spacing = cs.SpacingStart;
@@ -516,7 +516,7 @@ namespace RebarExport
                 rebEnd = this.BarCatalog.GetHookStyle(endHook);
             }
 
-            Materials.Material2 nd = cs.MainBar.GetMaterial();
+            Materials.MaterialRecord nd = cs.MainBar.GetMaterial();
 
             tPar.Orientation = (App.Steps.StepKind)cs.LayoutType;
 
@@ -608,7 +608,7 @@ namespace RebarExport
 
                 // One bend is built from the item's width used for all three of its dimensions,
                 // with the material found by the layer name.
-                GroupedUnitModel.RebarBend parambd = new GroupedUnitModel.RebarBend(item.Width, item.Width, item.Width, (Materials.Material2)layerStyle);
+                GroupedUnitModel.RebarBend parambd = new GroupedUnitModel.RebarBend(item.Width, item.Width, item.Width, (Materials.MaterialRecord)layerStyle);
 
                 string layerName = this.GetLocalizedDescription(item.Radius, layer);
 
@@ -653,7 +653,7 @@ namespace RebarExport
 
                 var layerStyle = this.FindItemByName(cp, layer);
 
-                GroupedUnitModel.RebarBend param = new GroupedUnitModel.RebarBend(item.OriginY, item.OriginY, item.OriginY, (Materials.Material2)layerStyle);
+                GroupedUnitModel.RebarBend param = new GroupedUnitModel.RebarBend(item.OriginY, item.OriginY, item.OriginY, (Materials.MaterialRecord)layerStyle);
 
                 string layerName = this.GetLocalizedDescription(item.OriginX, layer);
 

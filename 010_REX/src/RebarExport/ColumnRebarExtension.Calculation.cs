@@ -41,13 +41,13 @@ namespace RebarExport
 
             for (int i = 0; i < barTypes.Count; i++)
             {
-                Materials.Material2 material = this.BarCatalog.GetSteelMaterial(barTypes[i]);
+                Materials.MaterialRecord material = this.BarCatalog.GetSteelMaterial(barTypes[i]);
 
                 // A missing or empty-named material is replaced with a placeholder material that
                 // carries a localized name.
                 if (material == null || material.GetName() == "")
                 {
-                    material = new Materials.Material2();
+                    material = new Materials.MaterialRecord();
                     material.SetName(REX.DReinfColumn.Resources.Strings.Texts.FormTypeMaterialNull());
                 }
 

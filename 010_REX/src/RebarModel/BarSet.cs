@@ -59,7 +59,7 @@ namespace RebarModel
         }
 
         public BarSet(string name, double Diam, double bendDiam, double bendHookDiam,
-        double bendStirrupDiameter, Materials.Material2 material)
+        double bendStirrupDiameter, Materials.MaterialRecord material)
         {
             this.SetValue(name);
             this.diameter = Diam;

@@ -5,9 +5,9 @@ namespace SteelData
     /// modulus, yield and tensile stress, damping and reduction factor), those the host's
     /// parameters give (depth, width, strength, resistance, slenderness) and those the analysis
     /// program takes (elastic modulus, coefficient, safety factor), besides the common values of
-    /// <see cref="Materials.Material2"/>.
+    /// <see cref="Materials.MaterialRecord"/>.
     /// </summary>
-    internal class SteelMaterial : Materials.Material2
+    internal class SteelMaterial : Materials.MaterialRecord
     {
         public double YoungModulus;
         public double ShearModulus;

@@ -290,7 +290,7 @@ namespace ColumnReinforcement.Detailing
 							rcadSystem.Pref.Unit.Work, EUnit.M));
                         for (int j = 0; j < matlist.Count; j++)
                         {
-                            Material2 strmaterial = new Material2();
+                            MaterialRecord strmaterial = new MaterialRecord();
                             strmaterial.SetName(matlist[j]);
                             // Each steel grade becomes a bar with zero bend values. Only its
                             // material name is used later, for matching in FindBarSet.

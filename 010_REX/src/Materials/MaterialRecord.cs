@@ -6,7 +6,7 @@ namespace Materials {
     /// Material record compared by value through == and !=; the five fields together define
     /// equality.
     /// </summary>
-    internal class Material2 {
+    internal class MaterialRecord {
         protected FamilyKind MaterialType;
 
         private string name;
@@ -21,7 +21,7 @@ namespace Materials {
         /// Defaults differ from Reset: the constructor seeds a Poisson ratio of 0.2 and an
         /// expansion of 1.82e-5, while Reset zeroes both.
         /// </summary>
-        public Material2() {
+        public MaterialRecord() {
             MaterialType = FamilyKind.Language;
             name = "";
             poissonRatio = 0.2;
@@ -33,7 +33,7 @@ namespace Materials {
         /// A null source leaves every field at its type default, so MaterialType is
         /// default(FamilyKind) rather than the value the parameterless constructor sets.
         /// </summary>
-        public Material2(Material2 Material) {
+        public MaterialRecord(MaterialRecord Material) {
             if (null != Material) {
                 MaterialType = Material.GetMaterialType();
                 name = Material.GetName();
@@ -90,7 +90,7 @@ namespace Materials {
         /// Each numeric field matches within an absolute 1e-5, so 0.20000 and 0.200009 are equal.
         /// Two null references compare equal.
         /// </summary>
-        public static bool operator ==(Material2 a, Material2 b) {
+        public static bool operator ==(MaterialRecord a, MaterialRecord b) {
             // The casts to object keep these null checks from re-entering this operator.
             if (null != (object)a && null != (object)b) {
                 if (a.GetMaterialType() != b.GetMaterialType()) {
@@ -126,7 +126,7 @@ namespace Materials {
             return true;
         }
 
-        public static bool operator !=(Material2 a, Material2 b)
+        public static bool operator !=(MaterialRecord a, MaterialRecord b)
         {
             if (a == b) {
                 return false;
