@@ -10,7 +10,7 @@ namespace REX.Bridges.Common.Bridge.Revit
   public struct BDefaultPathRevit
   {
     /// <summary>
-    /// Built with null names, so both paths are just the families folder itself.
+    /// Built with null names, so both paths are null and the entry is empty.
     /// </summary>
     public static readonly BDefaultPathRevit Instance = new BDefaultPathRevit(null, null);
 
@@ -26,9 +26,9 @@ namespace REX.Bridges.Common.Bridge.Revit
       folder = Path.Combine(folder, "Revit");
       folder = Path.Combine(folder, "Bridges");
       folder = Path.Combine(folder, "Families");
-      // A null name becomes empty, leaving the path equal to the families folder.
-      this._metricPath = Path.Combine(folder, metricPath ?? string.Empty);
-      this._imperialPath = Path.Combine(folder, imperialPath ?? string.Empty);
+      // A null name leaves the path null.
+      this._metricPath = metricPath == null ? null : Path.Combine(folder, metricPath);
+      this._imperialPath = imperialPath == null ? null : Path.Combine(folder, imperialPath);
     }
 
     /// <summary>
@@ -106,8 +106,8 @@ namespace REX.Bridges.Common.Bridge.Revit
     }
 
     /// <summary>
-    /// Empty when either path is null or empty; a path built by the constructor is never null since
-    /// it includes the folder.
+    /// Empty when either path is null or empty; the constructor leaves a path null when its name is
+    /// null.
     /// </summary>
     public bool IsEmpty { get { return string.IsNullOrEmpty(this._imperialPath) || string.IsNullOrEmpty(this._metricPath); } }
 
