@@ -810,6 +810,13 @@ namespace REX.DSteelConnGussComponents
 			plate.ev = dfm.GetDataBase(evEditBox);
 			plate.e0 = dfm.GetDataBase(e0EditBox);
 			plate.materialName = MaterialComboBox.Text;
+			// The fixing and type choices are shown only for simple connections, so other
+			// connections keep their stored values.
+			if (connectionData.globalParams.connectionType != Data.GlobalParams.ConnectionType.simple)
+			{
+				isLoading = false;
+				return;
+			}
 			// If neither radio button is checked, the fix type is stored as welded.
 			plate.fixType = ((!BoltedRadioButton.Checked) ? Data.FixTypeParams.welded : Data.FixTypeParams.bolted);
 			if (plate.fixType == Data.FixTypeParams.bolted)
