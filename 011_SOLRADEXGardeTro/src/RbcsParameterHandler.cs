@@ -289,13 +289,13 @@ namespace SOLRADEX.GardeTro
                                 case RbcsParameterComboType.ProfileSection:
                                     try
                                     {
-                                        // FindString returning 0 means the match is the first
-                                        // item, and that case falls to the index path. The number
+                                        // A match at any position, the first item included, shows
+                                        // the text; only no match falls to the index path. The number
                                         // is then used as a list position and the item text is
                                         // written back into the parameter. Its ValueSet is
                                         // swallowed by the updating flag, but Change and
                                         // StatChange still fire.
-                                        if (comboBox.FindString(((RbcsParameter)sender).TextValue) > 0)
+                                        if (comboBox.FindString(((RbcsParameter)sender).TextValue) >= 0)
                                             comboBox.Text = ((RbcsParameter)sender).TextValue;
                                         else
                                         {
@@ -379,10 +379,10 @@ namespace SOLRADEX.GardeTro
                                     textBox.Text = "";
                                 break;
                             case "NumericUpDown":
-                                // decimal.Parse throws if the shared text is empty or not a
-                                // number.
-                                if (commonValue)
-                                    numericUpDown.Value = decimal.Parse(commonText);
+                                // Shared text that is empty or not a number shows zero.
+                                decimal commonDecimal;
+                                if (commonValue && decimal.TryParse(commonText, out commonDecimal))
+                                    numericUpDown.Value = commonDecimal;
                                 else
                                     numericUpDown.Value = decimal.Parse("0");
                                 break;
@@ -481,6 +481,8 @@ namespace SOLRADEX.GardeTro
                     // mixed visibility hides the control.
                     if (commonEnabled)
                         commonEnabled = ((RbcsParameter)sender).Enabled;
+                    if (commonVisible)
+                        commonVisible = ((RbcsParameter)sender).Visible;
 
 
                     // commonValid only records whether the results agree, not whether they passed.
