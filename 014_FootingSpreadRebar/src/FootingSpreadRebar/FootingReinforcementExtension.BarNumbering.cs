@@ -381,8 +381,8 @@ namespace FootingSpreadRebar {
                 RebarBar rebarBar = new RebarBar(result.BarSource);
                 HookParametersRecord record = rebarBar.GetHookParameters();
                 // Family types are resolved only from the first bar and reused for every later bar
-                // in this loop. The same happens for the secondary bars below, whereas each main
-                // bar resolves its own types.
+                // in this loop. The main and secondary bars below resolve the types for their own
+                // bar index.
                 if (index == 0) {
                     // BarIndex must be a valid index into data.Segments, as assigned by the
                     // renumbering methods. Segments from the database path hold no Revit types, so
@@ -420,10 +420,12 @@ namespace FootingSpreadRebar {
             }
             if (result.SecondaryBars != null) {
                 string previousSecondaryName = "";
+                int previousBarIndex = -1;
                 for (int index = 0; index < result.SecondaryBars.Length; index++) {
                     BarEntry entry = new BarEntry(result.SecondaryBars[index]);
                     BarGeometry geometry = entry.GetGeometry();
-                    if (index == 0) {
+                    if (index == 0 || geometry.BarIndex != previousBarIndex) {
+                        previousBarIndex = geometry.BarIndex;
                         barType = data.Segments[geometry.BarIndex].BarType as Autodesk.Revit.DB.Structure.RebarBarType;
                         firstHook = data.Segments[geometry.BarIndex].FirstHook as Autodesk.Revit.DB.Structure.RebarHookType;
                         secondHook = data.Segments[geometry.BarIndex].SecondHook as Autodesk.Revit.DB.Structure.RebarHookType;
