@@ -184,11 +184,14 @@ namespace BeamDesign
             public static bool operator ==(SpanArrays a, SpanArrays b)
             {
                 // The element loop runs only when a's TopBarIndexes and SpanBarIndexes have the
-                // same length. The loop bound comes from a alone, so b is indexed on the
-                // assumption that it holds at least as many spans.
+                // same length. Sets with different span counts are unequal.
                 if (((object) a != null) && ((object) b != null) &&
                     (a.TopBarIndexes.Length == a.SpanBarIndexes.Length))
                 {
+                    if (a.GetCount() != b.GetCount())
+                    {
+                        return false;
+                    }
                     for (int i = 0; i < a.TopBarIndexes.Length; i++)
                     {
                         if (a.TopBarIndexes[i] != b.TopBarIndexes[i])
