@@ -272,13 +272,13 @@ Namespace App.BarAlignment
         End Function
 
         ''' <summary>
-        ''' Example: 12.3456 becomes 12345.6 + 0.5 = 12346.1, so 12346 and then 12.346. CInt throws
+        ''' Example: 12.3456 becomes 12345.6, which CInt rounds to 12346, and then 12.346. CInt throws
         ''' OverflowException once the thousandths leave the Integer range.
         ''' </summary>
         Public Sub RoundToThousandth(ByRef lrValue As Double)
             Dim liValue As Integer
 
-            liValue = CInt(lrValue * 1000 + 0.5)
+            liValue = CInt(lrValue * 1000)
             lrValue = liValue
             lrValue = lrValue / 1000
         End Sub
