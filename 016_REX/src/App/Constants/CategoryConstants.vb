@@ -22,7 +22,7 @@ Namespace App.Constants
 
         Public Const ColumnsCategoryId As Long = -2001330
         Public Const FramingCategoryId As Long = -2001320
-        Public Const ProjectInfoCategoryId As Long = -2000171
+        Public Const ProjectInfoCategoryId As Long = -2003101
         Public Const WallsCategoryId As Long = -2000011
         Public Const FloorsCategoryId As Long = -2000032
         Public Const FoundationsCategoryId As Long = -2001300
