@@ -131,10 +131,10 @@ Module BackgroundExporter
                                     ' The DWG is written as PrefixPath & ViewName & ".dwg". This
                                     ' path assumes PrefixPath ends with a separator, as the "C:\"
                                     ' fallback does.
-                                    SectionLoader.ActiveDocument.Export(PrefixPath, ViewName, ViewSet, vOpt)
                                     Fname = PrefixPath & ViewName & ".dwg"
 
                                     FnamePath = PrefixPath & ViewName & ".pcp"
+                                    SectionLoader.ActiveDocument.Export(PrefixPath, ViewName, ViewSet, vOpt)
 
                                     'Dodanie nowego tla
                                     MyBackground = ExchangeBridge.RobotApp.Project.Backgrounds.Create(Fname, adDrawBackgroundFromRevit)
@@ -184,7 +184,12 @@ Module BackgroundExporter
                             End If
                         End If
                     Catch er As Exception
-
+                        If Fname <> "" AndAlso FilePathHelper.GetFileSystem().FileExists(Fname) Then
+                            FilePathHelper.GetFileSystem().DeleteFile(Fname, False)
+                        End If
+                        If FnamePath <> "" AndAlso FilePathHelper.GetFileSystem().FileExists(FnamePath) Then
+                            FilePathHelper.GetFileSystem().DeleteFile(FnamePath, False)
+                        End If
                     End Try
                 Next
                 'Makro/Postep
