@@ -10,7 +10,7 @@ Friend Partial Class ElementIdMapper
         Dim it As Integer
         Dim id As Integer = 0
         Dim e As Autodesk.Revit.DB.Element
-        Dim m_result(elementsFrom.Length) As Object
+        Dim m_result(elementsFrom.Length - 1) As Object
         For it = 0 To elementsFrom.Length - 1
             If contextFrom = REX.API.Steel.ESteelConnectionContext.Rebar And contextTo = REX.API.Steel.ESteelConnectionContext.FemModel Then
                 ' Rebar-side input must hold Revit elements; the cast throws for any other type.
