@@ -367,9 +367,9 @@ Module NativeMethods
 #End Region
 
 #Region "Registry API Declarations"
-    Public Declare Function LoadLibrary Lib "Kernel" (ByVal libraryName As String) As Short
+    Public Declare Function LoadLibrary Lib "kernel32" Alias "LoadLibraryA" (ByVal libraryName As String) As Integer
 
-    Public Declare Sub FreeLibrary Lib "Kernel" (ByVal libraryHandle As Short)
+    Public Declare Sub FreeLibrary Lib "kernel32" (ByVal libraryHandle As Integer)
 
     Public Declare Function GetProcAddress Lib "kernel32" (ByVal moduleHandle As Integer, ByVal procName As String) As Integer
 
