@@ -278,7 +278,7 @@ Partial Module LabelStringCodec
             ' "1,B=2". "," is used only when no ";" follows.
             i1 = InStr(i + 1, a, ";", CompareMethod.Text)
             If i1 = 0 Then i1 = InStr(i + 1, a, ",", CompareMethod.Text)
-            If i1 > i + 1 Then
+            If i1 > i Then
                 c = Trim(Mid(a, i + 1, i1 - i - 1))
                 a = Mid(a, i1 + 1)
             Else
