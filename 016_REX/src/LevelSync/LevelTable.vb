@@ -420,7 +420,7 @@ Partial Module LevelTable
 
         ' Creation runs only after the move passes. EnsureLevel still skips any storey that
         ' already has a level within FindLevelIndex tolerance.
-        For j = 0 To pendingCount
+        For j = 0 To pendingCount - 1
             i = pendingStoreys(j)
             If i = 0 Then
                 EnsureLevel("---", GetStoreyBase(1), document)
