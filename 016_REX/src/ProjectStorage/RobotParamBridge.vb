@@ -118,7 +118,7 @@ Partial Friend Class RobotParamBridge
         Try
             ' Both a missing key and an exception give "", so callers cannot tell missing from
             ' empty.
-            If Not ParamSchema.GetParam(0, myKeyWord, myParamStr) Then
+            If Not ParamSchema.GetParam(myObjectId, myKeyWord, myParamStr) Then
                 myParamStr = "???"
                 myParamStr = ""
             End If
