@@ -74,7 +74,7 @@ Public Class Application
     Public Function Modal(ByRef AppContext As REXContext) As Boolean Implements IREXApplication2.Modal
         m_IsAppContext = True
         m_AppContext = AppContext
-        Show()
+        Return Show()
     End Function
 
     ''' <summary>
@@ -96,7 +96,7 @@ Public Class Application
 
         m_IsAppContext = True
         m_AppContext = NewAppContext
-        Show()
+        Return Show()
     End Function
 
     Public Function [Event](ByRef EventStruct As REXEvent) As Object Implements IREXApplication.Event
