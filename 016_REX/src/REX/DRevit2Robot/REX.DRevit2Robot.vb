@@ -593,7 +593,7 @@ Partial Public Class clRevitParameters
     '
     Public Function ExtDefinitionBindingExist(ByVal ExtDefinition As ExternalDefinition) As Boolean
         ExtDefinitionBindingExist = False
-        If ParameterBindings.Contains(ExtDefinition) Then Exit Function
+        If ParameterBindings.Contains(ExtDefinition) Then ExtDefinitionBindingExist = True
     End Function
 
     '
@@ -817,9 +817,9 @@ Partial Public Class clRevitParameters
     ' Dump Revit elements
     '
     Sub DumpRevitElements(ByVal FilePath As String)
+        Dim i As Integer = 0
         Try
             Dim s As String
-            Dim i As Integer
             Dim Element As Element
 
             i = FreeFile()
@@ -849,6 +849,8 @@ Partial Public Class clRevitParameters
             End If
             FileClose(i)
         Catch ex As Exception
+            If i <> 0 Then FileClose(i)
+            RevitRobotExchange.ExchangeBridge.Logger.Trace("Dump of Revit elements stopped: " & ex.Message)
         End Try
     End Sub
 
