@@ -35,7 +35,7 @@ Namespace REX.DRevit2Robot.REX.Common.Engine.Proxy
 			Return Invoke(PropertyName, Reflection.BindingFlags.GetProperty)
 		End Function
 		Public Sub InvokePut(ByVal PropertyName As String, ByVal Value As Object)
-			Dim args(1) As Object
+			Dim args(0) As Object
 			args(0) = Value
 			Invoke(PropertyName, Reflection.BindingFlags.SetProperty, args)
 		End Sub
