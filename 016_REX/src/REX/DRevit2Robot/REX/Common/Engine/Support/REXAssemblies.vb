@@ -24,8 +24,8 @@ Namespace REX.DRevit2Robot.REX.Common.Engine.Support
                     ' Only the simple names are compared, meaning the text before the first comma.
                     ' Option Compare Text makes the match case-insensitive, and version and key
                     ' are ignored. Only assemblies this one references are resolved.
-                    If asm.FullName.Substring(0, asm.FullName.IndexOf(",")) = args.Name.Substring(0, args.Name.IndexOf(",")) Then
-                        Dim AsmNm = args.Name.Substring(0, args.Name.IndexOf(",")) + ".dll"
+                    If asm.FullName.Split(","c)(0) = args.Name.Split(","c)(0) Then
+                        Dim AsmNm = args.Name.Split(","c)(0) + ".dll"
                         ' The search order is the Shared module folder, then Assemblies, then
                         ' AssemblyCache. The AssemblyCache path is used only if the file exists
                         ' there.
