@@ -229,14 +229,17 @@ Public Class REXLogger
     ''' <remarks></remarks>
     Private Sub InternalLog(ByVal l As Level, ByVal message As String, ByVal cat As LogCategory)
 
-        ' Any exception, including one raised while preparing the event log, ends here without a
-        ' trace. Logging never throws to the caller, and such a failure also skips the file line
-        ' for that message.
+        ' Any exception ends here without a trace. Logging never throws to the caller, and a
+        ' failure while preparing the event log does not skip the file line for that message.
         Try
             ' 4 is lvNOTICE. The event log ignores LogLevel: every message from lvOFF to lvNOTICE
             ' is written there before the verbosity check, and lvLOG and lvDEBUG never are.
             If l <= 4 Then ' Notice and higher
-                logToEventLog(l, message, cat)
+                Try
+                    logToEventLog(l, message, cat)
+                Catch
+                    'just forget about it
+                End Try
             End If
             ' LogLevel only gates the file output below.
             If l > LogLevel Then
@@ -268,8 +271,11 @@ Public Class REXLogger
             Else
                 sw = System.IO.File.AppendText(_filename)
             End If
-            sw.WriteLine(fmt)
-            sw.Close()
+            Try
+                sw.WriteLine(fmt)
+            Finally
+                sw.Close()
+            End Try
         Catch
             'just forget about it
         End Try
@@ -286,7 +292,7 @@ Public Class REXLogger
         Dim EventType As EventLogEntryType
         Dim EventLogCategory As LogCategory
 
-        Dim log As New EventLog
+        Using log As New EventLog
 
         'If the EventViewerSubKey is not yet set - set it now to empty string so that base part of event log subkey is used
         If EventViewerSubkey = "" Then SetEventLogStuff("")
@@ -301,10 +307,11 @@ Public Class REXLogger
 
             'set overflow policy of log now, with overwrite of old records
             System.Diagnostics.EventLog.CreateEventSource(log_creation)
+            log.Log = EventLogSource
             log.ModifyOverflowPolicy(OverflowAction.OverwriteOlder, 1)
         End If
 
-        log.Source = LOG_REX
+        log.Source = EventViewerSubkey
 
         'Set even viewer (registry) key, where to store info about us. 
         'All messages from our logger are then stored in this key under Applications and services logs in event viewer
@@ -329,13 +336,14 @@ Public Class REXLogger
 
         Try
             Dim category As Short = CShort(EventLogCategory)
-            ' The source is always "AREX", so entries are told apart only by this prefix, e.g.
+            ' The source is the subkey, and the message repeats it as a prefix, e.g.
             ' "AREX.SRC - Failed to load data file". The event ID is always 0.
             Dim formatedMessage As String = EventViewerSubkey & " - " & message
             log.WriteEntry(formatedMessage, EventType, 0, category)
         Catch
             'just forget about it
         End Try
+        End Using
     End Sub
 #End Region
 
