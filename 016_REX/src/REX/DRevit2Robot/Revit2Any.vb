@@ -114,7 +114,7 @@ Public Module Revit2Any
 
             R2A_Geom.InitPoint(Pom_yu, (nlx(0) - v_normala(0)), (nlx(1) - v_normala(1)), (nlx(2) - v_normala(2)))
 
-            ' Compares unit h2 with the unnormalized cross product of the two radius vectors. A
+            ' Compares unit h2 with the unit cross product of the two radius vectors. A
             ' difference longer than 1 reverses the result.
             If R2A_Geom.VectorLength(Pom_yu) > 1 Then
                 va_pocet(0) = -va_pocet(0)
