@@ -37,8 +37,11 @@ Partial Public Module SectionsCommon
         End Operator
         Public Overrides Function GetHashCode() As Integer
             ' Both fields must be set. A default instance has Nothing names and throws
-            ' NullReferenceException here, for example when used as a dictionary key.
-            Return _familyName.GetHashCode Xor _familySymbolName.GetHashCode
+            ' an exception here, for example when used as a dictionary key. The hash uses the
+            ' same text comparison rules as the = operator.
+            Dim opts As System.Globalization.CompareOptions = System.Globalization.CompareOptions.IgnoreCase Or System.Globalization.CompareOptions.IgnoreKanaType Or System.Globalization.CompareOptions.IgnoreWidth
+            Dim ci As System.Globalization.CompareInfo = System.Globalization.CultureInfo.CurrentCulture.CompareInfo
+            Return ci.GetSortKey(_familyName, opts).GetHashCode Xor ci.GetSortKey(_familySymbolName, opts).GetHashCode
         End Function
         Public Overrides Function Equals(ByVal obj As Object) As Boolean
             ' obj must be a SecRSFullDesc; any other type throws InvalidCastException.
