@@ -63,7 +63,7 @@ Public Class UpdateOptions
         CheckBoxReinforcement.Checked = ExchangeBridge.CommonOptions.Reinforcement
         CheckBoxTheoreticalReinforcement.Checked = ExchangeBridge.UpdateOptions.TheoreticalReinforcement
         CheckBoxConnections.Checked = ExchangeBridge.CommonOptions.Connections
-        CheckBoxReactions.Enabled = ResultsEnabled
+        NastavitCheckBoxReactions()
         CheckBoxTheoreticalReinforcement.Enabled = ResultsEnabled
     End Sub
 
