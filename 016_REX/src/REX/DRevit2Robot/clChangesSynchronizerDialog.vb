@@ -299,7 +299,7 @@ Public Class clChangesSynchronizerDialog
 
                 'CMPRangeChangeValue [mm]
                 'CMPRangeChange [asc(P=1, M=2, S=3)]
-                CSMenuHandlers.DataGridView.Rows(indexRow).Cells("ColumnCMPRangeValue").Value = Val(Trim(Format(oCMPEI.CMPRangeValue * 1000, "0.0")))
+                CSMenuHandlers.DataGridView.Rows(indexRow).Cells("ColumnCMPRangeValue").Value = Math.Round(oCMPEI.CMPRangeValue * 1000, 1, MidpointRounding.AwayFromZero)
 
 
                 Dim combo As DataGridViewComboBoxCell = CSMenuHandlers.DataGridView.Rows(indexRow).Cells("ColumnCMPAction")
