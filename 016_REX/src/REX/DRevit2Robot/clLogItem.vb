@@ -34,7 +34,7 @@ Public Class clLogItem
             FormattedMessage += FormatLogItemHead("Warning", ":")
         Else
             If Id Then
-                FormatLogItemHead("(#", "):")
+                FormattedMessage += FormatLogItemHead("(#", "):")
             End If
         End If
 
