@@ -90,7 +90,15 @@ Public Class clOptions
         Dim archive As String
         RevitRobotExchange.ExchangeBridge.Journal.RetrieveJournalItem(PrefixName, archive)
         ' Appends to the existing entry, e.g. "UOptReinforcement|1|UOptConnections|0"; a name
-        ' stored again is not replaced, and reading finds its first copy.
+        ' stored again replaces its earlier copy.
+        Dim parts() As String = Split(archive, "|")
+        archive = ""
+        For i As Integer = 0 To UBound(parts) - 1 Step 2
+            If parts(i) <> ParamName Then
+                If archive <> "" Then archive += "|"
+                archive += parts(i) + "|" + parts(i + 1)
+            End If
+        Next
         If archive <> "" Then archive += "|"
         archive += ParamName
         archive += "|"
