@@ -31,7 +31,7 @@ Namespace REX.DRevit2Robot
                 If Not mrCommandData.Data Is Nothing Then
                     ' Str puts a space before non-negative numbers. Trim removes it, so 5 is
                     ' stored as "5".
-                    mrCommandData.Data.Insert(sId, Trim(Str(Value)))
+                    StoreJournalItem(sId, Trim(Str(Value)))
                 End If
             End If
         End Sub
@@ -39,9 +39,9 @@ Namespace REX.DRevit2Robot
             If Not mrCommandData Is Nothing Then
                 If Not mrCommandData.Data Is Nothing Then
                     If Value Then
-                        mrCommandData.Data.Insert(sId, "1")
+                        StoreJournalItem(sId, "1")
                     Else
-                        mrCommandData.Data.Insert(sId, "0")
+                        StoreJournalItem(sId, "0")
                     End If
                 End If
             End If
