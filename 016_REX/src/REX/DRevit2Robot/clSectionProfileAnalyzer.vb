@@ -90,9 +90,6 @@ Partial Public Class clSectionProfileAnalyzer
 						mbShapeInvT = True
 					End If
 					mdbDimB = RsElement.sectionBase.Dimens.tw
-					If RsElement.sectionBase.type = REXSectionType.T_invert Then
-						mdbDimB += RsElement.sectionBase.Dimens.tw
-					End If
 					mdbDimH = RsElement.sectionBase.Dimens.h
 					mdbDimBf = RsElement.sectionBase.Dimens.bf
 					If mdbDimBf < RsElement.sectionBase.Dimens.bf2 Then mdbDimBf = RsElement.sectionBase.Dimens.bf2
