@@ -144,6 +144,7 @@ Public Class clTransform
       Dim retval As Double
       ' 1 ft² gives 0.3048 * 0.3048 = 0.09290304 m².
       retval = surfaceRST * (m_mPerFoot * m_mPerFoot)
+      surfaceRSA = retval
       Return retval
    End Function
 End Class
