@@ -101,6 +101,7 @@ Partial Module ReinforcementBridge
             ExportToTemplates(ElementKind.Foot, _footIds, _footNumbers, _footCount)
             ExportToTemplates(ElementKind.Column, _columnIds, _columnNumbers, _columnCount)
             ExportToTemplates(ElementKind.Beam, _beamIds, _beamNumbers, _beamCount)
+            ExportToTemplates(ElementKind.Slab, _slabIds, _slabNumbers, _slabCount)
 
         End If
     End Sub
@@ -398,6 +399,7 @@ Partial Module ReinforcementBridge
             '
 
             templateIndex = FindTemplate(elementNumbers, _templateNumbers, _templateCounts)
+            Dim isLoaded As Boolean = templateIndex > 0
             ' With no match, a template is created and named from the kind's base name and the
             ' number, so number 17 gives the base name followed by " 17".
             If templateIndex <= 0 Then
@@ -426,6 +428,9 @@ Partial Module ReinforcementBridge
 
                 ProgressState.ProgressContext.SaveProgressState()
                 Dim template As Object = _templates.Item(templateIndex)
+                If isLoaded Then
+                    template = _templates.Item(templateIndex).Data
+                End If
 
                 GetDesigner(kind).ExtensionCreator.iRnfDesign.ExportFromRST2RSA(revitElement.Id.IntegerValue, template, False)
 
