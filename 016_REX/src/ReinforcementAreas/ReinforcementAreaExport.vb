@@ -182,6 +182,11 @@ Namespace ReinforcementAreas
             Dim bToBeAdded As Boolean
             Dim bRetVal As Boolean = False
             Dim nodeColFe As New List(Of Integer)
+            If Not SlabReinfAreas Is Nothing Then
+                SlabReinfAreas.Structure.ClearFiniteElems()
+                SlabReinfAreas.Structure.ClearMeshResults()
+                SlabReinfAreas.Structure.ClearNodes()
+            End If
             ' Elements and nodes are 1-based. The first node of the first element is sent with the
             ' clear flag, which empties the slab structure so each panel starts fresh. Later nodes
             ' are added only when not yet stored, so nodes shared by neighbouring elements are
