@@ -29,8 +29,8 @@ Module ResourceProvider
 
         'Culture manager return func ( by Language ID )
         Public Function GetCultureManagerById(ByVal poLangID As Long) As Autodesk.Common.AResourcesControl.CultureManager
-            ' By id and by name share _clRobot but track separate last values. After a by-name
-            ' load, a by-id call with an unchanged id returns the manager loaded by name.
+            ' By id and by name share _clRobot but track separate last values. A by-name load
+            ' clears the last id, so the next by-id call loads again.
             If (poLangID <> _actLanguageID) Then
                 _actLanguageID = poLangID
                 Return LoadCultureManager(poLangID)
@@ -77,6 +77,7 @@ Module ResourceProvider
         Public Function LoadCultureManagerByName(ByVal poLangName As String) As Autodesk.Common.AResourcesControl.CultureManager
             ' On a failed load this falls back to "en-US" on the same instance. The manager is
             ' returned even if that reload also fails.
+            _actLanguageID = -1
             _clRobot = New Autodesk.Common.AResourcesControl.CultureManager(System.Reflection.Assembly.GetExecutingAssembly, poLangName)
             If (_clRobot.Loaded() = False) Then
                 _clRobot.CultureInfoName = "en-US"
@@ -118,6 +119,8 @@ Module ResourceProvider
 
     Public Class ResourceManagers
         Private _clRes As Autodesk.Common.AResourcesControl.Manager
+        Private _resLangID As Long = -1
+        Private _resDomain As String = ""
 
 
         Public Function GetResourceManager() As Autodesk.Common.AResourcesControl.Manager
@@ -130,10 +133,11 @@ Module ResourceProvider
         End Function
 
         Public Function LoadResourceManager(ByVal poResZnameDomain As String, ByVal poLangID As Long) As Object
-            ' The manager is built once and later calls return it whatever domain or language is
-            ' passed. For example, GetResourceManagerByLanguage(5) after GetResourceManager still
-            ' returns the language 1 manager.
-            If (_clRes Is Nothing) Then
+            ' The manager is built again whenever the domain or language differs from the last
+            ' call; otherwise the cached manager is returned.
+            If (_clRes Is Nothing OrElse poLangID <> _resLangID OrElse poResZnameDomain <> _resDomain) Then
+                _resLangID = poLangID
+                _resDomain = poResZnameDomain
                 _clRes = New Autodesk.Common.AResourcesControl.Manager(System.Reflection.Assembly.GetExecutingAssembly, poLangID, poResZnameDomain)
                 If (_clRes.Loaded = False) Then
                     _clRes.Language = 1
