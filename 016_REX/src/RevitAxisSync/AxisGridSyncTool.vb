@@ -585,6 +585,7 @@ Partial Module AxisGridSyncTool
         Dim levelIndex As Integer
         Dim levelElevation As Double, levelName As String
         For levelIndex = lowerIndex To upperIndex
+            If levelIndex < 0 Then Continue For
             levelElevation = LevelTable.GetElevation(levelIndex)
             levelName = LevelTable.GetLevelName(levelIndex)
             ' Levels at the same elevation keep the first name.
