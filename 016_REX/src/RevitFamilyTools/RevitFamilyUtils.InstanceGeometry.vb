@@ -66,7 +66,7 @@ Partial Module RevitFamilyUtils
                 bIsBeam = True
                 ' A beam's end offset is measured from the start level, not the level nearest the
                 ' end, so both ends share one reference.
-                endLevelOffset = revStartOrientation(2) - revStartLevel.Elevation
+                If Not revStartLevel Is Nothing Then endLevelOffset = revStartOrientation(2) - revStartLevel.Elevation
         End Select
         '
         Dim bAlreadyHandledAsVertical As Boolean = False
