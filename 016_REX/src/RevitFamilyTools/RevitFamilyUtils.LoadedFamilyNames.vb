@@ -10,7 +10,7 @@ Partial Module RevitFamilyUtils
 
     ''' <summary>
     ''' PropName is normalized before comparing. AddLoadedFamilyName stores PropName unchanged, so
-    ''' an entry matches only if it was added already normalized.
+    ''' each stored entry is normalized the same way when compared.
     ''' </summary>
     Public Sub RemoveLoadedFamilyName(ByVal PropName As String, Optional ByVal PropNumberId As Long = 0)
         Dim irunJ As Integer
@@ -21,7 +21,7 @@ Partial Module RevitFamilyUtils
             PropFullName = Trim(Str(PropNumberId)) + " " + PropFullName
         End If
         For irunJ = 0 To LoadedFamilyNameCount - 1
-            If LoadedFamilyNames(irunJ) = PropFullName Then
+            If UCase(cStringUtl.NoSpaces(LoadedFamilyNames(irunJ))) = cStringUtl.NoSpaces(PropFullName) Then
                 LoadedFamilyNames(irunJ) = ""
             End If
         Next irunJ
