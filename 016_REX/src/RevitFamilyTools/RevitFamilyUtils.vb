@@ -426,6 +426,7 @@ Partial Module RevitFamilyUtils
                 Dim libFamilySymbol2 As Autodesk.Revit.DB.FamilySymbol
                 Dim iter2 As System.Collections.Generic.IEnumerator(Of Autodesk.Revit.DB.Element)
 
+                FamCollectorright2.WhereElementIsElementType()
                 iter2 = FamCollectorright2.GetEnumerator
                 iter2.Reset()
                 Do While iter2.MoveNext
