@@ -384,6 +384,9 @@ Namespace RevitRobotExchange
                         ' If the Robot views cannot be opened, the method returns here and none of
                         ' the later steps run.
                         If Not OpenRobotViews(robotView, oldInteractiveMode, robotDisplay, displayLocalAxes, displayGlobalAxes) Then
+                            If memberCount > 0 Or panelCount > 0 Then
+                                GroupsScope.Restore()
+                            End If
                             Exit Sub
                         End If
 
