@@ -334,6 +334,11 @@ Partial Friend Module ExchangeBridge
 
             End While
 
+            PointsArray.SetSize(numofseg)
+            For i = 0 To numofseg - 1
+                PointsArray.Set(i + 1, polyseg(i).P1.X, polyseg(i).P1.Y, polyseg(i).P1.Z)
+            Next i
+
             Dim support_cond As Boolean = IsFixedSupport(boundary)
 
             Dim strupReva As RobotOM.RobotObjObject = Nothing
@@ -354,8 +359,7 @@ Partial Friend Module ExchangeBridge
                     Dim JestVec As Object
                     For ii = 1 To revaEls.Count
                         Strudov_Edge = CType(revaEls.Get(ii), RobotOM.RobotObjEdge)
-                        ' PointsArray is not filled in this method, so matching uses whatever
-                        ' points the last fill left there.
+                        ' PointsArray holds the segment start points filled above.
                         JestVec = CountEdgeEndpointMatches(Strudov_Edge, PointsArray)
                         ' There are no gap flags here, so every edge whose two ends both match
                         ' gets labelled.
