@@ -179,6 +179,12 @@ Partial Module ExchangeBridge
                 objectCnt += 1
                 ReDim Preserve tabObj(objectCnt)
                 tabObj(objectCnt - 1) = elementNumber
+                minX = outerMinX
+                minY = outerMinY
+                minZ = outerMinZ
+                maxX = outerMaxX
+                maxY = outerMaxY
+                maxZ = outerMaxZ
             End If
             FinalizeRobotObject(elementNumber, element, objectNumber, minX, minY, minZ, maxX, maxY, maxZ)
         End If
