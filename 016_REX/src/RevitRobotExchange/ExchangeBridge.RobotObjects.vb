@@ -179,6 +179,9 @@ Partial Module ExchangeBridge
             ' Tessellated curves add their inner points as straight segments. endX, endY and endZ
             ' finish on the last tessellated point, which then takes part in the closing test.
             If points IsNot Nothing AndAlso points.Count > 2 Then
+                If swapped Then
+                    points.Reverse()
+                End If
                 REX.DRevit2Robot.clTransform.Instance.PointRST2RSA(points(1), endX, endY, endZ)
                 i = 1
                 While i < points.Count - 1
