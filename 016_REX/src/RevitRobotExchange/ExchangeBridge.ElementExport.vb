@@ -477,7 +477,7 @@ Partial Module ExchangeBridge
                 linkParam = RevitParameters.GetParameterByEnum(famInst, CType(-1001551, BuiltInParameter))
                 If linkParam IsNot Nothing AndAlso linkParam.AsInteger() <> 0 Then
                     columnLink = New clRigidLinkColumn()
-                    linkPoint = clTransform.Instance.PointRSA2RST(endX, endY, endZ)
+                    linkPoint = clTransform.Instance.PointRSA2RST(If(isReversed, startX, endX), If(isReversed, startY, endY), If(isReversed, startZ, endZ))
                     columnLink.SetElem(famInst, topNode, CDbl(linkPoint.X), CDbl(linkPoint.Y), CDbl(linkPoint.Z))
                     RigidLinkLabeler.ColumnLinks.Add(columnLink)
                 End If
