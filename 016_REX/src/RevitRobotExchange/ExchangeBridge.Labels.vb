@@ -379,7 +379,7 @@ Partial Module ExchangeBridge
                                 point(1) = pointsY(m)
                                 point(2) = pointsZ(m)
 
-                                Dim otherCondition As clBoundaryCondition = BoundaryConditionSync.BoundaryConditionRegistry.FindNearestCondition(point, nodeSizes(i))
+                                Dim otherCondition As clBoundaryCondition = BoundaryConditionSync.BoundaryConditionRegistry.FindNearestCondition(point, nodeSizes(m))
                                 If IsNothing(otherCondition) Then
 
                                     nodeList = nodeList + " " + Format(nodeNumbers(m))
