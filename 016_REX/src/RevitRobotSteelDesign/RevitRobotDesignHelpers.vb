@@ -158,6 +158,7 @@ Namespace RevitRobotSteelDesign
             ElseIf familyName = ColumnName Then
                 elementType = Autodesk.Revit.DB.Structure.StructuralType.Column
                 usage = Autodesk.Revit.DB.Structure.StructuralInstanceUsage.Column
+                memberKind = 3
             ElseIf familyName = ColumnGravityName Then
                 elementType = Autodesk.Revit.DB.Structure.StructuralType.Column
                 usage = Autodesk.Revit.DB.Structure.StructuralInstanceUsage.Column
@@ -168,7 +169,7 @@ Namespace RevitRobotSteelDesign
                 usage = Autodesk.Revit.DB.Structure.StructuralInstanceUsage.Girder
 
             ElseIf InStr(familyName, HorizontalBracingName, CompareMethod.Text) = 1 Then
-                elementType = Autodesk.Revit.DB.Structure.StructuralType.Brace
+                elementType = Autodesk.Revit.DB.Structure.StructuralType.Beam
                 usage = Autodesk.Revit.DB.Structure.StructuralInstanceUsage.HorizontalBracing
             ElseIf InStr(familyName, JoistName, CompareMethod.Text) = 1 Then
                 elementType = Autodesk.Revit.DB.Structure.StructuralType.Beam
