@@ -108,7 +108,7 @@ RepeatForm:
         End If
 
         'Run autoroutine
-        If t = System.Windows.Forms.DialogResult.Cancel Then Exit Sub
+        If t = System.Windows.Forms.DialogResult.Cancel OrElse AA Is Nothing Then Exit Sub
         ' RadioButton1 is tested first and wins; with neither button checked the choice is Ignore.
         If AA.RadioButton1.Checked Then
             SelectUpdateAll()
