@@ -370,6 +370,11 @@ Namespace RobotLoadExport
                     Next
                 End If
 
+                Dim lastIndex As Integer = If(reversed, 0, points.Count - 1)
+                lastX = points(lastIndex).X
+                lastY = points(lastIndex).Y
+                lastZ = points(lastIndex).Z
+
                 ' This is always the curve's last tessellated point in its own order, whether or
                 ' not it was walked backwards.
                 endPoint = clTransform.Instance.PointRST2RSA(points(points.Count - 1))
