@@ -1082,6 +1082,9 @@ Namespace RobotRexBridge
        BarSectionData.ShapeType = CType(-3, RobotOM.IRobotBarSectionShapeType)
        BarSectionData.Concrete.SetValue(CType(0, RobotOM.IRobotBarSectionConcreteDataValue), REXSection.Parameters.Dimensions.h)
        BarSectionData.Concrete.SetValue(CType(1, RobotOM.IRobotBarSectionConcreteDataValue), REXSection.Parameters.Dimensions.b)
+       If bTapered Then
+        BarSectionData.Concrete.SetTapered(REXSection.Parameters.DimensionsEnd.h)
+       End If
       End If
       ExportSectionParameters = True
      ElseIf REXSection.Material = CType(2, EMaterial) Then
@@ -1253,12 +1256,12 @@ Namespace RobotRexBridge
       Else
        BarSectionData.ShapeType = CType(-2, RobotOM.IRobotBarSectionShapeType)
        BarSectionData.Concrete.SetValue(CType(0, RobotOM.IRobotBarSectionConcreteDataValue), REXSection.Parameters.Dimensions.h)
-       BarSectionData.Concrete.SetValue(CType(1, RobotOM.IRobotBarSectionConcreteDataValue), REXSection.Parameters.Dimensions.b)
-       ' Value 100 = h - h1 and value 101 = b - l1 - l2. Example: h = 700 and h1 = 550 give 150; b
+       BarSectionData.Concrete.SetValue(CType(101, RobotOM.IRobotBarSectionConcreteDataValue), REXSection.Parameters.Dimensions.b)
+       ' Value 100 = h - h1 and value 1 = b - l1 - l2. Example: h = 700 and h1 = 550 give 150; b
        ' = 800 with l1 = l2 = 300 gives 200.
        BarSectionData.Concrete.SetValue(CType(100, RobotOM.IRobotBarSectionConcreteDataValue), _
           REXSection.Parameters.Dimensions.h - REXSection.Parameters.Dimensions.h1)
-       BarSectionData.Concrete.SetValue(CType(101, RobotOM.IRobotBarSectionConcreteDataValue), _
+       BarSectionData.Concrete.SetValue(CType(1, RobotOM.IRobotBarSectionConcreteDataValue), _
           REXSection.Parameters.Dimensions.b - REXSection.Parameters.Dimensions.l1 - REXSection.Parameters.Dimensions.l2)
       End If
       ExportSectionParameters = True
