@@ -221,6 +221,7 @@ Namespace RobotSectionMapping
                         If REX.DRevit2Robot.SectionsCommon.mSecRS2RM.ContainsKey(l_Desc) Then
                             l_LabelName = REX.DRevit2Robot.SectionsCommon.mSecRS2RM.Item(l_Desc).LabelName
                             l_LabelTyp = REX.DRevit2Robot.SectionsCommon.mSecRS2RM.Item(l_Desc).LabelType
+                            l_IsCable = (l_LabelTyp = RobotOM.IRobotLabelType.I_LT_BAR_CABLE)
                             l_Label_Acquired = True
                         End If
 
