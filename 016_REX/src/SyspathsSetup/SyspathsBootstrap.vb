@@ -61,9 +61,12 @@ Partial Module SyspathsBootstrap
         Exit Sub
 
 errEnd:
-        ' Any error clears SysnService, so the next call retries from the start; RepProxy keeps
-        ' whatever was already assigned.
+        ' Any error clears SysnService, so the next call retries from the start; RepProxy is
+        ' cleared too and the error is passed on to the caller.
+        Dim setupError As Exception = Err.GetException()
         SysnService = Nothing
+        RepProxy = Nothing
+        Throw setupError
     End Sub
 
     Function GetProfessionalProductName(ByVal pr_offset As SYSNProductEnum, ByVal MultiVersCNFGR1 As String, ByVal vers As String) As String
