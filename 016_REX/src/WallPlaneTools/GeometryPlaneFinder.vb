@@ -138,6 +138,7 @@ Namespace WallPlaneTools
                 ' contain the location line and the vertical direction.
                 geom.InitPoint(upperPoint, pt1(0), pt1(1), pt1(2) + 1.0)
                 cutPlane = geom.def_plan_3points(pt1, pt2, upperPoint)
+                found = False
                 searchMode = ModeWallFace
                 ProcessGeometry(geometry)
                 searchMode = ModeNone
