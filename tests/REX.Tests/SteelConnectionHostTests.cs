@@ -459,6 +459,30 @@ namespace REX.Tests
             Assert.False(parameter.CheckValue());
         }
 
+        // 011's connection parameters on a numeric box, one parameter of each of two connections: while their
+        // shared text is empty the box shows 0, and it follows them after that (both 5, the box 5).
+        [Fact]
+        public void NumericBoxOfSeveralParametersFollowsThemAfterAnEmptySharedText()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
+            GardeTro.Init(h.DotAutoCAD, h.DotRcad);
+            System.Windows.Forms.NumericUpDown box = new System.Windows.Forms.NumericUpDown();
+            RbcsParameterHandler handler = new RbcsParameterHandler(Autodesk.SOLRADEX.Root.eRBCT_UNITS_TYPE.eRBCT_DEFAULT_UNITS, 0);
+            handler.setControl(box);
+            RbcsParameter first = new RbcsParameter(0, RbcsParameterType.List);
+            RbcsParameter second = new RbcsParameter(0, RbcsParameterType.List);
+            handler.setParameter(first);
+            handler.setParameter(second);
+
+            first.TextValue = "";
+            second.TextValue = "";
+            Assert.Equal(0m, box.Value);
+            first.TextValue = "5";
+            second.TextValue = "5";
+
+            Assert.Equal(5m, box.Value);
+        }
+
         // (g2) 011, templates, with a parameter whose index has five digits (templates.model, its bolt count
         // as parameter 10001): its column name is longer than four characters, and the template chosen
         // again brings back its value and the ones after it.
