@@ -49,7 +49,7 @@ Partial Module ReinforcementBridge
                     End If
                 End If
                 If total = 0 Then Continue For
-                _templates.Add(component.Data)
+                _templates.Add(component)
                 _templateLevels.Add(levelName)
                 _templateCounts.Add(total)
                 _templateNumbers.Add(numberList)
