@@ -144,6 +144,7 @@ namespace RobotOM
 
         public void SetPoint(int index, double x, double y, double z) { points[index] = new[] { x, y, z }; }
         public void SetContourPoint(int index, double x, double y, double z) { contour[index] = new[] { x, y, z }; }
+        public void GetContourPoint(int index, out double x, out double y, out double z) { x = contour[index][0]; y = contour[index][1]; z = contour[index][2]; }
         public void SetVector(double x, double y, double z) { vector = new[] { x, y, z }; }
         public void SetGeoLimits(IRobotGeoLayer layer) { limits = layer; }
     }

@@ -171,6 +171,7 @@ namespace RobotOM
         I_LRT_LINEAR_3D = 3,
         I_LRT_POINT_AUXILIARY = 4,
         I_LRT_NODE_FORCE = 5,
+        I_LRT_IN_CONTOUR = 6,
     }
 
     public enum IRobotMaterialType
@@ -1527,6 +1528,7 @@ namespace RobotOM
     {
         void SetPoint(int index, double x, double y, double z);
         void SetContourPoint(int index, double x, double y, double z);
+        void GetContourPoint(int index, out double x, out double y, out double z);
         void SetVector(double x, double y, double z);
         void SetGeoLimits(IRobotGeoLayer layer);
     }
