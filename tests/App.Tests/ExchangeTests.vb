@@ -56,6 +56,38 @@ Public Class ExchangeTests
         Assert.Equal(-108, CInt(column.ShapeType))
     End Sub
 
+    ''' <summary>
+    ''' An area load on the floor, its second edge drawn backwards (from the third corner to the second, where
+    ''' the first edge ends): the load's contour goes round the area, through each corner once.
+    ''' </summary>
+    <Fact>
+    Public Sub SendWritesAnAreaLoadsContourRoundItsCorners()
+        Dim ui As Autodesk.Revit.UI.UIApplication = ExchangeUser.LoadBuilding()
+        Dim doc As Autodesk.Revit.DB.Document = ui.ActiveUIDocument.Document
+        Dim loadCase As Autodesk.Revit.DB.Structure.LoadCase = doc.AddElement(New Autodesk.Revit.DB.Structure.LoadCase With {.Name = "LL1", .Number = 1})
+        Dim corners As Autodesk.Revit.DB.XYZ() = {New Autodesk.Revit.DB.XYZ(2, 2, 11.48), New Autodesk.Revit.DB.XYZ(12, 2, 11.48), New Autodesk.Revit.DB.XYZ(12, 8, 11.48), New Autodesk.Revit.DB.XYZ(2, 8, 11.48)}
+        Dim load As New Autodesk.Revit.DB.Structure.AreaLoad With {.LoadCase = loadCase}
+        load.AddLoop({New Autodesk.Revit.DB.Line(corners(0), corners(1), True), New Autodesk.Revit.DB.Line(corners(2), corners(1), True), New Autodesk.Revit.DB.Line(corners(2), corners(3), True), New Autodesk.Revit.DB.Line(corners(3), corners(0), True)})
+        load.AddRefPoint(corners(0), New Autodesk.Revit.DB.XYZ(0, 0, -1000))
+        doc.AddElement(load)
+        Dim cases As RobotCaseServer = SendLive(ui, New List(Of String)).Project.Structure.Cases
+        Dim record As RobotLoadRecordInContour = Nothing
+        For number As Integer = 1 To cases.FreeNumber - 1
+            Dim simple As RobotSimpleCase = TryCast(cases.Get(number), RobotSimpleCase)
+            For i As Integer = 1 To If(simple Is Nothing, 0, simple.Records.Count)
+                If TypeOf simple.Records.Get(i) Is RobotLoadRecordInContour Then record = CType(simple.Records.Get(i), RobotLoadRecordInContour)
+            Next
+        Next
+        Assert.NotNull(record)
+        Dim walked As New List(Of String)
+        For i As Integer = 1 To 4
+            Dim x, y, z As Double
+            record.GetContourPoint(i, x, y, z)
+            walked.Add(Math.Round(x / 0.3048, 2) & "," & Math.Round(y / 0.3048, 2))
+        Next
+        Assert.Equal({"12,2", "12,8", "2,8", "2,2"}, walked)
+    End Sub
+
     <Fact>
     Public Sub SendToFileWritesTheAnalysisModelFile()
         IO.Directory.CreateDirectory(Folder)
