@@ -88,6 +88,33 @@ Public Class ExchangeTests
         Assert.Equal({"12,2", "12,8", "2,8", "2,2"}, walked)
     End Sub
 
+    ''' <summary>
+    ''' The floor with its second edge a half ellipse drawn backwards (from the third corner to the second,
+    ''' where the first edge ends): the panel's outline runs up the curve from the second corner to the third.
+    ''' </summary>
+    <Fact>
+    Public Sub SendMakesAPanelOfACurvedEdgeDrawnBackwards()
+        Dim ui As Autodesk.Revit.UI.UIApplication = ExchangeUser.LoadBuilding()
+        Dim floor As Autodesk.Revit.DB.Floor = ui.ActiveUIDocument.Document.AllElements.OfType(Of Autodesk.Revit.DB.Floor)().First()
+        Dim outline As New Autodesk.Revit.DB.CurveArray
+        outline.Append(New Autodesk.Revit.DB.Line(New Autodesk.Revit.DB.XYZ(0, 0, 0), New Autodesk.Revit.DB.XYZ(19.68, 0, 0), True))
+        outline.Append(New Autodesk.Revit.DB.Ellipse(New Autodesk.Revit.DB.XYZ(19.68, 4.92, 0), 3, 4.92, New Autodesk.Revit.DB.XYZ(1, 0, 0), New Autodesk.Revit.DB.XYZ(0, 1, 0), Math.PI / 2, -Math.PI / 2))
+        outline.Append(New Autodesk.Revit.DB.Line(New Autodesk.Revit.DB.XYZ(19.68, 9.84, 0), New Autodesk.Revit.DB.XYZ(0, 9.84, 0), True))
+        outline.Append(New Autodesk.Revit.DB.Line(New Autodesk.Revit.DB.XYZ(0, 9.84, 0), New Autodesk.Revit.DB.XYZ(0, 0, 0), True))
+        floor.Profile = outline
+        Dim panels As IRobotCollection = SendLive(ui, New List(Of String)).Project.Structure.Objects.GetAll()
+        Dim segments As RobotGeoSegmentCollection = Enumerable.Range(1, panels.Count).Select(Function(i) CType(CType(panels.Get(i), RobotObjObject).Main.Geometry, RobotGeoContour).Segments).First(Function(s) s.Count > 4)
+        Dim corners As List(Of RobotGeoPoint3D) = Enumerable.Range(1, segments.Count).Select(Function(i) CType(segments.Get(i), RobotGeoSegment).P1).ToList()
+        ' the first and second corner, the curve's inner points going up, the third and fourth corner
+        Assert.Equal(19.68 * 0.3048, corners(1).X, 3)
+        Assert.Equal(0, corners(1).Y, 3)
+        For i As Integer = 2 To corners.Count - 2
+            Assert.True(corners(i).Y > corners(i - 1).Y, "point " & i & " at y " & corners(i).Y & " after " & corners(i - 1).Y)
+        Next
+        Assert.Equal(9.84 * 0.3048, corners(corners.Count - 2).Y, 3)
+        Assert.Equal(0, corners(corners.Count - 1).X, 3)
+    End Sub
+
     <Fact>
     Public Sub SendToFileWritesTheAnalysisModelFile()
         IO.Directory.CreateDirectory(Folder)
