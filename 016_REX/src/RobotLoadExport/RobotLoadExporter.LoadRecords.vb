@@ -83,6 +83,7 @@ Namespace RobotLoadExport
 
             Dim loadCases As New List(Of LoadCase)
             Dim collector As New FilteredElementCollector(SectionLoader.ActiveDocument)
+            collector.WhereElementIsNotElementType()
             Dim vEnum As IEnumerator(Of Element) = collector.GetEnumerator
             While vEnum.MoveNext
                 If TypeOf vEnum.Current Is LoadCase Then loadCases.Add(CType(vEnum.Current, LoadCase))
