@@ -115,6 +115,18 @@ Public Class ExchangeTests
         Assert.Equal(0, corners(corners.Count - 1).X, 3)
     End Sub
 
+    ''' <summary>The sample's beam turned by 12.3451 degrees: its bar's gamma goes to the nearest thousandth of a degree.</summary>
+    <Fact>
+    Public Sub SendRoundsABeamsRotationToTheNearestThousandth()
+        IO.Directory.CreateDirectory(Folder)
+        Dim path As String = IO.Path.Combine(Folder, "turned.model")
+        Dim sample As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ExchangeUser).Assembly.Location), "../../../../stubs/Host/samples/exchange.model")
+        Dim angle As String = (-12.3451 * Math.PI / 180).ToString("R", Globalization.CultureInfo.InvariantCulture)
+        IO.File.WriteAllLines(path, IO.File.ReadAllLines(sample).Where(Function(l) Not l.StartsWith("robot.")).Select(Function(l) If(l.StartsWith("beam "), l & " STRUCTURAL_BEND_DIR_ANGLE=" & angle, l)))
+        Dim robot As RobotApplicationClass = SendLive(Host.BimHost.Load(Host.ModelFile.Read(path)), New List(Of String))
+        Assert.Equal(12.345, CType(robot.Project.Structure.Bars.Get(3), RobotBar).Gamma, 9) ' the beam, between the upper nodes
+    End Sub
+
     <Fact>
     Public Sub SendToFileWritesTheAnalysisModelFile()
         IO.Directory.CreateDirectory(Folder)
@@ -231,6 +243,31 @@ Public Class ExchangeTests
         Assert.Equal(Autodesk.Revit.UI.Result.Succeeded, ExchangeUser.Run(ui, True, False, Nothing, New List(Of String)))
         Assert.Equal(0.5 / 0.3048, Marked(ui, "B1").Parameter(Autodesk.Revit.DB.BuiltInParameter.STRUCTURAL_BEAM_END1_ELEVATION).AsDouble(), 2)
         Assert.Equal(11.48 + 0.5 / 0.3048, CType(Marked(ui, "B1").Location, Autodesk.Revit.DB.LocationCurve).Curve.EndPoint(1).Z, 2)
+    End Sub
+
+    ''' <summary>
+    ''' Steel beams of a building of one level (the analysis program gets no storey), or of no level, the end
+    ''' of the first moved half a metre in the analysis program: the update ends well.
+    ''' </summary>
+    <Theory>
+    <InlineData("level Level1 elevation=0", " level=Level1")>
+    <InlineData("", "")>
+    Public Sub UpdateOfABuildingOfOneLevelOrNoneSucceeds(ByVal levelLine As String, ByVal onLevel As String)
+        IO.Directory.CreateDirectory(Folder)
+        Dim path As String = IO.Path.Combine(Folder, "levels.model")
+        IO.File.WriteAllLines(path, {
+            levelLine,
+            "material S235 class=steel -1140300=6.4008e10 -1140303=0.3 -1140306=2.46888e10 -1140310=1.2e-5 -1140309=7153.534 -1140318=7.1628e7",
+            "beam B1 family=HEA type=HEA200 family.FAMILY_STRUCT_MATERIAL_TYPE=1 type.b=0.656 type.h=0.623 from=0,0,0 to=19.68,0,0 material=S235 ALL_MODEL_MARK=B1 selected" & onLevel,
+            "beam B2 family=HEA type=HEA200 type.b=0.656 type.h=0.623 from=19.68,0,0 to=19.68,13,0 material=S235 ALL_MODEL_MARK=B2" & onLevel})
+        Dim ui As Autodesk.Revit.UI.UIApplication = Host.BimHost.Load(Host.ModelFile.Read(path))
+        Dim robot As RobotApplicationClass = SendLive(ui, New List(Of String))
+        Assert.Equal(0, robot.Project.Structure.Storeys.Count)
+        Dim node As RobotNode = CType(robot.Project.Structure.Nodes.Get(1), RobotNode)
+        node.X = node.X - 0.5
+        Dim answered As New List(Of String)
+        Dim result = ExchangeUser.Run(ui, True, False, Nothing, answered)
+        Assert.True(result = Autodesk.Revit.UI.Result.Succeeded, "result " & result.ToString() & " (windows: " & String.Join(", ", answered) & ")")
     End Sub
 
     <Fact>
