@@ -394,7 +394,7 @@ namespace ColumnBasePlate
 			double angleOfEl = this.analyzer.GetAngleOfEl(globalPointOnPlaneOfDistanceToPoint, globalBasePoint, connection.Sections.SteelElement);
 			// At 0 or ±π the global axes already line up with the section, up to sign, so no
 			// second call is made.
-			if (!REXGeomUtilityBase.IsZero(angleOfEl) && !REXGeomUtilityBase.IsEqual(Math.Abs(angleOfEl), 3.141592653589793))
+			if (!REXGeomUtilityBase.IsZero(angleOfEl) && !REXGeomUtilityBase.IsEqual(Math.Abs(angleOfEl), Math.PI))
 			{
 				double[] v = new double[3];
 				v[0] = globalPointOnPlaneOfDistanceToPoint2.x;

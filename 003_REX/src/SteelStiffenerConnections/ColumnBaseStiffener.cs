@@ -33,7 +33,7 @@ namespace SteelStiffenerConnections {
 		/// </summary>
 		internal REXSolid BuildRadialStiffeners(double startAngle, int count) {
 			double radius = base.connection.ColumnData.Column.Dimens.rad;
-			double step = 6.2831853071795862 / (double)count;
+			double step = 2.0 * Math.PI / (double)count;
 			// The stiffener length spans the full width across the column, so each rib gets half
 			// of what lies outside the diameter. For example, length 500 with radius 100 gives a
 			// rib length of 150.
@@ -70,7 +70,7 @@ namespace SteelStiffenerConnections {
 					return BuildRadialStiffeners(0.0, 4);
 				case 2:
 					// Four ribs turned 45 degrees from the layout in case 1.
-					return BuildRadialStiffeners(0.78539816339744828, 4);
+					return BuildRadialStiffeners(Math.PI / 4.0, 4);
 				case 3:
 					return BuildRadialStiffeners(0.0, 8);
 				// Any unlisted type returns the solid from Loads instead of ribs.

@@ -765,12 +765,12 @@ namespace Analyses
 				Autodesk.Revit.DB.XYZ direction = REX.Common.Revit.Geometry.REXGeomUtility.UnitVector(REX.Common.Revit.Geometry.REXGeomUtility.SubXYZ(hostEnd, hostStart));
 				// Turns the host direction by a quarter turn so the offset lies perpendicular to
 				// the host axis.
-				direction = REX.Common.Revit.Geometry.REXGeomUtility.TransofrmSinglePtFlat2Global(direction, 1.5707963267948966);
+				direction = REX.Common.Revit.Geometry.REXGeomUtility.TransofrmSinglePtFlat2Global(direction, Math.PI / 2.0);
 				hostStart = REX.Common.Revit.Geometry.REXGeomUtility.AddXYZ(hostStart, REX.Common.Revit.Geometry.REXGeomUtility.MultiplyVector(direction, hostWidth / 2.0));
 				hostEnd = REX.Common.Revit.Geometry.REXGeomUtility.AddXYZ(hostEnd, REX.Common.Revit.Geometry.REXGeomUtility.MultiplyVector(direction, hostWidth / 2.0));
 				// Reverses the normal so the opposite edge lies a full width back from the first
 				// edge.
-				direction = REX.Common.Revit.Geometry.REXGeomUtility.TransofrmSinglePtFlat2Global(direction, 3.141592653589793);
+				direction = REX.Common.Revit.Geometry.REXGeomUtility.TransofrmSinglePtFlat2Global(direction, Math.PI);
 				Autodesk.Revit.DB.XYZ hostOppositeStart = REX.Common.Revit.Geometry.REXGeomUtility.AddXYZ(hostStart, REX.Common.Revit.Geometry.REXGeomUtility.MultiplyVector(direction, hostWidth));
 				Autodesk.Revit.DB.XYZ hostOppositeEnd = REX.Common.Revit.Geometry.REXGeomUtility.AddXYZ(hostEnd, REX.Common.Revit.Geometry.REXGeomUtility.MultiplyVector(direction, hostWidth));
 				Autodesk.Revit.DB.XYZ crossPoint = new Autodesk.Revit.DB.XYZ();
@@ -780,10 +780,10 @@ namespace Analyses
 				direction = REX.Common.Revit.Geometry.REXGeomUtility.UnitVector(REX.Common.Revit.Geometry.REXGeomUtility.SubXYZ(oppositeCrossPoint, crossPoint));
 				// The rectangle's half-height offset is perpendicular to the segment joining the
 				// two crossing points.
-				direction = REX.Common.Revit.Geometry.REXGeomUtility.TransofrmSinglePtFlat2Global(direction, 1.5707963267948966);
+				direction = REX.Common.Revit.Geometry.REXGeomUtility.TransofrmSinglePtFlat2Global(direction, Math.PI / 2.0);
 				otherStart = REX.Common.Revit.Geometry.REXGeomUtility.AddXYZ(crossPoint, REX.Common.Revit.Geometry.REXGeomUtility.MultiplyVector(direction, otherHeight / 2.0));
 				otherEnd = REX.Common.Revit.Geometry.REXGeomUtility.AddXYZ(oppositeCrossPoint, REX.Common.Revit.Geometry.REXGeomUtility.MultiplyVector(direction, otherHeight / 2.0));
-				direction = REX.Common.Revit.Geometry.REXGeomUtility.TransofrmSinglePtFlat2Global(direction, 3.141592653589793);
+				direction = REX.Common.Revit.Geometry.REXGeomUtility.TransofrmSinglePtFlat2Global(direction, Math.PI);
 				Autodesk.Revit.DB.XYZ otherOppositeStart = REX.Common.Revit.Geometry.REXGeomUtility.AddXYZ(otherStart, REX.Common.Revit.Geometry.REXGeomUtility.MultiplyVector(direction, otherHeight));
 				Autodesk.Revit.DB.XYZ otherOppositeEnd = REX.Common.Revit.Geometry.REXGeomUtility.AddXYZ(otherEnd, REX.Common.Revit.Geometry.REXGeomUtility.MultiplyVector(direction, otherHeight));
 				Autodesk.Revit.DB.XYZArray contour = new Autodesk.Revit.DB.XYZArray();

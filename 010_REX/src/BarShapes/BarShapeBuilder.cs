@@ -28,7 +28,7 @@ namespace BarShapes
 		public BarShapeBuilder(RebarGeometry.PointPattern bar)
 		{
 			// Hook angles arrive in degrees and are stored in radians.
-			bool flag = !this.Initialize(bar.Points, bar.AxisVector, bar.StartDirection, bar.Radius, bar.Width, bar.WebThickness, 3.1415926535897931 * bar.StartIndex / 180.0, bar.StartAngle, 3.1415926535897931 * bar.EndIndex / 180.0, bar.EndAngle);
+			bool flag = !this.Initialize(bar.Points, bar.AxisVector, bar.StartDirection, bar.Radius, bar.Width, bar.WebThickness, Math.PI * bar.StartIndex / 180.0, bar.StartAngle, Math.PI * bar.EndIndex / 180.0, bar.EndAngle);
 			if (flag)
 			{
 				throw new Exception(RCADTXT.BarShapeError());
@@ -37,7 +37,7 @@ namespace BarShapes
 
 		public BarShapeBuilder(GeometryModel.GeometryState bar)
 		{
-			bool flag = !this.Initialize(bar.PrimaryCurve, bar.StartPoint, bar.StartTangents, bar.OriginX, bar.OriginY, bar.OriginZ, 3.1415926535897931 * bar.StartIndex / 180.0, bar.MinParameter, 3.1415926535897931 * bar.EndIndex / 180.0, bar.MaxParameter);
+			bool flag = !this.Initialize(bar.PrimaryCurve, bar.StartPoint, bar.StartTangents, bar.OriginX, bar.OriginY, bar.OriginZ, Math.PI * bar.StartIndex / 180.0, bar.MinParameter, Math.PI * bar.EndIndex / 180.0, bar.MaxParameter);
 			if (flag)
 			{
 				throw new Exception(RCADTXT.BarShapeError());
@@ -317,7 +317,7 @@ namespace BarShapes
 								// Lap length is a tenth of the circle's circumference, given in
 								// bar diameters. For example, radius 0.2 m and diameter 0.02 m
 								// gives 1.2566 / 10 / 0.02 ≈ 6.28.
-								double num = 6.2831853071795862 * new RCADVector(rcadpoint, rcadpointArray2[0]).Length / 10.0;
+								double num = 2.0 * Math.PI * new RCADVector(rcadpoint, rcadpointArray2[0]).Length / 10.0;
 								num /= this.diameter;
 								attribute.SetDoubleValue("RBCR_PAR_BAR_LAP", num, -1);
 							}

@@ -122,12 +122,12 @@ namespace BarZoning
 				{
 					// Hook angles are stored in whole degrees, for example 1.5708 rad becomes 90.
 					// Only 90, 135 and 180 get a hook length; any other angle gives 0.
-					result.Precision = (int)Math.Round(180.0 * startHook.GetAngle() / 3.1415926535897931);
+					result.Precision = (int)Math.Round(180.0 * startHook.GetAngle() / Math.PI);
 				}
 				bool flag2 = endHook != null;
 				if (flag2)
 				{
-					result.Order = (int)Math.Round(180.0 * endHook.GetAngle() / 3.1415926535897931);
+					result.Order = (int)Math.Round(180.0 * endHook.GetAngle() / Math.PI);
 				}
 				// The start hook length goes to Scale and the end hook length to Weight. Both are
 				// converted from work units to meters.

@@ -203,11 +203,11 @@ namespace ColumnReinforcement
 							{
 								if (REX.Common.Geometry.REXGeomUtilityBase.InsideObjectXY(stripH, probe))
 								{
-									area.ReinfAlongH += 3.141592653589793 * Math.Pow(layout.Nodes[j].Radius / 2.0, 2.0);
+									area.ReinfAlongH += Math.PI * Math.Pow(layout.Nodes[j].Radius / 2.0, 2.0);
 								}
 								if (REX.Common.Geometry.REXGeomUtilityBase.InsideObjectXY(stripB, probe))
 								{
-									area.ReinfAlongB += 3.141592653589793 * Math.Pow(layout.Nodes[j].Radius / 2.0, 2.0);
+									area.ReinfAlongB += Math.PI * Math.Pow(layout.Nodes[j].Radius / 2.0, 2.0);
 								}
 							}
 						}
@@ -225,11 +225,11 @@ namespace ColumnReinforcement
 							{
 								if (REX.Common.Geometry.REXGeomUtilityBase.InsideObjectXY(stripH, probe))
 								{
-									area.ReinfAlongH += 3.141592653589793 * Math.Pow(layout.Edges[k].Radius / 2.0, 2.0);
+									area.ReinfAlongH += Math.PI * Math.Pow(layout.Edges[k].Radius / 2.0, 2.0);
 								}
 								if (REX.Common.Geometry.REXGeomUtilityBase.InsideObjectXY(stripB, probe))
 								{
-									area.ReinfAlongB += 3.141592653589793 * Math.Pow(layout.Edges[k].Radius / 2.0, 2.0);
+									area.ReinfAlongB += Math.PI * Math.Pow(layout.Edges[k].Radius / 2.0, 2.0);
 								}
 							}
 						}
@@ -250,7 +250,7 @@ namespace ColumnReinforcement
 							};
 							if (REX.Common.Geometry.REXGeomUtilityBase.PointOnLine(start, end, probe))
 							{
-								area.ReinfAlongB += 3.141592653589793 * Math.Pow(layout.Nodes[j].Radius / 2.0, 2.0);
+								area.ReinfAlongB += Math.PI * Math.Pow(layout.Nodes[j].Radius / 2.0, 2.0);
 							}
 						}
 						for (int k = 0; k < layout.EdgeCount; k++)
@@ -265,7 +265,7 @@ namespace ColumnReinforcement
 							};
 							if (REX.Common.Geometry.REXGeomUtilityBase.PointOnLine(start, end, probe))
 							{
-								area.ReinfAlongB += 3.141592653589793 * Math.Pow(layout.Edges[k].Radius / 2.0, 2.0);
+								area.ReinfAlongB += Math.PI * Math.Pow(layout.Edges[k].Radius / 2.0, 2.0);
 							}
 						}
 						list.Add(area);
@@ -1066,14 +1066,14 @@ namespace ColumnReinforcement
 			this.result.Parts = new GeometryState[1];
 			int pointCount = 43;
 			double overlap = 0.3141592653589793;
-			double sweep = 6.283185307179586 + 2.0 * overlap;
+			double sweep = 2.0 * Math.PI + 2.0 * overlap;
 			double step = sweep / (double)(pointCount - 1);
 			double elevation = 0.0;
 			// ElasticModulus is used as the tie radius and ThermalExpansion as the centre point
 			// here.
 			double radius = (double)this.section.ElasticModulus;
 			double[] points = new double[3 * pointCount];
-			double angle = overlap + 1.5707963267948966;
+			double angle = overlap + Math.PI / 2.0;
 			for (int i = 0; i < pointCount; i++)
 			{
 				vectorOps.SetPoint(points, i + 1, vectorOps.GetX(this.section.ThermalExpansion, 1) + radius * Math.Cos(angle), vectorOps.GetY(this.section.ThermalExpansion, 1) + radius * Math.Sin(angle), vectorOps.GetZ(this.section.ThermalExpansion, 1) + elevation);

@@ -42,10 +42,10 @@ namespace RebarExport
 			ReadOnlyCollection<RebarHook> readOnlyCollection = BarCatalog.HookAngles;
 			foreach (RebarHook rebarHook in readOnlyCollection)
 			{
-				// GetAngle is in radians; 57.29577951308232 is 180/pi, so it is compared in
-				// degrees against the absolute requested angle, and -90 matches the same hook as
-				// 90. The first hook within 0.0001 degree wins.
-				if (Math.Abs(rebarHook.GetAngle() * 57.29577951308232 - Math.Abs((double)angle)) < 0.0001)
+				// GetAngle is in radians; times RadiansToDegrees (180/pi) it is compared in degrees
+				// against the absolute requested angle, and -90 matches the same hook as 90. The
+				// first hook within 0.0001 degree wins.
+				if (Math.Abs(rebarHook.GetAngle() * Geometry.AngleMath.RadiansToDegrees - Math.Abs((double)angle)) < 0.0001)
 				{
 					return rebarHook;
 				}

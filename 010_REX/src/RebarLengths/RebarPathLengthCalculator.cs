@@ -166,8 +166,8 @@ namespace RebarLengths
                 bendRadius = bendDiameter / 2.0;
                 // π/2 minus the half interior angle is half the turning angle of the bar. Doubling
                 // it gives the full arc angle that is added on radius bendDiameter/2.
-                angle = 1.5707963267948966 - angle;
-                total += 6.283185307179586 * bendRadius * (2.0 * angle) / 6.283185307179586;
+                angle = Math.PI / 2.0 - angle;
+                total += 2.0 * Math.PI * bendRadius * (2.0 * angle) / (2.0 * Math.PI);
             }
             // Only the first selected column is used to measure the length. For an arc column, the
             // straight-line total is discarded and replaced by the arc length. Hooks are added
@@ -203,7 +203,7 @@ namespace RebarLengths
                     // −340°.
                     if (startAngle > endAngle)
                     {
-                        sweep = endAngle + (6.283185307179586 - startAngle);
+                        sweep = endAngle + (2.0 * Math.PI - startAngle);
                     }
                     else
                     {
@@ -288,8 +288,8 @@ namespace RebarLengths
                 total -= REX.Common.Geometry.REXGeomUtilityBase.GetLength(REX.Common.Geometry.REXGeomUtilityBase.MultiplyVector(toEnd, cut));
                 total -= barDiameter;
                 bendRadius = bendDiameter / 2.0;
-                angle = 1.5707963267948966 - angle;
-                total += 6.283185307179586 * bendRadius * (2.0 * angle) / 6.283185307179586;
+                angle = Math.PI / 2.0 - angle;
+                total += 2.0 * Math.PI * bendRadius * (2.0 * angle) / (2.0 * Math.PI);
             }
             // Only the first column sets the length. For arc columns the arc length replaces the
             // total, and hooks are added only when a first element exists.
@@ -317,7 +317,7 @@ namespace RebarLengths
                     // the result stays within one turn.
                     if (startAngle > endAngle)
                     {
-                        sweep = endAngle + (6.283185307179586 - startAngle);
+                        sweep = endAngle + (2.0 * Math.PI - startAngle);
                     }
                     else
                     {
@@ -1601,7 +1601,7 @@ namespace RebarLengths
                 // This is the arc length for the hook angle on a radius of bendDiameter/2. The 2π
                 // factors cancel, so it equals angle × bendDiameter / 2. A π/2 hook on a 0.2 bend
                 // diameter adds 0.157.
-                length += angle * 2.0 * Math.PI * (bendDiameter / 2.0) / 6.283185307179586;
+                length += angle * 2.0 * Math.PI * (bendDiameter / 2.0) / (2.0 * Math.PI);
                 length += GetHookMultiplier(hook) * barDiameter;
                 length += barDiameter / 2.0;
             }

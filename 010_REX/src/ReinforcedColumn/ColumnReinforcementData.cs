@@ -676,8 +676,8 @@ namespace ReinforcedColumn
 			}
 
 			int preferred = -1;
-			double angleMin = 1.5707963267948966;
-			double angleMax = 3.141592653589793;
+			double angleMin = Math.PI / 2.0;
+			double angleMax = Math.PI;
 			// 3π/4 radians, that is 135 degrees. Only hooks in the closed 90 to 180 degree range
 			// are checked against it.
 			double anglePreferred = 2.3561944960828307;
@@ -733,8 +733,8 @@ namespace ReinforcedColumn
 			}
 
 			int preferred = -1;
-			double angleMin = 1.5707963267948966;
-			double angleMax = 3.141592653589793;
+			double angleMin = Math.PI / 2.0;
+			double angleMax = Math.PI;
 			double anglePreferred = 2.3561944960828307;
 			for (int i = 0; i < BottomBarSet.PointCount(); i++)
 			{
@@ -775,7 +775,7 @@ namespace ReinforcedColumn
 			string trimmed = text.Trim();
 			if (trimmed.Contains("90"))
 			{
-				return 1.5707963267948966;
+				return Math.PI / 2.0;
 			}
 			if (trimmed.Contains("135"))
 			{
@@ -783,7 +783,7 @@ namespace ReinforcedColumn
 			}
 			if (trimmed.Contains("180"))
 			{
-				return 3.141592653589793;
+				return Math.PI;
 			}
 			return 0d;
 		}
@@ -2681,8 +2681,8 @@ namespace ReinforcedColumn
 			public ReadOnlyCollection<RebarHook> BendPoints()
 			{
 				List<RebarHook> result = new List<RebarHook>();
-				double angleMin = 1.5707963267948966;
-				double angleMax = 3.141592653589793;
+				double angleMin = Math.PI / 2.0;
+				double angleMax = Math.PI;
 				foreach (RebarHook point in points)
 				{
 					double angle = point.GetAngle();

@@ -957,8 +957,8 @@ namespace BeamDesign
 			public ReadOnlyCollection<HookItem> GetVerticalConnections()
 			{
 				List<HookItem> list = new List<HookItem>();
-				double num = 1.5707963267948966;
-				double num2 = 3.141592653589793;
+				double num = System.Math.PI / 2.0;
+				double num2 = System.Math.PI;
 				foreach (HookItem current in this.Connections)
 				{
 					double num3 = current.GetAngle();

@@ -43,8 +43,8 @@ namespace Connections.ColumnBaseStiffeners
                 case BaseStiffTypesParams.PinnComplStiffTypes.LRdiag:
                 case BaseStiffTypesParams.PinnComplStiffTypes.LRI:
                     {
-                        // 0.7853981633974483 is pi/4 (45 degrees).
-                        stiffener = connection.Coatings.BuildRadialStiffeners(0.7853981633974483, 4);
+                        // A quarter of pi: 45 degrees.
+                        stiffener = connection.Coatings.BuildRadialStiffeners(System.Math.PI / 4.0, 4);
                         break;
                     }
                 default:

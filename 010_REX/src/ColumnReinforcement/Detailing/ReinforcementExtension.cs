@@ -865,7 +865,7 @@ namespace ColumnReinforcement.Detailing
             {
                 // The stored angle is converted from radians to degrees (×180/π) before comparing.
                 // For example, π/2 matches 90.
-                if (Math.Abs(hook.GetAngle() * 57.29577951308232 - angle) < 1e-5)
+                if (Math.Abs(hook.GetAngle() * Geometry.AngleMath.RadiansToDegrees - angle) < 1e-5)
                 {
                     return hook;
                 }

@@ -842,8 +842,8 @@ namespace ColumnReinforcement.ElementHandling
                 // Only stirrup hooks with an angle between π/2 and π are mapped, including both
                 // ends within 1e-5 rad, so 90° and 180° hooks are accepted. Other angles leave
                 // hookName unchanged.
-                double num = 1.5707963267948966;
-                double num2 = 3.141592653589793;
+                double num = Math.PI / 2.0;
+                double num2 = Math.PI;
 				if(num < hook.Angle && hook.Angle < num2 || (Math.Abs (num - hook.Angle) < 1E-05 || Math.Abs (num2 - hook.Angle) < 1E-05))
 				{
 					RebarHook rebarHook = new RebarHook(hook.Name, hook.Angle, hook.LengthFactory);

@@ -1067,7 +1067,7 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
             double num = m_dialogData.diagRight.bar.section.Dimens.h / (Math.Sin(m_dialogData.diagRight.alpha) * 2.0);
             // The left diagonal's angle is measured past the vertical, so 90° (π/2) is taken off
             // before projecting. For h = 100 and α = 135°, this gives 100 / (2·sin 45°) ≈ 70.7.
-            double num2 = m_dialogData.diagLeft.bar.section.Dimens.h / (Math.Sin(m_dialogData.diagLeft.alpha - 1.5707963267948966) * 2.0);
+            double num2 = m_dialogData.diagLeft.bar.section.Dimens.h / (Math.Sin(m_dialogData.diagLeft.alpha - Math.PI / 2.0) * 2.0);
             // A K joint has no post, so no half-width of the post is subtracted from the gaps.
             // Every other type takes off half the post height.
             double num3 = (JointType == Data.TubeType.tube_K) ? 0.0 : (m_dialogData.post.section.Dimens.h / 2.0);
@@ -1089,7 +1089,7 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
                 m_dialogData.diagRight.Gap = num5 / Math.Tan(m_dialogData.diagRight.alpha) - num3 - num;
                 // Same formula for the left diagonal, with its angle shifted by 90° as in the
                 // half-footprint above.
-                m_dialogData.diagLeft.Gap = num5 / Math.Tan(m_dialogData.diagLeft.alpha - 1.5707963267948966) - num3 - num2;
+                m_dialogData.diagLeft.Gap = num5 / Math.Tan(m_dialogData.diagLeft.alpha - Math.PI / 2.0) - num3 - num2;
                 ((SteelConnExtension.TubeTrussExtension)base.ThisExtension).GetDiagonalsControl().SetGaps();
             }
         }
