@@ -957,12 +957,12 @@ namespace BeamDesign
 			public ReadOnlyCollection<HookItem> GetVerticalConnections()
 			{
 				List<HookItem> list = new List<HookItem>();
-				double num = System.Math.PI / 2.0;
-				double num2 = System.Math.PI;
+				double minAngle = System.Math.PI / 2.0;
+				double maxAngle = System.Math.PI;
 				foreach (HookItem current in this.Connections)
 				{
-					double num3 = current.GetAngle();
-					if (num < num3 && num3 < num2 || System.Math.Abs(num - num3) < 0.00001 || System.Math.Abs(num2 - num3) < 0.00001)
+					double angle = current.GetAngle();
+					if (minAngle < angle && angle < maxAngle || System.Math.Abs(minAngle - angle) < 0.00001 || System.Math.Abs(maxAngle - angle) < 0.00001)
 					{
 						list.Add(current);
 					}

@@ -72,19 +72,19 @@ namespace ColumnReinforcement.ElementHandling
             if (this.IsOwner(element))
             {
                 DataGeometry geometry = this.BuildDataGeometry();
-                string text = "";
+                string description = "";
                 // All values are converted to display units under "UC_SectionDim", so the numbers
-                // and the unit name in text2 always agree.
-                double number = this.ThisExtension.Units.Display(geometry.H, "UC_SectionDim", 1.0);
-                double number2 = this.ThisExtension.Units.Display(geometry.B, "UC_SectionDim", 1.0);
-                double number3 = this.ThisExtension.Units.Display(geometry.Rad, "UC_SectionDim", 1.0);
-                double number4 = this.ThisExtension.Units.Display(geometry.h1, "UC_SectionDim", 1.0);
-                double number5 = this.ThisExtension.Units.Display(geometry.l1, "UC_SectionDim", 1.0);
-                double number6 = this.ThisExtension.Units.Display(geometry.l2, "UC_SectionDim", 1.0);
-                double number7 = this.ThisExtension.Units.Display(geometry.Height, "UC_SectionDim", 1.0);
-                double number8 = this.ThisExtension.Units.Display(geometry.H_beam, "UC_SectionDim", 1.0);
-                double number9 = this.ThisExtension.Units.Display(geometry.H_slab, "UC_SectionDim", 1.0);
-                string text2 = this.ThisExtension.Units.DisplayName(REX.Common.REXUnits.EnumUnits.Dimensions_SectionDim);
+                // and the unit name in unitName always agree.
+                double h = this.ThisExtension.Units.Display(geometry.H, "UC_SectionDim", 1.0);
+                double b = this.ThisExtension.Units.Display(geometry.B, "UC_SectionDim", 1.0);
+                double r = this.ThisExtension.Units.Display(geometry.Rad, "UC_SectionDim", 1.0);
+                double h1 = this.ThisExtension.Units.Display(geometry.h1, "UC_SectionDim", 1.0);
+                double l1 = this.ThisExtension.Units.Display(geometry.l1, "UC_SectionDim", 1.0);
+                double l2 = this.ThisExtension.Units.Display(geometry.l2, "UC_SectionDim", 1.0);
+                double height = this.ThisExtension.Units.Display(geometry.Height, "UC_SectionDim", 1.0);
+                double beamHeight = this.ThisExtension.Units.Display(geometry.H_beam, "UC_SectionDim", 1.0);
+                double slabHeight = this.ThisExtension.Units.Display(geometry.H_slab, "UC_SectionDim", 1.0);
+                string unitName = this.ThisExtension.Units.DisplayName(REX.Common.REXUnits.EnumUnits.Dimensions_SectionDim);
                 // The section type decides which dimensions are listed: 7 shows only the radius r;
                 // 3 shows h, b, h1 and l1; 4 adds l2; every other code shows h and b. H, Hb and Hs
                 // are appended in every case.
@@ -92,60 +92,60 @@ namespace ColumnReinforcement.ElementHandling
                 switch (sectionType)
                 {
                     case 7:
-                        text = string.Concat(new string[]
+                        description = string.Concat(new string[]
                         {
                             "r = ",
-                            this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", number3),
+                            this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", r),
                             " ",
-                            text2,
+                            unitName,
                             "\n"
                         });
                         break;
                     case 3:
-                        text = string.Concat(new string[]
+                        description = string.Concat(new string[]
                         {
                             "h = ",
-                            this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", number),
+                            this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", h),
                             " ",
-                            text2,
+                            unitName,
                             "\n"
                         });
-                        text = text + "b = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", number2) + " " + text2 + "\n";
-                        text = text + "h1 = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", number4) + " " + text2 + "\n";
-                        text = text + "l1 = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", number5) + " " + text2 + "\n";
+                        description = description + "b = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", b) + " " + unitName + "\n";
+                        description = description + "h1 = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", h1) + " " + unitName + "\n";
+                        description = description + "l1 = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", l1) + " " + unitName + "\n";
                         break;
                     case 4:
-                        text = string.Concat(new string[]
+                        description = string.Concat(new string[]
                         {
                             "h = ",
-                            this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", number),
+                            this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", h),
                             " ",
-                            text2,
+                            unitName,
                             "\n"
                         });
-                        text = text + "b = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", number2) + " " + text2 + "\n";
-                        text = text + "h1 = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", number4) + " " + text2 + "\n";
-                        text = text + "l1 = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", number5) + " " + text2 + "\n";
-                        text = text + "l2 = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", number6) + " " + text2 + "\n";
+                        description = description + "b = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", b) + " " + unitName + "\n";
+                        description = description + "h1 = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", h1) + " " + unitName + "\n";
+                        description = description + "l1 = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", l1) + " " + unitName + "\n";
+                        description = description + "l2 = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", l2) + " " + unitName + "\n";
                         break;
                     default:
-                        text = string.Concat(new string[]
+                        description = string.Concat(new string[]
                         {
                             "h = ",
-                            this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", number),
+                            this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", h),
                             " ",
-                            text2,
+                            unitName,
                             "\n"
                         });
-                        text = text + "b = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", number2) + " " + text2 + "\n";
+                        description = description + "b = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", b) + " " + unitName + "\n";
                         break;
                 }
-                text = text + "H = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", number7) + " " + text2 + "\n";
-                text = text + "Hb = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", number8) + " " + text2 + "\n";
+                description = description + "H = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", height) + " " + unitName + "\n";
+                description = description + "Hb = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", beamHeight) + " " + unitName + "\n";
                 // The last line has no trailing "\n", so the description does not end with an
                 // empty line.
-                text = text + "Hs = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", number9) + " " + text2;
-                geometry.SetShortDescription = text;
+                description = description + "Hs = " + this.ThisExtension.Units.FormatDisplayValue("UC_SectionDim", slabHeight) + " " + unitName;
+                geometry.SetShortDescription = description;
                 // The geometry has already been built, so the model loaded by IsOwner is not
                 // needed any more.
                 ColumnModel.ClearEntries();
@@ -842,9 +842,9 @@ namespace ColumnReinforcement.ElementHandling
                 // Only stirrup hooks with an angle between π/2 and π are mapped, including both
                 // ends within 1e-5 rad, so 90° and 180° hooks are accepted. Other angles leave
                 // hookName unchanged.
-                double num = Math.PI / 2.0;
-                double num2 = Math.PI;
-				if(num < hook.Angle && hook.Angle < num2 || (Math.Abs (num - hook.Angle) < 1E-05 || Math.Abs (num2 - hook.Angle) < 1E-05))
+                double minAngle = Math.PI / 2.0;
+                double maxAngle = Math.PI;
+				if(minAngle < hook.Angle && hook.Angle < maxAngle || (Math.Abs (minAngle - hook.Angle) < 1E-05 || Math.Abs (maxAngle - hook.Angle) < 1E-05))
 				{
 					RebarHook rebarHook = new RebarHook(hook.Name, hook.Angle, hook.LengthFactory);
 					RebarHook storedHook = Helpers.RebarMaterialHelper.ReadRebarHookData(BarCatalog.FindHookType(rebarHook, Autodesk.Revit.DB.Structure.RebarStyle.Standard));
