@@ -133,71 +133,70 @@ namespace RexExtensionHelpers
 		/// </summary>
 		public static string FindIconPath (string moduleName, string variant, bool small, bool allowIco) {
 			REXEnvironment environment = new REXEnvironment(RexConfiguration.RexConstants.GetServiceName());
-			string text = "";
+			string path = "";
 			if (allowIco)
 			{
-				text = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_REX_APPDATA, moduleName) + "\\Extension.ico";
-				if (File.Exists(text))
+				path = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_REX_APPDATA, moduleName) + "\\Extension.ico";
+				if (File.Exists(path))
 				{
-					return text;
+					return path;
 				}
 				// The APPDATA module path is joined without a separator here and elsewhere, the
 				// same way the assembly paths are built.
-				text = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_APPDATA, moduleName) + "Extension.ico";
-				if (File.Exists(text))
+				path = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_APPDATA, moduleName) + "Extension.ico";
+				if (File.Exists(path))
 				{
-					return text;
+					return path;
 				}
 			}
 			string[] extensions = new string[2] {
 				".png",
 				".bmp"
 			};
-			List<string> list = new List<string>();
+			List<string> suffixes = new List<string>();
 			if (small)
 			{
 				if (!string.IsNullOrEmpty(variant))
 				{
 					foreach (string ext in extensions)
 					{
-						list.Add("_" + variant + "_small" + ext);
+						suffixes.Add("_" + variant + "_small" + ext);
 					}
 				}
 				foreach (string ext in extensions)
 				{
-					list.Add("_small" + ext);
+					suffixes.Add("_small" + ext);
 				}
 			}
 			if (!string.IsNullOrEmpty(variant))
 			{
 				foreach (string ext in extensions)
 				{
-					list.Add("_" + variant + ext);
+					suffixes.Add("_" + variant + ext);
 				}
 			}
-			foreach (string item in extensions)
+			foreach (string extension in extensions)
 			{
-				list.Add(item);
+				suffixes.Add(extension);
 			}
-			foreach (string item2 in list)
+			foreach (string suffix in suffixes)
 			{
-				text = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_REX_APPDATA, moduleName) + "\\REX" + item2;
-				if (!File.Exists(text))
+				path = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_REX_APPDATA, moduleName) + "\\REX" + suffix;
+				if (!File.Exists(path))
 				{
-					text = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_APPDATA, moduleName) + "REX" + item2;
+					path = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_APPDATA, moduleName) + "REX" + suffix;
 				}
-				if (!File.Exists(text))
+				if (!File.Exists(path))
 				{
-					text = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_REX_APPDATA, moduleName) + "\\" + moduleName + item2;
+					path = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_REX_APPDATA, moduleName) + "\\" + moduleName + suffix;
 				}
-				if (!File.Exists(text))
+				if (!File.Exists(path))
 				{
-					text = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_APPDATA, moduleName) + moduleName + item2;
+					path = environment.GetModulePath(REXEnvironment.PathType.PATH_EXT_APPDATA, moduleName) + moduleName + suffix;
 				}
-				if (File.Exists(text))
+				if (File.Exists(path))
 				{
-					string result = text;
-					return result;
+					return path;
 				}
 			}
 			return null;
@@ -271,129 +270,129 @@ namespace RexExtensionHelpers
 			AssemblyName[] referencedAssemblies = application.GetType().Assembly.GetReferencedAssemblies();
 			if (referencedAssemblies != null && referencedAssemblies.Length > 0)
 			{
-				Version version = ModuleVersion(application.GetVersion(REXVersionType.VER_BASEMODULE_INTERNAL));
-				Version version2 = ModuleVersion(application.GetVersion(REXVersionType.VER_CONTROLMODULE));
-				Version version3 = ModuleVersion(application.GetVersion(REXVersionType.VER_MATHMODULE));
-				Version version4 = ModuleVersion(application.GetVersion(REXVersionType.VER_PRODUCT_INTERNAL));
-				bool flag = true;
+				Version commonVersion = ModuleVersion(application.GetVersion(REXVersionType.VER_BASEMODULE_INTERNAL));
+				Version controlsVersion = ModuleVersion(application.GetVersion(REXVersionType.VER_CONTROLMODULE));
+				Version mathVersion = ModuleVersion(application.GetVersion(REXVersionType.VER_MATHMODULE));
+				Version productVersion = ModuleVersion(application.GetVersion(REXVersionType.VER_PRODUCT_INTERNAL));
+				bool upToDate = true;
 				foreach (AssemblyName item in referencedAssemblies)
 				{
-					string text = item.Name.ToLower();
-					if (text.Contains("autodesk.rex.common") && item.Version < version)
+					string lowerName = item.Name.ToLower();
+					if (lowerName.Contains("autodesk.rex.common") && item.Version < commonVersion)
 					{
 						if (failedAssemblies != null)
 						{
 							failedAssemblies.Add(item.FullName);
 						}
-						flag = false;
+						upToDate = false;
 						break;
 					}
-					if (text.Contains("autodesk.rex.controls") && item.Version < version2)
+					if (lowerName.Contains("autodesk.rex.controls") && item.Version < controlsVersion)
 					{
 						if (failedAssemblies != null)
 						{
 							failedAssemblies.Add(item.FullName);
 						}
-						flag = false;
+						upToDate = false;
 						break;
 					}
-					if (text.Contains("autodesk.rex.math") && item.Version < version3)
+					if (lowerName.Contains("autodesk.rex.math") && item.Version < mathVersion)
 					{
 						if (failedAssemblies != null)
 						{
 							failedAssemblies.Add(item.FullName);
 						}
-						flag = false;
+						upToDate = false;
 						break;
 					}
 				}
-				if (context.Engine.System.GetType().Assembly.GetName().Version < version4)
+				if (context.Engine.System.GetType().Assembly.GetName().Version < productVersion)
 				{
 					if (failedAssemblies != null)
 					{
 						failedAssemblies.Add(context.Engine.System.GetType().Assembly.GetName().FullName);
 					}
-					flag = false;
+					upToDate = false;
 				}
-				if (context.Engine.Preferences.GetType().Assembly.GetName().Version < version4)
+				if (context.Engine.Preferences.GetType().Assembly.GetName().Version < productVersion)
 				{
 					if (failedAssemblies != null)
 					{
 						failedAssemblies.Add(context.Engine.Preferences.GetType().Assembly.GetName().FullName);
 					}
-					flag = false;
+					upToDate = false;
 				}
-				if (showMessage && !flag)
+				if (showMessage && !upToDate)
 				{
-					string text2 = application.GetText("REX_VersionInfo");
-					if (text2 != null)
+					string message = application.GetText("REX_VersionInfo");
+					if (message != null)
 					{
-						text2 = text2.Replace("%vern", application.GetVersion(REXVersionType.VER_PRODUCT));
-						text2 = text2.Replace("%verc", Versioning.VersionFormatter.FormatVersion(application.GetType().Assembly.GetName().Version, true));
+						message = message.Replace("%vern", application.GetVersion(REXVersionType.VER_PRODUCT));
+						message = message.Replace("%verc", Versioning.VersionFormatter.FormatVersion(application.GetType().Assembly.GetName().Version, true));
 						// Stored texts carry a literal backslash-n sequence, which is turned into
 						// real line breaks here.
-						text2 = text2.Replace("\\n", "\n");
-						MessageBox.Show(context.Control.Parent, text2, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+						message = message.Replace("\\n", "\n");
+						MessageBox.Show(context.Control.Parent, message, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 					}
 				}
-				return flag;
+				return upToDate;
 			}
 			return true;
 		}
 		
 		/// <summary>
 		/// A context missing from the settings counts as supported. An empty MinVersion sets no
-		/// lower bound. flag2 marks a too-old host, which gets a different message from an
+		/// lower bound. tooOld marks a too-old host, which gets a different message from an
 		/// unsupported one.
 		/// </summary>
 		public static bool CheckContextSupported (REX.Common.REXApplication application, REXContext context, bool showMessage) {
-			bool flag = true;
-			bool flag2 = false;
-			REX.Common.REXExtensionSettingsContext rEXExtensionSettingsContext = application.GetExtension().GetSettings().FindContext(context.Product.Type.ToString());
-			if (rEXExtensionSettingsContext != null)
+			bool supported = true;
+			bool tooOld = false;
+			REX.Common.REXExtensionSettingsContext settingsContext = application.GetExtension().GetSettings().FindContext(context.Product.Type.ToString());
+			if (settingsContext != null)
 			{
-				if (!rEXExtensionSettingsContext.Supported)
+				if (!settingsContext.Supported)
 				{
-					flag = false;
+					supported = false;
 				}
-				else if (rEXExtensionSettingsContext.MinVersion != "" && context.Product.Version != null)
+				else if (settingsContext.MinVersion != "" && context.Product.Version != null)
 				{
-					Version version = new Version(rEXExtensionSettingsContext.MinVersion);
-					if (version > context.Product.Version)
+					Version minVersion = new Version(settingsContext.MinVersion);
+					if (minVersion > context.Product.Version)
 					{
-						flag = false;
-						flag2 = true;
+						supported = false;
+						tooOld = true;
 					}
 				}
 			}
 			else
 			{
-				flag = true;
+				supported = true;
 			}
-			if (showMessage && !flag)
+			if (showMessage && !supported)
 			{
-				if (flag2)
+				if (tooOld)
 				{
-					string text = RexResources.ResourceKeys.GetText(application.GetExtension().System.SystemBase, "REXMainContextBadVersion");
-					if (text != null)
+					string message = RexResources.ResourceKeys.GetText(application.GetExtension().System.SystemBase, "REXMainContextBadVersion");
+					if (message != null)
 					{
-						text = text.Replace("%verp", rEXExtensionSettingsContext.MinVersion);
-						text = text.Replace("%vere", Versioning.VersionFormatter.FormatVersion(context.Product.Version, true));
-						text = text.Replace("\\n", "\n");
-						MessageBox.Show(context.Control.Parent, text, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+						message = message.Replace("%verp", settingsContext.MinVersion);
+						message = message.Replace("%vere", Versioning.VersionFormatter.FormatVersion(context.Product.Version, true));
+						message = message.Replace("\\n", "\n");
+						MessageBox.Show(context.Control.Parent, message, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 					}
 				}
 				else
 				{
-					string text2 = RexResources.ResourceKeys.GetText(application.GetExtension().System.SystemBase, "REXMainContextNotSupported");
-					if (text2 != null)
+					string message = RexResources.ResourceKeys.GetText(application.GetExtension().System.SystemBase, "REXMainContextNotSupported");
+					if (message != null)
 					{
-						text2 = text2.Replace("\\n", "\n");
-						MessageBox.Show(context.Control.Parent, text2, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+						message = message.Replace("\\n", "\n");
+						MessageBox.Show(context.Control.Parent, message, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 					}
 				}
 			}
-			return flag;
+			return supported;
 		}
 	}
 }

@@ -136,81 +136,81 @@ namespace ExtensionLoading
 		public static string FindIconPath(string moduleName, string iconName, bool small, bool checkExtensionIcon)
 		{
 			REXEnvironment rexenvironment = new REXEnvironment(EngineLocator.GetColumnConnectionEngineName());
-			string text;
+			string path;
 			if (checkExtensionIcon)
 			{
-				text = rexenvironment.GetModulePath(REXEnvironment.PathType.DATA, moduleName) + "\\Extension.ico";
-				if (File.Exists(text))
+				path = rexenvironment.GetModulePath(REXEnvironment.PathType.DATA, moduleName) + "\\Extension.ico";
+				if (File.Exists(path))
 				{
-					return text;
+					return path;
 				}
 				// The extension path is concatenated with no separator, so it is expected to end
 				// with a backslash.
-				text = rexenvironment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName) + "Extension.ico";
-				if (File.Exists(text))
+				path = rexenvironment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName) + "Extension.ico";
+				if (File.Exists(path))
 				{
-					return text;
+					return path;
 				}
 			}
-			string[] collection = new string[]
+			string[] extensions = new string[]
 			{
 				".png",
 				".bmp"
 			};
-			List<string> list = new List<string>();
+			List<string> suffixes = new List<string>();
 			// Search order: named small, plain small, named, then plain; .png is tried before .bmp
 			// in each group. Example: name "x", small gives "_x_small.png" first.
 			if (small)
 			{
 				if (!string.IsNullOrEmpty(iconName))
 				{
-					foreach (string text2 in collection)
+					foreach (string extension in extensions)
 					{
-						list.Add(string.Concat(new string[]
+						suffixes.Add(string.Concat(new string[]
 						{
 							"_",
 							iconName,
 							"_small",
-							text2
+							extension
 						}));
 					}
 				}
-				foreach (string text3 in collection)
+				foreach (string extension in extensions)
 				{
-					list.Add("_small" + text3);
+					suffixes.Add("_small" + extension);
 				}
 			}
 			if (!string.IsNullOrEmpty(iconName))
 			{
-				foreach (string text4 in collection)
+				foreach (string extension in extensions)
 				{
-					list.Add("_" + iconName + text4);
+					suffixes.Add("_" + iconName + extension);
 				}
 			}
-			foreach (string text5 in collection)
+			foreach (string extension in extensions)
 			{
-				list.Add(text5);
+				suffixes.Add(extension);
 			}
-			foreach (string text6 in list)
+			foreach (string suffix in suffixes)
 			{
 				// For each suffix, "REX" names are tried before module names, and the data folder
 				// before the extension folder.
-				text = rexenvironment.GetModulePath(REXEnvironment.PathType.DATA, moduleName) + "\\REX" + text6;
-				if (!File.Exists(text))
+				path = rexenvironment.GetModulePath(REXEnvironment.PathType.DATA, moduleName) + "\\REX" + suffix;
+				if (!File.Exists(path))
 				{
-					text = rexenvironment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName) + "REX" + text6;
+					path = rexenvironment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName) + "REX" + suffix;
 				}
-				if (!File.Exists(text))
+				if (!File.Exists(path))
 				{
-					text = rexenvironment.GetModulePath(REXEnvironment.PathType.DATA, moduleName) + "\\" + moduleName + text6;
+					path = rexenvironment.GetModulePath(REXEnvironment.PathType.DATA, moduleName) + "\\" + moduleName + suffix;
 				}
-				if (!File.Exists(text))
+				if (!File.Exists(path))
 				{
-					text = rexenvironment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName) + moduleName + text6;
+					path = rexenvironment.GetModulePath(REXEnvironment.PathType.EXTENSION, moduleName) + moduleName + suffix;
 				}
-				if (File.Exists(text))
+				if (File.Exists(path))
 				{
-					return text;
+					return path;
 				}
 			}
 			return null;
@@ -272,130 +272,130 @@ namespace ExtensionLoading
 			AssemblyName[] referencedAssemblies = application.GetType().Assembly.GetReferencedAssemblies();
 			if (referencedAssemblies != null && referencedAssemblies.Length > 0)
 			{
-				Version version = new Version(application.GetVersion(REXVersionType.COMMON));
-				Version version2 = new Version(application.GetVersion(REXVersionType.CONTROLS));
-				Version version3 = new Version(application.GetVersion(REXVersionType.MATH));
-				Version version4 = new Version(application.GetVersion(REXVersionType.RUNTIME));
-				bool flag = true;
+				Version commonVersion = new Version(application.GetVersion(REXVersionType.COMMON));
+				Version controlsVersion = new Version(application.GetVersion(REXVersionType.CONTROLS));
+				Version mathVersion = new Version(application.GetVersion(REXVersionType.MATH));
+				Version runtimeVersion = new Version(application.GetVersion(REXVersionType.RUNTIME));
+				bool upToDate = true;
 				// The first outdated REX library stops the loop, so at most one of these is
 				// reported.
 				foreach (AssemblyName assemblyName in referencedAssemblies)
 				{
-					string text = assemblyName.Name.ToLower();
-					if (text.Contains("autodesk.rex.common") && assemblyName.Version < version)
+					string lowerName = assemblyName.Name.ToLower();
+					if (lowerName.Contains("autodesk.rex.common") && assemblyName.Version < commonVersion)
 					{
 						if (outdated != null)
 						{
 							outdated.Add(assemblyName.FullName);
 						}
-						flag = false;
+						upToDate = false;
 						break;
 					}
-					if (text.Contains("autodesk.rex.controls") && assemblyName.Version < version2)
+					if (lowerName.Contains("autodesk.rex.controls") && assemblyName.Version < controlsVersion)
 					{
 						if (outdated != null)
 						{
 							outdated.Add(assemblyName.FullName);
 						}
-						flag = false;
+						upToDate = false;
 						break;
 					}
-					if (text.Contains("autodesk.rex.math") && assemblyName.Version < version3)
+					if (lowerName.Contains("autodesk.rex.math") && assemblyName.Version < mathVersion)
 					{
 						if (outdated != null)
 						{
 							outdated.Add(assemblyName.FullName);
 						}
-						flag = false;
+						upToDate = false;
 						break;
 					}
 				}
 				// The engine system and preferences assemblies are both checked against the
-				// runtime version even after an earlier failure.
-				if (context.Engine.System.GetType().Assembly.GetName().Version < version4)
+				// runtime commonVersion even after an earlier failure.
+				if (context.Engine.System.GetType().Assembly.GetName().Version < runtimeVersion)
 				{
 					if (outdated != null)
 					{
 						outdated.Add(context.Engine.System.GetType().Assembly.GetName().FullName);
 					}
-					flag = false;
+					upToDate = false;
 				}
-				if (context.Engine.Preferences.GetType().Assembly.GetName().Version < version4)
+				if (context.Engine.Preferences.GetType().Assembly.GetName().Version < runtimeVersion)
 				{
 					if (outdated != null)
 					{
 						outdated.Add(context.Engine.Preferences.GetType().Assembly.GetName().FullName);
 					}
-					flag = false;
+					upToDate = false;
 				}
-				if (showMessage && !flag)
+				if (showMessage && !upToDate)
 				{
-					string text2 = application.GetText("REX_VersionInfo");
-					if (text2 != null)
+					string message = application.GetText("REX_VersionInfo");
+					if (message != null)
 					{
-						// %vern becomes the module version and %verc the assembly version, and the
+						// %vern becomes the module commonVersion and %verc the assembly commonVersion, and the
 						// escaped "\n" becomes a real newline.
-						text2 = text2.Replace("%vern", application.GetVersion(REXVersionType.MODULE));
-						text2 = text2.Replace("%verc", Versioning.VersionFormatter.FormatVersion(application.GetType().Assembly.GetName().Version, true));
-						text2 = text2.Replace("\\n", "\n");
-						MessageBox.Show(context.Control.Parent, text2, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+						message = message.Replace("%vern", application.GetVersion(REXVersionType.MODULE));
+						message = message.Replace("%verc", Versioning.VersionFormatter.FormatVersion(application.GetType().Assembly.GetName().Version, true));
+						message = message.Replace("\\n", "\n");
+						MessageBox.Show(context.Control.Parent, message, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 					}
 				}
-				return flag;
+				return upToDate;
 			}
 			return true;
 		}
 
 		public static bool CheckContextSupport(REXApplication application, REXContext context, bool showMessage)
 		{
-			bool flag = true;
-			bool flag2 = false;
-			REXExtensionSettingsContext rexextensionSettingsContext = application.GetExtension().GetSettings().FindContext(context.Product.Type.ToString());
+			bool supported = true;
+			bool tooOld = false;
+			REXExtensionSettingsContext settingsContext = application.GetExtension().GetSettings().FindContext(context.Product.Type.ToString());
 			// A product with no settings entry is treated as supported.
-			if (rexextensionSettingsContext != null)
+			if (settingsContext != null)
 			{
-				if (!rexextensionSettingsContext.Supported)
+				if (!settingsContext.Supported)
 				{
-					flag = false;
+					supported = false;
 				}
-				else if (rexextensionSettingsContext.MinVersion != "" && context.Product.Version != null)
+				else if (settingsContext.MinVersion != "" && context.Product.Version != null)
 				{
-					Version version = new Version(rexextensionSettingsContext.MinVersion);
-					if (version > context.Product.Version)
+					Version minVersion = new Version(settingsContext.MinVersion);
+					if (minVersion > context.Product.Version)
 					{
-						flag = false;
-						flag2 = true;
+						supported = false;
+						tooOld = true;
 					}
 				}
 			}
 			else
 			{
-				flag = true;
+				supported = true;
 			}
-			if (showMessage && !flag)
+			if (showMessage && !supported)
 			{
-				if (flag2)
+				if (tooOld)
 				{
-					string text = RexResources.ResourceKeys.GetText(application.GetExtension().System.SystemBase, "REXMainContextBadVersion");
-					if (text != null)
+					string message = RexResources.ResourceKeys.GetText(application.GetExtension().System.SystemBase, "REXMainContextBadVersion");
+					if (message != null)
 					{
-						text = text.Replace("%verp", rexextensionSettingsContext.MinVersion);
-						text = text.Replace("%vere", Versioning.VersionFormatter.FormatVersion(context.Product.Version, true));
-						text = text.Replace("\\n", "\n");
-						MessageBox.Show(context.Control.Parent, text, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+						message = message.Replace("%verp", settingsContext.MinVersion);
+						message = message.Replace("%vere", Versioning.VersionFormatter.FormatVersion(context.Product.Version, true));
+						message = message.Replace("\\n", "\n");
+						MessageBox.Show(context.Control.Parent, message, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 					}
 				}
 				else
 				{
-					string text2 = RexResources.ResourceKeys.GetText(application.GetExtension().System.SystemBase, "REXMainContextNotSupported");
-					if (text2 != null)
+					string message = RexResources.ResourceKeys.GetText(application.GetExtension().System.SystemBase, "REXMainContextNotSupported");
+					if (message != null)
 					{
-						text2 = text2.Replace("\\n", "\n");
-						MessageBox.Show(context.Control.Parent, text2, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
+						message = message.Replace("\\n", "\n");
+						MessageBox.Show(context.Control.Parent, message, application.GetText("REX_ModuleDescription"), MessageBoxButtons.OK, MessageBoxIcon.Asterisk);
 					}
 				}
 			}
-			return flag;
+			return supported;
 		}
 	}
 }

@@ -124,64 +124,64 @@ namespace ModuleLoader
 		public static string FindIconFile(string ModuleName, string ModuleSuffix, bool LoadSmallIcon, bool LoadExtensionIcon)
 		{
 			Autodesk.REX.Common.REXEnvironment rEXEnvironment = new Autodesk.REX.Common.REXEnvironment(EngineLocator.GetEngine());
-			string text = "";
+			string path = "";
 			// An Extension.ico in the resources folder or the module folder takes precedence over
 			// every named icon.
 			if (LoadExtensionIcon)
 			{
-				text = rEXEnvironment.GetModulePath(Autodesk.REX.Common.REXEnvironment.PathType.Resources, ModuleName) + "\\Extension.ico";
-				if (File.Exists(text))
+				path = rEXEnvironment.GetModulePath(Autodesk.REX.Common.REXEnvironment.PathType.Resources, ModuleName) + "\\Extension.ico";
+				if (File.Exists(path))
 				{
-					return text;
+					return path;
 				}
 				// The REX module path is joined without a separator here and below, unlike the
 				// resources path.
-				text = rEXEnvironment.GetModulePath(Autodesk.REX.Common.REXEnvironment.PathType.REX, ModuleName) + "Extension.ico";
-				if (File.Exists(text))
+				path = rEXEnvironment.GetModulePath(Autodesk.REX.Common.REXEnvironment.PathType.REX, ModuleName) + "Extension.ico";
+				if (File.Exists(path))
 				{
-					return text;
+					return path;
 				}
 			}
 			// Candidates run from most to least specific: suffixed small, plain small, suffixed
 			// full size, plain full size; PNG before BMP at each level.
-			List<string> list = new List<string>();
+			List<string> suffixes = new List<string>();
 			if (LoadSmallIcon)
 			{
 				if (!string.IsNullOrEmpty(ModuleSuffix))
 				{
-					list.Add("_" + ModuleSuffix + "_small.png");
-					list.Add("_" + ModuleSuffix + "_small.bmp");
+					suffixes.Add("_" + ModuleSuffix + "_small.png");
+					suffixes.Add("_" + ModuleSuffix + "_small.bmp");
 				}
-				list.Add("_small.png");
-				list.Add("_small.bmp");
+				suffixes.Add("_small.png");
+				suffixes.Add("_small.bmp");
 			}
 			if (!string.IsNullOrEmpty(ModuleSuffix))
 			{
-				list.Add("_" + ModuleSuffix + ".png");
-				list.Add("_" + ModuleSuffix + ".bmp");
+				suffixes.Add("_" + ModuleSuffix + ".png");
+				suffixes.Add("_" + ModuleSuffix + ".bmp");
 			}
-			list.Add(".png");
-			list.Add(".bmp");
+			suffixes.Add(".png");
+			suffixes.Add(".bmp");
 			// For each candidate, the name "REX<suffix>" is tried before "<module><suffix>", and
 			// the resources folder before the module folder.
-			foreach (string item in list)
+			foreach (string suffix in suffixes)
 			{
-				text = rEXEnvironment.GetModulePath(Autodesk.REX.Common.REXEnvironment.PathType.Resources, ModuleName) + "\\REX" + item;
-				if (!File.Exists(text))
+				path = rEXEnvironment.GetModulePath(Autodesk.REX.Common.REXEnvironment.PathType.Resources, ModuleName) + "\\REX" + suffix;
+				if (!File.Exists(path))
 				{
-					text = rEXEnvironment.GetModulePath(Autodesk.REX.Common.REXEnvironment.PathType.REX, ModuleName) + "REX" + item;
+					path = rEXEnvironment.GetModulePath(Autodesk.REX.Common.REXEnvironment.PathType.REX, ModuleName) + "REX" + suffix;
 				}
-				if (!File.Exists(text))
+				if (!File.Exists(path))
 				{
-					text = rEXEnvironment.GetModulePath(Autodesk.REX.Common.REXEnvironment.PathType.Resources, ModuleName) + "\\" + ModuleName + item;
+					path = rEXEnvironment.GetModulePath(Autodesk.REX.Common.REXEnvironment.PathType.Resources, ModuleName) + "\\" + ModuleName + suffix;
 				}
-				if (!File.Exists(text))
+				if (!File.Exists(path))
 				{
-					text = rEXEnvironment.GetModulePath(Autodesk.REX.Common.REXEnvironment.PathType.REX, ModuleName) + ModuleName + item;
+					path = rEXEnvironment.GetModulePath(Autodesk.REX.Common.REXEnvironment.PathType.REX, ModuleName) + ModuleName + suffix;
 				}
-				if (File.Exists(text))
+				if (File.Exists(path))
 				{
-					return text;
+					return path;
 				}
 			}
 			return null;
@@ -247,80 +247,80 @@ namespace ModuleLoader
 			AssemblyName[] referencedAssemblies = REX_Application.GetType().Assembly.GetReferencedAssemblies();
 			if (referencedAssemblies != null && referencedAssemblies.Length > 0)
 			{
-				Version version = new Version(REX_Application.GetVersion(Autodesk.REX.Common.REXVersionType.Common));
-				Version version2 = new Version(REX_Application.GetVersion(Autodesk.REX.Common.REXVersionType.Controls));
-				Version version3 = new Version(REX_Application.GetVersion(Autodesk.REX.Common.REXVersionType.Math));
-				Version version4 = new Version(REX_Application.GetVersion(Autodesk.REX.Common.REXVersionType.Framework));
-				bool flag = true;
-				int num = referencedAssemblies.Length - 1;
+				Version commonVersion = new Version(REX_Application.GetVersion(Autodesk.REX.Common.REXVersionType.Common));
+				Version controlsVersion = new Version(REX_Application.GetVersion(Autodesk.REX.Common.REXVersionType.Controls));
+				Version mathVersion = new Version(REX_Application.GetVersion(Autodesk.REX.Common.REXVersionType.Math));
+				Version frameworkVersion = new Version(REX_Application.GetVersion(Autodesk.REX.Common.REXVersionType.Framework));
+				bool upToDate = true;
+				int lastIndex = referencedAssemblies.Length - 1;
 				AssemblyName assemblyName;
-				string text;
+				string lowerName;
 				// Stops at the first outdated reference, so AssembliesFound gets at most one entry
 				// from this loop.
-				for (int i = 0; i <= num; i++)
+				for (int i = 0; i <= lastIndex; i++)
 				{
 					assemblyName = referencedAssemblies[i];
-					text = assemblyName.Name.ToLower();
-					if (text.Contains("autodesk.rex.common") && assemblyName.Version < version)
+					lowerName = assemblyName.Name.ToLower();
+					if (lowerName.Contains("autodesk.rex.common") && assemblyName.Version < commonVersion)
 					{
 						if (AssembliesFound != null)
 						{
 							AssembliesFound.Add(assemblyName.FullName);
 						}
-						flag = false;
+						upToDate = false;
 						break;
 					}
-					if (text.Contains("autodesk.rex.controls") && assemblyName.Version < version2)
+					if (lowerName.Contains("autodesk.rex.controls") && assemblyName.Version < controlsVersion)
 					{
 						if (AssembliesFound != null)
 						{
 							AssembliesFound.Add(assemblyName.FullName);
 						}
-						flag = false;
+						upToDate = false;
 						break;
 					}
-					if (text.Contains("autodesk.rex.math") && assemblyName.Version < version3)
+					if (lowerName.Contains("autodesk.rex.math") && assemblyName.Version < mathVersion)
 					{
 						if (AssembliesFound != null)
 						{
 							AssembliesFound.Add(assemblyName.FullName);
 						}
-						flag = false;
+						upToDate = false;
 						break;
 					}
 				}
 				// The engine checks run even after a failure in the loop, so up to three names can
 				// be collected.
-				if (REX_Context.Engine.System.GetType().Assembly.GetName().Version < version4)
+				if (REX_Context.Engine.System.GetType().Assembly.GetName().Version < frameworkVersion)
 				{
 					if (AssembliesFound != null)
 					{
 						AssembliesFound.Add(REX_Context.Engine.System.GetType().Assembly.GetName().FullName);
 					}
-					flag = false;
+					upToDate = false;
 				}
-				if (REX_Context.Engine.Preferences.GetType().Assembly.GetName().Version < version4)
+				if (REX_Context.Engine.Preferences.GetType().Assembly.GetName().Version < frameworkVersion)
 				{
 					if (AssembliesFound != null)
 					{
 						AssembliesFound.Add(REX_Context.Engine.Preferences.GetType().Assembly.GetName().FullName);
 					}
-					flag = false;
+					upToDate = false;
 				}
-				if (ShowErrorMessage && !flag)
+				if (ShowErrorMessage && !upToDate)
 				{
-					string text2 = REX_Application.GetText("REX_VersionInfo");
-					if (text2 != null)
+					string message = REX_Application.GetText("REX_VersionInfo");
+					if (message != null)
 					{
-						// Placeholders: %vern is the required file version, %verc this assembly's
-						// version; a literal "\n" in the text becomes a line break.
-						text2 = text2.Replace("%vern", REX_Application.GetVersion(Autodesk.REX.Common.REXVersionType.File));
-						text2 = text2.Replace("%verc", Versioning.VersionFormatter.FormatVersion(REX_Application.GetType().Assembly.GetName().Version, bAddRevision: true));
-						text2 = text2.Replace("\\n", "\n");
-						global::System.Windows.Forms.MessageBox.Show(REX_Context.Control.Parent, text2, REX_Application.GetText("REX_ModuleDescription"), global::System.Windows.Forms.MessageBoxButtons.OK, global::System.Windows.Forms.MessageBoxIcon.Asterisk);
+						// Placeholders: %vern is the required file commonVersion, %verc this assembly's
+						// commonVersion; a literal "\n" in the lowerName becomes a line break.
+						message = message.Replace("%vern", REX_Application.GetVersion(Autodesk.REX.Common.REXVersionType.File));
+						message = message.Replace("%verc", Versioning.VersionFormatter.FormatVersion(REX_Application.GetType().Assembly.GetName().Version, bAddRevision: true));
+						message = message.Replace("\\n", "\n");
+						global::System.Windows.Forms.MessageBox.Show(REX_Context.Control.Parent, message, REX_Application.GetText("REX_ModuleDescription"), global::System.Windows.Forms.MessageBoxButtons.OK, global::System.Windows.Forms.MessageBoxIcon.Asterisk);
 					}
 				}
-				return flag;
+				return upToDate;
 			}
 			// An application without referenced assemblies always passes.
 			return true;
@@ -329,28 +329,28 @@ namespace ModuleLoader
 		public static bool CheckContextSupport(REX.Common.REXApplication REX_Application, Autodesk.REX.Common.REXContext REX_Context, bool ShowErrorMessage)
 		{
 			bool result = true;
-			bool flag = false;
+			bool tooOld = false;
 			// A host product type with no settings entry is treated as supported.
-			REX.Common.REXExtensionSettingsContext rEXExtensionSettingsContext = REX_Application.GetExtension().GetSettings().FindContext(REX_Context.Product.Type.ToString());
-			if (rEXExtensionSettingsContext != null)
+			REX.Common.REXExtensionSettingsContext settingsContext = REX_Application.GetExtension().GetSettings().FindContext(REX_Context.Product.Type.ToString());
+			if (settingsContext != null)
 			{
-				if (!rEXExtensionSettingsContext.Supported)
+				if (!settingsContext.Supported)
 				{
 					result = false;
 				}
 				else
 				{
-					// An empty minimum version or an unknown product version skips the version
+					// An empty minimum minVersion or an unknown product minVersion skips the minVersion
 					// check.
-					if (rEXExtensionSettingsContext.MinVersion != "" && REX_Context.Product.Version != null)
+					if (settingsContext.MinVersion != "" && REX_Context.Product.Version != null)
 					{
-						Version version = new Version(rEXExtensionSettingsContext.MinVersion);
-						// flag separates "host too old" from "not supported at all" for the
+						Version minVersion = new Version(settingsContext.MinVersion);
+						// tooOld separates "host too old" from "not supported at all" for the
 						// message chosen below.
-						if (version > REX_Context.Product.Version)
+						if (minVersion > REX_Context.Product.Version)
 						{
 							result = false;
-							flag = true;
+							tooOld = true;
 						}
 					}
 				}
@@ -361,24 +361,24 @@ namespace ModuleLoader
 			}
 			if (ShowErrorMessage && !result)
 			{
-				if (flag)
+				if (tooOld)
 				{
-					string text = RexResources.ResourceKeys.GetText(REX_Application.GetExtension().System.SystemBase, "REXMainContextBadVersion");
-					if (text != null)
+					string message = RexResources.ResourceKeys.GetText(REX_Application.GetExtension().System.SystemBase, "REXMainContextBadVersion");
+					if (message != null)
 					{
-						text = text.Replace("%verp", rEXExtensionSettingsContext.MinVersion);
-						text = text.Replace("%vere", Versioning.VersionFormatter.FormatVersion(REX_Context.Product.Version, bAddRevision: true));
-						text = text.Replace("\\n", "\n");
-						global::System.Windows.Forms.MessageBox.Show(REX_Context.Control.Parent, text, REX_Application.GetText("REX_ModuleDescription"), global::System.Windows.Forms.MessageBoxButtons.OK, global::System.Windows.Forms.MessageBoxIcon.Asterisk);
+						message = message.Replace("%verp", settingsContext.MinVersion);
+						message = message.Replace("%vere", Versioning.VersionFormatter.FormatVersion(REX_Context.Product.Version, bAddRevision: true));
+						message = message.Replace("\\n", "\n");
+						global::System.Windows.Forms.MessageBox.Show(REX_Context.Control.Parent, message, REX_Application.GetText("REX_ModuleDescription"), global::System.Windows.Forms.MessageBoxButtons.OK, global::System.Windows.Forms.MessageBoxIcon.Asterisk);
 					}
 				}
 				else
 				{
-					string text2 = RexResources.ResourceKeys.GetText(REX_Application.GetExtension().System.SystemBase, "REXMainContextNotSupported");
-					if (text2 != null)
+					string message = RexResources.ResourceKeys.GetText(REX_Application.GetExtension().System.SystemBase, "REXMainContextNotSupported");
+					if (message != null)
 					{
-						text2 = text2.Replace("\\n", "\n");
-						global::System.Windows.Forms.MessageBox.Show(REX_Context.Control.Parent, text2, REX_Application.GetText("REX_ModuleDescription"), global::System.Windows.Forms.MessageBoxButtons.OK, global::System.Windows.Forms.MessageBoxIcon.Asterisk);
+						message = message.Replace("\\n", "\n");
+						global::System.Windows.Forms.MessageBox.Show(REX_Context.Control.Parent, message, REX_Application.GetText("REX_ModuleDescription"), global::System.Windows.Forms.MessageBoxButtons.OK, global::System.Windows.Forms.MessageBoxIcon.Asterisk);
 					}
 				}
 			}
