@@ -986,42 +986,42 @@ namespace ColumnStiffeners
 		}
 
 		/// <summary>
-		/// Works out enabled states under Robot. flag is whether ls is used, flag2 whether ws is
-		/// used, flag3 is welds with no stiffener chosen (which disables nearly everything), and
-		/// flag4 is welds. Boxes that are disabled for not applying are set to EmptyText, so no
-		/// stale value shows.
+		/// Works out enabled states under Robot: lsUsed and wsUsed tell whether ls and ws are used,
+		/// welded is the welds completion, weldsWithoutStiffener is welds with no stiffener chosen
+		/// (which disables nearly everything). Boxes that are disabled for not applying are set to
+		/// EmptyText, so no stale value shows.
 		/// </summary>
 		private void ShowProperControlsRobot()
 		{
-			bool flag = true;
-			bool flag2 = true;
-			bool flag3 = false;
+			bool lsUsed = true;
+			bool wsUsed = true;
+			bool weldsWithoutStiffener = false;
 			if (base.ThisData.BaseStiffTypes.pinnCompl == BaseStiffTypesParams.PinnCompls.welds && base.ThisData.BaseStiffTypes.pinnComplStiffType == BaseStiffTypesParams.PinnComplStiffTypes.none)
 			{
-				flag3 = true;
+				weldsWithoutStiffener = true;
 			}
-			bool flag4 = false;
+			bool welded = false;
 			if (base.ThisData.BaseStiffTypes.pinnCompl == BaseStiffTypesParams.PinnCompls.welds)
 			{
-				flag4 = true;
-				flag = false;
+				welded = true;
+				lsUsed = false;
 			}
 			else
 			{
 				// With welds, hs is left untouched, so it stays editable for the wedge height.
-				hsLabel.Enabled = !flag3;
-				hsIndexLabel.Enabled = !flag3;
-				hsEditBox.OnDisableAction = (flag3 ? Autodesk.REX.Controls.Common.EOnDisable.EmptyText : Autodesk.REX.Controls.Common.EOnDisable.KeepValue);
-				hsEditBox.Enabled = !flag3;
+				hsLabel.Enabled = !weldsWithoutStiffener;
+				hsIndexLabel.Enabled = !weldsWithoutStiffener;
+				hsEditBox.OnDisableAction = (weldsWithoutStiffener ? Autodesk.REX.Controls.Common.EOnDisable.EmptyText : Autodesk.REX.Controls.Common.EOnDisable.KeepValue);
+				hsEditBox.Enabled = !weldsWithoutStiffener;
 			}
-			tsLabel.Enabled = !flag3;
-			tsIndexLabel.Enabled = !flag3;
-			tsEditBox.OnDisableAction = (flag3 ? Autodesk.REX.Controls.Common.EOnDisable.EmptyText : Autodesk.REX.Controls.Common.EOnDisable.KeepValue);
-			tsEditBox.Enabled = !flag3;
-			tpLabel.Enabled = (flag4 && !flag3);
-			tpIndexLabel.Enabled = (flag4 && !flag3);
-			tpEditBox.OnDisableAction = ((flag4 && !flag3) ? Autodesk.REX.Controls.Common.EOnDisable.KeepValue : Autodesk.REX.Controls.Common.EOnDisable.EmptyText);
-			tpEditBox.Enabled = (flag4 && !flag3);
+			tsLabel.Enabled = !weldsWithoutStiffener;
+			tsIndexLabel.Enabled = !weldsWithoutStiffener;
+			tsEditBox.OnDisableAction = (weldsWithoutStiffener ? Autodesk.REX.Controls.Common.EOnDisable.EmptyText : Autodesk.REX.Controls.Common.EOnDisable.KeepValue);
+			tsEditBox.Enabled = !weldsWithoutStiffener;
+			tpLabel.Enabled = (welded && !weldsWithoutStiffener);
+			tpIndexLabel.Enabled = (welded && !weldsWithoutStiffener);
+			tpEditBox.OnDisableAction = ((welded && !weldsWithoutStiffener) ? Autodesk.REX.Controls.Common.EOnDisable.KeepValue : Autodesk.REX.Controls.Common.EOnDisable.EmptyText);
+			tpEditBox.Enabled = (welded && !weldsWithoutStiffener);
 			// AISC 514 and 515 never use the cut dimensions.
 			if (base.ThisData.Global.code == JointCodeNumber.CM66 || base.ThisData.Global.code == JointCodeNumber.EURO)
 			{
@@ -1032,7 +1032,7 @@ namespace ColumnStiffeners
 			}
 			else if (base.ThisData.Global.code == JointCodeNumber.PN03200 || base.ThisData.Global.code == JointCodeNumber.EURO2004 || base.ThisData.Global.code == JointCodeNumber.EURO2004_POL || base.ThisData.Global.code == JointCodeNumber.EURO2004_FRA)
 			{
-				if (flag4 || base.ThisData.BaseStiffTypes.isUpperPlate)
+				if (welded || base.ThisData.BaseStiffTypes.isUpperPlate)
 				{
 					d1Label.Enabled = false;
 					d1IndexLabel.Enabled = false;
@@ -1041,15 +1041,15 @@ namespace ColumnStiffeners
 				}
 				else
 				{
-					d1Label.Enabled = !flag3;
-					d1IndexLabel.Enabled = !flag3;
-					d1EditBox.OnDisableAction = (flag3 ? Autodesk.REX.Controls.Common.EOnDisable.EmptyText : Autodesk.REX.Controls.Common.EOnDisable.KeepValue);
-					d1EditBox.Enabled = !flag3;
+					d1Label.Enabled = !weldsWithoutStiffener;
+					d1IndexLabel.Enabled = !weldsWithoutStiffener;
+					d1EditBox.OnDisableAction = (weldsWithoutStiffener ? Autodesk.REX.Controls.Common.EOnDisable.EmptyText : Autodesk.REX.Controls.Common.EOnDisable.KeepValue);
+					d1EditBox.Enabled = !weldsWithoutStiffener;
 				}
-				d2Label.Enabled = (!flag4 && !flag3);
-				d2IndexLabel.Enabled = (!flag4 && !flag3);
-				d2EditBox.OnDisableAction = ((!flag4 && !flag3) ? Autodesk.REX.Controls.Common.EOnDisable.KeepValue : Autodesk.REX.Controls.Common.EOnDisable.EmptyText);
-				d2EditBox.Enabled = (!flag4 && !flag3);
+				d2Label.Enabled = (!welded && !weldsWithoutStiffener);
+				d2IndexLabel.Enabled = (!welded && !weldsWithoutStiffener);
+				d2EditBox.OnDisableAction = ((!welded && !weldsWithoutStiffener) ? Autodesk.REX.Controls.Common.EOnDisable.KeepValue : Autodesk.REX.Controls.Common.EOnDisable.EmptyText);
+				d2EditBox.Enabled = (!welded && !weldsWithoutStiffener);
 			}
 			if (base.ThisData.BaseStiffTypes.pinnCompl == BaseStiffTypesParams.PinnCompls.none)
 			{
@@ -1060,7 +1060,7 @@ namespace ColumnStiffeners
 					// to Variant1, and to any complex layout.
 					if (base.ThisData.Global.code == JointCodeNumber.CM66 || base.ThisData.Global.code == JointCodeNumber.EURO || (base.ThisData.Stiffeners.simpleStiff.subType != StiffParams.SubTypes.Variant1 && (base.ThisData.BaseStiffTypes.stiffType == BaseStiffTypesParams.StiffTypes.simple || base.ThisData.BaseStiffTypes.stiffType == BaseStiffTypesParams.StiffTypes.trapezoid)))
 					{
-						flag2 = false;
+						wsUsed = false;
 					}
 					break;
 				case SectionShapeTypeParams.SectionShapeType.R:
@@ -1071,16 +1071,16 @@ namespace ColumnStiffeners
 						{
 							if (base.ThisData.Stiffeners.simpleStiff.subType == StiffParams.SubTypes.Variant2 || base.ThisData.Stiffeners.simpleStiff.subType == StiffParams.SubTypes.Variant5)
 							{
-								flag = false;
+								lsUsed = false;
 							}
 							else
 							{
-								flag2 = false;
+								wsUsed = false;
 							}
 						}
 						else
 						{
-							flag2 = false;
+							wsUsed = false;
 						}
 						break;
 					case BaseStiffTypesParams.StiffTypes.trapezoid:
@@ -1098,7 +1098,7 @@ namespace ColumnStiffeners
 						{
 							break;
 						}
-						flag2 = false;
+						wsUsed = false;
 						break;
 					}
 					break;
@@ -1108,33 +1108,33 @@ namespace ColumnStiffeners
 					case BaseStiffTypesParams.StiffTypes.simple:
 						if (base.ThisData.Stiffeners.simpleStiff.subType == 0)
 						{
-							flag2 = false;
+							wsUsed = false;
 						}
 						if (base.ThisData.Stiffeners.simpleStiff.subType == StiffParams.SubTypes.Variant1 || base.ThisData.Stiffeners.simpleStiff.subType == StiffParams.SubTypes.Variant2 || base.ThisData.Stiffeners.simpleStiff.subType == StiffParams.SubTypes.Variant5)
 						{
-							flag = false;
+							lsUsed = false;
 						}
 						break;
 					case BaseStiffTypesParams.StiffTypes.trapezoid:
 						if (base.ThisData.Stiffeners.trapezoidStiff.subType == 0 || base.ThisData.Stiffeners.trapezoidStiff.subType == StiffParams.SubTypes.Variant1)
 						{
-							flag2 = false;
+							wsUsed = false;
 						}
 						break;
 					}
 					break;
 				}
 			}
-			// flag3 overrides both the ls flag and the ws flag, so welds with no stiffener always
+			// weldsWithoutStiffener overrides both lsUsed and wsUsed, so welds with no stiffener always
 			// blanks and disables ls and ws.
-			lsLabel.Enabled = (flag3 ? false : flag);
-			lsIndexLabel.Enabled = (flag3 ? false : flag);
-			lsEditBox.OnDisableAction = ((flag3 || !flag) ? Autodesk.REX.Controls.Common.EOnDisable.EmptyText : Autodesk.REX.Controls.Common.EOnDisable.KeepValue);
-			lsEditBox.Enabled = (flag3 ? false : flag);
-			wsLabel.Enabled = (flag3 ? false : flag2);
-			wsIndexLabel.Enabled = (flag3 ? false : flag2);
-			wsEditBox.OnDisableAction = ((flag3 || !flag2) ? Autodesk.REX.Controls.Common.EOnDisable.EmptyText : Autodesk.REX.Controls.Common.EOnDisable.KeepValue);
-			wsEditBox.Enabled = (flag3 ? false : flag2);
+			lsLabel.Enabled = (weldsWithoutStiffener ? false : lsUsed);
+			lsIndexLabel.Enabled = (weldsWithoutStiffener ? false : lsUsed);
+			lsEditBox.OnDisableAction = ((weldsWithoutStiffener || !lsUsed) ? Autodesk.REX.Controls.Common.EOnDisable.EmptyText : Autodesk.REX.Controls.Common.EOnDisable.KeepValue);
+			lsEditBox.Enabled = (weldsWithoutStiffener ? false : lsUsed);
+			wsLabel.Enabled = (weldsWithoutStiffener ? false : wsUsed);
+			wsIndexLabel.Enabled = (weldsWithoutStiffener ? false : wsUsed);
+			wsEditBox.OnDisableAction = ((weldsWithoutStiffener || !wsUsed) ? Autodesk.REX.Controls.Common.EOnDisable.EmptyText : Autodesk.REX.Controls.Common.EOnDisable.KeepValue);
+			wsEditBox.Enabled = (weldsWithoutStiffener ? false : wsUsed);
 		}
 
 		/// <summary>
@@ -1180,24 +1180,24 @@ namespace ColumnStiffeners
 			// The anchorage page depends on the stiffener layout, so it is refreshed on every
 			// pick, including programmatic selection during the combo fill.
 			base.ThisMainExtension.Anchorage.RefreshAll();
-			bool flag = false;
+			bool pinned = false;
 			JointCodeNumber jointCodeNumber = JointCodeNumber.EURO;
 			if (base.IsRobotContext)
 			{
-				flag = (base.ThisMainExtension.RobotFactoryAccess.GetJointKind() == ColumnBaseConnection.JointKind.Pinned);
+				pinned = (base.ThisMainExtension.RobotFactoryAccess.GetJointKind() == ColumnBaseConnection.JointKind.Pinned);
 				jointCodeNumber = base.ThisData.Global.code;
 				// Under Robot, the weld page is refreshed only for pinned welded joints under AISC
 				// 514 or 515. The code-independent path refreshes it for any pinned welded joint.
-				if (flag && BaseStiffTypesParams.PinnCompls.welds == base.ThisData.BaseStiffTypes.pinnCompl && (JointCodeNumber.EURO == jointCodeNumber || JointCodeNumber.CM66 == jointCodeNumber))
+				if (pinned && BaseStiffTypesParams.PinnCompls.welds == base.ThisData.BaseStiffTypes.pinnCompl && (JointCodeNumber.EURO == jointCodeNumber || JointCodeNumber.CM66 == jointCodeNumber))
 				{
 					base.ThisMainExtension.Welds.RefreshStiffenerState();
 				}
 			}
 			else
 			{
-				flag = (base.ThisData.Global.columnBaseType == ColumnBaseType.PINNED);
+				pinned = (base.ThisData.Global.columnBaseType == ColumnBaseType.PINNED);
 				jointCodeNumber = base.ThisData.Global.code;
-				if (flag && BaseStiffTypesParams.PinnCompls.welds == base.ThisData.BaseStiffTypes.pinnCompl)
+				if (pinned && BaseStiffTypesParams.PinnCompls.welds == base.ThisData.BaseStiffTypes.pinnCompl)
 				{
 					base.ThisMainExtension.Welds.RefreshStiffenerState();
 				}
@@ -1287,9 +1287,9 @@ namespace ColumnStiffeners
 				// The joint kind comes from Robot when IsInterfaceType4 is true, and from stored
 				// data otherwise. A joint that is neither fixed nor pinned, or pinned without
 				// welds, leaves the combo empty.
-				bool flag = (!base.ThisMainExtension.IsInterfaceType4) ? (base.ThisData.Global.columnBaseType == ColumnBaseType.FIXED) : (ColumnBaseConnection.JointKind.Fixed == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess.GetJointKind());
-				bool flag2 = (!base.ThisMainExtension.IsInterfaceType4) ? (base.ThisData.Global.columnBaseType == ColumnBaseType.PINNED) : (ColumnBaseConnection.JointKind.Pinned == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess.GetJointKind());
-				if (flag)
+				bool fixedJoint = (!base.ThisMainExtension.IsInterfaceType4) ? (base.ThisData.Global.columnBaseType == ColumnBaseType.FIXED) : (ColumnBaseConnection.JointKind.Fixed == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess.GetJointKind());
+				bool pinnedJoint = (!base.ThisMainExtension.IsInterfaceType4) ? (base.ThisData.Global.columnBaseType == ColumnBaseType.PINNED) : (ColumnBaseConnection.JointKind.Pinned == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess.GetJointKind());
+				if (fixedJoint)
 				{
 					switch (base.ThisData.BaseStiffTypes.stiffType)
 					{
@@ -1310,7 +1310,7 @@ namespace ColumnStiffeners
 						break;
 					}
 				}
-				else if (flag2 && base.ThisData.BaseStiffTypes.pinnCompl == BaseStiffTypesParams.PinnCompls.welds)
+				else if (pinnedJoint && base.ThisData.BaseStiffTypes.pinnCompl == BaseStiffTypesParams.PinnCompls.welds)
 				{
 					stiffTypeImageList.Images.Add(Resources.ComboStiffProfIWelded1());
 					stiffTypeImageList.Images.Add(Resources.ComboStiffProfIWelded2());
@@ -1692,9 +1692,9 @@ namespace ColumnStiffeners
 		/// </summary>
 		private void SetProperPictureRobot()
 		{
-			bool flag = ColumnBaseConnection.JointKind.Fixed == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess.GetJointKind();
-			bool flag2 = ColumnBaseConnection.JointKind.Pinned == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess.GetJointKind();
-			if (flag)
+			bool fixedJoint = ColumnBaseConnection.JointKind.Fixed == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess.GetJointKind();
+			bool pinnedJoint = ColumnBaseConnection.JointKind.Pinned == ((ColumnBaseExtension)base.ThisExtension).RobotFactoryAccess.GetJointKind();
+			if (fixedJoint)
 			{
 				if (base.ThisData.Global.code == JointCodeNumber.EURO2004 || base.ThisData.Global.code == JointCodeNumber.EURO2004_POL || base.ThisData.Global.code == JointCodeNumber.EURO2004_FRA || base.ThisData.Global.code == JointCodeNumber.PN03200)
 				{
@@ -1705,11 +1705,11 @@ namespace ColumnStiffeners
 					SetFixedPictureRobotAisc();
 				}
 			}
-			else if (flag2 && (base.ThisData.Global.code == JointCodeNumber.EURO2004 || base.ThisData.Global.code == JointCodeNumber.EURO2004_FRA || base.ThisData.Global.code == JointCodeNumber.EURO2004_POL || base.ThisData.Global.code == JointCodeNumber.PN03200))
+			else if (pinnedJoint && (base.ThisData.Global.code == JointCodeNumber.EURO2004 || base.ThisData.Global.code == JointCodeNumber.EURO2004_FRA || base.ThisData.Global.code == JointCodeNumber.EURO2004_POL || base.ThisData.Global.code == JointCodeNumber.PN03200))
 			{
 				SetPictureRobotGeneral();
 			}
-			else if (flag2 && (base.ThisData.Global.code == JointCodeNumber.EURO || base.ThisData.Global.code == JointCodeNumber.CM66))
+			else if (pinnedJoint && (base.ThisData.Global.code == JointCodeNumber.EURO || base.ThisData.Global.code == JointCodeNumber.CM66))
 			{
 				SetPinnedPictureRobotAisc();
 			}

@@ -919,29 +919,29 @@ namespace ConcreteElements
         }
         private bool IsOkSseBeamFamily(REXElement fsh)
         {
-            bool flag = false;
-            bool flag2 = false;
-            bool flag3 = false;
-            bool flag4 = false;
-            double gm = 0;
-            double num = 0;
+            bool baseOk = false;
+            bool topOk = false;
+            bool longOk = false;
+            bool widthOk = false;
+            double baseAngle = 0;
+            double topAngle = 0;
             if (fsh.typeCurveObj == REXCurveType.Line && fsh.typeElement == REXElementType.Solid)
             {
                 if (fsh.sectionBase != null)
                 {
-                    gm = fsh.sectionBase.angle;
+                    baseAngle = fsh.sectionBase.angle;
                     if (fsh.sectionBase.type == REXSectionType.Contour)
                     {
-                        flag = true;
+                        baseOk = true;
                     }
                 }
 
                 if (fsh.sectionTop != null)
                 {
-                    num = fsh.sectionTop.angle;
+                    topAngle = fsh.sectionTop.angle;
                     if (fsh.sectionTop.type == REXSectionType.Contour)
                     {
-                        flag2 = true;
+                        topOk = true;
                     }
                 }
 
@@ -949,22 +949,22 @@ namespace ConcreteElements
                 {
                     if (fsh.sectionLong.type == REXSectionType.Contour)
                     {
-                        flag3 = true;
+                        longOk = true;
                     }
 
                     if (fsh.sectionLong.type == REXSectionType.RectangleRounding)
                     {
-                        flag3 = true;
+                        longOk = true;
                     }
 
                     if (fsh.sectionLong.type == REXSectionType.CapePartialy && Math.Abs(fsh.sectionLong.Dimens.hadd - fsh.sectionLong.Dimens.hadd2) < Tolerance)
                     {
-                        flag3 = true;
+                        longOk = true;
                     }
 
                     if (fsh.sectionLong.type == REXSectionType.Rectangle)
                     {
-                        flag3 = true;
+                        longOk = true;
                     }
                 }
 
@@ -972,43 +972,43 @@ namespace ConcreteElements
                 {
                     if (fsh.sectionWidth.type == REXSectionType.Contour)
                     {
-                        flag4 = true;
+                        widthOk = true;
                     }
 
                     if (fsh.sectionWidth.type == REXSectionType.RectangleRounding)
                     {
-                        flag4 = true;
+                        widthOk = true;
                     }
 
                     if (fsh.sectionWidth.type == REXSectionType.CapePartialy && Math.Abs(fsh.sectionWidth.Dimens.hadd - fsh.sectionWidth.Dimens.hadd2) < Tolerance)
                     {
-                        flag4 = true;
+                        widthOk = true;
                     }
 
                     if (fsh.sectionWidth.type == REXSectionType.Rectangle)
                     {
-                        flag4 = true;
+                        widthOk = true;
                     }
                 }
             }
             // The base and top sections must share the same angle within 0.00001.
-            if (Math.Abs(gm - num) > Tolerance)
+            if (Math.Abs(baseAngle - topAngle) > Tolerance)
             {
-                flag = false;
+                baseOk = false;
             }
-            if (!flag)
-            {
-                return false;
-            }
-            if (!flag2)
+            if (!baseOk)
             {
                 return false;
             }
-            if (!flag3)
+            if (!topOk)
             {
                 return false;
             }
-            if (!flag4)
+            if (!longOk)
+            {
+                return false;
+            }
+            if (!widthOk)
             {
                 return false;
             }
@@ -1016,133 +1016,133 @@ namespace ConcreteElements
         }
         private bool IsOkSseFramingFamily(REXElement fsh)
         {
-            bool flag = false;
-            bool flag2 = false;
-            bool flag3 = true;
-            bool flag4 = false;
-            bool flag5 = false;
+            bool baseOk = false;
+            bool topOk = false;
+            bool longOk = true;
+            bool widthOk = false;
+            bool notVertical = false;
             if (fsh.typeCurveObj != REXCurveType.Surface && fsh.typeCurveObj != REXCurveType.Empty && fsh.typeElement == REXElementType.Solid)
             {
                 if (fsh.sectionBase != null)
                 {
                     if (fsh.sectionBase.type == REXSectionType.Contour || fsh.sectionBase.type == REXSectionType.Polygon)
                     {
-                        flag = true;
+                        baseOk = true;
                     }
                 }
                 if (fsh.sectionTop != null)
                 {
                     if (fsh.sectionTop.type == REXSectionType.Contour || fsh.sectionTop.type == REXSectionType.Polygon)
                     {
-                        flag2 = true;
+                        topOk = true;
                     }
                 }
                 if (fsh.sectionWidth != null)
                 {
                     if (fsh.sectionWidth.type == REXSectionType.Contour)
                     {
-                        flag4 = true;
+                        widthOk = true;
                     }
                     if (fsh.sectionWidth.type == REXSectionType.RectangleRounding)
                     {
-                        flag4 = true;
+                        widthOk = true;
                     }
                     if (fsh.sectionWidth.type == REXSectionType.CapePartialy && Math.Abs(fsh.sectionWidth.Dimens.hadd - fsh.sectionWidth.Dimens.hadd2) < Tolerance)
                     {
-                        flag4 = true;
+                        widthOk = true;
                     }
                     if (fsh.sectionWidth.type == REXSectionType.Rectangle)
                     {
-                        flag4 = true;
+                        widthOk = true;
                     }
                 }
                 // The start and end must differ in plan, so purely vertical members are rejected.
                 if (!REXGeomUtilityBase.IsEqual(fsh.dblStartPoint[0], fsh.dblEndPoint[0]) || !REXGeomUtilityBase.IsEqual(fsh.dblStartPoint[1], fsh.dblEndPoint[1]))
                 {
-                    flag5 = true;
+                    notVertical = true;
                 }
             }
-            return flag && flag2 && flag3 && flag4 && flag5;
+            return baseOk && topOk && longOk && widthOk && notVertical;
         }
         private bool IsOkSseFootingFamily(REXElement fsh)
         {
-            double gm = 0;
-            double num = 0;
-            bool flag = false;
-            bool flag2 = false;
-            bool flag3 = false;
-            bool flag4 = false;
+            double baseAngle = 0;
+            double topAngle = 0;
+            bool baseOk = false;
+            bool topOk = false;
+            bool longOk = false;
+            bool widthOk = false;
             REXSectionType type = REXSectionType.NeedSelect;
             REXSectionType rEXSectionType = REXSectionType.NeedSelect;
             if (fsh.typeCurveObj == REXCurveType.Line && fsh.typeElement == REXElementType.Solid)
             {
                 if (fsh.sectionBase != null)
                 {
-                    gm = fsh.sectionBase.angle;
+                    baseAngle = fsh.sectionBase.angle;
                     type = fsh.sectionBase.type;
                     if (type == REXSectionType.CapePartialy)
                     {
                         REXSectionDimens Dimens = fsh.sectionBase.Dimens;
                         if (Math.Abs(Dimens.w - Dimens.w2) < Tolerance && Math.Abs(Dimens.w) > Tolerance && Math.Abs(Dimens.hadd - Dimens.hadd2) < Tolerance)
                         {
-                            flag = true;
+                            baseOk = true;
                         }
                     }
                     if (type == REXSectionType.Contour)
                     {
-                        flag = true;
+                        baseOk = true;
                     }
                 }
                 if (fsh.sectionTop != null)
                 {
-                    num = fsh.sectionTop.angle;
+                    topAngle = fsh.sectionTop.angle;
                     rEXSectionType = fsh.sectionTop.type;
                     if (rEXSectionType == REXSectionType.CapePartialy)
                     {
                         REXSectionDimens Dimens = fsh.sectionTop.Dimens;
                         if (Math.Abs(Dimens.w - Dimens.w2) < Tolerance && Math.Abs(Dimens.w) > Tolerance && Math.Abs(Dimens.hadd - Dimens.hadd2) < Tolerance)
                         {
-                            flag2 = true;
+                            topOk = true;
                         }
                     }
                     if (rEXSectionType == REXSectionType.Contour)
                     {
-                        flag2 = true;
+                        topOk = true;
                     }
                 }
                 if (fsh.sectionLong != null && fsh.sectionLong.type == REXSectionType.Contour)
                 {
-                    flag3 = true;
+                    longOk = true;
                 }
                 if (fsh.sectionWidth != null && fsh.sectionWidth.type == REXSectionType.Contour)
                 {
-                    flag4 = true;
+                    widthOk = true;
                 }
 
                 // Base and top must be the same section type and angle.
                 if (type != rEXSectionType)
                 {
-                    flag = false;
+                    baseOk = false;
                 }
 
-                if (Math.Abs(gm - num) > Tolerance)
+                if (Math.Abs(baseAngle - topAngle) > Tolerance)
                 {
-                    flag = false;
+                    baseOk = false;
                 }
             }
-            if (!flag)
+            if (!baseOk)
             {
                 return false;
             }
-            if (!flag2)
+            if (!topOk)
             {
                 return false;
             }
-            if (!flag3)
+            if (!longOk)
             {
                 return false;
             }
-            if (!flag4)
+            if (!widthOk)
             {
                 return false;
             }
@@ -1150,57 +1150,57 @@ namespace ConcreteElements
         }
         private bool IsOkSsePadFootFamily(REXElement fsh)
         {
-            bool flag = false;
-            bool flag2 = false;
-            bool flag3 = false;
-            bool flag4 = false;
+            bool baseOk = false;
+            bool topOk = false;
+            bool longOk = false;
+            bool widthOk = false;
             if (fsh.typeCurveObj == REXCurveType.Line && fsh.typeElement == REXElementType.Solid)
             {
                 if (fsh.sectionBase != null && fsh.sectionBase.type == REXSectionType.СirСle)
                 {
-                    flag = true;
+                    baseOk = true;
                 }
                 if (fsh.sectionTop != null && fsh.sectionTop.type == REXSectionType.СirСle)
                 {
-                    flag2 = true;
+                    topOk = true;
                 }
                 if (fsh.sectionLong != null)
                 {
                     if (fsh.sectionLong.type == REXSectionType.Contour)
                     {
-                        flag3 = true;
+                        longOk = true;
                     }
                 }
                 else if (fsh.sectionLong == null)
                 {
-                    flag3 = true;
+                    longOk = true;
                 }
 
                 if (fsh.sectionWidth != null)
                 {
                     if (fsh.sectionWidth.type == REXSectionType.Contour)
                     {
-                        flag4 = true;
+                        widthOk = true;
                     }
                 }
                 else if (fsh.sectionWidth == null)
                 {
-                    flag4 = true;
+                    widthOk = true;
                 }
             }
-            if (!flag)
+            if (!baseOk)
             {
                 return false;
             }
-            if (!flag2)
+            if (!topOk)
             {
                 return false;
             }
-            if (!flag3)
+            if (!longOk)
             {
                 return false;
             }
-            if (!flag4)
+            if (!widthOk)
             {
                 return false;
             }
@@ -1208,45 +1208,45 @@ namespace ConcreteElements
         }
         private bool IsOkSseWallFamily(REXElement fsh)
         {
-            bool flag = false;
-            bool flag2 = false;
-            bool flag3 = false;
-            bool flag4 = false;
+            bool baseOk = false;
+            bool topOk = false;
+            bool longOk = false;
+            bool widthOk = false;
             if (fsh.typeCurveObj == REXCurveType.Line && fsh.typeElement == REXElementType.WallBase)
             {
                 if (fsh.sectionBase != null && fsh.sectionBase.type == REXSectionType.Contour)
                 {
-                    flag = true;
+                    baseOk = true;
                 }
 
                 if (fsh.sectionTop != null && fsh.sectionTop.type == REXSectionType.Contour)
                 {
-                    flag2 = true;
+                    topOk = true;
                 }
 
                 if (fsh.sectionLong != null && fsh.sectionLong.type == REXSectionType.Contour)
                 {
-                    flag3 = true;
+                    longOk = true;
                 }
 
                 if (fsh.sectionWidth != null && fsh.sectionWidth.type == REXSectionType.Contour)
                 {
-                    flag4 = true;
+                    widthOk = true;
                 }
             }
-            if (!flag)
+            if (!baseOk)
             {
                 return false;
             }
-            if (!flag2)
+            if (!topOk)
             {
                 return false;
             }
-            if (!flag3)
+            if (!longOk)
             {
                 return false;
             }
-            if (!flag4)
+            if (!widthOk)
             {
                 return false;
             }
@@ -1254,39 +1254,39 @@ namespace ConcreteElements
         }
         private bool IsOkSseFloorFamily(REXElement fsh)
         {
-            bool flag = false;
-            bool flag2 = false;
-            bool flag3 = true;
-            bool flag4 = false;
+            bool baseOk = false;
+            bool topOk = false;
+            bool longOk = true;
+            bool sideOk = false;
             if (fsh.typeCurveObj != REXCurveType.Surface && fsh.typeCurveObj != REXCurveType.Empty && fsh.typeElement == REXElementType.Solid)
             {
                 if (fsh.sectionBase != null)
                 {
                     if (fsh.sectionBase.type == REXSectionType.Contour || fsh.sectionBase.type == REXSectionType.Polygon)
                     {
-                        flag = true;
+                        baseOk = true;
                     }
                 }
                 if (fsh.sectionTop != null)
                 {
                     if (fsh.sectionTop.type == REXSectionType.Contour || fsh.sectionTop.type == REXSectionType.Polygon)
                     {
-                        flag2 = true;
+                        topOk = true;
                     }
                 }
                 if (fsh.sectionWidth != null)
                 {
                     if (fsh.sectionWidth.type == REXSectionType.Contour)
                     {
-                        flag4 = true;
+                        sideOk = true;
                     }
                     if (fsh.sectionWidth.type == REXSectionType.CapePartialy)
                     {
-                        flag4 = true;
+                        sideOk = true;
                     }
                     if (fsh.sectionWidth.type == REXSectionType.Polygon)
                     {
-                        flag4 = true;
+                        sideOk = true;
                     }
                 }
 
@@ -1294,49 +1294,49 @@ namespace ConcreteElements
                 {
                     if (fsh.sectionLong.type == REXSectionType.Contour)
                     {
-                        flag4 = true;
+                        sideOk = true;
                     }
                     if (fsh.sectionLong.type == REXSectionType.CapePartialy)
                     {
-                        flag4 = true;
+                        sideOk = true;
                     }
                     if (fsh.sectionLong.type == REXSectionType.Polygon)
                     {
-                        flag4 = true;
+                        sideOk = true;
                     }
                 }
             }
-            if (flag)
+            if (baseOk)
             {
-                if (flag2)
+                if (topOk)
                 {
-                    if (flag3)
-                        return flag4;
+                    if (longOk)
+                        return sideOk;
                 }
             }
             return false;
         }
         private bool IsOkSseHostFamily(REXElement fsh)
         {
-            bool flag = false;
+            bool accepted = false;
             if (fsh.typeCurveObj == REXCurveType.Line)
             {
                 if (fsh.typeElement == REXElementType.Section)
                 {
                     if (fsh.sectionBase != null)
                     {
-                        flag = true;
+                        accepted = true;
                     }
                 }
                 else if (fsh.typeElement == REXElementType.WallBase)
                 {
                     if (fsh.sectionBase != null && fsh.sectionBase.type == REXSectionType.Contour)
                     {
-                        flag = true;
+                        accepted = true;
                     }
                 }
             }
-            return flag;
+            return accepted;
         }
         /// <summary>
         /// Slab kind needs a surface slab with a base section. The other IsOkSse checks require
