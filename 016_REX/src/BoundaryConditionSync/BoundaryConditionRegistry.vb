@@ -161,12 +161,12 @@ Module BoundaryConditionRegistry
 
         For i = 0 To NodeConditionCount - 1
             If Not done(i) Then
-                Dim obj1 As REX.DRevit2Robot.clBoundaryCondition = NodeConditions(i)
+                Dim condition As REX.DRevit2Robot.clBoundaryCondition = NodeConditions(i)
                 ' Entries with element id 0 are skipped here and in the Find functions.
-                If obj1.RevitElemId.IntegerValue <> 0 Then
-                    Dim obj2 As String = obj1.GetLabelName()
+                If condition.RevitElemId.IntegerValue <> 0 Then
+                    Dim labelName As String = condition.GetLabelName()
                     Dim exist As Boolean = False
-                    Call ApplyStoredNodeLabel(obj1, exist)
+                    Call ApplyStoredNodeLabel(condition, exist)
                     ' A node that already has a support label keeps it and is left out of the
                     ' grouping pass.
                     If exist Then done(i) = True
@@ -197,12 +197,12 @@ Module BoundaryConditionRegistry
                         ' Only later entries are scanned. Any earlier equal entry that started a
                         ' group has already marked this one done.
                         For k = i + 1 To NodeConditionCount - 1
-                            Dim obj2 As REX.DRevit2Robot.clBoundaryCondition = NodeConditions(k)
-                            If obj2.SameAs(bnext) Then
+                            Dim other As REX.DRevit2Robot.clBoundaryCondition = NodeConditions(k)
+                            If other.SameAs(bnext) Then
                                 done(k) = True
                                 ' Builds a space-separated list of Robot user numbers; for
                                 ' example, nodes 3, 7 and 12 give "3 7 12".
-                                sLab = sLab & " " & Format(obj2.RobotUserNumber, "") ' ends list
+                                sLab = sLab & " " & Format(other.RobotUserNumber, "") ' ends list
                             End If
                         Next k
                         Call RevitRobotExchange.ExchangeBridge.SetNodeLabel(sLabel2, sLab)

@@ -638,7 +638,7 @@ Module ParameterSync
         Dim calcEngine As RobotCalcEngine
         Dim buffer As String
         Dim buffer1 As String
-        Dim num1 As Double
+        Dim meshStep As Double
         If Not opr Is Nothing Then
             Dim preferencesValue As Object
             calcEngine = ExchangeBridge.RobotApp.Project.CalcEngine
@@ -809,9 +809,9 @@ Module ParameterSync
             ' Runs when the element has no stored preferences. A positive mesh step from
             ' GetMeshStepSize becomes the surface element size and sets Generation.Type to 3. A
             ' step of zero or less leaves the mesh preferences unchanged.
-            num1 = ExchangeBridge.GetMeshStepSize()
-            If num1 > 0 Then
-                pp.MeshParams.SurfaceParams.Generation.ElementSize = num1
+            meshStep = ExchangeBridge.GetMeshStepSize()
+            If meshStep > 0 Then
+                pp.MeshParams.SurfaceParams.Generation.ElementSize = meshStep
                 pp.MeshParams.SurfaceParams.Generation.Type = 3
             End If
         End If
@@ -926,32 +926,32 @@ Module ParameterSync
         HasMeshGenerationValue = False
         opr = ExchangeBridge.RevitParameters.GetParameterByDefinitionName(element, GenerationDivision1Key)
         If Not opr Is Nothing Then
-            Dim num1 As Double
-            Dim num2 As Integer
-            Dim num3 As Integer
-            num1 = 0
-            num2 = 0
-            num3 = 0
+            Dim elementSize As Double
+            Dim division1 As Integer
+            Dim division2 As Integer
+            elementSize = 0
+            division1 = 0
+            division2 = 0
             If opr.StorageType = Autodesk.Revit.DB.StorageType.Integer Then
-                num2 = opr.AsInteger
+                division1 = opr.AsInteger
             End If
-            If num2 = 0 Then
+            If division1 = 0 Then
                 opr = ExchangeBridge.RevitParameters.GetParameterByDefinitionName(element, GenerationDivision2Key)
                 If Not opr Is Nothing Then
                     If opr.StorageType = Autodesk.Revit.DB.StorageType.Integer Then
-                        num3 = opr.AsInteger
+                        division2 = opr.AsInteger
                     End If
                 End If
-                If num3 = 0 Then
+                If division2 = 0 Then
                     opr = ExchangeBridge.RevitParameters.GetParameterByDefinitionName(element, GenerationElementSizeKey)
                     If Not opr Is Nothing Then
                         If opr.StorageType = Autodesk.Revit.DB.StorageType.Double Then
-                            num1 = opr.AsDouble
+                            elementSize = opr.AsDouble
                         End If
                     End If
                 End If
             End If
-            If num2 <> 0 Or num3 <> 0 Or num1 <> 0 Then
+            If division1 <> 0 Or division2 <> 0 Or elementSize <> 0 Then
                 HasMeshGenerationValue = True
             End If
         End If
@@ -1196,73 +1196,73 @@ Module ParameterSync
         ' and raises no error. The conversion itself (CDbl, CInt, CStr) throws if the value cannot
         ' be converted, for example a non-numeric string written into a Number parameter.
         Dim opr As Autodesk.Revit.DB.Parameter
-        Dim flag As Boolean
+        Dim selectElement As Boolean
 
-        flag = False
+        selectElement = False
         opr = ExchangeBridge.RevitParameters.GetParameterByDefinitionName(element, prefsName)
         If Not opr Is Nothing Then
             If opr.StorageType = Autodesk.Revit.DB.StorageType.Double Then
-                Dim num1 As Double
-                num1 = CDbl(prefsValue)
-                If (num1 <> opr.AsDouble) AndAlso Not opr.IsReadOnly Then
+                Dim doubleValue As Double
+                doubleValue = CDbl(prefsValue)
+                If (doubleValue <> opr.AsDouble) AndAlso Not opr.IsReadOnly Then
                     ' The element is flagged for selection only when all of these hold: it is not
                     ' SectionLoader.SelectedElement, and a non-zero stored value is being replaced
                     ' by a different non-zero value. Filling an empty or zero parameter therefore
                     ' never selects anything. The Id comparison needs SelectedElement to be set
                     ' whenever both values are non-zero.
-                    If (opr.AsDouble <> 0) And (num1 <> 0) Then
+                    If (opr.AsDouble <> 0) And (doubleValue <> 0) Then
                         If element.Id.IntegerValue <> SectionLoader.SelectedElement.Id.IntegerValue Then
-                            flag = True
+                            selectElement = True
                         End If
                     End If
-                    opr.Set(num1)
-                    ' Reading back after Set clears the flag when the parameter did not keep the
+                    opr.Set(doubleValue)
+                    ' Reading back after Set clears selectElement when the parameter did not keep the
                     ' exact value. Only elements whose value really changed are added to the
                     ' selection.
-                    If num1 <> opr.AsDouble Then
-                        flag = False
+                    If doubleValue <> opr.AsDouble Then
+                        selectElement = False
                     End If
-                    If flag Then
+                    If selectElement Then
                         RevitFamilyUtils.AddToSelection(element)
                     End If
                 End If
             End If
             If opr.StorageType = Autodesk.Revit.DB.StorageType.Integer Then
-                Dim num2 As Integer
+                Dim intValue As Integer
                 ' CInt rounds halves to the even neighbour. A Double of 2.5 written into an
                 ' Integer parameter is stored as 2, and 3.5 as 4.
-                num2 = CInt(prefsValue)
-                If (num2 <> opr.AsInteger) AndAlso Not opr.IsReadOnly Then
-                    If (opr.AsInteger <> 0) And (num2 <> 0) Then
+                intValue = CInt(prefsValue)
+                If (intValue <> opr.AsInteger) AndAlso Not opr.IsReadOnly Then
+                    If (opr.AsInteger <> 0) And (intValue <> 0) Then
                         If element.Id.IntegerValue <> SectionLoader.SelectedElement.Id.IntegerValue Then
-                            flag = True
+                            selectElement = True
                         End If
                     End If
-                    opr.Set(num2)
-                    If num2 <> opr.AsInteger Then
-                        flag = False
+                    opr.Set(intValue)
+                    If intValue <> opr.AsInteger Then
+                        selectElement = False
                     End If
-                    If flag Then
+                    If selectElement Then
                         RevitFamilyUtils.AddToSelection(element)
                     End If
                 End If
             End If
             If opr.StorageType = Autodesk.Revit.DB.StorageType.String Then
-                Dim str1 As String
-                str1 = CStr(prefsValue)
-                If (str1 <> opr.AsString) AndAlso Not opr.IsReadOnly Then
+                Dim textValue As String
+                textValue = CStr(prefsValue)
+                If (textValue <> opr.AsString) AndAlso Not opr.IsReadOnly Then
                     ' For text, an empty string plays the role that zero plays above. Replacing ""
                     ' with text, or text with "", never selects the element.
-                    If (opr.AsString <> "") And (str1 <> "") Then
+                    If (opr.AsString <> "") And (textValue <> "") Then
                         If element.Id.IntegerValue <> SectionLoader.SelectedElement.Id.IntegerValue Then
-                            flag = True
+                            selectElement = True
                         End If
                     End If
-                    opr.Set(str1)
-                    If str1 <> opr.AsString Then
-                        flag = False
+                    opr.Set(textValue)
+                    If textValue <> opr.AsString Then
+                        selectElement = False
                     End If
-                    If flag Then
+                    If selectElement Then
                         RevitFamilyUtils.AddToSelection(element)
                     End If
                 End If

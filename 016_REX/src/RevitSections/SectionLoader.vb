@@ -122,7 +122,7 @@ Partial Module SectionLoader
         Dim flag As Boolean
         Dim colPaths As Collection
         Dim ssMainLib As String
-        Dim flag1, flag2, bUseBundles As Boolean
+        Dim hasStructural, hasInternationalExtra, bUseBundles As Boolean
         Dim ssExtraLib As String
 
         ' On first use both indexers are created and filled. A search for a name not expected to
@@ -179,27 +179,27 @@ Partial Module SectionLoader
                     PrimaryLibrary.NameIndex.Add(ss, ss)
                     SecondaryLibrary.NameIndex.Add(ss, ss)
 
-                    flag1 = False
-                    flag2 = False
+                    hasStructural = False
+                    hasInternationalExtra = False
 
                     ssMainLib = ss
 
                     ' The Structural subfolder is searched instead of the library root when it
                     ' exists. The extra folder is searched only next to it, and its result is used
                     ' only when the Structural search found nothing.
-                    If CType(FileChecks.FilePathHelper.GetFileSystem(), Scripting.IFileSystem3).FolderExists(ss & "\Structural") Then flag1 = True
-                    If CType(FileChecks.FilePathHelper.GetFileSystem(), Scripting.IFileSystem3).FolderExists(ss & "\Structural International Extra") Then flag2 = True
+                    If CType(FileChecks.FilePathHelper.GetFileSystem(), Scripting.IFileSystem3).FolderExists(ss & "\Structural") Then hasStructural = True
+                    If CType(FileChecks.FilePathHelper.GetFileSystem(), Scripting.IFileSystem3).FolderExists(ss & "\Structural International Extra") Then hasInternationalExtra = True
 
                     bUseBundles = False
                     If (Not PrimaryLibrary Is Nothing) Then
                         bUseBundles = True
                     End If
 
-                    If (flag1) Then ss = ssMainLib & "\Structural"
+                    If (hasStructural) Then ss = ssMainLib & "\Structural"
 
                     ss = FileChecks.FilePathHelper.FindFamilyFile(ss, sResName, bUseBundles)
 
-                    If (flag1 And flag2) Then
+                    If (hasStructural And hasInternationalExtra) Then
                         ssExtraLib = ssMainLib & "\Structural International Extra"
                         ssExtraLib = FileChecks.FilePathHelper.FindFamilyFile(ssExtraLib, sResName, bUseBundles)
                         If Len(ss) = 0 Then ss = ssExtraLib
