@@ -609,7 +609,7 @@ namespace SOLRADEX.GardeTro
             {
                 // A new width re-splits the offset and edge distance evenly around the existing
                 // spacing. This is skipped when GardeTro.HideParameterEvents is set.
-                this.width = (double)value;
+                this.width = value;
 
                 this.bEnableEvents = false;
                 this.flagNumberBoltX = false;
@@ -632,7 +632,7 @@ namespace SOLRADEX.GardeTro
             set
             {
                 // Same for the height: both Y flags are reset, so the remainder is split evenly.
-                this.height = (double)value;
+                this.height = value;
 
                 this.bEnableEvents = false;
                 this.flagNumberBoltY = false;

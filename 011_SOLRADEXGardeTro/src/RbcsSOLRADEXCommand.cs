@@ -290,12 +290,12 @@ namespace SOLRADEX.GardeTro
                     if (Name == SOLRADEXProcessor.GetConnectionType(oAcadEntity.ObjectID))
                         return (int)oAcadEntity.ObjectID;
                     else
-                        return (int)MatchPropCommand(Name);
+                        return MatchPropCommand(Name);
 
                 }
                 else
                 {
-                    return (int)MatchPropCommand(Name);
+                    return MatchPropCommand(Name);
                 }
             }
             catch
@@ -305,7 +305,7 @@ namespace SOLRADEX.GardeTro
                 if (iKeyState != 0)
                     return 0;
                 else
-                    return (int)MatchPropCommand(Name);
+                    return MatchPropCommand(Name);
             }
         }
         

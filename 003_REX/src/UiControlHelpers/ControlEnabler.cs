@@ -32,7 +32,7 @@ namespace UiControlHelpers
                 // twice does not lose the index.
                 if (comboBox1.SelectedIndex != -1)
                 {
-                    comboBox1.Tag = (int)comboBox1.SelectedIndex;
+                    comboBox1.Tag = comboBox1.SelectedIndex;
                 }
                 comboBox1.BackColor = System.Drawing.SystemColors.Control;
                 comboBox1.SelectedIndex = -1;

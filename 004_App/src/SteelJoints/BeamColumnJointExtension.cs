@@ -730,7 +730,7 @@ namespace SteelJoints
 				}
 				// The cast to int drops the fractional part of the converted value, so 19.9
 				// becomes 19.
-				seatBolts.Diameter = (int) units.Display((double) extension.GetBeamData().Global.BoltsDimensionsVector[num], this.unitsDimension);
+				seatBolts.Diameter = (int) units.Display(extension.GetBeamData().Global.BoltsDimensionsVector[num], this.unitsDimension);
 			}
 			seatBolts.DiameterName = bolts.diameterName;
 			seatBolts.CenterElement = ((!bolts.symmetry) ? 0 : 1);
@@ -756,7 +756,7 @@ namespace SteelJoints
 				{
 					num = 0;
 				}
-				mainBolts.Diameter = (int) units.Display((double) extension.GetBeamData().Global.BoltsDimensionsVector[num], this.unitsDimension);
+				mainBolts.Diameter = (int) units.Display(extension.GetBeamData().Global.BoltsDimensionsVector[num], this.unitsDimension);
 			}
 			mainBolts.DiameterName = bolts.diameterName;
 			mainBolts.CenterElement = ((!bolts.symmetry) ? 0 : 1);
@@ -781,7 +781,7 @@ namespace SteelJoints
 				{
 					num = 0;
 				}
-				beamBolts.Diameter = (int) units.Display((double) extension.GetBeamData().Global.BoltsDimensionsVector[num], this.unitsDimension);
+				beamBolts.Diameter = (int) units.Display(extension.GetBeamData().Global.BoltsDimensionsVector[num], this.unitsDimension);
 			}
 			beamBolts.DiameterName = bolts.diameterName;
 			beamBolts.CenterElement = ((!bolts.symmetry) ? 0 : 1);

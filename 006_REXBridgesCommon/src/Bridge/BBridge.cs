@@ -105,17 +105,17 @@ namespace REX.Bridges.Common.Bridge
       // bridge.
       BBridge.UpdateStreamingContext(context, this);
 
-      this._name = (System.String)info.GetString(NamePropertyName);
+      this._name = info.GetString(NamePropertyName);
       this._revitIds = (List<System.Int32>)info.GetValue("RevitIds", typeof(List<System.Int32>));
       // The stored road stations are always restored as set values, so after loading they override
       // the road's own start and end stations until validation clears them.
-      this._roadEndStation = new Nullable<Double>((Double)info.GetDouble("RoadEndStation"));
-      this._roadStartStation = new Nullable<Double>((Double)info.GetDouble("RoadStartStation"));
-      this._id = (System.String)info.GetString("Id");
-      this._bridgeExtensionDescription = (System.String)info.GetString("BridgeExtensionDescription");
+      this._roadEndStation = new Nullable<Double>(info.GetDouble("RoadEndStation"));
+      this._roadStartStation = new Nullable<Double>(info.GetDouble("RoadStartStation"));
+      this._id = info.GetString("Id");
+      this._bridgeExtensionDescription = info.GetString("BridgeExtensionDescription");
       // Read through GetValueOrDefault so that a stream without an "IsImperial" entry still loads,
       // with false.
-      this._isImperial = (Boolean)BEx.GetValueOrDefault<Boolean>(info, "IsImperial");
+      this._isImperial = BEx.GetValueOrDefault<Boolean>(info, "IsImperial");
     }
 
     /// <summary>
@@ -126,18 +126,18 @@ namespace REX.Bridges.Common.Bridge
     public virtual void GetObjectData(SerializationInfo info, StreamingContext context)
     {
       // Every key written here must match a key read by the serialization constructor.
-      info.AddValue(NamePropertyName, (System.String)this.Name);
+      info.AddValue(NamePropertyName, this.Name);
 
       // The list that backs RevitIds is written directly, so the stored ids are the current
       // contents of RevitIdsCore.
-      info.AddValue("RevitIds", (List<System.Int32>)this.RevitIdsCore);
+      info.AddValue("RevitIds", this.RevitIdsCore);
       // These write the resolved property values, which are the override if one is set and the
       // road's station otherwise. That is why a reloaded bridge always carries explicit stations.
       info.AddValue("RoadStartStation", this.RoadStartStation);
       info.AddValue("RoadEndStation", this.RoadEndStation);
 
-      info.AddValue("Id", (System.String)this.Id);
-      info.AddValue("BridgeExtensionDescription", (System.String)this.BridgeExtensionDescription);
+      info.AddValue("Id", this.Id);
+      info.AddValue("BridgeExtensionDescription", this.BridgeExtensionDescription);
       info.AddValue("IsImperial", this.IsImperial);
     }
 
@@ -1849,7 +1849,7 @@ namespace REX.Bridges.Common.Bridge
         BElements<BMassRoadway> roadways = WithRoadways.Roadways;
         if (roadways != null)
         {
-          BMassRoadway roadway = (BMassRoadway)roadways.GetAtStation(station, skewAngle);
+          BMassRoadway roadway = roadways.GetAtStation(station, skewAngle);
           if (roadway != null)
           {
             angle -= crossSection.AngleBottom;
@@ -1869,7 +1869,7 @@ namespace REX.Bridges.Common.Bridge
         BElements<BMassRoadway> roadways = WithRoadways.Roadways;
         if (roadways != null)
         {
-          BMassRoadway roadway = (BMassRoadway)roadways.GetAtStation(station, skewAngle);
+          BMassRoadway roadway = roadways.GetAtStation(station, skewAngle);
           if (roadway != null)
           {
             angle += crossSection.AngleBottom;
@@ -1888,7 +1888,7 @@ namespace REX.Bridges.Common.Bridge
         BElements<BMassRoadway> roadways = WithRoadways.Roadways;
         if (roadways != null)
         {
-          BMassRoadway roadway = (BMassRoadway)roadways.GetAtStation(station, skewAngle);
+          BMassRoadway roadway = roadways.GetAtStation(station, skewAngle);
           if (roadway != null)
           {
             angle = crossSection.AngleBottom;
@@ -1916,7 +1916,7 @@ namespace REX.Bridges.Common.Bridge
         BElements<BMassRoadway> roadways = WithRoadways.Roadways;
         if (roadways != null)
         {
-          BMassRoadway roadway = (BMassRoadway)roadways.GetAtStation(crossSection.Station, crossSection.SkewAngle);
+          BMassRoadway roadway = roadways.GetAtStation(crossSection.Station, crossSection.SkewAngle);
           if (roadway != null)
           {
             offset += -roadway.GetHeightMax(crossSection.Station);
@@ -1949,7 +1949,7 @@ namespace REX.Bridges.Common.Bridge
         BElements<BMassDeck> decks = WithDecks.Decks;
         if (decks != null)
         {
-          BMassDeck deck = (BMassDeck)decks.GetAtStation(crossSection.Station, crossSection.SkewAngle);
+          BMassDeck deck = decks.GetAtStation(crossSection.Station, crossSection.SkewAngle);
           if (deck != null)
           {
             offset = GetTopOffset(deck, crossSection, sideOffset);

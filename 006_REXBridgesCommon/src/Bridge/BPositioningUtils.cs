@@ -322,7 +322,7 @@ namespace REX.Bridges.Common.Bridge
             List<BXyz> ret = new List<BXyz>();
             foreach (var offset in offsets)
             {
-                double off = (double)offset;
+                double off = offset;
                 ret.Add(cs.GetPoint(off));
             }
 

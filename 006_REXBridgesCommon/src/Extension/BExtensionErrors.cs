@@ -125,7 +125,7 @@ namespace REX.Bridges.Common.Extension
             /// </summary>
             public void Add(ErrorItem item)
             {
-                ((IREXSystemErrors)ThisExtension.System.Errors).AddError(
+                ThisExtension.System.Errors.AddError(
                     item.Name, 
                     item.Description, 
                     item.Tag, 
@@ -134,7 +134,7 @@ namespace REX.Bridges.Common.Extension
 
             public void Clear()
             {
-                ((IREXSystemErrors)ThisExtension.System.Errors).Clear();
+                ThisExtension.System.Errors.Clear();
             }
 
             public bool Contains(ErrorItem item)
@@ -250,7 +250,7 @@ namespace REX.Bridges.Common.Extension
             {
                 get
                 {
-                    return ((IREXSystemErrors)ThisExtension.System.Errors).Count;
+                    return ThisExtension.System.Errors.Count;
                 }
             }
 

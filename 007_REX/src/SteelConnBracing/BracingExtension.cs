@@ -425,7 +425,7 @@ namespace SteelConnBracing {
             if (command.Command == Autodesk.REX.Common.REXCommandType.CanRunCommand) {
                 // CommandObject is compared as a string only after its runtime type is checked, so
                 // a non-string object cannot throw an invalid cast here.
-                if ((((object)command.CommandObject).GetType().Equals(typeof(string))) && ((string)command.CommandObject).Equals("UserInterface")) {
+                if ((command.CommandObject.GetType().Equals(typeof(string))) && ((string)command.CommandObject).Equals("UserInterface")) {
                     // Inside the structural host, the user interface may run only in the
                     // "SOLRADEXCreate" and "SOLRADEXModify" contexts. The automation tool allows it only
                     // with an empty run context. Any other product returns null, leaving the

@@ -1071,7 +1071,7 @@ namespace ColumnReinforcement
 			double elevation = 0.0;
 			// ElasticModulus is used as the tie radius and ThermalExpansion as the centre point
 			// here.
-			double radius = (double)this.section.ElasticModulus;
+			double radius = this.section.ElasticModulus;
 			double[] points = new double[3 * pointCount];
 			double angle = overlap + Math.PI / 2.0;
 			for (int i = 0; i < pointCount; i++)

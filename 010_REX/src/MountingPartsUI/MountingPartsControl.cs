@@ -200,7 +200,7 @@ namespace MountingPartsUI
 			// The LookupKind values choose the cell editor in the switch below, not a data lookup.
 			// Familly means image combo, Combo means text combo, Families means numeric edit box
 			// and Language means button.
-			columnDefinitions.Add(new ReportColumns.ColumnDefinition((int)FaceColumn,
+			columnDefinitions.Add(new ReportColumns.ColumnDefinition(FaceColumn,
 				REX.DReinfColumn.Resources.Strings.Texts.MountFace(),
 				App.Lookups.LookupKind.Familly,
 				REX.Common.REXUnits.EnumUnits.Dimensions_Length,
@@ -209,7 +209,7 @@ namespace MountingPartsUI
 				(double)0,
 				(int)50));
 
-			columnDefinitions.Add(new ReportColumns.ColumnDefinition((int)FamilyColumn,
+			columnDefinitions.Add(new ReportColumns.ColumnDefinition(FamilyColumn,
 				REX.DReinfColumn.Resources.Strings.Texts.MountFamily(),
 				App.Lookups.LookupKind.Combo,
 				REX.Common.REXUnits.EnumUnits.Dimensions_Length,
@@ -217,7 +217,7 @@ namespace MountingPartsUI
 				(double)0,
 				(double)0,
 				(int)140));
-			columnDefinitions.Add(new ReportColumns.ColumnDefinition((int)TypeColumn,
+			columnDefinitions.Add(new ReportColumns.ColumnDefinition(TypeColumn,
 				REX.DReinfColumn.Resources.Strings.Texts.MountType(),
 				App.Lookups.LookupKind.Combo,
 				REX.Common.REXUnits.EnumUnits.Dimensions_Length,
@@ -225,33 +225,33 @@ namespace MountingPartsUI
 				(double)0,
 				(double)0,
 				(int)140));
-			columnDefinitions.Add(new ReportColumns.ColumnDefinition((int)XColumn,
+			columnDefinitions.Add(new ReportColumns.ColumnDefinition(XColumn,
 				REX.DReinfColumn.Resources.Strings.Texts.MountX(),
 				App.Lookups.LookupKind.Families,
 				REX.Common.REXUnits.EnumUnits.Dimensions_SectionDim,
 				1,
 				(double)0,
-				(double)double.MaxValue,
+				double.MaxValue,
 				(int)65));
-			columnDefinitions.Add(new ReportColumns.ColumnDefinition((int)YColumn,
+			columnDefinitions.Add(new ReportColumns.ColumnDefinition(YColumn,
 				REX.DReinfColumn.Resources.Strings.Texts.MountY(),
 				App.Lookups.LookupKind.Families,
 				REX.Common.REXUnits.EnumUnits.Dimensions_SectionDim,
 				1,
 				(double)0,
-				(double)double.MaxValue,
+				double.MaxValue,
 				(int)65));
 			// Angle is the only numeric column allowed to go negative. X and Y are clamped to 0 or
 			// more.
-			columnDefinitions.Add(new ReportColumns.ColumnDefinition((int)AngleColumn,
+			columnDefinitions.Add(new ReportColumns.ColumnDefinition(AngleColumn,
 				REX.DReinfColumn.Resources.Strings.Texts.MountAngle(),
 				App.Lookups.LookupKind.Families,
 				REX.Common.REXUnits.EnumUnits.Dimensions_Angle,
 				1,
-				(double)double.MinValue,
-				(double)double.MaxValue,
+				double.MinValue,
+				double.MaxValue,
 				(int)65));
-			columnDefinitions.Add(new ReportColumns.ColumnDefinition((int)SelectColumn,
+			columnDefinitions.Add(new ReportColumns.ColumnDefinition(SelectColumn,
 				"",
 				App.Lookups.LookupKind.Language,
 				REX.Common.REXUnits.EnumUnits.Dimensions_Length,
@@ -259,7 +259,7 @@ namespace MountingPartsUI
 				(double)0,
 				(double)0,
 				(int)24));
-			columnDefinitions.Add(new ReportColumns.ColumnDefinition((int)ModifyColumn,
+			columnDefinitions.Add(new ReportColumns.ColumnDefinition(ModifyColumn,
 				"",
 				App.Lookups.LookupKind.Language,
 				REX.Common.REXUnits.EnumUnits.Dimensions_Length,
@@ -356,9 +356,9 @@ namespace MountingPartsUI
 									}
 								}
 
-								GetEditCell(3, row).Value = (double)tMountParts[i].X;
-								GetEditCell(4, row).Value = (double)tMountParts[i].Y;
-								GetEditCell(5, row).Value = (double)tMountParts[i].Angle;
+								GetEditCell(3, row).Value = tMountParts[i].X;
+								GetEditCell(4, row).Value = tMountParts[i].Y;
+								GetEditCell(5, row).Value = tMountParts[i].Angle;
 								SetInstanceParams(row, tMountParts[i].InstanceParams);
 							}
 						}

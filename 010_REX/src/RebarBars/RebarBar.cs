@@ -412,7 +412,7 @@ namespace RebarBars
 					a.Write(Point.Length);
 					foreach (double p_loopVariable in Point)
 					{
-						p = (double)p_loopVariable;
+						p = p_loopVariable;
 						a.Write(p);
 					}
 				}
@@ -424,7 +424,7 @@ namespace RebarBars
 					a.Write(Direction.Length);
 					foreach (double p_loopVariable in Direction)
 					{
-						p = (double)p_loopVariable;
+						p = p_loopVariable;
 						a.Write(p);
 					}
 				}
@@ -439,28 +439,28 @@ namespace RebarBars
 					a.Write(Placement.BasisX.Length);
 					foreach (double p_loopVariable in Placement.BasisX)
 					{
-						p = (double)p_loopVariable;
+						p = p_loopVariable;
 						a.Write(p);
 					}
 
 					a.Write(Placement.BasisY.Length);
 					foreach (double p_loopVariable in Placement.BasisY)
 					{
-						p = (double)p_loopVariable;
+						p = p_loopVariable;
 						a.Write(p);
 					}
 
 					a.Write(Placement.BasisZ.Length);
 					foreach (double p_loopVariable in Placement.BasisZ)
 					{
-						p = (double)p_loopVariable;
+						p = p_loopVariable;
 						a.Write(p);
 					}
 
 					a.Write(Placement.Origin.Length);
 					foreach (double p_loopVariable in Placement.Origin)
 					{
-						p = (double)p_loopVariable;
+						p = p_loopVariable;
 						a.Write(p);
 					}
 				}

@@ -1574,10 +1574,10 @@ namespace RebarDetailing
                 double[] _PtA;
                 _PtA = m_AngleMath.Subtract(m_VectorOps.GetPoint(_BarCoor, _Line),
                     m_VectorOps.GetPoint(_BarCoor, _Line + 1));
-                dB = (double)(m_AngleMath.Magnitude(_PtA));
+                dB = m_AngleMath.Magnitude(_PtA);
                 _PtA = m_AngleMath.Subtract(m_VectorOps.GetPoint(_BarCoor, _Line + 1),
                     m_VectorOps.GetPoint(_BarCoor, _Line + 2));
-                dA = (double)(m_AngleMath.Magnitude(_PtA));
+                dA = m_AngleMath.Magnitude(_PtA);
                 return true;
             }
             return false;

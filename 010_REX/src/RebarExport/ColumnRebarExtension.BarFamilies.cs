@@ -84,8 +84,8 @@ namespace RebarExport
                     ycb.TopDiameterName = longDiam;
                     // The cast drops any fraction, so a hook index of 135.0 is stored as "135";
                     // the sign is kept here, while the lookup switches use its absolute value.
-                    ycb.TopBarName = ((int)addedBars.Bars()[0].GetShapeData().StartIndex).ToString();
-                    ycb.StirrupName = ((int)addedBars.Bars()[0].GetShapeData().EndIndex).ToString();
+                    ycb.TopBarName = addedBars.Bars()[0].GetShapeData().StartIndex.ToString();
+                    ycb.StirrupName = addedBars.Bars()[0].GetShapeData().EndIndex.ToString();
 
                     condition++;
                 }
@@ -132,8 +132,8 @@ namespace RebarExport
                     ycb.MountPreset = FindHookByAngle(addedBars.ExtraBars()[0].GetShapeData().StartIndex);
                     ycb.TiePreset = FindHookByAngle(addedBars.ExtraBars()[0].GetShapeData().EndIndex);
                     ycb.BottomDiameterSelection = longBarSteel; ycb.BottomDiameterName = longDiam;
-                    ycb.BottomBarName = ((int)addedBars.ExtraBars()[0].GetShapeData().StartIndex).ToString();
-                    ycb.MountName = ((int)addedBars.ExtraBars()[0].GetShapeData().EndIndex).ToString();
+                    ycb.BottomBarName = addedBars.ExtraBars()[0].GetShapeData().StartIndex.ToString();
+                    ycb.MountName = addedBars.ExtraBars()[0].GetShapeData().EndIndex.ToString();
                     condition++;
                 }
                 else
@@ -210,12 +210,12 @@ namespace RebarExport
                         ycs.SecondTieHook = ycs.SecondStirrupHook;
                     }
                     ycs.MainBarName = longBarSteel ; ycs.MainBarSetName = longDiam;
-                    ycs.FirstStirrupName = ((int)addedBars.Stirrups()[0].GetGeometryState().StartIndex).ToString();
-                    ycs.SecondStirrupName = ((int)addedBars.Stirrups()[0].GetGeometryState().EndIndex).ToString();
+                    ycs.FirstStirrupName = addedBars.Stirrups()[0].GetGeometryState().StartIndex.ToString();
+                    ycs.SecondStirrupName = addedBars.Stirrups()[0].GetGeometryState().EndIndex.ToString();
                     if (addedBars.Stirrups().Count > 1)
                     {
-                        ycs.FirstTieName = ((int)addedBars.Stirrups()[1].GetGeometryState().StartIndex).ToString();
-                        ycs.SecondTieName = ((int)addedBars.Stirrups()[1].GetGeometryState().EndIndex).ToString();
+                        ycs.FirstTieName = addedBars.Stirrups()[1].GetGeometryState().StartIndex.ToString();
+                        ycs.SecondTieName = addedBars.Stirrups()[1].GetGeometryState().EndIndex.ToString();
                     }
                     else
                     {

@@ -141,7 +141,7 @@ namespace RebarExport
 			{
 				// In non-SI units the cover is scaled by 100 over the length scale. In SI it is
 				// multiplied by 1000, so 0.035 becomes 35 and the name is "REX_Cover_35".
-				cover *= 100.0 / (double)ColumnReinforcementData.LengthScale;
+				cover *= 100.0 / ColumnReinforcementData.LengthScale;
 			}
 			// Truncates toward zero, not rounding: 34.9 gives "REX_Cover_34". Covers that differ
 			// only in the fraction therefore share one name.

@@ -130,7 +130,7 @@ namespace ReinforcementUnits
                 }
                 args.Precision = imperialPrecision;
             }
-            Dictionary<string, object> data = (Dictionary<string, object>)args.Data;
+            Dictionary<string, object> data = args.Data;
             if (data.ContainsKey("Suffix"))
             {
                 data.Remove("Suffix");

@@ -105,7 +105,7 @@ namespace SOLRADEX.GardeTro.RBCSGeometry
 					for (int j=0;j<3;j++)
 					{
 						if (j==i)
-							pnt[j]=-this[3]/((double)this[j]);
+							pnt[j]=-this[3]/this[j];
 						else
 							pnt[j]=0;
 					}

@@ -146,23 +146,23 @@ namespace SOLRADEX.GardeTro.RBCSMachinings
         /// <summary>
         /// It yields number of rows
         /// </summary>
-        public int Row{ get { return (int)row; } set { row = value; } }
+        public int Row{ get { return row; } set { row = value; } }
         /// <summary>
         /// It yields number of col
         /// </summary>
-        public int Col{ get { return (int)col; } set { col = value; } }
+        public int Col{ get { return col; } set { col = value; } }
         /// <summary>
         /// It defines the numbers of holes
         /// </summary>
-        public int Num{ get {return (int)num; } set { num = value; } }
+        public int Num{ get {return num; } set { num = value; } }
         /// <summary>
         /// Automatic filling
         /// </summary>
-        public int AutoFill{ get {return (int)autoFil; } set { autoFil = value; } }
+        public int AutoFill{ get {return autoFil; } set { autoFil = value; } }
         /// <summary>
         /// Holes Referenced to a fit id
         /// </summary>
-        public int IDRef{ get {return (int)iDFitPart; } set { iDFitPart = value; } }
+        public int IDRef{ get {return iDFitPart; } set { iDFitPart = value; } }
         /// <summary>
         /// X Offset
         /// </summary>

@@ -16,14 +16,14 @@ namespace SOLRADEX.GardeTro.RBCSMachinings
         /// <summary>
         /// Gets or sets long sides of the rectangle.
         /// </summary>
-        public double LValue { get { return (double)lValue; } set { lValue = value; } }
+        public double LValue { get { return lValue; } set { lValue = value; } }
         /// <summary>
         /// Gets or sets short sides of the rectangle.
         /// </summary>
-        public double SValue { get { return (double)sValue; } set { sValue = value; } }
+        public double SValue { get { return sValue; } set { sValue = value; } }
         /// <summary>
         /// Gets or sets total length of the ractangle segment.
         /// </summary>
-        public double TLength { get { return (double)tLength; } set { tLength = value; } }
+        public double TLength { get { return tLength; } set { tLength = value; } }
     }
 }

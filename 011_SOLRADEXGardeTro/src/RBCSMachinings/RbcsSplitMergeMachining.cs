@@ -18,14 +18,14 @@ namespace SOLRADEX.GardeTro.RBCSMachinings
         /// <summary>
         /// Gets or sets the split distance.
         /// </summary>
-        public double SplDist{ get { return (double)splDist; } set { splDist = value; } }
+        public double SplDist{ get { return splDist; } set { splDist = value; } }
         /// <summary>
         /// Gets or sets the number of segments.
         /// </summary>
-        public int NumSegment{ get { return (int)numSegment; } set { numSegment = value; } }
+        public int NumSegment{ get { return numSegment; } set { numSegment = value; } }
         /// <summary>
         /// Gets or sets the split point.
         /// </summary>
-        public Point3d SplitPoint{ get { return (Point3d)splitPoint; } set { splitPoint = value; } }
+        public Point3d SplitPoint{ get { return splitPoint; } set { splitPoint = value; } }
     }
 }

@@ -261,8 +261,8 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 // Both lines write flangeWidth, and the second one, from horizontal planes 0 and
                 // 3, is the value that is kept. The sum of offsets gives the width because slots 0
                 // and 3 hold opposite outer planes. For example, d values -50 and 150 give 100.
-                b.flangeWidth = Math.Abs((double)(b.VPlanes[0].Offset + b.VPlanes[3].Offset));
-                b.flangeWidth = Math.Abs((double)(b.HPlanes[0].Offset + b.HPlanes[3].Offset));
+                b.flangeWidth = Math.Abs(b.VPlanes[0].Offset + b.VPlanes[3].Offset);
+                b.flangeWidth = Math.Abs(b.HPlanes[0].Offset + b.HPlanes[3].Offset);
                 // Root and toe radius and flange and web thickness are copied from the first
                 // member only.
                 this.SteelEditor.SetId(profile.IDPart);

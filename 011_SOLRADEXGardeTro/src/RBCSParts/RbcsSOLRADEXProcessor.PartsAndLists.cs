@@ -533,7 +533,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
             FillPlateThickness(PTV);
             double dTemp;
 
-            dTemp = (double)PTV[0];
+            dTemp = PTV[0];
             foreach (double dAdd in PTV)
             {
                 if (Math.Abs(dThik - dTemp) > Math.Abs((dThik - dAdd)))

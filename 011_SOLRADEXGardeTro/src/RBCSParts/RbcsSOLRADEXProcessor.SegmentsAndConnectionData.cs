@@ -326,7 +326,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     plane.Invert();
                     if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_L_WELDED || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_U_WELDED)
                     {
-                        pt.Move(dir * (double)plate.Thick);
+                        pt.Move(dir * plate.Thick);
                         n1 = new RBCSGeometry.Plane(pt, dir);
                     }
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_Z_ANGLE || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_S_ANGLE)
@@ -339,9 +339,9 @@ namespace SOLRADEX.GardeTro.RBCSParts
                         // For segmented types, the first plate's two faces are used as the lower
                         // pair of planes, half a thickness on each side of its center.
                         p1.Set(pt);
-                        pt.Move(dir * ((double)plate.Thick / 2));
+                        pt.Move(dir * (plate.Thick / 2));
                         n1 = new RBCSGeometry.Plane(pt, dir);
-                        p1.Move(dir * (-(double)plate.Thick / 2));
+                        p1.Move(dir * (-plate.Thick / 2));
                         plane = null;
                         plane = new RBCSGeometry.Plane(p1, dir);
                         plane.Invert();
@@ -380,23 +380,23 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_L_WELDED || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_U_WELDED)
                     {
                         n2 = new RBCSGeometry.Plane(pt, dir);
-                        pt.Move(dir * (-(double)plate.Thick));
+                        pt.Move(dir * (-plate.Thick));
                         n3 = new RBCSGeometry.Plane(pt, dir);
                         n3.Invert();
                     }
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_S || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_Z)
                     {
                         p1 = new RBCSGeometry.Point3d(pt);
-                        pt.Move(dir * (double)((double)plate.Thick / 2));
+                        pt.Move(dir * (double)(plate.Thick / 2));
                         n3 = new RBCSGeometry.Plane(pt, dir);
                         n3.Invert();
-                        p1.Move(dir * (-(double)plate.Thick / 2));
+                        p1.Move(dir * (-plate.Thick / 2));
                         n2 = new RBCSGeometry.Plane(p1, dir);
                         p1 = null;
                     }
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_V_WELDED_H || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_H_WELDED_V)
                     {
-                        pt.Move(dir * (double)plate.Thick);
+                        pt.Move(dir * plate.Thick);
                         n3 = new RBCSGeometry.Plane(pt, dir);
                         n3.Invert();
                         n2 = new RBCSGeometry.Plane(pt, dir);
@@ -490,7 +490,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_Z || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_S)
                     {
                         dir = new RBCSGeometry.Vector3d(plate.Matrix.ZVector);
-                        p1.Move(dir * (double)((double)plate.Thick / 2));
+                        p1.Move(dir * (double)(plate.Thick / 2));
                         dir = null;
                     }
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_Z_ANGLE || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_S_ANGLE)
@@ -519,13 +519,13 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_Z || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_SEGMENTED_S)
                     {
                         dir = new RBCSGeometry.Vector3d(plate.Matrix.ZVector);
-                        p2.Move(dir * (double)((double)plate.Thick / 2));
+                        p2.Move(dir * (double)(plate.Thick / 2));
                         dir = null;
                     }
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_V_WELDED_H || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_H_WELDED_V)
                     {
                         dir = new RBCSGeometry.Vector3d(plate.Matrix.ZVector);
-                        p2.Move(dir * (double)plate.Thick);
+                        p2.Move(dir * plate.Thick);
                         dir = null;
                     }
                     else if (profile.PartType == (long)eRbcsPartType.eRBCS_PRT_Z_ANGLE || profile.PartType == (long)eRbcsPartType.eRBCS_PRT_S_ANGLE)

@@ -298,7 +298,7 @@ namespace SOLRADEX.RbcrCommon.Structures {
 			try {
 				// If this fails, 0 is returned instead of an exception, which collapses the leader
 				// to a point.
-				return (double)(this.Scale * desc.DataShape.ArrowMultiplier * this.fArrowSize);
+				return this.Scale * desc.DataShape.ArrowMultiplier * this.fArrowSize;
 			}
 			catch {
 				return 0;

@@ -87,7 +87,7 @@ namespace SOLRADEX.RbcrCommon.Types
         {
             // The cast makes this null test use the overloaded == operator, which treats a null
             // reference as equal only to another null.
-            if (null == ((Rbcr3DItem)val))
+            if (null == val)
             {
                 RbcrError.Code = ERbcrErrorCode.ParameterNull;
                 return false;

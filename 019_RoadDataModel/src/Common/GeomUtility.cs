@@ -59,7 +59,7 @@ namespace RoadDataModel.Common
 			double z = 0.0;
 			if (vector.Z.HasValue)
 			{
-				z = (double)vector.Z.Value;
+				z = vector.Z.Value;
 			}
 			return RoundValue(Math.Sqrt(RoundValue(x * x) + RoundValue(y * y) + RoundValue(z * z)));
 		}

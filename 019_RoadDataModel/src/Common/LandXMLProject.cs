@@ -757,7 +757,7 @@ namespace RoadDataModel.Common
                             {
                                 // The HasValue test is always true here, because the first branch
                                 // handles null.
-                                profMinStation = profStart < profMinStation && profMinStation.HasValue ? profStart : (double?)profMinStation;
+                                profMinStation = profStart < profMinStation && profMinStation.HasValue ? profStart : profMinStation;
                             }
 
                             if (!profMaxStation.HasValue)
@@ -766,7 +766,7 @@ namespace RoadDataModel.Common
                             }
                             else
                             {
-                                profMaxStation = profEnd > profMaxStation && profMaxStation.HasValue ? profEnd : (double?)profMaxStation;
+                                profMaxStation = profEnd > profMaxStation && profMaxStation.HasValue ? profEnd : profMaxStation;
                             }
 
                             // At least one profile alignment must cover the whole trim, within
@@ -793,7 +793,7 @@ namespace RoadDataModel.Common
                     }
                     else
                     {
-                        UserMessage msg = new UserMessage(Texts.ER_VERT_PROF_NOT_DEF_IN_SCOPE, new MessageParam(this.Roads[trimDesc.RoadId].Name), new MessageParam(this.Roads[trimDesc.RoadId].Alignments[trimDesc.AlignmentId].Name), new MessageParam(profMinStation.HasValue ? (double)profMinStation.Value : 0, MessageParam.ParamType.Station), new MessageParam(profMaxStation.HasValue ? (double)profMaxStation.Value : 0, MessageParam.ParamType.Station));
+                        UserMessage msg = new UserMessage(Texts.ER_VERT_PROF_NOT_DEF_IN_SCOPE, new MessageParam(this.Roads[trimDesc.RoadId].Name), new MessageParam(this.Roads[trimDesc.RoadId].Alignments[trimDesc.AlignmentId].Name), new MessageParam(profMinStation.HasValue ? profMinStation.Value : 0, MessageParam.ParamType.Station), new MessageParam(profMaxStation.HasValue ? profMaxStation.Value : 0, MessageParam.ParamType.Station));
                         errors.Add(msg);
                     }
 

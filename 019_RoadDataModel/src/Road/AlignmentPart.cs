@@ -362,7 +362,7 @@ namespace RoadDataModel.Road
                 {
                     warnings.Add(new RoadDataModel.Common.UserMessage(
                                 RoadDataModel.Resources.Strings.Texts.WA_UNABLE_TO_PARSE_CS_PGL,
-                    new RoadDataModel.Common.MessageParam((double)cs.Sta, RoadDataModel.Common.MessageParam.ParamType.Station)));
+                    new RoadDataModel.Common.MessageParam(cs.Sta, RoadDataModel.Common.MessageParam.ParamType.Station)));
                    
                 }
 
@@ -374,7 +374,7 @@ namespace RoadDataModel.Road
                 {
                     warnings.Add(new RoadDataModel.Common.UserMessage(
                                     RoadDataModel.Resources.Strings.Texts.WA_UNABLE_TO_PARSE_CS_W1,
-                                    new RoadDataModel.Common.MessageParam((double)cs.Sta, RoadDataModel.Common.MessageParam.ParamType.Station)));
+                                    new RoadDataModel.Common.MessageParam(cs.Sta, RoadDataModel.Common.MessageParam.ParamType.Station)));
                 }
                 if (double.TryParse(splits[3], out leftSlope))
                 {
@@ -384,7 +384,7 @@ namespace RoadDataModel.Road
                 {
                     warnings.Add(new RoadDataModel.Common.UserMessage(
                                     RoadDataModel.Resources.Strings.Texts.WA_UNABLE_TO_PARSE_CS_S1,
-                                    new RoadDataModel.Common.MessageParam((double)cs.Sta, RoadDataModel.Common.MessageParam.ParamType.Station)));
+                                    new RoadDataModel.Common.MessageParam(cs.Sta, RoadDataModel.Common.MessageParam.ParamType.Station)));
                 }
 
 
@@ -396,7 +396,7 @@ namespace RoadDataModel.Road
                 {
                     warnings.Add(new RoadDataModel.Common.UserMessage(
                                     RoadDataModel.Resources.Strings.Texts.WA_UNABLE_TO_PARSE_CS_W2,
-                                    new RoadDataModel.Common.MessageParam((double)cs.Sta, RoadDataModel.Common.MessageParam.ParamType.Station)));
+                                    new RoadDataModel.Common.MessageParam(cs.Sta, RoadDataModel.Common.MessageParam.ParamType.Station)));
                 }
 
                 if (double.TryParse(splits[5], out rightSlope))
@@ -407,7 +407,7 @@ namespace RoadDataModel.Road
                 {
                     warnings.Add(new RoadDataModel.Common.UserMessage(
                                     RoadDataModel.Resources.Strings.Texts.WA_UNABLE_TO_PARSE_CS_S2,
-                                    new RoadDataModel.Common.MessageParam((double)cs.Sta, RoadDataModel.Common.MessageParam.ParamType.Station)));
+                                    new RoadDataModel.Common.MessageParam(cs.Sta, RoadDataModel.Common.MessageParam.ParamType.Station)));
                 }
 
                 if (splits.Length == 7)
@@ -537,14 +537,14 @@ namespace RoadDataModel.Road
                             {
                                 warnings.Add(new RoadDataModel.Common.UserMessage(
                                                 RoadDataModel.Resources.Strings.Texts.ER_CROSSECTION_ALREADY_EXISTS,
-                                                new RoadDataModel.Common.MessageParam((double)cs.Sta, RoadDataModel.Common.MessageParam.ParamType.Station)));
+                                                new RoadDataModel.Common.MessageParam(cs.Sta, RoadDataModel.Common.MessageParam.ParamType.Station)));
                             }
                         }
                         else
                         {
                             warnings.Add(new RoadDataModel.Common.UserMessage(
                                             RoadDataModel.Resources.Strings.Texts.WA_CROSSECTION_NOT_MATCH,
-                                            new RoadDataModel.Common.MessageParam((double)cs.Sta, RoadDataModel.Common.MessageParam.ParamType.Station)));
+                                            new RoadDataModel.Common.MessageParam(cs.Sta, RoadDataModel.Common.MessageParam.ParamType.Station)));
                         }
                     }
                 }

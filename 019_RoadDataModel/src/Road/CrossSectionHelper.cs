@@ -144,7 +144,7 @@ namespace RoadDataModel.Road
 				double rotationHorizontalRad = Math.Atan2(alignmentTangent.Y, alignmentTangent.X);
 
 				// Сalculate rotation angle of the alignment                           
-				double rotationVerticalRad = Math.Atan2((double)alignmentTangent.Z, Math.Sqrt((double)((alignmentTangent.X * alignmentTangent.X) + (alignmentTangent.Y * alignmentTangent.Y))));
+				double rotationVerticalRad = Math.Atan2((double)alignmentTangent.Z, Math.Sqrt((alignmentTangent.X * alignmentTangent.X) + (alignmentTangent.Y * alignmentTangent.Y)));
 
 				// X is the heading plus a quarter turn plus the extra angle, so the section's
 				// local Y axis is carried across the alignment. Y is the negated grade angle.

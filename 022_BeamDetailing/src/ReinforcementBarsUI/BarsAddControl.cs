@@ -1248,19 +1248,19 @@ namespace ReinforcementBarsUI
                 // A count below one step still keeps one full step rather than dropping to zero.
                 if (iValue == 0) iValue = 1;
                 // Only counts that are not already an exact multiple are rewritten.
-                if (iValue != dValue) steelConfig.SideBarCounts[j] = (Int32)iValue * iDim;
+                if (iValue != dValue) steelConfig.SideBarCounts[j] = iValue * iDim;
 
                 if (steelConfig.SpanBarCounts[j] == 0) steelConfig.SpanBarCounts[j] = iDim;
                 dValue = (Double)steelConfig.SpanBarCounts[j] / (Double)iDim;
                 iValue = (Int32)dValue;
                 if (iValue == 0) iValue = 1;
-                if (iValue != dValue) steelConfig.SpanBarCounts[j] = (Int32)iValue * iDim;
+                if (iValue != dValue) steelConfig.SpanBarCounts[j] = iValue * iDim;
 
                 if (steelConfig.BottomBarCounts[j] == 0) steelConfig.BottomBarCounts[j] = iDim;
                 dValue = (Double)steelConfig.BottomBarCounts[j] / (Double)iDim;
                 iValue = (Int32)dValue;
                 if (iValue == 0) iValue = 1;
-                if (iValue != dValue) steelConfig.BottomBarCounts[j] = (Int32)iValue * iDim;
+                if (iValue != dValue) steelConfig.BottomBarCounts[j] = iValue * iDim;
 
             }
 

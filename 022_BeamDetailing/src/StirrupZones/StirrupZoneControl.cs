@@ -1526,7 +1526,7 @@ namespace StirrupZones
                     text = string.Concat(new string[]
 					{
 						text, 
-						((int)counts[i]).ToString(), 
+						counts[i].ToString(), 
 						" ", 
 						this.m_gSC.ResultSet.TimesSymbol(), 
 						" ", 

@@ -1091,7 +1091,7 @@ namespace SteelBoltedConnections
         else if ((string)command.CommandObject == "RASS:CodeChanged")
         {  
           // Only these joint codes rebuild the panels and layout; any other code returns false.
-          switch ((JointCodeNumber)this.ThisMainExtension.CodeNumber)
+          switch (this.ThisMainExtension.CodeNumber)
           {
 						case JointCodeNumber.STEEL_JOINT_BASE_FLANGE_2T1:
 						case JointCodeNumber.STEEL_JOINT_HALF_BASE_FLANGE_2T1:

@@ -148,7 +148,7 @@ namespace REX.Common.Steel.Connections
             Data.Write(l.Count);
             foreach (double d in l)
             {
-                double dd = (double)d;
+                double dd = d;
                 Data.Write(dd);
             }
         }

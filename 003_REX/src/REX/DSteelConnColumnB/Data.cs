@@ -1495,7 +1495,7 @@ namespace REX.DSteelConnColumnB
             {
                 Data.Write((short)coeffPunchMethod);
                 Data.Write((short)steelConcrCoeffType);
-                Data.Write((Double)manualSteelConcrCoeff);
+                Data.Write(manualSteelConcrCoeff);
                 return true;
             }
         }
@@ -1898,10 +1898,10 @@ namespace REX.DSteelConnColumnB
                 Data.Write((short)type);
                 if (Version > 1)
                     Data.Write((Int16)profType);
-                Data.Write((Double)height);
-                Data.Write((Double)length);
-                Data.Write((Double)width);
-                Data.Write((Double)thick);
+                Data.Write(height);
+                Data.Write(length);
+                Data.Write(width);
+                Data.Write(thick);
 
                 // BinaryWriter.Write(string) throws on null. Unlike SaveSectionParams, this line
                 // has no "default" fallback.

@@ -412,7 +412,7 @@ namespace REX.Common
 				double myVal, auxVal;
 				foreach (double d in myValue)
 				{
-					myVal = (double)d;
+					myVal = d;
 					auxVal = ThisExtension.Units.Base(myVal, unitObject.UnitName, unitObject.Power2);
 					auxValue.Add(auxVal);
 				}
@@ -497,7 +497,7 @@ namespace REX.Common
 						double Value;
 						foreach (double d in Values)
 						{
-							Value = (double)d;
+							Value = d;
 							if (contextWork == REXInterfaceType.Other)
 							{
 								myValues.Add(ThisExtension.Units.Interface(Value, myUnitObject.UnitName, myUnitObject.Power2, contextWorkName));
@@ -539,7 +539,7 @@ namespace REX.Common
 						double Value;
 						foreach (double d in complexValues)
 						{
-							Value = (double)d;
+							Value = d;
 							// A display definition with a non-empty UnitDefinition takes
 							// precedence over the unit name for conversion.
 							if (HasDisplayDefinition(myUnitObject))
@@ -669,7 +669,7 @@ namespace REX.Common
 			if (myUnitObject != null)
 			{
 				IUnitObject unitObject = myUnitObject.UnitObject;
-				return ((string)unitObject.Text);
+				return unitObject.Text;
 			}
 			return "";
 		}
@@ -776,7 +776,7 @@ namespace REX.Common
 					double auxVal;
 					foreach (double d in Value)
 					{
-						auxVal = (double)d;
+						auxVal = d;
 						if (contextWork == REXInterfaceType.Other)
 						{
 							auxValue.Add(ThisExtension.Units.Base(auxVal, myUnitObject.UnitName, myUnitObject.Power2, contextWorkName));
@@ -816,7 +816,7 @@ namespace REX.Common
 					double auxVal;
 					foreach (double d in Value)
 					{
-						auxVal = (double)d;
+						auxVal = d;
 						if (HasDisplayDefinition(myUnitObject))
 						{
 							auxValue.Add(ThisExtension.Units.CalculateFromBase(auxVal, myUnitObject.Power2, myUnitObject.Display.UnitDefinition));

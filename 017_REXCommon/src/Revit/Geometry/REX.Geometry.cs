@@ -895,7 +895,7 @@ namespace REX.Common.Revit.Geometry {
                 filters.Add(new ElementClassFilter(type));
             }
             // The filter list must not be empty, so call with at least one type.
-            LogicalOrFilter filter = new LogicalOrFilter((IList<ElementFilter>)filters);
+            LogicalOrFilter filter = new LogicalOrFilter(filters);
             return collector.WherePasses(filter).ToElements();
         }
 
@@ -908,7 +908,7 @@ namespace REX.Common.Revit.Geometry {
             foreach (BuiltInCategory category in categories) {
                 filters.Add(new ElementCategoryFilter(category));
             }
-            LogicalOrFilter filter = new LogicalOrFilter((IList<ElementFilter>)filters);
+            LogicalOrFilter filter = new LogicalOrFilter(filters);
             return collector.WherePasses(filter).ToElements();
         }
 

@@ -334,7 +334,7 @@ namespace REX.DSteelConnComponents
             if (img1 != null) g.DrawImage(img1, 0, 0);
             // The lower sketch is placed directly under the upper one, at the height of img1. img2
             // is only loaded on the bracket path, and that path always assigns img1 as well.
-            if (img2 != null) g.DrawImage(img2, 0, (int)(img1.Height));
+            if (img2 != null) g.DrawImage(img2, 0, img1.Height);
             picture.Image = img4;
         }
         #endregion protected

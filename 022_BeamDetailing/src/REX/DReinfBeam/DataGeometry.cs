@@ -258,11 +258,11 @@ namespace REX.DReinfBeam
 			Data.Write((int)Section);
             // The versioned block is written after the common block. Load(reader, version) reads
             // it in this same order, and only when the version is 8.0 or higher.
-            Data.Write((double)GeomH1);
-            Data.Write((double)GeomL1);
-            Data.Write((double)GeomL2);
-            Data.Write((double)DefaultSpanWidth);
-            Data.Write((double)DefaultSupportWidth);
+            Data.Write(GeomH1);
+            Data.Write(GeomL1);
+            Data.Write(GeomL2);
+            Data.Write(DefaultSpanWidth);
+            Data.Write(DefaultSupportWidth);
             Data.Write((int)DefaultSupportType);
             Data.Write((int)DefaultSupportMiddleType);
 		}
@@ -273,25 +273,25 @@ namespace REX.DReinfBeam
         public void Save(System.IO.BinaryWriter Data)
         {
             // save values
-			Data.Write((double)GeomBBeam);
-            Data.Write((double)GeomHBeam);
-            Data.Write((double)GeomLength);
+			Data.Write(GeomBBeam);
+            Data.Write(GeomHBeam);
+            Data.Write(GeomLength);
             // The counts are written before the arrays because Load uses them to size the arrays.
             // Each array must hold at least as many items as its count.
-            Data.Write((int)GeomNumberSpan);
-            Data.Write((int)GeomNumberSupp);
+            Data.Write(GeomNumberSpan);
+            Data.Write(GeomNumberSupp);
 
             // arrays
             for (int i = 0; i < GeomNumberSpan; i++)
             {
                 // Each span writes its span value and its clear width interleaved, and Load reads
                 // them back in pairs in this order.
-                Data.Write((double)GeomSpan[i]);
-                Data.Write((double)GeomSpanSupp[i]);
+                Data.Write(GeomSpan[i]);
+                Data.Write(GeomSpanSupp[i]);
             }
             for (int i = 0; i < GeomNumberSupp; i++)
             {
-                Data.Write((double)GeomSupp[i]);
+                Data.Write(GeomSupp[i]);
                 // A false boolean fills the slot where a per-support flag used to be stored, which
                 // keeps the byte layout readable by Load and by older files.
                 Data.Write((bool)false); // for historical purpose, the space will remain used

@@ -139,17 +139,17 @@ namespace REX.DReinfBeam
         public void Save(System.IO.BinaryWriter Data)
         {
             // save values
-            Data.Write((string)Name);
+            Data.Write(Name);
             // The field order here must match Load exactly, since the binary stream carries no
             // field tags.
-            Data.Write((string)Position);
-            Data.Write((int)Count);
-            Data.Write((bool)AddElement);
-            Data.Write((bool)AddReinf);
-            Data.Write((bool)AddPulledReinf);
-            Data.Write((int)RevitID);
-            Data.Write((int)RobotID);
-            Data.Write((int)SolradexID);
+            Data.Write(Position);
+            Data.Write(Count);
+            Data.Write(AddElement);
+            Data.Write(AddReinf);
+            Data.Write(AddPulledReinf);
+            Data.Write(RevitID);
+            Data.Write(RobotID);
+            Data.Write(SolradexID);
         }
         /// <summary>
         /// Save container data to stream.

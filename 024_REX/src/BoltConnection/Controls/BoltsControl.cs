@@ -96,7 +96,7 @@ namespace BoltConnection.Controls
 		/// </summary>
 		private void  SetRowsNumValue()
 		{
-			REXDFM DFM = ((REXExtension)ThisExtension).DFM;
+			REXDFM DFM = ThisExtension.DFM;
 			ThisData.Bolts.rows = (int)DFM.GetDataBase((Autodesk.REX.Controls.Common.IUnitObject)rowsEdit);
 			
 			double old_value = 2.5 * ThisData.Bolts.diameter;
@@ -163,7 +163,7 @@ namespace BoltConnection.Controls
 		/// </summary>
 		private void SetH1Value()
 		{
-			REXDFM DFM = ((REXExtension)ThisExtension).DFM;
+			REXDFM DFM = ThisExtension.DFM;
 
 			h1Edit.Enabled = !h1SymCheckBox.Checked;
 			double _h1Value;
@@ -302,7 +302,7 @@ namespace BoltConnection.Controls
 		private void LabelVerticalSpacingTextChanged(object sender, EventArgs e)
 		{
 			ThisData.Bolts.equalSpac = equalSpacCheckBox.Checked;
-			REXDFM DFM = ((REXExtension)ThisExtension).DFM;
+			REXDFM DFM = ThisExtension.DFM;
 
 			System.Collections.Generic.List<double> _valueList = new System.Collections.Generic.List<double>();
 			_valueList = DFM.GetComplexDataBase((Autodesk.REX.Controls.Common.IUnitObject)verSpacEdit);
@@ -343,7 +343,7 @@ namespace BoltConnection.Controls
 		{
 			ThisData.Bolts.equalHorSpac = horEqualSpacCheckBox.Checked;
 
-			REXDFM DFM = ((REXExtension)ThisExtension).DFM;
+			REXDFM DFM = ThisExtension.DFM;
 
 			System.Collections.Generic.List<double> _valueList = new System.Collections.Generic.List<double>();
 			_valueList = DFM.GetComplexDataBase((Autodesk.REX.Controls.Common.IUnitObject)horSpacEdit);
@@ -388,7 +388,7 @@ namespace BoltConnection.Controls
 		/// </summary>
 		private void LabelColsTextChanged(object sender, EventArgs e)
 		{
-			REXDFM DFM = ((REXExtension)ThisExtension).DFM;
+			REXDFM DFM = ThisExtension.DFM;
 
 			ThisData.Bolts.cols = (int)DFM.GetDataBase((Autodesk.REX.Controls.Common.IUnitObject)columnsEdit);
 			double _spacValue =0.1;
@@ -463,7 +463,7 @@ namespace BoltConnection.Controls
 		/// </summary>
 		private void SetBoltsInRowsValue()
 		{
-			REXDFM DFM = ((REXExtension)ThisExtension).DFM;
+			REXDFM DFM = ThisExtension.DFM;
 
 			ThisData.Bolts.boltsNumSymmetry = numBoltsSymCheckBox.Checked;
 

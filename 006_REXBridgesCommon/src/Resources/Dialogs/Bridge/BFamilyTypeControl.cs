@@ -177,7 +177,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
       if (this.FamilyNameComboBoxCore.Text != this.Element.FamilyName)
       {
         // Avoid a crash: "Safearray: Type mismatch."
-        this.Element.FamilyName = ((string) this.FamilyNameComboBoxCore.Text);
+        this.Element.FamilyName = this.FamilyNameComboBoxCore.Text;
       }
     }
 
@@ -185,7 +185,7 @@ namespace REX.Bridges.Common.Resources.Dialogs.Bridge
     {
       if (this.FamilyTypeNameComboBoxCore.Text != this.Element.FamilyTypeName)
       {
-        this.Element.FamilyTypeName = ((string) this.FamilyTypeNameComboBoxCore.Text);
+        this.Element.FamilyTypeName = this.FamilyTypeNameComboBoxCore.Text;
       }
     }
     #endregion

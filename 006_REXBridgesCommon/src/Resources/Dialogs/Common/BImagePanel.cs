@@ -166,8 +166,8 @@ namespace REX.Bridges.Common.Resources.Dialogs.Common
                 // For example, 200 x 150 with no padding gives w = 196 and h = 146.
                 int w = Width - 4 - ImagePadding.Horizontal;
                 int h = Height - 4 - ImagePadding.Vertical;
-                int iw = _SizedImage != null ? (int)SizedSizeCore.Width : (int)Image.Width;
-                int ih = _SizedImage != null ? (int)SizedSizeCore.Height : (int)Image.Height;
+                int iw = _SizedImage != null ? SizedSizeCore.Width : Image.Width;
+                int ih = _SizedImage != null ? SizedSizeCore.Height : Image.Height;
                 int drawWidth = 0;
                 int drawHeight = 0;
                 int drawX = 0;

@@ -320,7 +320,7 @@ namespace REX.Reinforcement.ReinfAreas.CalculationPoints
                 // The enum is stored by its numeric value. Renumbering eResultName members would
                 // reinterpret results that are already stored.
                 data.Write((int)res.Key);
-                data.Write((double)res.Value);
+                data.Write(res.Value);
             }
         }
 
