@@ -28,8 +28,7 @@ namespace BarShapes
 		public BarShapeBuilder(RebarGeometry.PointPattern bar)
 		{
 			// Hook angles arrive in degrees and are stored in radians.
-			bool flag = !this.Initialize(bar.Points, bar.AxisVector, bar.StartDirection, bar.Radius, bar.Width, bar.WebThickness, Math.PI * bar.StartIndex / 180.0, bar.StartAngle, Math.PI * bar.EndIndex / 180.0, bar.EndAngle);
-			if (flag)
+			if (!this.Initialize(bar.Points, bar.AxisVector, bar.StartDirection, bar.Radius, bar.Width, bar.WebThickness, Math.PI * bar.StartIndex / 180.0, bar.StartAngle, Math.PI * bar.EndIndex / 180.0, bar.EndAngle))
 			{
 				throw new Exception(RCADTXT.BarShapeError());
 			}
@@ -37,8 +36,7 @@ namespace BarShapes
 
 		public BarShapeBuilder(GeometryModel.GeometryState bar)
 		{
-			bool flag = !this.Initialize(bar.PrimaryCurve, bar.StartPoint, bar.StartTangents, bar.OriginX, bar.OriginY, bar.OriginZ, Math.PI * bar.StartIndex / 180.0, bar.MinParameter, Math.PI * bar.EndIndex / 180.0, bar.MaxParameter);
-			if (flag)
+			if (!this.Initialize(bar.PrimaryCurve, bar.StartPoint, bar.StartTangents, bar.OriginX, bar.OriginY, bar.OriginZ, Math.PI * bar.StartIndex / 180.0, bar.MinParameter, Math.PI * bar.EndIndex / 180.0, bar.MaxParameter))
 			{
 				throw new Exception(RCADTXT.BarShapeError());
 			}
@@ -46,8 +44,7 @@ namespace BarShapes
 
 		public BarShapeBuilder(double[] points, double[] normvec, double[] hookvec, double diam, double bendDiam, double hookBendDiam, double hookStart, double hookStartLen, double hookEnd, double hookEndLen)
 		{
-			bool flag = !this.Initialize(points, normvec, hookvec, diam, bendDiam, hookBendDiam, hookStart, hookStartLen, hookEnd, hookEndLen);
-			if (flag)
+			if (!this.Initialize(points, normvec, hookvec, diam, bendDiam, hookBendDiam, hookStart, hookStartLen, hookEnd, hookEndLen))
 			{
 				throw new Exception(RCADTXT.BarShapeError());
 			}
@@ -60,21 +57,18 @@ namespace BarShapes
 		private bool Initialize(double[] points, double[] normvec, double[] hookvec, double diam, double bendDiam, double hookBendDiam, double hookStart, double hookStartLen, double hookEnd, double hookEndLen)
 		{
 			bool result;
-			bool flag = points == null;
-			if (flag)
+			if (points == null)
 			{
 				result = false;
 			}
 			else
 			{
 				this.points = new RCADPointArray(points);
-				bool flag2 = normvec != null;
-				if (flag2)
+				if (normvec != null)
 				{
 					this.normalVector = new RCADVector(normvec);
 				}
-				bool flag3 = hookvec != null;
-				if (flag3)
+				if (hookvec != null)
 				{
 					this.hookVector = new RCADVector(hookvec);
 				}
@@ -122,23 +116,20 @@ namespace BarShapes
 			{
 				int num;
 				TransformDbl transformDbl;
-				bool flag = !this.TryCreateBar(out num, out transformDbl);
-				if (flag)
+				if (!this.TryCreateBar(out num, out transformDbl))
 				{
 					result = false;
 				}
 				else
 				{
 					AREXRO3dShapeData[] array;
-					bool flag2 = !this.ReadShapes(num, out array);
-					if (flag2)
+					if (!this.ReadShapes(num, out array))
 					{
 						result = false;
 					}
 					else
 					{
-						bool flag3 = array == null;
-						if (flag3)
+						if (array == null)
 						{
 							result = false;
 						}
@@ -176,8 +167,7 @@ namespace BarShapes
 				List<AREXRO3dShapeData> list = new List<AREXRO3dShapeData>();
 				REX.Common.DbShape.InvokeProxy.ROBarShapeDbAccess rObarShapeDbAccess = new REX.Common.DbShape.InvokeProxy.ROBarShapeDbAccess();
 				REX.Common.DbShape.InvokeProxy.ROBarEditor rObarEditor = rObarShapeDbAccess.CreateBarEditor();
-				bool flag = rObarEditor.Open(barId, 0) == 0;
-				if (flag)
+				if (rObarEditor.Open(barId, 0) == 0)
 				{
 					result = false;
 				}
@@ -203,8 +193,7 @@ namespace BarShapes
 						rcadpointArray.Add(value);
 						// Type 0 is a straight segment with two points. Other types are arcs with
 						// three points; type 2 is a circle and gets a fourth point.
-						bool flag2 = longValue == 0L;
-						if (flag2)
+						if (longValue == 0L)
 						{
 							item.SegType = AREXRO3dSegment.Segment;
 							value = new RCADPoint((double[])attribute.GetPoint3dValue("RBCR_PAR_BOUNDARYSEGMENT_LASTPOINT", -1));
@@ -215,8 +204,7 @@ namespace BarShapes
 							item.SegType = AREXRO3dSegment.Arc;
 							value = new RCADPoint((double[])attribute.GetPoint3dValue("RBCR_PAR_BOUNDARYSEGMENT_CURVESECONDPOINT", -1));
 							rcadpointArray.Add(value);
-							bool flag3 = longValue == 2L;
-							if (flag3)
+							if (longValue == 2L)
 							{
 								item.SegType = AREXRO3dSegment.Circle;
 								value = new RCADPoint((double[])attribute.GetPoint3dValue("RBCR_PAR_BOUNDARYSEGMENT_CIRCLETHIRDPOINT", -1));
@@ -227,13 +215,11 @@ namespace BarShapes
 						}
 						// Segments must chain end to start. If this segment does not start where
 						// the previous one ended, it is reversed.
-						bool flag4 = list.Count > 0;
-						if (flag4)
+						if (list.Count > 0)
 						{
 							RCADPointArray points = list[list.Count - 1].Points;
 							double length = new RCADVector(points[points.Count - 1], rcadpointArray[0]).Length;
-							bool flag5 = length > REXGeomUtilityBase.Epsilon;
-							if (flag5)
+							if (length > REXGeomUtilityBase.Epsilon)
 							{
 								rcadpointArray.Reverse();
 							}
@@ -267,24 +253,21 @@ namespace BarShapes
 			{
 				REX.Common.DbShape.InvokeProxy.ROBarShapeDbAccess rObarShapeDbAccess = new REX.Common.DbShape.InvokeProxy.ROBarShapeDbAccess();
 				barId = rObarShapeDbAccess.CreateBar();
-				bool flag = barId == 0;
-				if (flag)
+				if (barId == 0)
 				{
 					result = false;
 				}
 				else
 				{
 					RCADPointArray rcadpointArray = null;
-					bool flag2 = !this.TryBuildLocalPoints(out rcadpointArray, out transform);
-					if (flag2)
+					if (!this.TryBuildLocalPoints(out rcadpointArray, out transform))
 					{
 						result = false;
 					}
 					else
 					{
 						REX.Common.DbShape.InvokeProxy.ROBarEditor rObarEditor = rObarShapeDbAccess.CreateBarEditor();
-						bool flag3 = rObarEditor.Open(barId, 1) == 0;
-						if (flag3)
+						if (rObarEditor.Open(barId, 1) == 0)
 						{
 							result = false;
 						}
@@ -297,8 +280,7 @@ namespace BarShapes
 							// A closed bar is sent as one full circle through three of the local
 							// points, at index 0, one third and two thirds of the count. This
 							// needs at least 3 points.
-							bool flag4 = this.IsClosed();
-							if (flag4)
+							if (this.IsClosed())
 							{
 								RCADPointArray rcadpointArray2 = new RCADPointArray();
 								rcadpointArray2.Add(rcadpointArray[0]);
@@ -333,17 +315,14 @@ namespace BarShapes
 									attribute = data.GetAttribute("RBCR_ATT_BOUNDARYSEGMENT", num2);
 									attribute.SetPoint3dValue("RBCR_PAR_BOUNDARYSEGMENT_FIRSTPOINT", rcadpointArray[(int)num2].ToArray(), -1);
 									attribute.SetLongValue("RBCR_PAR_BOUNDARYSEGMENT_HAVE_COVER", 0, -1);
-									bool flag5 = (int)num2 == 0 || (int)num2 == rcadpointArray.Count - 1;
-									if (flag5)
+									if ((int)num2 == 0 || (int)num2 == rcadpointArray.Count - 1)
 									{
-										bool flag6 = this.HasNodeCover();
-										if (flag6)
+										if (this.HasNodeCover())
 										{
 											// End nodes that carry a hook get no node cover. Free
 											// ends get a node cover of minus half the diameter
 											// when node cover is on, and 0 otherwise.
-											bool flag7 = ((int)num2 == 0 && this.hookStartAngle != 0.0) || ((int)num2 == rcadpointArray.Count - 1 && this.hookEndAngle != 0.0);
-											if (flag7)
+											if (((int)num2 == 0 && this.hookStartAngle != 0.0) || ((int)num2 == rcadpointArray.Count - 1 && this.hookEndAngle != 0.0))
 											{
 												attribute.SetLongValue("RBCR_PAR_BOUNDARYSEGMENT_HAVE_NODECOVER", 0, -1);
 											}
@@ -399,8 +378,7 @@ namespace BarShapes
 			for (int i = 1; i < points.Count; i++)
 			{
 				RCADVector rcadvector = new RCADVector(points[i - 1], points[i]);
-				bool flag = rcadvector.Length - value2 > value;
-				if (!flag)
+				if (!(rcadvector.Length - value2 > value))
 				{
 					// Example: diam 0.02 and bend 0.08 give a minimum of 0.1011. A leg of 0.09 is
 					// stretched by 0.0111.
@@ -435,8 +413,7 @@ namespace BarShapes
 			{
 				RCADPoint rcadpoint = new RCADPoint(localPoints[0]);
 				RCADVector rcadvector;
-				bool flag2 = localPoints.Count > 1;
-				if (flag2)
+				if (localPoints.Count > 1)
 				{
 					rcadvector = new RCADVector(localPoints[0], localPoints[1]).Unitary;
 				}
@@ -454,16 +431,14 @@ namespace BarShapes
 				}
 				else
 				{
-					bool flag4 = this.hookVector != null;
-					if (flag4)
+					if (this.hookVector != null)
 					{
 						rcadvector5 = -this.hookVector.Unitary;
 						rcadvector2 = RCADVector.ProductVector(rcadvector, rcadvector5).Unitary;
 					}
 					else
 					{
-						bool flag5 = localPoints.Count > 2;
-						if (!flag5)
+						if (!(localPoints.Count > 2))
 						{
 							result = false;
 							return result;

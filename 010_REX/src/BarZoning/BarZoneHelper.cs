@@ -55,8 +55,7 @@ namespace BarZoning
 			int num2 = 0;
 			while (num2 < zones.Length)
 			{
-				bool flag = zones[num2] != null;
-				if (flag)
+				if (zones[num2] != null)
 				{
 					num += zones[num2].Length;
 				}
@@ -73,8 +72,7 @@ namespace BarZoning
 				{
 					break;
 				}
-				bool flag2 = zones[num3] == null;
-				if (!flag2)
+				if (!(zones[num3] == null))
 				{
 					for (int num7 = 0; num7 < zones[num3].Length; num7++)
 					{
@@ -117,15 +115,13 @@ namespace BarZoning
 			{
 				result.LowerBound = barSet.Diameter();
 				result.Name = steel;
-				bool flag = startHook != null;
-				if (flag)
+				if (startHook != null)
 				{
 					// Hook angles are stored in whole degrees, for example 1.5708 rad becomes 90.
 					// Only 90, 135 and 180 get a hook length; any other angle gives 0.
 					result.Precision = (int)Math.Round(180.0 * startHook.GetAngle() / Math.PI);
 				}
-				bool flag2 = endHook != null;
-				if (flag2)
+				if (endHook != null)
 				{
 					result.Order = (int)Math.Round(180.0 * endHook.GetAngle() / Math.PI);
 				}
@@ -133,8 +129,7 @@ namespace BarZoning
 				// converted from work units to meters.
 				result.Scale = system.Pref.Convert(system.Database.GetBarDatabase().ApplyHookGabaritCorrection(BarZoneHelper.GetHookLength(barDiamParams, result.Precision, isStirrup, isSeismic), steel, srcVal, isStirrup, result.Precision), system.Pref.Unit.Work, EUnit.M);
 				result.Weight = system.Pref.Convert(system.Database.GetBarDatabase().ApplyHookGabaritCorrection(BarZoneHelper.GetHookLength(barDiamParams, result.Order, isStirrup, isSeismic), steel, srcVal, isStirrup, result.Order), system.Pref.Unit.Work, EUnit.M);
-				bool flag3 = isStirrup;
-				if (flag3)
+				if (isStirrup)
 				{
 					result.Tolerance = system.Pref.Convert(barDiamParams.StirrupBendDiam, system.Pref.Unit.Work, EUnit.M);
 					result.UpperBound = system.Pref.Convert(barDiamParams.StirrupHookBendDiam, system.Pref.Unit.Work, EUnit.M);
@@ -170,11 +165,9 @@ namespace BarZoning
 					}
 					else
 					{
-						bool flag = isStirrup;
-						if (flag)
+						if (isStirrup)
 						{
-							bool flag2 = !isSeismic;
-							if (flag2)
+							if (!isSeismic)
 							{
 								result = record.StirrupHookLength180;
 							}
@@ -185,8 +178,7 @@ namespace BarZoning
 						}
 						else
 						{
-							bool flag3 = !isSeismic;
-							if (flag3)
+							if (!isSeismic)
 							{
 								result = record.BarHookLength180;
 							}
@@ -199,11 +191,9 @@ namespace BarZoning
 				}
 				else
 				{
-					bool flag4 = isStirrup;
-					if (flag4)
+					if (isStirrup)
 					{
-						bool flag5 = !isSeismic;
-						if (flag5)
+						if (!isSeismic)
 						{
 							result = record.StirrupHookLength135;
 						}
@@ -214,8 +204,7 @@ namespace BarZoning
 					}
 					else
 					{
-						bool flag6 = !isSeismic;
-						if (flag6)
+						if (!isSeismic)
 						{
 							result = record.BarHookLength135;
 						}
@@ -228,11 +217,9 @@ namespace BarZoning
 			}
 			else
 			{
-				bool flag7 = isStirrup;
-				if (flag7)
+				if (isStirrup)
 				{
-					bool flag8 = !isSeismic;
-					if (flag8)
+					if (!isSeismic)
 					{
 						result = record.StirrupHookLength90;
 					}
@@ -243,8 +230,7 @@ namespace BarZoning
 				}
 				else
 				{
-					bool flag9 = !isSeismic;
-					if (flag9)
+					if (!isSeismic)
 					{
 						result = record.BarHookLength90;
 					}

@@ -125,8 +125,7 @@ namespace SteelConnExtension
 				Layout.Update();
 			}
 			// For these two flange shape types the brackets page is hidden.
-			bool flag = GetTubeData().flange.section.shapeType == 36 || GetTubeData().flange.section.shapeType == 93;
-			if (flag)
+			if (GetTubeData().flange.section.shapeType == 36 || GetTubeData().flange.section.shapeType == 93)
 			{
 				Layout.GetItem("Brackets").Visible = false;
 				Layout.Update();
