@@ -109,8 +109,8 @@ namespace REX.Bridges.Common.Geometry
             // section. After lies 10 units beyond the end section in the same way.
             beginCross2 = road.GetCrossSection2(beginCross2.Sta - 10);
 
-            var list1 = new List<RoadDataModel.Road.CrossSection>();
-            list1.Add(beginCross);
+            var sections = new List<RoadDataModel.Road.CrossSection>();
+            sections.Add(beginCross);
 
             skewAngle = b2.SkewAngle;
             var endSta = b2.Station + (b2.BentDistance - b2.DeckOffset);
@@ -120,8 +120,8 @@ namespace REX.Bridges.Common.Geometry
             var endCross2 = endCross; if (crosses2[2] != null) endCross2 = crosses2[2];
             endCross2 = road.GetCrossSection2(endCross2.Sta + 10);
 
-            var list2 = new List<RoadDataModel.Road.CrossSection>();
-            list2.Add(endCross);
+            var endSections = new List<RoadDataModel.Road.CrossSection>();
+            endSections.Add(endCross);
 
             var scrossSta = beginSta;
             if (segmentLength < 1)
@@ -136,7 +136,7 @@ namespace REX.Bridges.Common.Geometry
                 for (var i = scrossSta + segmentLength; i <= m - segmentLength; i += segmentLength)
                 {
                     var tmp = road.GetCrossSection2(i);
-                    list1.Add(tmp);
+                    sections.Add(tmp);
                 }
 
                 if (cross.Sta >= endSta - segmentLength / 2)
@@ -144,14 +144,14 @@ namespace REX.Bridges.Common.Geometry
 
                 scrossSta = cross.Sta;
                 road.GetCrossSection2(cross.Sta);
-                list1.Add(cross);
+                sections.Add(cross);
             }
 
 
             // The end section is appended last so the series stays in station order.
-            list1.AddRange(list2);
+            sections.AddRange(endSections);
 
-            foreach (var cross in list1)
+            foreach (var cross in sections)
             {
                 var val = new BCrossSection(cross, road);
                 ls.Add(val);
@@ -181,8 +181,8 @@ namespace REX.Bridges.Common.Geometry
             var beginCross2 = beginCross; if (crosses1[0] != null) beginCross2 = crosses1[0];
             beginCross2 = road.GetCrossSection2(beginCross2.Sta - 10);
 
-            var list1 = new List<RoadDataModel.Road.CrossSection>();
-            list1.Add(beginCross);
+            var sections = new List<RoadDataModel.Road.CrossSection>();
+            sections.Add(beginCross);
 
             skewAngle = b2.SkewAngle;
             var endSta = element.BackStation + element.BackEndOffset;
@@ -192,8 +192,8 @@ namespace REX.Bridges.Common.Geometry
             var endCross2 = endCross; if (crosses2[2] != null) endCross2 = crosses2[2];
             endCross2 = road.GetCrossSection2(endCross2.Sta + 10);
 
-            var list2 = new List<RoadDataModel.Road.CrossSection>();
-            list2.Add(endCross);
+            var endSections = new List<RoadDataModel.Road.CrossSection>();
+            endSections.Add(endCross);
 
             var scrossSta = beginSta;
             if (segmentLength < 1)
@@ -208,7 +208,7 @@ namespace REX.Bridges.Common.Geometry
                 for (var i = scrossSta + segmentLength; i <= m - segmentLength; i += segmentLength)
                 {
                     var tmp = road.GetCrossSection2(i);
-                    list1.Add(tmp);
+                    sections.Add(tmp);
                 }
 
                 if (cross.Sta >= endSta - segmentLength / 2)
@@ -216,13 +216,13 @@ namespace REX.Bridges.Common.Geometry
 
                 scrossSta = cross.Sta;
                 road.GetCrossSection2(cross.Sta);
-                list1.Add(cross);
+                sections.Add(cross);
             }
 
 
-            list1.AddRange(list2);
+            sections.AddRange(endSections);
 
-            foreach (var cross in list1)
+            foreach (var cross in sections)
             {
                 var val = new BCrossSection(cross, road);
                 ls.Add(val);

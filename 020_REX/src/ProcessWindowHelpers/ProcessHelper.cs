@@ -118,46 +118,46 @@ namespace ProcessWindowHelpers
         /// </summary>
         public static IWin32Window GetOwnerWindow(REXContext context)
         {
-            IntPtr zero = IntPtr.Zero;
+            IntPtr ownerHandle = IntPtr.Zero;
             if (context != null)
             {
-                object obj2;
-                if (context.Control.References.TryGetValue("REX_ParentCurrent", out obj2) && (obj2 != null))
+                object reference;
+                if (context.Control.References.TryGetValue("REX_ParentCurrent", out reference) && (reference != null))
                 {
-                    if (obj2 is IWin32Window)
+                    if (reference is IWin32Window)
                     {
                         // An IWin32Window reference is returned as is, without the IsWindow check.
-                        return (IWin32Window) obj2;
+                        return (IWin32Window) reference;
                     }
-                    if (obj2 is IntPtr)
+                    if (reference is IntPtr)
                     {
-                        zero = (IntPtr) obj2;
+                        ownerHandle = (IntPtr) reference;
                     }
                 }
-                if ((zero == IntPtr.Zero) || !User32.IsWindow(zero))
+                if ((ownerHandle == IntPtr.Zero) || !User32.IsWindow(ownerHandle))
                 {
-                    if (context.Control.References.TryGetValue("REX_Parent", out obj2) && (obj2 != null))
+                    if (context.Control.References.TryGetValue("REX_Parent", out reference) && (reference != null))
                     {
-                        if (obj2 is IWin32Window)
+                        if (reference is IWin32Window)
                         {
-                            return (IWin32Window) obj2;
+                            return (IWin32Window) reference;
                         }
-                        if (obj2 is IntPtr)
+                        if (reference is IntPtr)
                         {
-                            zero = (IntPtr) obj2;
+                            ownerHandle = (IntPtr) reference;
                         }
                     }
-                    if ((context.Control.Parent != null) && ((zero == IntPtr.Zero) || !User32.IsWindow(zero)))
+                    if ((context.Control.Parent != null) && ((ownerHandle == IntPtr.Zero) || !User32.IsWindow(ownerHandle)))
                     {
-                        zero = context.Control.Parent.Handle;
+                        ownerHandle = context.Control.Parent.Handle;
                     }
                 }
             }
-            if ((zero == IntPtr.Zero) || !User32.IsWindow(zero))
+            if ((ownerHandle == IntPtr.Zero) || !User32.IsWindow(ownerHandle))
             {
-                zero = IntPtr.Zero;
+                ownerHandle = IntPtr.Zero;
             }
-            return new WindowHandle(zero);
+            return new WindowHandle(ownerHandle);
         }
     }
 }

@@ -766,9 +766,9 @@ namespace REX.Common.Revit.Geometry
 
             private XYZArray Transform2Local(XYZArray array, TransformRvt oldTransf, TransformRvt newTransf)
             {
-                XYZArray array2 = REXGeomUtility.TransformManyPt2Global(array, oldTransf);
-                array2 = REXGeomUtility.TransformManyPt2Local(array2, newTransf);
-                return array2;
+                XYZArray points = REXGeomUtility.TransformManyPt2Global(array, oldTransf);
+                points = REXGeomUtility.TransformManyPt2Local(points, newTransf);
+                return points;
             }
 
             private XYZ Transform2Local(Autodesk.Revit.DB.XYZ pt, TransformRvt newTransf)
@@ -1062,9 +1062,9 @@ namespace REX.Common.Revit.Geometry
 
             private XYZArray Transform2Local(XYZArray array, TransformRvt oldTransf, TransformRvt newTransf)
             {
-                XYZArray array2 = REXGeomUtility.TransformManyPt2Global(array, oldTransf);
-                array2 = REXGeomUtility.TransformManyPt2Local(array2, newTransf);
-                return array2;
+                XYZArray points = REXGeomUtility.TransformManyPt2Global(array, oldTransf);
+                points = REXGeomUtility.TransformManyPt2Local(points, newTransf);
+                return points;
             }
 
             private XYZ Transform2Local(Autodesk.Revit.DB.XYZ pt, TransformRvt newTransf)
@@ -1965,9 +1965,9 @@ namespace REX.Common.Revit.Geometry
 
             private XYZArray Transform2Local(XYZArray array, TransformRvt oldTransf, TransformRvt newTransf)
             {
-                XYZArray array2 = REXGeomUtility.TransformManyPt2Global(array, oldTransf);
-                array2 = REXGeomUtility.TransformManyPt2Local(array2, newTransf);
-                return array2;
+                XYZArray points = REXGeomUtility.TransformManyPt2Global(array, oldTransf);
+                points = REXGeomUtility.TransformManyPt2Local(points, newTransf);
+                return points;
             }
 
             private XYZ Transform2Local(Autodesk.Revit.DB.XYZ pt, TransformRvt newTransf)
