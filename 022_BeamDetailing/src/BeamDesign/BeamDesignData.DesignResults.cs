@@ -62,20 +62,20 @@ namespace BeamDesign
 			public void ValidateSpan(int a)
 			{
 				double b = this.owner.GetSpanSupportValue(a);
-				double val = 0.0;
-				double val2 = 0.0;
-				double num = 0.0;
-				double num2 = 0.0;
-				double num3 = 0.0;
+				double minDimension = 0.0;
+				double defaultSpacing = 0.0;
+				double longestSpan = 0.0;
+				double firstSupport = 0.0;
+				double lastSupport = 0.0;
 				BeamDesignData.BeamResultSet resultSet = this.owner.ResultSet;
-				resultSet.ReadGeometryExtents(out val, out num, out num2, out num3);
+				resultSet.ReadGeometryExtents(out minDimension, out longestSpan, out firstSupport, out lastSupport);
 				// Default spacing is one twentieth of the longest span, capped at 90% of half of
 				// b. For example, with a 6.0 longest span and b = 0.4, 6.0/20 = 0.3 is more than
 				// 0.2, so the default becomes 0.18.
-				val2 = num / 20.0;
-				if (val2 > b / 2.0)
+				defaultSpacing = longestSpan / 20.0;
+				if (defaultSpacing > b / 2.0)
 				{
-					val2 = b / 2.0 * 0.9;
+					defaultSpacing = b / 2.0 * 0.9;
 				}
 				// Each lower bound is applied before its upper bound. If the bounds cross, the
 				// upper bound wins.
@@ -97,15 +97,15 @@ namespace BeamDesign
 				}
 				if (Ratios[a] < GetMaxSpacing(a) || Ratios[a] > GetTopCover(a))
 				{
-					Ratios[a] = val2 / 2.0;
+					Ratios[a] = defaultSpacing / 2.0;
 				}
 				if (PrimaryArea[a] < GetMinSpacing(a) || PrimaryArea[a] > GetLeftCover(a))
 				{
-					PrimaryArea[a] = val2;
+					PrimaryArea[a] = defaultSpacing;
 				}
 				if (ExtraArea[a] < GetMinPitch(a) || ExtraArea[a] > GetBottomCover(a))
 				{
-					ExtraArea[a] = val2 / 2.0;
+					ExtraArea[a] = defaultSpacing / 2.0;
 				}
 				if (Flanges[a] < GetMinAnchorLength(a) || Flanges[a] > GetRightCover(a))
 				{
@@ -220,25 +220,25 @@ namespace BeamDesign
 			/// </summary>
 			public string FormatTerms(List<int> a, List<double> b)
 			{
-				string text = "";
+				string result = "";
 				if (a.Count > 0 && b.Count == a.Count)
 				{
 					int i = 0;
 					while (i < a.Count)
 					{
-						string text2 = "";
-						text2 = a[i].ToString();
-						text2 += "*";
-						text2 += b[i].ToString();
+						string term = "";
+						term = a[i].ToString();
+						term += "*";
+						term += b[i].ToString();
 						if (i != a.Count - 1)
 						{
-							text2 += "+";
+							term += "+";
 						}
-						text += text2;
+						result += term;
 						i++;
 					}
 				}
-				return text;
+				return result;
 			}
 
 			/// <summary>
@@ -257,34 +257,34 @@ namespace BeamDesign
 				}
 				else
 				{
-					string text = a.Trim();
-					if (text.Length == 0)
+					string rest = a.Trim();
+					if (rest.Length == 0)
 					{
 						result = false;
 					}
 					else
 					{
-						int num = 0;
+						int starIndex = 0;
 						// Each pass handles the text before the first '+' and then drops it
 						// together with the '+'. A term with no '*' or an empty term, as in "++",
 						// is skipped without failing the whole parse.
-						while (text.Contains("+"))
+						while (rest.Contains("+"))
 						{
-							int num2 = text.IndexOf("+");
-							string text2;
-							if (num2 > 0)
+							int plusIndex = rest.IndexOf("+");
+							string piece;
+							if (plusIndex > 0)
 							{
-								string text3 = text.Substring(0, num2);
-								if (text3.Contains("*"))
+								string term = rest.Substring(0, plusIndex);
+								if (term.Contains("*"))
 								{
-									num = text3.IndexOf("*");
-									if (num > 0)
+									starIndex = term.IndexOf("*");
+									if (starIndex > 0)
 									{
-										text2 = text3.Substring(0, num);
-										int value = 0;
-										if (int.TryParse(text2, out value))
+										piece = term.Substring(0, starIndex);
+										int count = 0;
+										if (int.TryParse(piece, out count))
 										{
-											b.Add(value);
+											b.Add(count);
 										}
 										else
 										{
@@ -299,16 +299,16 @@ namespace BeamDesign
 										result = false;
 										return result;
 									}
-									// num is an index into the shorter term, so this test against
+									// starIndex is an index into the shorter term, so this test against
 									// the whole remaining text always passes; an empty value after
 									// '*' does not fail, it parses to 0.
-									if (num < text.Length)
+									if (starIndex < rest.Length)
 									{
-										text2 = this.NormalizeDecimal(text3.Substring(num + 1));
-										double value2 = 0.0;
-										if (double.TryParse(text2, out value2))
+										piece = this.NormalizeDecimal(term.Substring(starIndex + 1));
+										double number = 0.0;
+										if (double.TryParse(piece, out number))
 										{
-											c.Add(value2);
+											c.Add(number);
 										}
 										else
 										{
@@ -322,21 +322,21 @@ namespace BeamDesign
 									}
 								}
 							}
-							text = text.Substring(num2 + 1);
+							rest = rest.Substring(plusIndex + 1);
 						}
 						// The last term, after the final '+' or the whole text when there is none,
 						// must contain '*'. Only this branch sets the result to true.
-						if (text.Contains("*"))
+						if (rest.Contains("*"))
 						{
-							num = text.IndexOf("*");
-							string text2;
-							if (num > 0)
+							starIndex = rest.IndexOf("*");
+							string piece;
+							if (starIndex > 0)
 							{
-								text2 = text.Substring(0, num);
-								int value3 = 0;
-								if (int.TryParse(text2, out value3))
+								piece = rest.Substring(0, starIndex);
+								int count = 0;
+								if (int.TryParse(piece, out count))
 								{
-									b.Add(value3);
+									b.Add(count);
 								}
 								else
 								{
@@ -348,13 +348,13 @@ namespace BeamDesign
 								result = false;
 								return result;
 							}
-							if (num < text.Length)
+							if (starIndex < rest.Length)
 							{
-								text2 = this.NormalizeDecimal(text.Substring(num + 1));
-								double value4 = 0.0;
-								if (double.TryParse(text2, out value4))
+								piece = this.NormalizeDecimal(rest.Substring(starIndex + 1));
+								double number = 0.0;
+								if (double.TryParse(piece, out number))
 								{
-									c.Add(value4);
+									c.Add(number);
 								}
 								else
 								{
@@ -392,31 +392,31 @@ namespace BeamDesign
 				}
 				else
 				{
-					string text = a.Trim();
-					if (text.Length == 0)
+					string rest = a.Trim();
+					if (rest.Length == 0)
 					{
 						result = false;
 					}
 					else
 					{
-						int num = 0;
-						while (text.Contains("+"))
+						int starIndex = 0;
+						while (rest.Contains("+"))
 						{
-							int num2 = text.IndexOf("+");
-							string text2;
-							if (num2 > 0)
+							int plusIndex = rest.IndexOf("+");
+							string piece;
+							if (plusIndex > 0)
 							{
-								string text3 = text.Substring(0, num2);
-								if (text3.Contains("*"))
+								string term = rest.Substring(0, plusIndex);
+								if (term.Contains("*"))
 								{
-									num = text3.IndexOf("*");
-									if (num > 0)
+									starIndex = term.IndexOf("*");
+									if (starIndex > 0)
 									{
-										text2 = text3.Substring(0, num);
-										int value = 0;
-										if (int.TryParse(text2, out value))
+										piece = term.Substring(0, starIndex);
+										int count = 0;
+										if (int.TryParse(piece, out count))
 										{
-											b.Add(value);
+											b.Add(count);
 										}
 										else
 										{
@@ -428,22 +428,22 @@ namespace BeamDesign
 										result = false;
 										return result;
 									}
-									if (num < text.Length)
+									if (starIndex < rest.Length)
 									{
-										text2 = this.NormalizeDecimal(text3.Substring(num + 1));
-										double num3 = 0.0;
-										if (double.TryParse(text2, out num3))
+										piece = this.NormalizeDecimal(term.Substring(starIndex + 1));
+										double number = 0.0;
+										if (double.TryParse(piece, out number))
 										{
-											c.Add(num3);
+											c.Add(number);
 										}
 										else
 										{
 											c.Add(0.0);
 										}
-										// num3 stays 0 when the value fails to parse, so that term
+										// number stays 0 when the value fails to parse, so that term
 										// adds nothing to d. An unparsable count was stored as 0
 										// and also adds nothing.
-										d += num3 * (double)b[b.Count - 1];
+										d += number * (double)b[b.Count - 1];
 									}
 									else
 									{
@@ -452,19 +452,19 @@ namespace BeamDesign
 									}
 								}
 							}
-							text = text.Substring(num2 + 1);
+							rest = rest.Substring(plusIndex + 1);
 						}
-						if (text.Contains("*"))
+						if (rest.Contains("*"))
 						{
-							num = text.IndexOf("*");
-							string text2;
-							if (num > 0)
+							starIndex = rest.IndexOf("*");
+							string piece;
+							if (starIndex > 0)
 							{
-								text2 = text.Substring(0, num);
-								int value2 = 0;
-								if (int.TryParse(text2, out value2))
+								piece = rest.Substring(0, starIndex);
+								int count = 0;
+								if (int.TryParse(piece, out count))
 								{
-									b.Add(value2);
+									b.Add(count);
 								}
 								else
 								{
@@ -476,19 +476,19 @@ namespace BeamDesign
 								result = false;
 								return result;
 							}
-							if (num < text.Length)
+							if (starIndex < rest.Length)
 							{
-								text2 = this.NormalizeDecimal(text.Substring(num + 1));
-								double num4 = 0.0;
-								if (double.TryParse(text2, out num4))
+								piece = this.NormalizeDecimal(rest.Substring(starIndex + 1));
+								double number = 0.0;
+								if (double.TryParse(piece, out number))
 								{
-									c.Add(num4);
+									c.Add(number);
 								}
 								else
 								{
 									c.Add(0.0);
 								}
-								d += num4 * (double)b[b.Count - 1];
+								d += number * (double)b[b.Count - 1];
 								result = true;
 							}
 							else
@@ -520,31 +520,31 @@ namespace BeamDesign
 				}
 				else
 				{
-					string text = a.Trim();
-					if (text.Length == 0)
+					string rest = a.Trim();
+					if (rest.Length == 0)
 					{
 						result = false;
 					}
 					else
 					{
-						int num = 0;
-						while (text.Contains("+"))
+						int starIndex = 0;
+						while (rest.Contains("+"))
 						{
-							int num2 = text.IndexOf("+");
-							string text2;
-							if (num2 > 0)
+							int plusIndex = rest.IndexOf("+");
+							string piece;
+							if (plusIndex > 0)
 							{
-								string text3 = text.Substring(0, num2);
-								if (text3.Contains("*"))
+								string term = rest.Substring(0, plusIndex);
+								if (term.Contains("*"))
 								{
-									num = text3.IndexOf("*");
-									if (num > 0)
+									starIndex = term.IndexOf("*");
+									if (starIndex > 0)
 									{
-										text2 = text3.Substring(0, num);
-										int value = 0;
-										if (int.TryParse(text2, out value))
+										piece = term.Substring(0, starIndex);
+										int count = 0;
+										if (int.TryParse(piece, out count))
 										{
-											b.Add(value);
+											b.Add(count);
 										}
 										else
 										{
@@ -560,10 +560,10 @@ namespace BeamDesign
 									// fails here because its label would be empty. The last term
 									// is checked against the whole text, so a trailing '*' there
 									// still yields an empty label.
-									if (num < text3.Length - 1)
+									if (starIndex < term.Length - 1)
 									{
-										text2 = this.NormalizeDecimal(text3.Substring(num + 1));
-										c.Add(text2);
+										piece = this.NormalizeDecimal(term.Substring(starIndex + 1));
+										c.Add(piece);
 									}
 									else
 									{
@@ -572,19 +572,19 @@ namespace BeamDesign
 									}
 								}
 							}
-							text = text.Substring(num2 + 1);
+							rest = rest.Substring(plusIndex + 1);
 						}
-						if (text.Contains("*"))
+						if (rest.Contains("*"))
 						{
-							num = text.IndexOf("*");
-							string text2;
-							if (num > 0)
+							starIndex = rest.IndexOf("*");
+							string piece;
+							if (starIndex > 0)
 							{
-								text2 = text.Substring(0, num);
-								int value2 = 0;
-								if (int.TryParse(text2, out value2))
+								piece = rest.Substring(0, starIndex);
+								int count = 0;
+								if (int.TryParse(piece, out count))
 								{
-									b.Add(value2);
+									b.Add(count);
 								}
 								else
 								{
@@ -596,10 +596,10 @@ namespace BeamDesign
 								result = false;
 								return result;
 							}
-							if (num < text.Length)
+							if (starIndex < rest.Length)
 							{
-								text2 = this.NormalizeDecimal(text.Substring(num + 1));
-								c.Add(text2);
+								piece = this.NormalizeDecimal(rest.Substring(starIndex + 1));
+								c.Add(piece);
 								result = true;
 							}
 							else
@@ -622,9 +622,9 @@ namespace BeamDesign
 			/// </summary>
 			private string DecimalSeparator()
 			{
-				double num = 2.5;
-				string text = num.ToString();
-				return text.Substring(1, 1);
+				double sample = 2.5;
+				string formatted = sample.ToString();
+				return formatted.Substring(1, 1);
 			}
 
 			/// <summary>
