@@ -15,10 +15,10 @@ namespace ToolStripHelpers
         {
             foreach (ToolStripItem item in toolStrip.Items)
             {
-                ToolStripItem item2 = FindItemRecursive(item, sName);
-                if (item2 != null)
+                ToolStripItem found = FindItemRecursive(item, sName);
+                if (found != null)
                 {
-                    return item2;
+                    return found;
                 }
             }
             return null;
@@ -34,15 +34,15 @@ namespace ToolStripHelpers
             {
                 return parentItem;
             }
-            ToolStripDropDownItem item = parentItem as ToolStripDropDownItem;
-            if ((item != null) && ((item.DropDownItems != null) && (item.DropDownItems.Count != 0)))
+            ToolStripDropDownItem dropDown = parentItem as ToolStripDropDownItem;
+            if ((dropDown != null) && ((dropDown.DropDownItems != null) && (dropDown.DropDownItems.Count != 0)))
             {
-                foreach (ToolStripItem item2 in item.DropDownItems)
+                foreach (ToolStripItem child in dropDown.DropDownItems)
                 {
-                    ToolStripItem item3 = FindItemRecursive(item2, sName);
-                    if (item3 != null)
+                    ToolStripItem found = FindItemRecursive(child, sName);
+                    if (found != null)
                     {
-                        return item3;
+                        return found;
                     }
                 }
             }
@@ -57,7 +57,7 @@ namespace ToolStripHelpers
         public static void HideDuplicateSeparators(ToolStrip toolStrip)
         {
             int index = -1;
-            int num2 = -1;
+            int lastItemIndex = -1;
             for (int i = 0; i < toolStrip.Items.Count; i++)
             {
                 ToolStripItem item = toolStrip.Items[i];
@@ -75,7 +75,7 @@ namespace ToolStripHelpers
                     }
                     else
                     {
-                        if ((num2 == -1) && (index != -1))
+                        if ((lastItemIndex == -1) && (index != -1))
                         {
                             toolStrip.Items[index].Visible = false;
                             index = -1;
@@ -84,12 +84,12 @@ namespace ToolStripHelpers
                         {
                             index = -1;
                         }
-                        num2 = i;
+                        lastItemIndex = i;
                     }
                 }
             }
-            // index >= num2 means the last visible item is the pending separator.
-            if ((index != -1) && (index >= num2))
+            // index >= lastItemIndex means the last visible item is the pending separator.
+            if ((index != -1) && (index >= lastItemIndex))
             {
                 toolStrip.Items[index].Visible = false;
             }
@@ -130,20 +130,20 @@ namespace ToolStripHelpers
                     }
                 }
             }
-            ToolStripItem item2 = null;
+            ToolStripItem newItem = null;
             ToolStripItemCollection items = null;
             if (ownerItem != null)
             {
-                item2 = new ToolStripMenuItem(sText, imgImage);
+                newItem = new ToolStripMenuItem(sText, imgImage);
                 items = ownerItem.Items;
             }
             else
             {
-                item2 = new ToolStripButton(sText, imgImage);
+                newItem = new ToolStripButton(sText, imgImage);
                 items = toolStrip.Items;
             }
-            item2.Name = sNewName;
-            item2.DisplayStyle = eDisplayStyle;
+            newItem.Name = sNewName;
+            newItem.DisplayStyle = eDisplayStyle;
             if (index != -1)
             {
                 // index now points just past the anchor item.
@@ -152,102 +152,102 @@ namespace ToolStripHelpers
                 {
                     // No leading separator when one already precedes the slot, or when every
                     // earlier item is a separator or listed in ignoredNames.
-                    bool flag = false;
+                    bool skipLeading = false;
                     if ((index > 0) && items[index - 1].GetType().Equals(typeof(ToolStripSeparator)))
                     {
-                        flag = true;
+                        skipLeading = true;
                     }
                     if (items.Count == 0)
                     {
-                        flag = true;
+                        skipLeading = true;
                     }
                     if ((index > 0) && (ignoredNames != null))
                     {
-                        bool flag2 = false;
+                        bool otherItemBefore = false;
                         for (int i = index - 1; i >= 0; i--)
                         {
                             if (!ignoredNames.Contains(items[i].Name) && !(items[i] is ToolStripSeparator))
                             {
-                                flag2 = true;
+                                otherItemBefore = true;
                                 break;
                             }
                         }
-                        if (!flag2)
+                        if (!otherItemBefore)
                         {
-                            flag = true;
+                            skipLeading = true;
                         }
                     }
-                    if (!flag)
+                    if (!skipLeading)
                     {
                         items.Insert(index, new ToolStripSeparator());
                         // The separator took the slot, so the new item moves one place right.
                         index++;
                     }
                 }
-                items.Insert(index, item2);
+                items.Insert(index, newItem);
                 index++;
                 if (bAfterSeparator)
                 {
                     // No trailing separator when one already follows, when the new item is the
                     // only item, or when the items scanned from two places after it are all
                     // separators or ignored.
-                    bool flag3 = false;
+                    bool skipTrailing = false;
                     if ((index < items.Count) && items[index].GetType().Equals(typeof(ToolStripSeparator)))
                     {
-                        flag3 = true;
+                        skipTrailing = true;
                     }
                     if (items.Count == 1)
                     {
-                        flag3 = true;
+                        skipTrailing = true;
                     }
                     if ((index < items.Count) && (ignoredNames != null))
                     {
-                        bool flag4 = false;
+                        bool otherItemAfter = false;
                         for (int j = index + 1; j < items.Count; j++)
                         {
                             if (!ignoredNames.Contains(items[j].Name) && !(items[j] is ToolStripSeparator))
                             {
-                                flag4 = true;
+                                otherItemAfter = true;
                                 break;
                             }
                         }
-                        if (!flag4)
+                        if (!otherItemAfter)
                         {
-                            flag3 = true;
+                            skipTrailing = true;
                         }
                     }
-                    if (!flag3)
+                    if (!skipTrailing)
                     {
                         items.Insert(index, new ToolStripSeparator());
                     }
                 }
-                return item2;
+                return newItem;
             }
             // Here index is -1, so only an empty collection suppresses the leading separator.
             if (bBeforeSeparator)
             {
-                bool flag5 = false;
+                bool skipLeading = false;
                 if ((index > 0) && items[index - 1].GetType().Equals(typeof(ToolStripSeparator)))
                 {
-                    flag5 = true;
+                    skipLeading = true;
                 }
                 if (items.Count == 0)
                 {
-                    flag5 = true;
+                    skipLeading = true;
                 }
-                if (!flag5)
+                if (!skipLeading)
                 {
                     items.Add(new ToolStripSeparator());
                 }
             }
-            items.Add(item2);
+            items.Add(newItem);
             if (bAfterSeparator)
             {
                 // On append the trailing separator is always added, with no check for a following
                 // one.
                 items.Add(new ToolStripSeparator());
             }
-            return item2;
+            return newItem;
         }
     }
 }
