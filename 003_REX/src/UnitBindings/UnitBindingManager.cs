@@ -88,7 +88,7 @@ namespace UnitBindings {
 		public bool BindEditBoxKeyed(EditBox box, string key) {
 			if (null != box) {
 				EditBinding binding = new EditBinding();
-				int num = 1;
+				int precision = 1;
 				string param = "";
 				// Handlers are attached before the duplicate-key check, so a box passed twice is
 				// still hooked up a second time.
@@ -96,15 +96,15 @@ namespace UnitBindings {
 				box.LostFocus += OnLostFocus;
 				box.PreviewKeyDown += OnPreviewKeyDown;
 				box.EnabledChanged += OnEnabledChanged;
-				ParseTag(box.Tag, out param, out num);
+				ParseTag(box.Tag, out param, out precision);
 				binding.Box = box;
-				binding.Precision = num;
+				binding.Precision = precision;
 				binding.UnitType = param;
 				box.EngineeringFormat = extension.Units.UnitsBase.Exponential(param);
 				REXUnitsDisplayTypes type = extension.Units.UnitsBase.DisplayType(param);
 				// A precision above 1 forces decimal input, even for integer or boolean unit
 				// types.
-				if (type == REXUnitsDisplayTypes.DT_TIME || num > 1) {
+				if (type == REXUnitsDisplayTypes.DT_TIME || precision > 1) {
 					box.DataType = EditBox.EControlType.NUMBERS;
 				} else if (type == REXUnitsDisplayTypes.DT_INTEGER) {
 					box.DataType = EditBox.EControlType.INTEGER_NUMBERS;
@@ -119,8 +119,8 @@ namespace UnitBindings {
 					box.DataType = EditBox.EControlType.TEXT;
 				}
 				box.Separator = extension.Units.UnitsBase.DecimalSeparatorDisplay;
-				string displayName = extension.Units.DisplayName(param, (double)num);
-				box.RoundingIncrement = extension.Units.UnitsBase.Precision(param, (double)num);
+				string displayName = extension.Units.DisplayName(param, (double)precision);
+				box.RoundingIncrement = extension.Units.UnitsBase.Precision(param, (double)precision);
 				box.UnitSymbol = displayName;
 				box.RememberCorrect = true;
 				if (key == "") {
@@ -430,18 +430,18 @@ namespace UnitBindings {
 			if (false == updating) {
 				updating = true;
 				EditBox o = (EditBox)editBox;
-				int num = GetIndexOfBox(o);
-				if (0 <= num) {
+				int boxIndex = GetIndexOfBox(o);
+				if (0 <= boxIndex) {
 					// The second test adds nothing: a CORRECT state already differs from
 					// EDIT_VALUE_TOCHANGE. In effect, ValueEdited fires only while the state is
 					// EDIT_VALUE_TOCHANGE, and ValueChanged fires otherwise.
 					if (o.GetState() != EControlState.EDIT_VALUE_TOCHANGE || o.GetState() == EControlState.CORRECT) {
 						if (null != ValueChanged) {
-							ValueChanged(editBox, num, o.Text);
+							ValueChanged(editBox, boxIndex, o.Text);
 						}
 					} else {
 						if (null != ValueEdited) {
-							ValueEdited(editBox, num, o.Text);
+							ValueEdited(editBox, boxIndex, o.Text);
 						}
 					}
 				}
@@ -457,10 +457,10 @@ namespace UnitBindings {
 		}
 		private void OnLostFocus(object sender, System.EventArgs e) {
 			EditBox o = (EditBox)sender;
-			int num = GetIndexOfBox(o);
-			if (0 <= num) {
+			int boxIndex = GetIndexOfBox(o);
+			if (0 <= boxIndex) {
 				if (null != ValueCommitted) {
-					ValueCommitted(sender, num);
+					ValueCommitted(sender, boxIndex);
 				}
 			}
 		}
@@ -501,12 +501,12 @@ namespace UnitBindings {
 		private EditBinding FindBindingAt(int index) {
 			if (index >= 0 && index < bindings.Count) {
 				Dictionary<string, EditBinding>.Enumerator e = bindings.GetEnumerator();
-				int num = 0;
+				int position = 0;
 				while (e.MoveNext()) {
-					if (num == index) {
+					if (position == index) {
 						return e.Current.Value;
 					}
-					num++;
+					position++;
 				}
 			}
 			return null;
@@ -517,24 +517,24 @@ namespace UnitBindings {
 		/// </summary>
 		private int IndexOfBox(EditBox box) {
 			Dictionary<string, EditBinding>.Enumerator enumerator = bindings.GetEnumerator();
-			int num = -1;
+			int position = -1;
 			while (enumerator.MoveNext()) {
-				num++;
+				position++;
 				KeyValuePair<string, EditBinding> pair = enumerator.Current;
 				EditBinding value = pair.Value;
 				if (0 == value.Box.Name.CompareTo(box.Name)) {
-					return num;
+					return position;
 				}
 			}
 			return -1;
 		}
 		private int IndexOfName(string name) {
 			Dictionary<string, EditBinding>.Enumerator enumerator = bindings.GetEnumerator();
-			int num = -1;
+			int position = -1;
 			while (enumerator.MoveNext()) {
-				num++;
+				position++;
 				if (enumerator.Current.Key == name) {
-					return num;
+					return position;
 				}
 			}
 			return -1;
@@ -544,35 +544,35 @@ namespace UnitBindings {
 		/// digit (2). A tag with no space, comma or dot is used whole and keeps precision 1. A null
 		/// tag gives "" and 1.
 		/// </summary>
-		private void ParseTag(object tag, out string prefix, out int num) {
-			int num2 = 0;
+		private void ParseTag(object tag, out string prefix, out int precision) {
+			int separatorIndex = 0;
 			prefix = "";
-			num = 1;
+			precision = 1;
 			if (null != tag) {
 				string text = tag.ToString();
 				prefix = text;
-				num2 = 0;
-				// Stops at the first space, comma or dot. If none is found, num2 ends at the
+				separatorIndex = 0;
+				// Stops at the first space, comma or dot. If none is found, separatorIndex ends at the
 				// length, so the digit search below never runs.
-				while (num2 < text.ToString().Length) {
-					string character = text.Substring(num2, 1);
+				while (separatorIndex < text.ToString().Length) {
+					string character = text.Substring(separatorIndex, 1);
 					if (" " == character || "," == character || "." == character) {
 						// A separator in the first position leaves an empty unit type, and the box
 						// is then bound as text.
-						if (num2 >= 1) {
-							prefix = text.Substring(0, num2);
+						if (separatorIndex >= 1) {
+							prefix = text.Substring(0, separatorIndex);
 						} else {
 							prefix = "";
 						}
 						break;
 					}
-					num2++;
+					separatorIndex++;
 				}
 				// Only one character is parsed, so "X 12" yields 1, not 12. Each failed TryParse
-				// writes 0 into num, so "X,a" ends with precision 0.
-				for (int num3 = num2 + 1; num3 < text.Length; num3++) {
-					string s = text.Substring(num3, 1);
-					if (int.TryParse(s, out num)) {
+				// writes 0 into precision, so "X,a" ends with precision 0.
+				for (int i = separatorIndex + 1; i < text.Length; i++) {
+					string s = text.Substring(i, 1);
+					if (int.TryParse(s, out precision)) {
 						return;
 					}
 				}
