@@ -165,11 +165,11 @@ namespace RebarExport
 			// Both end values scale the row's LowerBound by the hook length factor: the current
 			// hook gives the start value and the limit hook gives the end value. A factor of 10
 			// with LowerBound 0.012 gives 0.12.
-			double num = BarCatalog.GetHookMultiplier(rebarHookType);
-			pattern.StartAngle = num * record.LowerBound;
+			double multiplier = BarCatalog.GetHookMultiplier(rebarHookType);
+			pattern.StartAngle = multiplier * record.LowerBound;
 			RDStructure.RebarHookType rebarHookType2 = record.LimitValue as RDStructure.RebarHookType;
-			num = BarCatalog.GetHookMultiplier(rebarHookType2);
-			pattern.EndAngle = num * record.LowerBound;
+			multiplier = BarCatalog.GetHookMultiplier(rebarHookType2);
+			pattern.EndAngle = multiplier * record.LowerBound;
 			return true;
 		}
 
@@ -188,11 +188,11 @@ namespace RebarExport
 			state.OriginX = record.LowerBound;
 			state.OriginZ = record.UpperBound;
 			RDStructure.RebarHookType rebarHookType = record.CurrentValue as RDStructure.RebarHookType;
-			double num = BarCatalog.GetHookMultiplier(rebarHookType);
-			state.MinParameter = num * record.LowerBound;
+			double multiplier = BarCatalog.GetHookMultiplier(rebarHookType);
+			state.MinParameter = multiplier * record.LowerBound;
 			RDStructure.RebarHookType rebarHookType2 = record.LimitValue as RDStructure.RebarHookType;
-			num = BarCatalog.GetHookMultiplier(rebarHookType2);
-			state.MaxParameter = num * record.LowerBound;
+			multiplier = BarCatalog.GetHookMultiplier(rebarHookType2);
+			state.MaxParameter = multiplier * record.LowerBound;
 			return true;
 		}
 
@@ -421,20 +421,20 @@ namespace RebarExport
 					((ColumnReinforcementExtension)ThisExtension).ReportError(Texts.ErrorElement(), REXErrorLevel.rst_el_Error);
 					return false;
 				}
-				bool flag2 = false;
+				bool typesLoaded = false;
 				if (((ColumnReinforcementExtension)ThisExtension).GetExtensionData().IsExtended())
 				{
-					flag2 = BarCatalog.Initialize(false);
+					typesLoaded = BarCatalog.Initialize(false);
 				}
 				else
 				{
-					flag2 = BarCatalog.LoadBarTypes();
+					typesLoaded = BarCatalog.LoadBarTypes();
 				}
-				bool flag3 = this.ColumnModel.Validate(false, levelFlags2) && flag2;
+				bool valid = this.ColumnModel.Validate(false, levelFlags2) && typesLoaded;
 				((ColumnReinforcementExtension)ThisExtension).SetHasSecondaryBars(this.ModelView.ValidateMountingParts());
 				((ColumnReinforcementExtension)ThisExtension).ReportErrors(this.ColumnModel.GetProblems());
 				((ColumnReinforcementExtension)ThisExtension).ReportErrors(BarCatalog.Errors);
-				return flag3;
+				return valid;
 			}
 		}
 
@@ -445,8 +445,8 @@ namespace RebarExport
 		/// </summary>
 		private void AdjustBarPoints(ref double[] points, RDStructure.RebarBarType barType)
 		{
-			double num = BarCatalog.GetBarDiameter(barType);
-			double num2 = BarCatalog.GetMinimumSegmentLength(barType);
+			double diameter = BarCatalog.GetBarDiameter(barType);
+			double minLength = BarCatalog.GetMinimumSegmentLength(barType);
 			double[] sPoint = new double[3];
 			double[] ePoint = new double[3];
 			int lowerBound;
@@ -462,17 +462,17 @@ namespace RebarExport
 				ePoint[0] = points[i + 1];
 				ePoint[1] = points[i + 2];
 				ePoint[2] = points[i + 3];
-				double[] array = REXGeomUtilityBase.UnitVector(REXGeomUtilityBase.SubXYZ(ePoint, sPoint));
-				double num3 = REXGeomUtilityBase.GetLength(sPoint, ePoint) - num;
+				double[] direction = REXGeomUtilityBase.UnitVector(REXGeomUtilityBase.SubXYZ(ePoint, sPoint));
+				double length = REXGeomUtilityBase.GetLength(sPoint, ePoint) - diameter;
 				// A length at or just under the minimum becomes 1.25 times the minimum. With a
 				// minimum of 0.1 and a diameter of 0.02, the length becomes 0.145.
-				if (num3 < num2 || Math.Abs(num3 - num2) < 0.0001)
+				if (length < minLength || Math.Abs(length - minLength) < 0.0001)
 				{
-					num3 = num2 * 1.25;
+					length = minLength * 1.25;
 				}
-				num3 += num;
-				array = REXGeomUtilityBase.MultiplyVector(array, num3);
-				ePoint = REXGeomUtilityBase.AddXYZ(sPoint, array);
+				length += diameter;
+				direction = REXGeomUtilityBase.MultiplyVector(direction, length);
+				ePoint = REXGeomUtilityBase.AddXYZ(sPoint, direction);
 				points[i + 1] = ePoint[0];
 				points[i + 2] = ePoint[1];
 				points[i + 3] = ePoint[2];
@@ -486,34 +486,34 @@ namespace RebarExport
 		/// </summary>
 		private bool ComputePlaneNormal(double[] points, ref double[] normal)
 		{
-			int num = points.Length / 3;
-			if (num > 2)
+			int pointCount = points.Length / 3;
+			if (pointCount > 2)
 			{
-				double[] array = new double[]
+				double[] first = new double[]
 				{
 					points[0],
 					points[1],
 					points[2]
 				};
-				double[] array2 = new double[]
+				double[] second = new double[]
 				{
 					points[3],
 					points[4],
 					points[5]
 				};
-				double[] array3 = new double[]
+				double[] third = new double[]
 				{
 					points[6],
 					points[7],
 					points[8]
 				};
-				double[] array4 = REXGeomUtilityBase.SubXYZ(array, array2);
-				double[] array5 = REXGeomUtilityBase.SubXYZ(array3, array2);
-				array4 = REXGeomUtilityBase.UnitVector(array4);
-				array5 = REXGeomUtilityBase.UnitVector(array5);
+				double[] toFirst = REXGeomUtilityBase.SubXYZ(first, second);
+				double[] toThird = REXGeomUtilityBase.SubXYZ(third, second);
+				toFirst = REXGeomUtilityBase.UnitVector(toFirst);
+				toThird = REXGeomUtilityBase.UnitVector(toThird);
 				// MultiplyVector of two vectors is used here as the cross product. Collinear
 				// points give a zero vector before normalizing.
-				normal = REXGeomUtilityBase.MultiplyVector(array4, array5);
+				normal = REXGeomUtilityBase.MultiplyVector(toFirst, toThird);
 				normal = REXGeomUtilityBase.UnitVector(normal);
 				return true;
 			}
@@ -524,13 +524,13 @@ namespace RebarExport
 		{
 			// The progress bar is sized for both the rebars and the hosted elements.
 			// DeleteQueuedElements steps the same bar afterward, so it must run after this method.
-			int num = this.CountRebarsToDelete() + this.CountElementsToDelete();
-			if (num != 0 && this.ShowProgress)
+			int total = this.CountRebarsToDelete() + this.CountElementsToDelete();
+			if (total != 0 && this.ShowProgress)
 			{
-				extension.System.SystemBase.Tools.Prograss.Show(num);
+				extension.System.SystemBase.Tools.Prograss.Show(total);
 				extension.System.SystemBase.Tools.Prograss.Header = Texts.ProgressHeader();
 				extension.System.SystemBase.Tools.Prograss.Text = Texts.ProgressDelete();
-				extension.System.SystemBase.Tools.Prograss.Steps = num;
+				extension.System.SystemBase.Tools.Prograss.Steps = total;
 			}
 			for (int i = 0; i < this.ExistingRebars.Count; i++)
 			{

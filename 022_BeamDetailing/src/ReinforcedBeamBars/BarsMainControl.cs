@@ -796,45 +796,45 @@ namespace ReinforcedBeamBars
 		{
 			StirrupSettingsControl kItem = ((BeamReinforcementExtension)base.ThisExtension).GetBeamControl();
 			// This is the span length minus twice the spacing. For example, 6.0 - 2 * 0.05 = 5.9.
-			double num = designData.SpanGeometry.GeomLength - 2.0 * kItem.GetSpacingValue();
+			double barLength = designData.SpanGeometry.GeomLength - 2.0 * kItem.GetSpacingValue();
 			// This is the beam height minus twice the spacing, minus a diameter and a quarter of
 			// it. For example, 0.6 - 0.1 - 0.02 - 0.005 = 0.475. A shallow beam gives a negative
 			// result, which is floored at 0.
-			double num2 = designData.SpanGeometry.GeomHBeam - 2.0 * kItem.GetSpacingValue() - kItem.GetMainBarItem().GetDiameter() - kItem.GetMainBarItem().GetDiameter() / 4.0;
-			if (num2 < 0.0)
+			double maxEndLength = designData.SpanGeometry.GeomHBeam - 2.0 * kItem.GetSpacingValue() - kItem.GetMainBarItem().GetDiameter() - kItem.GetMainBarItem().GetDiameter() / 4.0;
+			if (maxEndLength < 0.0)
 			{
-				num2 = 0.0;
+				maxEndLength = 0.0;
 			}
-			binder.SetValue(1, num);
-			binder.SetValue(3, num);
+			binder.SetValue(1, barLength);
+			binder.SetValue(3, barLength);
 			// The end-length limits apply only at a separated support: slots 4 and 6 at the first
 			// support, 5 and 7 at the last. The current value is lowered before the maximum is
 			// set, so it never sits above the new limit.
 			if (designData.IsSupportSeparated(0))
 			{
-				if (binder.GetValue(4) > num2)
+				if (binder.GetValue(4) > maxEndLength)
 				{
-					binder.SetValue(4, num2);
+					binder.SetValue(4, maxEndLength);
 				}
-				binder.SetMaxValue(4, true, num2);
-				if (binder.GetValue(6) > num2)
+				binder.SetMaxValue(4, true, maxEndLength);
+				if (binder.GetValue(6) > maxEndLength)
 				{
-					binder.SetValue(6, num2);
+					binder.SetValue(6, maxEndLength);
 				}
-				binder.SetMaxValue(6, true, num2);
+				binder.SetMaxValue(6, true, maxEndLength);
 			}
 			if (designData.IsSupportSeparated(designData.SpanGeometry.GeomNumberSupp - 1))
 			{
-				if (binder.GetValue(5) > num2)
+				if (binder.GetValue(5) > maxEndLength)
 				{
-					binder.SetValue(5, num2);
+					binder.SetValue(5, maxEndLength);
 				}
-				binder.SetMaxValue(5, true, num2);
-				if (binder.GetValue(7) > num2)
+				binder.SetMaxValue(5, true, maxEndLength);
+				if (binder.GetValue(7) > maxEndLength)
 				{
-					binder.SetValue(7, num2);
+					binder.SetValue(7, maxEndLength);
 				}
-				binder.SetMaxValue(7, true, num2);
+				binder.SetMaxValue(7, true, maxEndLength);
 			}
 			binder.SetMaxValue(8, true, designData.Shear.MinSpanLength());
 		}
@@ -954,13 +954,13 @@ namespace ReinforcedBeamBars
 			materialCombo.Items.Clear();
 			if (barItem != null)
 			{
-				double num = 0.0;
+				double diameter = 0.0;
 				if (designData.Results.SectionCount() > 0)
 				{
-					num = barItem.GetDiameter();
+					diameter = barItem.GetDiameter();
 					materialCombo.FillMaterials(barItem.GetMaterials());
 				}
-				binder.SetValue(index, num);
+				binder.SetValue(index, diameter);
 				if (material != null && materialCombo.Items.Count > 0)
 				{
 					materialCombo.SelectItem(material);
