@@ -162,22 +162,22 @@ namespace SOLRADEX.GardeTro
                 BaseCollection.Add(prof);
             }
 
-            RbcsCollection<int> str2 = GardeTro.SOLRADEXProcessor.GetCreatedParts(ID);
+            RbcsCollection<int> partIds = GardeTro.SOLRADEXProcessor.GetCreatedParts(ID);
             CreatedCollection = new RbcsCollection<RbcsDataObject>();
-            for (i = 0; i < str2.Count; i++)
+            for (i = 0; i < partIds.Count; i++)
             {
-                RbcsPart nd = GardeTro.SOLRADEXProcessor.GetPart(str2[i]);
+                RbcsPart nd = GardeTro.SOLRADEXProcessor.GetPart(partIds[i]);
                 nd.IDConn = connectionId;
                 nd.Update(false);
                 CreatedCollection.Add(nd);
             }
 
-            RbcsCollection<int> str3 = GardeTro.SOLRADEXProcessor.GetConnectors(ID);
+            RbcsCollection<int> connectorIds = GardeTro.SOLRADEXProcessor.GetConnectors(ID);
             ConnectorCollection = new RbcsCollection<RbcsConnector>();
             int j;
-            for (j = 0; j < str3.Count; j++)
+            for (j = 0; j < connectorIds.Count; j++)
             {
-                RbcsConnector cs = GardeTro.SOLRADEXProcessor.GetConnector(str3[j]);
+                RbcsConnector cs = GardeTro.SOLRADEXProcessor.GetConnector(connectorIds[j]);
                 cs.IDConn = connectionId;
                 cs.Update(false);
                 ConnectorCollection.Add(cs);

@@ -592,19 +592,19 @@ namespace ConnectionPlates
 		/// </summary>
 		public double GetTotalHeight()
 		{
-			double num = (base.ThisData.BracketUpper.type == BracketParams.Type.none) ? 0.0 : base.ThisData.BracketUpper.height;
-			double num2 = (base.ThisData.BracketLower.type == BracketParams.Type.none) ? 0.0 : base.ThisData.BracketLower.height;
+			double upperBracket = (base.ThisData.BracketUpper.type == BracketParams.Type.none) ? 0.0 : base.ThisData.BracketUpper.height;
+			double lowerBracket = (base.ThisData.BracketLower.type == BracketParams.Type.none) ? 0.0 : base.ThisData.BracketLower.height;
 			// A tension plate adds its thickness only when it exists. That thickness is also
 			// projected with a cosine: the bracket angle is used when that side has a bracket, and
 			// the beam angle otherwise.
-			double num3 = base.ThisData.TensionPlateUpper.exist ? base.ThisData.TensionPlateUpper.thick : 0.0;
-			num3 /= Math.Cos((base.ThisData.BracketUpper.type == BracketParams.Type.bracket) ? base.ThisData.BracketUpper.angle : base.ThisData.Beam.angle);
-			double num4 = base.ThisData.TensionPlateLower.exist ? base.ThisData.TensionPlateLower.thick : 0.0;
-			num4 /= Math.Cos((base.ThisData.BracketLower.type == BracketParams.Type.bracket) ? base.ThisData.BracketLower.angle : base.ThisData.Beam.angle);
+			double upperTensionPlate = base.ThisData.TensionPlateUpper.exist ? base.ThisData.TensionPlateUpper.thick : 0.0;
+			upperTensionPlate /= Math.Cos((base.ThisData.BracketUpper.type == BracketParams.Type.bracket) ? base.ThisData.BracketUpper.angle : base.ThisData.Beam.angle);
+			double lowerTensionPlate = base.ThisData.TensionPlateLower.exist ? base.ThisData.TensionPlateLower.thick : 0.0;
+			lowerTensionPlate /= Math.Cos((base.ThisData.BracketLower.type == BracketParams.Type.bracket) ? base.ThisData.BracketLower.angle : base.ThisData.Beam.angle);
 			// Sum of the projected beam depth, both bracket heights and both projected tension
 			// plate thicknesses. For a level beam (angle 0) with h = 0.4, a 0.2 upper bracket, no
 			// lower bracket and no tension plates, the result is 0.6.
-			return base.ThisData.Beam.Section.Dimens.h / Math.Cos(base.ThisData.Beam.angle) + num2 + num + num3 + num4;
+			return base.ThisData.Beam.Section.Dimens.h / Math.Cos(base.ThisData.Beam.angle) + lowerBracket + upperBracket + upperTensionPlate + lowerTensionPlate;
 		}
 
 		/// <summary>
@@ -1191,11 +1191,11 @@ namespace ConnectionPlates
 			}
 			if (base.ThisData.Plates.ColumnUp.Params.Dimens.dimY < 1E-12)
 			{
-				double num = (base.ThisData.BracketUpper.type == BracketParams.Type.none) ? 0.0 : base.ThisData.BracketUpper.height;
-				double num2 = (base.ThisData.BracketLower.type == BracketParams.Type.none) ? 0.0 : base.ThisData.BracketLower.height;
+				double upperBracket = (base.ThisData.BracketUpper.type == BracketParams.Type.none) ? 0.0 : base.ThisData.BracketUpper.height;
+				double lowerBracket = (base.ThisData.BracketLower.type == BracketParams.Type.none) ? 0.0 : base.ThisData.BracketLower.height;
 				// The default height is 40% of the beam depth plus both bracket heights. For
 				// example, (0.4 + 0.2 + 0) * 0.4 = 0.24.
-				base.ThisData.Plates.ColumnUp.Params.Dimens.dimY = this.RoundDimension(0.4 * (num + num2 + base.ThisData.Beam.Section.Dimens.h));
+				base.ThisData.Plates.ColumnUp.Params.Dimens.dimY = this.RoundDimension(0.4 * (upperBracket + lowerBracket + base.ThisData.Beam.Section.Dimens.h));
 				base.DFM.SetDataBase(this.upBracketHeightEdit, base.ThisData.Plates.ColumnUp.Params.Dimens.dimY);
 			}
 			if (base.ThisData.Plates.ColumnUp.Params.Dimens.thick < 1E-12)
@@ -1223,9 +1223,9 @@ namespace ConnectionPlates
 			}
 			if (base.ThisData.Plates.ColumnDown.Params.Dimens.dimY < 1E-12)
 			{
-				double num = (base.ThisData.BracketUpper.type == BracketParams.Type.none) ? 0.0 : base.ThisData.BracketUpper.height;
-				double num2 = (base.ThisData.BracketLower.type == BracketParams.Type.none) ? 0.0 : base.ThisData.BracketLower.height;
-				base.ThisData.Plates.ColumnDown.Params.Dimens.dimY = this.RoundDimension(0.4 * (num + num2 + base.ThisData.Beam.Section.Dimens.h));
+				double upperBracket = (base.ThisData.BracketUpper.type == BracketParams.Type.none) ? 0.0 : base.ThisData.BracketUpper.height;
+				double lowerBracket = (base.ThisData.BracketLower.type == BracketParams.Type.none) ? 0.0 : base.ThisData.BracketLower.height;
+				base.ThisData.Plates.ColumnDown.Params.Dimens.dimY = this.RoundDimension(0.4 * (upperBracket + lowerBracket + base.ThisData.Beam.Section.Dimens.h));
 				base.DFM.SetDataBase(this.downBracketHeightEdit, base.ThisData.Plates.ColumnDown.Params.Dimens.dimY);
 			}
 			if (base.ThisData.Plates.ColumnDown.Params.Dimens.thick < 1E-12)
@@ -1242,8 +1242,8 @@ namespace ConnectionPlates
 		/// </summary>
 		private bool ValidatePlateUpPosition(double value, IUnitObject unitObject)
 		{
-			double num = 1E-12;
-			return this.GetTotalHeight() + base.ThisData.Plates.Front.posDown + value > num;
+			double tolerance = 1E-12;
+			return this.GetTotalHeight() + base.ThisData.Plates.Front.posDown + value > tolerance;
 		}
 
 		/// <summary>
@@ -1251,8 +1251,8 @@ namespace ConnectionPlates
 		/// </summary>
 		private bool ValidatePlateDownPosition(double value, IUnitObject unitObject)
 		{
-			double num = 1E-12;
-			return this.GetTotalHeight() + base.ThisData.Plates.Front.posUp + value > num;
+			double tolerance = 1E-12;
+			return this.GetTotalHeight() + base.ThisData.Plates.Front.posUp + value > tolerance;
 		}
 
 		/// <summary>

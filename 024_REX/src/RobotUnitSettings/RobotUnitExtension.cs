@@ -63,13 +63,13 @@ namespace RobotUnitSettings
                 }
                 else if (e.ExternalUnitId.GetType().Equals(typeof(String)))
                 {
-                    String str3 = (String)e.ExternalUnitId;
+                    String unitId = (String)e.ExternalUnitId;
                     // A braced id lists several unit types separated by semicolons, for example
                     // "{A;B}" gives A and B.
-                    if (str3.StartsWith("{"))
+                    if (unitId.StartsWith("{"))
                     {
-                        str3 = str3.Replace("{", "").Replace("}", "");
-                        string[] strArr = str3.Split(';');
+                        unitId = unitId.Replace("{", "").Replace("}", "");
+                        string[] strArr = unitId.Split(';');
                         List<REXUnitsCategorySettingsEventArgs> argsList = new List<REXUnitsCategorySettingsEventArgs>();
 
                         for (int i = 0; i < strArr.Length; i++)
@@ -112,7 +112,7 @@ namespace RobotUnitSettings
                     }
                     else
                     {
-                        Object specf = Enum.Parse(typeof(RobotOM.IRobotUnitType), str3, true);
+                        Object specf = Enum.Parse(typeof(RobotOM.IRobotUnitType), unitId, true);
                         if (specf.GetType().Equals(typeof(int)) || specf.GetType().Equals(typeof(RobotOM.IRobotUnitType)))
                         {
                             ApplyUnitData(currentProject.Preferences.Units.Get((RobotOM.IRobotUnitType)specf), ref e);

@@ -921,26 +921,26 @@ namespace REX.DInventor2Robot
             bool bRet = true;
             if (str != null)
             {
-                RobotParamServer str1 = str.ExtParams;
+                RobotParamServer paramServer = str.ExtParams;
                 int i;
-                for (i = 1; i <= str1.Schemas.SchemaCount; i++)
+                for (i = 1; i <= paramServer.Schemas.SchemaCount; i++)
                 {
-                    RobotParamSchema param1Schema = str1.Schemas.Get(i);
+                    RobotParamSchema param1Schema = paramServer.Schemas.Get(i);
                     if (param1Schema.Def.Name == IFASchemaName)
                     {
                         return bRet;
                     }
                 }
 
-                if (!str1.Schemas.Exist(IFASchemaName))
+                if (!paramServer.Schemas.Exist(IFASchemaName))
                 {
-                    if (str1.Schemas.GetByName(IFASchemaName) == null)
+                    if (paramServer.Schemas.GetByName(IFASchemaName) == null)
                     {
                         bRet = false;
 
                         for (i = 0; i < str.ExtParams.Schemas.SchemaCount; i++)
                         {
-                            RobotParamSchema param1Schema = str1.Schemas.Get(i);
+                            RobotParamSchema param1Schema = paramServer.Schemas.Get(i);
                             string paramVal = "";
                             if (param1Schema.GetParam(0, attrIFAVersionName, out paramVal))
                             {
