@@ -504,25 +504,25 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
                         break;
                 }
                 // True when the left diagonal is a tube profile.
-                bool flag;
+                bool leftDiagonalTube;
                 if (m_dialogData.global.tubeType == Data.TubeType.tube_X)
                 {
                     // An X joint draws its left diagonal from diagLeftLower and not from diagLeft.
                     // The tube test must read the same member that is drawn.
-                    flag = (m_dialogData.diagLeftLower.bar.section.shapeType == 36 || m_dialogData.diagLeftLower.bar.section.shapeType == 93);
+                    leftDiagonalTube = (m_dialogData.diagLeftLower.bar.section.shapeType == 36 || m_dialogData.diagLeftLower.bar.section.shapeType == 93);
                 }
                 else
                 {
-                    flag = (m_dialogData.diagLeft.bar.section.shapeType == 36 || m_dialogData.diagLeft.bar.section.shapeType == 93);
+                    leftDiagonalTube = (m_dialogData.diagLeft.bar.section.shapeType == 36 || m_dialogData.diagLeft.bar.section.shapeType == 93);
                 }
                 // Shape types 36 and 93 are the ones ProfilesUpdated maps to the round chord
                 // profile. Here they choose the round (O) diagonal images over the rectangular (R)
                 // ones.
-                bool flag2 = m_dialogData.diagRight.bar.section.shapeType == 36 || m_dialogData.diagRight.bar.section.shapeType == 93;
+                bool rightDiagonalTube = m_dialogData.diagRight.bar.section.shapeType == 36 || m_dialogData.diagRight.bar.section.shapeType == 93;
                 switch (m_JointType)
                 {
                     case Data.TubeType.tube_K:
-                        if (flag)
+                        if (leftDiagonalTube)
                         {
                             if (m_dialogData.brackets.bracketH.exist)
                             {
@@ -541,7 +541,7 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
                         {
                             bracketVTUBE = Properties.Resources.GeomDiagLeftProfRBitmap();
                         }
-                        if (flag2)
+                        if (rightDiagonalTube)
                         {
                             if (m_dialogData.brackets.bracketH.exist)
                             {
@@ -581,7 +581,7 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
                         {
                             profileTUBE = Properties.Resources.GeomPostProfRBitmap();
                         }
-                        if (flag)
+                        if (leftDiagonalTube)
                         {
                             if (m_dialogData.brackets.bracketH.exist)
                             {
@@ -600,7 +600,7 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
                         {
                             bracketVTUBE = Properties.Resources.GeomDiagLeftProfRBitmap();
                         }
-                        if (flag2)
+                        if (rightDiagonalTube)
                         {
                             if (m_dialogData.brackets.bracketH.exist)
                             {
@@ -640,7 +640,7 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
                         {
                             profileTUBE = Properties.Resources.GeomPostProfRBitmap();
                         }
-                        if (flag2)
+                        if (rightDiagonalTube)
                         {
                             if (m_dialogData.brackets.bracketH.exist)
                             {
@@ -682,7 +682,7 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
                         }
                         break;
                     case Data.TubeType.tube_X:
-                        if (flag)
+                        if (leftDiagonalTube)
                         {
                             if (m_dialogData.brackets.bracketH.exist)
                             {
@@ -701,7 +701,7 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
                         {
                             bracketVTUBE = Properties.Resources.GeomDiagLeftLowerProfRBitmap();
                         }
-                        if (flag2)
+                        if (rightDiagonalTube)
                         {
                             if (m_dialogData.brackets.bracketH.exist)
                             {
@@ -722,7 +722,7 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
                         }
                         break;
                     case Data.TubeType.tube_Y:
-                        if (flag2)
+                        if (rightDiagonalTube)
                         {
                             if (m_dialogData.brackets.bracketH.exist)
                             {
@@ -905,9 +905,9 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
                     SteelTubeTruss.TubeTrussConnectionExtension robotConnector = ((SteelConnExtension.TubeTrussExtension)base.ThisExtension).GetRobotConnector();
                     // The post group is enabled only for T, N, KT or no type. For Y, X and K it
                     // stays disabled.
-                    bool flag = m_JointType == Data.TubeType.tube_NONE || m_JointType == Data.TubeType.tube_KT || m_JointType == Data.TubeType.tube_N || m_JointType == Data.TubeType.tube_T;
-                    PostGroupBox.Enabled = flag;
-                    PostUsrCtrlBar.SetEnabled(flag);
+                    bool hasPost = m_JointType == Data.TubeType.tube_NONE || m_JointType == Data.TubeType.tube_KT || m_JointType == Data.TubeType.tube_N || m_JointType == Data.TubeType.tube_T;
+                    PostGroupBox.Enabled = hasPost;
+                    PostUsrCtrlBar.SetEnabled(hasPost);
                     ((SteelConnExtension.TubeTrussExtension)base.ThisExtension).GetDiagonalsControl().JointType = m_JointType;
                     // An X joint passes the lower-left diagonal to the diagonals control in place
                     // of the upper-left one.
@@ -1064,19 +1064,19 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
             m_dialogData.ReferenceValue = m_UnitsManager.GetDataBase(e0EditBox);
             // Half the right diagonal's height projected onto the chord axis: h / (2·sin α). For h
             // = 100 and α = 45°, that is 100 / (2·0.7071) ≈ 70.7.
-            double num = m_dialogData.diagRight.bar.section.Dimens.h / (Math.Sin(m_dialogData.diagRight.alpha) * 2.0);
+            double rightHalfFootprint = m_dialogData.diagRight.bar.section.Dimens.h / (Math.Sin(m_dialogData.diagRight.alpha) * 2.0);
             // The left diagonal's angle is measured past the vertical, so 90° (π/2) is taken off
             // before projecting. For h = 100 and α = 135°, this gives 100 / (2·sin 45°) ≈ 70.7.
-            double num2 = m_dialogData.diagLeft.bar.section.Dimens.h / (Math.Sin(m_dialogData.diagLeft.alpha - Math.PI / 2.0) * 2.0);
+            double leftHalfFootprint = m_dialogData.diagLeft.bar.section.Dimens.h / (Math.Sin(m_dialogData.diagLeft.alpha - Math.PI / 2.0) * 2.0);
             // A K joint has no post, so no half-width of the post is subtracted from the gaps.
             // Every other type takes off half the post height.
-            double num3 = (JointType == Data.TubeType.tube_K) ? 0.0 : (m_dialogData.post.section.Dimens.h / 2.0);
-            double num4 = m_dialogData.brackets.bracketH.exist ? m_dialogData.brackets.bracketH.thick : 0.0;
+            double halfPost = (JointType == Data.TubeType.tube_K) ? 0.0 : (m_dialogData.post.section.Dimens.h / 2.0);
+            double bracketThickness = m_dialogData.brackets.bracketH.exist ? m_dialogData.brackets.bracketH.thick : 0.0;
             // This is the height from the chord axis to the point where the diagonal axes meet. It
             // is half the chord height, plus the eccentricity e0, plus the horizontal bracket
             // thickness when that bracket exists. For a chord with h = 200, e0 = 10 and no
             // bracket, it is 110.
-            double num5 = m_dialogData.flange.section.Dimens.h / 2.0 + m_dialogData.ReferenceValue + num4;
+            double meetingHeight = m_dialogData.flange.section.Dimens.h / 2.0 + m_dialogData.ReferenceValue + bracketThickness;
             ((SteelConnExtension.TubeTrussExtension)base.ThisExtension).GetRobotConnector();
             // Gaps are only recomputed for the joint types that have an eccentricity. These are
             // the same types for which JointType enables e0EditBox.
@@ -1086,10 +1086,10 @@ namespace REX.DSteelConnTubeTruss.Resources.Dialogs
                 // post, minus the diagonal's half-footprint. For a run of 110 at α = 45°,
                 // half-post 50 and half-footprint 70.7, the gap is 110 − 50 − 70.7 = −10.7. The
                 // result can be negative, because nothing clamps it.
-                m_dialogData.diagRight.Gap = num5 / Math.Tan(m_dialogData.diagRight.alpha) - num3 - num;
+                m_dialogData.diagRight.Gap = meetingHeight / Math.Tan(m_dialogData.diagRight.alpha) - halfPost - rightHalfFootprint;
                 // Same formula for the left diagonal, with its angle shifted by 90° as in the
                 // half-footprint above.
-                m_dialogData.diagLeft.Gap = num5 / Math.Tan(m_dialogData.diagLeft.alpha - Math.PI / 2.0) - num3 - num2;
+                m_dialogData.diagLeft.Gap = meetingHeight / Math.Tan(m_dialogData.diagLeft.alpha - Math.PI / 2.0) - halfPost - leftHalfFootprint;
                 ((SteelConnExtension.TubeTrussExtension)base.ThisExtension).GetDiagonalsControl().SetGaps();
             }
         }
