@@ -105,10 +105,10 @@ namespace App.SteelGussetCross
 		{
 			diagonal.ec = (ThisExtension as SteelConnBracing.BracingExtension).Units.BaseFromInterface(jointDiagonal.DistanceEC, this.ConnectionUnits);
 			RobotDataManagers.ReadSectionData(jointDiagonal.Profile, ref diagonal.section, ActiveApplication, (ThisExtension as SteelConnBracing.BracingExtension).Units, this.connectionInfo.DefType);
-			bool flag = RobotDataManagers.IsChannelProfile(diagonal.section);
+			bool isChannel = RobotDataManagers.IsChannelProfile(diagonal.section);
 			// A channel is excluded from the isosceles case, so at most one of the two flags is
 			// acted on. Within each case the channel test runs last and overrides the others.
-			bool flag2 = RobotDataManagers.IsIsoscelesProfile(diagonal.section) && !flag;
+			bool isIsosceles = RobotDataManagers.IsIsoscelesProfile(diagonal.section) && !isChannel;
 			// The same joint position maps to different design positions depending on the profile
 			// shape. A channel on FLANGE reads as web, and a channel on PLATE reads as flange.
 			// WriteDiagonal reverses this, so the two switches must be changed together.
@@ -116,33 +116,33 @@ namespace App.SteelGussetCross
 			{
 			case IRJointGussetDiagonalePositionType.I_J_G_DP_FLANGE:
 				diagonal.diagPosition = DiagPosition.long_arm;
-				if (flag2)
+				if (isIsosceles)
 				{
 					diagonal.diagPosition = DiagPosition.isosceles;
 				}
-				if (flag)
+				if (isChannel)
 				{
 					diagonal.diagPosition = DiagPosition.web;
 				}
 				break;
 			case IRJointGussetDiagonalePositionType.I_J_G_DP_PLATE:
 				diagonal.diagPosition = DiagPosition.short_arm;
-				if (flag2)
+				if (isIsosceles)
 				{
 					diagonal.diagPosition = DiagPosition.isosceles;
 				}
-				if (flag)
+				if (isChannel)
 				{
 					diagonal.diagPosition = DiagPosition.flange;
 				}
 				break;
 			case IRJointGussetDiagonalePositionType.I_J_G_DP_FLANGE_ROT:
 				diagonal.diagPosition = DiagPosition.long_arm_rot;
-				if (flag2)
+				if (isIsosceles)
 				{
 					diagonal.diagPosition = DiagPosition.isosceles_rot;
 				}
-				if (flag)
+				if (isChannel)
 				{
 					diagonal.diagPosition = DiagPosition.flange_rot;
 				}
@@ -151,11 +151,11 @@ namespace App.SteelGussetCross
 			// Any position value not listed above is treated like PLATE_ROT.
 			default:
 				diagonal.diagPosition = DiagPosition.short_arm_rot;
-				if (flag2)
+				if (isIsosceles)
 				{
 					diagonal.diagPosition = DiagPosition.isosceles_rot;
 				}
-				if (flag)
+				if (isChannel)
 				{
 					diagonal.diagPosition = DiagPosition.flange_rot;
 				}

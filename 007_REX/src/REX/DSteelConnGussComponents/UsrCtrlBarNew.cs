@@ -264,29 +264,29 @@ namespace REX.DSteelConnGussComponents
         /// </summary>
         private void AdjustDiagPosition()
         {
-            bool flag = RobotDataManagers.IsChannelProfile(thisBar.section);
+            bool isChannel = RobotDataManagers.IsChannelProfile(thisBar.section);
             // A channel never counts as isosceles, even when its two dimensions are equal.
-            bool flag2 = RobotDataManagers.IsIsoscelesProfile(thisBar.section) && !flag;
+            bool isIsosceles = RobotDataManagers.IsIsoscelesProfile(thisBar.section) && !isChannel;
             switch (thisBar.diagPosition)
             {
             case Data.DiagPosition.web:
             case Data.DiagPosition.flange:
                 // A flange or web position on an angle becomes the unrotated angle position.
-                if (!flag && flag2)
+                if (!isChannel && isIsosceles)
                 {
                     thisBar.diagPosition = Data.DiagPosition.isosceles;
                 }
-                if (!flag && !flag2)
+                if (!isChannel && !isIsosceles)
                 {
                     thisBar.diagPosition = Data.DiagPosition.long_arm;
                 }
                 break;
             case Data.DiagPosition.flange_rot:
-                if (!flag && flag2)
+                if (!isChannel && isIsosceles)
                 {
                     thisBar.diagPosition = Data.DiagPosition.isosceles;
                 }
-                if (!flag && !flag2)
+                if (!isChannel && !isIsosceles)
                 {
                     thisBar.diagPosition = Data.DiagPosition.long_arm_rot;
                 }
@@ -297,22 +297,22 @@ namespace REX.DSteelConnGussComponents
             case Data.DiagPosition.short_arm_rot:
                 // The channel and isosceles cases exclude each other, so at most one of these two
                 // assignments takes effect.
-                if (flag)
+                if (isChannel)
                 {
                     thisBar.diagPosition = Data.DiagPosition.web;
                 }
-                if (flag2)
+                if (isIsosceles)
                 {
                     thisBar.diagPosition = Data.DiagPosition.isosceles;
                 }
                 break;
             case Data.DiagPosition.isosceles:
             case Data.DiagPosition.isosceles_rot:
-                if (flag)
+                if (isChannel)
                 {
                     thisBar.diagPosition = Data.DiagPosition.web;
                 }
-                if (!flag && !flag2)
+                if (!isChannel && !isIsosceles)
                 {
                     thisBar.diagPosition = Data.DiagPosition.long_arm;
                 }
@@ -425,11 +425,11 @@ namespace REX.DSteelConnGussComponents
             {
                 return;
             }
-            bool flag = IsChannelShape();
+            bool isChannel = IsChannelShape();
             // As in AdjustDiagPosition, an equal-sided channel is treated as a channel, not as
             // isosceles.
-            bool flag2 = IsIsoscelesShape() && !flag;
-            if (!flag2 && !flag)
+            bool isIsosceles = IsIsoscelesShape() && !isChannel;
+            if (!isIsosceles && !isChannel)
             {
                 switch (positionComboBox.SelectedIndex)
                 {
@@ -447,7 +447,7 @@ namespace REX.DSteelConnGussComponents
                     break;
                 }
             }
-            if (flag2)
+            if (isIsosceles)
             {
                 switch (positionComboBox.SelectedIndex)
                 {
@@ -459,7 +459,7 @@ namespace REX.DSteelConnGussComponents
                     break;
                 }
             }
-            if (flag)
+            if (isChannel)
             {
                 // An index outside the family's range leaves diagPosition unchanged.
                 switch (positionComboBox.SelectedIndex)

@@ -1258,20 +1258,20 @@ namespace SteelConnection.Welds
 
 		public void UpdateBracketEnabled()
 		{
-			// flag is true when the upper part is a bracket, and flag2 when the lower part is a
-			// bracket. A vstiff does not count as a bracket here.
-			bool flag = base.ThisData.BracketUpper.type == BracketParams.Type.bracket;
-			bool flag2 = base.ThisData.BracketLower.type == BracketParams.Type.bracket;
+			// upperBracket is true when the upper part is a bracket, and lowerBracket when the lower
+			// part is a bracket. A vstiff does not count as a bracket here.
+			bool upperBracket = base.ThisData.BracketUpper.type == BracketParams.Type.bracket;
+			bool lowerBracket = base.ThisData.BracketLower.type == BracketParams.Type.bracket;
 			// The group box stays enabled while either bracket exists. Inside it, only the flange
 			// fields are switched per bracket. The web fields (awu, awl) and their labels take no
 			// part of their own and follow the group box.
-			this.WeldsBracketsGroupBox.Enabled = (flag || flag2);
-			this.BracketFlangeUpLabel.Enabled = flag;
-			this.afuIndexLabel.Enabled = flag;
-			this.afuTextBox.Enabled = flag;
-			this.BracketFlangeLowLabel.Enabled = flag2;
-			this.aflIndexLabel.Enabled = flag2;
-			this.aflTextBox.Enabled = flag2;
+			this.WeldsBracketsGroupBox.Enabled = (upperBracket || lowerBracket);
+			this.BracketFlangeUpLabel.Enabled = upperBracket;
+			this.afuIndexLabel.Enabled = upperBracket;
+			this.afuTextBox.Enabled = upperBracket;
+			this.BracketFlangeLowLabel.Enabled = lowerBracket;
+			this.aflIndexLabel.Enabled = lowerBracket;
+			this.aflTextBox.Enabled = lowerBracket;
 		}
 
 		private void UserControlWelds_VisibleChanged(object sender, EventArgs e)

@@ -323,7 +323,7 @@ public class BDataGridViewComboBoxCell : BDataGridViewCell
             bool selected = (currentCellAddress.Y == rowIndex && currentCellAddress.X == this.ColumnIndex);
             // The cell that is currently being edited gets only its background and border, because
             // the live editor covers it.
-            bool flag = selected && this.EditingControlCore != null;
+            bool editing = selected && this.EditingControlCore != null;
             BComboBox control = column.PaintingControl;
             control.Parent = this.OwningColumn.DataGridView;
             // Parks the control above the grid's visible area, so it can render without showing on
@@ -344,7 +344,7 @@ public class BDataGridViewComboBoxCell : BDataGridViewCell
                 graphics.FillRectangle(bkBrush, borderBounds);
             }
 
-            if (!flag)
+            if (!editing)
             {
                 if (cellStyle.Padding != Padding.Empty)
                 {
@@ -393,15 +393,15 @@ public class BDataGridViewComboBoxCell : BDataGridViewCell
     public override void PositionEditingControl(bool setLocation, bool setSize, Rectangle cellBounds, Rectangle cellClip, DataGridViewCellStyle cellStyle, bool singleVerticalBorderAdded, bool singleHorizontalBorderAdded, bool isFirstDisplayedColumn, bool isFirstDisplayedRow)
     {
         Rectangle editPanelBounds = this.PositionEditingPanel(cellBounds, cellClip, cellStyle, singleVerticalBorderAdded, singleHorizontalBorderAdded, isFirstDisplayedColumn, isFirstDisplayedRow);
-        BComboBox obj2 = this.DataGridView.EditingControl as BComboBox;
+        BComboBox comboBox = this.DataGridView.EditingControl as BComboBox;
         if (this.EditingControlCore == null)
         {
-            this.EditingControlCore = obj2;
+            this.EditingControlCore = comboBox;
         }
-        if (obj2 != null)
+        if (comboBox != null)
         {
-            obj2.ItemHeight = Math.Max(1, this.GetItemHeightCore(editPanelBounds.Height));
-            obj2.Width = editPanelBounds.Width;
+            comboBox.ItemHeight = Math.Max(1, this.GetItemHeightCore(editPanelBounds.Height));
+            comboBox.Width = editPanelBounds.Width;
         }
     }
 
@@ -450,13 +450,13 @@ public class BDataGridViewComboBoxCell : BDataGridViewCell
             double num = BEx.AsDouble(value);
             value = this.Extension.UnitsBridge.FromDisplay(num, this.UnitType);
         }
-        object obj2 = this.GetValue(rowIndex);
-        bool flag = true;
-        if (obj2 != null && this.EditingControlCore != null && BEx.IsDoubleType(this.ValueType))
+        object current = this.GetValue(rowIndex);
+        bool changed = true;
+        if (current != null && this.EditingControlCore != null && BEx.IsDoubleType(this.ValueType))
         {
             // The current value is compared after parsing it the same way as the new value.
-            obj2 = this.EditingControlCore.ValueParseObject(obj2);
-            flag = !object.Equals(value, obj2);
+            current = this.EditingControlCore.ValueParseObject(current);
+            changed = !object.Equals(value, current);
         }
         // Cells that are backed by an item keep being backed by an item, so the new value is
         // wrapped.
@@ -464,8 +464,7 @@ public class BDataGridViewComboBoxCell : BDataGridViewCell
         {
             value = new BComboBoxItem(value);
         }
-        bool flag2 = (flag) ? base.SetValue(rowIndex, value) : true;
-        return flag2;
+        return changed ? base.SetValue(rowIndex, value) : true;
     }
 
     protected virtual bool SetValueBase(int rowIndex, object value)
@@ -485,8 +484,7 @@ public class BDataGridViewComboBoxCell : BDataGridViewCell
     /// </summary>
     public override bool KeyEntersEditMode(KeyEventArgs e)
     {
-        bool flag = (((char.IsLetterOrDigit((char)e.KeyCode) && ((e.KeyCode < Keys.F1) || (e.KeyCode > Keys.F24))) || ((e.KeyCode >= Keys.NumPad0) && (e.KeyCode <= Keys.Divide)) || ((e.KeyCode >= Keys.Oem1) && (e.KeyCode <= Keys.Oem102)) || ((e.KeyCode == Keys.Space) && !e.Shift) || (e.KeyCode == Keys.F4) || (((e.KeyCode == Keys.Down) || (e.KeyCode == Keys.Up)) && e.Alt)) && ((!e.Alt || (e.KeyCode == Keys.Down) || (e.KeyCode == Keys.Up)) && !e.Control)) || base.KeyEntersEditMode(e);
-        return flag;
+        return (((char.IsLetterOrDigit((char)e.KeyCode) && ((e.KeyCode < Keys.F1) || (e.KeyCode > Keys.F24))) || ((e.KeyCode >= Keys.NumPad0) && (e.KeyCode <= Keys.Divide)) || ((e.KeyCode >= Keys.Oem1) && (e.KeyCode <= Keys.Oem102)) || ((e.KeyCode == Keys.Space) && !e.Shift) || (e.KeyCode == Keys.F4) || (((e.KeyCode == Keys.Down) || (e.KeyCode == Keys.Up)) && e.Alt)) && ((!e.Alt || (e.KeyCode == Keys.Down) || (e.KeyCode == Keys.Up)) && !e.Control)) || base.KeyEntersEditMode(e);
     }
 
     #endregion
