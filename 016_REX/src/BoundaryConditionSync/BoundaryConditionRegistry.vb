@@ -184,7 +184,7 @@ Module BoundaryConditionRegistry
                 Dim bnext As REX.DRevit2Robot.clBoundaryCondition = NodeConditions(i)
                 If bnext.RevitElemId.IntegerValue <> 0 Then
 
-                    Dim sLabel2 As String = CStr(bnext.GetLabelName())
+                    Dim sLabel2 As String = bnext.GetLabelName()
 
                     If Trim(sLabel2) <> "" Then
 
