@@ -351,15 +351,15 @@ namespace BeamDesign
 				}
 				LayoutKind=(DesignMode)a.ReadInt32();
 				SpanNumber=a.ReadInt32();
-				MiddleSpacing=a.ReadDouble()*DegreesToRadians;
-				EndSpacing=a.ReadDouble()*DegreesToRadians;
+				MiddleSpacing=a.ReadDouble()*LegacyLengthScale;
+				EndSpacing=a.ReadDouble()*LegacyLengthScale;
 				IsLocked=a.ReadBoolean();
 				// The second-layer flag and link spacing exist only from version 11 on; older
 				// files leave them unchanged.
 				if (BeamDesignData.FileVersion>=11.0)
 				{
 					HasSecondLayer=a.ReadBoolean();
-					LinkSpacing=a.ReadDouble()*DegreesToRadians;
+					LinkSpacing=a.ReadDouble()*LegacyLengthScale;
 				}
 			}
 

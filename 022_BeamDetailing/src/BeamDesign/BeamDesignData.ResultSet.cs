@@ -337,10 +337,10 @@ System.IO.BinaryReader a)
 {
 // Fields are read in the order Serialize writes them.
 StartSpan = a.ReadInt32();
-StartDepth = a.ReadDouble() * DegreesToRadians;
-MidDepth = a.ReadDouble() * DegreesToRadians;
-EndDepth = a.ReadDouble() * DegreesToRadians;
-CoverAdjust = a.ReadDouble() * DegreesToRadians;
+StartDepth = a.ReadDouble() * LegacyLengthScale;
+MidDepth = a.ReadDouble() * LegacyLengthScale;
+EndDepth = a.ReadDouble() * LegacyLengthScale;
+CoverAdjust = a.ReadDouble() * LegacyLengthScale;
 IsContinuous = a.ReadBoolean();
 IsCantilever = a.ReadBoolean();
 // The arrays are rebuilt from the stored count. The loop then reads as many entries as SpanCount
@@ -360,14 +360,14 @@ BarNames = new String [b];
 for(int i = 0;i < SpanCount();i++) {
 BarNumbers[i] = a.ReadInt32();
 Kinds[i] = (REINFTYPE)a.ReadInt32();
-PrimaryArea[i] = a.ReadDouble() * DegreesToRadians;
-Ratios[i] = a.ReadDouble() * DegreesToRadians;
-ExtraArea[i] = a.ReadDouble() * DegreesToRadians;
-Flanges[i] = a.ReadDouble() * DegreesToRadians;
-Pitch[i] = a.ReadDouble() * DegreesToRadians;
-Depths[i] = a.ReadDouble() * DegreesToRadians;
-Offsets[i] = a.ReadDouble() * DegreesToRadians;
-BottomCoords[i] = a.ReadDouble() * DegreesToRadians;
+PrimaryArea[i] = a.ReadDouble() * LegacyLengthScale;
+Ratios[i] = a.ReadDouble() * LegacyLengthScale;
+ExtraArea[i] = a.ReadDouble() * LegacyLengthScale;
+Flanges[i] = a.ReadDouble() * LegacyLengthScale;
+Pitch[i] = a.ReadDouble() * LegacyLengthScale;
+Depths[i] = a.ReadDouble() * LegacyLengthScale;
+Offsets[i] = a.ReadDouble() * LegacyLengthScale;
+BottomCoords[i] = a.ReadDouble() * LegacyLengthScale;
 // Bar names are stored only from file version 11. Older files have no name field, so names default
 // to empty and the stream stays aligned.
 if(FileVersion >= 11) {

@@ -755,8 +755,8 @@ namespace BeamDesign
                 Count = reader.ReadInt32();
                 Order = reader.ReadInt32();
                 Index = reader.ReadInt32();
-                TopStartOffset = reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-                Depth = reader.ReadDouble() * BeamDesignData.DegreesToRadians;
+                TopStartOffset = reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+                Depth = reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
 
                 // The last four fields exist only in files with VersionLoaded above 8. For older
                 // files they keep whatever value they had before the call, so the caller must have

@@ -80,7 +80,7 @@ namespace BeamDesign
                     writerSel.Write(SideHasBars[i]);
                     writerSel.Write(BottomHasBars[i]);
                     // Covers are written as held. Deserialize multiplies each one by
-                    // DegreesToRadians on read, with no matching division here.
+                    // LegacyLengthScale on read, with no matching division here.
                     writerSel.Write(this.SpanLeftCover[i]);
                     writerSel.Write(this.SideLeftCover[i]);
                     writerSel.Write(this.BottomLeftCover[i]);
@@ -166,13 +166,13 @@ namespace BeamDesign
                     this.SpanHasBars[i] = readerSel.ReadBoolean();
                     this.SideHasBars[i] = readerSel.ReadBoolean();
                     this.BottomHasBars[i] = readerSel.ReadBoolean();
-                    // Each stored cover is scaled by DegreesToRadians as it is loaded.
-                    this.SpanLeftCover[i] = readerSel.ReadDouble() * BeamDesignData.DegreesToRadians;
-                    this.SideLeftCover[i] = readerSel.ReadDouble() * BeamDesignData.DegreesToRadians;
-                    this.BottomLeftCover[i] = readerSel.ReadDouble() * BeamDesignData.DegreesToRadians;
-                    this.SpanRightCover[i] = readerSel.ReadDouble() * BeamDesignData.DegreesToRadians;
-                    this.SideRightCover[i] = readerSel.ReadDouble() * BeamDesignData.DegreesToRadians;
-                    this.BottomRightCover[i] = readerSel.ReadDouble() * BeamDesignData.DegreesToRadians;
+                    // Each stored cover is scaled by LegacyLengthScale as it is loaded.
+                    this.SpanLeftCover[i] = readerSel.ReadDouble() * BeamDesignData.LegacyLengthScale;
+                    this.SideLeftCover[i] = readerSel.ReadDouble() * BeamDesignData.LegacyLengthScale;
+                    this.BottomLeftCover[i] = readerSel.ReadDouble() * BeamDesignData.LegacyLengthScale;
+                    this.SpanRightCover[i] = readerSel.ReadDouble() * BeamDesignData.LegacyLengthScale;
+                    this.SideRightCover[i] = readerSel.ReadDouble() * BeamDesignData.LegacyLengthScale;
+                    this.BottomRightCover[i] = readerSel.ReadDouble() * BeamDesignData.LegacyLengthScale;
                 }
             }
 

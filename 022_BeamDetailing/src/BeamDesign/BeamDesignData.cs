@@ -14,10 +14,10 @@ namespace BeamDesign
 	{
 		private const double MinimumRatio = 0.25;
 		/// <summary>
-		/// Despite its name, this is a length scale factor applied to legacy data and set in
+		/// The length scale factor applied to legacy data (feet per metre before version 6), set in
 		/// OnLoad.
 		/// </summary>
-		public static double DegreesToRadians = 1f;
+		public static double LegacyLengthScale = 1f;
 		public static double FileVersion;
 		public bool DefaultsApplied;
 		public int LoadCount;
@@ -175,7 +175,7 @@ namespace BeamDesign
 			// ReadLegacyData is multiplied by this factor (3.280839895013123, one metre in feet);
 			// version 6 and later use 1.0. The value is static, so it is shared by every instance
 			// and the last load wins.
-			BeamDesignData.DegreesToRadians = ((base.VersionLoaded < 6L) ? 3.280839895013123 : 1.0);
+			BeamDesignData.LegacyLengthScale = ((base.VersionLoaded < 6L) ? 3.280839895013123 : 1.0);
 			if (base.Mode == REX.Common.REXExtensionData.DataMode.ModeFile)
 			{
 				this.LoadCount = 0;
@@ -366,7 +366,7 @@ namespace BeamDesign
 		}
 		/// <summary>
 		/// Reads the pre version 6 layout straight into the live fields, with no match checks and
-		/// no change to LoadCount. Every length is scaled by DegreesToRadians.
+		/// no change to LoadCount. Every length is scaled by LegacyLengthScale.
 		/// </summary>
 		private bool ReadLegacyData(ref System.IO.BinaryReader Reader)
 		{
@@ -386,12 +386,12 @@ namespace BeamDesign
 				this.Concrete.EndBarIndex = Reader.ReadInt32();
 				this.Concrete.TopBarIndex = Reader.ReadInt32();
 				this.Concrete.LinkIndex = Reader.ReadInt32();
-				this.Concrete.MiddleSpacing = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-				this.Concrete.LinkSpacing = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-				this.ResultSet.StartDepth = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-				this.ResultSet.EndDepth = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-				this.ResultSet.MidDepth = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-				this.ResultSet.CoverAdjust = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
+				this.Concrete.MiddleSpacing = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+				this.Concrete.LinkSpacing = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+				this.ResultSet.StartDepth = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+				this.ResultSet.EndDepth = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+				this.ResultSet.MidDepth = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+				this.ResultSet.CoverAdjust = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
 				this.Shear.Position = Reader.ReadInt32();
 				this.Shear.BottomBarCount = Reader.ReadInt32();
 				this.Shear.Kind = Reader.ReadInt32();
@@ -442,15 +442,15 @@ namespace BeamDesign
 					this.SpanData.MiddleBarKeys = new string[this.SpanGeometry.GeomNumberSpan];
 					for (int i = 0; i < this.SpanGeometry.GeomNumberSpan; i++)
 					{
-						this.SpanGeometry.GeomSpan[i] = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
+						this.SpanGeometry.GeomSpan[i] = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
 						this.ResultSet.BarNumbers[i] = Reader.ReadInt32();
-						this.ResultSet.PrimaryArea[i] = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-						this.ResultSet.Ratios[i] = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-						this.ResultSet.ExtraArea[i] = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-						this.ResultSet.Flanges[i] = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-						this.ResultSet.Pitch[i] = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-						this.ResultSet.Offsets[i] = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-						this.ResultSet.BottomCoords[i] = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
+						this.ResultSet.PrimaryArea[i] = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+						this.ResultSet.Ratios[i] = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+						this.ResultSet.ExtraArea[i] = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+						this.ResultSet.Flanges[i] = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+						this.ResultSet.Pitch[i] = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+						this.ResultSet.Offsets[i] = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+						this.ResultSet.BottomCoords[i] = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
 						this.SpanData.TopBarIndexes[i] = Reader.ReadInt32();
 						this.SpanData.SpanBarIndexes[i] = Reader.ReadInt32();
 						this.SpanData.SideBarIndexes[i] = Reader.ReadInt32();
@@ -460,9 +460,9 @@ namespace BeamDesign
 						this.SpanData.SpanHasBars[i] = Reader.ReadBoolean();
 						this.SpanData.SideHasBars[i] = Reader.ReadBoolean();
 						this.SpanData.BottomHasBars[i] = Reader.ReadBoolean();
-						this.SpanData.SpanLeftCover[i] = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-						this.SpanData.SideLeftCover[i] = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-						this.SpanData.BottomLeftCover[i] = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
+						this.SpanData.SpanLeftCover[i] = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+						this.SpanData.SideLeftCover[i] = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+						this.SpanData.BottomLeftCover[i] = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
 						this.SpanData.SpanBarCounts[i] = Reader.ReadInt32();
 						this.SpanData.SideBarCounts[i] = Reader.ReadInt32();
 						this.SpanData.BottomBarCounts[i] = Reader.ReadInt32();
@@ -471,7 +471,7 @@ namespace BeamDesign
 					// NULL, which means no connection flags.
 					for (int i = 0; i < this.SpanGeometry.GeomNumberSpan + 1; i++)
 					{
-						this.SpanGeometry.GeomSupp[i] = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
+						this.SpanGeometry.GeomSupp[i] = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
 						this.SpanGeometry.GeomSuppConnect[i] = REX.DReinfBeam.TypeSupportConnect.NULL;
 					}
 				}
@@ -481,8 +481,8 @@ namespace BeamDesign
 				Reader.ReadInt32();
 				this.ResultSet.IsContinuous = Reader.ReadBoolean();
 				this.ResultSet.IsCantilever = Reader.ReadBoolean();
-				this.Shear.TopStartOffset = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-				this.Shear.Depth = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
+				this.Shear.TopStartOffset = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+				this.Shear.Depth = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
 				this.Concrete.BottomGroupIndex = Reader.ReadInt32();
 				this.Concrete.TopGroupKey = Reader.ReadString();
 				this.Concrete.BottomGroupKey = Reader.ReadString();
@@ -498,9 +498,9 @@ namespace BeamDesign
 				// does not run at all.
 				for (int i = 0; i < this.SpanGeometry.GeomNumberSpan; i++)
 				{
-					this.SpanData.SpanRightCover[i] = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-					this.SpanData.SideRightCover[i] = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
-					this.SpanData.BottomRightCover[i] = Reader.ReadDouble() * BeamDesignData.DegreesToRadians;
+					this.SpanData.SpanRightCover[i] = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+					this.SpanData.SideRightCover[i] = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
+					this.SpanData.BottomRightCover[i] = Reader.ReadDouble() * BeamDesignData.LegacyLengthScale;
 					this.SpanData.TopBarKeys[i] = Reader.ReadString();
 					this.SpanData.SpanBarKeys[i] = Reader.ReadString();
 					this.SpanData.SideBarKeys[i] = Reader.ReadString();

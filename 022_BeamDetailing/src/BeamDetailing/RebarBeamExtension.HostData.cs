@@ -348,7 +348,7 @@ namespace BeamDetailing
       }
       else
       {
-        cover = (int)(coverValue * (100 / BeamDesignData.DegreesToRadians));
+        cover = (int)(coverValue * (100 / BeamDesignData.LegacyLengthScale));
       }
       return "REX_Cover_" + cover;
     }

@@ -315,11 +315,11 @@ namespace REX.DReinfBeam
             if (version >= 8.0)
             {
                 Section = (eBeamSection)Data.ReadInt32();
-                GeomH1 = Data.ReadDouble() * BeamDesign.BeamDesignData.DegreesToRadians;
-                GeomL1 = Data.ReadDouble() * BeamDesign.BeamDesignData.DegreesToRadians;
-                GeomL2 = Data.ReadDouble() * BeamDesign.BeamDesignData.DegreesToRadians;
-                DefaultSpanWidth = Data.ReadDouble() * BeamDesign.BeamDesignData.DegreesToRadians;
-                DefaultSupportWidth = Data.ReadDouble() * BeamDesign.BeamDesignData.DegreesToRadians;
+                GeomH1 = Data.ReadDouble() * BeamDesign.BeamDesignData.LegacyLengthScale;
+                GeomL1 = Data.ReadDouble() * BeamDesign.BeamDesignData.LegacyLengthScale;
+                GeomL2 = Data.ReadDouble() * BeamDesign.BeamDesignData.LegacyLengthScale;
+                DefaultSpanWidth = Data.ReadDouble() * BeamDesign.BeamDesignData.LegacyLengthScale;
+                DefaultSupportWidth = Data.ReadDouble() * BeamDesign.BeamDesignData.LegacyLengthScale;
                 DefaultSupportType = (eBeamSupport)Data.ReadInt32();
                 DefaultSupportMiddleType = (eBeamSupport)Data.ReadInt32();
             }
@@ -331,9 +331,9 @@ namespace REX.DReinfBeam
         public void Load(System.IO.BinaryReader Data)
         {
             // load
-            GeomBBeam = Data.ReadDouble() * BeamDesign.BeamDesignData.DegreesToRadians;
-            GeomHBeam = Data.ReadDouble() * BeamDesign.BeamDesignData.DegreesToRadians;
-            GeomLength = Data.ReadDouble() * BeamDesign.BeamDesignData.DegreesToRadians;
+            GeomBBeam = Data.ReadDouble() * BeamDesign.BeamDesignData.LegacyLengthScale;
+            GeomHBeam = Data.ReadDouble() * BeamDesign.BeamDesignData.LegacyLengthScale;
+            GeomLength = Data.ReadDouble() * BeamDesign.BeamDesignData.LegacyLengthScale;
 
             // Array sizes come from the stream. A negative count makes array allocation throw.
             GeomNumberSpan = Data.ReadInt32();
@@ -349,12 +349,12 @@ namespace REX.DReinfBeam
             legacySupportSeparate = new bool[GeomNumberSupp];
             for (int i = 0; i < GeomNumberSpan; i++)
             {
-                GeomSpan[i] = Data.ReadDouble() * BeamDesign.BeamDesignData.DegreesToRadians;
-                GeomSpanSupp[i] = Data.ReadDouble() * BeamDesign.BeamDesignData.DegreesToRadians;
+                GeomSpan[i] = Data.ReadDouble() * BeamDesign.BeamDesignData.LegacyLengthScale;
+                GeomSpanSupp[i] = Data.ReadDouble() * BeamDesign.BeamDesignData.LegacyLengthScale;
             }
             for (int i = 0; i < GeomNumberSupp; i++)
             {
-                GeomSupp[i] = Data.ReadDouble() * BeamDesign.BeamDesignData.DegreesToRadians;
+                GeomSupp[i] = Data.ReadDouble() * BeamDesign.BeamDesignData.LegacyLengthScale;
                 legacySupportSeparate[i] = Data.ReadBoolean();
             }
 
