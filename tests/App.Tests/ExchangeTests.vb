@@ -17,6 +17,15 @@ Public Class ExchangeTests
         Return robot
     End Function
 
+    ''' <summary>The sample building without the analysis program's lines, each line edited, saved under the name and loaded into the BIM host.</summary>
+    Private Shared Function LoadEditedSample(ByVal name As String, ByVal edit As Func(Of String, String)) As Autodesk.Revit.UI.UIApplication
+        IO.Directory.CreateDirectory(Folder)
+        Dim path As String = IO.Path.Combine(Folder, name)
+        Dim sample As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ExchangeUser).Assembly.Location), "../../../../stubs/Host/samples/exchange.model")
+        IO.File.WriteAllLines(path, IO.File.ReadAllLines(sample).Where(Function(l) Not l.StartsWith("robot.")).Select(edit))
+        Return Host.BimHost.Load(Host.ModelFile.Read(path))
+    End Function
+
     <Fact>
     Public Sub SendLiveBuildsTheStructureInTheAnalysisProgram()
         Dim answered As New List(Of String)
@@ -46,11 +55,7 @@ Public Class ExchangeTests
     ''' <summary>A concrete column type of sizes and a material but no shape code is sent as a concrete section.</summary>
     <Fact>
     Public Sub SendMakesAConcreteSectionOfAConcreteTypeOfSizes()
-        IO.Directory.CreateDirectory(Folder)
-        Dim path As String = IO.Path.Combine(Folder, "sizes.model")
-        Dim sample As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ExchangeUser).Assembly.Location), "../../../../stubs/Host/samples/exchange.model")
-        IO.File.WriteAllLines(path, IO.File.ReadAllLines(sample).Where(Function(l) Not l.StartsWith("robot.")).Select(Function(l) l.Replace("type.Shape_Type=-108", "type.MATERIAL_ID_PARAM=C30")))
-        Dim robot As RobotApplicationClass = SendLive(Host.BimHost.Load(Host.ModelFile.Read(path)), New List(Of String))
+        Dim robot As RobotApplicationClass = SendLive(LoadEditedSample("sizes.model", Function(l) l.Replace("type.Shape_Type=-108", "type.MATERIAL_ID_PARAM=C30")), New List(Of String))
         Dim column As RobotBarSectionData = CType(robot.Project.Structure.Labels.Get(IRobotLabelType.I_LT_BAR_SECTION, "400x400").Data, RobotBarSectionData)
         Assert.True(column.IsConcrete)
         Assert.Equal(-108, CInt(column.ShapeType))
@@ -118,12 +123,8 @@ Public Class ExchangeTests
     ''' <summary>The sample's beam turned by 12.3451 degrees: its bar's gamma goes to the nearest thousandth of a degree.</summary>
     <Fact>
     Public Sub SendRoundsABeamsRotationToTheNearestThousandth()
-        IO.Directory.CreateDirectory(Folder)
-        Dim path As String = IO.Path.Combine(Folder, "turned.model")
-        Dim sample As String = IO.Path.Combine(IO.Path.GetDirectoryName(GetType(ExchangeUser).Assembly.Location), "../../../../stubs/Host/samples/exchange.model")
         Dim angle As String = (-12.3451 * Math.PI / 180).ToString("R", Globalization.CultureInfo.InvariantCulture)
-        IO.File.WriteAllLines(path, IO.File.ReadAllLines(sample).Where(Function(l) Not l.StartsWith("robot.")).Select(Function(l) If(l.StartsWith("beam "), l & " STRUCTURAL_BEND_DIR_ANGLE=" & angle, l)))
-        Dim robot As RobotApplicationClass = SendLive(Host.BimHost.Load(Host.ModelFile.Read(path)), New List(Of String))
+        Dim robot As RobotApplicationClass = SendLive(LoadEditedSample("turned.model", Function(l) If(l.StartsWith("beam "), l & " STRUCTURAL_BEND_DIR_ANGLE=" & angle, l)), New List(Of String))
         Assert.Equal(12.345, CType(robot.Project.Structure.Bars.Get(3), RobotBar).Gamma, 9) ' the beam, between the upper nodes
     End Sub
 
