@@ -150,9 +150,11 @@ namespace Autodesk.Revit.DB
         /// <summary>
         /// Keeps the document in the application's memory under a path; the file there holds only the
         /// document's title (the model stays in memory), so a caller that looks for the file finds it.
+        /// As in the host, a document with a transaction open is not saved.
         /// </summary>
         public void SaveAs(string path)
         {
+            if (OpenTransaction != null) throw new Autodesk.Revit.Exceptions.InvalidOperationException("The document is currently modifiable: a transaction is open.");
             PathName = path;
             Title = System.IO.Path.GetFileNameWithoutExtension(path);
             Save();
