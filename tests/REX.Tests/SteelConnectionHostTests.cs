@@ -357,6 +357,35 @@ namespace REX.Tests
             Assert.NotEmpty(connection.Symbol.Family.FamilyDocument.AllElements.OfType<Extrusion>());
         }
 
+        // 002's family factory asked to save the family it generates (saveFile, over the copy of the
+        // connection template, a plain family of structural connections): the family is loaded into the
+        // project with its type, and the file is saved.
+        [Fact]
+        public void ConnectionFamilyGeneratedWithSaveIsLoadedAndSaved()
+        {
+            UIApplication ui = BimHost.Load(Sample("columnbase.model"));
+            string folder = Path.Combine(Path.GetTempPath(), "rt4-family-" + Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            string path = Path.Combine(folder, "connection.rfa");
+            File.WriteAllText(path, "category OST_StructConnections\n");
+            REX.Common.Geometry.REXExtrusion plate = new REX.Common.Geometry.REXExtrusion(0.1);
+            plate.StartContour(new REX.Common.Geometry.REXxyz(0, 0, 0), new REX.Common.Geometry.REXxyz(0, 0, 1));
+            plate.LineToX(1);
+            plate.LineToY(1);
+            plate.LineToX(-1);
+            plate.LineToY(-1);
+            REX.Common.Revit.Steel.Connections.REXFamilyFactory factory = new REX.Common.Revit.Steel.Connections.REXFamilyFactory(new ExternalCommandData(ui));
+
+            FamilySymbol symbol = factory.GenerateConnectionFamily(new System.Collections.Generic.List<REX.Common.Geometry.REXSolid> { plate }, path, "Plate", "Connection", true);
+
+            Assert.NotNull(symbol);
+            Assert.Equal("Plate", symbol.Name);
+            Assert.Equal("Connection", symbol.Family.Name);
+            Assert.Contains(symbol.Family, ui.ActiveUIDocument.Document.AllElements.OfType<Family>());
+            Assert.Equal("connection", File.ReadAllText(path)); // saved: the stand-in's file holds the title
+            Directory.Delete(folder, true);
+        }
+
         // 011, templates, its short example (Host templates, stubs/Host/samples/templates.model): the
         // connection's parameter set created through the library's accessor, saved as a template under a
         // name typed in its save window (in the host's data folder), changed, and the template chosen again:

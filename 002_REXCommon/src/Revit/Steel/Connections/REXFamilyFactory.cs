@@ -109,12 +109,12 @@ namespace REX.Common.Revit.Steel.Connections
         {
             if (FamilyDocument != null && FamilyDocumentTransaction != null)
             {
+                FamilyDocumentTransaction.Commit();
                 if (path != "")
                 {
-                    // The save happens before Commit, while the transaction is still open.
+                    // The save happens after Commit: a document with a transaction open cannot be saved.
                     FamilyDocument.SaveAs(path);
                 }
-                FamilyDocumentTransaction.Commit();
                 // Close(false) discards changes made after the last save. The family has already
                 // been loaded into the project by then.
                 FamilyDocument.Close(false);
