@@ -102,8 +102,8 @@ namespace SteelJoints
 		public void InitializeFromRobot()
 		{
 			// Order matters: materials and the bolt catalog are loaded before ReadDataFromRobot
-			// because the bolt readers look diameters up in that catalog. The joint must already
-			// be set by the constructor, since ConvertBoltsCatalog dereferences beamColumnJoint.
+			// because the bolt readers look diameters up in that catalog. The joint is read by the
+			// constructor; without a beam-to-column joint both readers return false.
 			SteelConnectionExtension extension = (SteelConnectionExtension)base.ThisExtension;
 			// ShowError is attached only for the duration of this call. Delegate.Remove matches
 			// delegates by target and method, so a new instance removes the one added here.
@@ -941,12 +941,17 @@ namespace SteelJoints
 
 		/// <summary>
 		/// Copies the joint's bolt classes, diameter names and diameters into the global data;
-		/// diameters are converted with the connection dimension unit. Always returns true.
+		/// diameters are converted with the connection dimension unit. Returns false only when no
+		/// beam-to-column joint is bound.
 		/// </summary>
 		public bool ConvertBoltsCatalog()
 		{
 			SteelConnectionExtension extension = (SteelConnectionExtension)base.ThisExtension;
 			Data data = extension.GetBeamData();
+			if (this.beamColumnJoint == null)
+			{
+				return false;
+			}
 			REX.Common.Robot.Tools.Converter.Convert(this.beamColumnJoint.BoltsClassVector, ref data.Global.BoltsClassVector);
 			REX.Common.Robot.Tools.Converter.Convert(this.beamColumnJoint.BoltsDimensionNamesVector, ref data.Global.BoltsDimensionNamesVector);
 			REX.Common.Robot.Tools.Converter.Convert(this.beamColumnJoint.BoltsDimensionsVector, ref data.Global.BoltsDimensionsVector, this.beamColumnJoint.BoltsDimensionsVector.Count, this.unitsDimension, extension);
