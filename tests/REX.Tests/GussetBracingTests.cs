@@ -81,6 +81,49 @@ namespace REX.Tests
             Assert.Equal(0.25 * Math.PI, joint.DiagRightUpper.Profile.Angle, 6);
         }
 
+        // Diagonals of a channel (a UPN, its three positions: web, rotated flange, flange): the second
+        // position picked for a diagonal is saved with the joint, and the module opened on it again shows
+        // that position picked.
+        [Fact]
+        public void PositionPickedForAChannelDiagonalIsShownAgain()
+        {
+            JointDialogUser.NewStructure("UPN100", "S235", new[] { 2.0, 0, 2 }, new[] { 0.0, 0, 0 }, new[] { 4.0, 0, 4 }, new[] { 0.0, 0, 4 }, new[] { 4.0, 0, 0 });
+            ((RobotMaterialData)RobotHost.Structure.Labels.Get(IRobotLabelType.I_LT_MATERIAL, "S235").Data).Type = IRobotMaterialType.I_MT_STEEL;
+            RobotBarSectionData channel = (RobotBarSectionData)RobotHost.Structure.Labels.Get(IRobotLabelType.I_LT_BAR_SECTION, "UPN100").Data;
+            channel.ShapeType = IRobotBarSectionShapeType.I_BSST_UPN;
+            channel.SetValue(IRobotBarSectionDataValue.I_BSDV_H, 0.1);
+            channel.SetValue(IRobotBarSectionDataValue.I_BSDV_B, 0.05);
+            channel.SetValue(IRobotBarSectionDataValue.I_BSDV_TW, 0.006);
+            channel.SetValue(IRobotBarSectionDataValue.I_BSDV_TF, 0.0085);
+            RobotHost.AddBar(1, 2, 1, "UPN100", "S235");
+            RobotHost.AddBar(2, 1, 3, "UPN100", "S235");
+            RobotHost.AddBar(3, 4, 1, "UPN100", "S235");
+            RobotHost.AddBar(4, 1, 5, "UPN100", "S235");
+            RJointGussetCrossClass open = RobotHost.AddJoint(new RJointGussetCrossClass(), 1, IRJointConnectionType.I_JCT_NONE, 1, 1, 2, 3, 4);
+            Diagonal(open.DiagLeftLower, -0.75 * Math.PI);
+            Diagonal(open.DiagLeftUpper, -0.25 * Math.PI);
+            Diagonal(open.DiagRightLower, 0.75 * Math.PI);
+            Diagonal(open.DiagRightUpper, 0.25 * Math.PI);
+            foreach (RJointGussetDiagonale diagonal in new[] { open.DiagLeftLower, open.DiagLeftUpper, open.DiagRightLower, open.DiagRightUpper })
+                diagonal.Profile.Section = "UPN100";
+            RobotHost.OpenJoint(1);
+
+            int items = 0, shownAgain = -1;
+            Assert.True(JointDialogUser.Run(() => new REX.DSteelConnGussBracing.ExtensionModule().Run(), form =>
+            {
+                System.Windows.Forms.ComboBox position = Position(form);
+                items = position.Items.Count;
+                position.SelectedIndex = 1;
+            }, new List<string>()));
+            Assert.True(JointDialogUser.Run(() => new REX.DSteelConnGussBracing.ExtensionModule().Run(), form =>
+            {
+                shownAgain = Position(form).SelectedIndex;
+            }, new List<string>()));
+
+            Assert.Equal(3, items);
+            Assert.Equal(1, shownAgain);
+        }
+
         // The sample's diagonals hold no bolts; three bolts typed on a diagonal's bolt page get the
         // page's default pitch, 60 mm (the joint's lengths in metres).
         [Fact]
@@ -144,6 +187,13 @@ namespace REX.Tests
                 Console.SetOut(console);
             }
             Assert.Contains("OK pressed on MessageBoxForm: The selected elements are not of a supported type.", said.ToString());
+        }
+
+        /// <summary>The position list of the first diagonal on the page that shows diagonals.</summary>
+        private static System.Windows.Forms.ComboBox Position(System.Windows.Forms.Form form)
+        {
+            JointDialogUser.ShowPageWith(form, "positionComboBox");
+            return form.Controls.Find("positionComboBox", true).OfType<System.Windows.Forms.ComboBox>().First(c => c.Visible);
         }
 
         /// <summary>A notice of the program to the open module (a command with its text).</summary>

@@ -468,10 +468,10 @@ namespace REX.DSteelConnGussComponents
                     thisBar.diagPosition = Data.DiagPosition.web;
                     break;
                 case 1:
-                    thisBar.diagPosition = Data.DiagPosition.flange;
+                    thisBar.diagPosition = Data.DiagPosition.flange_rot;
                     break;
                 case 2:
-                    thisBar.diagPosition = Data.DiagPosition.flange_rot;
+                    thisBar.diagPosition = Data.DiagPosition.flange;
                     break;
                 }
             }
