@@ -72,6 +72,21 @@ namespace REX.Tests
             Assert.Equal(42, data.Value);
         }
 
+        // Objects stored in the data (as a bar's shape dimensions): the program's own load back, and
+        // a type the program does not store (a file's info) is refused, so none is read.
+        [Fact]
+        public void StoredObjectsOfTheProgramLoadAndOthersAreRefused()
+        {
+            BinaryWriter writer = REXSerialization.CreateBinaryWriter();
+            Assert.True(REXSerialization.Serialize(writer, new REX.ContentGenerator.Families.REXRebarShapeDimensions { A = 0.3, B = 0.5 }));
+            Assert.True(REXSerialization.Serialize(writer, new FileInfo("stored.txt")));
+            BinaryReader reader = new BinaryReader(new MemoryStream(((MemoryStream)writer.BaseStream).ToArray()));
+
+            REX.ContentGenerator.Families.REXRebarShapeDimensions dimensions = Assert.IsType<REX.ContentGenerator.Families.REXRebarShapeDimensions>(REXSerialization.Deserialize(reader));
+            Assert.Equal(0.5, dimensions.B);
+            Assert.Null(REXSerialization.Deserialize(reader));
+        }
+
         // A double tee lying on its side (flange upright at the left, webs to the right) and one with
         // its flange at the bottom are double tees (lengths in m).
         [Fact]

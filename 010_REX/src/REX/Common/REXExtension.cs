@@ -673,6 +673,7 @@ namespace REX.Common
             byte[] buffer = Data.ReadBytes((int)num);
 
             IFormatter formatter = new BinaryFormatter();
+            formatter.Binder = new REXSerializationBinder();
 
             System.IO.Stream Stream = new System.IO.MemoryStream(buffer, 0, (int)num);
 

@@ -126,6 +126,7 @@ namespace REX.Common
 
                     // Deserialize
                     IFormatter serializer = new BinaryFormatter();
+                    serializer.Binder = new REXSerializationBinder();
 
                     Stream isoStore = new MemoryStream(dataObj, 0, (int)size);
 
