@@ -302,6 +302,37 @@ namespace REX.Tests
             Assert.Equal(road.Id.IntegerValue.ToString(), reopened.Data.RoadHostId);
         }
 
+        // Objects stored on an instance in the BIM host (as a family's data on its family): the
+        // program's own is read back, and a type the program does not store (a file's info) is refused.
+        [Fact]
+        public void ObjectsStoredOnAnInstanceLoadAndOthersAreRefused()
+        {
+            Autodesk.Revit.ApplicationServices.Application host = new Autodesk.Revit.ApplicationServices.Application { VersionBuild = "20110309_2315" };
+            Autodesk.Revit.DB.Document project = new Autodesk.Revit.DB.Document(host, "Project", false);
+            Autodesk.Revit.UI.UIApplication ui = new Autodesk.Revit.UI.UIApplication(host) { ActiveUIDocument = new Autodesk.Revit.UI.UIDocument(project) };
+            Autodesk.Revit.DB.Transaction command = new Autodesk.Revit.DB.Transaction(project, "Bridge");
+            command.Start();
+            BridgeApplication app;
+            BridgeExtension extension = BridgeApplication.Start(REXInterfaceType.Revit, out app, ui, true, true);
+            Assert.True(extension.Factory.Create(extension.Road), "road created");
+            Autodesk.Revit.DB.FamilyInstance road = extension.ExtensionRevit.Data.Road;
+            ISerializable other;
+
+            Assert.True(extension.Data.SerializeOther(road, new BSerializable<string>("REX.Bridge")));
+            extension.Data.DeserializeOther(road, out other);
+            Assert.Equal("REX.Bridge", Assert.IsType<BSerializable<string>>(other).Data);
+
+            Assert.True(extension.Data.SerializeOther(road, new FileInfo("stored.txt")));
+            extension.Data.DeserializeOther(road, out other);
+            Assert.Null(other);
+            command.Commit();
+
+            // and so for an object stored inside a bridge's element (as its bearings)
+            SerializationInfo info = new SerializationInfo(typeof(BBearings), new FormatterConverter());
+            BEx.Serialize(info, new StreamingContext(), "Bearings", new FileInfo("stored.txt"));
+            Assert.Throws<SerializationException>(() => BEx.Deserialize(info, new StreamingContext(), "Bearings"));
+        }
+
         private static T FindControl<T>(System.Windows.Forms.Control parent) where T : System.Windows.Forms.Control
         {
             foreach (System.Windows.Forms.Control control in parent.Controls)

@@ -68,6 +68,7 @@ namespace REX.Bridges.Common.Extension
 
       var binFormatter = new BinaryFormatter(null,
                                              context);
+      binFormatter.Binder = new REXSerializationBinder();
       var type = DataRef.DataSerializationType;
 
       if (BEx.Contains(type,

@@ -631,6 +631,7 @@ namespace REX.Bridges.Common.Utilities
 		public static int Deserialize(SerializationInfo info, StreamingContext context, string name, IList items)
 		{
 			BinaryFormatter formatter = new BinaryFormatter(null, context);
+			formatter.Binder = new REXSerializationBinder();
 
 			int count = info.GetValueOrDefault<int>(name + "Count");
 
@@ -705,6 +706,7 @@ namespace REX.Bridges.Common.Utilities
 		public static object Deserialize(SerializationInfo info, StreamingContext context, string name)
 		{
 			BinaryFormatter formatter = new BinaryFormatter(null, context);
+			formatter.Binder = new REXSerializationBinder();
 			string itemStr = info.GetValueOrDefault<string>(name);
 
 			using (MemoryStream stream = new MemoryStream())

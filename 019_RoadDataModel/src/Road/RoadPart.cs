@@ -232,6 +232,7 @@ namespace RoadDataModel.Road
         {
             MemoryStream mem = new MemoryStream(stringPart);
             BinaryFormatter bf = new BinaryFormatter();
+            bf.Binder = new REX.Common.REXSerializationBinder();
             RoadPart part = (RoadPart)bf.Deserialize(mem);
             mem.Close();
             return part;
