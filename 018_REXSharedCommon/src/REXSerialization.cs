@@ -101,6 +101,7 @@ namespace REX.Shared.Common
                     byte[] ss = Data.ReadBytes((int)count);
 
                     IFormatter f = new BinaryFormatter();
+                    f.Binder = new REX.Common.REXSerializationBinder();
                     Stream s = new MemoryStream(ss, 0, (int)count);
                     return f.Deserialize(s);
                 }
