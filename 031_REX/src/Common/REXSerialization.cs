@@ -77,6 +77,7 @@ namespace REX.Common
 					byte[] Buffer = Data.ReadBytes((int)Len);
 
 					IFormatter formatter = new BinaryFormatter();
+					formatter.Binder = new REXSerializationBinder();
 					Stream theStream = new MemoryStream(Buffer, 0, (int)Len);
 					return formatter.Deserialize(theStream);
 				}
