@@ -461,6 +461,27 @@ namespace REX.Tests
             Assert.Equal(new[] { -1.6, -4.8 }, group.RightBearingSet.Elements.Select(b => Math.Round(b.SideOffset, 3)));
         }
 
+        // The same group saved and loaded: its four pedestals keep their numbers, and so their names.
+        [Fact]
+        public void BearingGroupSavedAndLoadedKeepsItsPedestalsNumbered()
+        {
+            SampleBridge bridge = (SampleBridge)BridgeApplication.Start(REXInterfaceType.Common).Bridge;
+            BOneBentBearingGroup group = new BOneBentBearingGroup(bridge, bridge.Piers[0], BElementSetCount.One);
+            string[] names = group.CenterBearingPedestalSet.Elements.Select(p => p.Name).ToArray();
+            Assert.Equal(4, names.Distinct().Count());
+
+            System.Runtime.Serialization.Formatters.Binary.BinaryFormatter formatter = new System.Runtime.Serialization.Formatters.Binary.BinaryFormatter(null, bridge.Piers[0].NewStreamingContext());
+            using (MemoryStream stream = new MemoryStream())
+            {
+                formatter.Serialize(stream, group);
+                stream.Position = 0;
+                formatter.Context = bridge.Piers[0].NewStreamingContext();
+                BOneBentBearingGroup loaded = (BOneBentBearingGroup)formatter.Deserialize(stream);
+                Assert.Equal(new[] { 0, 1, 2, 3 }, loaded.CenterBearingPedestalSet.Elements.Select(p => p.Index));
+                Assert.Equal(names, loaded.CenterBearingPedestalSet.Elements.Select(p => p.Name));
+            }
+        }
+
         // A new bearing set's pedestal width is its pedestals' width, both halves (0.7 m each by default).
         [Fact]
         public void BearingSetStartsWithTheFullPedestalWidth()

@@ -42,12 +42,13 @@ namespace REX.Bridges.Common.Bridge
             Depth2 = BDefaultValue.Bridge.BBearingPedestal.DefaultBearingPedestalDepth2;
         }
         /// <summary>
-        /// Deserialization constructor. The index field is not restored here, so Index reads 0
-        /// unless the base class sets it.
+        /// Deserialization constructor. The index field is restored from the index that the base
+        /// class read, which the set gave each pedestal as it was added.
         /// </summary>
         public BBearingPedestal2(SerializationInfo info, StreamingContext context)
             : base(info, context)
         {
+            index = base.Index;
         }
 
         public override int Index
