@@ -381,6 +381,30 @@ namespace REX.Tests
             }
         }
 
+        // An images panel shown with one image, then given a second: the main image moves below the strip of thumbnails.
+        [Fact]
+        public void ImagesPanelGivenASecondImageDrawsTheMainImageBelowTheThumbnails()
+        {
+            using (Bitmap red = new Bitmap(280, 280))
+            using (Bitmap blue = new Bitmap(280, 280))
+            using (var panel = new REX.Bridges.Common.Resources.Dialogs.Common.BImagesPanel { Size = new Size(300, 300), BackColor = Color.White })
+            using (Bitmap screen = new Bitmap(300, 300))
+            {
+                using (Graphics g = Graphics.FromImage(red)) g.Clear(Color.Red);
+                using (Graphics g = Graphics.FromImage(blue)) g.Clear(Color.Blue);
+                panel.Add(red);
+                panel.DrawToBitmap(screen, new Rectangle(0, 0, 300, 300));
+                Assert.Equal(Color.Red.ToArgb(), screen.GetPixel(250, 50).ToArgb());
+
+                panel.Add(blue);
+                panel.DrawToBitmap(screen, new Rectangle(0, 0, 300, 300));
+                // the strip: two thumbnails from the left, nothing after them; the main image below it, scaled to the rest
+                Assert.Equal(Color.Blue.ToArgb(), screen.GetPixel(150, 50).ToArgb());
+                Assert.Equal(Color.White.ToArgb(), screen.GetPixel(250, 50).ToArgb());
+                Assert.Equal(Color.Red.ToArgb(), screen.GetPixel(150, 200).ToArgb());
+            }
+        }
+
         [Fact]
         public void ARoadFileThatIsNotThereEndsTheStartWithTheModulesMessage()
         {

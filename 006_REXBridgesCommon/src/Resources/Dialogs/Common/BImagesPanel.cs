@@ -158,6 +158,8 @@ namespace REX.Bridges.Common.Resources.Dialogs.Common
                 ThumbnailBoundsCore = Rectangle.Empty;
                 ImagePadding = new Padding(0, ImagePaddingTop, 0, 0);
             }
+            // The cached bitmap was laid out in the old padding, so the next paint rebuilds it.
+            SizedImageCore = null;
         }
 
         /// <summary>
