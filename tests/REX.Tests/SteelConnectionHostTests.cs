@@ -166,6 +166,34 @@ namespace REX.Tests
             Assert.Equal(IRJointFootPlateType.FootPlate_TypeWeld, joint.FootPlate.Type);
         }
 
+        // 003, column base, in the analysis program (columnbase-robot.model): the connection's data that
+        // the module hands out for an export, a copy of the joint's, keeps the joint's foundation, 1.2 by
+        // 0.9 by 0.8 m under a grout layer of 0.03 m.
+        [Fact]
+        public void ColumnBaseDataHandedOutKeepsTheJointsFoundation()
+        {
+            RobotApplicationClass.StopRunning();
+            ModelFile model = Sample("columnbase-robot.model");
+            ModelFile.Line line = model.Lines.Single(l => l.Kind == "joint");
+            line.Values["Foundation.Length"] = "1.2";
+            line.Values["Foundation.Width"] = "0.9";
+            line.Values["Foundation.Height"] = "0.8";
+            line.Values["Foundation.Tg"] = "0.03";
+            AnalysisHost.Load(model);
+
+            REX.DSteelConnColumnB.Data data = null;
+            Assert.True(JointDialogUser.Run(() => new REX.DSteelConnColumnB.ExtensionModule().Run(), form =>
+            {
+                System.Windows.Forms.Control page = JointDialogUser.Find<System.Windows.Forms.Control>(form, "hcEditBox");
+                while (!(page is REX.Common.REXExtensionControl))
+                    page = page.Parent;
+                REX.Common.REXExtension extension = ((REX.Common.REXExtensionControl)page).ThisExtension;
+                data = (REX.DSteelConnColumnB.Data)((REX.API.Steel.ISteelConnection)extension.GetAPI()).GetConnectionData();
+            }, new System.Collections.Generic.List<string>()));
+
+            Assert.Equal(new[] { 1.2, 0.9, 0.8, 0.03 }, new[] { data.Foot.length, data.Foot.width, data.Foot.height, data.Foot.tg }.Select(v => Math.Round(v, 6)));
+        }
+
         // 024, end plate, in the analysis program (its ExtensionModule): on the open knee joint of stubs/Host/samples/
         // knee.model (column bar 1, beam bar 2 at node 2) the knee factory reads the joint, shows it,
         // and on OK writes it back with its bolt rows, bolted, with its end plate.

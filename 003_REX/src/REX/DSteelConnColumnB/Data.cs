@@ -89,8 +89,8 @@ namespace REX.DSteelConnColumnB
         {
             SetExtension(Ext);
             // Stored streams carry this version. WedgeParams writes profType only for versions
-            // above 1.
-            VersionCurrent = 2;
+            // above 1, and the foot group is in the stream from version 3.
+            VersionCurrent = 3;
             SerializeContext = ESerializeContext.CONNECTION;
             Global = new GlobalParams();
             SectionShapeType = new SectionShapeTypeParams();
@@ -322,7 +322,8 @@ namespace REX.DSteelConnColumnB
                     && ((REXSerializableObject)(PN90Params)).OnSave(ref Data, VersionCurrent)
                     && ((REXSerializableObject)(CM66Params)).OnSave(ref Data, VersionCurrent)
                     && ((REXSerializableObject)(Angles)).OnSave(ref Data, VersionCurrent)
-                    && ((REXSerializableObject)(ConnectionType)).OnSave(ref Data, VersionCurrent);
+                    && ((REXSerializableObject)(ConnectionType)).OnSave(ref Data, VersionCurrent)
+                    && ((REXSerializableObject)(Foot)).OnSave(ref Data, VersionCurrent);
             }
             // The additional block is written only when its bit is set and an object is attached.
             // Otherwise nothing follows the connection block.
@@ -364,7 +365,8 @@ namespace REX.DSteelConnColumnB
                     && ((REXSerializableObject)(PN90Params)).OnLoad(ref Data, VersionLoaded)
                     && ((REXSerializableObject)(CM66Params)).OnLoad(ref Data, VersionLoaded)
                     && ((REXSerializableObject)(Angles)).OnLoad(ref Data, VersionLoaded)
-                    && ((REXSerializableObject)(ConnectionType)).OnLoad(ref Data, VersionLoaded);
+                    && ((REXSerializableObject)(ConnectionType)).OnLoad(ref Data, VersionLoaded)
+                    && (VersionLoaded < 3 || ((REXSerializableObject)(Foot)).OnLoad(ref Data, VersionLoaded));
             }
 
             // The additional block is read after the connection block, in the same order OnSave
