@@ -414,6 +414,24 @@ namespace REX.Tests
             Directory.Delete(folder, true);
         }
 
+        // The sections of a connection's data copied for an export, or of a symmetric joint's left beam
+        // copied from its right one (REX.Common.Robot's SectionParams.Copy): the copy has dimensions of
+        // its own, so a later change to either section's leaves the other's as they were.
+        [Fact]
+        public void SectionCopiedFromAnotherKeepsDimensionsOfItsOwn()
+        {
+            REX.Common.Robot.Tools.SectionParams right = new REX.Common.Robot.Tools.SectionParams();
+            right.Dimens.h = 0.3;
+            right.Dimens.b = 0.15;
+            REX.Common.Robot.Tools.SectionParams left = new REX.Common.Robot.Tools.SectionParams();
+
+            left.Copy(right);
+            left.Dimens.h = 0.4;
+
+            Assert.Equal(new[] { 0.4, 0.15 }, new[] { left.Dimens.h, left.Dimens.b });
+            Assert.Equal(0.3, right.Dimens.h);
+        }
+
         // 011, templates, its short example (Host templates, stubs/Host/samples/templates.model): the
         // connection's parameter set created through the library's accessor, saved as a template under a
         // name typed in its save window (in the host's data folder), changed, and the template chosen again:

@@ -21,9 +21,11 @@ namespace REX.Common.Robot.Tools
 	        name = par.name;
 	        materialName = par.materialName;
 	        familyName = par.familyName;
-	        // Dimens is shared by reference, not duplicated, so later edits to one section's
-	        // dimensions show in the other.
-	        Dimens = par.Dimens;
+	        // The dimensions are copied into an object of this section's own, so later edits to
+	        // one section's dimensions leave the other's as they are.
+	        Dimens = new REXSectionDimens();
+	        foreach (System.Reflection.FieldInfo field in typeof(REXSectionDimens).GetFields())
+	            field.SetValue(Dimens, field.GetValue(par.Dimens));
 	    }
 	    
 		public int type;

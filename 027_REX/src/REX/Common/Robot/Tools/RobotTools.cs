@@ -140,9 +140,11 @@ namespace REX.Common.Robot.Tools
             name = par.name;
             materialName = par.materialName;
             familyName = par.familyName;
-            // Dimens is a reference, so after Copy both sections share one dimensions object and a
-            // change to one shows in the other.
-            Dimens = par.Dimens;
+            // The dimensions are copied into an object of this section's own, so a later change to
+            // one section's dimensions leaves the other's as they are.
+            Dimens = new REX.Common.Geometry.REXSectionDimens();
+            foreach (System.Reflection.FieldInfo field in typeof(REX.Common.Geometry.REXSectionDimens).GetFields())
+                field.SetValue(Dimens, field.GetValue(par.Dimens));
         }
     }
 }
