@@ -194,6 +194,29 @@ namespace REX.Tests
             Assert.Equal(new[] { 1.2, 0.9, 0.8, 0.03 }, new[] { data.Foot.length, data.Foot.width, data.Foot.height, data.Foot.tg }.Select(v => Math.Round(v, 6)));
         }
 
+        // 003, column base, in the analysis program (columnbase-robot.model) under joint code 515: the
+        // joint's complex stiffeners (simple ones with the upper plate), changed to none on the column
+        // page, are none in the joint, without the upper plate.
+        [Fact]
+        public void ColumnBaseComplexStiffenersChangedToNoneUnderCode515AreNone()
+        {
+            RobotApplicationClass.StopRunning();
+            AnalysisHost.Load(Sample("columnbase-robot.model"));
+            RobotHost.Application.Project.Preferences.SetActiveCodeNumber(IRobotCodeType.IRobotCodeConnectionSteelJoint, 515);
+            RJointFixedColumnBase open = (RJointFixedColumnBase)JointDialogUser.Joint(1);
+            open.StiffType = IRJointFixedColumnBaseStiffType.FixedColumnBase_ComplexStiff;
+            open.UpperPlate.Exist = 1;
+
+            Assert.True(JointDialogUser.Run(() => new REX.DSteelConnColumnB.ExtensionModule().Run(), form =>
+            {
+                JointDialogUser.Find<System.Windows.Forms.RadioButton>(form, "NoneRadioButton").Checked = true;
+            }, new System.Collections.Generic.List<string>()));
+
+            RJointFixedColumnBase joint = (RJointFixedColumnBase)JointDialogUser.Joint(1);
+            Assert.Equal(IRJointFixedColumnBaseStiffType.FixedColumnBase_NoStiff, joint.StiffType);
+            Assert.Equal(0, joint.UpperPlate.Exist);
+        }
+
         // 024, end plate, in the analysis program (its ExtensionModule): on the open knee joint of stubs/Host/samples/
         // knee.model (column bar 1, beam bar 2 at node 2) the knee factory reads the joint, shows it,
         // and on OK writes it back with its bolt rows, bolted, with its end plate.

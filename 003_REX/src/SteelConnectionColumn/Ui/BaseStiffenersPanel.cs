@@ -204,8 +204,9 @@ namespace SteelConnectionColumn.Ui
       else
         ThisData.BaseStiffTypes.isUpperPlate = false;
 
-      // For the other codes the type stays as chosen; only the flag changes.
-      if (ThisData.Global.code == JointCodeNumber.CM66 || ThisData.Global.code == JointCodeNumber.EURO)
+      // Under _515 and _514 the flag turns simple stiffeners into complex ones and back; for the
+      // other types and codes the type stays as chosen and only the flag changes.
+      if ((ThisData.Global.code == JointCodeNumber.CM66 || ThisData.Global.code == JointCodeNumber.EURO) && RadioButton1.Checked)
       {
         if (ThisData.BaseStiffTypes.isUpperPlate)
           ThisData.BaseStiffTypes.stiffType = BaseStiffTypesParams.StiffTypes.complex;
