@@ -196,9 +196,10 @@ namespace REX.Common.Robot.Components
             if (m_ConnInfo != null)
             {
 
-                // This throws on empty or non-numeric text before anything in the connection info
-                // changes.
-                int number = Int32.Parse(NumberComboBox.Text);
+                // Empty or non-numeric text leaves the connection's number as it is.
+                int number;
+                if (!Int32.TryParse(NumberComboBox.Text, out number))
+                    number = m_ConnInfo.Number;
                 string name = NameComboBox.Text;
 
 

@@ -183,8 +183,10 @@ namespace REX.Common.Robot.Components
 		{
 			if (JoinNoAndName != null) 
 			{
-				// Throws if the number box text is not a valid integer.
-				int newNo = Int32.Parse(NumberComboBox.Text);
+				// An empty or non-numeric number box leaves the joint's number as it is.
+				int newNo;
+				if (!Int32.TryParse(NumberComboBox.Text, out newNo))
+					newNo = JoinNoAndName.Number;
 				string newName = NameComboBox.Text;
 
                 // Only a change marks the joint; an unchanged number or name leaves its type
