@@ -669,6 +669,11 @@ namespace SteelConnectionWelds
 		/// </summary>
 		public void UpdateDiagramImage()
 		{
+			if (ThisData == null)
+			{
+				return;
+			}
+			
 			//Change image on the assumption of wedges.
 			//Setting logic.
 			if ((ThisData.BaseStiffTypes.stiffType != BaseStiffTypesParams.StiffTypes.none) ||
