@@ -725,17 +725,17 @@ namespace ColumnDialogs
 
     protected override void SetData_Revit()
     {
+      // Only a panel that has been created is asked to write its data.
       if (ThisData.Global.columnBaseType == ColumnBaseType.PINNED)
       {
-        // Only a panel that has been created is asked to write its data.
         if (pinnedColumnGui != null)
         {
           pinnedColumnGui.SetData();
         }
-        else if (baseStiffnessGui != null)
-        {
-          baseStiffnessGui.SetData();
-        }
+      }
+      else if (baseStiffnessGui != null)
+      {
+        baseStiffnessGui.SetData();
       }
       // elemPanelRevit exists only after InitializeControl_CodeIndependent, so it is checked
       // before use.
