@@ -164,5 +164,36 @@ namespace REX.Tests
             Assert.All(bars.Where(b => b.Type == butl.IRCBarType.I_RCBT_LONGITUDINAL), b => Assert.InRange(b.Shape.Length, 3.0, 4.0));
             Assert.All(bars.Where(b => b.Type == butl.IRCBarType.I_RCBT_TRANSVERSAL), b => Assert.InRange(b.Shape.Length, 1.0, 1.6));
         }
+
+        // the analysis program's bars converted to bar elements, one per position: each element's
+        // placement has its own position as origin, and the bar's own placement is left as it was.
+        [Fact]
+        public void ABarOfTwoPositionsGivesTwoElementsEachAtItsPosition()
+        {
+            System.Reflection.Assembly rex = typeof(REX.DReinfColumn.Application).Assembly;
+            Type shapeType = rex.GetType("RebarShapeLoad.RebarShape2", true), pointType = rex.GetType("RobotGeometry.RobotPoint", true);
+            object bar = Activator.CreateInstance(shapeType, true);
+            foreach (string hook in new[] { "StartHook", "EndHook" })
+            {
+                object end = shapeType.GetField(hook).GetValue(bar);
+                end.GetType().GetMethod("SetOrientation", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(end, new[] { Activator.CreateInstance(pointType, 0.0, 0.0, 1.0) });
+            }
+            System.Collections.IList positions = (System.Collections.IList)shapeType.GetField("Positions").GetValue(bar);
+            for (int i = 0; i < 2; i++)
+            {
+                positions.Add(Activator.CreateInstance(pointType, 0.1 * (i + 1), 0.2, 0.0));
+                System.Collections.IList points = (System.Collections.IList)Activator.CreateInstance(typeof(List<>).MakeGenericType(pointType));
+                points.Add(Activator.CreateInstance(pointType, 0.0, 0.0, 0.0));
+                points.Add(Activator.CreateInstance(pointType, 0.0, 0.0, 3.0));
+                shapeType.GetMethod("SetPointGroup").Invoke(bar, new object[] { i, points });
+            }
+            object converter = Activator.CreateInstance(rex.GetType("RebarConversion.RebarConverter", true), REX.Common.Robot.Reinforcement.eRobotRnfShapeCode.ISO, new REX.Common.Robot.RobotReinfSettings(), new REX.Common.Geometry.TransformDbl());
+
+            System.Collections.IList elements = (System.Collections.IList)converter.GetType().GetMethod("ConvertToBarElements").Invoke(converter, new[] { bar });
+
+            Assert.Equal(new[] { 0.1, 0.2 }, elements.Cast<object>().Select(e => Math.Round(((REX.Common.Geometry.TransformDbl)e.GetType().GetField("Placement").GetValue(e)).Origin[0], 6)));
+            Assert.Equal(new double[] { 0, 0, 0 }, ((REX.Common.Geometry.TransformDbl)shapeType.GetField("ShapeTransform").GetValue(bar)).Origin);
+        }
+
     }
 }

@@ -58,8 +58,8 @@ namespace RebarConversion
         }
 
         /// <summary>
-        /// Builds one bar element per position. The placement is taken from the bar as it is and
-        /// only its origin is set, so every element may share and overwrite one transform object.
+        /// Builds one bar element per position. Each element gets its own copy of the bar's
+        /// placement with its origin set to its position; the bar's transform is left as it is.
         /// </summary>
         public List<RebarBar> ConvertToBarElements(RebarShape2 bar)
         {
@@ -72,7 +72,7 @@ namespace RebarConversion
                 rebarShape.Label = bar.GetShapeCode2();
                 rebarShape.Point = bar.Positions[i].ToArray();
                 rebarShape.Dimensions = bar.Dimensions;
-                rebarShape.Placement = bar.ShapeTransform;
+                rebarShape.Placement = new TransformDbl(bar.ShapeTransform);
                 // Point and origin stay in model coordinates here; the Local variant transforms
                 // them.
                 rebarShape.Placement.Origin = bar.Positions[i].ToArray();
@@ -142,8 +142,9 @@ namespace RebarConversion
                 rebarShape.Label = bar.GetShapeCode2();
                 rebarShape.Point = TransformPoints(bar.Positions[i].ToArray());
                 rebarShape.Dimensions = bar.Dimensions;
-                // Unlike ConvertToBarElements, this builds a new placement from unit section-frame
-                // axes, so the elements share no placement with the bar.
+                // Unlike ConvertToBarElements, which copies the bar's placement, this builds a new
+                // placement from unit section-frame axes, so the elements share no placement with
+                // the bar.
                 rebarShape.Placement = new TransformDbl();
                 rebarShape.Placement.Origin = TransformPoints(bar.Positions[i].ToArray());
                 rebarShape.Placement.BasisX = REXGeomUtilityBase.UnitVector(TransformVector(bar.ShapeTransform.BasisX));
