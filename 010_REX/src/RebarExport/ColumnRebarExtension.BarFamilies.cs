@@ -156,12 +156,11 @@ namespace RebarExport
                 }
             }
 
-            // Only the first secondary entry is checked against the list length, but the loop
-            // reads condition+index. With 3 secondary bars, condition 2 and 3 list entries, index
-            // 1 reads entry 3 and is out of range.
+            // Each secondary bar reads entry condition+index; the loop stops at the end of the
+            // lists, so bars past the last entry keep their patterns unchanged.
             if (secondaryBars.Bars().Count > 0 && longDiams.Count>condition && longSteels.Count>condition)
             {
-                for (int index = 0; index < secondaryBars.Bars().Count; index++)
+                for (int index = 0; index < secondaryBars.Bars().Count && longDiams.Count > condition + index && longSteels.Count > condition + index; index++)
                 {
                     PointPattern _3531StudsMIddle = secondaryBars.Bars()[index].GetShapeData();
                     longDiam = longDiams[condition+index]; longBarSteel = longSteels[condition+index];
@@ -262,11 +261,10 @@ namespace RebarExport
                 }
             }
 
-            // As with the secondary main bars, only the first stirrup entry is bounds-checked
-            // before the loop reads condition+index.
+            // As with the secondary main bars, the loop stops at the end of the stirrup lists.
             if (secondaryBars.Stirrups().Count > 0 && stirrSteels.Count>condition && stirrDiams.Count>condition)
             {
-                for (int index = 0; index < secondaryBars.Stirrups().Count; index++)
+                for (int index = 0; index < secondaryBars.Stirrups().Count && stirrSteels.Count > condition + index && stirrDiams.Count > condition + index; index++)
                 {
                     GeometryState _3631StirrsMiddle = secondaryBars.Stirrups()[index].GetGeometryState();
                     longDiam = stirrDiams[condition+index]; longBarSteel = stirrSteels[condition+index];
