@@ -112,6 +112,41 @@ namespace REX.Tests
             Assert.All(bars, b => Assert.Equal(RO3dDataLib.EROBarType.eBarTypeReinforcement, b.BarType));
         }
 
+        // its shape layout's grouping of the secondary bars (the analysis program's own): a bar
+        // without zones that is congruent with a zoned bar is placed as a single bar, not with the
+        // zoned bars, whose zones it does not have.
+        [Fact]
+        public void AnUnzonedSecondaryBarIsNotGroupedWithAZonedOne()
+        {
+            System.Reflection.Assembly rex = typeof(REX.DReinfColumn.Application).Assembly;
+            System.Reflection.BindingFlags inner = System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic;
+            Type placerType = rex.GetType("RebarPlacement.RebarLayoutPlacer", true), barType = rex.GetType("RebarBars.RebarBar", true), zoneType = rex.GetType("App.Zoning.ZoneLayout", true);
+            object placer = System.Runtime.Serialization.FormatterServices.GetUninitializedObject(placerType);
+            object data = System.Runtime.Serialization.FormatterServices.GetUninitializedObject(rex.GetType("ReinforcedColumn.ColumnReinforcementData", true));
+            object secondary = Activator.CreateInstance(rex.GetType("ReinforcedColumn.ColumnReinforcementData+ReinforcementSet", true));
+            data.GetType().GetField("SecondaryReinf").SetValue(data, secondary);
+            placerType.GetField("data", inner).SetValue(placer, data);
+            System.Collections.IList bars = (System.Collections.IList)secondary.GetType().GetMethod("Bars").Invoke(secondary, null);
+            System.Collections.IList zones = (System.Collections.IList)secondary.GetType().GetMethod("BarZones").Invoke(secondary, null);
+            for (int i = 0; i < 2; i++)
+            {
+                object bar = Activator.CreateInstance(barType);
+                object pattern = barType.GetMethod("GetShapeData").Invoke(bar, null);
+                pattern.GetType().GetField("Points").SetValue(pattern, new double[] { 0.1, 0.1, 0, 0.1, 0.1, 3 });
+                barType.GetMethod("SetShapeData").Invoke(bar, new[] { pattern });
+                bars.Add(bar);
+            }
+            zones.Add(Activator.CreateInstance(zoneType, 3.0, 0.2, 0.0, 0.0, 1, 0.0)); // the first bar's zone
+            zones.Add(Activator.CreateInstance(zoneType)); // the second's: none
+
+            object[] args = new object[2];
+            Assert.True((bool)placerType.GetMethod("GroupCongruentBars", inner).Invoke(placer, args));
+
+            List<System.Collections.IList> groups = ((System.Collections.IEnumerable)args[0]).Cast<System.Collections.IList>().ToList();
+            Assert.Equal(new[] { bars[0] }, groups[0].Cast<object>());
+            Assert.Equal(new[] { bars[1] }, groups[1].Cast<object>());
+        }
+
         // its formwork command (SOLRADEXFormwork): the column's outline without bars, so with no
         // bar table; the layers are still arranged: the section moved to just below the side view.
         [Fact]

@@ -257,9 +257,9 @@ namespace RebarPlacement
                             {
                                 secondIndex++;
                                 // Only bars still at -1 can be absorbed as the second of a pair,
-                                // so a bar joins at most one group; the first bar may be any bar,
-                                // including one at id 0.
-                                if (!object.ReferenceEquals(first, second) && groupIds[secondIndex] == -1 && first.IsCongruentTo(second) && first.MatchesAxis(second, "z"))
+                                // so a bar joins at most one group; the first bar may be any bar
+                                // except one at id 0, whose zones the second bar does not have.
+                                if (!object.ReferenceEquals(first, second) && groupIds[firstIndex] != 0 && groupIds[secondIndex] == -1 && first.IsCongruentTo(second) && first.MatchesAxis(second, "z"))
                                 {
                                     // When the first bar is itself unassigned, both bars open a
                                     // new group; otherwise the second bar joins the first bar's
