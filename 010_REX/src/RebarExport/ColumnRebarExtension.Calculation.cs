@@ -269,8 +269,7 @@ namespace RebarExport
                       
                     }
                     // The main-bar error is reported at this point because success is reassigned
-                    // on the next line. The outcome of the group-bar loop is overwritten before it
-                    // is ever reported.
+                    // on the next line; the group-bar loop reports its own outcome after it.
                     if (!success)
                         extension.ReportError(REX.DReinfColumn.Resources.Strings.Texts.ErrorBarsGener(), REXErrorLevel.Not_OK);
 
@@ -317,9 +316,11 @@ namespace RebarExport
                         }
 
                     }
+                    if (!success)
+                        extension.ReportError(REX.DReinfColumn.Resources.Strings.Texts.ErrorBarsGener(), REXErrorLevel.Not_OK);
 
-                    // This reassignment discards any failure found in the group-bar loop above,
-                    // and the stirrup phase starts out failed only when it has no stirrups.
+                    // The group-bar outcome is reported above; the stirrup phase starts out failed
+                    // only when it has no stirrups.
                     success = addedBars.Stirrups().Count == 0 ? false : true;
 
                     for (int i = 0; i < addedBars.Stirrups().Count; i++)
