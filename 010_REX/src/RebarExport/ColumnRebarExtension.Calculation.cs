@@ -493,8 +493,11 @@ namespace RebarExport
 
                     }
 
-                    // This reset discards the result of the secondary-bar loop before any report.
-                    // Only the secondary-stirrup result reaches the error below.
+                    if (!success)
+                        extension.ReportError(REX.DReinfColumn.Resources.Strings.Texts.ErrorBarsGener(), REXErrorLevel.Not_OK);
+
+                    // The secondary-bar result is reported above; the secondary stirrups start
+                    // again from success.
                     success = true;
                     for (int i = 0; i < secondary.Stirrups().Count; i++)
                     {
