@@ -108,10 +108,9 @@ namespace ImageComboGrid
             base.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle);
 
             EditorControls.ImageComboEditor DAX = (EditorControls.ImageComboEditor)DataGridView.EditingControl;
-            // Removed first so reuse of the shared editing control does not attach the handler
-            // twice.
+            // Removed while the shared editing control is refilled and set to this cell's
+            // selection, so that clearing it does not reset the cell, and attached again at the end.
             DAX.SelectedIndexChanged -= OnEditorSelectedIndexChanged;
-            DAX.SelectedIndexChanged += OnEditorSelectedIndexChanged;
 
             // The editor is shared by cells, so its items are rebuilt from this cell's image list
             // each time.
@@ -124,6 +123,7 @@ namespace ImageComboGrid
             DAX.ItemHeight = comboBox.ImageList.ImageSize.Height;
 
             DAX.SelectedIndex = comboBox.SelectedIndex;
+            DAX.SelectedIndexChanged += OnEditorSelectedIndexChanged;
         }
 
         private void OnEditorSelectedIndexChanged(object sender, EventArgs e)
