@@ -230,5 +230,21 @@ namespace REX.Tests
             Assert.Equal(new double[] { 0, 0, 0 }, ((REX.Common.Geometry.TransformDbl)shapeType.GetField("ShapeTransform").GetValue(bar)).Origin);
         }
 
+        // a column of more than 1000 elements (the count field's own limit): its geometry page loads
+        // with the count as it is, so the main form opens and OK writes the bars; the count is kept.
+        [Fact]
+        public void RcColumnOfMoreThanAThousandElementsGetsItsBars()
+        {
+            AnalysisHost.Load(Sample("rccolumn.model"));
+            IRobotProjectComponentMngr components = RobotHost.Application.Project.ComponentMngr;
+            IRConcrColumn column = (IRConcrColumn)((IRobotProjectComponent)components.Get(IRobotProjectComponentType.I_PCT_RCCOLUMN, components.StdLevelName).Get(1)).Data;
+            column.NumberOfElements = 1500;
+
+            AutoOk.Arm();
+            Assert.True(new REX.DReinfColumn.ExtensionModule().Run());
+
+            Assert.NotEmpty(column.Reinforcement.Bars.Cast<butl.RCReinforcingBar>());
+            Assert.Equal(1500, column.NumberOfElements);
+        }
     }
 }

@@ -270,9 +270,10 @@ namespace RsaSectionGeometry
             ThisExtension.DFM.SetDataBase(editHeightSlab, data.Geometry.H_slab);
 
             // Minimum and Maximum are set before Value, because NumericUpDown rejects a Value
-            // outside its current range. A stored count of zero or less is shown as 1.
+            // outside its current range; the maximum is raised to a larger stored count. A stored
+            // count of zero or less is shown as 1.
             numElementCount.Minimum = 1M;
-            numElementCount.Maximum = 1000M;
+            numElementCount.Maximum = System.Math.Max(1000M, data.IdentData.Count);
             if(data.IdentData.Count > 0)
             {
                 numElementCount.Value = data.IdentData.Count;
