@@ -128,11 +128,9 @@ namespace SOLRADEX.GardeTro
 			this.rightPlate = RibProc.GetPlate();
 			this.leftProfile = RibProc.GetProfile();
 			this.rightProfile = RibProc.GetProfile();
-			// Geometry is built only here, by the chain CalculateRibCorners, ApplyClearance,
-			// CreateRibPlates. Any property set after construction (thickness, clearance, chamfer,
-			// adjust, width, height, rib sides, material) does not rebuild plates already made.
-			// During this call those fields still hold their initial values.
-			this.CalculateRibCorners();
+			// Geometry is built by the chain CalculateRibCorners, ApplyClearance, CreateRibPlates,
+			// which the caller runs once it has set the properties (thickness, clearance, chamfer,
+			// adjust, width, height, rib sides, material).
 		}
 
 		public RBCSParts.RbcsProfile Part
@@ -393,9 +391,9 @@ namespace SOLRADEX.GardeTro
 		/// Finds the four corner points of the left and right rib openings where the cutting plane
 		/// crosses the profile's horizontal and vertical planes. It also picks the chamfer bulge
 		/// and the height factor from the section id. Sections with a single opening leave the left
-		/// points at default positions.
+		/// points at default positions. It then builds the plates from the properties as set.
 		/// </summary>
-		private void CalculateRibCorners()
+		public void CalculateRibCorners()
 		{
 			double profileHeight;
 			double chamfBase = 0.0;

@@ -474,6 +474,28 @@ namespace REX.Tests
             Directory.Delete(folder, true);
         }
 
+        // 011, a rib of the steel detailing library across the beam of endplate-drawing.model (IPE300), its
+        // thickness, material and both sides set before it is built: its two plates are 10 mm of S235.
+        [Fact]
+        public void RibBuiltAfterItsValuesAreSetHasTheirPlates()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
+            GardeTro.Init(h.DotAutoCAD, h.DotRcad);
+            int beam = h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, "B1")).Id;
+            BeltelinRib rib = new BeltelinRib(new SOLRADEX.GardeTro.RBCSGeometry.Plane(1, 0, 0, -1000),
+                GardeTro.SOLRADEXProcessor.GetProfile(beam), GardeTro.SOLRADEXProcessor);
+            rib.Thickness = 10;
+            rib.Material = "S235";
+            rib.LeftRib = true;
+
+            rib.CalculateRibCorners();
+
+            var plates = h.Database.Entities.Where(e => e.Data.Count("RBCS_PLT_A_SHAPE") > 0).ToList();
+            Assert.Equal(2, plates.Count);
+            Assert.All(plates, plate => Assert.Equal(10.0, plate.Data.Attribute("RBCS_PLT_A_SHAPE").Get<double>("RBCS_PLT_P_THICKN"), 6));
+            Assert.All(plates, plate => Assert.Equal("S235", plate.Data.Attribute("RBCS_A_MAT").Get<string>("RBCS_P_MAT_NAME")));
+        }
+
         // 011, a grate of the steel detailing library written into the detailing host's drawing
         // (stubs/Host/samples/endplate-drawing.model) and read back: its thickness, insert side, sub-part
         // flag and Dy, Dr come back as they were written.
