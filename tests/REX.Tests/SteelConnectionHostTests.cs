@@ -474,6 +474,19 @@ namespace REX.Tests
             Directory.Delete(folder, true);
         }
 
+        // 011's geometry: the plane through three points 2 apart (their cross product 4 long) passes through
+        // them: a point projected onto it, the plane z = 5, lands at z = 5.
+        [Fact]
+        public void PointProjectedOntoAPlaneThroughThreePointsLandsOnIt()
+        {
+            SOLRADEX.GardeTro.RBCSGeometry.Plane plane = new SOLRADEX.GardeTro.RBCSGeometry.Plane(
+                new SOLRADEX.GardeTro.RBCSGeometry.Point3d(0, 0, 5), new SOLRADEX.GardeTro.RBCSGeometry.Point3d(2, 0, 5), new SOLRADEX.GardeTro.RBCSGeometry.Point3d(0, 2, 5));
+
+            SOLRADEX.GardeTro.RBCSGeometry.Point3d p = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(1, 1, 0).Project(plane);
+
+            Assert.Equal(5.0, p.Z, 6);
+        }
+
         // 011, a rib of the steel detailing library across the beam of endplate-drawing.model (IPE300), its
         // thickness, material and both sides set before it is built: its two plates are 10 mm of S235.
         [Fact]

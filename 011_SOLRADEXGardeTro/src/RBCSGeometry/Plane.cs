@@ -64,8 +64,8 @@ namespace SOLRADEX.GardeTro.RBCSGeometry
 				offset=0;
 			}
 
-			double h=vtc3.X*p1.X+vtc3.Y*p1.Y+vtc3.Z*p1.Z;
 			vtc3.unitVector();
+			double h=vtc3.X*p1.X+vtc3.Y*p1.Y+vtc3.Z*p1.Z;
 			coordX=vtc3.X;
 			coordY=vtc3.Y;
 			coordZ=vtc3.Z;
