@@ -503,6 +503,27 @@ namespace REX.Tests
                 BOneBentBearingGroup loaded = (BOneBentBearingGroup)formatter.Deserialize(stream);
                 Assert.Equal(new[] { 0, 1, 2, 3 }, loaded.CenterBearingPedestalSet.Elements.Select(p => p.Index));
                 Assert.Equal(names, loaded.CenterBearingPedestalSet.Elements.Select(p => p.Name));
+                Assert.Equal(group.CenterBearingSet.Elements.Select(b => b.Name), loaded.CenterBearingSet.Elements.Select(b => b.Name));
+            }
+        }
+
+        // A bearing set of the sample's pier saved and loaded: its bearings and pedestals keep their numbers, and so their names.
+        [Fact]
+        public void BearingSetSavedAndLoadedKeepsItsBearingsAndPedestalsNumbered()
+        {
+            SampleBridge bridge = (SampleBridge)BridgeApplication.Start(REXInterfaceType.Common).Bridge;
+            bridge.CalculateBridge();
+            BBearingSet set = bridge.Piers[0].GetBearings().GetBearingSets().First();
+            Assert.True(set.GetBearings().Count > 1, "bearings: " + set.GetBearings().Count);
+            System.Runtime.Serialization.Formatters.Binary.BinaryFormatter formatter = new System.Runtime.Serialization.Formatters.Binary.BinaryFormatter(null, bridge.Piers[0].NewStreamingContext());
+            using (MemoryStream stream = new MemoryStream())
+            {
+                formatter.Serialize(stream, set);
+                stream.Position = 0;
+                formatter.Context = bridge.Piers[0].NewStreamingContext();
+                BBearingSet loaded = (BBearingSet)formatter.Deserialize(stream);
+                Assert.Equal(set.GetBearings().Select(b => b.Name), loaded.GetBearings().Select(b => b.Name));
+                Assert.Equal(set.GetBearingPedestals().Select(p => p.Name), loaded.GetBearingPedestals().Select(p => p.Name));
             }
         }
 

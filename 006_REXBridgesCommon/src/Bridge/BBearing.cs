@@ -56,7 +56,11 @@ namespace REX.Bridges.Common.Bridge
     /// <summary>Initializes a new instance of the <see cref="BBearing"/> class using the serialization parameters</summary>
     public BBearing(SerializationInfo info, StreamingContext context)
       : base(info, context)
-    { }
+    {
+      // The set reads its bearings in their order and adds each once it is read, so the bearings
+      // before this one are already in the set.
+      _index = Parent.GetBearings().Count + 1;
+    }
 
     #endregion
 

@@ -38,7 +38,7 @@ namespace REX.Bridges.Common.Bridge
         public BBearing2(SerializationInfo info, StreamingContext context)
 		: base(info, context)
 		{
- 
+            this.index = base.Index;
 		}
   #endregion
 

@@ -60,6 +60,9 @@ namespace REX.Bridges.Common.Bridge
         public BBearingPedestal(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context)
             : base(info, context)
         {
+            // The set reads its pedestals in their order and adds each once it is read, so the
+            // pedestals before this one are already in the set.
+            _index = Parent.GetBearingPedestals().Count + 1;
         }
 
         static BBearingPedestal()
