@@ -26,9 +26,11 @@ namespace REX.Common.Robot.Tools
             this.name = par.name;
             this.materialName = par.materialName;
             this.familyName = par.familyName;
-            // Dimens is assigned by reference, so both objects share one dimensions instance after
-            // Copy.
-            this.Dimens = par.Dimens;
+            // The dimensions are copied into an object of this section's own, so a later change to
+            // one section's dimensions leaves the other's as they are.
+            this.Dimens = new REXSectionDimens();
+            foreach (System.Reflection.FieldInfo field in typeof(REXSectionDimens).GetFields())
+                field.SetValue(this.Dimens, field.GetValue(par.Dimens));
         }
     }
 }
