@@ -494,17 +494,10 @@ namespace REX.Tests
             string[] names = group.CenterBearingPedestalSet.Elements.Select(p => p.Name).ToArray();
             Assert.Equal(4, names.Distinct().Count());
 
-            System.Runtime.Serialization.Formatters.Binary.BinaryFormatter formatter = new System.Runtime.Serialization.Formatters.Binary.BinaryFormatter(null, bridge.Piers[0].NewStreamingContext());
-            using (MemoryStream stream = new MemoryStream())
-            {
-                formatter.Serialize(stream, group);
-                stream.Position = 0;
-                formatter.Context = bridge.Piers[0].NewStreamingContext();
-                BOneBentBearingGroup loaded = (BOneBentBearingGroup)formatter.Deserialize(stream);
-                Assert.Equal(new[] { 0, 1, 2, 3 }, loaded.CenterBearingPedestalSet.Elements.Select(p => p.Index));
-                Assert.Equal(names, loaded.CenterBearingPedestalSet.Elements.Select(p => p.Name));
-                Assert.Equal(group.CenterBearingSet.Elements.Select(b => b.Name), loaded.CenterBearingSet.Elements.Select(b => b.Name));
-            }
+            BOneBentBearingGroup loaded = SavedAndLoaded(group, bridge.Piers[0]);
+            Assert.Equal(new[] { 0, 1, 2, 3 }, loaded.CenterBearingPedestalSet.Elements.Select(p => p.Index));
+            Assert.Equal(names, loaded.CenterBearingPedestalSet.Elements.Select(p => p.Name));
+            Assert.Equal(group.CenterBearingSet.Elements.Select(b => b.Name), loaded.CenterBearingSet.Elements.Select(b => b.Name));
         }
 
         // A bearing set of the sample's pier saved and loaded: its bearings and pedestals keep their numbers, and so their names.
@@ -515,15 +508,21 @@ namespace REX.Tests
             bridge.CalculateBridge();
             BBearingSet set = bridge.Piers[0].GetBearings().GetBearingSets().First();
             Assert.True(set.GetBearings().Count > 1, "bearings: " + set.GetBearings().Count);
-            System.Runtime.Serialization.Formatters.Binary.BinaryFormatter formatter = new System.Runtime.Serialization.Formatters.Binary.BinaryFormatter(null, bridge.Piers[0].NewStreamingContext());
+            BBearingSet loaded = SavedAndLoaded(set, bridge.Piers[0]);
+            Assert.Equal(set.GetBearings().Select(b => b.Name), loaded.GetBearings().Select(b => b.Name));
+            Assert.Equal(set.GetBearingPedestals().Select(p => p.Name), loaded.GetBearingPedestals().Select(p => p.Name));
+        }
+
+        /// <summary>An object of a support saved and loaded by the binary formatter, in the support's context, as the bridge's data holds it.</summary>
+        private static T SavedAndLoaded<T>(T saved, BElement support)
+        {
+            System.Runtime.Serialization.Formatters.Binary.BinaryFormatter formatter = new System.Runtime.Serialization.Formatters.Binary.BinaryFormatter(null, support.NewStreamingContext());
             using (MemoryStream stream = new MemoryStream())
             {
-                formatter.Serialize(stream, set);
+                formatter.Serialize(stream, saved);
                 stream.Position = 0;
-                formatter.Context = bridge.Piers[0].NewStreamingContext();
-                BBearingSet loaded = (BBearingSet)formatter.Deserialize(stream);
-                Assert.Equal(set.GetBearings().Select(b => b.Name), loaded.GetBearings().Select(b => b.Name));
-                Assert.Equal(set.GetBearingPedestals().Select(p => p.Name), loaded.GetBearingPedestals().Select(p => p.Name));
+                formatter.Context = support.NewStreamingContext();
+                return (T)formatter.Deserialize(stream);
             }
         }
 
