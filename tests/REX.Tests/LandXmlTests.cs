@@ -113,6 +113,20 @@ namespace REX.Tests
             Assert.Equal(206, FromArcCentre(road.FullCrossSections[0].RightPoint), 2);
         }
 
+        [Fact]
+        public void ARoadPartMovedWithoutAnElevationKeepsItsTopologyProfile()
+        {
+            // the design grades taken as the topology profile too; the part moved by a point that has no Z
+            AlignmentPart part = ReadFrom100().SelectedAlignmentParts[0];
+            part.DefineTopologyProfile(0, 0);
+            part.TopologyGroupIndex = 0;
+            part.TopologyProfileIndex = 0;
+            RoadPart road = new RoadPart(part, new SpaceXYZ(0, 0));
+            Assert.NotNull(road.TopologyProfile);
+            Assert.Equal(part.TopologyProfile.Count, road.TopologyProfile.Count);
+            Assert.Equal(103, road.TopologyProfile[0].EndPoint.Y, 3);
+        }
+
         private static double FromArcCentre(SpaceXYZ point)
         {
             return Math.Sqrt(Math.Pow(point.X - 1100, 2) + Math.Pow(point.Y - 700, 2));

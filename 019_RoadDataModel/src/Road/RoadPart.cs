@@ -162,8 +162,9 @@ namespace RoadDataModel.Road
                     VerticalProfile.Add(vequation);
                 }
                 // add the topology profile
-                if (this.TopologyProfileIndex != -1 && part.TopologyProfile != null)
+                if (part.TopologyProfileIndex != -1 && part.TopologyProfile != null)
                 {
+                    TopologyProfile = new List<IVerticalElement>();
                     foreach (IVerticalElement equation in part.TopologyProfile)
                     {
                         IVerticalElement vequation = (IVerticalElement)equation.Clone();
