@@ -65,6 +65,31 @@ namespace REX.Tests
             Assert.EndsWith(" - EN 1993-1-8:2005/AN ES", title);
         }
 
+        // The sample's joint has stiffeners on both sides; with its profiles page open, the user makes it a
+        // joint of a right beam only in the program: the refreshed page shows the right beam alone, without
+        // the tabs of the left and right beams.
+        [Fact]
+        public void TheLeftBeamTakenAwayInTheProgramHidesTheBeamTabsOfTheOpenProfilesPage()
+        {
+            Host.AnalysisHost.Load(Samples.Sample("beamgirder.model"));
+
+            bool tabsBefore = false, tabsAfter = true;
+            Assert.True(JointDialogUser.Run(() => new REX.DSteelConnB2G.ExtensionModule().Run(), form =>
+            {
+                JointDialogUser.ShowPageWith(form, "SidesTabControl");
+                TabControl tabs = JointDialogUser.Find<TabControl>(form, "SidesTabControl");
+                tabsBefore = tabs.Visible;
+                ((RJointBeamGirder)JointDialogUser.Joint(1)).ElementType = IRJointElementType.I_ET_3_STIFF_SHORT_S_RIGHT;
+                REX.Common.REXExtension module = ((REX.Common.REXExtensionForm)form).ThisExtension;
+                REXCommand command = new REXCommand(REXCommandType.CSC, "RASS:Refresh");
+                module.Command(ref command);
+                tabsAfter = tabs.Visible;
+            }, new List<string>()));
+
+            Assert.True(tabsBefore);
+            Assert.False(tabsAfter);
+        }
+
         // The sample's joint takes its girder (IPE 300 of the installed catalogue) and beam from its bars:
         // a stiffener is as wide as the girder's web between its flanges (300 - 2 x 10.7 mm); the plate's
         // fillet weld (the joint's default) comes back a fillet weld; the stiffener's bolts, two rows as a new

@@ -107,7 +107,7 @@ namespace REX.DSteelConnComponents
         public void SetDialog()
         {
             // While change is true both event handlers return at once, so control updates made
-            // here do not re-enter them. The flag must be cleared at the end.
+            // here do not re-enter them. The flag is cleared before the handlers are called.
             change = true;
 
             if (REXInterfaceType.REX_INTERFACE_PRODUCT_DS == typeOfInterface)
@@ -122,9 +122,9 @@ namespace REX.DSteelConnComponents
             usrCtrlBeamLeft.SetJointInfo(m_beamLeft, m_JointInfo);
             usrCtrlBeamRight.SetJointInfo(m_beamRight, m_JointInfo);
             BackgroundPictureSet();
+            change = false;
             SidesTabControl_VisibleChanged(null, null);
             usrCtrlBeam1_SideControlChecked(null, null);
-            change = false;
         }
 
         public void SetData()
