@@ -64,9 +64,11 @@ namespace REX.Shared.Common.Revit.Geometry
 
                 m_transform = transformToSetGlobal;
                 REXElementArc elem = new REXElementArc(this);
-                // Only the length and centre are carried over. The new arc keeps the defaults for
-                // radius and sideOrient.
+                // The length, radius and side orientation are carried over, and the centre
+                // transformed.
                 elem.Length = elemArc.Length;
+                elem.radius = elemArc.radius;
+                elem.sideOrient = elemArc.sideOrient;
                 elem.rvtCenterPoint = ptCenter;
                 return elem;
             }
