@@ -2381,8 +2381,8 @@ namespace REX.Common.Revit.Geometry
                     this.m_sectionWidth.transformFace = TransformFaceSection(this.m_sectionWidth.transformFace, transfrNew, transform);
                 }
 
-                // Every result type ends up with the target transform. Of the arc data, only
-                // Length and the centre are copied into the new arc.
+                // Every result type ends up with the target transform. Of the arc data, Length,
+                // radius and sideOrient are copied into the new arc, and the centre transformed.
                 if (rexElem.typeCurveObj == REXCurveType.IS_LINE)
                 {
                     this.m_transform = transform;
@@ -2398,6 +2398,8 @@ namespace REX.Common.Revit.Geometry
 
                     REXElementArc elem = new REXElementArc(this);
                     elem.Length = elemArc.Length;
+                    elem.radius = elemArc.radius;
+                    elem.sideOrient = elemArc.sideOrient;
                     elem.rvtCenterPoint = center;
 
                     return elem;
