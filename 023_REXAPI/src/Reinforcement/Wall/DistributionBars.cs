@@ -14,9 +14,6 @@ namespace REX.API.Reinforcement.Wall
         private double _distanceToBottomFace;
         private double _distanceToTopFace;
         private double _spaceHorizontal;
-        /// <summary>
-        /// LengthHorizontal is not reset by Clear, so it keeps its last value across resets.
-        /// </summary>
         private double _lengthHorizontal;
         private double _distanceToLeftFace;
         private double _distanceToRightFace;
@@ -153,7 +150,7 @@ namespace REX.API.Reinforcement.Wall
 
         /// <summary>
         /// Defaults to Double reinforcement with Simple edges both ways; bars, hooks and covers
-        /// become null and distances and spacings zero.
+        /// become null and distances, spacings and the horizontal length zero.
         /// </summary>
         public void Clear()
         {
@@ -170,6 +167,7 @@ namespace REX.API.Reinforcement.Wall
             _distanceToBottomFace = 0;
             _distanceToTopFace = 0;
             _spaceHorizontal = 0;
+            _lengthHorizontal = 0;
             _distanceToLeftFace = 0;
             _distanceToRightFace = 0;
             _spaceVertical = 0;
