@@ -56,6 +56,33 @@ namespace REX.Tests
             }));
         }
 
+        // the same start in a metric project: the new beam's smallest stirrup spacing is its metric
+        // default, 1 cm (0.035 ft, 0.010668 m, is the imperial one)
+        [Fact]
+        public void BeamInAMetricProjectTakesTheMetricDefaults()
+        {
+            UIApplication ui = BimHost.Load(Sample("beam.model"));
+            string message = "";
+            double smallest = 0;
+            AutoOk.Answer = form =>
+            {
+                object extension = ((REX.Common.REXExtensionForm)form).ThisExtension;
+                object data = extension.GetType().GetMethod("GetBeamData").Invoke(extension, null);
+                object concrete = data.GetType().GetField("Concrete").GetValue(data);
+                smallest = (double)concrete.GetType().GetMethod("GetMinMiddleSpacing").Invoke(concrete, null);
+            };
+            try
+            {
+                Assert.Equal(Result.Succeeded, BimHost.Execute(new REX.DReinfBeam.DirectRevitAccess(), ui, ref message));
+            }
+            finally
+            {
+                AutoOk.Answer = null;
+            }
+
+            Assert.Equal(0.01, smallest, 6);
+        }
+
         // two beams meeting end to end (samples/beam-line.model: B1 0-6 m, B2 6-10 m) are one beam of
         // two spans with no support between them: each span's stirrups on its own beam, every bar within
         // the 10 m; the second size (16M) picked for the stirrups on the stirrup page keeps its type,

@@ -102,11 +102,11 @@ namespace BeamDesign
 			{
 				// The factor is set only for metric and imperial units; any other unit system
 				// keeps the previous value.
-				this.DefaultUnitFactor = 0.010668;
+				this.DefaultUnitFactor = 0.01;
 			}
 			else if (unitsType == Autodesk.REX.Common.REXUnitsSystemType.kREXImperialUnits)
 			{
-				this.DefaultUnitFactor = 0.01;
+				this.DefaultUnitFactor = 0.010668;
 			}
 		}
 		/// <summary>
