@@ -1218,8 +1218,8 @@ namespace BeamSectionDesign
                 if (lastTop == 0) lastTop = 1;
 
                 int[] counts = new int[6];
-                // Inner bars are split in proportion to the three gaps only when a face has more
-                // than 4 bars. Otherwise all counts stay zero.
+                // Inner bars are split in proportion to the three gaps only on a face of more than 4
+                // bars. The counts of any other face stay zero.
                 if (result.BottomLayerCount > 4 || result.TopLayerCount > 4)
                 {
                     double[] gaps = new double[3];
@@ -1240,69 +1240,75 @@ namespace BeamSectionDesign
                     // Odd counts force an odd middle share so the layout stays symmetric. With 9
                     // bars and a middle ratio of 0.5, the middle gets round(3.5) = 4, then 5 after
                     // bumping to odd, and each side gets 0.
-                    if ((result.BottomLayerCount % 2) == 1)
+                    if (result.BottomLayerCount > 4)
                     {
-                        counts[1] = (int)Math.Round(ratios[1] * result.BottomLayerCount - 1);
-                        if (counts[1] > (result.BottomLayerCount - 4)) counts[1] = result.BottomLayerCount - 4;
-                        if (counts[1] % 2 == 0) counts[1]++;
-                        if (counts[1] < 0) counts[1] = 1;
-
-                        counts[0] = (int)(0.5 * Math.Round(result.BottomLayerCount - 4d - counts[1]));
-                        if (counts[0] < 0) counts[0] = 0;
-                        counts[2] = (int)(0.5 * Math.Round(result.BottomLayerCount - 4d - counts[1]));
-                        if (counts[2] < 0) counts[2] = 0;
-
-                        if (result.BottomLayerCount - 4 - counts[1] - counts[0] - counts[2] != 0)
+                        if ((result.BottomLayerCount % 2) == 1)
                         {
-                            counts[0]++;
-                            counts[2]++;
+                            counts[1] = (int)Math.Round(ratios[1] * result.BottomLayerCount - 1);
+                            if (counts[1] > (result.BottomLayerCount - 4)) counts[1] = result.BottomLayerCount - 4;
+                            if (counts[1] % 2 == 0) counts[1]++;
+                            if (counts[1] < 0) counts[1] = 1;
+
+                            counts[0] = (int)(0.5 * Math.Round(result.BottomLayerCount - 4d - counts[1]));
+                            if (counts[0] < 0) counts[0] = 0;
+                            counts[2] = (int)(0.5 * Math.Round(result.BottomLayerCount - 4d - counts[1]));
+                            if (counts[2] < 0) counts[2] = 0;
+
+                            if (result.BottomLayerCount - 4 - counts[1] - counts[0] - counts[2] != 0)
+                            {
+                                counts[0]++;
+                                counts[2]++;
+                            }
                         }
-                    }
-                    else
-                    {
-                        // Even counts take the side shares from the ratios and give the middle the
-                        // rest. When the middle comes out negative, both sides drop by one.
-                        counts[0] = (int)Math.Round(ratios[0] * result.BottomLayerCount - 1);
-                        if (counts[0] < 0) counts[0] = 0;
-                        counts[2] = (int)Math.Round(ratios[2] * result.BottomLayerCount - 1);
-                        if (counts[2] < 0) counts[2] = 0;
-                        counts[1] = result.BottomLayerCount - 4 - counts[0] - counts[2];
-                        if (counts[1] < 0)
+                        else
                         {
-                            counts[0]--;
-                            counts[2]--;
+                            // Even counts take the side shares from the ratios and give the middle the
+                            // rest. When the middle comes out negative, both sides drop by one.
+                            counts[0] = (int)Math.Round(ratios[0] * result.BottomLayerCount - 1);
+                            if (counts[0] < 0) counts[0] = 0;
+                            counts[2] = (int)Math.Round(ratios[2] * result.BottomLayerCount - 1);
+                            if (counts[2] < 0) counts[2] = 0;
                             counts[1] = result.BottomLayerCount - 4 - counts[0] - counts[2];
+                            if (counts[1] < 0)
+                            {
+                                counts[0]--;
+                                counts[2]--;
+                                counts[1] = result.BottomLayerCount - 4 - counts[0] - counts[2];
+                            }
                         }
                     }
 
-                    if ((result.TopLayerCount % 2) == 1)
+                    if (result.TopLayerCount > 4)
                     {
-                        counts[4] = (int)Math.Round(ratios[1] * result.TopLayerCount - 1);
-                        if (counts[4] > (result.TopLayerCount - 4)) counts[4] = result.TopLayerCount - 4;
-                        if (counts[4] % 2 == 0) counts[4]++;
-                        if (counts[4] < 0) counts[4] = 1;
-                        counts[3] = (int)Math.Round(0.5 * (result.TopLayerCount - 4 - counts[4]));
-                        if (counts[3] < 0) counts[3] = 0;
-                        counts[5] = (int)Math.Round(0.5 * (result.TopLayerCount - 4 - counts[4]));
-                        if (counts[5] < 0) counts[5] = 0;
-                        if (result.TopLayerCount - 4 - counts[4] - counts[3] - counts[5] != 0)
+                        if ((result.TopLayerCount % 2) == 1)
                         {
-                            counts[3]++;
-                            counts[5]++;
+                            counts[4] = (int)Math.Round(ratios[1] * result.TopLayerCount - 1);
+                            if (counts[4] > (result.TopLayerCount - 4)) counts[4] = result.TopLayerCount - 4;
+                            if (counts[4] % 2 == 0) counts[4]++;
+                            if (counts[4] < 0) counts[4] = 1;
+                            counts[3] = (int)Math.Round(0.5 * (result.TopLayerCount - 4 - counts[4]));
+                            if (counts[3] < 0) counts[3] = 0;
+                            counts[5] = (int)Math.Round(0.5 * (result.TopLayerCount - 4 - counts[4]));
+                            if (counts[5] < 0) counts[5] = 0;
+                            if (result.TopLayerCount - 4 - counts[4] - counts[3] - counts[5] != 0)
+                            {
+                                counts[3]++;
+                                counts[5]++;
+                            }
                         }
-                    }
-                    else
-                    {
-                        counts[3] = (int)Math.Round(ratios[2] * result.TopLayerCount - 1);
-                        if (counts[3] < 0) counts[3] = 0;
-                        counts[5] = (int)Math.Round(ratios[0] * result.TopLayerCount - 1);
-                        if (counts[5] < 0) counts[5] = 0;
-                        counts[4] = result.TopLayerCount - 4 - counts[3] - counts[5];
-                        if (counts[4] < 0)
+                        else
                         {
-                            counts[3]--;
-                            counts[5]--;
+                            counts[3] = (int)Math.Round(ratios[2] * result.TopLayerCount - 1);
+                            if (counts[3] < 0) counts[3] = 0;
+                            counts[5] = (int)Math.Round(ratios[0] * result.TopLayerCount - 1);
+                            if (counts[5] < 0) counts[5] = 0;
                             counts[4] = result.TopLayerCount - 4 - counts[3] - counts[5];
+                            if (counts[4] < 0)
+                            {
+                                counts[3]--;
+                                counts[5]--;
+                                counts[4] = result.TopLayerCount - 4 - counts[3] - counts[5];
+                            }
                         }
                     }
                 }
