@@ -213,6 +213,22 @@ namespace REX.Tests
             Assert.InRange(xRight, 0, h.Database.Entities.Where(e => e.Kind == "AcDbPolyline").SelectMany(e => e.Points).Max(p => p[0]));
         }
 
+        // the module's drawing panel: a circle of radius 40 given in whole pixels is 80 pixels across
+        [Fact]
+        public void CircleDrawnOnTheDrawingPanelIsTwiceItsRadiusAcross()
+        {
+            using (DrawControl.DrawingControl panel = new DrawControl.DrawingControl { Width = 200, Height = 200 })
+            {
+                panel.Initialize();
+                panel.DrawCircle(10, 10, 40, System.Drawing.Pens.Black, System.Drawing.Pens.Black, System.Drawing.Pens.Black);
+
+                object picture = typeof(DrawControl.DrawingControl).GetField("pictDraw", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).GetValue(panel);
+                System.Drawing.Bitmap drawn = (System.Drawing.Bitmap)picture.GetType().GetMethod("GetBaseBitmap").Invoke(picture, null);
+                int[] xs = Enumerable.Range(0, drawn.Width).Where(x => Enumerable.Range(0, drawn.Height).Any(y => drawn.GetPixel(x, y).ToArgb() == System.Drawing.Color.Black.ToArgb())).ToArray();
+                Assert.InRange(xs.Max() - xs.Min(), 79, 81);
+            }
+        }
+
         // its 3D command (SOLRADEXCreate3d) on the same drawing: the beam's 3D reinforcement model,
         // every bar point within the 3.6 x 0.4 x 0.6 m beam (X along it, Y across, Z up from its bottom; the
         // legs' length below is the module's saved setting): the top bar bent down at both ends was folded

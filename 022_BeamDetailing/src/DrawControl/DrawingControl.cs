@@ -1070,7 +1070,7 @@ namespace DrawControl
 			Pen SPenDraw
 			)
 		{
-			DrawEllipse(x1,y1,radius,radius,BPenDraw,APenDraw,SPenDraw);
+			DrawEllipse(x1,y1,2*radius,2*radius,BPenDraw,APenDraw,SPenDraw);
 		}
 		public void DrawCircleBack(
 			int x1,
