@@ -1078,7 +1078,7 @@ namespace DrawControl
 			int radius,
 			Pen PenDraw)
 		{
-			DrawEllipseBack(x1,y1,radius,radius,PenDraw);
+			DrawEllipseBack(x1,y1,2*radius,2*radius,PenDraw);
 		}
 		public void DrawCircleAct(
 			int x1,
@@ -1086,7 +1086,7 @@ namespace DrawControl
 			int radius,
 			Pen PenDraw)
 		{
-			DrawEllipseAct(x1,y1,radius,radius,PenDraw);
+			DrawEllipseAct(x1,y1,2*radius,2*radius,PenDraw);
 		}
 		public void DrawCircleSel(
 			int x1,
@@ -1094,7 +1094,7 @@ namespace DrawControl
 			int radius,
 			Pen PenDraw)
 		{
-			DrawEllipseSel(x1,y1,radius,radius,PenDraw);
+			DrawEllipseSel(x1,y1,2*radius,2*radius,PenDraw);
 		}
 		public void DrawCircle(
 			double x1,
@@ -1105,7 +1105,7 @@ namespace DrawControl
 			Pen SPenDraw
 			)
 		{
-			DrawEllipse(x1,y1,radius,radius,BPenDraw,APenDraw,SPenDraw);
+			DrawEllipse(x1,y1,2*radius,2*radius,BPenDraw,APenDraw,SPenDraw);
 		}
 		public void DrawCircleBack(
 			double x1,
@@ -1113,7 +1113,7 @@ namespace DrawControl
 			double radius,
 			Pen PenDraw)
 		{
-			DrawEllipseBack(x1,y1,radius,radius,PenDraw);
+			DrawEllipseBack(x1,y1,2*radius,2*radius,PenDraw);
 		}
 		public void DrawCircleAct(
 			double x1,
@@ -1121,7 +1121,7 @@ namespace DrawControl
 			double radius,
 			Pen PenDraw)
 		{
-			DrawEllipseAct(x1,y1,radius,radius,PenDraw);
+			DrawEllipseAct(x1,y1,2*radius,2*radius,PenDraw);
 		}
 		public void DrawCircleSel(
 			double x1,
@@ -1129,7 +1129,7 @@ namespace DrawControl
 			double radius,
 			Pen PenDraw)
 		{
-			DrawEllipseSel(x1,y1,radius,radius,PenDraw);
+			DrawEllipseSel(x1,y1,2*radius,2*radius,PenDraw);
 		}
 		//-DrawText
 		public void DrawText(
