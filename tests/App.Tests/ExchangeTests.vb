@@ -247,6 +247,30 @@ Public Class ExchangeTests
     End Sub
 
     ''' <summary>
+    ''' An update binds the node labels' parameter to both categories of its set (the footings' and -2005301),
+    ''' the elements that it writes a support's node labels to.
+    ''' </summary>
+    <Fact>
+    Public Sub UpdateBindsTheNodeLabelsToBothCategoriesOfTheirSet()
+        Dim ui As Autodesk.Revit.UI.UIApplication = ExchangeUser.LoadBuilding()
+        Dim doc As Autodesk.Revit.DB.Document = ui.ActiveUIDocument.Document
+        doc.Settings.Categories.get_Item(CType(-2005301, Autodesk.Revit.DB.BuiltInCategory)) ' the host holds every category, the stand-in those it has been asked for
+        SendLive(ui, New List(Of String))
+        Assert.Equal(Autodesk.Revit.UI.Result.Succeeded, ExchangeUser.Run(ui, True, False, Nothing, New List(Of String)))
+        Dim bound As New List(Of Integer)
+        Dim bindings As Autodesk.Revit.DB.DefinitionBindingMapIterator = doc.ParameterBindings.ForwardIterator()
+        While bindings.MoveNext()
+            If bindings.Key.Name = "RMNode_Labels" Then
+                For Each category As Autodesk.Revit.DB.Category In CType(bindings.Current, Autodesk.Revit.DB.ElementBinding).Categories
+                    bound.Add(category.Id.IntegerValue)
+                Next
+            End If
+        End While
+        bound.Sort()
+        Assert.Equal({-2005301, -2001300}, bound)
+    End Sub
+
+    ''' <summary>
     ''' Steel beams of a building of one level (the analysis program gets no storey), or of no level, the end
     ''' of the first moved half a metre in the analysis program: the update ends well.
     ''' </summary>

@@ -164,7 +164,7 @@ Module ParameterSync
         ReDim ids4(2)
         ids4(0) = -2001300L
         ids4(1) = -2005301L
-        ExchangeBridge.RevitParameters.CreateCategorySet4IdValues(ids4, 1, rstsFoundation)
+        ExchangeBridge.RevitParameters.CreateCategorySet4IdValues(ids4, 2, rstsFoundation)
         '
         'mesh preferences
         ExchangeBridge.RevitParameters.SetInstanceBinding(rsts1, MeshFlagKey, ParameterType.Integer)
