@@ -53,7 +53,8 @@ Public Class AddSectionDatabase
 
     ''' <summary>
     ''' SectionsActive is 1-based and grid rows are 0-based. Row headers show the 1-based list
-    ''' position. Entries whose database is Nothing get no row.
+    ''' position. Every entry gets a row; one whose database is Nothing shows its name and no
+    ''' description.
     ''' </summary>
     Private Sub InitProjectPreferencesActiveDatabases(ByRef datagridview As DataGridView, Optional Backup As Boolean = False)
         Dim NbSecActives As Integer = RevitRobotExchange.ExchangeBridge.ProjectPreferences.SectionsActive.Count
@@ -81,15 +82,15 @@ Public Class AddSectionDatabase
                 If RobotVersionChecks.RobotVersionCache.IsVersion19Point3OrLaterCached() Then
                     DBRevitInternalName += " (" & VarDatabase.Description & ")"
                 End If
-                row = datagridview.Rows.Add
-                datagridview.Rows(row).HeaderCell.Value = Trim(Str(iSec))
-                If Not Backup Then
-                    datagridview.Rows(row).Cells("ColumnDBName").Value = VarDatabase.Name
-                    datagridview.Rows(row).Cells("ColumnDBDesc").Value = DBRevitInternalName
-                Else
-                    datagridview.Rows(row).Cells("ColumnDBNameBackup").Value = VarDatabase.Name
-                    datagridview.Rows(row).Cells("ColumnDBDescBackup").Value = DBRevitInternalName
-                End If
+            End If
+            row = datagridview.Rows.Add
+            datagridview.Rows(row).HeaderCell.Value = Trim(Str(iSec))
+            If Not Backup Then
+                datagridview.Rows(row).Cells("ColumnDBName").Value = RevitRobotExchange.ExchangeBridge.ProjectPreferences.SectionsActive.Get(iSec)
+                datagridview.Rows(row).Cells("ColumnDBDesc").Value = DBRevitInternalName
+            Else
+                datagridview.Rows(row).Cells("ColumnDBNameBackup").Value = RevitRobotExchange.ExchangeBridge.ProjectPreferences.SectionsActive.Get(iSec)
+                datagridview.Rows(row).Cells("ColumnDBDescBackup").Value = DBRevitInternalName
             End If
         Next
         If NbSecActives > 0 Then
