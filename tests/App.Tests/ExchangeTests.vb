@@ -235,6 +235,21 @@ Public Class ExchangeTests
         AssertFrameChanged(ui, answered)
     End Sub
 
+    ''' <summary>The two columns grouped in the BIM host, the beam's end raised in the analysis program: after the live update the columns are a group again.</summary>
+    <Fact>
+    Public Sub UpdateLiveKeepsTheBuildingsGroups()
+        Dim ui As Autodesk.Revit.UI.UIApplication = ExchangeUser.LoadBuilding()
+        Dim columns As New Autodesk.Revit.DB.ElementSet
+        columns.Insert(Marked(ui, "C1"))
+        columns.Insert(Marked(ui, "C2"))
+        ui.ActiveUIDocument.Document.Create.NewGroup(columns)
+        Dim node As RobotNode = CType(SendLive(ui, New List(Of String)).Project.Structure.Nodes.Get(4), RobotNode)
+        node.Z = node.Z + 0.5
+        Assert.Equal(Autodesk.Revit.UI.Result.Succeeded, ExchangeUser.Run(ui, True, False, Nothing, New List(Of String)))
+        Dim group As Autodesk.Revit.DB.Group = ui.ActiveUIDocument.Document.AllElements.OfType(Of Autodesk.Revit.DB.Group)().Single()
+        Assert.Equal({"C1", "C2"}, group.Members.Cast(Of Autodesk.Revit.DB.Element)().Select(Function(e) e.Parameter(Autodesk.Revit.DB.BuiltInParameter.ALL_MODEL_MARK).AsString()).OrderBy(Function(m) m).ToArray())
+    End Sub
+
     ''' <summary>The beam's end raised half a metre in the analysis program: the update writes its end level offset (1.64 feet), and the end goes up by it.</summary>
     <Fact>
     Public Sub UpdateWritesARaisedBeamEndsLevelOffset()

@@ -987,9 +987,10 @@ Partial Module ExchangeBridge
         ' clean result array
         ReDim FailedElementIds(0)
 
-        ' Groups ungrouped before the compare loop are restored only here, in headless runs.
+        ' Groups ungrouped before the compare loop are restored here, in every run; the rest of
+        ' the cleanup runs only in headless runs.
+        GroupsScope.Restore()
         If IsHeadless Then
-            GroupsScope.Restore()
             LevelSync.LevelTable.ResetElevations()
             RevitAxisSync.AxisGridSyncTool.ClearAll()
             RobotLoadExport.RobotLoadExporter.InitializeArrays()
