@@ -300,16 +300,18 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     profile = new RbcsProfile();
                     profile = (RbcsProfile)b.Get(j);
                     // Each machining owned by this connection is first marked for removal, then
-                    // every machining of the member is appended again from its stored values.
+                    // every machining of the member is appended again from its stored values, in
+                    // the member's own data.
+                    this.SteelEditor.SetId(profile.IDPart);
+                    this.pData = this.SteelEditor.GetData();
                     if (profile.Machinings != null)
                     {
                         for (int k = 0; k < profile.Machinings.Count; k++)
                         {
                             if (profile.Machinings[k] is RbcsFitObjMachining)
                             {
-                                // Here pData still holds the first member's data, read above and
-                                // never reloaded in this loop. So the owner id is read from that
-                                // data, not from machining k.
+                                // The owner id is read from the member's data, not from
+                                // machining k.
                                 Autodesk.SOLRADEX.Steel.IRbcsDotTools tools = this.m_rcad.GetSteelTools();
                                 this.SteelAttribute = this.pData.GetAttribute("RBCS_BENTLINE_A_DEFINE", -1);
                                 int ownerId = this.SteelAttribute.GetObjectIdValue("RBCS_FITOBJ_P_OWNER", -1);
