@@ -153,7 +153,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
                  
 
-                // This editor stays open and is reused by the later SetId and GetData calls, up to
+                // This editor stays open and is reused by the later SetId and GetData calls, through
                 // the machining loop.
                 SteelEditor = ServiceT.CreateSteelEditor(eRBCS_OBJ.ERBCS_PARTS, eRBCS_EDITOR.ARBCS_READ);
 
@@ -778,10 +778,10 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
                 int N;
 
-                // Every part held by b is processed in two passes. The first pass marks for
-                // removal, by index MC, the machinings whose owner has the same representor as
-                // this connection. The second pass appends each machining again with its current
-                // values.
+                // Every part held by b is processed in two passes, in the part's own data. The
+                // first pass marks for removal, by index MC, the machinings whose owner has the
+                // same representor as this connection. The second pass appends each machining
+                // again with its current values.
                 for (N = 0; N < b.Count(); N++)
 
                 {
@@ -789,6 +789,10 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     P = new RbcsProfile();
 
                     P = (RbcsProfile)b.Get(N);
+
+                    SteelEditor.SetId(P.IDPart);
+
+                    pData = SteelEditor.GetData();
 
 
 
