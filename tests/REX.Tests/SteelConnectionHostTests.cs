@@ -623,6 +623,43 @@ namespace REX.Tests
             Assert.Equal(3500.0, h.Database.Get(column).Data.Attribute("RBCS_FITLINE_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_FITLINE_P_ORIGIN").z, 6);
         }
 
+        // The same double profile, its column given a fitting cut and then a 22 mm hole: both are
+        // appended to the column, the hole after the cut.
+        [Fact]
+        public void CutAndHoleGivenToASegmentOfADoubleProfileAreBothWrittenIntoThatSegment()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
+            GardeTro.Init(h.DotAutoCAD, h.DotRcad);
+            int column = h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, "C1")).Id;
+            int beam = h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, "B1")).Id;
+            Autodesk.SOLRADEX.StandIn.DrawingEntity segmented = h.Database.Add("RBCS_CONNECTION_OBJ", "RbCSMdlConnection");
+            segmented.Data.Attribute("RBCS_CONNECTION_A_GENERAL").Set("RBCS_CONNECTION_P_TYPE", "RbcsProSpeCBeam");
+            segmented.Data.Attribute("RBCS_PART_A_ROTATE").Set("RBCS_PART_P_ROTFT", "0");
+            segmented.Data.Attribute("RBCS_CONNECTION_A_PARTS").Set("RBCS_CONNECTION_P_CREATED", column, 0);
+            segmented.Data.Attribute("RBCS_CONNECTION_A_PARTS").Set("RBCS_CONNECTION_P_CREATED", beam, 1);
+            SOLRADEX.GardeTro.RBCSParts.RbcsProfile profile = GardeTro.SOLRADEXProcessor.GetProfile(segmented.Id);
+            profile.Update(false);
+            ((SOLRADEX.GardeTro.RBCSParts.RbcsProfile)profile.Get(0)).Machinings.Add(new SOLRADEX.GardeTro.RBCSMachinings.RbcsFitLineMachining
+            {
+                Origin = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(0, 0, 3500),
+                Normal = new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(0, 0, 1),
+            });
+            ((SOLRADEX.GardeTro.RBCSParts.RbcsProfile)profile.Get(0)).Machinings.Add(new SOLRADEX.GardeTro.RBCSMachinings.RbcsDrillMachining
+            {
+                Diam = 22,
+                Origin = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(0, 0, 3400),
+                Normal = new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(1, 0, 0),
+                Direction = new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(0, 0, 1),
+            });
+
+            profile.Update(true);
+
+            Autodesk.SOLRADEX.StandIn.DataBag data = h.Database.Get(column).Data;
+            Assert.Equal(3500.0, data.Attribute("RBCS_FITLINE_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_FITLINE_P_ORIGIN").z, 6);
+            Assert.Equal(22.0, data.Attribute("RBCS_DRILL_A_GEN").Get<double>("RBCS_DRILL_P_DIAM"), 6);
+            Assert.Equal("RBCS_DRILL_OBJ", data.Attribute("RBCS_PART_A_MACH").Get<string>("RBCS_MACH_P_APPEND"));
+        }
+
         // 011's geometry: a vector projected onto a plane is its part in the plane, (2, 0, 1) onto z = 0
         // is (2, 0, 0).
         [Fact]

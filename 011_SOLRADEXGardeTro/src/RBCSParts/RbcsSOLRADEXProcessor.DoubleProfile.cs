@@ -943,7 +943,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
                             RF = (RbcsFitObjMachining)P.Machinings[CM1];
 
-                            pData.GetAttribute("RBCS_PART_A_MACH", -1);
+                            SteelAttribute = pData.GetAttribute("RBCS_PART_A_MACH", -1);
 
                             SteelAttribute.SetStringValue("RBCS_MACH_P_APPEND", "RBCS_FITOBJ_OBJ", -1);
 
@@ -1015,7 +1015,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
                             RF = (RbcsDrillMachining)P.Machinings[CM1];
 
-                            pData.GetAttribute("RBCS_PART_A_MACH", -1);
+                            SteelAttribute = pData.GetAttribute("RBCS_PART_A_MACH", -1);
 
                             SteelAttribute.SetStringValue("RBCS_MACH_P_APPEND", "RBCS_DRILL_OBJ", -1);
 
@@ -1127,7 +1127,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
                           
 
-                            pData.GetAttribute("RBCS_PART_A_MACH", -1);
+                            SteelAttribute = pData.GetAttribute("RBCS_PART_A_MACH", -1);
 
                             SteelAttribute.SetStringValue("RBCS_MACH_P_APPEND", "RBCS_FITLINE_OBJ", -1);
 
@@ -1149,7 +1149,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
 
                             RF = (RbcsFitPLineMachining)P.Machinings[CM1];
 
-                            pData.GetAttribute("RBCS_PART_A_MACH", -1);
+                            SteelAttribute = pData.GetAttribute("RBCS_PART_A_MACH", -1);
 
                             SteelAttribute.SetStringValue("RBCS_MACH_P_APPEND", "RBCS_FITPLINE_OBJ", -1);
 
