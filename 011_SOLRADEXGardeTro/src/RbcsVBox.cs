@@ -124,7 +124,7 @@ public class RbcsVBox
 	/// <summary>
 	/// Returns the angle between both bar axes inside the plane through the main axis and one end
 	/// of the second part, folded into 0 to pi/2. It returns 0 when both ends of the second part
-	/// lie on the main axis line.
+	/// lie on the main axis line, or when either axis is normal to that plane.
 	/// </summary>
 	private double CalcAngleObjectsAxes()
 	{
@@ -169,13 +169,17 @@ public class RbcsVBox
 			if ((vector3d2.X == 0.0 && vector3d2.Y == 0.0 && vector3d2.Z == 0.0) || (vector3d.X == 0.0 && vector3d.Y == 0.0 && vector3d.Z == 0.0))
 			{
 				workPlane = new RBCSGeometry.Plane(mainProfile.SPathPoint, mainProfile.EPathPoint, secondProfile.SPathPoint);
+				result = 0.0;
 			}
-			result = vector3d.AngleBy(vector3d2);
-			// Axes are lines without a direction, so an angle above 90 degrees is replaced by its
-			// supplement. For example, 150 degrees becomes 30.
-			if (vector3d.AngleBy(vector3d2) > (Math.PI / 2.0))
+			else
 			{
-				result = Math.PI - vector3d.AngleBy(vector3d2);
+				result = vector3d.AngleBy(vector3d2);
+				// Axes are lines without a direction, so an angle above 90 degrees is replaced by its
+				// supplement. For example, 150 degrees becomes 30.
+				if (vector3d.AngleBy(vector3d2) > (Math.PI / 2.0))
+				{
+					result = Math.PI - vector3d.AngleBy(vector3d2);
+				}
 			}
 		}
 		workPlane = null;

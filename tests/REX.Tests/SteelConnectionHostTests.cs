@@ -673,6 +673,32 @@ namespace REX.Tests
             Assert.Equal(0.0, v.Z, 6);
         }
 
+        // 011's geometry: a beam along x from the origin and a post standing on its side at (500, 300, 0), along
+        // z, square to the plane of the beam's axis and the post's foot: their angle in that plane is 0, as
+        // where the post stands on the beam's axis.
+        [Fact]
+        public void AngleOfAPostSquareToThePlaneOfABeamAndItsFootIsZero()
+        {
+            SOLRADEX.GardeTro.RBCSParts.RbcsProfile beam = new SOLRADEX.GardeTro.RBCSParts.RbcsProfile
+            {
+                Matrix = new SOLRADEX.GardeTro.RBCSGeometry.Matrix(new SOLRADEX.GardeTro.RBCSGeometry.Point3d(0, 0, 0), new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(1, 0, 0),
+                    new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(0, 1, 0), new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(0, 0, 1)),
+                SPathPoint = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(0, 0, 0),
+                EPathPoint = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(1000, 0, 0),
+            };
+            SOLRADEX.GardeTro.RBCSParts.RbcsProfile post = new SOLRADEX.GardeTro.RBCSParts.RbcsProfile
+            {
+                Matrix = new SOLRADEX.GardeTro.RBCSGeometry.Matrix(new SOLRADEX.GardeTro.RBCSGeometry.Point3d(500, 300, 0), new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(0, 0, 1),
+                    new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(1, 0, 0), new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(0, 1, 0)),
+                SPathPoint = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(500, 300, 0),
+                EPathPoint = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(500, 300, 1000),
+            };
+
+            RbcsVBox box = new RbcsVBox(beam, post);
+
+            Assert.Equal(0.0, box.dAngleObjectsAxes, 6);
+        }
+
         // 011's connection parameters: a number limited to a list of allowed values (ArrEqual) is valid
         // when it is one of them, and not when it is none.
         [Fact]
