@@ -625,8 +625,9 @@ namespace SOLRADEX.GardeTro
             {
                 // A list is valid only if every item parses with double.TryParse, which uses the
                 // current culture. The min, max and exception-array limits are not applied to
-                // lists, and an empty item after a trailing separator makes the list invalid.
-                string[] ps = textValue.Split(listSeparator);
+                // lists, and an empty item after a trailing separator makes the list invalid, as
+                // does a value never set, read as empty.
+                string[] ps = (textValue ?? "").Split(listSeparator);
                 double pd;
                 foreach (string ss in ps)
                 {                    

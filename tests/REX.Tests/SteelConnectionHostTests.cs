@@ -712,6 +712,25 @@ namespace REX.Tests
             Assert.False(parameter.CheckValue());
         }
 
+        // 011's connection parameters on a text box, a list whose value is not set yet: disabled, it disables
+        // its box, which shows it as not valid (red) until it has a value.
+        [Fact]
+        public void ListParameterDisabledBeforeItHasAValueDisablesItsBox()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
+            GardeTro.Init(h.DotAutoCAD, h.DotRcad);
+            System.Windows.Forms.TextBox box = new System.Windows.Forms.TextBox();
+            RbcsParameterHandler handler = new RbcsParameterHandler(Autodesk.SOLRADEX.Root.eRBCT_UNITS_TYPE.eRBCT_DEFAULT_UNITS, 0);
+            handler.setControl(box);
+            RbcsParameter list = new RbcsParameter(0, RbcsParameterType.List);
+            handler.setParameter(list);
+
+            list.Enabled = false;
+
+            Assert.False(box.Enabled);
+            Assert.Equal(System.Drawing.Color.Red, box.BackColor);
+        }
+
         // 011's connection parameters on a numeric box, one parameter of each of two connections: while their
         // shared text is empty the box shows 0, and it follows them after that (both 5, the box 5).
         [Fact]
