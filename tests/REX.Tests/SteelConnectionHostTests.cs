@@ -573,17 +573,7 @@ namespace REX.Tests
         public void CutGivenToAMemberOfACompoundProfileIsWrittenIntoThatMember()
         {
             Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
-            GardeTro.Init(h.DotAutoCAD, h.DotRcad);
-            int column = h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, "C1")).Id;
-            int beam = h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, "B1")).Id;
-            Autodesk.SOLRADEX.StandIn.DrawingEntity compound = h.Database.Add("RBCS_CONNECTION_OBJ", "RbCSMdlConnection");
-            compound.Data.Attribute("RBCS_CONNECTION_A_GENERAL").Set("RBCS_CONNECTION_P_TYPE", "RbcsProComp");
-            compound.Data.Attribute(1).Set(1, "1");
-            compound.Data.Attribute(1).Set(0x0b, "0");
-            compound.Data.Attribute("RBCS_CONNECTION_A_PARTS").Set("RBCS_CONNECTION_P_CREATED", column, 0);
-            compound.Data.Attribute("RBCS_CONNECTION_A_PARTS").Set("RBCS_CONNECTION_P_CREATED", beam, 1);
-            SOLRADEX.GardeTro.RBCSParts.RbcsProfile profile = GardeTro.SOLRADEXProcessor.GetProfile(compound.Id);
-            profile.Update(false);
+            SOLRADEX.GardeTro.RBCSParts.RbcsProfile profile = ProfileOfColumnAndBeam(h, "ProComp");
             ((SOLRADEX.GardeTro.RBCSParts.RbcsProfile)profile.Get(0)).Machinings.Add(new SOLRADEX.GardeTro.RBCSMachinings.RbcsFitLineMachining
             {
                 Origin = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(0, 0, 3500),
@@ -592,7 +582,7 @@ namespace REX.Tests
 
             profile.Update(true);
 
-            Assert.Equal(3500.0, h.Database.Get(column).Data.Attribute("RBCS_FITLINE_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_FITLINE_P_ORIGIN").z, 6);
+            Assert.Equal(3500.0, h.Database.Get(Named(h, "C1")).Data.Attribute("RBCS_FITLINE_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_FITLINE_P_ORIGIN").z, 6);
         }
 
         // 011, a double profile (a connection of type ProSpeCBeam) of the column and the beam of
@@ -602,16 +592,7 @@ namespace REX.Tests
         public void CutGivenToASegmentOfADoubleProfileIsWrittenIntoThatSegment()
         {
             Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
-            GardeTro.Init(h.DotAutoCAD, h.DotRcad);
-            int column = h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, "C1")).Id;
-            int beam = h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, "B1")).Id;
-            Autodesk.SOLRADEX.StandIn.DrawingEntity segmented = h.Database.Add("RBCS_CONNECTION_OBJ", "RbCSMdlConnection");
-            segmented.Data.Attribute("RBCS_CONNECTION_A_GENERAL").Set("RBCS_CONNECTION_P_TYPE", "RbcsProSpeCBeam");
-            segmented.Data.Attribute("RBCS_PART_A_ROTATE").Set("RBCS_PART_P_ROTFT", "0");
-            segmented.Data.Attribute("RBCS_CONNECTION_A_PARTS").Set("RBCS_CONNECTION_P_CREATED", column, 0);
-            segmented.Data.Attribute("RBCS_CONNECTION_A_PARTS").Set("RBCS_CONNECTION_P_CREATED", beam, 1);
-            SOLRADEX.GardeTro.RBCSParts.RbcsProfile profile = GardeTro.SOLRADEXProcessor.GetProfile(segmented.Id);
-            profile.Update(false);
+            SOLRADEX.GardeTro.RBCSParts.RbcsProfile profile = ProfileOfColumnAndBeam(h, "ProSpeCBeam");
             ((SOLRADEX.GardeTro.RBCSParts.RbcsProfile)profile.Get(0)).Machinings.Add(new SOLRADEX.GardeTro.RBCSMachinings.RbcsFitLineMachining
             {
                 Origin = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(0, 0, 3500),
@@ -620,7 +601,7 @@ namespace REX.Tests
 
             profile.Update(true);
 
-            Assert.Equal(3500.0, h.Database.Get(column).Data.Attribute("RBCS_FITLINE_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_FITLINE_P_ORIGIN").z, 6);
+            Assert.Equal(3500.0, h.Database.Get(Named(h, "C1")).Data.Attribute("RBCS_FITLINE_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_FITLINE_P_ORIGIN").z, 6);
         }
 
         // The same double profile, its column given a fitting cut and then a 22 mm hole: both are
@@ -629,16 +610,7 @@ namespace REX.Tests
         public void CutAndHoleGivenToASegmentOfADoubleProfileAreBothWrittenIntoThatSegment()
         {
             Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
-            GardeTro.Init(h.DotAutoCAD, h.DotRcad);
-            int column = h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, "C1")).Id;
-            int beam = h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, "B1")).Id;
-            Autodesk.SOLRADEX.StandIn.DrawingEntity segmented = h.Database.Add("RBCS_CONNECTION_OBJ", "RbCSMdlConnection");
-            segmented.Data.Attribute("RBCS_CONNECTION_A_GENERAL").Set("RBCS_CONNECTION_P_TYPE", "RbcsProSpeCBeam");
-            segmented.Data.Attribute("RBCS_PART_A_ROTATE").Set("RBCS_PART_P_ROTFT", "0");
-            segmented.Data.Attribute("RBCS_CONNECTION_A_PARTS").Set("RBCS_CONNECTION_P_CREATED", column, 0);
-            segmented.Data.Attribute("RBCS_CONNECTION_A_PARTS").Set("RBCS_CONNECTION_P_CREATED", beam, 1);
-            SOLRADEX.GardeTro.RBCSParts.RbcsProfile profile = GardeTro.SOLRADEXProcessor.GetProfile(segmented.Id);
-            profile.Update(false);
+            SOLRADEX.GardeTro.RBCSParts.RbcsProfile profile = ProfileOfColumnAndBeam(h, "ProSpeCBeam");
             ((SOLRADEX.GardeTro.RBCSParts.RbcsProfile)profile.Get(0)).Machinings.Add(new SOLRADEX.GardeTro.RBCSMachinings.RbcsFitLineMachining
             {
                 Origin = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(0, 0, 3500),
@@ -654,10 +626,33 @@ namespace REX.Tests
 
             profile.Update(true);
 
-            Autodesk.SOLRADEX.StandIn.DataBag data = h.Database.Get(column).Data;
+            Autodesk.SOLRADEX.StandIn.DataBag data = h.Database.Get(Named(h, "C1")).Data;
             Assert.Equal(3500.0, data.Attribute("RBCS_FITLINE_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_FITLINE_P_ORIGIN").z, 6);
             Assert.Equal(22.0, data.Attribute("RBCS_DRILL_A_GEN").Get<double>("RBCS_DRILL_P_DIAM"), 6);
             Assert.Equal("RBCS_DRILL_OBJ", data.Attribute("RBCS_PART_A_MACH").Get<string>("RBCS_MACH_P_APPEND"));
+        }
+
+        // A connection of the steel detailing library of the given type (ProComp: a compound profile of type
+        // index 1; ProSpeCBeam: a double profile) whose parts are the column and the beam of the drawing, read
+        // as a profile of the library.
+        private static SOLRADEX.GardeTro.RBCSParts.RbcsProfile ProfileOfColumnAndBeam(Autodesk.SOLRADEX.StandIn.DetailingHost h, string type)
+        {
+            GardeTro.Init(h.DotAutoCAD, h.DotRcad);
+            Autodesk.SOLRADEX.StandIn.DrawingEntity connection = h.Database.Add("RBCS_CONNECTION_OBJ", "RbCSMdlConnection");
+            connection.Data.Attribute("RBCS_CONNECTION_A_GENERAL").Set("RBCS_CONNECTION_P_TYPE", "Rbcs" + type);
+            connection.Data.Attribute(1).Set(1, "1"); // the compound profile's type index
+            connection.Data.Attribute(1).Set(0x0b, "0"); // its rotation
+            connection.Data.Attribute("RBCS_PART_A_ROTATE").Set("RBCS_PART_P_ROTFT", "0"); // the double profile's
+            connection.Data.Attribute("RBCS_CONNECTION_A_PARTS").Set("RBCS_CONNECTION_P_CREATED", Named(h, "C1"), 0);
+            connection.Data.Attribute("RBCS_CONNECTION_A_PARTS").Set("RBCS_CONNECTION_P_CREATED", Named(h, "B1"), 1);
+            SOLRADEX.GardeTro.RBCSParts.RbcsProfile profile = GardeTro.SOLRADEXProcessor.GetProfile(connection.Id);
+            profile.Update(false);
+            return profile;
+        }
+
+        private static int Named(Autodesk.SOLRADEX.StandIn.DetailingHost h, string name)
+        {
+            return h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, name)).Id;
         }
 
         // 011's geometry: a vector projected onto a plane is its part in the plane, (2, 0, 1) onto z = 0
