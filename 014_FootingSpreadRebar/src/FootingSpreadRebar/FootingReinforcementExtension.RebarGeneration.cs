@@ -91,32 +91,29 @@ namespace FootingSpreadRebar
                         // value flips that end.
                         ResolveBarDirections(be, out hook1foward, out hook2foward);
 
-                        // A main bar is created only when layout offsets exist. Offsets are
-                        // indexed by the same i as LinkItems, so they must have at least as many
-                        // entries.
-                        if (result.LayoutOffsets != null)
-                        {
-                            if (backend.GetFootingData().NeedsRebarUpdate())
-                            {   
-                                if (result.LayoutOffsets != null)
-                                    id = Controller.CreateRebarFromShape(
-                                        be.StartPoint, be.EndPoint, rbShape, rh1, rh2, hook1foward, hook2foward,
-                                        rbId, result.LayoutOffsets[i], p.Source);
-                                else
-                                    id = Controller.CreateRebarFromShape(
-                                        be.StartPoint, be.EndPoint, rbShape, rh1, rh2, hook1foward, hook2foward,
-                                        rbId, p.Source);
-                            }
+                        // A main bar is created with its layout offset where the result has
+                        // offsets, else without one. Offsets are indexed by the same i as
+                        // LinkItems, so they must have at least as many entries.
+                        if (backend.GetFootingData().NeedsRebarUpdate())
+                        {   
+                            if (result.LayoutOffsets != null)
+                                id = Controller.CreateRebarFromShape(
+                                    be.StartPoint, be.EndPoint, rbShape, rh1, rh2, hook1foward, hook2foward,
+                                    rbId, result.LayoutOffsets[i], p.Source);
                             else
-                            {
-                                if (result.LayoutOffsets != null)
-                                    id = Controller.CreateRebar(
-                                        be.StartPoint, be.EndPoint, rbt, rht1, rht2, hook1foward, hook2foward,
-                                        result.LayoutOffsets[i]);
-                                else
-                                    id = Controller.CreateRebar(
-                                        be.StartPoint, be.EndPoint, rbt, rht1, rht2, hook1foward, hook2foward);
-                            }
+                                id = Controller.CreateRebarFromShape(
+                                    be.StartPoint, be.EndPoint, rbShape, rh1, rh2, hook1foward, hook2foward,
+                                    rbId, p.Source);
+                        }
+                        else
+                        {
+                            if (result.LayoutOffsets != null)
+                                id = Controller.CreateRebar(
+                                    be.StartPoint, be.EndPoint, rbt, rht1, rht2, hook1foward, hook2foward,
+                                    result.LayoutOffsets[i]);
+                            else
+                                id = Controller.CreateRebar(
+                                    be.StartPoint, be.EndPoint, rbt, rht1, rht2, hook1foward, hook2foward);
                         }
 
                         // set data.
