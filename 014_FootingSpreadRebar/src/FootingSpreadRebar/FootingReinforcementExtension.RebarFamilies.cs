@@ -54,7 +54,8 @@ namespace FootingSpreadRebar
         /// Builds the bar type ids in a fixed order: the first two link sets, the third and fourth
         /// link sets, the first anchor set, secondary link bars, then extra rebars lying off the
         /// element's Z axis. GenerateRebarFamilies reads its size and grade lists by this same
-        /// running position, so the order must stay the same in both.
+        /// running position, so the order must stay the same in both. A bar that finds no bar
+        /// type of the model adds nothing, so later positions shift by one for each bar skipped.
         /// </summary>
         private List<int> BuildBarTypeIds(List<string> descriptions)
         {
@@ -99,9 +100,12 @@ namespace FootingSpreadRebar
                     // vyber typu vyztuže podle prumeru a materialu
                     barType = this.FindBarTypeByDiameterAndMaterial(geometry.Diameter, geometry.Material);
                 }
-                int typeId = barType.Id.IntegerValue;
-                typeIds.Add(typeId);
-                descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.RebarDescBottomBar1Text());
+                if (barType != null)
+                {
+                    int typeId = barType.Id.IntegerValue;
+                    typeIds.Add(typeId);
+                    descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.RebarDescBottomBar1Text());
+                }
 
                 geometry = data.BarSets.LinkItems()[1].GetGeometry();
                 barType = null;
@@ -122,9 +126,12 @@ namespace FootingSpreadRebar
                     // vyber typu vyztuže podle prumeru a materialu
                     barType = this.FindBarTypeByDiameterAndMaterial(geometry.Diameter, geometry.Material);
                 }
-                typeId = barType.Id.IntegerValue;
-                typeIds.Add(typeId);
-                descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.RebarDescBottomBar2Text());
+                if (barType != null)
+                {
+                    int typeId = barType.Id.IntegerValue;
+                    typeIds.Add(typeId);
+                    descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.RebarDescBottomBar2Text());
+                }
             }
 
             // Indices 2 and 3 are both read here, so more than two link sets is taken to mean
@@ -151,9 +158,12 @@ namespace FootingSpreadRebar
                     // vyber typu vyztuže podle prumeru a materialu
                     barType = this.FindBarTypeByDiameterAndMaterial(geometry.Diameter, geometry.Material);
                 }
-                int typeId = barType.Id.IntegerValue;
-                typeIds.Add(typeId);
-                descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.RebarDescTopBar1Text());
+                if (barType != null)
+                {
+                    int typeId = barType.Id.IntegerValue;
+                    typeIds.Add(typeId);
+                    descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.RebarDescTopBar1Text());
+                }
 
                 geometry = data.BarSets.LinkItems()[3].GetGeometry();
                 barType = null;
@@ -174,9 +184,12 @@ namespace FootingSpreadRebar
                     // vyber typu vyztuže podle prumeru a materialu
                     barType = this.FindBarTypeByDiameterAndMaterial(geometry.Diameter, geometry.Material);
                 }
-                typeId = barType.Id.IntegerValue;
-                typeIds.Add(typeId);
-                descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.RebarDescTopBar2Text());
+                if (barType != null)
+                {
+                    int typeId = barType.Id.IntegerValue;
+                    typeIds.Add(typeId);
+                    descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.RebarDescTopBar2Text());
+                }
             }
 
             if (data.BarSets.AnchorItems().Count > 0)
@@ -200,9 +213,12 @@ namespace FootingSpreadRebar
                     // vyber typu vyztuže podle prumeru a materialu
                     barType = this.FindBarTypeByDiameterAndMaterial(geometry.Diameter, geometry.Material);
                 }
-                int typeId = barType.Id.IntegerValue;
-                typeIds.Add(typeId);
-                descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.RebarDescDowelText());
+                if (barType != null)
+                {
+                    int typeId = barType.Id.IntegerValue;
+                    typeIds.Add(typeId);
+                    descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.RebarDescDowelText());
+                }
             }
 
             // Secondary link bars are skipped when the source program is RST.
@@ -325,9 +341,12 @@ namespace FootingSpreadRebar
                     // vyber typu vyztuže podle prumeru a materialu
                     barType = this.FindBarTypeByDiameterAndMaterial(record.Diameter, record.Material);
                 }
-                int typeId = barType.Id.IntegerValue;
-                typeIds.Add(typeId);
-                descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.RebarDescStirrupText());
+                if (barType != null)
+                {
+                    int typeId = barType.Id.IntegerValue;
+                    typeIds.Add(typeId);
+                    descriptions.Add(REX.DReinfFootingSpread.Resources.Strings.Texts.RebarDescStirrupText());
+                }
             }
 
             // As with link bars, secondary stirrups are skipped when the source program is RST.
