@@ -563,10 +563,10 @@ namespace RebarFootingDrawing
       {
         // For a stepped footing, the upper block runs from the top outline down to the slab's top
         // face.
-        if (height - topThickness > 0.0001)
+        if (height - topThickness > 0.0001 && ro3dModel.GetSolidBuilder().CreateBoxBody(endPoints.Min, endPoints.Max +
+          new RCADVector(0, 0, -height + topThickness), out id, ref body))
         {
-          ro3dModel.GetSolidBuilder().CreateBoxBody(endPoints.Min, endPoints.Max +
-            new RCADVector(0, 0, -height + topThickness), out id, ref body);
+          topBodyIds.Add(id);
         }
       }
       else if (geometryParams.Kind == FootingKind.Tapered)
