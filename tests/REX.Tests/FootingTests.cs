@@ -282,6 +282,56 @@ namespace REX.Tests
             Directory.Delete(folder, true);
         }
 
+        // The same command on a tapered footing, as the user makes one on the geometry page before
+        // OK (the trapezoid shape, a 0.3 m slab under a 0.3 m taper up to a 0.6 m square top): the
+        // taper's body is the footing element's with the slab's, so the element holds both.
+        [Fact]
+        public void SpreadFootingInTheDetailingHostDrawsATaperedFootingWithBothItsBodies()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("footing-drawing.model"));
+            string folder = Path.Combine(Path.GetTempPath(), "REX.Tests." + System.Guid.NewGuid().ToString("N"));
+            Directory.CreateDirectory(folder);
+            h.Database.FullName = Path.Combine(folder, h.Database.FullName);
+            REXContext context = DetailingStart.Context(h, "SOLRADEXCreate");
+            System.Reflection.BindingFlags inner = System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic;
+            AutoOk.Answer = form =>
+            {
+                System.Windows.Forms.Control page = Controls(form).FirstOrDefault(c => c.GetType().Name == "GeometryPanel");
+                if (page == null)
+                    return;
+                ((System.Windows.Forms.ComboBox)page.GetType().GetField("cboimgFootShape", inner).GetValue(page)).SelectedIndex = 2;
+                object units = page.GetType().GetField("dfm", inner).GetValue(page);
+                foreach (var value in new[] { System.Tuple.Create("editGeomHTrap", 0.3), System.Tuple.Create("editGeomHfTrap", 0.3), System.Tuple.Create("editGeomAf", 0.6), System.Tuple.Create("editGeomBf", 0.6) })
+                {
+                    object box = page.GetType().GetField(value.Item1, inner).GetValue(page);
+                    units.GetType().GetMethods().Single(m => m.Name == "SetDataBase" && m.GetParameters()[0].ParameterType != typeof(string)).Invoke(units, new object[] { box, value.Item2 });
+                }
+            };
+            try
+            {
+                DetailingStart.Start(typeof(REX.DReinfFootingSpread.Application), context);
+            }
+            finally
+            {
+                AutoOk.Answer = null;
+            }
+
+            RO3dDataLib.RO3dMngr model = (RO3dDataLib.RO3dMngr)h.Database.Settings.Attribute("RO3D").Get("MANAGER");
+            RO3dDataLib.IRO3dElement footing = Assert.Single(Enumerable.Range(1, model.Elements.Count).Select(model.Elements.Get));
+            Assert.Equal(2, footing.Solid.MainBodies.Count);
+            Directory.Delete(folder, true);
+        }
+
+        private static IEnumerable<System.Windows.Forms.Control> Controls(System.Windows.Forms.Control parent)
+        {
+            foreach (System.Windows.Forms.Control c in parent.Controls)
+            {
+                yield return c;
+                foreach (System.Windows.Forms.Control d in Controls(c))
+                    yield return d;
+            }
+        }
+
         private static bool IsVertical(Curve c)
         {
             XYZ a = c.GetEndPoint(0), b = c.GetEndPoint(1);

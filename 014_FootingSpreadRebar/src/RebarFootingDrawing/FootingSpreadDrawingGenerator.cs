@@ -575,9 +575,9 @@ namespace RebarFootingDrawing
         basePoints.AddVal(0, 0, topThickness);
         // The tapered body is lofted from the slab top to the top outline. It is skipped when the
         // top is not above the slab.
-        if (endPoints.Min.Z - basePoints.Min.Z > 0.0001)
+        if (endPoints.Min.Z - basePoints.Min.Z > 0.0001 && ro3dModel.GetSolidBuilder().CreatePyramidBody(basePoints, endPoints, out id, ref body))
         {
-          ro3dModel.GetSolidBuilder().CreatePyramidBody(basePoints, endPoints, out id, ref body);
+          topBodyIds.Add(id);
         }
       }
 
