@@ -567,13 +567,15 @@ namespace REX.Tests
         }
 
         // 011, a compound profile (a connection of type ProComp) of the column and the beam of
-        // endplate-drawing.model, read, its column given a fitting cut at (0, 0, 3500), and updated: the cut
-        // is written into the column's data.
-        [Fact]
-        public void CutGivenToAMemberOfACompoundProfileIsWrittenIntoThatMember()
+        // endplate-drawing.model, or a double profile (ProSpeCBeam) of them as its segments, read, its
+        // column given a fitting cut at (0, 0, 3500), and updated: the cut is written into the column's data.
+        [Theory]
+        [InlineData("ProComp")]
+        [InlineData("ProSpeCBeam")]
+        public void CutGivenToAMemberOrSegmentOfACompoundOrDoubleProfileIsWrittenIntoIt(string type)
         {
             Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
-            SOLRADEX.GardeTro.RBCSParts.RbcsProfile profile = ProfileOfColumnAndBeam(h, "ProComp");
+            SOLRADEX.GardeTro.RBCSParts.RbcsProfile profile = ProfileOfColumnAndBeam(h, type);
             ((SOLRADEX.GardeTro.RBCSParts.RbcsProfile)profile.Get(0)).Machinings.Add(new SOLRADEX.GardeTro.RBCSMachinings.RbcsFitLineMachining
             {
                 Origin = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(0, 0, 3500),
@@ -585,26 +587,7 @@ namespace REX.Tests
             Assert.Equal(3500.0, h.Database.Get(Named(h, "C1")).Data.Attribute("RBCS_FITLINE_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_FITLINE_P_ORIGIN").z, 6);
         }
 
-        // 011, a double profile (a connection of type ProSpeCBeam) of the column and the beam of
-        // endplate-drawing.model as its segments, read, its column given a fitting cut at (0, 0, 3500), and
-        // updated: the cut is written into the column's data.
-        [Fact]
-        public void CutGivenToASegmentOfADoubleProfileIsWrittenIntoThatSegment()
-        {
-            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
-            SOLRADEX.GardeTro.RBCSParts.RbcsProfile profile = ProfileOfColumnAndBeam(h, "ProSpeCBeam");
-            ((SOLRADEX.GardeTro.RBCSParts.RbcsProfile)profile.Get(0)).Machinings.Add(new SOLRADEX.GardeTro.RBCSMachinings.RbcsFitLineMachining
-            {
-                Origin = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(0, 0, 3500),
-                Normal = new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(0, 0, 1),
-            });
-
-            profile.Update(true);
-
-            Assert.Equal(3500.0, h.Database.Get(Named(h, "C1")).Data.Attribute("RBCS_FITLINE_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_FITLINE_P_ORIGIN").z, 6);
-        }
-
-        // The same double profile, its column given a fitting cut and then a 22 mm hole: both are
+        // The double profile, its column given a fitting cut and then a 22 mm hole: both are
         // appended to the column, the hole after the cut.
         [Fact]
         public void CutAndHoleGivenToASegmentOfADoubleProfileAreBothWrittenIntoThatSegment()
