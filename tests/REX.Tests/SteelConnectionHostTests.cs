@@ -494,7 +494,7 @@ namespace REX.Tests
         {
             Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
             GardeTro.Init(h.DotAutoCAD, h.DotRcad);
-            int beam = h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, "B1")).Id;
+            int beam = Named(h, "B1");
             BeltelinRib rib = new BeltelinRib(new SOLRADEX.GardeTro.RBCSGeometry.Plane(1, 0, 0, -1000),
                 GardeTro.SOLRADEXProcessor.GetProfile(beam), GardeTro.SOLRADEXProcessor);
             rib.Thickness = 10;
