@@ -1420,9 +1420,8 @@ namespace KneeConnection
             {
                 if (ThisApplication.Context2.Product.Type == REXInterfaceType.rmNEXUS_STEEL_CONNECTION)
                 {
-                    // A RunContext cannot equal both strings at once, so for this product the
-                    // check always returns false.
-                    if (ThisMainExtension.ExtensionContext.Control.RunContext == "SOLRADEXCreate" &&
+                    // The user interface is reported for the create and the modify run contexts.
+                    if (ThisMainExtension.ExtensionContext.Control.RunContext == "SOLRADEXCreate" ||
                         ThisMainExtension.ExtensionContext.Control.RunContext == "SOLRADEXModify")
                         return true;
                     else
