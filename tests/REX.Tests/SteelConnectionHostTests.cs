@@ -307,6 +307,39 @@ namespace REX.Tests
             Assert.Equal(0.008, ((RJointKnee)JointDialogUser.Joint(1)).WeldFlange.Thick, 6);
         }
 
+        // 024 in the analysis program (knee.model): the stiffener chamfers (10, 15 and 20 mm) and the
+        // rounded rib chamfer set on the connection are saved with its data and loaded back as set.
+        [Fact]
+        public void KneeStiffenerChamfersSavedWithTheConnectionAreLoadedBack()
+        {
+            RobotApplicationClass.StopRunning();
+            AnalysisHost.Load(Sample("knee.model"));
+            REX.DSteelConnB2CEP.Data loaded = null;
+
+            bool result = JointDialogUser.Run(() => new REX.DSteelConnB2CEP.ExtensionModule().Run(), form =>
+            {
+                REX.Common.REXExtension extension = ((REX.Common.IREXThisExtension)form).ThisExtension;
+                REX.DSteelConnB2CEP.Data data = (REX.DSteelConnB2CEP.Data)extension.GetType().GetProperty("ThisData").GetValue(extension);
+                data.StiffenerDetails.stiffChamf = 0.01;
+                data.StiffenerDetails.ribColumnChamf = 0.015;
+                data.StiffenerDetails.ribBeamChamf = 0.02;
+                data.StiffenerDetails.isRibChamfStraight = false;
+                MemoryStream stream = new MemoryStream();
+                BinaryWriter writer = new BinaryWriter(stream);
+                Assert.True(data.Save(ref writer, REX.Common.REXExtensionData.DataMode.ModeObject));
+                stream.Position = 0;
+                BinaryReader reader = new BinaryReader(stream);
+                loaded = new REX.DSteelConnB2CEP.Data(extension);
+                Assert.True(loaded.Load(ref reader, REX.Common.REXExtensionData.DataMode.ModeObject));
+            }, new System.Collections.Generic.List<string>());
+
+            Assert.True(result);
+            Assert.Equal(0.01, loaded.StiffenerDetails.stiffChamf, 6);
+            Assert.Equal(0.015, loaded.StiffenerDetails.ribColumnChamf, 6);
+            Assert.Equal(0.02, loaded.StiffenerDetails.ribBeamChamf, 6);
+            Assert.False(loaded.StiffenerDetails.isRibChamfStraight);
+        }
+
         // 024, end plate, in the detailing host: the create command of stubs/Host/samples/
         // endplate-drawing.model picks the column HEA300 (face at x 145 mm) and the beam IPE300 (at
         // z 3500), its screen is answered OK, and the bolted connection is built in the drawing: an end

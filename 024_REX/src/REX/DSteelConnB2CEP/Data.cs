@@ -1298,10 +1298,10 @@ namespace REX.DSteelConnB2CEP
         public Data(REXExtension Ext)
             : base(Ext)
         {
-            // Version 3 is the format written on save; the loaders read members added later only
-            // when the loaded version is above 1 or 2, so files from versions 1 and 2 still load,
+            // Version 4 is the format written on save; the loaders read members added later only
+            // when the loaded version is above 1, 2 or 3, so files from earlier versions still load,
             // and any new member must be gated behind a higher number.
-            VersionCurrent = 3;
+            VersionCurrent = 4;
             SerializeContext = ESerializeContext.Connection | ESerializeContext.Additional;
             SourceContext = ((SteelConnectionExtension)ThisExtension).GetCurrentContext();
 
@@ -1477,8 +1477,7 @@ namespace REX.DSteelConnB2CEP
         }
 
         /// <summary>
-        /// StiffenerDetails is not written here, so its values are not part of the saved connection
-        /// and come from the copy constructor or defaults.
+        /// StiffenerDetails is written last in the connection block (from version 4).
         /// </summary>
         protected override bool OnSave(ref BinaryWriter Data)
         {
@@ -1498,6 +1497,7 @@ namespace REX.DSteelConnB2CEP
                 EC32Params.OnSave(ref Data, VersionCurrent);
                 PN90Params.OnSave(ref Data, VersionCurrent);
                 CM66Params.OnSave(ref Data, VersionCurrent);
+                StiffenerDetails.OnSave(ref Data, VersionCurrent);
             }
 
             // Additional parameters follow the connection block and are written only when that
@@ -1533,6 +1533,8 @@ namespace REX.DSteelConnB2CEP
                 EC32Params.OnLoad(ref Data, VersionLoaded);
                 PN90Params.OnLoad(ref Data, VersionLoaded);
                 CM66Params.OnLoad(ref Data, VersionLoaded);
+                if (VersionLoaded > 3)
+                    StiffenerDetails.OnLoad(ref Data, VersionLoaded);
             }
 
             if (IfSerializeAdditional() && AdditionalParameters != null)
