@@ -532,7 +532,7 @@ namespace App.Extensions
 			{
 				if (this.ThisApplication.Context2.Product.Type == REXInterfaceType.STEEL)
 				{
-					if (this.ExtensionContext.Control.RunContext == "SOLRADEXCreate" && this.ExtensionContext.Control.RunContext == "SOLRADEXModify")
+					if (this.ExtensionContext.Control.RunContext == "SOLRADEXCreate" || this.ExtensionContext.Control.RunContext == "SOLRADEXModify")
 					{
 						return true;
 					}
