@@ -513,6 +513,16 @@ namespace REX.Tests
             Assert.Equal(set.GetBearingPedestals().Select(p => p.Name), loaded.GetBearingPedestals().Select(p => p.Name));
         }
 
+        // A bearing of the sample's pier that has lost its support (as after a load that did not find it) is saved and loaded without one.
+        [Fact]
+        public void BearingWithoutItsSupportIsSavedAndLoadedWithoutOne()
+        {
+            SampleBridge bridge = (SampleBridge)BridgeApplication.Start(REXInterfaceType.Common).Bridge;
+            BBearing2 bearing = new BBearing2(bridge, bridge.Piers[0], 0);
+            bearing.Support = null;
+            Assert.Null(SavedAndLoaded(bearing, bridge.Piers[0]).Support);
+        }
+
         /// <summary>An object of a support saved and loaded by the binary formatter, in the support's context, as the bridge's data holds it.</summary>
         private static T SavedAndLoaded<T>(T saved, BElement support)
         {

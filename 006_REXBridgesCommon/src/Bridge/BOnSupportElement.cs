@@ -229,8 +229,8 @@ namespace REX.Bridges.Common.Bridge
             base.GetObjectData(info, context);
 
             // Only the support's ID is written; the serialization constructor resolves it back to
-            // the support.
-            info.AddValue("SupportID", Support.ID);
+            // the support. An element without a support writes no ID and is loaded without one.
+            info.AddValue("SupportID", Support != null ? Support.ID : null);
         }
         #endregion
 
