@@ -523,6 +523,17 @@ namespace REX.Tests
             Assert.Null(SavedAndLoaded(bearing, bridge.Piers[0]).Support);
         }
 
+        // A bearing set of the sample's pier loaded into another bridge, which has not its pier, is saved and loaded there again without a support.
+        [Fact]
+        public void BearingSetLoadedWithoutItsSupportIsSavedAgain()
+        {
+            SampleBridge bridge = (SampleBridge)BridgeApplication.Start(REXInterfaceType.Common).Bridge;
+            SampleBridge other = (SampleBridge)BridgeApplication.Start(REXInterfaceType.Common).Bridge;
+            BBearingSet2 loaded = SavedAndLoaded(new BBearingSet2(bridge.Piers[0], BElementSide.Both, 3, 0), other.Piers[0]);
+            Assert.Null(loaded.Support);
+            Assert.Null(SavedAndLoaded(loaded, other.Piers[0]).Support);
+        }
+
         /// <summary>An object of a support saved and loaded by the binary formatter, in the support's context, as the bridge's data holds it.</summary>
         private static T SavedAndLoaded<T>(T saved, BElement support)
         {

@@ -103,7 +103,7 @@ namespace REX.Bridges.Common.Bridge
         {
             base.GetObjectData(info, context);
 
-            info.AddValue("SupportID", Support.ID);
+            info.AddValue("SupportID", Support != null ? Support.ID : null);
         }
         #endregion
 
