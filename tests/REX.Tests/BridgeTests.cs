@@ -534,6 +534,17 @@ namespace REX.Tests
             Assert.Null(SavedAndLoaded(loaded, other.Piers[0]).Support);
         }
 
+        // A girder between the sample's abutments loaded into another bridge, which has not its abutments, is saved and loaded there again without its supports.
+        [Fact]
+        public void GirderLoadedWithoutItsSupportsIsSavedAgain()
+        {
+            SampleBridge bridge = (SampleBridge)BridgeApplication.Start(REXInterfaceType.Common).Bridge;
+            SampleBridge other = (SampleBridge)BridgeApplication.Start(REXInterfaceType.Common).Bridge;
+            BGirder loaded = SavedAndLoaded(new BGirder(bridge, bridge.Abutments[0], bridge.Abutments[1]), other.Abutments[0]);
+            Assert.Null(loaded.FrontSupport);
+            Assert.Null(SavedAndLoaded(loaded, other.Abutments[0]).BackSupport);
+        }
+
         /// <summary>An object of a support saved and loaded by the binary formatter, in the support's context, as the bridge's data holds it.</summary>
         private static T SavedAndLoaded<T>(T saved, BElement support)
         {

@@ -52,10 +52,10 @@ namespace REX.Bridges.Common.Bridge
         public override void GetObjectData(SerializationInfo info, StreamingContext context)
         {
             base.GetObjectData(info, context);
-            // This throws if either support is null, so a span has to have both supports assigned
-            // before it is serialized.
-            info.AddValue("FrontSupportID", this.FrontSupport.ID);
-            info.AddValue("BackSupportID", this.BackSupport.ID);
+            // A support that is null (as after a load that did not find it) writes no ID, and the
+            // element is loaded again without it.
+            info.AddValue("FrontSupportID", this.FrontSupport != null ? this.FrontSupport.ID : null);
+            info.AddValue("BackSupportID", this.BackSupport != null ? this.BackSupport.ID : null);
         }
 
         private BParameter<IBLength> frontEndOffsetParameter;
