@@ -545,6 +545,23 @@ namespace REX.Tests
             Assert.Null(SavedAndLoaded(loaded, other.Abutments[0]).BackSupport);
         }
 
+        // A list-only combo box of the tool with its second item chosen still shows that item's text when its items are refreshed.
+        [Fact]
+        public void ComboBoxKeepsItsTextWhenItsItemsAreRefreshed()
+        {
+            BridgeExtension extension = BridgeApplication.Start(REXInterfaceType.Common);
+            using (REX.Bridges.Common.Resources.Dialogs.Common.BComboBox box = new REX.Bridges.Common.Resources.Dialogs.Common.BComboBox())
+            {
+                box.Extension = extension;
+                box.Items.AddRange(new object[] { "North", "South" });
+                box.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;
+                box.SelectedIndex = 1;
+                typeof(System.Windows.Forms.ComboBox).GetMethod("RefreshItems", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance).Invoke(box, null);
+                Assert.Equal("South", box.Text);
+                Assert.Equal(2, box.Items.Count);
+            }
+        }
+
         /// <summary>An object of a support saved and loaded by the binary formatter, in the support's context, as the bridge's data holds it.</summary>
         private static T SavedAndLoaded<T>(T saved, BElement support)
         {

@@ -232,10 +232,10 @@ namespace REX.Bridges.Common.Resources.Dialogs.Common
                     texts.Add(text);
                 }
 
-                // Restores the text captured before the loop so that rebuilding the item list does
-                // not change what the user sees in the edit field.
-                Text = currentText;
+                // Restores the text captured before the loop once the item list is rebuilt, so that
+                // the rebuild does not change what the user sees in the edit field.
                 SetItemsCore(texts);
+                Text = currentText;
             }
         }
         #endregion
