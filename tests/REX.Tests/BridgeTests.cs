@@ -562,6 +562,26 @@ namespace REX.Tests
             }
         }
 
+        // A bridge extension in its own plug-in folder (in the folder two above the library's) whose assembly is named
+        // otherwise than the folder is loaded from the folder's file.
+        [Fact]
+        public void BridgeExtensionNamedOtherwiseThanItsFolderIsLoadedFromItsFile()
+        {
+            string folder = Path.Combine(Path.GetDirectoryName(Path.GetDirectoryName(Path.GetDirectoryName(typeof(BEnvironment).Assembly.Location))), "RoadBridge");
+            Directory.CreateDirectory(folder);
+            try
+            {
+                System.Reflection.Emit.AssemblyBuilder extension = AppDomain.CurrentDomain.DefineDynamicAssembly(new System.Reflection.AssemblyName("RoadBridgeExtension"), System.Reflection.Emit.AssemblyBuilderAccess.Save, folder);
+                extension.SetCustomAttribute(new System.Reflection.Emit.CustomAttributeBuilder(typeof(BridgeClassAttribute).GetConstructor(new[] { typeof(Type) }), new object[] { typeof(BBridge) }));
+                extension.DefineDynamicModule("RoadBridge.dll", "RoadBridge.dll");
+                extension.Save("RoadBridge.dll");
+
+                BEnvironment.LoabrinoZaAssemblies();
+                Assert.Contains(AppDomain.CurrentDomain.GetAssemblies(), a => a.GetName().Name == "RoadBridgeExtension" && !a.IsDynamic && a.Location == Path.Combine(folder, "RoadBridge.dll"));
+            }
+            finally { Directory.Delete(folder, true); }
+        }
+
         /// <summary>An object of a support saved and loaded by the binary formatter, in the support's context, as the bridge's data holds it.</summary>
         private static T SavedAndLoaded<T>(T saved, BElement support)
         {

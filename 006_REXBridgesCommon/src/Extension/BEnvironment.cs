@@ -206,8 +206,13 @@ namespace REX.Bridges.Common.Extension
 
       #endregion Unload not to load DLLs
 
+      // The entries are the plug-in folders' names; each one's file is loaded from its folder,
+      // where GetBridgeClasses found it.
+      var currentPath =
+        Path.GetDirectoryName(
+          Path.GetDirectoryName(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)));
       foreach (var file in files)
-        Assembly.LoadFile(file);
+        Assembly.LoadFile(Path.Combine(Path.Combine(currentPath, file), file + ".dll"));
       return;
     }
 
