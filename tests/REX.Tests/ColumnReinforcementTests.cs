@@ -147,6 +147,31 @@ namespace REX.Tests
             Assert.Equal(new[] { bars[1] }, groups[1].Cast<object>());
         }
 
+        // in the analysis program, a ring section (the geometry page's circular hollow: its diameter
+        // and its number of parts) written back to the RC column: the number of parts goes into the
+        // section's polygon count, from which the column's section is read back, and the column's
+        // wall thickness is left as it was, not set to that count.
+        [Fact]
+        public void ARingSectionWrittenToTheColumnLeavesItsWallThickness()
+        {
+            System.Reflection.Assembly rex = typeof(REX.DReinfColumn.Application).Assembly;
+            object calculation = System.Runtime.Serialization.FormatterServices.GetUninitializedObject(rex.GetType("ColumnReinforcement.Calculation.ColumnReinforcementExtension", true));
+            object data = System.Runtime.Serialization.FormatterServices.GetUninitializedObject(rex.GetType("ReinforcedColumn.ColumnReinforcementData", true));
+            REX.DReinfColumn.DataGeometry geometry = new REX.DReinfColumn.DataGeometry { SectType = (int)REX.Common.Geometry.REXSectionType.RingSection, Rad = 0.25, BarCount = 8, Height = 3 };
+            data.GetType().GetField("Geometry").SetValue(data, geometry);
+            data.GetType().GetField("IdentData").SetValue(data, new REX.DReinfColumn.DataIdent { Count = 1 });
+            calculation.GetType().GetField("extensionData", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).SetValue(calculation, data);
+            object handler = Activator.CreateInstance(rex.GetType("BaseControls.ColumnReinforcementExtension", true), System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.NonPublic, null, new[] { calculation }, null);
+            IRConcrColumn column = new bcl.RCColumnClass("C1", 1);
+            column.Geometry.set_Dim(IRConcrColumnDimensionType.I_CD_CC_THICKNESS, 0.1);
+
+            handler.GetType().GetMethod("WriteGeometryToColumn", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic).Invoke(handler, new object[] { column });
+
+            Assert.Equal(0.5, column.Geometry.get_Dim(IRConcrColumnDimensionType.I_CD_CC_DIAM), 6);
+            Assert.Equal(8, column.Geometry.get_Dim(IRConcrColumnDimensionType.I_RC_CCDT_N_POLYGON), 6);
+            Assert.Equal(0.1, column.Geometry.get_Dim(IRConcrColumnDimensionType.I_CD_CC_THICKNESS), 6);
+        }
+
         // its formwork command (SOLRADEXFormwork): the column's outline without bars, so with no
         // bar table; the layers are still arranged: the section moved to just below the side view.
         [Fact]

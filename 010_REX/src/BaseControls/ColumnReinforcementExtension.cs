@@ -172,7 +172,7 @@ namespace BaseControls
                         case (int)REXSectionType.RingSection:
                             column.Geometry.Section = RobotOM.IRConcrColumnSectionType.I_CST_CC_TUBE;
                             column.Geometry.set_Dim(RobotOM.IRConcrColumnDimensionType.I_CD_CC_DIAM, 2 * extension.GetExtensionData().Geometry.Rad);
-                            column.Geometry.set_Dim(RobotOM.IRConcrColumnDimensionType.I_CD_CC_THICKNESS, extension.GetExtensionData().Geometry.BarCount);
+                            column.Geometry.set_Dim(RobotOM.IRConcrColumnDimensionType.I_RC_CCDT_N_POLYGON, extension.GetExtensionData().Geometry.BarCount);
 
                             column.Geometry.set_DimIsFixed(RobotOM.IRConcrColumnDimensionType.I_CD_CC_DIAM, extension.GetExtensionData().Geometry.Rad_fixed);
 
