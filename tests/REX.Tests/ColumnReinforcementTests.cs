@@ -147,6 +147,40 @@ namespace REX.Tests
             Assert.Equal(new[] { bars[1] }, groups[1].Cast<object>());
         }
 
+        // the same grouping where the zone list is shorter than the bar list and holds an empty
+        // layout: a bar with no zone layout at all is not among the zoned bars (group 0, each placed
+        // with its own zone layout, which it lacks), but grouped with the bars without zones.
+        [Fact]
+        public void ASecondaryBarWithoutAZoneLayoutIsNotPlacedAsZoned()
+        {
+            System.Reflection.Assembly rex = typeof(REX.DReinfColumn.Application).Assembly;
+            System.Reflection.BindingFlags inner = System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic;
+            Type placerType = rex.GetType("RebarPlacement.RebarLayoutPlacer", true), barType = rex.GetType("RebarBars.RebarBar", true), zoneType = rex.GetType("App.Zoning.ZoneLayout", true);
+            object placer = System.Runtime.Serialization.FormatterServices.GetUninitializedObject(placerType);
+            object data = System.Runtime.Serialization.FormatterServices.GetUninitializedObject(rex.GetType("ReinforcedColumn.ColumnReinforcementData", true));
+            object secondary = Activator.CreateInstance(rex.GetType("ReinforcedColumn.ColumnReinforcementData+ReinforcementSet", true));
+            data.GetType().GetField("SecondaryReinf").SetValue(data, secondary);
+            placerType.GetField("data", inner).SetValue(placer, data);
+            System.Collections.IList bars = (System.Collections.IList)secondary.GetType().GetMethod("Bars").Invoke(secondary, null);
+            System.Collections.IList zones = (System.Collections.IList)secondary.GetType().GetMethod("BarZones").Invoke(secondary, null);
+            for (int i = 0; i < 2; i++)
+            {
+                object bar = Activator.CreateInstance(barType);
+                object pattern = barType.GetMethod("GetShapeData").Invoke(bar, null);
+                pattern.GetType().GetField("Points").SetValue(pattern, new double[] { 0.1, 0.1, 0, 0.1, 0.1, 3 });
+                barType.GetMethod("SetShapeData").Invoke(bar, new[] { pattern });
+                bars.Add(bar);
+            }
+            zones.Add(Activator.CreateInstance(zoneType)); // the first bar's: empty; the second bar has none
+
+            object[] args = new object[2];
+            Assert.True((bool)placerType.GetMethod("GroupCongruentBars", inner).Invoke(placer, args));
+
+            List<System.Collections.IList> groups = ((System.Collections.IEnumerable)args[0]).Cast<System.Collections.IList>().ToList();
+            Assert.Empty(groups[0]);
+            Assert.Equal(new[] { bars[0], bars[1] }, groups.Skip(1).SelectMany(g => g.Cast<object>()));
+        }
+
         // in the analysis program, a ring section (the geometry page's circular hollow: its diameter
         // and its number of parts) written back to the RC column: the number of parts goes into the
         // section's polygon count, from which the column's section is read back, and the column's

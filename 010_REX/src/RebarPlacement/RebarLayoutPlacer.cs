@@ -213,8 +213,8 @@ namespace RebarPlacement
         }
 
         /// <summary>
-        /// Splits the secondary bars into groups: element 0 holds bars whose slot in the zone list
-        /// is absent (group id 0), element 1 holds bars with an empty zone layout (id -1) that
+        /// Splits the secondary bars into groups: element 0 holds bars whose zone layout has zones
+        /// (group id 0), element 1 holds bars with an empty zone layout or none (id -1) that
         /// found no congruent partner, and each later element holds one set of mutually congruent
         /// bars that share the z axis.
         /// </summary>
@@ -224,14 +224,13 @@ namespace RebarPlacement
             order = new List<int>();
             if (data.SecondaryReinf.Bars().Count > 0)
             {
-                // Ids start at 0, so a bar is "zoned" only when the zone list is shorter than the
-                // bar list; a bar whose layout has zones but sits within the list keeps id 0 as
-                // well.
+                // Ids start at 0, so a bar is "zoned" when its layout has zones; a bar past the
+                // end of the zone list has no layout and counts as unzoned.
                 int[] groupIds = new int[data.SecondaryReinf.Bars().Count];
                 int unzonedCount = 0;
                 for (int i = 0; i < data.SecondaryReinf.Bars().Count; i++)
                 {
-                    if (data.SecondaryReinf.BarZones().Count > i && data.SecondaryReinf.BarZones()[i].GetZoneCount() == 0)
+                    if (data.SecondaryReinf.BarZones().Count <= i || data.SecondaryReinf.BarZones()[i].GetZoneCount() == 0)
                     {
                         groupIds[i] = -1;
                         unzonedCount++;
