@@ -1342,7 +1342,7 @@ namespace RebarGenerator
         REXFamilyType_RebarHook aEndRebarHookType = new REXFamilyType_RebarHook();
         aEndRebarHookType.Parameters.Stirrup = barItem.IsLocked;
         aEndRebarHookType.Parameters.Seismic = false;
-        aEndRebarHookType.Parameters.HookOrient = barItem.GetHookOrientation(0) == RebarHookOrientation.Left ? EHookOrient.Left : EHookOrient.Right;
+        aEndRebarHookType.Parameters.HookOrient = barItem.GetHookOrientation(1) == RebarHookOrientation.Left ? EHookOrient.Left : EHookOrient.Right;
         if (barItem.Bars[1] == null)
           aEndRebarHookType.Parameters.Angle = EHookAngles.EHA_0;
         else if (Math.Abs(Math.Abs(barItem.Bars[1].GetAngle()) - Math.PI / 2) < edu)
@@ -1495,7 +1495,7 @@ namespace RebarGenerator
           REXFamilyType_RebarHook aEndRebarHookType = new REXFamilyType_RebarHook();
           aEndRebarHookType.Parameters.Stirrup = barItem.IsLocked;
           aEndRebarHookType.Parameters.Seismic = false;
-          aEndRebarHookType.Parameters.HookOrient = barItem.GetHookOrientation(0) == RebarHookOrientation.Left ? EHookOrient.Left : EHookOrient.Right;
+          aEndRebarHookType.Parameters.HookOrient = barItem.GetHookOrientation(1) == RebarHookOrientation.Left ? EHookOrient.Left : EHookOrient.Right;
           if (barItem.Bars[1] == null)
             aEndRebarHookType.Parameters.Angle = EHookAngles.EHA_0;
           else if (Math.Abs(Math.Abs(barItem.Bars[1].GetAngle()) - Math.PI / 2) < bitunit)
@@ -1664,7 +1664,7 @@ namespace RebarGenerator
           REXFamilyType_RebarHook aEndRebarHookType = new REXFamilyType_RebarHook();
           aEndRebarHookType.Parameters.Stirrup = barItem.IsLocked;
           aEndRebarHookType.Parameters.Seismic = false;
-          aEndRebarHookType.Parameters.HookOrient = barItem.GetHookOrientation(0) == RebarHookOrientation.Left ? EHookOrient.Left : EHookOrient.Right;
+          aEndRebarHookType.Parameters.HookOrient = barItem.GetHookOrientation(1) == RebarHookOrientation.Left ? EHookOrient.Left : EHookOrient.Right;
           if (barItem.Bars[1] == null)
             aEndRebarHookType.Parameters.Angle = EHookAngles.EHA_0;
           else if (Math.Abs(Math.Abs(barItem.Bars[1].GetAngle()) - Math.PI / 2) < bitunit)
