@@ -569,6 +569,31 @@ namespace REX.Tests
             Assert.Equal(7.0, read.Dr, 6);
         }
 
+        // 011, a bolt of the steel detailing library with a 30 mm thread and a 2.5 mm pitch, placed, written
+        // into the detailing host's drawing: its data holds both, each under its own name, and the bolt
+        // read back has its pitch.
+        [Fact]
+        public void BoltWrittenToTheDrawingKeepsItsPitchApartFromItsThreadLength()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
+            GardeTro.Init(h.DotAutoCAD, h.DotRcad);
+            SOLRADEX.GardeTro.RBCSParts.RbcsBolt bolt = GardeTro.SOLRADEXProcessor.GetBolt();
+            bolt.Origin = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(0, 0, 3400);
+            bolt.Normal = new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(1, 0, 0);
+            bolt.Direction = new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(0, 0, 1);
+            bolt.ThreadLength = 30;
+            bolt.Pitch = 2.5;
+
+            bolt.Update(true);
+
+            Autodesk.SOLRADEX.StandIn.DataBag data = h.Database.Get(bolt.IDConnector).Data;
+            Assert.Equal(30.0, data.Attribute("RBCS_BOLT_A_GENERAL").Get<double>("RBCS_BOLT_P_THREADLEN"), 6);
+            Assert.Equal(2.5, data.Attribute("RBCS_BOLT_A_GENERAL").Get<double>("RBCS_BOLT_P_PITCH"), 6);
+            SOLRADEX.GardeTro.RBCSParts.RbcsBolt read = GardeTro.SOLRADEXProcessor.GetBolt(bolt.IDConnector);
+            read.Update(false);
+            Assert.Equal(2.5, read.Pitch, 6);
+        }
+
         // 011, a plate of the steel detailing library cut by a polyline (a 10 mm chord with an arc, bulge
         // 0.5) whose side faces away from its course: the polyline is written reversed, end to start, and
         // its arc, walked the other way, keeps bowing to the same side (bulge -0.5).

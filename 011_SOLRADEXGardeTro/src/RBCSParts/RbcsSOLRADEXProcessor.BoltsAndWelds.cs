@@ -37,7 +37,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 SteelAttribute.SetStringValue("RBCS_BOLT_P_CLAMPSTAND", b.ClamRangeStandard);
                 SteelAttribute.SetDoubleValue("RBCS_BOLT_P_EXACTLEN", b.ExactLength);
                 SteelAttribute.SetDoubleValue("RBCS_BOLT_P_THREADLEN", b.ThreadLength);
-                SteelAttribute.SetDoubleValue("RBCS_BOLT_P_PITCH", b.ThreadLength);
+                SteelAttribute.SetDoubleValue("RBCS_BOLT_P_PITCH", b.Pitch);
                 SteelAttribute.SetLongValue("RBCS_BOLT_P_PATHVER", b.PathVerify);
                 SteelAttribute = null;
 
@@ -218,6 +218,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 b.ClamRangeStandard = SteelAttribute.GetStringValue("RBCS_BOLT_P_CLAMPSTAND");
                 b.ExactLength = SteelAttribute.GetDoubleValue("RBCS_BOLT_P_EXACTLEN");
                 b.ThreadLength = SteelAttribute.GetDoubleValue("RBCS_BOLT_P_THREADLEN");
+                b.Pitch = SteelAttribute.GetDoubleValue("RBCS_BOLT_P_PITCH");
                 b.PathVerify = SteelAttribute.GetLongValue("RBCS_BOLT_P_PATHVER");
                 SteelAttribute = null;
 
