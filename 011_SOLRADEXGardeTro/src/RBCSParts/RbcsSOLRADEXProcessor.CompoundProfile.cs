@@ -265,6 +265,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 b.flangeWidth = Math.Abs(b.HPlanes[0].Offset + b.HPlanes[3].Offset);
                 // Root and toe radius and flange and web thickness are copied from the first
                 // member only.
+                this.SteelEditor = this.ServiceT.CreateSteelEditor(Autodesk.SOLRADEX.Steel.eRBCS_OBJ.RBCS_OBJ_RBCSPART, Autodesk.SOLRADEX.Steel.eRBCS_EDITOR.RBCS_EDITOR_READ);
                 this.SteelEditor.SetId(profile.IDPart);
                 this.pData = this.SteelEditor.GetData();
                 this.SteelAttribute = this.pData.GetAttribute("RBCS_PRF_A_DEFINE", -1);
@@ -295,6 +296,7 @@ namespace SOLRADEX.GardeTro.RBCSParts
                 b.ePathPoint.TransformBy(profile.Matrix);
                 b.Centroid = new Point3d(b.SPathPoint);
                 b.pathEndPoint = new Point3d(b.EPathPoint);
+                this.SteelEditor = this.ServiceT.CreateSteelEditor(Autodesk.SOLRADEX.Steel.eRBCS_OBJ.RBCS_OBJ_RBCSPART, Autodesk.SOLRADEX.Steel.eRBCS_EDITOR.RBCS_EDITOR_READ);
                 for (int j = 0; j < b.Count(); j++)
                 {
                     profile = new RbcsProfile();
