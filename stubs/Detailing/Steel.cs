@@ -44,12 +44,16 @@ namespace Autodesk.SOLRADEX.Steel
         public bool SetParamNum(object parameter, int number) { return Values.SetCount(parameter, number); }
     }
 
-    /// <summary>Opens a steel object (SetId) or starts a new one (Create); Accept keeps it and gives its id.</summary>
+    /// <summary>
+    /// Opens a steel object (SetId) or starts a new one (Create); Accept keeps it and gives its id. Once
+    /// disposed it opens, starts and reads nothing more.
+    /// </summary>
     public class IRbCSDotDbEditor : IDisposable
     {
         private readonly DetailingHost host;
         private readonly eRBCS_OBJ type;
         private DrawingEntity entity;
+        private bool disposed;
 
         internal IRbCSDotDbEditor(DetailingHost host, eRBCS_OBJ type) { this.host = host; this.type = type; }
 
@@ -64,10 +68,13 @@ namespace Autodesk.SOLRADEX.Steel
             return "RbCSMdl" + type;
         }
 
-        public void SetId(int id) { entity = host.Database.Get(id); }
+        private void CheckNotDisposed() { if (disposed) throw new ObjectDisposedException(nameof(IRbCSDotDbEditor)); }
+
+        public void SetId(int id) { CheckNotDisposed(); entity = host.Database.Get(id); }
 
         public void Create()
         {
+            CheckNotDisposed();
             entity = host.Database.Add(type.ToString(), ObjectNameOf(type));
             string name;
             entity.Data.Name = DataNames.TryGetValue(entity.ObjectName, out name) ? name : type.ToString();
@@ -83,6 +90,7 @@ namespace Autodesk.SOLRADEX.Steel
 
         public IRbCSDotData GetData()
         {
+            CheckNotDisposed();
             if (entity == null) throw new InvalidOperationException("No steel object is open");
             return new IRbCSDotData(entity.Data);
         }
@@ -90,7 +98,7 @@ namespace Autodesk.SOLRADEX.Steel
         public int Accept() { return entity == null ? 0 : entity.Id; }
         public bool Erase() { return entity != null && host.Database.Remove(entity.Id); }
         public void Close() { }
-        public void Dispose() { }
+        public void Dispose() { disposed = true; }
     }
 
     /// <summary>The connection that the user asked to copy (0: none).</summary>

@@ -645,6 +645,22 @@ namespace REX.Tests
             Assert.Equal(3500.0, h.Database.Get(Named(h, "C1")).Data.Attribute("RBCS_FITLINE_A_DEFINE").Get<Autodesk.SOLRADEX.Common.RbctDotPoint3d>("RBCS_FITLINE_P_ORIGIN").z, 6);
         }
 
+        // The compound profile of the column and the beam, read: it has its frame, its one straight
+        // segment's two path points, and the web (8.5 mm) and flange (14 mm) of its first member, the
+        // column (HEA300).
+        [Fact]
+        public void CompoundProfileReadHasItsFrameAndTheSectionOfItsFirstMember()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
+
+            SOLRADEX.GardeTro.RBCSParts.RbcsProfile profile = ProfileOfColumnAndBeam(h, "ProComp");
+
+            Assert.NotNull(profile.Matrix);
+            Assert.Equal(2, profile.PathPoints.Count);
+            Assert.Equal(8.5, profile.WebThickness, 6);
+            Assert.Equal(14.0, profile.FlangeThickness, 6);
+        }
+
         // The double profile, its column given a fitting cut and then a 22 mm hole: both are
         // appended to the column, the hole after the cut.
         [Fact]

@@ -86,8 +86,9 @@ namespace SOLRADEX.GardeTro.RBCSParts
                     profile = null;
                 }
                 this.stateFlag = false;
-                // This reuses the editor disposed at the end of the first loop, on the compound
-                // part's own id, to read attribute 0x65.
+                // A fresh read editor is opened on the compound part's own id, to read attribute
+                // 0x65.
+                this.SteelEditor = this.ServiceT.CreateSteelEditor(Autodesk.SOLRADEX.Steel.eRBCS_OBJ.RBCS_OBJ_RBCSPART, Autodesk.SOLRADEX.Steel.eRBCS_EDITOR.RBCS_EDITOR_READ);
                 this.SteelEditor.SetId(b.IDPart);
                 this.pData = this.SteelEditor.GetData();
                 // Indices 2 to 4 are read as the start point, 5 to 7 as the end point, 8 to 10 and
