@@ -579,11 +579,10 @@ namespace SOLRADEX.GardeTro
                         if (unitUtil.IsImperialUnitModeOn())
                         {
                             double nconv = 0;
-                            // Host-parsed values below GardeTro.EqualPoint are forced to 0,
-                            // which turns every negative value into 0. List items get no such
-                            // clamp.
+                            // Host-parsed values within GardeTro.EqualPoint of 0 are snapped
+                            // to 0. List items get no such snap.
                             unitUtil.String2Numeric(((TextBox)sender).Text, ref nconv, unitsType);
-                            if (nconv < GardeTro.EqualPoint)
+                            if (Math.Abs(nconv) < GardeTro.EqualPoint)
                                 nconv = 0;
                             parameters[i].NumericValue = nconv;
                         }
@@ -653,8 +652,8 @@ namespace SOLRADEX.GardeTro
                         if (unitUtil.IsImperialUnitModeOn())
                         {
                             double nconv = 0;
-                            // Unlike the text box path, imperial combo input is not clamped at
-                            // EqualPoint, so negative values pass through.
+                            // Unlike the text box path, imperial combo input within EqualPoint
+                            // of 0 is not snapped to 0.
                             unitUtil.String2Numeric(((ComboBox)sender).Text, ref nconv, unitsType);
                             parameters[i].NumericValue = nconv;
                         }

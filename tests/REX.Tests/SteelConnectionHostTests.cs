@@ -807,6 +807,25 @@ namespace REX.Tests
             Assert.Equal(5m, box.Value);
         }
 
+        // 011's connection parameters on a text box in a drawing worked in inches: -2 typed into the box
+        // is -2 in its numeric parameter.
+        [Fact]
+        public void NegativeNumberTypedInInchesIsKeptByItsParameter()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
+            h.Database.WorkUnit = "in";
+            GardeTro.Init(h.DotAutoCAD, h.DotRcad);
+            System.Windows.Forms.TextBox box = new System.Windows.Forms.TextBox();
+            RbcsParameterHandler handler = new RbcsParameterHandler(Autodesk.SOLRADEX.Root.eRBCT_UNITS_TYPE.eRBCT_DEFAULT_UNITS, 0);
+            handler.setControl(box);
+            RbcsParameter offset = new RbcsParameter(0, RbcsParameterType.Numeric);
+            handler.setParameter(offset);
+
+            box.Text = "-2";
+
+            Assert.Equal(-2.0, offset.NumericValue, 6);
+        }
+
         // (g2) 011, templates, with a parameter whose index has five digits (templates.model, its bolt count
         // as parameter 10001): its column name is longer than four characters, and the template chosen
         // again brings back its value and the ones after it.
