@@ -337,9 +337,9 @@ namespace SOLRADEX.GardeTro
                 RbcsConnection conn = new RbcsConnection();
                 conn.ObjectID = conId;
                 RbcsCollection<RbcsBolt> boltColection = new RbcsCollection<RbcsBolt>();
+                int idx = 0;
                 for (int j = 0; j < str_Collection[0].BoltParameters.Count; j++)
                 {
-                    int idx = 0;
                     // One bolt entry is read from the source connection for each bolt parameter
                     // set, so boltColection lines up with BoltParameters by position.
                     boltColection.Add((RbcsBolt)conn.FindNextConnector<RbcsBolt>(ref idx));
