@@ -706,9 +706,9 @@ namespace SOLRADEX.GardeTro
             // The source connection comes from the match-properties pick. One bolt entry is read
             // for each bolt set, as in ConMCopy, and both parameters and bolts are loaded into
             // structure 0.
+            int idx = 0;
             for (int i = 0; i < str_Collection[0].BoltParameters.Count; i++)
             {
-                int idx = 0;
                 tempCol.Add((RbcsBolt)conn.FindNextConnector<RbcsBolt>(ref idx));
             }
             conn = null;

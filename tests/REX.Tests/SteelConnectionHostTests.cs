@@ -845,6 +845,47 @@ namespace REX.Tests
             Directory.Delete(folder, true);
         }
 
+        // 011, match properties through the library's accessor, for a connection of two bolt sets, from a
+        // connection of its type in endplate-drawing.model with an M16 and an M20 bolt picked: the first
+        // set takes the M16 bolt's settings, the second the M20's.
+        [Fact]
+        public void BoltSetsMatchedToAConnectionTakeItsBoltsInTurn()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("endplate-drawing.model"));
+            GardeTro.Init(h.DotAutoCAD, h.DotRcad);
+            Autodesk.SOLRADEX.StandIn.DrawingEntity source = h.Database.Add("RBCS_CONNECTION_OBJ", "RbCSMdlConnection");
+            source.Data.Attribute("RBCS_CONNECTION_A_GENERAL").Set("RBCS_CONNECTION_P_TYPE", "$TwoBoltSets");
+            foreach (double diameter in new[] { 16.0, 20.0 })
+            {
+                SOLRADEX.GardeTro.RBCSParts.RbcsBolt bolt = GardeTro.SOLRADEXProcessor.GetBolt();
+                bolt.Origin = new SOLRADEX.GardeTro.RBCSGeometry.Point3d(0, 0, 3400);
+                bolt.Normal = new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(1, 0, 0);
+                bolt.Direction = new SOLRADEX.GardeTro.RBCSGeometry.Vector3d(0, 0, 1);
+                bolt.Diameter = diameter;
+                bolt.Update(true);
+                source.Data.Attribute("RBCS_CONNECTION_A_GENERAL").Set("RBCS_CONNECTION_P_CONNECTOR", bolt.IDConnector, diameter == 16.0 ? 0 : 1);
+            }
+            TwoBoltSets connection = new TwoBoltSets();
+            h.Database.Input.Enqueue(source.Id);
+
+            new RbcsAccessor(connection).MatchPropCommand();
+
+            Func<int, double> diameterOfSet = i => h.Database.Get(connection.BoltParameters[i].BoltId).Data.Attribute("RBCS_BOLT_A_GENERAL").Get<double>("RBCS_BOLT_P_DIAMETER");
+            Assert.Equal(new[] { 16.0, 20.0 }, new[] { diameterOfSet(0), diameterOfSet(1) });
+        }
+
+        // A connection's parameter set of two bolt sets, each by its diameter and grade.
+        private class TwoBoltSets : RbcsStructure
+        {
+            public override string Name() { return "TwoBoltSets"; }
+
+            public override void InitParameters()
+            {
+                AddRbcsBoltParameters(0, AddRbcsParameter(0, RbcsParameterType.Numeric), AddRbcsParameter(1, RbcsParameterType.List));
+                AddRbcsBoltParameters(1, AddRbcsParameter(2, RbcsParameterType.Numeric), AddRbcsParameter(3, RbcsParameterType.List));
+            }
+        }
+
         // 004 in the analysis program (beamcolumn.model, its plates variant): the left plate's weld to the
         // column is a butt weld in the joint; its weld page shows Butt, and Fillet chosen there is a fillet
         // weld in the joint.
