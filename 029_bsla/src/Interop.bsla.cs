@@ -374,7 +374,7 @@ namespace bsla
     public enum IRCSlabSupportType : int
     {
         I_RC_SLAB_SUPPORT_PINNED = 1,
-        I_RC_SLAB_SUPPORT_FIXED = 1,
+        I_RC_SLAB_SUPPORT_FIXED = 2,
     }
 
     /// <summary>
