@@ -118,31 +118,9 @@ namespace REX.Tests
         [Fact]
         public void AnUnzonedSecondaryBarIsNotGroupedWithAZonedOne()
         {
-            System.Reflection.Assembly rex = typeof(REX.DReinfColumn.Application).Assembly;
-            System.Reflection.BindingFlags inner = System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic;
-            Type placerType = rex.GetType("RebarPlacement.RebarLayoutPlacer", true), barType = rex.GetType("RebarBars.RebarBar", true), zoneType = rex.GetType("App.Zoning.ZoneLayout", true);
-            object placer = System.Runtime.Serialization.FormatterServices.GetUninitializedObject(placerType);
-            object data = System.Runtime.Serialization.FormatterServices.GetUninitializedObject(rex.GetType("ReinforcedColumn.ColumnReinforcementData", true));
-            object secondary = Activator.CreateInstance(rex.GetType("ReinforcedColumn.ColumnReinforcementData+ReinforcementSet", true));
-            data.GetType().GetField("SecondaryReinf").SetValue(data, secondary);
-            placerType.GetField("data", inner).SetValue(placer, data);
-            System.Collections.IList bars = (System.Collections.IList)secondary.GetType().GetMethod("Bars").Invoke(secondary, null);
-            System.Collections.IList zones = (System.Collections.IList)secondary.GetType().GetMethod("BarZones").Invoke(secondary, null);
-            for (int i = 0; i < 2; i++)
-            {
-                object bar = Activator.CreateInstance(barType);
-                object pattern = barType.GetMethod("GetShapeData").Invoke(bar, null);
-                pattern.GetType().GetField("Points").SetValue(pattern, new double[] { 0.1, 0.1, 0, 0.1, 0.1, 3 });
-                barType.GetMethod("SetShapeData").Invoke(bar, new[] { pattern });
-                bars.Add(bar);
-            }
-            zones.Add(Activator.CreateInstance(zoneType, 3.0, 0.2, 0.0, 0.0, 1, 0.0)); // the first bar's zone
-            zones.Add(Activator.CreateInstance(zoneType)); // the second's: none
+            System.Collections.IList bars;
+            List<System.Collections.IList> groups = GroupedSecondaryBars(out bars, new object[] { 3.0, 0.2, 0.0, 0.0, 1, 0.0 }, new object[0]); // the first bar's zone, the second's: none
 
-            object[] args = new object[2];
-            Assert.True((bool)placerType.GetMethod("GroupCongruentBars", inner).Invoke(placer, args));
-
-            List<System.Collections.IList> groups = ((System.Collections.IEnumerable)args[0]).Cast<System.Collections.IList>().ToList();
             Assert.Equal(new[] { bars[0] }, groups[0].Cast<object>());
             Assert.Equal(new[] { bars[1] }, groups[1].Cast<object>());
         }
@@ -153,6 +131,16 @@ namespace REX.Tests
         [Fact]
         public void ASecondaryBarWithoutAZoneLayoutIsNotPlacedAsZoned()
         {
+            System.Collections.IList bars;
+            List<System.Collections.IList> groups = GroupedSecondaryBars(out bars, new object[0]); // the first bar's: empty; the second bar has none
+
+            Assert.Empty(groups[0]);
+            Assert.Equal(new[] { bars[0], bars[1] }, groups.Skip(1).SelectMany(g => g.Cast<object>()));
+        }
+
+        /// <summary>The shape layout's grouping of two congruent secondary bars, given the zone layouts (each its constructor's arguments) of the first bars.</summary>
+        private static List<System.Collections.IList> GroupedSecondaryBars(out System.Collections.IList bars, params object[][] zoneLayouts)
+        {
             System.Reflection.Assembly rex = typeof(REX.DReinfColumn.Application).Assembly;
             System.Reflection.BindingFlags inner = System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic;
             Type placerType = rex.GetType("RebarPlacement.RebarLayoutPlacer", true), barType = rex.GetType("RebarBars.RebarBar", true), zoneType = rex.GetType("App.Zoning.ZoneLayout", true);
@@ -161,7 +149,7 @@ namespace REX.Tests
             object secondary = Activator.CreateInstance(rex.GetType("ReinforcedColumn.ColumnReinforcementData+ReinforcementSet", true));
             data.GetType().GetField("SecondaryReinf").SetValue(data, secondary);
             placerType.GetField("data", inner).SetValue(placer, data);
-            System.Collections.IList bars = (System.Collections.IList)secondary.GetType().GetMethod("Bars").Invoke(secondary, null);
+            bars = (System.Collections.IList)secondary.GetType().GetMethod("Bars").Invoke(secondary, null);
             System.Collections.IList zones = (System.Collections.IList)secondary.GetType().GetMethod("BarZones").Invoke(secondary, null);
             for (int i = 0; i < 2; i++)
             {
@@ -171,14 +159,12 @@ namespace REX.Tests
                 barType.GetMethod("SetShapeData").Invoke(bar, new[] { pattern });
                 bars.Add(bar);
             }
-            zones.Add(Activator.CreateInstance(zoneType)); // the first bar's: empty; the second bar has none
+            foreach (object[] layout in zoneLayouts)
+                zones.Add(Activator.CreateInstance(zoneType, layout));
 
             object[] args = new object[2];
             Assert.True((bool)placerType.GetMethod("GroupCongruentBars", inner).Invoke(placer, args));
-
-            List<System.Collections.IList> groups = ((System.Collections.IEnumerable)args[0]).Cast<System.Collections.IList>().ToList();
-            Assert.Empty(groups[0]);
-            Assert.Equal(new[] { bars[0], bars[1] }, groups.Skip(1).SelectMany(g => g.Cast<object>()));
+            return ((System.Collections.IEnumerable)args[0]).Cast<System.Collections.IList>().ToList();
         }
 
         // in the analysis program, a ring section (the geometry page's circular hollow: its diameter
