@@ -108,10 +108,7 @@ namespace REX.Bridges.Common.Extension
 
       var appPlugPaths = new List<string>();
 
-      var currentPath =
-        Path.GetDirectoryName(
-          Path.GetDirectoryName(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location))
-                            );
+      var currentPath = PlugInsRoot();
       appPlugPaths.Add(currentPath);
 
       var domain = AppDomain.CreateDomain("TempDomain");
@@ -208,12 +205,18 @@ namespace REX.Bridges.Common.Extension
 
       // The entries are the plug-in folders' names; each one's file is loaded from its folder,
       // where GetBridgeClasses found it.
-      var currentPath =
-        Path.GetDirectoryName(
-          Path.GetDirectoryName(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)));
+      var currentPath = PlugInsRoot();
       foreach (var file in files)
         Assembly.LoadFile(Path.Combine(Path.Combine(currentPath, file), file + ".dll"));
       return;
+    }
+
+    /// <summary>The folder of the plug-in folders: the one two above this library's.</summary>
+    private static string PlugInsRoot()
+    {
+      return
+        Path.GetDirectoryName(
+          Path.GetDirectoryName(Path.GetDirectoryName(Assembly.GetExecutingAssembly().Location)));
     }
 
     #endregion Public static methods
