@@ -374,21 +374,21 @@ namespace FootingSpreadRebar
                         // the stirrup direction does not match that axis.
                         ResolveDirectionsWithAxis(be, out hook1foward, out hook2foward, be.ReferenceAxis);
 
-                        if (backend.GetFootingData().NeedsRebarUpdate())
-                        {
-                            id = Controller.CreateStirrupFromShape(
-                                be.Origin, be.Direction, rbShape, rh1, rh2, hook1foward, hook2foward, rbId, be.ReferenceAxis, p.Source);
-                        }
-                        else
-                        {
-                            id = Controller.CreateStirrup(
-                            be.Origin, be.Direction, rbt, rht1, rht2, hook1foward, hook2foward, be.ReferenceAxis);
-                        }
-                        // With no hook segments, the stirrup already created is left as it is, and
-                        // a single bar is also created from Origin and Direction.
+                        // With no hook segments, no stirrup is created: a single bar is created
+                        // from Origin and Direction instead.
                         if (ofoot.HookItemsList().Count > i && ofoot.HookItemsList()[i] != null && ofoot.HookItemsList()[i].SegmentCount() > 0)
                         {
                             var axisLines = ofoot.HookItemsList()[i].GetSegments();
+                            if (backend.GetFootingData().NeedsRebarUpdate())
+                            {
+                                id = Controller.CreateStirrupFromShape(
+                                    be.Origin, be.Direction, rbShape, rh1, rh2, hook1foward, hook2foward, rbId, be.ReferenceAxis, p.Source);
+                            }
+                            else
+                            {
+                                id = Controller.CreateStirrup(
+                                be.Origin, be.Direction, rbt, rht1, rht2, hook1foward, hook2foward, be.ReferenceAxis);
+                            }
                             foreach (var al in axisLines)
                             {
                                 if (backend.GetFootingData().NeedsRebarUpdate())
