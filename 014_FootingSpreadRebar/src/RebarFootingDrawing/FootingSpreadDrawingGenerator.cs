@@ -1055,7 +1055,7 @@ namespace RebarFootingDrawing
           length += segments[i].Length;
         double[] end = REXGeomUtilityBase.AddXYZ(start, REXGeomUtilityBase.MultiplyVector(dir, length));
         start = REXGeomUtilityBase.AddXYZ(start, REXGeomUtilityBase.MultiplyVector(dir, -segments[0].Offset));
-        ro3dModel.GetRebarWriter().AddZoneDistribution(mainElement, new RCADPoint(start), new RCADPoint(end), 0d, zones, out distrId);
+        ro3dModel.GetRebarWriter().AddZoneDistribution(mainElement, new RCADPoint(system.Pref.Convert(start, unit, modelUnit)), new RCADPoint(system.Pref.Convert(end, unit, modelUnit)), 0d, zones, out distrId);
         return distrId;
       }
       catch
