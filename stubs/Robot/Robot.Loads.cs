@@ -220,7 +220,8 @@ namespace RobotOM
 
         internal RobotUniversalResultAccessClass(RobotResultServerClass server) { this.server = server; }
 
-        public int Available { get { return server.Available; } }
+        /// <summary>Whether a value was stored for the current result id, object and case.</summary>
+        public int Available { get { return server.Values.ContainsKey(RobotResultServerClass.Key(ResultId, Node, Bar, Panel, CalcPoint, Case)) ? 1 : 0; } }
 
         /// <summary>The stored value for the current result id, object and case (0 where none was stored).</summary>
         public double ResultValue

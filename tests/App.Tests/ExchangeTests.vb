@@ -286,6 +286,29 @@ Public Class ExchangeTests
     End Sub
 
     ''' <summary>
+    ''' The floor meshed in the analysis program into two elements, the second's last node without
+    ''' reinforcement areas: the update reading them back keeps none of the floor's, not the first element's alone.
+    ''' </summary>
+    <Fact>
+    Public Sub UpdateKeepsNoFloorAreasWhenAMeshNodeHasNone()
+        Dim ui As Autodesk.Revit.UI.UIApplication = ExchangeUser.LoadBuilding()
+        Dim model As RobotStructure = SendLive(ui, New List(Of String)).Project.Structure
+        Dim panel As RobotObjObject = model.Objects.Get(6) ' the floor
+        For n As Integer = 1 To 4
+            CType(model.Nodes, RobotNodeServerClass).Create(100 + n, n Mod 2, n \ 2, 3.5)
+            If n < 4 Then RobotHost.AddResult(581, 100 + n, 0, 6, 0, 0, 0.0005)
+        Next
+        CType(model.FiniteElems, RobotFiniteElementServerClass).Add(1, 101, 102, 103)
+        CType(model.FiniteElems, RobotFiniteElementServerClass).Add(2, 102, 103, 104)
+        panel.FiniteElems = "1 2"
+        Assert.Equal(Autodesk.Revit.UI.Result.Succeeded, ExchangeUser.Run(ui, True, False, Nothing, New List(Of String), True))
+        Dim floor As Autodesk.Revit.DB.Floor = ui.ActiveUIDocument.Document.AllElements.OfType(Of Autodesk.Revit.DB.Floor)().Single()
+        Dim areas As New REX.Reinforcement.ReinfAreas.REXReinfAreaSlab(ui.Application)
+        areas.LoadFromHost(floor)
+        Assert.Equal(0, areas.Structure.FiniteElems.Count)
+    End Sub
+
+    ''' <summary>
     ''' Steel beams of a building of one level (the analysis program gets no storey), or of no level, the end
     ''' of the first moved half a metre in the analysis program: the update ends well.
     ''' </summary>

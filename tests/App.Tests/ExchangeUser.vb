@@ -19,8 +19,9 @@ Public Module ExchangeUser
     ''' Runs the exchange's start on the host's selection. update/toFile make the first window's
     ''' choice; fileName is typed into a file window. Returns the start's result; answered gets the
     ''' type names of the windows answered, each followed by the rows of its tables ("row " and the cells).
+    ''' theoreticalReinforcement ticks the update's option of reading the program's reinforcement areas.
     ''' </summary>
-    Public Function Run(ByVal ui As Autodesk.Revit.UI.UIApplication, ByVal update As Boolean, ByVal toFile As Boolean, ByVal fileName As String, ByVal answered As List(Of String)) As Autodesk.Revit.UI.Result
+    Public Function Run(ByVal ui As Autodesk.Revit.UI.UIApplication, ByVal update As Boolean, ByVal toFile As Boolean, ByVal fileName As String, ByVal answered As List(Of String), Optional ByVal theoreticalReinforcement As Boolean = False) As Autodesk.Revit.UI.Result
         Dim seen As New HashSet(Of Form)
         Dim failed As Exception = Nothing
         Dim message As String = ""
@@ -39,7 +40,7 @@ Public Module ExchangeUser
                                            Next
                                        Next
                                        Try
-                                           Fill(form, update, toFile, fileName)
+                                           Fill(form, update, toFile, fileName, theoreticalReinforcement)
                                        Catch e As Exception
                                            failed = e
                                        End Try
@@ -54,10 +55,12 @@ Public Module ExchangeUser
         Return result
     End Function
 
-    Private Sub Fill(ByVal form As Form, ByVal update As Boolean, ByVal toFile As Boolean, ByVal fileName As String)
+    Private Sub Fill(ByVal form As Form, ByVal update As Boolean, ByVal toFile As Boolean, ByVal fileName As String, ByVal theoreticalReinforcement As Boolean)
         If TypeOf form Is REX.DRevit2Robot.RawRevitToRobotCmds Then
             CType(form.Controls.Find(If(update, "RadioButtonUpdate", "RadioButtonSend"), True)(0), RadioButton).Checked = True
             CType(form.Controls.Find("CheckBoxUseFile", True)(0), CheckBox).Checked = toFile
+        ElseIf theoreticalReinforcement AndAlso TypeOf form Is REX.DRevit2Robot.UpdateOptions Then
+            CType(form.Controls.Find("CheckBoxTheoreticalReinforcement", True)(0), CheckBox).Checked = True
         ElseIf fileName IsNot Nothing Then
             ' a file window: its name box is the one that takes a file name
             Dim box As Control = AllControls(form).OfType(Of ComboBox)().FirstOrDefault(Function(c) c.GetType() Is GetType(ComboBox) AndAlso c.DropDownStyle = ComboBoxStyle.DropDown)

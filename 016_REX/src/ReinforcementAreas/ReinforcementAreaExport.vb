@@ -227,9 +227,9 @@ Namespace ReinforcementAreas
                 SlabReinfAreas.Structure.FiniteElems.Add(finElem.Number, calcFE)
             Next
             ' Returns True only when mesh results exist and were handed to SaveToHost; otherwise
-            ' the default False stays.
+            ' the default False stays. A panel left at a node without results is not saved.
             If Not SlabReinfAreas Is Nothing Then
-                If SlabReinfAreas.Structure.MeshResults.Count > 0 Then
+                If SlabReinfAreas.Structure.MeshResults.Count > 0 AndAlso Not bRetVal Then
                     SlabReinfAreas.SaveToHost(revitElem)
                     ExportSlabMesh = True
                 End If
