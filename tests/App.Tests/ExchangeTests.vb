@@ -286,19 +286,22 @@ Public Class ExchangeTests
     End Sub
 
     ''' <summary>
-    ''' The floor meshed in the analysis program into two elements, the second's last node without
-    ''' reinforcement areas: the update reading them back keeps none of the floor's, not the first element's alone.
+    ''' The floor meshed in the analysis program into two elements, a node of the second without
+    ''' reinforcement areas (its last, or one before a node with them): the update reading them back keeps
+    ''' none of the floor's, not a part of its mesh.
     ''' </summary>
-    <Fact>
-    Public Sub UpdateKeepsNoFloorAreasWhenAMeshNodeHasNone()
+    <Theory>
+    <InlineData(104)>
+    <InlineData(103)>
+    Public Sub UpdateKeepsNoFloorAreasWhenAMeshNodeHasNone(ByVal without As Integer)
         Dim ui As Autodesk.Revit.UI.UIApplication = ExchangeUser.LoadBuilding()
         Dim model As RobotStructure = SendLive(ui, New List(Of String)).Project.Structure
         Dim panel As RobotObjObject = model.Objects.Get(6) ' the floor
         For n As Integer = 1 To 4
             CType(model.Nodes, RobotNodeServerClass).Create(100 + n, n Mod 2, n \ 2, 3.5)
-            If n < 4 Then RobotHost.AddResult(581, 100 + n, 0, 6, 0, 0, 0.0005)
+            If 100 + n <> without Then RobotHost.AddResult(581, 100 + n, 0, 6, 0, 0, 0.0005)
         Next
-        CType(model.FiniteElems, RobotFiniteElementServerClass).Add(1, 101, 102, 103)
+        CType(model.FiniteElems, RobotFiniteElementServerClass).Add(1, 101, 102)
         CType(model.FiniteElems, RobotFiniteElementServerClass).Add(2, 102, 103, 104)
         panel.FiniteElems = "1 2"
         Assert.Equal(Autodesk.Revit.UI.Result.Succeeded, ExchangeUser.Run(ui, True, False, Nothing, New List(Of String), True))

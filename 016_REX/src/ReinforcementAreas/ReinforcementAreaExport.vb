@@ -205,8 +205,8 @@ Namespace ReinforcementAreas
                         End If
                     End If
                     If bToBeAdded Then
-                        ' bRetVal is True when the node gave no result.
-                        bRetVal = Not AddSlabNodeResults(objSurf.Number, node, ResAccess, bFirstFElem)
+                        ' bRetVal is True once a node gave no result.
+                        bRetVal = bRetVal Or Not AddSlabNodeResults(objSurf.Number, node, ResAccess, bFirstFElem)
                         If bFirstFElem Then
                             bFirstFElem = False
                             ' When the very first node yields no result, the panel is abandoned
