@@ -65,6 +65,20 @@ namespace REX.Tests
             Assert.True(new BLine(new BXyz(0, 5, 0), new BXyz(10, 5, 0)).IntersectsHorizontal(new BLine(new BXyz(4, 0, 0), new BXyz(4, 10, 0))), "mirror");
         }
 
+        [Fact]
+        public void ASectionAtAStationOfTheListTakesThatSectionsWidthsAndSlopes()
+        {
+            // 019: the list's section at station 100 alone, then with one after it
+            CrossSectionCollection sections = new CrossSectionCollection { new CrossSection(100, 5, 7, 3, 1, 0) };
+            for (int count = 1; count <= 2; count++)
+            {
+                CrossSection section = new CrossSection { Sta = 100 };
+                section.SetAppropriateWidthAndSlopes(sections);
+                Assert.Equal(new[] { 5.0, 7, 3, 1 }, new[] { section.LeftOffset, section.RightOffset, section.LeftSlope, section.RightSlope });
+                sections.Add(new CrossSection(200, 6, 6, 2, 2, 0));
+            }
+        }
+
         private static Clothoid NewClothoid()
         {
             // straight into radius 100 over 50 m, turning left from the origin along +X

@@ -821,16 +821,14 @@ namespace RoadDataModel.Road
             collection.SortCrossSectionsBySTA();
             foreach (CrossSection cs in collection)
             {
-                // A section at this station copies its widths and slopes, and the search keeps
-                // going, so the nearest sections on both sides are found as well and those decide
-                // the result.
+                // A section at this station gives its widths and slopes, and the search ends.
                 if (Math.Abs( cs.Sta - this.Sta) < Constants.DeltaInDoubleComparsion)
                 {
                     this.RightOffset = cs.RightOffset;
                     this.LeftOffset = cs.LeftOffset;
                     this.RightSlope = cs.RightSlope;
                     this.LeftSlope = cs.LeftSlope;
-                        
+                    return;
                 }
                 else
                 {
