@@ -221,6 +221,10 @@ namespace REX.Tests
             }
             Assert.Equal(6, section.LeftPoint.Y - middle.Y, 3);
 
+            // no ground line chosen: the road part of the design profile alone
+            Assert.NotNull(builder.BuildRoadObject(extension.ExtensionCivil, extendedBaseline, extendedRegion, null, errors, warnings, "Bypass"));
+            Assert.Empty(errors);
+
             // a region of no length gives no alignment part: no road, and the library's own message names the road and its alignment
             REX.Bridges.Common.CivilSupport.ExtendedRegion point = new REX.Bridges.Common.CivilSupport.ExtendedRegion(100, 100, new[] { 100.0 }, extension);
             Assert.Null(builder.BuildRoadObject(extension.ExtensionCivil, extendedBaseline, point, profileItem, errors, warnings, "Bypass"));

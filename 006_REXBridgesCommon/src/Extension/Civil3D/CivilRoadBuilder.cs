@@ -77,10 +77,12 @@ namespace REX.Bridges.Common.Extension.Civil3D
 
                     // Topology profile index 1 is used because ConvertProfile adds the design
                     // profile as profile 0 and the terrain profile as profile 1 of the same
-                    // vertical profile group.
-                    proj.SelectedAlignmentParts[0].DefineTopologyProfile(0, 1);
+                    // vertical profile group. Without a terrain profile there is no topology
+                    // profile (index -1).
+                    int topologyIndex = topoProfile != null ? 1 : -1;
+                    proj.SelectedAlignmentParts[0].DefineTopologyProfile(0, topologyIndex);
                     proj.SelectedAlignmentParts[0].TopologyGroupIndex = 0;
-                    proj.SelectedAlignmentParts[0].TopologyProfileIndex = 1;
+                    proj.SelectedAlignmentParts[0].TopologyProfileIndex = topologyIndex;
 
                     if (proj.GenerateRoads(errors, warn))
                     {
