@@ -889,8 +889,15 @@ namespace REX.Bridges.Common.Bridge
                 param.Value = param.Value;
             }
 
-            // Event handlers are not serialized, so the subscription is added again after loading.
+            // Event handlers are not serialized, so the subscriptions are added again after loading.
             Parent.CategoriesChanged += OnParentCategoriesChanged;
+            this.Parent.PropertyChanged += delegate (object sender, PropertyChangedEventArgs e)
+            {
+                if (e.PropertyName == "Station")
+                {
+                    base.Station = base.Parent.Station;
+                }
+            };
         }
 
         public override string ToString()
