@@ -291,5 +291,17 @@ namespace REX.Tests
             Assert.NotEmpty(column.Reinforcement.Bars.Cast<butl.RCReinforcingBar>());
             Assert.Equal(1500, column.NumberOfElements);
         }
+
+        // the BIM host's element analysis (017), as the column module's selection reads elements: a
+        // rectangular opening in a floor gives its opening, as one in a wall does.
+        [Fact]
+        public void AnOpeningInAFloorIsAnalysed()
+        {
+            UIApplication ui = BimHost.Load(Sample("building.model"));
+            Floor floor = ui.ActiveUIDocument.Document.AllElements.OfType<Floor>().First();
+            Opening opening = new Opening { Host = floor, BoundaryRect = new List<XYZ> { new XYZ(1, 1, 11.48), new XYZ(3, 2, 11.48) } };
+
+            Assert.NotNull(new REX.Common.Revit.Geometry.REXAnalyseElement(new ExternalCommandData(ui)).GetElem(opening));
+        }
     }
 }

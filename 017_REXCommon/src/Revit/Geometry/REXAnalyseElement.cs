@@ -2057,7 +2057,7 @@ namespace REX.Common.Revit.Geometry
 
                     if (sect.Size > 2)
                     {
-                        if (typeElem == REXElementType.WALL && CreateGeomSection(sect, REXSectionTypeCut.ALONG))
+                        if (typeElem != REXElementType.NULL && CreateGeomSection(sect, REXSectionTypeCut.ALONG))
                         {
                             if (typeElem == REXElementType.WALL)
                                 this.m_sectionLong.transformFace = ReplaceTransformAixsX(this.m_sectionLong.transformFace);
