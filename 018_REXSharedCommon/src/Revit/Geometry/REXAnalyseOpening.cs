@@ -6,8 +6,8 @@ using REX.Shared.Common.Geometry;
 namespace REX.Shared.Common.Revit.Geometry
 {
     /// <summary>
-    /// Describes an opening by its boundary rectangle. Only openings hosted in walls produce a
-    /// result.
+    /// Describes an opening by its boundary rectangle. Only openings hosted in walls or floors
+    /// produce a result.
     /// </summary>
     class REXAnalyseOpening: REXElement
     {
@@ -76,7 +76,7 @@ namespace REX.Shared.Common.Revit.Geometry
                 m_Box = REXGeomUtility.TransformManyPt2Global(m_Box, transformHost);
                 m_Box = REXGeomUtility.TransformManyPt2Local(m_Box, m_transform);
 
-                if (ptArr.Size > 2 && hostType == REXElementType.WALL && CreateGeomSection(ptArr, REXSectionTypeCut.ALONG))
+                if (ptArr.Size > 2 && hostType != REXElementType.NULL && CreateGeomSection(ptArr, REXSectionTypeCut.ALONG))
                 {
                     if (hostType == REXElementType.WALL)
                     {
