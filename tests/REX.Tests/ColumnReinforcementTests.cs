@@ -303,5 +303,22 @@ namespace REX.Tests
 
             Assert.NotNull(new REX.Common.Revit.Geometry.REXAnalyseElement(new ExternalCommandData(ui)).GetElem(opening));
         }
+
+        // the BIM host's extension parameters (010): a category that a QueryCategories handler adds
+        // is among those whose elements are collected.
+        [Fact]
+        public void ACategoryAddedByAHandlerIsCollected()
+        {
+            string model = Path.GetTempFileName();
+            File.WriteAllText(model, "familytype Plate family=Plates type=Plate category=-2000240\n");
+            UIApplication ui = BimHost.Load(ModelFile.Read(model));
+            var parameters = new REX.Common.Revit.Parameters.REXBaseParameters();
+            parameters.QueryCategories += list => list.Add((BuiltInCategory)(-2000240));
+
+            parameters.Setup(ui.Application, null, false);
+
+            Assert.Contains(parameters.GetElements(), e => e.Name == "Plate");
+            File.Delete(model);
+        }
     }
 }

@@ -53,7 +53,7 @@ namespace REX.Common.Revit.Parameters
         /// <summary>
         /// Builds the fixed category list for binding and for GetElements. Duplicate entries are
         /// harmless, because GetCategorySet matches each document category once. A QueryCategories
-        /// handler is raised with its own new list and does not change m_listCategory.
+        /// handler is raised with its own new list, whose categories are added to m_listCategory.
         /// </summary>
         public bool Setup(Autodesk.Revit.ApplicationServices.Application RevitApp, DelegateGetExtensionName GetExtensionName,
                             bool Remove)
@@ -187,6 +187,7 @@ namespace REX.Common.Revit.Parameters
             {
                 List<Autodesk.Revit.DB.BuiltInCategory> ListCategory = new List<BuiltInCategory>();
                 QueryCategories(ListCategory);
+                m_listCategory.AddRange(ListCategory);
             }
 
             return Setup(RevitApp, GetExtensionName, m_listCategory, false, Remove);
