@@ -294,5 +294,20 @@ namespace REX.Tests
                 Assert.InRange(b.Position.Z, 0, 0.5);
             });
         }
+
+        // the beam's required reinforcement areas (the data kept with the beam): two sets at the same
+        // positions whose top areas differ compare unequal (any two sets compared equal)
+        [Fact]
+        public void RequiredAreasThatDifferCompareUnequal()
+        {
+            System.Type t = typeof(REX.DReinfBeam.ExtensionModule).Assembly.GetType("BeamDesign.BeamDesignData+ExtraSpanData");
+            object a = System.Activator.CreateInstance(t, new object[] { null });
+            object b = System.Activator.CreateInstance(t, new object[] { null });
+            ((List<REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfArea>)t.GetField("ReinfAreas").GetValue(a)).Add(new REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaBeam(1.0, 0.0004, 0.0008));
+            ((List<REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfArea>)t.GetField("ReinfAreas").GetValue(b)).Add(new REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaBeam(1.0, 0.0012, 0.0008));
+
+            Assert.False((bool)t.GetMethod("op_Equality").Invoke(null, new[] { a, b }));
+            Assert.True((bool)t.GetMethod("op_Equality").Invoke(null, new[] { a, a }));
+        }
     }
 }

@@ -411,6 +411,21 @@ namespace BeamDesign
 
             public static bool operator ==(ExtraSpanData a, ExtraSpanData b)
             {
+                // Areas are compared in list order, by position and by the top and bottom
+                // reinforcement; areas not yet calculated (NaN) match each other.
+                if ((object)a != null && (object)b != null)
+                {
+                    if (a.ReinfAreas.Count != b.ReinfAreas.Count) return false;
+
+                    for (int i = 0; i < a.ReinfAreas.Count; i++)
+                    {
+                        REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaBeam A = a.ReinfAreas[i] as REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaBeam;
+                        REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaBeam B = b.ReinfAreas[i] as REX.Reinforcement.ReinfAreas.CalculationPoints.ReinfAreaBeam;
+                        if (A == null || B == null) return false;
+                        if (!A.Position.Equals(B.Position) || !A.ReinfAlongTop.Equals(B.ReinfAlongTop) || !A.ReinfAlongBottom.Equals(B.ReinfAlongBottom)) return false;
+                    }
+                }
+
                 // If one is null, but not both, return false.
                 if (((object)a != null) && ((object)b == null))
                 {
@@ -422,8 +437,8 @@ namespace BeamDesign
                     return false;
                 }
 
-                // Two non-null instances always compare equal, since no content is compared; two
-                // nulls are equal too.
+                // Reached also when both are non-null and every area matched, or when both are
+                // null.
                 return true;
 
             }
