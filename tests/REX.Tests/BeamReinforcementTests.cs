@@ -309,5 +309,40 @@ namespace REX.Tests
             Assert.False((bool)t.GetMethod("op_Equality").Invoke(null, new[] { a, b }));
             Assert.True((bool)t.GetMethod("op_Equality").Invoke(null, new[] { a, a }));
         }
+
+        // beam-line.model's two spans with the bars divided over the support (the bars page's span
+        // division, ticked as its data holds it, without its handler's refresh of the additional-bars
+        // page) and 16M top bars over 12M bottom ones: the second span's top bars lie at the first
+        // span's height (each span moved them again by half the diameters' difference: 2 mm lower)
+        [Fact]
+        public void TopBarsDividedPerSpanLieAtOneHeight()
+        {
+            UIApplication ui = BimHost.Load(Sample("beam-line.model"));
+            Document doc = ui.ActiveUIDocument.Document;
+            string message = "";
+            AutoOk.Answer = form =>
+            {
+                object extension = ((REX.Common.REXExtensionForm)form).ThisExtension;
+                System.Windows.Forms.Control page = (System.Windows.Forms.Control)extension.GetType().GetMethod("GetSupportControl").Invoke(extension, null);
+                System.Reflection.FieldInfo loaded = page.GetType().GetField("isLoaded", System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.NonPublic);
+                loaded.SetValue(page, false);
+                ((System.Windows.Forms.CheckBox)page.Controls.Find("chkDivision", true).Single()).Checked = true;
+                loaded.SetValue(page, true);
+                System.Windows.Forms.ComboBox bars = (System.Windows.Forms.ComboBox)page.Controls.Find("comboBox2", true).Single();
+                bars.SelectedIndex = bars.Items.Count - 1;
+            };
+            try
+            {
+                Assert.Equal(Result.Succeeded, BimHost.Execute(new REX.DReinfBeam.DirectRevitAccess(), ui, ref message));
+            }
+            finally
+            {
+                AutoOk.Answer = null;
+            }
+
+            Rebar[] top = doc.AllElements.OfType<Rebar>().Where(r => r.BarType.Name == "16M").ToArray();
+            Assert.Contains(top, r => r.Host.Name == "B2");
+            Assert.All(top, r => Assert.Equal(top[0].Curves.First().get_EndPoint(0).Z, r.Curves.First().get_EndPoint(0).Z, 4));
+        }
     }
 }

@@ -1528,22 +1528,23 @@ namespace BeamSectionDesign
             start = coords.GetPointZ(geometry.outline, 1) + stirrupParams.ConcreteCover;
             end = coords.GetPointZ(geometry.outline, 1) + geometry.supportPositions[geometry.spanCount] + geometry.supportWidths[geometry.spanCount] / 2 - stirrupParams.ConcreteCover;
 
-            // Bar positions are re-offset by each span's diameter difference on every pass. The
-            // shifts build up in place from span to span.
+            // Bar positions are laid out for the first bottom diameter and moved in place on every
+            // pass by half the change of diameter from the span before, so each span's bars lie
+            // half their diameter's difference from that first bottom diameter off the layout.
             for (int span = 0; span < spanCount; span++)
             {
                 for (int k = 0; k < startPoints[travE].Length / 3; k++)
                 {
                     point = vectors.Add(coords.GetPoint(startPoints[travE], k + 1),
                       vectors.Scale(coords.GetPoint(directions[travE], k + 1),
-                      0.5 * (steel.BarRecords[barParams.BottomBarIndexes[span]].BarDiameter - steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter)));
+                      0.5 * (steel.BarRecords[barParams.BottomBarIndexes[span]].BarDiameter - steel.BarRecords[barParams.BottomBarIndexes[Math.Max(span - 1, 0)]].BarDiameter)));
                     coords.CopyPoint(startPoints[travE], k + 1, point, 1);
                 }
                 for (int k = 0; k < startPoints[travZ].Length / 3; k++)
                 {
                     point = vectors.Add(coords.GetPoint(startPoints[travZ], k + 1),
                       vectors.Scale(coords.GetPoint(directions[travZ], k + 1),
-                      0.5 * (steel.BarRecords[barParams.TopBarIndexes[span]].BarDiameter - steel.BarRecords[barParams.BottomBarIndexes[0]].BarDiameter)));
+                      0.5 * (steel.BarRecords[barParams.TopBarIndexes[span]].BarDiameter - steel.BarRecords[span > 0 ? barParams.TopBarIndexes[span - 1] : barParams.BottomBarIndexes[0]].BarDiameter)));
                     coords.CopyPoint(startPoints[travZ], k + 1, point, 1);
                 }
                 if (span > 0)
