@@ -32,6 +32,8 @@ namespace RebarSpans
 
     private int sequenceNumber;
 
+    private static int spanCount;  // Pieces made so far, numbering each new one
+
 
 
     public RebarSpan(  RebarType _BarType,
@@ -46,9 +48,8 @@ namespace RebarSpans
 
     {
 
-      // Runs before any field is set, so sequenceNumber is read while it still holds its default
-      // of 0.
-      this.sequenceNumber = SequenceNumber();
+      // Each piece takes the next number in the order the pieces are made: 1, 2, 3 ...
+      this.sequenceNumber = ++spanCount;
 
       this.BarType = _BarType;
 
