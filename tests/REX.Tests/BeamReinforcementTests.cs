@@ -266,6 +266,68 @@ namespace REX.Tests
                         Collect(f.GetValue(o), points, seen);
         }
 
+        // its 3D shape command (SOLRADEXCreate3dShape) on the same drawing, with bars read from a host
+        // kept in the beam (its anchorage: bars of one 3 m shape of one type, each with its layout along
+        // Y, of that many bars at 10 cm, or of none): a kept bar past the layouts is one laid out alone,
+        // one item with the other such bar (it stopped the model: none was made)
+        [Fact]
+        public void KeptBarPastTheLayoutsIsLaidOutAlone()
+        {
+            Assert.Equal(1, KeptBarItems(2, 0));
+        }
+
+        // the bar items of the 3D shape model of the default beam with that many kept bars and their
+        // layouts' bar counts
+        static int KeptBarItems(int bars, params int[] layouts)
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(Sample("beam-drawing.model"));
+            System.Reflection.Assembly rex = typeof(REX.DReinfBeam.Application).Assembly;
+            System.Type barType = rex.GetType("HookModels.BarHookData", true), shapeType = rex.GetType("CurvedShapes.CurvedRebarShape", true), groupType = rex.GetType("BarGroups.BarGroup", true);
+            AutoOk.Answer = form =>
+            {
+                object extension = ((REX.Common.REXExtensionForm)form).ThisExtension;
+                object data = extension.GetType().GetMethod("GetBeamData").Invoke(extension, null);
+                object anchorage = data.GetType().GetField("Anchorage").GetValue(data);
+                anchorage.GetType().GetMethod("SetEnabled").Invoke(anchorage, new object[] { true });
+                System.Collections.IList loads = (System.Collections.IList)anchorage.GetType().GetMethod("GetLoads").Invoke(anchorage, null);
+                System.Collections.IList supports = (System.Collections.IList)anchorage.GetType().GetMethod("GetSupports").Invoke(anchorage, null);
+                for (int i = 0; i < bars; i++)
+                {
+                    object bar = System.Activator.CreateInstance(barType);
+                    barType.GetField("BarPoints").SetValue(bar, new[] { 0.3, -0.1 + 0.1 * i, 0.05, 3.3, -0.1 + 0.1 * i, 0.05 });
+                    barType.GetField("Directions").SetValue(bar, new[] { 0.0, 1.0, 0.0 });
+                    barType.GetField("Diameter").SetValue(bar, 0.012);
+                    barType.GetField("ShapeDiameter").SetValue(bar, 0.012);
+                    barType.GetField("SteelGrade").SetValue(bar, "B500");
+                    barType.GetField("PointCount").SetValue(bar, 2);
+                    object shape = System.Activator.CreateInstance(shapeType, bar);
+                    shapeType.GetField("TypeName").SetValue(shape, "z");
+                    shapeType.GetField("Identifier").SetValue(shape, "00");
+                    loads.Add(shape);
+                }
+                foreach (int count in layouts)
+                {
+                    System.Array groups = System.Array.CreateInstance(groupType, count > 0 ? 1 : 0);
+                    if (count > 0)
+                    {
+                        groups.SetValue(System.Activator.CreateInstance(groupType), 0);
+                        groupType.GetMethod("Set").Invoke(groups.GetValue(0), new object[] { 0.0, 0.1 * (count - 1), 0.1, count });
+                    }
+                    supports.Add(System.Activator.CreateInstance(rex.GetType("ExportItems.ContourSegments", true), groups));
+                }
+            };
+            try
+            {
+                DetailingStart.Start(typeof(REX.DReinfBeam.Application), DetailingStart.Context(h, "SOLRADEXCreate3dShape"));
+            }
+            finally
+            {
+                AutoOk.Answer = null;
+            }
+            RO3dDataLib.RO3dMngr model = (RO3dDataLib.RO3dMngr)h.Database.Settings.Attribute("RO3D").Get("MANAGER");
+            return model.Elements.Get(1).Reinforcement.Items.Count;
+        }
+
         // in the analysis program: on the RC beam open in its RC beam module (two spans, stubs/Host/
         // samples/rcbeam.model) the main form opens; OK writes the designed bars back into the beam:
         // its longitudinal bars and the transversal ones of both spans, each span's from end to end

@@ -380,9 +380,9 @@ namespace RebarDrawing
 			}
 		}
 		/// <summary>
-		/// Labels each anchorage bar: 0 means it has a grid count other than zero, or sits beyond
-		/// the grid list; -1 means a zero-count bar not yet matched; 1 and up is a group number. It
-		/// returns false when there are no zero-count bars, and callers then place each bar on its
+		/// Labels each anchorage bar: 0 means it has a grid count other than zero; -1 means a
+		/// zero-count bar, or one beyond the grid list, not yet matched; 1 and up is a group number. It
+		/// returns false when there are no such bars, and callers then place each bar on its
 		/// own.
 		/// </summary>
 		bool GroupLongitudinalBars(out List<List<CurvedShapes.CurvedRebarShape>> _newol, out List<int> _lstbm)
@@ -395,7 +395,7 @@ namespace RebarDrawing
 				int _num = 0;
 				for (int i = 0; i < beamData.Anchorage.GetLoads().Count; i++)
 				{
-					if (beamData.Anchorage.GetSupports().Count > i && beamData.Anchorage.GetSupports()[i].GetCount() == 0)
+					if (beamData.Anchorage.GetSupports().Count <= i || beamData.Anchorage.GetSupports()[i].GetCount() == 0)
 					{
 						_lcount[i] = -1;
 						_num++;
