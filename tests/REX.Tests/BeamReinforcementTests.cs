@@ -276,6 +276,15 @@ namespace REX.Tests
             Assert.Equal(1, KeptBarItems(2, 0));
         }
 
+        // with a layout of three bars for the first of three kept bars: the other two, laid out alone,
+        // are one item between them, the first its own item (they joined the first's layout, an item
+        // each: 3)
+        [Fact]
+        public void KeptBarsOfOneShapeLaidOutAloneAreOneItem()
+        {
+            Assert.Equal(2, KeptBarItems(3, 3, 0, 0));
+        }
+
         // the bar items of the 3D shape model of the default beam with that many kept bars and their
         // layouts' bar counts
         static int KeptBarItems(int bars, params int[] layouts)

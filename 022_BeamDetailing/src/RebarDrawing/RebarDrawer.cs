@@ -406,9 +406,10 @@ namespace RebarDrawing
 					int _lindex = 1;
 					bool _islb = true;
 
-					// Each pass joins exactly one still-unmatched bar (-1) to a bar that both
-					// checks accept, then rescans from the start. The loop ends when a full scan
-					// finds no pair, so the work grows roughly with the cube of the bar count.
+					// Each pass joins exactly one still-unmatched bar (-1) to another such bar, or
+					// to a grouped one, that both checks accept, then rescans from the start. The
+					// loop ends when a full scan finds no pair, so the work grows roughly with the
+					// cube of the bar count.
 					while (_islb)
 					{
 						_islb = false;
@@ -420,7 +421,7 @@ namespace RebarDrawing
 							foreach (CurvedShapes.CurvedRebarShape _dl1 in beamData.Anchorage.GetLoads())
 							{
 								_p1++;
-								if (!Object.ReferenceEquals(_dl, _dl1) && _lcount[_p1] == -1)
+								if (!Object.ReferenceEquals(_dl, _dl1) && _lcount[_p] != 0 && _lcount[_p1] == -1)
 								{
 									// Pairing needs both the shape check and the check along "z"
 									// to pass.
