@@ -409,6 +409,52 @@ namespace REX.Tests
                 && new Autodesk.SOLRADEX.Steel.IRbCSDotAttribute(e.Data.Attribute("RBCS_WELD_A_DEFINE")).GetObjectIdValue("RBCS_WELD_P_SLAVE") == named("C1").Id));
         }
 
+        // (e3) 024's copy of a joint (SOLRADEXMcopy): the end plate made between the column C1 and the beam
+        // B1 rising 1 in 4 from it (endplate-drawing.model) is copied onto a column C2 8 m along x, turned to
+        // face it, and a beam B2 coming down 1 in 4 onto C2, drawn from its upper end, so that its axis is
+        // antiparallel to B1's as the columns see them: the copy joins C2 and B2, the beam cut at C2's face.
+        [Fact]
+        public void EndPlateCopiedOntoABeamDrawnDownToItsColumnJoinsThem()
+        {
+            ModelFile model = Sample("endplate-drawing.model");
+            ModelFile.Line c1 = model.Lines.Single(l => l.Kind == "rbcs_prf_obj" && l.Name == "C1");
+            ModelFile.Line b1 = model.Lines.Single(l => l.Kind == "rbcs_prf_obj" && l.Name == "B1");
+            b1.Values["RBCS_PRF_A_DEFINE.RBCS_PRF_P_EPOINT"] = "2914.8,0,4192.4";
+            b1.Values["RBCS_PRF_A_DEFINE_FREE.RBCS_PRF_P_POINT"] = "145,0,3500;2914.8,0,4192.4";
+            b1.Values["RBCS_PRF_A_DEFINE_FREE.RBCS_PRF_P_NORMAL"] = "-0.242536,0,0.970143;-0.242536,0,0.970143";
+            b1.Values["RBCS_REP_A_DEFINE.RBCS_REP_DEFINE_P_OCS"] = "0.970143,0,-0.242536,145,0,1,0,0,0.242536,0,0.970143,3500,0,0,0,1";
+            b1.Values["RBCS_PART_A_GENERAL.RBCS_P_HPLANES"] = "-0.242536,0,0.970143,-3510.3,-0.242536,0,0.970143,-3499.6,0.242536,0,-0.970143,3221,0.242536,0,-0.970143,3210.3";
+            b1.Values["RBCS_PART_A_GENERAL.RBCS_P_EPLANES"] = "-0.970143,0,-0.242536,989.5,0.970143,0,0.242536,-3844.5,-0.970143,0,-0.242536,989.5,0.970143,0,0.242536,-3844.5";
+            ModelFile.Line c2 = new ModelFile.Line { Kind = c1.Kind, Name = "C2", Values = new System.Collections.Generic.Dictionary<string, string>(c1.Values, StringComparer.OrdinalIgnoreCase) };
+            c2.Values["RBCS_PRF_A_DEFINE.RBCS_PRF_P_SPOINT"] = "8000,0,0";
+            c2.Values["RBCS_PRF_A_DEFINE.RBCS_PRF_P_EPOINT"] = "8000,0,4000";
+            c2.Values["RBCS_PRF_A_DEFINE_FREE.RBCS_PRF_P_POINT"] = "8000,0,0;8000,0,4000";
+            c2.Values["RBCS_PRF_A_DEFINE_FREE.RBCS_PRF_P_NORMAL"] = "-1,0,0;-1,0,0";
+            c2.Values["RBCS_REP_A_DEFINE.RBCS_REP_DEFINE_P_OCS"] = "0,0,-1,8000,0,1,0,0,1,0,0,0,0,0,0,1";
+            c2.Values["RBCS_PART_A_GENERAL.RBCS_P_HPLANES"] = "-1,0,0,7855,-1,0,0,7869,1,0,0,-8131,1,0,0,-8145";
+            c2.Values["RBCS_PART_A_GENERAL.RBCS_P_VPLANES"] = "0,1,0,-150,0,1,0,-4.25,0,-1,0,-4.25,0,-1,0,-150";
+            ModelFile.Line b2 = new ModelFile.Line { Kind = b1.Kind, Name = "B2", Values = new System.Collections.Generic.Dictionary<string, string>(b1.Values, StringComparer.OrdinalIgnoreCase) };
+            b2.Values["RBCS_PRF_A_DEFINE.RBCS_PRF_P_SPOINT"] = "5085.2,0,4192.4";
+            b2.Values["RBCS_PRF_A_DEFINE.RBCS_PRF_P_EPOINT"] = "7855,0,3500";
+            b2.Values["RBCS_PRF_A_DEFINE_FREE.RBCS_PRF_P_POINT"] = "5085.2,0,4192.4;7855,0,3500";
+            b2.Values["RBCS_PRF_A_DEFINE_FREE.RBCS_PRF_P_NORMAL"] = "0.242536,0,0.970143;0.242536,0,0.970143";
+            b2.Values["RBCS_REP_A_DEFINE.RBCS_REP_DEFINE_P_OCS"] = "0.970143,0,0.242536,5085.2,0,1,0,0,-0.242536,0,0.970143,4192.4,0,0,0,1";
+            b2.Values["RBCS_PART_A_GENERAL.RBCS_P_HPLANES"] = "0.242536,0,0.970143,-5450.6,0.242536,0,0.970143,-5439.9,-0.242536,0,-0.970143,5161.3,-0.242536,0,-0.970143,5150.6";
+            b2.Values["RBCS_PART_A_GENERAL.RBCS_P_EPLANES"] = "-0.970143,0,0.242536,3916.6,0.970143,0,-0.242536,-6771.6,-0.970143,0,0.242536,3916.6,0.970143,0,-0.242536,-6771.6";
+            model.Lines.Insert(model.Lines.IndexOf(b1) + 1, b2);
+            model.Lines.Insert(model.Lines.IndexOf(b1) + 1, c2);
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(model);
+            Func<string, Autodesk.SOLRADEX.StandIn.DrawingEntity> named = name => h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, name));
+            DetailingStart.Start(typeof(REX.DSteelConnB2CEP.Application), DetailingStart.Context(h, "SOLRADEXCreate", true));
+            h.Database.CopyHolder.OldConnection = h.Database.Entities.Single(e => e.ObjectName == "RbCSMdlConnection").Id;
+            h.Database.Input.Enqueue(new[] { named("C2").Id, named("B2").Id }); // the user's selection of the members to copy onto
+
+            DetailingStart.Start(typeof(REX.DSteelConnB2CEP.Application), DetailingStart.Context(h, "SOLRADEXMcopy", true));
+
+            Assert.Equal(2, h.Database.Entities.Count(e => e.ObjectName == "RbCSMdlConnection"));
+            Assert.Equal("RBCS_FITLINE_OBJ", named("B2").Data.Attribute("RBCS_PART_A_MACH").Get<string>("RBCS_MACH_P_APPEND"));
+        }
+
         // 002 as a library, its short example (Host steel-export, stubs/Host/samples/steel-export.model):
         // the BIM model (column C1, beam B1) is sent to the analysis program, a knee joint with 3 rows of
         // 2 bolts is defined on the bars they became, and the manager, with 016's converter and mapper,

@@ -208,7 +208,7 @@ namespace SteelBoltedConnections
 
 							// A pair is kept only when its X and Z angles repeat the ones between
 							// the original members, so the copy keeps the same geometry.
-							if(mainAngle!=gamma && Math.PI/2-mainAngle!=gamma) continue;
+							if(mainAngle!=gamma && Math.PI-mainAngle!=gamma) continue;
 							if(mainAngle2!=gamma2 && Math.PI-mainAngle2!=gamma2) continue;
 							
 							// Pairs that already share a connection are skipped, so no second
