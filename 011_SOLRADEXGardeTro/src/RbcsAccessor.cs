@@ -395,7 +395,7 @@ namespace SOLRADEX.GardeTro
                                 {
                                     double pairXAngle = firstBaseCandidates[j].Matrix.XVector.AngleBy(secondBaseCandidates[k].Matrix.XVector);
                                     double pairZAngle = firstBaseCandidates[j].Matrix.ZVector.AngleBy(secondBaseCandidates[k].Matrix.ZVector);
-                                    if (baseXAngle == pairXAngle || Math.PI / 2 - baseXAngle == pairXAngle)
+                                    if (baseXAngle == pairXAngle || Math.PI - baseXAngle == pairXAngle)
                                     {
                                         if (baseZAngle == pairZAngle || Math.PI - baseZAngle == pairZAngle)
                                         {

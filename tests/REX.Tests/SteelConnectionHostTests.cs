@@ -410,11 +410,45 @@ namespace REX.Tests
         }
 
         // (e3) 024's copy of a joint (SOLRADEXMcopy): the end plate made between the column C1 and the beam
-        // B1 rising 1 in 4 from it (endplate-drawing.model) is copied onto a column C2 8 m along x, turned to
-        // face it, and a beam B2 coming down 1 in 4 onto C2, drawn from its upper end, so that its axis is
-        // antiparallel to B1's as the columns see them: the copy joins C2 and B2, the beam cut at C2's face.
+        // B1 rising from it (TwoColumnsAndTheirRafters) is copied onto the column C2 and the beam B2 drawn
+        // down to it: the copy joins C2 and B2, the beam cut at C2's face.
         [Fact]
         public void EndPlateCopiedOntoABeamDrawnDownToItsColumnJoinsThem()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(TwoColumnsAndTheirRafters());
+            Func<string, Autodesk.SOLRADEX.StandIn.DrawingEntity> named = name => h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, name));
+            DetailingStart.Start(typeof(REX.DSteelConnB2CEP.Application), DetailingStart.Context(h, "SOLRADEXCreate", true));
+            h.Database.CopyHolder.OldConnection = h.Database.Entities.Single(e => e.ObjectName == "RbCSMdlConnection").Id;
+            h.Database.Input.Enqueue(new[] { named("C2").Id, named("B2").Id }); // the user's selection of the members to copy onto
+
+            DetailingStart.Start(typeof(REX.DSteelConnB2CEP.Application), DetailingStart.Context(h, "SOLRADEXMcopy", true));
+
+            Assert.Equal(2, h.Database.Entities.Count(e => e.ObjectName == "RbCSMdlConnection"));
+            Assert.Equal("RBCS_FITLINE_OBJ", named("B2").Data.Attribute("RBCS_PART_A_MACH").Get<string>("RBCS_MACH_P_APPEND"));
+        }
+
+        // 011, copying a connection through the library's accessor (ConMCopy): the end plate made by 024
+        // between C1 and B1 (TwoColumnsAndTheirRafters) is copied onto the column C2 and the beam B2 drawn
+        // down to it: the connection (TwoBoltSets) is made on them.
+        [Fact]
+        public void ConnectionCopiedOntoABeamDrawnDownToItsColumnIsMadeOnThem()
+        {
+            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(TwoColumnsAndTheirRafters());
+            DetailingStart.Start(typeof(REX.DSteelConnB2CEP.Application), DetailingStart.Context(h, "SOLRADEXCreate", true));
+            GardeTro.Init(h.DotAutoCAD, h.DotRcad);
+            h.Database.CopyHolder.OldConnection = h.Database.Entities.Single(e => e.ObjectName == "RbCSMdlConnection").Id;
+            Func<string, int> id = name => h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, name)).Id;
+            h.Database.Input.Enqueue(new[] { id("C2"), id("B2") });
+
+            new RbcsAccessor(new TwoBoltSets()).ConMCopy();
+
+            Assert.Equal(2, h.Database.Entities.Count(e => e.ObjectName == "RbCSMdlConnection"));
+        }
+
+        // endplate-drawing.model with the beam B1 rising 1 in 4 from the column C1, a column C2 8 m along x,
+        // turned to face C1, and a beam B2 coming down 1 in 4 onto C2, drawn from its upper end, so that its
+        // axis is antiparallel to B1's as the columns see them.
+        private static ModelFile TwoColumnsAndTheirRafters()
         {
             ModelFile model = Sample("endplate-drawing.model");
             ModelFile.Line c1 = model.Lines.Single(l => l.Kind == "rbcs_prf_obj" && l.Name == "C1");
@@ -443,16 +477,7 @@ namespace REX.Tests
             b2.Values["RBCS_PART_A_GENERAL.RBCS_P_EPLANES"] = "-0.970143,0,0.242536,3916.6,0.970143,0,-0.242536,-6771.6,-0.970143,0,0.242536,3916.6,0.970143,0,-0.242536,-6771.6";
             model.Lines.Insert(model.Lines.IndexOf(b1) + 1, b2);
             model.Lines.Insert(model.Lines.IndexOf(b1) + 1, c2);
-            Autodesk.SOLRADEX.StandIn.DetailingHost h = DetailingStart.Load(model);
-            Func<string, Autodesk.SOLRADEX.StandIn.DrawingEntity> named = name => h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, name));
-            DetailingStart.Start(typeof(REX.DSteelConnB2CEP.Application), DetailingStart.Context(h, "SOLRADEXCreate", true));
-            h.Database.CopyHolder.OldConnection = h.Database.Entities.Single(e => e.ObjectName == "RbCSMdlConnection").Id;
-            h.Database.Input.Enqueue(new[] { named("C2").Id, named("B2").Id }); // the user's selection of the members to copy onto
-
-            DetailingStart.Start(typeof(REX.DSteelConnB2CEP.Application), DetailingStart.Context(h, "SOLRADEXMcopy", true));
-
-            Assert.Equal(2, h.Database.Entities.Count(e => e.ObjectName == "RbCSMdlConnection"));
-            Assert.Equal("RBCS_FITLINE_OBJ", named("B2").Data.Attribute("RBCS_PART_A_MACH").Get<string>("RBCS_MACH_P_APPEND"));
+            return model;
         }
 
         // 002 as a library, its short example (Host steel-export, stubs/Host/samples/steel-export.model):
