@@ -57,16 +57,18 @@ namespace REX.Bridges.Common.Bridge
             Parent.CategoriesChanged += new ListChangedEventHandler(OnParentCategoriesChanged);
 
             // Keeps this element's Station in step with the support.
-            this.Parent.PropertyChanged += delegate (object sender, PropertyChangedEventArgs e)
-            {
-                if (e.PropertyName == "Station")
-                {
-                    base.Station = base.Parent.Station;
-                }
-            };
+            this.Parent.PropertyChanged += Parent_PropertyChanged;
         }
 
         public BBearings(SerializationInfo info, StreamingContext context) : base(info, context) { }
+
+        private void Parent_PropertyChanged(object sender, PropertyChangedEventArgs e)
+        {
+            if (e.PropertyName == "Station")
+            {
+                base.Station = base.Parent.Station;
+            }
+        }
 
         protected override void OnCreating()
         {
@@ -891,13 +893,7 @@ namespace REX.Bridges.Common.Bridge
 
             // Event handlers are not serialized, so the subscriptions are added again after loading.
             Parent.CategoriesChanged += OnParentCategoriesChanged;
-            this.Parent.PropertyChanged += delegate (object sender, PropertyChangedEventArgs e)
-            {
-                if (e.PropertyName == "Station")
-                {
-                    base.Station = base.Parent.Station;
-                }
-            };
+            this.Parent.PropertyChanged += Parent_PropertyChanged;
         }
 
         public override string ToString()
