@@ -437,8 +437,7 @@ namespace REX.Tests
             DetailingStart.Start(typeof(REX.DSteelConnB2CEP.Application), DetailingStart.Context(h, "SOLRADEXCreate", true));
             GardeTro.Init(h.DotAutoCAD, h.DotRcad);
             h.Database.CopyHolder.OldConnection = h.Database.Entities.Single(e => e.ObjectName == "RbCSMdlConnection").Id;
-            Func<string, int> id = name => h.Database.Entities.Single(e => Equals(e.Values.ContainsKey("Name") ? e.Values["Name"] : null, name)).Id;
-            h.Database.Input.Enqueue(new[] { id("C2"), id("B2") });
+            h.Database.Input.Enqueue(new[] { Named(h, "C2"), Named(h, "B2") });
 
             new RbcsAccessor(new TwoBoltSets()).ConMCopy();
 
